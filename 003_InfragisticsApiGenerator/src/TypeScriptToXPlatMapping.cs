@@ -1,0 +1,7 @@
+using Microsoft.CodeAnalysis;
+using Microsoft.CodeAnalysis.CSharp.Syntax;
+using Infragistics.Translator;
+
+namespace Infragistics.ApiGenerator
+{
+}

@@ -1,0 +1,128 @@
+''' <summary>
+''' Lists constants used throughout the project.
+''' </summary>
+Public Class Constants
+
+    ''' <summary>
+    ''' Private so the class is never instantiated; it only holds Const values.
+    ''' </summary>
+    Private Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Cubifier and decubifier identifiers, one per IFC schema. A schema-specific lookup must
+    ''' use the constant for that schema.
+    ''' </summary>
+    Public Const DEVELOPER_CUBIFIER_IFC2X3 As String = "CBC2C44E-0BEB-400b-B61E-1BEC8DDD3AFF"
+    Public Const DEVELOPER_CUBIFIER_IFC4 As String = "5C5498D4-18CD-45A3-BD9F-B92A7F5EDB65"
+    Public Const DEVELOPER_DECUBIFIER_IFC2X3 As String = "722FD4ED-D065-4574-B408-F956FB4337A5"
+    Public Const DEVELOPER_DECUBIFIER_IFC4 As String = "26BAB955-3878-4463-A1E4-B1FDDAB67E2A"
+
+    ''' <summary>
+    ''' Layer identifiers. The IFC2X3 and IFC4 sets are separate and not symmetric: PLAIN,
+    ''' FLATTEN_COLUMNS and FLATTEN_SPECIAL have only an IFC2X3 value, and NATURAL_LANGUAGE only
+    ''' an IFC4 value.
+    ''' </summary>
+    Public Const DEVELOPER_LAYER_IFC2X3_OPEN As String = "01F99309-223C-46C3-A609-F5A239112D49"
+    Public Const DEVELOPER_LAYER_IFC2X3_PLAIN As String = "2DAAFA8E-6770-478f-9DC2-F5BC975BB0A4"
+    Public Const DEVELOPER_LAYER_IFC2X3_JUMP As String = "480E41BE-C0C0-4da1-9F8E-5466A27B1567"
+    Public Const DEVELOPER_LAYER_IFC2X3_FLATTEN_BASIC As String = "DB191150-71DD-401f-871C-79A27748D3A1"
+    Public Const DEVELOPER_LAYER_IFC2X3_FLATTEN_COLUMNS As String = "08758A30-0DF9-4d94-BDC6-BCF9E8C12016"
+    Public Const DEVELOPER_LAYER_IFC2X3_FLATTEN_SPECIAL As String = "ED1E3747-C90C-4436-9E53-9079B61985F1"
+    Public Const DEVELOPER_LAYER_IFC2X3_APPEARENCE As String = "F86FDF7E-FBEA-4752-B51C-0AF72E678DBB"
+    Public Const DEVELOPER_LAYER_DC_IDENTITIES As String = "1D2AF94A-409B-4D4A-A21D-D65A0A160C37"
+
+    Public Const DEVELOPER_LAYER_IFC4_OPEN As String = "254A8A50-1CF5-42C9-A510-017FF03A7C92"
+    Public Const DEVELOPER_LAYER_IFC4_NATURAL_LANGUAGE As String = "DBE3A547-B5DB-4A6D-85CE-B33AB017353A"
+    Public Const DEVELOPER_LAYER_IFC4_JUMP As String = "6AD6485D-93FF-4979-B8D1-7D7F481EE32B"
+    Public Const DEVELOPER_LAYER_IFC4_FLATTEN_BASIC As String = "F9B29DBA-8B42-433F-8A57-CD3EBB481CAF"
+    Public Const DEVELOPER_LAYER_IFC4_APPEARENCE As String = "5FEBC010-0276-4977-9A3B-E761B6AFFF77"
+
+    ''' <summary>
+    ''' Model view identifiers. Each value must stay unique within this class, so a lookup by
+    ''' value finds exactly one entry.
+    ''' </summary>
+    Public Const SIMPLEBIM_MODELVIEW_EDITOR As String = "85928821-3645-47a3-B61D-021BB1DE5488"
+    Public Const SIMPLEBIM_CORE_MODELVIEW_EDITOR As String = "2AAEE5E6-3AA8-4384-87CE-9580D6CB12B5"
+    Public Const SIMPLEBIM_MODELVIEW_DEVELOPER As String = "F61FDAE9-27DC-4537-BEF4-29EA3E5CBCE8"
+    Public Const SIMPLEBIM_MODELVIEW_DEBUG As String = "457AE6FD-0986-4b94-BE87-F1DB89B58A31"
+    Public Const SIMPLEBIM_MODELVIEW_GETTINGSTARTED As String = "D985B086-E4C6-4F49-9274-A71F72D7A204"
+
+    Public Const SIMPLEBIM_CUBIFIER_SEQUENCE_IFC4_FULL As String = "CAFDC294-29C6-408C-BC85-FCC0779B8621"
+    ''' <summary>
+    ''' These values are lower-case hex while most others are upper case. They are kept exactly
+    ''' as written, so a default string comparison against them is case sensitive.
+    ''' </summary>
+    Public Const SIMPLEBIM_CUBIFIER_SEQUENCE_IFC2X3_FULL As String = "a321f9c9-8d62-44b0-bbba-59c443db5075"
+    Public Const SIMPLEBIM_CUBIFIER_SEQUENCE_IFC2X3_FILTERED As String = "066c99d6-a09a-49af-8d30-c3eca707e21d"
+    Public Const SIMPLEBIM_CUBIFIER_SEQUENCE_IFC2X3_PEEK As String = "580fe356-50a9-4262-8eea-73c2a468f3ed"
+    Public Const SIMPLEBIM_CUBIFIER_SEQUENCE_IFC2X3_SHIFT_JIS As String = "a717dd26-1ed6-411b-8972-93d937b3d6d9"
+
+    Public Const SIMPLEBIM_DECUBIFIER_SEQUENCE_IFC As String = "F23365BD-E97A-4453-A281-4D8E5E70E3B8"
+    Public Const SIMPLEBIM_DECUBIFIER_SEQUENCE_IFC_SB As String = "5C1AD993-2F05-4B3E-8DE8-8B235A8E0135"
+
+
+    Public Const SIMPLEBIM_TOOLS_MERGE As String = "51E7B706-1034-44FE-B027-F454746E1976"
+
+    '' Middleware
+    Public Const SIMPLEBIM_TOOL_MIN_MAX_ELEVATION As String = "AFE2282D-6D5A-43DD-9793-FC3087F488C3"
+    Public Const SIMPLEBIM_TOOL_BASIC_QUANTITIES As String = "5D3F8B59-7D49-404C-B9F8-2B6C4F35FF30"
+    Public Const SIMPLEBIM_TOOL_FAR_AWAY_OBJECTS As String = "472DDB3F-6174-42B3-A938-60351F542516"
+    Public Const SIMPLEBIM_TOOL_ADD_GEOMETRY_TAGS As String = "38E0EECD-B302-4140-8EB2-F99D5311F54C"
+    Public Const SIMPLEBIM_TOOL_ADD_GROUPS As String = "7DCA7469-9714-4EC9-A895-5EDE4AC1BAFB"
+    Public Const SIMPLEBIM_TOOL_ADD_SPACE_ACCESS As String = "22DDA7CB-85BA-47B1-A703-FE5DC3462D4C"
+    Public Const SIMPLEBIM_TOOL_AUTO_CONTAINMENT_BS As String = "29463022-7E0C-4C70-85A6-7E9E8ED1B9B5"
+    Public Const SIMPLEBIM_TOOL_AUTO_CONTAINMENT_SPACE As String = "833F8A3B-85BD-41B1-8908-6735F9B27CD3"
+    Public Const SIMPLEBIM_TOOL_CHECK_DUPLICATES As String = "445E92EB-3281-4F6A-87DB-7031CF3FE407"
+    Public Const SIMPLEBIM_TOOL_OVERLAPPING_SPACES As String = "D855C0F7-2CB7-4569-9DC2-06A0E75D8657"
+    Public Const SIMPLEBIM_TOOL_OVERLAPPING_OBJECTS As String = "C26BA4D2-F448-42C5-BEB6-3705B81EAEAF"
+    Public Const SIMPLEBIM_TOOL_DELETE_EMPTY_CONTAINERS As String = "C304FCF0-B9E4-4514-9A3C-226E06B269CC"
+    Public Const SIMPLEBIM_TOOL_NEW_GUIDS As String = "E5D7A0C4-CC66-4A19-A62B-576CB062AA5F"
+
+    'Decubifier Settings
+    Public Const SETTING_SPACE_BOUNDARIES As String = "1"
+    Public Const SETTING_WALL_WALL_CONNECTIONS As String = "2"
+    Public Const SETTING_ORIGINAL_MATERIALS As String = "3"
+    Public Const SETTING_ORIGINAL_CLASSIFICATIONS As String = "4"
+    Public Const SETTING_ORIGINAL_LAYERASSIGNMENT As String = "5"
+    Public Const SETTING_ALL_PROPERTIES As String = "6"
+    Public Const SETTING_WRITE_COLORS As String = "7"
+    Public Const SETTING_KEEP_NOGEOMETRY As String = "8"
+    Public Const SETTING_EXCLUDE_OPENINGS_OF_EXCLUDED_OBJECTS As String = "9"
+    Public Const SETTING_EXCLUDE_OPENINGS_OF_ALL_OBJECTS As String = "10"
+    Public Const SETTING_LEGACY_COLORS As String = "11"
+    Public Const SETTING_WRITE_GRIDS As String = "12"
+    Public Const SETTING_ORIGINAL_SYSTEMS As String = "13"
+    Public Const SETTING_ORIGINAL_ZONES As String = "14"
+    Public Const SETTING_ORIGINAL_GROUPS As String = "15"
+    Public Const SETTING_ORIGINAL_ELECTRICALCIRCUITS As String = "16"
+    Public Const SETTING_WRITE_REINFORCINGBARS As String = "17"
+    Public Const SETTING_WRITE_MAPPEDGEOMETRY As String = "18"
+    Public Const SETTING_WRITE_MODELINFO As String = "19"
+    Public Const SETTING_WRITE_PROPERTYSETSFOROPENINGS As String = "20"
+
+    'Merge Settings
+    Public Const SETTING_MERGE_SITES As String = "1"
+    Public Const SETTING_MERGE_BUILDINGS As String = "2"
+    Public Const SETTING_MERGE_BUILDINGSTOREYSBYNAME As String = "3"
+    Public Const SETTING_MERGE_BUILDINGSTOREYSBYELEVATION As String = "4"
+    Public Const SETTING_MERGE_BUILDINGSTOREYSBYNAMEANDELEVATION As String = "5"
+    Public Const SETTING_MERGE_BUILDINGSTOREYSNO As String = "6"
+
+    'Configurations
+    Public Const CONF_MERGE_SITES As String = "MERGE_SITES"
+    Public Const CONF_MERGE_BUILDINGS As String = "MERGE_BUILDINGS"
+    Public Const CONF_MERGE_BUILDINGSTOREYSBYNAME As String = "MERGE_BUILDING_STOREYS_BY_NAME"
+    Public Const CONF_MERGE_BUILDINGSTOREYSBYELEVATION As String = "MERGE_BUILDING_STOREYS_BY_ELEVATION"
+
+    'Startup
+    Public Const ADDON_KEY_STARTUP As String = "SIMPLEBIM3_STARTUP"
+    Public Const ADDON_KEY_STARTUP_TEMPLATE As String = "SIMPLEBIM3_STARTUP_TEMPLATE"
+    ''' <summary>
+    ''' Only this key ends with a slash. The slash is part of the value, so any text appended to
+    ''' it follows directly without another separator.
+    ''' </summary>
+    Public Const ADDON_KEY_STARTUP_IMPORT As String = "SIMPLEBIM3_STARTUP_IMPORT/"
+    Public Const ADDON_KEY_STARTUP_DRAVAREXEQUENCE As String = "SIMPLEBIM3_DRAVAREXEQUENCE"
+
+End Class

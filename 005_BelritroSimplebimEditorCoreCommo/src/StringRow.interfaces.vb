@@ -1,0 +1,9 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+
+
+Partial Public Class StringRow
+    Inherits Row
+    Implements ILanguageContainer
+
+End Class

@@ -1,0 +1,7 @@
+Namespace Excel
+
+    Partial Public Class ExcelEngine
+
+    End Class
+
+End Namespace

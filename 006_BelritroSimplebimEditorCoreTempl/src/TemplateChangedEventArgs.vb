@@ -1,0 +1,13 @@
+''' <summary>
+''' Unlike TemplateAppliedEventArgs, this does not derive from EventArgs.
+''' </summary>
+Public Class TemplateChangedEventArgs
+
+    Private _key As String
+
+    Public ReadOnly Property Key As String
+        Get
+            Return _key
+        End Get
+    End Property
+End Class

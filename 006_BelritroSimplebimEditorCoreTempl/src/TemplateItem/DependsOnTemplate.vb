@@ -1,0 +1,14 @@
+Namespace TemplateItem
+Public Class DependsOnTemplate
+    Inherits Template.TemplateItem.ModelDataItemBase
+
+    Public Property keyOrName As String
+
+    Public Overrides ReadOnly Property IsValid As Boolean
+        Get
+            ' Valid only when a template key or name has text.
+            Return Not String.IsNullOrEmpty(keyOrName)
+        End Get
+    End Property
+End Class
+End Namespace

@@ -1,0 +1,21 @@
+Namespace TemplateItem
+    Public Class IfcExportSetting
+        Inherits SettingsItemBase
+
+        Public Property Key As TemplateSection.IfcExportSettings.Keys
+
+        Public Property Value As Boolean
+
+        ''' <summary>
+        ''' Rejects any Key value with no named member in Keys, such as an out-of-range integer cast
+        ''' to the enum.
+        ''' </summary>
+        Public Overrides ReadOnly Property IsValid As Boolean
+            Get
+                Return [Enum].IsDefined(GetType(TemplateSection.IfcExportSettings.Keys), Me.Key)
+            End Get
+        End Property
+
+
+    End Class
+End Namespace

@@ -1,0 +1,20 @@
+Imports Belritro.Simplebim.Editor.Core.Template.TemplateSection
+
+Namespace TemplateItem
+
+    '-- Base class for data item if non atomic and ref. resolution.
+    Public MustInherit Class ModelSchemaItemBase
+
+        Inherits ModelItemBase
+
+        ''' <summary>
+        ''' Protected constructor, so only derived schema item classes create instances.
+        ''' </summary>
+        Protected Sub New()
+
+        End Sub
+
+
+    End Class
+
+End Namespace

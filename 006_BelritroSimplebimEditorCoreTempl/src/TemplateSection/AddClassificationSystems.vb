@@ -1,0 +1,66 @@
+Imports System.Xml.Serialization
+
+Imports Infragistics.Documents.Excel
+
+Namespace TemplateSection
+
+
+    ''' <summary>
+    ''' Class AddClassificationSystems. Inherits TemplateSectionBase.
+    ''' </summary>
+    Public NotInheritable Class AddClassificationSystems
+        Inherits TemplateSectionBase
+
+#Region " Members "
+
+        Private m_Items As List(Of TemplateItem.AddClassificationSystem)
+
+#End Region
+
+#Region " Public Properties "
+
+        Public Overrides ReadOnly Property IsEmpty As Boolean
+            Get
+                Return Me.Items.Count = 0
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Always true; no item is checked, so any content passes.
+        ''' </summary>
+        Public Overrides ReadOnly Property IsValid As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The live list: a caller's edits show up in IsEmpty and ItemsAsBase.
+        ''' </summary>
+        Public ReadOnly Property Items As List(Of TemplateItem.AddClassificationSystem)
+            Get
+                Return m_Items
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' A read-only view of the same list; it follows later edits but cannot make them.
+        ''' </summary>
+        Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItem.TemplateItemBase)
+            Get
+                Return m_Items.AsReadOnly
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property SectionType As TemplateSections
+            Get
+                Return TemplateSections.AddClassificationSystems
+            End Get
+        End Property
+
+#End Region
+
+
+    End Class
+
+End Namespace

@@ -1,0 +1,62 @@
+Imports System.Xml.Serialization
+
+Imports Infragistics.Documents.Excel
+
+Namespace TemplateSection
+
+
+    Public Class AddColumnsToTables
+        Inherits TemplateSectionBase
+
+#Region " Members "
+
+        Private m_Items As List(Of TemplateItem.AddColumnToTable)
+
+#End Region
+
+#Region " Public Properties "
+
+        Public Overrides ReadOnly Property IsEmpty As Boolean
+            Get
+                Return Me.Items.Count = 0
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Always true; the items are never inspected.
+        ''' </summary>
+        Public Overrides ReadOnly Property IsValid As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Same list instance on every call; callers edit the section through it.
+        ''' </summary>
+        Public ReadOnly Property Items As List(Of TemplateItem.AddColumnToTable)
+            Get
+                Return m_Items
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Read-only wrapper over that list; it follows edits but cannot make them.
+        ''' </summary>
+        Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItem.TemplateItemBase)
+            Get
+                Return m_Items.AsReadOnly
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property SectionType As TemplateSections
+            Get
+                Return TemplateSections.AddColumnsToTables
+            End Get
+        End Property
+
+#End Region
+
+    End Class
+
+End Namespace

@@ -1,0 +1,25 @@
+Namespace Settings
+''' <summary>
+''' Represents the different modes to encrypt a setting value.
+''' </summary>
+''' <remarks></remarks>
+Public Enum EncryptionType As Byte
+    ''' <summary>
+    ''' Not encrypted.
+    ''' </summary>
+    ''' <remarks></remarks>
+    NotEncrypted = 1
+
+    ''' <summary>
+    ''' Encrypted using a global key.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Encrypted = 2
+
+    ''' <summary>
+    ''' Encrypted using a user-specific key.
+    ''' </summary>
+    ''' <remarks></remarks>
+    UserEncrypted = 3
+End Enum
+End Namespace

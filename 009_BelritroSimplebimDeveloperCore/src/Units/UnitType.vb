@@ -1,0 +1,33 @@
+Namespace Units
+''' <summary>
+''' The names of the units supported by Simplebim
+''' </summary>
+''' <remarks></remarks>
+Public Enum UnitType
+    ''' <summary>
+    ''' Values are implicit after Unknown = 0, e.g. Length is 3, so inserting a member shifts every
+    ''' later value.
+    ''' </summary>
+    Unknown = 0
+    Other
+    Count
+    Length
+    Area
+    Volume
+    Mass
+    Angle
+    Temperature
+    Time
+    Power
+    ThermalTransmittance
+    VolumetricFlowrate
+    Pressure
+    LinearVelocity
+    SoundPressure
+    ElectricCurrent
+    Force
+    Monetary
+    Frequency
+    ElectricVoltage
+End Enum
+End Namespace

@@ -1,0 +1,164 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Namespace Global.ANVRSdeAoPirfSRHC6W
+''' <summary>
+''' Holds one triangle mesh, either plain or with normals, never both at once.
+''' </summary>
+Friend NotInheritable Class XDX2lMeIP9L1QHXwLZI
+	Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+
+	Friend Sub New()
+	End Sub
+
+#Region "Public Methods"
+
+	''' <summary>
+	''' True only while the normal-carrying collection is held; false after a plain fill or Close.
+	''' </summary>
+	Friend Overrides Function i9HbTD4L48() As Boolean
+		Return (Me.z5oY3gI0tO IsNot Nothing)
+	End Function
+
+#End Region ' Public Methods
+
+#Region "Internal Methods"
+
+	Friend Overrides Sub RN9bp2AfU9(ByVal triangles As IEnumerable(Of Triangle3D), ByVal reserved As Integer)
+		'delete with list
+		Me.z5oY3gI0tO = Nothing
+		'New Triangle3DCollection
+		Me.cBYYIylBbN = New Triangle3DCollection
+
+		Dim l_triangle As Triangle3D
+		For Each l_triangle In triangles
+			CType(Me.cBYYIylBbN, Triangle3DCollection).Add(l_triangle)
+		Next
+
+		' The input count is unknown up front, so the collection grows while filling and is
+		' trimmed afterwards.
+		CType(Me.cBYYIylBbN, Triangle3DCollection).TrimExcess()
+		Me.CTaY0h6xmM(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
+		' Three vertices per triangle, so an ljAbVK1VFl of 10 passes 30.
+		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+	End Sub
+
+	Friend Overrides Sub jWPbJMgrER(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal reserved As Integer)
+		'delete with list
+		Me.cBYYIylBbN = Nothing
+		'new Triangle3DWithNormalsCollection
+		Me.z5oY3gI0tO = New Triangle3DWithNormalsCollection
+
+		Dim l_triangle As Triangle3DWithNormals
+		For Each l_triangle In triangles
+			CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Add(l_triangle)
+		Next
+
+		CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).TrimExcess()
+		Me.CTaY0h6xmM(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+		' Only the normal-carrying fills also pass this value to AiUYDqdPAT.
+		Me.AiUYDqdPAT(Me.ljAbVK1VFl * 3)
+	End Sub
+
+	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
+		'delete with collection
+		Me.z5oY3gI0tO = Nothing
+		Me.cBYYIylBbN = New Triangle3DCollection(triangleCount)
+		Dim myVertex1, myVertex2, myVertex3 As Vertex3D
+		Dim myTriangle As Triangle3D
+
+		' Reads triangleCount * 3 indices, so indices needs at least that many entries; a
+		' triangleCount of 0 gives -1 and an empty collection.
+		Dim myIndexEnd As Integer = (triangleCount * 3) - 1
+		Dim myIndex As Integer
+		For myIndex = 0 To myIndexEnd Step 3
+			' Each index picks three consecutive coordinates, so index 4 reads coordinates 12, 13
+			' and 14.
+			myVertex1 = New Vertex3D(coordinates(indices(myIndex) * 3), coordinates(indices(myIndex) * 3 + 1), coordinates(indices(myIndex) * 3 + 2))
+			myVertex2 = New Vertex3D(coordinates(indices(myIndex + 1) * 3), coordinates(indices(myIndex + 1) * 3 + 1), coordinates(indices(myIndex + 1) * 3 + 2))
+			myVertex3 = New Vertex3D(coordinates(indices(myIndex + 2) * 3), coordinates(indices(myIndex + 2) * 3 + 1), coordinates(indices(myIndex + 2) * 3 + 2))
+			myTriangle = New Triangle3D(myVertex1, myVertex2, myVertex3)
+			CType(Me.cBYYIylBbN, Triangle3DCollection).Add(myTriangle)
+		Next
+
+		CType(Me.cBYYIylBbN, Triangle3DCollection).TrimExcess()
+		Me.CTaY0h6xmM(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
+		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+	End Sub
+
+	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
+		'delete with collection
+		Me.cBYYIylBbN = Nothing
+		Me.z5oY3gI0tO = New Triangle3DWithNormalsCollection(triangleCount)
+		Dim myVertex1, myVertex2, myVertex3 As Vertex3DWithNormal
+		Dim myTriangle As Triangle3DWithNormals
+
+		Dim myIndexEnd As Integer = (triangleCount * 3) - 1
+		Dim myIndex As Integer
+		For myIndex = 0 To myIndexEnd Step 3
+			' Each vertex takes six consecutive values here, so index 2 reads coordinates 12 to
+			' 17.
+			myVertex1 = New Vertex3DWithNormal(coordinates(indices(myIndex) * 6), coordinates(indices(myIndex) * 6 + 1), coordinates(indices(myIndex) * 6 + 2), coordinates(indices(myIndex) * 6 + 3), coordinates(indices(myIndex) * 6 + 4), coordinates(indices(myIndex) * 6 + 5))
+			myVertex2 = New Vertex3DWithNormal(coordinates(indices(myIndex + 1) * 6), coordinates(indices(myIndex + 1) * 6 + 1), coordinates(indices(myIndex + 1) * 6 + 2), coordinates(indices(myIndex + 1) * 6 + 3), coordinates(indices(myIndex + 1) * 6 + 4), coordinates(indices(myIndex + 1) * 6 + 5))
+			myVertex3 = New Vertex3DWithNormal(coordinates(indices(myIndex + 2) * 6), coordinates(indices(myIndex + 2) * 6 + 1), coordinates(indices(myIndex + 2) * 6 + 2), coordinates(indices(myIndex + 2) * 6 + 3), coordinates(indices(myIndex + 2) * 6 + 4), coordinates(indices(myIndex + 2) * 6 + 5))
+			myTriangle = New Triangle3DWithNormals(myVertex1, myVertex2, myVertex3)
+			CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Add(myTriangle)
+		Next
+
+		CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).TrimExcess()
+		Me.CTaY0h6xmM(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+		Me.AiUYDqdPAT(Me.ljAbVK1VFl * 3)
+	End Sub
+
+	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
+		' Polygon input with a mapping is not accepted by this triangulated store; every such
+		' overload throws.
+		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
+	End Sub
+
+	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
+		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
+	End Sub
+
+	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal normals As Double(), ByVal offset As Integer, ByVal length As Integer, ByVal normalOffset As Integer, ByVal normalLength As Integer)
+		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
+	End Sub
+
+	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal normals As Double(), ByVal offset As Integer, ByVal length As Integer, ByVal normalOffset As Integer, ByVal normalLength As Integer)
+		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
+	End Sub
+
+	Friend Overrides Function KWmbEqo1xR() As Triangle3DCollection
+		' With neither collection set, as after Close, the Count call below throws a
+		' NullReferenceException.
+		If Me.cBYYIylBbN Is Nothing Then
+			'converting new Triangle3DWithNormals to Triangle3D
+			'by clearing all normal data
+			Dim myTriangleList As New Triangle3DCollection(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+			Dim l_triangle As Triangle3DWithNormals
+			For Each l_triangle In CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection)
+				myTriangleList.Add(l_triangle.AJDOUVaY9v())
+			Next
+			Return myTriangleList
+		Else
+			Return CType(Me.cBYYIylBbN, Triangle3DCollection)
+		End If
+	End Function
+
+	Friend Overrides Function wZabC4teGj() As Triangle3DWithNormalsCollection
+		' Gives Nothing while the plain mesh is held.
+		Return CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection)
+	End Function
+
+	Friend Overrides Sub Close()
+		' Afterwards i9HbTD4L48 returns False and KWmbEqo1xR throws until the mesh is filled
+		' again.
+		Me.cBYYIylBbN = Nothing
+		Me.z5oY3gI0tO = Nothing
+	End Sub
+
+#End Region ' Internal Methods
+
+End Class
+End Namespace

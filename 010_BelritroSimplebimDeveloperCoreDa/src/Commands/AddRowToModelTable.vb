@@ -1,0 +1,65 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+
+Namespace Commands
+
+  ''' <summary>
+  '''   Undoable command that adds a row to a model table in the model.
+  ''' </summary>
+  Public Class AddRowToModelTable
+    Inherits ModelDataCommandBase
+
+    Private undoCommand As RemoveRowFromModelTable
+
+#Region " Properties "
+
+    Public Overrides ReadOnly Property Model As Model
+      Get
+        ' Table must be set, or reading Model throws.
+        Return Table.Model
+      End Get
+    End Property
+
+    Public ReadOnly Property Table As Table
+
+    Friend ReadOnly Property ColumnItemKeyValue As Integer
+
+#End Region
+
+#Region " Methods "
+
+    Friend Function PerformCommand(cube As CubeData) As Boolean
+      Dim row As DataModel.Row
+
+      row = Table.Rows.Add()
+
+      ' Undo removes only the row from the table.
+      undoCommand = New RemoveRowFromModelTable(row)
+
+      ' Add row key to column item
+      cube.AddRowToColumnItem(ColumnItemKeyValue, row.KeyValue)
+
+      ' There is no error handling here. Exceptions from Rows.Add or the cube propagate to the
+      ' caller.
+      Return True
+    End Function
+
+    ''' <summary>
+    ''' Checks if command is undoable.
+    ''' </summary>
+    Public Overrides ReadOnly Property IsUndoable As Boolean
+      Get
+        Return True
+      End Get
+    End Property
+
+    Public Overrides ReadOnly Property Undo As CommandBase
+      Get
+        Return undoCommand
+      End Get
+    End Property
+#End Region
+
+  End Class
+
+End Namespace

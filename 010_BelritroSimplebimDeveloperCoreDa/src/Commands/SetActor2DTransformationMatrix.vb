@@ -1,0 +1,55 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Namespace Commands
+Partial Public Class SetActor2DTransformationMatrix
+    Inherits ModelDataCommandBase
+
+    Private mActor As Actor2D
+    Private mMatrix As Double()
+    Private mModel As Model
+    Private mUndoMatrix As Double()
+
+    Public ReadOnly Property Actor As Actor2D
+        Get
+            Return mActor
+        End Get
+    End Property
+
+    Public ReadOnly Property Matrix As Double()
+        Get
+            ' Returns a copy, so editing the array leaves this command's matrix unchanged.
+            Return CType(mMatrix.Clone(), Double())
+        End Get
+    End Property
+
+    Friend Function Execute() As Boolean
+        ' Does nothing only when both the new and earlier matrices are Nothing; a Nothing new
+        ' matrix is still applied.
+        If mMatrix Is Nothing AndAlso mUndoMatrix Is Nothing Then Return False
+        mActor.SetTransformationMatrix(mMatrix)
+        Return True
+    End Function
+
+    Public Overrides ReadOnly Property IsUndoable As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Undo As CommandBase
+        Get
+            ' With no earlier matrix, undo clears the matrix instead of setting one.
+            If mUndoMatrix Is Nothing Then Return New ClearActor2DTransformationMatrix(mActor, mModel)
+            Return New SetActor2DTransformationMatrix(mActor, mUndoMatrix, mModel)
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Model As Model
+        Get
+            Return mModel
+        End Get
+    End Property
+
+End Class
+End Namespace

@@ -1,0 +1,62 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+
+Namespace Commands
+    Partial Public Class SetCellValues
+        Inherits SetCellValuesBase
+
+        Protected Friend mSetData As CellData
+
+        Public Sub New(ByVal setcolumn As ColumnBase, ByVal rows As IEnumerable(Of Row), ByVal findColumnIdentity As IdentityBase, ByVal findOperator As StringOperator, ByVal findCaseSensitive As Boolean, ByVal findValue As String, ByVal setValue As CellValueBase)
+            MyBase.New(setcolumn, rows, findColumnIdentity, findOperator, findCaseSensitive, findValue)
+            mSetData = New CellData(setValue)
+        End Sub
+        Public ReadOnly Property SetValue As CellValueBase
+            Get
+                Return mSetData.Value
+            End Get
+        End Property
+
+        Friend Overrides Function CheckAndUpdateColumn(ByVal rowMap As RowMap) As Boolean
+            Dim sourceColumn As ColumnBase = Table.Columns(SetColumnIdentity.Key)
+            Dim destColumnKey As ColumnKey = sourceColumn.Key
+
+            SaveModelInfo(rowMap, Model)
+
+            If mSetData IsNot Nothing AndAlso mSetData.Status = CellStatus.Available Then
+                If TypeOf mSetData.Value Is CellValues.ReferenceValue Then
+                    ' Rewrites the reference for the target model through rowMap before it is
+                    ' written. mSetData is replaced, so later runs use the rewritten value.
+                    mSetData = New CellData(rowMap.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValue)), mSetData.TypeName)
+                ElseIf TypeOf mSetData.Value Is CellValues.ReferenceValueList Then
+                    mSetData = New CellData(rowMap.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValueList)), mSetData.TypeName)
+                End If
+            End If
+
+            ' Built before the loop below overwrites the cells, so its data still holds the
+            ' earlier values that the undo steps restore.
+            Dim column As ColumnData = New ColumnData(sourceColumn, Rows)
+
+            For Each row As Row In Rows
+                ' A missing or unavailable value clears the cell instead of storing it.
+                If mSetData Is Nothing OrElse mSetData.Status = CellStatus.Unavailable Then
+                    row.Cells.Remove(destColumnKey)
+                Else
+                    row.Cells.Add(destColumnKey, mSetData)
+                End If
+            Next
+
+            CreateUndoGroup()
+
+            ' Adds one undo command for each earlier cell value, covering the rows that held it.
+            For Each ri As KeyValuePair(Of CellData, RowCollection) In column.Data
+                Dim com As New SetCellValues(Table, sourceColumn.SourceIdentity, ri.Value, ri.Key)
+                UndoGroup.Commands.Add(com)
+            Next
+
+            Return True
+        End Function
+
+    End Class
+End Namespace

@@ -1,0 +1,316 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
+Imports System.IO
+Imports Belritro.simplebim.Developer.Core.DataCube.Collections
+
+Partial Public NotInheritable Class Cube
+    Implements Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.IWithAppearance3D, IDisposable
+
+#Region "Private Variables"
+    Private _models As Belritro.simplebim.Developer.Core.DataCube.DataModel.CubeModelCollection
+
+#Region "Conversion"
+    Private modelKeys As Dictionary(Of String, Integer)
+    Private discplinesConvert As Dictionary(Of Integer, Integer)
+    Private phasesConvert As Dictionary(Of Integer, Integer)
+    Private locationsConvert As Dictionary(Of Integer, Integer)
+    Private technologiesConvert As Dictionary(Of Integer, Integer)
+    Private classificationTypesConvert As Dictionary(Of Integer, Integer)
+    Private referencePointsConvert As Dictionary(Of Integer, Integer)
+    Private instanceIDsConvert As Dictionary(Of Integer, Integer)
+    Private rowsByReference As Dictionary(Of Long, Belritro.simplebim.Developer.Core.DataCube.DataModel.Row)
+    Private propertyKeysConvert As Dictionary(Of Integer, Integer)
+    Private assaysConvert As Dictionary(Of Integer, Integer)
+#End Region
+
+    Private writeable As Boolean
+#End Region
+
+#Region "Conversion Methods"
+    Friend Function ReadIdentity(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Belritro.simplebim.Developer.Core.DataCube.Identification.IdentityBase
+        Dim identityID As Integer
+
+        identityID = reader.ReadInt32
+        ' -1 marks an absent identity. The reader then consumes only this one Int32, so the second
+        ' value read with guids is never taken here.
+        If identityID = -1 Then
+            Return Nothing
+        End If
+        ' With guids, a second Int32 follows and its converted value replaces the first one as the
+        ' lookup id.
+        If hasGuids Then
+            identityID = Me.phasesConvert(reader.ReadInt32)
+        End If
+
+        Return Me.Identities.LookUp(identityID)
+    End Function
+    Friend Function GetIdentity(ByVal identityID As Integer) As Integer
+        Return Me.instanceIDsConvert(identityID)
+    End Function
+
+    Friend Function ReadClassification(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Belritro.simplebim.Developer.Core.DataCube.Identification.ClassificationBase
+        Dim classificationID As Integer
+
+        classificationID = reader.ReadInt32
+        ' -1 means no classification and returns Nothing before the optional second Int32 is read.
+        If classificationID = -1 Then
+            Return Nothing
+        End If
+        If hasGuids Then
+            classificationID = Me.phasesConvert(reader.ReadInt32)
+        End If
+        Return Me.Classifications.LookUp(classificationID)
+    End Function
+    Friend Function GetClassification(ByVal classificationID As Integer) As Integer
+        Return Me.classificationTypesConvert(classificationID)
+    End Function
+    Friend Function ReadClassificationType(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Integer
+        Dim classificationID As Integer
+
+        classificationID = reader.ReadInt32
+        If hasGuids Then
+            ' -1 passes through unconverted in both modes. Any other id read with guids must
+            ' already be in the map, or the indexer throws KeyNotFoundException.
+            If classificationID <> -1 Then
+                Return Me.classificationTypesConvert(classificationID)
+            End If
+        End If
+        Return classificationID
+    End Function
+    Friend Function ReadLocation(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Integer
+        Dim locationID As Integer
+
+        locationID = reader.ReadInt32
+        If hasGuids Then
+            If locationID <> -1 Then
+                Return Me.locationsConvert(locationID)
+            End If
+        End If
+        Return locationID
+    End Function
+    Friend Function GetLocation(ByVal locationID As Integer) As Integer
+        Return Me.locationsConvert(locationID)
+    End Function
+    Friend Function GetTechnology(ByVal technologyID As Integer) As Integer
+        Return Me.technologiesConvert(technologyID)
+    End Function
+    Friend Function ReadReferencePoint(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Integer
+        Dim referencePointID As Integer
+
+        referencePointID = reader.ReadInt32
+        If hasGuids Then
+            If referencePointID <> -1 Then
+                Return Me.referencePointsConvert(referencePointID)
+            End If
+        End If
+
+        Return referencePointID
+    End Function
+    Friend Function GetReferencePoint(ByVal referencePointID As Integer) As Integer
+        Return Me.referencePointsConvert(referencePointID)
+    End Function
+    Friend Function FindReferencePointRecord(ByVal referencePointID As Integer) As Integer
+        ' This reverse lookup scans every entry, so its cost grows with the map. If several
+        ' records share a point, the first one in enumeration order wins. It returns -1 when none
+        ' match.
+        For Each pair As KeyValuePair(Of Integer, Integer) In Me.referencePointsConvert
+            If pair.Value = referencePointID Then
+                Return pair.Key
+            End If
+        Next
+        Return -1
+    End Function
+    ''' <summary>
+    ''' Use this instead of GetReferencePoint when a record may have no mapping, to avoid
+    ''' KeyNotFoundException.
+    ''' </summary>
+    Friend Function TryGetReferencePoint(ByVal recordID As Integer, ByRef referencePointID As Integer) As Boolean
+        Return Me.referencePointsConvert.TryGetValue(recordID, referencePointID)
+    End Function
+    Friend Function GetProperty(ByVal propertyID As Integer) As Integer
+        Return Me.propertyKeysConvert(propertyID)
+    End Function
+    Friend Function GetAssay(ByVal assayID As Integer) As Integer
+        Return Me.assaysConvert(assayID)
+    End Function
+    Friend Function GetTableProperty(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Integer
+        ' Without guids the stored id is used as is. With guids the record must have been
+        ' registered through CreateAssayReference first.
+        If hasGuids Then
+            Return Me.assaysConvert(reader.ReadInt32)
+        Else
+            Return reader.ReadInt32
+        End If
+    End Function
+    Friend Function GetTableProperty(ByVal propertyID As Integer, ByVal hasGuids As Boolean) As Integer
+        If hasGuids Then
+            Return Me.assaysConvert(propertyID)
+        Else
+            Return propertyID
+        End If
+    End Function
+    Friend Sub CreateCellReference(ByVal modelID As Integer, ByVal tableID As Integer, ByVal row As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row)
+        Dim r As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(modelID, tableID)
+        ' Dictionary.Add throws ArgumentException if the same model and table pair is registered
+        ' twice, so each pair maps to exactly one row.
+        Me.rowsByReference.Add(r.LongValue, row)
+    End Sub
+    Friend Function ReadCellReference(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean, ByVal model As Belritro.simplebim.Developer.Core.DataCube.DataModel.Model) As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row
+        Dim tableID As Integer
+        Dim identityID As Integer
+
+        ' The identity value is still read so the reader stays positioned on the table id that
+        ' follows.
+        If hasGuids Then
+            identityID = Me.instanceIDsConvert(reader.ReadInt32)
+        Else
+            identityID = reader.ReadInt32
+        End If
+
+        tableID = reader.ReadInt32
+
+        ' The key uses the current model's ID rather than a stored one. Item throws
+        ' KeyNotFoundException unless CreateCellReference ran for this pair before.
+        Dim r As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(model.ID, tableID)
+        Return rowsByReference.Item(r.LongValue)
+    End Function
+    Friend Function GetCellReference(ByVal modelID As Integer, ByVal tableID As Integer) As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row
+        Dim r As New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(modelID, tableID)
+        Return Me.rowsByReference.Item(r.LongValue)
+    End Function
+    Friend Function TryGetCellReference(ByVal modelID As Integer, ByVal tableID As Integer, ByRef row As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row) As Boolean
+        Dim r As New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(modelID, tableID)
+        Return Me.rowsByReference.TryGetValue(r.LongValue, row)
+    End Function
+    ''' <summary>
+    ''' These Create methods fill the maps while a file loads. Add throws on a repeated record id,
+    ''' and each one must run before the matching Get or Read call.
+    ''' </summary>
+    Friend Sub CreateReferencePointReference(ByVal recordID As Integer, ByVal referencePointID As Integer)
+        Me.referencePointsConvert.Add(recordID, referencePointID)
+    End Sub
+    Friend Sub CreateInstanceReference(ByVal instanceID As Integer, ByVal identityID As Integer)
+        Me.instanceIDsConvert.Add(instanceID, identityID)
+    End Sub
+    Friend Sub CreatePropertyReference(ByVal recordID As Integer, ByVal propertyKey As Integer)
+        Me.propertyKeysConvert.Add(recordID, propertyKey)
+    End Sub
+    Friend Sub CreateAssayReference(ByVal recordID As Integer, ByVal propertyKey As Integer)
+        Me.assaysConvert.Add(recordID, propertyKey)
+    End Sub
+    Friend Sub WriteModelKeys(ByVal writer As System.IO.BinaryWriter)
+        Using sectionWriter As New Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter(4, Me, writer)
+            ' Layout is the count, then each entry's value before its key. Any reader of this
+            ' section must follow the same order.
+            sectionWriter.Write(Me.modelKeys.Count)
+            For Each pair As KeyValuePair(Of String, Integer) In Me.modelKeys
+                sectionWriter.Write(pair.Value)
+                sectionWriter.Write(pair.Key)
+            Next
+            sectionWriter.Close()
+        End Using
+    End Sub
+    ''' <summary>
+    ''' Once these are Nothing, the Get and Read conversion methods that use them throw
+    ''' NullReferenceException. Call this only after loading has finished.
+    ''' </summary>
+    Private Sub ClearConversions()
+        Me.discplinesConvert = Nothing
+        Me.phasesConvert = Nothing
+        Me.locationsConvert = Nothing
+        Me.classificationTypesConvert = Nothing
+        Me.referencePointsConvert = Nothing
+        Me.instanceIDsConvert = Nothing
+        Me.rowsByReference = Nothing
+        Me.propertyKeysConvert = Nothing
+        Me.assaysConvert = Nothing
+    End Sub
+#End Region
+
+#Region "Properties"
+    Friend ReadOnly Property IsWriteable As Boolean
+        Get
+            Return Me.writeable
+        End Get
+    End Property
+
+    Public ReadOnly Property IsEmpty As Boolean
+        Get
+            Me.CheckDisposed()
+            ' And, unlike AndAlso, evaluates every count even after one is already non-zero.
+            Return (Me.Models.Count = 0 And Me.Disciplines.Count = 0 And Me.Identities.Count = 0 And Me.Classifications.Count = 0 And Me.ReferenceGeometry.Count = 0)
+        End Get
+    End Property
+
+    Public ReadOnly Property Models As Belritro.simplebim.Developer.Core.DataCube.DataModel.CubeModelCollection
+        Get
+            Me.CheckDisposed()
+            Return Me._models
+        End Get
+    End Property
+
+#End Region
+
+
+#Region "Methods"
+    Public Sub Optimize()
+        Me.CheckDisposed()
+        Dim s As Stopwatch
+        Dim lost As Long = 0
+        s = New Stopwatch
+        s.Start()
+
+        ' Each table's Size is added before the HasData check, so the total also includes tables
+        ' that are then disposed.
+        For Each model As DataModel.Model In Me.Models
+            For Each table As Belritro.simplebim.Developer.Core.DataCube.DataModel.Table In model.Tables
+                lost = lost + table.Size()
+                If Not table.HasData Then
+                    table.Dispose()
+                End If
+            Next
+        Next
+        For Each referenceGeometry As Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.ReferenceGeometryBase In Me.ReferenceGeometry
+            ' Only 3D reference geometry adds locale sizes; other geometry kinds add nothing to
+            ' the total.
+            If TypeOf referenceGeometry Is Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.ReferenceGeometry3D Then
+                For Each locale As Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.GeometryBase.GeometryLocale In CType(referenceGeometry, Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.ReferenceGeometry3D)
+                    lost = lost + locale.Size
+                Next
+            End If
+        Next
+        s.Stop()
+
+        Me.Trace("Cube: Optimized, freed {0}", DebugUtil.b2e(lost))
+        s = Nothing
+    End Sub
+    Public Sub Close()
+        Me.Dispose()
+    End Sub
+#End Region
+
+#Region "Events"
+    Private suppressChangedEvents As Boolean
+#End Region
+
+
+#Region "Private Methods"
+
+    ''' <param name="modelKey">Key of the model involved in this event (new model, changed model or closed model)</param>
+    Friend Sub OnModelAdded(ByVal modelKey As Identification.ModelKey)
+        ' Do ... Loop Until True runs the body exactly once, which lets Exit Sub skip raising the
+        ' event after dispose or while change events are suppressed.
+        Do
+            If Me.disposed Then Exit Sub
+            If Me.suppressChangedEvents Then Exit Sub
+
+            RaiseEvent ModelAdded(Me, New Belritro.simplebim.Developer.Core.DataCube.DataModel.ModelEventArgs(modelKey))
+        Loop Until True
+    End Sub
+#End Region
+
+
+End Class

@@ -1,0 +1,403 @@
+#Region "Imports"
+
+Imports JalroNia.Core.Application
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Settings
+
+#End Region
+
+Partial Public NotInheritable Class Cube
+    Implements IWithAppearance3D, IWithAppearance2D, IDisposable
+
+#Region "Fields"
+
+    ''' <summary>
+    '''     The <see cref="CubeModelCollection" /> of models in this <see cref="Cube" />.
+    ''' </summary>
+    Private uKX9QiM170 As CubeModelCollection
+
+    ''' <summary>
+    '''     The identification system providing unique identification of objects within this <see cref="Cube" />.
+    ''' </summary>
+    Private oS390FrXp9 As CubeIdentificationSourceCollection
+
+    ''' <summary>
+    '''     The <see cref="CubeIdentificationSchemaCollection" /> contained in the <see cref="Cube" />. Allows definition of
+    '''     multiple identification systems.
+    ''' </summary>
+    Private Bsf9S49mCZ As CubeIdentificationSchemaCollection
+
+    ''' <summary>
+    '''     The collection of identification items that form a quick access to additional object identity.
+    ''' </summary>
+    Private GtJ961X3PW As CubeIdentityCollection
+
+    ''' <summary>
+    '''     The collection of object classifications.
+    ''' </summary>
+    Private UM391LiOfV As CubeClassificationCollection
+
+    ''' <summary>
+    '''     Backing field for <see cref="NullAppearance3D" />.
+    ''' </summary>
+    Private z6H9vU0eii As Appearance3D
+
+    ''' <summary>
+    '''     Backing field for <see cref="NullAppearance2D" />.
+    ''' </summary>
+    Private rAa9M4rGLp As Appearance2D
+
+    ''' <summary>
+    '''     The collection of <see cref="ReferenceGeometryBase" /> contained in the <see cref="Cube" />.
+    ''' </summary>
+    Private kJO9gBNUem As ReferenceGeometryCollection
+
+    ''' <summary>
+    '''     The collection of <see cref="Appearance2D" /> for setting the default appearance of <see cref="ReferenceGeometry2D" />.
+    ''' </summary>
+    Private OFh9Nr1nOQ As Appearance2DCollection
+
+    ''' <summary>
+    '''     The collection of <see cref="Appearance3D" /> for setting the default appearance of <see cref="ReferenceGeometry3D" />.
+    ''' </summary>
+    Private I2e9idxTBR As Appearance3DCollection
+
+    ''' <summary>
+    '''     The metadata of this <see cref="Cube" />.
+    ''' </summary>
+    Private tXA9PUwSwq As MetadataCollection
+
+    ''' <summary>
+    '''     The <see cref="CubeSettings" /> for this <see cref="Cube" />.
+    ''' </summary>
+    Private khQ9exEbFE As CubeSettings
+
+    ''' <summary>
+    '''     Backing field for <see cref="ReferenceGeometryStorageType" />.
+    ''' </summary>
+    Private Kjv9mLgjH1 As GeometryStorageType
+
+    ''' <summary>
+    '''     When set, no model events are raised.
+    ''' </summary>
+    Private dBI9RuEFbs As Boolean
+
+    ''' <summary>
+    '''     When set, no model events are raised.
+    ''' </summary>
+    Private IMO93FKKld As Boolean
+
+#End Region
+
+#Region "Methods"
+
+    ''' <summary>
+    ''' Optimizes this <see cref="Cube" />.
+    ''' </summary>
+    Public Sub Optimize()
+        Dim timer As Stopwatch = New Stopwatch()
+        Dim size As Long = 0
+
+        ' t0pjjfbjZB runs before any collection is touched. Every accessor in this class calls it
+        ' first as well, so new members should keep the same order.
+        t0pjjfbjZB()
+        ' The timer starts after t0pjjfbjZB, so that call is not included in the logged elapsed
+        ' time.
+        timer.Start()
+
+        For Each model As Model In Models
+            For Each table As Table In model.Tables
+                ' Each table's length is added before table.Optimize runs, so the logged size is
+                ' the total measured before optimizing rather than after.
+                size += table.Length
+                table.Optimize()
+            Next
+        Next
+        ' This loop only adds to the size. Reference geometries are not optimized, and only the
+        ' sources of ReferenceGeometry3D items are counted; other geometry kinds add nothing.
+        For Each geometry As ReferenceGeometryBase In ReferenceGeometries
+            If TypeOf geometry Is ReferenceGeometry3D Then
+                For Each source In DirectCast(geometry, ReferenceGeometry3D).Sources
+                    size += source.Length
+                Next
+            End If
+        Next
+
+        timer.Stop()
+        ' Elapsed time is passed first and total size second; the placeholders in message 34930
+        ' must match this order.
+        Logger.Trace(String.Format(Msg.GetMessage(34930), timer.Elapsed.ToString(), size.ToString()))
+        timer = Nothing
+    End Sub
+
+#End Region
+
+#Region "Public methods"
+
+    ''' <summary>
+    ''' Close this object.
+    ''' </summary>
+    Public Sub Close()
+        ' Close is only an alias for Dispose, so any cleanup Close should perform belongs in
+        ' Dispose.
+        Dispose()
+    End Sub
+#End Region
+
+#Region "Properties"
+
+    ''' <summary>
+    ''' Contact address (web, e-mail or other) stored in <see cref="Metadata"/>. Convenience Property.
+    ''' </summary>
+    Public Property Address() As String
+        Get
+            ' The getter returns an empty string when the key is absent, never Nothing. An unset
+            ' address therefore reads the same as one set to Nothing or to an empty string.
+            Dim res As String = String.Empty
+            t0pjjfbjZB()
+            Dim value As String = String.Empty
+            If Me.Metadata.TryGetValue(CubeMetadataStandard.CreatedByAddress, value) Then
+                res = value
+            End If
+            Return res
+        End Get
+
+        Set(value As String)
+            t0pjjfbjZB()
+            ' Nothing is stored as an empty string, so the address entry written here never holds
+            ' a null value.
+            Me.Metadata(CubeMetadataStandard.CreatedByAddress) = If(value, "")
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Raises the <see cref="ModelAdded"/> event.
+    ''' </summary>
+    ''' <param name="modelKey"></param>
+    Friend Sub RaiseModelAdded(modelKey As ModelKey)
+        ' Either flag on its own suppresses the event. All three raisers check both flags the same
+        ' way, so suppression applies equally to add and close notifications.
+        If dBI9RuEFbs Then
+            Return
+        End If
+        If IMO93FKKld Then
+            Return
+        End If
+
+        ' Handlers run synchronously on the caller's thread before this method returns. With no
+        ' subscribers, RaiseEvent does nothing.
+        RaiseEvent ModelAdded(Me, New ModelEventArgs(modelKey))
+    End Sub
+
+    ''' <summary>
+    ''' Raises the <see cref="BeforeModelClose"/> event.
+    ''' </summary>
+    Friend Sub RaiseBeforeModelClose(modelKey As ModelKey)
+        If dBI9RuEFbs Then
+            Return
+        End If
+        If IMO93FKKld Then
+            Return
+        End If
+
+        ' Raised before removal, so handlers can still reach the model through Models under this
+        ' key.
+        RaiseEvent BeforeModelClose(Me, New ModelEventArgs(modelKey))
+    End Sub
+
+    ''' <summary>
+    ''' Raises the <see cref="ModelClosed"/> event.
+    ''' </summary>
+    Friend Sub RaiseModelClosed(modelKey As ModelKey)
+        If dBI9RuEFbs Then
+            Return
+        End If
+        If IMO93FKKld Then
+            Return
+        End If
+
+        ' Raised after removal, so handlers should not expect to find the model in Models under
+        ' this key.
+        RaiseEvent ModelClosed(Me, New ModelEventArgs(modelKey))
+    End Sub
+
+    ''' <summary>
+    ''' The <see cref="CubeModelCollection"/> of <see cref="Model"/> in this <see cref="Cube"/>.
+    ''' </summary>
+    Public ReadOnly Property Models() As CubeModelCollection
+        Get
+            t0pjjfbjZB()
+            Return uKX9QiM170
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The identification system providing unique identification of objects within this <see cref="Cube"/>.
+    ''' </summary>
+    Public ReadOnly Property IdentificationSources() As CubeIdentificationSourceCollection
+        Get
+            t0pjjfbjZB()
+            Return oS390FrXp9
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The <see cref="CubeIdentificationSchemaCollection"/> contained in the <see cref="Cube"/>. Allows definition of multiple identification systems.
+    ''' </summary>
+    Public ReadOnly Property IdentificationSchemas() As CubeIdentificationSchemaCollection
+        Get
+            t0pjjfbjZB()
+            Return Bsf9S49mCZ
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The collection of identification items that form a quick access to additional object identity.
+    ''' </summary>
+    Public ReadOnly Property Identities() As CubeIdentityCollection
+        Get
+            t0pjjfbjZB()
+            Return GtJ961X3PW
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The collection of object classifications.
+    ''' </summary>
+    Public ReadOnly Property Classifications() As CubeClassificationCollection
+        Get
+            t0pjjfbjZB()
+            Return UM391LiOfV
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The metadata of this <see cref="Cube"/>.
+    ''' </summary>
+    Public ReadOnly Property Metadata() As MetadataCollection
+        Get
+            t0pjjfbjZB()
+            Return tXA9PUwSwq
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The <see cref="CubeSettings"/> for this <see cref="Cube"/>.
+    ''' </summary>
+    Public ReadOnly Property Settings() As CubeSettings
+        Get
+            t0pjjfbjZB()
+            Return khQ9exEbFE
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The collection of <see cref="Appearance2D"/> for setting the default appearance of <see cref="ReferenceGeometry2D"/>.
+    ''' </summary>
+    Public ReadOnly Property Appearances2D() As Appearance2DCollection
+        Get
+            t0pjjfbjZB()
+            Return OFh9Nr1nOQ
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The collection of <see cref="Appearance3D"/> for setting the default appearance of <see cref="ReferenceGeometry3D"/>.
+    ''' </summary>
+    Public ReadOnly Property Appearances3D() As Appearance3DCollection
+        Get
+            t0pjjfbjZB()
+            Return I2e9idxTBR
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The collection of <see cref="ReferenceGeometryBase"/> contained in this <see cref="Cube"/>.
+    ''' </summary>
+    Public ReadOnly Property ReferenceGeometries() As ReferenceGeometryCollection
+        Get
+            t0pjjfbjZB()
+            Return kJO9gBNUem
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The location of storage of <see cref="ReferenceGeometryBase"/> contained in the <see cref="Cube"/>.
+    ''' </summary>
+    Public Property ReferenceGeometryStorageType() As GeometryStorageType
+        Get
+            t0pjjfbjZB()
+            Return Kjv9mLgjH1
+        End Get
+        Set(value As GeometryStorageType)
+            t0pjjfbjZB()
+            ' The raw value is stored as given, including Default. Resolution happens only when
+            ' ReferenceGeometryStorageTypeResolved is read, so this getter can still return
+            ' Default.
+            Kjv9mLgjH1 = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The resolved location of storage of <see cref="ReferenceGeometryBase"/> contained in the <see cref="Cube"/>.
+    ''' </summary>
+    Public ReadOnly Property ReferenceGeometryStorageTypeResolved() As GeometryStorageType
+        Get
+            Dim res As GeometryStorageType
+            t0pjjfbjZB()
+            ' Default is never returned from here; it resolves to Compressed. For example, a
+            ' stored Default gives Compressed, and a stored non-Default value is returned
+            ' unchanged, so callers always get a concrete storage location.
+            If Kjv9mLgjH1 <> GeometryStorageType.Default Then
+                res = Kjv9mLgjH1
+            Else
+                res = GeometryStorageType.Compressed
+            End If
+            Return res
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The <see cref="Appearance3D"/> used for null <see cref="ReferenceGeometry3D"/>.
+    ''' </summary>
+    Public Property NullAppearance3D() As Appearance3D
+        Get
+            t0pjjfbjZB()
+            Return z6H9vU0eii
+        End Get
+        Set(value As Appearance3D)
+            t0pjjfbjZB()
+            ' Nothing is rejected before assignment, so the previous appearance stays in place
+            ' when the setter throws.
+            If value Is Nothing Then
+                Throw New NullReferenceException(Msg.GetMessage(35042))
+            Else
+                z6H9vU0eii = value
+            End If
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The <see cref="Appearance2D"/> used for null <see cref="ReferenceGeometry2D"/>.
+    ''' </summary>
+    Public Property NullAppearance2D() As Appearance2D
+        Get
+            t0pjjfbjZB()
+            Return rAa9M4rGLp
+        End Get
+        Set(value As Appearance2D)
+            t0pjjfbjZB()
+            ' Nothing is rejected before assignment, so the previous appearance stays in place
+            ' when the setter throws.
+            If value Is Nothing Then
+                Throw New NullReferenceException(Msg.GetMessage(35042))
+            Else
+                rAa9M4rGLp = value
+            End If
+        End Set
+    End Property
+
+#End Region
+End Class

@@ -1,0 +1,396 @@
+#Region "Imports"
+
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Microsoft.VisualBasic.ApplicationServices
+Imports System.IO
+Imports System.Reflection
+
+#End Region
+
+''' <summary>
+''' Core DC class of a cube with data.
+''' </summary>
+Partial Public NotInheritable Class Cube
+    Implements IWithAppearance3D, IWithAppearance2D, IDisposable
+
+  #Region "Fields"
+
+  Private Shared usH9qIFi6u As String
+  Private Shared eU19413OML As Boolean
+
+  #End Region
+
+  #Region "Properties"
+
+  ''' <summary>
+  ''' Gets the temporary folder of the current assembly version.
+  ''' </summary>
+  ''' <param name="createIfMissing">Whether missing folders are created.</param>
+  ''' <returns>String</returns>
+  Public Shared Function GetTempFolder(createIfMissing As Boolean) As String
+
+    ' When eU19413OML is set, usH9qIFi6u is returned without checking that it is non-empty or
+    ' that the folder exists.
+    If eU19413OML Then
+
+      Return usH9qIFi6u
+
+    End If
+
+    ' An earlier path is reused only while its folder still exists. Otherwise the path is
+    ' rebuilt from the start.
+    If String.IsNullOrEmpty(usH9qIFi6u) = False AndAlso Directory.Exists(usH9qIFi6u) Then
+
+      Return usH9qIFi6u
+
+    End If
+
+    ' The path is built as LocalApplicationData\company\product\<assembly title>\<version>, for
+    ' example ...\company\product\<title>\2.1.0.0. If createIfMissing is False, nothing is
+    ' created but the path is still returned.
+    usH9qIFi6u = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+
+    Dim strCompany As String = "company"
+
+    usH9qIFi6u = Path.Combine(usH9qIFi6u, strCompany)
+
+    EnsureFolder(usH9qIFi6u, createIfMissing)
+
+    Dim strProduct As String = "product"
+
+    usH9qIFi6u = Path.Combine(usH9qIFi6u, strProduct)
+
+    EnsureFolder(usH9qIFi6u, createIfMissing)
+
+    Dim myAssembly As Assembly = GetType(Cube).GetTypeInfo.Assembly
+    Dim myAssemblyInfo As New AssemblyInfo(myAssembly)
+
+    usH9qIFi6u = Path.Combine(usH9qIFi6u, myAssemblyInfo.Title)
+
+    EnsureFolder(usH9qIFi6u, createIfMissing)
+
+    Dim assemblyVersion As String = "1.0"
+
+    If myAssembly IsNot Nothing Then
+
+      assemblyVersion = myAssemblyInfo.Version.ToString
+
+    End If
+
+    usH9qIFi6u = Path.Combine(usH9qIFi6u, assemblyVersion)
+
+    EnsureFolder(usH9qIFi6u, createIfMissing)
+
+    Return usH9qIFi6u
+
+  End Function
+
+  ''' <summary>
+  ''' Creates the folder if requested and reports whether it exists.
+  ''' </summary>
+  ''' <returns>Boolean</returns>
+  Private Shared Function EnsureFolder(folder As String, createIfMissing As Boolean) As Boolean
+
+    ' With createIfMissing False, this returns False without checking whether the folder exists.
+    If createIfMissing = False Then
+
+      Return False
+
+    End If
+
+    If New DirectoryInfo(folder).Exists Then
+
+      Return True
+
+    End If
+
+    Directory.CreateDirectory(folder)
+
+    ' The result reports whether the folder exists after the create call.
+    Return New DirectoryInfo(folder).Exists
+
+  End Function
+
+#End Region
+
+#Region "Suspendable Events"
+
+  ''' <summary>
+  ''' Suspends sending of events and notifications.
+  ''' </summary>
+  Public Sub SuspendEvents()
+
+    Me.t0pjjfbjZB()
+
+    ' This is a plain flag, not a counter, so one ResumeEvents call undoes any number of
+    ' SuspendEvents calls.
+    Me.dBI9RuEFbs = True
+
+  End Sub
+
+  ''' <summary>
+  ''' Resumes sending of events and notifications.
+  ''' </summary>
+  Public Sub ResumeEvents()
+
+    Me.t0pjjfbjZB()
+
+    Me.dBI9RuEFbs = False
+
+  End Sub
+
+  ''' <summary>
+  ''' Indicates whether sending of events and notifications is suspended.
+  ''' </summary>
+  ''' <returns>Boolean</returns>
+  Public ReadOnly Property IsSuspendedEvents As Boolean
+    Get
+
+      Me.t0pjjfbjZB()
+
+      Return Me.dBI9RuEFbs
+
+    End Get
+  End Property
+
+#End Region
+
+#Region "Purging"
+
+  ''' <summary>
+  ''' Removes (purges) not used identities from the cube.
+  ''' </summary>
+  Public Sub PurgeIdentities()
+
+    Dim usedIdentities As HashSet(Of IdentityBase)
+    Dim idsToDelete As HashSet(Of Integer)
+
+    Me.t0pjjfbjZB()
+
+    'Pass 0: Collect all Identities.
+
+    usedIdentities = New HashSet(Of IdentityBase)
+
+    For Each i In Me.Identities
+
+      If Me.Identities(i.Id) IsNot Nothing Then
+
+        usedIdentities.Add(i)
+
+      End If
+
+    Next i
+
+    'Pass 1: Identify Identities not used by any RowGroupCategory.
+
+    Dim unusedModels As New HashSet(Of IdentityBase)
+
+    For Each app In usedIdentities
+
+      Dim used As Boolean = False
+
+      For Each mod1 In Me.Models
+
+        For Each model2DGC In mod1.RowGroupCategories
+
+          If model2DGC.Identification.Id = app.Id Then
+
+            used = True
+
+            Exit For
+
+          End If
+
+        Next model2DGC
+
+        If used Then
+
+          Exit For
+
+        End If
+
+      Next mod1
+
+      If used = False Then
+
+        unusedModels.Add(app)
+
+      End If
+
+    Next app
+
+    'Pass 2: Identify Identities not used by any RowGroup.
+
+    idsToDelete = New HashSet(Of Integer)
+
+    ' An identity's id is deleted only when no RowGroupCategory points to it through
+    ' Identification (pass 1) and no RowGroup points to it through Primary (pass 2).
+    For Each m In unusedModels
+
+      Dim used As Boolean = False
+
+      For Each mod1 In Me.Models
+
+        For Each group In mod1.RowGroups
+
+          If group.Primary.Id = m.Id Then
+
+            used = True
+
+            Exit For
+
+          End If
+
+        Next group
+
+        If used Then
+
+          Exit For
+
+        End If
+
+      Next mod1
+
+      If used = False Then
+
+        idsToDelete.Add(m.Id)
+
+      End If
+
+    Next m
+
+    'Pass 3: Purge unused Identities.
+
+    For Each i In idsToDelete
+
+      ' Removal waits until all passes are done so Identities is never changed while it is being
+      ' enumerated.
+      Me.Identities.Remove(i)
+
+    Next i
+
+  End Sub
+
+  ''' <summary>
+  ''' Removes (purges) not used classifications from the cube.
+  ''' </summary>
+  Public Sub PurgeClassifications()
+
+    Dim usedClassifications As HashSet(Of ClassificationBase)
+    Dim idsToDelete As HashSet(Of Integer)
+
+    Me.t0pjjfbjZB()
+
+    'Pass 0: Identify all used Classifications.
+
+    usedClassifications = New HashSet(Of ClassificationBase)
+
+    For Each mod1 In Me.Models
+
+      For Each class1 In mod1.Classifications
+
+        'If the Classification is not already in used Classifications list ...
+        If usedClassifications.Contains(class1) = False Then
+
+          'then add this Classification to the list.
+
+          usedClassifications.Add(class1)
+
+        End If
+
+      Next class1
+
+      For Each group In mod1.RowGroupCategories
+
+        If usedClassifications.Contains(group.Classification) = False Then
+
+          usedClassifications.Add(group.Classification)
+
+        End If
+
+      Next group
+
+      For Each group In mod1.RowGroups
+
+        ' Row groups without a classification add nothing.
+        If group.HasClassification _
+        AndAlso usedClassifications.Contains(group.Classification) = False Then
+
+          usedClassifications.Add(group.Classification)
+
+        End If
+
+      Next group
+
+    Next mod1
+
+    ' Walk up each used classification's parent chain so that ancestors of a used classification
+    ' are kept too. The loop runs over a ToList snapshot because the set gains entries inside
+    ' it, and adding to a HashSet while enumerating it throws. The walk stops at the first
+    ' parent already in the set, because that parent's chain is covered by its own walk.
+    For Each class1 In usedClassifications.ToList()
+
+      Dim r As ClassificationBase = class1
+
+      While r.Parent IsNot Nothing
+
+        If usedClassifications.Contains(r.Parent) Then
+
+          Exit While
+
+        End If
+
+        usedClassifications.Add(r.Parent)
+
+        r = r.Parent
+
+      End While
+
+    Next class1
+
+    'Pass 1: Identify all unused Classifications.
+
+    idsToDelete = New HashSet(Of Integer)
+
+    For Each app In Me.Classifications
+
+      If usedClassifications.Contains(app) = False Then
+
+        idsToDelete.Add(app.Id)
+
+      End If
+
+    Next app
+
+    'Pass 2: Purge unused Classifications.
+
+    For Each i In idsToDelete
+
+      ' Removal waits until the scan is done so Classifications is never changed while it is
+      ' being enumerated.
+      Me.Classifications.Remove(i)
+
+    Next i
+
+  End Sub
+
+#End Region
+
+#Region "IDisposable"
+
+  ''' <summary>
+  ''' Indicates whether the Cube is disposed.
+  ''' </summary>
+  ''' <returns>Boolean</returns>
+  Public ReadOnly Property IsDisposed As Boolean
+    Get
+
+      Return Me.IMO93FKKld
+
+    End Get
+  End Property
+
+#End Region
+
+End Class

@@ -1,0 +1,681 @@
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Layers
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
+Imports Belritro.Simplebim.Developer.Core.DataCube.Settings
+
+Partial Public NotInheritable Class Cube
+    Implements ReferenceGeometry.IWithAppearance3D, ReferenceGeometry.IWithAppearance2D, IDisposable
+
+''' <summary>
+''' The current version of the DataCube
+''' </summary>
+''' <remarks></remarks>
+Public Const CUBE_VERSION As String = "CUBE#1"
+
+''' <summary> The subversion of Cube </summary>
+Public Const CUBE_SUB_VERSION As String = "CUBESUBVERSION"
+''' <summary> The name of the application that generated the Cube </summary>
+Public Const CUBE_APPLICATION_NAME As String = "APPLICATIONNAME"
+''' <summary> The version of the application that generated the Cube </summary>
+Public Const CUBE_APPLICATION_VERSION As String = "APPLICATIONVERSION"
+''' <summary> The raw version of the application that generated the Cube </summary>
+Public Const CUBE_APPLICATION_RAW_VERSION As String = "APPLICATIONRAWVERSION"
+
+#Region "Members"
+
+Private _CubeModelNameToIDDictionary As Dictionary(Of Integer, Integer)
+
+Private _StateTypeIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _ClassificationIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _IdentityIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _IdentityMetricIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _IdentitySourceIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _IdentitySchemaIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _ReferenceGeometryIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _Appearance2DIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+''' <summary>
+''' Exists only during stream construction and is set to Nothing when construction ends.
+''' </summary>
+Private _StreamVarificationInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _ModelIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+
+Private _RowIDToRowDictionary As Dictionary(Of Long, Row)
+
+Private _FormatVersionDictionary As Dictionary(Of Integer, Integer)
+
+Private _Appearance3DIDToInt32IDDictionary As Dictionary(Of Integer, Integer)
+Private _StreamVarificationOffsetDictionary As Dictionary(Of Integer, Integer)
+
+''' <summary>
+''' Both flags are True only while the stream constructor runs, and its Finally block resets
+''' them.
+''' </summary>
+Private _IsFromStream As Boolean
+Private _IsConstructing As Boolean
+
+''' <summary>
+''' Occurs before a CubeVersion-section of the stream is merged with the CubeModel
+''' </summary>
+Public Event BeforeMergeStream As BeforeMergeStreamEventHandler
+
+''' <summary>
+''' Occurs when all data of a CubeVersion-section of the Stream is merged.
+''' </summary>
+Public Event StreamMerged As StreamMergedEventHandler
+
+Public Const APPEARANCE3D_NULL As String = "NULL"
+Public Const APPEARANCE3D_DEFAULT As String = "DEFAULT"
+Public Const APPEARANCE3D_HIDDEN As String = "HIDDEN"
+Public Const APPEARANCE2D_NULL As String = "NULL"
+Public Const APPEARANCE2D_DEFAULT As String = "DEFAULT"
+
+Private _CubeModels As CubeModelCollection
+Private _IdentitySourceCollection As Identification.CubeIdentificationSourceCollection
+Private _IdentitySchemaCollection As Identification.CubeIdentificationSchemaCollection
+Private _IdentityCollection As Identification.CubeIdentityCollection
+Private _ClassificationCollection As Identification.CubeClassificationCollection
+
+#End Region
+
+#Region "ReferenceGeometry Overrideable Appearances"
+
+' Custom Appearances
+Private _Appearances3DOverride As Appearance3D
+Private _NullAppearance3D As Appearance3D
+
+Private _Appearances2DOverride As Appearance2D
+Private _NullAppearance2D As Appearance2D
+
+#End Region
+
+Private _ReferenceGeometryCollection As ReferenceGeometry.ReferenceGeometryCollection
+Private _Appearance2DCollection As Appearance2DCollection
+Private _Appearance3DCollection As ReferenceGeometry.Appearance3DCollection
+Private _StreamVerificationState As CubeStreamVerification.VerificationState
+Private _Metadata As Identification.MetadataCollection
+Private _Settings As CubeSettings
+Private _LayerTypeToNumberDictionary As Dictionary(Of String, Integer)
+Private _NumberToLayerTypeDictionary As Dictionary(Of Integer, String)
+Private _ReferenceGeometryStorageType As ReferenceGeometry.GeometryStorageType
+
+#Region "Cube Version Handling"
+
+Private Shared _CubeModelVersion As String = Nothing
+
+Private Shared _DebugStreamEnabled As Boolean
+
+Private _IsReady As Boolean
+
+Public Event ModelAdded As ModelAddedEventHandler
+Public Event BeforeModelClose As BeforeModelCloseEventHandler
+Public Event ModelClosed As ModelClosedEventHandler
+Public Event Appearance3DChanged As Appearance3DChangedEventHandler
+Public Event Appearance2DChanged As Appearance2DChangedEventHandler
+
+Private _IsDisposed As Boolean
+
+Public Event Disposed As DisposedEventHandler
+
+''' <summary>
+''' Trys to read the version of a CubeModel from a filestream
+''' </summary>
+''' <param name="fileStream">The filestream of the stored CubeModel</param>
+''' <param name="cubeVersion">The version of the CubeModel</param>
+''' <returns></returns>
+Public Shared Function TryGetCubeVersionFromFileStream( _
+        ByVal fileStream As System.IO.FileStream, _
+        ByRef cubeVersion As String) As Boolean
+
+    Dim lTyp As CubeStreamObjectType
+    Dim Version As String
+    Dim Success As Boolean
+    Dim streamSecReader As StreamSectionReader
+
+    Try
+        'Init Stream
+        streamSecReader = New StreamSectionReader(New System.IO.BinaryReader(fileStream), Nothing, Nothing)
+
+        Call ReadHead(streamSecReader)
+
+        ' Layers before the first Version layer are skipped. The search stops at the first
+        ' one, and its string is returned without being compared to CUBE_VERSION.
+        While QueryToNextLayer(streamSecReader, lTyp)
+
+            Select Case lTyp
+
+                Case CubeStreamObjectType.Version
+
+                    Call ReadHead(streamSecReader, CubeStreamObjectType.Version.ToString)
+
+                    Version = streamSecReader.ReadString()
+                    cubeVersion = Version
+                    Success = True
+
+                    Exit While
+
+                Case Else
+
+                    Call GoToIndependentEndTAG(streamSecReader)
+
+            End Select
+
+        End While
+
+        streamSecReader = Nothing
+
+        ' On False, cubeVersion keeps the value the caller passed in.
+        Return Success
+
+    Catch ex As Exception
+        streamSecReader = Nothing
+        Return False
+    End Try
+
+End Function
+
+''' <summary>
+''' Trys to read the metadata of a CubeModel from a filestream
+''' </summary>
+''' <param name="fileStream">The filestream of the stored CubeModel</param>
+''' <param name="metadata">The metadata of the CubeModel</param>
+''' <returns></returns>
+Public Shared Function TryGetCubeMetadataFromFileStream( _
+        ByVal fileStream As System.IO.FileStream, _
+        ByRef metadata As Identification.MetadataCollection) As Boolean
+
+    Dim Success As Boolean = False
+    Dim streamSecReader As StreamSectionReader
+
+    Try
+        'Init Stream
+        streamSecReader = New StreamSectionReader(New System.IO.BinaryReader(fileStream), Nothing, Nothing)
+
+        Dim lTyp As CubeStreamObjectType
+
+        Call ReadHead(streamSecReader)
+
+        While QueryToNextLayer(streamSecReader, lTyp)
+
+            Select Case lTyp
+
+                Case CubeStreamObjectType.Version
+
+                    Call ReadHead(streamSecReader, CubeStreamObjectType.Version.ToString)
+
+                    Call streamSecReader.ReadString()
+
+                    Dim lTyp2 As CubeStreamObjectType
+
+                    ' Metadata is searched only among the layers that follow a Version string.
+                    ' Top-level layers of other types are skipped.
+                    While QueryToNextLayer(streamSecReader, lTyp2)
+
+                        Select Case lTyp2
+
+                            Case CubeStreamObjectType.MetadataCollection
+
+                                metadata = New Identification.MetadataCollection(streamSecReader, False)
+                                Success = True
+
+                                Exit While
+
+                            Case Else
+
+                                Call GoToIndependentEndTAG(streamSecReader)
+
+                        End Select
+
+                    End While
+
+                Case Else
+
+                    Call GoToIndependentEndTAG(streamSecReader)
+
+            End Select
+
+            ' Ends the outer walk once metadata was found. Otherwise the next top-level layer
+            ' is tried.
+            If Success Then Exit While
+
+        End While
+
+        streamSecReader = Nothing
+
+        ' False when no metadata was found or reading failed. In that case metadata keeps the
+        ' value the caller passed in.
+        Return Success
+
+    Catch ex As Exception
+        streamSecReader = Nothing
+        Return False
+    End Try
+
+End Function
+
+#End Region
+
+#Region "Konstruktor / Destruktor / Dispose"
+
+''' <summary>
+''' Creates a new instance of a Stream-merged CubeModel from a filestream
+''' </summary>
+''' <param name="stream">The Stream to read the CubeModel from</param>
+Public Sub New(ByVal stream As FileStream, ByVal modelViewLoader As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.IModelViewLoader)
+
+    ' Defaults are default geometry storage, no reference validation and no model layer.
+    Me.New(stream, modelViewLoader, Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.GeometryStorageType.Default, False, False, Nothing)
+
+End Sub
+
+''' <summary>
+''' Creates a new instance of a merged CubeModel from a filestream and with defined storage-type of ReferenceGeometry-Data
+''' </summary>
+''' <param name="fileStream">The Stream to read the CubeModel from</param>
+''' <param name="modelViewLoader">The modelViewLoader to load streams of ModelViews</param>
+''' <param name="refGeomStorageType">The data-storage type of ReferenceGeometry data</param>
+''' <remarks></remarks>
+Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.IModelViewLoader, refGeomStorageType As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.GeometryStorageType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean)
+
+    Me.New(fileStream, modelViewLoader, refGeomStorageType, validateReferencesInStream, dropInvalidReferencesInStream, Nothing)
+
+End Sub
+
+''' <summary>
+''' Creates a new instance of a merged CubeModel from a filestream and with defined storage-type of ReferenceGeometry-Data
+''' </summary>
+''' <param name="fileStream">The Stream to read the CubeModel from</param>
+''' <param name="modelViewLoader">The modelViewLoader to load streams of ModelViews</param>
+''' <param name="refGeomStorageType">The data-storage type of ReferenceGeometry data</param>
+''' <param name="cubeModelLayer">Is the cubeModelLayer for the CubeModels</param>
+Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.IModelViewLoader, refGeomStorageType As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.GeometryStorageType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As Belritro.Simplebim.Developer.Core.DataCube.Layers.ICubeModelLayer)
+
+    Dim lTyp As CubeStreamObjectType
+
+    Call Initialize()
+
+    ' Without a cube environment, the instance is marked disposed and returned without reading
+    ' the stream.
+    If GetCubeEnvironment() Is Nothing Then
+
+        Me._IsDisposed = True
+        Return
+
+    End If
+
+    ' Dropping invalid references only applies when references are validated.
+    If Not validateReferencesInStream Then
+
+        dropInvalidReferencesInStream = False
+
+    End If
+
+    Me._ReferenceGeometryStorageType = refGeomStorageType
+
+    Me._IsFromStream = True
+    Me._IsConstructing = True
+
+    Try
+
+        Me._StreamVarificationInt32IDDictionary = New Dictionary(Of Integer, Integer)
+        Me._StreamVerificationState = New CubeStreamVerification.VerificationState()
+
+        'Init Stream
+        Dim streamSecReader As StreamSectionReader = New StreamSectionReader(New System.IO.BinaryReader(fileStream), Me, modelViewLoader)
+        ' The stream is walked in passes that each start with ReadHead: layer registration,
+        ' then version header and metadata, then references, then data.
+        Call ReadHead(streamSecReader)
+
+        Call OrderDataStreamToLayerTypeNumber("CubeStreamVarificationKeys")
+
+        ' Every top-level layer is registered under "Layer: " plus its type, and its content
+        ' is skipped.
+        While QueryToNextLayer(streamSecReader, lTyp)
+
+            Call RegistLayerToNumber(String.Concat("Layer: ", lTyp))
+
+            Call GoToIndependentEndTAG(streamSecReader)
+
+        End While
+
+        Call FinishLayerToNumber()
+
+        Me._StreamVarificationOffsetDictionary = New Dictionary(Of Integer, Integer)
+
+        Call ReadHead(streamSecReader)
+
+        Call OrderDataStreamToLayerTypeNumber("CubeStreamVersionHeader")
+
+        While QueryToNextLayer(streamSecReader, lTyp)
+
+            Select Case lTyp
+
+                Case CubeStreamObjectType.Version
+
+                    Call ReadHead(streamSecReader, CubeStreamObjectType.Version.ToString)
+
+                    Dim buf As String = streamSecReader.ReadString
+
+                    ' Case-sensitive comparison. Any other version string stops the load
+                    ' before identification, appearance, geometry or model data are read.
+                    If String.Compare(buf, CUBE_VERSION, False) <> 0 Then
+
+                        Throw New CubeStreamVersionException(buf, CUBE_VERSION)
+
+                    End If
+
+                Case CubeStreamObjectType.MetadataCollection
+
+                    Me._Metadata = New Identification.MetadataCollection(streamSecReader, False)
+
+                Case Else
+
+                    Call GoToIndependentEndTAG(streamSecReader)
+
+            End Select
+
+        End While
+
+        Call ReadHead(streamSecReader)
+
+        While QueryToNextLayer(streamSecReader, lTyp)
+
+            Select Case lTyp
+
+                Case CubeStreamObjectType.Reference
+
+                    Call ReadReference(streamSecReader)
+
+                Case Else
+
+                    Call GoToIndependentEndTAG(streamSecReader)
+
+            End Select
+
+        End While
+
+        Dim enCubeVersion As Version = New Version("1.0")
+        Dim eFullVersion As String
+
+        ' The same set is handed to both the legacy ReferenceGeometryCollection and the legacy
+        ' CubeModelCollection. The current layout does not use it.
+        Dim readReferences As HashSet(Of Integer) = New HashSet(Of Integer)
+
+        ' _Metadata is read here and in HasCubeStreamVersion, so the version-header pass that
+        ' assigns it must run first. A malformed sub-version makes New Version throw, which
+        ' ends the load with CubeStreamParseException.
+        If Me._Metadata.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
+
+            Call MergedCUBESUBVERSION(New Version(eFullVersion), enCubeVersion)
+
+        End If
+
+        Call ReadHead(streamSecReader)
+
+        Dim cubeStreamVersion As String
+
+        ' The stored sub-version picks the layout. True reads the current layout, whose
+        ' collection constructors receive the sub-version string. False reads the legacy
+        ' layout, which passes readReferences or the layer type instead.
+        If Me.HasCubeStreamVersion(Me._Metadata, cubeStreamVersion) Then
+
+            While QueryToNextLayer(streamSecReader, lTyp)
+
+                Call DebugCubeActionInfomation(vbTab, lTyp.ToString)
+
+                Select Case lTyp
+
+                    Case CubeStreamObjectType.CubeIdentificationSourceCollection
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentificationSourceCollection.ToString)
+
+                        Me._IdentitySourceCollection = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
+
+                    Case CubeStreamObjectType.CubeIdentityCollection
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentityCollection.ToString)
+
+                        Me._IdentityCollection = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
+
+                    Case CubeStreamObjectType.CubeClassificationCollection
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.CubeClassificationCollection.ToString)
+
+                        Me._ClassificationCollection = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
+
+                    Case CubeStreamObjectType.Apperance3DCollection
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance3DCollection.ToString)
+
+                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
+
+                        ' The collection section is followed by two strings, read in this
+                        ' order: the override key, then the key of the null appearance.
+                        ' Reading them in another order would misalign every later read.
+                        Me.SetAppearance3DOverride(streamSecReader.ReadString())
+
+                        ' The key is looked up through Appearances3D, so the collection above
+                        ' must already be assigned.
+                        Me.NullAppearance3D = Me.Appearances3D.Item(streamSecReader.ReadString())
+
+                    Case CubeStreamObjectType.Apperance2DCollection
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance2DCollection.ToString)
+
+                        Me._Appearance2DCollection = New Appearance2DCollection(Me, streamSecReader)
+
+                        Me.SetAppearance2DOverride(streamSecReader.ReadString())
+
+                        Me.NullAppearance2D = Me.Appearances2D.Item(streamSecReader.ReadString())
+
+                    Case CubeStreamObjectType.ReferenceGeometryCollection
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.ReferenceGeometryCollection.ToString)
+
+                        Me._ReferenceGeometryCollection = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
+
+                    Case CubeStreamObjectType.CubeModels
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.CubeModels.ToString)
+
+                        Me._CubeModels = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
+
+                    Case CubeStreamObjectType.DelayingCubeModels
+
+                        Call ReadHead(streamSecReader, CubeStreamObjectType.DelayingCubeModels.ToString)
+
+                        ' The count is read once. Zero or a negative count reads no models.
+                        For i As Integer = 1 To streamSecReader.ReadInt32()
+
+                            Dim cubeModelID As Integer = streamSecReader.ReadInt32()
+
+                            ' Each ID is looked up among models already loaded, so a
+                            ' CubeModels section must precede this one in the stream.
+                            Dim cubeModel As CubeModel = Me.Models.Item(cubeModelID)
+
+                            ' Set Version to make Serialization-Version as Default
+                            Call cubeModel.ExecuteReadHead(False)
+
+                            ' For each model the order is head, then data, then settings.
+                            Call cubeModel.ExecuteReadData(streamSecReader, False)
+
+                            Call cubeModel.ExecuteReadSettings()
+
+                        Next
+
+                    Case Else
+
+                        Call GoToIndependentEndTAG(streamSecReader)
+
+                End Select
+
+            End While
+
+        Else
+
+            While QueryToNextLayer(streamSecReader, lTyp)
+
+                Select Case lTyp
+
+                    Case CubeStreamObjectType.CubeSettings
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._Settings = New CubeSettings(streamSecReader)
+
+                    Case CubeStreamObjectType.CubeIdentificationSourceCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._IdentitySourceCollection = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
+
+                    Case CubeStreamObjectType.CubeIdentificationSchemaCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._IdentitySchemaCollection = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
+
+                    Case CubeStreamObjectType.CubeIdentityCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._IdentityCollection = New Identification.CubeIdentityCollection(Me, streamSecReader)
+
+                    Case CubeStreamObjectType.CubeClassificationCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._ClassificationCollection = New Identification.CubeClassificationCollection(Me, streamSecReader)
+
+                    Case CubeStreamObjectType.Apperance3DCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+
+                        Me.SetAppearance3DOverride(streamSecReader.ReadString())
+
+                        Me.NullAppearance3D = Me.Appearances3D.Item(streamSecReader.ReadString())
+
+                    Case CubeStreamObjectType.State
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        ' The legacy State section is read the same way as the 3D appearance
+                        ' collection, and lTyp tells the collection which section it came
+                        ' from. If both sections are present, the later one replaces the
+                        ' earlier.
+                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+
+                        Me.SetAppearance3DOverride(streamSecReader.ReadString())
+
+                        Me.NullAppearance3D = Me.Appearances3D.Item(streamSecReader.ReadString())
+
+                    Case CubeStreamObjectType.Apperance2DCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._Appearance2DCollection = New Appearance2DCollection(Me, streamSecReader)
+
+                        Me.SetAppearance2DOverride(streamSecReader.ReadString())
+
+                        Me.NullAppearance2D = Me.Appearances2D.Item(streamSecReader.ReadString())
+
+                    Case CubeStreamObjectType.ReferenceGeometryCollection
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._ReferenceGeometryCollection = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
+
+                    ' These four legacy section types all build the model collection. A later
+                    ' one replaces the collection built before it.
+                    Case CubeStreamObjectType.CubeModels, CubeStreamObjectType.CubeModel, CubeStreamObjectType.NewModelView, CubeStreamObjectType.NewSubModelGroupView
+
+                        Call ReadHead(streamSecReader, lTyp.ToString)
+
+                        Me._CubeModels = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
+
+                    Case Else
+
+                        Call GoToIndependentEndTAG(streamSecReader)
+
+                End Select
+
+            End While
+
+        End If
+
+        Call FinishLayerToNumber()
+
+        Call CheckIfCubeIsReadyAction()
+
+        ' Split modelbound and Cubebounds references
+        Call Me.SplitModelAndCubeReferences()
+
+        ' Perform Optimisation
+        Call Optimize()
+
+        Call ClearDelayReferenceGeometry3DToData()
+
+    Catch ex As CubeStreamVersionException
+        Throw ex
+
+    Catch ex As System.Exception
+
+        ' Is needed because ReadHead () and Close () commands does not called 
+        Call CheckIfCubeIsReadyAction()
+        ' Together with the call above, this repeats part of the success path's clean-up.
+        ' SplitModelAndCubeReferences and Optimize are skipped on failure.
+        Call ClearDelayReferenceGeometry3DToData()
+
+        ' Retrow Stream Exception
+        Throw New CubeStreamParseException(ex)
+
+    Finally
+
+        ' Runs on success and failure alike, so the verification ID map and both flags hold
+        ' only during stream construction.
+        Me._StreamVarificationInt32IDDictionary = Nothing
+
+        Me._IsFromStream = False
+        Me._IsConstructing = False
+
+    End Try
+
+End Sub
+
+
+#End Region
+
+''' <summary>
+''' Returns True when the metadata holds no CUBESUBVERSION entry, or when MergedCUBESUBVERSION
+''' answers False for the stored value against the threshold below. Only a True answer from that
+''' call selects the legacy layout.
+''' </summary>
+Private Function HasCubeStreamVersion(metadata As Identification.MetadataCollection, ByRef cubeStreamVersion As String) As Boolean
+
+    ' Threshold handed to MergedCUBESUBVERSION together with the stored sub-version.
+    Dim read As Version = New Version("1.14.32.77")
+
+    If metadata.TryGetValue(CUBE_SUB_VERSION, cubeStreamVersion) Then
+
+        ' New Version throws on a malformed sub-version string. Inside the constructor this
+        ' surfaces as a CubeStreamParseException.
+        If MergedCUBESUBVERSION(New Version(cubeStreamVersion), read) Then
+            Return False
+        Else
+            Return True
+        End If
+
+    Else
+        Return True
+
+    End If
+
+End Function
+
+
+End Class

@@ -1,0 +1,17 @@
+Imports System.Diagnostics.CodeAnalysis
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+
+Namespace DataModel
+
+    ''' <summary>
+    ''' Groups the typed value slots of one cell with that cell's status.
+    ''' </summary>
+    Public Class CellData
+        Public Property LogicalValue As LogicalValue
+        Public Property StringValue As StringValue
+        Public Property IntegerValue As IntegerValue
+        Public Property DoubleValue As DoubleValue
+        Public Property Status As CellStatus
+    End Class
+
+End Namespace

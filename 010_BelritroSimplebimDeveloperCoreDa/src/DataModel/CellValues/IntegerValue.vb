@@ -1,0 +1,92 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
+
+Namespace DataModel.CellValues
+Public NotInheritable Class IntegerValue
+    Inherits CellValueSingle
+    Implements IComparable(Of IntegerValue)
+
+#Region " Instance Members "
+
+    Private _value As Integer
+    Public Shadows ReadOnly Property Value As Integer
+        Get
+            Return _value
+        End Get
+    End Property
+
+
+    Public Overrides Function ToString() As String
+        Return _value.ToString(System.Globalization.CultureInfo.CurrentCulture)
+    End Function
+
+    Public Overrides Function ToDouble() As Double?
+        ' Every Int32 fits exactly in a Double, so this never returns Nothing.
+        Return CType(_value, Double)
+    End Function
+
+    Public Overrides ReadOnly Property Type As String
+        Get
+            Return "Integer"
+        End Get
+    End Property
+
+    Public Overrides Function GetHashCode() As Integer
+        Return _value.GetHashCode
+    End Function
+
+    Public Overrides Function Equals(ByVal other As CellValueBase) As Boolean
+        ' Any other subclass returns False even when its number is equal, and so does Nothing.
+        If TryCast(other, IntegerValue) Is Nothing Then Return False
+        Return Me._value = CType(other, IntegerValue)._value
+    End Function
+
+    Public Overrides ReadOnly Property DataType As ColumnType
+        Get
+            Return ColumnType.Integer
+        End Get
+    End Property
+
+    Friend Overrides Sub AppendToStreamSection(ByVal writer As StreamSectionWriter, Optional ByVal prefixWithFieldCode As Boolean = True)
+
+        ' Writers that know the column type already pass False, so the type byte is written only
+        ' when the reader must detect it.
+        If prefixWithFieldCode Then
+            writer.WriteByte(ColumnType.Integer)
+        End If
+        writer.WriteInt32(_value)
+
+    End Sub
+
+    Friend Overrides Sub AppendToStream(ByVal stream As ContiguousMemoryStream, ByVal prefixWithFieldCode As Boolean)
+        If prefixWithFieldCode Then
+            stream.WriteByte(ColumnType.Integer)
+        End If
+        stream.WriteInt32(Me._value)
+    End Sub
+
+    Friend Overrides ReadOnly Property ValueInternal As Object
+        Get
+            Return Value
+        End Get
+    End Property
+
+#End Region
+
+#Region " Interface Members "
+
+    Public Overloads Function CompareTo(ByVal other As IntegerValue) As Integer Implements IComparable(Of IntegerValue).CompareTo
+        Return CompareToInternal(CType(other, CellValueBase))
+    End Function
+
+    Public Overrides Function CompareToInternal(other As CellValueBase) As Integer
+        ' Throws InvalidCastException when other is not an IntegerValue, and
+        ' NullReferenceException when it is Nothing, so only compare values from the same column
+        ' type.
+        Return Me._value.CompareTo(DirectCast(other, IntegerValue)._value)
+    End Function
+
+#End Region
+
+End Class
+End Namespace

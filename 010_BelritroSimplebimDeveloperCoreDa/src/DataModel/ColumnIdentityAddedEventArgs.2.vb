@@ -1,0 +1,35 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+
+Namespace DataModel
+
+    ''' <summary>
+    ''' Pairs a column with an identity; the column is exposed through Table, not through a Column
+    ''' property.
+    ''' </summary>
+    Public Class ColumnIdentityAddedEventArgs
+        Inherits EventArgs
+
+        ''' <summary>
+        ''' Neither argument is checked for Nothing.
+        ''' </summary>
+        Friend Sub New(ByVal item As ColumnBase, ByVal identity As IdentityBase)
+            Me.m_Table = item
+            Me.m_Identity = identity
+        End Sub
+
+        Private m_Table As ColumnBase
+        Public ReadOnly Property Table() As ColumnBase
+            Get
+                Return Me.m_Table
+            End Get
+        End Property
+
+        Private m_Identity As IdentityBase
+        Public ReadOnly Property Identity() As IdentityBase
+            Get
+                Return Me.m_Identity
+            End Get
+        End Property
+    End Class
+
+End Namespace

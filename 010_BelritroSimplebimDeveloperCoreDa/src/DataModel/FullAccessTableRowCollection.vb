@@ -1,0 +1,255 @@
+Imports Infragistics.Win.UltraWinCalcManager.ButtonDropDown
+Imports System.Collections.ObjectModel
+Imports System.ComponentModel
+Imports System.Diagnostics.CodeAnalysis
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.Math
+
+Namespace DataModel
+    Public NotInheritable Class FullAccessTableRowCollection
+        Inherits TableRowCollection
+
+#Region "TableRowDictionary"
+
+        Private _dictRow As TableRowDictionary
+
+#End Region
+
+#Region "Constructors"
+
+        Friend Sub New(ByVal table As Table)
+
+            MyBase.New(table)
+            _dictRow = New TableRowDictionary(table.KeyValue, 0)
+
+        End Sub
+
+        Friend Sub New(ByVal table As Table, ByVal capacity As Integer)
+
+            MyBase.New(table, capacity)
+            _dictRow = New TableRowDictionary(table.KeyValue, capacity)
+
+        End Sub
+
+#End Region
+
+#Region "Override inherited members"
+
+        Friend Function ResetIfEmpty(ByVal capacity As Integer) As Boolean
+
+            ' The dictionary is replaced only when it is empty, so no rows are lost. The return
+            ' value tells whether the capacity was applied.
+            If _dictRow.Count <= 0 Then
+                _dictRow = New TableRowDictionary(Me.Owner.KeyValue, capacity)
+                Return True
+            End If
+
+            Return False
+
+        End Function
+
+        Public Overrides Function GetEnumerator1() As System.Collections.IEnumerator
+
+            Return GetEnumerator()
+
+        End Function
+
+        Public Overrides Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of Row)
+
+            Return _dictRow.GetEnumerator()
+
+        End Function
+
+        Default Friend Overrides ReadOnly Property Item(ByVal rowKeyValue As Integer) As Row
+
+            Get
+
+                Dim _tmp As Row = Nothing
+
+                ' A missing key gives Nothing rather than an exception.
+                If _dictRow.TryGetValue(rowKeyValue, _tmp) Then Return _tmp
+
+                Return Nothing
+
+            End Get
+
+        End Property
+
+        Default Public Overrides ReadOnly Property Item(ByVal key As RowKey) As Row
+
+            Get
+
+                Return Me(key.Value)
+
+            End Get
+
+        End Property
+
+        Public Overrides Function First() As Row
+
+            Return CType(_dictRow.First(), Row)
+
+        End Function
+
+        Public Overrides ReadOnly Property Contains(ByVal key As RowKey) As Boolean
+
+            Get
+
+                Return _dictRow.ContainsKey(key.Value)
+
+            End Get
+
+        End Property
+
+        Friend Function TryGetRow(ByVal keyValue As Integer, ByRef row As Row) As Boolean
+
+            Return _dictRow.TryGetValue(keyValue, row)
+
+        End Function
+
+        Public Overrides ReadOnly Property AsReadOnly() As ReadOnlyCollection(Of Row)
+
+            Get
+
+                Return _dictRow.AsReadOnly()
+
+            End Get
+
+        End Property
+
+        Public Overrides ReadOnly Property Count() As Integer
+
+            Get
+
+                Return _dictRow.Count
+
+            End Get
+
+        End Property
+
+        Protected Overrides Function AddInternal() As Row
+
+            Return AddInternal(-1)
+
+        End Function
+
+        Protected Overrides Function AddInternal(ByVal keyValue As Integer) As Row
+
+            ' Checking first means a disposed collection creates no row.
+            CheckDisposed()
+            Dim _row = New FullAccessRow(Me.Owner, keyValue)
+            ' The row is stored before the owner is notified, so it can already be found by key
+            ' during OnRowAdded.
+            _dictRow.Add(_row)
+            Me.Owner.OnRowAdded(_row)
+            Return _row
+
+        End Function
+
+        Protected Overrides Function AddInternal(ByRef actorKey As Actor3DKey) As Row
+
+            Dim _row As Row
+            CheckDisposed()
+            _row = New FullAccessRow(Me.Owner, actorKey)
+            _dictRow.Add(_row)
+            Me.Owner.OnRowAdded(_row)
+            Return _row
+
+        End Function
+
+        Protected Overrides Function AddInternal(ByVal sourceRow As Row) As Row
+
+            Dim _row As Row
+            CheckDisposed()
+            _row = New FullAccessRow(Me.Owner, sourceRow)
+            _dictRow.Add(_row)
+            Me.Owner.OnRowAdded(_row)
+            Return _row
+
+        End Function
+
+        Friend Sub AddOrMoveRow(ByVal sourceRow As Row)
+
+            CheckDisposed()
+            ' This needs the owner to be a FullAccessTable, or the cast fails. Unlike AddInternal,
+            ' it never calls OnRowAdded, so the owner is not told about this row.
+            Dim _hisRow As New FullAccessRow( _
+                CType(Me.Owner, FullAccessTable), sourceRow)
+            _dictRow.Add(_hisRow)
+
+        End Sub
+
+        Friend Overrides Function RemoveInternal(ByVal key As RowKey) As Boolean
+
+            Return True
+
+        End Function
+
+        Friend Overrides Sub RemoveRowFromInternalCollection(ByVal item As Row)
+
+            _dictRow.Remove(item.KeyValue)
+
+        End Sub
+
+        ''' <summary>
+        ''' Rows are copied to a list first so they are disposed outside the enumeration of the
+        ''' dictionary. The list is created only when at least one row exists.
+        ''' </summary>
+        Public Overrides Sub Clear()
+
+            Dim _arlRowsToBeDeleted As List(Of Row) = Nothing
+            For Each _row In _dictRow
+                If _arlRowsToBeDeleted Is Nothing Then
+                    _arlRowsToBeDeleted = New List(Of Row)
+                End If
+                _arlRowsToBeDeleted.Add(_row)
+            Next
+
+            If _arlRowsToBeDeleted IsNot Nothing Then
+                For Each _row In _arlRowsToBeDeleted
+                    _row.Dispose()
+                Next
+            End If
+
+            _dictRow.Clear()
+        End Sub
+
+        Friend Sub SetRowsToUnchanged()
+
+            _dictRow.SetAllToUnchanged()
+
+            ' Every add path stores a FullAccessRow, so this cast holds for every row.
+            For Each _row As FullAccessRow In Me
+                _row.HasBeenChanged_SetFalse()
+            Next
+
+        End Sub
+
+        Friend Overrides Sub SetDisposed()
+
+            'If not already set disposed
+            If IsDisposed = False Then
+
+                ' Clear runs before the dictionary is set to Nothing because Clear enumerates it.
+                ' The IsDisposed check makes repeat calls do nothing.
+                Me.Clear()
+                _dictRow = Nothing
+                MyBase.SetDisposed()
+
+            End If
+
+        End Sub
+
+        Friend Overrides Sub DisposeAll()
+
+            MyBase.DisposeAll()
+            ' Rows are not disposed here. Only the reference to the dictionary is dropped.
+            _dictRow = Nothing
+
+        End Sub
+
+#End Region
+
+
+    End Class
+End Namespace

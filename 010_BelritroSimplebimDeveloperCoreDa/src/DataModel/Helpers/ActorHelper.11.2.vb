@@ -1,0 +1,464 @@
+Imports System.Runtime.InteropServices
+Imports Belritro.simplebim.Developer.Core.Application
+Imports Belritro.simplebim.Developer.Core.Application.Common
+Imports Belritro.simplebim.Developer.Core.Application.IFC2X3_FINAL
+Imports Belritro.simplebim.Developer.Core.Math
+Imports Belritro.simplebim.Developer.Core.DataCube.Descriptions
+Imports Belritro.simplebim.Developer.Core.Application.Instances
+
+
+Imports Belritro.simplebim.Developer.Core.DataCube.Descriptions.SimpleTypes
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.simplebim.Developer.Core.DataCube.Configuration
+Imports Belritro.simplebim.Developer.Core.DataCube.Connections
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.Serialization
+Imports Belritro.simplebim.Developer.Core.Units
+Imports Belritro.simplebim.Developer.Core.Serialization.Configuration
+Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
+Imports System.Drawing
+Imports Belritro.simplebim.Developer.Core.Serialization.Technology
+Imports Belritro.simplebim.Developer.Core.Math.LinAl
+
+Namespace DataModel.Helpers
+    Partial Public NotInheritable Class ActorHelper
+#Region "BooleanOperation"
+
+        ''' <summary>
+        ''' Checks each axis span converted to meters and fails if any span exceeds 10,000,000 m.
+        ''' Because of Abs, min and max may come in either order. Example: a model in millimeters
+        ''' with minX 0 and maxX 2e10 gives 2e7 m, so the result is False.
+        ''' </summary>
+        Friend Shared Function IsWithinCoordinateLimits(ByVal model As Object, ByVal minX As Double, ByVal maxX As Double, ByVal minY As Double, ByVal maxY As Double, ByVal minZ As Double, ByVal maxZ As Double) As Boolean
+            Dim sourceUnit As LengthUnit
+            Dim secondValue, firstValue As Double
+            Dim result As Boolean
+            If Not deniedSubRoutines.Contains(968) Then
+                sourceUnit = Nothing
+                firstValue = 0
+                secondValue = 0
+                result = True
+                ' A model without units cannot be converted, so it passes the check.
+                If GetUnits(model) IsNot Nothing Then
+                    sourceUnit = CType(GetLengthUnit(GetUnits(model)), LengthUnit)
+                    ' If the unit cannot convert to meters, that axis is not checked and the
+                    ' result stays True.
+                    If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
+                        firstValue = ConvertValue(GetUnitConverter(), minX, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                        secondValue = ConvertValue(GetUnitConverter(), maxX, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                        If System.Math.Abs(firstValue - secondValue) > 10000000 Then
+                            result = False
+                        End If
+                    End If
+                Else
+                    Return True
+                End If
+            End If
+
+            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
+                firstValue = ConvertValue(GetUnitConverter(), minY, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                secondValue = ConvertValue(GetUnitConverter(), maxY, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                If System.Math.Abs(firstValue - secondValue) > 10000000 Then
+                    result = False
+                End If
+            End If
+
+            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
+                firstValue = ConvertValue(GetUnitConverter(), minZ, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                secondValue = ConvertValue(GetUnitConverter(), maxZ, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                If System.Math.Abs(firstValue - secondValue) > 10000000 Then
+                    result = False
+                End If
+            End If
+            Return result
+
+        End Function
+
+
+        Public Shared Function TryGetFacesForInstance(ByVal instance As Long, ByVal owlModel As Long, ByVal hasNormals As Boolean, ByVal includeNormalsToFaces As Boolean, ByRef faces As List(Of Face)) As Boolean
+
+            Dim coordinates As Integer = 0
+            Dim indices As Integer = 0
+            Dim totalPointCount As Integer = 0
+            Dim resultFaces As List(Of Face)
+            ' The True flag is passed whatever hasNormals holds.
+            If Not TryGetFaces(instance, owlModel, True, coordinates, indices, totalPointCount) Then
+                Return False
+            End If
+            resultFaces = Nothing
+            resultFaces = CreateFacesFromGeometryArrays(totalPointCount, hasNormals, includeNormalsToFaces)
+            ' faces is assigned only on success. A null or empty result leaves the caller's list
+            ' as it was.
+            If resultFaces IsNot Nothing Then
+                If resultFaces.Count > 0 Then
+                    faces = resultFaces
+                Else
+                    Return False
+                End If
+            Else
+                Return False
+            End If
+            Return True
+        End Function
+
+        Public Shared Function TryBooleanOperation2D(ByVal owlModel As Long, ByVal firstItem As Face, ByVal secondItems As List(Of Face), ByVal includeNormalsToFaces As Boolean, useOpenings As Boolean, ByVal operationTypeFirst As BooleanOperationType, ByVal operationTypeSecond As BooleanOperationType, ByRef faces As List(Of Face)) As Boolean
+            Dim secondOperationGeometry As Long
+            Dim firstOperationGeometry As Long
+            If Not deniedSubRoutines.Contains(972) Then
+                secondOperationGeometry = 0
+                ' secondItems must hold at least one face, since the other branch indexes items 0
+                ' and 1.
+                If secondItems.Count = 1 Then
+                    secondOperationGeometry = ActorHelper.GetGeometry(owlModel, secondItems(0), False, useOpenings, True)
+                Else
+                    Dim unionResultGeometry, unionOperandGeometry As Long
+                    Dim operationIndex As Integer = 2
+
+                    unionResultGeometry = ActorHelper.GetGeometry(owlModel, secondItems(0), False, useOpenings, True)
+                    unionOperandGeometry = ActorHelper.GetGeometry(owlModel, secondItems(1), False, useOpenings, True)
+                    ' Folds operationTypeSecond over secondItems. Items 0 and 1 form the first
+                    ' result, and each later item is then the first operand with the running
+                    ' result as the second. For four items this gives s3 op (s2 op (s0 op s1)),
+                    ' which matters for Difference.
+                    secondOperationGeometry = ProcessBooleanOperation(owlModel, unionResultGeometry, unionOperandGeometry, operationTypeSecond)
+                    While operationIndex < secondItems.Count
+                        unionOperandGeometry = ActorHelper.GetGeometry(owlModel, secondItems(operationIndex), False, useOpenings, True)
+                        secondOperationGeometry = ProcessBooleanOperation(owlModel, unionOperandGeometry, secondOperationGeometry, operationTypeSecond)
+                        operationIndex += 1
+                    End While
+                End If
+                firstOperationGeometry = ActorHelper.GetGeometry(owlModel, firstItem, False, useOpenings, True)
+            End If
+            ' The combined second items are the second operand of operationTypeFirst, with
+            ' firstItem as the first.
+            Dim resultGeometry = ProcessBooleanOperation(owlModel, firstOperationGeometry, secondOperationGeometry, operationTypeFirst)
+            Dim coordinates As Integer = 0
+            Dim indices As Integer = 0
+            Dim totalPointCount As Integer = 0
+            If TryGetFaces(resultGeometry, owlModel, includeNormalsToFaces, coordinates, indices, totalPointCount) Then
+                Dim resultFaces As List(Of Face) = Nothing
+
+                resultFaces = CreateFacesFromGeometryArrays(totalPointCount, includeNormalsToFaces, False)
+                ' An empty result counts as failure, not as a successful empty answer.
+                If resultFaces IsNot Nothing AndAlso resultFaces.Count > 0 Then
+                    faces = resultFaces
+                Else
+                    Return False
+                End If
+            Else
+                Return False
+            End If
+
+            Return True
+        End Function
+
+#Region "Machine Learning Case Specific NOT OPTIMUM"
+        Private Shared Function ConvertToClipperPath(ByVal sourceFace As Object, ByVal includeAllBoundaries As Boolean) As List(Of IntPoint)
+            Dim intPointList As New List(Of IntPoint)
+            Dim clipperScale As Integer = 10000000
+            Dim pointIndex As Integer = 0
+            Dim pointSlide As Integer = 0
+            If CType(sourceFace, Face).HasNormals Then
+                pointSlide = 6
+            Else
+                pointSlide = 3
+            End If
+            ' Only X and Y are read, so Z is dropped. The stride skips the interleaved normal when
+            ' HasNormals is set (6 doubles per vertex, 3 without). Boundary lengths must be a
+            ' multiple of the stride, or pointIndex + 1 can run past the end.
+            While pointIndex < CType(sourceFace, Face).OuterBoundaries.Length
+                ' Coordinates become fixed-point integers at 1e7 per unit, e.g. 1.2345678 becomes
+                ' 12345678. Any finer detail is lost.
+                intPointList.Add(New IntPoint(CType(sourceFace, Face).OuterBoundaries(pointIndex) * clipperScale, CType(sourceFace, Face).OuterBoundaries(pointIndex + 1) * clipperScale))
+                pointIndex = pointIndex + pointSlide
+            End While
+
+            If includeAllBoundaries Then
+                ' Inner boundary points are appended to the same single path after the outer
+                ' points, not added as separate paths.
+                For Each outerBoundary As Double() In CType(sourceFace, Face).InnerBoundaries
+                    Dim outerBoundaryIterator As Integer = 0
+                    While outerBoundaryIterator < outerBoundary.Length
+                        intPointList.Add(New IntPoint(outerBoundary(outerBoundaryIterator) * clipperScale, outerBoundary(outerBoundaryIterator + 1) * clipperScale))
+                        outerBoundaryIterator = outerBoundaryIterator + pointSlide
+                    End While
+
+                Next
+            End If
+
+            Return intPointList
+        End Function
+        ''' <summary>
+        ''' Only shapes where Clipper.Orientation is False get coordinates. Other shapes still add a
+        ''' face of the same length filled with zeros. All Z values are 0.
+        ''' </summary>
+        Private Shared Function ConvertToFaces(ByVal solution As List(Of List(Of IntPoint)), ByVal includeNormalsToFaces As Boolean) As List(Of Face)
+            Dim faces As New List(Of Face)
+            Dim pointSetIndex As Integer = 0
+            Dim boundaries As List(Of Double())
+            Dim rescaleFactor As Double = 10000000
+            rescaleFactor = 0.0000001
+            faces = New List(Of Face)
+            boundaries = New List(Of Double())
+            For Each clipperShape As List(Of IntPoint) In solution
+                ' Three doubles per point, so 4 points give an array of 12.
+                Dim pointCoordinates(clipperShape.Count * 3 - 1) As Double
+                pointSetIndex = 0
+                If Not Clipper.Orientation(clipperShape) Then
+                    For Each clipperShapePoint As IntPoint In clipperShape
+                        pointCoordinates(pointSetIndex) = System.Math.Round(clipperShapePoint.X * rescaleFactor, 7)
+                        pointCoordinates(pointSetIndex + 1) = System.Math.Round(clipperShapePoint.Y * rescaleFactor, 7)
+                        pointCoordinates(pointSetIndex + 2) = 0
+                        pointSetIndex = pointSetIndex + 3
+                    Next
+                End If
+
+                Dim clipperShapeBox As New Face(pointCoordinates, includeNormalsToFaces)
+                faces.Add(clipperShapeBox)
+            Next
+            Return faces
+        End Function
+        ''' <summary>
+        ''' Top-level PolyTree nodes become outer contours and their direct children become holes.
+        ''' Deeper nodes, such as islands inside holes, are not visited. Faces are built without
+        ''' normals.
+        ''' </summary>
+        Private Shared Function GetFaceMultiHoleAware(ByVal rootNode As Object) As List(Of Face)
+            ' The default value of the function.
+            Dim faces As New List(Of Face)
+            Dim pointIndex As Integer = 0
+            Dim rescaleFactor As Double = 10000000
+            rescaleFactor = 0.0000001
+            faces = New List(Of Face)
+
+            'Create the outer face.
+            For Each parentPolyInTree As PolyNode In CType(rootNode, PolyNode).Childs
+                Dim pointCoordinates(parentPolyInTree.Contour.Count * 3 - 1) As Double
+
+                pointIndex = 0
+
+                For Each point As IntPoint In parentPolyInTree.Contour
+                    ' Multiplying by 1e-7 undoes the 1e7 path scale, and rounding to 7 digits
+                    ' removes floating noise, so 12345678 becomes 1.2345678.
+                    pointCoordinates(pointIndex) = System.Math.Round(point.X * rescaleFactor, 7)
+                    pointCoordinates(pointIndex + 1) = System.Math.Round(point.Y * rescaleFactor, 7)
+                    pointCoordinates(pointIndex + 2) = 0
+                    pointIndex = pointIndex + 3
+                Next
+
+                Dim innerBoundaries As New List(Of Double())
+                If parentPolyInTree.Childs.Count > 0 Then
+                    For Each childPolyInTree As PolyNode In parentPolyInTree.Childs
+                        Dim pointHoleCoordinates(childPolyInTree.Contour.Count * 3 - 1) As Double
+                        Dim pointHoleIndex As Integer = 0
+                        For Each point As IntPoint In childPolyInTree.Contour
+                            pointHoleCoordinates(pointHoleIndex) = System.Math.Round(point.X * rescaleFactor, 7)
+                            pointHoleCoordinates(pointHoleIndex + 1) = System.Math.Round(point.Y * rescaleFactor, 7)
+                            pointHoleCoordinates(pointHoleIndex + 2) = 0
+                            pointHoleIndex = pointHoleIndex + 3
+                        Next
+                        innerBoundaries.Add(pointHoleCoordinates)
+
+                    Next
+                End If
+
+                If innerBoundaries.Count > 0 Then
+                    Dim faceWithHole As New Face(pointCoordinates, innerBoundaries, False)
+                    faces.Add(faceWithHole)
+                Else
+                    Dim faceWithHole As New Face(pointCoordinates, False)
+                    faces.Add(faceWithHole)
+                End If
+
+            Next
+
+            Return faces
+
+        End Function
+        'Machine Learning Case Specific'''''''''''''''''''''''''''''''
+        Private Shared Function GetClipperType(ByVal operationType As BooleanOperationType) As ClipType
+            ' Any operation type not listed returns the default ClipType value.
+            Dim result As ClipType = Nothing
+            Select Case operationType
+                Case BooleanOperationType.Difference
+                    Return ClipType.ctDifference
+                Case BooleanOperationType.Intersection
+                    Return ClipType.ctIntersection
+                Case BooleanOperationType.InverseDifference
+                    ' InverseDifference is mapped to exclusive-or.
+                    Return ClipType.ctXor
+                Case BooleanOperationType.Union
+                    Return ClipType.ctUnion
+            End Select
+            Return result
+        End Function
+        'Machine Learning Case Specific'''''''''''''''''''''''''''''''
+
+        ''' <summary>
+        ''' Machine Learning Case Specific USE IF 2D Offsetting got error
+        ''' Used for unions and holes from the given parameter arrays of solution.
+        ''' </summary>
+        Public Shared Function TryBooleanOperation2DClipper(ByVal firstItem As Face, ByVal secondItems As List(Of Face), useOpenings As Boolean, ByVal changeEndResultOrientation As Boolean, ByVal operationTypeFirst As BooleanOperationType, ByVal operationTypeSecond As BooleanOperationType, ByRef faces As List(Of Face)) As Boolean
+            Dim clipperFirst, clipperSecond As Clipper
+            Dim solutionSecondOperationPolyTree, solutionFirstOperationPolyTree As New PolyTree
+            Dim solutionSecondOperationPath As New List(Of List(Of IntPoint))
+            Dim pathsSecondClipHelper, pathsSecondClipSubject As New List(Of List(Of IntPoint))
+            Dim pathsFirstClipHelper, pathsFirstClipSubject As New List(Of List(Of IntPoint))
+            Dim proceedSecondOperation As Boolean = False
+            Dim proceedFirstOperation As Boolean = False
+            Dim clipperInitOptions As Integer = 0
+            If changeEndResultOrientation Then
+                ' Clipper init flags: 2 is ioStrictlySimple, and 3 adds ioReverseSolution, which
+                ' flips the orientation of every output polygon.
+                clipperInitOptions = 3
+            Else
+                clipperInitOptions = 2
+            End If
+
+            clipperFirst = New Clipper(clipperInitOptions)
+            clipperSecond = New Clipper(clipperInitOptions)
+
+
+            ' With several items, the first is the subject and the rest are clip paths, combined
+            ' by operationTypeSecond. That result then becomes the clip input of the first
+            ' operation.
+            If secondItems.Count > 1 Then
+                Dim isFirstCycle As Boolean = True
+                For Each secondOperationFace As Face In secondItems
+                    If isFirstCycle Then
+                        pathsSecondClipSubject.Add(ConvertToClipperPath(secondOperationFace, useOpenings))
+                        isFirstCycle = False
+                    Else
+                        pathsSecondClipHelper.Add(ConvertToClipperPath(secondOperationFace, useOpenings))
+                    End If
+                Next
+                clipperFirst.AddPaths(pathsSecondClipSubject, PolyType.ptSubject, True)
+                If pathsSecondClipHelper.Count > 0 Then
+                    clipperFirst.AddPaths(pathsSecondClipHelper, PolyType.ptClip, True)
+                End If
+
+                ' With openings, the result is kept as a PolyTree so holes survive. Without
+                ' openings, it is a flat list of paths.
+                If useOpenings Then
+                    ' pftNegative fills only regions whose winding number is below zero, so input
+                    ' paths must wind in Clipper's negative direction to count as filled.
+                    If clipperFirst.Execute(GetClipperType(operationTypeSecond), solutionSecondOperationPolyTree, PolyFillType.pftNegative, PolyFillType.pftNegative) Then
+                        If solutionSecondOperationPolyTree.Childs.Count > 0 Then
+                            proceedSecondOperation = True
+                        End If
+                    End If
+                Else
+                    If clipperFirst.Execute(GetClipperType(operationTypeSecond), solutionSecondOperationPath, PolyFillType.pftNegative, PolyFillType.pftNegative) Then
+                        If solutionSecondOperationPath.Count > 0 Then
+                            proceedSecondOperation = True
+                        End If
+                    End If
+                End If
+            Else
+                'If there is only one openingFace then the first opening clip doesn't proceed.
+                proceedSecondOperation = True
+                pathsFirstClipHelper.Add(ConvertToClipperPath(secondItems.First, useOpenings))
+            End If
+
+
+            ' The machine learning case specific clipping methods here:
+            If proceedSecondOperation Then
+
+                pathsFirstClipSubject.Add(ConvertToClipperPath(firstItem, useOpenings))
+                clipperSecond.AddPaths(pathsFirstClipSubject, PolyType.ptSubject, True)
+
+                If pathsFirstClipHelper.Count > 0 Then
+                    clipperSecond.AddPaths(pathsFirstClipHelper, PolyType.ptClip, True)
+                Else
+                    If useOpenings Then
+                        ' PolyTreeToPaths flattens outer contours and holes into one list of clip
+                        ' paths.
+                        clipperSecond.AddPaths(Clipper.PolyTreeToPaths(solutionSecondOperationPolyTree), PolyType.ptClip, True)
+                    Else
+                        For Each firstHelperPolygon As List(Of IntPoint) In solutionSecondOperationPath
+                            pathsFirstClipHelper.Add(firstHelperPolygon)
+                        Next
+                        clipperSecond.AddPaths(pathsFirstClipHelper, PolyType.ptClip, True)
+                    End If
+                End If
+
+                proceedFirstOperation = clipperSecond.Execute(GetClipperType(operationTypeFirst), solutionFirstOperationPolyTree, PolyFillType.pftNegative, PolyFillType.pftNegative)
+
+                ' Total counts every node, holes included. On False, faces is left unchanged.
+                If proceedFirstOperation AndAlso solutionFirstOperationPolyTree.Total > 0 Then
+                    faces = GetFaceMultiHoleAware(solutionFirstOperationPolyTree)
+                    Return True
+                Else
+                    Return False
+                End If
+            End If
+            ' Reached when combining several second items failed or gave no polygons.
+            Return False
+
+        End Function
+#End Region
+
+        Public Shared Function TryOffsetting2DClipper(ByVal firstItem As Face, useOpenings As Boolean, delta As Double, ByRef faces As List(Of Face)) As Boolean
+            Dim offsetter As ClipperOffset
+            Dim scale As Integer
+            Dim solutionOffset As PolyTree
+            Dim offsetSourcePolys As List(Of List(Of IntPoint))
+
+            ' Miter limit 2 and arc tolerance 0.25, in scaled integer units.
+            offsetter = New ClipperOffset(2, 0.25)
+            solutionOffset = New PolyTree()
+            offsetSourcePolys = New List(Of List(Of IntPoint))
+            scale = 10000000
+
+            ' With useOpenings, holes are merged into the one path that is offset.
+            offsetSourcePolys.Add(ConvertToClipperPath(firstItem, useOpenings))
+            offsetter.AddPaths(offsetSourcePolys, JoinType.jtSquare, EndType.etClosedPolygon)
+            ' delta uses the same 1e7 scale as the paths, so 0.05 becomes 500000 units. A positive
+            ' delta grows the shape and a negative one shrinks it.
+            offsetter.Execute(solutionOffset, delta * scale)
+            ' faces is assigned even when the result is empty, so on False the caller gets an
+            ' empty list.
+            faces = GetFaceMultiHoleAware(solutionOffset)
+            If faces.Count > 0 Then
+                Return True
+            End If
+
+            Return False
+
+        End Function
+
+        ''' <summary>
+        ''' This overload always builds a solid model, not a face model.
+        ''' </summary>
+        Public Function TryGetVolumeAndArea(ByVal geometryName As String, ByRef volume As Double, ByRef area As Double) As Boolean
+            Dim result As Boolean
+            result = TryGetVolumeAndArea(geometryName, False, volume, area)
+            Return result
+        End Function
+
+        Public Function TryGetVolumeAndArea(ByVal geometryName As String, ByVal useFaces As Boolean, ByRef volume As Double, ByRef area As Double) As Boolean
+            Dim geometryInstance As Long
+            Dim kernelModel As Long
+            ' Every path out of this method closes this model, including the failure return.
+            kernelModel = GeometryKernel.OpenModel(IntPtr.Zero)
+            If useFaces Then
+                InitializeFaceModel(kernelModel, True)
+            Else
+                InitializeSolidModel(kernelModel, True)
+            End If
+            If Not TryCreateGeometry(kernelModel, mm5bJNoXO, useFaces, Nothing, geometryName, False, geometryInstance) Then
+                ' The failure path closes the model without calling CleanMemory first.
+                GeometryKernel.CloseModel(kernelModel)
+                Return False
+            End If
+            ' Volume and area are read while the model that holds the instance is still open,
+            ' before CleanMemory and CloseModel.
+            volume = GeometryKernel.GetVolume(geometryInstance, IntPtr.Zero, IntPtr.Zero)
+            area = GeometryKernel.GetArea(geometryInstance, IntPtr.Zero, IntPtr.Zero)
+            GeometryKernel.CleanMemory(kernelModel)
+            GeometryKernel.CloseModel(kernelModel)
+            Return True
+        End Function
+#End Region
+    End Class
+End Namespace

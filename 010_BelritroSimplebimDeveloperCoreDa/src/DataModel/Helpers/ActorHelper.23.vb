@@ -1,0 +1,303 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Math.Double
+
+Namespace DataModel.Helpers
+Partial Public NotInheritable Class ActorHelper
+
+#Region "Merge vertices"
+
+    Public Shared Sub MergeNearNeigbours(ByVal hasNormals As Boolean, ByVal mergeVertices As Boolean, ByVal tolerance As Double, ByRef actorsWithFaces As Dictionary(Of Integer, List(Of Face)))
+
+        Dim xMin, yMin, zMin, xMax, yMax, zMax As Double
+        Dim isFirstPoint As Boolean = True
+
+        For Each actorWithFaces In actorsWithFaces
+            For Each face In actorWithFaces.Value
+                Dim aabb As AxisAlignedBoundingBox
+                ' The first face seeds the bounds. If there are no faces, the bounds stay at zero.
+                If isFirstPoint Then
+                    isFirstPoint = False
+                    aabb = ComputeFaceAABB(face)
+                    xMax = aabb.XMax
+                    yMax = aabb.YMax
+                    zMax = aabb.ZMax
+                    xMin = aabb.XMin
+                    yMin = aabb.YMin
+                    zMin = aabb.ZMin
+                Else
+                    aabb = ComputeFaceAABB(face)
+                    If xMax < aabb.XMax Then
+                        xMax = aabb.XMax
+                    End If
+                    If yMax < aabb.YMax Then
+                        yMax = aabb.YMax
+                    End If
+                    If zMax < aabb.ZMax Then
+                        zMax = aabb.ZMax
+                    End If
+                    If xMin > aabb.XMin Then
+                        xMin = aabb.XMin
+                    End If
+                    If yMin > aabb.YMin Then
+                        yMin = aabb.YMin
+                    End If
+                    If zMin > aabb.ZMin Then
+                        zMin = aabb.ZMin
+                    End If
+                End If
+            Next
+        Next
+
+        Dim boundingVolume As New AxisAlignedBoundingBox(xMin, yMin, zMin, xMax, yMax, zMax)
+
+        ' The octree bounds enclose every face, so every vertex added below lies inside them.
+        Dim vertexOctree As New Octree(boundingVolume, 50, tolerance)
+
+        Dim vertices As New Dictionary(Of OctreeObject, Boolean)
+
+        Dim faceIndex As Integer = 0
+
+        Dim stride As Integer = 0
+        ' A vertex is laid out as x, y, z, followed by nx, ny, nz when normals are present.
+        If hasNormals Then
+            stride = 6
+        Else
+            stride = 3
+        End If
+
+        For Each actorWithFaces In actorsWithFaces
+
+            Dim faces As List(Of Face) = actorWithFaces.Value
+            faceIndex = 0
+
+            While faceIndex < faces.Count
+
+                Dim faceID As Integer = faceIndex
+                Dim face As Face = faces(faceIndex)
+                Dim faceTriangle As Double() = face
+                Dim vertexIndex As Integer = 0
+
+                For i As Integer = 0 To faceTriangle.Length - 1 Step stride
+
+                    Dim triangleVertex As OctreeObject = Nothing
+                    If hasNormals Then
+
+                        triangleVertex = _
+                            New OctreeObject(New Vertex3DWithNormal(
+                                             faceTriangle(i), faceTriangle(i + 1), faceTriangle(i + 2), _
+                                             faceTriangle(i + 3), faceTriangle(i + 4), faceTriangle(i + 5)), _
+                                             actorWithFaces.Key, faceID, vertexIndex)
+
+                    Else
+
+                        triangleVertex = _
+                            New OctreeObject(New Vertex3DWithNormal(
+                                             faceTriangle(i), faceTriangle(i + 1), _
+                                             faceTriangle(i + 2), 0.0, 0.0, 0.0), _
+                                             actorWithFaces.Key, faceID, vertexIndex)
+                    End If
+
+                    vertexOctree.Add(triangleVertex)
+                    vertices.Add(triangleVertex, False)
+
+                    vertexIndex += 1
+
+                Next
+
+                faceIndex += 1
+
+            End While
+
+        Next
+
+        Dim mergedVertices As New Dictionary(Of OctreeObject, Boolean)
+
+        For Each vertex In vertices.Keys
+
+            If mergedVertices.ContainsKey(vertex) Then Continue For
+
+            mergedVertices.Add(vertex, False)
+
+            Dim foundv As List(Of OctreeObject) = _
+                vertexOctree.GetNodes(vertex.Item.X, vertex.Item.Y, vertex.Item.Z, tolerance)
+
+            Dim averagePosition As Vector3 = Nothing
+            Dim averageNormal As Vector3 = Nothing
+            KeepAndRetrieveAveragePositionAndNormals(vertex.Item, averagePosition, averageNormal)
+            If Not (foundv Is Nothing) AndAlso foundv.Count > 0 Then
+                For Each vertex2 In foundv
+
+                    If mergedVertices.ContainsKey(vertex2) Then
+                        Continue For
+                    End If
+
+                    ' Vertices of the same face are never snapped together, so a small triangle
+                    ' keeps its own corners distinct.
+                    If vertex.ActorID = vertex2.ActorID AndAlso vertex.FaceID = vertex2.FaceID Then
+                        Continue For
+                    End If
+
+                    ' FaceID is the index into the actor's face list, matching faceIndex from the
+                    ' collection pass.
+                    Dim faceTri2 As Double() = actorsWithFaces(vertex2.ActorID)(vertex2.FaceID)
+
+                    If mergeVertices Then
+
+                        ' TriangleID is the vertex's index within its face, so stride * TriangleID
+                        ' is the offset of its X. For example, with normals, vertex 2 starts at
+                        ' element 12.
+                        faceTri2(stride * vertex2.TriangleID) = averagePosition.X
+
+                        faceTri2(stride * vertex2.TriangleID + 1) = averagePosition.Y
+
+                        faceTri2(stride * vertex2.TriangleID + 2) = averagePosition.Z
+
+                        If hasNormals Then
+                            faceTri2(stride * vertex2.TriangleID + 3) = averageNormal.X
+
+                            faceTri2(stride * vertex2.TriangleID + 4) = averageNormal.Y
+
+                            faceTri2(stride * vertex2.TriangleID + 5) = averageNormal.Z
+                        End If
+
+                    Else
+
+                        faceTri2(stride * vertex2.TriangleID) = averagePosition.X
+
+                        faceTri2(stride * vertex2.TriangleID + 1) = averagePosition.Y
+
+                        faceTri2(stride * vertex2.TriangleID + 2) = averagePosition.Z
+
+                    End If
+
+                    ' Marking the neighbour as merged stops it from starting a group of its own;
+                    ' groups form greedily in insertion order, and the first vertex of a group is
+                    ' never rewritten.
+                    mergedVertices.Add(vertex2, False)
+
+                Next
+
+            End If
+
+        Next
+
+    End Sub
+
+#End Region
+
+    Public Shared Function MergeNearPointWithinPolygonRadialDistance(ByVal polygon As Double(), ByVal hasNormals As Boolean, ByVal tolerance As Double) As Double()
+
+        ' Squared distances are compared, so no square root is needed. A tolerance of 0.01 gives
+        ' 0.0001.
+        Dim tolSq As Double = tolerance * tolerance
+
+        Dim stride As Integer = 0
+        Dim resolution As Integer = 0
+
+        Dim newPolygonP As New List(Of Vector3)
+
+        If hasNormals Then
+            stride = 6
+            ' Resolution is the number of Vector3 entries per point in newPolygonP: the position,
+            ' plus a normal when present.
+            resolution = 2
+        Else
+            stride = 3
+            resolution = 1
+        End If
+
+        ' This is floating-point division, so polygons of three points or fewer come back as the
+        ' same array. For example, 18 doubles with normals are 3 points.
+        If polygon.Length / stride <= 3 Then
+            Return polygon
+        End If
+
+        Dim newPointSpacingPrev As New Vector3(polygon(0), polygon(1), polygon(2))
+        Dim newPointSpacingFirst As New Vector3(polygon(0), polygon(1), polygon(2))
+        newPolygonP.Add(newPointSpacingPrev)
+
+        If hasNormals Then
+            Dim newNormalSpacingPrev As New Vector3(polygon(3), polygon(4), polygon(5))
+            newPolygonP.Add(newNormalSpacingPrev)
+        End If
+
+        Dim newPointSpacingNext As Vector3 = Nothing
+
+        ' polygon.Length must be a multiple of stride, or the reads of pti + 1 to pti + 5 go past
+        ' the end.
+        For pti As Integer = stride To polygon.Length - 1 Step stride
+
+            newPointSpacingNext = New Vector3(polygon(pti), _
+                                              polygon(pti + 1), _
+                                              polygon(pti + 2))
+
+            ' Distance is measured from the last kept point, not from the preceding input point. A
+            ' run of short steps is therefore dropped until the total reaches the tolerance.
+            ' Dropped points lose their normals too.
+            If Not newPointSpacingPrev.DistanceSquared(newPointSpacingNext) < tolSq Then
+
+                newPolygonP.Add(newPointSpacingNext)
+
+                If hasNormals Then
+                    Dim newNormalSpacingNext As New Vector3(polygon(pti + 3), _
+                                                            polygon(pti + 4), _
+                                                            polygon(pti + 5))
+                    newPolygonP.Add(newNormalSpacingNext)
+                End If
+
+                newPointSpacingPrev = newPointSpacingNext
+
+            End If
+
+        Next
+
+        ' If no later point was kept, Prev still equals First at distance 0, so the list becomes
+        ' empty and an empty array is returned.
+        If newPointSpacingPrev.DistanceSquared(newPointSpacingFirst) < tolSq Then
+            If hasNormals Then
+                ' The normal at index 1 is removed before the position at index 0, because
+                ' removing index 0 first would shift the normal down to index 0.
+                newPolygonP.RemoveAt(1)
+            End If
+            newPolygonP.RemoveAt(0)
+        End If
+
+        Dim newPolygon As Double()
+        ' Every entry contributes three doubles. For example, 4 kept points with normals are 8
+        ' entries, which gives 24 elements.
+        ReDim newPolygon(newPolygonP.Count * 3 - 1)
+
+        Dim newPolygonPoints As Integer = 0
+
+        Dim newPositionCurr As Vector3
+        Dim newNormalCurr As Vector3
+
+        For locP As Integer = 0 To newPolygonP.Count - 1 Step resolution
+
+            newPositionCurr = newPolygonP(locP)
+            newPolygon(newPolygonPoints) = newPositionCurr.X
+            newPolygonPoints += 1
+            newPolygon(newPolygonPoints) = newPositionCurr.Y
+            newPolygonPoints += 1
+            newPolygon(newPolygonPoints) = newPositionCurr.Z
+            newPolygonPoints += 1
+
+            If hasNormals Then
+                newNormalCurr = newPolygonP(locP + 1)
+                newPolygon(newPolygonPoints) = newNormalCurr.X
+                newPolygonPoints += 1
+                newPolygon(newPolygonPoints) = newNormalCurr.Y
+                newPolygonPoints += 1
+                newPolygon(newPolygonPoints) = newNormalCurr.Z
+                newPolygonPoints += 1
+            End If
+
+        Next
+
+        Return newPolygon
+
+    End Function
+
+
+End Class
+End Namespace

@@ -1,0 +1,352 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Namespace DataModel.Helpers
+
+Partial Public NotInheritable Class ActorHelper
+
+    ''' <summary>
+    ''' Builds one polygon instance per inner boundary of the face, in enumeration order. Face must
+    ''' be a Face, or DirectCast throws an InvalidCastException. A face with no inner boundaries
+    ''' gives a zero-length array, because ReDim to -1 creates an empty array.
+    ''' </summary>
+    Private Shared Function CreateInnerBoundaryInstances(ByVal owlModel As Long, ByVal face As Object, ByVal flag As Boolean) As Long()
+        Dim index As Integer
+        Dim instances() As Long
+        ReDim instances(DirectCast(face, Face).InnerBoundaries.Count - 1)
+        index = 0
+        For Each boundaryPoints As Double() In DirectCast(face, Face).InnerBoundaries
+            Dim boundaryInstance As Long = 0
+            boundaryInstance = CreatePolygonInstance(owlModel, boundaryPoints, True, flag)
+            instances(index) = boundaryInstance
+            index += 1
+        Next
+        Return instances
+    End Function
+
+    ''' <summary>
+    ''' A convenience form that passes Nothing for both opening arrays, so no openings are set on
+    ''' the instance.
+    ''' </summary>
+    Public Shared Function TryCreateExtrudedPolygon(ByVal geometryName As String, ByVal loadNormals As Boolean, ByVal extrudeLength As Double,
+                                                    ByVal points() As Double, ByVal getGeometry As Boolean, ByVal calculateVolume As Boolean,
+                                                    ByVal calculateArea As Boolean, ByRef volume As Double, ByRef area As Double,
+                                                    ByRef numberOfIndices As Integer, ByRef numberOfVertices As Integer, ByRef numberOfFaces As Integer,
+                                                    ByRef instanceVertices() As Double, ByRef instanceIndices() As Integer, ByRef instanceFaces() As Integer) As Boolean
+        Return TryCreateExtrudedPolygonWithOpenings(geometryName, loadNormals, extrudeLength, points, Nothing, Nothing, getGeometry, calculateVolume,
+                                                    calculateArea, volume, area, numberOfIndices, numberOfVertices, numberOfFaces,
+                                                    instanceVertices, instanceIndices, instanceFaces)
+    End Function
+
+    ''' <summary>
+    ''' Each call creates its own kernel model, builds one extruded polygon in it and closes the
+    ''' model before returning. The instance is therefore not usable after the call.
+    ''' </summary>
+    Public Shared Function TryCreateExtrudedPolygonWithOpenings(ByVal geometryName As String, ByVal loadNormals As Boolean, ByVal extrudeLength As Double,
+                                                                ByVal points() As Double, ByVal openingPoints() As Double, ByVal openingSizes() As Long,
+                                                                ByVal getGeometry As Boolean, ByVal calculateVolume As Boolean, ByVal calculateArea As Boolean,
+                                                                ByRef volume As Double, ByRef area As Double,
+                                                                ByRef numberOfIndices As Integer, ByRef numberOfVertices As Integer, ByRef numberOfFaces As Integer,
+                                                                ByRef instanceVertices() As Double, ByRef instanceIndices() As Integer, ByRef instanceFaces() As Integer) As Boolean
+        Dim owlModel As Long = 0
+        Dim polygonClass As Long = 0
+        Dim instanceRef As Long = 0
+        Dim extrudeLengthProperty As Long = 0
+        Dim pointsProperty As Long = 0
+        Dim openingPointsProperty As Long = 0
+        Dim openingSizesProperty As Long = 0
+        Dim indexCount As Integer = 0
+        Dim vertexCount As Integer = 0
+        Dim faceCount As Integer = 0
+
+        ' A new model per call keeps the instance isolated from any other model.
+        owlModel = GeometryKernel.CreateModel(IntPtr.Zero)
+        SetGeometryFormat(owlModel, loadNormals)
+
+        polygonClass = GeometryKernel.GetClassByName(owlModel, "EXTRUDED_POLYGON_CLASS")
+        extrudeLengthProperty = GeometryKernel.GetPropertyByName(owlModel, "EXTRUSION_LENGTH_PROPERTY")
+        pointsProperty = GeometryKernel.GetPropertyByName(owlModel, "POINTS_PROPERTY")
+        openingPointsProperty = GeometryKernel.GetPropertyByName(owlModel, "OPENING_POINTS_PROPERTY")
+        openingSizesProperty = GeometryKernel.GetPropertyByName(owlModel, "OPENING_SIZES_PROPERTY")
+
+        instanceRef = GeometryKernel.CreateInstance(polygonClass, String.Empty)
+
+        ' A count of 1 marks the extrusion length as a single value.
+        GeometryKernel.SetDataTypeProperty(instanceRef, extrudeLengthProperty, ByDefault(extrudeLength), 1)
+        ' The full array length is passed as the value count. Points must not be Nothing, or
+        ' .Length throws a NullReferenceException.
+        GeometryKernel.SetDataTypeProperty(instanceRef, pointsProperty, points, points.Length)
+
+        ' Openings are applied only when both arrays are given. If only one is supplied, it is
+        ' ignored and the shape is built without openings.
+        If openingPoints IsNot Nothing AndAlso openingSizes IsNot Nothing Then
+            GeometryKernel.SetDataTypeProperty(instanceRef, openingPointsProperty, openingPoints, openingPoints.Length)
+            GeometryKernel.SetDataTypeProperty(instanceRef, openingSizesProperty, openingSizes, openingSizes.Length)
+        End If
+
+        indexCount = 0
+        vertexCount = 0
+        faceCount = 0
+
+        ' Volume and area are written only when requested; otherwise the ByRef arguments keep the
+        ' caller's values.
+        If calculateVolume Then
+            volume = GeometryKernel.GetVolume(instanceRef, IntPtr.Zero, IntPtr.Zero)
+        End If
+
+        If calculateArea Then
+            area = GeometryKernel.GetArea(instanceRef, IntPtr.Zero, IntPtr.Zero)
+        End If
+
+        ' The counts are written only when geometry was requested and TryGetFaces succeeded.
+        ' Otherwise the ByRef counts keep whatever the caller passed in.
+        If getGeometry AndAlso TryGetFaces(instanceRef, owlModel, True, indexCount, vertexCount, faceCount) Then
+            numberOfVertices = vertexCount
+            numberOfIndices = indexCount
+            numberOfFaces = faceCount
+            ' The counts are copied out before the model is closed, because they come from the
+            ' instance that lives in this model.
+            GeometryKernel.CloseModel(owlModel)
+            Return True
+        End If
+
+        GeometryKernel.CloseModel(owlModel)
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The same build as the array-returning overload, but the triangulated result is handed back
+    ''' as a list of Face objects.
+    ''' </summary>
+    Public Shared Function TryCreateExtrudedPolygonWithOpenings(ByVal geometryName As String, ByVal loadNormals As Boolean, ByVal extrudeLength As Double,
+                                                                ByVal points() As Double, ByVal openingPoints() As Double, ByVal openingSizes() As Long,
+                                                                ByVal getGeometry As Boolean, ByVal calculateVolume As Boolean, ByVal calculateArea As Boolean,
+                                                                ByRef volume As Double, ByRef area As Double,
+                                                                ByRef numberOfIndices As Integer, ByRef numberOfVertices As Integer, ByRef numberOfFaces As Integer,
+                                                                ByRef faces As List(Of Face)) As Boolean
+        Dim owlModel As Long = 0
+        Dim polygonClass As Long = 0
+        Dim instanceRef As Long = 0
+        Dim extrudeLengthProperty As Long = 0
+        Dim pointsProperty As Long = 0
+        Dim openingPointsProperty As Long = 0
+        Dim openingSizesProperty As Long = 0
+        Dim indexCount As Integer = 0
+        Dim vertexCount As Integer = 0
+        Dim faceCount As Integer = 0
+        Dim facesList As List(Of Face) = Nothing
+
+        owlModel = GeometryKernel.CreateModel(IntPtr.Zero)
+        SetGeometryFormat(owlModel, loadNormals)
+
+        polygonClass = GeometryKernel.GetClassByName(owlModel, "EXTRUDED_POLYGON_CLASS")
+        extrudeLengthProperty = GeometryKernel.GetPropertyByName(owlModel, "EXTRUSION_LENGTH_PROPERTY")
+        pointsProperty = GeometryKernel.GetPropertyByName(owlModel, "POINTS_PROPERTY")
+        openingPointsProperty = GeometryKernel.GetPropertyByName(owlModel, "OPENING_POINTS_PROPERTY")
+        openingSizesProperty = GeometryKernel.GetPropertyByName(owlModel, "OPENING_SIZES_PROPERTY")
+
+        instanceRef = GeometryKernel.CreateInstance(polygonClass, String.Empty)
+
+        GeometryKernel.SetDataTypeProperty(instanceRef, extrudeLengthProperty, ByDefault(extrudeLength), 1)
+        GeometryKernel.SetDataTypeProperty(instanceRef, pointsProperty, points, points.Length)
+
+        If openingPoints IsNot Nothing AndAlso openingSizes IsNot Nothing Then
+            GeometryKernel.SetDataTypeProperty(instanceRef, openingPointsProperty, openingPoints, openingPoints.Length)
+            GeometryKernel.SetDataTypeProperty(instanceRef, openingSizesProperty, openingSizes, openingSizes.Length)
+        End If
+
+        If calculateVolume Then
+            volume = GeometryKernel.GetVolume(instanceRef, IntPtr.Zero, IntPtr.Zero)
+        End If
+
+        If calculateArea Then
+            area = GeometryKernel.GetArea(instanceRef, IntPtr.Zero, IntPtr.Zero)
+        End If
+
+        ' False here does not mean the volume or area failed. Both were already written if
+        ' requested, and False only reports that no geometry was asked for.
+        If Not getGeometry Then
+            GeometryKernel.CloseModel(owlModel)
+            Return False
+        End If
+
+        indexCount = 0
+        vertexCount = 0
+        faceCount = 0
+
+        If Not TryGetFaces(instanceRef, owlModel, True, indexCount, vertexCount, faceCount) Then
+            Return False
+        End If
+
+        facesList = Nothing
+        ' The list is built from the faceCount that TryGetFaces returned for this instance.
+        facesList = CreateFacesFromGeometryArrays(faceCount, loadNormals, False)
+
+        ' An empty face list counts as failure, and faces is assigned only on success.
+        If facesList Is Nothing OrElse facesList.Count <= 0 Then
+            Return False
+        End If
+
+        faces = facesList
+        Return True
+    End Function
+
+    Public Shared Function TryCreateExtrudedPolygonWithOpenings(ByVal owlModel As Long, ByVal geometryName As String, ByVal loadNormals As Boolean,
+                                                                ByVal extrudeLength As Double,
+                                                                ByVal points() As Double, ByVal openingPoints() As Double, ByVal openingSizes() As Long,
+                                                                ByVal calculateVolume As Boolean, ByVal calculateArea As Boolean,
+                                                                ByRef volume As Double, ByRef area As Double, ByRef instance As Long) As Boolean
+        ' The default direction is the unit +Z vector (0, 0, 1), so the polygon is extruded
+        ' straight up along Z.
+        Dim extrusionDirection() As Double
+        ReDim extrusionDirection(2)
+        extrusionDirection(0) = 0.0
+        extrusionDirection(1) = 0.0
+        extrusionDirection(2) = 1.0
+        Return TryCreateExtrudedPolygonWithOpenings(owlModel, geometryName, loadNormals, extrudeLength, extrusionDirection, points, openingPoints,
+                                                    openingSizes, calculateVolume, calculateArea, volume, area, instance)
+    End Function
+
+    ''' <summary>
+    ''' This method neither creates nor closes the model. The model and the new instance stay with
+    ''' the caller, unlike the overloads that build and close a model of their own.
+    ''' </summary>
+    Public Shared Function TryCreateExtrudedPolygonWithOpenings(ByVal owlModel As Long, ByVal geometryName As String, ByVal loadNormals As Boolean,
+                                                                ByVal extrudeLength As Double, ByVal extrusionDirection() As Double,
+                                                                ByVal points() As Double, ByVal openingPoints() As Double, ByVal openingSizes() As Long,
+                                                                ByVal calculateVolume As Boolean, ByVal calculateArea As Boolean,
+                                                                ByRef volume As Double, ByRef area As Double, ByRef instance As Long) As Boolean
+        Dim polygonClass As Long = 0
+        Dim instanceRef As Long = 0
+        Dim extrudeLengthProperty As Long = 0
+        Dim extrusionDirectionProperty As Long = 0
+        Dim pointsProperty As Long = 0
+        Dim openingPointsProperty As Long = 0
+        Dim openingSizesProperty As Long = 0
+
+        ' A zero handle is treated as "no model", and the method returns before any kernel call.
+        ' Volume, area and instance are left untouched.
+        If owlModel = 0 Then
+            Return False
+        End If
+
+        polygonClass = GeometryKernel.GetClassByName(owlModel, "EXTRUDED_POLYGON_CLASS")
+        extrudeLengthProperty = GeometryKernel.GetPropertyByName(owlModel, "EXTRUSION_LENGTH_PROPERTY")
+        extrusionDirectionProperty = GeometryKernel.GetPropertyByName(owlModel, "EXTRUSION_DIRECTION_PROPERTY")
+        pointsProperty = GeometryKernel.GetPropertyByName(owlModel, "POINTS_PROPERTY")
+        openingPointsProperty = GeometryKernel.GetPropertyByName(owlModel, "OPENING_POINTS_PROPERTY")
+        openingSizesProperty = GeometryKernel.GetPropertyByName(owlModel, "OPENING_SIZES_PROPERTY")
+
+        instanceRef = GeometryKernel.CreateInstance(polygonClass, String.Empty)
+
+        GeometryKernel.SetDataTypeProperty(instanceRef, extrudeLengthProperty, ByDefault(extrudeLength), 1)
+        ' A count of 3 matches the x, y, z components of the direction vector.
+        GeometryKernel.SetDataTypeProperty(instanceRef, extrusionDirectionProperty, extrusionDirection, 3)
+        GeometryKernel.SetDataTypeProperty(instanceRef, pointsProperty, points, points.Length)
+
+        If openingPoints IsNot Nothing AndAlso openingSizes IsNot Nothing Then
+            GeometryKernel.SetDataTypeProperty(instanceRef, openingPointsProperty, openingPoints, openingPoints.Length)
+            GeometryKernel.SetDataTypeProperty(instanceRef, openingSizesProperty, openingSizes, openingSizes.Length)
+        End If
+
+        If calculateVolume Then
+            volume = GeometryKernel.GetVolume(instanceRef, IntPtr.Zero, IntPtr.Zero)
+        End If
+
+        If calculateArea Then
+            area = GeometryKernel.GetArea(instanceRef, IntPtr.Zero, IntPtr.Zero)
+        End If
+
+        ' The instance is written only for a nonzero handle. Volume and area may already have been
+        ' set before this check fails.
+        If instanceRef = 0 Then
+            Return False
+        End If
+
+        instance = instanceRef
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Returns the smallest axis-aligned box that contains the shape boxes of all actors in the
+    ''' view.
+    ''' </summary>
+    Public Shared Function GetModelAABB(ByVal modelView As ModelView) As AxisAlignedBoundingBox
+
+        Dim firstTime As Boolean = True
+
+        Dim xMin As Double = 0.0
+        Dim yMin As Double = 0.0
+        Dim zMin As Double = 0.0
+        Dim xMax As Double = 0.0
+        Dim yMax As Double = 0.0
+        Dim zMax As Double = 0.0
+
+        Dim current As Actor3D = Nothing
+        Dim boundaryBoxAABB As AxisAlignedBoundingBox
+
+        For Each actorKey As ActorKey In modelView.Actors
+
+            current = Nothing
+            current = modelView.GetActor3D(actorKey)
+
+            ' Keys for which GetActor3D returns Nothing are skipped and leave the bounds
+            ' unchanged.
+            If current IsNot Nothing Then
+
+                boundaryBoxAABB = Nothing
+
+                ' The first actor seeds both min and max from its own box, so the 0.0 start values
+                ' never take part. A model whose only box spans x 5 to 9 gets xMin 5, not 0.
+                If firstTime Then
+                    firstTime = False
+
+                    boundaryBoxAABB = current.GeomActor.Shape.AABB
+                    xMax = boundaryBoxAABB.XMax
+                    yMax = boundaryBoxAABB.YMax
+                    zMax = boundaryBoxAABB.ZMax
+                    xMin = boundaryBoxAABB.XMin
+                    yMin = boundaryBoxAABB.YMin
+                    zMin = boundaryBoxAABB.ZMin
+                Else
+                    boundaryBoxAABB = current.GeomActor.Shape.AABB
+
+                    If xMax < boundaryBoxAABB.XMax Then
+                        xMax = boundaryBoxAABB.XMax
+                    End If
+
+                    If yMax < boundaryBoxAABB.YMax Then
+                        yMax = boundaryBoxAABB.YMax
+                    End If
+
+                    If zMax < boundaryBoxAABB.ZMax Then
+                        zMax = boundaryBoxAABB.ZMax
+                    End If
+
+                    If xMin > boundaryBoxAABB.XMin Then
+                        xMin = boundaryBoxAABB.XMin
+                    End If
+
+                    If yMin > boundaryBoxAABB.YMin Then
+                        yMin = boundaryBoxAABB.YMin
+                    End If
+
+                    If zMin > boundaryBoxAABB.ZMin Then
+                        zMin = boundaryBoxAABB.ZMin
+                    End If
+                End If
+
+            End If
+
+        Next
+
+        ' If no key yields an actor, firstTime stays True and the result is a box with every bound
+        ' at 0.0. Callers cannot tell this apart from a real box at the origin.
+        Return New AxisAlignedBoundingBox(xMin, yMin, zMin, xMax, yMax, zMax)
+
+    End Function
+
+End Class
+
+End Namespace

@@ -1,0 +1,259 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Namespace DataModel
+Partial Public NotInheritable Class Model
+	Implements IDisposable
+	Implements IWithAppearance3D
+	Implements IWithAppearance2D
+	Implements IComparable(Of Model)
+
+	''' <summary>
+	''' Every notification method reads Count without a null check, so this must be assigned before
+	''' any change is reported.
+	''' </summary>
+	Private _views As ModelViewCollection
+	Private _isDisposing As Boolean
+	''' <summary>
+	''' Receives held-back public notifications, and must be non-null whenever _isDisposing and
+	''' _isDisposed are both True.
+	''' </summary>
+	Private _args As ModelChangeEventArgs
+
+	Friend Event InternalTableClassificationRemoved As InternalTableClassificationRemovedEventHandler
+	Friend Event InternalColumnAdded As InternalColumnAddedEventHandler
+	Friend Event InternalColumnRemoved As InternalColumnRemovedEventHandler
+	Friend Event InternalColumnIdentityAdded As InternalColumnIdentityAddedEventHandler
+	Friend Event InternalColumnIdentityRemoved As InternalColumnIdentityRemovedEventHandler
+	Friend Event InternalColumnClassificationAdded As InternalColumnClassificationAddedEventHandler
+	Friend Event InternalColumnClassificationRemoved As InternalColumnClassificationRemovedEventHandler
+	Friend Event InternalColumnConverted As InternalColumnConvertedEventHandler
+	Friend Event InternalRowAdded As InternalRowAddedEventHandler
+
+#Region " Add/remove handling for the TableClassficationRemoved-event "
+
+	''' <summary>
+	''' The index is resolved to a classification once, so views and both kinds of listener get the
+	''' same object.
+	''' </summary>
+	Friend Sub OnTableClassificationRemoved(ByVal table As Table, ByVal index As Integer)
+		Dim classification As ClassificationBase = Cube.ClassificationByIndex(index)
+
+		Dim e As New TableClassificationRemovedEventArgs(table, classification)
+
+		' Views are updated before any event fires, so listeners that query a view already see the
+		' change.
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnTableClassificationRemoved(table, classification)
+		Next
+
+		' Internal listeners are raised on every call, whatever the two flags hold.
+		RaiseEvent InternalTableClassificationRemoved(Me, e)
+
+		' Public listeners are raised only while _isDisposing is False. With both flags True the
+		' args are stored in _args instead. With only _isDisposing True the public notification is
+		' neither raised nor stored. The other notification methods follow this same rule.
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent TableClassificationRemoved(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnAdded-event "
+
+	Friend Sub OnColumnAdded(ByVal column As ColumnBase)
+
+		Dim e As New ColumnAddedEventArgs(column)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnAdded(column)
+		Next
+
+		RaiseEvent InternalColumnAdded(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnAdded(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnRemoved-event "
+
+	Friend Sub OnColumnRemoved(ByVal tableKey As TableKey, ByVal columnKey As ColumnKey)
+
+		Dim e As New ColumnRemovedEventArgs(tableKey, columnKey)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnRemoved(tableKey, columnKey)
+		Next
+
+		RaiseEvent InternalColumnRemoved(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnRemoved(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnIdentityAdded-event "
+
+	Friend Sub OnColumnIdentityAdded(ByVal column As ColumnBase, ByVal identity As IdentityBase)
+
+		Dim e As New ColumnIdentityAddedEventArgs(column, identity)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnIdentityAdded(column, identity)
+		Next
+
+		RaiseEvent InternalColumnIdentityAdded(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnIdentityAdded(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnIdentityRemoved-event "
+
+	Friend Sub OnColumnIdentityRemoved(ByVal column As ColumnBase, ByVal identity As IdentityBase)
+
+		Dim e As New ColumnIdentityRemovedEventArgs(column, identity)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnIdentityRemoved(column, identity)
+		Next
+
+		RaiseEvent InternalColumnIdentityRemoved(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnIdentityRemoved(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnClassificationAdded-event "
+
+	Friend Sub OnColumnClassificationAdded(ByVal column As ColumnBase, ByVal classification As ClassificationBase)
+
+		Dim e As New ColumnClassificationAddedEventArgs(column, classification)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnClassificationAdded(column, classification)
+		Next
+
+		RaiseEvent InternalColumnClassificationAdded(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnClassificationAdded(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnClassificationRemoved-event "
+
+	Friend Sub OnColumnClassificationRemoved(ByVal column As ColumnBase, ByVal classification As ClassificationBase)
+
+		Dim e As New ColumnClassificationRemovedEventArgs(column, classification)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnClassificationRemoved(column, classification)
+		Next
+
+		RaiseEvent InternalColumnClassificationRemoved(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnClassificationRemoved(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the ColumnConverted-event "
+
+	Friend Sub OnColumnConverted(ByVal column As ColumnBase, ByVal oldType As ColumnType, ByVal newType As ColumnType)
+
+		Dim e As New ColumnConvertedEventArgs(column, oldType, newType)
+
+		' Unlike the other notifications, views receive the same args instance that the listeners
+		' get.
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnColumnConverted(e)
+		Next
+
+		RaiseEvent InternalColumnConverted(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent ColumnConverted(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Add/remove handling for the RowAdded-event "
+
+	Friend Sub OnRowAdded(ByVal row As Row)
+
+		' The table change is reported before views and listeners learn of the row.
+		OnTableChanged(row.Table)
+
+		Dim e As New RowAddedEventArgs(row)
+
+		For i As Integer = 0 To _views.Count - 1
+			_views(i).OnRowAdded(row)
+		Next
+
+		RaiseEvent InternalRowAdded(Me, e)
+
+		If _isDisposing Then
+			If _isDisposed Then
+				_args.Add(e)
+			End If
+		Else
+			RaiseEvent RowAdded(Me, e)
+		End If
+	End Sub
+
+#End Region
+
+End Class
+End Namespace

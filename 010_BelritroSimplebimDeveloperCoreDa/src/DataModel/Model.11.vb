@@ -1,0 +1,271 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Math
+Imports System.Diagnostics.CodeAnalysis
+
+Namespace DataModel
+
+  Partial Public NotInheritable Class Model
+    Implements IDisposable
+    Implements IWithAppearance3D
+    Implements IWithAppearance2D
+    Implements IComparable(Of Model)
+
+    ''' <summary>
+    ''' Every open view gets each change before listeners hear of it. Row group additions, removals
+    ''' and the collect-rows toggle are the exceptions: they never reach the views.
+    ''' </summary>
+    Private Views As ModelViewCollection
+    ''' <summary>
+    ''' This holds back only the public events. Views and the internal events are still notified
+    ''' while it is True.
+    ''' </summary>
+    Private SuppressEvents As Boolean
+    ''' <summary>
+    ''' This is read only while SuppressEvents is True. When it is False, suppressed changes are
+    ''' dropped and can never be reported later.
+    ''' </summary>
+    Private CollectSuppressedChanges As Boolean
+    ''' <summary>
+    ''' Add is called here without a null check, so this must exist whenever both flags are True.
+    ''' Cell changes, row removals and row group changes all land here, in the order they happen.
+    ''' </summary>
+    Private SuppressedChanges As ModelChangeEventArgs
+    ''' <summary>
+    ''' These internal events fire even while events are suppressed, so their handlers see every
+    ''' change at once.
+    ''' </summary>
+    Friend Event RowRemovedInternal As RowRemovedInternalEventHandler
+    Friend Event CellValueChangedInternal As CellValueChangedInternalEventHandler
+
+
+#Region " Cell value management "
+
+    ''' <summary>
+    ''' The order is views first, then internal listeners, then either the public event or the
+    ''' collected list. Moving the public event earlier would let listeners run before the views are
+    ''' up to date.
+    ''' </summary>
+    Friend Sub OnCellValueChanged(ByVal changeEvent As CellValueChangeEventArgs)
+      For i As Integer = 0 To Me.Views.Count - 1
+        Me.Views(i).OnCellValueChanged(changeEvent)
+      Next
+      RaiseEvent CellValueChangedInternal(Me, changeEvent)
+      ' When events are suppressed but changes are not being collected, public listeners never
+      ' learn of this change.
+      If Me.SuppressEvents Then
+        If Me.CollectSuppressedChanges Then
+          Me.SuppressedChanges.Add(changeEvent)
+        End If
+      Else
+        RaiseEvent CellValueChanged(Me, changeEvent)
+      End If
+    End Sub
+
+#End Region
+
+
+#Region " Child rows management "
+
+    Friend Sub OnRowRemoved(ByVal row As CellValues.ReferenceValue)
+      For i As Integer = 0 To Me.Views.Count - 1
+        Me.Views(i).OnRowRemoved(row)
+      Next
+      ' One args instance is shared by the internal event, the collected list and the public
+      ' event.
+      Dim args As New RowRemovedEventArgs(row)
+      RaiseEvent RowRemovedInternal(Me, args)
+      If Me.SuppressEvents Then
+        If Me.CollectSuppressedChanges Then
+          Me.SuppressedChanges.Add(args)
+        End If
+      Else
+        RaiseEvent RowRemoved(Me, args)
+      End If
+    End Sub
+
+#End Region
+
+#Region " Child row groups management "
+
+    ''' <summary>
+    ''' Views are not told about added groups. Only the public event or the collected list receives
+    ''' this change.
+    ''' </summary>
+    Friend Sub OnRowGroupAdded(ByVal e As RowGroupAddedEventArgs)
+      If Me.SuppressEvents Then
+        If Me.CollectSuppressedChanges Then
+          Me.SuppressedChanges.Add(e)
+        End If
+      Else
+        RaiseEvent RowGroupAdded(Me, e)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Like an addition, a group removal bypasses the views.
+    ''' </summary>
+    Friend Sub OnRowGroupRemoved(ByVal e As RowGroupRemovedEventArgs)
+      If Me.SuppressEvents Then
+        If Me.CollectSuppressedChanges Then
+          Me.SuppressedChanges.Add(e)
+        End If
+      Else
+        RaiseEvent RowGroupRemoved(Me, e)
+      End If
+    End Sub
+
+#End Region
+
+    ''' <summary>
+    ''' This handler has no IsTemporary check, so replacements of temporary groups are still passed
+    ''' to views and listeners.
+    ''' </summary>
+    Friend Sub OnRowGroupReplaced(ByVal e As RowGroupReplacedEventArgs)
+      For i As Integer = 0 To Me.Views.Count - 1
+        Me.Views(i).OnRowGroupReplaced(e)
+      Next
+      If Me.SuppressEvents Then
+        If Me.CollectSuppressedChanges Then
+          Me.SuppressedChanges.Add(e)
+        End If
+      Else
+        RaiseEvent RowGroupReplaced(Me, e)
+      End If
+    End Sub
+
+
+#Region " RowGroup management "
+
+    Friend Sub OnRowGroupNameChanged(ByVal args As RowGroupNameChangedEventArgs)
+      ' Renames of temporary groups are ignored completely: no view update, no event and nothing
+      ' collected.
+      If Not args.RowGroup.IsTemporary Then
+        For i As Integer = 0 To Me.Views.Count - 1
+          Me.Views(i).OnRowGroupNameChanged(args)
+        Next
+        If Me.SuppressEvents Then
+          If Me.CollectSuppressedChanges Then
+            Me.SuppressedChanges.Add(args)
+          End If
+        Else
+          RaiseEvent RowGroupNameChanged(Me, args)
+        End If
+      End If
+    End Sub
+
+#End Region
+
+#Region " RowGroupClassification "
+
+    Friend Sub OnRowGroupClassificationChanged(ByVal args As RowGroupClassificationChangedEventArgs)
+      ' Temporary groups return before the group collection or any view is touched.
+      If args.RowGroup.IsTemporary Then
+        Return
+      End If
+      ' The model's own group collection handles the classification change before any view does.
+      Me.Groups.OnGroupClassificationChanged(args)
+      For i As Integer = 0 To Me.Views.Count - 1
+        Me.Views(i).OnRowGroupClassificationChanged(args)
+      Next
+      If args.RowGroup.IsTemporary Then
+        Return
+      End If
+      If Me.SuppressEvents Then
+        If Me.CollectSuppressedChanges Then
+          Me.SuppressedChanges.Add(args)
+        End If
+      Else
+        RaiseEvent RowGroupClassificationChanged(Me, args)
+      End If
+    End Sub
+
+#End Region
+
+#Region " MemberRows change management"
+
+    Friend Sub OnRowGroupRowsAdded(ByVal e As RowGroupRowsAddedEventArgs)
+      ' Temporary groups are skipped here and in the other row-change handlers below.
+      If Not e.RowGroup.IsTemporary Then
+        For i As Integer = 0 To Me.Views.Count - 1
+          ' Added, removed, set and cleared rows all go to the same OnRowGroupRowsChanged on each
+          ' view. The view tells them apart by the args type.
+          Me.Views(i).OnRowGroupRowsChanged(e)
+        Next
+        If Me.SuppressEvents Then
+          If Me.CollectSuppressedChanges Then
+            Me.SuppressedChanges.Add(e)
+          End If
+        Else
+          RaiseEvent RowGroupRowsAdded(Me, e)
+        End If
+      End If
+    End Sub
+
+    Friend Sub OnRowGroupRowsRemoved(ByVal e As RowGroupRowsRemovedEventArgs)
+      If Not e.RowGroup.IsTemporary Then
+        For i As Integer = 0 To Me.Views.Count - 1
+          Me.Views(i).OnRowGroupRowsChanged(e)
+        Next
+        If Me.SuppressEvents Then
+          If Me.CollectSuppressedChanges Then
+            Me.SuppressedChanges.Add(e)
+          End If
+        Else
+          RaiseEvent RowGroupRowsRemoved(Me, e)
+        End If
+      End If
+    End Sub
+
+    Friend Sub OnRowGroupRowsSet(ByVal e As RowGroupRowsSetEventArgs)
+      If Not e.RowGroup.IsTemporary Then
+        For i As Integer = 0 To Me.Views.Count - 1
+          Me.Views(i).OnRowGroupRowsChanged(e)
+        Next
+        If Me.SuppressEvents Then
+          If Me.CollectSuppressedChanges Then
+            Me.SuppressedChanges.Add(e)
+          End If
+        Else
+          RaiseEvent RowGroupRowsSet(Me, e)
+        End If
+      End If
+    End Sub
+
+    Friend Sub OnRowGroupRowsCleared(ByVal e As RowGroupRowsClearedEventArgs)
+      If Not e.RowGroup.IsTemporary Then
+        For i As Integer = 0 To Me.Views.Count - 1
+          Me.Views(i).OnRowGroupRowsChanged(e)
+        Next
+        If Me.SuppressEvents Then
+          If Me.CollectSuppressedChanges Then
+            Me.SuppressedChanges.Add(e)
+          End If
+        Else
+          RaiseEvent RowGroupRowsCleared(Me, e)
+        End If
+      End If
+    End Sub
+
+    Friend Sub OnRowGroupCollectRowsFromChildGroupsChanged(ByVal e As RowGroupCollectRowsFromChildGroupsChangedEventArgs)
+      ' The collect-rows toggle reaches only listeners or the collected list, never the views.
+      If Not e.RowGroup.IsTemporary Then
+        If Me.SuppressEvents Then
+          If Me.CollectSuppressedChanges Then
+            Me.SuppressedChanges.Add(e)
+          End If
+        Else
+          RaiseEvent RowGroupCollectRowsFromChildGroupsChanged(Me, e)
+        End If
+      End If
+    End Sub
+
+
+#End Region
+
+
+  End Class
+
+
+End Namespace

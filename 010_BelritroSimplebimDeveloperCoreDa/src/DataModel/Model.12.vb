@@ -1,0 +1,246 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Settings
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.Math
+
+
+Namespace DataModel
+    Partial Public NotInheritable Class Model
+        Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of Model)
+        Private ReadOnly RvdmHpN7W1 As Integer
+        Private krOmlt9OHn As MetadataCollection
+        Private yXLmXwiV7U As ModelSettings
+        Private adEm1hGHUf As ModelHelper
+        Private uJEmNCANPZ As ModelUnits
+        Private puXmiHawiQ As ModelUserUnits
+
+#Region "Event raising"
+        ''' <summary>
+        ''' Passes a row-group property value change to every view. It then raises the change or
+        ''' records it in xUBm8qwxnq, depending on mCOmeXm17j and JNLmcltWgp.
+        ''' </summary>
+        Friend Sub OnRowGroupPropertyValueChanged(ByVal e As RowGroupPropertyValueChangeEventArgs)
+            ' When this check holds, the change is dropped entirely, and neither the views nor
+            ' event handlers see it.
+            If yQbANljtgBWOvc0S2di4(x6CZO2jtaJThg4MttRWO(e)) Then
+                Return
+            End If
+
+            ' Views receive the change before the model's own event, so handlers run only after
+            ' every view has been given it. The upper bound is read once, so views added during
+            ' the loop are not visited.
+            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me.MrMmDHDEed) - 1
+                eeP7sijtMls3XdX9R7TZ(hIuXtSjvIm6AIf2WOhCt(Me.MrMmDHDEed, i), e)
+            Next
+
+            ' While mCOmeXm17j is set, no event is raised. The change is kept only if JNLmcltWgp
+            ' is also set, and is otherwise discarded.
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
+                End If
+            Else
+                RaiseEvent RowGroupPropertyValueChanged(Me, e)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Follows the same order and the same rules for raising or recording as
+        ''' OnRowGroupPropertyValueChanged, here for rule changes.
+        ''' </summary>
+        Friend Sub OnRowGroupRuleChanged(ByVal e As RowGroupRuleChangedEventArgs)
+            If yQbANljtgBWOvc0S2di4(iTAkEZjtPPlZuJAXScpc(e)) Then
+                Return
+            End If
+
+            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me.MrMmDHDEed) - 1
+                F0vFunjtRabjy8GgUQi2(hIuXtSjvIm6AIf2WOhCt(Me.MrMmDHDEed, i), e)
+            Next
+
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
+                End If
+            Else
+                RaiseEvent RowGroupRuleChanged(Me, e)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Category changes are not passed to the views, so only the model-level event or recording
+        ''' applies.
+        ''' </summary>
+        Friend Sub OnRowGroupCategoryAdded(ByVal e As RowGroupCategoryAddedEventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
+                End If
+            Else
+                RaiseEvent RowGroupCategoryAdded(Me, e)
+            End If
+        End Sub
+
+        Friend Sub OnRowGroupCategoryRemoved(ByVal e As RowGroupCategoryRemovedEventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
+                End If
+            Else
+                RaiseEvent RowGroupCategoryRemoved(Me, e)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The event arguments are created inside each branch, so nothing is allocated when the
+        ''' change is discarded.
+        ''' </summary>
+        Friend Sub OnActor3DTransformationChanged(ByVal actor As Actor3D)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor3DTransformationChangedEventArgs(actor))
+                End If
+            Else
+                RaiseEvent Actor3DTransformationChanged(Me, New Actor3DTransformationChangedEventArgs(actor))
+            End If
+        End Sub
+
+        Friend Sub OnActor3DGeometryChanged(ByVal actor As Actor3D, ByVal changeType As ActorChangeType)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor3DGeometryChangedEventArgs(actor, changeType))
+                End If
+            Else
+                RaiseEvent Actor3DGeometryChanged(Me, New Actor3DGeometryChangedEventArgs(actor, changeType))
+            End If
+        End Sub
+
+        Friend Sub OnActor2DTransformationChanged(ByVal actor As Actor2D)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor2DTransformationChangedEventArgs(actor))
+                End If
+            Else
+                RaiseEvent Actor2DTransformationChanged(Me, New Actor2DTransformationChangedEventArgs(actor))
+            End If
+        End Sub
+
+        Friend Sub OnActor2DGeometryChanged(ByVal actor As Actor2D, ByVal changeType As ActorChangeType)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor2DGeometryChangedEventArgs(actor, changeType))
+                End If
+            Else
+                RaiseEvent Actor2DGeometryChanged(Me, New Actor2DGeometryChangedEventArgs(actor, changeType))
+            End If
+        End Sub
+#End Region
+
+#Region "Properties"
+        ''' <summary>
+        ''' Builds a new ModelKey on each call from the same stored integer.
+        ''' </summary>
+        Public ReadOnly Property Key As ModelKey
+            Get
+                Me.SKU8dXDsdC()
+                Return New ModelKey(Me.RvdmHpN7W1)
+            End Get
+        End Property
+
+        Public ReadOnly Property KeyValue As Integer
+            Get
+                Me.SKU8dXDsdC()
+                Return Me.RvdmHpN7W1
+            End Get
+        End Property
+
+        Public ReadOnly Property Helper As ModelHelper
+            Get
+                Me.SKU8dXDsdC()
+                Return Me.adEm1hGHUf
+            End Get
+        End Property
+
+        Public Property Name As String
+            Get
+                Dim value As String
+                Me.SKU8dXDsdC()
+
+                ' A missing entry reads as an empty string.
+                If Not Me.Metadata.TryGetValue(MetadataKey.ModelName, value) Then
+                    value = String.Empty
+                End If
+
+                Return value
+            End Get
+
+            Set(ByVal v As String)
+                Me.SKU8dXDsdC()
+                ' Nothing is stored as an empty string, so assigning Nothing still leaves a
+                ' ModelName entry in Metadata.
+                Me.Metadata(MetadataKey.ModelName) = If(v, "")
+            End Set
+        End Property
+
+        Public Property Address As String
+            Get
+                Dim value As String
+                Me.SKU8dXDsdC()
+
+                If Not Me.Metadata.TryGetValue(MetadataKey.ModelAddress, value) Then
+                    value = String.Empty
+                End If
+
+                Return value
+            End Get
+
+            Set(ByVal v As String)
+                Me.SKU8dXDsdC()
+                ' Nothing is stored as an empty string, so assigning Nothing still leaves a
+                ' ModelAddress entry in Metadata.
+                Me.Metadata(MetadataKey.ModelAddress) = If(v, "")
+            End Set
+        End Property
+
+        Public ReadOnly Property Metadata() As MetadataCollection
+            Get
+                Me.SKU8dXDsdC()
+                Return Me.krOmlt9OHn
+            End Get
+        End Property
+
+        Public ReadOnly Property Settings() As ModelSettings
+            Get
+                Me.SKU8dXDsdC()
+                Return Me.yXLmXwiV7U
+            End Get
+        End Property
+
+        Public ReadOnly Property ModelViews() As ModelViewCollection
+            Get
+                Me.SKU8dXDsdC()
+                Return Me.MrMmDHDEed
+            End Get
+        End Property
+
+        Private Sub InitializeModelUnits()
+            Me.uJEmNCANPZ = New ModelUnits(Me)
+            Me.puXmiHawiQ = New ModelUserUnits(Me)
+        End Sub
+
+        Public ReadOnly Property Units As ModelUnits
+            Get
+                Return Me.uJEmNCANPZ
+            End Get
+        End Property
+
+        Public ReadOnly Property UserUnits As ModelUserUnits
+            Get
+                Return Me.puXmiHawiQ
+            End Get
+        End Property
+#End Region
+
+    End Class
+End Namespace

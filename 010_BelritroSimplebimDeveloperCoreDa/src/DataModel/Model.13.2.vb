@@ -1,0 +1,457 @@
+Option Compare Text
+
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Namespace DataModel
+
+  Partial Public NotInheritable Class Model
+    Implements IDisposable
+    Implements IWithAppearance3D
+    Implements IComparable(Of Model)
+
+
+    Private _enableUnsafeRowReferences As Boolean
+
+
+#Region "volumetric flow rates"
+
+    Public ReadOnly Property HasResolvedUserVolumetricFlowrateUnit As Boolean
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        ' A resolved user preference takes precedence. Otherwise the model's own resolved unit
+        ' decides.
+        If REF.Preferences.HasResolvedUserVolumetricFlowrateUnit Then
+          Return True
+        End If
+
+        Return HasResolvedVolumetricFlowrateUnit
+
+      End Get
+    End Property
+
+
+#End Region
+
+#Region "Cube"
+
+
+    Public ReadOnly Property Cube As Cube
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _cube
+      End Get
+    End Property
+
+#End Region
+
+
+    Public ReadOnly Property Identities As ModelIdentityCollection
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _identities
+      End Get
+    End Property
+
+
+    Public ReadOnly Property Classifications As ModelClassificationCollection
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _classifications
+      End Get
+    End Property
+
+
+    Public ReadOnly Property Tables As ModelTableCollection
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _tables
+      End Get
+    End Property
+
+
+#Region "refresh cache"
+
+    Public Sub ClearAllRowsFromAllTables()
+
+      REF.ThrowIfDisposed(Me)
+
+      ' Validation is off while rows are removed, so GetTableByCache does not report references to
+      ' rows that are being cleared. It is switched back on only after the classification columns
+      ' are also removed.
+      _enableUnsafeRowReferences = True
+
+      For Each table As Table In Tables
+        table.Rows.Clear()
+      Next
+
+
+      For Each table As Table In Tables
+        table.RemoveClassificationColum()
+      Next
+
+      _enableUnsafeRowReferences = False
+
+    End Sub
+
+#End Region
+
+#Region "Row reference ability"
+
+    Friend ReadOnly Property EnableUnsafeRowReferences As Boolean
+      Get
+        Return _enableUnsafeRowReferences
+      End Get
+    End Property
+
+
+    Public Property UseUnsafeRowReferences As Boolean
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _useUnsafeRowReferences
+      End Get
+      Set(value As Boolean)
+        REF.ThrowIfDisposed(Me)
+
+        _useUnsafeRowReferences = value
+      End Set
+    End Property
+
+    Public Property TrowInvalidRowReferenceExceptions As Boolean
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _throwInvalidRowReferenceExceptions
+      End Get
+      Set(value As Boolean)
+        REF.ThrowIfDisposed(Me)
+
+        _throwInvalidRowReferenceExceptions = value
+      End Set
+    End Property
+
+    Private Sub OnInvalidRowReference(ByVal message As String)
+
+      ' When throwing is enabled the exception replaces the log entry, so the message is not
+      ' logged.
+      If TrowInvalidRowReferenceExceptions Then
+        Throw New ArgumentException(message)
+      End If
+
+      Log(message)
+
+    End Sub
+
+    Private Sub ValidateRowReference(cellValue As ReferenceValue, sourceTableName As String, sourceColumnName As String)
+
+      ' A table name that does not match any table gives Nothing, which is reported as an invalid
+      ' reference.
+      Dim itemTable As Table = Tables.ItemByName(cellValue.TableName)
+
+      ValidateRowReference(itemTable,
+                           cellValue.RowIndex,
+                           sourceTableName,
+                           sourceColumnName)
+
+    End Sub
+
+
+    Private Sub ValidateRowReference(table As Table, rowManagedIndex As Int32, sourceTableName As String, sourceColumnName As String)
+
+      Dim row As Row,
+          message As String
+
+      ' The message gets more specific as more source information is given. Each later check adds
+      ' its own cause to it.
+      If String.IsNullOrEmpty(sourceTableName) Then
+        message = "Ungueltige Zeilenreferenz."
+      ElseIf String.IsNullOrEmpty(sourceColumnName) Then
+        message = String.Format("Ungueltige Zeilenreferenz in der Tabelle '{0}'.",
+                                sourceTableName)
+      Else
+        message = String.Format("Ungueltige Zeilenreferenz in der Tabelle '{0}', Spalte '{1}'.",
+                                sourceTableName,
+                                sourceColumnName)
+      End If
+
+      ' The checks run in order and each one returns early, so a reference produces at most one
+      ' report.
+      If table Is Nothing Then
+        OnInvalidRowReference(String.Format("{0} Ueberpruefen Sie den Importgeber der Tabelle.",
+                                            message))
+        Return
+      End If
+
+      If table.IsDeleted Then
+        OnInvalidRowReference(String.Format("{0} Die referenzierte Tabelle ist geloescht.",
+                                            message))
+        Return
+      End If
+
+      ' A row that is not found yields Nothing rather than an error, which is reported as a
+      ' missing row.
+      row = table.Rows(rowManagedIndex)
+
+      If row Is Nothing Then
+        OnInvalidRowReference(String.Format("{0} Die referenzierte Zeile wurde in der Tabelle '{1}' nicht gefunden.",
+                                            message,
+                                            table.Name))
+        Return
+      End If
+
+      If row.HasDeleteMark Then
+        OnInvalidRowReference(String.Format("{0} Die referenzierte Zeile in der Tabelle '{1}' ist geloescht.",
+                                            message,
+                                            table.Name))
+      End If
+
+    End Sub
+
+    Public Sub ValidateAllRowReferences()
+      ValidateAllRowReferences(False)
+    End Sub
+
+    Public Sub ValidateAllRowReferences(throwExceptions As Boolean)
+
+      Dim save As Boolean
+
+      REF.ThrowIfDisposed(Me)
+
+      ' The caller's throw setting is saved and put back at the end, so validating does not change
+      ' it permanently.
+      save = TrowInvalidRowReferenceExceptions
+
+      TrowInvalidRowReferenceExceptions = throwExceptions
+
+      TraceOut(String.Format("'{0}': Validating rowkeys.", Name))
+
+      For Each table As Table In Tables
+
+        For Each row As Row In table.Rows
+
+          For Each column As ColumnBase In table.Columns
+
+            If column.ColumnType = ColumnType.Reference Then
+
+              Dim cell As Cell = row.Cells.ItemFromColumnId(column.Id)
+
+              ' Only cells with an available value are checked. A Single column holds one
+              ' ReferenceValue, and any other aggregation holds a ReferenceValueList.
+              If cell.Status = CellStatus.Available Then
+
+                If column.AggregationType = AggregationType.Single Then
+
+                  Dim refValue As ReferenceValue = DirectCast(cell.Value, ReferenceValue)
+                  ValidateRowReference(refValue, table.Name, column.Name)
+
+                Else
+
+                  For Each itemValue As ReferenceValue In DirectCast(cell.Value, ReferenceValueList)
+
+                    ValidateRowReference(itemValue, table.Name, column.Name)
+
+                  Next
+
+                End If
+
+              End If
+
+            End If
+
+          Next
+
+          If table.HasClassificationColumn Then
+
+            ' Classification values are always a list of references. The column name is left
+            ' empty, so messages name only the source table.
+            For Each itemValue As ReferenceValue In DirectCast(row.ClassificationItemValue, ReferenceValueList)
+
+              ValidateRowReference(itemValue, table.Name, vbNullString)
+
+            Next
+
+          End If
+
+        Next
+
+      Next
+
+      TraceOut(String.Format("'{0}': Rowkeys validated.", Name))
+
+      TrowInvalidRowReferenceExceptions = save
+
+    End Sub
+
+#End Region
+
+#Region "Tables"
+
+    Friend Sub GetTableByCache(tableManagedIndex As Int32,
+                               rowManagedIndex As Int32,
+                               columnIndex As Int32,
+                               valueIndex As Int32,
+                               itemIndex As Int32,
+                               ByRef ioTable As Table)
+
+      Dim table As Table
+
+      ' The cached table is reused only if it still exists and has the requested managed index.
+      ' Otherwise it is looked up again, and the result, which may be Nothing, is written back to
+      ' ioTable.
+      If ioTable Is Nothing Then
+        table = Tables.ItemByManagedIndex(tableManagedIndex)
+      ElseIf ioTable.IsDeleted Then
+        table = Tables.ItemByManagedIndex(tableManagedIndex)
+      ElseIf ioTable.ManagedIndex <> tableManagedIndex Then
+        table = Tables.ItemByManagedIndex(tableManagedIndex)
+      Else
+        table = ioTable
+      End If
+
+      ' This validates even when the table was not found, so a missing table is still reported. No
+      ' source names are passed, so the message names neither table nor column.
+      If Not EnableUnsafeRowReferences Then
+        ValidateRowReference(table, rowManagedIndex, vbNullString, vbNullString)
+      End If
+
+      If table IsNot Nothing AndAlso Not table.IsDeleted Then
+
+        If table.HasClassificationColumn Then
+          table.ClassificationColumn.SetCachedIndexes(rowManagedIndex, columnIndex, valueIndex, itemIndex)
+        Else
+          table.SetCachedIndexes(columnIndex, valueIndex)
+        End If
+
+      End If
+
+      ioTable = table
+
+    End Sub
+
+    Friend Sub GetValueReferenceByCache(value As ReferenceValue,
+                                        columnIndex As Int32,
+                                        valueIndex As Int32,
+                                        itemIndex As Int32,
+                                        ByRef validatedOrMappedTable As Table)
+
+      Dim table As Table
+
+      If validatedOrMappedTable Is Nothing Then
+
+        table = Tables.ItemByName(value.TableName)
+
+      ElseIf validatedOrMappedTable.IsDeleted Then
+
+        table = Tables.ItemByName(value.TableName)
+
+      Else
+
+        ' Option Compare Text makes this name comparison case-insensitive, so a cached table is
+        ' reused even if the stored name differs in case.
+        If validatedOrMappedTable.Name = value.TableName Then
+          table = validatedOrMappedTable
+        Else
+          table = Tables.ItemByName(value.TableName)
+        End If
+
+      End If
+
+      If table IsNot Nothing AndAlso Not table.IsDeleted Then
+
+        ' Row indexes are cached only for tables with a classification column, and never on a
+        ' missing or delete-marked row. No validation is done here.
+        If table.HasClassificationColumn Then
+
+          Dim row As Row = table.Rows.ItemById(value.RowId)
+
+          If row IsNot Nothing AndAlso Not row.HasDeleteMark Then
+            row.SetCachedIndexes(columnIndex, valueIndex, itemIndex)
+          End If
+
+        End If
+
+      End If
+
+      validatedOrMappedTable = table
+
+    End Sub
+
+
+#End Region
+
+#Region "Row indexer"
+
+    Friend Sub SetRowMaxIndex(value As Int32)
+
+      ' -1 marks that no index has been recorded yet, so the first value sets both bounds. For
+      ' example, the values 5, 9, 2 give min 2 and max 9.
+      If _minRowIndex = -1 Then
+        _minRowIndex = value
+        _maxRowIndex = value
+      ElseIf value > _maxRowIndex Then
+        _maxRowIndex = value
+      ElseIf value < _minRowIndex Then
+        _minRowIndex = value
+      End If
+
+    End Sub
+
+
+
+    Public ReadOnly Property MinRowKey As RowKey
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return New RowKey(_minRowIndex)
+      End Get
+    End Property
+
+
+    Public ReadOnly Property MaxRowKey As RowKey
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return New RowKey(_maxRowIndex)
+      End Get
+    End Property
+
+#End Region
+
+#Region "Appearance"
+
+    Public ReadOnly Property GroupCategories As ModelRowGroupCategoryCollection
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _groupCategories
+      End Get
+    End Property
+
+    Public ReadOnly Property Groups As ModelRowGroupCollection
+      Get
+        REF.ThrowIfDisposed(Me)
+
+        Return _groups
+      End Get
+    End Property
+
+
+    Friend Sub AppendAppearanceGroup(group As Row)
+      Groups.Add(group)
+    End Sub
+
+
+#End Region
+
+
+  End Class
+
+End Namespace

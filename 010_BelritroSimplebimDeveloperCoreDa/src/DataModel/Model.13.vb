@@ -1,0 +1,266 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Units
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+
+Namespace DataModel
+
+    Partial Public NotInheritable Class Model
+        Implements IDisposable
+        Implements IWithAppearance3D
+        Implements IWithAppearance2D
+        Implements IComparable(Of Model)
+
+        ''' <summary>
+        ''' Collection of Identities
+        ''' </summary>
+        Private _identities As ModelIdentityCollection
+
+        ''' <summary>
+        ''' Model Classifications
+        ''' </summary>
+        Private _classifications As ModelClassificationCollection
+
+        Private _useUnsafeRowReferences As Boolean
+
+        Private _throwInvalidRowReferenceExceptions As Boolean
+
+        Private _isClearingAllRows As Boolean
+
+        ''' <summary>
+        ''' Moves measure columns and row-group properties to a new default unit. Count units and an
+        ''' unchanged unit leave everything as it is.
+        ''' </summary>
+        Friend Sub ApplyUnitChange(ByVal oldUnit As UnitDefinitionBase, ByVal newUnit As UnitDefinitionBase)
+            Dim measureColumn As MeasureValueColumnBase
+
+            If TypeOf oldUnit Is CountUnit Then
+                Return
+            End If
+
+            If Object.Equals(oldUnit, newUnit) Then
+                Return
+            End If
+
+            For Each modelTable As Table In Me.Tables
+                For Each column As ColumnBase In modelTable.Columns
+                    If TypeOf column Is MeasureValueColumnBase Then
+                        measureColumn = DirectCast(column, MeasureValueColumnBase)
+                        ' Columns with a fixed unit keep their unit. Only columns of the same
+                        ' quantity as the old unit that are not already in the new unit are
+                        ' switched.
+                        If Not measureColumn.HasFixedUnit AndAlso measureColumn.Quantity = oldUnit.Quantity AndAlso Not Object.Equals(measureColumn.Unit, newUnit) Then
+                            measureColumn.SetUnit(newUnit, False)
+                        End If
+                    End If
+                Next
+            Next
+
+            For Each category As RowGroupCategory In Me.GroupCategories
+                For Each definition As RowGroupPropertyDefinition In category.Properties
+                    If definition.ColumnType = ColumnType.MeasureValue AndAlso definition.Quantity = newUnit.Quantity Then
+                        definition.ChangeUnit(newUnit, Me)
+                    End If
+                Next
+            Next
+
+            For Each rowGroup As RowGroupBase In Me.Groups
+                For Each groupProperty As RowGroupProperty In rowGroup.Properties
+                    ' Inherited properties are skipped, so each group changes only definitions of
+                    ' properties it does not inherit.
+                    If Not rowGroup.Properties.IsInherited(groupProperty) AndAlso groupProperty.Definition.ColumnType = ColumnType.MeasureValue AndAlso groupProperty.Definition.Quantity = newUnit.Quantity Then
+                        groupProperty.Definition.ChangeUnit(newUnit, Me)
+                    End If
+                Next
+            Next
+
+            ' Values are converted only after every definition has been visited, and only for
+            ' properties that hold a value and whose unit still differs from the new unit.
+            For Each rowGroup As RowGroupBase In Me.Groups
+                For Each groupProperty As RowGroupProperty In rowGroup.Properties
+                    If groupProperty.Definition.ColumnType = ColumnType.MeasureValue AndAlso groupProperty.HasValue AndAlso groupProperty.Definition.Quantity = oldUnit.Quantity AndAlso Not Object.Equals(groupProperty.Definition.GetUnit(Me), newUnit) Then
+                        groupProperty.ConvertValue(newUnit, Me)
+                    End If
+                Next
+            Next
+        End Sub
+
+#Region "Public properties of Model class"
+
+        ''' <summary>
+        ''' Reference to a main Cube object
+        ''' </summary>
+        Public ReadOnly Property Cube() As Cube
+            Get
+                Return _cube
+            End Get
+        End Property
+
+        Public ReadOnly Property Identities() As ModelIdentityCollection
+            Get
+                Return _identities
+            End Get
+        End Property
+
+        Public ReadOnly Property Classifications() As ModelClassificationCollection
+            Get
+                Return _classifications
+            End Get
+        End Property
+
+        Public ReadOnly Property Tables() As ModelTableCollection
+            Get
+                Return _tables
+            End Get
+        End Property
+
+        Public Sub ClearAllRowsFromAllTables()
+            ' IsClearingAllRows reads True only while the clearing and notification loops run.
+            _isClearingAllRows = True
+
+            ' All tables are emptied before any table is notified, so every OnRowsCleared call
+            ' sees every table already empty.
+            For Each modelTable As Table In Me.Tables
+                modelTable.Rows.Clear()
+            Next
+
+            For Each modelTable As Table In Me.Tables
+                modelTable.OnRowsCleared()
+            Next
+
+            _isClearingAllRows = False
+        End Sub
+
+        Friend ReadOnly Property IsClearingAllRows As Boolean
+            Get
+                Return _isClearingAllRows
+            End Get
+        End Property
+
+        Public Sub ProcessDeleteQueue()
+
+            Dim rowTablesToClear As New List(Of Table)
+            Dim rowsToRemove As New List(Of Row)
+
+            ' All tables are classified before any row is removed. Tables that need no row scan
+            ' lose all their rows, marked or not.
+            For Each modelTable As Table In Me.Tables
+                If modelTable.IsRowScanRequired = False Then
+                    rowTablesToClear.Add(modelTable)
+                Else
+                    ' Marked rows are only collected here and removed after the loop, so the Rows
+                    ' collection is not changed while it is enumerated.
+                    For Each queuedRow As Row In modelTable.Rows
+                        If queuedRow.IsMarkedForDelete Then
+                            rowsToRemove.Add(queuedRow)
+                        End If
+                    Next
+                End If
+            Next
+
+            For Each modelTable As Table In rowTablesToClear
+                modelTable.Rows.Clear()
+            Next
+
+            For Each queuedRow As Row In rowsToRemove
+                Row.PhysicallyRemoveRow(queuedRow)
+            Next
+
+        End Sub
+
+        Public Property UseUnsafeRowReferences() As Boolean
+            Get
+                Return _useUnsafeRowReferences
+            End Get
+            Set(ByVal value As Boolean)
+                _useUnsafeRowReferences = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' When True, invalid row references throw ArgumentException; when False, they are written
+        ''' to Trace.
+        ''' </summary>
+        Public Property TrowInvalidRowReferenceExceptions() As Boolean
+            Get
+                Return _throwInvalidRowReferenceExceptions
+            End Get
+            Set(ByVal value As Boolean)
+                _throwInvalidRowReferenceExceptions = value
+            End Set
+        End Property
+
+        Private Sub onInvalidDataException(ByVal message As String)
+            ' When exceptions are enabled the caller gets an ArgumentException. Otherwise the
+            ' message goes only to Trace and the check goes on to return False.
+            If TrowInvalidRowReferenceExceptions Then
+                Throw New ArgumentException(message)
+            End If
+            Trace.WriteLine(message)
+        End Sub
+
+
+        ''' <summary>
+        ''' Checks the row id of the reference against the table found by its table id.
+        ''' </summary>
+        Private Function TestForInvalidTableReference(ByVal refValue As ReferenceValue, ByVal columnName As String, ByVal tableName As String) As Boolean
+            Dim tbl As Table = CType(Me.Tables.GetTable(refValue.TableId), Table)
+            Return TestForInvalidKey(tbl, refValue.RowId, columnName, tableName)
+        End Function
+
+        ''' <summary>
+        ''' Returns True when the reference is valid and False at the first failed check. Order
+        ''' matters: each check uses the table, column or row found by the one before it.
+        ''' </summary>
+        Private Function TestForInvalidCellReference(ByVal reference As CellReference, ByVal sourceTable As Table, ByVal sourceRow As Row) As Boolean
+            Dim location As String
+            Dim referencedTable As Table = Nothing
+            Dim referencedColumn As ColumnBase = Nothing
+            Dim referencedRow As Row = Nothing
+
+            If Me.Tables.TryGetTable(reference.TableId, referencedTable) = False Then
+                location = String.Format("Value in table '{0}'", sourceTable.Name)
+                onInvalidDataException(String.Format("{0} refers to a table, but the reference is not valid. Missing table e.g.", location))
+                Return False
+            End If
+
+            If referencedTable.IsDeleted Then
+                location = String.Format("Value in table '{0}'", sourceTable.Name)
+                onInvalidDataException(String.Format("{0} refers to a deleted table.", location))
+                Return False
+            End If
+
+            If referencedTable.Columns.TryGetColumn(reference.ColumnId, referencedColumn) = False Then
+                location = String.Format("Value in table '{0}'", sourceTable.Name)
+                onInvalidDataException(String.Format("{0} refers to a column in table '{1}', but the reference is not valid. Missing column in table e.g.", location, referencedTable.Name))
+                Return False
+            End If
+
+            If referencedColumn.IsDeleted Then
+                location = String.Format("Value in table '{0}'", sourceTable.Name)
+                onInvalidDataException(String.Format("{0} refers to a deleted column in table '{1}'.", location, referencedTable.Name))
+                Return False
+            End If
+
+            If referencedTable.TryGetRow(reference.RowId, referencedRow) = False Then
+                location = String.Format("Value in table '{0}'", sourceTable.Name)
+                ' In the format string, {1} is the table name and {2} is the column name.
+                onInvalidDataException(String.Format("{0} refers to column '{2}' in table '{1}', but the row reference is not valid. Missing row e.g.", location, referencedTable.Name, referencedColumn.Name))
+                Return False
+            End If
+
+            If referencedRow.IsDeleted Then
+                location = String.Format("Value in table '{0}'", sourceTable.Name)
+                onInvalidDataException(String.Format("{0} refers to column '{2}' in table '{1}', but the row is deleted.", location, referencedTable.Name, referencedColumn.Name))
+                Return False
+            End If
+
+            Return True
+        End Function
+
+#End Region
+
+    End Class
+
+End Namespace

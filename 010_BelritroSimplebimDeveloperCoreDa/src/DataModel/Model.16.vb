@@ -1,0 +1,322 @@
+Imports System.Collections.Generic
+Imports System.Drawing
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Math.Double
+
+Namespace DataModel
+Partial Public NotInheritable Class Model
+    Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of Model)
+
+    Private gBQmknJtyu As Integer
+    Private yx3mJ3Lkhk As Appearance3D
+    Private AB5mQjy8MS As Integer
+    Private uYHmSfUIbL As Appearance2D
+    Private OxGqrjlUv8 As Boolean
+
+    Public Property Geometry3DOffset As Vector3
+        Get
+            CheckDisposed()
+            Return UAWmELLYmt
+        End Get
+        Set(value As Vector3)
+            CheckDisposed()
+            UAWmELLYmt = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Returns False when there is no 3D reference geometry, which is the same result as an unknown
+    ''' key.
+    ''' </summary>
+    Public Function IsActor3DKeyValue(keyValue As Integer) As Boolean
+        If HasReferenceGeometry3D Then
+            Return ReferenceGeometry3D.Actors.IsKeyValue(keyValue)
+        End If
+        Return False
+    End Function
+
+    Public Function TryGetActor3DByKeyValue(keyValue As Integer, ByRef item As Actor3D) As Boolean
+        If HasReferenceGeometry3D Then
+            Return ReferenceGeometry3D.Actors.TryGetActor(keyValue, item)
+        End If
+        Return False
+    End Function
+
+    Public Function IsActor2DKeyValue(keyValue As Integer) As Boolean
+        If HasReferenceGeometry2D Then
+            Return ReferenceGeometry2D.Actors.IsKeyValue(keyValue)
+        End If
+        Return False
+    End Function
+
+    Public Function TryGetActor2DByKeyValue(keyValue As Integer, ByRef item As Actor2D) As Boolean
+        If HasReferenceGeometry2D Then
+            Return ReferenceGeometry2D.Actors.TryGetActor(keyValue, item)
+        End If
+        Return False
+    End Function
+
+    Public Sub MergeGeometryNodeToRowMap(otherModel As Model, mergeMap As Dictionary(Of Row, Row))
+        Dim keyValueMap As New Dictionary(Of Integer, Integer)()
+        For Each pair As KeyValuePair(Of Row, Row) In mergeMap
+            ' Add throws on duplicate key values, so two source rows with the same KeyValue abort
+            ' the conversion before anything is merged.
+            keyValueMap.Add(pair.Key.KeyValue, pair.Value.KeyValue)
+        Next
+        MergeGeometryNodeToRowMap(otherModel, keyValueMap)
+    End Sub
+
+    Public Sub MergeGeometryNodeToRowMap(otherModel As Model, mergeMap As Dictionary(Of Integer, Integer))
+        Dim rowKeyValue As Integer
+        Dim map As GeometryNodeToRowMap
+        Dim mergedRowKeyValue As Integer
+        ' Maps are merged only when both of these fields match those of this model; otherwise the
+        ' call returns without merging anything.
+        If otherModel.AB5mQjy8MS = AB5mQjy8MS AndAlso otherModel.gBQmknJtyu = gBQmknJtyu Then
+            For Each pair As KeyValuePair(Of Integer, GeometryNodeToRowMap) In otherModel.Kimm6vhmkL
+                ' mergeMap keys are row key values in otherModel and its values are row key values
+                ' in this model. Rows of otherModel missing from mergeMap are skipped.
+                If mergeMap.TryGetValue(pair.Key, rowKeyValue) Then
+                    map = New GeometryNodeToRowMap()
+                    For Each nodePair As KeyValuePair(Of Integer, Integer) In pair.Value
+                        ' Node targets are remapped through the same mergeMap, and nodes whose
+                        ' target row is not in it are dropped. For example, otherModel row 5
+                        ' holding {10→7, 11→9} with mergeMap {5→50, 7→70} gives row 50 here
+                        ' holding {10→70}, because node 11 points at row 9, which has no mapping.
+                        If mergeMap.TryGetValue(nodePair.Value, mergedRowKeyValue) Then
+                            map.AddOrReplace(nodePair.Key, mergedRowKeyValue)
+                        End If
+                    Next
+                    ' Add throws if this model already has a map for rowKeyValue, and maps added
+                    ' earlier in the loop stay in place. A map may also be added empty when none
+                    ' of its nodes could be remapped.
+                    Kimm6vhmkL.Add(rowKeyValue, map)
+                End If
+            Next
+        End If
+    End Sub
+
+    Friend ReadOnly Property HasGeometryNodeToRowMap(rowKeyValue As Integer) As Boolean
+        Get
+            Return Kimm6vhmkL.ContainsKey(rowKeyValue)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Creates and stores an empty map on a miss, so callers always get a map that is kept in this
+    ''' model.
+    ''' </summary>
+    Friend Function GetOrAddGeometryNodeToRowMap(rowKeyValue As Integer) As GeometryNodeToRowMap
+        Dim map As GeometryNodeToRowMap = Nothing
+        If Not Kimm6vhmkL.TryGetValue(rowKeyValue, map) Then
+            map = New GeometryNodeToRowMap()
+            Kimm6vhmkL.Add(rowKeyValue, map)
+        End If
+        Return map
+    End Function
+
+    Friend Function RemoveGeometryNodeToRowMap(rowKeyValue As Integer) As Boolean
+        Return Kimm6vhmkL.Remove(rowKeyValue)
+    End Function
+
+    Friend Function TryGetGeometryNodeToRowMap(rowKeyValue As Integer, ByRef map As GeometryNodeToRowMap) As Boolean
+        Return Kimm6vhmkL.TryGetValue(rowKeyValue, map)
+    End Function
+
+#Region "Implementation of IWithAppearance3D"
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property HasAppearance3DParent As Boolean Implements IWithAppearance3D.HasAppearance3DParent
+        Get
+            CheckDisposed()
+            ' Always True, because the container is the parent.
+            Return True
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property Appearance3DParent As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
+        Get
+            CheckDisposed()
+            Return Cube
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property HasAppearance3DOverride As Boolean
+        Get
+            CheckDisposed()
+            Return yx3mJ3Lkhk IsNot Nothing
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property Appearance3DOverride As Appearance3D
+        Get
+            CheckDisposed()
+            Return yx3mJ3Lkhk
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public Sub SetAppearance3DOverride(key As String) Implements IWithAppearance3D.SetAppearance3DOverride
+        CheckDisposed()
+        If String.IsNullOrEmpty(key) Then
+            Throw New ArgumentException("The key must not be empty", "key")
+        End If
+        ' Both checks run before the current override is touched, so a rejected key leaves the
+        ' existing override unchanged.
+        If Not Cube.Appearances3D.IsKey(key) Then
+            Throw New ArgumentException($"The key '{key}' has no corresponding 3D appearance", "key")
+        End If
+        RemoveAppearance3DOverride()
+        yx3mJ3Lkhk = Cube.Appearances3D.Item(key)
+    End Sub
+
+    ''' <inheritdoc/>
+    Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
+        CheckDisposed()
+        If yx3mJ3Lkhk IsNot Nothing Then yx3mJ3Lkhk = Nothing
+    End Sub
+
+    ''' <inheritdoc/>
+    Public Function TryGetAppearance3DColor(ByRef color As Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
+        CheckDisposed()
+        ' The override only answers if it actually yields a color; otherwise the lookup falls
+        ' through to the container.
+        If Appearance3DOverride IsNot Nothing AndAlso Appearance3DOverride.TryGetColor(color) Then Return True
+        Return Appearance3DParent.TryGetAppearance3DColor(color)
+    End Function
+
+    ''' <inheritdoc/>
+    Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
+        CheckDisposed()
+        If Appearance3DOverride IsNot Nothing AndAlso Appearance3DOverride.TryGetActorTransparency(transparency) Then Return True
+        Return Appearance3DParent.TryGetAppearance3DTransparency(transparency)
+    End Function
+
+    ''' <inheritdoc/>
+    Public Function GetAppearance3DInfo() As Appearance3DInfo Implements IWithAppearance3D.GetAppearance3DInfo
+        Dim info As New Appearance3DInfo()
+        ResolveAppearance3DInfo(info)
+        Return info
+    End Function
+
+    ''' <inheritdoc/>
+    Friend Sub ResolveAppearance3DInfo(ByRef info As Appearance3DInfo) Implements IWithAppearance3D.ResolveAppearance3DInfo
+        If HasAppearance3DOverride Then
+            Appearance3DOverride.ResolveInfo(info)
+        End If
+        ' The override is applied first, and the container is asked only for whatever it left
+        ' incomplete.
+        If Not info.IsComplete Then
+            Appearance3DParent.ResolveAppearance3DInfo(info)
+        End If
+    End Sub
+
+#End Region
+
+#Region "Implementation of IWithAppearance2D"
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property HasAppearance2DParent As Boolean Implements IWithAppearance2D.HasAppearance2DParent
+        Get
+            CheckDisposed()
+            Return True
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property Appearance2DParent As IWithAppearance2D Implements IWithAppearance2D.Appearance2DParent
+        Get
+            CheckDisposed()
+            Return Cube
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property HasAppearance2DOverride As Boolean
+        Get
+            CheckDisposed()
+            Return uYHmSfUIbL IsNot Nothing
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public ReadOnly Property Appearance2DOverride As Appearance2D
+        Get
+            CheckDisposed()
+            Return uYHmSfUIbL
+        End Get
+    End Property
+
+    ''' <inheritdoc/>
+    Public Sub SetAppearance2DOverride(key As String) Implements IWithAppearance2D.SetAppearance2DOverride
+        CheckDisposed()
+        If String.IsNullOrEmpty(key) Then
+            Throw New ArgumentException("The key must not be empty", "key")
+        End If
+        ' Validation happens before removal, so a bad key keeps the current 2D override.
+        If Not Cube.Appearances2D.IsKey(key) Then
+            Throw New ArgumentException($"The key '{key}' has no corresponding 2D appearance", "key")
+        End If
+        RemoveAppearance2DOverride()
+        uYHmSfUIbL = Cube.Appearances2D.Item(key)
+    End Sub
+
+    ''' <inheritdoc/>
+    Public Sub RemoveAppearance2DOverride() Implements IWithAppearance2D.RemoveAppearance2DOverride
+        CheckDisposed()
+        If uYHmSfUIbL IsNot Nothing Then uYHmSfUIbL = Nothing
+    End Sub
+
+    ''' <inheritdoc/>
+    Public Function GetAppearance2DInfo() As Appearance2DInfo Implements IWithAppearance2D.GetAppearance2DInfo
+        Dim info As New Appearance2DInfo()
+        ResolveAppearance2DInfo(info)
+        Return info
+    End Function
+
+    ''' <inheritdoc/>
+    Friend Sub ResolveAppearance2DInfo(ByRef info As Appearance2DInfo) Implements IWithAppearance2D.ResolveAppearance2DInfo
+        ' As with 3D, the override resolves first and the container fills only what remains
+        ' incomplete.
+        If HasAppearance2DOverride Then
+            Appearance2DOverride.ResolveInfo(info)
+        End If
+        If Not info.IsComplete Then
+            Appearance2DParent.ResolveAppearance2DInfo(info)
+        End If
+    End Sub
+
+#End Region
+
+    ''' <summary>
+    ''' Equality, hashing and ordering use only this read-only identifier, so the hash stays stable
+    ''' while the model sits in a dictionary or set.
+    ''' </summary>
+    Public Overrides Function GetHashCode() As Integer
+        Return RvdmHpN7W1.GetHashCode()
+    End Function
+
+    Public Overrides Function Equals(obj As Object) As Boolean
+        If TypeOf obj Is Model Then
+            Return RvdmHpN7W1.Equals(DirectCast(obj, Model).RvdmHpN7W1)
+        End If
+        Return False
+    End Function
+
+    Public Function CompareTo(other As Model) As Integer Implements IComparable(Of Model).CompareTo
+        ' Throws NullReferenceException when other is Nothing.
+        Return RvdmHpN7W1.CompareTo(other.RvdmHpN7W1)
+    End Function
+
+    Public ReadOnly Property IsDisposed As Boolean
+        Get
+            Return OxGqrjlUv8
+        End Get
+    End Property
+
+End Class
+End Namespace

@@ -1,0 +1,274 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Namespace DataModel
+
+    ''' <summary>
+    ''' DataModel representation in the DataCube API
+    ''' </summary>
+    Partial Public NotInheritable Class Model
+        Implements IDisposable, IWithAppearance3D, IComparable(Of Model)
+
+
+#Region "Events Control"
+
+        ''' <summary>
+        ''' Suspends DataModel events, because of performance or change of corresponding DataView.
+        ''' </summary>
+        ''' <param name="collectEvents">Flag if to collect events while they are suspended.</param>
+        Public Sub SuspendEvents(collectEvents As Boolean)
+            _isEventSuspended = True
+
+            'ModelView event control
+            For Each modelViewAux As ModelView In Views
+
+                modelViewAux._SuspendEvents(collectEvents)
+
+            Next
+
+            ' Each call starts a new collection, so changes gathered by an earlier SuspendEvents
+            ' that was not yet resumed are not kept.
+            _isCollectingEvents = collectEvents
+
+            ' _modelChangeEventData is non-Nothing exactly while _isCollectingEvents is True. The
+            ' _On... handlers rely on this when they add to it.
+            If _isCollectingEvents Then
+                _modelChangeEventData = New ModelChangeEventArgs
+            Else
+                _modelChangeEventData = Nothing
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Resumes DataModel events.
+        ''' </summary>
+        Public Sub ResumeEvents()
+
+            'end of event collection
+            If _isCollectingEvents Then
+
+                ' Views receive the collected batch while the model is still marked as suspended,
+                ' and only if something was collected.
+                If _modelChangeEventData.ModelChangeEvents.Count > 0 Then
+
+                    'ModelView processing
+                    For Each modelViewAux As ModelView In Views
+
+                        modelViewAux._ProcessModelChangeEvents(_modelChangeEventData)
+
+                    Next
+
+                End If
+
+                ' This is cleared before ModelChanged is raised, so its handlers see
+                ' IsSuspendedEvents as False.
+                _isEventSuspended = False
+
+                ' ModelChanged is not raised for an empty collection.
+                If _modelChangeEventData.ModelChangeEvents.Count > 0 Then
+                    RaiseEvent ModelChanged(Me, _modelChangeEventData)
+                End If
+
+                _isCollectingEvents = False
+                _modelChangeEventData = Nothing
+
+            Else
+                ' Without collection, events raised during suspension are gone, and nothing is
+                ' replayed here.
+                _isEventSuspended = False
+            End If
+
+            'ModelView event control
+            For Each modelViewAux As ModelView In Views
+
+                ' Views resume only after they have processed the collected batch and ModelChanged
+                ' has been raised.
+                modelViewAux._ResumeEvents()
+
+            Next
+
+        End Sub
+        Private _isEventSuspended As Boolean
+        Public ReadOnly Property IsSuspendedEvents As Boolean
+            Get
+                Return _isEventSuspended
+            End Get
+        End Property
+        Private _isCollectingEvents As Boolean
+        ''' <summary>
+        ''' Determines if events are collected or not while they are suspended.
+        ''' </summary>
+        ''' <returns>Flag if to collect events while they are suspended.</returns>
+        Public ReadOnly Property IsCollectingEvents As Boolean
+            Get
+                Return _isCollectingEvents
+            End Get
+        End Property
+        Private _modelChangeEventData As ModelChangeEventArgs
+
+#End Region
+
+
+        ''' <summary>
+        ''' called when Table is added into the DataModel
+        ''' </summary>
+        ''' <param name="tbl">added Table</param>
+        Friend Sub _OnTableAdded(ByVal tbl As Table)
+
+            'ModelView processing
+            For Each modelViewAux As ModelView In Views
+
+                ' Views are told first, whether or not events are suspended. They apply their own
+                ' suspension, set through SuspendEvents.
+                modelViewAux._TableAdded(tbl)
+
+            Next
+
+            Dim ea As New TableAddedEventArgs(tbl)
+
+            ' Internal subscribers are notified even while events are suspended. Only the public
+            ' event is deferred or dropped.
+            RaiseEvent InternalTableAdded(Me, ea)
+
+            ' While suspended, the public event is either queued for ResumeEvents or lost,
+            ' depending on collection.
+            If _isEventSuspended Then
+                If _isCollectingEvents Then
+                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+                End If
+                Exit Sub
+            End If
+
+            'raise event
+            RaiseEvent TableAdded(Me, ea)
+
+        End Sub
+
+        ''' <summary>
+        ''' called when Table is removed from 
+        ''' </summary>
+        ''' <param name="key">KEY of a removed Table</param>
+        Friend Sub _OnTableRemoved(ByVal key As TableKey)
+
+            'ModelView processing
+            For Each modelViewAux As ModelView In Views
+
+                modelViewAux._TableRemoved(key)
+
+            Next
+
+            'raise event
+            Dim ea As New TableRemovedEventArgs(key)
+
+            RaiseEvent InternalTableRemoved(Me, ea)
+
+            If _isEventSuspended Then
+                If _isCollectingEvents Then
+                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+                End If
+                Exit Sub
+            End If
+
+            RaiseEvent TableRemoved(Me, ea)
+
+        End Sub
+
+        ''' <summary>
+        ''' called when an identity is added to a Table
+        ''' </summary>
+        ''' <param name="tbl">Table</param>
+        ''' <param name="id">added identity</param>
+        Friend Sub _OnTableIdentityAdded(ByVal tbl As Table, ByVal id As Identification.IdentityBase)
+
+            'ModelView processing
+            For Each modelViewAux As ModelView In Views
+
+                modelViewAux._TableIdentityAdded(tbl, id)
+
+            Next
+
+            Dim ea As New TableIdentityAddedEventArgs(tbl, id)
+
+            RaiseEvent InternalTableIdentityAdded(Me, ea)
+
+            If _isEventSuspended Then
+                If _isCollectingEvents Then
+                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+                End If
+                Exit Sub
+            End If
+
+            'raise event
+            RaiseEvent TableIdentityAdded(Me, ea)
+
+        End Sub
+
+        ''' <summary>
+        ''' called when an identity is removed from a Table
+        ''' </summary>
+        ''' <param name="tbl">Table</param>
+        ''' <param name="idIndex">removed identity index</param>
+        Friend Sub _OnTableIdentityRemoved(ByVal tbl As Table, ByVal idIndex As Integer)
+
+            ' The identity is looked up by index before notification, so views and subscribers get
+            ' the object rather than the index. idIndex must be a position in Indices.Identities.
+            Dim id As Identification.IdentityBase = Me.Indices.Identities(idIndex)
+
+            'ModelView processing
+            For Each modelViewAux As ModelView In Views
+
+                modelViewAux._TableIdentityRemoved(tbl, id)
+
+            Next
+
+            Dim ea As New TableIdentityRemovedEventArgs(tbl, id)
+
+            RaiseEvent InternalTableIdentityRemoved(Me, ea)
+
+            If _isEventSuspended Then
+                If _isCollectingEvents Then
+                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+                End If
+                Exit Sub
+            End If
+
+            'raise event
+            RaiseEvent TableIdentityRemoved(Me, ea)
+
+        End Sub
+
+        ''' <summary>
+        ''' called when a classification is added to a Table
+        ''' </summary>
+        ''' <param name="tbl">Table</param>
+        ''' <param name="clsf">added classification</param>
+        Friend Sub _OnTableClassificationAdded(ByVal tbl As Table, ByVal clsf As Identification.ClassificationBase)
+
+            'ModelView processing
+            For Each modelViewAux As ModelView In Views
+
+                modelViewAux._TableClassificationAdded(tbl, clsf)
+
+            Next
+
+            Dim ea As New TableClassificationAddedEventArgs(tbl, clsf)
+
+            RaiseEvent InternalTableClassificationAdded(Me, ea)
+
+            If _isEventSuspended Then
+                If _isCollectingEvents Then
+                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+                End If
+                Exit Sub
+            End If
+
+            'raise event
+            RaiseEvent TableClassificationAdded(Me, ea)
+
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,224 @@
+Imports Belritro.simplebim.Developer.Core.Decimator
+Imports Belritro.simplebim.Developer.Core.DataCube.Collections
+Imports Belritro.simplebim.Developer.Core.DataCube.Data
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.simplebim.Developer.Core.DataCube.Exceptions
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.Interfaces
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
+Imports Belritro.simplebim.Developer.Core.Math
+
+Namespace DataModel
+
+  Partial Public NotInheritable Class Model
+#Region "Fields"
+    ''' <summary>
+    ''' While this is True, the On... methods never raise their events; a change is either queued in
+    ''' _collectedChanges or dropped.
+    ''' </summary>
+    Private _isSuppressEvents As Boolean
+    ''' <summary>
+    ''' Only takes effect while _isSuppressEvents is True; it must not be True unless
+    ''' _collectedChanges has been set.
+    ''' </summary>
+    Private _isCollectingChanges As Boolean
+    Private _collectedChanges As ModelChangeEventArgs
+#End Region
+
+#Region "Events"
+
+#End Region
+
+
+#Region "Event-Invokations"
+
+    ''' <summary>
+    ''' Event-invokation for the "OnRowGroupRowRemoved"-Event.
+    ''' </summary>
+    ''' <param name="newArgs"></param>
+    Friend Sub OnRowGroupRowsRemoved(ByVal newArgs As RowGroupRowsRemovedEventArgs)
+      ' Changes to temporary row groups are neither raised nor collected. The category events
+      ' below have no such check.
+      If newArgs.RowGroup.IsTemporary Then
+        Return
+      End If
+
+      ' Three outcomes: raise now, queue for later, or drop when suppressed without collecting.
+      If Not _isSuppressEvents Then
+        'Wenn nicht vorher Events unterdrückt werden
+
+        'Raise Event
+        RaiseEvent RowGroupRowsRemoved(Me, newArgs)
+      ElseIf _isCollectingChanges Then
+        _collectedChanges.Add(newArgs)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Event-invokation for the "OnRowGroupRowsCleared"-Event.
+    ''' </summary>
+    ''' <param name="newArgs"></param>
+    Friend Sub OnRowGroupRowsCleared(ByVal newArgs As RowGroupRowsClearedEventArgs)
+      If newArgs.RowGroup.IsTemporary Then
+        Return
+      End If
+
+      If Not _isSuppressEvents Then
+        'Wenn nicht vorher Events unterdrückt werden
+
+        'Raise Event
+        RaiseEvent RowGroupRowsCleared(Me, newArgs)
+      ElseIf _isCollectingChanges Then
+        _collectedChanges.Add(newArgs)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Event-invokation for the "OnRowGroupCollectRowsFromChildGroupsChanged"-Event.
+    ''' </summary>
+    ''' <param name="newArgs"></param>
+    Friend Sub OnRowGroupCollectRowsFromChildGroupsChanged(ByVal newArgs As RowGroupCollectRowsFromChildGroupsChangedEventArgs)
+      If newArgs.RowGroup.IsTemporary Then
+        Return
+      End If
+
+      If Not _isSuppressEvents Then
+        'Wenn nicht vorher Events unterdrückt werden
+
+        'Raise Event
+        RaiseEvent RowGroupCollectRowsFromChildGroupsChanged(Me, newArgs)
+      ElseIf _isCollectingChanges Then
+        _collectedChanges.Add(newArgs)
+      End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Event-invokation for the "OnRowGroupCategoryAdded"-Event.
+    ''' </summary>
+    ''' <param name="newArgs"></param>
+    Friend Sub OnRowGroupCategoryAdded(ByVal newArgs As RowGroupCategoryAddedEventArgs)
+      If Not _isSuppressEvents Then
+        'Wenn nicht vorher Events unterdrückt werden
+
+        'Raise Event
+        RaiseEvent RowGroupCategoryAdded(Me, newArgs)
+      ElseIf _isCollectingChanges Then
+        _collectedChanges.Add(newArgs)
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' Event-invokation for the "RowGroupCategoryRemoved"-Event.
+    ''' </summary>
+    ''' <param name="newArgs"></param>
+    Friend Sub OnRowGroupCategoryRemoved(ByVal newArgs As RowGroupCategoryRemovedEventArgs)
+      If Not _isSuppressEvents Then
+        'Wenn nicht vorher Events unterdrückt werden
+
+        'Raise Event
+        RaiseEvent RowGroupCategoryRemoved(Me, newArgs)
+      ElseIf _isCollectingChanges Then
+        _collectedChanges.Add(newArgs)
+      End If
+    End Sub
+
+#End Region
+
+#Region "ISerializable-Members"
+    Friend Sub SerializeModel(ByVal serializationWriter As StreamSectionWriter)
+
+      'Value-Type "ModelKey" (ID) serialisieren
+      serializationWriter.WriteGuid(Me.Key.Value)
+
+      'rowgroups serialisieren
+      Me.PrepareRowGroups()
+      ' Row groups go into their own nested section (id 3). It is disposed before the parent
+      ' writer is used again, so the section ends before the reference geometry key.
+      Dim sw As New StreamSectionWriter(3, serializationWriter)
+      Me.RowGroups.Serialize(sw, True)
+      sw.Dispose()
+
+      'ReferenceGeometryKey serialisieren
+      If Not Me.ReferenceGeometryKey Is Nothing Then
+        serializationWriter.WriteGuid(Me.ReferenceGeometryKey.Value)
+      Else
+        ' A GUID is always written here, so the reader finds the same layout whether or not a key
+        ' exists.
+        serializationWriter.WriteGuid(Nothing)
+      End If
+
+      ' The flag comes before the optional appearance key; a reader must check it before reading
+      ' the key.
+      If Me.HasAppearance = True Then
+        serializationWriter.WriteBoolean(True)
+        'Appearance serialisieren
+        serializationWriter.WriteString(Me.Appearance3D.Key)
+      Else
+        serializationWriter.WriteBoolean(False)
+      End If
+
+      'Tabellen seriealisieren
+      serializationWriter.WriteInt32(Me.Tables.Count)
+      Dim tmpTable As Table = Nothing
+      For Each tmpTable In Me.Tables
+        SerializeTable(tmpTable, serializationWriter)
+      Next
+
+      'Tabellen mit Zeilen zählen
+      Dim tableCount As Integer = 0
+      For Each tmpTable In Me.Tables
+        If tmpTable.Rows.Count > 0 Then
+          tableCount += 1
+        End If
+      Next
+      serializationWriter.WriteInt32(tableCount)
+
+      'Zeilen serialisieren
+      For Each tmpTable In Me.Tables
+        If tmpTable.Rows.Count > 0 Then
+          SerializeTableRows(tmpTable, serializationWriter)
+        End If
+      Next
+
+      'Tabellen mit Spalten zählen
+      tableCount = 0
+      For Each tmpTable In Me.Tables
+        If tmpTable.Columns.Count > 0 Then
+          tableCount += 1
+        End If
+      Next
+      ' This count of tables with columns is written twice: once before the columns and again
+      ' before the column values. Both loops must keep the same filter.
+      serializationWriter.WriteInt32(tableCount)
+
+      'Spalten serialisieren
+      For Each tmpTable In Me.Tables
+        If tmpTable.Columns.Count > 0 Then
+          SerializeTableColumns(tmpTable, serializationWriter)
+        End If
+      Next
+      serializationWriter.WriteInt32(tableCount)
+
+      'Spaltenwerte serialisieren
+      For Each tmpTable In Me.Tables
+        If tmpTable.Columns.Count > 0 Then
+          SerializeTableColumnValues(tmpTable, serializationWriter)
+        End If
+      Next
+
+      'ModelViews (rekursiv) serialisieren
+      serializationWriter.WriteInt32(Me.ModelViews.Count)
+      Dim mv1 As ModelView = Nothing
+      For Each mv1 In Me.ModelViews
+        SerializeModelView(mv1, serializationWriter)
+      Next
+
+    End Sub
+#End Region
+
+  End Class
+
+
+End Namespace

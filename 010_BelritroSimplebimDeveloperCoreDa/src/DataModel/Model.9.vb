@@ -1,0 +1,295 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+
+Namespace DataModel
+
+    Partial Public NotInheritable Class Model
+        Implements IDisposable
+
+#Region "Private Fields"
+
+        ' ReSharper disable InconsistentNaming
+
+        '===================================================================
+        ' Data collections
+        '===================================================================
+
+        ''' <summary>
+        ''' Holds data about ModelView records
+        ''' </summary>
+        Private MrMmDHDEed As ModelViewCollection
+
+        ''' <summary>
+        ''' TRUE if events are suspended
+        ''' </summary>
+        Private mCOmeXm17j As Boolean
+
+        ''' <summary>
+        ''' TRUE if events are collected but not occured
+        ''' </summary>
+        Private JNLmcltWgp As Boolean
+
+        ''' <summary>
+        ''' Details of events during suspend
+        ''' </summary>
+        Private xUBm8qwxnq As ModelChangeEventArgs
+
+        ''' <summary>
+        ''' Each of these holds a handler that the matching Raise method invokes before the suspend
+        ''' check, so it runs even while events are suspended or being collected.
+        ''' </summary>
+        Private WXCmmFGZGv As voa6UmxhHECll5g64VL
+        Private OkOmqxZP1j As Le0le1xePfuDD70FynU
+        Private QK1m4SLnut As n9M8LvxxZ1AH7XAs2Wk
+        Private zfGmR8Ao5s As b8WuTVx05eICuLGIS38
+        Private vmQmUnn352 As zQVG75xNXOlNWeN7dlZ
+
+#End Region
+
+#Region "Events"
+
+#Region " (3.0 - 3.0) Actor events "
+
+        Public Event Actor2DGeometryChanged As Actor2DGeometryChangedEventHandler
+
+        Public Event Actor2DTransformationChanged As Actor2DTransformationChangedEventHandler
+
+#End Region
+
+        ' ReSharper restore InconsistentNaming
+
+#End Region
+
+#Region " Supress, resume events during heavy edit operations "
+        ''' <summary>
+        ''' To save performance events and updates can be suspended during edit. 
+        ''' </summary>
+        ''' <param name="collectEvents">
+        ''' When true events occured during suspend state will be kept, 
+        ''' and will be invoked after the resume.
+        ''' </param>
+        Public Sub SuspendEvents(ByVal collectEvents As Boolean)
+            ' The flag is set before the views are suspended; from here on the Raise methods stop
+            ' raising public events.
+            CheckDisposed()
+
+            mCOmeXm17j = True
+
+            For i As Integer = 0 To MrMmDHDEed.Count - 1
+                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                mvct.SuspendEvents(collectEvents)
+            Next
+
+            ' A second call with collectEvents True starts a new empty batch in place of the
+            ' current one.
+            If collectEvents Then
+                ' Events are collected
+                JNLmcltWgp = True
+                xUBm8qwxnq = New ModelChangeEventArgs
+            Else
+                ' Without collecting, notices raised during suspend are not kept and are never
+                ' raised later.
+                JNLmcltWgp = False
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Resume all events. 
+        ''' </summary>
+        ''' <remarks>Method have to be called after SuspendEvents</remarks>
+        Public Sub ResumeEvents()
+            CheckDisposed()
+
+            ' If events are collected, send it first then we release it. 
+            If JNLmcltWgp Then
+                ' The batch goes to the views while the model still reports itself suspended, and
+                ' only when it holds at least one notice.
+                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
+                    For i As Integer = 0 To MrMmDHDEed.Count - 1
+                        Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                        mvct.OnModelChanged(xUBm8qwxnq)
+                    Next
+                End If
+
+                ' Cleared before ModelChanged is raised so its handlers see IsSuspendedEvents as
+                ' False.
+                mCOmeXm17j = False
+
+                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
+                    ' Raising collected events
+                    RaiseEvent ModelChanged(Me, xUBm8qwxnq)
+                End If
+
+                ' Collecting ends with the batch; since the suspend flag is already cleared, new
+                ' notices are raised directly rather than added to it.
+                JNLmcltWgp = False
+                xUBm8qwxnq = Nothing
+
+                ' Views resume last, after both the batch and ModelChanged have been delivered.
+                For i As Integer = 0 To MrMmDHDEed.Count - 1
+                    Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                    mvct.ResumeEvents()
+                Next
+
+            Else
+                ' Events are not collected
+                mCOmeXm17j = False
+
+                For i As Integer = 0 To MrMmDHDEed.Count - 1
+                    Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                    mvct.ResumeEvents()
+                Next
+            End If
+        End Sub
+
+        Public ReadOnly Property IsSuspendedEvents As Boolean
+            Get
+                CheckDisposed()
+                Return mCOmeXm17j
+            End Get
+        End Property
+
+        Public ReadOnly Property IsCollectingEvents As Boolean
+            Get
+                CheckDisposed()
+                Return JNLmcltWgp
+            End Get
+        End Property
+#End Region
+
+#Region " (0.1 - 0.1) TableAdded event sender function "
+        ''' <summary>
+        ''' Model views are always told first, whatever the suspend state; only the public event
+        ''' depends on it.
+        ''' </summary>
+        Friend Sub RaiseTableAdded(ByVal table As Table)
+            For i As Integer = 0 To MrMmDHDEed.Count - 1
+                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                mvct.OnTableAdded(table)
+            Next
+
+            Dim e As New TableAddedEventArgs(table)
+
+            ' Copying to a local keeps the handler from turning Nothing between the check and the
+            ' call.
+            Dim handler As voa6UmxhHECll5g64VL = WXCmmFGZGv
+            If handler IsNot Nothing Then
+                handler.Invoke(Me, e)
+            End If
+
+            ' Suspended and collecting: the notice joins the batch for ResumeEvents. Suspended
+            ' without collecting: it is dropped. Otherwise it is raised now.
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(e)
+                End If
+            Else
+                ' Raising event
+                RaiseEvent TableAdded(Me, e)
+            End If
+        End Sub
+#End Region
+
+#Region " (0.1 - 0.1) TableRemoved event sender function "
+        Friend Sub RaiseTableRemoved(ByVal key As TableKey)
+            For i As Integer = 0 To MrMmDHDEed.Count - 1
+                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                mvct.OnTableRemoved(key)
+            Next
+
+            Dim e As New TableRemovedEventArgs(key)
+
+            Dim handler As Le0le1xePfuDD70FynU = OkOmqxZP1j
+            If handler IsNot Nothing Then
+                handler.Invoke(Me, e)
+            End If
+
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(e)
+                End If
+            Else
+                RaiseEvent TableRemoved(Me, e)
+            End If
+        End Sub
+#End Region
+
+#Region " (1.1 - 1.1) TableIdentityAdded event sender function "
+        Friend Sub RaiseTableIdentityAdded(ByVal table As Table, ByVal identity As IdentityBase)
+            For i As Integer = 0 To MrMmDHDEed.Count - 1
+                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                mvct.OnTableIdentityAdded(table, identity)
+            Next
+
+            Dim e As New TableIdentityAddedEventArgs(table, identity)
+
+            Dim handler As n9M8LvxxZ1AH7XAs2Wk = QK1m4SLnut
+            If handler IsNot Nothing Then
+                handler.Invoke(Me, e)
+            End If
+
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(e)
+                End If
+            Else
+                RaiseEvent TableIdentityAdded(Me, e)
+            End If
+        End Sub
+#End Region
+
+#Region " (1.1 - 1.1) TableIdentityRemoved event sender function "
+        Friend Sub RaiseTableIdentityRemoved(ByVal table As Table, ByVal identityId As Integer)
+            ' The identity is looked up by id so the views and event args get the identity object,
+            ' not the id.
+            Dim identity As IdentityBase = CType(Cube.Identities(identityId), IdentityBase)
+
+            For i As Integer = 0 To MrMmDHDEed.Count - 1
+                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                mvct.OnTableIdentityRemoved(table, identity)
+            Next
+
+            Dim e As New TableIdentityRemovedEventArgs(table, identity)
+
+            Dim handler As b8WuTVx05eICuLGIS38 = zfGmR8Ao5s
+            If handler IsNot Nothing Then
+                handler.Invoke(Me, e)
+            End If
+
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(e)
+                End If
+            Else
+                RaiseEvent TableIdentityRemoved(Me, e)
+            End If
+        End Sub
+#End Region
+
+#Region " (1.1 - 1.1) TableClassificationAdded event sender function "
+        Friend Sub RaiseTableClassificationAdded(ByVal table As Table, ByVal classification As ClassificationBase)
+            For i As Integer = 0 To MrMmDHDEed.Count - 1
+                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+                mvct.OnTableClassificationAdded(table, classification)
+            Next
+
+            Dim e As New TableClassificationAddedEventArgs(table, classification)
+
+            Dim handler As zQVG75xNXOlNWeN7dlZ = vmQmUnn352
+            If handler IsNot Nothing Then
+                handler.Invoke(Me, e)
+            End If
+
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(e)
+                End If
+            Else
+                RaiseEvent TableClassificationAdded(Me, e)
+            End If
+        End Sub
+#End Region
+
+    End Class
+
+End Namespace

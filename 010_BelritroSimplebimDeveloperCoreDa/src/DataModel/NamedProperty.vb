@@ -1,0 +1,3 @@
+Namespace DataModel
+
+End Namespace

@@ -1,0 +1,355 @@
+Imports System.Runtime.CompilerServices
+Imports Belritro.Simplebim.Developer.Core.DataCube.Collections
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
+
+Namespace DataModel
+Partial Public MustInherit Class RowCellCollection
+    Implements IEnumerable(Of Cell)
+
+#Region "Add cell"
+
+    ''' <summary>
+    ''' Add a cell to the row.
+    ''' </summary>
+    ''' <param name="column"></param>
+    ''' <param name="value"></param>
+    ''' <returns></returns>
+    ''' <remarks>Only for internal use - performance.
+    ''' </remarks>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Public Function AddUnsafe(column As ColumnBase, value As DateTimeValue, typeName As String) As Cell
+
+        ' create the cell
+        Dim cell = New Cell(value, Parent, column)
+
+        ' only if a type name is given
+        If Not String.IsNullOrEmpty(typeName) Then
+
+            ' mark the cell as one of the type
+            cell.SetType(typeName)
+
+        End If
+
+        ' update the references of the cell
+        UpdateReferences(cell, False)
+
+        ' Unlike Add, no column type or aggregation check is made, so the caller must supply a
+        ' matching column.
+        Return cell
+
+    End Function
+
+    ''' <summary>
+    ''' Add a cell to the row with a specific column key.
+    ''' </summary>
+    ''' <param name="key"></param>
+    ''' <param name="value"></param>
+    ''' <returns></returns>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Public Function Add(key As ColumnKey, value As TimeOfDayValue) As Cell
+
+        ' A Nothing type name means SetType is never called for this cell.
+        Return Add(key, value, Nothing)
+
+    End Function
+
+
+    ''' <summary>
+    ''' Add a cell to the row with a specific column key.
+    ''' </summary>
+    ''' <param name="key"></param>
+    ''' <param name="value"></param>
+    ''' <returns></returns>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Public Function Add(key As ColumnKey, value As TimeOfDayValue, typeName As String) As Cell
+
+        ' get hold of the column
+        If value Is Nothing Then Throw New ArgumentException("TimeOfDayValue cannot be null.")
+        ' The null check runs before the column lookup, so a null value fails without touching the
+        ' columns.
+        Dim column = CType(GetColumn(key.Value), ColumnBase)
+
+        ' check that the type of the value is the same as the column
+        If column.Type <> ColumnType.TimeOfDay And column.Type <> ColumnType.Mixed Then Throw New ArgumentException($"The {column.Type} received by this cell is not of type logical.")
+
+        ' and only single administration
+        If column.AggregationType <> AggregationType.Single Then Throw New ArgumentException($"The time of day administartion must be single, not {column.AggregationType.ToString}.")
+
+        ' create the cell
+        Dim cell = New Cell(value, Parent, column)
+
+        ' only if a type name is given
+        If Not String.IsNullOrEmpty(typeName) Then
+
+            ' mark the cell as one of the type
+            cell.SetType(typeName)
+
+        End If
+
+        ' update the references of the cell
+        UpdateReferences(cell, True)
+
+        Return cell
+
+    End Function
+
+    ''' <summary>
+    ''' Add a cell to the row containing a time of day value.
+    ''' </summary>
+    ''' <param name="column"></param>
+    ''' <param name="value"></param>
+    ''' <returns></returns>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Public Function AddUnsafe(column As ColumnBase, value As TimeOfDayValue) As Cell
+
+        ' A Nothing type name means SetType is never called for this cell.
+        Return AddUnsafe(column, value, Nothing)
+
+    End Function
+
+    ''' <summary>
+    ''' Add a cell to the row containing a time of day value.
+    ''' </summary>
+    ''' <param name="column"></param>
+    ''' <param name="value"></param>
+    ''' <returns></returns>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Public Function AddUnsafe(column As ColumnBase, value As TimeOfDayValue, typeName As String) As Cell
+
+        ' create the cell
+        Dim cell = New Cell(value, Parent, column)
+
+        ' only if a type name is given
+        If Not String.IsNullOrEmpty(typeName) Then
+
+            ' mark the cell as one of the type
+            cell.SetType(typeName)
+
+        End If
+
+        ' update the references of the cell
+        UpdateReferences(cell, False)
+
+        Return cell
+
+    End Function
+
+
+    ''' <summary>
+    ''' Read a cell from the stream and add it to the row.
+    ''' </summary>
+    ''' <param name="reader"></param>
+    ''' <param name="columnIndex"></param>
+    ''' <param name="firstFlag"></param>
+    ''' <param name="secondFlag"></param>
+    ''' <param name="thirdFlag"></param>
+    ''' <param name="typeName"></param>
+    ''' <remarks></remarks>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Friend Function ReadCell(reader As StreamSectionReader, columnIndex As Integer, firstFlag As Boolean, secondFlag As Boolean, thirdFlag As Boolean, typeName As String) As Cell
+
+        ' declare values available in most cases
+        Dim cell As Cell = Nothing
+        Dim typeCode As CellTypeCodes.CellTypeCode
+        Dim count As Integer
+        Dim index As Integer
+
+        ' different types of the list
+        Dim booleanList As BooleanValueList
+        Dim doubleList As DoubleValueList
+        Dim integerList As IntegerValueList
+        Dim stringList As StringValueList
+        Dim measureValue As MeasureValue
+        Dim referenceValue As ReferenceValue
+        Dim referenceList As ReferenceValueList
+        Dim measureList As MeasureValueList
+        Dim logicalValue As LogicalValue
+        Dim logicalList As LogicalValueList
+        Dim dateValue As DateValue
+        Dim dateTimeValue As DateTimeValue
+        Dim timeOfDayValue As TimeOfDayValue
+        Dim referenceSet As Integer
+        Dim referenceId As Integer
+        Dim bytes As ContiguousByteArray
+        Dim column As ColumnBase
+        Dim dateData As Date
+        Dim dateTimeData As Date
+        Dim timeData As Date
+        Dim timeText As String
+
+        ' determine the column that we are using as context
+        column = CType(parentRow.Table.Columns(columnIndex), ColumnBase)
+
+        ' read the type of the value
+        typeCode = CType(reader.ReadByte(), CellTypeCodes.CellTypeCode)
+
+        ' handle each type of cell
+        Select Case typeCode
+
+            Case CellTypeCodes.CellTypeCode.Boolean
+                cell = AddUnsafe(column, reader.ReadBoolean(), typeName)
+
+            Case CellTypeCodes.CellTypeCode.BooleanList
+
+                ' read the values of the list
+                count = reader.ReadInt32()
+                booleanList = New BooleanValueList
+                For index = 1 To count
+                    booleanList.Add(reader.ReadBoolean())
+                Next
+                cell = AddUnsafe(column, booleanList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.Double
+                cell = AddUnsafe(column, reader.ReadDouble(), typeName)
+
+            Case CellTypeCodes.CellTypeCode.DoubleList
+
+                ' read the values of the list
+                count = reader.ReadInt32()
+                doubleList = New DoubleValueList
+                For index = 1 To count
+                    doubleList.Add(reader.ReadDouble())
+                Next
+                cell = AddUnsafe(column, doubleList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.Integer
+                cell = AddUnsafe(column, reader.ReadInt32(), typeName)
+
+            Case CellTypeCodes.CellTypeCode.IntegerList
+
+                ' read the values of the list
+                count = reader.ReadInt32()
+                integerList = New IntegerValueList
+                For index = 1 To count
+                    integerList.Add(reader.ReadInt32())
+                Next
+                cell = AddUnsafe(column, integerList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.Measure
+
+                ' get the measure
+                measureValue = New MeasureValue(reader.ReadDouble())
+                cell = AddUnsafe(column, measureValue, typeName)
+
+            Case CellTypeCodes.CellTypeCode.MeasureList
+
+                ' read the measure of each element
+                count = reader.ReadInt32()
+                measureList = New MeasureValueList
+                For index = 1 To count
+                    measureValue = New MeasureValue(reader.ReadDouble())
+                    measureList.Add(measureValue)
+                Next
+                cell = AddUnsafe(column, measureList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.Reference
+
+                ' resolve the referenced element
+                referenceSet = reader.ReadInt32()
+                referenceId = reader.ReadInt32()
+                referenceValue = Nothing
+                ' Both Int32 fields are read before resolution is tried, so the stream stays
+                ' aligned even when the reference cannot be resolved. In that case no cell is
+                ' added and Nothing is returned.
+                If TryResolveReference(referenceSet, referenceId, firstFlag, secondFlag, thirdFlag, referenceValue) Then
+                    cell = AddUnsafe(column, referenceValue, typeName)
+                Else
+                    cell = Nothing
+                End If
+
+            Case CellTypeCodes.CellTypeCode.ReferenceList
+
+                ' resolve the referenced elements, skipping those not found
+                count = reader.ReadInt32()
+                referenceList = New ReferenceValueList(0, column.ReferencedCollection)
+                ' Every set/id pair is read, but unresolved ones are dropped, so the list can hold
+                ' fewer than count entries. With count 3 and one miss, the cell holds 2
+                ' references.
+                For index = 1 To count
+                    referenceSet = reader.ReadInt32()
+                    referenceId = reader.ReadInt32()
+                    referenceValue = Nothing
+                    If TryResolveReference(referenceSet, referenceId, firstFlag, secondFlag, thirdFlag, referenceValue) Then
+                        referenceList.Add(referenceValue)
+                    End If
+                Next
+                cell = AddUnsafe(column, referenceList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.String
+                cell = AddUnsafe(column, reader.ReadString(), typeName)
+
+            Case CellTypeCodes.CellTypeCode.StringList
+
+                ' read the values of the list
+                count = reader.ReadInt32()
+                stringList = New StringValueList
+                For index = 1 To count
+                    stringList.Add(reader.ReadString())
+                Next
+                cell = AddUnsafe(column, stringList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.Logical
+                ' The Int32 is cast straight to LogicalType, the same way as the list elements
+                ' below.
+                cell = AddUnsafe(column, CType(reader.ReadInt32(), LogicalType), typeName)
+
+            Case CellTypeCodes.CellTypeCode.LogicalList
+
+                ' read the values of the list
+                count = reader.ReadInt32()
+                logicalList = New LogicalValueList
+                For index = 1 To count
+                    logicalValue = New LogicalValue(CType(reader.ReadInt32(), LogicalType))
+                    logicalList.Add(logicalValue)
+                Next
+                cell = AddUnsafe(column, logicalList, typeName)
+
+            Case CellTypeCodes.CellTypeCode.ByteArray
+                ' The byte array reads its own layout from the reader, so the stream position
+                ' after this depends on that constructor.
+                bytes = New ContiguousByteArray(reader)
+                cell = AddUnsafe(column, bytes, typeName)
+
+            Case CellTypeCodes.CellTypeCode.Date
+                ' The Int64 is a tick count, and New Date throws when it is outside the Date
+                ' range. For example, 0 gives midnight on 1 January 0001 and 864000000000 gives
+                ' one day later.
+                dateData = New Date(reader.ReadInt64())
+                dateValue = New DateValue(dateData)
+                cell = AddUnsafe(column, dateValue, typeName)
+
+            Case CellTypeCodes.CellTypeCode.DateTime
+                dateTimeData = New Date(reader.ReadInt64())
+                dateTimeValue = New DateTimeValue(dateTimeData)
+                cell = AddUnsafe(column, dateTimeValue, typeName)
+
+            Case CellTypeCodes.CellTypeCode.TimeOfDay
+                ' The ticks come first and are followed by an optional text. The text is applied
+                ' after construction, so both reads must stay in this order.
+                timeData = New Date(reader.ReadInt64())
+                timeText = CStr(reader.ReadOptionalString())
+                timeOfDayValue = New TimeOfDayValue(timeData)
+                timeOfDayValue.SetText(timeText)
+                cell = AddUnsafe(column, timeOfDayValue, typeName)
+
+            ' An unknown code reads nothing past the type byte and adds no cell.
+            Case Else
+
+                ' other types are not read as cells
+                cell = Nothing
+
+        End Select
+
+        ' Nothing here means no cell was added, either because a reference was unresolved or
+        ' because the type code is not handled.
+        Return cell
+
+    End Function
+
+#End Region
+
+End Class
+End Namespace

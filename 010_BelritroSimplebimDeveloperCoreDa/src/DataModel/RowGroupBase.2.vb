@@ -1,0 +1,564 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+
+Namespace DataModel
+
+    Partial Public MustInherit Class RowGroupBase
+        Implements IDisposable
+
+        Private _parent As RowGroupBase
+        ''' <summary>
+        ''' HashSet keeps child membership free of duplicates but gives no enumeration order.
+        ''' </summary>
+        Private _children As HashSet(Of RowGroupBase)
+        Private _rows As RowCollection
+
+        ''' <summary>
+        ''' Selects how RowCount is computed: local count after refresh, or a recursive count.
+        ''' </summary>
+        Private _invalidFlag As Boolean
+
+        Private _models As ModelRowGroupCollection
+
+        ''' <summary>
+        ''' Gates whether RowGroupClassificationChanged is raised. This is separate from the
+        ''' metadata-backed _containsUniqueRows.
+        ''' </summary>
+        Private _uniqueRows As Boolean
+
+        ''' <summary>
+        ''' Nothing means the value has not yet been read from metadata.
+        ''' </summary>
+        Private _containsUniqueRows As Boolean?
+
+#Region "Rows"
+
+        ''' <summary>
+        ''' Returns the number of rows that directly belong to this group's sub-groups (if any exist).
+        ''' Note, that this value only correctly implies the relation 
+        ''' 
+        '''     total row count = sum( HasGroups ? Sum(group_i.RowCount) : 0 , LocalRowCount) 
+        ''' 
+        ''' </summary>
+        ''' <returns></returns>
+        Public ReadOnly Property RowCount As Integer
+            Get
+
+                Me.ValidateDisposal()
+
+                ' With the flag clear, aggregate data is refreshed first and then the local count
+                ' is used. Otherwise the count is gathered recursively.
+                If _invalidFlag = False Then
+
+                    Me.UpdateAggregateData()
+
+                    Return _rows.Count
+
+                Else
+
+                    Return Me.GetRowCountRecursive()
+
+                End If
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Returns true if the local group owns rows 
+        ''' </summary>
+        Public ReadOnly Property HasLocalRows As Boolean
+            Get
+
+                Return _rows.Count > 0
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Returns the locally owned rows
+        ''' </summary>
+        Public ReadOnly Property LocalRows As RowReadOnlyCollection
+            Get
+
+                ' Refresh aggregate data before wrapping _rows, so callers see current rows.
+                Me.UpdateAggregateData()
+
+                Return New RowReadOnlyCollection(_rows)
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Returns the number of rows that are owned by the rowgroup
+        ''' </summary>
+        Public ReadOnly Property LocalRowCount As Integer
+            Get
+
+                Return _rows.Count
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Attempts to retrieve first child group that contains a given row item
+        ''' </summary>
+        ''' <param name="item">A data row</param>
+        ''' <param name="group">The first child group or Nothing if item does not exist</param>
+        ''' <returns></returns>
+        Public Function TryGetChildGroupWithRow(item As Row, ByRef group As RowGroupBase) As Boolean
+
+            If Me.HasChildGroups = False Then Return False
+
+            For Each subGroup As RowGroupBase In _children
+
+                ' Ungrouped subgroups are neither searched nor descended into.
+                If TypeOf subGroup Is UngroupedRowGroup Then Continue For
+
+                If subGroup._rows.Contains(item.Key) = True Then
+
+                    group = subGroup
+                    Return True
+
+                End If
+
+                ' The search is depth-first. Because HashSet order is not defined, which group is
+                ' "first" can vary when several contain the item. group is only assigned on
+                ' success.
+                If subGroup.TryGetChildGroupWithRow(item, group) = True Then Return True
+
+            Next
+
+            Return False
+        End Function
+
+#End Region
+
+#Region "Classification and Properties"
+
+        ''' <summary>
+        ''' Returns whether this row group refers to a classification or not
+        ''' </summary>
+        Public ReadOnly Property HasClassification As Boolean
+            Get
+
+                Me.ValidateDisposal()
+
+                Return Not _classification Is Nothing
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Gets or sets the classification assigned to the rowgroup
+        ''' </summary>
+        Public Property Classification As ClassificationBase
+            Get
+
+                Me.ValidateDisposal()
+
+                Return _classification
+            End Get
+            Set(value As ClassificationBase)
+
+                ' If reference does not change, exit
+                If _classification Is Nothing And value Is Nothing Then Exit Property
+
+                ' Two non-null classifications count as unchanged when Equals says so, even if
+                ' they are different instances.
+                If Not _classification Is Nothing And Not value Is Nothing Then
+
+                    If _classification.Equals(value) Then Exit Property
+
+                End If
+
+                ' The event args must be built before the field changes, so they carry the
+                ' previous classification.
+                Dim e As New RowGroupClassificationChangedEventArgs(_classification, Me)
+
+                _classification = value
+
+                ' The model is notified whenever the group belongs to one. The group's own event
+                ' fires only when _uniqueRows is set.
+                If Not _models Is Nothing Then _models.Model.OnRowGroupClassificationChanged(e)
+
+                If _uniqueRows = True Then RaiseEvent RowGroupClassificationChanged(Me, e)
+
+            End Set
+        End Property
+
+        Public ReadOnly Property Metadata As MetadataCollection
+            Get
+
+                Me.ValidateDisposal()
+
+                Return _metadata
+            End Get
+        End Property
+
+#End Region
+
+#Region "Ancestor"
+
+        ''' <summary>
+        ''' Gets whether the current rowgroup has a parent group or not
+        ''' </summary>
+        Public ReadOnly Property HasParentGroup As Boolean
+            Get
+
+                Me.ValidateDisposal()
+
+                Return Not _parent Is Nothing
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Gets or sets the parent group
+        ''' </summary>
+        Public Property ParentGroup As RowGroupBase
+            Get
+
+                Me.ValidateDisposal()
+
+                Return _parent
+            End Get
+            Set(value As RowGroupBase)
+
+                Me.ValidateDisposal()
+
+                ' Assigning the current parent again is a no-op and leaves the child sets
+                ' untouched.
+                If value Is _parent Then Exit Property
+                ' Nothing only detaches the group. This path runs before the ungrouped check, so
+                ' ungrouped groups can still be detached.
+                If value Is Nothing = True Then
+
+                    SetParentInternal(Nothing)
+                    Exit Property
+
+                End If
+
+                ' IsAncestorOf searches this group's whole subtree. If the new parent is one of
+                ' its descendants, the tree would loop.
+                If Me.IsAncestorOf(value) = True Then Throw New ArgumentException("Cycled reference")
+                If TypeOf Me Is UngroupedRowGroup = True Then Throw New ArgumentException("Setting parent on ungrouped rowgroups is not permitted.")
+
+                SetParentInternal(value)
+
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Assigns a parent group (should only be used within this class or derived classes of this class, or objects of the same type)
+        ''' </summary>
+        ''' <param name="value"></param>
+        Friend Sub SetParentInternal(value As RowGroupBase)
+
+            ' ***************************
+            ' Sets the parent property
+            '
+            ' NOTE: this method must only be accesses directly by objects from the class type e.g. RowGroupBase classes 
+            ' ***************************
+
+            If _parent Is Nothing = False Then
+
+                ' Detach from the old parent's child set before reassigning, so the child sets and
+                ' parent links stay in step. The IsParentOf guard skips removal when the old
+                ' parent no longer lists this group.
+                If _parent.IsParentOf(Me) Then _parent._children.Remove(Me)
+
+            End If
+
+            _parent = value
+
+            If _parent Is Nothing = False Then
+
+                ' This runs after _parent is assigned. The HashSet would ignore a duplicate
+                ' anyway, and the check avoids a second insert.
+                If _parent._children.Contains(Me) = False Then _parent._children.Add(Me)
+
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Attempts to retrieve the closest ancestor group that is non-null and has a classifications that matches a given reference object
+        ''' </summary>
+        ''' <param name="classification">The reference classification object</param>
+        ''' <param name="item">The ancestor group</param>
+        ''' <returns></returns>
+        Public Function TryGetAncestorGroup(classification As ClassificationBase, ByRef item As RowGroupBase) As Boolean
+
+            ' The loop steps to the parent before testing, so this group's own classification is
+            ' never matched.
+            Dim ancestor As RowGroupBase = Me
+
+            Do While ancestor.HasParentGroup = True
+
+                ancestor = ancestor.ParentGroup
+
+                If ancestor.HasClassification = True AndAlso ancestor.Classification.Equals(classification) = True Then
+
+                    item = ancestor
+
+                    Return True
+
+                End If
+
+            Loop
+
+            Return False
+
+        End Function
+
+#End Region
+
+#Region "Children"
+
+        ''' <summary>
+        ''' Gets whether the current rowgroup has children or not
+        ''' </summary>
+        Public ReadOnly Property HasChildGroups As Boolean
+            Get
+
+                Me.ValidateDisposal()
+
+                Return _children.Count > 0
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Gets a collection of child groups 
+        ''' </summary>
+        Public ReadOnly Property ChildGroups As RowGroupReadOnlyCollection
+            Get
+
+                Me.ValidateDisposal()
+
+                If _children.Count = 0 Then
+
+                    ' An empty collection is returned instead of Nothing, so callers can enumerate
+                    ' without a null check.
+                    Return (New RowGroupCollection).AsReadOnly
+
+                Else
+
+                    Return New RowGroupCollection(_children).AsReadOnly
+
+                End If
+
+            End Get
+
+        End Property
+
+        ''' <summary>
+        ''' Gets a collection of direct and indirect child groups for all levels
+        ''' </summary>
+        Public ReadOnly Property ChildGroupsRecursive As RowGroupReadOnlyCollection
+            Get
+
+                Me.ValidateDisposal()
+
+                Dim result As New RowGroupCollection
+
+                ' isRoot = True leaves this group out of the result. Descendants are added
+                ' depth-first, each parent before its children.
+                GetChildGroupsRecursiveInternal(Me, True, result)
+
+                Return result.AsReadOnly
+            End Get
+        End Property
+
+        Private Sub GetChildGroupsRecursiveInternal(group As RowGroupBase, isRoot As Boolean, result As RowGroupCollection)
+
+            If isRoot = False Then result.Add(group)
+
+            If group.HasChildGroups = True Then
+
+                For Each subGroup As RowGroupBase In group.ChildGroups
+
+                    GetChildGroupsRecursiveInternal(subGroup, False, result)
+
+                Next
+
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Returns true if this rowgroup is the direct parent of the given rowgroup
+        ''' </summary>
+        ''' <param name="other">The reference group</param>
+        ''' <returns></returns>
+        Public Function IsParentOf(other As RowGroupBase) As Boolean
+
+            Me.ValidateDisposal()
+
+            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
+            If _children Is Nothing Then Return False
+
+            Return _children.Contains(other)
+        End Function
+
+#End Region
+
+#Region "Hierarchical relations"
+
+        ''' <summary>
+        ''' Returns true if this rowgroup is a direct child of the given rowgroup
+        ''' </summary>
+        ''' <param name="other">The reference group</param>
+        ''' <returns></returns>
+        Public Function IsChildOf(other As RowGroupBase) As Boolean
+
+            Me.ValidateDisposal()
+
+            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
+            If _parent Is Nothing Then Return False
+
+            Return _parent Is other
+        End Function
+
+        ''' <summary>
+        ''' Detects whether this objects is a subnode of a given ancestor node
+        ''' </summary>
+        ''' <param name="other"></param>
+        ''' <returns></returns>
+        Public Function IsDecendantOf(other As RowGroupBase) As Boolean
+
+            Me.ValidateDisposal()
+
+            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
+
+            Return SubObjectOf_Internal(other)
+
+        End Function
+
+        Private Function SubObjectOf_Internal(other As RowGroupBase) As Boolean
+
+            Dim isDecendant As Boolean
+
+            If _parent Is Nothing = True Then
+
+                isDecendant = False
+
+            ElseIf _parent.Equals(other) Then
+
+                isDecendant = True
+
+            Else
+
+                ' Each step calls the public method, so every ancestor on the path also runs its
+                ' disposal check.
+                isDecendant = _parent.IsDecendantOf(other)
+
+            End If
+
+            Return isDecendant
+
+        End Function
+
+        ''' <summary>
+        ''' Detects whether a given node is a subnode of this object in any branch
+        ''' </summary>
+        ''' <param name="other"></param>
+        ''' <returns></returns>
+        Public Function IsAncestorOf(other As RowGroupBase) As Boolean
+
+            Me.ValidateDisposal()
+
+            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
+
+            Return SuperObjectOf_Internal(other)
+
+        End Function
+
+        Private Function SuperObjectOf_Internal(other As RowGroupBase) As Boolean
+
+            For Each child As RowGroupBase In _children
+
+                ' Every branch of the subtree is walked until a match is found, so the cost grows
+                ' with subtree size.
+                If child.Equals(other) = True Then Return True
+                If child.IsAncestorOf(other) = True Then Return True
+
+            Next
+
+            Return False
+        End Function
+
+#End Region
+
+#Region "Siblings"
+
+        ''' <summary>
+        ''' Returns true if both objects share the same parent object
+        ''' </summary>
+        ''' <param name="other"></param>
+        ''' <returns></returns>
+        Public Function IsSiblingOf(other As RowGroupBase) As Boolean
+
+            Me.ValidateDisposal()
+
+            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
+
+            ' Groups without a parent are never siblings, even of each other.
+            Return _parent Is other._parent And Not _parent Is Nothing
+        End Function
+
+#End Region
+
+#Region "Row uniqueness"
+
+        Public Property ContainsUniqueRows As Boolean
+            Get
+
+                ' The flag is read from metadata once and then cached. Later changes made directly
+                ' through Metadata are not seen here.
+                If _containsUniqueRows.HasValue = False Then
+
+                    _containsUniqueRows = Me.Metadata.IsTrue("trueIfAllRowsAreUnique")
+
+                End If
+
+                Return _containsUniqueRows.Value
+
+            End Get
+            Set(value As Boolean)
+
+                ' Comparing through the getter loads the cache first, and no metadata write
+                ' happens when the value is unchanged.
+                If Not Me.ContainsUniqueRows = value Then
+
+                    _containsUniqueRows = value
+
+                    ' False removes the metadata key instead of storing a false value.
+                    If _containsUniqueRows = False Then
+
+                        Me.Metadata.Unset("trueIfAllRowsAreUnique")
+
+                    Else
+
+                        Me.Metadata.SetTrue("trueIfAllRowsAreUnique")
+
+                    End If
+
+                End If
+
+            End Set
+        End Property
+
+
+#End Region
+
+    End Class
+
+End Namespace

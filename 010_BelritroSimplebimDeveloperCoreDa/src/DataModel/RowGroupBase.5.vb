@@ -1,0 +1,230 @@
+Imports System.ComponentModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.Application
+Imports Belritro.Simplebim.Developer.Core.DataCube.Annotation
+Imports Belritro.Simplebim.Developer.Core.Application.Util
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification.Restriction
+Imports System.Drawing
+
+Namespace DataModel
+
+Partial Public MustInherit Class RowGroupBase
+	Implements IDisposable
+
+#Region "Fields (private/friend)"
+
+	Private _hashCode As Integer
+	Private _rowGroupRows As RowCollection
+	Private _properties As RowGroupPropertyCollection
+
+#End Region
+
+#Region "Events (public)"
+
+	Public Event RowGroupParentChanged As RowGroupParentChangedEventHandler
+
+#End Region
+
+#Region "Events (private)"
+
+	Private Sub Model_RowRemoved(sender As Model, e As RowRemovedEventArgs)
+		
+		' Keeps this group's rows in step with rows removed from the model.
+		_rowGroupRows.Remove(e.Row)
+
+	End Sub
+
+#End Region
+
+#Region "Operators (public)"
+
+	''' <summary>Object equality of this component</summary>
+	Public Shared Operator =(left As RowGroupBase, right As RowGroupBase) As Boolean
+
+		' Two Nothing values are equal, and Nothing never equals a group.
+		If left Is Nothing Then Return right Is Nothing
+
+		Return left.Equals(right)
+
+	End Operator
+
+	''' <summary>Object inequality of this component</summary>
+	Public Shared Operator <>(left As RowGroupBase, right As RowGroupBase) As Boolean
+
+		Return Not left = right
+
+	End Operator
+
+#End Region
+
+#Region "Methods (public)"
+
+	''' <summary>Hash code for this component based on object unique identification</summary>
+	''' <returns>This component hash code</returns>
+	Public Overrides Function GetHashCode() As Integer
+
+		Return _hashCode.GetHashCode
+
+	End Function
+
+	''' <summary>Object equality of this component</summary>
+	''' <param name="obj">The object the compare to</param>
+	Public Overrides Function Equals(obj As Object) As Boolean
+
+		' Comparing a disposed group throws ObjectDisposedException, including through the =
+		' operator.
+		Me.CheckDisposed()
+
+		If Not TypeOf (obj) Is RowGroupBase Then Return False
+
+		Return Equals(DirectCast(obj, RowGroupBase))
+
+	End Function
+
+	Public Overloads Function Equals(obj As RowGroupBase) As Boolean
+
+		Me.CheckDisposed()
+
+		If obj Is Nothing Then Return False
+
+		' Equality depends only on _hashCode, so two groups with the same value are equal.
+		Return (_hashCode = obj._hashCode)
+
+	End Function
+
+	''' <summary>Returns the text representation of this component</summary>
+	Public Overrides Function ToString() As String
+
+		Return Name
+
+	End Function
+
+	<EditorBrowsable(EditorBrowsableState.Never)>
+	Protected Friend ReadOnly Property DebuggerDisplayValueBase(groupType As String) As String
+		Get
+			' Returns the exception text so the debugger display never throws.
+			Try
+				Return Core.Application.Resources.GetString("debugger_display_split_group", groupType, DebuggerDisplayTypeBase, Name)
+			Catch ex As Exception
+				Debug.Fail(ex.ToString)
+				Return ex.ToString
+			End Try
+		End Get
+	End Property
+
+	''' <summary>Indicates if this component has been disposed</summary>
+	Public ReadOnly Property IsDisposed() As Boolean
+		Get
+			Return _isDisposed
+		End Get
+	End Property
+
+	''' <summary>Destroys this component without notifying the model</summary>
+	Friend Sub Destroy()
+
+		' Unlike Dispose, this does not tell the model, its views, the parent or the children.
+		If IsDisposed Then Return
+
+		_isDisposed = True
+
+		Call Me.RemoveAnnotationsViews()
+
+		_rowGroupRows = Nothing
+		Me.ParentGroup = Nothing
+		_modelRowGroups = Nothing
+		_parentGroup = Nothing
+		_childGroups = Nothing
+		_properties = Nothing
+
+	End Sub
+
+	''' <summary>Disposes and releases this component</summary>
+	Public Sub Dispose() Implements IDisposable.Dispose
+
+		Me.Dispose(True)
+
+	End Sub
+
+	Friend Sub Dispose(disposing As Boolean)
+
+		Dim removedArgs As RowGroupRemovedEventArgs = Nothing
+		Dim oldParentGroup As RowGroupBase = Nothing
+
+		' Repeated calls return at once, so disposing an already disposed group does nothing.
+		If IsDisposed Then Return
+
+		' The parent is kept in an update block until the end, so its changes from losing this
+		' child are grouped into one update.
+		If Not Me.ParentGroup Is Nothing Then
+			oldParentGroup = Me.ParentGroup
+			oldParentGroup.BeginUpdate()
+		End If
+
+		If Not _modelRowGroups Is Nothing AndAlso Not _modelRowGroups.Model Is Nothing Then
+			' The arguments are built before rows, parent and collection are cleared, because they
+			' capture the key, classification, local rows and parent as they were.
+			removedArgs = New RowGroupRemovedEventArgs(Me.Key, Me.Classification, Me.LocalRows, Me.ParentGroup)
+			For Each modelView In _modelRowGroups.Model.ModelViews
+				modelView.ClearGroupHiddenRows(removedArgs)
+			Next
+		End If
+
+		If disposing Then
+
+			' Children are copied to a list first so the set is not enumerated while children
+			' dispose.
+			Dim childGroups As New List(Of RowGroupBase)
+
+			' Get child groups
+			For Each childGroup In _childGroups
+				childGroups.Add(childGroup)
+			Next
+
+			' Dispose child groups
+			For Each childGroup In childGroups
+				childGroup.Dispose()
+			Next
+
+		End If
+
+		Me.SetLocalRows(Nothing)
+
+		If Not _modelRowGroups Is Nothing Then _modelRowGroups.Remove(Me)
+
+		Call Me.RemoveAnnotationsViews()
+
+		' Destroy group
+		_childGroups = Nothing
+		_properties = Nothing
+		_parentGroup = Nothing
+		_rowGroupRows = Nothing
+		Me.ParentGroup = Nothing
+		_isDisposed = True
+
+		' Raised after the group is marked disposed, and it needs _modelRowGroups, which is
+		' cleared only after this line.
+		If Not removedArgs Is Nothing Then _modelRowGroups.Model.OnRowGroupRemoved(removedArgs)
+		_modelRowGroups = Nothing
+
+		If Not oldParentGroup Is Nothing Then oldParentGroup.EndUpdate()
+
+	End Sub
+
+#End Region
+
+#Region "Methods (private)"
+
+	Private Sub CheckDisposed()
+
+		If IsDisposed Then Throw New ObjectDisposedException(Me.GetType().FullName)
+
+	End Sub
+
+#End Region
+
+End Class
+
+End Namespace

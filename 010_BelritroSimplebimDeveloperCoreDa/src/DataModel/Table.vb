@@ -1,0 +1,1296 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.Query
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
+
+Namespace DataModel
+
+    ''' <summary>
+    ''' Represents a table within a <see cref="Model"></see>.
+    ''' </summary>
+    <DebuggerDisplay("Name = {Name}")>
+    Partial Public MustInherit Class Table
+        Inherits ModelItemBase
+        Implements IDisposable
+        Implements IWithAppearance3D
+        Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib
+
+#Region "Native identity and name/description (protected members)"
+
+        ''' <summary>
+        ''' m_TableKey is the only value used for equality and hashing. s_LastTableKey is shared by
+        ''' all tables and holds the highest key issued or adopted by NextTableKey.
+        ''' </summary>
+        Private m_TableKey As Integer
+        Private Shared s_LastTableKey As Integer = 0
+        Private Shared s_TableKeyLock As New Object()
+
+#End Region
+
+#Region "Identity and classifcation (internal members)"
+        Private m_Identities As TableIdentityCollection
+        Private m_Classifications As TableClassificationCollection
+#End Region
+
+#Region "Appearance 3D"
+        Private m_Appearance3DOverride As Appearance3D
+#End Region
+
+#Region "Column (shortcut) collection"
+
+        Private m_Columns As TableColumnCollection
+
+#End Region
+
+#Region "Lazy loading support"
+
+        Private m_AllowReferencedBy As Boolean
+        Private m_Helper As Helpers.TableHelper
+
+#End Region
+
+#Region "ReferencedBy for this table"
+
+        Private m_RowsReferencedBy As nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa
+
+#End Region
+
+#Region "CellValueTablez that reference this table (unique list of columns using the ReferenceValue)"
+        ''' <summary>
+        ''' This variable references unique columns in other tables that can reference
+        ''' ROWS from this table. This list is quequed as a part of the Serialize process
+        ''' to STREAMS of other tables and assigned to the 
+        ''' </summary>
+        ''' <remarks>
+        ''' This variable is different from the m_CellReferentes because it does not 
+        ''' inside the structure exact rows which are referenced, only columns
+        ''' in other tables that reference this table. E.g. Table 12 REFERENCES Table 1
+        ''' If we only store the info that Table 12 REFERENCES Table 1 (on the level of 
+        ''' ValueTables) we can after the deserialization of Table 12 specify a unique 
+        ''' list of Columns that can reference ROW in Table 1. This info can be stored
+        ''' elsewhere as it does not belongs to cells. 
+        ''' If we also store info that cell Cell 21/C4 is referencing Column 3/C10. When
+        ''' the table 12 is deserialized, this info can be only readed into the cell 21/C4
+        ''' but as defined that cell cannot be connected elsewhere and need to be 
+        ''' INTERNAL only. By storing the list of (unique) columns referenced by a column
+        ''' we can will be able to make any changes on level of columns, e.g. A table 
+        ''' full of cells referencing another table but all belongs to the same column 
+        ''' we just need to delete that single column, and the update on the cells will
+        ''' go automatically without any need to delete 1.000.000 of cells and generate
+        ''' them again with the same data, formated equal to the referenced table.
+        ''' </remarks>
+        Private m_CellReferentes As Dictionary(Of Integer, HashSet(Of Integer))
+
+#End Region
+
+#Region "ReferenceGeometry"
+        ''' <summary>
+        ''' Keyed by row key value. m_RowAppearance3DOverrides is keyed the same way.
+        ''' </summary>
+        Private m_RowReferenceGeometries As Dictionary(Of Integer, RowReferenceGeometry)
+#End Region
+
+#Region "Ragtime"
+        Private m_RowAppearance3DOverrides As Dictionary(Of Integer, Appearance3D)
+#End Region
+
+#Region "PRIVATE MEMBERS FOR THE INTERNAL IDENTITIES AND CLASSIFICATION SUPPORT"
+
+        ''' <summary>
+        ''' Keyed by the identity's CZtFAl1hf() value, as CheckAddIdentity looks it up.
+        ''' </summary>
+        Private m_RegisteredIdentityKeys As Dictionary(Of Integer, Integer)
+
+        ''' <summary>
+        ''' It indicates if the instance was disposed or not. In that case, it only
+        ''' allows to see its content. Any modification of the content is denied.
+        ''' </summary>
+        Private m_Disposed As Boolean
+
+#End Region
+
+#Region "Abstract members"
+
+        Public MustOverride ReadOnly Property IsEmpty() As Boolean
+
+        Public MustOverride ReadOnly Property TableType() As TableType
+
+        Friend MustOverride Function GetColumnCellEnumerator(ByVal column As ColumnBase) As IEnumerator(Of Cell)
+
+        Friend MustOverride Function TryGetRow(ByVal rowKeyValue As Integer, ByRef item As Row) As Boolean
+
+        Public MustOverride Function TryGetRow(ByVal key As RowKey, ByRef item As Row) As Boolean
+
+#End Region
+
+#Region "Table key generation"
+
+        ''' <summary>
+        ''' Hands out table keys for the whole process under one shared lock. A key of -1 asks for a
+        ''' new key, one above the highest seen so far. Any other key is returned unchanged, and it
+        ''' raises the counter when it is higher, so later new keys cannot collide with it. Example:
+        ''' with the counter at 5, passing 9 returns 9 and sets the counter to 9, so the next -1
+        ''' call yields 10. Passing 3 returns 3 and leaves the counter at 5, so a key below the
+        ''' counter is not checked against keys already issued.
+        ''' </summary>
+        Private Shared Function NextTableKey(ByVal key As Integer) As Integer
+            Dim result As Integer
+            Dim value As Integer
+
+            SyncLock s_TableKeyLock
+                If (key = -1) Then
+                    s_LastTableKey += 1
+                    value = s_LastTableKey
+                Else
+                    value = key
+                    If (value > s_LastTableKey) Then
+                        s_LastTableKey = value
+                    End If
+                End If
+
+                result = value
+            End SyncLock
+
+            Return result
+        End Function
+
+#End Region
+
+#Region "PUBLIC INTERFACE"
+
+        ''' <summary>
+        ''' Get the unique identifier for this Table.
+        ''' </summary>
+        Public ReadOnly Property Key() As Identification.TableKey
+            Get
+                ' A new TableKey is built on every call. Unlike most members, it still works after
+                ' Dispose.
+                Return New Identification.TableKey(m_TableKey)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Setting this to True does not allocate the collection. The members guarded by this flag
+        ''' use m_RowsReferencedBy, which AllocateRowsReferencedBy creates.
+        ''' </summary>
+        Public Property AllowReferencedBy() As Boolean
+            Get
+                Return m_AllowReferencedBy
+            End Get
+            Set(ByVal value As Boolean)
+                m_AllowReferencedBy = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Access to the Helper instance.
+        ''' </summary>
+        ''' <value>Represents the Helper instance.</value>
+        ''' <returns>An instance of the TableHelper class.</returns>
+        ''' <remarks>
+        ''' The method requires the Model to be locked for reading.
+        ''' </remarks>
+        Public ReadOnly Property Helper() As Helpers.TableHelper
+            Get
+                ' Created on first access and reused afterwards.
+                If (Me.m_Helper Is Nothing) Then
+                    Me.m_Helper = New Helpers.TableHelper(Me)
+                End If
+
+                Return Me.m_Helper
+            End Get
+        End Property
+
+#End Region
+
+#Region "CONTROL PROPERTIES AND METHODS"
+
+        ''' <summary>
+        ''' Unique key of the table.
+        ''' </summary>
+        ''' <remarks>
+        ''' Provides access to the unique identification of the Table. Each 
+        ''' instance created within any process contains unique identifier. This
+        ''' unique identifier provides the ability to control the structure of the 
+        ''' model but does not take part in the information of the Model.
+        ''' </remarks>
+        Friend ReadOnly Property TableKey() As Integer
+            Get
+                Return m_TableKey
+            End Get
+        End Property
+
+        Public ReadOnly Property Identities() As TableIdentityCollection
+            Get
+                Me.CheckDisposed()
+                Return m_Identities
+            End Get
+        End Property
+
+        Public ReadOnly Property Classifications() As TableClassificationCollection
+            Get
+                Me.CheckDisposed()
+                Return m_Classifications
+            End Get
+        End Property
+
+        Public ReadOnly Property Columns() As TableColumnCollection
+            Get
+                Me.CheckDisposed()
+                Return m_Columns
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Initializes the capacity of the column collection of the Table. Set this value only
+        ''' if you are absolutely sure about the maximum number of columns. If the table
+        ''' will contain more than the capacity limit, the collections will slow down dramatically.
+        ''' </summary>
+        ''' <param name="capacity">Represents the maximum number of columns (zero = reset to empty).</param>
+        ''' <returns>True if the cause was realized, False if any problem arise.</returns>
+        ''' <remarks>
+        ''' If the Table contains any ColumnBase, the method will fail to set the value. Any next 
+        ''' modifications (add/remove) to the collection will cause that the collections will slow down
+        ''' dramatically when capacity limit will be reached.
+        ''' </remarks>
+        Public Function SetInitialColumnCapacity(ByVal capacity As Integer) As Boolean
+            Return m_Columns.feYWiSIt7(capacity)
+        End Function
+
+        ''' <summary>
+        ''' Retrieves the ColumnBase by the value of its key.
+        ''' </summary>
+        ''' <param name="keyValue">Represents the key value of the column in the column collection.</param>
+        ''' <param name="column">Output variable.</param>
+        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
+        Friend Function TryGetColumnByKeyValue(ByVal keyValue As Integer, ByRef column As ColumnBase) As Boolean
+            Return m_Columns.Z6w2ZiSCj(keyValue, column)
+        End Function
+
+        ''' <summary>
+        ''' Retrieves the ColumnBase by the ColumnBase.Key property.
+        ''' </summary>
+        ''' <param name="key">Represents the unique identification key of the column in the column collection.</param>
+        ''' <param name="column">Output variable.</param>
+        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
+        Public Function TryGetColumn(ByVal key As ColumnKey, ByRef column As ColumnBase) As Boolean
+            Return m_Columns.Z6w2ZiSCj(key.Value, column)
+        End Function
+
+        ''' <summary>
+        ''' Retrieves the first ColumnBase that satisfy the name of the column.
+        ''' </summary>
+        ''' <param name="key">Represents the name of the column in the column collection.</param>
+        ''' <param name="column">Output variable.</param>
+        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
+        ''' <remarks>
+        ''' If the column contains more than just one column with same key, then the column
+        ''' is not resolved and the method fails.
+        ''' </remarks>
+        Public Function TryGetColumn(ByVal key As String, ByRef column As ColumnBase) As Boolean
+            Dim col As ColumnBase = Me.Columns(key)
+            ' When the column is not found, column is left unchanged.
+            If (col Is Nothing) Then
+                Return False
+            End If
+
+            column = col
+
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' Retrieves the ColumnBase by the IdentityBase.Key property.
+        ''' </summary>
+        ''' <param name="columnIdentity">Represents the unique identification key of the columnIdentity in the columnIdentity collection.</param>
+        ''' <param name="column">Output variable.</param>
+        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
+        Public Function TryGetColumn(ByVal columnIdentity As IdentityBase, ByRef column As ColumnBase) As Boolean
+            Dim col As ColumnBase = Me.Columns(columnIdentity.Key)
+            If (col Is Nothing) Then
+                Return False
+            End If
+
+            column = col
+
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' Retrieves the first ColumnBase that satisfy the name of the column.
+        ''' </summary>
+        ''' <param name="name">Represents the name of the column in the column collection.</param>
+        ''' <param name="column">Output variable.</param>
+        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.
+        ''' </returns>
+        Public Function TryGetColumnByName(ByVal name As String, ByRef column As ColumnBase) As Boolean
+            ' For a null, empty or whitespace name, this returns False and leaves column
+            ' unchanged.
+            If (String.IsNullOrWhiteSpace(name)) Then
+                Return False
+            End If
+
+            'Find the identity that represents the requested name.
+            Dim cmp As String = name.Trim().ToUpper()
+            ' The input is trimmed and upper-cased, but identity names are only upper-cased. Every
+            ' identity of a column is checked, not just the source identity, and the first match
+            ' in column order wins. ToUpper uses the current culture.
+            Dim gotIt As Boolean = False
+            For Each col As ColumnBase In Me.Columns
+                For Each iid As IdentityBase In col.Identities
+                    'check if the name is identical with the col.Name
+                    If (iid.Name.ToUpper() = cmp) Then
+                        column = col
+                        gotIt = True
+                        Return gotIt
+                    End If
+                Next
+            Next 'Column
+
+            'Column not resolved
+            Return False
+        End Function
+
+#End Region
+
+#Region "UpdateReferences support"
+
+        ''' <summary>
+        ''' Provides a preprocessing step when new <see cref="ColumnBase"/> instance was added
+        ''' to the table but before identities of the instance were committed.
+        ''' </summary>
+        ''' <param name="item">Represents the newly added <see cref="ColumnBase"/></param>
+        ''' <remarks>
+        ''' For example, a <see cref="ReferencedByColumn"/> does not have its
+        ''' <see cref="ItemIdentityCollection"/> empty after its creation and you need
+        ''' to wait to the time when its identities are filled with correct values before
+        ''' you can add it to internal collections and hash tables. 
+        ''' <para>The base implementation of this method does nothing.</para>
+        ''' </remarks>
+        Friend Overridable Sub ColumnAdded(ByVal item As ColumnBase)
+        End Sub
+
+        ''' <summary>
+        ''' The base implementation does nothing.
+        ''' </summary>
+        Friend Overridable Sub CommitReferenceValueList(ByVal item As Cell, ByVal value As CellValues.ReferenceValueList)
+        End Sub
+
+#End Region
+
+#Region "Queries"
+
+        Public Function UniqueRows() As RowBucketCollection
+            Me.CheckDisposed()
+            Return Me.UniqueRows(Nothing)
+        End Function
+
+        Public Function UniqueRows(ByVal filter As ColumnCollection) As RowBucketCollection
+            Me.CheckDisposed()
+
+            Dim rowBuckets As New RowBucketCollection
+            Dim foundRows As New HashSet(Of RowKey)
+
+            For Each theRow As Row In Me.Rows
+                ' Each row ends up in exactly one bucket. A row already placed by an earlier seed
+                ' is skipped, and because the seed is included, every bucket is non-empty.
+                If (Not foundRows.Contains(theRow.Key)) Then
+                    Dim newIdenticals As RowCollection = Me.IdenticalRows(theRow, True, filter)
+
+                    'Add rows to the bucket and to the foundRows.
+                    Dim rowBucket As New RowBucket()
+                    For Each idtRow As Row In newIdenticals
+                        rowBucket.Add(idtRow)
+                        foundRows.Add(idtRow.Key)
+                    Next
+
+                    'Add bucket to the collection.
+                    rowBuckets.Add(rowBucket)
+                End If
+
+                ' This stops as soon as every row is placed. Example: with rows A, B, C where A
+                ' equals C, the buckets are {A, C} and {B}, and the loop ends after B because 3 of
+                ' 3 rows are found.
+                If (foundRows.Count = Me.Rows.Count) Then
+                    Exit For
+                End If
+            Next
+            Return rowBuckets
+
+        End Function
+
+        Public Function IdenticalRows(ByVal seed As Row, ByVal includeSeed As Boolean) As RowCollection
+            Me.CheckDisposed()
+            Return Me.IdenticalRows(seed, includeSeed, Nothing)
+        End Function
+
+        Public Function IdenticalRows(ByVal seed As Row, ByVal includeSeed As Boolean, ByVal filter As ColumnCollection) As RowCollection
+            Me.CheckDisposed()
+            Dim result As New RowCollection()
+            For Each theRow As Row In Me.Rows
+                ' The seed is recognized with the row = operator and is then never compared with
+                ' Equals. It appears in the result only when includeSeed is True.
+                If (theRow = seed) Then
+                    If (includeSeed) Then
+                        result.Add(theRow)
+                    End If
+                ElseIf (theRow.Equals(seed, filter)) Then
+                    result.Add(theRow)
+                End If
+            Next
+
+            Return result
+        End Function
+
+        Public ReadOnly Property ReferencedByCount() As Integer
+            Get
+                ' Returns 0 without touching the collection while the flag is off.
+                If (Not Me.AllowReferencedBy) Then
+                    Return 0
+                Else
+                    Return Me.RowsReferencedBy.OGevMAlOQ()
+                End If
+            End Get
+        End Property
+
+        Public Sub DeflateReferencedBy()
+            ' Does nothing while AllowReferencedBy is off. ReferenceDimensionsBy and
+            ' HasReferencedBy follow the same rule.
+            If (m_AllowReferencedBy) Then
+                m_RowsReferencedBy.Z6w2ZiSCj()
+            End If
+        End Sub
+
+        Friend ReadOnly Property RowsReferencedBy() As nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa
+            Get
+                Return m_RowsReferencedBy
+            End Get
+        End Property
+
+        Friend Sub ReferenceDimensionsBy(ByVal relatorRow As Row)
+            If (m_AllowReferencedBy) Then
+                m_RowsReferencedBy.vEkj7JpQb(relatorRow.KeyValue)
+            End If
+        End Sub
+
+        Friend ReadOnly Property HasReferencedBy(ByVal rowKeyValue As Integer) As Boolean
+            Get
+                If (Not m_AllowReferencedBy) Then
+                    Return False
+                End If
+
+                Return m_RowsReferencedBy.ContainsKey(rowKeyValue)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Access the collection of <see cref="Row"/>s in this table that sre referencing given <see cref="Row"/>.
+        ''' </summary>
+        ''' <param name="rowKeyValue">Represents the row <see cref="RowKey.Value">key value</see>.</param>
+        ''' <returns>The collection of referencing <see cref="Row"/>s in this table or <c>null</c>.</returns>
+        Friend ReadOnly Property ReferencedBy(ByVal rowKeyValue As Integer) As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+            Get
+                Dim lookup As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = Nothing
+
+                If (Not Me.m_AllowReferencedBy) Then
+                    Return Nothing
+                End If
+
+                ' When AllowReferencedBy is on and no entry exists, the value comes from vEkj7JpQb
+                ' instead of Nothing. Nothing is returned directly only when the flag is off.
+                If (Not Me.m_RowsReferencedBy.TryGetValue(rowKeyValue, lookup)) Then
+                    lookup = Me.m_RowsReferencedBy.vEkj7JpQb(rowKeyValue)
+                End If
+                Return lookup
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Call of this method will remove the allocated memory (Used by allocated parts of RowsReferencedBy)
+        ''' </summary>
+        ''' <param name="rowKeyValue"></param>
+        ''' <remarks></remarks>
+        Friend Sub RemoveReferencedBy(ByVal rowKeyValue As Integer)
+            Me.m_RowsReferencedBy.j3H8k8lZd(rowKeyValue)
+        End Sub
+
+        ''' <summary>
+        ''' Allocates a new collection of rows referenced by.
+        ''' </summary>
+        Friend Sub AllocateRowsReferencedBy()
+            ' This replaces any existing collection, so all entries recorded before are dropped.
+            Me.m_RowsReferencedBy = New nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa()
+        End Sub
+
+#End Region
+
+#Region "CellValueTablez that reference this table"
+
+
+        ''' <summary>
+        ''' This variable references unique columns in other tables that can reference
+        ''' ROWS from this table. This list is quequed as a part of the Serialize process
+        ''' to STREAMS of other tables and assigned to the 
+        ''' </summary>
+        ''' <remarks>
+        ''' This variable is different from the m_CellReferentes because it does not 
+        ''' inside the structure exact rows which are referenced, only columns
+        ''' in other tables that reference this table. E.g. Table 12 REFERENCES Table 1
+        ''' If we only store the info that Table 12 REFERENCES Table 1 (on the level of 
+        ''' ValueTables) we can after the deserialization of Table 12 specify a unique 
+        ''' list of Columns that can reference ROW in Table 1. This info can be stored
+        ''' elsewhere as it does not belongs to cells. 
+        ''' If we also store info that cell Cell 21/C4 is referencing Column 3/C10. When
+        ''' the table 12 is deserialized, this info can be only readed into the cell 21/C4
+        ''' but as defined that cell cannot be connected elsewhere and need to be 
+        ''' INTERNAL only. By storing the list of (unique) columns referenced by a column
+        ''' we can will be able to make any changes on level of columns, e.g. A table 
+        ''' full of cells referencing another table but all belongs to the same column 
+        ''' we just need to delete that single column, and the update on the cells will
+        ''' go automatically without any need to delete 1.000.000 of cells and generate
+        ''' them again with the same data, formated equal to the referenced table.
+        ''' </remarks>
+        Friend ReadOnly Property CellReferentes() As Dictionary(Of Integer, HashSet(Of Integer))
+            Get
+                Return Me.m_CellReferentes
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Adds a column key to a list of cells that can create Reference values to a 
+        ''' CellReferente of target table.
+        ''' </summary>
+        ''' <param name="tableKey">Represents the table that Can Have Reference Values</param>
+        ''' <param name="referenceColumnKey">Represents the reference value then</param>
+        ''' <remarks></remarks>
+        Friend Sub AddCellReferente(ByVal tableKey As Integer, _
+                                    ByVal referenceColumnKey As Integer)
+
+            Dim referentes As HashSet(Of Integer) = Nothing
+
+            ' Column referentes can only be recorded while AllowReferencedBy is False.
+            If (Me.m_AllowReferencedBy) Then
+                Throw New InvalidOperationException
+            End If
+
+            If (Not Me.m_CellReferentes.TryGetValue(tableKey, referentes)) Then
+                referentes = New HashSet(Of Integer)
+                Me.m_CellReferentes.Add(tableKey, referentes)
+            End If
+
+            ' The set ignores a column key that was already recorded for the same table.
+            referentes.Add(referenceColumnKey)
+
+        End Sub
+
+        ''' <summary>
+        ''' Extracts the unique list of cells that can have a reference value to a 
+        ''' CellReference target.
+        ''' </summary>
+        ''' <param name="referenceValue">Represents the CellReferente that is targeted.</param>
+        ''' <remarks>
+        ''' The rule can be described like this: "A COLUMN IN ANOTHER TABLE CAN REFERENCE A ROW
+        ''' IN THIS TABLE".
+        ''' </remarks>
+        Friend Function GetCellReferentes(ByVal referenceValue As CellValues.ReferenceValue) As List(Of Cell)
+
+            Dim referentes As New List(Of Cell)
+
+            Dim t As Table
+            Dim c As ColumnBase
+            Dim r As Row
+            Dim refVal As CellValues.ReferenceValue
+
+            ' Each entry maps a table key to the keys of columns in that table. A table or column
+            ' that no longer resolves, or that is disposed, is skipped without an error. Every row
+            ' of each listed table is scanned.
+            For Each pair As KeyValuePair(Of Integer, HashSet(Of Integer)) In Me.m_CellReferentes
+
+                'Get the target TableBase of CellReferente
+                t = Me.Model.Tables.QOCGxhv3g(pair.Key)
+
+                'Just simple null and disposed check.
+                If (t Is Nothing OrElse t.IsDisposed) Then
+                    Continue For
+                End If
+
+                'Here we can have a list of single ROWs. The usual case is here a
+                'simple list of just one item.
+                For Each columnKey As Integer In pair.Value
+                    'simple null and disposed check.
+                    c = t.Columns.Y4DwoblW5(columnKey)
+                    If (c Is Nothing OrElse c.IsDisposed) Then
+                        Continue For
+                    End If
+
+                    'Find all the cells that are referencing this value.
+                    If (c.ColumnType = ColumnType.Reference) Then
+                        ' Only Reference columns are searched. Aggregation types other than Single
+                        ' and List are ignored.
+                        For Each r In t.Rows
+                            Dim theCell As Cell = r.Cells(c.Key)
+                            If (theCell.HasValue) Then
+                                Select Case c.AggregationType
+                                    Case AggregationType.Single
+                                        'For the single values we have a single value stored in the cell
+                                        refVal = theCell.Value
+                                        If (refVal.Equals(referenceValue)) Then
+                                            referentes.Add(theCell)
+                                        End If
+
+                                    Case AggregationType.List
+                                        'Here we iterate the items one by one, because they can contains more items that are identical to the 
+                                        'reference value used to modify this table and its cells.
+                                        Dim list As CellValues.ReferenceValueList = theCell.Value
+                                        For Each v As CellValues.ReferenceValue In list
+                                            'If the value is identical then we have this cell on the list of cells to update.
+                                            If (v.Equals(referenceValue)) Then
+                                                referentes.Add(theCell)
+                                                ' A cell is added once even when several items in
+                                                ' its list match.
+                                                Exit For
+                                            End If
+                                        Next 'ReferenceValueList items
+                                End Select 'AggregationType
+                            End If 'Cell HasValue
+                        Next 'Rows
+                    End If 'cell is reference column
+                Next 'Column in ReferentColumns
+            Next 'Table in CellReferences
+
+            Return referentes
+        End Function
+
+
+#End Region
+
+#Region "ReferenceGeometries for table rows"
+
+#Region "ReferenceGeometries for table rows GEN2"
+
+        Public ReadOnly Property HasReferenceGeometry() As Boolean
+            Get
+                Dim rg As RowReferenceGeometry
+
+                ' Entries with no actors are ignored. ReferenceGeometryOf adds an entry on any
+                ' miss, so having an entry does not mean the row has geometry.
+                For Each pair As KeyValuePair(Of Integer, RowReferenceGeometry) In Me.m_RowReferenceGeometries
+                    rg = pair.Value
+                    If (rg.ActorCount > 0) Then
+                        Return True
+                    End If
+                Next
+
+                Return False
+            End Get
+        End Property
+
+        Friend ReadOnly Property ContainsReferenceGeometry(ByVal keyValue As Integer) As Boolean
+            Get
+                Dim rg As RowReferenceGeometry = Nothing
+
+                If (m_RowReferenceGeometries.TryGetValue(keyValue, rg) _
+                    AndAlso rg.ActorCount > 0) Then
+                    Return True
+                Else
+                    Return False
+                End If
+            End Get
+        End Property
+
+        Friend Sub AddRowReferenceGeometry(ByVal rowKey As RowKey, ByVal rg As RowReferenceGeometry)
+            ' This replaces any entry for the row. The replaced instance does not get the
+            ' Z6w2ZiSCj call that RemoveRowReferenceGeometry makes.
+            m_RowReferenceGeometries(rowKey.Value) = rg
+        End Sub
+
+        Friend ReadOnly Property ReferenceGeometryOf(ByVal rowKeyValue As Integer) As RowReferenceGeometry
+            Get
+                Dim rg As RowReferenceGeometry = Nothing
+
+                ' Reading this for an unknown row adds a new entry for it, keyed by this table's
+                ' key and the row key value.
+                If (Not Me.m_RowReferenceGeometries.TryGetValue(rowKeyValue, rg)) Then
+                    rg = New RowReferenceGeometry(New CellValues.ReferenceValue(Me.TableKey, rowKeyValue), Me.Model)
+                    Me.m_RowReferenceGeometries.Add(rowKeyValue, rg)
+                End If
+
+                Return rg
+            End Get
+        End Property
+
+        Friend Sub RemoveRowReferenceGeometry(ByVal rowKey As RowKey)
+            Dim rg As RowReferenceGeometry = Nothing
+
+            If (Me.m_RowReferenceGeometries.TryGetValue(rowKey.Value, rg)) Then
+                ' Z6w2ZiSCj runs before the entry is removed. A row with no entry is a no-op.
+                rg.Z6w2ZiSCj()
+
+                Me.m_RowReferenceGeometries.Remove(rowKey.Value)
+            End If
+        End Sub
+#End Region
+
+#Region "RAGTIME"
+
+        Friend Sub AddRowAppearance3DOverride(ByVal rowKey As RowKey, ByVal appearance3D As Appearance3D)
+            ' This replaces any earlier override for the row. The getter below returns Nothing
+            ' when the row has none, and Remove on a missing row does nothing.
+            Me.m_RowAppearance3DOverrides(rowKey.Value) = appearance3D
+        End Sub
+
+        Friend ReadOnly Property ContainsRowAppearance3DOverride(ByVal rowKey As RowKey) As Boolean
+            Get
+                Return Me.m_RowAppearance3DOverrides.ContainsKey(rowKey.Value)
+            End Get
+        End Property
+
+        Friend ReadOnly Property RowAppearance3DOverride(ByVal rowKey As RowKey) As Appearance3D
+            Get
+                Dim app As Appearance3D = Nothing
+
+                If (Not Me.m_RowAppearance3DOverrides.TryGetValue(rowKey.Value, app)) Then
+                    Return Nothing
+                End If
+                Return app
+            End Get
+        End Property
+
+        Friend Sub RemoveRowAppearance3DOverride(ByVal rowKey As RowKey)
+            Me.m_RowAppearance3DOverrides.Remove(rowKey.Value)
+        End Sub
+
+#End Region
+
+#End Region
+
+#Region "Model item overrides"
+
+        ''' <summary>
+        ''' Name and Description come from the source identity and throw once the table is disposed.
+        ''' </summary>
+        Public Overrides ReadOnly Property Name() As String
+            Get
+                Me.CheckDisposed()
+                Return m_Identities.SourceIdentity.Name
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Me.CheckDisposed()
+                Return m_Identities.SourceIdentity.Description
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property SourceIdentity() As IdentityBase
+            Get
+                Return m_Identities.SourceIdentity
+            End Get
+        End Property
+
+        Friend ReadOnly Property IdentityCube() As Cube
+            Get
+                Return Me.Cube
+            End Get
+        End Property
+
+        Friend ReadOnly Property IdentityModel() As Model
+            Get
+                Return Me.Model
+            End Get
+        End Property
+
+#End Region
+
+#Region "Identity registration"
+
+        Friend Function CheckAddIdentity(ByVal item As IdentityBase) As Boolean Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib.CheckAddIdentity
+            ' Both checks use the identity's CZtFAl1hf() value. An identity already known to this
+            ' table or to the model is refused.
+            If (m_RegisteredIdentityKeys.ContainsKey(item.CZtFAl1hf())) Then
+                Return False
+            End If
+
+            If (Me.Model.Identities.CWQS9BTeJ(item.CZtFAl1hf()) IsNot Nothing) Then
+                Return False
+            End If
+
+            Return True
+        End Function
+
+        Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib.RegisterIdentity
+            Me.Model.Identities.B5A8BKKgu(item, Me)
+
+            ' Model-level registration always happens. TUW2hixaB is called only once the table has
+            ' more than one identity.
+            If (Me.Identities.Count > 1) Then
+                Me.Model.TUW2hixaB(Me, item)
+            End If
+        End Sub
+
+        Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib.UnregisterIdentity
+            Me.Model.Identities.CZtFAl1hf(keyValue, Me.TableKey)
+            Me.Model.mRYxHkJbn(Me, keyValue)
+        End Sub
+
+#End Region
+
+#Region "Equality"
+
+        Public Shared Operator =(ByVal left As Table, ByVal right As Table) As Boolean
+            ' Nothing equals only Nothing. With a non-null left side this calls Equals, which
+            ' throws if left is disposed.
+            If (left Is Nothing) Then
+                Return right Is Nothing
+            End If
+
+            Return left.Equals(right)
+        End Operator
+
+        Public Shared Operator <>(ByVal left As Table, ByVal right As Table) As Boolean
+            Return Not (left = right)
+        End Operator
+
+        ''' <summary>
+        ''' Equality and hashing use only the table key. Both throw ObjectDisposedException once the
+        ''' table is disposed, so a disposed table cannot be compared or looked up by hash.
+        ''' </summary>
+        Public Overrides Function GetHashCode() As Integer
+            Me.CheckDisposed()
+            Return m_TableKey.GetHashCode()
+        End Function
+
+        Public Overrides Function Equals(ByVal obj As Object) As Boolean
+            Me.CheckDisposed()
+            Return TypeOf obj Is Table AndAlso Me.Equals(DirectCast(obj, Table))
+        End Function
+
+        Public Overloads Function Equals(ByVal obj As Table) As Boolean
+            Me.CheckDisposed()
+            If (obj Is Nothing) Then
+                Return False
+            End If
+
+            Return m_TableKey = obj.m_TableKey
+        End Function
+
+#End Region
+
+#Region "Appearance 3D"
+
+        Public ReadOnly Property HasAppearance3DParent() As Boolean Implements IWithAppearance3D.HasAppearance3DParent
+            Get
+                ' A table always has the Model as its appearance parent.
+                Return True
+            End Get
+        End Property
+
+        Public ReadOnly Property Appearance3DParent() As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
+            Get
+                Me.CheckDisposed()
+                Return Me.Model
+            End Get
+        End Property
+
+        Public ReadOnly Property HasAppearance3DOverride() As Boolean
+            Get
+                Return Not (m_Appearance3DOverride Is Nothing)
+            End Get
+        End Property
+
+        Public ReadOnly Property Appearance3DOverride() As Appearance3D
+            Get
+                Return m_Appearance3DOverride
+            End Get
+        End Property
+
+        Public Sub SetAppearance3DOverride(ByVal key As String) Implements IWithAppearance3D.SetAppearance3DOverride
+            If (String.IsNullOrEmpty(key)) Then
+                Throw New ArgumentException("The appearance key is empty.", "key")
+            End If
+
+            ' Both checks run before the current override is removed, so an empty or unknown key
+            ' throws and leaves the existing override in place.
+            If (Not Me.Model.Cube.Appearances3D.Contains(key)) Then
+                Throw New ArgumentException("The appearance '" & key & "' is not defined.", "key")
+            End If
+
+            Me.RemoveAppearance3DOverride()
+
+            m_Appearance3DOverride = Me.Model.Cube.Appearances3D(key)
+        End Sub
+
+        Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
+            If (m_Appearance3DOverride IsNot Nothing) Then
+                m_Appearance3DOverride = Nothing
+            End If
+        End Sub
+
+        Public Function TryGetAppearance3DColor(ByRef color As System.Drawing.Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
+            ' The table override wins only for the parts it defines. Otherwise the Model is asked,
+            ' so an override that defines only transparency still takes its color from the Model.
+            If (m_Appearance3DOverride IsNot Nothing) Then
+                If (Me.Appearance3DOverride.DefinesColor) Then
+                    color = Me.Appearance3DOverride.Color
+                    Return True
+                End If
+            End If
+
+            Return Me.Appearance3DParent.TryGetAppearance3DColor(color)
+        End Function
+
+        Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
+            If (m_Appearance3DOverride IsNot Nothing) Then
+                If (Me.Appearance3DOverride.DefinesTransparency) Then
+                    transparency = Me.Appearance3DOverride.Transparency
+                    Return True
+                End If
+            End If
+
+            Return Me.Appearance3DParent.TryGetAppearance3DTransparency(transparency)
+        End Function
+
+#End Region
+
+#Region "Serialization methods - identities, classifications, cells"
+
+        Friend Sub SerializeIdentities(ByVal writer As StreamSectionWriter)
+            ' The order is: table key, source identity, AllowReferencedBy flag, the other
+            ' identities, classifications, then an appearance flag followed by a key only when an
+            ' override exists.
+            writer.mPKP9gSqm(Me.TableKey)
+
+            'Write the source identity of the table.
+            writer.mPKP9gSqm(Me.SourceIdentity.CZtFAl1hf())
+            writer.bmk(Me.AllowReferencedBy)
+
+            ' The source identity is written on its own above, so the count excludes it and the
+            ' loop skips it by key. This holds only while the source identity is in Identities
+            ' exactly once. Example: with 3 identities, it writes 2 followed by the two non-source
+            ' identity values.
+            writer.mPKP9gSqm(Me.Identities.Count - 1)
+            For Each item As IdentityBase In Me.Identities
+                If (Not (item.Key = Me.SourceIdentity.Key)) Then
+                    writer.mPKP9gSqm(item.CZtFAl1hf())
+                End If
+            Next
+
+            writer.mPKP9gSqm(Me.Classifications.Count)
+            For Each classification As ClassificationBase In Me.Classifications
+                writer.mPKP9gSqm(classification.n0VkMJn0D())
+            Next
+
+            If (Me.HasAppearance3DOverride) Then
+                writer.bmk(True)
+                writer.RqTF9GWlD(Me.Appearance3DOverride.Key)
+            Else
+                writer.bmk(False)
+            End If
+        End Sub
+
+        Friend Sub SerializeColumns(ByVal writer As StreamSectionWriter)
+            writer.mPKP9gSqm(Me.TableKey)
+            writer.mPKP9gSqm(Me.Columns.Count)
+            For Each column As ColumnBase In Me.Columns
+                writer.mPKP9gSqm(column.HkBSkLbCd())
+                'Write the source identity of the column.
+                writer.mPKP9gSqm(column.SourceIdentity.CZtFAl1hf())
+
+                ' Each column writes a nested section with its own tag byte: 22 for measure
+                ' columns, 23 for ReferencedBy columns and 21 for all others. The payload inside
+                ' each section differs by kind.
+                If (column.ColumnType = ColumnType.MeasureValue) Then
+                    Dim measureColumn As MeasureValueColumnBase = CType(column, MeasureValueColumnBase)
+
+                    With New StreamSectionWriter(CByte(22), writer)
+                        .mPKP9gSqm(column.AggregationType)
+                        .mPKP9gSqm(measureColumn.UnitType)
+                        ' An empty string is written when there is no unit override, so the unit
+                        ' field is present in every measure section.
+                        If (measureColumn.HasUnitOverride) Then
+                            .RqTF9GWlD(measureColumn.Unit.UnitSymbol)
+                        Else
+                            .RqTF9GWlD(String.Empty)
+                        End If
+
+                        .R15jTH0H4()
+                    End With
+
+                ElseIf (column.ColumnType = ColumnType.ReferencedBy) Then
+
+                    Dim referencedByColumn As ReferencedByColumn = CType(column, ReferencedByColumn)
+
+                    With New StreamSectionWriter(CByte(23), writer)
+                        .mPKP9gSqm(referencedByColumn.ReferencedByType)
+                        ' How much follows the type depends on ReferencedByType. AnyTableAnyColumn
+                        ' writes the type only, and the other cases write one or two identity or
+                        ' classification values.
+                        Select Case referencedByColumn.ReferencedByType
+
+                            Case ReferencedByColumnType.AnyTableAnyColumn
+                                'Do not write anything in this case.
+
+                            Case ReferencedByColumnType.TableIdentityAnyColumn
+                                'write just right side
+                                .mPKP9gSqm(referencedByColumn.ReferencedByTableIdentity.CZtFAl1hf())
+
+                            Case ReferencedByColumnType.TableIdentityColumnIdentity
+                                'write both side
+                                .mPKP9gSqm(referencedByColumn.ReferencedByTableIdentity.CZtFAl1hf())
+                                .mPKP9gSqm(referencedByColumn.ReferencedByColumnIdentity.CZtFAl1hf())
+
+                            Case ReferencedByColumnType.TableClassificationColumnIdentity
+                                'write left and right side
+                                .mPKP9gSqm(referencedByColumn.ReferencedByTableClassification.n0VkMJn0D())
+                                .mPKP9gSqm(referencedByColumn.ReferencedByColumnIdentity.CZtFAl1hf())
+
+                        End Select
+
+                        .R15jTH0H4()
+                    End With
+
+                Else
+
+                    With New StreamSectionWriter(CByte(21), writer)
+                        .mPKP9gSqm(column.ColumnType)
+                        .mPKP9gSqm(column.AggregationType)
+                        .R15jTH0H4()
+                    End With
+
+                End If
+
+                'Serialize the identities
+                writer.mPKP9gSqm(column.Identities.Count - 1)
+                ' As for the table, the count excludes the source identity that was already
+                ' written for this column.
+                For Each item As IdentityBase In column.Identities
+                    If (Not (item.Key = column.SourceIdentity.Key)) Then
+                        writer.mPKP9gSqm(item.CZtFAl1hf())
+                    End If
+                Next
+
+                'Serialize the classifications
+                writer.mPKP9gSqm(column.Classifications.Count)
+                For Each item As ClassificationBase In column.Classifications
+                    writer.mPKP9gSqm(item.n0VkMJn0D())
+                Next
+            Next
+        End Sub
+
+        Friend Sub SerializeRows(ByVal writer As StreamSectionWriter)
+
+            Dim currentRowKey As ActorKey
+            writer.mPKP9gSqm(Me.TableKey)
+            Dim counter As Integer = -1
+            writer.mPKP9gSqm(Me.Rows.Count)
+
+            For Each item As Row In Me.Rows
+                'Row key must be an increasing value.
+                Dim cmp As Integer = item.KeyValue
+                ' Row keys must strictly increase, and the first key must be 0 or more because the
+                ' counter starts at -1. Example: keys 0, 3, 7 pass, while 0, 3, 3 throws at the
+                ' second 3. The throw happens after the row count and the earlier rows are already
+                ' in the stream.
+                If (cmp <= counter) Then
+                    Throw New ArgumentException(String.Format("The {0} has invalid increasing row key sequence. {1} found after {2}", Me.Name, cmp, counter))
+                Else
+                    counter = cmp
+                End If
+
+                writer.mPKP9gSqm(cmp)
+
+                ' A presence flag comes first, and the key or actor list follows only when the
+                ' flag is True.
+                If (item.HasAppearance3DOverride) Then
+                    writer.bmk(True)
+                    writer.RqTF9GWlD(item.Appearance3DOverride.Key)
+                Else
+                    writer.bmk(False)
+                End If
+
+                If (item.HasReferenceGeometry) Then
+                    writer.bmk(True)
+                    ' ActorCount is written before the ActorKeys are enumerated, so the number of
+                    ' keys written must equal that count.
+                    writer.mPKP9gSqm(item.ReferenceGeometry.ActorCount)
+                    For Each currentRowKey In item.ReferenceGeometry.ActorKeys
+                        writer.mPKP9gSqm(currentRowKey.Value)
+                    Next
+                Else
+                    writer.bmk(False)
+                End If
+            Next
+        End Sub
+
+
+        ''' <summary>
+        ''' Serializes the cells of all rows of this table.
+        ''' </summary>
+        ''' <param name="writer">Represents the target <see cref="StreamSectionWriter"/> for the serialization process of <see cref="Cell"/>s.</param>
+        ''' <remarks></remarks>
+        Friend Sub SerializeCells(ByVal writer As StreamSectionWriter)
+
+            writer.mPKP9gSqm(Me.TableKey)
+            writer.mPKP9gSqm(Me.Rows.Count)
+
+            Dim theCell As Cell
+            Dim columnCellsMarked As List(Of Cell)
+
+            For Each theRow As Row In Me.Rows
+
+                ' The list is sized to the row's cell count, which is an upper bound on how many
+                ' cells get marked.
+                writer.mPKP9gSqm(theRow.KeyValue)
+                'Me should not do, but it is easier to store superset than go through all rows and find number.
+                columnCellsMarked = New List(Of Cell)(theRow.Cells.Count)
+
+                'Go through the list of cells. It is vital to understand that structure.
+                For Each theCell In theRow.Cells
+                    'Cells of ReferencedBy columns are not serialized.
+                    If (theCell.Column.ColumnType = ColumnType.ReferencedBy) Then
+                        ' Cells of ReferencedBy columns are left out, as are Unavailable cells and
+                        ' Available cells whose value has no items. A cell with any other status
+                        ' is written without a value, because only Available cells append their
+                        ' value below.
+                        Continue For
+                    End If
+
+                    'Check if a column is available but the cell is not for it the this cell is not serialized.
+                    If (theCell.Status = CellStatus.Unavailable) Then
+                        Continue For
+                    End If
+
+                    'Available cells are serialized only when they contain any value.
+                    If (theCell.Status = CellStatus.Available) Then
+                        If (theCell.Value.Count > 0) Then
+                            columnCellsMarked.Add(theCell)
+                        End If
+                    Else
+                        columnCellsMarked.Add(theCell)
+                    End If
+                Next
+                'Column and the number of cells.
+                writer.mPKP9gSqm(columnCellsMarked.Count)
+                ' For each marked cell the order is: column value, type name, status, then the
+                ' value only when the status is Available. This order must match the order the
+                ' cells are read back.
+                For Each markedCell As Cell In columnCellsMarked
+                    With writer
+                        .mPKP9gSqm(markedCell.Column.HkBSkLbCd())
+                        .RqTF9GWlD(markedCell.TypeName)
+                        .mPKP9gSqm(markedCell.Status)
+                        If (markedCell.Status = CellStatus.Available) Then
+                            markedCell.Value.AppendToStreamSection(writer, True)
+                        End If
+                    End With
+                Next
+            Next
+        End Sub
+
+#End Region
+
+#Region "Optimization"
+
+        ''' <summary>
+        ''' The base class has nothing to optimize and reports 0.
+        ''' </summary>
+        Public Overridable Function Optimize() As Long
+            Return 0
+        End Function
+
+#End Region
+
+#Region " IDisposable Support "
+
+        Public ReadOnly Property IsDisposed() As Boolean
+            Get
+                Return m_Disposed
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Releases all resources referenced by this object.
+        ''' </summary>
+        Public Overridable Sub Dispose() Implements IDisposable.Dispose
+            ' A second call returns at once.
+            If (Me.IsDisposed) Then
+                Return
+            End If
+
+            'Free up all columns.
+            Me.m_Columns.SXca8vI8c()
+            Me.m_Columns = Nothing
+
+            Me.m_Identities.uil2FYcqp()
+            Me.m_Identities = Nothing
+
+            Me.m_Classifications.oUgpNOdhO()
+            Me.m_Classifications = Nothing
+
+            Me.m_Appearance3DOverride = Nothing
+
+            ' Unlike DisposeAll and DisposeCopy, only this path removes the table from
+            ' Model.Tables and calls j0w1uFb6n with its key.
+            Me.Model.Tables.ael(Me)
+            Me.Model.j0w1uFb6n(Me.Key)
+
+            'Call the base dispose to release memory consumption of module predecesor.
+            'Set the object as disposed object. Next dispose calls are now useless and
+            'simply stops without notice.
+            Me.DisposeBase()
+
+            ' The flag is set last, so everything above, including removal from the model's table
+            ' collection, still runs while members that call CheckDisposed work.
+            Me.m_Disposed = True
+        End Sub
+
+        ''' <summary>
+        ''' There is no disposed guard here. A second call reaches Me.Columns, which throws
+        ''' ObjectDisposedException.
+        ''' </summary>
+        Friend Overridable Sub DisposeAll()
+            Me.Columns.akt()
+            Me.m_Columns = Nothing
+
+            Me.m_Identities.oUgpNOdhO()
+            Me.m_Identities = Nothing
+
+            Me.m_Classifications.FxkoEfSia()
+            Me.m_Classifications = Nothing
+
+            Me.m_Appearance3DOverride = Nothing
+
+            Me.DisposeBase()
+
+            Me.m_Disposed = True
+        End Sub
+
+        Friend Overridable Sub DisposeCopy()
+            ' This only drops references. The collections themselves get no clearing call, so any
+            ' other holder of them keeps their content.
+            Me.m_Columns = Nothing
+
+            Me.m_Identities = Nothing
+
+            Me.m_Classifications = Nothing
+
+            Me.m_Appearance3DOverride = Nothing
+
+            Me.DisposeBase()
+
+            Me.m_Disposed = True
+        End Sub
+
+        Protected Sub CheckDisposed()
+            If (Me.IsDisposed) Then
+                Throw New ObjectDisposedException(Me.GetType.FullName)
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

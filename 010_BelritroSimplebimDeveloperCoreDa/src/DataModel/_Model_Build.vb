@@ -1,0 +1,5 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.Geometry
+
+Namespace DataModel
+
+End Namespace

@@ -1,0 +1,19 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace DataModelView
+
+    ''' <summary>
+    ''' Adds to the data-model cell change whether the changed cell's row is filtered in.
+    ''' </summary>
+    Public Class CellValueChangeEventArgs
+        Inherits DataModel.CellValueChangeEventArgs
+
+        ''' <summary>
+        '''     Gets whether the <see cref="Cell.Row">Cell.Row</see> is filtered
+        '''     in.
+        ''' </summary>
+        Public ReadOnly Property IsRowFilteredIn As Boolean
+
+    End Class
+
+End Namespace

@@ -1,0 +1,88 @@
+'Ignore Spelling: Enumerable
+
+Imports System.Collections.Generic
+
+Namespace DataModelView
+
+    ''' <summary>
+    ''' Walks the table's in-scope rows and yields only those the table reports as in scope when
+    ''' each is reached.
+    ''' </summary>
+    Public Class FilteredInRowEnumerator
+
+        Implements IEnumerator(Of RowView)
+
+
+        Friend Sub New(table As TableView)
+            MyBase.New
+            Me.Table = table
+            ' The cast throws InvalidCastException if InScopeRows is not a
+            ' TableViewInScopeRowCollection.
+            Me.Rows = CType(table.InScopeRows, TableViewInScopeRowCollection)
+            Me.Enumerable = Me.Rows.GetEnumerator
+        End Sub
+
+
+        Private Table As TableView
+
+
+        Private Rows As TableViewInScopeRowCollection
+
+
+        Private Enumerable As IEnumerator(Of RowView)
+
+
+        Public ReadOnly Property Current As RowView Implements IEnumerator(Of RowView).Current
+            Get
+                Return Me.Enumerable.Current
+            End Get
+        End Property
+
+        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
+            Get
+                Return Me.Current
+            End Get
+        End Property
+
+        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+            While Me.Enumerable.MoveNext
+                ' The scope test runs per step, so filter changes during a walk affect the rows
+                ' still to come.
+                If Me.Table.IsInScopeRow(Me.Enumerable.Current) Then Return True
+            End While
+            ' Reached once the underlying rows run out; Current is meaningful only after a True
+            ' result.
+            Return False
+        End Function
+
+        Public Sub Reset() Implements IEnumerator.Reset
+            ' A fresh enumerator from the same collection replaces the old one rather than
+            ' rewinding it.
+            Me.Enumerable = Me.Rows.GetEnumerator
+        End Sub
+
+
+        Protected Overridable Sub Dispose(disposing As Boolean)
+            If Not Me.Disposed Then
+                If disposing Then
+                    ' Once the references are cleared, Reset and MoveNext cannot be used on this
+                    ' instance.
+                    Me.Rows = Nothing
+                    Me.Table = Nothing
+                End If
+            End If
+            Me.Disposed = True
+        End Sub
+
+
+        <System.Diagnostics.CodeAnalysis.SuppressMessage("Design", "CA1063:Implement IDisposable Correctly")>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Me.Dispose(True)
+            GC.SuppressFinalize(Me)
+        End Sub
+
+        Private Disposed As Boolean
+
+    End Class
+
+End Namespace

@@ -1,0 +1,255 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Namespace DataModelView
+
+    Partial Public MustInherit Class ModelView : Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of ModelView)
+
+        Private _modelRevision As Integer
+        Private _inScopeTables As ModelViewInscopeTableCollection
+        Private _filteredInTables As ModelViewFilteredInTableCollection
+        Private _tableClassifications As TableViewClassificationCollection
+        Private _aliases As Dictionary(Of Integer, Integer)
+        Private _classificationLookupCache As Dictionary(Of Integer, Integer)
+        Private _groups As ModelViewInScopeGroupCollection
+        Private _filteredInGroups As ModelViewFilteredInGroupCollection
+        Private _actorAppearance3D As ActorAppearance
+        Private _actorAppearance2D As ActorAppearance
+        Private _maxUnit As Integer
+
+#Region " Reload logic "
+
+        Protected Overridable Sub BeforeReloadModel()
+        End Sub
+
+        Protected Overridable Sub AfterReloadModel()
+        End Sub
+
+        ''' <summary>
+        ''' Rebuilds every view collection and actor link from scratch. Events are held for the
+        ''' whole rebuild so listeners never see a half-built view.
+        ''' </summary>
+        Private Sub ReloadModel(ByVal m As Model)
+            Dim c As Identification.ClassificationBase = Nothing
+            ' Held until the matching ResumeEvents at the end; any exit between them leaves events
+            ' suspended.
+            Me.SuspendEvents(False)
+            Me.EstablishRowLookupCache(m)
+            ' Records which model revision this view was built from.
+            Me._modelRevision = Me.Model.Revision
+            Me._inScopeTables = New ModelViewInscopeTableCollection(Me, m.Tables.Count)
+            Me._filteredInTables = New ModelViewFilteredInTableCollection(Me)
+            Me._tableClassifications = New TableViewClassificationCollection(Me)
+            Me._aliases = New Dictionary(Of Integer, Integer)
+            Me._classificationLookupCache = New Dictionary(Of Integer, Integer)
+            Me._groups = New ModelViewInScopeGroupCollection(Me)
+            Me._filteredInGroups = New ModelViewFilteredInGroupCollection(Me)
+            Me._actorAppearance3D = New ActorAppearance()
+            Me._actorAppearance2D = New ActorAppearance()
+            Me.ResetActorHistories()
+            ' Only tables for which getTableView returns a view become in scope; the rest are left
+            ' out.
+            For Each p As Table In Me.Model.Tables
+                Dim v As TableView = Me.getTableView(p)
+                If v IsNot Nothing Then
+                    Me._inScopeTables.Add(v)
+                End If
+            Next
+            ' Sorted before attaching so the in-scope tables are attached in sorted order.
+            Me._inScopeTables.Sort()
+            Me.AttachInScopeTables(Me._inScopeTables)
+            ' With no classification, every in-scope row with geometry is linked to each of its 3D
+            ' and 2D actors.
+            If Me.Classify Is Nothing OrElse Me.Classify.Classification Is Nothing Then
+                Me._maxUnit = 0
+                For Each t As TableView In Me._inScopeTables
+                    For Each r As RowView In t.InScopeRows
+                        If r.Has3DReferenceGeometry Then
+                            For Each ak As Identification.Actor3DKey In r.Row.ReferenceGeometry3D.ActorKeys
+                                SetReference(ak.Value, r, Me._actorAppearance3D)
+                            Next
+                        End If
+                        If r.Has2DReferenceGeometry Then
+                            For Each ak As Identification.Actor2DKey In r.Row.ReferenceGeometry2D.ActorKeys
+                                SetReference(ak.Value, r, Me._actorAppearance2D)
+                            Next
+                        End If
+                    Next
+                Next
+            Else
+                ' First pass links only rows that pass CheckFitness against the classification
+                ' root. These links win because the second pass skips actors already linked.
+                c = Me.Classify.Classification.Root
+                For Each t As TableView In Me._inScopeTables
+                    Me._maxUnit = 0
+                    For Each r As RowView In t.InScopeRows
+                        If r.Has3DReferenceGeometry AndAlso CheckFitness(t.Table, c, r) Then
+                            For Each ak As Identification.Actor3DKey In r.Row.ReferenceGeometry3D.ActorKeys
+                                SetReference(ak.Value, r, Me._actorAppearance3D)
+                            Next
+                        End If
+                        If r.Has2DReferenceGeometry AndAlso CheckFitness(t.Table, c, r) Then
+                            For Each ak As Identification.Actor2DKey In r.Row.ReferenceGeometry2D.ActorKeys
+                                SetReference(ak.Value, r, Me._actorAppearance2D)
+                            Next
+                        End If
+                    Next
+                Next
+                ' Second pass links the actors the first pass left out to any in-scope row that
+                ' references them, so no actor with an in-scope row stays unlinked.
+                For Each t As TableView In Me._inScopeTables
+                    For Each r As RowView In t.InScopeRows
+                        If r.Has3DReferenceGeometry Then
+                            For Each ak As Identification.Actor3DKey In r.Row.ReferenceGeometry3D.ActorKeys
+                                If Not Me._actorAppearance3D.ContainsKey(ak.Value) Then
+                                    SetReference(ak.Value, r, Me._actorAppearance3D)
+                                End If
+                            Next
+                        End If
+                        If r.Has2DReferenceGeometry Then
+                            For Each ak As Identification.Actor2DKey In r.Row.ReferenceGeometry2D.ActorKeys
+                                If Not Me._actorAppearance2D.ContainsKey(ak.Value) Then
+                                    SetReference(ak.Value, r, Me._actorAppearance2D)
+                                End If
+                            Next
+                        End If
+                    Next
+                Next
+            End If
+            Me.ResumeEvents(False)
+        End Sub
+
+#End Region
+
+#Region " Forward Model Change Events "
+
+        Friend Sub forwardModelChangeEvent(ByVal e As ModelChangeEventArgs)
+            ' Passes on a new args object built from the model's, not the model's own instance.
+            Me.OnModelChanged(New ModelChangeEventArgs(e))
+        End Sub
+
+        Protected Overridable Sub ResolveModelChangeDependencies(ByVal e As ModelChangeEventArgs)
+
+        End Sub
+
+#End Region
+
+#Region " ModelTableCollection Change Events "
+
+        Friend Sub HandleTableAdded(ByVal e As Table)
+            Dim v As TableView = Me.getTableView(e)
+            ' Tables that getTableView rejects are ignored.
+            If v IsNot Nothing Then Me.InScopeTables.Add(v)
+        End Sub
+
+        Friend Sub HandleTableKeyRemoved(ByVal e As Identification.TableKey)
+            Me.InScopeTables.Remove(e.Value)
+        End Sub
+
+#End Region
+
+#Region " TableCollection Change Events "
+
+        ''' <summary>
+        ''' Any change to a table's type, descriptiveness or classification runs the same scope and
+        ''' filter check; the changed identity or classification argument is not used.
+        ''' </summary>
+        Friend Sub HandleTableRaisedTypeOrDescriptivenessChanged(ByVal e As Table, ByVal a As Identification.IdentityBase)
+            Me.handleTableTypeChanged(e)
+        End Sub
+
+        Friend Sub HandleTableTypeChanged(ByVal e As Table, ByVal a As Identification.IdentityBase)
+            Me.handleTableTypeChanged(e)
+        End Sub
+
+        Friend Sub HandleTableClassificationChanged(ByVal e As Table, ByVal a As Identification.ClassificationBase)
+            Me.handleTableTypeChanged(e)
+        End Sub
+
+        Friend Sub HandleTableUsedToClassifyChanged(ByVal e As Table, ByVal a As Identification.ClassificationBase)
+            Me.handleTableTypeChanged(e)
+        End Sub
+
+        ''' <summary>
+        ''' getTableView returning Nothing means the table no longer belongs in this view.
+        ''' </summary>
+        Private Sub handleTableTypeChanged(ByVal t As Table)
+            Dim tv As TableView = Nothing
+            tv = Me.getTableView(t)
+            If Me.InScopeTables.Contains(t.Key) Then
+                If tv IsNot Nothing Then
+                    ' Uses the existing in-scope view instead of the fresh one, so its current
+                    ' filter state is kept.
+                    tv = Me.InScopeTables(t.Key)
+                    ' SetTableFilteredIn is called only when the filter result differs from the
+                    ' current state.
+                    If tv.IsFilteredIn Then
+                        If Not Me.PassesTableFilter(tv) Then
+                            SetTableFilteredIn(tv, False)
+                        End If
+                    Else
+                        If Me.PassesTableFilter(tv) Then
+                            SetTableFilteredIn(tv, True)
+                        End If
+                    End If
+                Else
+                    Me.InScopeTables.Remove(t.Key)
+                End If
+            Else
+                ' A table that was out of scope and now qualifies is added.
+                If tv IsNot Nothing Then
+                    Me.InScopeTables.Add(tv)
+                End If
+            End If
+        End Sub
+#End Region
+
+#Region " Column(Base) Collection Change Events "
+
+        Friend Sub HandleColumnBaseAdded(ByVal e As ColumnBase)
+            Dim tv As TableView = Nothing
+            tv = Me.InScopeTables(e.TableKey)
+
+            ' Nothing means the column's table is not in scope, so the column is ignored.
+            If tv IsNot Nothing Then
+                tv.AddColumn(e)
+            End If
+        End Sub
+
+        Friend Sub HandleColumnBaseKeyRemoved(ByVal tK As Identification.TableKey, ByVal e As Identification.ColumnKey)
+            Dim tv As TableView = Nothing
+            Dim cv As ColumnView = Nothing
+            ' Both lookups must succeed; removing a column of an out-of-scope table, or a column
+            ' not in scope, does nothing.
+            If Me.InScopeTables.tryGetValue(tK.Value, tv) Then
+                If DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).tryGetValue(e.Value, cv) Then
+                    DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).Remove(e.Value)
+                End If
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' All column type and classification changes take the same path; the argument is not used.
+        ''' </summary>
+        Friend Sub HandleColumnBaseRaisedTypeOrDescriptivenessChanged(e As ColumnBase, a As Identification.IdentityBase)
+            Me.handleColumnTypeChanged(e)
+        End Sub
+
+        Friend Sub HandleColumnBaseTypeChanged(e As ColumnBase, a As Identification.IdentityBase)
+            Me.handleColumnTypeChanged(e)
+        End Sub
+
+        Friend Sub HandleColumnBaseClassificationChanged(e As ColumnBase, a As Identification.ClassificationBase)
+            Me.handleColumnTypeChanged(e)
+        End Sub
+
+        Friend Sub HandleColumnBaseUsedToClassifyChanged(e As ColumnBase, a As Identification.ClassificationBase)
+            Me.handleColumnTypeChanged(e)
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

@@ -1,0 +1,316 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+
+Namespace DataModelView
+
+    ''' <summary>
+    ''' Represents abstract ModelView - maintains a Model, allows for tables/grouing/filtering/data
+    ''' selection ...
+    ''' </summary>
+    Partial Public MustInherit Class ModelView
+        Implements IDisposable
+        Implements ReferenceGeometry.IWithAppearance3D
+        Implements IComparable(Of ModelView)
+
+#Region "Fields"
+        ''' <summary>
+        ''' the cached model key.
+        ''' </summary>
+        Private yAgjVXDuTJ As Integer
+
+        Private apx As ModelViewInscopeTableCollection
+
+        Private kOLjwJTFO3 As ModelViewFilteredInTableCollection
+
+        Private ebvjIyJq56 As TableViewClassificationCollection
+
+        Private Ky1jeSq02t As Dictionary(Of Integer, Integer)
+
+        Private pq4jAPkeR3 As Dictionary(Of Integer, Integer)
+
+        ''' <summary>
+        ''' The InscopeGroups.
+        ''' </summary>
+        ''' <remarks></remarks>
+        Private orRjk3Z2u9 As ModelViewInScopeGroupCollection
+
+        ''' <summary>
+        ''' The FilteredInGroups.
+        ''' </summary>
+        ''' <remarks></remarks>
+        Private e42jCnGyC3 As ModelViewFilteredInGroupCollection
+
+        'InscopeActors
+        Private apy As Dictionary(Of ActorKey, RowView)
+
+        Private Z47jy48xnY As Integer
+
+#End Region
+
+#Region "Methods"
+
+#Region "Model maintenance"
+        Protected Overridable Sub BeforeReloadModel()
+
+        End Sub
+
+        Protected Overridable Sub AfterReloadModel()
+
+        End Sub
+
+        Private Sub ReloadModel(ByVal newModel As DataModel.Model)
+            Dim key As ActorKey = Nothing
+            Dim modelTable As DataModel.Table = Nothing
+            Dim classification As ClassificationBase = Nothing
+            Dim view As TableView = Nothing
+            Dim row As RowView
+
+            ' When activation 688 is set, the reload does nothing, so the current model, key and
+            ' collections stay as they were.
+            If ActivationManager.Instance.IsActivated(688) Then
+                Return
+            End If
+
+            OnReloadingModel(False)
+            SetModel(newModel)
+            ' Read after SetModel, so the cached key belongs to the new model.
+            yAgjVXDuTJ = Model.ModelKey.Value
+            ' Every lookup is rebuilt from scratch before ReloadColumns, so no table, group or
+            ' actor from the old model survives the reload.
+            apx = New ModelViewInscopeTableCollection(Me, newModel.Tables)
+            kOLjwJTFO3 = New ModelViewFilteredInTableCollection(Me)
+            ebvjIyJq56 = New TableViewClassificationCollection(Me)
+
+            Ky1jeSq02t = New Dictionary(Of Integer, Integer)
+            pq4jAPkeR3 = New Dictionary(Of Integer, Integer)
+
+            orRjk3Z2u9 = New ModelViewInScopeGroupCollection(Me)
+            e42jCnGyC3 = New ModelViewFilteredInGroupCollection(Me)
+            apy = New Dictionary(Of ActorKey, RowView)
+
+            ReloadColumns()
+
+            ' Tables that already have a view are taken out of the in-scope collection before it
+            ' is sorted and registered.
+            For Each modelTable In Model.Tables
+                view = GetView(modelTable)
+                If view IsNot Nothing Then
+                    apx.Remove(view)
+                End If
+            Next
+
+            apx.Sort()
+            RegisterInscopeTables(apx)
+
+            ' With a classification scope filter the actor lookup is filled in two passes. Rows
+            ' matching the classification go first, then any other referenced row fills only keys
+            ' still missing, so a matching row always wins a shared actor key.
+            If ScopeFilter IsNot Nothing AndAlso ScopeFilter.Classification IsNot Nothing Then
+                classification = ScopeFilter.Classification.Identity
+
+                For Each view In apx
+                    ' Reset for each view here, but only once for all views when there is no
+                    ' classification filter.
+                    Z47jy48xnY = 0
+                    For Each row In view.Rows
+                        If row.IsReferenced AndAlso view.Classifier.Contains(classification, row) Then
+                            For Each key In row.DataRow.ReferenceGeometry.ActorKeys
+                                AddInscopeActor(key, row)
+                            Next
+                        End If
+                    Next
+                Next
+
+                For Each view In apx
+                    For Each row In view.Rows
+                        If row.IsReferenced Then
+                            For Each key In row.DataRow.ReferenceGeometry.ActorKeys
+                                If Not apy.ContainsKey(key) Then
+                                    AddInscopeActor(key, row)
+                                End If
+                            Next
+                        End If
+                    Next
+                Next
+            Else
+                Z47jy48xnY = 0
+
+                ' Views are visited in sorted order, so the first referenced row holding a key
+                ' keeps it.
+                For Each view In apx
+                    For Each row In view.Rows
+                        If row.IsReferenced Then
+                            For Each key In row.DataRow.ReferenceGeometry.ActorKeys
+                                If Not apy.ContainsKey(key) Then
+                                    AddInscopeActor(key, row)
+                                End If
+                            Next
+                        End If
+                    Next
+                Next
+            End If
+
+            OnModelReloaded(False)
+        End Sub
+
+        ''' <summary>
+        ''' Resolves changes in the <paramref name="e">Model</paramref> after a call to the ModelView.BeginChange method
+        ''' </summary>
+        Friend Sub OnModelChange(ByVal e As DataModel.ModelChangeEventArgs)
+            ' Overrides receive a new args object built from e, not e itself.
+            ResolveModelChangeDependencies(New DataModel.ModelChangeEventArgs(e))
+        End Sub
+
+        Protected Overridable Sub ResolveModelChangeDependencies(ByVal e As DataModel.ModelChangeEventArgs)
+
+        End Sub
+
+#End Region
+
+#Region "Inscope table collection handling"
+        Friend Sub OnRemovingTable(ByVal modelTable As DataModel.Table)
+            Dim view As TableView = Nothing
+            view = GetView(modelTable)
+            If view IsNot Nothing Then
+                InscopeTables.Remove(view)
+            End If
+        End Sub
+
+        Friend Sub OnRemovingTable(ByVal key As TableKey)
+            InscopeTables.RemoveViewByTable(key.Value)
+        End Sub
+
+        Friend Sub OnAddingObject(ByVal modelTable As DataModel.Table, ByVal actor As IdentityBase)
+            RefreshInscopeTable(modelTable)
+        End Sub
+
+        'Changed
+        Friend Sub OnChangingObject(ByVal modelTable As DataModel.Table, ByVal actor As IdentityBase)
+            RefreshInscopeTable(modelTable)
+        End Sub
+
+        Friend Sub OnApplyingClassification(ByVal modelTable As DataModel.Table, ByVal classification As ClassificationBase)
+            RefreshInscopeTable(modelTable)
+        End Sub
+
+        'Changed
+        Friend Sub OnChangingClassification(ByVal modelTable As DataModel.Table, ByVal classification As ClassificationBase)
+            RefreshInscopeTable(modelTable)
+        End Sub
+
+        Private Sub RefreshInscopeTable(ByVal modelTable As DataModel.Table)
+            Dim view As TableView = Nothing
+
+            ' Unless activation 692 is set, table changes leave the in-scope views untouched.
+            If ActivationManager.Instance.IsActivated(692) Then
+                view = GetView(modelTable)
+
+                If InscopeTables.ContainsKey(modelTable.UniqueID) Then
+                    If view IsNot Nothing Then
+                        view = InscopeTables(modelTable.UniqueID)
+                        ' Rows are refreshed only when a view's materialized state no longer
+                        ' matches whether it is in scope. A materialized view that dropped out is
+                        ' refreshed with False, and an unmaterialized view that came into scope is
+                        ' refreshed with True.
+                        If view.IsMaterialized Then
+                            If Not IsInscope(view) Then
+                                RefreshRowItems(view, False)
+                            End If
+                        Else
+                            If IsInscope(view) Then
+                                RefreshRowItems(view, True)
+                            End If
+                        End If
+                    Else
+                        ' Listed as in scope but no view exists for the table, so its entry is
+                        ' removed by table ID.
+                        InscopeTables.RemoveViewByTable(modelTable.UniqueID)
+                    End If
+                Else
+                    ' A view for a table that is not listed as in scope is removed.
+                    If view IsNot Nothing Then
+                        InscopeTables.Remove(view)
+                    End If
+                End If
+            End If
+        End Sub
+
+#End Region
+
+#Region "Inscope column management"
+
+        Friend Sub OnAddingColumn(ByVal column As DataModel.ColumnBase)
+            Dim view As TableView = Nothing
+            view = InscopeTables(column.ParentTable.UniqueID)
+            If view IsNot Nothing Then
+                view.AddColumn(column)
+            End If
+        End Sub
+
+        Friend Sub OnChangingColumn(ByVal tblKey As TableKey, ByVal colKey As ColumnKey)
+            Dim cv As ColumnView = Nothing
+            Dim tv As TableView = Nothing
+            If InscopeTables.TryGetTable(tblKey.Value, tv) Then
+                ' Columns must be a TableViewInscopeColumnCollection for this lookup. The column
+                ' is removed only when this view shows it.
+                If TryCast(tv.Columns, TableViewInscopeColumnCollection).TryGetColumn(colKey.Value, cv) Then
+                    tv.Columns.RemoveColumn(colKey.Value)
+                End If
+            End If
+        End Sub
+
+        Friend Sub OnRemovingColumn(ByVal column As DataModel.ColumnBase, ByVal actor As IdentityBase)
+            RefreshInscopeColumn(column)
+        End Sub
+
+        Friend Sub OnChangingColumn(ByVal column As DataModel.ColumnBase, ByVal actor As IdentityBase)
+            RefreshInscopeColumn(column)
+        End Sub
+
+        Friend Sub OnInsertingColumn(ByVal column As DataModel.ColumnBase, ByVal actor As ClassificationBase)
+            RefreshInscopeColumn(column)
+        End Sub
+
+        Friend Sub OnChangingColumn(ByVal column As DataModel.ColumnBase, ByVal actor As ClassificationBase)
+            RefreshInscopeColumn(column)
+        End Sub
+
+        Friend Sub OnColumnConverted(ByVal e As DataModel.ColumnConvertedEventArgs)
+            Dim colview As ColumnView = Nothing
+            Dim tlView As TableView = Nothing
+
+            ' Looks in the in-scope collection field directly. The table view is told about the
+            ' conversion before the column view.
+            If apx.TryGetTable(e.OldColumn.ParentTable.UniqueID, tlView) Then
+                tlView.OnColumnConverted(e.OldColumn)
+                If TryCast(tlView.Columns, TableViewInscopeColumnCollection).TryGetColumn(e.OldColumn, colview) Then
+                    colview.OnColumnConverted()
+                End If
+            End If
+        End Sub
+
+        Private Sub RefreshInscopeColumn(ByVal column As DataModel.ColumnBase)
+            Dim shouldShow As Boolean
+            Dim view As TableView = Nothing
+            Dim isShown As Boolean
+
+            If InscopeTables.TryGetTable(column.ParentTable, view) Then
+                shouldShow = view.IncludesColumn(column)
+                isShown = view.Columns.Contains(column)
+
+                ' The column is added or removed only when shown and wanted differ, so a column
+                ' already in the right state is never added twice or removed again.
+                If shouldShow AndAlso Not isShown Then
+                    view.AddColumn(column)
+                ElseIf Not shouldShow AndAlso isShown Then
+                    view.Columns.RemoveColumn(column.UniqueID)
+                End If
+            End If
+        End Sub
+
+#End Region
+
+#End Region
+
+    End Class
+End Namespace

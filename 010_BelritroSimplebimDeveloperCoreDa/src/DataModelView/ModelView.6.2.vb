@@ -1,0 +1,132 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.simplebim.Developer.Core.DataCube.Configuration
+Imports System.ComponentModel
+Imports Belritro.simplebim.Developer.Core.Application
+
+Namespace DataModelView
+
+    Partial Public MustInherit Class ModelView
+
+#Region "Private Context Methods"
+
+        Friend Sub RoutingToTableView(row As Row)
+            ' Every in-scope table view whose PartOfTable is the row's own table object is
+            ' notified, so one row can reach several views. If none match, the row is ignored.
+            For Each tv As TableView In (From mvw In InscopeTableCollection Where mvw.PartOfTable Is row.Table)
+                tv.ProcRowAdded(row)
+            Next
+        End Sub
+
+        Friend Sub RoutingToTableView(rfv As ReferenceValue)
+            ' This overload matches views on Table, while the row overload matches on PartOfTable.
+            ' Every matching in-scope view is notified, and none if nothing matches.
+            For Each tv As TableView In (From mvw In InscopeTableCollection Where mvw.Table Is rfv.Table)
+                tv.ProcRowValueAdded(rfv)
+            Next
+        End Sub
+
+
+        Friend Sub RoutingToTableView(cve As CellValueChangeEventArgs)
+            Dim tview As TableView = Nothing
+            ' A change in a table with no in-scope view, or in a column with no in-scope column
+            ' view, is ignored.
+            If InscopeTableCollection.TryGet(cve.Table, tview) Then
+                Dim cview As ColumnView = Nothing
+                ' The column view is notified only if its column is the same object (Is, not
+                ' equality) as the first column in the table's current columns with the same
+                ' TransientRefId.
+                If tview.InscopeColumns.TryGet(cve.Column, cview) AndAlso cview.PartOfColumn Is (From cl In tview.PartOfTable.ColumnCollection Where cl.TransientRefId.Equals(cve.Column.TransientRefId)).FirstOrDefault Then
+                    cview.ProcCellValueChanged(cve)
+                End If
+            End If
+        End Sub
+
+        Friend Sub RoutingToRowViewGroups(rge As RowGroupRemovedEventArgs)
+            ' The group is removed using the RowGroup object itself as the key, unlike the replace
+            ' route, which looks up by TransientRefId.
+            Me.InscopeGroupCollection.Remove(rge.RowGroup)
+        End Sub
+        Friend Sub RoutingToRowViewGroups(rge As RowGroupReplacedEventArgs)
+            Dim rowgv As RowViewGroup = Nothing
+            ' The group view is found by the group's TransientRefId. A replaced group with no
+            ' in-scope view is ignored.
+            If Me.InscopeGroupCollection.TryGetValue(rge.RowGroup.TransientRefId, rowgv) Then
+                rowgv.ProcGroupReplaced(rge.RowGroup)
+            End If
+        End Sub
+
+
+#End Region
+
+#Region "Events for Table/Property View changes"
+
+
+
+
+
+#Region "Classification respective add/Remove more detailed Events"
+
+
+#End Region
+
+#Region "RowView Events"
+
+
+#End Region
+
+#Region "RowView Group Events"
+
+
+#End Region
+
+#End Region
+
+
+        ''' <summary>
+        ''' Remark: Dirty hack to avoid declaration of Events in Partial Classes :-(
+        '''  </summary>
+        Public Sub ModelViewConfigurationChanged()
+            ' CheckEventClearing runs before the change is raised, so its effect on the suspension
+            ' flags applies to this notification.
+            CheckEventClearing()
+            OnModelViewChanged(True)
+        End Sub
+
+        ''' <summary>
+        ''' Despite its name, this is a Boolean and holds no count.
+        ''' </summary>
+        Private _SuspendEventTimes As Boolean
+        Private _SuspendCollectEvents As Boolean
+        Private _CollectedModelChangedEvent As ModelViewChangeEventArgs
+        Private _IsInEventsClearing As Boolean
+        ReadOnly Property IsSuspendedEvents As Boolean
+            Get
+                ' CheckEventClearing runs before the flags are read, so reading this property is
+                ' not free of side effects.
+                CheckEventClearing()
+                ' Events count as suspended while explicitly suspended and also while events are
+                ' being cleared. Or evaluates both operands, and both are plain fields.
+                Return _SuspendEventTimes Or _IsInEventsClearing
+            End Get
+        End Property
+
+        ''' <param name="collectEvents">if true, all ModelView Changed Events are colleted and merged and handed back at the end of Suspend Event mode</param>
+        Public Sub SuspendEvents(collectEvents As Boolean)
+            CheckEventClearing()
+            ' This is a single flag, not a counter: nested SuspendEvents calls do not stack, and
+            ' one resume ends them all.
+            Me._SuspendEventTimes = True
+            ' When collectEvents is False, any earlier collecting mode and its collected arguments
+            ' are left unchanged.
+            If collectEvents Then
+                ' Every collecting call starts a new, empty collection, so changes collected by an
+                ' earlier SuspendEvents call and not yet handed back are dropped.
+                Me._CollectedModelChangedEvent = New ModelViewChangeEventArgs()
+                Me._SuspendCollectEvents = True
+            End If
+        End Sub
+
+    End Class
+End Namespace

@@ -1,0 +1,265 @@
+Namespace DataModelView
+
+    Partial Public MustInherit Class ModelView
+
+#Region "Private Fields"
+
+        Private _eIsAlive As Boolean
+
+        Private _suspendEvents As Boolean
+
+        Private _configurationChanged As Boolean
+
+        ''' <summary>
+        ''' Non-null whenever _configurationChanged is True: both are set together on suspend and
+        ''' cleared together when the collected notice is raised. The Raise* methods add to it only
+        ''' under that flag.
+        ''' </summary>
+        Private _modelViewChangedEventHandlings As ModelViewChangeEventArgs
+
+#End Region
+
+#Region "Public Methods"
+
+        ''' <summary>
+        ''' Raises the collected notice even when nothing was collected. RaisePendingEvents raises
+        ''' it only when the collection is non-empty.
+        ''' </summary>
+        Public Sub ResumeEvents(ByVal configurationChanged As Boolean)
+            Call CheckDisposed()
+
+            Me._eIsAlive = False
+            ' The counter is bumped before the notice is raised, so handlers already see the new
+            ' count.
+            If configurationChanged Then
+                Call IncrementConfigurationModificationCounter()
+            End If
+
+            If Me._configurationChanged Then
+                ' The flag is cleared before raising, so changes made by a handler are not added
+                ' to the collection being delivered.
+                Me._configurationChanged = False
+                RaiseEvent ModelViewChanged(Me, Me._modelViewChangedEventHandlings)
+                Me._modelViewChangedEventHandlings = Nothing
+            End If
+        End Sub
+
+#End Region
+
+#Region "Friend Methods"
+
+        ''' <summary>
+        ''' With collectEvents True, a fresh collection replaces any earlier one, so notices from a
+        ''' previous suspend that were never raised are discarded. With False, later notices are
+        ''' dropped rather than queued.
+        ''' </summary>
+        Friend Sub SuspendEventsInternal(ByVal collectEvents As Boolean)
+            Me._suspendEvents = True
+            If collectEvents Then
+                Me._modelViewChangedEventHandlings = New ModelViewChangeEventArgs()
+                Me._configurationChanged = True
+            Else
+                Me._configurationChanged = False
+                Me._modelViewChangedEventHandlings = Nothing
+            End If
+        End Sub
+
+        Friend Sub RaisePendingEvents()
+            Me._suspendEvents = False
+
+            ' Clearing the flag and nulling the collection returns the Raise* methods to direct
+            ' raising or dropping.
+            If Me._configurationChanged Then
+                Me._configurationChanged = False
+                ' An empty batch raises nothing.
+                If Me._modelViewChangedEventHandlings.ModelViewChangeEvents.Count > 0 Then
+                    RaiseEvent ModelViewChanged(Me, Me._modelViewChangedEventHandlings)
+                End If
+                Me._modelViewChangedEventHandlings = Nothing
+            End If
+        End Sub
+
+        Protected Sub RaiseBeforeModelViewConfigurationChanged()
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent BeforeConfigurationChange(Me, New EventArgs())
+            End If
+        End Sub
+
+        Protected Sub RaiseModelViewConfigurationChanged()
+            ' The counter advances even when the event itself is withheld.
+            Call IncrementConfigurationModificationCounter()
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent ConfigurationChanged(Me, New EventArgs())
+            End If
+        End Sub
+
+        Protected Sub RaiseReferenceGeometryChanged()
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent ReferenceGeometryChanged(Me, New EventArgs())
+            End If
+        End Sub
+
+        Friend Sub RaiseTableAdded(ByVal table As TableView)
+            Dim eventArgs As TableViewAddedEventArgs = Nothing
+
+            ' Event args are built only when they will be raised or collected, which skips the
+            ' IncludesCoreProperties lookup when the notice would be dropped.
+            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+                eventArgs = New TableViewAddedEventArgs(table, Me.IncludesCoreProperties(table))
+
+                If Me.IsConfigurationModeOn Then
+                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                Else
+                    RaiseEvent TableViewAdded(Me, eventArgs)
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Listeners receive only a key built from the index, not the table view.
+        ''' </summary>
+        Friend Sub RaiseTableRemoved(ByVal tableIndex As Integer, ByVal includesCoreProperties As Boolean)
+            Dim tableKey As Identification.TableKey
+            Dim eventArgs As TableViewRemovedEventArgs = Nothing
+
+            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+                tableKey = New Identification.TableKey(tableIndex)
+                eventArgs = New TableViewRemovedEventArgs(tableKey, includesCoreProperties)
+
+                If Me.IsConfigurationModeOn Then
+                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                Else
+                    RaiseEvent TableViewRemoved(Me, eventArgs)
+                End If
+            End If
+
+        End Sub
+
+        Friend Sub RaiseTableClassificationAdded(ByVal classification As Identification.ClassificationBase,
+                                                 ByVal table As TableView)
+
+            ' When in configuration mode without collecting, the notice is dropped.
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent TableClassificationAdded(Me, New TableViewClassificationEventArgs(classification, table, True))
+            ElseIf Me._configurationChanged Then
+                Call Me._modelViewChangedEventHandlings.Add(New TableViewClassificationEventArgs(classification, table, True))
+            End If
+
+        End Sub
+
+        Friend Sub RaiseTableClassificationRemoved(ByVal classification As Identification.ClassificationBase,
+                                                   ByVal table As TableView)
+
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent TableClassificationRemoved(Me, New TableViewClassificationEventArgs(classification, table, False))
+            ElseIf Me._configurationChanged Then
+                Call Me._modelViewChangedEventHandlings.Add(New TableViewClassificationEventArgs(classification, table, False))
+            End If
+
+        End Sub
+
+        Friend Sub RaiseColumnAdded(ByVal column As ColumnView)
+
+            Dim eventArgs As ColumnViewAddedEventArgs
+
+            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+                ' DirectCast throws InvalidCastException if ParentTable is not a TableView.
+                eventArgs = New ColumnViewAddedEventArgs(
+                DirectCast(column.ParentTable, TableView).GetModelViewInternalRef(),
+                column.GetModelViewInternalRef(),
+                DirectCast(column.ParentTable, TableView).IncludesCoreProperties(column))
+
+                If Me.IsConfigurationModeOn Then
+                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                Else
+                    RaiseEvent ColumnViewAdded(Me, eventArgs)
+                End If
+            End If
+
+        End Sub
+
+        Friend Sub RaiseColumnRemoved(ByVal tableIndex As Integer,
+                                      ByVal columnIndex As Integer,
+                                      ByVal includesCoreProperties As Boolean)
+            Dim tableKey As Identification.TableKey
+            Dim eventArgs As ColumnViewRemovedEventArgs
+
+            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+                tableKey = New Identification.TableKey(tableIndex)
+                eventArgs = New ColumnViewRemovedEventArgs(
+                tableKey,
+                New Identification.ColumnKey(columnIndex),
+                includesCoreProperties)
+
+                If Me.IsConfigurationModeOn Then
+                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                Else
+                    RaiseEvent ColumnViewRemoved(Me, eventArgs)
+                End If
+            End If
+        End Sub
+
+        Friend Sub RaiseColumnClassificationAdded(ByVal classification As Identification.ClassificationBase,
+                                                  ByVal column As ColumnView)
+            Dim columns As ColumnViewCollection
+
+            ' A single column is wrapped so listeners always receive a collection, whichever
+            ' overload is called.
+            columns = New ColumnViewCollection()
+
+            Call columns.Add(column)
+            Call RaiseColumnClassificationAdded(classification, columns)
+        End Sub
+
+        Friend Sub RaiseColumnClassificationAdded(ByVal classification As Identification.ClassificationBase,
+                                                  ByVal columns As ColumnViewCollection)
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent ColumnClassificationAdded(Me, New ColumnViewClassificationEventArgs(classification, columns, True))
+            ElseIf Me._configurationChanged Then
+                Call Me._modelViewChangedEventHandlings.Add(New ColumnViewClassificationEventArgs(classification, columns, True))
+            End If
+        End Sub
+
+        Friend Sub RaiseColumnClassificationRemoved(ByVal classification As Identification.ClassificationBase,
+                                                    ByVal column As ColumnView)
+            Dim columns As ColumnViewCollection
+
+            ' A single column is wrapped so listeners always receive a collection, whichever
+            ' overload is called.
+            columns = New ColumnViewCollection()
+
+            Call columns.Add(column)
+            Call RaiseColumnClassificationRemoved(classification, columns)
+        End Sub
+
+        Friend Sub RaiseColumnClassificationRemoved(ByVal classification As Identification.ClassificationBase,
+                                                    ByVal columns As ColumnViewCollection)
+            If Not Me.IsConfigurationModeOn Then
+                RaiseEvent ColumnClassificationRemoved(Me, New ColumnViewClassificationEventArgs(classification, columns, False))
+            ElseIf Me._configurationChanged Then
+                Call Me._modelViewChangedEventHandlings.Add(New ColumnViewClassificationEventArgs(classification, columns, False))
+            End If
+
+        End Sub
+
+        Friend Sub RaiseRowAdded(ByVal row As RowView)
+
+            Dim eventArgs As RowViewAddedEventArgs
+
+            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+                ' DirectCast throws InvalidCastException if ParentTable is not a TableView.
+                eventArgs = New RowViewAddedEventArgs(row, DirectCast(row.ParentTable, TableView).IncludesCoreProperties(row))
+
+                If Me.IsConfigurationModeOn Then
+                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                Else
+                    RaiseEvent RowViewAdded(Me, eventArgs)
+                End If
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

@@ -1,0 +1,3 @@
+Namespace DataModelView
+
+End Namespace

@@ -1,0 +1,5 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+
+Namespace DataModelView
+
+End Namespace

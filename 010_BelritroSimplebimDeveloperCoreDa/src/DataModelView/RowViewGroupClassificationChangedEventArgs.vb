@@ -1,0 +1,13 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+
+Namespace DataModelView
+    Public Class RowViewGroupClassificationChangedEventArgs
+        Inherits RowViewGroupEventArgsBase
+
+        ''' <summary>
+        ''' Holds the classification the group had before the change.
+        ''' </summary>
+        Public ReadOnly Property OldClassification As ClassificationBase
+
+    End Class
+End Namespace

@@ -1,0 +1,11 @@
+''' <summary>
+''' Unknown is zero; Set is bracketed because it is a keyword.
+''' </summary>
+Public Enum ListType
+    Unknown
+    List
+    UniqueList
+    [Set]
+    Bag
+    Array
+End Enum

@@ -1,0 +1,13 @@
+Namespace Query
+
+  ''' <summary>
+  ''' A row collection with a Name used for lookup and sorting in RowBucketCollection.
+  ''' </summary>
+  Public NotInheritable Class RowBucket
+    Inherits RowCollection
+
+    Public Property Name As String
+
+  End Class
+
+End Namespace

@@ -1,0 +1,21 @@
+Namespace Query
+Public Enum StringOperator
+    Unknown
+    Equal
+    NotEqual
+    Contains
+    NotContains
+    StartsWith
+    NotStartsWith
+    EndsWith
+    NotEndsWith
+    ''' <summary>
+    ''' Explicit values give Like 9, Match 10, NotLike 11, NotMatch 12, whatever the declaration
+    ''' order.
+    ''' </summary>
+    [Like] = 9
+    NotLike = 11
+    Match = 10
+    NotMatch = 12
+End Enum
+End Namespace

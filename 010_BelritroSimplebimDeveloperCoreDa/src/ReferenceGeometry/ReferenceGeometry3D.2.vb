@@ -1,0 +1,400 @@
+#Region "Imports"
+
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.DataCube.Collections
+
+#End Region ' Imports
+
+Namespace ReferenceGeometry
+
+  ''' <summary>
+  ''' Represents reference geometry that can be linked to actors.
+  ''' </summary>
+  Public NotInheritable Class ReferenceGeometry3D
+    Inherits ReferenceGeometryBase
+
+    Public Delegate Sub ActorGeometryChangedEventHandler(ByVal sender As ReferenceGeometry3D, ByVal e As ActorGeometryChangedEventArgs)
+
+    Friend Const KeyValueColumnName As String = "KeyValue"
+    Friend Const RecordOrderColumnName As String = "RecordOrder"
+    Friend Const KeyValueParameterName As String = "@KeyValue"
+    Friend Const RecordOrderParameterName As String = "@RecordOrder"
+    Friend Const KeyValueIndexName As String = "RefGeom3DKeyValueIndex"
+    Friend Const DataColumnName As String = "Data"
+    Friend Const DataParameterName As String = "@Data"
+
+#Region "Constructors"
+
+    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal verticesHaveNormals As Boolean)
+      ' The length unit is copied from the cube's collection once, at construction.
+      MyBase.New(parent, parent.Cube.ReferenceGeometries.LengthUnit)
+      _verticesHaveNormals = verticesHaveNormals
+      _actors = New Actor3DCollection(Me)
+      _storage = New ReferenceGeometryStorage.Geometry3DStore(Me)
+      _geometryStorageType = GeometryStorageType.Default
+    End Sub
+
+#End Region ' Constructors
+
+#Region "Properties"
+
+
+    Private _verticesHaveNormals As Boolean
+
+    ''' <summary>
+    ''' Gets a value indicating whether the vertices have normals encoded.
+    ''' </summary>
+    ''' <value>
+    ''' <c>true</c> if the vertices have normals encoded; otherwise, <c>false</c>.
+    ''' </value>
+    Public ReadOnly Property VerticesHaveNormals() As Boolean
+      Get
+        Return _verticesHaveNormals
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' Summed over all linked actors on every read, not cached.
+    ''' </summary>
+    Public ReadOnly Property TriangleCount() As Integer
+      Get
+
+        Dim total As Integer = 0
+
+        For Each a As Actor3D In _actors
+          total += a.TriangleCount
+        Next
+
+        Return total
+
+      End Get
+    End Property
+
+    Private _geometryStorageType As GeometryStorageType
+
+    ''' <summary>
+    ''' Gets or sets the geometry storage type.
+    ''' </summary>
+    ''' <value>The geometry storage type.</value>
+    Public Property GeometryStorageType As GeometryStorageType
+      Get
+        Return _geometryStorageType
+      End Get
+      Set(value As GeometryStorageType)
+
+        ' The storage type can only be changed while no actors are linked; afterwards it stays
+        ' fixed.
+        If Me.Actors.Count > 0 Then
+          Throw New InvalidOperationException("Cannot set geometry storage type if geometry is already in use.")
+        Else
+          _geometryStorageType = value
+        End If
+
+      End Set
+    End Property
+
+    ''' <summary>
+    ''' Gets the resolved geometry storage type.
+    ''' </summary>
+    ''' <value>The resolved geometry storage type.</value>
+    Public ReadOnly Property GeometryStorageTypeResolved As GeometryStorageType
+      Get
+
+        ' Default is read through to the cube's setting on every call, so it follows later changes
+        ' there.
+        If _geometryStorageType = GeometryStorageType.Default Then
+          Return Me.Parent.Cube.ReferenceGeometryStorageTypeResolved
+        Else
+          Return _geometryStorageType
+        End If
+
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the largest count of primitives in one actor.
+    ''' </summary>
+    ''' <value>The largest count of primitives in one actor.</value>
+    Public ReadOnly Property LargestTriangleCount As Integer
+      Get
+        ' Taken from storage, not from the actors as TriangleCount is.
+        Return Me.Storage.LargestTriangleCount
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the largest count of vertices in one actor.
+    ''' </summary>
+    ''' <value>The largest count of vertices in one actor.</value>
+    Public ReadOnly Property LargestVertexCount() As Integer
+      Get
+        Return Me.Storage.LargestVertexCount
+      End Get
+    End Property
+
+    Private _storage As ReferenceGeometryStorage.Geometry3DStore
+
+    Friend ReadOnly Property Storage() As ReferenceGeometryStorage.Geometry3DStore
+      Get
+        Return _storage
+      End Get
+    End Property
+
+    Private _actors As Actor3DCollection
+
+    Public ReadOnly Property Actors() As Actor3DCollection
+      Get
+        Return _actors
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' The seed matches itself when it is linked here. If no linked actor shares its geometry item
+    ''' key, First throws on the empty list. The chain starts at the first match in collection
+    ''' order.
+    ''' </summary>
+    Default Public ReadOnly Property ActorsWithSharedGeometry(ByVal seed As Actor3D) As ChainedReadOnlyCollection(Of Actor3D)
+      Get
+
+        Dim l As New List(Of Actor3D)
+
+        For Each a As Actor3D In Me._actors
+          If a.GeometryItemkey = seed.GeometryItemkey Then
+            l.Add(a)
+          End If
+        Next
+
+        Return New ChainedReadOnlyCollection(Of Actor3D)(l, l.Count, l.First)
+
+      End Get
+    End Property
+
+    ''' <summary>
+    ''' Uses the same matching rule as the indexer but returns 0 instead of throwing when nothing
+    ''' matches.
+    ''' </summary>
+    Public ReadOnly Property ActorsWithSharedGeometryCount(ByVal seed As Actor3D) As Integer
+      Get
+
+        Dim count As Integer = 0
+
+        For Each a As Actor3D In Me._actors
+          If a.GeometryItemkey = seed.GeometryItemkey Then
+            count = count + 1
+          End If
+        Next
+
+        Return count
+
+      End Get
+    End Property
+
+#End Region ' Properties
+
+#Region "Actions"
+
+    Private _eventsSuspended As Boolean
+
+    ''' <summary>
+    ''' A flag, not a counter: after nested suspends, the first ResumeEvents turns events back on.
+    ''' </summary>
+    Public Sub SuspendEvents()
+      _eventsSuspended = True
+    End Sub
+
+    Public Sub ResumeEvents()
+      _eventsSuspended = False
+    End Sub
+
+    Public ReadOnly Property EventsSuspended() As Boolean
+      Get
+        Return _eventsSuspended
+      End Get
+    End Property
+
+    Public Event ActorGeometryChanged As ActorGeometryChangedEventHandler
+
+    Friend Sub OnActorGeometryChanged(ByVal actor As Actor3D)
+
+      ' Changes made while suspended are dropped, not queued, so listeners get no catch-up event
+      ' on resume.
+      If _eventsSuspended Then
+        Return
+      End If
+
+      RaiseEvent ActorGeometryChanged(Me, New ActorGeometryChangedEventArgs(actor))
+
+    End Sub
+
+
+#End Region ' Actions
+
+#Region "Cleanup (Dispose, Finalize)"
+
+    Private _disposed As Boolean
+
+    Protected Overrides Sub DisposeChild()
+
+      ' The guard makes repeated calls harmless; afterwards Actors and Storage return Nothing.
+      If _disposed = False Then
+
+        _actors.Dispose()
+        _actors = Nothing
+        _storage.Dispose()
+        _storage = Nothing
+        _disposed = True
+
+      End If
+
+    End Sub
+
+#End Region ' Cleanup (Dispose, Finalize)
+
+  End Class
+
+  Public MustInherit Class ReferenceGeometryBase
+    Implements IComparable(Of ReferenceGeometryBase)
+
+#Region "Constructors"
+
+    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As Units.LengthUnit)
+      Me.New(parent, lengthUnit, -1)
+    End Sub
+
+    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As Units.LengthUnit, ByVal keyValue As Integer)
+
+      _parent = parent
+
+      If keyValue <> -1 Then
+        _keyValue = keyValue
+      Else
+        ' A key of -1 means "assign one": the counter is Shared, so automatic keys are drawn from
+        ' one sequence for every instance in every collection, not per collection.
+        _nextCounterValue += 1S
+        _keyValue = _nextCounterValue
+      End If
+
+      ' An explicit key above the counter moves it up so later automatic keys cannot repeat it.
+      ' For example, with the counter at 5, an explicit key of 9 sets it to 9 and the next
+      ' automatic key is 10; an explicit key of 3 leaves it at 5.
+      If keyValue > _nextCounterValue Then
+        _nextCounterValue = keyValue
+      End If
+
+      _lengthUnit = lengthUnit
+
+      _datamodelReferences = New List(Of DataModel.Model)
+
+    End Sub
+
+#End Region ' Constructors
+
+#Region "Properties"
+
+    Public ReadOnly Property Key() As ReferenceGeometryKey
+      Get
+        Dim result As New ReferenceGeometryKey(_keyValue)
+        Return result
+      End Get
+    End Property
+
+    Private _lengthUnit As Units.LengthUnit
+
+    Public ReadOnly Property LengthUnit As Units.LengthUnit
+      Get
+        Return _lengthUnit
+      End Get
+    End Property
+
+    Private _parent As ReferenceGeometryCollection
+
+    Friend ReadOnly Property Parent() As ReferenceGeometryCollection
+      Get
+        Return _parent
+      End Get
+    End Property
+
+    Private _keyValue As Integer
+
+    Friend ReadOnly Property KeyValue() As Integer
+      Get
+        Return _keyValue
+      End Get
+    End Property
+
+    Private Shared _nextCounterValue As Integer
+    Private _datamodelReferences As List(Of DataModel.Model)
+
+    Friend ReadOnly Property DatamodelReferences() As List(Of DataModel.Model)
+      Get
+        Return _datamodelReferences
+      End Get
+    End Property
+
+    Public Overrides Function GetHashCode() As Integer
+      Return _keyValue.GetHashCode
+    End Function
+
+    ''' <summary>
+    ''' Equality and hashing use only the key value, so instances of different subclasses with the
+    ''' same key are equal; Nothing is never equal.
+    ''' </summary>
+    Public Overrides Function Equals(obj As Object) As Boolean
+
+      If TypeOf obj IsNot ReferenceGeometryBase Then
+        Return False
+      Else
+        Return _keyValue.Equals(DirectCast(obj, ReferenceGeometryBase)._keyValue)
+      End If
+
+    End Function
+
+    Public Function CompareTo(ByVal other As ReferenceGeometryBase) As Integer Implements IComparable(Of ReferenceGeometryBase).CompareTo
+      Return _keyValue.CompareTo(other._keyValue)
+    End Function
+
+    Private _isDisposed As Boolean
+
+    Public ReadOnly Property IsDisposed() As Boolean
+      Get
+        Return _isDisposed
+      End Get
+    End Property
+
+#End Region ' Properties
+
+#Region "Actions"
+
+
+#End Region 'Actions
+
+#Region "Cleanup (Dispose, Finalize)"
+
+    Friend Sub Dispose()
+
+      If Me.IsDisposed = False Then
+
+        ' The subclass cleanup runs first, while the parent, unit and references are still set.
+        Me.DisposeChild()
+        _datamodelReferences = Nothing
+        _lengthUnit = Nothing
+        _parent = Nothing
+
+        _isDisposed = True
+
+      End If
+
+    End Sub
+
+    Private Sub CheckDisposed()
+      If Me.IsDisposed Then Throw New ObjectDisposedException(Me.GetType.FullName)
+    End Sub
+
+    Protected MustOverride Sub DisposeChild()
+
+#End Region ' Cleanup (Dispose, Finalize)
+
+  End Class
+
+End Namespace

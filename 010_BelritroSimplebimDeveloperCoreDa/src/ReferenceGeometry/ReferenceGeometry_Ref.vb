@@ -1,0 +1,4 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.Geometry
+Namespace ReferenceGeometry
+
+End Namespace

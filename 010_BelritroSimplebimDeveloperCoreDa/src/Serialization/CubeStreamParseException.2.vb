@@ -1,0 +1,12 @@
+Namespace Serialization
+
+    ''' <summary>
+    ''' Marks an unreadable cube stream; it adds no members to Exception.
+    ''' </summary>
+    Public Class CubeStreamParseException
+        Inherits Exception
+
+    End Class
+
+
+End Namespace

@@ -1,0 +1,13 @@
+Imports System
+Namespace Serialization
+''' <summary>
+''' Raised when a saved cube stream cannot be parsed; the message comes from resources.
+''' </summary>
+Public Class CubeStreamParseException
+    Inherits Exception
+    Public Sub New()
+        MyBase.New(My.Resources.StreamParseException)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,240 @@
+Imports System.IO
+
+Namespace Serialization
+
+    Public Class StreamSectionWriter
+        Implements IDisposable
+
+
+#Region "  MEMBER VARIABLES  "
+
+        Private m_Cube As Cube
+        Private m_Init As Long
+        Private m_BinaryWriter As BinaryWriter
+        Private m_Disposed As Boolean
+
+#End Region
+
+
+#Region "  CONSTRUCTORS  "
+
+
+        ''' <summary>
+        ''' Writes the type byte, then a zero Long placeholder that Finish overwrites with the real
+        ''' length. Needs a seekable stream.
+        ''' </summary>
+        Friend Sub New(ByVal type As Byte, ByVal cube As Cube, ByVal writer As BinaryWriter)
+
+            m_Disposed = False
+            m_Cube = cube
+            m_BinaryWriter = writer
+            m_BinaryWriter.Write(type)
+
+            Dim totalLength As Long = 0
+
+            ' Position of the length placeholder, after the type byte.
+            m_Init = CType(writer.BaseStream, IO.Stream).Position
+            m_BinaryWriter.Write(totalLength)
+
+        End Sub
+
+
+#End Region
+
+
+#Region "  FRIEND METHODS  "
+
+        Friend Sub Finish()
+
+            Dim dataEnd As Long
+            Dim sectionLength As Long
+
+            With m_BinaryWriter.BaseStream
+                dataEnd = .Position
+                .Seek(m_Init, IO.SeekOrigin.Begin)
+            End With
+
+            ' Excludes the 8-byte length field itself; the type byte lies before m_Init. Example:
+            ' m_Init 100, dataEnd 150 gives 42.
+            sectionLength = dataEnd - m_Init - 8
+
+            m_BinaryWriter.Write(sectionLength)
+            ' Returns to the end so the next section follows this one.
+            m_BinaryWriter.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
+
+            ' Any write after Finish fails on the cleared writer.
+            m_BinaryWriter = Nothing
+            m_Cube = Nothing
+
+        End Sub
+
+#End Region
+
+
+#Region "  INTERNAL METHODS  "
+
+        Friend Sub WriteString(ByVal a_Value As String)
+
+            ' BinaryWriter cannot write Nothing, so Nothing is stored as empty and reads back as
+            ' empty.
+            If a_Value Is Nothing Then
+
+                m_BinaryWriter.Write(String.Empty)
+
+            Else
+
+                m_BinaryWriter.Write(a_Value)
+
+            End If
+
+        End Sub
+
+        Friend Sub WriteStringList(ByVal a_Value As String)
+
+            '// Convert to a string ID
+            Dim stringId As Integer = m_Cube.GetString(a_Value)
+            m_BinaryWriter.Write(stringId)
+
+        End Sub
+
+        Friend Sub Write(ByVal a_Value As Integer)
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+
+        Friend Sub Write(ByVal a_Value As Long)
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+        Friend Sub Write(ByVal a_Value As Double)
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+        ''' <summary>
+        ''' Raw bytes with no length prefix; the reader must know the count.
+        ''' </summary>
+        Friend Sub Write(ByVal a_Value As Byte())
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+
+        Friend Sub Write(ByVal a_Value As Byte)
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+        Friend Sub Write(ByVal a_Value As Boolean)
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+
+        Friend Sub Write(ByVal a_Value As Single)
+
+            m_BinaryWriter.Write(a_Value)
+
+        End Sub
+
+
+        Friend Sub Write(ByVal a_Value As Uri)
+
+            If a_Value Is Nothing Then
+                WriteStringList(String.Empty)
+            Else
+                WriteStringList(a_Value.OriginalString)
+            End If
+
+        End Sub
+
+
+        ''' <summary>
+        ''' Alpha is not stored; three bytes only.
+        ''' </summary>
+        Friend Sub Write(ByVal a_Value As Drawing.Color)
+
+            Write(a_Value.R)
+            Write(a_Value.G)
+            Write(a_Value.B)
+
+        End Sub
+
+
+        Friend Sub Write(ByVal a_Value As Guid)
+
+            WriteStringList(a_Value.ToString())
+
+        End Sub
+
+
+        Friend Sub Write(ByVal a_Value As ContiguousMemoryStream)
+
+            Dim segment As ArraySegment(Of Byte)
+
+            ' Only when capacity equals length does the whole buffer hold exactly the content
+            ' bytes, so it can be written without a copy.
+            If a_Value.Capacity <> a_Value.Length Then
+
+                Write(a_Value.ToArray())
+
+            ElseIf a_Value.TryGetBuffer(segment) Then
+
+                Write(a_Value.GetBuffer())
+
+            Else
+
+                Write(a_Value.ToArray())
+
+            End If
+
+        End Sub
+
+#End Region
+
+
+#Region "  PROPERTIES  "
+
+        Friend ReadOnly Property BinaryWriter As System.IO.BinaryWriter
+            Get
+                Return m_BinaryWriter
+            End Get
+        End Property
+
+
+#End Region
+
+
+#Region "  IDisposable Support  "
+
+        Protected Overridable Sub Dispose(disposing As Boolean)
+
+            If Not Me.m_Disposed Then
+
+            End If
+
+            Me.m_Disposed = True
+
+        End Sub
+
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+
+            Dispose(True)
+
+        End Sub
+
+#End Region
+
+
+    End Class
+
+End Namespace

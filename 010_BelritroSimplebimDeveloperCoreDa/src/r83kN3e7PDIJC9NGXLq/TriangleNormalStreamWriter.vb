@@ -1,0 +1,167 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports System.Runtime.CompilerServices
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
+
+Namespace Global.r83kN3e7PDIJC9NGXLq
+    Friend NotInheritable Class TriangleNormalStreamWriter
+        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+
+        <MethodImpl(MethodImplOptions.NoInlining)>
+        Friend Overrides Sub jWPbJMgrER(vertexData As Double(), triangleIndices As Integer(), polylineIndices As Integer(), extraVertexData As Double(), vertexCount As Integer, triangleCount As Integer, polylineIndexCount As Integer, extraVertexCount As Integer)
+            Dim vertexIndex As Integer = 0
+            Dim normalIndex As Integer = 0
+            Dim vertex As Vertex3D
+            Dim normal As VertexNormal3D
+            Dim i As Integer
+            Dim index As Integer
+            Dim px, py, pz As Double
+            Dim nx, ny, nz As Double
+
+            CTaY0h6xmM(triangleCount)
+            F42YvovLyP(polylineIndexCount)
+            GDYuq7eXcv = vertexCount
+
+            Dim vertexLookup As New Dictionary(Of Vertex3D, Integer)()
+            Dim vertexIndexMap As New Dictionary(Of Integer, Integer)()
+            Dim extraVertexIndexMap As New Dictionary(Of Integer, Integer)()
+            Dim uniqueVertices As New List(Of Vertex3D)()
+            Dim normalLookup As New Dictionary(Of VertexNormal3D, Integer)()
+            Dim normalIndexMap As New Dictionary(Of Integer, Integer)()
+            Dim extraNormalIndexMap As New Dictionary(Of Integer, Integer)()
+            Dim uniqueNormals As New List(Of VertexNormal3D)()
+
+            ' vertexData holds six doubles per vertex, position X, Y, Z then normal X, Y, Z, so i
+            ' \ 6 is the vertex number; at i = 12 it is vertex 2.
+            For i = 0 To vertexCount * 6 - 1 Step 6
+                px = vertexData(i)
+                py = vertexData(i + 1)
+                pz = vertexData(i + 2)
+                vertex = New Vertex3D(px, py, pz)
+                ' Positions and normals are deduplicated separately, so one vertex can share its
+                ' position with one vertex and its normal with another. If vertices 0 and 2 have
+                ' the same position, vertexIndexMap becomes {0→0, 1→1, 2→0}.
+                If vertexLookup.ContainsKey(vertex) Then
+                    vertexIndexMap.Add(i \ 6, vertexLookup(vertex))
+                Else
+                    vertexLookup.Add(vertex, vertexIndex)
+                    vertexIndexMap.Add(i \ 6, vertexIndex)
+                    uniqueVertices.Add(vertex)
+                    vertexIndex += 1
+                End If
+
+                nx = vertexData(i + 3)
+                ny = vertexData(i + 4)
+                nz = vertexData(i + 5)
+                normal = New VertexNormal3D(nx, ny, nz)
+                If normalLookup.ContainsKey(normal) Then
+                    normalIndexMap.Add(i \ 6, normalLookup(normal))
+                Else
+                    normalLookup.Add(normal, normalIndex)
+                    normalIndexMap.Add(i \ 6, normalIndex)
+                    uniqueNormals.Add(normal)
+                    normalIndex += 1
+                End If
+            Next
+
+            ' Extra vertices use the same lookups, so a position or normal already seen in
+            ' vertexData reuses its index, and new ones are numbered after those from vertexData.
+            If extraVertexCount > 0 Then
+                For i = 0 To extraVertexCount * 6 - 1 Step 6
+                    px = extraVertexData(i)
+                    py = extraVertexData(i + 1)
+                    pz = extraVertexData(i + 2)
+                    vertex = New Vertex3D(px, py, pz)
+                    If vertexLookup.ContainsKey(vertex) Then
+                        extraVertexIndexMap.Add(i \ 6, vertexLookup(vertex))
+                    Else
+                        vertexLookup.Add(vertex, vertexIndex)
+                        extraVertexIndexMap.Add(i \ 6, vertexIndex)
+                        uniqueVertices.Add(vertex)
+                        vertexIndex += 1
+                    End If
+
+                    nx = extraVertexData(i + 3)
+                    ny = extraVertexData(i + 4)
+                    nz = extraVertexData(i + 5)
+                    normal = New VertexNormal3D(nx, ny, nz)
+                    If normalLookup.ContainsKey(normal) Then
+                        extraNormalIndexMap.Add(i \ 6, normalLookup(normal))
+                    Else
+                        normalLookup.Add(normal, normalIndex)
+                        extraNormalIndexMap.Add(i \ 6, normalIndex)
+                        uniqueNormals.Add(normal)
+                        normalIndex += 1
+                    End If
+                Next
+            End If
+
+            PlgudWUVEE(triangleCount, pJ1kZaucfCQZlhH3N3BH(uniqueVertices), QnnYMjucaI6Ud5VkfY5A(uniqueNormals))
+            mhNY6lBwb6(pJ1kZaucfCQZlhH3N3BH(uniqueVertices))
+            AiUYDqdPAT(QnnYMjucaI6Ud5VkfY5A(uniqueNormals))
+            Q4oupDKe6J(qHpb2751uD(), pJ1kZaucfCQZlhH3N3BH(uniqueVertices), QnnYMjucaI6Ud5VkfY5A(uniqueNormals))
+            CWQuXxTOA3(NJgb3ioEeJ(), SqRbYfD87m())
+
+            ' Each triangle takes three entries of triangleIndices, and each entry must be a
+            ' vertex number from vertexData, or the map lookup throws.
+            For i = 0 To triangleCount * 3 - 1 Step 3
+                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndexMap(triangleIndices(i)))
+                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndexMap(triangleIndices(i + 1)))
+                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndexMap(triangleIndices(i + 2)))
+                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndexMap(triangleIndices(i)))
+                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndexMap(triangleIndices(i + 1)))
+                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndexMap(triangleIndices(i + 2)))
+            Next
+
+            ' Positions are written in order of first appearance, so entry n of this stream
+            ' matches index n in the triangle and polyline streams.
+            For Each vertex In uniqueVertices
+                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.X)
+                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Y)
+                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Z)
+            Next
+
+            For Each normal In uniqueNormals
+                ' A normal that fails this check is written as (1, 0, 0), and its index is kept,
+                ' so every vertex still has a normal.
+                If ul4YV4Y32W(normal.Xn, normal.Yn, normal.Zn) Then
+                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Xn)
+                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Yn)
+                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Zn)
+                Else
+                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 1.0)
+                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
+                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
+                End If
+            Next
+
+            For i = 0 To qHpb2751uD() - 1
+                index = polylineIndices(i)
+                ' Negative entries go unchanged into both polyline streams as separators, and each
+                ' non-negative entry is remapped.
+                If index >= 0 Then
+                    ' When any extra vertices exist, polyline entries are taken as extra vertex
+                    ' numbers, not as vertexData numbers, and both map lookups throw on a number
+                    ' outside that set.
+                    If extraVertexCount <> 0 Then
+                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, extraVertexIndexMap(polylineIndices(i)))
+                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, extraNormalIndexMap(polylineIndices(i)))
+                    Else
+                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, vertexIndexMap(polylineIndices(i)))
+                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, normalIndexMap(polylineIndices(i)))
+                    End If
+                Else
+                    qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, index)
+                    qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, index)
+                End If
+            Next
+
+            vertexLookup = Nothing
+            vertexIndexMap = Nothing
+            uniqueVertices = Nothing
+            normalLookup = Nothing
+            normalIndexMap = Nothing
+            uniqueNormals = Nothing
+        End Sub
+    End Class
+End Namespace

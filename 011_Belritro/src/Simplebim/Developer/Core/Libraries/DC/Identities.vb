@@ -1,0 +1,602 @@
+Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
+Partial Public Class Identities
+
+    ' Identities.FLATIDENTITY belongs to presenation layer
+
+    Public Const KEY_IDENTITYSOURCE_BELRITRO As String = "BELRITRO"
+    Public Const KEY_IDENTITYSOURCE_ISO As String = "ISO"
+    ''' <summary>
+    ''' Unlike the other source values, "bSI" is mixed case. The value is the text itself, so its
+    ''' case is part of it and must stay as written.
+    ''' </summary>
+    Public Const KEY_IDENTIFICATIONSOURCE_BSI As String = "bSI"
+
+    ''' <summary>
+    ''' Every value here is a Const, so other assemblies that use it carry a copy of the text from
+    ''' when they were built. A changed value only reaches them after they are rebuilt. The key that
+    ''' gets stored and looked up is the string, not the constant name. Renaming a constant is
+    ''' harmless, but editing a string breaks lookups of data already stored under the old text.
+    ''' </summary>
+    Public Const KEY_TABLE_IFCFILE As String = "DC:IFCFILE"
+    ''' <summary>
+    ''' "DC:MODEL:ROWS" and "DC:MODEL:ROW" differ only by the last letter. They are two distinct
+    ''' keys, so use the constant rather than retyping the text.
+    ''' </summary>
+    Public Const KEY_COLUMN_MODELROWS As String = "DC:MODEL:ROWS"
+    Public Const KEY_COLUMN_MODEL As String = "DC:MODEL:ROW"
+    ''' <summary>
+    ''' "DC:GT" is also the leading segment of KEY_GEOMETRYMAINTYPE, "DC:GT:TYPE", further down, but
+    ''' the two are separate keys.
+    ''' </summary>
+    Public Const KEY_TABLE_GEOMETRYTYPE As String = "DC:GT"
+    Public Const KEY_TABLE_CLASH As String = "DC:CLASH"
+    Public Const KEY_COLUMN_CLASH_CONTEXT As String = "DC:CLASH:CONTEXT"
+    Public Const KEY_COLUMN_CLASH_TYPE As String = "DC:CLASH:TYPE"
+    Public Const KEY_COLUMN_CLASH_OBJECTS As String = "DC:CLASH:OBJECTS"
+    Public Const KEY_COLUMN_CLASH_FIRST_OBJECT_CLASS As String = "DC:CLASH:FIRSTOBJECTCLASS"
+    Public Const KEY_COLUMN_CLASH_SECOND_OBJECT_CLASS As String = "DC:CLASH:SECONDOBJECTCLASS"
+    ''' <summary>
+    ''' "DC:GUID" and "DC:IFCGUID" are separate columns, and a value written under one is not found
+    ''' under the other.
+    ''' </summary>
+    Public Const KEY_COLUMN_GUID As String = "DC:GUID"
+    Public Const KEY_COLUMN_IFC_GUID As String = "DC:IFCGUID"
+
+    Public Const KEY_TABLE_BEAM As String = "DC:BEAM"
+    Public Const KEY_TABLE_PROXY As String = "DC:PROXY"
+    Public Const KEY_TABLE_BUILDINGELEMENTPROXY As String = "DC:BUILDINGELEMENTPROXY"
+    ''' <summary>
+    ''' A colon-suffixed key such as ":GENERIC" extends its parent key by one segment. It is still a
+    ''' full key of its own, and the parent key, here "DC:BUILDINGELEMENTPROXY", remains a separate
+    ''' table. The same pattern holds for the flow terminal, transport element, system and zone
+    ''' keys.
+    ''' </summary>
+    Public Const KEY_TABLE_BUILDINGELEMENTPROXY_GENERIC As String = "DC:BUILDINGELEMENTPROXY:GENERIC"
+    Public Const KEY_TABLE_BUILDINGELEMENTPROXY_SOLARSHADE As String = "DC:BUILDINGELEMENTPROXY:SOLARSHADE"
+    Public Const KEY_TABLE_CHIMNEY As String = "DC:CHIMNEY"
+    Public Const KEY_TABLE_COLUMN As String = "DC:COLUMN"
+    Public Const KEY_TABLE_COVERING As String = "DC:COVERING"
+    Public Const KEY_TABLE_CURTAINWALL As String = "DC:CURTAINWALL"
+    Public Const KEY_TABLE_DOOR As String = "DC:DOOR"
+    Public Const KEY_TABLE_FOOTING As String = "DC:FOOTING"
+    Public Const KEY_TABLE_MEMBER As String = "DC:MEMBER"
+    Public Const KEY_TABLE_PILE As String = "DC:PILE"
+    Public Const KEY_TABLE_PLATE As String = "DC:PLATE"
+    Public Const KEY_TABLE_RAILING As String = "DC:RAILING"
+    Public Const KEY_TABLE_RAMP As String = "DC:RAMP"
+    Public Const KEY_TABLE_RAMPFLIGHT As String = "DC:RAMPFLIGHT"
+    Public Const KEY_TABLE_ROOF As String = "DC:ROOF"
+    Public Const KEY_TABLE_SHADINGDEVICE As String = "DC:SHADINGDEVICE"
+    Public Const KEY_TABLE_SLAB As String = "DC:SLAB"
+    Public Const KEY_TABLE_STAIR As String = "DC:STAIR"
+    Public Const KEY_TABLE_STAIRFLIGHT As String = "DC:STAIRFLIGHT"
+    Public Const KEY_TABLE_WALL As String = "DC:WALL"
+    Public Const KEY_TABLE_WINDOW As String = "DC:WINDOW"
+
+    ''' <summary>
+    ''' Each block from here on opens with a parent type key followed by its subtype keys, e.g.
+    ''' "DC:DISTRIBUTIONCONTROLELEMENT" then "DC:ACTUATOR". The link between them exists only in
+    ''' this layout, not in the key text.
+    ''' </summary>
+    Public Const KEY_TABLE_DISTRIBUTIONELEMENT As String = "DC:DISTRIBUTIONELEMENT"
+
+    Public Const KEY_TABLE_DISTRIBUTIONCONTROLELEMENT As String = "DC:DISTRIBUTIONCONTROLELEMENT"
+    Public Const KEY_TABLE_ACTUATOR As String = "DC:ACTUATOR"
+    Public Const KEY_TABLE_ALARM As String = "DC:ALARM"
+    Public Const KEY_TABLE_CONTROLLER As String = "DC:CONTROLLER"
+    Public Const KEY_TABLE_FLOWINSTRUMENT As String = "DC:FLOWINSTRUMENT"
+    Public Const KEY_TABLE_PROTECTIVEDEVICETRIPPINGUNIT As String = "DC:PROTECTIVEDEVICETRIPPINGUNIT"
+    Public Const KEY_TABLE_SENSOR As String = "DC:SENSOR"
+    Public Const KEY_TABLE_UNITARYCONTROLELEMENT As String = "DC:UNITARYCONTROLELEMENT"
+
+    Public Const KEY_TABLE_DISTRIBUTIONFLOWELEMENT As String = "DC:DISTRIBUTIONFLOWELEMENT"
+
+    Public Const KEY_TABLE_DISTRIBUTIONCHAMBERELEMENT As String = "DC:DISTRIBUTIONCHAMBERELEMENT"
+
+    Public Const KEY_TABLE_ENERGYCONVERSIONDEVICE As String = "DC:ENERGYCONVERSIONDEVICE"
+    Public Const KEY_TABLE_AIRTOAIRHEATRECOVERY As String = "DC:AIRTOAIRHEATRECOVERY"
+    Public Const KEY_TABLE_BOILER As String = "DC:BOILER"
+    Public Const KEY_TABLE_BURNER As String = "DC:BURNER"
+    Public Const KEY_TABLE_CHILLER As String = "DC:CHILLER"
+    Public Const KEY_TABLE_COIL As String = "DC:COIL"
+    Public Const KEY_TABLE_CONDENSER As String = "DC:CONDENSER"
+    Public Const KEY_TABLE_COOLEDBEAM As String = "DC:COOLEDBEAM"
+    Public Const KEY_TABLE_COOLINGTOWER As String = "DC:COOLINGTOWER"
+    Public Const KEY_TABLE_ELECTRICGENERATOR As String = "DC:ELECTRICGENERATOR"
+    Public Const KEY_TABLE_ELECTRICMOTOR As String = "DC:ELECTRICMOTOR"
+    Public Const KEY_TABLE_ENGINE As String = "DC:ENGINE"
+    Public Const KEY_TABLE_EVAPORATIVECOOLER As String = "DC:EVAPORATIVECOOLER"
+    Public Const KEY_TABLE_EVAPORATOR As String = "DC:EVAPORATOR"
+    Public Const KEY_TABLE_HEATEXCHANGER As String = "DC:HEATEXCHANGER"
+    Public Const KEY_TABLE_HUMIDIFIER As String = "DC:HUMIDIFIER"
+    Public Const KEY_TABLE_MOTORCONNECTION As String = "DC:MOTORCONNECTION"
+    Public Const KEY_TABLE_SOLARDEVICE As String = "DC:SOLARDEVICE"
+    Public Const KEY_TABLE_TRANSFORMER As String = "DC:TRANSFORMER"
+    Public Const KEY_TABLE_TUBEBUNDLE As String = "DC:TUBEBUNDLE"
+    Public Const KEY_TABLE_UNITARYEQUIPMENT As String = "DC:UNITARYEQUIPMENT"
+
+    Public Const KEY_TABLE_FLOWCONTROLLER As String = "DC:FLOWCONTROLLER"
+    Public Const KEY_TABLE_AIRTERMINALBOX As String = "DC:AIRTERMINALBOX"
+    Public Const KEY_TABLE_DAMPER As String = "DC:DAMPER"
+    Public Const KEY_TABLE_ELECTRICDISTRIBUTIONBOARD As String = "DC:ELECTRICDISTRIBUTIONBOARD"
+    Public Const KEY_TABLE_ELECTRICTIMECONTROL As String = "DC:ELECTRICTIMECONTROL"
+    Public Const KEY_TABLE_FLOWMETER As String = "DC:FLOWMETER"
+    Public Const KEY_TABLE_PROTECTIVEDEVICE As String = "DC:PROTECTIVEDEVICE"
+    Public Const KEY_TABLE_SWITCHINGDEVICE As String = "DC:SWITCHINGDEVICE"
+    Public Const KEY_TABLE_VALVE As String = "DC:VALVE"
+
+    Public Const KEY_TABLE_ELECTRICDISTRIBUTIONPOINT As String = "DC:ELECTRICDISTRIBUTIONPOINT"
+
+    Public Const KEY_TABLE_FLOWFITTING As String = "DC:FLOWFITTING"
+    Public Const KEY_TABLE_CABLECARRIERFITTING As String = "DC:CABLECARRIERFITTING"
+    Public Const KEY_TABLE_CABLEFITTING As String = "DC:CABLEFITTING"
+    Public Const KEY_TABLE_DUCTFITTING As String = "DC:DUCTFITTING"
+    Public Const KEY_TABLE_JUNCTIONBOX As String = "DC:JUNCTIONBOX"
+    Public Const KEY_TABLE_PIPEFITTING As String = "DC:PIPEFITTING"
+
+    Public Const KEY_TABLE_FLOWMOVINGDEVICE As String = "DC:FLOWMOVINGDEVICE"
+    Public Const KEY_TABLE_COMPRESSOR As String = "DC:COMPRESSOR"
+    Public Const KEY_TABLE_FAN As String = "DC:FAN"
+    Public Const KEY_TABLE_PUMP As String = "DC:PUMP"
+
+    Public Const KEY_TABLE_FLOWSEGMENT As String = "DC:FLOWSEGMENT"
+    Public Const KEY_TABLE_CABLECARRIERSEGMENT As String = "DC:CABLECARRIERSEGMENT"
+    Public Const KEY_TABLE_CABLESEGMENT As String = "DC:CABLESEGMENT"
+    Public Const KEY_TABLE_DUCTSEGMENT As String = "DC:DUCTSEGMENT"
+    Public Const KEY_TABLE_PIPESEGMENT As String = "DC:PIPESEGMENT"
+
+    Public Const KEY_TABLE_FLOWSTORAGEDEVICE As String = "DC:FLOWSTORAGEDEVICE"
+    Public Const KEY_TABLE_ELECTRICFLOWSTORAGEDEVICE As String = "DC:ELECTRICFLOWSTORAGEDEVICE"
+    Public Const KEY_TABLE_TANK As String = "DC:TANK"
+
+    Public Const KEY_TABLE_FLOWTERMINAL As String = "DC:FLOWTERMINAL"
+    Public Const KEY_TABLE_FLOWTERMINAL_GENERIC As String = "DC:FLOWTERMINAL:GENERIC"
+    Public Const KEY_TABLE_FLOWTERMINAL_PLUMBINGFIXTURE As String = "DC:FLOWTERMINAL:PLUMBINGFIXTURE"
+    Public Const KEY_TABLE_AIRTERMINAL As String = "DC:AIRTERMINAL"
+    Public Const KEY_TABLE_AUDIOVISUALAPPLIANCE As String = "DC:AUDIOVISUALAPPLIANCE"
+    Public Const KEY_TABLE_COMMUNICATIONSAPPLIANCE As String = "DC:COMMUNICATIONSAPPLIANCE"
+    Public Const KEY_TABLE_ELECTRICAPPLIANCE As String = "DC:ELECTRICAPPLIANCE"
+    Public Const KEY_TABLE_FIRESUPPRESSIONTERMINAL As String = "DC:FIRESUPPRESSIONTERMINAL"
+    Public Const KEY_TABLE_LAMP As String = "DC:LAMP"
+    Public Const KEY_TABLE_LIGHTFIXTURE As String = "DC:LIGHTFIXTURE"
+    Public Const KEY_TABLE_MEDICALDEVICE As String = "DC:MEDICALDEVICE"
+    Public Const KEY_TABLE_OUTLET As String = "DC:OUTLET"
+    Public Const KEY_TABLE_SANITARYTERMINAL As String = "DC:SANITARYTERMINAL"
+    Public Const KEY_TABLE_SPACEHEATER As String = "DC:SPACEHEATER"
+    Public Const KEY_TABLE_STACKTERMINAL As String = "DC:STACKTERMINAL"
+    Public Const KEY_TABLE_WASTETERMINAL As String = "DC:WASTETERMINAL"
+
+    Public Const KEY_TABLE_FLOWTREATMENTDEVICE As String = "DC:FLOWTREATMENTDEVICE"
+    Public Const KEY_TABLE_DUCTSILENCER As String = "DC:DUCTSILENCER"
+    Public Const KEY_TABLE_FILTER As String = "DC:FILTER"
+    Public Const KEY_TABLE_INTERCEPTOR As String = "DC:INTERCEPTOR"
+
+    Public Const KEY_TABLE_BUILDINGELEMENTPART As String = "DC:BUILDINGELEMENTPART"
+
+    Public Const KEY_TABLE_DISCRETEACCESSORY As String = "DC:DISCRETEACCESSORY"
+
+    Public Const KEY_TABLE_FASTENER As String = "DC:FASTENER"
+
+    Public Const KEY_TABLE_MECHANICALFASTENER As String = "DC:MECHANICALFASTENER"
+
+    Public Const KEY_TABLE_REINFORCINGBAR As String = "DC:REINFORCINGBAR"
+    Public Const KEY_TABLE_REINFORCINGMESH As String = "DC:REINFORCINGMESH"
+    Public Const KEY_TABLE_TENDON As String = "DC:TENDON"
+    Public Const KEY_TABLE_TENDONANCHOR As String = "DC:TENDONANCHOR"
+
+    Public Const KEY_TABLE_VIBRATIONISOLATOR As String = "DC:VIBRATIONISOLATOR"
+    Public Const KEY_TABLE_CIVILELEMENT As String = "DC:CIVILELEMENT"
+    Public Const KEY_TABLE_ELECTRICALELEMENT As String = "DC:ELECTRICALELEMENT"
+    Public Const KEY_TABLE_ELEMENTASSEMBLY As String = "DC:ELEMENTASSEMBLY"
+    Public Const KEY_TABLE_EQUIPMENTELEMENT As String = "DC:EQUIPMENTELEMENT"
+    Public Const KEY_TABLE_FURNISHINGELEMENT As String = "DC:FURNISHINGELEMENT"
+    Public Const KEY_TABLE_GEOGRAPHICELEMENT As String = "DC:GEOGRAPHICELEMENT"
+
+    Public Const KEY_TABLE_TRANSPORTELEMENT As String = "DC:TRANSPORTELEMENT"
+    Public Const KEY_TABLE_TRANSPORTELEMENT_GENERIC As String = "DC:TRANSPORTELEMENT:GENERIC"
+    Public Const KEY_TABLE_TRANSPORTELEMENT_ELEVATOR As String = "DC:TRANSPORTELEMENT:ELEVATOR"
+
+    Public Const KEY_TABLE_PROJECT As String = "DC:PROJECT"
+    Public Const KEY_TABLE_BUILDING As String = "DC:BUILDING"
+    Public Const KEY_TABLE_BUILDINGSTOREY As String = "DC:BUILDINGSTOREY"
+    Public Const KEY_TABLE_SITE As String = "DC:SITE"
+    Public Const KEY_TABLE_SITEGEOMETRY As String = "DC:SITEGEOMETRY"
+    Public Const KEY_TABLE_SITECONTEXT As String = "DC:SITECONTEXT"
+    Public Const KEY_TABLE_SPACE As String = "DC:SPACE"
+    Public Const KEY_TABLE_GRID As String = "DC:GRID"
+    Public Const KEY_TABLE_GROUP_GENERIC As String = "DC:GROUP:GENERIC"
+
+    ' system (generic) should contains zone, it could contain hvac system as well as electrical system!
+    Public Const KEY_TABLE_SYSTEM As String = "DC:SYSTEM"
+    Public Const KEY_TABLE_SYSTEM_GENERIC As String = "DC:SYSTEM:GENERIC"
+    Public Const KEY_TABLE_SYSTEM_HVAC As String = "DC:SYSTEM:HVAC"
+    Public Const KEY_TABLE_SYSTEM_VERTICALCIRCULATION As String = "DC:SYSTEM:VERTICALCIRCULATION"
+    Public Const KEY_TABLE_SYSTEM_COLDWATER As String = "DC:SYSTEM:COLDWATER"
+    Public Const KEY_TABLE_SYSTEM_HOTWATER As String = "DC:SYSTEM:HOTWATER"
+    Public Const KEY_TABLE_SYSTEM_WASTEWATER As String = "DC:SYSTEM:WASTEWATER"
+
+    Public Const KEY_TABLE_ZONE As String = "DC:ZONE"
+    Public Const KEY_TABLE_ZONE_GENERIC As String = "DC:ZONE:GENERIC"
+    Public Const KEY_TABLE_ZONE_SECURITY As String = "DC:ZONE:SECURITY"
+    Public Const KEY_TABLE_ZONE_ENERGYANALYSIS As String = "DC:ZONE:ENERGYANALYSIS"
+
+    Public Const KEY_TABLE_CLASSIFICATION As String = "DC:CLASSIFICATION"
+
+    Public Const KEY_TABLE_DISTRIBUTIONPORT As String = "DC:DISTRIBUTIONPORT"
+
+    Public Const KEY_FILESIZE As String = "DC:FILESIZE"
+    Public Const KEY_FILEFULLNAME As String = "DC:FILEFULLNAME"
+    Public Const KEY_MD5 As String = "DC:MD5"
+    Public Const KEY_OBJECTCOUNT As String = "DC:OBJECTCOUNT"
+
+    Public Const KEY_GEOMETRYMAINTYPE As String = "DC:GT:TYPE"
+
+    ''' <summary>
+    ''' These keys follow the header section of an ISO 10303-21 (STEP) file and use that prefix
+    ''' instead of "DC:". NAME, TIMESTAMP, AUTHOR, ORGANIZATION, PREPROCESSORVERSION,
+    ''' ORIGINATINGSYSTEM and AUTHORISATION are fields of its FILE_NAME entry. DESCRIPTION and
+    ''' IMPLEMENTATIONLEVEL belong to FILE_DESCRIPTION, and SCHEMA to FILE_SCHEMA.
+    ''' </summary>
+    Public Const KEY_P21_HEADER_NAME As String = "ISO10303-21:HEADER:NAME"
+    Public Const KEY_P21_HEADER_DESCRIPTION As String = "ISO10303-21:HEADER:DESCRIPTION"
+    Public Const KEY_P21_HEADER_IMPLEMENTATIONLEVEL As String = "ISO10303-21:HEADER:IMPLEMENTATIONLEVEL"
+    Public Const KEY_P21_HEADER_TIMESTAMP As String = "ISO10303-21:HEADER:TIMESTAMP"
+    Public Const KEY_P21_HEADER_AUTHOR As String = "ISO10303-21:HEADER:AUTHOR"
+    Public Const KEY_P21_HEADER_ORGANIZATION As String = "ISO10303-21:HEADER:ORGANIZATION"
+    Public Const KEY_P21_HEADER_PREPROCESSORVERSION As String = "ISO10303-21:HEADER:PREPROCESSORVERSION"
+    Public Const KEY_P21_HEADER_ORIGINATINGSYSTEM As String = "ISO10303-21:HEADER:ORIGINATINGSYSTEM"
+    Public Const KEY_P21_HEADER_AUTHORISATION As String = "ISO10303-21:HEADER:AUTHORISATION"
+    Public Const KEY_P21_HEADER_SCHEMA As String = "ISO10303-21:HEADER:SCHEMA"
+
+    Public Const KEY_CONTAINS As String = "DC:CONTAINS"
+    Public Const KEY_CONTAINEDBY As String = "DC:CONTAINEDBY"
+    Public Const KEY_CONTAINEDBYTYPE As String = "DC:CONTAINEDBYTYPE"
+    Public Const KEY_CONTAINEDBYNAME As String = "DC:CONTAINEDBYNAME"
+
+    Public Const KEY_OPENINGS As String = "DC:OPENINGS"
+    Public Const KEY_FILLINGS As String = "DC:FILLINGS"
+
+    Public Const KEY_MATERIALTYPE As String = "DC:MATERIALTYPE"
+    Public Const KEY_MATERIALNAME As String = "DC:MATERIALNAME" ' Material's name
+
+
+    Public Const KEY_ORIGINALROW As String = "DC:ORIGINALROW"
+    Public Const KEY_NEWROW As String = "DC:NEWROW"
+
+    ''' <summary>
+    ''' Space name and number appear under four separate prefixes: "DC:SB:" here, "DC:COL:" in
+    ''' KEY_COLUMN_SPACENAME, plain "DC:" in KEY_SPACENAME and "DC:SBL:" in KEY_SIMPLEBIMSPACENAME.
+    ''' Each is a key of its own, so a value stored under one is not found under another.
+    ''' </summary>
+    Public Const KEY_SPACEBOUNDARY_SPACENAME As String = "DC:SB:SPACENAME" ' space boundary show space name
+    Public Const KEY_SPACEBOUNDARY_SPACENUMBER As String = "DC:SB:SPACENUMBER" ' space boundary show space number
+    Public Const KEY_SPACEBOUNDARY_BUILDINGELEMENTCONSTRUCTIONTYPE As String = "DC:SB:BUILDINGELEMENTCONSTRUCTIONTYPE"
+    Public Const KEY_SPACEBOUNDARY_BUILDINGELEMENTOBJECTTYPE As String = "DC:SB:BUILDINGELEMENTOBJECTTYPE"
+    Public Const KEY_SPACEBOUNDARY_TYPE As String = "DC:SB:TYPE"
+    Public Const KEY_SPACEBOUNDARY_SUBTYPE As String = "DC:SB:SUBTYPE"
+    Public Const KEY_SPACEBOUNDARY_BOUNDINGELEMENTS As String = "DC:SB:BOUNDINGELEMENTS"
+
+    Public Const KEY_COLUMN_NAME As String = "DC:COL:NAME"
+    Public Const KEY_COLUMN_SPACENAME As String = "DC:COL:SPACENAME"
+    Public Const KEY_COLUMN_SPACENUMBER As String = "DC:COL:SPACENUMBER"
+    Public Const KEY_COLUMN_BUILDINGELEMENTCONSTRUCTIONTYPE As String = "DC:COL:BUILDINGELEMENTCONSTRUCTIONTYPE"
+    Public Const KEY_COLUMN_LOADBEARING As String = "DC:COL:LOADBEARING"
+    Public Const KEY_COLUMN_ISEXTERNAL As String = "DC:COL:ISEXTERNAL"
+    Public Const KEY_COLUMN_FIRERATING As String = "DC:COL:FIRERATING"
+    Public Const KEY_COLUMN_STATUS As String = "DC:COL:STATUS"
+    Public Const KEY_COLUMN_THERMALTRANSMITTANCE As String = "DC:COL:THERMALTRANSMITTANCE"
+    Public Const KEY_COLUMN_SLAB_PREDEFINED_TYPE As String = "DC:COL:SLABPREDEFINEDTYPE"
+
+    Public Const KEY_CLASSIFICATIONLOCATION As String = "DC:CLASSIFICATIONLOCATION"
+    Public Const KEY_CLASSIFICATIONITEMREFERENCE As String = "DC:CLASSIFICATIONITEMREFERENCE"
+    Public Const KEY_CLASSIFICATIONNAME As String = "DC:CLASSIFICATIONNAME"
+    Public Const KEY_CLASSIFICATIONITEMNAME As String = "DC:CLASSIFICATIONITEMNAME"
+    Public Const KEY_ADDITIONALCLASSIFICATIONOBJ As String = "DC:ADDITIONALCLASSIFICATIONOBJ" ' used for additional classificaion instances based on multiple IfcClassificationReference to show IfcClassification columns, (reference name "DC:CR", "DC:C", "DC:CI")
+
+    Public Const KEY_SPACENAME As String = "DC:SPACENAME"
+    Public Const KEY_SPACENUMBER As String = "DC:SPACENUMBER"
+    Public Const KEY_SPACEDESCRIPTION As String = "DC:SPACEDESCRIPTION"
+    Public Const KEY_PROJECTNAME As String = "DC:PROJECTNAME"
+    Public Const KEY_SITENAME As String = "DC:SITENAME"
+    Public Const KEY_BUILDINGNAME As String = "DC:BUILDINGNAME"
+    Public Const KEY_BUILDINGSTOREYNAME As String = "DC:BUILDINGSTOREYNAME"
+    Public Const KEY_CONSTRUCTIONTYPE As String = "DC:CONSTRUCTIONTYPE"
+    Public Const KEY_CONSTRUCTIONTYPENAME As String = "DC:CONSTRUCTIONTYPENAME"
+    Public Const KEY_WINDOWTYPENAME As String = "DC:NUMBEROFWALLS"
+    Public Const KEY_NUMBEROFWALLS As String = "DC:WINDOWTYPENAME"
+    Public Const KEY_NUMBEROFSPECIALWALLS As String = "DC:NUMBEROFSPECIALWALLS" ' for special walls not on boundary of space (no dedicated table)
+    Public Const KEY_NUMBEROFWINDOWS As String = "DC:NUMBEROFWINDOWS" ' for special windows not filling any walls on space boundary (no dedicated table)
+    Public Const KEY_NUMBEROFSPACES As String = "DC:NUMBEROFSPACES"
+    Public Const KEY_NUMBEROFCURTAINWALLS As String = "DC:NUMBEROFCURTAINWALLS"
+    Public Const KEY_NUMBEROFCONSTRUCTIONTYPES As String = "DC:NUMBEROFCONSTRUCTIONTYPES"
+    Public Const KEY_NUMBEROFWINDOWTYPES As String = "DC:NUMBEROFWINDOWTYPES"
+
+    Public Const KEY_IFCWALLENTITYTYPE As String = "DC:IFCWALLENTITYTYPE"
+    Public Const KEY_IFCORIGINALENTITYTYPE As String = "DC:IFCORIGINALENTITYTYPE"
+
+
+    ''' <summary>
+    ''' The constant names say BB while the stored text has a single B, e.g. "DC:BMAXX". There is
+    ''' one minimum and one maximum key for each of X, Y and Z.
+    ''' </summary>
+    Public Const KEY_BBMAXX As String = "DC:BMAXX"
+    Public Const KEY_BBMINX As String = "DC:BMINX"
+    Public Const KEY_BBMAXY As String = "DC:BMAXY"
+    Public Const KEY_BBMINY As String = "DC:BMINY"
+    Public Const KEY_BBMAXZ As String = "DC:BMAXZ"
+    Public Const KEY_BBMINZ As String = "DC:BMINZ"
+
+    Public Const KEY_COGZ As String = "DC:COGZ"
+
+    Public Const KEY_ELEVATION As String = "DC:ELEVATION"
+    Public Const KEY_OBJECTTYPE As String = "DC:OBJECTTYPE"
+
+    Public Const KEY_DUPLICATE As String = "DC:DUPLICATE"
+    Public Const KEY_HASDUPLICATE As String = "DC:HASDUPLICATE"
+
+
+    Public Const KEY_INFODENSITY As String = "DC:INFODENSITY"
+    Public Const KEY_INFODENSITIES As String = "DC:INFODENSITIES"
+
+    Public Const KEY_DOORLININGDEPTH As String = "DC:DOORLININGDEPTH"
+    Public Const KEY_DOORLININGTHICKNESS As String = "DC:DOORLININGTHICKNESS"
+    Public Const KEY_DOORTHRESHOLDDEPTH As String = "DC:DOORTHRESHOLDDEPTH"
+    Public Const KEY_DOORTHRESHOLDTHICKNESS As String = "DC:DOORTHRESHOLDTHICKNESS"
+    Public Const KEY_DOORPANELOPERATION As String = "DC:DOORPANELOPERATION"
+    Public Const KEY_DOORPANELDEPTH As String = "DC:DOORPANELDEPTH"
+    Public Const KEY_DOORPANELWIDTH As String = "DC:DOORPANELWIDTH"
+    Public Const KEY_DOORPANELPOSITION As String = "DC:DOORPANELPOSITION"
+
+    Public Const KEY_WINDOWLININGDEPTH As String = "DC:WINDOWLININGDEPTH"
+    Public Const KEY_WINDOWLININGTHICKNESS As String = "DC:WINDOWLININGTHICKNESS"
+    Public Const KEY_WINDOWOPERATIONTYPE As String = "DC:WINDOWOPERATIONTYPE"
+    Public Const KEY_WINDOWFRAMEDEPTH As String = "DC:WINDOWFRAMEDEPTH"
+    Public Const KEY_WINDOWFRAMEWIDTH As String = "DC:WINDOWFRAMEWIDTH"
+    Public Const KEY_WINDOWPANELPOSITION As String = "DC:WINDOWPANELPOSITION"
+
+    Public Const KEY_SOLARSHADETYPE As String = "DC:SOLARSHADETYPE"
+    Public Const KEY_SOLARSHADEAZIMUTH As String = "DC:SOLARSHADEAZIMUTH"
+    Public Const KEY_SOLARSHADEINCLINATION As String = "DC:SOLARSHADEINCLINATION"
+    Public Const KEY_SOLARSHADETILTRANGE As String = "DC:SOLARSHADETILTRANGE"
+    Public Const KEY_SOLARSHADEAVERAGESOLARTRANSMITTANCE As String = "DC:SOLARSHADEAVERAGESOLARTRANSMITTANCE"
+    Public Const KEY_SOLARSHADEAVERAGEVISIBLETRANSMITTANCE As String = "DC:SOLARSHADEAVERAGEVISIBLETRANSMITTANCE"
+    Public Const KEY_SOLARSHADEREFLECTANCE As String = "DC:SOLARSHADEREFLECTANCE"
+    Public Const KEY_SOLARSHADEROUGHNESS As String = "DC:SOLARSHADEROUGHNESS"
+    Public Const KEY_SOLARSHADECOLOR As String = "DC:SOLARSHADECOLOR"
+
+    Public Const KEY_ZONETYPE As String = "DC:ZONETYPE"
+    Public Const KEY_SYSTEMTYPE As String = "DC:SYSTEMTYPE"
+    Public Const KEY_HVACSYSTEMREL As String = "DC:HVACSYSTEMREL"
+    Public Const KEY_VERTICALCIRCULATIONSYSTEMREL As String = "DC:VERTICALCIRCULATIONSYSTEMREL"
+    Public Const KEY_COLDWATERSYSTEMREL As String = "DC:COLDWATERSYSTEMREL"
+    Public Const KEY_HOTWATERSYSTEMREL As String = "DC:HOTWATERSYSTEMREL"
+    Public Const KEY_WASTEWATERSYSTEMREL As String = "DC:WASTEWATERSYSTEMREL"
+    Public Const KEY_ELECTRICALPOWERSYSTEMREL As String = "DC:ELECTRICALPOWERSYSTEMREL"
+    Public Const KEY_ELECTRICALLIGHTINGSYSTEMREL As String = "DC:ELECTRICALLIGHTINGSYSTEMREL"
+
+
+    Public Const KEY_SYSTEMSINSYSTEM As String = "DC:SYSTEMSINSYSTEM"
+    Public Const KEY_OBJECTSINSYSTEM As String = "DC:OBJECTSINSYSTEM"
+
+    Public Const KEY_SITELATITUDE As String = "DC:SITELATITUDE"
+    Public Const KEY_SITELONGITUDE As String = "DC:SITELONGITUDE"
+    Public Const KEY_BUILDINGHEIGHT As String = "DC:BUILDINGHEIGHT"
+    Public Const KEY_RAILINGLENGTH As String = "DC:RAILINGLENGTH"
+    Public Const KEY_RAILINGHEIGHT As String = "DC:RAILINGHEIGHT"
+    Public Const KEY_RAILINGGROSSSIDEAREA As String = "DC:RAILINGGROSSSIDEAREA"
+
+
+    Public Const KEY_SYSTEMNAME As String = "DC:SYSTEMNAME"
+    Public Const KEY_SYSTEMDESCRIPTION As String = "DC:SYSTEMDESCRIPTION"
+    Public Const KEY_ELECTRICALCIRCUITNAME As String = "DC:ELECTRICALCIRCUITNAME"
+    Public Const KEY_GROUPNAME As String = "DC:GROUPNAME"
+    Public Const KEY_ZONENAME As String = "DC:ZONENAME"
+    Public Const KEY_BUILDINGSYSTEMNAME As String = "DC:BUILDINGSYSTEMNAME"
+    Public Const KEY_DISTRIBUTIONSYSTEMNAME As String = "DC:DISTRIBUTIONSYSTEMNAME"
+    Public Const KEY_DISTRIBUTIONCIRCUITNAME As String = "DC:DISTRIBUTIONCIRCUITNAME"
+
+    Public Const KEY_OBJECTCLASS As String = "DC:OBJECTCLASS"
+    Public Const KEY_TARGETIDENTITY As String = "DC:TARGETIDENTITY"
+    Public Const KEY_SOURCEIDENTITY As String = "DC:SOURCEIDENTITY"
+
+    Public Const KEY_THERMINALTRANSMITTANCEFORWALL As String = "DC:THERMINALTRANSMITTANCEFORWALL"
+    Public Const KEY_FIRERATINGFORDOOR As String = "DC:FIRERATINGFORDOOR"
+    Public Const KEY_FIRERATINGFORWINDOW As String = "DC:FIRERATINGFORWINDOW"
+    Public Const KEY_FIRERATINGFORSLAB As String = "DC:FIRERATINGFORSLAB"
+    Public Const KEY_FIRERATINGFORCURTAINWALL As String = "DC:FIRERATINGFORCURTAINWALL"
+    Public Const KEY_GLAZINGAREAFORDOOR As String = "DC:GLAZINGAREAFORDOOR"
+
+    Public Const KEY_BUILDINGELEMENTCONSTRUCTIONTYPEFORCOVERING As String = "DC:BUILDINGELEMENTCONSTRUCTIONTYPEFORCOVERING"
+    Public Const KEY_BUILDINGELEMENTCONSTRUCTIONTYPEFORZONE As String = "DC:BUILDINGELEMENTCONSTRUCTIONTYPEFORZONE"
+    Public Const KEY_BUILDINGELEMENTCONSTRUCTIONTYPEFORBUILDINGELEMENTPROXY As String = "DC:BUILDINGELEMENTCONSTRUCTIONTYPEFORBUILDINGELEMENTPROXY"
+    Public Const KEY_NETHEIGHTFORBUILDINGSTOREY As String = "DC:NETHEIGHTFORBUILDINGSTOREY"
+
+    Public Const KEY_ISOVERLAPPING As String = "DC:ISOVERLAPPING"
+    Public Const KEY_ISLARGER As String = "DC:ISLARGER"
+    Public Const KEY_STANDALONEFILLING As String = "DC:STANDALONEFILLING"
+    ''' <summary>
+    ''' The constant names and the stored text differ here. KEY_HASDONUTSHAPE stores "DC:ISDONUT",
+    ''' and KEY_HASCORRECTPLACEMENT stores the plural "DC:HASCORRECTPLACEMENTS". Search and match on
+    ''' the string, not the name.
+    ''' </summary>
+    Public Const KEY_HASDONUTSHAPE As String = "DC:ISDONUT"
+    Public Const KEY_HASCORRECTPLACEMENT As String = "DC:HASCORRECTPLACEMENTS"
+    Public Const KEY_ISASSEMBLY As String = "DC:ISASSEMBLY"
+    Public Const KEY_HASPARTS As String = "DC:HASPARTS"
+    Public Const KEY_LAYERASSIGNMENTNAME As String = "DC:LAYERASSIGNMENTNAME"
+    ''' <summary>
+    ''' "DC:SBL:" is a different prefix from the "DC:SB:" space boundary keys above, so these never
+    ''' match those.
+    ''' </summary>
+    Public Const KEY_SIMPLEBIMLAYERASSIGNMENTNAME As String = "DC:SBL:LAYERASSIGNMENTNAME" ' not a typo
+    Public Const KEY_SIMPLEBIMSPACENAME As String = "DC:SBL:SPACENAME" ' not a typo
+    Public Const KEY_SIMPLEBIMSPACENUMBER As String = "DC:SBL:SPACENUMBER" ' not a typo
+
+    Public Const KEY_PRODUCTCOLOR As String = "DC:PRODUCTCOLOR"
+    Public Const KEY_PRODUCTTRANSPARENCY As String = "DC:PRODUCTTRANSPARENCY"
+    Public Const KEY_OBJECTPLACEMENT As String = "DC:OBJECTPLACEMENT"
+
+    ''' <summary>
+    ''' These two use the "IFC2X3:FLAT:EPROP:" prefix, not the "IFC:F:IP:" prefix of the property
+    ''' keys further down. The last segment is the value type, here STRING.
+    ''' </summary>
+    Public Const KEY_MODELINFO_MODELNAME As String = "IFC2X3:FLAT:EPROP:MODELINFO:MODELNAME:STRING"
+    Public Const KEY_MODELINFO_TIMESTAMP As String = "IFC2X3:FLAT:EPROP:MODELINFO:TIMESTAMP:STRING"
+
+    ''' <summary>
+    ''' These keys name properties of MODELAUTHORANDLICENSEDATA whose names differ from the constant
+    ''' names. KEY_COPYRIGHTOWNER reads AUTHOR, KEY_COPYRIGHTALLOWEDUSAGE reads AUTHORIZEDUSES and
+    ''' KEY_COPYRIGHTUSER reads AUTHORIZEDUSERS.
+    ''' </summary>
+    Public Const KEY_COPYRIGHTOWNER As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHOR:STRING"
+    Public Const KEY_COPYRIGHTADDRESS As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHORADDRESS:STRING"
+    Public Const KEY_COPYRIGHTEMAIL As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHOREMAIL:STRING"
+    Public Const KEY_COPYRIGHTPHONE As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHORPHONE:STRING"
+    Public Const KEY_COPYRIGHTALLOWEDUSAGE As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHORIZEDUSES:STRING"
+    Public Const KEY_COPYRIGHTCONTEXT As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHORIZEDUSECONTEXT:STRING"
+    Public Const KEY_COPYRIGHTVALIDITYPERIOD As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:VALIDITYPERIOD:STRING"
+    Public Const KEY_COPYRIGHTCONTRACT As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:CONTRACT:STRING"
+    Public Const KEY_COPYRIGHTUSER As String = "IFC:F:IP:MODELAUTHORANDLICENSEDATA:AUTHORIZEDUSERS:STRING"
+
+    Public Const KEY_COPYRIGHTOWNERBINDING As String = "DC:COPYRIGHTOWNERBINDING"
+    Public Const KEY_COPYRIGHTADDRESSBINDING As String = "DC:COPYRIGHTADDRESSBINDING"
+    Public Const KEY_COPYRIGHTEMAILBINDING As String = "DC:COPYRIGHTEMAILBINDING"
+    Public Const KEY_COPYRIGHTPHONEBINDING As String = "DC:COPYRIGHTPHONEBINDING"
+    Public Const KEY_COPYRIGHTALLOWEDUSAGEBINDING As String = "DC:COPYRIGHTALLOWEDUSAGEBINDING"
+    Public Const KEY_COPYRIGHTCONTEXTBINDING As String = "DC:COPYRIGHTCONTEXTBINDING"
+    Public Const KEY_COPYRIGHTVALIDITYPERIODBINDING As String = "DC:COPYRIGHTVALIDITYPERIODBINDING"
+    Public Const KEY_COPYRIGHTCONTRACTBINDING As String = "DC:COPYRIGHTCONTRACTBINDING"
+    Public Const KEY_COPYRIGHTUSERBINDING As String = "DC:COPYRIGHTUSERBINDING"
+
+    ' not property key
+    Public Const META_KEY_FLAT_IDENTITY As String = "FLATIDENTITY"
+
+    ''' <summary>
+    ''' The second and third keys differ from the first only by a trailing digit, and the first has
+    ''' no "1".
+    ''' </summary>
+    Public Const KEY_INLINED_ITEM As String = "DC:GEOM:INLINEDITEM"
+    Public Const KEY_INLINED_ITEM2 As String = "DC:GEOM:INLINEDITEM2"
+    Public Const KEY_INLINED_ITEM3 As String = "DC:GEOM:INLINEDITEM3"
+
+
+    ''' <summary>
+    ''' The location tool keys name properties of EPSET_LOCATIONTOOL. Spaces inside segments such as
+    ''' "IS LOCATION" are part of the key text. The last segment gives the value type, BOOLEAN or
+    ''' STRING.
+    ''' </summary>
+    Public Const KEY_LOCATION_ISLOCATION As String = "IFC:F:IP:EPSET_LOCATIONTOOL:IS LOCATION:BOOLEAN"
+    ''' <summary>
+    ''' The constant suffixes count from 1 but the property names count from 0.
+    ''' KEY_LOCATION_LOCATION1 is "LOCATION 0" and KEY_LOCATION_LOCATION10 is "LOCATION 9", ten
+    ''' slots in all.
+    ''' </summary>
+    Public Const KEY_LOCATION_LOCATION1 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 0:STRING"
+    Public Const KEY_LOCATION_LOCATION2 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 1:STRING"
+    Public Const KEY_LOCATION_LOCATION3 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 2:STRING"
+    Public Const KEY_LOCATION_LOCATION4 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 3:STRING"
+    Public Const KEY_LOCATION_LOCATION5 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 4:STRING"
+    Public Const KEY_LOCATION_LOCATION6 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 5:STRING"
+    Public Const KEY_LOCATION_LOCATION7 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 6:STRING"
+    Public Const KEY_LOCATION_LOCATION8 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 7:STRING"
+    Public Const KEY_LOCATION_LOCATION9 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 8:STRING"
+    Public Const KEY_LOCATION_LOCATION10 As String = "IFC:F:IP:EPSET_LOCATIONTOOL:LOCATION 9:STRING"
+    Public Const KEY_LOCATION_BUILDINGSTOREYNAME As String = "IFC:F:IP:EPSET_LOCATIONTOOL:BUILDING STOREY NAME:STRING"
+    Public Const KEY_LOCATION_SECTIONNAME As String = "IFC:F:IP:EPSET_LOCATIONTOOL:SECTION NAME:STRING"
+    Public Const KEY_LOCATION_SPLITVERTICALLY As String = "IFC:F:IP:EPSET_LOCATIONTOOL:SPLIT VERTICALLY:BOOLEAN"
+    Public Const KEY_LOCATION_SPLITHORIZONTALLY As String = "IFC:F:IP:EPSET_LOCATIONTOOL:SPLIT HORIZONTALLY:BOOLEAN"
+    Public Const KEY_LOCATION_SPLIT As String = "IFC:F:IP:EPSET_LOCATIONTOOL:SPLIT:BOOLEAN"
+    Public Const KEY_LOCATION_PARENTGUID As String = "IFC:F:IP:EPSET_LOCATIONTOOL:PARENT GUID:STRING"
+    ''' <summary>
+    ''' This key uses the "DC:" form rather than the property-set form, so it is not one of the
+    ''' EPSET_LOCATIONTOOL property keys above.
+    ''' </summary>
+    Public Const KEY_LOCATION_ISSPLITTED As String = "DC:LOCATIONTOOL:ISSPLITTED"
+
+    Public Const KEY_P21_LINENUMBER As String = "DC:P21LINENUM"
+
+    ''' <summary>
+    ''' The table key "DC:COORDINATESYSTEM" and the column key "DC:COORDINATESYSTEMS" differ only by
+    ''' the trailing S.
+    ''' </summary>
+    Public Const KEY_TABLE_COORDINATESYSTEM As String = "DC:COORDINATESYSTEM"
+    Public Const KEY_COLUMN_COORDINATESYSTEMS As String = "DC:COORDINATESYSTEMS"
+    Public Const KEY_COLUMN_COORDINATESYSTEMHOST As String = "DC:COORDINATESYSTEMHOST"
+    Public Const KEY_COLUMN_COORDINATESYSTEMHOSTMODEL As String = "DC:COORDINATESYSTEMHOSTMODEL"
+    Public Const KEY_COLUMN_COORDINATESYSTEMNAME As String = "DC:COORDINATESYSTEMNAME"
+    Public Const KEY_COLUMN_COORDINATESYSTEMMODELNAME As String = "DC:COORDINATESYSTEMMODELNAME"
+    Public Const KEY_COLUMN_COORDINATESYSTEMMODELKEY As String = "DC:COORDINATESYSTEMMODELKEY"
+    Public Const KEY_COLUMN_COORDINATESYSTEMX As String = "DC:COORDINATESYSTEMX"
+    Public Const KEY_COLUMN_COORDINATESYSTEMY As String = "DC:COORDINATESYSTEMY"
+    Public Const KEY_COLUMN_COORDINATESYSTEMZ As String = "DC:COORDINATESYSTEMZ"
+    Public Const KEY_COLUMN_COORDINATESYSTEMROTATION As String = "DC:COORDINATESYSTEMROTATION"
+
+    Public Const KEY_TABLE_SPACEACCESS As String = "DC:SPACEACCESS"
+    Public Const KEY_COLUMN_SPACEACCESSTOSPACE As String = "DC:SPACEACCESSTOSPACE"
+    Public Const KEY_COLUMN_SPACEACCESSFROMSPACE As String = "DC:SPACEACCESSFROMSPACE"
+    Public Const KEY_COLUMN_SPACEACCESSOBJECT As String = "DC:SPACEACCESSOBJECT"
+    Public Const KEY_COLUMN_SPACEACCESSTOSPACENAME As String = "DC:SPACEACCESSTOSPACENAME"
+    Public Const KEY_COLUMN_SPACEACCESSFROMSPACENAME As String = "DC:SPACEACCESSFROMSPACENAME"
+    Public Const KEY_COLUMN_SPACEACCESSOBJECTNAME As String = "DC:SPACEACCESSOBJECTNAME"
+    Public Const KEY_COLUMN_SPACEACCESSOBJECTMATRIX As String = "DC:SPACEACCESSOBJECTMATRIX"
+
+    Public Const KEY_COLUMN_TRUENORTH As String = "DC:TRUENORTH"
+
+    ''' <summary>
+    ''' "DC:CS:" keys describe a classification system and "DC:CSI:" keys describe an item within
+    ''' it. Both sets have DESCRIPTION and LOCATION, so the prefix alone decides which one is meant.
+    ''' </summary>
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEM_SOURCE As String = "DC:CS:SOURCE"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEM_EDITION As String = "DC:CS:EDITION"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEM_EDITIONDATE As String = "DC:CS:EDITIONDATE"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEM_DESCRIPTION As String = "DC:CS:DESCRIPTION"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEM_LOCATION As String = "DC:CS:LOCATION"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEM_REFERENCETOKENS As String = "DC:CS:REFERENCETOKENS"
+
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEMITEM_IDENTIFICATION As String = "DC:CSI:IDENTIFICATION"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEMITEM_NAME As String = "DC:CSI:NAME"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEMITEM_DESCRIPTION As String = "DC:CSI:DESCRIPTION"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEMITEM_LOCATION As String = "DC:CSI:LOCATION"
+    Public Const KEY_COLUMN_CLASSIFICATIONSYSTEMITEM_SORT As String = "DC:CSI:SORT"
+
+    ''' <summary>
+    ''' The dot and hyphen in "ALL.VOLUME-NET" are part of the key. No other key here uses them.
+    ''' </summary>
+    Public Const KEY_ALL_VOLUME_NET As String = "DC:QTO:ALL.VOLUME-NET"
+
+  Public Const KEY_GROUP_PROPERTY_NAME As String = "DC:GP:NAME"
+  Public Const KEY_GROUP_PROPERTY_CATEGORY As String = "DC:GP:CATEGORY"
+  Public Const KEY_GROUP_PROPERTY_COUNT As String = "DC:GP:COUNT"
+
+    ''' <summary>
+    ''' The two "covers" keys sit under "DC:COVERING:", while KEY_COVERED_BY is "DC:COVEREDBY"
+    ''' without that segment.
+    ''' </summary>
+    Public Const KEY_COVERS_SPACE As String = "DC:COVERING:COVERSSPACE"
+    Public Const KEY_COVERS_ELEMENT As String = "DC:COVERING:COVERSELEMENT"
+    Public Const KEY_COVERED_BY As String = "DC:COVEREDBY"
+    Public Const KEY_COVERING_NET_AREA As String = "DC:COVERING:NETAREA"
+    Public Const KEY_COVERING_HEIGHT_AABB As String = "DC:COVERING:HEIGHTAABB"
+    Public Const KEY_COVERING_LENGTH_AABB As String = "DC:COVERING:LENGTHAABB"
+
+    Public Const KEY_TASK_START_DATE As String = "DC:TASK:STARTDATE"
+    Public Const KEY_TASK_END_DATE As String = "DC:TASK:ENDDATE"
+
+    ''' <summary>
+    ''' Assembly keys ("DC:CON:A:") and component keys ("DC:CON:C:") carry the same five fields:
+    ''' name, code, class, quantity and unit symbol. Only the letter after "DC:CON:" tells them
+    ''' apart.
+    ''' </summary>
+    Public Const KEY_CONSTRUCTION_ASSEMBLY_NAME As String = "DC:CON:A:NAME"
+    Public Const KEY_CONSTRUCTION_ASSEMBLY_CODE As String = "DC:CON:A:CODE"
+    Public Const KEY_CONSTRUCTION_ASSEMBLY_CLASS As String = "DC:CON:A:CLASS"
+    Public Const KEY_CONSTRUCTION_ASSEMBLY_QUANTITY As String = "DC:CON:A:QTY"
+    Public Const KEY_CONSTRUCTION_ASSEMBLY_UNIT_SYMBOL As String = "DC:CON:A:UNITSYMBOL"
+    Public Const KEY_CONSTRUCTION_COMPONENT_NAME As String = "DC:CON:C:NAME"
+    Public Const KEY_CONSTRUCTION_COMPONENT_CODE As String = "DC:CON:C:CODE"
+    Public Const KEY_CONSTRUCTION_COMPONENT_CLASS As String = "DC:CON:C:CLASS"
+    Public Const KEY_CONSTRUCTION_COMPONENT_QUANTITY As String = "DC:CON:C:QTY"
+    Public Const KEY_CONSTRUCTION_COMPONENT_UNIT_SYMBOL As String = "DC:CON:C:UNITSYMBOL"
+
+End Class
+End Namespace

@@ -1,0 +1,103 @@
+using System;
+using System.Globalization;
+using Belritro.simplebim.Developer.Core.DataCube.Identification;
+using Belritro.simplebim.Developer.Core.Math.Double;
+
+namespace Belritro.simplebim.Developer.Core.Libraries.DC
+{
+    public class MetadataKeys
+    {
+        public const string KEY_GEOMETRY3D_OFFSET = "GEOMETRY3D_OFFSET";
+
+        /// <summary>
+        /// Private constructor, since the class only holds a key and static helpers.
+        /// </summary>
+        private MetadataKeys()
+        {
+        }
+
+        /// <summary>
+        /// Writes the offset as text in the form "x , y , z" with eight decimals in invariant
+        /// culture, and does nothing when items is null.
+        /// </summary>
+        public static void SetGeometry3DOffsetValue(MetadataCollection items, Vector3 value)
+        {
+            MetadataCollection items2 = items;
+            if (items2 != null)
+            {
+                // "N8" adds group separators (1234.5 becomes "1,234.50000000"), so any value of
+                // 1000 or more yields extra commas and the stored text no longer splits into
+                // exactly three parts.
+                string value2 = string.Format("{0} , {1} , {2}", value.mX.ToString("N8", CultureInfo.InvariantCulture), value.mY.ToString("N8", CultureInfo.InvariantCulture), value.mZ.ToString("N8", CultureInfo.InvariantCulture));
+                items2.SetItem("GEOMETRY3D_OFFSET", value2);
+            }
+        }
+
+        /// <summary>
+        /// Returns true and overwrites value only when all three parts parse. On any failure value
+        /// is left as passed in, and failures after the key is found are reported.
+        /// </summary>
+        public static bool TryGetGeometry3DOffsetValue(MetadataCollection items, ref Vector3 value)
+        {
+            bool result;
+            try
+            {
+                if (items == null)
+                {
+                    result = false;
+                }
+                else
+                {
+                    string value2 = string.Empty;
+                    if (!items.TryGetValue("GEOMETRY3D_OFFSET", ref value2))
+                    {
+                        result = false;
+                    }
+                    else
+                    {
+                        // Splitting on ',' must give at least three parts; fewer makes the array
+                        // index throw, which the catch reports, while extra parts are ignored.
+                        string[] array = value2.Split(',');
+                        double num = 0.0;
+                        if (!Application.TryGetDoubleFromString(array[0], ref num))
+                        {
+                            Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", value2));
+                            result = false;
+                        }
+                        else
+                        {
+                            double num2 = 0.0;
+                            if (!Application.TryGetDoubleFromString(array[1], ref num2))
+                            {
+                                Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", value2));
+                                result = false;
+                            }
+                            else
+                            {
+                                double num3 = 0.0;
+                                if (!Application.TryGetDoubleFromString(array[2], ref num3))
+                                {
+                                    Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", value2));
+                                    result = false;
+                                }
+                                else
+                                {
+                                    value = new Vector3(num, num2, num3);
+                                    result = true;
+                                }
+                            }
+                        }
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                // The catch reports the exception message instead of the stored text, unlike the
+                // other error paths.
+                Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", ex.Message));
+                result = false;
+            }
+            return result;
+        }
+    }
+}

@@ -1,0 +1,14 @@
+Imports System.Runtime.CompilerServices
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Partial Public Class AttributeDescriptions
+
+    ''' <summary>
+    ''' Private constructor stops code outside the class from creating instances.
+    ''' </summary>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Sub New()
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,20 @@
+Option Explicit On
+Option Strict On
+Option Compare Binary
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Partial Public Class AttributeKeys
+
+#Region "Constructors"
+
+    ''' <summary>
+    ''' This class can't and/or shouldn't be initialized.
+    ''' </summary>
+    Private Sub New()
+        'do nothing
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

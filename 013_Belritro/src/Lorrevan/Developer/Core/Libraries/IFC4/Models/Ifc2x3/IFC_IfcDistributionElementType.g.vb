@@ -1,0 +1,22 @@
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+	' <IfcDistributionElementType> IfcDistributionElementType EXPRESS ENTITY
+	Public Class IfcDistributionElementType
+		Inherits IfcElementType
+		Public Sub New(row As Row)
+			MyBase.New(row)
+		End Sub
+
+		Protected Sub New(dummy As Boolean)
+			MyBase.New(dummy)
+		End Sub
+
+		Public Sub New(model As Model)
+			MyBase.New(True)
+			Dim tbl As Table = model.Tables(EXPRESSID_IfcDistributionElementType)
+			SetTable(tbl, False)
+		End Sub
+
+	End Class
+End Namespace

@@ -1,0 +1,21 @@
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+
+''' <summary>
+''' L2
+''' </summary>
+Public MustInherit Class IfcElementComponentType
+Inherits IfcElementType
+''' <summary>
+''' Protected: only concrete component type subclasses construct this abstract wrapper.
+''' </summary>
+Protected Sub New(ByVal row As Row)
+MyBase.New(row)
+End Sub
+
+Protected Sub New(dummy As Boolean)
+     MyBase.New(dummy)
+End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,24 @@
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC4
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+
+''' <summary>
+''' L2
+''' </summary>
+Public Class IfcEquipmentStandard
+Inherits IfcControl
+Public Sub New(ByVal row As Row)
+MyBase.New(row)
+End Sub
+
+''' <summary>
+''' Creates a new entity bound to this model's IfcEquipmentStandard table.
+''' </summary>
+Public Sub New(ByVal model As Model)
+MyBase.New(True)
+SetTable(model.Tables("IfcEquipmentStandard"), False)
+End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,27 @@
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+
+    Public Class IfcFastenerType
+        Inherits IfcElementComponentType
+
+        Sub New(row As Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' Lets a subclass skip binding the IfcFastenerType table, so it can bind its own table
+        ''' instead.
+        ''' </summary>
+        Protected Sub New(dummy As Boolean)
+            MyBase.New(dummy)
+        End Sub
+
+        Sub New(model As Model)
+            MyBase.New(True)
+            Dim t = model.Tables(Tables.IfcFastenerType)
+            Call SetTable(t, False)
+        End Sub
+    End Class
+
+End Namespace

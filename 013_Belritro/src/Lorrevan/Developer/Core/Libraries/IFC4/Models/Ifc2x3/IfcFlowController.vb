@@ -1,0 +1,28 @@
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+
+    Public Class IfcFlowController
+        Inherits IfcDistributionFlowElement
+
+        Sub New(row As Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' Lets a subclass skip binding the IfcFlowController table, so it can bind its own table
+        ''' instead.
+        ''' </summary>
+        Protected Sub New(dummy As Boolean)
+            MyBase.New(dummy)
+        End Sub
+
+        Sub New(model As Model)
+            MyBase.New(True)
+            Dim t = model.Tables(Tables.IfcFlowController)
+            Call SetTable(t, False)
+        End Sub
+
+    End Class
+
+End Namespace

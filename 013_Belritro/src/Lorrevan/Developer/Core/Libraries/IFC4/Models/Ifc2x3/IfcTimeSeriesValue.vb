@@ -1,0 +1,37 @@
+Option Explicit On
+Option Strict On
+
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+
+
+    ''' <summary>
+    ''' IfcTimeSeriesValue
+    ''' </summary>
+    Public Class IfcTimeSeriesValue
+        Inherits Ifc2x3Base
+
+        ''' <summary>
+        ''' Standard constructor for bound DataModel-Rows.
+        ''' </summary>
+        Public Sub New(ByVal row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' Constructor for a standalone object 
+        ''' not bound to a Model.
+        ''' </summary>
+        Public Sub New(ByVal model As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Model)
+            ' No attributes are exposed here. The object just binds to the IfcTimeSeriesValue
+            ' table after the implicit parameterless Ifc2x3Base constructor has run.
+            Dim table As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTimeSeriesValue))
+            Me.SetTable(table, False)
+        End Sub
+
+
+    End Class
+
+
+End Namespace

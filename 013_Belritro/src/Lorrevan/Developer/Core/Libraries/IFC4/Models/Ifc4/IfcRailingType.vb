@@ -1,0 +1,45 @@
+Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+
+Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
+Public Class IfcRailingType
+    Inherits Belritro.Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcBuildingElementType
+
+#Region " Constructors "
+
+    ''' <summary>
+    ''' Noncreational constructor, when existing data row is read.
+    ''' </summary>
+    ''' <param name="row"></param>
+    ''' <remarks></remarks>
+    Public Sub New(ByVal row As Row)
+
+        MyBase.New(row)
+
+    End Sub
+    ''' <summary> Creational constructor, adds new row </summary>
+    ''' <remarks>           The dummy argument is needed to differentiate between the two constructors. </remarks>
+    Public Sub New(ByVal model As Model)
+
+        ' Passing True picks the base's creational Boolean overload rather than the row reader.
+        ' This call has to come before the table is set.
+        MyBase.New(True)
+
+        ' The lookup key must equal the table name in the model, which needs a PredefinedType
+        ' column.
+        SetTable(model.Tables.item("IfcRailingType_TABLE"), False)
+
+    End Sub
+
+#End Region
+
+    Public Property PredefinedType As String
+        Get
+            Return GetStringValue("PredefinedType")
+        End Get
+        Set(value As String)
+            Me.SetStringValueIfChanged("PredefinedType", value)
+        End Set
+    End Property
+
+End Class
+End Namespace

@@ -1,0 +1,31 @@
+Imports System.Xml.Serialization
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4.Types
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+    ''' <summary>
+    ''' Adds no attributes beyond IfcDraughtingCalloutRelationship. Its only job is binding rows of
+    ''' the IfcDimensionPair table.
+    ''' </summary>
+    Public Class IfcDimensionPair
+        Inherits IfcDraughtingCalloutRelationship
+#Region "Constructors"
+
+        Public Sub New(row As Row)
+            MyBase.New(row)
+        End Sub
+
+        Public Sub New(model As Model)
+            MyBase.New(True)
+            Dim NewTable As Table = model.Tables("IfcDimensionPair")
+            Me.SetTable(NewTable, False)
+        End Sub
+#End Region
+
+#Region "Properties"
+
+#End Region
+
+    End Class
+End Namespace

@@ -1,0 +1,32 @@
+Option Strict Off
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+''' <summary>
+''' Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3.IfcPreDefinedPointMarkerSymbol is a Semantic data model object
+'''</summary>
+'''<remarks>
+''' <para>ifc ifcpredefinedpointmarkersymbol ifcpredefinedsymbol Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3 Belritro.Simplebim.Developer.Core.Libraries.IFC2x3</para>
+'''</remarks>   ''' <seealso cref="IfcPreDefinedPointMarkerSymbol"/>
+Public Class IfcPreDefinedPointMarkerSymbol
+    Inherits IfcPreDefinedSymbol
+
+    ''' <summary>
+    ''' Wraps a row that already exists in the model.
+    ''' </summary>
+    Public Sub New(ByVal row As Row)
+        MyBase.New(row)
+    End Sub
+
+    ''' <summary>
+    ''' Uses the True overload so that no base constructor receives a row. SetTable then binds the
+    ''' IfcPreDefinedPointMarkerSymbol table, which the model must contain.
+    ''' </summary>
+    Public Sub New(ByVal model As Model)
+        MyBase.New(True) ' just set table and RowID - properties will be set for newly created instance
+        Dim IfcPreDefinedPointMarkerSymbol_tbl As Table = model.Tables(OMFR_IfcPreDefinedPointMarkerSymbol)
+        SetTable(IfcPreDefinedPointMarkerSymbol_tbl, False)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,22 @@
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+
+
+    Public Class IfcProjectionElement : Inherits IfcFeatureElementAddition
+
+
+        Public Sub New(row As DataCube.DataModel.Row)
+            MyBase.New(row)
+        End Sub
+
+
+        Public Sub New(model As DataCube.DataModel.Model)
+            ' Row-less base path first, then bound to the table whose key matches this class name.
+            MyBase.New(True)
+            SetTable(model.Tables("IfcProjectionElement"), False)
+        End Sub
+
+
+    End Class
+
+
+End Namespace

@@ -1,0 +1,24 @@
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Public Class IfcStructuralPointReaction
+
+	Inherits IfcStructuralReaction
+
+
+	Sub New(row As DataCube.DataModel.Row)
+		MyBase.New(row)
+	End Sub
+
+
+	''' <summary>
+	''' Creates a wrapper for a new row in this class's table. The row constructor wraps an existing
+	''' row.
+	''' </summary>
+	Sub New(model As DataCube.DataModel.Model)
+		MyBase.New(dummy:=True)
+		Dim tb As DataCube.DataModel.Table = model.Tables(Constants.STRUCTURALPOINTREACTION)
+		SetTable(tb, False)
+	End Sub
+
+
+End Class
+End Namespace

@@ -1,0 +1,18 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+''' <summary>
+''' Abstract; it is built only through a derived type's row or flag constructor.
+''' </summary>
+Public MustInherit Class IfcSurface
+    Inherits IfcGeometricRepresentationItem
+
+    Protected Sub New(row As Row)
+        MyBase.New(row)
+    End Sub
+
+    Protected Sub New(dummy As Boolean)
+        MyBase.New(dummy)
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,35 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+    Public Class IfcCableCarrierFittingType
+        Inherits IfcFlowFittingType
+
+        Public Sub New(ByVal row As Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' The base is built without a row first, and then bound to the cable carrier fitting type
+        ''' table.
+        ''' </summary>
+        Public Sub New(ByVal model As Model)
+            MyBase.New(True)
+            Dim table As Table = model.Tables.Item(LANG.ID_TABLE_IFCCABLECARRIERFITTINGTYPE)
+            SetTable(table, False)
+        End Sub
+
+        ''' <summary>
+        ''' Uses D13_CableCarrierFittingTypePredefinedType, which is distinct from the instance
+        ''' class key D13_CableCarrierFittingType.
+        ''' </summary>
+        Public Property PredefinedType As String
+            Get
+                Return GetStringValue(ATTR.D13_CableCarrierFittingTypePredefinedType)
+            End Get
+            Set(ByVal value As String)
+                SetStringValueIfChanged(ATTR.D13_CableCarrierFittingTypePredefinedType, value)
+            End Set
+        End Property
+
+    End Class
+End Namespace

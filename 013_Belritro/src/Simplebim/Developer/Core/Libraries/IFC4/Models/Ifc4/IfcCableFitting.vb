@@ -1,0 +1,35 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+    Public Class IfcCableFitting
+        Inherits IfcFlowFitting
+
+        Public Sub New(ByVal row As Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' The base is built without a row first, and then bound to the cable fitting table found
+        ''' by its ID.
+        ''' </summary>
+        Public Sub New(ByVal model As Model)
+            MyBase.New(True)
+            Dim table As Table = model.Tables.Item(LANG.ID_TABLE_IFCCABLEFITTING)
+            SetTable(table, False)
+        End Sub
+
+        ''' <summary>
+        ''' Uses D11_CableFittingType. The matching type class reads a different key, so keep the
+        ''' two apart.
+        ''' </summary>
+        Public Property PredefinedType As String
+            Get
+                Return GetStringValue(ATTR.D11_CableFittingType)
+            End Get
+            Set(ByVal value As String)
+                SetStringValueIfChanged(ATTR.D11_CableFittingType, value)
+            End Set
+        End Property
+
+    End Class
+End Namespace

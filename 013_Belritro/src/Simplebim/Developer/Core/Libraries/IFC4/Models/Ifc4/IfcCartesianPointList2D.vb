@@ -1,0 +1,33 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+    Public Class IfcCartesianPointList2D
+        Inherits IfcCartesianPointList
+
+        Public Sub New(ByVal row As Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' The base is built without a row first, and then bound to the 2D point list table.
+        ''' </summary>
+        Public Sub New(ByVal model As Model)
+            MyBase.New(True)
+            Dim table As Table = model.Tables.Item(LANG.ID_TABLE_IFCCARTESIANPOINTLIST2D)
+            SetTable(table, False)
+        End Sub
+
+        ''' <summary>
+        ''' A flat list of doubles, not grouped per point. It is stored under D8_CoordList.
+        ''' </summary>
+        Public Property CoordList As List(Of Double)
+            Get
+                Return GetMeasureValueList(ATTR.D8_CoordList)
+            End Get
+            Set(value As List(Of Double))
+                SetMeasureValueList(ATTR.D8_CoordList, value)
+            End Set
+        End Property
+
+    End Class
+End Namespace

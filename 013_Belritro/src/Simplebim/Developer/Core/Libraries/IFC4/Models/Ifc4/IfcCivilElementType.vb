@@ -1,0 +1,28 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+
+Public Class IfcCivilElementType
+ Inherits IfcElementType
+
+   Public Sub New(ByVal row As Row)
+      MyBase.New(row)
+      'do not add initialization code here, use New() instead
+   End Sub
+
+   '' <summary>
+    '' Creates a new IfcCivilElementType entity in the specified model. 
+    '' </summary>
+    '' <param name="model">Model where the IfcCivilElementType entity shall be created.</param>
+    Public Sub New(ByVal model As Model)
+        ' The new row goes into the civil element type table. All attributes are inherited from
+        ' IfcElementType.
+        MyBase.New(True) 
+        Dim table As Table = model.Tables(gUJoW6Dmk4(485526))
+        SetTable(table, False)
+    End Sub
+
+End Class
+
+End Namespace

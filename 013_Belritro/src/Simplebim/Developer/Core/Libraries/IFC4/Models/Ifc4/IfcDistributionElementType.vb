@@ -1,0 +1,36 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.DC
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+    ''' <summary>
+    ''' Concrete wrapper for distribution element types. Unlike its MustInherit subclasses, it can
+    ''' be created directly against a model.
+    ''' </summary>
+    Public Class IfcDistributionElementType
+        Inherits IfcElementType
+
+        Public Sub New(row As Row)
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' This constructor is needed to hide the pseudo default constructor
+        ''' </summary>
+        ''' <param name="dummy"></param>
+        Protected Sub New(dummy As Boolean)
+            MyBase.New(dummy)
+        End Sub
+
+        ''' <summary>
+        ''' This creates a new object in given table.
+        ''' </summary>
+        ''' <param name="model"></param>
+        Public Sub New(model As Model)
+            ' The row-less base constructor runs first. The object is tied to the model's entity
+            ' table only by the SetTable call below.
+            MyBase.New(True)
+            Dim table = model.Tables(ENTITY_TABLE_INDEX)
+            SetTable(table, False)
+        End Sub
+    End Class
+End Namespace

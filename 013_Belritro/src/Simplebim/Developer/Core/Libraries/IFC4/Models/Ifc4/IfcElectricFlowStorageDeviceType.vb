@@ -1,0 +1,34 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+Public Class IfcElectricFlowStorageDeviceType
+    Inherits IfcFlowStorageDeviceType
+
+#Region "CONSTRUCTORS"
+    Public Sub New(ByVal row As Row)
+        MyBase.New(row)
+    End Sub
+    Public Sub New(ByVal model As Model)
+        MyBase.new(True)
+        ' Binds the new object to the electric storage device type table rather than to a base
+        ' table.
+        Dim t = model.Tables(TABLE_IFCELECTRICFLOWSTORAGEDEVICETYPE)
+        SetTable(t, False)
+    End Sub
+#End Region
+
+#Region "PROPERTIES"
+    ''' <summary>
+    ''' The enumeration value is stored as text and is not checked against allowed values here.
+    ''' </summary>
+    Public Property PredefinedType As String
+        Get
+            Return GetStringValue(COL_IFCELECTRICFLOWSTORAGEDEVICETYPE_PREDEFINEDTYPE)
+        End Get
+        Set(value As String)
+            SetStringValueIfChanged(COL_IFCELECTRICFLOWSTORAGEDEVICETYPE_PREDEFINEDTYPE, value)
+        End Set
+    End Property
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,32 @@
+Option Explicit On
+Option Strict On
+Option Infer Off
+
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+
+  Public Class IfcFlowFitting
+    Inherits IfcDistributionFlowElement
+
+    Public Sub New(ByVal row As Row)
+      MyBase.New(row)
+    End Sub
+
+    Protected Sub New(ByVal dummy As Boolean)
+      MyBase.New(dummy)
+    End Sub
+
+    Public Sub New(ByVal model As Model)
+      ' Calls the dummy base constructor instead of a model one, so only this class's own table
+      ' gets bound below.
+      MyBase.New(True)
+
+      Dim tableIfcFlowFitting As Table = model.Tables.Item(490504)
+
+      MyBase.SetTable(tableIfcFlowFitting, False)
+    End Sub
+
+  End Class
+
+End Namespace

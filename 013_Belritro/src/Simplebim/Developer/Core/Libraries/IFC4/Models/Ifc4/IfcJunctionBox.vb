@@ -1,0 +1,29 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+Public Class IfcJunctionBox
+    Inherits IfcFlowFitting
+
+    Public Sub New(ByVal row As Row)
+        MyBase.New(row)
+    End Sub
+
+    Public Sub New(ByVal model As Model)
+        MyBase.New(True)
+        Me.SetTable(model.Tables("Ifc4JunctionBox"), False)
+    End Sub
+
+    Public Property PredefinedType As String
+        Get
+            ' Getter and setter both use the key "predefinedType"; keep the two spellings
+            ' identical.
+            Return Me.GetStringValue("predefinedType")
+        End Get
+        Set(ByVal Value As String)
+
+            Me.SetStringValueIfChanged("predefinedType", Value)
+        End Set
+    End Property
+
+End Class
+End Namespace

@@ -1,0 +1,41 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+
+    ''' <summary>
+    '''A type that captures information about pre-defined fonts.
+    '''In Figure 13–Location and Occurrence of Entity IfcPreDefinedCurveFont (dark orangeframe) in context with 
+    '''IfcPresentationStyle the entity location is visualized.
+    ''' </summary>
+    Public MustInherit Class IfcPreDefinedCurveFont
+        Inherits IfcPreDefinedItem
+
+
+        ' --------------------------------------------------------------------------------------------------------------------------------
+        ' -- Constructors --
+        ' --------------------------------------------------------------------------------------------------------------------------------
+
+#Region "Constructors"
+
+        ''' <summary>
+        ''' The constructor
+        ''' </summary>
+        ''' <param name="row">The table row containing the entity</param>
+        Protected Sub New(ByVal row As Row)
+            ' Protected on a MustInherit class, so only concrete font subclasses wrap rows.
+            MyBase.New(row)
+        End Sub
+
+        ''' <summary>
+        ''' The constructor
+        ''' </summary>
+        ''' <param name="dummy">Dummy boolean (for overloading)</param>
+        Protected Sub New(ByVal dummy As Boolean)
+            ' No model constructor here; the concrete subclass binds the table after calling this
+            ' overload.
+            MyBase.New(dummy)
+        End Sub
+
+#End Region
+    End Class
+End Namespace

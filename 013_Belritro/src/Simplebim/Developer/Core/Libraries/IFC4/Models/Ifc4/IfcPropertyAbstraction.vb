@@ -1,0 +1,18 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+
+Public MustInherit Class IfcPropertyAbstraction
+    Inherits Ifc4Base
+    Protected Sub New(row As Row)
+        MyBase.New(row)
+    End Sub
+
+    ''' <summary>
+    ''' Dummy is not passed on; the parameterless base constructor runs.
+    ''' </summary>
+    Protected Sub New(dummy As Boolean)
+        MyBase.New()
+    End Sub
+End Class
+End Namespace

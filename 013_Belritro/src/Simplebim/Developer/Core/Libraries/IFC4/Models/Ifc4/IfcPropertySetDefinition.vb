@@ -1,0 +1,17 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+Public MustInherit Class IfcPropertySetDefinition
+    Inherits IfcPropertyDefinition
+    Protected Sub New(row As Row)
+        MyBase.New(row)
+    End Sub
+
+    ''' <summary>
+    ''' Passes the flag through so concrete property sets can pick their table later.
+    ''' </summary>
+    Protected Sub New(dummy As Boolean)
+        MyBase.New(dummy)
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,120 @@
+using System;
+using Belritro.Simplebim.Developer.Core.Math.Double;
+
+namespace Belritro.Simplebim.Developer.Core.Math.Double
+{
+    [System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Naming", "CA1724")]
+
+    [CLSCompliant(true)]
+    public class Vector3
+    {
+        double _x;
+        double _y;
+        double _z;
+        /// <summary>
+        /// Only the first three elements are read; an array shorter than three throws.
+        /// </summary>
+        public Vector3(double[] v)
+        {
+            this._x = v[0];
+            this._y = v[1];
+            this._z = v[2];
+        }
+        public Vector3()
+        {
+            _x = 0;
+            _y = 0;
+            _z = 0;
+        }
+        public Vector3(double x, double y, double z)
+        {
+            this._x = x;
+            this._y = y;
+            this._z = z;
+        }
+        public double mX
+        {
+            get { return _x; }
+            set { _x = value; }
+        }
+        public double mY
+        {
+            get { return _y; }
+            set { _y = value; }
+        }
+        public double mZ
+        {
+            get { return _z; }
+            set { _z = value; }
+        }
+        public override int GetHashCode()
+        {
+            // XOR makes permuted components collide, e.g. (1,2,3) and (3,2,1) share a hash.
+            return _x.GetHashCode() ^ _y.GetHashCode() ^ _z.GetHashCode();
+        }
+        public override bool Equals(Object obj)
+        {
+            // Exact type match, so an instance of a derived class never equals a plain Vector3.
+            if (obj == null || GetType() != obj.GetType()) return false;
+            Vector3 o = (Vector3)obj;
+            return this == o;
+        }
+        public double Dot(Vector3 v)// Dot product
+        {
+            return mX * v.mX + mY * v.mY + mZ * v.mZ;
+        }
+        public Vector3 Cross(Vector3 v)// Cross Product
+        {
+            // Middle term equals mZ*v.mX - mX*v.mZ; e.g. (1,0,0) x (0,1,0) gives (0,0,1).
+            return new Vector3(this.mY * v.mZ - this.mZ * v.mY,
+                               -(this.mX * v.mZ - this.mZ * v.mX),
+                               this.mX * v.mY - this.mY * v.mX);
+        }
+        public double Length()// Magnitude
+        {
+            return System.Math.Sqrt(this.mX * this.mX + this.mY * this.mY + this.mZ * this.mZ);
+        }
+        public Vector3 Norm()// Length = 1
+        {
+            double length = Length();
+            // A zero-length vector yields a new zero vector instead of NaN components.
+            if (length != 0)
+            {
+                return new Vector3(mX / length, mY / length, mZ / length);
+            }
+            else
+            {
+                return new Vector3();
+            }
+        }
+        public static Vector3 operator *(Vector3 v, double f)
+        {
+            return new Vector3(f * v.mX, f * v.mY, f * v.mZ);
+        }
+        public static Vector3 operator +(Vector3 l, Vector3 r)
+        {
+            return new Vector3(l.mX + r.mX, l.mY + r.mY, l.mZ + r.mZ);
+        }
+        public static Vector3 operator -(Vector3 l, Vector3 r)
+        {
+            return new Vector3(l.mX - r.mX, l.mY - r.mY, l.mZ - r.mZ);
+        }
+        public static Vector3 operator -(Vector3 l)
+        {
+            return new Vector3(-l.mX, -l.mY, -l.mZ);
+        }
+        public static bool operator ==(Vector3 l, Vector3 r)
+        {
+            // Checking references first makes null == null true.
+            if (ReferenceEquals(l, r)) return true;
+            if (ReferenceEquals(l, null) || ReferenceEquals(r, null)) return false;
+            // Exact comparison with no tolerance; a NaN component makes distinct instances
+            // unequal.
+            return l.mX == r.mX && l.mY == r.mY && l.mZ == r.mZ;
+        }
+        public static bool operator !=(Vector3 l, Vector3 r)
+        {
+            return !(l == r);
+        }
+    }
+}

@@ -1,0 +1,34 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
+
+Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
+Public Class layerAssignment
+    Friend Property LayerName As String
+
+    ''' <summary>
+    ''' Duplicates, by ReferenceValue equality, are skipped; References must already hold a list.
+    ''' </summary>
+    Friend Sub AddReference(ByVal o As ReferenceValue)
+        If Not Me.References.Contains(o) Then Me.References.Add(o)
+    End Sub
+
+    Friend Property References As List(Of ReferenceValue)
+
+    Public Overrides Function GetHashCode() As Integer
+        If Me.LayerName IsNot String.Empty Then Return Me.LayerName.GetHashCode
+
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Equality is by layer name only; references are ignored, matching the name-based hash.
+    ''' </summary>
+    Public Overrides Function Equals(obj As Object) As Boolean
+        If obj Is Nothing Then Return False
+        If Not TypeOf obj Is layerAssignment Then Return False
+        Dim p As layerAssignment = DirectCast(obj, layerAssignment)
+        If Not Me.LayerName = p.LayerName Then Return False
+
+        Return True
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,378 @@
+Option Strict Off
+
+Imports Belritro.simplebim.Developer.Core.DataCube
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.simplebim.Developer.Core.Math
+Imports Belritro.simplebim.Developer.Core.Runtime
+Imports Belritro.simplebim.Developer.Core.Units
+
+Namespace CellSorting
+
+    ''' <summary>
+    ''' Sort key for one cell. Equality and ordering use only the hash, index and value, not the
+    ''' property or type name.
+    ''' </summary>
+    <DebuggerDisplay("Property Name = {PropertyName}, Column Type = {ColumnType}, Type Name = {TypeName}")>
+    Friend Class CellSortKey : Implements IComparable(Of CellSortKey)
+
+
+        Private _cell As Cell
+        Private _propertyName As String
+        Private _typeName As String
+
+        Private _columnType As ColumnType
+        Private _index As Integer
+        Private _hash As Integer
+        Private _value As CellValueBase
+        Private _aggregation As AggregationType
+
+        ''' <summary>
+        ''' The aggregation is only stored here. It plays no part in equality or ordering.
+        ''' </summary>
+        Public Function GetAggregation() As AggregationType
+            Return _aggregation
+        End Function
+
+        Public Sub SetAggregation(aggregation As AggregationType)
+            _aggregation = aggregation
+        End Sub
+
+        Friend Function GetCell() As Cell
+            Return _cell
+        End Function
+
+        Friend Function GetPropertyName() As String
+            Return _propertyName
+        End Function
+
+        Friend Function GetColumnType() As ColumnType
+            Return _columnType
+        End Function
+
+        Friend Function GetTypeName() As String
+            Return _typeName
+        End Function
+
+        ''' <summary>
+        ''' Records the column type and derives the type name from the column type, and for measures
+        ''' from the unit. Unit types not listed below, and Table columns, leave the current type
+        ''' name unchanged.
+        ''' </summary>
+        Private Sub SetTypeName(column As ColumnBase, value As String)
+
+            Select Case column.ColumnType
+                Case ColumnType.Measure
+                    _columnType = ColumnType.Measure
+
+                    ' Measure columns must be MeasureValueColumnBase, or this cast throws.
+                    Select Case CType(column, MeasureValueColumnBase).UnitType
+
+                        Case UnitType.Time
+
+                            If Not String.IsNullOrEmpty(value) Then
+                                ' Matching is lower-case, so "NEG_INF" and "neg_inf" take the same
+                                ' branch.
+                                Select Case CType(value, String).ToLower
+
+                                    Case "neg_inf"
+                                        _typeName = ""
+
+                                    Case "pos_inf"
+                                        _typeName = ""
+
+                                    Case Else
+                                        _typeName = ""
+                                End Select
+
+                            Else
+                                _typeName = ""
+                            End If
+
+                        Case UnitType.AbsorbedDose
+                            _typeName = ""
+
+                        Case UnitType.Luminance
+                            _typeName = ""
+
+                        Case UnitType.Temperature
+
+                            If Not String.IsNullOrEmpty(value) Then
+                                Select Case value.ToLower
+
+                                    Case ""
+                                        _typeName = ""
+
+                                    Case ""
+                                        _typeName = ""
+
+                                    Case Else
+                                        _typeName = ""
+                                End Select
+
+                            Else
+                                _typeName = ""
+                            End If
+
+                        Case UnitType.Currency
+                            _typeName = ""
+
+                        Case UnitType.Length
+                            _typeName = ""
+
+                        Case UnitType.PlaneAngle
+                            _typeName = ""
+
+                        Case UnitType.Power
+                            _typeName = ""
+
+                        Case UnitType.SolidAngle
+                            _typeName = ""
+
+                        Case UnitType.Volume
+                            _typeName = ""
+
+                        Case UnitType.Mass
+                            _typeName = ""
+
+                        Case UnitType.Area
+                            _typeName = ""
+
+                        Case UnitType.Unspecified
+                            _typeName = ""
+
+                        Case UnitType.Concept
+                            _typeName = ""
+
+                        Case UnitType.DoseEquivalent
+                            _typeName = ""
+
+                        Case UnitType.Force
+                            _typeName = ""
+
+                    End Select
+
+                Case ColumnType.Boolean
+                    _columnType = ColumnType.Boolean
+                    _typeName = ""
+
+                Case ColumnType.[Date]
+                    _columnType = ColumnType.[Date]
+
+                    ' Unlike the Time branches, this test also treats whitespace-only text as
+                    ' blank.
+                    If String.IsNullOrWhiteSpace(CType(value, String)) = False Then
+                        ' Both the value and the labels are lower-cased, so any casing matches,
+                        ' e.g. "PosInf" matches "posinf".
+                        Select Case CType(value, String).ToLower
+                            Case "posinf".ToLower
+                                _typeName = ""
+
+                            Case "neginf".ToLower
+                                _typeName = ""
+
+                            Case "pos_inf".ToLower
+                                _typeName = ""
+
+                            Case "neg_inf".ToLower
+                                _typeName = ""
+
+
+                            Case Else
+                                _typeName = ""
+                        End Select
+
+                    Else
+                        _typeName = ""
+                    End If
+
+                Case ColumnType.Logical
+                    _columnType = ColumnType.Logical
+                    _typeName = ""
+
+                Case ColumnType.Time
+                    _columnType = ColumnType.Time
+
+                    If String.IsNullOrEmpty(value) Then
+                        _typeName = ""
+                    Else
+
+                        Select Case CType(value, String).ToLower
+
+                            Case ""
+                                _typeName = ""
+
+                            Case ""
+                                _typeName = ""
+
+                            Case "incomplete"
+                                _typeName = ""
+
+                            Case Else
+                                _typeName = ""
+                        End Select
+                    End If
+
+                Case ColumnType.Table
+                    _columnType = ColumnType.Table
+
+                Case ColumnType.Enumeration
+                    _columnType = ColumnType.Enumeration
+                    ' Enumeration, Dimension and Text columns use the cell text itself as the type
+                    ' name.
+                    _typeName = value
+
+                Case ColumnType.Dimension
+                    _columnType = ColumnType.Dimension
+                    _typeName = value
+
+                Case ColumnType.Numeric
+                    _columnType = ColumnType.Numeric
+                    _typeName = ""
+
+                Case ColumnType.Text
+                    _columnType = ColumnType.Text
+                    _typeName = value
+
+            End Select
+
+        End Sub
+
+
+        ''' <summary>
+        ''' Matches the enum member names without regard to case, e.g. "measure" gives Measure.
+        ''' Unknown text falls back to Text rather than failing. Null text throws.
+        ''' </summary>
+        Private Function ParseColumnType(text As String) As DataModel.Columns.ColumnType
+            Select Case text.ToUpper
+
+                Case DataModel.Columns.ColumnType.[Boolean].ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.[Boolean]
+
+                Case DataModel.Columns.ColumnType.[Date].ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.[Date]
+
+                Case DataModel.Columns.ColumnType.Logical.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Logical
+
+                Case DataModel.Columns.ColumnType.Numeric.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Numeric
+
+                Case DataModel.Columns.ColumnType.Measure.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Measure
+
+                Case DataModel.Columns.ColumnType.Table.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Table
+
+                Case DataModel.Columns.ColumnType.Enumeration.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Enumeration
+
+                Case DataModel.Columns.ColumnType.Dimension.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Dimension
+
+                Case DataModel.Columns.ColumnType.Time.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Time
+
+                Case DataModel.Columns.ColumnType.Text.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Text
+
+                Case Else
+                    Return DataModel.Columns.ColumnType.Text
+            End Select
+        End Function
+
+
+        ''' <summary>
+        ''' Returns the stored hash, so keys that are equal under Equals always share a hash code.
+        ''' The hash never changes for the life of the key.
+        ''' </summary>
+        Public Overrides Function GetHashCode() As Integer
+            Return _hash
+        End Function
+
+
+
+        ''' <summary>
+        ''' Keys are equal only when hash, index and value all match. The hash is checked first, so
+        ''' most unequal keys are rejected without calling the value's Equals.
+        ''' </summary>
+        Public Overrides Function Equals(obj As Object) As Boolean
+
+            If obj Is Nothing Then Return False
+
+            If TypeOf obj Is CellSortKey Then
+                Dim other = CType(obj, CellSortKey)
+
+                If _hash = other._hash Then
+                    If _index = other._index Then
+
+                        ' _value must be set before keys are compared, or this call fails.
+                        If _value.Equals(other._value) Then Return True
+
+                    End If
+
+                End If
+
+            End If
+
+            Return False
+        End Function
+
+
+        ''' <summary>
+        ''' Orders by hash first, then index, then value, so the order groups equal hashes rather
+        ''' than sorting by cell value. The value comparison expects both keys to hold the same
+        ''' value type, or the casts throw InvalidCastException. If no branch matches, the keys
+        ''' count as equal.
+        ''' </summary>
+        Public Function CompareTo(other As CellSortKey) As Integer Implements IComparable(Of CellSortKey).CompareTo
+
+            Dim result As Integer = _hash.CompareTo(other._hash)
+
+            If result <> 0 Then Return result
+
+            result = _index.CompareTo(other._index)
+
+            If result <> 0 Then Return result
+
+
+            If TypeOf _value Is StringValue Then
+                Return CType(_value, StringValue).Value.CompareTo(CType(other._value, StringValue).Value)
+            End If
+
+
+            ' This and the checks below test the cell's value type, but compare the stored _value
+            ' of both keys.
+            If TypeOf GetCell().Value Is DoubleValue Then
+                Return CType(_value, DoubleValue).Value.CompareTo(CType(other._value, DoubleValue).Value)
+            End If
+
+
+            If TypeOf GetCell().Value Is MeasureValue Then
+                Return CType(_value, MeasureValue).Value.CompareTo(CType(other._value, MeasureValue).Value)
+            End If
+
+
+            If TypeOf GetCell().Value Is IntegerValue Then
+                Return CType(_value, IntegerValue).Value.CompareTo(CType(other._value, IntegerValue).Value)
+            End If
+
+
+            If TypeOf GetCell().Value Is BooleanValue Then
+                Return CType(_value, BooleanValue).Value.CompareTo(CType(other._value, BooleanValue).Value)
+            End If
+
+
+            If TypeOf GetCell().Value Is LogicalValue Then
+
+                Return CType(_value, LogicalValue).Value.CompareTo(CType(other._value, LogicalValue).Value)
+            End If
+
+            ' Keys with equal hash and index whose value type is not handled above sort as equal.
+            Return 0
+
+        End Function
+
+    End Class
+End Namespace

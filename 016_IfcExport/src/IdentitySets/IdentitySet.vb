@@ -1,0 +1,21 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+
+Namespace IdentitySets
+
+    Friend Class IdentitySet
+        Friend Dirty As Boolean
+        Friend Identities As Dictionary(Of IdentityBase, Boolean)
+
+        ''' <summary>
+        ''' Returns False when Identities is Nothing or empty, so callers need no null check.
+        ''' </summary>
+        Friend Function HasIdentities() As Boolean
+            If Identities IsNot Nothing AndAlso Identities.Count > 0 Then
+                Return True
+            End If
+
+            Return False
+        End Function
+
+    End Class
+End Namespace

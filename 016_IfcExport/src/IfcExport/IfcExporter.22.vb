@@ -1,0 +1,264 @@
+Imports System.Runtime.CompilerServices
+Imports Belritro.simplebim.Developer.Core
+Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine
+Imports Belritro.simplebim.Developer.Core.Units
+
+Namespace IfcExport
+Partial Friend NotInheritable Class IfcExporter
+
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function TryGetConversionFactor(ByVal unit As UnitDefinitionBase, ByVal baseUnit As UnitDefinitionBase, ByRef factor As Double) As Boolean
+    ' Nothing here means CreateDefaultUnit has no base unit for this kind.
+    If baseUnit Is Nothing Then
+      ReportErrorMessage("Application.UnitUtility.CanConvertMeasureValue(o, [as])" & unit.UnitType.ToString())
+      Return False
+    End If
+    If Not Application.UnitUtility.CanConvertMeasureValue(unit, baseUnit) Then
+      Application.ReportError("Application.UnitUtility.CanConvertMeasureValue(o, [as])" & unit.UnitType.ToString())
+      Return False
+    End If
+    ' The factor is assigned only on success. On failure the caller's value stays as it was, which
+    ' is NaN in CreateMeasureValueInstance.
+    factor = GetConversionFactor2(Application.UnitUtility, unit, baseUnit)
+    Return True
+  End Function
+
+  ' Create DB unit object
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function CreateMeasureValueInstance(ByVal o As UnitDefinitionBase) As Long
+    Dim measure As Long = 0
+    Dim factor As Double = Double.NaN
+    Dim baseUnitDefinition As UnitDefinitionBase = CreateDefaultUnit(o)
+    ' The base unit instance is created and cached before the conversion check, so it stays in the
+    ' model even when this method returns 0.
+    Dim baseUnit As Long = If(baseUnitDefinition Is Nothing, 0L, GetOrCreateUnitInstance(baseUnitDefinition))
+    ' Returns 0 when the kind has no base unit, the conversion is not possible, or the base
+    ' instance handle is 0. Callers treat 0 as no unit.
+    If Not TryGetConversionFactor(o, baseUnitDefinition, factor) OrElse baseUnit = 0 Then
+      Return measure
+    End If
+    measure = sdaiCreateInstanceBN(_modelHandle, "IFC4.CONVERSIONBASEDUNIT")
+    Dim conversionFactor As Long = sdaiCreateADB(sdaiREAL, GetPinnedAddress(factor))
+    ' Zero, negative and NaN factors all fail this test, so they are reported and left without the
+    ' type path, yet the value is still attached to the unit below.
+    If factor > 0.0 Then
+      sdaiPutADBTypePath(conversionFactor, 1L, CType(GetPackedAddress("4211"), IntPtr))
+    Else
+      Application.ReportError("oev <= 0D")
+    End If
+    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42424), 1L, conversionFactor)
+    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42456), 6L, baseUnit)
+    Return measure
+  End Function
+
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function CreateDefaultUnit(ByVal o As UnitDefinitionBase) As UnitDefinitionBase
+    ' Kinds not listed get no base unit, so no conversion-based unit is written for them.
+    Select Case o.UnitType
+      Case UnitType.AngleUnit
+        Return New AngleUnit(AngleUnitName.Radian)
+      Case UnitType.AreaUnit
+        Return New AreaUnit(DimensionalUnitName.Millimeters)
+      Case UnitType.LengthUnit
+        Return New LengthUnit(DimensionalUnitName.Meters)
+      Case UnitType.MassUnit
+        Return New MassUnit(MassUnitName.Kilogram)
+      Case UnitType.PowerUnit
+        Return New PowerUnit(PowerUnitName.Watt)
+      Case UnitType.TemperatureUnit
+        Return New TemperatureUnit(TemperatureUnitName.Kelvin)
+      Case UnitType.TimeUnit
+        Return New TimeUnit(TimeUnitName.Seconds)
+      Case UnitType.VolumeUnit
+        Return New VolumeUnit(DimensionalUnitName.Millimeters)
+      Case Else
+        Return Nothing
+    End Select
+  End Function
+
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function CreateComplexUnitInstance(ByVal elements As Long, ByVal unitName As Long, ByVal userDefinedType As Long, ByVal additionalValue As Long, ByVal unitType As Long, ByVal description As Long, ByVal definitionalValues As Long) As Long
+    Dim unit As Long
+    unit = sdaiCreateInstanceBN(_modelHandle, "IFC4.DERIVEDUNIT")
+    sdaiPutAttrBN(unit, "Elements", 7L, GetPinnedAddress(elements))
+    sdaiPutAttrBN(unit, "Name", 7L, ChJn9k0rUXX6C4DErP8(Me, unitName))
+    sdaiPutAttrBN(unit, "UserDefinedType", 7L, GetPinnedAddress(userDefinedType))
+    sdaiPutAttrBN(unit, StringLookup.StringTable.LSp0PF7Dn(42624), 7L, GetPinnedAddress(additionalValue))
+    sdaiPutAttrBN(unit, "UnitType", 7L, GetPinnedAddress(unitType))
+    sdaiPutAttrBN(unit, "Description", 7L, GetPinnedAddress(description))
+    sdaiPutAttrBN(unit, "DefinitionalValues", 7L, ChJn9k0rUXX6C4DErP8(Me, definitionalValues))
+    Return unit
+  End Function
+
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function GetOrCreateUnitInstance(ByVal o As UnitDefinitionBase) As Long
+    Dim unit As Long, label As String, typeName As String, siName As String
+    siName = String.Empty
+    typeName = String.Empty
+    label = String.Empty
+    If UnitScales.ContainsKey(o) Then
+      Return UnitScales(o)
+    End If
+    unit = sdaiCreateInstanceBN(_modelHandle, "IFC4.MEASUREWITHUNIT")
+    ' A zero handle is reported but still cached and returned. Later calls for the same definition
+    ' return 0 without reporting again.
+    If unit = 0 Then
+      ReportErrorMessage("uLn8l04ds4(" & o.UnitType.ToString())
+    End If
+    ' Cached before any attribute is written, so a definition with no mapped names still gets
+    ' exactly one cached instance.
+    UnitScales.Add(o, unit)
+    ' Each attribute is set only when its mapping succeeds. An unmapped kind or name leaves that
+    ' attribute unset rather than failing.
+    If TryGetSiUnitName(o, siName) Then
+      sdaiPutAttrBN(unit, "Name", 5L, GetUtf8Address(siName))
+    End If
+    If TryGetDimensionalUnitName(o, typeName) Then
+      sdaiPutAttrBN(unit, "UnitType", 5L, GetUtf8Address(typeName))
+    End If
+    If TryGetUnitLabel(o, label) Then
+      sdaiPutAttrBN(unit, "UserDefinedType", 5L, GetUtf8Address(label))
+    End If
+    Return unit
+  End Function
+
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function TryGetSiUnitName(ByVal o As UnitDefinitionBase, ByRef name As String) As Boolean
+    ' Chosen by unit kind alone, not by the unit's name. Unlisted kinds return False and leave the
+    ' name unchanged.
+    Select Case o.UnitType
+      Case UnitType.RatioUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43142)
+        Return True
+      Case UnitType.TemperatureUnit
+        name = "KELVIN"
+        Return True
+      Case UnitType.TimeUnit
+        name = "SECONDS"
+        Return True
+      Case UnitType.LengthUnit
+        name = "METRE"
+        Return True
+      Case UnitType.AreaUnit
+        name = "SQUARE_METRE"
+        Return True
+      Case UnitType.VolumeUnit
+        name = "CUBIC_METRE"
+        Return True
+      Case UnitType.MassUnit
+        name = "GRAM"
+        Return True
+      Case UnitType.PowerUnit
+        name = "WATT"
+        Return True
+      Case UnitType.ElectricCurrentUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43092)
+        Return True
+      Case UnitType.SolidAngleUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43120)
+        Return True
+      Case UnitType.AngleUnit
+        name = "RADIAN"
+        Return True
+      Case UnitType.FrequencyUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43296)
+        Return True
+      Case UnitType.PressureUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43336)
+        Return True
+      Case UnitType.ForceUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43388)
+        Return True
+      Case UnitType.ElectricVoltageUnit
+        name = StringLookup.StringTable.LSp0PF7Dn(43436)
+        Return True
+    End Select
+    Return False
+  End Function
+
+  <MethodImpl(MethodImplOptions.NoInlining)>
+  Private Function TryGetDimensionalUnitName(ByVal o As UnitDefinitionBase, ByRef name As String) As Boolean
+    ' Within each kind, only the listed unit names map. Any other name returns False, and the
+    ' UnitType attribute is then left unset.
+    If TypeOf o Is LengthUnit Then
+      Select Case CType(o, LengthUnit).UnitName
+        Case DimensionalUnitName.Meters
+          name = "LENGTHMETRIC"
+          Return True
+        Case DimensionalUnitName.Inches
+          name = "LENGTHIMPERIAL"
+          Return True
+      End Select
+      Return False
+    End If
+    If TypeOf o Is AreaUnit Then
+      Select Case CType(o, AreaUnit).UnitName
+        Case DimensionalUnitName.Inches
+          name = "AREAIMPERIAL"
+          Return True
+        Case DimensionalUnitName.Meters
+          name = "AREAMETRIC"
+          Return True
+      End Select
+      Return False
+    End If
+    If TypeOf o Is VolumeUnit Then
+      Select Case CType(o, VolumeUnit).UnitName
+        Case DimensionalUnitName.Meters
+          name = "GEOMETRIC"
+          Return True
+        Case DimensionalUnitName.Inches
+          name = "PRODUCTION_TIME"
+          Return True
+      End Select
+      Return False
+    End If
+    If TypeOf o Is MassUnit Then
+      Select Case CType(o, MassUnit).UnitName
+        Case MassUnitName.Gram
+          name = StringLookup.StringTable.LSp0PF7Dn(43558)
+          Return True
+        Case MassUnitName.Pound
+          name = StringLookup.StringTable.LSp0PF7Dn(43570)
+          Return True
+      End Select
+      Return False
+    End If
+    If TypeOf o Is PowerUnit Then
+      Dim n As PowerUnitName = CType(o, PowerUnit).UnitName
+      ' Power, pressure, force and current map only one unit name each. All other names of these
+      ' kinds return False.
+      If n <> PowerUnitName.Kilowatt Then
+        Return False
+      End If
+      name = "ELECTRICAL"
+      Return True
+    End If
+    If TypeOf o Is PressureUnit Then
+      Dim n As PressureUnitName = CType(o, PressureUnit).UnitName
+      If n <> PressureUnitName.Pascal Then
+        Return False
+      End If
+      name = "VACUUMMETRIC"
+      Return True
+    End If
+    If TypeOf o Is ForceUnit Then
+      Dim n As ForceUnitName = CType(o, ForceUnit).UnitName
+      If n <> ForceUnitName.Newton Then
+        Return False
+      End If
+      name = "FORCEMETRIC"
+      Return True
+    End If
+    If TypeOf o Is ElectricCurrentUnit Then
+      Dim n As ElectricCurrentUnitName = CType(o, ElectricCurrentUnit).UnitName
+      If n <> ElectricCurrentUnitName.Ampere Then
+        Return False
+      End If
+      name = "ELECTRICAL"
+      Return True
+    End If
+    Return False
+  End Function
+End Class
+End Namespace

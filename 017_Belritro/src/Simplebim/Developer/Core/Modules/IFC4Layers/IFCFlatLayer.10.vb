@@ -1,0 +1,211 @@
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.simplebim.Developer.Core.Libraries.DC
+Imports Belritro.simplebim.Developer.Core.Libraries.IFC4
+Imports Belritro.simplebim.Developer.Core.Progress
+Imports Belritro.simplebim.Developer.Core.Units
+
+Namespace simplebim.Developer.Core.Modules.IFC4Layers
+
+
+	Partial Public NotInheritable Class IFCFlatLayer
+		Implements DataCube.Layers.ILayerModule, IWithProgressReporting, IWithModuleConfiguration
+
+		Dim mFlatUnitTypes As Dictionary(Of UnitType, UnitDefinitionBase)
+		Dim mThermalTransmittanceClassification As SemanticClassification
+
+		Private Sub SetProjectUnits(ByVal o As Model)
+			' Starts empty, so without a project table or with no project rows no units are copied
+			' and the model's units stay as they are.
+			mFlatUnitTypes = New Dictionary(Of UnitType, UnitDefinitionBase)
+			Dim x As Table = o.Tables.Item(TableNames.Project)
+			If x IsNot Nothing Then
+				For Each r As Row In x.Rows
+					' Units are read once, from the first project row only; the Exit For below
+					' stops further rows from receiving unit cells.
+					mFlatUnitTypes = Libraries.IFC4.Functions.GetUnits(o)
+					For Each u As KeyValuePair(Of UnitType, UnitDefinitionBase) In mFlatUnitTypes
+						Dim c As Columns.StringColumn = GetFlatUnitTypeColumn(x, u.Value.UnitType, o)
+						' Nothing means the table already had this unit column, so its existing
+						' value is left untouched.
+						If c IsNot Nothing Then r.Cells.Add(c.Key, u.Value.UnitSymbol)
+					Next
+					Exit For
+				Next
+			End If
+
+			'Set SI units in base formats
+			For Each v As KeyValuePair(Of UnitType, UnitDefinitionBase) In mFlatUnitTypes
+				' The first matching TypeOf branch wins, and unit kinds not listed here are
+				' ignored. Volume, volumetric flow rate and thermal transmittance go through
+				' helper methods instead of a plain property assignment.
+				If TypeOf v.Value Is LengthUnit Then
+					o.LengthUnit = CType(v.Value, LengthUnit)
+				ElseIf TypeOf v.Value Is AreaUnit Then
+					o.AreaUnit = CType(v.Value, AreaUnit)
+				ElseIf TypeOf v.Value Is VolumeUnit Then
+					SetSIBaseUnitsInModelCubeVolumeUnit(o, CType(v.Value, VolumeUnit))
+				ElseIf TypeOf v.Value Is MassUnit Then
+					o.MassUnit = CType(v.Value, MassUnit)
+				ElseIf TypeOf v.Value Is AngleUnit Then
+					o.AngleUnit = CType(v.Value, AngleUnit)
+				ElseIf TypeOf v.Value Is PowerUnit Then
+					o.PowerUnit = CType(v.Value, PowerUnit)
+				ElseIf TypeOf v.Value Is PressureUnit Then
+					o.PressureUnit = CType(v.Value, PressureUnit)
+				ElseIf TypeOf v.Value Is SoundPressureUnit Then
+					o.SoundPressureUnit = CType(v.Value, SoundPressureUnit)
+				ElseIf TypeOf v.Value Is ForceUnit Then
+					o.ForceUnit = CType(v.Value, ForceUnit)
+				ElseIf TypeOf v.Value Is ElectricCurrentUnit Then
+					o.ElectricCurrentUnit = CType(v.Value, ElectricCurrentUnit)
+				ElseIf TypeOf v.Value Is TimeUnit Then
+					o.TimeUnit = CType(v.Value, TimeUnit)
+				ElseIf TypeOf v.Value Is CountUnit Then
+					o.CountUnit = CType(v.Value, CountUnit)
+				ElseIf TypeOf v.Value Is TemperatureUnit Then
+					o.TemperatureUnit = CType(v.Value, TemperatureUnit)
+				ElseIf TypeOf v.Value Is LinearVelocityUnit Then
+					o.LinearVelocityUnit = CType(v.Value, LinearVelocityUnit)
+				ElseIf TypeOf v.Value Is VolumetricFlowrateUnit Then
+					SetSIBaseUnitsInModelCubeVolumetricFlowrateUnit(o, CType(v.Value, VolumetricFlowrateUnit))
+				ElseIf TypeOf v.Value Is ThermalTransmittanceUnit Then
+					SetSIBaseUnitsInModelCubeThermalTransmittanceUnit(o, CType(v.Value, ThermalTransmittanceUnit))
+				End If
+			Next
+		End Sub
+
+		Private Sub SetDefinitionClasses(ByVal o As Model)
+			Dim x As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(KeyClassification.IfcTypeObject)
+			Dim x2 As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(KeyClassification.IfcServices)
+			Dim c As ClassificationBase = Libraries.DC.Classifications.GetClassificationIdentity(KeyClassification.simplebimServiceType, o)
+
+			For Each t As Table In o.Tables
+				If t.Classifications.Contains(x) Then
+					' A type table gets the service type classification if it carries the service
+					' type identity, or if TypeClassifiedAs gives no match against the services
+					' hierarchy.
+					If t.Identities.Contains(KeyIdentity.simplebimServiceType) OrElse
+						TypeClassifiedAs(t.Classifications, x2) = False Then t.Classifications.Add(c)
+				End If
+			Next
+		End Sub
+
+		Private Sub CleanServiceRelationColumns(o As Model)
+			'Clean unit columns in service relation tables
+			For Each t As Table In o.Tables
+				' Both the table and the column must carry this classification. Reference columns
+				' and columns without units are never cleaned.
+				If t.Classifications.Contains(mThermalTransmittanceClassification) = False Then Continue For
+				For Each col As ColumnBase In t.Columns
+					If col.Classifications.Contains(mThermalTransmittanceClassification) = False Then Continue For
+					If col.IsReferenceColumn Then Continue For
+					If col.HasUnitsDefined Then CleanServiceRelationUnitColumn(col)
+				Next
+			Next
+		End Sub
+
+
+#Region "Service Unit Columns"
+
+		''' <summary> Returns 'Nothing' when the table already holds the column of the given unit type </summary>
+		Private Function GetFlatUnitTypeColumn(o As Table, x As UnitType, y As Model) As Columns.StringColumn
+			Dim c As Columns.StringColumn = Nothing
+
+			Dim unittypeid As SemanticIdentity = Libraries.IFC4.Identities.GetFlatUnitIdentity(x, y.Cube)
+			' An existing column is reported as a warning rather than replaced.
+			If o.Columns.Contains(unittypeid.Key) Then
+				Application.ReportWarning(String.Format(ModuleMessages.UnitTypeUnresolved, x))
+				Return c
+			End If
+
+			'Create new service relation unit column
+			c = CType(o.Columns.Add(unittypeid, ColumnType.StringValueColumn), Columns.StringColumn)
+			' The new column is cleaned before it is classified, the same way as the unit columns
+			' handled in CleanServiceRelationColumns.
+			CleanServiceRelationUnitColumn(c)
+			c.Classifications.Add(Libraries.DC.Classifications.GetClassificationIdentity(KeyClassification.simplebimFlatUnitType, y))
+			c.Classifications.Add(Libraries.DC.Classifications.GetClassificationIdentity(KeyClassification.IfcFlatUnit, y))
+			Return c
+		End Function
+
+#End Region
+
+
+#Region "Post Processing"
+
+		Private Sub DoRowMigration(ByVal o As Row, ByVal x As Row, ByVal y As Boolean, ByVal z As Model)
+			Dim td As Cell, t As Table, ts As String, ct As Table, tx As Row, cx As ColumnBase
+			cx = Nothing : tx = Nothing : td = Nothing
+			t = o.Table : ct = x.Table
+
+			'Process column values --------------------------------------------------------------------------------------------
+			Dim tColObjectType As ColumnBase = ct.Columns(KeyColumn.ObjectType)
+			' ts is empty when the related table has no ObjectType column or the cell holds no
+			' value.
+			If tColObjectType Is Nothing Then
+				ts = ""
+			Else
+				Dim tRowObjectType As Cell = x.Cells(tColObjectType.Key)
+				If tRowObjectType.Status = CellStatus.HasValue Then
+					' This cast assumes the ObjectType cell holds a string value.
+					ts = CType(tRowObjectType.Value, CellValues.StringValue).Value 'Saved for later reapplication when fixing naming
+				Else
+					ts = ""
+				End If
+			End If
+
+
+			'Process tables ---------------------------------------------------------------------------------------------------
+			If ct.Identities.Contains(KeyTable.IfcProductRepresentation) Then
+				MigrateFlatProductRepresentation(t, o, ct, x, ts, y, z)
+
+			ElseIf ct.Classifications.Contains(Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(KeyClassification.IfcRelServicesBuildings)) Then
+				' After the relation's own data is moved, each referenced building object is
+				' migrated into the same row o, with y set to True.
+				MigrateFlatServiceRelation(o, x, z)
+				If ct.TryGetColumn(KeyColumn.ServiceToBuildingObject, cx) Then
+					td = x.Cells(cx.Key)
+					If td.Status = CellStatus.HasValue Then
+						For Each tx In CType(td.Value, CellValues.ReferenceValueList).Rows(z)
+							DoRowMigration(o, tx, True, z)
+						Next
+					End If
+				End If
+
+			ElseIf ct.Identities.Contains(KeyTable.IfcRelNests) Then
+				MigrateFlatNestRelations(t, o, ct, x, ts, y, z)
+
+			ElseIf ct.Identities.Contains(KeyTable.IfcZoneDimensions) Then
+				MigrateFlatZoneDimensions(t, o, ct, x, y, z)
+
+			ElseIf ct.Identities.Contains(KeyTable.IfcRelAssociatesMaterial) Then
+				MigrateFlatMaterialRelations(t, o, ct, x, y, z)
+
+			ElseIf ct.Identities.Contains(KeyTable.IfcRelAssignsToGroup) Then
+				MigrateFlatGroupRelations(t, o, ct, x, y, z)
+
+			ElseIf ct.Identities.Contains(KeyTable.IfcRelFlowControlElements) Then
+				MigrateFlatFlowControlRelations(t, o, ct, x, y, z)
+			End If
+		End Sub
+
+		''' <summary>
+		''' Each zone dimension is paired from its _ProductToServiceRelation column to the plain
+		''' column of the same name: Perimeter, GrossArea, NetArea and Height.
+		''' </summary>
+		Private Sub MigrateFlatZoneDimensions(o As Table, t As Row, x As Table, tx As Row, y As Boolean, z As Model)
+			PropertiesFromRelationMigration(o, t, x, tx, KeyColumn.Perimeter_ProductToServiceRelation, KeyColumn.Perimeter, y, z)
+			PropertiesFromRelationMigration(o, t, x, tx, KeyColumn.GrossArea_ProductToServiceRelation, KeyColumn.GrossArea, y, z)
+			PropertiesFromRelationMigration(o, t, x, tx, KeyColumn.NetArea_ProductToServiceRelation, KeyColumn.NetArea, y, z)
+			PropertiesFromRelationMigration(o, t, x, tx, KeyColumn.Height_ProductToServiceRelation, KeyColumn.Height, y, z)
+		End Sub
+
+
+#End Region
+
+	End Class
+
+
+End Namespace

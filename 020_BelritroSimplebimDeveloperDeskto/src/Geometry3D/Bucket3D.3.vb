@@ -1,0 +1,392 @@
+Imports Belritro.Simplebim.Developer.Core.Math.[Double]
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataTypes
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.Runtime
+
+Namespace Geometry3D
+    Partial Public Class Bucket3D
+
+        Private m_Component As I3DComponent
+        ''' <summary>
+        ''' Viewport used for every clipping plane call, while ResetTransformations takes its
+        ''' viewport as a parameter.
+        ''' </summary>
+        Private _viewport As Integer
+        Private m_bucketIdentifier As IdentityBase
+        Private m_Eastings As Double
+        Private m_Northings As Double
+        Private m_Elevation As Double
+        Private m_hasOriginBIMBANG As Boolean
+
+        Private m_originOffsetHasBeenApplied As Boolean
+        ''' <summary>
+        ''' state of the bucket.
+        ''' </summary>
+        Private m_Located As ActorKeyValueCollection
+        Private m_Overridden As ActorKeyValueCollection
+        Private m_Selected As ActorKeyValueCollection
+        Private m_Highlighted As ActorKeyValueCollection
+        Private m_Hyperlinked As ActorKeyValueCollection
+        Private m_ActorProperties As System.Collections.Generic.Dictionary(Of Integer, ActorMaterials)
+
+        ' Clipping Planes
+        Private m_ClippingPlanesEnabled As Boolean
+        ''' <summary>
+        ''' Keyed by clipping plane ID; Nothing until the first plane is added for the current tab.
+        ''' </summary>
+        Private m_ClippingPlanes As System.Collections.Generic.Dictionary(Of String, Boolean)
+
+        ''' <summary>
+        ''' The current state
+        ''' </summary>
+        Private m_selectedClippingPlane As Integer
+        ''' <summary>
+        ''' Source of IDs for planes added without an ID; reset to 1 when all planes are removed.
+        ''' </summary>
+        Private m_selectedClippingPlaneCounter As Integer
+
+        Private m_rewinder As Rewinder
+
+        Private m_representation As RepresentationStyleType
+
+        ''' <summary>
+        ''' Change position should not influence change state when finished
+        ''' </summary>
+        Private m_status As StatusType
+        Private m_positionChanged As Vector3
+
+        Private m_hasTransformation As Boolean
+
+        ''' <summary>
+        ''' Retrieves the grid rows (mother rows) for any selected or highlighted objects
+        ''' </summary>
+        ''' <param name="motherRows">Collection of mother rows that include any selected or highlighted objects. This reference variable is always set (if it was passed), even if the return was false. Empty if there are no selected or highlighted mother rows</param>
+        ''' <returns>True if data grid rows are found for any selected or highlighted objects. False otherwise</returns>
+        Public Function TryGetMotherRowsForSelectedAndHighlighted(ByRef motherRows As RowViewCollection) As Boolean
+
+            ' Highlighted objects are used only when nothing is selected, so a selection always
+            ' takes precedence.
+            If HasSelectedObjects() Then
+
+                Dim selectedRows = CollectionsUtils.FilterCollection(Me.m_Selected, Me.m_Located)
+                motherRows = selectedRows
+
+            Else 'in the case where nothing is selected, let's grab the data for the highlighted objects
+
+                motherRows = CollectionsUtils.FilterCollection(Me.m_Highlighted, Me.m_Located)
+
+            End If
+
+            ' motherRows is assigned before this check, so the caller gets the collection even
+            ' when the result is False; a Nothing result and an empty one both count as no data.
+            If motherRows Is Nothing Then
+
+                'No data in the located collections, so nothing exists for the selected or highlighted objects
+                Return False
+
+            ElseIf motherRows.Count > 0 Then
+
+                'There is data for the selected or highlighted objects
+                Return True
+
+            Else
+
+                'empty collection, so nothing exists for the selected or highlighted objects
+                Return False
+
+            End If
+
+
+        End Function
+
+        Public Function TryGetMotherRowsForSelectedAndHighlighted(ByRef motherRows As RowViewCollection, pickSolver As IPickSolver) As Boolean
+
+            Return Me.TryGetMotherRowsInternal(pickSolver, True, motherRows)
+
+        End Function
+
+        Public Function TryGetMotherRowsForSelected(ByRef motherRows As RowViewCollection, pickSolver As IPickSolver) As Boolean
+
+            Return Me.TryGetMotherRowsInternal(pickSolver, False, motherRows)
+
+        End Function
+
+        Private Function TryGetMotherRowsInternal(pickSolver As IPickSolver, includeHighlighted As Boolean, ByRef motherRows As RowViewCollection) As Boolean
+
+            Dim selectedRows As RowViewCollection
+            Dim motherRowSelection As RowView
+
+            Dim filteredSelected As New RowViewCollection
+
+            For Each motherRowKey As Integer In Me.m_Selected
+                motherRowSelection = Me.Field(motherRowKey)
+                ' Keys that have no grid row are skipped instead of being passed to the pick
+                ' solver.
+                If motherRowSelection IsNot Nothing Then
+                    filteredSelected.Add(motherRowSelection)
+                End If
+            Next
+
+            ' With highlighting included, selected rows come first and highlighted rows follow in
+            ' the same collection passed to the pick solver.
+            If includeHighlighted Then
+
+                For Each key As Integer In Me.m_Highlighted
+                    motherRowSelection = Me.Field(key)
+                    If motherRowSelection IsNot Nothing Then
+                        filteredSelected.Add(motherRowSelection)
+                    End If
+                Next
+
+            End If
+
+            selectedRows = pickSolver.Resolve(filteredSelected)
+
+            ' When nothing resolves, motherRows is left unassigned and keeps whatever the caller
+            ' passed in, unlike the overload without a pick solver.
+            If selectedRows.Count > 0 Then
+                motherRows = selectedRows
+                Return True
+            Else
+                Return False
+            End If
+
+        End Function
+
+#Region "Actor Properties"
+
+        ''' <summary>
+        ''' Removes all entries from the actor properties dictionary
+        ''' </summary>
+        Public Sub ClearActorProperties()
+            Me.m_ActorProperties.Clear()
+        End Sub
+
+        ''' <summary>
+        ''' Add a new materials entry in the dictionary. 
+        ''' This function throws an exception if there is an entry already with the same key.
+        ''' </summary>
+        Public Sub AddPropertiesForActor(actorkey As Integer, properties As ActorMaterials)
+            ' Dictionary.Add throws ArgumentException when the actor key already exists; use
+            ' UpdatePropertiesForActor to overwrite.
+            Me.m_ActorProperties.Add(actorkey, properties)
+        End Sub
+
+        ''' <summary>
+        ''' If there is an entry with the same key it updates it with the new entry.
+        ''' </summary>
+        Public Sub UpdatePropertiesForActor(actorkey As Integer, properties As ActorMaterials)
+            If Me.m_ActorProperties.ContainsKey(actorkey) Then
+                Me.m_ActorProperties(actorkey) = properties
+            Else
+                Me.m_ActorProperties.Add(actorkey, properties)
+            End If
+        End Sub
+#End Region
+
+
+        ''' <summary>
+        ''' Clears every actor state collection, but actor materials and clipping planes are kept.
+        ''' </summary>
+        Public Sub Reset()
+
+            Me.m_Selected.Clear()
+            Me.m_Highlighted.Clear()
+            Me.m_Overridden.Clear()
+            Me.m_Located.Clear()
+            Me.m_Hyperlinked.Clear()
+
+            Me.m_rewinder = New Rewinder(10)
+
+            Me.m_representation = RepresentationStyleType.Selection
+
+            Me.m_status = StatusType.NotDefined
+            Me.m_positionChanged = New Vector3
+            Me.m_hasTransformation = False
+
+        End Sub
+
+        ''' <summary>
+        ''' Remove all selection, highlighting, overriding and other user related states but retain the located actors, hyperlinks, materials, etc.
+        ''' </summary>
+        Public Sub ResetVisible(inScopeActors As ActorKeyValueCollection)
+
+            Me.m_Overridden.Clear()
+            Me.m_Selected.Clear()
+            Me.m_Highlighted.Clear()
+
+            Me.m_rewinder = New Rewinder(10)
+
+            For Each actorkey As Integer In Me.m_Located
+                If inScopeActors.ContainsKey(actorkey) Then
+                    Me.m_Overridden.Remove(actorkey)
+                End If
+            Next actorkey
+
+
+        End Sub
+
+        ''' <summary>
+        ''' Local transformations are reset only for overridden actors, and only in the given
+        ''' viewport; the world transformation is reset for the whole component.
+        ''' </summary>
+        Public Sub ResetTransformations(ByVal viewport As Integer)
+
+            For Each actorKey As Integer In Me.m_Overridden
+                Me.m_Component.SetLocalTransformation(viewport, actorKey)
+            Next
+
+            Me.m_Component.ResetWorldTransformation(0.0)
+
+            Me.m_Component.NeedsToBePositioned()
+
+            ' Cleared after the world reset so the origin offset counts as not applied.
+            Me.m_originOffsetHasBeenApplied = False
+
+        End Sub
+
+        ''' <summary>
+        ''' Set the origin offset of the transformation of this bucket in relation to a BIMBANG coordinate system
+        ''' </summary>
+        Public Sub setBIMBANGPoint(x As Double, y As Double, z As Double)
+            ' x maps to eastings, y to northings and z to elevation.
+            Me.m_Eastings = x
+            Me.m_Northings = y
+            Me.m_Elevation = z
+            Me.m_hasOriginBIMBANG = True
+        End Sub
+
+        ''' <summary>
+        ''' THIS METHOD IS ONLY USED BY THE DEBUGGER TO PINPOINT PROBLEMS. IT SHOULD NOT BE USED AT ANY OTHER CASE.
+        ''' </summary>
+        ''' <returns>Returns the value of the first cell of the header column for the grid row associated with the current bucket. If there is no data, returns String.Empty.</returns>
+        Public Function GetLabelPropertyValueString() As String
+            Dim motherRow As RowView
+            Dim rows As RowViewCollection
+
+            Dim sMotherRowHeader As String
+            sMotherRowHeader = String.Empty
+
+            motherRow = New RowViewBucket(String.Empty)
+
+            rows = Me.Field(Me.m_Located)
+
+            ' With no located rows the result is the dictionary string 4000 or "Property", not
+            ' String.Empty.
+            If rows.Count > 0 Then
+
+                CollectionsUtils.Convert(motherRow, rows)
+                sMotherRowHeader = sMotherRowHeader & motherRow.GetValueString(Me.m_bucketIdentifier)
+
+                'now we have the mother row coming from the first located one
+
+            Else
+                'Header column is empty in the grid
+                Return GlobalStringManager.GetStringFromDictionaryOrDefault(4000, "Property")
+            End If
+
+            ' The separator is appended only to a non-empty header; a header value "Wall" becomes
+            ' "Wall - " with the default separator.
+            If Not String.IsNullOrEmpty(sMotherRowHeader) Then
+
+                sMotherRowHeader = sMotherRowHeader & GlobalStringManager.GetStringFromDictionaryOrDefault(4002, " - ")
+
+            End If
+
+            Return sMotherRowHeader
+
+        End Function
+
+        Public Function AddClippingPlane(clippingPlaneID As String, clippingPlaneNormal As Vector3, clippingPlanePoint As Vector3) As Boolean
+            AddClippingPlane = False
+            ' On the first plane for the current tab, a new dictionary replaces any earlier one
+            ' and the component sets up clipping for this bucket's viewport before any plane is
+            ' added.
+            If ClippingPlanesRegisteredForCurrentTab = False Then
+                Me.m_ClippingPlanes = New System.Collections.Generic.Dictionary(Of String, Boolean)
+                Me.m_Component.SetupClippingPlanesForBucket(Me._viewport)
+
+            End If
+            ' In Visual Basic a String compared to Nothing also matches the empty string, so both
+            ' Nothing and "" get an ID from the counter; with the counter at 1 the plane gets ID
+            ' "1" and the counter becomes 2.
+            If clippingPlaneID = Nothing Then
+                clippingPlaneID = m_selectedClippingPlaneCounter.ToString
+                m_selectedClippingPlaneCounter += 1
+            End If
+
+            AddClippingPlane = Me.m_Component.AddClippingPlane(Me._viewport, clippingPlaneID, clippingPlaneNormal, clippingPlanePoint)
+
+            ' Only planes the component accepted are recorded, and a repeated ID is not added
+            ' twice.
+            If AddClippingPlane = True Then
+                If Me.m_ClippingPlanes IsNot Nothing Then
+
+                    If Me.m_ClippingPlanes.ContainsKey(clippingPlaneID) = False Then
+                        Me.m_ClippingPlanes.Add(clippingPlaneID, False)
+                    End If
+
+                End If
+            End If
+
+            Me.m_ClippingPlanesEnabled = True
+
+
+            Return AddClippingPlane
+        End Function
+
+        Public Function FlipClippingPlane(clippingPlaneID As String) As Boolean
+            If m_ClippingPlanes IsNot Nothing AndAlso m_ClippingPlanes.ContainsKey(clippingPlaneID) Then
+            End If
+            'Not yet developed
+            Return False
+        End Function
+
+        Public Sub RemoveClippingPlane(clippingPlaneID As String)
+
+            If m_ClippingPlanes IsNot Nothing AndAlso m_ClippingPlanes.ContainsKey(clippingPlaneID) Then
+                m_ClippingPlanes.Remove(clippingPlaneID)
+                Me.m_Component.RemoveClippingPlane(Me._viewport, clippingPlaneID)
+            End If
+
+
+        End Sub
+        Public Sub RemoveSelectedClippingPlane()
+            If m_ClippingPlanes IsNot Nothing Then
+                ' For an Integer, Nothing is 0, so a selected value of 0 is treated as no
+                ' selection and nothing is removed.
+                If Me.m_selectedClippingPlane <> Nothing Then
+                    If m_ClippingPlanes.ContainsKey(m_selectedClippingPlane.ToString) = True Then
+                        Me.m_Component.RemoveClippingPlane(Me._viewport, m_selectedClippingPlane.ToString)
+                        m_ClippingPlanes.Remove(m_selectedClippingPlane.ToString)
+
+
+                    End If
+                End If
+            End If
+        End Sub
+
+        Public Sub RemoveAllClippingPlanes()
+            If m_ClippingPlanes IsNot Nothing Then
+                ' The dictionary is cleared after the loop because removing keys while enumerating
+                ' Keys would throw InvalidOperationException.
+                For Each clippingPlaneID In m_ClippingPlanes.Keys
+                    Me.m_Component.RemoveClippingPlane(Me._viewport, clippingPlaneID)
+                Next
+                Me.m_ClippingPlanes.Clear()
+            End If
+            ' Automatic plane IDs start again from "1" after all planes are removed.
+            Me.m_selectedClippingPlaneCounter = 1
+        End Sub
+        Public Sub ShowClippingPlaneFrame(clippingPlaneID As String)
+            Me.m_Component.ShowClippingPlaneFrame(Me._viewport, clippingPlaneID)
+        End Sub
+        Public Sub HideClippingPlaneFrame(clippingPlaneID As String)
+            Me.m_Component.HideClippingPlaneFrame(Me._viewport, clippingPlaneID)
+        End Sub
+
+    End Class
+End Namespace

@@ -1,0 +1,478 @@
+Imports BIM = Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports M = Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports geo = Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+
+Imports Math_Double = Belritro.Simplebim.Developer.Core.Math.Double
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+
+Namespace Geometry3D
+
+    Partial Public Class BucketManager
+
+#Region "Properties"
+
+        ''' <summary>
+        ''' Passed to GetActors so that the keys held in a bucket's collections can be turned into
+        ''' actors.
+        ''' </summary>
+        Private mModel As M.ModelView
+
+        ''' <summary>
+        ''' Holds the number of instances of Bucket3D which is necessary to
+        ''' use to put actors into one bucket. One actor can be casted inside
+        ''' more than one bucket. More details are described in the bucket3D class.
+        ''' </summary>
+        Private mNumberOfBuckets As Integer
+
+#End Region
+
+#Region "Interface Methods"
+
+        ''' <summary>
+        ''' This function returns the bounding box of the included actors
+        ''' of the viewport, used by a cut plane.
+        ''' </summary>
+        Public Function GetIncludedAABB(ByVal viewport As Integer,
+                                        ByVal engine As I3DComponent) _
+                                        As geo.AxisAlignedBoundingBox
+
+            Dim aabb As geo.AxisAlignedBoundingBox = Nothing
+
+            Dim bucket As Bucket3D = Nothing
+            Dim actorList As List(Of geo.ActorBase) = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                ' Nothing is returned both for a viewport with no bucket and for an empty included
+                ' set. The Count check keeps an empty set away from GetAABBFromList, which would
+                ' otherwise return a box with every coordinate at zero.
+                If bucket.GetIncluded().Count > 0 Then
+                    actorList = bucket.GetIncluded().GetActors(model:=mModel)
+                End If
+            End If
+
+            If actorList IsNot Nothing Then
+                aabb = GetAABBFromList(actorList)
+            Else
+                aabb = Nothing
+            End If
+
+            Return aabb
+
+        End Function
+
+        ''' <summary>
+        ''' This function returns the bounding box of the visible and included
+        ''' actors of the viewport, used by a cut plane.
+        ''' </summary>
+        Public Function GetVisibleAABB(ByVal viewport As Integer,
+                                       ByVal engine As I3DComponent) _
+                                       As geo.AxisAlignedBoundingBox
+
+            Dim aabb As geo.AxisAlignedBoundingBox = Nothing
+
+            Dim bucket As Bucket3D = Nothing
+            Dim actorList As List(Of geo.ActorBase) = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                ' Same rule as the included box: the result is Nothing when the viewport has no
+                ' bucket or when no actor is both visible and included.
+                If bucket.GetVisibleAndIncluded().Count > 0 Then
+                    actorList = bucket.GetVisibleAndIncluded().GetActors(model:=mModel)
+                End If
+            End If
+
+            If actorList IsNot Nothing Then
+                aabb = GetAABBFromList(actorList)
+            Else
+                aabb = Nothing
+            End If
+
+
+            Return aabb
+
+        End Function
+
+        ''' <summary>
+        ''' This function will be called by cut plane to get the bounding box of
+        ''' the actors showing on the screen as selected or highlighted.
+        ''' </summary>
+        Public Function GetSelectedAndHighlightedAABB(ByVal viewport As Integer,
+                                                      ByVal engine As I3DComponent) _
+                                                      As geo.AxisAlignedBoundingBox
+            Dim aabb As geo.AxisAlignedBoundingBox = Nothing
+
+            Dim bucket As Bucket3D = Nothing
+            Dim actorList As List(Of geo.ActorBase) = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                ' Either set is enough on its own, so a box is still produced when only selected
+                ' or only highlighted actors exist.
+                If bucket.GetSelected().Count > 0 OrElse bucket.GetHighlighted().Count > 0 Then
+                    Dim collection As ActorKeyValueCollection
+                    ' The highlighted actors are merged into the object returned by Clone, so
+                    ' GetSelected() itself is never the target of Merge.
+                    collection = DirectCast(bucket.GetSelected().Clone(), ActorKeyValueCollection)
+                    collection.Merge(bucket.GetHighlighted())
+
+                    ' An actor that is both selected and highlighted only widens the box once in
+                    ' effect, since a repeated box cannot change the running minima or maxima.
+                    actorList = collection.GetActors(model:=mModel)
+
+                End If
+
+            End If
+
+            If actorList IsNot Nothing Then
+                aabb = GetAABBFromList(actorList)
+            Else
+                aabb = Nothing
+            End If
+
+            Return aabb
+
+        End Function
+
+        ''' <summary>
+        ''' This function will be called by cut plane to get the bounding box of
+        ''' the actors showing on the screen as highlighted.
+        ''' </summary>
+        Public Function GetHighlightedAABB(ByVal viewport As Integer,
+                                           ByVal engine As I3DComponent) _
+                                           As geo.AxisAlignedBoundingBox
+            Dim aabb As geo.AxisAlignedBoundingBox = Nothing
+
+            Dim bucket As Bucket3D = Nothing
+            Dim actorList As List(Of geo.ActorBase) = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                ' With no highlighted actors, actorList stays Nothing and the function returns
+                ' Nothing instead of a box.
+                If bucket.GetHighlighted().Count > 0 Then
+                    actorList = bucket.GetHighlighted().GetActors(model:=mModel)
+                End If
+
+            Else
+                aabb = Nothing
+            End If
+
+            If actorList IsNot Nothing Then
+                aabb = GetAABBFromList(actorList)
+            Else
+                aabb = Nothing
+            End If
+
+            Return aabb
+
+        End Function
+
+#End Region
+
+#Region "Private methods"
+
+        ''' <summary>
+        ''' Builds one box around every actor that has a transformed box. Actors that are Nothing,
+        ''' or whose box has no value, are skipped.
+        ''' </summary>
+        Private Function GetAABBFromList(ByVal list As IEnumerable(Of geo.ActorBase)) As geo.AxisAlignedBoundingBox
+            Dim sizeX As Double
+            Dim sizeY As Double
+            Dim sizeZ As Double
+            Dim positionX As Double
+            Dim positionY As Double
+            Dim positionZ As Double
+
+            ' The first usable box seeds all six values. Without this, the zero starting values
+            ' would take part in the comparisons, and a model lying entirely at X 10 to 20 would
+            ' get a minimum X of 0.
+            Dim init As Boolean = True
+
+            For Each actor As geo.ActorBase In list
+
+                If actor IsNot Nothing Then
+
+                    Dim aabb As geo.AxisAlignedBoundingBox = Nothing
+                    aabb = actor.AABBTransformed
+
+                    If aabb.HasValue Then
+                        If init Then
+                            init = False
+
+                            ' The size variables hold the largest maxima seen so far, and the
+                            ' position variables hold the smallest minima.
+                            sizeX = aabb.XMax
+                            sizeY = aabb.YMax
+                            sizeZ = aabb.ZMax
+
+                            positionX = aabb.XMin
+                            positionY = aabb.YMin
+                            positionZ = aabb.ZMin
+
+                        Else
+
+                            ' For example, boxes with X from 0 to 2 and from 1 to 5 give positionX
+                            ' 0 and sizeX 5.
+                            If sizeX < aabb.XMax Then sizeX = aabb.XMax
+                            If sizeY < aabb.YMax Then sizeY = aabb.YMax
+                            If sizeZ < aabb.ZMax Then sizeZ = aabb.ZMax
+
+                            If positionX > aabb.XMin Then positionX = aabb.XMin
+                            If positionY > aabb.YMin Then positionY = aabb.YMin
+                            If positionZ > aabb.ZMin Then positionZ = aabb.ZMin
+
+                        End If
+                    End If
+                End If
+
+            Next
+
+            ' If no actor contributed a box, all six values are still 0 and the returned box has
+            ' zero in every coordinate.
+            Return New geo.AxisAlignedBoundingBox(positionX, positionY, positionZ, sizeX, sizeY, sizeZ)
+        End Function
+
+        ''' <summary>
+        ''' For a List argument, Visual Basic picks this overload over the IEnumerable one as the
+        ''' more specific match, and both overloads compute the same box.
+        ''' </summary>
+        Private Function GetAABBFromList(ByVal list As List(Of geo.ActorBase)) As geo.AxisAlignedBoundingBox
+            Dim sizeX As Double
+            Dim sizeY As Double
+            Dim sizeZ As Double
+            Dim positionX As Double
+            Dim positionY As Double
+            Dim positionZ As Double
+
+            Dim init As Boolean = True
+
+            For Each actor As geo.ActorBase In list
+
+                If actor IsNot Nothing Then
+
+                    Dim aabb As geo.AxisAlignedBoundingBox = Nothing
+                    aabb = actor.AABBTransformed
+
+                    If aabb.HasValue Then
+                        If init Then
+                            init = False
+
+                            sizeX = aabb.XMax
+                            sizeY = aabb.YMax
+                            sizeZ = aabb.ZMax
+
+                            positionX = aabb.XMin
+                            positionY = aabb.YMin
+                            positionZ = aabb.ZMin
+
+                        Else
+
+                            If sizeX < aabb.XMax Then sizeX = aabb.XMax
+                            If sizeY < aabb.YMax Then sizeY = aabb.YMax
+                            If sizeZ < aabb.ZMax Then sizeZ = aabb.ZMax
+
+                            If positionX > aabb.XMin Then positionX = aabb.XMin
+                            If positionY > aabb.YMin Then positionY = aabb.YMin
+                            If positionZ > aabb.ZMin Then positionZ = aabb.ZMin
+
+                        End If
+                    End If
+                End If
+
+            Next
+
+            Return New geo.AxisAlignedBoundingBox(positionX, positionY, positionZ, sizeX, sizeY, sizeZ)
+        End Function
+
+        Friend Sub UpdateBuckets()
+
+            Dim bucket As Bucket3D = Nothing
+
+            ' Calculate visible actors.
+
+            For i As Integer = 0 To mNumberOfBuckets - 1
+
+                If TryGetBucket(i, bucket) Then
+                    bucket.RenewVisible()
+                    Exit Sub
+                End If
+
+            Next
+
+        End Sub
+
+        ''' <summary>
+        ''' This functions adds a clipping plane to the viewport
+        ''' </summary>
+        Public Function AddClippingPlane(ByVal viewport As Integer,
+                                         ByVal clippingPlaneID As String,
+                                         ByVal clippingPlaneNormal As Math_Double.Vector3,
+                                         ByVal clippingPlanePoint As Math_Double.Vector3) As Boolean
+            Dim con As Boolean = False
+            Dim bucket As Bucket3D = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                ' The result is whatever the bucket reports for the add. A viewport without a
+                ' bucket always gives False.
+                con = bucket.AddClippingPlane(clippingPlaneID, clippingPlaneNormal, clippingPlanePoint)
+            Else
+
+                con = False
+            End If
+
+            Return con
+
+        End Function
+
+        ''' <summary>
+        ''' This function flips a clipping plane
+        ''' </summary>
+        Public Function FlipClippingPlane(ByVal viewport As Integer,
+                                          ByVal clippingPlaneID As String) As Boolean
+            Dim con As Boolean = False
+            Dim bucket As Bucket3D = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                ' A viewport without a bucket gives False and nothing is flipped.
+                con = bucket.FlipClippingPlane(clippingPlaneID)
+            Else
+                con = False
+            End If
+
+            Return con
+
+        End Function
+
+        ''' <summary>
+        ''' This function removes a clipping plane from the viewport.
+        ''' </summary>
+        Public Sub RemoveClippingPlane(ByVal viewport As Integer,
+                                       ByVal clippingPlaneID As String)
+
+            Dim bucket As Bucket3D = Nothing
+
+            ' The empty Then branch means a viewport with no bucket is ignored without any error.
+            If TryGetBucket(viewport, bucket) Then
+            Else
+                Exit Sub
+            End If
+
+            bucket.RemoveClippingPlane(clippingPlaneID)
+
+        End Sub
+
+        ''' <summary>
+        ''' Removes a selected clipping plane from the viewport.
+        ''' </summary>
+        Public Sub RemoveSelectedClippingPlane(ByVal viewport As Integer)
+
+            Dim bucket As Bucket3D = Nothing
+
+            ' A viewport with no bucket is ignored and no plane is removed.
+            If TryGetBucket(viewport, bucket) Then
+            Else
+                Exit Sub
+            End If
+
+            bucket.RemoveSelectedClippingPlane()
+
+        End Sub
+
+        Public Sub ShowClippingPlaneFrame(ByVal viewport As Integer,
+                                          ByVal clippingPlaneID As String)
+            Dim bucket As Bucket3D = Nothing
+
+            ' Unknown viewports are ignored, just as in HideClippingPlaneFrame.
+            If TryGetBucket(viewport, bucket) Then
+                bucket.ShowClippingPlaneFrame(clippingPlaneID)
+            End If
+        End Sub
+
+        Public Sub HideClippingPlaneFrame(ByVal viewport As Integer,
+                                          ByVal clippingPlaneID As String)
+            Dim bucket As Bucket3D = Nothing
+
+            If TryGetBucket(viewport, bucket) Then
+                bucket.HideClippingPlaneFrame(clippingPlaneID)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' This function shows all clippingPlane frames.
+        ''' </summary>
+        Public Sub ShowAllClippingPlaneFrames(ByVal viewport As Integer)
+
+            Dim bucket As Bucket3D = Nothing
+            Dim bucketNumber As Integer
+
+            For bucketNumber = 0 To mNumberOfBuckets - 1 Step +1
+                If TryGetBucket(bucketNumber, bucket) Then
+
+                    bucket.ShowAllClippingPlaneFrames()
+
+                End If
+            Next
+
+        End Sub
+
+        ''' <summary>
+        ''' This function hides all clippingPlane frames of the viewport.
+        ''' </summary>
+        Public Sub HideAllClippingPlaneFrames(ByVal viewport As Integer)
+
+            Dim bucket As Bucket3D = Nothing
+
+            ' Only the bucket of the given viewport is affected, and an unknown viewport does
+            ' nothing.
+            If TryGetBucket(viewport, bucket) Then
+
+                bucket.HideAllClippingPlaneFrames()
+
+            End If
+
+        End Sub
+
+        Public Sub SelectClippingPlane(ByVal viewport As Integer,
+                                       ByVal clippingPlaneID As Integer)
+
+            Dim bucket As Bucket3D = Nothing
+            Dim i As Integer
+
+            For i = 0 To mNumberOfBuckets - 1 Step +1
+
+                If TryGetBucket(i, bucket) Then
+                Else
+                    GoTo NextClippingPlaneInSelectClippingPlane
+                End If
+
+                bucket.SelectClippingPlane()
+                Exit Sub
+
+NextClippingPlaneInSelectClippingPlane:
+            Next
+
+        End Sub
+
+        Public Sub SelectClippingPlane(ByVal viewport As Integer)
+            Dim bucket As Bucket3D = Nothing
+            Dim i As Integer
+
+            For i = 0 To mNumberOfBuckets - 1 Step +1
+
+                If TryGetBucket(i, bucket) Then
+                Else
+                    GoTo NextClippingPlaneInSelectClippingPlane1
+                End If
+
+                bucket.SelectClippingPlane()
+                Exit Sub
+
+NextClippingPlaneInSelectClippingPlane1:
+            Next
+
+        End Sub
+
+#End Region
+
+    End Class
+
+
+End Namespace

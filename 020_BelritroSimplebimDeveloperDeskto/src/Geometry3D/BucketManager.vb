@@ -1,0 +1,350 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+
+Namespace Geometry3D
+    <CLSCompliant(False)>
+    Partial Public Class BucketManager
+#Region "Fields"
+
+        Private _modelView As ModelView
+        Private _buckets As Dictionary(Of Integer, Bucket3D)
+        Private _page As Integer
+        Private _firstPageNumber As Integer
+        Private _expandedViewport As Integer
+        Private _numberOfViewports As Integer
+        Private _isExpanded As Boolean
+        Private _specialNumberOneBucket As Boolean
+        Private _keepSpecialNumberOneBucketOnLeft As Boolean
+        Private _uniqueBuckets As Boolean
+        Private _bucketPointer As Integer
+        Private _mainAABB As AxisAlignedBoundingBox
+        Private _uniqueBucketNumber As Integer
+
+#End Region
+
+#Region "Construct"
+
+        Public Sub New(modelview As ModelView,
+                       numberOfViewports As Integer,
+                       specialNumberOneBucket As Boolean,
+                       keepSpecialBucketOnLeft As Boolean,
+                       uniqueBuckets As Boolean)
+            _buckets = New Dictionary(Of Integer, Bucket3D)
+            _page = 0
+            _firstPageNumber = 1
+            _expandedViewport = 0
+            _numberOfViewports = 1
+            _isExpanded = False
+            _specialNumberOneBucket = False
+            _keepSpecialNumberOneBucketOnLeft = True
+            _uniqueBuckets = False
+            _bucketPointer = 0
+            _mainAABB = Nothing
+            _modelView = modelview
+            _numberOfViewports = numberOfViewports
+            _specialNumberOneBucket = specialNumberOneBucket
+            _keepSpecialNumberOneBucketOnLeft = keepSpecialBucketOnLeft
+            _uniqueBuckets = uniqueBuckets
+        End Sub
+
+        Public Sub Unload()
+            _modelView = Nothing
+            If _buckets IsNot Nothing Then
+                For Each bucket In _buckets.Values
+                    ' DirectCast throws if a stored bucket does not implement IDisposable.
+                    DirectCast(bucket, IDisposable).Dispose()
+                Next
+
+                _buckets.Clear()
+                ' After Unload every member that uses _buckets throws. A second Unload does
+                ' nothing.
+                _buckets = Nothing
+            End If
+        End Sub
+
+        Public Property NumberOfViewports() As Integer
+            Get
+                Return _numberOfViewports
+            End Get
+            Set(value As Integer)
+                _numberOfViewports = value
+            End Set
+        End Property
+
+#End Region
+
+#Region "Buckets management"
+
+        Public Sub AddNextBucket(bucket As Bucket3D)
+            ' Keys count up from 0 whatever the page is. Dictionary.Add throws if
+            ' AddBucketToViewport already used that number.
+            _buckets.Add(_bucketPointer, bucket)
+            _bucketPointer += 1
+        End Sub
+
+        Public Sub AddBucketToViewport(viewport As Integer, bucket As Bucket3D)
+            Dim bucketNumber As Integer = 0
+            bucketNumber = GetBucketNumber(viewport)
+            ' The key depends on the current page and expand state, and Add throws if it is taken.
+            _buckets.Add(bucketNumber, bucket)
+        End Sub
+
+        Public Sub RemoveBucket(bucket As Bucket3D, viewport As Integer)
+            Dim bucketNumber As Integer = 0
+            bucketNumber = GetBucketNumber(viewport)
+            ' The entry is found by viewport and the current page, not by bucket.Key.
+            _buckets.Remove(bucketNumber)
+            bucket.Unload()
+            bucket = Nothing
+        End Sub
+
+        Public Sub AddToBucketsAll(actors As ActorKeyValueCollection, makeVisible As Boolean)
+            For Each bucket In _buckets.Values
+                bucket.AddToBucket(actors, makeVisible)
+            Next
+        End Sub
+
+        Public Sub RemoveFromBucketsAll(actors As List(Of ActorBase))
+            Dim actorsKeyValue As New ActorKeyValueCollection
+            ' Only Actor3D and Actor2D keys are collected, and other ActorBase types are skipped.
+            For Each item As ActorBase In actors
+                Dim actor3D As Actor3D = Nothing
+                Dim actor2D As Actor2D = Nothing
+                If TypeOf item Is Actor3D Then
+                    actor3D = CType(item, Actor3D)
+                    actorsKeyValue.Add(actor3D.Key)
+                ElseIf TypeOf item Is Actor2D Then
+                    actor2D = CType(item, Actor2D)
+                    actorsKeyValue.Add(actor2D.Key)
+                End If
+            Next
+
+            For Each bucket In _buckets.Values
+                bucket.RemoveFromBucket(actorsKeyValue)
+            Next
+        End Sub
+
+
+
+        ''' <summary>
+        ''' Removes actors from one or more other buckets.
+        ''' </summary>
+        ''' <param name="dontRemoveBucket">Bucket from which should not be removed anything</param>
+        ''' <remarks>This function is used when drag and drop option is => MoveBetweenBuckets</remarks>
+        Public Sub RemoveFromBuckets(dontRemoveBucket As Geometry3D.Bucket3D, dragAndDropWrapper As DragDropWrapper)
+
+            If IsDraggingOfActors(dragAndDropWrapper) Then
+                RemoveFromBuckets(dontRemoveBucket, CType(GetDraggingData(dragAndDropWrapper), ActorKeyValueCollection))
+            End If
+        End Sub
+
+
+        ''' <summary>
+        ''' Removes actors from one or more other buckets.
+        ''' </summary>
+        ''' <param name="dontRemoveBucket">Bucket from which should not be removed anything</param>
+        ''' <remarks>This function is used when drag and drop option is => MoveBetweenBuckets</remarks>
+        Public Sub RemoveFromBuckets(dontRemoveBucket As Geometry3D.Bucket3D, actors As ActorKeyValueCollection)
+            For Each bucket In _buckets.Values
+                ' Buckets are skipped by matching Key, so dontRemoveBucket must not be Nothing.
+                If bucket.Key = dontRemoveBucket.Key Then
+                    Continue For
+                End If
+                bucket.RemoveFromBucket(actors)
+            Next
+        End Sub
+
+
+        Public Sub SwapBuckets(bucket1 As Bucket3D, bucket2 As Bucket3D, engine As I3DComponent)
+            Dim viewport1 As Integer
+            Dim viewport2 As Integer
+            Dim bucketIndex1 As Integer
+            Dim bucketIndex2 As Integer
+
+            If TryGetViewport(bucket1.Key, viewport1) Then
+                If TryGetViewport(bucket2.Key, viewport2) Then
+                    bucketIndex1 = bucket1.Key
+                    bucketIndex2 = bucket2.Key
+
+                    ' The keys are swapped before re-adding, so each Bucket3D.Key matches the
+                    ' dictionary key it is stored under next.
+                    bucket1.Key = bucketIndex2
+                    bucket2.Key = bucketIndex1
+
+                    ' Both entries must be removed before either Add, otherwise Dictionary.Add
+                    ' throws on the still-present key.
+                    Me._buckets.Remove(bucketIndex1)
+                    Me._buckets.Remove(bucketIndex2)
+
+                    AddBucketToViewport(viewport1, bucket2)
+                    AddBucketToViewport(viewport2, bucket1)
+
+                    ' Each scene is created before its bucket is refreshed into it.
+                    CreateSceneForViewport(engine, viewport2)
+                    bucket1.RefreshBucket(True, False, False)
+                    CreateSceneForViewport(engine, viewport1)
+                    bucket2.RefreshBucket(True, False, False)
+                End If
+            End If
+        End Sub
+
+
+#End Region
+
+#Region "To Viewport"
+
+        ''' <summary>
+        ''' In special mode viewport 0 shows bucket 0 on every page, so each page shows
+        ''' numberOfViewports - 1 further buckets. For example, with 3 viewports on page 2, viewport
+        ''' 1 gets bucket 2*3 + 1 - 2 = 5.
+        ''' </summary>
+        Public Function GetBucketNumber(viewport As Integer) As Integer
+            Dim bucketNumber As Integer
+            Dim calculatedNumber As Integer
+            If Me._specialNumberOneBucket Then
+                If viewport = 0 AndAlso Not Me.IsExpanded() Then
+                    bucketNumber = 0
+                Else
+                    calculatedNumber = (Me._page * Me._numberOfViewports) + viewport - Me._page
+                    If Me.IsExpanded() Then
+                        bucketNumber = calculatedNumber
+                    ElseIf calculatedNumber = 0 Then
+                        bucketNumber = -1
+                    Else
+                        bucketNumber = calculatedNumber
+                    End If
+                End If
+            Else
+                ' When expanded in the normal mode, the viewport argument is ignored and the
+                ' expanded viewport decides the number.
+                If Me._isExpanded Then
+                    bucketNumber = (Me._page * Me._numberOfViewports) + Me._expandedViewport
+                Else
+                    bucketNumber = (Me._page * Me._numberOfViewports) + viewport
+                End If
+            End If
+
+            Return bucketNumber
+        End Function
+
+        Public Function TryGetBucket(viewport As Integer, ByRef bucket As Bucket3D) As Boolean
+            Dim foundBucketKey As Integer
+            ' Viewports at or above the count return False, but negative viewports are not
+            ' rejected here.
+            If viewport < Me._numberOfViewports Then
+                foundBucketKey = GetBucketNumber(viewport)
+                If Me._buckets.TryGetValue(foundBucketKey, bucket) Then
+                    Return True
+                Else
+                    Return False
+                End If
+            End If
+
+            Return False
+        End Function
+
+        Public Function GetBucketCount() As Integer
+            Return Me._buckets.Count
+        End Function
+#End Region
+
+#Region "From Viewport"
+
+        ''' <summary>
+        ''' This reverses GetBucketNumber. For example, with 3 viewports on page 2, bucket 5 gives 5
+        ''' - 6 + 2 = 1.
+        ''' </summary>
+        Public Function TryGetViewport(ByVal bucketNumber As Integer, ByRef viewport As Integer) As Boolean
+            ' While expanded, every bucket number maps to the expanded viewport, so the result
+            ' only depends on that viewport being in range.
+            If Me._isExpanded Then
+                viewport = Me._expandedViewport
+            Else
+                If Me._specialNumberOneBucket Then
+                    If bucketNumber = 0 Then
+                        viewport = 0
+                    Else
+                        viewport = bucketNumber - Me._page * Me._numberOfViewports + Me._page
+                        If viewport = 0 Then
+                            viewport = -1
+                        End If
+                    End If
+                Else
+                    viewport = bucketNumber - Me._page * Me._numberOfViewports
+                End If
+            End If
+
+            If viewport < 0 OrElse viewport >= Me._numberOfViewports Then
+                viewport = -1
+                Return False
+            Else
+                Return True
+            End If
+        End Function
+
+        Public Sub Expand(expandedViewport As Integer)
+            Me._isExpanded = True
+            Me._expandedViewport = expandedViewport
+        End Sub
+
+        Public Sub Shrink()
+            Me._isExpanded = False
+        End Sub
+
+#End Region
+
+#Region "To bucket"
+
+
+#Region "Pages"
+
+        Public Function NextPage() As Boolean
+            ' The first page number is raised to at least page + 1.
+            If Me._firstPageNumber < Me._page + 1 Then
+                Me._firstPageNumber += 1
+            End If
+            Me._page += 1
+
+            ' The result is False only when the page returns to 0. Neither direction is bounded.
+            If Me._page <> 0 Then
+                Return True
+            Else
+                Return False
+            End If
+        End Function
+
+        Public Function PreviousPage() As Boolean
+            Me._page -= 1
+
+            If Me._page <> 0 Then
+                Return True
+            Else
+                Return False
+            End If
+        End Function
+
+        Public Function ReCalculatePage(ByVal bucketNumber As Integer) As Boolean
+            ' CInt rounds to the nearest even value instead of truncating. For example, 5 / 2 =
+            ' 2.5 gives page 2, and 7 / 2 = 3.5 gives page 4.
+            Me._page = CInt(bucketNumber / Me._numberOfViewports)
+            Me._firstPageNumber = CInt(Me._buckets.Count / Me._numberOfViewports) + 1
+        End Function
+
+#End Region
+
+#End Region
+
+        Public Sub FitAllViewports(engine As I3DComponent)
+            Dim bucket As Bucket3D = Nothing
+
+            For viewport As Integer = 0 To Me._numberOfViewports - 1
+                ' Viewports without a bucket get no scene and no fit.
+                If TryGetBucket(viewport, bucket) Then
+                    CreateSceneForViewport(engine, viewport)
+                    FitOrtho(engine, viewport)
+                End If
+            Next
+        End Sub
+    End Class
+End Namespace

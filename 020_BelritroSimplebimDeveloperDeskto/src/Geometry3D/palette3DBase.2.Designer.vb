@@ -1,0 +1,19 @@
+Imports JalroNia.Core.DataCube
+Imports JalroNia.Core.JsonConversion
+Imports Infragistics.Win
+Imports Infragistics.Win.UltraWinTree
+Imports Infragistics.Win.UltraWinGrid
+Imports JalroNia.Core.Language
+Imports JalroNia.Core.Forms
+Imports JalroNia.Core.Library
+Imports Infragistics.Win.UltraWinStatusBar
+Imports JalroNia.Core.FavoritePalette
+Imports Belritro.Simplebim.Developer.Desktop.Ribbon
+Imports Belritro.Simplebim.Developer.Core
+Namespace Geometry3D
+Partial Public MustInherit Class palette3DBase
+    Inherits System.Windows.Forms.UserControl
+    Implements Ribbon.IWithRibbonTab
+    Implements IWithModuleConfiguration
+End Class
+End Namespace

@@ -1,0 +1,542 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.Math
+Imports Belritro.Simplebim.Developer.Desktop.Geometry3D
+Imports Infragistics.Win
+Imports Infragistics.Win.FormattedLinkLabel
+Imports Infragistics.Win.UltraWinDataSource
+Imports Infragistics.Win.UltraWinStatusBar
+
+Namespace Geometry3D
+    Partial Public MustInherit Class palette3DBase
+        Inherits UserControl
+
+#Region " Data members "
+
+        Private _defaultOthersName As String
+
+        Private _bucketTitleColumnLabels As Dictionary(Of Integer, UltraFormattedLinkLabel)
+        Private _bucketLabelColumnLabels As Dictionary(Of Integer, UltraFormattedLinkLabel)
+        Private _identityOthersBucket As IdentityBase
+
+#End Region
+
+#Region " Viewport index "
+
+        ''' <summary>
+        ''' Returns the index of the viewport in a layout of seven viewports.
+        ''' </summary>
+        Friend Function GetViewportIndex7(ByVal x As Integer,
+                                          ByVal y As Integer,
+                                          ByVal width As Integer,
+                                          ByVal height As Integer) As Integer
+
+            Dim index As Integer
+
+            ' "/" is floating-point division, so odd sizes are not truncated. With width 601 the
+            ' split is at 300.5, and x = 300 still falls in viewport 0. Columns split at one half
+            ' and two thirds. With width 600, x below 300 gives 0, x from 300 to 399 gives 0 on
+            ' top or 4 below, and x of 400 or more gives 2 or 6.
+            If x < width / 2 Then
+
+                index = 0
+
+            ElseIf x < 4 * (width / 6) Then
+
+                If y < height / 2 Then
+
+                    index = 0
+
+                Else
+
+                    index = 4
+
+                End If
+
+            ElseIf y < height / 2 Then
+
+                index = 2
+
+            Else
+
+                index = 6
+
+            End If
+
+            Return index
+
+        End Function
+
+        ''' <summary>
+        ''' Returns the index of the viewport in a layout of eight viewports.
+        ''' </summary>
+        Friend Function GetViewportIndex8(ByVal x As Integer,
+                                          ByVal y As Integer,
+                                          ByVal width As Integer,
+                                          ByVal height As Integer) As Integer
+
+            Dim index As Integer
+
+            ' Only the left three eighths are split into narrow columns. Everything from 3/8 of
+            ' the width on is one column whose top half is 7 and bottom half is 3. With width 800,
+            ' x below 100 gives 0 or 4, below 200 gives 1 or 5, and below 300 gives 2 or 6.
+            If x < 1 * (width / 8) Then
+
+                If y < height / 2 Then
+
+                    index = 0
+
+                Else
+
+                    index = 4
+
+                End If
+
+            ElseIf x < 2 * (width / 8) Then
+
+                If y < height / 2 Then
+
+                    index = 1
+
+                Else
+
+                    index = 5
+
+                End If
+
+            ElseIf x < 3 * (width / 8) Then
+
+                If y < height / 2 Then
+
+                    index = 2
+
+                Else
+
+                    index = 6
+
+                End If
+
+            ElseIf y < height / 2 Then
+
+                index = 7
+
+            Else
+
+                index = 3
+
+            End If
+
+            Return index
+
+        End Function
+
+        ''' <summary>
+        ''' Returns the index of the viewport in a layout of nine viewports.
+        ''' </summary>
+        Friend Function GetViewportIndex9(ByVal x As Integer,
+                                          ByVal y As Integer,
+                                          ByVal width As Integer,
+                                          ByVal height As Integer) As Integer
+
+            Dim index As Integer
+
+            ' This is a three by three grid numbered row by row, so index = row * 3 + column. A y
+            ' at or past the client height yields -1. An x past the width is not checked and lands
+            ' in the right column. Negative coordinates land in the first row or column.
+            If x < width / 3 Then
+
+                If y < height / 3 Then
+
+                    index = 0
+
+                ElseIf y < 2 * (height / 3) Then
+
+                    index = 3
+
+                ElseIf y < 3 * (height / 3) Then
+
+                    index = 6
+
+                Else
+
+                    index = -1
+
+                End If
+
+            ElseIf x < 2 * (width / 3) Then
+
+                If y < height / 3 Then
+
+                    index = 1
+
+                ElseIf y < 2 * (height / 3) Then
+
+                    index = 4
+
+                ElseIf y < 3 * (height / 3) Then
+
+                    index = 7
+
+                Else
+
+                    index = -1
+
+                End If
+
+            Else
+
+                If y < height / 3 Then
+
+                    index = 2
+
+                ElseIf y < 2 * (height / 3) Then
+
+                    index = 5
+
+                ElseIf y < 3 * (height / 3) Then
+
+                    index = 8
+
+                Else
+
+                    index = -1
+
+                End If
+
+            End If
+
+            Return index
+
+        End Function
+
+        ''' <summary>
+        ''' Returns the index of the viewport in a layout of ten viewports.
+        ''' </summary>
+        Friend Function GetViewportIndex10(ByVal x As Integer,
+                                           ByVal y As Integer,
+                                           ByVal width As Integer,
+                                           ByVal height As Integer) As Integer
+
+            Dim index As Integer
+
+            ' The left half is a single viewport 0 at any y and has no -1 case. The right half is
+            ' three columns, each a sixth of the width, by three rows, numbered 1 + row * 3 +
+            ' column. With width 600 and height 300, a click at (550, 250) gives 9.
+            If x < width / 2 Then
+
+                index = 0
+
+            ElseIf x < 4 * (width / 6) Then
+
+                If y < height / 3 Then
+
+                    index = 1
+
+                ElseIf y < 2 * (height / 3) Then
+
+                    index = 4
+
+                ElseIf y < 3 * (height / 3) Then
+
+                    index = 7
+
+                Else
+
+                    index = -1
+
+                End If
+
+            ElseIf x < 5 * (width / 6) Then
+
+                If y < height / 3 Then
+
+                    index = 2
+
+                ElseIf y < 2 * (height / 3) Then
+
+                    index = 5
+
+                ElseIf y < 3 * (height / 3) Then
+
+                    index = 8
+
+                Else
+
+                    index = -1
+
+                End If
+
+            Else
+
+                If y < height / 3 Then
+
+                    index = 3
+
+                ElseIf y < 2 * (height / 3) Then
+
+                    index = 6
+
+                ElseIf y < 3 * (height / 3) Then
+
+                    index = 9
+
+                Else
+
+                    index = -1
+
+                End If
+
+            End If
+
+            Return index
+
+        End Function
+
+        ''' <summary>
+        ''' Returns the index of the viewport at the given screen position.
+        ''' </summary>
+        Friend Function GetViewportIndexAt(ByVal screenX As Integer,
+                                           ByVal screenY As Integer) As Integer
+
+            Dim index As Integer
+            Dim screenPoint As Point
+            Dim clientPoint As Point
+            Dim numberOfViewports As Integer
+
+            screenPoint = New Point(screenX, screenY)
+
+            ' The layout functions compare against ClientSize, so the screen point is converted
+            ' into this control's client coordinates first.
+            clientPoint = Me.PointToClient(screenPoint)
+
+            ' Only counts 1 to 10 are handled. Any other count leaves index at its default of 0.
+            numberOfViewports = _numberOfViewports
+
+            Select Case numberOfViewports
+
+                Case 1
+
+                    index = Me.GetViewportIndex1()
+
+                Case 2
+
+                    index = Me.GetViewportIndex2(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 3
+
+                    index = Me.GetViewportIndex3(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 4
+
+                    index = Me.GetViewportIndex4(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 5
+
+                    index = Me.GetViewportIndex5(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 6
+
+                    index = Me.GetViewportIndex6(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 7
+
+                    index = Me.GetViewportIndex7(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 8
+
+                    index = Me.GetViewportIndex8(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 9
+
+                    index = Me.GetViewportIndex9(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+                Case 10
+
+                    index = Me.GetViewportIndex10(clientPoint.X, clientPoint.Y, Me.ClientSize.Width, Me.ClientSize.Height)
+
+            End Select
+
+            Return index
+
+        End Function
+
+#End Region
+
+#Region " Events "
+
+        ''' <summary>
+        ''' Expand-Button has been clicked.
+        ''' </summary>
+        ''' <param name="numberOfViewports">The number of viewports to be expanded.</param>
+        Protected Overridable Sub expandButtonClick(ByVal numberOfViewports As Integer)
+
+            Dim numberOf As Integer
+            Dim bucket As Bucket3D
+
+            bucket = Nothing
+
+            numberOf = Me.Engine3D.ActiveViewportIndex
+
+            If Me.IsOneViewportVisible() Then
+
+                _bucketManager.TryGetBucket(numberOf, bucket)
+
+            End If
+
+            ' When no bucket exists for the active viewport, the click changes nothing: the count,
+            ' group, engine viewports and titles all stay as they were.
+            If _bucketManager.TryGetBucket(numberOf, bucket) Then
+
+                ' The bucket was read before the bucket count changes, so its GroupIndex comes
+                ' from the layout being left. That group then becomes active in the new layout.
+                Me.ResetNumberOfBuckets(numberOfViewports)
+
+                _bucketManager.SetActiveGroup(bucket.GroupIndex)
+
+                Me.Engine3D.SetNumberOfViewports(numberOfViewports)
+
+                If _showTitles Then
+
+                    Me.CreateTitleColumns()
+
+                End If
+
+                If _showDragAndDropTitles Then
+
+                    Me.CreateDragAndDropTitleColumns()
+
+                End If
+
+                If _showLabels Then
+
+                    Me.RefreshBucketLabels()
+
+                End If
+
+                ' Refresh is given the title and label dictionaries, so it runs after the columns
+                ' are rebuilt for the new viewport count.
+                _bucketManager.Refresh(_bucketType,
+                                       _showTitles,
+                                       _showLabels,
+                                       Me.Engine3D,
+                                       _bucketTitleColumnLabels,
+                                       _bucketLabelColumnLabels,
+                                       _defaultBucketName,
+                                       _defaultOthersName,
+                                       True)
+
+            End If
+
+        End Sub
+
+#End Region
+
+        Private Sub Engine3D_ModelViewChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+
+            ' Without an engine there is no model view to pass on, so the event is ignored.
+            If Engine3D IsNot Nothing Then
+
+                ModelViewChanged(Me.Engine3D.ModelView)
+
+            End If
+
+        End Sub
+
+        Private Function GetBucket(ByVal idxGroup As Integer,
+                                   ByVal showGraphics As Boolean) As Bucket3D
+
+            Dim bucket3D As Bucket3D
+
+            bucket3D = New Bucket3D(Me.ModelView(), Me.Engine3D, idxGroup)
+
+            ' Colors and transparencies are read from the model view only when graphics are shown.
+            ' The others identity is applied only when one has been set.
+            If showGraphics Then
+
+                Me.GetColorsAndTransparencysFromModelViewForBucket(bucket3D)
+
+            End If
+
+            If Me._identityOthersBucket IsNot Nothing Then
+
+                bucket3D.ConfigureOthers(Me._identityOthersBucket)
+
+            End If
+
+            Return bucket3D
+
+        End Function
+
+        Private Function IsOneViewportVisible() As Boolean
+
+            ' Case 1 has no statement and falls through to Return True, so only a count of exactly
+            ' 1 counts as one visible viewport.
+            Select Case Me._numberOfViewports
+
+                Case 1
+
+                Case Else
+
+                    Return False
+
+            End Select
+
+            Return True
+
+        End Function
+
+        Private Sub ResetNumberOfBuckets(ByVal aNumberOfViewports As Integer)
+
+            ' The field is set first. GetViewportIndexAt and IsOneViewportVisible read it to pick
+            ' the layout.
+            _numberOfViewports = aNumberOfViewports
+
+            Me._bucketManager.SetNumberOfBuckets(_numberOfViewports)
+
+        End Sub
+
+#Region " Adjust status bar panel width "
+
+        ''' <summary>
+        ''' Adjusts the width of the status bar panel to the widest text of the data source rows.
+        ''' </summary>
+        Private Sub AdjustStatusBarPanelWidth()
+
+            Dim row As UltraDataRow
+            Dim maxWidth As Integer
+            Dim marginInPixels As Integer
+            Dim headerTexts As List(Of String)
+
+            row = Nothing
+
+            ' This margin is added to the widest measured text. If the widest name measures 180
+            ' pixels, the panel becomes 280 pixels wide.
+            marginInPixels = 100
+
+            ' get max width of the texts of all rows
+            headerTexts = New List(Of String)
+
+            ' Every row adds one entry, so the width follows the longest text in the model view
+            ' data source.
+            For Each row In Me.ModelViewDataSource.Rows
+
+                headerTexts.Add(CStr(row.GetCellValue("")))
+
+            Next
+
+            maxWidth = Helpers.GetMaxTextWidth(headerTexts, 200, 0, Me.ModelViewComboEditor.CreateGraphics(), Me.ModelViewComboEditor.Font.FontFamily.Name, Me.ModelViewComboEditor.Font.Size, Me.ModelViewComboEditor.Font.Style)
+
+            ' Fixed sizing keeps the status bar from overriding the explicit width set on the next
+            ' line.
+            Me.UltraStatusBar.Panels(PaletteStatusBar.ModelViewPanelKey).SizingMode = PanelSizingMode.Fixed
+            Me.UltraStatusBar.Panels(PaletteStatusBar.ModelViewPanelKey).Width = maxWidth + marginInPixels
+            ' The combo editor copies the panel width, margin included.
+            Me.ModelViewComboEditor.Width = Me.UltraStatusBar.Panels(PaletteStatusBar.ModelViewPanelKey).Width
+
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

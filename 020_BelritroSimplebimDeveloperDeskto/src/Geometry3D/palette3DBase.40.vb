@@ -1,0 +1,201 @@
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Desktop.Ribbon
+
+Namespace Geometry3D
+Partial Public MustInherit Class palette3DBase
+    Inherits UserControl
+
+    ''' <summary>
+    ''' Assigned only when the drag-and-drop toggle is built, so it stays Nothing if the toggle is
+    ''' hidden or no drag-and-drop group is created.
+    ''' </summary>
+    Private _dragAndDropToggleButton As RibbonToggleButton
+    ''' <summary>
+    ''' Used as the initial checked state of the drag-and-drop toggle when it is created.
+    ''' </summary>
+    Private _dragAndDropChecked As Boolean
+    ''' <summary>
+    ''' True only while the clipping-planes toggle is being constructed and added to its group.
+    ''' </summary>
+    Private _creatingClippingPlaneTools As Boolean
+
+#Region "Selection mode tools"
+
+    ''' <summary>
+    ''' Sets DragAndDropMode from the module settings and adds a drag-and-drop group holding an
+    ''' option set, a toggle, or both. If neither checked key is present, the mode is left as it was
+    ''' and no group is added.
+    ''' </summary>
+    Private Sub CreateSelectionModeRibbonTools(moduleConfig As ModuleConfiguration, ByRef ribbonTab As RibbonTab)
+        Dim value As String = String.Empty
+        Dim noOptionSet As Boolean = False
+        Dim hideToggle As Boolean = False
+        Dim optionSet As RibbonOptionSet = Nothing
+
+        If moduleConfig.ContainsKey("") OrElse moduleConfig.ContainsKey("") Then
+            ' When the lookup fails, the mode is not changed and the option set is suppressed, but
+            ' the toggle can still appear.
+            If moduleConfig.TryGetValue("", value) Then
+                ' Every branch either creates optionSet or sets noOptionSet, so optionSet is never
+                ' Nothing when it is used below. Unmatched values fall back to Objects with the
+                ' option set shown.
+                Select Case value
+                    Case ""
+                        DragAndDropMode = DragAndDropMode.Objects
+                        optionSet = New RibbonOptionSet("", "")
+                    Case ""
+                        DragAndDropMode = DragAndDropMode.Data
+                        optionSet = New RibbonOptionSet("", "")
+                    Case ""
+                        DragAndDropMode = DragAndDropMode.Tooltip
+                        optionSet = New RibbonOptionSet("", "")
+                    Case ""
+                        DragAndDropMode = DragAndDropMode.Objects
+                        noOptionSet = True
+                    Case ""
+                        DragAndDropMode = DragAndDropMode.Data
+                        noOptionSet = True
+                    Case ""
+                        DragAndDropMode = DragAndDropMode.Tooltip
+                        noOptionSet = True
+                    Case Else
+                        DragAndDropMode = DragAndDropMode.Objects
+                        optionSet = New RibbonOptionSet("", "")
+                End Select
+            Else
+                noOptionSet = True
+            End If
+
+            If Not moduleConfig.ContainsKey("") Then
+                hideToggle = True
+            End If
+
+            ' The group is skipped only when both the option set and the toggle are suppressed, so
+            ' an empty group is never added.
+            If Not noOptionSet OrElse Not hideToggle Then
+                Dim ribbonGroup As New RibbonGroup(strings.DragAndDrop, strings.palette3DBase__1)
+
+                If Not noOptionSet Then
+                    Dim objectsOption As New RibbonOption("", strings.DragAndDropObjects, strings.DragAndDropObjectsTooltip)
+                    Dim dataOption As New RibbonOption("", strings.DragAndDropData, strings.DragAndDropDataTooltip)
+                    Dim tooltipOption As New RibbonOption("", strings.DragAndDropTooltip, strings.DragAndDropTooltipTooltip)
+                    ' The order in which the options are added sets their display order: objects,
+                    ' data, tooltip.
+                    optionSet.Options.Add(objectsOption)
+                    optionSet.Options.Add(dataOption)
+                    optionSet.Options.Add(tooltipOption)
+                    ribbonGroup.Tools.Add(optionSet)
+                End If
+
+                If Not hideToggle Then
+                    _dragAndDropToggleButton = New RibbonToggleButton("", strings.DragAndDropToggleCaption, strings.DragAndDropToggleTooltip, RibbonButtonSize.Large, My.Resources.DragAndDrop_16, My.Resources.DragAndDrop_32,
+                                                                     _dragAndDropChecked, strings.DragAndDropToggleDescription)
+                    ribbonGroup.Tools.Add(_dragAndDropToggleButton)
+                End If
+
+                ribbonTab.Groups.Add(ribbonGroup)
+            End If
+        End If
+    End Sub
+
+#End Region
+
+#Region "Show/hide panes tool"
+
+    Private Sub CreateShowHidePanesTool(moduleConfig As ModuleConfiguration, ByRef ribbonTab As RibbonTab)
+        ' The initial checked state comes from ShowhidePanesButton, and the button is shown only
+        ' when ShowhidePanesButtonVisible is set.
+        If ConfigurationObject.ShowhidePanesButtonVisible Then
+            Dim ribbonGroup As New RibbonGroup(strings.ClippingPlanesGroupDisplay, strings.palette3DBase__2)
+
+            ShowHidePanesToggleButton = New RibbonToggleButton(strings.ClippingPlanesGroupDisplay, strings.ClippingPlanesShowHideDescription, strings.clippingPlanesTooltip, RibbonButtonSize.Large, My.Resources.palette3DBase_16, My.Resources.palette3DBase_32,
+                                                               ConfigurationObject.ShowhidePanesButton, strings.ClippingPlanesShowhide)
+
+            ribbonGroup.Tools.Add(ShowHidePanesToggleButton)
+
+            ribbonTab.Groups.Add(ribbonGroup)
+        End If
+    End Sub
+
+#End Region
+
+#Region "Clipping planes tool"
+
+    Private Sub CreateClippingPlaneTool(moduleConfig As ModuleConfiguration, ByRef ribbonTab As RibbonTab)
+        Dim value As String = String.Empty
+        Dim hidden As Boolean = False
+        Dim configured As Boolean = False
+
+        ' ClippingPlanes keeps its current value when the key is missing or the lookup fails, and
+        ' no clipping group is added in either case.
+        If moduleConfig.ContainsKey("") Then
+            If moduleConfig.TryGetValue("", value) Then
+                ' The hidden variants still set ClippingPlanes, so clipping can be on or off with
+                ' no ribbon tools shown for it.
+                Select Case value
+                    Case ""
+                        ClippingPlanes = False
+                    Case ""
+                        ClippingPlanes = True
+                    Case ""
+                        ClippingPlanes = True
+                        hidden = True
+                    Case ""
+                        ClippingPlanes = False
+                        hidden = True
+                    Case Else
+                        ClippingPlanes = False
+                End Select
+                configured = True
+            Else
+                hidden = True
+                configured = False
+            End If
+
+            If configured AndAlso Not hidden Then
+                Dim ribbonGroup As New RibbonGroup("", strings.ClippingPlanesGroup)
+
+                If Not hidden Then
+                    _creatingClippingPlaneTools = True
+                    ClippingPlanesToggleButton = New RibbonToggleButton("", strings.ClippingPlanesCaption, strings.ClippingPlanesToggleTooltip, RibbonButtonSize.Large, My.Resources.ClippingPlanes_16, My.Resources.ClippingPlanes_32,
+                                                                        ClippingPlanes, strings.ClippingPlanesToggleDescription)
+                    ribbonGroup.Tools.Add(ClippingPlanesToggleButton)
+                    _creatingClippingPlaneTools = False
+
+                    ClippingPlanesShowHideToggleButton = New RibbonToggleButton("", strings.ClippingPlanesShowHideCaption, strings.ClippingPlanesShowHideTooltip, RibbonButtonSize.Large, My.Resources.ClippingPlanesShowHide_16, My.Resources.ClippingPlanesShowHide_32,
+                                                                                ClippingPlanesShowHide, strings.ClippingPlanesShowHideToggleDescription)
+                    ' The show/hide toggle starts disabled whenever clipping planes start off.
+                    If Not ClippingPlanes Then
+                        ClippingPlanesShowHideToggleButton.Enabled = False
+                    End If
+                    ribbonGroup.Tools.Add(ClippingPlanesShowHideToggleButton)
+
+                    Dim firstButton As New RibbonButton("", strings.ClippingPlanesFirstButton, RibbonButtonSize.Large, False, My.Resources.ClippingPlanesFirst_32, strings.ClippingPlanesFirstButtonTooltip)
+                    ' Starts a new tool group so the three buttons are set apart from the two
+                    ' toggles.
+                    firstButton.BeginGroup = True
+                    ribbonGroup.Tools.Add(firstButton)
+
+                    Dim secondButton As New RibbonButton("", strings.ClippingPlanesSecondButton, RibbonButtonSize.Large, False, My.Resources.ClippingPlanesSecond_32, strings.ClippingPlanesSecondButtonTooltip)
+                    ribbonGroup.Tools.Add(secondButton)
+
+                    Dim menuButton As New RibbonButton("", strings.ClippingPlanesMenuButton, RibbonButtonSize.Large, False, My.Resources.ClippingPlanesMenu_32, strings.ClippingPlanesMenuButtonTooltip)
+                    ribbonGroup.Tools.Add(menuButton)
+
+                    Dim menuItem As New RibbonMenuItem("", strings.ClippingPlanesFirstMenuItem, False, strings.ClippingPlanesFirstMenuItemTooltip)
+                    menuButton.MenuItems.Add(menuItem)
+
+                    ' The variable is reused for the second item, and the first item stays in
+                    ' MenuItems because it was already added.
+                    menuItem = New RibbonMenuItem("", strings.ClippingPlanesSecondMenuItem, False, strings.ClippingPlanesSecondMenuItemTooltip)
+                    menuButton.MenuItems.Add(menuItem)
+                End If
+
+                ribbonTab.Groups.Add(ribbonGroup)
+            End If
+        End If
+    End Sub
+
+#End Region
+End Class
+End Namespace

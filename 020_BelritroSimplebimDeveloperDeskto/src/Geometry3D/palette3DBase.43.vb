@@ -1,0 +1,299 @@
+Option Strict On
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Math.[Double]
+Imports Belritro.Simplebim.Developer.Core.Units
+
+Namespace Geometry3D
+Partial Public MustInherit Class palette3DBase
+    Inherits System.Windows.Forms.UserControl
+    Implements Ribbon.IWithRibbonTab, IWithModuleConfiguration
+    Private plane As Boolean
+
+#Region "Clipping planes"
+#Region "Clipping planes (configuration)"
+    Private myViewportConfiguration As Dictionary(Of Integer, ViewportConfiguration)
+
+#Region "Public interface"
+    ''' <summary>
+    ''' Adds new clipping plane on the scene.
+    ''' </summary>
+    ''' <param name="clippingPlaneID">Clipping plane ID</param>
+    ''' <param name="clippingPlaneNormal">Clipping plane normal</param>
+    ''' <param name="clippingPlanePoint">Clipping plane location poin</param>
+    ''' <param name="unitName">Clipping plane location point unit name. It currently can be META units (no unit name specified ) METER, or MILIMETER.</param>
+    ''' <param name="refresh">Force refresh the 3D scene</param>
+    Public Sub AddClippingPlane(clippingPlaneID As String, clippingPlaneNormal As Vector3, clippingPlanePoint As Vector3, unitName As DimensionalUnitName, refresh As Boolean)
+        ' The engine context is made current before any bucket or render call.
+        Engine3D.MakeCurrent()
+
+        Dim sourceUnit = New LengthUnit(unitName)
+
+        ' Each coordinate goes through the model's ConvertLength with the caller's unit; the
+        ' normal is a direction and is passed on unconverted.
+        Dim translatedPoint = New Vector3(Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.X), Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.Y), Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.Z))
+
+        ' A zero normal defines no plane, so nothing is added, no tool is checked and nothing is
+        ' rendered.
+        If clippingPlaneNormal.X = 0 AndAlso clippingPlaneNormal.Y = 0 AndAlso clippingPlaneNormal.Z = 0 Then
+            Return
+        End If
+
+        ' If the viewports reject the plane, the tools, the status and the scene stay as they
+        ' were.
+        If Not bucketManager.AddClippingPlaneToViewports(0, String.Empty, clippingPlaneNormal, translatedPoint) Then
+            Return
+        End If
+
+        bucketManager.UpdateClippingPlanes(0)
+
+        ' The plane field is True only while the clipping tool is checked from here and is reset
+        ' right after, so code that reacts to that Checked change runs with it set.
+        plane = True
+        ' Checking only when unchecked avoids raising a Checked change when the tool is already
+        ' on; after an add, both tools are always checked.
+        If Not ClippingPlanesTool.Checked Then
+            ClippingPlanesTool.Checked = True
+        End If
+        plane = False
+
+        If Not ClippingPlaneFramesTool.Checked Then
+            ClippingPlaneFramesTool.Checked = True
+        End If
+
+        SetStatus(StatusType.NotDefined)
+
+        ' Callers adding several planes can pass False and render once at the end.
+        If refresh Then
+            Engine3D.Render()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Remove a clipping plane from the scene.
+    ''' </summary>
+    ''' <param name="clippingPlaneID">The clipping plane ID</param>
+    ''' <param name="refresh">Force refresh the scene</param>
+    Public Sub RemoveClippingPlane(clippingPlaneID As String, refresh As Boolean)
+        Engine3D.MakeCurrent()
+
+        ' Camera index 0 is the one every clipping call in this class works on.
+        Dim viewportID = bucketManager.GetViewportIDFromCameraIndex(0)
+
+        If myViewportConfiguration IsNot Nothing Then
+            For Each p In myViewportConfiguration.Values
+                ' Only configurations that hold clipping planes and have an entry for this
+                ' viewport lose that entry.
+                If p.HasClippingPlanes AndAlso p.BasicConfiguration.ContainsKey(viewportID) Then
+                    p.BasicConfiguration.Remove(viewportID)
+                End If
+            Next
+        End If
+
+        bucketManager.RemoveClippingPlanes(0)
+
+        If refresh Then
+            Engine3D.Render()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Remove all clipping planes existing on the scene.
+    ''' </summary>
+    Public Sub RemoveAllClippingPlanes()
+        Engine3D.MakeCurrent()
+
+        ' Planes are cleared in the engine and in every stored configuration; this always renders,
+        ' as there is no refresh flag.
+        bucketManager.RemoveClippingPlaneAllViewports()
+
+        If myViewportConfiguration IsNot Nothing Then
+            For Each p In myViewportConfiguration.Values
+                p.SetClippingPlanes(Nothing)
+            Next
+        End If
+
+        Engine3D.Render()
+    End Sub
+
+    ''' <summary>
+    ''' Get all clipping planes deffined on the scene.
+    ''' </summary>
+    ''' <param name="clippingPlaneList">A list where the method will store the required data</param>
+    ''' <param name="unitName">Clipping plane location point unit name. It currently can be META units (no unit name specified ) METER, or MILIMETER.</param>
+    ''' <returns>True if the clipping planes exist, false otherwise</returns>
+    Public Function TryGetClippingPlanes(ByRef clippingPlaneList As List(Of ClippingPlane), unitName As DimensionalUnitName) As Boolean
+        ' Once this succeeds the list is filled in model units, so a later False return can leave
+        ' it holding unconverted points.
+        If Not bucketManager.TryGetClippingPlanes(ClippingPlanes, clippingPlaneList) Then
+            Return False
+        End If
+
+        Dim targetUnit = New LengthUnit(unitName)
+
+        If targetUnit Is Nothing Then
+            Return False
+        End If
+
+        If Me.Model.Geometry3D.LengthUnit Is Nothing Then
+            Return False
+        End If
+
+        Dim modelLengthUnit = DirectCast(Me.Model.Geometry3D.LengthUnit, LengthUnit)
+
+        If Not LengthUnitConverter.Instance.CanConvert(modelLengthUnit, targetUnit) Then
+            Return False
+        End If
+
+        ' Points are converted in place and normals are left as they are; for example, with a
+        ' METER model and a MILIMETER target, 1.2 becomes 1200.
+        For Each currentPlane In clippingPlaneList
+            Dim newPoint = New Vector3(LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.X, modelLengthUnit, targetUnit), LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.Y, modelLengthUnit, targetUnit), LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.Z, modelLengthUnit, targetUnit))
+            currentPlane.ClippingPlanePoint = newPoint
+        Next
+
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Show frame of the clipping plane visualization on the scene.
+    ''' </summary>
+    ''' <param name="clippingPlaneID">Clipping plane ID</param>
+    Public Sub ShowClippingPlaneFrame(clippingPlaneID As String)
+        bucketManager.ShowClippingPlaneFrame(0, clippingPlaneID)
+    End Sub
+
+    ''' <summary>
+    ''' Hide frame of the clipping plane visualization on the scene.
+    ''' </summary>
+    ''' <param name="clippingPlaneID">Clipping plane ID</param>
+    Public Sub HideClippingPlaneFrame(clippingPlaneID As String)
+        bucketManager.HideClippingPlaneFrame(0, clippingPlaneID)
+    End Sub
+
+#End Region
+#End Region
+
+#Region "Clipping planes (starting)"
+    ''' <summary>
+    ''' Start picking points from the scene
+    ''' </summary>
+    Public Sub StartPickingPoints()
+        SendTriggerToEngine3D(TriggerType.pickPointsStart, 0, Nothing, String.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' End picking point from the scene mode
+    ''' </summary>
+    Public Sub EndPickingPoints()
+        SendTriggerToEngine3D(TriggerType.pickPointsEnd, 0, Nothing, String.Empty)
+    End Sub
+#End Region
+#End Region
+
+#Region "Actor appearance"
+#Region "Actor appearance (configuration)"
+    <Obsolete("Set rowview appearances instead", False)>
+    Public Sub SetAppearance(rows As RowViewCollection, appearance As Appearance3D, render As Boolean)
+        ' The scene is rendered only when render is True.
+        SetAppearance(rows, appearance)
+
+        If render Then
+            Engine3D.Render()
+        End If
+    End Sub
+
+    <Obsolete("Set rowview appearances instead", False)>
+    Public Sub SetAppearance(rows As RowViewCollection, appearance As Appearance3D)
+        For Each row As RowView In rows
+            Dim keys As ActorKeyValueCollection = Nothing
+            ' ReferenceGeometry must be a RowReferenceGeometry3D, or the cast throws
+            ' InvalidCastException.
+            keys = New ActorKeyValueCollection(DirectCast(row.Row.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
+
+            If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
+                ' The first key whose actor is rendered supplies the materials, which are then
+                ' applied to all of the row's keys; Exit For stops after that, so one set of
+                ' materials covers the whole row.
+                For Each actorID As Integer In keys
+                    Dim materials3D As Dictionary(Of Geometry3DNodeBase, Double()) = Nothing
+                    Dim foundActor3D As Actor3D = Nothing
+                    Dim foundActor2D As Actor2D = Nothing
+
+                    ' The 3D collection is searched first, and the 2D collection only when no 3D
+                    ' actor has this key. A 3D actor that exists but isn't rendered moves on to
+                    ' the next key.
+                    If DirectCast(Me.Model.Geometry3D.Actors, Actor3DCollection).TryGetActor(New Actor3DKey(actorID), foundActor3D) Then
+                        If Engine3D.getRenderedActors().Contains(foundActor3D) Then
+                            GetActorMaterials3D(foundActor3D, materials3D)
+                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials3D))
+                            Exit For
+                        End If
+                    ElseIf DirectCast(Me.Model.Geometry2D.Actors, Actor2DCollection).TryGetActor(New Actor2DKey(actorID), foundActor2D) Then
+                        Dim materials2D As Double() = Nothing
+
+                        If Engine3D.getRenderedActors().Contains(foundActor2D) Then
+                            ActorHelper.GetActorMaterials2D(DirectCast(Me.ModelView, ModelView), DirectCast(Me.Model, Model), foundActor2D.Key.Value, materials2D)
+
+                            ' Without 2D materials the row is left unchanged.
+                            If materials2D Is Nothing Then
+                                Exit For
+                            End If
+
+                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials2D))
+                            Exit For
+                        End If
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The materials are recomputed from the model with the same first-rendered-actor rule as
+    ''' SetAppearance.
+    ''' </summary>
+    Private Sub ResetAppearance(rows As RowViewCollection)
+        For Each row As RowView In rows
+            Dim keys As ActorKeyValueCollection = Nothing
+            keys = New ActorKeyValueCollection(DirectCast(row.Row.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
+
+            If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
+                For Each actorID As Integer In keys
+                    Dim materials3D As Dictionary(Of Geometry3DNodeBase, Double()) = Nothing
+                    Dim foundActor3D As Actor3D = Nothing
+                    Dim foundActor2D As Actor2D = Nothing
+
+                    If DirectCast(Me.Model.Geometry3D.Actors, Actor3DCollection).TryGetActor(New Actor3DKey(actorID), foundActor3D) Then
+                        If Engine3D.getRenderedActors().Contains(foundActor3D) Then
+                            GetActorMaterials3D(foundActor3D, materials3D)
+                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials3D))
+                            Exit For
+                        End If
+                    ElseIf DirectCast(Me.Model.Geometry2D.Actors, Actor2DCollection).TryGetActor(New Actor2DKey(actorID), foundActor2D) Then
+                        Dim materials2D As Double() = Nothing
+
+                        If Engine3D.getRenderedActors().Contains(foundActor2D) Then
+                            ActorHelper.GetActorMaterials2D(DirectCast(Me.ModelView, ModelView), DirectCast(Me.Model, Model), foundActor2D.Key.Value, materials2D)
+
+                            If materials2D Is Nothing Then
+                                Exit For
+                            End If
+
+                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials2D))
+                            Exit For
+                        End If
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+#End Region
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,183 @@
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.Libraries.DC
+Imports Belritro.Simplebim.Developer.Core.Runtime
+Imports Belritro.Simplebim.Developer.Core.Math
+Imports Belritro.Simplebim.Developer.Desktop.Ribbon
+Imports Belritro.Simplebim.Developer.Desktop.Windows.DC
+
+Namespace Geometry3D
+    Partial Public MustInherit Class palette3DBase
+        Inherits UserControl
+        Implements IWithRibbonTab
+        Implements IWithModuleConfiguration
+
+#Region " private vars "
+
+        Private WithEvents downTimer As System.Timers.Timer
+        Private WithEvents upTimer As System.Timers.Timer
+        Private WithEvents leftTimer As System.Timers.Timer
+        Private WithEvents rightTimer As System.Timers.Timer
+        Private WithEvents _dragAndDropTimer As System.Timers.Timer
+
+#End Region
+
+#Region " construction / finalization "
+
+        ''' <summary>
+        ''' Every field gets its default before InitializeComponent, so anything the designer code
+        ''' sets off sees initialized state.
+        ''' </summary>
+        Public Sub New()
+
+            ' initialize vars
+            _tempFolder = Path.GetTempPath()
+            _showStatusBarButtons = False
+            _numberOfViewports = 0
+            _uniqueBuckets = False
+            _showTitles = False
+            _showLandingZone = True
+            _showClassificationNameAsTitle = False
+            _showDragAndDropTitles = False
+            _createClassificationsOntheFly = False
+            _specialNumberOneBucket = False
+            _keepSpecialBucketOntheLeft = False
+            _bucketType = palette3DBase.BucketType.CONTAINER
+            _showLabels = False
+            _reactToConfigurationChangeIfRowsSelected = True
+            _propertyEditingNoDefaultValue = True
+            _defaultBucketName = String.Empty
+            _showTitleButtons = False
+            _selectedRowCount = 0
+            _visibleObjectCount = 0
+            _isLoading = False
+            _isDragging = False
+            _representationStyle = RepresentationStyleType.Selection
+            _status = StatusType.NotDefined
+            _isRendering = False
+            _activeViewport = -1
+            _selectionChanging = False
+            _mouseDown = False
+            _mouseMoved = False
+            _ctrlPressed = False
+            _selectionMode = SelectionMode.SELECTOBJECTS
+            _shiftPressed = False
+            _altPressed = False
+            _rowsSelected = False
+            _suspendRefresh = False
+            _dragStarted = False
+            _dragAndDropMode = Geometry3D.DragAndDropMode.Objects
+            _dropAllowed = False
+            _initialized = False
+            _toolTipInfo = New Infragistics.Win.UltraWinToolTip.UltraToolTipInfo(String.Empty, Infragistics.Win.ToolTipImage.Default, String.Empty, Infragistics.Win.DefaultableBoolean.True)
+            _unloaded = True
+            _inPaletteCache = False
+            _cameraInitialized = False
+            _lastHitObject = Nothing
+            _viewportsCreated = False
+            _showAxes = True
+            _textColor = Color.Black
+            _landingZoneColor = System.Drawing.Color.LightGray
+            _landingZoneFontColor = Color.White
+            _wireframe = False
+            _renderer = palette3DBase.Renderer.VTK
+            _statusText = String.Empty
+            _closing = False
+            _alternateRowColor = Drawing.Color.FromArgb(250, 250, 250)
+            _rowSelectedColor = Drawing.Color.FromArgb(210, 210, 210)
+            _disabledFontColor = Drawing.Color.FromArgb(190, 190, 190)
+            _bucketHeaderColor = Drawing.Color.FromArgb(144, 181, 242)
+            _bucketFontColor = Drawing.Color.FromArgb(179, 204, 246)
+            _fontColor = Drawing.Color.FromArgb(107, 156, 238)
+            _borderColor = Drawing.Color.FromArgb(168, 168, 168)
+            _labelColor = Drawing.Color.FromArgb(127, 127, 127)
+            _backgroundColor = Drawing.Color.FromArgb(255, 255, 255)
+            _refreshPending = False
+            _zoomLevel = 0.0
+
+            ' This call is required by the Windows Form Designer.
+            InitializeComponent()
+
+            ' Add any initialization after the InitializeComponent() call.
+        End Sub
+
+#End Region
+
+#Region " properties "
+
+        Public ReadOnly Property Configuration As Core.ModuleConfiguration Implements IWithModuleConfiguration.Configuration
+            Get
+                ' Each read builds a new ModuleConfiguration around the settings object, so
+                ' callers should not expect the same wrapper instance twice.
+                Return New Core.ModuleConfiguration(Me.ConfigurationObject)
+            End Get
+        End Property
+
+        Protected ReadOnly Property ConfigurationObject() As configPalette3DBase
+            Get
+                ' The settings object is created on first access. If _configuration already holds
+                ' an object that is not a configPalette3DBase, the CType below throws
+                ' InvalidCastException.
+                If Me._configuration Is Nothing Then Me._configuration = New configPalette3DBase()
+                Return CType(Me._configuration, configPalette3DBase)
+            End Get
+        End Property
+
+#End Region
+
+#Region " methods "
+
+        Private Sub ConfigurationObject_ConfigurationChanged(sender As Core.Libraries.DC.configBase, e As ConfigurationChangedEventArgs)
+            ' Only the three property names below are handled; a change to any other setting is
+            ' ignored here.
+            Select Case CStr(e.Property)
+                Case "showSearchTitles"
+                    Me.applySearchTitles()
+                Case "uniqueBuckets"
+                    ' Until Holder exists the new value is not pushed.
+                    If Not Me.Holder Is Nothing Then Me.Holder.UniqueBuckets = Me.ConfigurationObject.UniqueBuckets
+                Case "showClassificationAsTitle"
+                    ' The caption setting is applied only when the model is ready and both the
+                    ' provider and the buckets view exist; otherwise this change is dropped.
+                    If Me.ModelReady Then
+                        If Not Me.DataProvider Is Nothing Then
+                            If Not Me.BucketsView Is Nothing Then
+                                ' The provider and the view get the same value so that their
+                                ' captions agree; the refresh then redraws them.
+                                Me.DataProvider.ShowClassificationNameAsTitle = Me.ConfigurationObject.ShowClassificationAsTitle
+                                Me.BucketsView.ShowClassificationNameAsTitle = Me.ConfigurationObject.ShowClassificationAsTitle
+                                Me.BucketsView.Refresh()
+                            End If
+                        End If
+                    End If
+            End Select
+        End Sub
+
+        Private Sub _configuration_ConfigurationChanged(
+            ByVal sender As configPalette3DBase,
+            ByVal e As System.EventArgs)
+            ' Any change event from the settings object reapplies the whole configuration.
+            applyConfiguration()
+        End Sub
+
+        Private Sub applySearchTitles()
+            If Me.ConfigurationObject.ShowSearchTitles Then
+                ' Holder and a panel keyed "showSearchTitles" must exist before this runs, since
+                ' neither is checked here.
+                Me.Holder.Panels("showSearchTitles").Visible = True
+                If Not Me.BucketHeadersController Is Nothing Then
+                    Me.BucketHeadersController.ShowTitles = Me.ConfigurationObject.ShowTitles
+                    ' The height is read after ShowTitles has been set, so the panel takes the
+                    ' controller's height for the current title setting.
+                    Me.Holder.Panels("showSearchTitles").Height = Me.BucketHeadersController.Height
+                End If
+            Else
+                Me.Holder.Panels("showSearchTitles").Visible = False
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace

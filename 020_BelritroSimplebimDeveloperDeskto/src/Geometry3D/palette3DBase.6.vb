@@ -1,0 +1,323 @@
+Imports JalroNia.Core.Application
+Imports JalroNia.Core.Libraries.DC.Application
+Imports JalroNia.Core.Math
+Imports JalroNia.Core.Runtime
+Imports JalroNia.Core.Runtime.Execution
+Imports JalroNia.Core.Runtime.Execution.Data
+Imports Belritro.Simplebim.Developer.Core
+Imports JalroNia.Core.DataCube
+Imports Belritro.Simplebim.Developer.Desktop.Players
+Imports Belritro.Simplebim.Developer.Desktop.Ribbon
+Namespace Geometry3D
+Partial Public MustInherit Class palette3DBase
+    Inherits UserControl
+    Implements IWithRibbonTab, IWithModuleConfiguration
+
+    Private m_BucketManager As BucketManager
+    Private m_status As StatusType
+    Private m_ClippingPlanes As Boolean
+    Private m_MeasurementOn As Boolean
+    Private m_ClippingPlanesShowHide As Boolean
+    Private m_ear As Boolean
+    Private m_EarSelection As SelectionMode
+    Private m_ProjecttionPerspective As Boolean
+    Private m_RevealButton As RibbonToggleButton
+    Private m_ModelReady As Boolean
+    Private m_EarSelectOptionSet As RibbonOptionSet
+    Private m_KeepIsolation As Boolean
+    Private m_RendererType As Renderer
+    Private m_Loading As Boolean
+
+#Region "Miscellaneous variables and overrides"
+    Private Sub SetupViewportControl()
+        If ModelReady Then
+            If Engine3D IsNot Nothing Then
+                Engine3D.SetMouseMode(ConfigurationObject.MouseMode)
+                If m_RevealButton IsNot Nothing Then
+                    ' The reveal button is checked only when the mouse mode is Viewer.
+                    m_RevealButton.ChangeCheckState(ConfigurationObject.MouseMode = MouseModeType.Viewer)
+                End If
+            End If
+        End If
+    End Sub
+
+    Protected Friend Property Engine3D As I3DComponent
+
+    Protected Property ModelReady As Boolean
+        Get
+            Return m_ModelReady
+        End Get
+        Set(ByVal value As Boolean)
+            m_ModelReady = value
+        End Set
+    End Property
+
+    Protected Property RendererType As Renderer
+        Get
+            Return m_RendererType
+        End Get
+        Set(ByVal value As Renderer)
+            m_RendererType = value
+        End Set
+    End Property
+#End Region
+
+#Region "Models"
+    Public Property ModelPlayer As SingleModelPlayer
+#End Region
+
+#Region "Actions"
+
+    Friend Property Status As StatusType
+        Get
+            Return m_status
+        End Get
+        Set(ByVal value As StatusType)
+            m_status = value
+        End Set
+    End Property
+
+#Region "Clipping planes"
+    Protected Property ClippingPlanes As Boolean
+        Get
+            Return m_ClippingPlanes
+        End Get
+        Set(ByVal value As Boolean)
+            ' Without Engine3D the value is dropped and the field keeps its old state. When the
+            ' model is not ready, the field is set but the engine is not touched.
+            If Engine3D IsNot Nothing Then
+                m_ClippingPlanes = value
+                If ModelReady Then
+                    If ViewportConfiguration IsNot Nothing Then
+                        If value Then
+                            Engine3D.EnableClippingPlanes(0)
+                            ' The button is only changed when it disagrees with the value.
+                            If Not ClipButton.Checked Then
+                                ClipButton.ChangeCheckState(True)
+                            End If
+                            ' While m_Loading is set, nothing is read from or written to the
+                            ' viewport configuration, so restoring saved state cannot overwrite
+                            ' itself.
+                            If Not m_Loading Then
+                                LoadClippingPlanesFromViewportConfigurationFromButtonClick()
+                            End If
+                        Else
+                            If Not m_Loading Then
+                                ' The planes are saved before the session is closed and the planes
+                                ' are disabled.
+                                SaveClippingPlanesToViewportConfiguration(False)
+                            End If
+                            m_BucketManager.CloseSession()
+                            Engine3D.DisableClippingPlanes(0)
+                            If ClipButton.Checked Then
+                                ClipButton.ChangeCheckState(False)
+                            End If
+                        End If
+                        Engine3D.Refresh()
+                    End If
+                End If
+            End If
+        End Set
+    End Property
+
+    Protected Property ClippingPlanesShowHide As Boolean
+        Get
+            Return m_ClippingPlanesShowHide
+        End Get
+        Set(ByVal value As Boolean)
+            ' The field is stored whenever Engine3D exists, even if the model is not ready and the
+            ' planes were not actually shown or hidden.
+            If Engine3D IsNot Nothing Then
+                If ModelReady Then
+                    If ClipButton IsNot Nothing Then
+                        If value Then
+                            m_BucketManager.ShowClippingPlanes(0)
+                        Else
+                            m_BucketManager.HideClippingPlanes(0)
+                        End If
+                        Engine3D.Refresh()
+                    End If
+                End If
+                m_ClippingPlanesShowHide = value
+            End If
+        End Set
+    End Property
+#End Region
+
+#Region "Measurement tool"
+    ''' <summary>
+    ''' starts or stops measurement tools and syncs state on buttons
+    ''' </summary>
+    ''' <returns>True if measurement is on, otherwise false.</returns>
+    Protected Property MeasurementOn As Boolean
+        Get
+            Return m_MeasurementOn
+        End Get
+        Set(ByVal value As Boolean)
+            ' The field follows the requested value even when the model is not ready or no
+            ' MeasurementTool exists, so True does not guarantee a running measurement.
+            If Engine3D IsNot Nothing Then
+                If ModelReady Then
+                    If MeasurementTool IsNot Nothing Then
+                        If value Then
+                            EngineButtonEvent(TriggerType.measurementStart, 0, Nothing, String.Empty)
+                        Else
+                            EngineButtonEvent(TriggerType.measurementEnd, 0, Nothing, String.Empty)
+                        End If
+                        Engine3D.Refresh()
+                    End If
+                End If
+                m_MeasurementOn = value
+            End If
+        End Set
+    End Property
+#End Region
+
+#Region "Ears (Selection, grouping, show/hide)"
+
+    Protected Property Ear As Boolean
+        Get
+            Return m_ear
+        End Get
+        Set(ByVal value As Boolean)
+            ' The configuration is only written when the key already exists. The field is always
+            ' updated.
+            If Configuration.BooleanValueExists("") Then
+                If value Then
+                    If EarSelection = SelectionMode.SELECTOBJECTS Then
+                        Configuration.SetValue("", "")
+                    ElseIf EarSelection = SelectionMode.ISOLATEOBJECTS Then
+                        Configuration.SetValue("", "")
+                    ElseIf EarSelection = SelectionMode.REVEALOBJECTS Then
+                        Configuration.SetValue("", "")
+                    End If
+                Else
+                    Configuration.SetValue("", "")
+                End If
+            End If
+            m_ear = value
+        End Set
+    End Property
+
+    Protected Property EarSelection As SelectionMode
+        Get
+            Return m_EarSelection
+        End Get
+        Set(ByVal value As SelectionMode)
+            If Configuration.BooleanValueExists("") Then
+                If value = SelectionMode.SELECTOBJECTS Then
+                    Configuration.SetValue("", "")
+                ElseIf value = SelectionMode.ISOLATEOBJECTS Then
+                    Configuration.SetValue("", "")
+                ElseIf value = SelectionMode.REVEALOBJECTS Then
+                    Configuration.SetValue("", "")
+                End If
+            End If
+            ' If the model is not ready, only the field changes. Buttons, isolation and reveal are
+            ' left alone until a later assignment.
+            If ModelReady Then
+                If m_EarSelectOptionSet IsNot Nothing Then
+                    If value <> m_EarSelection Then
+                        If value = SelectionMode.SELECTOBJECTS Then
+                            ' Options 0, 1 and 2 of the option set stand for select, isolate and
+                            ' reveal, in that order.
+                            m_EarSelectOptionSet.Options(0).ChangeCheckState(True)
+                            ' EarSelection still returns the previous mode here, because
+                            ' m_EarSelection is only assigned at the end of the setter; that
+                            ' assignment must stay last or these transition checks stop working.
+                            If EarSelection = SelectionMode.ISOLATEOBJECTS Then
+                                ' Going from isolate to select keeps the isolation when
+                                ' m_KeepIsolation is set. Going from isolate to reveal always ends
+                                ' it.
+                                If Not m_KeepIsolation Then
+                                    m_BucketManager.EndIsolation(Engine3D)
+                                End If
+                            End If
+                            ' Reveal is only started or ended while not Ghosted, so each EndReveal
+                            ' here matches a StartReveal that took the same path.
+                            If EarSelection = SelectionMode.REVEALOBJECTS AndAlso Not Ghosted Then
+                                m_BucketManager.EndReveal(Engine3D)
+                            End If
+                            Engine3D.Refresh()
+                        ElseIf value = SelectionMode.ISOLATEOBJECTS Then
+                            m_EarSelectOptionSet.Options(1).ChangeCheckState(True)
+                            If EarSelection = SelectionMode.REVEALOBJECTS AndAlso Not Ghosted Then
+                                m_BucketManager.EndReveal(Engine3D)
+                                Engine3D.Refresh()
+                            End If
+                        ElseIf value = SelectionMode.REVEALOBJECTS Then
+                            m_EarSelectOptionSet.Options(2).ChangeCheckState(True)
+                            If EarSelection = SelectionMode.ISOLATEOBJECTS Then
+                                m_BucketManager.EndIsolation(Engine3D)
+                            End If
+                            If Not Ghosted Then
+                                m_BucketManager.StartReveal(Engine3D)
+                            End If
+                            Engine3D.Refresh()
+                        End If
+                    End If
+                End If
+            End If
+            m_EarSelection = value
+        End Set
+    End Property
+#End Region
+
+#Region "Perspective/orthogonal mode"
+    Protected Property ProjecttionPerspective As Boolean
+        Get
+            Return m_ProjecttionPerspective
+        End Get
+        Set(ByVal value As Boolean)
+            ' This only records the choice. The projection in the engine is not switched here.
+            If Configuration.BooleanValueExists("") Then
+                If value Then
+                    Configuration.SetValue("", "")
+                Else
+                    Configuration.SetValue("", "")
+                End If
+            End If
+            m_ProjecttionPerspective = value
+        End Set
+    End Property
+#End Region
+#End Region
+
+#Region "Area selection"
+    Friend Sub SetAreaSelection(ByVal enabled As Boolean)
+        If Engine3D IsNot Nothing Then
+            If enabled Then
+                Status = StatusType.AreaSelection
+                ' The selection is cleared and synced to the bucket manager before area selection
+                ' starts, so an area selection always begins empty.
+                Engine3D.ClearSelection()
+                UpdateSelection(True)
+                m_BucketManager.SyncSelection(Engine3D)
+                Engine3D.Refresh()
+                Engine3D.StartAreaSelection()
+            Else
+                Status = StatusType.NotDefined
+                Engine3D.EndAreaSelection()
+            End If
+        End If
+        ' The choice is stored even when there is no Engine3D yet.
+        ConfigurationObject.AreaSelection = enabled
+    End Sub
+
+    Private Sub SetHighlightSelection(ByVal enabled As Boolean)
+        If Engine3D IsNot Nothing Then
+            ' Turning highlighting on does nothing in the engine. Only turning it off clears and
+            ' resyncs the selection.
+            If Not enabled Then
+                Engine3D.ClearSelection()
+                UpdateSelection(True)
+                m_BucketManager.SyncSelection(Engine3D)
+                Engine3D.Refresh()
+            End If
+        End If
+        ConfigurationObject.HighlightSelection = enabled
+    End Sub
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,73 @@
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.Migration
+Imports Belritro.Simplebim.Developer.Core.Runtime
+Imports Belritro.Simplebim.Developer.Desktop.Loader
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.BatchDataOperations
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Desktop.IO
+Imports Belritro.Simplebim.Developer.Desktop.Commands.Reporting
+Imports Belritro.Simplebim.Developer.Core.Application
+Imports Belritro.Simplebim.Developer.Desktop.Workspace
+
+Namespace Players
+Partial Public Class SingleModelPlayer
+
+#Region "Fields"
+
+Private myTableViewCollection As DataModelView.TableViewCollection
+Private myRowViewCollection As DataModelView.RowViewCollection
+Private myColumnViewCollection As DataModelView.ColumnViewCollection
+Private myActiveTableViewGuid As Guid
+Private myActiveRowsViewGuid As Guid
+Private myActiveColumnsViewGuid As Guid
+
+#End Region
+
+#Region "Methods"
+
+Public Function RunTool(ByVal guid As Guid, ByVal showReport As Boolean, ByVal parentForm As Form) As Boolean
+    Return Me.RunTool(guid, showReport, Nothing, parentForm)
+End Function
+
+Public Sub ShowEventLog(ByVal events As IEnumerable(Of EventLogItemEventArgs), ByVal count As Integer, ByVal parentForm As Form)
+    Try
+        ' parentForm must not be Nothing, because its icon is read here; otherwise the exception
+        ' is caught below and reported as an error.
+        Dim f As New frmEventLogViewer(events, count, parentForm.Icon)
+        ' The dialog is modal, so this call returns only after the viewer is closed.
+        f.ShowDialog(parentForm)
+    Catch ex As Exception
+        ' Any failure while building or showing the viewer is shown to the user with its message
+        ' and not passed on to the caller.
+        Messages.ShowError(XlfText.M32830, String.Format(XlfText.M32876, ex.Message), parentForm)
+    End Try
+End Sub
+
+#End Region
+
+
+''' <summary>
+''' Sets variable for views of tables, columns and rows
+''' </summary>
+Private Sub InitializeViews()
+    myTableViewCollection = New DataModelView.TableViewCollection
+    myRowViewCollection = New DataModelView.RowViewCollection
+    myColumnViewCollection = New DataModelView.ColumnViewCollection
+
+    ' The active ids go back to Guid.Empty together with the new collections, so none refers to a
+    ' view in the replaced ones.
+    myActiveTableViewGuid = Guid.Empty
+    myActiveColumnsViewGuid = Guid.Empty
+    myActiveRowsViewGuid = Guid.Empty
+End Sub
+
+#Region "Events"
+
+
+#End Region
+
+End Class
+End Namespace

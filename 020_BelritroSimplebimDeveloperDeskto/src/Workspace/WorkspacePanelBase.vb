@@ -1,0 +1,30 @@
+Namespace Workspace
+    Public MustInherit Class WorkspacePanelBase
+        Inherits WorkspaceComponentBase
+
+#Region "Variables"
+        Private _guid As Guid
+#End Region
+
+#Region "Instance Properties"
+        ''' <summary>
+        ''' This is the panel's own identity, distinct from PaletteGuid, and is used to match
+        ''' panels.
+        ''' </summary>
+        Friend ReadOnly Property GuidInternal As Guid
+            Get
+                Return _guid
+            End Get
+        End Property
+
+#End Region
+
+#Region "Instance Methods"
+        ''' <summary>
+        ''' Implementations append to items. actualCanvasPanel may be Nothing.
+        ''' </summary>
+        Friend MustOverride Sub AddChildPalettePanels(actualCanvasPanel As WorkspacePalettePanel, items As List(Of WorkspacePalettePanel))
+#End Region
+    End Class
+
+End Namespace

@@ -1,0 +1,288 @@
+Imports System.Collections.ObjectModel
+Imports System.IO
+Imports Belritro.simplebim.Developer.Desktop.Ribbon
+Imports Infragistics.Win.UltraWinToolbars
+Imports ResourceStrings
+
+Namespace App.RibbonState
+Partial Friend Class LateBoundHelpers
+
+    Private _frameConfiguration As Object
+    Private _mruLists As Dictionary(Of String, RibbonMruList)
+    Private _enabled As Boolean
+    Private _resolvedTool As Object
+    Private _lastTool As Object
+    Private _resolvedPanel As Object
+    Private _resolvedGroup As Object
+    Private _footerHandle As Object
+
+
+    Friend Sub ApplyTabState(ByVal value As Boolean)
+
+        ' With a home tab configured, that tab follows value; otherwise the other tab is hidden
+        ' whatever value is.
+        If GetUseHomeTab(GetRibbonConfiguration(Me._frameConfiguration)) Then
+            SetRibbonTabVisible(GetRibbonTabByKey(GetRibbonTabs(Me._ribbon), StringTable.GetString(32682)), value)
+        Else
+            SetRibbonTabVisible(GetRibbonTabByKey(GetRibbonTabs(Me._ribbon), StringTable.GetString(32702)), False)
+        End If
+
+    End Sub
+
+
+    Friend Sub DisableTabs()
+
+        ' Only tabs listed in the configuration's application tabs are hidden; other ribbon tabs
+        ' keep their visibility. The cast throws if the configuration returns another collection
+        ' type.
+        For Each item As RibbonTab In CType(GetApplicationTabs(GetRibbonConfiguration(Me._frameConfiguration)), Collection(Of RibbonTab))
+            SetRibbonTabVisible(GetRibbonTabByKey(GetRibbonTabs(Me._ribbon), GetRibbonItemKey(item)), False)
+        Next
+
+    End Sub
+
+
+    Friend Sub EnableTabs()
+
+        ' Only configured application tabs are shown again.
+        For Each item As RibbonTab In CType(GetApplicationTabs(GetRibbonConfiguration(Me._frameConfiguration)), Collection(Of RibbonTab))
+            SetRibbonTabVisible(GetRibbonTabByKey(GetRibbonTabs(Me._ribbon), GetRibbonItemKey(item)), True)
+        Next
+    End Sub
+
+
+    Friend ReadOnly Property IsEnabled As Boolean
+        Get
+            Return Me._enabled
+        End Get
+    End Property
+
+
+    Friend Sub SetEnabledState(ByVal value As Boolean)
+
+        ' When the flag is off nothing changes, including _enabled, so IsEnabled keeps its earlier
+        ' value.
+        If StringTable.GetFlag(260) Then
+            Me._enabled = value
+
+            ' Handles not yet resolved are Nothing and are skipped.
+            If Me._resolvedPanel IsNot Nothing Then
+                SetSharedPropsEnabled(GetSharedProps(Me._resolvedPanel), value)
+            End If
+
+            If Me._resolvedGroup IsNot Nothing Then
+                SetSharedPropsEnabled(GetSharedProps(Me._resolvedGroup), value)
+            End If
+
+            If Me._footerHandle IsNot Nothing Then
+                SetSharedPropsEnabled(GetSharedProps(Me._footerHandle), value)
+            End If
+
+            If Me._resolvedTool IsNot Nothing Then
+                SetSharedPropsEnabled(GetSharedProps(Me._resolvedTool), value)
+            End If
+
+            If Me._resolvedTool IsNot Nothing Then
+                SetSharedPropsEnabled(GetSharedProps(Me._resolvedTool), value)
+            End If
+
+            If Me._lastTool IsNot Nothing Then
+                SetSharedPropsEnabled(GetSharedProps(Me._lastTool), value)
+            End If
+        End If
+
+    End Sub
+
+
+    Friend Sub ActivateMenu()
+        EndToolbarsUpdate(GetToolbar(Me), True)
+    End Sub
+
+
+    Friend ReadOnly Property DockPosition As Integer
+        Get
+            ' Height of the toolbar area docked at the top.
+            Return GetDockHeight2(GetToolbar(Me), DockedPosition.Top)
+        End Get
+    End Property
+
+
+    Friend Sub AddRecentFile(ByVal recentFile As String)
+
+        Dim rml As RibbonMruList = Nothing
+        Dim fi As FileInfo
+        Dim m_ext As String
+
+        LoadFrameDocument(Me._mruControl, recentFile)
+        RefreshFrame(Me._mruControl)
+
+        fi = New FileInfo(recentFile)
+
+        ' The list item's second value is the frame key for the bare file name, not the full path.
+        m_ext = DirectCast(GetFrameKey(GetFileName(fi)), String)
+
+        ' The item is added only when that list exists; otherwise only the control is loaded and
+        ' refreshed.
+        If Me._mruLists.ContainsKey(StringTable.GetString(32722)) Then
+            rml = Me._mruLists(StringTable.GetString(32742))
+            AddMruItem(rml, New RibbonListItem(recentFile, m_ext))
+        End If
+
+    End Sub
+
+
+    Friend Sub UpdateRecentFile(ByVal recentFile As String)
+
+        Dim rml As RibbonMruList = Nothing
+        Dim fi As FileInfo
+        Dim m_ext As String
+
+        LoadFrameDocument(Me._mruControl, recentFile)
+        RefreshFrame(Me._mruControl)
+
+        fi = New FileInfo(recentFile)
+
+        m_ext = DirectCast(GetFrameKey(GetFileName(fi)), String)
+
+        If Me._mruLists.ContainsKey(StringTable.GetString(32762)) Then
+            rml = Me._mruLists(StringTable.GetString(32782))
+            AddMruItem(rml, New RibbonListItem(recentFile, m_ext))
+        End If
+
+    End Sub
+
+
+    Friend Sub ClearRecentFiles()
+
+        ' Only the control is reloaded; entries already in _mruLists stay.
+        LoadFrameDocument(Me._mruControl, String.Empty)
+        RefreshFrame(Me._mruControl)
+
+    End Sub
+
+
+    Friend Sub SelectRecentFile(ByVal recentFile As String)
+
+        OpenFrameDocument(Me._mruControl, recentFile)
+        RefreshFrame(Me._mruControl)
+        ' Same four steps as ResetMenu; keep both orders in step when changing either.
+        SetPendingRefresh(Me, False)
+        SetVisibilityState(Me, True)
+        RefreshLayout(Me)
+        SetLocked(Me, True)
+
+    End Sub
+
+
+    Friend Sub AddItemToAllLists(ByVal recentFile As String, ByVal listName As String)
+
+        Dim m_ext As String
+        Dim fi As FileInfo
+
+        If StringTable.GetFlag(264) Then
+            SelectFrame(Me._mruControl, recentFile)
+            RefreshFrame(Me._mruControl)
+            SetPendingRefresh(Me, False)
+            SetVisibilityState(Me, True)
+            RefreshLayout(Me)
+            SetLocked(Me, True)
+
+            ' Null and temporary files still select and refresh the frame but never enter a list.
+            If recentFile IsNot Nothing AndAlso Not IsTempFile(recentFile) Then
+                fi = New FileInfo(recentFile)
+                m_ext = DirectCast(GetFrameKey(GetFileName(fi)), String)
+
+                For Each pair As KeyValuePair(Of String, RibbonMruList) In Me._mruLists
+                    ' Only the first list whose name matches gets the item, because Return ends
+                    ' the loop.
+                    If CompareStrings(GetMruListName(pair.Value), listName, False) = 0 Then
+                        AddMruItem(pair.Value, New RibbonListItem(recentFile, m_ext))
+                        Return
+                    End If
+                Next
+            End If
+        End If
+
+    End Sub
+
+
+    Friend Sub RefreshMenu(ByVal title As String)
+
+        SetFrameTitle3(Me._mruControl, title)
+        SetPendingRefresh(Me, False)
+        SetVisibilityState(Me, True)
+        RefreshLayout(Me)
+        SetLocked(Me, True)
+
+    End Sub
+
+
+    Friend Sub AddItemToMatchingLists(ByVal recentFile As String, ByVal listName As String)
+
+        Dim m_ext As String
+        Dim fi As FileInfo
+
+        ' Runs when the flag is off, the opposite sense to AddItemToAllLists.
+        If Not StringTable.GetFlag(268) Then
+            SelectFrame(Me._mruControl, recentFile)
+            RefreshFrame(Me._mruControl)
+
+            ' New FileInfo throws on a null or empty path, so a null recentFile fails here before
+            ' the check below.
+            fi = New FileInfo(recentFile)
+            m_ext = DirectCast(GetFrameKey(GetFileName(fi)), String)
+
+            ' Paths starting with the temp folder path are kept out of the lists.
+            If recentFile IsNot Nothing AndAlso Not StartsWithText(recentFile, GetTempFolder(True)) Then
+                For Each pair As KeyValuePair(Of String, RibbonMruList) In Me._mruLists
+                    If CompareStrings(GetMruListName(pair.Value), listName, False) = 0 Then
+                        AddMruItem(pair.Value, New RibbonListItem(recentFile, m_ext))
+                        Return
+                    End If
+                Next
+            End If
+        End If
+
+    End Sub
+
+
+    Friend Sub ResetMenu()
+
+        SetPendingRefresh(Me, False)
+        SetVisibilityState(Me, True)
+        RefreshLayout(Me)
+        SetLocked(Me, True)
+
+    End Sub
+
+
+    ''' <summary>
+    ''' A missing list gives a new empty collection rather than Nothing, so callers can enumerate
+    ''' without a null check.
+    ''' </summary>
+    Friend ReadOnly Property RecentItems() As ReadOnlyCollection(Of RibbonListItem)
+        Get
+            If Me._mruLists.ContainsKey(StringTable.GetString(32802)) Then
+                Dim rml As RibbonMruList = Me._mruLists(StringTable.GetString(32822))
+                Return rml.Items
+            Else
+                Return New ReadOnlyCollection(Of RibbonListItem)(New List(Of RibbonListItem)())
+            End If
+        End Get
+    End Property
+
+
+    Friend ReadOnly Property GetRecentItems(ByVal key As String) As ReadOnlyCollection(Of RibbonListItem)
+        Get
+            ' The dictionary key is a fixed prefix followed by key.
+            If Me._mruLists.ContainsKey(StringTable.GetString(32842) & key) Then
+                Dim rml As RibbonMruList = Me._mruLists(StringTable.GetString(32870) & key)
+                Return rml.Items
+            Else
+                Return New ReadOnlyCollection(Of RibbonListItem)(New List(Of RibbonListItem)())
+            End If
+        End Get
+    End Property
+
+End Class
+End Namespace

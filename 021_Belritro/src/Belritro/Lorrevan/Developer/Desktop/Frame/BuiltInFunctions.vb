@@ -1,0 +1,305 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Globalization
+Imports Belritro.Lorrevan.Developer.Desktop.Common
+
+Namespace Belritro.Lorrevan.Developer.Desktop.Frame
+    Partial Public Class BuiltInFunctions
+        Private _parentFrame As DockFrame
+        Private _currentCubeID As Guid
+        Private _currentModel As Core.DataCube.DataModel.Model
+        Private _currentView As Core.DataCube.DataModelView.ModelView
+        Private _currentOperation As Core.Runtime.Exchange.DravaRexequence
+        Private _currentCubifierModule As Core.Runtime.Exchange.ICubifierModule
+        Private _currentTempCubifierModule As Core.Runtime.Exchange.ITempFileCubifierModule
+        Private _currentDecubifierModule As Core.Runtime.Exchange.IDecubifierModule
+        Private _currentFile As String
+        Private _currentFileDirectory As String
+        Private _currentCubeName As String
+
+        ''' <summary>
+        ''' Clears all cube state after a cubifier run. The temporary cubifier module is disposed,
+        ''' not just dropped.
+        ''' </summary>
+        Private Sub ReleaseResources()
+            _currentOperation = Nothing
+            _currentCubifierModule = Nothing
+            _currentCubeID = Guid.Empty
+            _currentFile = String.Empty
+            _currentCubeName = String.Empty
+            _currentModel = Nothing
+            If Not _currentTempCubifierModule Is Nothing Then
+                _currentTempCubifierModule.Dispose()
+            End If
+            _currentTempCubifierModule = Nothing
+
+            If _parentFrame.CubeManager.HasCube Then
+                _parentFrame.CubeManager.UnloadCube()
+            End If
+            ' This must run before _currentFileDirectory is cleared, so the frame keeps the last
+            ' used directory.
+            _parentFrame.LastFileDirectory = _currentFileDirectory
+            _currentFileDirectory = String.Empty
+            _parentFrame.ModelTree.Nodes.Clear()
+            ' Forces a full collection so memory from the released model is reclaimed now.
+            GC.Collect()
+        End Sub
+
+        ''' <summary>
+        ''' Tools are refreshed after unloading so they reflect that no cube is loaded.
+        ''' </summary>
+        Private Sub ReleaseResourcesDecubify()
+            _currentDecubifierModule = Nothing
+            _currentView = Nothing
+            If _parentFrame.CubeManager.HasCube Then
+                _parentFrame.CubeManager.UnloadCube()
+            End If
+            _parentFrame.RefreshTools()
+        End Sub
+
+        ''' <summary>
+        ''' Returns the chosen path, or an empty string on cancel. initialDir is applied only when
+        ''' defaultFile is given; otherwise it falls back to defaultFile's own directory.
+        ''' </summary>
+        Private Function SaveFileDialogEx(defaultFile As String, initialDir As String, defaultExtension As String) As String
+            Dim ofileDlgSaveDialogue As SaveFileDialog
+            Dim ofInfo As FileInfo
+            Dim result As String
+
+            ofileDlgSaveDialogue = New SaveFileDialog()
+            If Not String.IsNullOrWhiteSpace(defaultFile) Then
+                ofInfo = New FileInfo(defaultFile)
+                ofileDlgSaveDialogue.FileName = ofInfo.Name
+                If Not String.IsNullOrWhiteSpace(initialDir) Then
+                    ofileDlgSaveDialogue.InitialDirectory = initialDir
+                Else
+                    ofileDlgSaveDialogue.InitialDirectory = ofInfo.DirectoryName
+                End If
+            End If
+            ofileDlgSaveDialogue.Title = _parentFrame._localizer.CurrentUICulture("SaveDialogTitleLabel")
+            ofileDlgSaveDialogue.OverwritePrompt = True
+            If Not String.IsNullOrWhiteSpace(defaultExtension) Then
+                ofileDlgSaveDialogue.DefaultExt = defaultExtension
+                ofileDlgSaveDialogue.Filter = String.Format(CultureInfo.InvariantCulture, "", defaultExtension)
+            Else
+                ' With no extension given, this reads CurrentCube, so a current cube is required
+                ' here.
+                ofileDlgSaveDialogue.DefaultExt = _parentFrame.CurrentCube.FileExtension
+                ofileDlgSaveDialogue.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.CurrentCube.FileExtension)
+            End If
+            ofileDlgSaveDialogue.AddExtension = True
+
+            If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                result = CStr(ofileDlgSaveDialogue.FileName)
+            Else
+                result = String.Empty
+            End If
+            ofileDlgSaveDialogue = Nothing
+            Return result
+        End Function
+
+        Private Function OpenFileDialogEx(defaultExtension As String, forFolder As Boolean) As String
+            Dim ofileDlgOpenFile As OpenFileDialog
+            Dim result As String
+
+            ofileDlgOpenFile = New OpenFileDialog
+            ' forFolder changes only the title. The dialog still selects a file.
+            If Not forFolder Then
+                ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("OpenDialogTitleLabel")
+            Else
+                ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("FolderDialogTitleLabel")
+            End If
+            ofileDlgOpenFile.FileName = String.Empty
+            If Not String.IsNullOrWhiteSpace(defaultExtension) Then
+                ofileDlgOpenFile.DefaultExt = defaultExtension
+                ofileDlgOpenFile.Filter = String.Format(CultureInfo.InvariantCulture, "", defaultExtension)
+            Else
+                ofileDlgOpenFile.DefaultExt = _parentFrame.CurrentCube.FileExtension
+                ofileDlgOpenFile.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.CurrentCube.FileExtension)
+            End If
+            If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                result = CStr(ofileDlgOpenFile.FileName)
+            Else
+                result = String.Empty
+            End If
+            ofileDlgOpenFile = Nothing
+            Return result
+
+        End Function
+
+        Private Function OpenFileDialogEx2(filters As String) As String
+            Dim ofileDlgOpenFile As OpenFileDialog
+            Dim result As String
+
+            ofileDlgOpenFile = New OpenFileDialog
+            ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("OpenDialogTitleLabel")
+            ofileDlgOpenFile.FileName = String.Empty
+            ofileDlgOpenFile.Filter = filters
+            If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                result = CStr(ofileDlgOpenFile.FileName)
+            Else
+                result = String.Empty
+            End If
+            ofileDlgOpenFile = Nothing
+            Return result
+        End Function
+
+        Private Function SaveFileDialogEx2(filter As String, defaultFileName As String, defaultExtension As String) As String
+            Dim ofileDlgSaveDialogue As SaveFileDialog
+            Dim result As String
+
+            ofileDlgSaveDialogue = New SaveFileDialog()
+            ofileDlgSaveDialogue.Title = _parentFrame._localizer.CurrentUICulture("SaveDialogTitleLabel")
+            ofileDlgSaveDialogue.FileName = defaultFileName
+            ofileDlgSaveDialogue.Filter = filter
+            ofileDlgSaveDialogue.OverwritePrompt = True
+            ofileDlgSaveDialogue.DefaultExt = defaultExtension
+            ofileDlgSaveDialogue.AddExtension = True
+            If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                result = CStr(ofileDlgSaveDialogue.FileName)
+            Else
+                result = String.Empty
+            End If
+            ofileDlgSaveDialogue = Nothing
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' Writes the whole input stream, from its start, into a new GZip file. Any existing target
+        ''' file is replaced. The input stream stays open and belongs to the caller.
+        ''' </summary>
+        Private Sub CompressToGZipFile(streamIn As FileStream, targetFile As String)
+            Dim zipStream As GZipStream
+            Dim targetStream As FileStream
+            Dim buffer As Byte()
+            Dim messageBytes As Integer
+            Dim maxBlock As Integer
+
+            maxBlock = 84000
+            targetStream = New FileStream(targetFile, FileMode.Create, FileAccess.ReadWrite)
+            ' leaveOpen True keeps targetStream open when zipStream closes, so it can be closed
+            ' separately below.
+            zipStream = New GZipStream(targetStream, CompressionMode.Compress, True)
+            ' VB upper bounds are inclusive: ReDim buffer(84000) gives 84001 bytes.
+            ReDim buffer(maxBlock)
+            ' Rewinds the input so the output never depends on where the caller left the position.
+            streamIn.Position = 0
+            Do
+                messageBytes = streamIn.Read(buffer, 0, buffer.Length)
+                zipStream.Write(buffer, 0, messageBytes)
+            Loop While messageBytes > 0
+            ' The GZip stream must close before the file stream, because closing it writes the
+            ' GZip trailer into the file.
+            zipStream.Close()
+            zipStream.Dispose()
+            targetStream.Close()
+            targetStream.Dispose()
+        End Sub
+
+        ''' <summary>
+        ''' Decompresses the file into a new temporary file and hands back that open stream. The
+        ''' caller owns the stream and the temporary file. The stream is left positioned at its end,
+        ''' so reset Position before reading it.
+        ''' </summary>
+        Private Function DecompressFromGZipFile(targetFile As String) As FileStream
+            Dim zipStream As GZipStream
+            Dim targetStream As FileStream
+            Dim buffer As Byte()
+            Dim messageBytes As Integer
+            Dim maxBlock As Integer
+
+            zipStream = Nothing
+            maxBlock = 84000
+            If Not File.Exists(targetFile) Then
+                Throw New FileNotFoundException()
+            End If
+            Try
+                ' With leaveOpen False, closing the GZip stream also closes the source file opened
+                ' here.
+                zipStream = New GZipStream(File.OpenRead(targetFile), CompressionMode.Decompress, False)
+                ' GetTempFileName creates an empty file with a unique name. It is reopened here
+                ' with FileMode.Create.
+                targetStream = New FileStream(Path.GetTempFileName(), FileMode.Create, FileAccess.ReadWrite)
+                ' VB array bounds are inclusive, so this buffer holds 84001 bytes (indices 0 to
+                ' 84000).
+                buffer = New Byte(maxBlock) {}
+                Do
+                    messageBytes = zipStream.Read(buffer, 0, buffer.Length)
+                    targetStream.Write(buffer, 0, messageBytes)
+                Loop While messageBytes > 0
+                Return targetStream
+            Catch ex As Exception
+                If Not zipStream Is Nothing Then
+                    zipStream.Close()
+                    zipStream.Dispose()
+                End If
+                Throw ex
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Returns False only when the user cancels, so the caller can abort. Every other path
+        ''' returns True. Unmodified, model-less, read-only or empty cubes return True without
+        ''' asking.
+        ''' </summary>
+        Friend Function SaveModifiedCube() As Boolean
+            Dim ucMessage As System.Windows.Forms.DialogResult
+
+            If Not _parentFrame.CurrentCube.IsModified Then
+                SaveModifiedCube = True
+            ElseIf _parentFrame.CurrentModel Is Nothing Then
+                SaveModifiedCube = True
+            ElseIf _parentFrame.CurrentModel.IsReadOnly Then
+                SaveModifiedCube = True
+            ElseIf _parentFrame.CurrentModel.Objects.Count <= 0 Then
+                SaveModifiedCube = True
+            Else
+                ucMessage = MessageDialog.Show(_parentFrame._localizer.CurrentUICulture("SaveNewCubeFileQuestion"), _parentFrame._localizer.CurrentUICulture("SaveCubeMessageTitleCaption"), _parentFrame)
+                If ucMessage = System.Windows.Forms.DialogResult.Cancel Then
+                    SaveModifiedCube = False
+                ElseIf ucMessage = System.Windows.Forms.DialogResult.Yes Then
+                    ' The target is the current file name, else the project header name through
+                    ' Save As, else the parameterless SaveCubeToFile.
+                    If Not String.IsNullOrWhiteSpace(_parentFrame.CurrentFileName) Then
+                        SaveCubeToFile(CStr(_parentFrame.CurrentFileName))
+                    ElseIf Not String.IsNullOrWhiteSpace(_parentFrame.ProjectInfo.Header.Name) Then
+                        SaveCubeToFileAs(String.Format(CultureInfo.InvariantCulture, "", _parentFrame.ProjectInfo.Header.Name, _parentFrame.CurrentCube.FileExtension), True, String.Empty, Nothing)
+                    Else
+                        SaveCubeToFile()
+                    End If
+                    SaveModifiedCube = True
+                ElseIf ucMessage = System.Windows.Forms.DialogResult.No Then
+                    SaveModifiedCube = True
+                Else
+                    SaveModifiedCube = True
+                End If
+            End If
+        End Function
+
+        Private Sub ResetFrameLayout()
+            _parentFrame.DockManager.ResetLayout()
+            _parentFrame.ToolbarsManager.Refresh()
+            RefreshWindowState()
+        End Sub
+
+        ''' <summary>
+        ''' Switching to the other window state and back makes the form lay out again while ending
+        ''' in its original state. A minimized window is left alone.
+        ''' </summary>
+        Private Sub RefreshWindowState()
+            Select Case _parentFrame.WindowState
+                Case FormWindowState.Maximized
+                    _parentFrame.WindowState = FormWindowState.Normal
+                    _parentFrame.Refresh()
+                    _parentFrame.WindowState = FormWindowState.Maximized
+                    _parentFrame.Refresh()
+                Case FormWindowState.Normal
+                    _parentFrame.WindowState = FormWindowState.Maximized
+                    _parentFrame.Refresh()
+                    _parentFrame.WindowState = FormWindowState.Normal
+                    _parentFrame.Refresh()
+                Case FormWindowState.Minimized
+            End Select
+        End Sub
+    End Class
+End Namespace

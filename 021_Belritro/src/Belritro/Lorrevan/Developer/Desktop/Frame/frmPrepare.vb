@@ -1,0 +1,6 @@
+Namespace Belritro.Lorrevan.Developer.Desktop.Frame
+
+    Partial Public Class frmPrepare
+    End Class
+
+End Namespace

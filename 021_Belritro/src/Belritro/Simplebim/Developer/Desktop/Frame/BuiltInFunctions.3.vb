@@ -1,0 +1,489 @@
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Layers
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
+Imports Belritro.Simplebim.Developer.Desktop.Common
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube
+
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
+Partial Public Class BuiltInFunctions
+
+    Private _previousMaximizedDockState As Boolean
+
+#Region "  Methods  "
+
+    ''' <summary> Open cube file. </summary>
+    Private Function OpenCubeFile(
+        filePath As String,
+        fileName As String,
+        quiet As Boolean,
+        layer As ICubeLayer,
+        modelLayer As Belritro.Simplebim.Developer.Core.DataCube.Layers.ICubeModelLayer,
+        isFrameCube As Boolean) As OperationResultInfo
+
+        Dim result As OperationResultInfo = Nothing
+        Dim fileStream As FileStream = Nothing
+        Dim dataModel As Core.DataCube.DataModel.Model = Nothing
+        Dim modelView As Core.DataCube.DataModelView.ModelView = Nothing
+        Dim modelViewGuid As Guid
+        Dim needCreateModelView As Boolean = False
+        Dim needDisposeFileStream As Boolean = False
+        Dim openException As Exception = Nothing
+        Dim cubeVersion As String = String.Empty
+
+        Try
+
+            ' Opening is refused while the current cube has unsaved changes; the quiet flag only
+            ' picks the warning text, and the result is Failed, not Canceled.
+            If Me._dockFrame.DesktopBaseCube IsNot Nothing AndAlso Me._dockFrame.DesktopBaseCube.IsModified Then
+                If quiet Then
+                    ShowWarningMessage(FRAME_CAPTION_10001, FRAME_MESSAGE_10001, Me._dockFrame)
+                Else
+                    ShowWarningMessage(FRAME_CAPTION_10001, FRAME_MESSAGE_10002, Me._dockFrame)
+                End If
+
+                result = New OperationResultInfo(OperationResult.Failed)
+                Return result
+            End If
+
+            ' With no path given the user is asked for a file, and an empty answer from that
+            ' dialog is treated as a cancel.
+            If String.IsNullOrEmpty(filePath) Then
+                filePath = Me.GetOpenCubeFile(fileName, quiet)
+            End If
+
+            If String.IsNullOrEmpty(filePath) Then
+
+                result = New OperationResultInfo(OperationResult.Canceled)
+                Return result
+            Else
+                ' A frame cube also needs CanContinueOpenCubeFile to agree before anything is
+                ' touched.
+                If isFrameCube AndAlso Not Me.CanContinueOpenCubeFile() Then
+                    result = New OperationResultInfo(OperationResult.Canceled)
+                    Return result
+                End If
+            End If
+
+            'Open the cube file.
+
+            Dim fileInfo As New FileInfo(filePath)
+
+            DisplayNotificationMessage(String.Concat(FRAME_TEXT_10001, filePath))
+
+            ' OpenStream is tried first; only a stream it returns sets needDisposeFileStream, so
+            ' the handle is released later.
+            Try
+                fileStream = Me.OpenStream(filePath)
+
+                needDisposeFileStream = True
+
+                DisplayNotificationMessage(FRAME_TEXT_10003)
+
+            Catch ex As Exception
+
+                ' If the fallback read-only stream also fails, the first exception is rethrown, so
+                ' the user sees why OpenStream failed.
+                Try
+                    fileStream = New FileStream(filePath, FileMode.Open, FileAccess.Read)
+                    DisplayNotificationMessage(FRAME_TEXT_10005)
+
+                Catch ex2 As Exception
+                    Throw ex
+                End Try
+
+            End Try
+
+            ' The version is read before any loading, so a wrong or unreadable file never replaces
+            ' the open cube; a mismatch reports the version found in the file.
+            If Core.DataCube.Cube.TryGetCubeVersionFromFileStream(fileStream, cubeVersion) = False Then
+
+                fileStream.Close()
+
+                If needDisposeFileStream Then
+                    fileStream.SafeFileHandle.Dispose()
+                End If
+
+                fileStream = Nothing
+
+                result = New OperationResultInfo(OperationResult.Failed, FRAME_EXCEPTION_10001)
+                Return result
+
+            ElseIf cubeVersion <> Me.ApplicationVersion Then
+
+                fileStream.Close()
+
+                If needDisposeFileStream Then
+                    fileStream.SafeFileHandle.Dispose()
+                End If
+
+                fileStream = Nothing
+
+                result = New OperationResultInfo(OperationResult.Failed, String.Concat(FRAME_EXCEPTION_10002, cubeVersion))
+                Return result
+
+            Else
+
+                ' Interactive opens remember the maximized state and close the current desktop
+                ' cube; the Finally block uses that state to restore the frame on every path.
+                If quiet = False Then
+
+                    Me._previousMaximizedDockState = Me._dockFrame.IsMaximized
+                    Me._dockFrame.SetMaximized(False)
+
+                    Me._dockFrame.DesktopBaseCube.Close()
+                    Me._dockFrame.ProgressStatus.Show(String.Concat(FRAME_TEXT_10002, fileInfo.Name), 0)
+                End If
+
+                ' A model layer passed by the caller wins over the one in the settings.
+                If modelLayer Is Nothing AndAlso Me._dockFrame.CubeSettings.ModelLayer IsNot Nothing Then
+                    modelLayer = CType(Me._dockFrame.CubeSettings.ModelLayer, ICubeModelLayer)
+                End If
+
+                ' Quiet opens load the bare cube; interactive opens load with options and the
+                ' model layer, and set needCreateModelView so that a failure before a view is
+                ' active resets to an empty cube.
+                If quiet Then
+                    Me._dockFrame.CoreLayer.Cube.Load(fileStream, Me._dockFrame.CoreLayer, Me._dockFrame.CubeSettings.Border, Me._dockFrame.CubeSettings.Name)
+                Else
+                    needCreateModelView = True
+                    Me._dockFrame.CoreLayer.LoadCube(fileStream, Me._dockFrame.CubeSettings.LoadOptions, Me._dockFrame.CubeSettings.Border, Me._dockFrame.CubeSettings.Name, modelLayer)
+                End If
+
+                fileStream.Close()
+
+                If needDisposeFileStream Then
+                    fileStream.SafeFileHandle.Dispose()
+                End If
+
+                fileStream = Nothing
+
+                ' Stores the folder part of the path with its trailing separator, e.g.
+                ' "C:\data\a.cube" (14 chars, name 6) gives "C:\data\".
+                Me._dockFrame.CoreLayer.Cube.Metadata("modelView") = filePath.Substring(0, filePath.Length - fileInfo.Name.Length)
+                DisplayNotificationMessage(FRAME_TEXT_10017)
+
+                If layer Is Nothing AndAlso Me._dockFrame.CubeSettings.ModelViewLayerControl IsNot Nothing Then
+                    layer = CType(Me._dockFrame.CubeSettings.ModelViewLayerControl, ICubeLayer)
+                End If
+
+                ' A failure in the layer dock setup is only reported and does not fail the open.
+                If layer IsNot Nothing Then
+                    DisplayNotificationMessage(FRAME_TEXT_10018)
+                    Try
+                        SetupCubeDockSettings(layer, Me._dockFrame.CoreLayer.Cube)
+                        DisplayNotificationMessage(FRAME_TEXT_10020)
+                    Catch ex As Exception
+                        DisplayErrorMessage(String.Concat(FRAME_TEXT_10019, ex.Message))
+                    End Try
+                End If
+
+                If quiet = False Then
+                    Me._dockFrame.ProgressStatus.Hide()
+                    Me._dockFrame.SetMaximized(Me._previousMaximizedDockState)
+                End If
+
+                If quiet = False Then
+
+                    DisplayNotificationMessage("")
+
+                    'Set the datacube's active area.
+                    Dim ucubeLayer As Core.DataCube.Cube = CType(Me._dockFrame.CoreLayer.Cube, Core.DataCube.Cube)
+
+                    ' The last model is restored only when the stored ID parses and still exists;
+                    ' otherwise a new data model is created.
+                    If ucubeLayer.Metadata.ContainsKey("DataModel.CurrentModelID") Then
+                        Dim dataModelID As Integer
+                        If Integer.TryParse(CStr(ucubeLayer.Metadata("DataModel.CurrentModelID")), dataModelID) Then
+                            Dim modelKey As New ModelKey(dataModelID)
+                            If ucubeLayer.DefaultDataModelLayer.ContainsKey(dataModelID) Then
+                                dataModel = CType(Me._dockFrame.CoreLayer.Cube.DefaultDataModelLayer(modelKey), Core.DataCube.DataModel.Model)
+                            End If
+                        End If
+                    End If
+
+                    If dataModel Is Nothing Then
+
+                        dataModel = CType(ucubeLayer.DefaultDataModelLayer.CreateDataModel(), Core.DataCube.DataModel.Model)
+
+                    End If
+
+                    DisplayNotificationMessage("")
+
+                    Dim isModelViewJumpOut As Boolean = False
+                    ' View order: the stored latest view if this model has it, else the model's
+                    ' first view, else a new view named from the settings.
+                    If ucubeLayer.Metadata.ContainsKey("Modelview.LatestModelViewId") Then
+                        If Core.Application.TryGetGuid(CType(ucubeLayer.Metadata("Modelview.LatestModelViewId"), String), modelViewGuid) Then
+                            If dataModel.ModelViews.ContainsKey(modelViewGuid) Then
+                                Me._dockFrame.ModelViewManager.SetActiveModelView(modelViewGuid)
+                                isModelViewJumpOut = True
+                            End If
+                        End If
+                    End If
+                    If isModelViewJumpOut = False Then
+                        ' The loop only takes the first view and stops.
+                        For Each modelView In CType(dataModel.ModelViews, Core.DataCube.DataModelView.ModelViewCollection)
+                            Me._dockFrame.ModelViewManager.SetActiveModelView(modelView.Id)
+                            isModelViewJumpOut = True
+                            Exit For
+                        Next
+                    End If
+
+                    If isModelViewJumpOut = False Then
+                        modelView = CType(Me._dockFrame.CoreLayer.CreateModelView(Me._dockFrame.CubeSettings.ModelViewName, dataModel), Core.DataCube.DataModelView.ModelView)
+                        Me._dockFrame.ModelViewManager.SetActiveModelView(modelView.Id)
+                    End If
+
+                    ' Cleared only once a view is active, so the Finally block keeps the loaded
+                    ' cube.
+                    needCreateModelView = False
+
+                    ' Only interactive opens are added to the file record.
+                    Me._dockFrame.FileRecord.RecordOpened(filePath)
+
+                End If
+
+            End If
+
+        Catch ex As InvalidDataException
+
+            ShowErrorMessage(FRAME_CAPTION_10002, String.Concat(FRAME_EXCEPTION_10003, Me._dockFrame.CubeSettings.FileName), Me._dockFrame)
+
+            ' Exceptions are not rethrown; keeping them here makes the code after Finally clear
+            ' the cube and return them in the result.
+            openException = ex
+
+        Catch ex As CubeStreamVersionException
+
+            ShowErrorMessage(FRAME_CAPTION_10003, String.Format(ServiceLayerMessage.CommonMessage2005, ex.Message, Core.BuildInfo.MajorVersion, ex.StreamVersion, ex.SubversionNumber), Me._dockFrame)
+
+            openException = ex
+
+        Catch ex As CubeStreamParseException
+
+            ShowErrorMessage(FRAME_CAPTION_10003, String.Format("", ex.Message, Core.BuildInfo.MajorVersion, ex.InnerException.Message), Me._dockFrame)
+
+            openException = ex
+
+        Catch ex As Exception
+
+            ShowErrorMessage(FRAME_CAPTION_10003, ex.Message, Me._dockFrame)
+
+            openException = ex
+
+        Finally
+
+            If quiet = False Then
+                Me._dockFrame.ProgressStatus.Hide()
+                Me._dockFrame.SetMaximized(Me._previousMaximizedDockState)
+            End If
+
+            If needCreateModelView Then
+                Me.ResetCube()
+                Me._dockFrame.DesktopBaseCube.Refresh()
+            End If
+
+            ' Only a stream from OpenStream is closed here, and errors while closing are swallowed
+            ' so they cannot replace the original exception.
+            If fileStream IsNot Nothing Then
+                If needDisposeFileStream Then
+                    Try
+                        fileStream.Close()
+                        fileStream.SafeFileHandle.Dispose()
+                    Catch ex As Exception
+                    End Try
+                End If
+            End If
+
+        End Try
+
+        ' Early returns inside the Try skip this block, so CubeOpenCompleted is raised only after
+        ' a full open.
+        If openException Is Nothing Then
+
+            DisplayNotificationMessage(FRAME_TEXT_10004)
+
+            RaiseEvent CubeOpenCompleted(Me, New EventArgs)
+
+            result = New OperationResultInfo(OperationResult.Success)
+            Return result
+        End If
+
+        Me.ClearOpenedCube()
+
+        result = New OperationResultInfo(openException)
+        Return result
+    End Function
+
+    ''' <summary> Save cube file as. </summary>
+    Private Function SaveCubeFileAs(
+        filePath As String,
+        prompt As Boolean,
+        layerName As String,
+        models As Core.DataCube.DataModel.ModelCollection) As OperationResultInfo
+
+        Dim result As OperationResultInfo = Nothing
+        Dim fileDir As String = String.Empty
+        Dim saveException As Exception = Nothing
+        Dim needSave As Boolean = False
+        Dim previousFileDir As String = Nothing
+        Dim previousCubeName As String = Nothing
+
+        Try
+
+            Dim fileStream As FileStream
+            Dim fileName As String
+
+            ' With no path, a suggested name comes from the built-in function, else from the model
+            ' and layer name, else empty, and the user is always asked; needSave then selects
+            ' MarkSavedAs.
+            If String.IsNullOrEmpty(filePath) Then
+                needSave = True
+
+                If String.IsNullOrEmpty(Me._dockFrame.BuiltInFunctionName) = False Then
+                    fileName = CType(Me._dockFrame.BuiltInFunctionName, String)
+                    fileDir = CType(Me._dockFrame.BuiltInFunctionPath, String)
+                ElseIf String.IsNullOrEmpty(Me._dockFrame.BuiltInFunctionModel) = False Then
+                    If String.IsNullOrEmpty(layerName) = False Then
+                        fileName = String.Format(
+                        MODIFIED, Me._dockFrame.BuiltInFunctionModel, layerName)
+                    Else
+
+                        fileName = String.Format(
+                        MODIFIED, Me._dockFrame.BuiltInFunctionModel, Me._dockFrame.CubeSettings.LayerName)
+                    End If
+
+                    fileDir = CType(Me._dockFrame.BuiltInFunctionModelPath, String)
+                Else
+                    fileName = String.Empty
+                End If
+
+                filePath = Me.GetSubSaveCubeFilePath(
+                fileName, fileDir, layerName)
+            ElseIf prompt Then
+                needSave = True
+                filePath = Me.GetSubSaveCubeFilePath(filePath, String.Empty, layerName)
+            End If
+
+            ' A cancel here returns before any frame or cube state is changed, so nothing needs
+            ' restoring.
+            If String.IsNullOrEmpty(filePath) Then
+                result = New OperationResultInfo(OperationResult.Canceled)
+                Return result
+            End If
+
+            Me._previousMaximizedDockState = Me._dockFrame.IsMaximized
+            Me._dockFrame.SetMaximized(True)
+
+            Dim fileInfo As New FileInfo(filePath)
+            Me._dockFrame.ProgressStatus.Show(String.Concat(FRAME_TEXT_10006, fileInfo.Name), 0)
+
+            Dim cube = Me._dockFrame.CoreLayer.Cube
+            ' The old folder and name are captured before they are overwritten, so a failed save
+            ' can put them back.
+            CType(cube.Metadata, MetadataCollection).TryGetValue("modelView", previousFileDir)
+            previousCubeName = CStr(cube.Name)
+            cube.Metadata("modelView") = filePath.Substring(0, filePath.Length - fileInfo.Name.Length)
+            cube.Name = String.Format("", Replace(filePath, "", ""))
+
+            ' A failure in the settings layer setup is only reported; the save goes on.
+            If Me._dockFrame.CubeSettings.SettingsLayer IsNot Nothing Then
+                DisplayNotificationMessage(FRAME_TEXT_10018)
+                Try
+                    SetupCubeDockSettings(Me._dockFrame.CubeSettings.SettingsLayer, Me._dockFrame.CoreLayer.Cube)
+                    DisplayNotificationMessage(FRAME_TEXT_10020)
+                Catch ex As Exception
+                    DisplayErrorMessage(String.Concat(FRAME_TEXT_10019, ex.Message))
+                End Try
+            End If
+
+            ' Versioned cubes are written through the storage's version stream and SaveCube;
+            ' otherwise OpenSaveCubeFile takes the path and the returned stream is only closed
+            ' here.
+            If Me._dockFrame.CubeSettings.IsVersioned Then
+
+                If models Is Nothing Then
+                    fileStream = CType(Me._dockFrame.CubeStorage.OpenVersionSaveFileStream(), FileStream)
+                Else
+                    fileStream = CType(Me._dockFrame.CubeStorage.OpenVersionSaveFileStream(models), FileStream)
+                End If
+
+                Me.SaveCube(fileStream, filePath)
+
+                fileStream.Close()
+                fileStream.SafeFileHandle.Dispose()
+                fileStream = Nothing
+
+            Else
+
+                If models Is Nothing Then
+                    fileStream = CType(Me._dockFrame.CubeStorage.OpenSaveCubeFile(filePath), FileStream)
+                Else
+                    fileStream = CType(Me._dockFrame.CubeStorage.OpenSaveCubeFile(filePath, models), FileStream)
+                End If
+
+                fileStream.Close()
+                fileStream.Dispose()
+                fileStream = Nothing
+            End If
+
+            ' The file record and saved mark are updated only after the stream is closed without
+            ' error.
+            Me._dockFrame.FileRecord.RecordSaved(filePath)
+
+            If needSave Then
+                Me._dockFrame.CoreLayer.MarkSavedAs()
+            Else
+                Me._dockFrame.CoreLayer.MarkSaved()
+            End If
+
+        Catch ex As Exception
+
+            ' Save errors are shown and returned in the result, not rethrown.
+            DisplayErrorMessage(ex.Message)
+
+            saveException = ex
+
+        Finally
+            Me._dockFrame.ProgressStatus.Hide()
+            Me._dockFrame.SetMaximized(Me._previousMaximizedDockState)
+
+        End Try
+
+        If saveException Is Nothing Then
+            result = New OperationResultInfo(OperationResult.Success)
+            Return result
+        End If
+
+        ' Folder and name are restored only if the cube had a "modelView" entry before this save.
+        If previousFileDir IsNot Nothing Then
+            Me._dockFrame.CoreLayer.Cube.Metadata("modelView") = previousFileDir
+            Me._dockFrame.CoreLayer.Cube.Name = previousCubeName
+        End If
+
+        result = New OperationResultInfo(saveException)
+        Return result
+
+    End Function
+
+    Private Sub ResetCube()
+
+        ' Clearing comes before Initialize, so the new default cube starts empty; the file record
+        ' is cleared last so no recent entry points at it.
+        Me._dockFrame.CoreLayer.Clear()
+
+        Me._dockFrame.CoreLayer.Cube.Initialize(Me._dockFrame.CubeSettings.LoadOptions)
+
+        Me.CreateNewCube(CStr(Me._dockFrame.CubeSettings.DefaultCubeName), CType(Me._dockFrame.CubeSettings.DefaultLayer, ICubeLayer))
+
+        Me._dockFrame.FileRecord.Clear()
+
+    End Sub
+
+#End Region
+End Class
+End Namespace

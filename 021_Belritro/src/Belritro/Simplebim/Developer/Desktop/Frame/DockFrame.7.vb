@@ -1,0 +1,356 @@
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Desktop.Loader
+Imports Infragistics.Win.UltraWinStatusBar
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core.Progress
+Imports System.ComponentModel
+Imports Belritro.Simplebim.Developer.Desktop.Common
+Imports Belritro.Simplebim.Developer.Desktop.Ribbon
+Imports System.Collections.ObjectModel
+Imports Belritro.Simplebim.Developer.Desktop.Players
+Imports Belritro.Simplebim.Developer.Core.DataCube
+
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
+Partial Public Class DockFrame
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' This method is rewricten from the frameCommon to cast non-generic DataCube class to Generic.
+    ''' </summary>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Public ReadOnly Property Cube As Cube
+        Get
+            Return Me.CubePlayer.Cube
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the <see cref="CubePlayer"/> currently in the <see cref="DockFrame"/>.
+    ''' </summary>
+    ''' <remarks></remarks>
+    ReadOnly Property CubePlayer As CubePlayer
+        Get
+            ' This throws if the viewer is not a CubePlayer, and Cube inherits that behaviour.
+            Return DirectCast(Viewer, CubePlayer)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the <see cref="ModelPlayer"/> currently in the <see cref="DockFrame"/>.
+    ''' </summary>
+    ''' <remarks></remarks>
+    ReadOnly Property ModelPlayer As SingleModelPlayer
+        Get
+            Return CType(Viewer, SingleModelPlayer)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the <see cref="BuiltInFunctions"/> of the application.
+    ''' </summary>
+    ''' <remarks></remarks>
+    ReadOnly Property BuiltInFunctions As BuiltInFunctions
+        Get
+            Return m_BuiltInFunctions
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the ModuleLoader.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public ReadOnly Property ModuleLoader As Loader.ModuleLoader
+        Get
+            ' The loader is created on first access and reused after that.
+            If _moduleLoader Is Nothing Then
+                _moduleLoader = New Loader.ModuleLoader
+            End If
+            Return _moduleLoader
+        End Get
+
+    End Property
+
+    Public Function GetCubeMruList() As ReadOnlyCollection(Of RibbonListItem)
+        ' When there is no Frame, an empty read-only list is returned, so callers never get
+        ' Nothing.
+        If Me.Frame IsNot Nothing Then
+            Return Me.Frame.ListCubeMruItemsInternal
+        Else
+            Dim list As New List(Of RibbonListItem)
+            Return list.AsReadOnly
+        End If
+
+    End Function
+
+    Public Function GetDravaRexequenceMruList(context As String) As ReadOnlyCollection(Of RibbonListItem)
+        If Me.Frame IsNot Nothing Then
+            Return Me.Frame.ListDravaRexequenceMRUItemsInternal(context)
+        Else
+            Dim list As New List(Of RibbonListItem)
+            Return list.AsReadOnly
+        End If
+
+    End Function
+
+    Friend WithEvents _cubeProgress As Progress.ProgressManager
+    Private _nextProgressUpdate As TimeSpan
+    Private _progressRefreshDue As Boolean
+
+    ''' <summary>
+    ''' Gets the name of the current opened cube. (name without extension)
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public ReadOnly Property CubeName As String
+        Get
+            Return GetNameFromFullPath(Me.CubeFileName)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Gets the path where the cube has been opened from.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public ReadOnly Property CubePath As String
+        Get
+            If String.IsNullOrEmpty(Me.CubeFileName) Then
+                Return String.Empty
+            Else
+                Return New FileInfo(Me.CubeFileName).DirectoryName
+            End If
+        End Get
+    End Property
+
+    Public ReadOnly Property CubeFileName As String
+        Get
+            Return Me.FileName
+        End Get
+
+    End Property
+
+    ''' <summary>
+    ''' Gets the path of the current opened Model. The path without file name.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Friend ReadOnly Property ModelPath As String
+        Get
+            If String.IsNullOrEmpty(Me.ModelFileName) Then
+                Return String.Empty
+            Else
+                Return New FileInfo(Me.ModelFileName).DirectoryName
+            End If
+        End Get
+    End Property
+
+    Private m_ModelFileName As String
+
+    Friend Property ModelFileName As String
+        Get
+            Return m_ModelFileName
+        End Get
+        Set(value As String)
+            m_ModelFileName = value
+            ' The model name is recomputed on every set, so a name set directly through
+            ' ActiveModelName is overwritten by the next file name.
+            Me.ActiveModelName = GetNameFromFullPath(m_ModelFileName)
+        End Set
+    End Property
+
+    Private m_ActiveModelName As String
+
+    Friend Property ActiveModelName As String
+        Get
+            Return m_ActiveModelName
+        End Get
+        Set(value As String)
+            m_ActiveModelName = value
+        End Set
+    End Property
+
+    Private m_FileName As String
+
+    Friend Property FileName As String
+        Get
+            Return m_FileName
+        End Get
+        Set(value As String)
+            ' Clearing the cube file name also clears the model file and model name. A non-empty
+            ' name leaves them as they are.
+            m_FileName = value
+            If String.IsNullOrEmpty(m_FileName) Then
+                Me.ModelFileName = String.Empty
+                Me.ActiveModelName = String.Empty
+            End If
+        End Set
+    End Property
+
+
+    Friend Shared Function GetNameFromFullPath(fullname As Object) As String
+        ' Nothing, DBNull and empty strings give an empty name, and any other non-String value
+        ' throws InvalidCastException at the cast.
+        If IsNothingOrDBNull(fullname) OrElse String.IsNullOrEmpty(DirectCast(fullname, String)) Then
+            Return String.Empty
+
+        End If
+        Dim fi As New FileInfo(DirectCast(fullname, String))
+        ' The name is trimmed of its last extension only, so "C:\data\site.v2.cube" gives
+        ' "site.v2", and a name with no extension is returned whole.
+        Return fi.Name.Substring(0, fi.Name.Length - fi.Extension.Length)
+    End Function
+
+    Friend WithEvents UcStatus As StatusControl
+
+    Friend Sub ResetStatus()
+        Me.UcStatus.CloseProgresBar()
+        Me.Refresh()
+    End Sub
+
+    Friend Sub AllowFocus(Dlg As Control)
+        SendMessage(Dlg.Handle, 11, False, 0)
+    End Sub
+
+    Friend Sub DisAllowFocus(Dlg As Control)
+        SendMessage(Dlg.Handle, 11, True, 0)
+        Dlg.Refresh()
+    End Sub
+
+    Public ReadOnly Property Configuration As FrameConfiguration
+        Get
+            Return _configuration
+
+        End Get
+    End Property
+
+
+    Private _progressbarActive As Boolean
+
+    Friend Property ProgressbarActive As Boolean
+        Get
+            Return _progressbarActive
+        End Get
+        Set(value As Boolean)
+            _progressbarActive = value
+        End Set
+    End Property
+
+
+    Private Sub _cubeProgress_Finished(sender As Progress.ProgressManager, e As EventArgs) Handles _cubeProgress.Finished
+        ' Any pending clean timer is cancelled first so that at most one is running. A new one
+        ' starts only while the progress bar is marked active.
+        Me.StopProgressCleanSBTimer()
+        If Me.ProgressbarActive Then
+            _CubeProgresCleanTimer = New ProgressCleanTimer(Me)
+            _CubeProgresCleanTimer.Start(StartApplicationDefaults.Configurations.StartApplicationDefaultValues.Frame.ProgressBarVisibilityTimeoutMsec)
+        End If
+    End Sub
+
+    Private Sub _cubeProgress_Started(sender As Progress.ProgressManager, e As ProgressStartEventArgs) Handles _cubeProgress.Started
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+
+        Dim progressPanel As UltraStatusPanel = Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo)
+        progressPanel.Style = PanelStyle.Progress
+        progressPanel.ProgressBarInfo.Maximum = e.MaxValue
+        progressPanel.ProgressBarInfo.Value = 0
+
+        Dim progressMessage As String
+        If String.IsNullOrEmpty(e.Message) Then
+            progressMessage = String.Empty
+        Else
+            ' Bold tags are removed because the panel shows plain text.
+            progressMessage = DirectCast(e.Message, String).Replace("<b>", "").Replace("</b>", "")
+        End If
+        Me.StatusBar.Panels(StatusBarText.StatusBarProgres).Text = progressMessage
+
+        ' The start time becomes the baseline for throttling repaints in Forwarded.
+        _nextProgressUpdate = New TimeSpan(Date.Now.Ticks)
+        _progressRefreshDue = False
+    End Sub
+
+    Private Sub _cubeProgress_Forwarded(sender As Progress.ProgressManager, e As ProgressForwardedEventArgs) Handles _cubeProgress.Forwarded
+        ' Once the refresh flag is set, it stays set until the next Started or PostFinished, so
+        ' every later step repaints the status bar.
+        If Not _progressRefreshDue Then
+            Dim now As DateTime = Date.Now
+            Dim current As New TimeSpan(now.Ticks)
+            ' The baseline is the start time set in Started and is never moved forward by this
+            ' handler.
+            Dim elapsed As TimeSpan = current.Subtract(_nextProgressUpdate)
+
+            If elapsed.Milliseconds > 100 Then
+                _progressRefreshDue = True
+            End If
+        End If
+
+        Dim progresInfo As ProgressBarInfo = Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo).ProgressBarInfo
+
+        ' A step that would pass Maximum is dropped, not clamped: with Maximum 100 and Value 95, a
+        ' growth of 10 leaves the bar at 95.
+        If progresInfo.Maximum >= progresInfo.Value + e.ProgressGrowth Then
+            progresInfo.Value = progresInfo.Value + e.ProgressGrowth
+        End If
+
+        progresInfo = Nothing
+
+        If _progressRefreshDue Then
+            Me.ReleaseFront()
+        End If
+    End Sub
+
+    Private Sub _cubeProgress_PostFinished(sender As ProgressManager, e As EventArgs) Handles _cubeProgress.PostFinished
+        _progressRefreshDue = False
+        ' A clean timer started by Finished is cancelled here, so the bar is not hidden later by a
+        ' stale timer.
+        Me.StopProgressCleanSBTimer()
+
+        ' The elapsed text is read before the stopwatch is stopped. The tooltip keeps the title
+        ' and duration after the bar is reset.
+        Dim elapsedText As String = _cubeProgress.Elapsed.ToString()
+        _cubeProgress.Stopwatch.Stop()
+
+        Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo).ProgressBarInfo.Value = 0
+        Me.StatusBar.Panels(StatusBarText.StatusBarProgres).Text = String.Empty
+        Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo).ToolTipText = String.Format("{0} {1}", _cubeProgress.Title, elapsedText)
+
+        Me.ReleaseFront()
+        System.Windows.Forms.Cursor.Current = Cursors.Default
+    End Sub
+
+    Private Sub SbToolProgress_Click(sender As System.Object, e As Infragistics.Win.UltraWinStatusBar.PanelClickEventArgs)
+        If e.Panel.Key = "StatusBarPanelProgress" Then
+            ' Progress is stopped before either button acts. A left click shows the bar only when
+            ' the status bar is configured visible, while a right click always shows it.
+            StopProgress()
+            If e.Button = System.Windows.Forms.MouseButtons.Left Then
+                Me.ShowProgressBar()
+            ElseIf e.Button = System.Windows.Forms.MouseButtons.Right Then
+                ShowProgress()
+            End If
+        End If
+    End Sub
+
+#Region "DlgLifeTime"
+
+    Private Sub ReleaseFront()
+        ' Update repaints the status bar synchronously, so progress becomes visible while the UI
+        ' thread is still busy with the operation.
+        Me.StatusBar.Update()
+    End Sub
+
+    Private Sub StopProgressCleanSBTimer()
+        If _CubeProgresCleanTimer IsNot Nothing Then
+            _CubeProgresCleanTimer.Stop()
+            _CubeProgresCleanTimer = Nothing
+        End If
+    End Sub
+
+    Private Sub ShowProgressBar()
+        If Me.Configuration.IsStatusBarVisible Then
+            ShowProgress()
+        End If
+    End Sub
+
+#End Region
+    Private _CubeProgresCleanTimer As ProgressCleanTimer
+
+End Class
+End Namespace

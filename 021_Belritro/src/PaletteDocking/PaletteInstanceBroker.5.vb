@@ -1,0 +1,289 @@
+Imports Belritro.simplebim.Developer.Desktop
+Imports Infragistics.Win.UltraWinDock
+Imports System.Collections.ObjectModel
+Imports PaletteEvents
+Imports PaletteHost
+
+Namespace PaletteDocking
+Partial Friend Class PaletteInstanceBroker
+    Implements IPaletteInstanceBroker
+
+    Private _owner As Object
+    Private _paneRole As Object
+
+    ''' <summary>
+    ''' Returns True only when Tag holds a Guid. In every other case oId is set to Guid.Empty, so
+    ''' the caller always gets a defined value.
+    ''' </summary>
+    Private Function TryGetPaneId(ByVal oPane As DockableControlPane, ByRef oId As Guid) As Boolean
+        If oPane.Tag Is Nothing Then
+        Else
+            If TypeOf oPane.Tag Is Guid Then
+                oId = CType(oPane.Tag, Guid)
+                Return True
+            End If
+        End If
+        oId = Guid.Empty
+        Return False
+    End Function
+    ''' <summary>
+    ''' Collect the user controls first and remove them in a second loop, because removing from
+    ''' HostForm.Controls while enumerating it would break the For Each. Each control is hidden
+    ''' before removal and then disposed.
+    ''' </summary>
+    Private Sub RebuildControlList()
+        Dim oControl As System.Windows.Forms.Control
+        Dim oControls As System.Collections.Generic.List(Of System.Windows.Forms.Control)
+        oControls = New System.Collections.Generic.List(Of System.Windows.Forms.Control)
+        For Each oControl In Me.HostForm.Controls
+            If TypeOf (oControl) Is System.Windows.Forms.UserControl Then
+                oControl.Visible = False
+                oControls.Add(oControl)
+            End If
+        Next
+        For Each oControl In oControls
+            Me.HostForm.Controls.Remove(oControl)
+            oControl.Dispose()
+        Next
+    End Sub
+    Private Sub OnPaneCreated(ByVal sender As Object, ByVal e As ControlPaneEventArgs)
+        Dim oPaletteModule As IPaletteModule
+        Dim oId As Guid
+        Dim oHandler As PaneRole
+        If e.ControlPane.Tag Is Nothing Then
+            Throw New System.Exception("Have no palette instance as Tag of dockable pane.")
+        End If
+        If Not TypeOf (e.ControlPane.Tag) Is Guid Then
+            If e.ControlPane.Tag.ToString() <> "3" Then
+                Throw New System.Exception("Have no palette instance as Tag of dockable pane.")
+            End If
+        End If
+        If e.ControlPane.Tag.ToString() = "" Then
+            Exit Sub
+        End If
+        oId = CType(e.ControlPane.Tag, Guid)
+        ' A pane whose id is not in _modulesById is ignored without an exception.
+        If Me._modulesById.ContainsKey(oId) Then
+            oPaletteModule = Me._modulesById(oId)
+        Else
+            Exit Sub
+        End If
+        ' A repeat notification for the pane already recorded in _defaultId raises nothing. The id
+        ' is stored before the handler runs, so a nested call for the same pane returns here.
+        If _defaultId.Equals(oId) Then
+            Exit Sub
+        End If
+        _defaultId = oId
+        ' A pane that is already visible is reported as PaneActivated, and any other pane as
+        ' PaneShown.
+        If Me.IsPaneVisible(oId) Then
+            Me.WriteLogMessage("" & oPaletteModule.Caption)
+            oHandler = CType(_paneRole, PaneRole)
+            If oHandler IsNot Nothing Then
+                oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneActivated, oPaletteModule))
+            End If
+        Else
+            Me.WriteLogMessage("" & oPaletteModule.Caption)
+            oHandler = CType(_paneRole, PaneRole)
+            If oHandler IsNot Nothing Then
+                oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneShown, oPaletteModule))
+            End If
+        End If
+    End Sub
+    ''' <summary>
+    ''' Only the Close button is handled. The pane's Tag must be a Guid, otherwise this throws. A
+    ''' palette whose key is found in _modulesByName is closed with False as the last argument, and
+    ''' every other palette with True.
+    ''' </summary>
+    Private Sub OnPaneButtonClicked(ByVal sender As Object, ByVal e As PaneButtonEventArgs)
+        Dim bIsNamedPalette As Boolean
+        Dim oPaletteName As String
+        Dim oId As Guid
+        Dim oDockableControlPane As DockableControlPane
+        oPaletteName = String.Empty
+        If Not TypeOf e.Pane Is DockableControlPane Then
+            Exit Sub
+        End If
+        oDockableControlPane = CType(e.Pane, DockableControlPane)
+        Select Case e.Button
+            Case PaneButton.Close
+
+            Case Else
+                Exit Sub
+        End Select
+        If e.Pane.Tag Is Nothing Then
+            Throw New System.Exception("Tag cannot be null")
+        Else
+            If TypeOf e.Pane.Tag Is Guid Then
+                oId = CType(e.Pane.Tag, Guid)
+            Else
+                Throw New System.Exception("Tag cannot be null")
+            End If
+        End If
+        bIsNamedPalette = False
+        If TryFindModuleKey(oId, oPaletteName) Then
+            If Me._modulesByName.ContainsKey(oPaletteName) Then
+                bIsNamedPalette = True
+            End If
+        End If
+        If bIsNamedPalette = True Then
+            Me.ClosePalettePane(oDockableControlPane, True, False)
+        Else
+            Me.ClosePalettePane(oDockableControlPane, True, True)
+        End If
+    End Sub
+    Private Sub OnBeforeDockChange(ByVal sender As Object, ByVal e As BeforeDockChangeEventArgs)
+    End Sub
+    Private Sub OnPaneStateChanged(ByVal sender As Object, ByVal e As PaneEventArgs)
+        Me.UpdatePaneLayout()
+    End Sub
+    Private Sub OnPanesStateChanged(ByVal sender As Object, ByVal e As PanesEventArgs)
+        Me.UpdatePaneLayout()
+    End Sub
+    ''' <summary>
+    ''' _isReady stays True between BeginSuspend and ResumeLayout. The two calls must be paired, or
+    ''' HostForm layout stays suspended.
+    ''' </summary>
+    Private Sub BeginSuspend()
+        _isReady = True
+        Me.HostForm.SuspendLayout()
+    End Sub
+    ''' <summary>
+    ''' oFromCache is passed straight to Control.ResumeLayout as its performLayout argument.
+    ''' </summary>
+    Private Sub ResumeLayout(ByVal oFromCache As Boolean)
+        _isReady = False
+        Me.HostForm.ResumeLayout(oFromCache)
+    End Sub
+    ''' <summary>
+    ''' Runs only while _isDirty or _isBusy is set. Each dimension grows by the form's change from
+    ''' its baseline. For example, saved width 800, baseline 1000 and form width 1100 give a panel
+    ''' width of 900. A smaller form gives a negative change and shrinks the panel.
+    ''' </summary>
+    Private Sub OnFormResize(sender As Object, e As EventArgs)
+        Dim iWidth As Integer
+        Dim iHeight As Integer
+        If Not _isDirty Then
+            If Not _isBusy Then
+                Return
+            End If
+        End If
+        iWidth = Me.HostForm.Width - _initialOffsetX
+        iHeight = Me.HostForm.Height - _activeCount
+        Me.ContentPanel.Size = New Drawing.Size(_savedWidth + iWidth, _savedHeight + iHeight)
+        Me.UpdatePaneLayout()
+        Me.RefreshHost()
+    End Sub
+    Private Sub WriteDebugIf(ByVal sMessage As String)
+        If Me.HostForm.Session.Logging.IsDebugEnabled Then
+            Trace.WriteLine(sMessage)
+        End If
+    End Sub
+    Private Sub WriteTraceIf(ByVal sMessage As String)
+        If Me.HostForm.Session.Logging.IsTraceEnabled Then
+            Trace.WriteLine(sMessage)
+        End If
+    End Sub
+    ''' <summary>
+    ''' Errors are written only when trace logging is on, not under a separate error switch.
+    ''' </summary>
+    Private Sub WriteErrorIf(ByVal sMessage As String)
+        If Me.HostForm.Session.Logging.IsTraceEnabled Then
+            Trace.TraceError(sMessage)
+        End If
+    End Sub
+    Private Sub FlushIfEnabled()
+        If Me.HostForm.Session.Logging.IsTraceEnabled Then
+            Trace.Flush()
+        End If
+    End Sub
+
+#Region " Palette Code "
+    Public Event PaletteAdded As IPaletteInstanceBroker.PaletteAddedEventHandler Implements IPaletteInstanceBroker.PaletteAdded
+    Public Event PaletteRemoved As IPaletteInstanceBroker.PaletteRemovedEventHandler Implements IPaletteInstanceBroker.PaletteRemoved
+
+    ''' <summary>
+    ''' Returns Nothing for an unknown id instead of throwing.
+    ''' </summary>
+    Public Function GetPaletteInstance(e As Guid) As IPaletteModule Implements IPaletteInstanceBroker.GetPaletteInstance
+        If Not Me._modulesById.ContainsKey(e) Then Return Nothing
+        Return Me._modulesById(e)
+    End Function
+    ''' <summary>
+    ''' Matches on each module's Guid property, not on the dictionary key. The result is a read-only
+    ''' copy taken at call time, and it is empty rather than Nothing when nothing matches.
+    ''' </summary>
+    Public Function GetPaletteInstances(e As Guid) As ReadOnlyCollection(Of IPaletteModule) Implements IPaletteInstanceBroker.GetPaletteInstances
+        Dim oKeyValuePair As KeyValuePair(Of Guid, IPaletteModule)
+        Dim oResult As New List(Of IPaletteModule)
+        For Each oKeyValuePair In Me._modulesById
+            If oKeyValuePair.Value.Guid.Equals(e) Then
+                oResult.Add(oKeyValuePair.Value)
+            End If
+        Next
+        Return oResult.AsReadOnly
+    End Function
+    Public Function GetPaletteInstances() As ReadOnlyCollection(Of IPaletteModule) Implements IPaletteInstanceBroker.GetPaletteInstances
+        Dim oKeyValuePair As KeyValuePair(Of Guid, IPaletteModule)
+        Dim oResult As New List(Of IPaletteModule)
+        For Each oKeyValuePair In Me._modulesById
+            oResult.Add(oKeyValuePair.Value)
+        Next
+        Return oResult.AsReadOnly
+    End Function
+
+    ''' <summary>
+    ''' Only the first pane whose Tag equals the sender's Guid is relabelled. With an empty PostFix
+    ''' the pane shows the caption alone.
+    ''' </summary>
+    Private Sub OnPaletteCaptionChanged(sender As IPaletteModule, e As PaletteCaptionChangedEventArgs)
+        Dim oPane As DockableControlPane
+        Dim oEnum As DockableControlPaneEnumerator
+        oEnum = CType(Me.DockManager.ControlPanes.GetEnumerator(), DockableControlPaneEnumerator)
+        While oEnum.MoveNext()
+            oPane = CType(oEnum.Current, DockableControlPane)
+            If oPane.Tag.Equals(sender.Guid) Then
+                If String.IsNullOrEmpty(e.PostFix) Then
+                    oPane.Text = sender.Caption
+                Else
+                    oPane.Text = String.Format("", sender.Caption, e.PostFix)
+                End If
+                Exit While
+            End If
+        End While
+    End Sub
+
+#End Region
+
+    ''' <summary>
+    ''' Releases references only. _defaultId, the flags and the saved sizes and offsets keep their
+    ''' values.
+    ''' </summary>
+    Friend Sub ClearState()
+        _owner = Nothing
+        _layoutPanels = Nothing
+        _moduleTable = Nothing
+        _modulesByName = Nothing
+        _cachedCanvas = Nothing
+        Me.HostForm = Nothing
+        Me.DockManager = Nothing
+        Me.ContentPanel = Nothing
+        _activePane = Nothing
+        _leftAreaPane = Nothing
+        _dockableGroupSide = Nothing
+        _dockCache = Nothing
+        _dockableGroupFloat = Nothing
+        _anchorPane = Nothing
+        _dockableGroupTop = Nothing
+        _bottomAreaPane = Nothing
+        _rightAreaPane = Nothing
+        _centerAreaPane = Nothing
+        _cachedPane = Nothing
+        _anchor = Nothing
+        _modulesById = Nothing
+        _activeInstances = Nothing
+        _anchorControl = Nothing
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,1 @@
+' Placeholder source: lets a part whose files are all still left out build as an empty assembly.

@@ -12,7 +12,7 @@ Namespace Query
     ''' <summary>
     ''' Provides logic to query a model for certain data
     ''' </summary>
-    Public NotInheritable Class Engine
+    Partial Public NotInheritable Class Engine
 
         Private Shared _stringComparisonInitialized As Boolean
         Private Shared _stringComparison As StringComparison

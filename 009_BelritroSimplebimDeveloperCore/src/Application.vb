@@ -312,7 +312,7 @@ Public NotInheritable Class Application
             Return newLicense.Result
         End If
 
-        If newLicense.DeveloperId <> developerId Then
+        If newLicense.CustomerId <> developerId Then
             ' Every rejection after a successful parse waits 100 ms before returning;
             ' duplicate names and unparsable codes return at once.
             Thread.Sleep(100)
@@ -331,9 +331,9 @@ Public NotInheritable Class Application
 
         ' Only the major version of the assembly that holds this class is compared, so any 3.x
         ' build accepts a version 3 license.
-        If newLicense.Version <> assemblyInformation.Version.Major Then
+        If newLicense.ProductVersion <> assemblyInformation.Version.Major Then
             Thread.Sleep(100)
-            app.m_latestLicenseMessage = String.Format("Invalid license version. Installed/Required: {0}/{1}.", assemblyInformation.Version.Major, newLicense.Version)
+            app.m_latestLicenseMessage = String.Format("Invalid license version. Installed/Required: {0}/{1}.", assemblyInformation.Version.Major, newLicense.ProductVersion)
             Return LicenseResult.PlatformVersionDoesNotMatch
         End If
 
@@ -756,6 +756,11 @@ Public NotInheritable Class Application
     End Property
 
     ''' <summary>
+    ''' Gets the report log that ReportToFile opens.
+    ''' </summary>
+    Public Shared ReadOnly Property ApplicationLog As New ApplicationLog
+
+    ''' <summary>
     ''' Reports to file.
     ''' </summary>
     ''' <param name="fileName">File name.</param>
@@ -783,6 +788,7 @@ Public NotInheritable Class Application
         Console.WriteLine(String.Format("{0} {1}", fileName, Now))
 
         m_reportToFile = True
+        ApplicationLog.OnCreated()
     End Sub
 
     ''' <summary>

@@ -297,7 +297,7 @@ Public Class ModuleConfiguration
             ' survive. ItemsCleared is raised only if the target was non-empty.
             target.Clear()
 
-            For Each item In Me.Items
+            For Each item As ModuleConfigurationItem In Me.Items
                 target.Add(item.Key, item.Value)
             Next
         End If
@@ -311,7 +311,7 @@ Public Class ModuleConfiguration
         Else
             target.Clear()
 
-            For Each item In Me.Items
+            For Each item As ModuleConfigurationItem In Me.Items
                 If item.Key.StartsWith(prefix) Then
                     ' The prefix is stripped, so with prefix "x." the key "x.a" becomes "a". A
                     ' key equal to the prefix becomes empty, and Add then throws
@@ -326,7 +326,7 @@ Public Class ModuleConfiguration
         If overrideWith Is Nothing Then
             Throw New ArgumentNullException("Configuration to override with is null")
         Else
-            For Each item In overrideWith.Items
+            For Each item As ModuleConfigurationItem In overrideWith.Items
                 ' Any value equal to CONFVALUE_REMOVE_KEY deletes the key here instead of
                 ' being stored.
                 If item.Value <> CONFVALUE_REMOVE_KEY Then
@@ -350,7 +350,7 @@ Public Class ModuleConfiguration
         If item IsNot Nothing Then
             If Contains(item.Key) Then
                 If Me.Item(item.Key).Value <> item.Value Then
-                    Me.Item(item.Key).Value = item.Value
+                    Me.Item(item.Key).SetValue(item.Value)
                     ' The event carries the incoming item, not the stored one whose value was
                     ' just updated.
                     RaiseEvent ItemValueChanged(Me, New ModuleConfigurationItemEventArgs(item))
@@ -421,7 +421,7 @@ Public Class ModuleConfiguration
         Dim sb As New Text.StringBuilder
         Dim prepend As Boolean = False
 
-        For Each item In Me
+        For Each item As ModuleConfigurationItem In Me
             ' "=" goes between entries, and ":" appears only for items that have a value. For
             ' example, a with "1" and b with no value give "a:1=b".
             If prepend Then

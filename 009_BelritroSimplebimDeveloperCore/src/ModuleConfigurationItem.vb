@@ -10,6 +10,12 @@ Public Class ModuleConfigurationItem
     ''' Initializes a new instance of the <see cref="ModuleConfigurationItem"/> class.</summary>
     ''' <param name="key">The <c>key</c> part of the key/value pair.</param>
     ''' <param name="value">The <c>value</c> part of the key/value pair.</param>
+    Public Sub New(ByVal key As String)
+        ' Unlike the two-argument constructor, a blank key is kept, as ParseItemFromString needs.
+        _key = key
+        _value = String.Empty
+    End Sub
+
     Public Sub New(ByVal key As String, ByVal value As String)
         MyBase.New()
 

@@ -26,4 +26,13 @@ Public Enum OperationResult
     ''' </summary>
     ''' <remarks></remarks>
     Cancel = 0
+
+    ' Names the other parts use for the same three results.
+    Success = OK
+    Succeeded = OK
+    Failed = Fail
+    [Error] = Fail
+    Errors = Fail
+    Exception = Fail
+    Cancelled = Cancel
 End Enum

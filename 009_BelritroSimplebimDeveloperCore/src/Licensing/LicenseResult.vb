@@ -77,5 +77,9 @@ Public Enum LicenseResult
     ''' </summary>
     ''' <remarks></remarks>
     LicenseHasExpired = -11
+
+    ' Names part 021 uses for OK and LicenseHasExpired.
+    Valid = OK
+    ExpiredApplication = LicenseHasExpired
 End Enum
 End Namespace

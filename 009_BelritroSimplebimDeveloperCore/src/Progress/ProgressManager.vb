@@ -123,6 +123,13 @@ Namespace Progress
 
 #End Region
 
+        ''' <summary>
+        ''' Progress steps are logged once the application log file is open.
+        ''' </summary>
+        Private Sub ApplicationLog_Created(sender As Object, e As EventArgs)
+            LogProgress = True
+        End Sub
+
 #Region "Constructors"
 
         Friend Sub New()

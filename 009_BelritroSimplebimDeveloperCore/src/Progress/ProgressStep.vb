@@ -50,11 +50,11 @@ Namespace Progress
         End Sub
 
         ' INTERNAL SETTERS
-        Friend Sub SetTime(value As TimeSpan)
+        Friend Sub SetTimeTaken(value As TimeSpan)
             _time = value
         End Sub
 
-        Friend Sub SetMemory(value As Long)
+        Friend Sub SetMemoryUsed(value As Long)
             _memory = value
         End Sub
 

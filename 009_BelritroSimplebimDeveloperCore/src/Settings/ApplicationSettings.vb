@@ -54,6 +54,14 @@ Namespace Settings
             SetKeyInternal(key)
         End Sub
 
+        ''' <summary>
+        ''' Clears the content and sets the key of the application node.
+        ''' </summary>
+        Friend Overloads Sub Clear(key As String)
+            Clear()
+            SetApplicationKey(key)
+        End Sub
+
 #End Region
 
     End Class

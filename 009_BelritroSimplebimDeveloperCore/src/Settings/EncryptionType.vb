@@ -21,5 +21,10 @@ Public Enum EncryptionType As Byte
     ''' </summary>
     ''' <remarks></remarks>
     UserEncrypted = 3
+
+    ''' <summary>
+    ''' Default of strings stored without an encryption argument; written as plain text.
+    ''' </summary>
+    AES = 4
 End Enum
 End Namespace

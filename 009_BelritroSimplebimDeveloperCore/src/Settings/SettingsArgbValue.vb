@@ -9,22 +9,34 @@ Namespace Settings
         ''' <summary>
         ''' Returns a new instance with the same name and the colour rebuilt from the stored bytes.
         ''' </summary>
-        Friend Overrides Function E1QDLgvyeH() As SettingsValueBase
+        Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsArgbValue(Name, Value)
         End Function
 
 #Region " Values "
         Private _hasValue As Boolean
 
-        Friend Overrides Function JJPD6n6iPg() As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
+            Get
             Return _hasValue
-        End Function
+            End Get
+        End Property
 
         ''' <summary>
         ''' Holds exactly four bytes in A, R, G, B order when _hasValue is True, and Nothing
         ''' otherwise.
         ''' </summary>
         Private _value As List(Of Byte)
+
+        Friend Sub New(name As String, value As Color)
+            MyBase.New(name)
+            SetArgbValue(value)
+        End Sub
+
+        Friend Sub New(name As String, reader As BinaryReader)
+            MyBase.New(name)
+            SetArgbValue(Color.FromArgb(reader.ReadByte(), reader.ReadByte(), reader.ReadByte(), reader.ReadByte()))
+        End Sub
 
 
         Public ReadOnly Property Value As Color
@@ -74,7 +86,7 @@ Namespace Settings
             End If
         End Sub
 
-        Friend Overrides Sub WUTD2eJJJi(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             ' Type tag 1, then four single bytes, five bytes in all. Reads _value directly, so a
             ' value must be set.
             writer.Write(CByte(1))

@@ -59,11 +59,15 @@ Namespace Settings
 
         End Sub
 
+        Friend Sub New(name As String, reader As BinaryReader)
+            Me.New(name, reader.ReadBoolean())
+        End Sub
+
 #End Region
 
 #Region "PRIVATE METHODS"
 
-        Friend Overrides Sub WUTD2eJJJi(writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(writer As BinaryWriter)
             writer.Write(CByte(2))
             writer.Write(Me.Value)
         End Sub
@@ -76,13 +80,15 @@ Namespace Settings
         ''' Returns a new copy of the current instance
         ''' </summary>
         ''' <returns>Returns a new copy of the current instance</returns>
-        Friend Overrides Function E1QDLgvyeH() As SettingsValueBase
+        Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsBooleanValue(Me.Name, Me.Value)
         End Function
 
-        Friend Overrides Function JJPD6n6iPg() As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
+            Get
             Return True
-        End Function
+            End Get
+        End Property
 
 #End Region
 

@@ -5,7 +5,7 @@ Namespace Settings
     Partial Public Class SettingsDoubleValue
         Inherits SettingsValueBase
 
-        Friend Overrides Function E1QDLgvyeH() As SettingsValueBase
+        Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsDoubleValue(Name, Value)
         End Function
 
@@ -13,11 +13,22 @@ Namespace Settings
         ''' <summary>
         ''' A double always counts as having a value; zero is a value too.
         ''' </summary>
-        Friend Overrides Function JJPD6n6iPg() As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
+            Get
             Return True
-        End Function
+            End Get
+        End Property
 
         Private _value As Double
+
+        Friend Sub New(name As String, value As Double)
+            MyBase.New(name)
+            _value = value
+        End Sub
+
+        Friend Sub New(name As String, reader As BinaryReader)
+            Me.New(name, reader.ReadDouble())
+        End Sub
 
         Public Property Value As Double
             Get
@@ -36,7 +47,7 @@ Namespace Settings
 #End Region
 
 #Region " Implementation "
-        Friend Overrides Sub WUTD2eJJJi(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             ' Type tag 3, then the eight-byte IEEE 754 value, nine bytes in all.
             writer.Write(CByte(3))
             writer.Write(Value)

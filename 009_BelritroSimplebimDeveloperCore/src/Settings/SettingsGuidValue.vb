@@ -5,19 +5,31 @@ Namespace Settings
     Partial Public Class SettingsGuidValue
         Inherits SettingsValueBase
 
-        Friend Overrides Function E1QDLgvyeH() As SettingsValueBase
+        Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsGuidValue(Name, Value)
         End Function
 
 #Region " Values "
-        Friend Overrides Function JJPD6n6iPg() As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
+            Get
             Return True
-        End Function
+            End Get
+        End Property
 
         ''' <summary>
         ''' Kept as text in the hyphenated 36-character form that Guid.ToString produces.
         ''' </summary>
         Private _value As String
+
+        Friend Sub New(name As String, value As Guid)
+            MyBase.New(name)
+            Me.Value = value
+        End Sub
+
+        Friend Sub New(name As String, reader As BinaryReader)
+            MyBase.New(name)
+            _value = reader.ReadString()
+        End Sub
 
         Public Property Value As Guid
             Get
@@ -38,7 +50,7 @@ Namespace Settings
 #End Region
 
 #Region " Implementation "
-        Friend Overrides Sub WUTD2eJJJi(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             writer.Write(CByte(4))
             ' BinaryWriter writes the string with a length prefix, so a reader can find where it
             ' ends.

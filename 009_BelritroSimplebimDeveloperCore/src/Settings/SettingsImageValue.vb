@@ -7,17 +7,29 @@ Namespace Settings
     Partial Public Class SettingsImageValue
         Inherits SettingsValueBase
 
-        Friend Overrides Function E1QDLgvyeH() As SettingsValueBase
+        Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsImageValue(Name, Value)
         End Function
 
 #Region " Values "
-        Friend Overrides Function JJPD6n6iPg() As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
+            Get
             ' Only an image that is not Nothing counts as having a value.
             Return _value IsNot Nothing
-        End Function
+            End Get
+        End Property
 
         Private _value As Image
+
+        Friend Sub New(name As String, Optional value As Image = Nothing)
+            MyBase.New(name)
+            _value = value
+        End Sub
+
+        Friend Sub New(name As String, reader As BinaryReader)
+            MyBase.New(name)
+            _value = CType(TypeDescriptor.GetConverter(GetType(Image)).ConvertFrom(reader.ReadBytes(reader.ReadInt32())), Image)
+        End Sub
 
         Public Property Value As Image
             Get
@@ -36,10 +48,10 @@ Namespace Settings
 #End Region
 
 #Region " Implementation "
-        Friend Overrides Sub WUTD2eJJJi(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             Dim body As Byte()
 
-            writer.Write(CByte(4))
+            writer.Write(CByte(ValueKind.Image))
             ' The registered Image type converter turns the image into a byte array in an encoded
             ' image format.
             body = CType(TypeDescriptor.GetConverter(GetType(Image)).ConvertTo(_value, GetType(Byte())), Byte())

@@ -12,11 +12,19 @@ Namespace Settings
             Me._value = New List(Of Integer)(value)
         End Sub
 
+        Friend Sub New(ByVal name As String, ByVal reader As BinaryReader)
+            MyBase.New(name)
+            Me._value = New List(Of Integer)()
+            For i As Integer = 1 To reader.ReadInt32()
+                Me._value.Add(reader.ReadInt32())
+            Next
+        End Sub
+
         Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsIntegerListValue(Me.Name, New List(Of Integer)(Me._value))
         End Function
 
-        Friend Overrides ReadOnly Property IsDefined As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
             Get
                 Return Me._value IsNot Nothing AndAlso Me._value.Count > 0
             End Get
@@ -33,7 +41,7 @@ Namespace Settings
         End Property
 
         ''' <summary>
-        ''' Nothing becomes an empty list, which IsDefined treats as undefined.
+        ''' Nothing becomes an empty list, which HasValue treats as undefined.
         ''' </summary>
         Public Sub SetValue(ByVal value As IEnumerable(Of Integer))
             If value Is Nothing Then
@@ -53,7 +61,7 @@ Namespace Settings
         ''' The layout is marker byte 6, an Int32 count, then four-byte integers. For example, {3,
         ''' 7} takes 1 + 4 + 4 + 4 = 13 bytes.
         ''' </summary>
-        Friend Overrides Sub WriteDataTo(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             writer.Write(CByte(6))
             writer.Write(Me._value.Count)
             For Each i As Integer In Me._value

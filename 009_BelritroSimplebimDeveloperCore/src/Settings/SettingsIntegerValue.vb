@@ -10,14 +10,16 @@ Partial Public Class SettingsIntegerValue
     ''' Creates copy of this object
     ''' </summary>
     ''' <returns>Object</returns>
-    Friend Overrides Function E1QDLgvyeH() As SettingsValueBase
+    Friend Overrides Function CreateCopy() As SettingsValueBase
         ' Integer is a value type, so the copy's Value is independent of this one.
         Return New SettingsIntegerValue(Name, Value)
     End Function
 
-    Friend Overrides Function JJPD6n6iPg() As Boolean
+    Friend Overrides ReadOnly Property HasValue As Boolean
+        Get
         Return True
-    End Function
+        End Get
+    End Property
 
     ''' <summary>
     ''' 32bit signed integer variable Value
@@ -25,6 +27,15 @@ Partial Public Class SettingsIntegerValue
     ''' <value>32bit signed integer</value>
     ''' <returns>32bit signed integer</returns>
     Public Property Value As Integer
+
+    Friend Sub New(name As String, value As Integer)
+        MyBase.New(name)
+        Me.Value = value
+    End Sub
+
+    Friend Sub New(name As String, reader As IO.BinaryReader)
+        Me.New(name, reader.ReadInt32())
+    End Sub
 
     ''' <summary>
     ''' 32bit signed integer variable Value
@@ -41,7 +52,7 @@ Partial Public Class SettingsIntegerValue
     ''' <summary>
     ''' Create binary representation
     ''' </summary>
-    Friend Overrides Sub WUTD2eJJJi(writer As IO.BinaryWriter)
+    Friend Overrides Sub WriteToStream(writer As IO.BinaryWriter)
         ' The type code byte goes first, then the Integer as four little-endian bytes, so each
         ' record is five bytes.
         writer.Write(CByte(7))

@@ -11,6 +11,16 @@ Public Class SettingsNode
 #Region "Private field"
 
     ''' <summary>
+    ''' Separates the node keys in a path.
+    ''' </summary>
+    Friend Const DELIMITER As String = ApplicationSettings.NodeKeySeparator
+
+    ''' <summary>
+    ''' Path of a root node that names the root itself.
+    ''' </summary>
+    Friend Const VALUES_NODE As String = "VALUES"
+
+    ''' <summary>
     ''' Nodes key
     ''' </summary>
     Private _key As String
@@ -1687,12 +1697,12 @@ Public Class SettingsNode
         ' children. The stream constructor receives the key as an argument and does not read it,
         ' so whatever calls that constructor must read the key first.
         writer.Write(Key)
-        ' This count must equal the number of values that pass IsSerializable below. Otherwise the
+        ' This count must equal the number of values that pass HasValue below. Otherwise the
         ' reader takes the child count, or child data, for more values.
-        writer.Write(Values.GetSerializableCount())
+        writer.Write(Values.AssignedCount)
 
         For Each value As SettingsValueBase In Values
-            If value.IsSerializable() Then
+            If value.HasValue Then
                 ' The reader reads a kind byte right after the name, so value.WriteToStream has to
                 ' start with that byte and follow it with the payload its stream constructor
                 ' reads.
@@ -1733,7 +1743,7 @@ Public Class SettingsNode
 #Region "ToString override"
 
     Public Overrides Function ToString() As String
-        Return Xml.XmlFileSerializer.SerializeToString(Me)
+        Return Xml.XmlFileSerializer.ToXmlString(Me)
     End Function
 
     Public ReadOnly Property DebuggerDisplayValue As String

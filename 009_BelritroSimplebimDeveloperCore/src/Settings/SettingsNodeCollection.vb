@@ -77,7 +77,7 @@ Namespace Settings
     ''' <exception cref="ArgumentException">Ulazni tok podataka ne podržava čitanje.</exception>
     ''' <exception cref="EndOfStreamException">Došlo je do kraja ulaznog toka podatka.</exception>
     ''' <exception cref="Exception">Ostale iznimke.</exception>
-    Friend Sub ReadFromReader(reader As BinaryReader)
+    Friend Sub AddNodeFromStream(reader As BinaryReader)
 
       Dim key As String = reader.ReadString()
       ' Dictionary.Add throws ArgumentException if the stream repeats a key already present in any
@@ -92,7 +92,7 @@ Namespace Settings
     ''' </summary>
     ''' <param name="target">Ciljni čvor postavki u čije se podređene čvorove kopiraju čvorovi.</param>
     ''' <param name="keepName">Zastavica koja se prosljeđuje kopiranju svakog čvora.</param>
-    Friend Sub CopyTo(target As SettingsNode, keepName As Boolean)
+    Friend Sub MergeTo(target As SettingsNode, keepName As Boolean)
 
       Dim targetNode As SettingsNode
 
@@ -100,7 +100,7 @@ Namespace Settings
         ' A target child with the same key, in any case, is reused and merged into. Target
         ' children with no matching source node are left in place.
         targetNode = target.Nodes.GetOrAdd(node.Key)
-        node.CopyTo(targetNode, keepName)
+        node.MergeContentTo(targetNode, keepName)
       Next
 
     End Sub

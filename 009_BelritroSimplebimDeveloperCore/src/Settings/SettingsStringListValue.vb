@@ -16,11 +16,19 @@ Namespace Settings
             Me._value = New List(Of String)(value)
         End Sub
 
+        Friend Sub New(ByVal name As String, ByVal reader As BinaryReader)
+            MyBase.New(name)
+            Me._value = New List(Of String)()
+            For i As Integer = 1 To reader.ReadInt32()
+                Me._value.Add(reader.ReadString())
+            Next
+        End Sub
+
         Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsStringListValue(Me.Name, New List(Of String)(Me._value))
         End Function
 
-        Friend Overrides ReadOnly Property IsDefined As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
             Get
                 Return Me._value IsNot Nothing AndAlso Me._value.Count > 0
             End Get
@@ -33,8 +41,8 @@ Namespace Settings
         End Property
 
         ''' <summary>
-        ''' Nothing becomes an empty list rather than Nothing, so IsDefined reports False and
-        ''' WriteDataTo writes a zero count.
+        ''' Nothing becomes an empty list rather than Nothing, so HasValue reports False and
+        ''' WriteToStream writes a zero count.
         ''' </summary>
         Public Sub SetValue(ByVal value As IEnumerable(Of String))
             If value Is Nothing Then
@@ -53,7 +61,7 @@ Namespace Settings
         ''' <summary>
         ''' The layout is marker byte 8, an Int32 count, then each string length-prefixed.
         ''' </summary>
-        Friend Overrides Sub WriteDataTo(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             writer.Write(CByte(8))
             writer.Write(Me._value.Count)
             For Each str As String In Me._value

@@ -22,6 +22,18 @@ Namespace Settings
     ''' </summary>
     Private _encryption As EncryptionType
 
+    Friend Sub New(name As String, value As String, encryption As EncryptionType)
+      MyBase.New(name)
+      Me._value = value
+      Me._encryption = encryption
+    End Sub
+
+    Friend Sub New(name As String, reader As BinaryReader)
+      MyBase.New(name)
+      Me._encryption = CType(reader.ReadByte(), EncryptionType)
+      Me._value = reader.ReadString()
+    End Sub
+
 #End Region
 
 #Region "Funkcije."
@@ -41,7 +53,7 @@ Namespace Settings
     '''   Piše podatak postavke.
     ''' </summary>
     ''' <param name="writer">Izlazni tok podataka objekta.</param>
-    Friend Overrides Sub WriteValueToWriter(writer As BinaryWriter)
+    Friend Overrides Sub WriteToStream(writer As BinaryWriter)
 
       writer.Write(CByte(9))
       Dim str As New sbn.StringValue(Me)

@@ -11,6 +11,15 @@ Namespace Settings
         ''' </summary>
         Private _value As String
 
+        Friend Sub New(name As String, value As String)
+            MyBase.New(name)
+            Me._value = value
+        End Sub
+
+        Friend Sub New(name As String, reader As BinaryReader)
+            Me.New(name, reader.ReadString())
+        End Sub
+
         ''' <summary>
         ''' Strings are immutable, so sharing the instance keeps the copy independent.
         ''' </summary>
@@ -22,7 +31,7 @@ Namespace Settings
         ''' Empty or whitespace-only text counts as undefined, while the stored text keeps its
         ''' whitespace.
         ''' </summary>
-        Friend Overrides ReadOnly Property IsDefined As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
             Get
                 Return Not String.IsNullOrWhiteSpace(Me._value)
             End Get
@@ -43,7 +52,7 @@ Namespace Settings
             End Get
         End Property
 
-        Friend Overrides Sub WriteDataTo(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             writer.Write(CByte(10))
             writer.Write(Me.Value)
         End Sub

@@ -11,6 +11,16 @@ Namespace Settings
         ''' </summary>
         Private _value As String
 
+        Friend Sub New(name As String, value As Uri)
+            MyBase.New(name)
+            Me.Value = value
+        End Sub
+
+        Friend Sub New(name As String, reader As BinaryReader)
+            MyBase.New(name)
+            Me._value = reader.ReadString()
+        End Sub
+
         Friend Overrides Function CreateCopy() As SettingsValueBase
             Return New SettingsUriValue(Me.Name, Me.Value)
         End Function
@@ -18,7 +28,7 @@ Namespace Settings
         ''' <summary>
         ''' Empty or whitespace-only text counts as undefined.
         ''' </summary>
-        Friend Overrides ReadOnly Property IsDefined As Boolean
+        Friend Overrides ReadOnly Property HasValue As Boolean
             Get
                 Return Not String.IsNullOrWhiteSpace(Me._value)
             End Get
@@ -46,7 +56,7 @@ Namespace Settings
             End Get
         End Property
 
-        Friend Overrides Sub WriteDataTo(ByVal writer As BinaryWriter)
+        Friend Overrides Sub WriteToStream(ByVal writer As BinaryWriter)
             ' Marker 11 is followed by the length-prefixed text.
             writer.Write(CByte(11))
             writer.Write(Me._value)

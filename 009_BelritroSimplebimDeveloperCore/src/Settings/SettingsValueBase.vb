@@ -7,6 +7,23 @@ Namespace Settings
   ''' </summary>
   Public MustInherit Class SettingsValueBase
 
+    ''' <summary>
+    '''   Type byte that WriteToStream writes before the payload and AddValuesFromStream reads back.
+    ''' </summary>
+    Friend Enum ValueKind As Byte
+      Argb = 1
+      [Boolean] = 2
+      [Double] = 3
+      Guid = 4
+      Image = 5
+      IntegerList = 6
+      [Integer] = 7
+      StringList = 8
+      [String] = 9
+      Text = 10
+      Uri = 11
+    End Enum
+
 #Region "Privatni atributi."
 
     ''' <summary>
@@ -44,7 +61,7 @@ Namespace Settings
     '''   Piše podatak postavke.
     ''' </summary>
     ''' <param name="writer">Izlazni tok podataka objekta.</param>
-    Friend MustOverride Sub WriteValueToWriter(writer As BinaryWriter)
+    Friend MustOverride Sub WriteToStream(writer As BinaryWriter)
 
 #End Region
 

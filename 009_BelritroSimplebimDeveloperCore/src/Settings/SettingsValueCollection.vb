@@ -51,7 +51,7 @@ Namespace Settings
     '''   Dohvaća kolekciju podataka postavki ovog čvora.
     ''' </summary>
     ''' <returns>Kolekcija podataka postavki ovog čvora.</returns>
-    Friend ReadOnly Property InnerCollection As Dictionary(Of String, SettingsValueBase)
+    Friend ReadOnly Property BaseDictionary As Dictionary(Of String, SettingsValueBase)
       Get
         ' This returns the live dictionary, so changes made through it skip the blank-name check
         ' in Remove. The reference stays current only until Clear swaps in a new dictionary.
@@ -130,7 +130,7 @@ Namespace Settings
     Public Sub Clear()
 
       ' This replaces the dictionary rather than emptying it. A reference taken earlier from
-      ' InnerCollection keeps the old values and no longer reflects this collection.
+      ' BaseDictionary keeps the old values and no longer reflects this collection.
       Me._collection = New Dictionary(Of String, SettingsValueBase)(StringComparer.OrdinalIgnoreCase)
 
     End Sub

@@ -7,6 +7,37 @@ Namespace Settings
 
         Public Const NodeKeySeparator As String = "\"
 
+        Public Sub New(key As String)
+            MyBase.New(key, Nothing)
+        End Sub
+
+        Public Sub New(key As String, path As String)
+            Me.New(key)
+            _path = path
+        End Sub
+
+        ''' <summary>
+        ''' Reads the settings XML that ToString writes.
+        ''' </summary>
+        Public Sub New(stream As Stream)
+            Me.New(My.Resources.TopLevelSettingsKey)
+            Xml.XmlFileSerializer.ReadStream(Me, stream)
+        End Sub
+
+        ''' <summary>
+        ''' Reads the layout that AsByteArray writes.
+        ''' </summary>
+        Public Sub New(data As Byte())
+            MyBase.New(Nothing, Nothing)
+            Dim reader As New BinaryReader(New MemoryStream(data))
+            SetKeyInternal(reader.ReadString())
+            If reader.ReadBoolean() Then _path = reader.ReadString()
+            AddValuesFromStream(reader)
+            For i As Integer = 1 To reader.ReadInt32()
+                Nodes.AddNodeFromStream(reader)
+            Next
+        End Sub
+
         Public Function AsByteArray() As Byte()
             Dim s As New MemoryStream
             Dim bw As New BinaryWriter(s)
@@ -21,11 +52,11 @@ Namespace Settings
             Else
                 bw.Write(False)
             End If
-            bw.Write(CInt(Values.Count))
+            bw.Write(Values.AssignedCount)
             For Each Setting In Values
-                If Setting.ShouldSerialize Then
+                If Setting.HasValue Then
                     bw.Write(Setting.Name)
-                    Setting.WriteTo(bw)
+                    Setting.WriteToStream(bw)
                 End If
             Next
 
@@ -33,7 +64,7 @@ Namespace Settings
             bw.Write(CInt(Nodes.Count))
             ' Each child writes itself after the root values.
             For Each o In Nodes
-                o.WriteTo(bw)
+                o.WriteToStream(bw)
             Next
 
             Return s.ToArray
@@ -41,9 +72,9 @@ Namespace Settings
 
         Public Shadows Function Clone() As StandaloneSettings
             ' The new root gets the same key and path. Child content is copied by
-            ' CopyChildNodesTo.
+            ' MergeContentTo.
             Dim cpy As New StandaloneSettings(Key, Path)
-            CopyChildNodesTo(cpy, True)
+            MergeContentTo(cpy, True)
             Return cpy
         End Function
 

@@ -11,6 +11,15 @@ Namespace Units
 
         Private ReadOnly _unitName As AngleUnitName
 
+        Public Sub New()
+            Me.New(AngleUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As AngleUnitName)
+            MyBase.New(UnitType.Angle)
+            Me._unitName = unitName
+        End Sub
+
         Public ReadOnly Property UnitName As AngleUnitName
             Get
                 Return _unitName
@@ -36,7 +45,7 @@ Namespace Units
             Return UnitName.CompareTo(DirectCast(other, AngleUnit).UnitName)
         End Function
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             Return CInt(_unitName)
         End Function
 

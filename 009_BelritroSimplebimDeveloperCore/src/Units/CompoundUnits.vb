@@ -22,6 +22,10 @@ Namespace Units
         ''' </summary>
         ''' <param name="volumeUnit">Volume unit.</param>
         ''' <param name="timeUnit">Time unit.</param>
+        Public Sub New()
+            Me.New(New VolumeUnit(), New TimeUnit())
+        End Sub
+
         Public Sub New(volumeUnit As VolumeUnit, timeUnit As TimeUnit)
             MyBase.New(UnitType.VolumetricFlowrate)
 

@@ -15,6 +15,15 @@ Namespace Units
         ''' </summary>
         Private ReadOnly m_UnitName As CountUnitName
 
+        Public Sub New()
+            Me.New(CountUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As CountUnitName)
+            MyBase.New(UnitType.Count)
+            Me.m_UnitName = unitName
+        End Sub
+
         Public ReadOnly Property UnitName() As CountUnitName
             Get
                 Return m_UnitName
@@ -59,7 +68,7 @@ Namespace Units
             End Get
         End Property
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the unit name as its underlying integer value.
             Return m_UnitName
         End Function

@@ -10,6 +10,10 @@ Namespace Units
 
         Private m_Decimals As Integer
 
+        Public Sub New(decimals As Integer)
+            Me.Decimals = decimals
+        End Sub
+
         Public Property Decimals() As Integer
             Get
                 Return m_Decimals

@@ -12,13 +12,18 @@ Namespace Units
         ''' </summary>
         Private ReadOnly m_UnitName As DimensionalUnitName
 
+        Protected Sub New(unitType As UnitType, unitName As DimensionalUnitName)
+            MyBase.New(unitType)
+            Me.m_UnitName = unitName
+        End Sub
+
         Public ReadOnly Property UnitName() As DimensionalUnitName
             Get
                 Return m_UnitName
             End Get
         End Property
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the unit name as its underlying integer value.
             Return m_UnitName
         End Function

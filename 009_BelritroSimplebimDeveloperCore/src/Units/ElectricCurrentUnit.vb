@@ -12,6 +12,15 @@ Namespace Units
 
         Private ReadOnly m_UnitName As ElectricCurrentUnitName
 
+        Public Sub New()
+            Me.New(ElectricCurrentUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As ElectricCurrentUnitName)
+            MyBase.New(UnitType.ElectricCurrent)
+            Me.m_UnitName = unitName
+        End Sub
+
         Public ReadOnly Property UnitName() As ElectricCurrentUnitName
             Get
                 Return m_UnitName
@@ -57,7 +66,7 @@ Namespace Units
             End Get
         End Property
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the unit name as its underlying integer value.
             Return m_UnitName
         End Function

@@ -19,6 +19,15 @@ Namespace Units
         ''' </summary>
         Public ReadOnly Property UnitName As ElectricVoltageUnitName
 
+        Public Sub New()
+            Me.New(ElectricVoltageUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As ElectricVoltageUnitName)
+            MyBase.New(UnitType.ElectricVoltage)
+            Me._UnitName = unitName
+        End Sub
+
 #End Region
 
 #End Region
@@ -133,7 +142,7 @@ Namespace Units
         ''' <returns>
         ''' The code of the UnitName.
         ''' </returns>
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the enum's underlying numeric code, the same value the hash uses.
             Return UnitName
         End Function

@@ -18,6 +18,15 @@ Namespace Units
         ''' </summary>
         Public ReadOnly Property UnitName As ForceUnitName
 
+        Public Sub New()
+            Me.New(ForceUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As ForceUnitName)
+            MyBase.New(UnitType.Force)
+            Me._UnitName = unitName
+        End Sub
+
 #End Region
 
 #End Region
@@ -125,7 +134,7 @@ Namespace Units
         ''' <returns>
         ''' The code of the UnitName.
         ''' </returns>
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the enum's underlying numeric code, the same value the hash uses.
             Return Me.UnitName
         End Function

@@ -29,6 +29,13 @@ Namespace Units
         ''' </summary>
         Public Property SignMinor As String
 
+        Public Sub New(denominatorMajor As Integer, denominatorMinor As Integer, signMajor As String, signMinor As String)
+            Me.DenominatorMajor = denominatorMajor
+            Me.DenominatorMinor = denominatorMinor
+            Me.SignMajor = signMajor
+            Me.SignMinor = signMinor
+        End Sub
+
 #End Region
 
 #Region " RoundingType "

@@ -17,6 +17,11 @@ Namespace Units
         ''' </summary>
         Public Property Sign As String
 
+        Public Sub New(denominator As Integer, sign As String)
+            Me.Denominator = denominator
+            Me.Sign = sign
+        End Sub
+
 #End Region
 
 #Region " RoundingType "

@@ -11,6 +11,15 @@ Namespace Units
 
 		Private ReadOnly m_unitName As FrequencyUnitName
 
+		Public Sub New()
+			Me.New(FrequencyUnitName.Unknown)
+		End Sub
+
+		Public Sub New(unitName As FrequencyUnitName)
+			MyBase.New(UnitType.Frequency)
+			Me.m_unitName = unitName
+		End Sub
+
 		Public ReadOnly Property UnitName As FrequencyUnitName
 			Get
 				Return m_unitName
@@ -54,11 +63,9 @@ Namespace Units
 			End Get
 		End Property
 
-		Friend Overrides ReadOnly Property EnumValue As Integer
-			Get
+		Friend Overrides Function UnitNameId() As Integer
 				Return CInt(m_unitName)
-			End Get
-		End Property
+		End Function
 
 		Public Overrides ReadOnly Property IsUnitNameUnknown As Boolean
 			Get

@@ -5,6 +5,16 @@ Namespace Units
 		Inherits CompoundUnit
 
 		Private ReadOnly mLength As LengthUnit
+
+		Public Sub New()
+			Me.New(New LengthUnit(), New TimeUnit())
+		End Sub
+
+		Public Sub New(lengthUnit As LengthUnit, timeUnit As TimeUnit)
+			MyBase.New(UnitType.LinearVelocity)
+			Me.mLength = lengthUnit
+			Me.mTimeUnit = timeUnit
+		End Sub
 		Private ReadOnly mTimeUnit As TimeUnit
 
 

@@ -93,7 +93,7 @@ Namespace Units
             Return UnitName.CompareTo(DirectCast(other, MassUnit).UnitName)
         End Function
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             Return _UnitName
         End Function
 

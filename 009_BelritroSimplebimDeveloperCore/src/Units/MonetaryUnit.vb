@@ -6,6 +6,15 @@ Namespace Units
 
 		Private ReadOnly mUnitSymbol As String
 
+		Public Sub New()
+			Me.New(String.Empty)
+		End Sub
+
+		Public Sub New(unitSymbol As String)
+			MyBase.New(UnitType.Monetary)
+			Me.mUnitSymbol = unitSymbol
+		End Sub
+
 		Public Overrides ReadOnly Property UnitSymbol As String
 			Get
 				Return mUnitSymbol

@@ -5,6 +5,11 @@ Namespace Units
 		Inherits UnitDefinitionBase
 
 		Private ReadOnly mUnitSymbol As String
+
+		Public Sub New(unitSymbol As String)
+			MyBase.New(UnitType.Other)
+			Me.mUnitSymbol = unitSymbol
+		End Sub
 		Private mRounding As RoundingBase
 
 		Public Overrides ReadOnly Property UnitSymbol As String

@@ -8,6 +8,15 @@ Namespace Units
 
         Private ReadOnly _unitName As PowerUnitName
 
+        Public Sub New()
+            Me.New(PowerUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As PowerUnitName)
+            MyBase.New(UnitType.Power)
+            Me._unitName = unitName
+        End Sub
+
 
         Public ReadOnly Property UnitName As PowerUnitName
             Get
@@ -61,7 +70,7 @@ Namespace Units
         End Property
 
 
-        Friend Overrides Function GetUnitName() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             Return _unitName
         End Function
 

@@ -5,6 +5,15 @@ Namespace Units
 
         Private ReadOnly _unitName As PressureUnitName
 
+        Public Sub New()
+            Me.New(PressureUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As PressureUnitName)
+            MyBase.New(UnitType.Pressure)
+            Me._unitName = unitName
+        End Sub
+
 
         Public ReadOnly Property UnitName As PressureUnitName
             Get
@@ -54,7 +63,7 @@ Namespace Units
             End Get
         End Property
 
-        Friend Overrides Function GetUnitName() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             Return _unitName
         End Function
 

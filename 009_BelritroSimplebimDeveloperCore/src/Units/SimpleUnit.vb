@@ -10,7 +10,7 @@ Namespace Units
         ''' <summary>
         ''' Gives the enum name as an Integer without knowing its enum type.
         ''' </summary>
-        Friend MustOverride Function GetUnitName() As Integer
+        Friend MustOverride Function UnitNameId() As Integer
 
     End Class
 End Namespace

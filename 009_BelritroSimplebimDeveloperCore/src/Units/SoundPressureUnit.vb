@@ -5,6 +5,15 @@ Namespace Units
 
         Private ReadOnly _unitName As SoundPressureUnitName
 
+        Public Sub New()
+            Me.New(SoundPressureUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As SoundPressureUnitName)
+            MyBase.New(UnitType.SoundPressure)
+            Me._unitName = unitName
+        End Sub
+
         Public ReadOnly Property UnitName As SoundPressureUnitName
             Get
                 Return _unitName
@@ -49,7 +58,7 @@ Namespace Units
             End Get
         End Property
 
-        Friend Overrides Function GetUnitName() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' The enum widens to its Integer value for callers that only see SimpleUnit.
             Return _unitName
         End Function

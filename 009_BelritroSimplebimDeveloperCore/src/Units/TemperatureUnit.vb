@@ -19,6 +19,15 @@ Namespace Units
 
 #Region "Constructor"
 
+        Public Sub New()
+            Me.New(TemperatureUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As TemperatureUnitName)
+            MyBase.New(UnitType.Temperature)
+            Me._UnitName = unitName
+        End Sub
+
 #End Region 'Constructor
 
 
@@ -97,7 +106,7 @@ Namespace Units
 
 #Region "Internal methods"
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the stored enum value as its underlying Integer.
             Return CType(Me._UnitName, Integer)
         End Function

@@ -19,6 +19,17 @@ Namespace Units
 
 #Region "Constructor"
 
+        Public Sub New()
+            Me.New(New PowerUnit(), New AreaUnit(), New TemperatureUnit())
+        End Sub
+
+        Public Sub New(powerUnit As PowerUnit, areaUnit As AreaUnit, temperatureUnit As TemperatureUnit)
+            MyBase.New(UnitType.ThermalTransmittance)
+            Me._PowerUnit = powerUnit
+            Me._AreaUnit = areaUnit
+            Me._TemperatureUnit = temperatureUnit
+        End Sub
+
 #End Region 'Constructor
 
 #Region "Public properties"

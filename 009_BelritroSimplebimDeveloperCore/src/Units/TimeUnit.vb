@@ -18,6 +18,15 @@ Namespace Units
 
 #Region "Constructor"
 
+        Public Sub New()
+            Me.New(TimeUnitName.Unknown)
+        End Sub
+
+        Public Sub New(unitName As TimeUnitName)
+            MyBase.New(UnitType.Time)
+            Me._UnitName = unitName
+        End Sub
+
 #End Region 'Constructor
 
 
@@ -99,7 +108,7 @@ Namespace Units
 
 #Region "Internal methods"
 
-        Friend Overrides Function I64DXbZf4q() As Integer
+        Friend Overrides Function UnitNameId() As Integer
             ' Returns the stored enum value as its underlying Integer.
             Return CType(Me._UnitName, Integer)
         End Function

@@ -37,7 +37,7 @@ Namespace Units
         ''' Scans every group linearly, and the first match wins. On failure, [alias] is left as
         ''' passed in.
         ''' </summary>
-        Friend Function TryFindAlias(symbol As String, ByRef [alias] As UnitAlias) As Boolean
+        Friend Function TryGetUnitAlias(symbol As String, ByRef [alias] As UnitAlias) As Boolean
             For Each entry In _aliases
                 For Each itm In entry.Value
                     If (itm.Symbol.Equals(symbol, StringComparison.OrdinalIgnoreCase)) Then
@@ -52,7 +52,7 @@ Namespace Units
         ''' <summary>
         ''' Returns a new list on each call, which is empty when no base unit has that type.
         ''' </summary>
-        Friend Function GetUnitAliases(unitType As UnitType) As List(Of UnitAlias)
+        Friend Function GetUnitTypeAliases(unitType As UnitType) As List(Of UnitAlias)
             Dim unitAliases = New List(Of UnitAlias)
             For Each entry In _aliases
                 If (entry.Key.UnitType = unitType) Then

@@ -42,5 +42,65 @@ Namespace My.Resources
                 resourceCulture = value
             End Set
         End Property
+
+        Friend ReadOnly Property ApplicationSettingsKey() As String
+            Get
+                Return ResourceManager.GetString("ApplicationSettingsKey", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CharFileSeparator() As String
+            Get
+                Return ResourceManager.GetString("CharFileSeparator", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CompoundUnit_LinearVelocityUnit() As String
+            Get
+                Return ResourceManager.GetString("CompoundUnit_LinearVelocityUnit", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property SettingsFilePath() As String
+            Get
+                Return ResourceManager.GetString("SettingsFilePath", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property StandaloneSettingsKey() As String
+            Get
+                Return ResourceManager.GetString("StandaloneSettingsKey", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property StandaloneSettingsPath() As String
+            Get
+                Return ResourceManager.GetString("StandaloneSettingsPath", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TopLevelSettingsKey() As String
+            Get
+                Return ResourceManager.GetString("TopLevelSettingsKey", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UnableToRead() As String
+            Get
+                Return ResourceManager.GetString("UnableToRead", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UnableToWrite() As String
+            Get
+                Return ResourceManager.GetString("UnableToWrite", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UnitDefinitionBase_UnitTypeAndSymbolSeparator() As String
+            Get
+                Return ResourceManager.GetString("UnitDefinitionBase_UnitTypeAndSymbolSeparator", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace

@@ -15,7 +15,7 @@ Namespace Settings.Xml
         ''' Wraps a settings value in its XML counterpart through xmlItem. Returns False and leaves
         ''' xmlItem untouched when item is Nothing or has no wrapper type.
         ''' </summary>
-        Friend Shared Function Add(ByVal item As Object,
+        Friend Shared Function TryConvertSimpleValueToXmlValue(ByVal item As Object,
                                    ByRef xmlItem As XmlValueBase) As Boolean
 
             ' Cases are tested in order and the first TypeOf match wins, so a derived type must be
@@ -55,18 +55,18 @@ Namespace Settings.Xml
         ''' SettingsNode or the cast throws. Returns False for Nothing, unknown wrappers or
         ''' unparsable Guid or Uri text.
         ''' </summary>
-        Friend Shared Function AddToNode(ByVal xmlItem As Object,
+        Friend Shared Function ConvertXmlValueToSimpleValue(ByVal xmlItem As Object,
                                          ByVal node As Object) As Boolean
             Select Case True
                 Case TypeOf xmlItem Is StringValue
                     Dim stringItem As StringValue = DirectCast(xmlItem, StringValue)
                     ' Blank Type stores the content as plain, unencrypted text.
                     If String.IsNullOrWhiteSpace(stringItem.Type) Then
-                        DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, stringItem.Content)
+                        DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, stringItem.Value)
                     ElseIf stringItem.Type = "" Then
-                        DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, stringItem.Content, EncryptionType.Encrypted)
+                        DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, stringItem.Value, EncryptionType.Encrypted)
                     ElseIf stringItem.Type = "" Then
-                        DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, stringItem.Content, EncryptionType.UserEncrypted)
+                        DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, stringItem.Value, EncryptionType.UserEncrypted)
                     End If
                 Case TypeOf xmlItem Is TextValue
                     DirectCast(node, SettingsNode).SetOrAddValue(DirectCast(xmlItem, XmlValueBase).Name, DirectCast(xmlItem, TextValue).Value)

@@ -74,10 +74,20 @@ Namespace Settings.Xml
 
 #End Region
 
+        Friend Sub New(value As SettingsStringValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
+            If value.Encryption = EncryptionType.UserEncrypted Then
+                Me.DecodeValue()
+                Me.Type = "SECURE"
+                Me.Value = Me.EncodeString(value.Value)
+            End If
+        End Sub
+
 #Region "PRIVATE FIELDS"
 
-        Private ReadOnly loc_key() As Byte
-        Private ReadOnly loc_vector() As Byte
+        Private ReadOnly loc_key(23) As Byte
+        Private ReadOnly loc_vector(7) As Byte
 
 #End Region
 

@@ -8,6 +8,11 @@ Namespace Settings.Xml
     Partial Public Class GuidValue
         Inherits XmlValueBase
 
+        Friend Sub New(value As SettingsGuidValue)
+            Me.Name = value.Name
+            Me.Value = CStr(value.ValueAsObject)
+        End Sub
+
     End Class
 
     Public Class TextValue
@@ -17,6 +22,11 @@ Namespace Settings.Xml
         Public Value As String
 
         Friend Sub New()
+        End Sub
+
+        Friend Sub New(value As SettingsTextValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
         End Sub
 
         ''' <summary>
@@ -31,7 +41,9 @@ Namespace Settings.Xml
     Partial Public Class BooleanValue
         Inherits XmlValueBase
 
-        Friend Sub New()
+        Friend Sub New(value As SettingsBooleanValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
         End Sub
 
     End Class
@@ -39,7 +51,9 @@ Namespace Settings.Xml
     Partial Public Class ArgbValue
         Inherits XmlValueBase
 
-        Friend Sub New()
+        Friend Sub New(value As SettingsArgbValue)
+            Me.Name = value.Name
+            If value.HasValue Then Me.Value = value.GetComponents()
         End Sub
 
     End Class
@@ -47,18 +61,8 @@ Namespace Settings.Xml
     Partial Public Class StringValue
         Inherits XmlValueBase
 
-        <XmlElement("Value")>
-        Public Value As String
-
         Friend Sub New()
         End Sub
-
-        ''' <summary>
-        ''' Unlike TextValue, whitespace-only strings are kept; only Nothing and empty are dropped.
-        ''' </summary>
-        Public Function ShouldSerializeValue() As Boolean
-            Return String.IsNullOrEmpty(Me.Value) = False
-        End Function
 
     End Class
 
@@ -107,6 +111,11 @@ Namespace Settings.Xml
 
         Friend Sub New()
         End Sub
+
+        Friend Sub New(value As SettingsImageValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
+        End Sub
     End Class
 
     Public Class UriValue
@@ -116,6 +125,11 @@ Namespace Settings.Xml
         Public Value As String
 
         Friend Sub New()
+        End Sub
+
+        Friend Sub New(value As SettingsUriValue)
+            Me.Name = value.Name
+            Me.Value = CStr(value.ValueAsObject)
         End Sub
 
         ''' <summary>
@@ -130,6 +144,11 @@ Namespace Settings.Xml
     Partial Public Class IntegerValue
         Inherits XmlValueBase
 
+        Friend Sub New(value As SettingsIntegerValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
+        End Sub
+
 
     End Class
 
@@ -141,6 +160,11 @@ Namespace Settings.Xml
         Public Value As List(Of String)
 
         Friend Sub New()
+        End Sub
+
+        Friend Sub New(value As SettingsStringListValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
         End Sub
 
         Public Function ShouldSerializeValue() As Boolean
@@ -160,6 +184,11 @@ Namespace Settings.Xml
         Friend Sub New()
         End Sub
 
+        Friend Sub New(value As SettingsIntegerListValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
+        End Sub
+
         Public Function ShouldSerializeValue() As Boolean
             ' Same rule as for string lists.
             Return (Me.Value IsNot Nothing) AndAlso (Me.Value.Count > 0)
@@ -169,6 +198,11 @@ Namespace Settings.Xml
 
     Partial Public Class DoubleValue
         Inherits XmlValueBase
+
+        Friend Sub New(value As SettingsDoubleValue)
+            Me.Name = value.Name
+            Me.Value = value.Value
+        End Sub
 
     End Class
 

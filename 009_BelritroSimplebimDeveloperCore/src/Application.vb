@@ -1193,6 +1193,18 @@ Public NotInheritable Class Application
 
 #End Region
 
+#Region "Strings"
+
+    ''' <summary>
+    ''' Hidden-text helper that part 013 calls with a text id. The text is not decoded: a stable
+    ''' stand-in made from the id is returned.
+    ''' </summary>
+    Public Shared Function Translate(ByVal id As Integer) As String
+        Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
+    End Function
+
+#End Region
+
 #Region "Memory"
 
     ''' <summary>

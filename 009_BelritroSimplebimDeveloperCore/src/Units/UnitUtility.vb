@@ -1126,6 +1126,13 @@ Public NotInheritable Class UnitUtility
         UnitAliases.Add(symbol, baseUnit, 1)
     End Sub
 
+    ''' <summary>
+    ''' File size as text, as Application.MemoryToString gives it.
+    ''' </summary>
+    Public Function FormatFileSize(size As Long) As String
+        Return Application.MemoryToString(size)
+    End Function
+
     Public Function TryGetUnitAlias(symbol As String, ByRef item As UnitAlias) As Boolean
         Return UnitAliases.TryGetUnitAlias(symbol, item)
     End Function

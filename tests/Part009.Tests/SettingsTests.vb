@@ -1,0 +1,71 @@
+Imports System.Drawing
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core.Settings
+Imports Belritro.Simplebim.Developer.Core.Settings.Xml
+Imports Xunit
+
+Public Class SettingsTests
+
+    Private Shared Function FillSettings() As StandaloneSettings
+        Dim settings As New StandaloneSettings("Export", "Modules\Ifc")
+        settings.SetOrAddValue("Name", "Wall types")
+        settings.SetOrAddValue("Count", 42)
+        settings.SetOrAddValue("Ratio", 2.5)
+        settings.SetOrAddValue("Enabled", True)
+        settings.SetOrAddValue("Id", New Guid("0c2b1a54-8d17-4f2b-9a35-6a6e4f2f8b11"))
+        settings.SetOrAddValue("Site", New Uri("http://example.org/a"))
+        settings.SetOrAddValue("Colour", Color.FromArgb(255, 10, 20, 30))
+        settings.SetOrAddValue("Layers", New List(Of String) From {"A", "B"})
+        settings.SetOrAddValue("Widths", New List(Of Integer) From {1, 2, 3})
+        settings.SetOrAddTextValue("Note", "two words")
+        settings.SetOrAddValue("Walls\Outer", "Thickness", 300)
+        Return settings
+    End Function
+
+    Private Shared Sub CheckSettings(read As StandaloneSettings)
+        Assert.Equal("Wall types", read.GetStringValue("Name", "").Value)
+        Assert.Equal(42, read.GetIntegerValue("Count", 0).Value)
+        Assert.Equal(2.5, read.GetValueAsObject("Ratio"))
+        Assert.True(read.GetBooleanValue("Enabled", False).Value)
+        Assert.Equal(New Guid("0c2b1a54-8d17-4f2b-9a35-6a6e4f2f8b11"), read.GetGuidValue("Id", Guid.Empty).Value)
+        Assert.Equal("http://example.org/a", read.GetUriValue("Site", Nothing).Value.ToString())
+        Assert.Equal(Color.FromArgb(255, 10, 20, 30).ToArgb(), read.GetArgbValue("Colour").Value.ToArgb())
+        Assert.Equal({"A", "B"}, read.GetStringListValue("Layers", Nothing).Value)
+        Assert.Equal({1, 2, 3}, read.GetIntegerListValue("Widths", Nothing).Value)
+        Assert.Equal("two words", read.GetValueAsObject("Note"))
+        Assert.Equal(300, read.GetIntegerValue("Walls\Outer", "Thickness", 0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub XmlFileWriteThenReadStandaloneGivesNodesAndValuesBack()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        XmlFileSerializer.Write(FillSettings(), folder, "settings", "xml")
+
+        Dim read As StandaloneSettings = XmlFileSerializer.ReadStandalone(Path.Combine(folder, "settings.xml"))
+
+        Assert.Equal("Export", read.Key)
+        Assert.Equal("Modules\Ifc", read.Path)
+        CheckSettings(read)
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub ByteArrayReadsBackIntoStandaloneSettings()
+        Dim settings As StandaloneSettings = FillSettings()
+        settings.SetOrAddValue("Icon", New Bitmap(2, 2))
+
+        Dim read As New StandaloneSettings(settings.AsByteArray())
+
+        Assert.Equal("Modules\Ifc", read.Path)
+        CheckSettings(read)
+        Assert.Equal(2, read.GetImageValue("Icon").Value.Width)
+    End Sub
+
+    <Fact>
+    Public Sub ToStringXmlReadsBackThroughStreamConstructor()
+        Dim stream As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(FillSettings().ToString()))
+
+        CheckSettings(New StandaloneSettings(stream))
+    End Sub
+
+End Class

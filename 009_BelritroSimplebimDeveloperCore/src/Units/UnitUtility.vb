@@ -725,7 +725,7 @@ Public NotInheritable Class UnitUtility
                     result = String.Format("0{0}", fractionRound.Sign)
 
                 ElseIf fractionValue.Whole = 0 Then  ' express fraction
-                    result = String.Format("0 {0}/{1}", fractionValue.IrreducibleNumerator, fractionValue.IrreducibleDenominator, fractionRound.Sign)
+                    result = String.Format("0 {0}/{1}{2}", fractionValue.IrreducibleNumerator, fractionValue.IrreducibleDenominator, fractionRound.Sign)
 
                 ElseIf fractionValue.Numerator = 0 Then
                     ' A whole value drops the fraction, for example 3".
@@ -753,7 +753,7 @@ Public NotInheritable Class UnitUtility
                     result = String.Format("{0}{1} {2}{3}", fractionValue.Whole, dualRound.SignMajor, secondaryValue.Whole, dualRound.SignMinor)
 
                 Else
-                    result = String.Format("{0}{1}{2} {3}{4}", fractionValue.Whole, dualRound.SignMajor, secondaryValue.Whole, secondaryValue.IrreducibleNumerator, secondaryValue.IrreducibleDenominator, dualRound.SignMinor)
+                    result = String.Format("{0}{1} {2} {3}/{4}{5}", fractionValue.Whole, dualRound.SignMajor, secondaryValue.Whole, secondaryValue.IrreducibleNumerator, secondaryValue.IrreducibleDenominator, dualRound.SignMinor)
                 End If
 
             Else

@@ -1,0 +1,45 @@
+Imports System.Threading
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.Progress
+Imports Xunit
+
+Public Class ApplicationTests
+
+    <Fact>
+    Public Sub ProgressStepsGetTheirTimeThroughApplicationProgress()
+        Dim progress As ProgressManager = Application.Progress
+        Dim steps As New ProgressStepCollection From {New ProgressStep("read"), New ProgressStep("write")}
+        Dim completed As Integer = 0
+        AddHandler progress.StepCompleted, Sub(s, e) completed += 1
+
+        progress.Start("Export", 10, steps)
+        progress.Forward(4)
+        Thread.Sleep(30)
+        progress.StepComplete()
+        Thread.Sleep(30)
+        progress.Done()
+
+        Assert.False(progress.IsRunning)
+        Assert.Equal(4, progress.CurrentPosition)
+        Assert.Equal(1, completed)
+        Assert.True(steps(0).Time.TotalMilliseconds >= 20)
+        Assert.True(steps(1).Time.TotalMilliseconds >= 20)
+    End Sub
+
+    <Fact>
+    Public Sub ReportsRaiseEventLogItemsWithTheirGroupLevel()
+        Dim items As New List(Of EventLogItemEventArgs)
+        Dim handler As EventLogItemAddedEventHandler = Sub(e) items.Add(e)
+        AddHandler Application.EventLogItemAdded, handler
+
+        Application.StartReportGroup("Import")
+        Application.ReportWarning("No walls")
+        Application.EndReportGroup()
+        RemoveHandler Application.EventLogItemAdded, handler
+
+        Assert.Equal({EventLogItemType.GroupStart, EventLogItemType.Warning, EventLogItemType.GroupEnd}, items.Select(Function(i) i.Type).ToArray())
+        Assert.Equal("No walls", items(1).Message)
+        Assert.True(items(1).Level > items(0).Level)
+    End Sub
+
+End Class

@@ -1,0 +1,253 @@
+' Stand-in for the control vendor's Infragistics.Win base namespace: appearances, value lists, UI
+' elements and the settings enums the designer files set. Appearances are applied to the Windows
+' Forms controls that stand in for the vendor's controls.
+Namespace Infragistics.Win
+    Public Enum DefaultableBoolean
+        [Default]
+        [True]
+        [False]
+    End Enum
+    Public Enum UIElementBorderStyle
+        [Default]
+        None
+        Solid
+        Dotted
+    End Enum
+    Public Enum HAlign
+        [Default]
+        Left
+        Center
+        Right
+    End Enum
+    Public Enum VAlign
+        [Default]
+        Top
+        Middle
+        Bottom
+    End Enum
+    Public Enum GradientStyle
+        [Default]
+        None
+        Vertical
+        Horizontal
+    End Enum
+    Public Enum GradientAlignment
+        [Default]
+        Element
+    End Enum
+    Public Enum Alpha
+        [Default]
+        Opaque
+        Transparent
+    End Enum
+    Public Enum TextTrimming
+        [Default]
+        None
+        Word
+        EllipsisCharacter
+    End Enum
+    Public Enum HeaderStyle
+        [Default]
+        Standard
+        WindowsXPCommand
+    End Enum
+    Public Enum ToolTipImage
+        [Default]
+        None
+        Custom
+    End Enum
+    Public Enum ScaleImage
+        [Default]
+        Never
+        Always
+    End Enum
+    Public Enum ToolTipTextStyle
+        [Default]
+        Raw
+        Formatted
+    End Enum
+    Public Enum ToolTipDisplayStyle
+        [Default]
+        Standard
+        Office
+        WindowsVista
+    End Enum
+    Public Enum DropDownStyle
+        [Default]
+        DropDown
+        DropDownList
+    End Enum
+    Public Enum TextFlowDirection
+        Horizontal
+        Vertical
+    End Enum
+    Public Enum ValueListSortStyle
+        None
+        Ascending
+        Descending
+    End Enum
+    Public Enum AutoSuggestFilterMode
+        [Default]
+        StartsWith
+        Contains
+    End Enum
+    Public Enum AutoCompleteMode
+        [Default]
+        None
+        Suggest
+        Append
+        SuggestAppend
+    End Enum
+
+    Public Class FontData
+        Public Property Bold As DefaultableBoolean
+        Public Property Italic As DefaultableBoolean
+        Public Property Underline As DefaultableBoolean
+        Public Property Name As String
+        Public Property SizeInPoints As Single
+        Public Property BoldAsString As String
+            Get
+                Return Bold.ToString()
+            End Get
+            Set(value As String)
+                Bold = CType([Enum].Parse(GetType(DefaultableBoolean), value, True), DefaultableBoolean)
+            End Set
+        End Property
+        ''' <summary>The font these settings make of <paramref name="baseFont"/>.</summary>
+        Public Function Apply(baseFont As Font) As Font
+            Dim style = baseFont.Style
+            If Bold <> DefaultableBoolean.Default Then style = If(Bold = DefaultableBoolean.True, style Or FontStyle.Bold, style And Not FontStyle.Bold)
+            If Italic <> DefaultableBoolean.Default Then style = If(Italic = DefaultableBoolean.True, style Or FontStyle.Italic, style And Not FontStyle.Italic)
+            If Underline <> DefaultableBoolean.Default Then style = If(Underline = DefaultableBoolean.True, style Or FontStyle.Underline, style And Not FontStyle.Underline)
+            Return New Font(If(Name, baseFont.FontFamily.Name), If(SizeInPoints > 0, SizeInPoints, baseFont.SizeInPoints), style)
+        End Function
+    End Class
+
+    Public MustInherit Class AppearanceBase
+        Public Property Key As String
+        Public Property BackColor As Color = Color.Empty
+        Public Property BackColor2 As Color = Color.Empty
+        Public Property ForeColor As Color = Color.Empty
+        Public Property BorderColor As Color = Color.Empty
+        Public Property BackGradientStyle As GradientStyle
+        Public Property BackGradientAlignment As GradientAlignment
+        Public Property BackColorAlpha As Alpha
+        Public Property ImageBackground As Image
+        Public Property Image As Object
+        Public Property ImageHAlign As HAlign
+        Public Property ImageVAlign As VAlign
+        Public Property TextHAlign As HAlign
+        Public Property TextVAlign As VAlign
+        Public Property TextTrimming As TextTrimming
+        Public Property FontData As New FontData
+        Public Property Cursor As Cursor
+        Public Property TextHAlignAsString As String
+            Get
+                Return TextHAlign.ToString()
+            End Get
+            Set(value As String)
+                TextHAlign = CType([Enum].Parse(GetType(HAlign), value, True), HAlign)
+            End Set
+        End Property
+        Public Property TextVAlignAsString As String
+            Get
+                Return TextVAlign.ToString()
+            End Get
+            Set(value As String)
+                TextVAlign = CType([Enum].Parse(GetType(VAlign), value, True), VAlign)
+            End Set
+        End Property
+
+        ''' <summary>Puts the colours, font and image that are set onto <paramref name="c"/>.</summary>
+        Public Sub ApplyTo(c As Control)
+            If c Is Nothing Then Return
+            If Not BackColor.IsEmpty Then c.BackColor = BackColor
+            If Not ForeColor.IsEmpty Then c.ForeColor = ForeColor
+            If FontData.Bold <> DefaultableBoolean.Default OrElse FontData.SizeInPoints > 0 OrElse FontData.Name IsNot Nothing Then c.Font = FontData.Apply(c.Font)
+            Dim img = TryCast(Image, Image)
+            If img IsNot Nothing Then
+                If TypeOf c Is Label Then DirectCast(c, Label).Image = img
+                If TypeOf c Is ButtonBase Then DirectCast(c, ButtonBase).Image = img
+            End If
+            If TypeOf c Is Label AndAlso TextHAlign <> HAlign.Default Then DirectCast(c, Label).TextAlign = Align(TextHAlign, TextVAlign)
+        End Sub
+
+        Friend Shared Function Align(h As HAlign, v As VAlign) As ContentAlignment
+            Dim col = If(h = HAlign.Center, 1, If(h = HAlign.Right, 2, 0))
+            Dim row = If(v = VAlign.Middle, 1, If(v = VAlign.Bottom, 2, 0))
+            Return CType(1 << (row * 4 + col), ContentAlignment)
+        End Function
+    End Class
+
+    Public Class Appearance
+        Inherits AppearanceBase
+        Public Sub New()
+        End Sub
+        Public Sub New(key As String)
+            Me.Key = key
+        End Sub
+    End Class
+
+    ''' <summary>An appearance a control owns and applies to itself when set.</summary>
+    Friend Class OwnedAppearance
+        Inherits Appearance
+    End Class
+
+    Public Class ValueListItem
+        Public Sub New()
+        End Sub
+        Public Sub New(dataValue As Object, Optional displayText As String = Nothing)
+            Me.DataValue = dataValue
+            Me.DisplayText = displayText
+        End Sub
+        Public Property DataValue As Object
+        Public Property DisplayText As String
+        Public Property Tag As Object
+        Public Property Appearance As New Appearance
+        Public Overrides Function ToString() As String
+            Return If(DisplayText, Convert.ToString(DataValue))
+        End Function
+    End Class
+
+    Public Class ValueListItemsCollection
+        Inherits System.Collections.ObjectModel.Collection(Of ValueListItem)
+        Public Overloads Function Add(dataValue As Object, Optional displayText As String = Nothing) As ValueListItem
+            Dim i As New ValueListItem(dataValue, displayText)
+            Add(i)
+            Return i
+        End Function
+        Public Sub AddRange(items As IEnumerable(Of ValueListItem))
+            For Each i In items
+                Add(i)
+            Next
+        End Sub
+    End Class
+
+    Public Class ValueList
+        Public Sub New()
+        End Sub
+        Public Sub New(key As String)
+            Me.Key = key
+        End Sub
+        Public Property Key As String
+        Public Property SortStyle As ValueListSortStyle
+        Public ReadOnly Property ValueListItems As New ValueListItemsCollection
+    End Class
+
+    ''' <summary>A rectangle of a control, as the vendor's UI element tree gives it.</summary>
+    Public Class UIElement
+        Public Sub New(control As Control, rect As Rectangle)
+            Me.Control = control
+            Me.Rect = rect
+        End Sub
+        Public ReadOnly Property Control As Control
+        Public ReadOnly Property Rect As Rectangle
+    End Class
+End Namespace
+
+Namespace Infragistics.Shared
+    Public MustInherit Class KeyedSubObjectBase
+        Public Property Key As String
+        Public Property Tag As Object
+    End Class
+End Namespace

@@ -1,0 +1,690 @@
+' Stand-in for the control vendor's grid (Infragistics.Win.UltraWinGrid) on DataGridView, bound to
+' the grid's data source; the layout's band columns set the DataGridView columns (caption, hidden,
+' format, read-only, position, width). UltraCombo is a ComboBox over the same rows.
+Imports Infragistics.Win
+
+Namespace Infragistics.Win.UltraWinGrid
+    Public Enum Activation
+        AllowEdit
+        ActivateOnly
+        NoEdit
+        Disabled
+    End Enum
+    Public Enum CellClickAction
+        [Default]
+        Edit
+        RowSelect
+        CellSelect
+        EditAndSelectText
+    End Enum
+    Public Enum SelectType
+        [Default]
+        None
+        [Single]
+        Extended
+        SingleAutoDrag
+        ExtendedAutoDrag
+    End Enum
+    Public Enum AllowAddNew
+        [Default]
+        No
+        Yes
+    End Enum
+    Public Enum AllowColMoving
+        [Default]
+        NotAllowed
+        WithinBand
+    End Enum
+    Public Enum AllowColSwapping
+        [Default]
+        NotAllowed
+        WithinBand
+    End Enum
+    Public Enum AllowColSizing
+        [Default]
+        None
+        Free
+        Synchronized
+    End Enum
+    Public Enum ScrollStyle
+        [Default]
+        Immediate
+        Deferred
+    End Enum
+    Public Enum ScrollBounds
+        ScrollToLastItem
+        ScrollToFill
+    End Enum
+    Public Enum AutoFitStyle
+        None
+        ResizeAllColumns
+        ExtendLastColumn
+    End Enum
+    Public Enum RowSizing
+        [Default]
+        Fixed
+        Free
+        AutoFixed
+        AutoFree
+    End Enum
+    Public Enum Nullable
+        Automatic
+        Null
+        EmptyString
+        [Nothing]
+    End Enum
+    Public Enum LabelPosition
+        [Default]
+        None
+        Left
+        Top
+    End Enum
+    Public Enum ViewStyleBand
+        [Default]
+        Horizontal
+        Vertical
+        OutlookGroupBy
+    End Enum
+    Public Enum ViewStyle
+        [Default]
+        SingleBand
+        MultiBand
+    End Enum
+    Public Enum SortIndicator
+        [Default]
+        None
+        Ascending
+        Descending
+        Disabled
+    End Enum
+    Public Enum HeaderClickAction
+        [Default]
+        [Select]
+        SortSingle
+        SortMulti
+    End Enum
+    Public Enum SummaryType
+        Sum
+        Average
+        Minimum
+        Maximum
+        Count
+    End Enum
+    Public Enum SummaryPosition
+        Left
+        Center
+        Right
+        UseSummaryPositionColumn
+    End Enum
+    Public Enum SummaryDisplayAreas
+        [Default]
+        None
+        Bottom
+        BottomFixed
+    End Enum
+    Public Enum FilterUIType
+        [Default]
+        HeaderIcons
+        FilterRow
+    End Enum
+    Public Enum RowLayoutStyle
+        None
+        ColumnLayout
+        GroupLayout
+    End Enum
+    Public Enum PerformAutoSizeType
+        None
+        VisibleRows
+        AllRowsInBand
+    End Enum
+    Public Enum UltraComboStyle
+        [Default]
+        DropDown
+        DropDownList
+    End Enum
+    Public Enum AllowRowSummaries
+        [Default]
+        [False]
+        [True]
+    End Enum
+
+    Public Class ColumnHeader
+        Public Property Caption As String
+        Public Property VisiblePosition As Integer = -1
+        Public Property Appearance As New Appearance
+        Public Property ToolTipText As String
+        Public Property SortIndicator As SortIndicator
+    End Class
+
+    Public Class RowLayoutColumnInfo
+        Public Property OriginX As Integer
+        Public Property OriginY As Integer
+        Public Property SpanX As Integer
+        Public Property SpanY As Integer
+        Public Property PreferredCellSize As Size
+        Public Property PreferredLabelSize As Size
+        Public Property LabelPosition As LabelPosition
+        Public Property ParentGroup As Object
+    End Class
+
+    Public Class UltraGridColumn
+        Friend Grid As UltraGrid
+        Private _hidden As Boolean, _width As Integer
+        Public Sub New(key As String, Optional visiblePosition As Integer = -1, Optional valueList As Object = Nothing, Optional group As Integer = 0, Optional sortIndicator As SortIndicator = SortIndicator.Default, Optional hidden As Boolean = False)
+            Me.Key = key
+            Header.VisiblePosition = visiblePosition
+            Header.SortIndicator = sortIndicator
+            _hidden = hidden
+        End Sub
+        Public Property Key As String
+        Public Property Tag As Object
+        Public ReadOnly Property Header As New ColumnHeader
+        Public Property CellActivation As Activation
+        Public Property CellClickAction As CellClickAction
+        Public Property CellAppearance As New Appearance
+        Public Property Format As String
+        Public Property Nullable As Nullable
+        Public Property NullText As String
+        Public Property DataType As Type
+        Public Property ValueList As Object
+        Public Property RowLayoutColumnInfo As New RowLayoutColumnInfo
+        Public Property AllowRowSummaries As AllowRowSummaries
+        Public Property MaxWidth As Integer
+        Public Property MinWidth As Integer
+        Public Property Hidden As Boolean
+            Get
+                Return _hidden
+            End Get
+            Set(v As Boolean)
+                _hidden = v
+                Grid?.ApplyColumns()
+            End Set
+        End Property
+        Public Property Width As Integer
+            Get
+                Dim c = Grid?.GridColumn(Me)
+                Return If(c Is Nothing, _width, c.Width)
+            End Get
+            Set(v As Integer)
+                _width = v
+                Grid?.ApplyColumns()
+            End Set
+        End Property
+        Public Sub PerformAutoResize(Optional type As PerformAutoSizeType = PerformAutoSizeType.VisibleRows)
+            Dim gc = Grid?.GridColumn(Me)
+            If gc IsNot Nothing Then Grid.AutoResizeColumn(gc.Index)
+        End Sub
+        Public Sub ForceApplyResources()
+        End Sub
+    End Class
+
+    Public Class ColumnsCollection
+        Inherits System.Collections.ObjectModel.Collection(Of UltraGridColumn)
+        Default Public Overloads ReadOnly Property Item(key As String) As UltraGridColumn
+            Get
+                Return Me.First(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
+            End Get
+        End Property
+        Public Function Exists(key As String) As Boolean
+            Return Me.Any(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Public Sub AddRange(columns As Object())
+            For Each c As UltraGridColumn In columns
+                Add(c)
+            Next
+        End Sub
+    End Class
+
+    Public Class SummarySettings
+        Public Sub New(key As String, type As SummaryType, valueList As Object, sourceColumn As String, sourceIndex As Integer, sourceBand As Boolean, bandKey As String, bandIndex As Integer, position As SummaryPosition, positionColumn As String, positionIndex As Integer, positionBand As Boolean)
+            Me.Key = key
+            SummaryType = type
+            SourceColumnKey = sourceColumn
+            SummaryPosition = position
+        End Sub
+        Public Property Key As String
+        Public Property SummaryType As SummaryType
+        Public Property SourceColumnKey As String
+        Public Property SummaryPosition As SummaryPosition
+        Public Property DisplayFormat As String
+        Public Property Appearance As New Appearance
+        Public Property GroupBySummaryValueAppearance As New Appearance
+    End Class
+
+    Public Class UltraGridOverride
+        Public Property ActiveCellAppearance As New Appearance
+        Public Property ActiveRowAppearance As New Appearance
+        Public Property CardAreaAppearance As New Appearance
+        Public Property CellAppearance As New Appearance
+        Public Property GroupByRowAppearance As New Appearance
+        Public Property HeaderAppearance As New Appearance
+        Public Property RowAppearance As New Appearance
+        Public Property TemplateAddRowAppearance As New Appearance
+        Public Property SelectedRowAppearance As New Appearance
+        Public Property RowSelectorAppearance As New Appearance
+        Public Property AllowRowFiltering As DefaultableBoolean
+        Public Property AllowUpdate As DefaultableBoolean
+        Public Property AllowDelete As DefaultableBoolean
+        Public Property AllowAddNew As AllowAddNew
+        Public Property AllowColMoving As AllowColMoving
+        Public Property AllowColSwapping As AllowColSwapping
+        Public Property AllowColSizing As AllowColSizing
+        Public Property AllowGroupBy As DefaultableBoolean
+        Public Property AllowRowSummaries As AllowRowSummaries
+        Public Property BorderStyleCell As UIElementBorderStyle
+        Public Property BorderStyleRow As UIElementBorderStyle
+        Public Property CellClickAction As CellClickAction
+        Public Property CellPadding As Integer
+        Public Property FilterUIType As FilterUIType
+        Public Property HeaderClickAction As HeaderClickAction
+        Public Property HeaderStyle As HeaderStyle
+        Public Property RowSelectors As DefaultableBoolean
+        Public Property RowSizing As RowSizing
+        Public Property SelectTypeRow As SelectType
+        Public Property SelectTypeCell As SelectType
+        Public Property SelectTypeCol As SelectType
+        Public Property SummaryDisplayArea As SummaryDisplayAreas
+        Public Property DefaultRowHeight As Integer
+        Public Property MinRowHeight As Integer
+    End Class
+
+    Public Class UltraGridBand
+        Friend Grid As UltraGrid
+        Public Sub New(key As String, parentIndex As Integer)
+            Me.Key = key
+        End Sub
+        Public Property Key As String
+        Public ReadOnly Property Columns As New ColumnsCollection
+        Public ReadOnly Property Summaries As New List(Of SummarySettings)
+        Public Property Override As New UltraGridOverride
+        Public ReadOnly Property Header As New ColumnHeader
+        Public Property ColHeadersVisible As Boolean = True
+        Public Property Hidden As Boolean
+        Public Property RowLayoutStyle As RowLayoutStyle
+        Public ReadOnly Property Index As Integer
+            Get
+                Return If(Grid Is Nothing, 0, Grid.DisplayLayout.Bands.IndexOf(Me))
+            End Get
+        End Property
+    End Class
+
+    Public Class BandsCollection
+        Inherits System.Collections.ObjectModel.Collection(Of UltraGridBand)
+        Default Public Overloads ReadOnly Property Item(key As String) As UltraGridBand
+            Get
+                Return Me.First(Function(b) b.Key = key)
+            End Get
+        End Property
+    End Class
+
+    Public Class GroupByBox
+        Public Property Appearance As New Appearance
+        Public Property BandLabelAppearance As New Appearance
+        Public Property PromptAppearance As New Appearance
+        Public Property BorderStyle As UIElementBorderStyle
+        Public Property Hidden As Boolean
+    End Class
+
+    Public Class EmptyRowSettings
+        Public Property ShowEmptyRows As Boolean
+    End Class
+
+    Public Class UltraGridLayout
+        Friend Grid As UltraGrid
+        Public ReadOnly Property Bands As New BandsCollection
+        Public ReadOnly Property Override As New UltraGridOverride
+        Public ReadOnly Property GroupByBox As New GroupByBox
+        Public ReadOnly Property EmptyRowSettings As New EmptyRowSettings
+        Public ReadOnly Property ValueLists As New List(Of ValueList)
+        Public Property Appearance As New Appearance
+        Public Property BorderStyle As UIElementBorderStyle
+        Public Property CaptionVisible As DefaultableBoolean
+        Public Property MaxColScrollRegions As Integer
+        Public Property MaxRowScrollRegions As Integer
+        Public Property ScrollBounds As ScrollBounds
+        Public Property ScrollStyle As ScrollStyle
+        Public Property ViewStyleBand As ViewStyleBand
+        Public Property ViewStyle As ViewStyle
+        Public Property InterBandSpacing As Integer
+        Public Property AutoFitStyle As AutoFitStyle
+        ''' <summary>Band settings as the designer writes them.</summary>
+        Public ReadOnly Property BandsSerializer As BandsCollection
+            Get
+                Return Bands
+            End Get
+        End Property
+        Public ReadOnly Property UIElement As UIElement
+            Get
+                Return New UIElement(Grid, Grid.ClientRectangle)
+            End Get
+        End Property
+    End Class
+
+    Public Class UltraGridCell
+        Friend ReadOnly Row As UltraGridRow
+        Private ReadOnly _key As String
+        Friend Sub New(row As UltraGridRow, key As String)
+            Me.Row = row
+            _key = key
+        End Sub
+        Public ReadOnly Property Column As UltraGridColumn
+            Get
+                Return Row.Grid.DisplayLayout.Bands(0).Columns(_key)
+            End Get
+        End Property
+        Public Property Value As Object
+            Get
+                Return Row.GridRow.Cells(_key).Value
+            End Get
+            Set(v As Object)
+                Row.GridRow.Cells(_key).Value = v
+            End Set
+        End Property
+        Public ReadOnly Property Text As String
+            Get
+                Return Convert.ToString(Row.GridRow.Cells(_key).FormattedValue)
+            End Get
+        End Property
+        Public Property Appearance As New Appearance
+        Public Property Activation As Activation
+    End Class
+
+    Public Class UltraGridRow
+        Friend ReadOnly Grid As UltraGrid
+        Friend ReadOnly GridRow As DataGridViewRow
+        Friend Sub New(grid As UltraGrid, row As DataGridViewRow)
+            Me.Grid = grid
+            GridRow = row
+        End Sub
+        Public ReadOnly Property Index As Integer
+            Get
+                Return GridRow.Index
+            End Get
+        End Property
+        Public ReadOnly Property ListObject As Object
+            Get
+                Return GridRow.DataBoundItem
+            End Get
+        End Property
+        Public ReadOnly Property Cells(key As String) As UltraGridCell
+            Get
+                Return New UltraGridCell(Me, key)
+            End Get
+        End Property
+        Public ReadOnly Property Cells(index As Integer) As UltraGridCell
+            Get
+                Return New UltraGridCell(Me, Grid.Columns(index).Name)
+            End Get
+        End Property
+        Public Property Tag As Object
+            Get
+                Return GridRow.Tag
+            End Get
+            Set(v As Object)
+                GridRow.Tag = v
+            End Set
+        End Property
+        Public Property Selected As Boolean
+            Get
+                Return GridRow.Selected
+            End Get
+            Set(v As Boolean)
+                GridRow.Selected = v
+            End Set
+        End Property
+        Public Property Hidden As Boolean
+            Get
+                Return Not GridRow.Visible
+            End Get
+            Set(v As Boolean)
+                GridRow.Visible = Not v
+            End Set
+        End Property
+        Public Property Appearance As New Appearance
+        Public ReadOnly Property Band As UltraGridBand
+            Get
+                Return Grid.DisplayLayout.Bands(0)
+            End Get
+        End Property
+        Public Sub Activate()
+            Grid.ActiveRow = Me
+        End Sub
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is UltraGridRow AndAlso DirectCast(obj, UltraGridRow).GridRow Is GridRow
+        End Function
+        Public Overrides Function GetHashCode() As Integer
+            Return GridRow.GetHashCode()
+        End Function
+    End Class
+
+    Public Class RowsCollection
+        Implements IEnumerable(Of UltraGridRow)
+        Private ReadOnly _grid As UltraGrid
+        Friend Sub New(grid As UltraGrid)
+            _grid = grid
+        End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _grid.BaseRows.Count
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(index As Integer) As UltraGridRow
+            Get
+                Return New UltraGridRow(_grid, _grid.BaseRows(index))
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
+            Return _grid.BaseRows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) New UltraGridRow(_grid, r)).GetEnumerator()
+        End Function
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SelectedRowsCollection
+        Inherits System.Collections.ObjectModel.ReadOnlyCollection(Of UltraGridRow)
+        Friend Sub New(rows As IList(Of UltraGridRow))
+            MyBase.New(rows)
+        End Sub
+    End Class
+
+    Public Class Selected
+        Private ReadOnly _grid As UltraGrid
+        Friend Sub New(grid As UltraGrid)
+            _grid = grid
+        End Sub
+        ''' <summary>The selected rows, in the grid's order.</summary>
+        Public ReadOnly Property Rows As SelectedRowsCollection
+            Get
+                Return New SelectedRowsCollection(_grid.SelectedRows.Cast(Of DataGridViewRow).OrderBy(Function(r) r.Index).Select(Function(r) New UltraGridRow(_grid, r)).ToList())
+            End Get
+        End Property
+    End Class
+
+    Public Class InitializeLayoutEventArgs
+        Inherits EventArgs
+        Public Sub New(layout As UltraGridLayout)
+            Me.Layout = layout
+        End Sub
+        Public ReadOnly Property Layout As UltraGridLayout
+    End Class
+    Public Class InitializeRowEventArgs
+        Inherits EventArgs
+        Public Sub New(row As UltraGridRow)
+            Me.Row = row
+        End Sub
+        Public ReadOnly Property Row As UltraGridRow
+        Public ReadOnly Property ReInitialize As Boolean
+    End Class
+    Public Class AfterSelectChangeEventArgs
+        Inherits EventArgs
+        Public ReadOnly Property Type As Type = GetType(UltraGridRow)
+    End Class
+    Public Class CellEventArgs
+        Inherits EventArgs
+        Public Sub New(cell As UltraGridCell)
+            Me.Cell = cell
+        End Sub
+        Public ReadOnly Property Cell As UltraGridCell
+    End Class
+    Public Class DoubleClickRowEventArgs
+        Inherits EventArgs
+        Public Sub New(row As UltraGridRow)
+            Me.Row = row
+        End Sub
+        Public ReadOnly Property Row As UltraGridRow
+    End Class
+    Public Delegate Sub InitializeLayoutEventHandler(sender As Object, e As InitializeLayoutEventArgs)
+    Public Delegate Sub InitializeRowEventHandler(sender As Object, e As InitializeRowEventArgs)
+    Public Delegate Sub AfterSelectChangeEventHandler(sender As Object, e As AfterSelectChangeEventArgs)
+    Public Delegate Sub CellEventHandler(sender As Object, e As CellEventArgs)
+    Public Delegate Sub DoubleClickRowEventHandler(sender As Object, e As DoubleClickRowEventArgs)
+
+    Public Class UltraGrid
+        Inherits DataGridView
+        Public Sub New()
+            DisplayLayout = New UltraGridLayout With {.Grid = Me}
+            Rows = New RowsCollection(Me)
+            Selected = New Selected(Me)
+            SelectionMode = DataGridViewSelectionMode.FullRowSelect
+            AllowUserToAddRows = False
+            AllowUserToDeleteRows = False
+            RowHeadersVisible = False
+            BackgroundColor = SystemColors.Window
+        End Sub
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+        Public Shadows ReadOnly Property Rows As RowsCollection
+        Friend ReadOnly Property BaseRows As DataGridViewRowCollection
+            Get
+                Return MyBase.Rows
+            End Get
+        End Property
+        Public ReadOnly Property Selected As Selected
+        Public Property UseAppStyling As Boolean = True
+        Public Property Text As String
+        Public Property SyncWithCurrencyManager As Boolean = True
+        Public Event InitializeLayout As InitializeLayoutEventHandler
+        Public Event InitializeRow As InitializeRowEventHandler
+        Public Event AfterSelectChange As AfterSelectChangeEventHandler
+        Public Event ClickCell As CellEventHandler
+        Public Event AfterCellUpdate As CellEventHandler
+        Public Event DoubleClickRow As DoubleClickRowEventHandler
+        Public Event SelectionDrag As CancelEventHandler
+
+        Public Property ActiveRow As UltraGridRow
+            Get
+                Return If(CurrentRow Is Nothing, Nothing, New UltraGridRow(Me, CurrentRow))
+            End Get
+            Set(v As UltraGridRow)
+                If v Is Nothing Then CurrentCell = Nothing : Return
+                Dim c = Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(x) x.Visible)
+                If c IsNot Nothing Then CurrentCell = v.GridRow.Cells(c.Index)
+            End Set
+        End Property
+
+        Public Sub SetDataBinding(dataSource As Object, dataMember As String)
+            Me.DataMember = If(dataMember, "")
+            Me.DataSource = dataSource
+        End Sub
+
+        Friend Function GridColumn(c As UltraGridColumn) As DataGridViewColumn
+            Return If(Columns.Contains(c.Key), Columns(c.Key), Nothing)
+        End Function
+
+        ''' <summary>Applies the band's column settings to the DataGridView columns, and adds a band
+        ''' column for each bound column the band does not name.</summary>
+        Friend Sub ApplyColumns()
+            If DisplayLayout.Bands.Count = 0 Then DisplayLayout.Bands.Add(New UltraGridBand("0", -1))
+            Dim band = DisplayLayout.Bands(0)
+            band.Grid = Me
+            For Each gc As DataGridViewColumn In Columns
+                If Not band.Columns.Exists(gc.Name) Then band.Columns.Add(New UltraGridColumn(gc.Name))
+            Next
+            Dim positioned As New List(Of Tuple(Of Integer, DataGridViewColumn))
+            For Each c In band.Columns
+                c.Grid = Me
+                Dim gc = GridColumn(c)
+                If gc Is Nothing Then Continue For
+                gc.Visible = Not c.Hidden
+                If c.Header.Caption IsNot Nothing Then gc.HeaderText = c.Header.Caption
+                If c.Format IsNot Nothing Then gc.DefaultCellStyle.Format = c.Format
+                If c.NullText IsNot Nothing Then gc.DefaultCellStyle.NullValue = c.NullText
+                gc.ReadOnly = c.CellActivation <> Activation.AllowEdit OrElse band.Override.AllowUpdate = DefaultableBoolean.False OrElse DisplayLayout.Override.AllowUpdate = DefaultableBoolean.False
+                If c.Header.VisiblePosition >= 0 Then positioned.Add(Tuple.Create(c.Header.VisiblePosition, gc))
+            Next
+            For Each p In positioned.OrderBy(Function(x) x.Item1)
+                p.Item2.DisplayIndex = Math.Min(p.Item1, Columns.Count - 1)
+            Next
+            If DisplayLayout.AutoFitStyle = AutoFitStyle.ResizeAllColumns Then AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            If DisplayLayout.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso ColumnCount > 0 Then Columns.GetLastColumn(DataGridViewElementStates.Visible, DataGridViewElementStates.None).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            Dim sel = If(band.Override.SelectTypeRow <> SelectType.Default, band.Override.SelectTypeRow, DisplayLayout.Override.SelectTypeRow)
+            MultiSelect = Not (sel = SelectType.Single OrElse sel = SelectType.SingleAutoDrag OrElse sel = SelectType.None)
+            ColumnHeadersVisible = band.ColHeadersVisible
+        End Sub
+
+        Protected Overrides Sub OnDataBindingComplete(e As DataGridViewBindingCompleteEventArgs)
+            MyBase.OnDataBindingComplete(e)
+            If e.ListChangedType = ListChangedType.Reset Then
+                ApplyColumns()
+                RaiseEvent InitializeLayout(Me, New InitializeLayoutEventArgs(DisplayLayout))
+                ApplyColumns()
+                For Each r In Rows
+                    RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(r))
+                Next
+            End If
+        End Sub
+
+        Protected Overrides Sub OnRowsAdded(e As DataGridViewRowsAddedEventArgs)
+            MyBase.OnRowsAdded(e)
+            If e.RowCount = 1 AndAlso Not MyBase.Rows(e.RowIndex).IsNewRow Then RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(New UltraGridRow(Me, MyBase.Rows(e.RowIndex))))
+        End Sub
+
+        Protected Overrides Sub OnSelectionChanged(e As EventArgs)
+            MyBase.OnSelectionChanged(e)
+            RaiseEvent AfterSelectChange(Me, New AfterSelectChangeEventArgs())
+        End Sub
+
+        Protected Overrides Sub OnCellClick(e As DataGridViewCellEventArgs)
+            MyBase.OnCellClick(e)
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent ClickCell(Me, New CellEventArgs(New UltraGridCell(New UltraGridRow(Me, MyBase.Rows(e.RowIndex)), Columns(e.ColumnIndex).Name)))
+        End Sub
+
+        Protected Overrides Sub OnCellValueChanged(e As DataGridViewCellEventArgs)
+            MyBase.OnCellValueChanged(e)
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent AfterCellUpdate(Me, New CellEventArgs(New UltraGridCell(New UltraGridRow(Me, MyBase.Rows(e.RowIndex)), Columns(e.ColumnIndex).Name)))
+        End Sub
+
+        Protected Overrides Sub OnCellDoubleClick(e As DataGridViewCellEventArgs)
+            MyBase.OnCellDoubleClick(e)
+            If e.RowIndex >= 0 Then RaiseEvent DoubleClickRow(Me, New DoubleClickRowEventArgs(New UltraGridRow(Me, MyBase.Rows(e.RowIndex))))
+        End Sub
+
+        ''' <summary>Dragging with the left button over selected rows starts a selection drag.</summary>
+        Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
+            MyBase.OnMouseMove(e)
+            If e.Button = MouseButtons.Left AndAlso SelectedRows.Count > 0 AndAlso HitTest(e.X, e.Y).RowIndex >= 0 Then
+                RaiseEvent SelectionDrag(Me, New CancelEventArgs())
+            End If
+        End Sub
+    End Class
+
+    ''' <summary>A drop-down list over the rows of its data source.</summary>
+    Public Class UltraCombo
+        Inherits ComboBox
+        Public Sub New()
+            DisplayLayout = New UltraGridLayout
+        End Sub
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+        Public Property DropDownStyle2 As UltraComboStyle
+        Public Property Appearance As New Appearance
+        Public Property UseAppStyling As Boolean = True
+        Public Property Value As Object
+            Get
+                Return SelectedValue
+            End Get
+            Set(v As Object)
+                SelectedValue = v
+            End Set
+        End Property
+    End Class
+End Namespace

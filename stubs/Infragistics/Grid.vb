@@ -210,12 +210,11 @@ Namespace Infragistics.Win.UltraWinGrid
                 Grid?.ApplyColumns()
             End Set
         End Property
-        Public Sub PerformAutoResize(Optional type As PerformAutoSizeType = PerformAutoSizeType.VisibleRows)
+        Public Sub PerformAutoResize(Optional type As PerformAutoSizeType = PerformAutoSizeType.VisibleRows, Optional includeHeader As Boolean = True)
             Dim gc = Grid?.GridColumn(Me)
             If gc IsNot Nothing Then Grid.AutoResizeColumn(gc.Index)
         End Sub
-        Public Sub ForceApplyResources()
-        End Sub
+        Public Property ForceApplyResources As String
     End Class
 
     Public Class ColumnsCollection
@@ -561,6 +560,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
         Public ReadOnly Property Selected As Selected
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property Text As String
         Public Property SyncWithCurrencyManager As Boolean = True
         Public Event InitializeLayout As InitializeLayoutEventHandler

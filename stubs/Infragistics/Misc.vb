@@ -6,6 +6,7 @@ Namespace Infragistics.Win
     Public Class UltraControlBase
         Inherits UserControl
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property UseOsThemes As DefaultableBoolean
     End Class
 End Namespace
@@ -15,7 +16,9 @@ Namespace Infragistics.Win.Misc
         Inherits Label
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property BorderStyleOuter As UIElementBorderStyle
+        Public Property WrapText As Boolean = True
         Protected Overrides Sub OnCreateControl()
             MyBase.OnCreateControl()
             Appearance.ApplyTo(Me)
@@ -26,6 +29,7 @@ Namespace Infragistics.Win.Misc
         Inherits Button
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property UseOsThemes As DefaultableBoolean
         Public Property ShowFocusRect As Boolean
         Public Property ShowOutline As Boolean
@@ -39,12 +43,14 @@ Namespace Infragistics.Win.Misc
         Inherits GroupBox
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
     End Class
 
     Public Class UltraPanel
         Inherits Panel
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         ''' <summary>The area that holds the panel's controls: the panel itself.</summary>
         Public ReadOnly Property ClientArea As Panel
             Get
@@ -56,6 +62,7 @@ Namespace Infragistics.Win.Misc
     Public Class UltraSplitter
         Inherits Splitter
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
     End Class
 End Namespace
 
@@ -67,6 +74,7 @@ Namespace Infragistics.Win.FormattedLinkLabel
         Private _value As String = ""
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property TreatValueAs As TreatValueAs
         Public Property Value As Object
             Get
@@ -111,7 +119,14 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits TextBox
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property NullText As String
+        Public Property NullTextAppearance As New Appearance
+        Public Event ValueChanged As EventHandler
+        Protected Overrides Sub OnTextChanged(e As EventArgs)
+            MyBase.OnTextChanged(e)
+            RaiseEvent ValueChanged(Me, e)
+        End Sub
         Public Property Value As Object
             Get
                 Return Text
@@ -126,14 +141,28 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits CheckBox
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property GlyphInfo As Object
+        Public Property BackColorInternal As Color
     End Class
 
     Public Class UltraComboEditor
         Inherits ComboBox
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
+        Public Event ValueChanged As EventHandler
+        Public Sub New()
+            Items.Changed = Sub()
+                                MyBase.Items.Clear()
+                                MyBase.Items.AddRange(Items.ToArray())
+                            End Sub
+        End Sub
+        Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
+            MyBase.OnSelectedIndexChanged(e)
+            RaiseEvent ValueChanged(Me, e)
+        End Sub
         Public Property Value As Object
             Get
                 Return If(TryCast(SelectedItem, ValueListItem)?.DataValue, SelectedItem)
@@ -148,6 +177,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits NumericUpDown
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property MinValue As Object
             Get
                 Return Minimum
@@ -178,6 +208,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits DateTimePicker
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Shadows Property Value As Object
             Get
                 Return MyBase.Value
@@ -192,6 +223,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits PictureBox
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property BorderShadowColor As Color
     End Class
 
@@ -199,6 +231,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits Button
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Event ColorChanged As EventHandler
         Public Property Color As Color
             Get
@@ -241,6 +274,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits TrackBar
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property ViewStyle As TrackBarViewStyle
         Public Property MinValue As Integer
             Get
@@ -265,6 +299,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits FlowLayoutPanel
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
         Public Event ValueChanged As EventHandler
         Private _index As Integer = -1
@@ -317,6 +352,7 @@ Namespace Infragistics.Win.UltraWinProgressBar
         Inherits ProgressBar
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Shadows Property Style As ProgressBarStyle
     End Class
 End Namespace

@@ -277,6 +277,7 @@ Namespace Infragistics.Win.UltraWinStatusBar
         Public Property Appearance As New Appearance
         Public Property PanelAppearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property UseOsThemes As DefaultableBoolean
         Public Property ViewStyle As ViewStyle
         Public Property BorderStyle As UIElementBorderStyle

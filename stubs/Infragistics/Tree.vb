@@ -35,6 +35,11 @@ Namespace Infragistics.Win.UltraWinTree
         OnMouseEnter
         Never
     End Enum
+    Public Enum NodeStyle
+        [Default]
+        Standard
+        CheckBox
+    End Enum
     Public Enum NodeLayoutLabelPosition
         [Default]
         None
@@ -43,7 +48,22 @@ Namespace Infragistics.Win.UltraWinTree
     End Enum
 
     Public Class Override
-        Public Property NodeAppearance As New Appearance
+        Friend Node As UltraTreeNode
+        Private _nodeAppearance As AppearanceBase = New Appearance
+        ''' <summary>Setting it shows its colour, boldness and image index on the node.</summary>
+        Public Property NodeAppearance As AppearanceBase
+            Get
+                Return _nodeAppearance
+            End Get
+            Set(v As AppearanceBase)
+                _nodeAppearance = v
+                If Node Is Nothing OrElse v Is Nothing Then Return
+                Node.ForeColor = v.ForeColor
+                If v.FontData.Bold <> DefaultableBoolean.Default Then Node.NodeFont = New Font(SystemFonts.DefaultFont, If(v.FontData.Bold = DefaultableBoolean.True, FontStyle.Bold, FontStyle.Regular))
+                If TypeOf v.Image Is Integer Then Node.ImageIndex = CInt(v.Image) : Node.SelectedImageIndex = CInt(v.Image)
+            End Set
+        End Property
+        Public Property NodeStyle As NodeStyle
         Public Property SelectedNodeAppearance As New Appearance
         Public Property SelectionType As SelectType
         Public Property LabelEdit As DefaultableBoolean
@@ -252,8 +272,21 @@ Namespace Infragistics.Win.UltraWinTree
         End Property
         Public Shadows ReadOnly Property Nodes As TreeNodesCollection
         Public ReadOnly Property Cells As UltraTreeNodeCellsCollection
-        Public Property Override As New Override
+        Public ReadOnly Property Override As New Override With {.Node = Me}
         Public Property Enabled As Boolean = True
+        Public Property CheckedState As CheckState
+            Get
+                Return If(Checked, CheckState.Checked, CheckState.Unchecked)
+            End Get
+            Set(v As CheckState)
+                Checked = (v = CheckState.Checked)
+            End Set
+        End Property
+        Public ReadOnly Property IsRootLevelNode As Boolean
+            Get
+                Return Parent Is Nothing
+            End Get
+        End Property
         Public ReadOnly Property LeftImages As New List(Of Object)
         Public Shadows ReadOnly Property Parent As UltraTreeNode
             Get
@@ -324,8 +357,20 @@ Namespace Infragistics.Win.UltraWinTree
         Public Property ViewStyle As ViewStyle
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
         Public Property DisplayStyle As Integer
         Public Shadows Event AfterSelect As AfterNodeSelectEventHandler
+        Public Event SelectionDragStart As EventHandler
+        Public ReadOnly Property Appearances As New AppearancesCollection
+        Protected Overrides Sub OnCreateControl()
+            MyBase.OnCreateControl()
+            If Override.NodeStyle = NodeStyle.CheckBox Then CheckBoxes = True
+        End Sub
+        Protected Overrides Sub OnItemDrag(e As ItemDragEventArgs)
+            MyBase.OnItemDrag(e)
+            If e.Item IsNot SelectedNode AndAlso TypeOf e.Item Is TreeNode Then SelectedNode = DirectCast(e.Item, TreeNode)
+            RaiseEvent SelectionDragStart(Me, EventArgs.Empty)
+        End Sub
         Public Property ActiveNode As UltraTreeNode
             Get
                 Return TryCast(SelectedNode, UltraTreeNode)

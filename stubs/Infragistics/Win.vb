@@ -188,9 +188,24 @@ Namespace Infragistics.Win
         End Sub
     End Class
 
-    ''' <summary>An appearance a control owns and applies to itself when set.</summary>
-    Friend Class OwnedAppearance
-        Inherits Appearance
+    Public Class AppearancesCollection
+        Inherits System.Collections.ObjectModel.KeyedCollection(Of String, AppearanceBase)
+        Protected Overrides Function GetKeyForItem(item As AppearanceBase) As String
+            Return If(item.Key, "")
+        End Function
+        Public Overloads Function Add(key As String) As Appearance
+            Dim a As New Appearance(key)
+            Add(a)
+            Return a
+        End Function
+        Public Sub AddRange(items As AppearanceBase())
+            For Each a In items
+                Add(a)
+            Next
+        End Sub
+        Public Function Exists(key As String) As Boolean
+            Return Contains(key)
+        End Function
     End Class
 
     Public Class ValueListItem
@@ -211,6 +226,19 @@ Namespace Infragistics.Win
 
     Public Class ValueListItemsCollection
         Inherits System.Collections.ObjectModel.Collection(Of ValueListItem)
+        Friend Changed As Action
+        Protected Overrides Sub InsertItem(index As Integer, item As ValueListItem)
+            MyBase.InsertItem(index, item)
+            Changed?.Invoke()
+        End Sub
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            Changed?.Invoke()
+        End Sub
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            Changed?.Invoke()
+        End Sub
         Public Overloads Function Add(dataValue As Object, Optional displayText As String = Nothing) As ValueListItem
             Dim i As New ValueListItem(dataValue, displayText)
             Add(i)

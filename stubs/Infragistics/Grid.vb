@@ -154,6 +154,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property Appearance As New Appearance
         Public Property ToolTipText As String
         Public Property SortIndicator As SortIndicator
+        Public Property Editor As Object
     End Class
 
     Public Class RowLayoutColumnInfo
@@ -440,6 +441,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
         Public Property Appearance As New Appearance
+        Public Property ToolTipText As String
         Public ReadOnly Property Band As UltraGridBand
             Get
                 Return Grid.DisplayLayout.Bands(0)

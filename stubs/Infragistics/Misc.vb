@@ -31,6 +31,9 @@ Namespace Infragistics.Win.Misc
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property UseOsThemes As DefaultableBoolean
+        Public Property ImageSize As Size
+        Public Property UseHotTracking As DefaultableBoolean
+        Public Property HotTrackAppearance As New Appearance
         Public Property ShowFocusRect As Boolean
         Public Property ShowOutline As Boolean
         Protected Overrides Sub OnCreateControl()
@@ -76,6 +79,13 @@ Namespace Infragistics.Win.FormattedLinkLabel
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property TreatValueAs As TreatValueAs
+        Public Property HitTestNonText As Boolean
+        Public ReadOnly Property ButtonsRight As UltraWinEditors.EditorButtonsCollection
+        Public Event EditorButtonClick As UltraWinEditors.EditorButtonEventHandler
+        Public Sub New()
+            ButtonsRight = New UltraWinEditors.EditorButtonsCollection(Me, Sub(b) RaiseEvent EditorButtonClick(Me, New UltraWinEditors.EditorButtonEventArgs(b, Nothing)))
+        End Sub
+        Public Property WrapText As Boolean = True
         Public Property Value As Object
             Get
                 Return _value
@@ -115,6 +125,73 @@ Namespace Infragistics.Win.FormattedLinkLabel
 End Namespace
 
 Namespace Infragistics.Win.UltraWinEditors
+    ''' <summary>A button beside an editor's text, shown as a small flat button.</summary>
+    Public Class EditorButton
+        Friend ReadOnly Shown As New Button With {.FlatStyle = FlatStyle.Flat, .Dock = DockStyle.Right, .Width = 18, .TabStop = False}
+        Public Sub New()
+        End Sub
+        Public Sub New(key As String)
+            Me.Key = key
+            Shown.FlatAppearance.BorderSize = 0
+        End Sub
+        Public Property Key As String
+        Public Property Tag As Object
+        Public Property Appearance As New Appearance
+        Public Property Enabled As Boolean
+            Get
+                Return Shown.Enabled
+            End Get
+            Set(v As Boolean)
+                Shown.Enabled = v
+            End Set
+        End Property
+        Public Property Visible As Boolean
+            Get
+                Return Shown.Visible
+            End Get
+            Set(v As Boolean)
+                Shown.Visible = v
+            End Set
+        End Property
+    End Class
+
+    Public Class EditorButtonEventArgs
+        Inherits EventArgs
+        Public Sub New(button As EditorButton, context As Object)
+            Me.Button = button
+            Me.Context = context
+        End Sub
+        Public ReadOnly Property Button As EditorButton
+        Public ReadOnly Property Context As Object
+    End Class
+    Public Delegate Sub EditorButtonEventHandler(sender As Object, e As EditorButtonEventArgs)
+
+    ''' <summary>The buttons of a control: each added button is shown on it and its click is
+    ''' handed to the control's handler.</summary>
+    Public Class EditorButtonsCollection
+        Inherits System.Collections.ObjectModel.Collection(Of EditorButton)
+        Private ReadOnly _owner As Control, _click As Action(Of EditorButton)
+        Friend Sub New(owner As Control, click As Action(Of EditorButton))
+            _owner = owner
+            _click = click
+        End Sub
+        Default Public Overloads ReadOnly Property Item(key As String) As EditorButton
+            Get
+                Return Me.First(Function(b) b.Key = key)
+            End Get
+        End Property
+        Protected Overrides Sub InsertItem(index As Integer, item As EditorButton)
+            MyBase.InsertItem(index, item)
+            item.Shown.Image = TryCast(item.Appearance.Image, Image)
+            AddHandler item.Shown.Click, Sub() _click(item)
+            _owner.Controls.Add(item.Shown)
+        End Sub
+        Protected Overrides Sub RemoveItem(index As Integer)
+            _owner.Controls.Remove(Me(index).Shown)
+            MyBase.RemoveItem(index)
+        End Sub
+    End Class
+
     Public Class UltraTextEditor
         Inherits TextBox
         Public Property Appearance As New Appearance
@@ -270,12 +347,21 @@ Namespace Infragistics.Win.UltraWinEditors
         Both
     End Enum
 
+    Public Class TickmarkSettings
+        Public Property Frequency As Integer
+        Public Property TickmarkLocation As TickmarkLocation
+        Public Property Visible As DefaultableBoolean
+        Public Property Appearance As New Appearance
+    End Class
+
     Public Class UltraTrackBar
         Inherits TrackBar
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property ViewStyle As TrackBarViewStyle
+        Public Property TickmarkSettingsMajor As New TickmarkSettings
+        Public Property TickmarkSettingsMinor As New TickmarkSettings
         Public Property MinValue As Integer
             Get
                 Return Minimum
@@ -354,5 +440,118 @@ Namespace Infragistics.Win.UltraWinProgressBar
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Shadows Property Style As ProgressBarStyle
+    End Class
+End Namespace
+
+Namespace Infragistics.Win.UltraColorPalette
+    Public Class GridPaletteColumn
+        Public Property SpacingBefore As Integer
+    End Class
+    Public Class GridPaletteRow
+        Public Sub New(colors As Color())
+            Me.Colors = colors
+        End Sub
+        Public ReadOnly Property Colors As Color()
+        Public Property SpacingBefore As Integer
+    End Class
+
+    Public Class UltraPaletteInfo
+        Inherits Component
+        Public Sub New(container As IContainer)
+            container?.Add(Me)
+        End Sub
+        Public ReadOnly Property Columns As New List(Of GridPaletteColumn)
+        Public ReadOnly Property Rows As New List(Of GridPaletteRow)
+        Public Property AllowAlpha As DefaultableBoolean
+        Public Property ShowColorGrabber As DefaultableBoolean
+        Public Property ShowCustomColors As DefaultableBoolean
+        Public Property ShowOptionsButton As DefaultableBoolean
+        Public Property ShowSecondaryColor As DefaultableBoolean
+        Public Property ShowSwapButton As DefaultableBoolean
+    End Class
+
+    Public Class ColorChangedEventArgs
+        Inherits EventArgs
+        Public Sub New(color As Color)
+            Me.Color = color
+        End Sub
+        Public ReadOnly Property Color As Color
+    End Class
+    Public Delegate Sub ColorChangedEventHandler(sender As Object, e As ColorChangedEventArgs)
+
+    ''' <summary>The palette's rows of colours as swatches; a click picks the colour.</summary>
+    Public Class UltraColorPalette
+        Inherits Control
+        Private _color As Color
+        Public Sub New()
+            DoubleBuffered = True
+        End Sub
+        Public Property PaletteInfo As UltraPaletteInfo
+        Public Property SecondaryColor As Color
+        Public Event ColorChanged As ColorChangedEventHandler
+        Public Property Color As Color
+            Get
+                Return _color
+            End Get
+            Set(v As Color)
+                If v = _color Then Return
+                _color = v
+                Invalidate()
+                RaiseEvent ColorChanged(Me, New ColorChangedEventArgs(v))
+            End Set
+        End Property
+        Private Function Cells() As IEnumerable(Of Tuple(Of Rectangle, Color))
+            Dim rows = If(PaletteInfo?.Rows, New List(Of GridPaletteRow))
+            If rows.Count = 0 Then Return Enumerable.Empty(Of Tuple(Of Rectangle, Color))()
+            Dim cols = rows.Max(Function(r) r.Colors.Length)
+            Dim w = Math.Max(1, Width \ Math.Max(1, cols)), h = Math.Max(1, Height \ rows.Count)
+            Return rows.SelectMany(Function(r, y) r.Colors.Select(Function(c, x) Tuple.Create(New Rectangle(x * w + 1, y * h + 1, w - 2, h - 2), c)))
+        End Function
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            For Each c In Cells()
+                Using b As New SolidBrush(c.Item2)
+                    e.Graphics.FillRectangle(b, c.Item1)
+                End Using
+                If c.Item2 = _color Then e.Graphics.DrawRectangle(Pens.Black, c.Item1)
+            Next
+        End Sub
+        Protected Overrides Sub OnMouseClick(e As MouseEventArgs)
+            MyBase.OnMouseClick(e)
+            Dim hit = Cells().FirstOrDefault(Function(c) c.Item1.Contains(e.Location))
+            If hit IsNot Nothing Then Color = hit.Item2
+        End Sub
+        Protected Overrides Sub OnResize(e As EventArgs)
+            MyBase.OnResize(e)
+            Invalidate()
+        End Sub
+    End Class
+End Namespace
+
+Namespace Infragistics.Win.UltraMessageBox
+    Public Enum MessageBoxStyle
+        [Default]
+        Standard
+        Vista
+    End Enum
+    Public Class UltraMessageBoxInfo
+        Public Property Style As MessageBoxStyle
+        Public Property Buttons As MessageBoxButtons
+        Public Property Icon As MessageBoxIcon
+        Public Property DefaultButton As MessageBoxDefaultButton
+        Public Property Caption As String
+        Public Property Header As String
+        Public Property Text As String
+        Public Property Footer As String
+        Public Property Owner As IWin32Window
+    End Class
+    ''' <summary>Shows the box with MessageBox; the header goes above the text.</summary>
+    Public Class UltraMessageBoxManager
+        Inherits Component
+        Public Property EnableSounds As DefaultableBoolean
+        Public Function ShowMessageBox(info As UltraMessageBoxInfo) As DialogResult
+            Dim text = String.Join(vbCrLf & vbCrLf, {info.Header, info.Text, info.Footer}.Where(Function(s) Not String.IsNullOrEmpty(s)))
+            Return MessageBox.Show(info.Owner, text, info.Caption, info.Buttons, info.Icon, info.DefaultButton)
+        End Function
     End Class
 End Namespace

@@ -92,6 +92,7 @@ Namespace Infragistics.Win.UltraWinStatusBar
         Public Property WrapText As DefaultableBoolean
         Public Property Padding As Size
         Public Property ToolTipText As String
+        Public Property ForceApplyResources As String
         Public ReadOnly Property ProgressBarInfo As ProgressBarInfo
         Public ReadOnly Property Index As Integer
             Get

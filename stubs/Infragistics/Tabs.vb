@@ -193,6 +193,7 @@ Namespace Infragistics.Win.UltraWinToolTip
         Public Property ToolTipTitle As String
         Public Property ToolTipImage As ToolTipImage
         Public Property Image As Image
+        Public Property ToolTipImageCustom As Image
         Public Property Enabled As DefaultableBoolean
         Public Property ToolTipTextStyle As ToolTipTextStyle
         Public Property Appearance As New Appearance
@@ -218,6 +219,7 @@ Namespace Infragistics.Win.UltraWinToolTip
             container?.Add(Me)
         End Sub
         Public Property ContainingControl As ContainerControl
+        Public Property StyleSetName As String
         Public Property Appearance As New Appearance
         Public Property ToolTipTitleAppearance As New Appearance
         Public Property DisplayStyle As ToolTipDisplayStyle

@@ -73,6 +73,7 @@ Namespace Infragistics.Win.UltraWinTree
     Public Class UltraTreeNodeCell
         Friend Node As UltraTreeNode
         Private _value As Object
+        Public Property Appearance As New Appearance
         Public Property Value As Object
             Get
                 Return _value
@@ -115,6 +116,7 @@ Namespace Infragistics.Win.UltraWinTree
         Public Property AllowCellSizing As LayoutSizing
         Public Property AllowColMoving As Infragistics.Win.Layout.GridBagLayoutAllowMoving
         Public Property LabelPosition As NodeLayoutLabelPosition
+        Public Property NodeTextColumnIndex As Integer
     End Class
 
     Public Class ColumnSettings
@@ -328,6 +330,9 @@ Namespace Infragistics.Win.UltraWinTree
                 If TreeView IsNot Nothing Then TreeView.SelectedNode = If(v, Me, Nothing)
             End Set
         End Property
+        Public Shadows Sub CollapseAll()
+            MyBase.Collapse(False)
+        End Sub
         Public Sub BringIntoView()
             EnsureVisible()
         End Sub
@@ -386,6 +391,13 @@ Namespace Infragistics.Win.UltraWinTree
                 Return l
             End Get
         End Property
+        Public Property ImageTransparentColor As Color
+        Public Property NodeConnectorColor As Color
+        ''' <summary>The node of that key at any depth; Nothing if there is none.</summary>
+        Public Function GetNodeByKey(key As String) As UltraTreeNode
+            Dim found = MyBase.Nodes.Find(key, True)
+            Return If(found.Length = 0, Nothing, TryCast(found(0), UltraTreeNode))
+        End Function
         Public Function GetNodeFromPoint(p As Point) As UltraTreeNode
             Return TryCast(GetNodeAt(p), UltraTreeNode)
         End Function
@@ -412,6 +424,12 @@ Namespace Infragistics.Win.Layout
         Public Property SpanY As Integer
         Public Property PreferredCellSize As Size
         Public Property PreferredLabelSize As Size
+        Public Property MinimumCellSize As Size
+        Public Property MinimumLabelSize As Size
+        Public Property WeightX As Single
+        Public Property WeightY As Single
+        Public Property AllowCellSizing As UltraWinTree.LayoutSizing
+        Public Property AllowLabelSizing As UltraWinTree.LayoutSizing
         Public Property LabelPosition As Integer
     End Class
 End Namespace

@@ -70,6 +70,7 @@ Namespace Infragistics.Win
         [Default]
         Standard
         Office
+        Office2007
         WindowsVista
     End Enum
     Public Enum DropDownStyle

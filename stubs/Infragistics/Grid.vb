@@ -285,6 +285,8 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property SelectTypeCol As SelectType
         Public Property SummaryDisplayArea As SummaryDisplayAreas
         Public Property DefaultRowHeight As Integer
+        Public Property RowSpacingBefore As Integer
+        Public Property RowSpacingAfter As Integer
         Public Property MinRowHeight As Integer
     End Class
 
@@ -442,6 +444,21 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
         Public Property Appearance As New Appearance
         Public Property ToolTipText As String
+        Public ReadOnly Property Height As Integer
+            Get
+                Return GridRow.Height
+            End Get
+        End Property
+        Public ReadOnly Property RowSpacingBeforeResolved As Integer
+            Get
+                Return Grid.DisplayLayout.Override.RowSpacingBefore
+            End Get
+        End Property
+        Public ReadOnly Property RowSpacingAfterResolved As Integer
+            Get
+                Return Grid.DisplayLayout.Override.RowSpacingAfter
+            End Get
+        End Property
         Public ReadOnly Property Band As UltraGridBand
             Get
                 Return Grid.DisplayLayout.Bands(0)

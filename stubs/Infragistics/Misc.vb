@@ -18,6 +18,7 @@ Namespace Infragistics.Win.Misc
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property BorderStyleOuter As UIElementBorderStyle
+        Public Property ImageSize As Size
         Public Property WrapText As Boolean = True
         Protected Overrides Sub OnCreateControl()
             MyBase.OnCreateControl()

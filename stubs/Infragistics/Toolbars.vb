@@ -21,6 +21,9 @@ Namespace Infragistics.Win
         Public Property UseAppStyling As Boolean = True
         Public Property StyleLibraryName As String
         Public Property StyleSetName As String
+        Friend Sub OnMouseEnterElement(e As UIElementEventArgs)
+            RaiseEvent MouseEnterElement(Me, e)
+        End Sub
     End Class
 End Namespace
 
@@ -64,6 +67,25 @@ Namespace Infragistics.Win.UltraWinToolbars
     Public Enum RibbonGroupToolLayoutDirection
         Vertical
         Horizontal
+    End Enum
+    Public Enum StateButtonMenuDisplayStyle
+        DisplayCheckmark
+        DisplayToolImage
+    End Enum
+    Public Enum StateButtonToolbarDisplayStyle
+        Button
+        Glyph
+        CheckBox
+    End Enum
+    Public Enum LabelMenuDisplayStyle
+        Standard
+        Header
+    End Enum
+    Public Enum DropDownArrowStyle
+        [Default]
+        None
+        Standard
+        Segmented
     End Enum
     Public Enum RibbonGroupLayoutAlignment
         Near
@@ -178,17 +200,18 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Sub New(key As String)
             MyBase.New(key)
         End Sub
-        Public Property MenuDisplayStyle As Integer
-        ''' <summary>Tools sharing an option set key are checked one at a time.</summary>
-        Public Property OptionSetKey As String
+        Public Property MenuDisplayStyle As StateButtonMenuDisplayStyle
+        Public Property ToolbarDisplayStyle As StateButtonToolbarDisplayStyle
+        ''' <summary>Tools of one option set are checked one at a time.</summary>
+        Public Property OptionSet As OptionSet
         Public Property Checked As Boolean
             Get
                 Return _checked
             End Get
             Set(v As Boolean)
                 _checked = v
-                If v AndAlso OptionSetKey IsNot Nothing AndAlso ToolbarsManager IsNot Nothing Then
-                    For Each t In ToolbarsManager.Tools.OfType(Of StateButtonTool)().Where(Function(x) x IsNot Me AndAlso x.OptionSetKey = OptionSetKey)
+                If v AndAlso OptionSet IsNot Nothing AndAlso ToolbarsManager IsNot Nothing Then
+                    For Each t In ToolbarsManager.Tools.OfType(Of StateButtonTool)().Where(Function(x) x IsNot Me AndAlso x.OptionSet Is OptionSet)
                         t._checked = False
                     Next
                 End If
@@ -197,15 +220,41 @@ Namespace Infragistics.Win.UltraWinToolbars
         Friend Overrides Function CreateItems(m As UltraToolbarsManager) As IEnumerable(Of ToolStripItem)
             Dim i As New ToolStripMenuItem With {.Checked = Checked}
             AddHandler i.Click, Sub()
-                                    Checked = If(OptionSetKey Is Nothing, Not Checked, True)
+                                    Checked = If(OptionSet Is Nothing, Not Checked, True)
                                     m.OnToolClick(Me, Nothing)
                                 End Sub
             Return {Decorate(i)}
         End Function
     End Class
 
+    Public Class OptionSet
+        Public Sub New(key As String)
+            Me.Key = key
+        End Sub
+        Public ReadOnly Property Key As String
+        Public Property AllowAllUp As Boolean = True
+    End Class
+
+    Public Class OptionSetCollection
+        Inherits System.Collections.ObjectModel.Collection(Of OptionSet)
+        Default Public Overloads ReadOnly Property Item(key As String) As OptionSet
+            Get
+                Return Me.First(Function(o) o.Key = key)
+            End Get
+        End Property
+        Public Function Exists(key As String) As Boolean
+            Return Me.Any(Function(o) o.Key = key)
+        End Function
+        Public Overloads Function Add(key As String) As OptionSet
+            Dim o As New OptionSet(key)
+            Add(o)
+            Return o
+        End Function
+    End Class
+
     Public Class PopupMenuSettings
         Public Property ShowToolTips As DefaultableBoolean
+        Public Property LabelDisplayStyle As LabelMenuDisplayStyle
     End Class
 
     Public Class PopupMenuTool
@@ -216,6 +265,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
         Public ReadOnly Property Tools As ToolsCollection
         Public ReadOnly Property Settings As New PopupMenuSettings
+        Public Property DropDownArrowStyle As DropDownArrowStyle
         Friend Overrides Function CreateItems(m As UltraToolbarsManager) As IEnumerable(Of ToolStripItem)
             Dim i As New ToolStripMenuItem
             i.DropDownItems.Add("")
@@ -279,6 +329,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             MyBase.New(key)
         End Sub
         Public Property Text As String = ""
+        Public Property PasswordChar As Char
         Friend Overrides Function CreateItems(m As UltraToolbarsManager) As IEnumerable(Of ToolStripItem)
             Dim t As New ToolStripTextBox
             Decorate(t)
@@ -333,11 +384,17 @@ Namespace Infragistics.Win.UltraWinToolbars
             MyBase.New(key)
         End Sub
         Public ReadOnly Property ListToolItems As New ListToolItemsCollection
-        Public Property DisplayCheckmarks As DefaultableBoolean
+        Public ReadOnly Property Items As ListToolItemsCollection
+            Get
+                Return ListToolItems
+            End Get
+        End Property
+        Public Property DisplayCheckmark As Boolean = True
         Public Property SelectedItem As ListToolItem
         Friend Overrides Function CreateItems(m As UltraToolbarsManager) As IEnumerable(Of ToolStripItem)
             Return ListToolItems.Select(Function(li)
-                                            Dim i As New ToolStripMenuItem(If(li.Text, li.Key)) With {.Tag = Me, .Enabled = SharedProps.Enabled, .Checked = li.Checked AndAlso DisplayCheckmarks <> DefaultableBoolean.False}
+                                            Dim i As New ToolStripMenuItem(If(li.Text, li.Key)) With {.Tag = Me, .Enabled = SharedProps.Enabled, .Checked = li.Checked AndAlso DisplayCheckmark}
+                                            AddHandler i.MouseEnter, Sub() m.OnMouseEnterElement(New UIElementEventArgs(New UIElement(Nothing, i.Bounds, li)))
                                             AddHandler i.Click, Sub()
                                                                     SelectedItem = li
                                                                     m.OnToolClick(Me, li)
@@ -571,6 +628,12 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Manager?.Changed()
             End Set
         End Property
+        ''' <summary>Fills in the look of the tab's caption: the menu font and colour.</summary>
+        Public Sub ResolveTabItemAppearance(ByRef appData As AppearanceData)
+            If appData Is Nothing Then appData = New AppearanceData
+            If appData.FontData.Name Is Nothing Then appData.FontData.Name = SystemFonts.MenuFont.Name
+            If appData.ForeColor.IsEmpty Then appData.ForeColor = SystemColors.MenuText
+        End Sub
         Public ReadOnly Property Index As Integer
             Get
                 Return If(Manager Is Nothing, -1, Manager.Ribbon.Tabs.IndexOf(Me))
@@ -788,6 +851,10 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property ImageListSmall As ImageList
         Public Property ImageListLarge As ImageList
         Public Property Office2007UICompatibility As Boolean
+        Public Property AutoGenerateKeyTips As Boolean
+        Public Property DesignerFlags As Integer
+        Public Property HideToolbars As Boolean
+        Public ReadOnly Property OptionSets As New OptionSetCollection
         Public Property Enabled As Boolean
             Get
                 Return Menu.Enabled

@@ -209,6 +209,14 @@ Namespace Infragistics.Win
         End Function
     End Class
 
+    ''' <summary>An appearance with every property resolved.</summary>
+    Public Class AppearanceData
+        Public Property BackColor As Color
+        Public Property ForeColor As Color
+        Public Property FontData As New FontData
+        Public Property Image As Object
+    End Class
+
     Public Class ValueListItem
         Public Sub New()
         End Sub
@@ -265,10 +273,16 @@ Namespace Infragistics.Win
 
     ''' <summary>A rectangle of a control, as the vendor's UI element tree gives it.</summary>
     Public Class UIElement
-        Public Sub New(control As Control, rect As Rectangle)
+        Private ReadOnly _context As Object
+        Public Sub New(control As Control, rect As Rectangle, Optional context As Object = Nothing)
             Me.Control = control
             Me.Rect = rect
+            _context = context
         End Sub
+        ''' <summary>The object the element shows, where it is of <paramref name="type"/>.</summary>
+        Public Function GetContext(type As Type, Optional resolve As Boolean = False) As Object
+            Return If(type.IsInstanceOfType(_context), _context, Nothing)
+        End Function
         Public ReadOnly Property Control As Control
         Public ReadOnly Property Rect As Rectangle
     End Class
@@ -278,5 +292,40 @@ Namespace Infragistics.Shared
     Public MustInherit Class KeyedSubObjectBase
         Public Property Key As String
         Public Property Tag As Object
+    End Class
+End Namespace
+
+Namespace Infragistics.Shared
+    ''' <summary>Replacement texts for the vendor's own built-in strings, by resource name.</summary>
+    Public Class ResourceCustomizer
+        Private ReadOnly _strings As New Dictionary(Of String, String)
+        Public Sub SetCustomizedString(name As String, value As String)
+            _strings(name) = value
+        End Sub
+        Public Function GetCustomizedString(name As String) As String
+            Dim v As String = Nothing
+            Return If(_strings.TryGetValue(name, v), v, Nothing)
+        End Function
+        Public Sub ResetCustomizedString(name As String)
+            _strings.Remove(name)
+        End Sub
+    End Class
+End Namespace
+
+Namespace Infragistics.Win
+    Public NotInheritable Class Resources
+        Public Shared ReadOnly Property Customizer As New Infragistics.Shared.ResourceCustomizer
+    End Class
+End Namespace
+
+Namespace Infragistics.Win.UltraWinGrid
+    Public NotInheritable Class Resources
+        Public Shared ReadOnly Property Customizer As New Infragistics.Shared.ResourceCustomizer
+    End Class
+End Namespace
+
+Namespace Infragistics.Win.SupportDialogs
+    Public NotInheritable Class Resources
+        Public Shared ReadOnly Property Customizer As New Infragistics.Shared.ResourceCustomizer
     End Class
 End Namespace

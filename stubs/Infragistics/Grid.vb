@@ -312,9 +312,10 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class BandsCollection
         Inherits System.Collections.ObjectModel.Collection(Of UltraGridBand)
+        ''' <summary>The band of that key; the grid shows one band, so an unknown key gives it.</summary>
         Default Public Overloads ReadOnly Property Item(key As String) As UltraGridBand
             Get
-                Return Me.First(Function(b) b.Key = key)
+                Return If(Me.FirstOrDefault(Function(b) b.Key = key), Me(0))
             End Get
         End Property
     End Class
@@ -601,6 +602,11 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
+        ''' <summary>Commits the edit in progress to the data source.</summary>
+        Public Sub UpdateData()
+            EndEdit()
+            BindingContext(DataSource, DataMember)?.EndCurrentEdit()
+        End Sub
         Public Sub SetDataBinding(dataSource As Object, dataMember As String)
             Me.DataMember = If(dataMember, "")
             Me.DataSource = dataSource
@@ -613,7 +619,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>Applies the band's column settings to the DataGridView columns, and adds a band
         ''' column for each bound column the band does not name.</summary>
         Friend Sub ApplyColumns()
-            If DisplayLayout.Bands.Count = 0 Then DisplayLayout.Bands.Add(New UltraGridBand("0", -1))
+            If DisplayLayout.Bands.Count = 0 Then DisplayLayout.Bands.Add(New UltraGridBand(If(String.IsNullOrEmpty(DataMember), "0", DataMember), -1))
             Dim band = DisplayLayout.Bands(0)
             band.Grid = Me
             For Each gc As DataGridViewColumn In Columns

@@ -65,6 +65,7 @@ Namespace Infragistics.Win.Misc
 
     Public Class UltraSplitter
         Inherits Splitter
+        Public Property RestoreExtent As Integer
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
     End Class
@@ -215,8 +216,12 @@ Namespace Infragistics.Win.UltraWinEditors
         End Property
     End Class
 
-    Public Class UltraCheckEditor
+    Public Class UltraToggleEditorBase
         Inherits CheckBox
+    End Class
+
+    Public Class UltraCheckEditor
+        Inherits UltraToggleEditorBase
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -231,6 +236,18 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
         Public Event ValueChanged As EventHandler
+        Public Property NullText As String
+        Public Property [ReadOnly] As Boolean
+        ''' <summary>Ascending or descending sorts the shown items by their text.</summary>
+        Public Property SortStyle As ValueListSortStyle
+            Get
+                Return Items.ValueList.SortStyle
+            End Get
+            Set(v As ValueListSortStyle)
+                Items.ValueList.SortStyle = v
+                Sorted = (v = ValueListSortStyle.Ascending)
+            End Set
+        End Property
         Public Sub New()
             Items.Changed = Sub()
                                 MyBase.Items.Clear()
@@ -303,6 +320,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property BorderShadowColor As Color
+        Public Property ScaleImage As ScaleImage
     End Class
 
     Public Class UltraColorPicker
@@ -355,8 +373,25 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property Appearance As New Appearance
     End Class
 
+    Public Enum TrackClickAction
+        [Default]
+        None
+        SmallChange
+        LargeChange
+        MoveToPoint
+    End Enum
+
+    Public Class TrackBarButtonSettings
+        Public Property ShowIncrementButtons As DefaultableBoolean
+        Public Property ShowMinMaxButtons As DefaultableBoolean
+    End Class
+
     Public Class UltraTrackBar
         Inherits TrackBar
+        Public Property ThumbAppearance As AppearanceBase = New Appearance
+        Public ReadOnly Property ButtonSettings As New TrackBarButtonSettings
+        Public Property TrackClickAction As TrackClickAction
+        Public Property TrackThickness As Integer
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -388,6 +423,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
+        Public Property BackColorInternal As Color
         Public Event ValueChanged As EventHandler
         Private _index As Integer = -1
         Public Property CheckedIndex As Integer

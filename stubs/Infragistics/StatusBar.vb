@@ -285,6 +285,7 @@ Namespace Infragistics.Win.UltraWinStatusBar
         Public Property BorderStylePanel As UIElementBorderStyle
         Public Property InterPanelSpacing As Integer
         Public Property WrapText As Boolean
+        Public Property SizeGripVisible As DefaultableBoolean
         Public Event PanelClick As PanelClickEventHandler
         Public Event PanelDoubleClick As PanelClickEventHandler
         Public Event ButtonClick As PanelEventHandler

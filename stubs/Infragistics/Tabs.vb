@@ -8,6 +8,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Flat
         Office2007Ribbon
         PropertyPage2003
+        Wizard
     End Enum
 
     Public Class UltraTabPageControl
@@ -132,6 +133,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property Style As UltraTabControlStyle
+        Public ReadOnly Property TabPageMargins As New System.Drawing.Printing.Margins(0, 0, 0, 0)
         Public Event SelectedTabChanged As SelectedTabChangedEventHandler
 
         Public Shadows Property SelectedTab As UltraTab

@@ -236,6 +236,13 @@ Namespace Infragistics.Win
     Public Class ValueListItemsCollection
         Inherits System.Collections.ObjectModel.Collection(Of ValueListItem)
         Friend Changed As Action
+        Private _list As ValueList
+        Public ReadOnly Property ValueList As ValueList
+            Get
+                If _list Is Nothing Then _list = New ValueList(Me)
+                Return _list
+            End Get
+        End Property
         Protected Overrides Sub InsertItem(index As Integer, item As ValueListItem)
             MyBase.InsertItem(index, item)
             Changed?.Invoke()
@@ -266,9 +273,34 @@ Namespace Infragistics.Win
         Public Sub New(key As String)
             Me.Key = key
         End Sub
+        Friend Sub New(items As ValueListItemsCollection)
+            ValueListItems = items
+        End Sub
         Public Property Key As String
         Public Property SortStyle As ValueListSortStyle
-        Public ReadOnly Property ValueListItems As New ValueListItemsCollection
+        Public ReadOnly Property ValueListItems As ValueListItemsCollection = New ValueListItemsCollection
+        Public Function FindByDataValue(dataValue As Object) As ValueListItem
+            Return ValueListItems.FirstOrDefault(Function(i) Equals(i.DataValue, dataValue))
+        End Function
+    End Class
+
+    ''' <summary>Check box glyph images; the check boxes keep the standard glyphs.</summary>
+    Public Class CheckBoxImageGlyphInfo
+        Public Sub New(image As Bitmap, description As String)
+            Me.Image = image
+            Me.Description = description
+        End Sub
+        Public ReadOnly Property Image As Bitmap
+        Public ReadOnly Property Description As String
+    End Class
+
+    Public Class TextOrientationInfo
+        Public Sub New(degrees As Integer, flowDirection As TextFlowDirection)
+            Me.Degrees = degrees
+            Me.FlowDirection = flowDirection
+        End Sub
+        Public ReadOnly Property Degrees As Integer
+        Public ReadOnly Property FlowDirection As TextFlowDirection
     End Class
 
     ''' <summary>A rectangle of a control, as the vendor's UI element tree gives it.</summary>
@@ -279,6 +311,15 @@ Namespace Infragistics.Win
             Me.Rect = rect
             _context = context
         End Sub
+        Public ReadOnly Property ChildElements As New List(Of UIElement)
+        ''' <summary>The first element under this one that is of <paramref name="type"/>.</summary>
+        Public Function GetDescendant(type As Type) As UIElement
+            For Each c In ChildElements
+                Dim d = If(type.IsInstanceOfType(c), c, c.GetDescendant(type))
+                If d IsNot Nothing Then Return d
+            Next
+            Return Nothing
+        End Function
         ''' <summary>The object the element shows, where it is of <paramref name="type"/>.</summary>
         Public Function GetContext(type As Type, Optional resolve As Boolean = False) As Object
             Return If(type.IsInstanceOfType(_context), _context, Nothing)

@@ -492,12 +492,42 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return New UltraGridRow(_grid, _grid.BaseRows(index))
             End Get
         End Property
-        Public Function GetEnumerator() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
-            Return _grid.BaseRows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) New UltraGridRow(_grid, r)).GetEnumerator()
+        Public Function GetEnumerator() As RowEnumerator
+            Return New RowEnumerator(_grid.BaseRows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) New UltraGridRow(_grid, r)).GetEnumerator())
         End Function
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+        Private Function GetEnumerator1() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
             Return GetEnumerator()
         End Function
+        Private Function GetEnumerator2() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Class RowEnumerator
+        Implements IEnumerator(Of UltraGridRow)
+        Private ReadOnly _e As IEnumerator(Of UltraGridRow)
+        Friend Sub New(e As IEnumerator(Of UltraGridRow))
+            _e = e
+        End Sub
+        Public ReadOnly Property Current As UltraGridRow Implements IEnumerator(Of UltraGridRow).Current
+            Get
+                Return _e.Current
+            End Get
+        End Property
+        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
+            Get
+                Return _e.Current
+            End Get
+        End Property
+        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+            Return _e.MoveNext()
+        End Function
+        Public Sub Reset() Implements IEnumerator.Reset
+            _e.Reset()
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _e.Dispose()
+        End Sub
     End Class
 
     Public Class SelectedRowsCollection
@@ -693,22 +723,92 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
     End Class
 
-    ''' <summary>A drop-down list over the rows of its data source.</summary>
+    ''' <summary>A text box whose drop-down is a grid over the data source; picking a row selects it.</summary>
     Public Class UltraCombo
-        Inherits ComboBox
+        Inherits UserControl
+        Friend ReadOnly Grid As New UltraGrid With {.BindingContext = New BindingContext(), .MultiSelect = False}
+        Private ReadOnly _text As New TextBox With {.ReadOnly = True, .Dock = DockStyle.Fill}
+        Private ReadOnly _drop As New ToolStripDropDown
+        Private _selected As UltraGridRow
         Public Sub New()
-            DisplayLayout = New UltraGridLayout
+            Dim host As New ToolStripControlHost(Grid) With {.AutoSize = False}
+            _drop.Items.Add(host)
+            Dim button As New Button With {.Dock = DockStyle.Right, .Width = 20, .Text = "v"}
+            AddHandler button.Click, Sub()
+                                         host.Size = New Size(Math.Max(Width, 200), 200)
+                                         _drop.Show(Me, 0, Height)
+                                     End Sub
+            AddHandler Grid.CellClick, Sub(o, e)
+                                           If e.RowIndex < 0 Then Return
+                                           SelectedRow = Grid.Rows(e.RowIndex)
+                                           _drop.Close()
+                                       End Sub
+            Controls.Add(_text)
+            Controls.Add(button)
+            Height = _text.PreferredHeight
         End Sub
-        Public ReadOnly Property DisplayLayout As UltraGridLayout
-        Public Property DropDownStyle2 As UltraComboStyle
-        Public Property Appearance As New Appearance
-        Public Property UseAppStyling As Boolean = True
-        Public Property Value As Object
+        Public Property DataSource As Object
             Get
-                Return SelectedValue
+                Return Grid.DataSource
             End Get
             Set(v As Object)
-                SelectedValue = v
+                Grid.DataSource = v
+            End Set
+        End Property
+        Public Property DataMember As String
+            Get
+                Return Grid.DataMember
+            End Get
+            Set(v As String)
+                Grid.DataMember = v
+            End Set
+        End Property
+        Public Property DisplayMember As String
+        Public Property ValueMember As String
+        Public Property DropDownStyle As UltraComboStyle
+        Public Property Appearance As New Appearance
+        Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+            Get
+                Return Grid.DisplayLayout
+            End Get
+        End Property
+        Public ReadOnly Property Rows As RowsCollection
+            Get
+                Return Grid.Rows
+            End Get
+        End Property
+        Public Property ActiveRow As UltraGridRow
+            Get
+                Return Grid.ActiveRow
+            End Get
+            Set(v As UltraGridRow)
+                Grid.ActiveRow = v
+            End Set
+        End Property
+        Public Event RowSelected As EventHandler
+        Public Event ValueChanged As EventHandler
+        ''' <summary>The picked row; the box shows its display member (or first column).</summary>
+        Public Property SelectedRow As UltraGridRow
+            Get
+                Return _selected
+            End Get
+            Set(v As UltraGridRow)
+                _selected = v
+                If v IsNot Nothing Then Grid.ActiveRow = v
+                Dim key = If(DisplayMember, Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault()?.Name)
+                _text.Text = If(v Is Nothing OrElse key Is Nothing, "", Convert.ToString(v.Cells(key).Value))
+                RaiseEvent RowSelected(Me, EventArgs.Empty)
+                RaiseEvent ValueChanged(Me, EventArgs.Empty)
+            End Set
+        End Property
+        Public Property Value As Object
+            Get
+                Return If(_selected Is Nothing OrElse ValueMember Is Nothing, _selected?.ListObject, _selected.Cells(ValueMember).Value)
+            End Get
+            Set(v As Object)
+                SelectedRow = Rows.FirstOrDefault(Function(r) Equals(If(ValueMember Is Nothing, r.ListObject, r.Cells(ValueMember).Value), v))
             End Set
         End Property
     End Class

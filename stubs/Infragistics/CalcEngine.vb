@@ -1,9 +1,9 @@
 ' Stand-in for the control vendor's calc manager and calc engine (Infragistics.Win.UltraWinCalcManager,
 ' Infragistics.Win.CalcEngine): named references are put into the formula as literals and the
-' formula is evaluated by ClosedXML's Excel formula engine.
+' formula is evaluated by NPOI's Excel formula engine in a scratch cell.
 Imports System.Globalization
 Imports System.Text.RegularExpressions
-Imports ClosedXML.Excel
+Imports NPOI.SS.UserModel
 
 Namespace Infragistics.Win.CalcEngine
     Public Class UltraCalcErrorValue
@@ -79,6 +79,7 @@ Namespace Infragistics.Win.UltraWinCalcManager
     Public Class UltraCalcManager
         Inherits Component
         Public ReadOnly Property NamedReferences As New NamedReferencesCollection
+        Private ReadOnly _cell As ICell = New NPOI.XSSF.UserModel.XSSFWorkbook().CreateSheet().CreateRow(0).CreateCell(0)
 
         ''' <summary>References are read when a formula is calculated, so there is nothing to wait for.</summary>
         Public Sub ReCalc(millisecondsTimeout As Integer)
@@ -92,15 +93,15 @@ Namespace Infragistics.Win.UltraWinCalcManager
                                                                    If Not NamedReferences.Contains(m.Groups(1).Value) Then missing = m.Groups(1).Value : Return "0"
                                                                    Return Literal(NamedReferences(m.Groups(1).Value).Formula)
                                                                End Function)
-            Dim v = XLWorkbook.EvaluateExpr(text)
             If missing IsNot Nothing Then Return New CalcEngine.UltraCalcValue(New CalcEngine.UltraCalcErrorValue("#REF! " & missing))
-            Select Case v.Type
-                Case XLDataType.Blank : Return New CalcEngine.UltraCalcValue(Nothing)
-                Case XLDataType.Boolean : Return New CalcEngine.UltraCalcValue(v.GetBoolean())
-                Case XLDataType.Number : Return New CalcEngine.UltraCalcValue(v.GetNumber())
-                Case XLDataType.DateTime : Return New CalcEngine.UltraCalcValue(v.GetDateTime())
-                Case XLDataType.Error : Return New CalcEngine.UltraCalcValue(New CalcEngine.UltraCalcErrorValue(v.ToString()))
-                Case Else : Return New CalcEngine.UltraCalcValue(v.ToString(CultureInfo.InvariantCulture))
+            _cell.SetCellFormula(text)
+            Dim v = _cell.Sheet.Workbook.GetCreationHelper().CreateFormulaEvaluator().Evaluate(_cell)
+            Select Case v?.CellType
+                Case Nothing, CellType.Blank : Return New CalcEngine.UltraCalcValue(Nothing)
+                Case CellType.Boolean : Return New CalcEngine.UltraCalcValue(v.BooleanValue)
+                Case CellType.Numeric : Return New CalcEngine.UltraCalcValue(v.NumberValue)
+                Case CellType.Error : Return New CalcEngine.UltraCalcValue(New CalcEngine.UltraCalcErrorValue(FormulaError.ForInt(v.ErrorValue).String))
+                Case Else : Return New CalcEngine.UltraCalcValue(v.StringValue)
             End Select
         End Function
 

@@ -1,8 +1,10 @@
 ' Stand-in for the control vendor's Excel document classes (Infragistics.Documents.Excel):
-' workbooks, sheets, rows and cells, read and written by ClosedXML (.xlsx/.xlsm/.xltx/.xltm).
+' workbooks, sheets, rows and cells, read and written by NPOI (.xls and .xlsx/.xlsm/.xltx).
 ' Row and cell indexes are zero-based, as the callers use them.
 Imports System.IO
-Imports ClosedXML.Excel
+Imports NPOI.SS.UserModel
+Imports NPOI.HSSF.UserModel
+Imports NPOI.XSSF.UserModel
 
 Namespace Infragistics.Documents.Excel
     Public Enum WorkbookFormat
@@ -21,41 +23,53 @@ Namespace Infragistics.Documents.Excel
     End Enum
 
     Public Class Workbook
-        Friend ReadOnly X As XLWorkbook
+        Friend ReadOnly X As IWorkbook
         Public ReadOnly Property Worksheets As WorksheetCollection
         Public ReadOnly Property CurrentFormat As WorkbookFormat
 
-        Private Sub New(x As XLWorkbook, format As WorkbookFormat)
+        Private Sub New(x As IWorkbook, format As WorkbookFormat)
             Me.X = x
             CurrentFormat = format
             Worksheets = New WorksheetCollection(Me)
         End Sub
         Public Sub New()
-            Me.New(New XLWorkbook(), WorkbookFormat.Excel2007)
+            Me.New(New XSSFWorkbook(), WorkbookFormat.Excel2007)
         End Sub
 
         Public Shared Function Load(stream As Stream, Optional options As Object = Nothing) As Workbook
-            Return New Workbook(New XLWorkbook(stream), WorkbookFormat.Excel2007)
+            Dim wb = WorkbookFactory.Create(stream)
+            Return New Workbook(wb, If(TypeOf wb Is HSSFWorkbook, WorkbookFormat.Excel97To2003, WorkbookFormat.Excel2007))
         End Function
+        ''' <summary>Reads the whole file first, so the file can be saved over afterwards.</summary>
         Public Shared Function Load(fileName As String, Optional options As Object = Nothing) As Workbook
+            Dim wb = WorkbookFactory.Create(New MemoryStream(File.ReadAllBytes(fileName)))
             Dim f As WorkbookFormat
             Select Case Path.GetExtension(fileName).ToLowerInvariant()
+                Case ".xls" : f = WorkbookFormat.Excel97To2003
+                Case ".xlt" : f = WorkbookFormat.Excel97To2003Template
                 Case ".xltx" : f = WorkbookFormat.Excel2007Template
                 Case ".xlsm" : f = WorkbookFormat.Excel2007MacroEnabled
                 Case ".xltm" : f = WorkbookFormat.Excel2007MacroEnabledTemplate
-                Case Else : f = WorkbookFormat.Excel2007
+                Case Else : f = If(TypeOf wb Is HSSFWorkbook, WorkbookFormat.Excel97To2003, WorkbookFormat.Excel2007)
             End Select
-            Return New Workbook(New XLWorkbook(fileName), f)
+            Return New Workbook(wb, f)
         End Function
         Public Sub SetCurrentFormat(format As WorkbookFormat)
             _CurrentFormat = format
         End Sub
         Public Sub Save(fileName As String, Optional options As Object = Nothing)
-            X.SaveAs(fileName)
+            Using s = File.Create(fileName)
+                X.Write(s)
+            End Using
         End Sub
         Public Sub Save(stream As Stream, Optional options As Object = Nothing)
-            X.SaveAs(stream)
+            X.Write(stream, True)
         End Sub
+        Friend ReadOnly Property Is1904 As Boolean
+            Get
+                Return If(TypeOf X Is XSSFWorkbook, DirectCast(X, XSSFWorkbook).IsDate1904(), DirectCast(X, HSSFWorkbook).InternalWorkbook.IsUsing1904DateWindowing)
+            End Get
+        End Property
     End Class
 
     Public Class WorksheetCollection
@@ -66,27 +80,28 @@ Namespace Infragistics.Documents.Excel
         End Sub
         Public ReadOnly Property Count As Integer
             Get
-                Return _wb.X.Worksheets.Count
+                Return _wb.X.NumberOfSheets
             End Get
         End Property
         Default Public ReadOnly Property Item(name As String) As Worksheet
             Get
-                Return New Worksheet(_wb, _wb.X.Worksheet(name))
+                If Not Exists(name) Then Throw New KeyNotFoundException(name)
+                Return New Worksheet(_wb, _wb.X.GetSheet(name))
             End Get
         End Property
         Default Public ReadOnly Property Item(index As Integer) As Worksheet
             Get
-                Return New Worksheet(_wb, _wb.X.Worksheet(index + 1))
+                Return New Worksheet(_wb, _wb.X.GetSheetAt(index))
             End Get
         End Property
         Public Function Exists(name As String) As Boolean
-            Return _wb.X.Worksheets.Contains(name)
+            Return _wb.X.GetSheetIndex(name) >= 0
         End Function
         Public Function Add(name As String) As Worksheet
-            Return New Worksheet(_wb, _wb.X.Worksheets.Add(name))
+            Return New Worksheet(_wb, _wb.X.CreateSheet(name))
         End Function
         Public Function GetEnumerator() As IEnumerator(Of Worksheet) Implements IEnumerable(Of Worksheet).GetEnumerator
-            Return _wb.X.Worksheets.Select(Function(s) New Worksheet(_wb, s)).GetEnumerator()
+            Return Enumerable.Range(0, Count).Select(Function(i) Me(i)).GetEnumerator()
         End Function
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
@@ -94,26 +109,32 @@ Namespace Infragistics.Documents.Excel
     End Class
 
     Public Class Worksheet
-        Friend ReadOnly X As IXLWorksheet
+        Friend ReadOnly X As ISheet
         Public ReadOnly Property Workbook As Workbook
         Public ReadOnly Property Rows As WorksheetRowCollection
-        Friend Sub New(wb As Workbook, x As IXLWorksheet)
+        Friend Sub New(wb As Workbook, x As ISheet)
             Workbook = wb
             Me.X = x
             Rows = New WorksheetRowCollection(Me)
         End Sub
         Public Property Name As String
             Get
-                Return X.Name
+                Return X.SheetName
             End Get
             Set(value As String)
-                X.Name = value
+                Workbook.X.SetSheetName(Workbook.X.GetSheetIndex(X), value)
             End Set
         End Property
         ''' <summary>The sheet's pictures.</summary>
         Public ReadOnly Property Shapes As IEnumerable(Of WorksheetShape)
             Get
-                Return X.Pictures.Select(Function(p) CType(New WorksheetImage(p), WorksheetShape)).ToList()
+                Dim data As IEnumerable(Of IPictureData)
+                If TypeOf X Is XSSFSheet Then
+                    data = If(DirectCast(X, XSSFSheet).GetDrawingPatriarch()?.GetShapes().OfType(Of XSSFPicture).Select(Function(p) CType(p.PictureData, IPictureData)), Enumerable.Empty(Of IPictureData))
+                Else
+                    data = If(TryCast(DirectCast(X, HSSFSheet).DrawingPatriarch, HSSFPatriarch)?.Children.OfType(Of HSSFPicture).Select(Function(p) CType(p.PictureData, IPictureData)), Enumerable.Empty(Of IPictureData))
+                End If
+                Return data.Select(Function(d) CType(New WorksheetImage(d.Data), WorksheetShape)).ToList()
             End Get
         End Property
     End Class
@@ -131,7 +152,8 @@ Namespace Infragistics.Documents.Excel
         End Property
         ''' <summary>The rows that hold something, in order.</summary>
         Public Function GetEnumerator() As IEnumerator(Of WorksheetRow) Implements IEnumerable(Of WorksheetRow).GetEnumerator
-            Return _ws.X.RowsUsed().Select(Function(r) New WorksheetRow(_ws, r.RowNumber() - 1)).GetEnumerator()
+            Dim s = _ws.X
+            Return Enumerable.Range(s.FirstRowNum, Math.Max(0, s.LastRowNum - s.FirstRowNum + 1)).Where(Function(i) s.GetRow(i) IsNot Nothing).Select(Function(i) New WorksheetRow(_ws, i)).GetEnumerator()
         End Function
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
@@ -165,7 +187,7 @@ Namespace Infragistics.Documents.Excel
         End Sub
         Default Public ReadOnly Property Item(column As Integer) As WorksheetCell
             Get
-                Return New WorksheetCell(_r.Worksheet, _r.Worksheet.X.Cell(_r.Index + 1, column + 1))
+                Return New WorksheetCell(_r.Worksheet, _r.Index, column)
             End Get
         End Property
     End Class
@@ -175,65 +197,78 @@ Namespace Infragistics.Documents.Excel
     End Class
 
     Public Class WorksheetCell
-        Private ReadOnly _c As IXLCell
         Public ReadOnly Property Worksheet As Worksheet
-        Friend Sub New(ws As Worksheet, c As IXLCell)
-            Worksheet = ws
-            _c = c
-        End Sub
         Public ReadOnly Property RowIndex As Integer
-            Get
-                Return _c.Address.RowNumber - 1
-            End Get
-        End Property
         Public ReadOnly Property ColumnIndex As Integer
+        Friend Sub New(ws As Worksheet, row As Integer, column As Integer)
+            Worksheet = ws
+            RowIndex = row
+            ColumnIndex = column
+        End Sub
+        ''' <summary>The cell, or Nothing where the sheet holds none.</summary>
+        Private ReadOnly Property C As ICell
             Get
-                Return _c.Address.ColumnNumber - 1
+                Return Worksheet.X.GetRow(RowIndex)?.GetCell(ColumnIndex)
             End Get
         End Property
-        ''' <summary>Nothing for an empty cell, else a Double, String, Boolean or Date.</summary>
+        ''' <summary>Nothing for an empty cell, else a Double, String or Boolean (a formula gives its
+        ''' last result).</summary>
         Public Property Value As Object
             Get
-                Dim v = _c.Value
-                Select Case v.Type
-                    Case XLDataType.Blank : Return Nothing
-                    Case XLDataType.Number : Return v.GetNumber()
-                    Case XLDataType.Boolean : Return v.GetBoolean()
-                    Case XLDataType.DateTime : Return v.GetDateTime()
-                    Case XLDataType.TimeSpan : Return v.GetTimeSpan()
-                    Case Else : Return v.ToString()
+                Dim cell = C
+                If cell Is Nothing Then Return Nothing
+                Dim t = If(cell.CellType = CellType.Formula, cell.CachedFormulaResultType, cell.CellType)
+                Select Case t
+                    Case CellType.Numeric : Return cell.NumericCellValue
+                    Case CellType.String : Return If(cell.StringCellValue = "", Nothing, cell.StringCellValue)
+                    Case CellType.Boolean : Return cell.BooleanCellValue
+                    Case CellType.Error : Return FormulaError.ForInt(cell.ErrorCellValue).String
+                    Case Else : Return Nothing
                 End Select
             End Get
-            Set(value As Object)
-                _c.Value = XLCellValue.FromObject(value)
+            Set(v As Object)
+                Dim row = If(Worksheet.X.GetRow(RowIndex), Worksheet.X.CreateRow(RowIndex))
+                Dim cell = If(row.GetCell(ColumnIndex), row.CreateCell(ColumnIndex))
+                If v Is Nothing Then
+                    cell.SetBlank()
+                ElseIf TypeOf v Is Boolean Then
+                    cell.SetCellValue(CBool(v))
+                ElseIf TypeOf v Is Date Then
+                    cell.SetCellValue(CDate(v))
+                ElseIf TypeOf v Is String OrElse Not IsNumeric(v) Then
+                    cell.SetCellValue(Convert.ToString(v))
+                Else
+                    cell.SetCellValue(Convert.ToDouble(v))
+                End If
             End Set
         End Property
         ''' <summary>Nothing where the cell has no comment.</summary>
         Public ReadOnly Property Comment As WorksheetCellComment
             Get
-                If Not _c.HasComment Then Return Nothing
-                Return New WorksheetCellComment With {.Text = _c.GetComment().Text}
+                Dim cm = C?.CellComment
+                Return If(cm Is Nothing, Nothing, New WorksheetCellComment With {.Text = cm.String.String})
             End Get
         End Property
+        ''' <summary>The value as the cell shows it.</summary>
         Public Function GetText() As String
-            Return _c.GetFormattedString()
+            Return New DataFormatter().FormatCellValue(C, Worksheet.Workbook.X.GetCreationHelper().CreateFormulaEvaluator())
         End Function
         Public ReadOnly Property HasCellFormat As Boolean
             Get
-                Return _c.Style.Fill.PatternType <> XLFillPatternValues.None
+                Return C IsNot Nothing AndAlso C.CellStyle.FillPattern <> FillPattern.NoFill
             End Get
         End Property
         Public ReadOnly Property CellFormat As WorksheetCellFormat
             Get
-                Return New WorksheetCellFormat(_c.Style.Fill)
+                Return New WorksheetCellFormat(C.CellStyle)
             End Get
         End Property
     End Class
 
     Public Class WorksheetCellFormat
         Public ReadOnly Property Fill As CellFill
-        Friend Sub New(f As IXLFill)
-            Fill = New CellFillPattern(f)
+        Friend Sub New(style As ICellStyle)
+            Fill = New CellFillPattern(style)
         End Sub
     End Class
 
@@ -242,15 +277,15 @@ Namespace Infragistics.Documents.Excel
 
     Public Class CellFillPattern
         Inherits CellFill
-        Private ReadOnly _f As IXLFill
-        Friend Sub New(f As IXLFill)
-            _f = f
+        Private ReadOnly _s As ICellStyle
+        Friend Sub New(style As ICellStyle)
+            _s = style
         End Sub
         Public ReadOnly Property PatternStyle As FillPatternStyle
             Get
-                Select Case _f.PatternType
-                    Case XLFillPatternValues.None : Return FillPatternStyle.None
-                    Case XLFillPatternValues.Solid : Return FillPatternStyle.Solid
+                Select Case _s.FillPattern
+                    Case FillPattern.NoFill : Return FillPatternStyle.None
+                    Case FillPattern.SolidForeground : Return FillPatternStyle.Solid
                     Case Else : Return FillPatternStyle.Other
                 End Select
             End Get
@@ -258,19 +293,25 @@ Namespace Infragistics.Documents.Excel
         ''' <summary>The colour a solid fill shows.</summary>
         Public ReadOnly Property BackgroundColorInfo As WorkbookColorInfo
             Get
-                Return New WorkbookColorInfo(_f.BackgroundColor)
+                Return New WorkbookColorInfo(_s)
             End Get
         End Property
     End Class
 
     Public Class WorkbookColorInfo
-        Private ReadOnly _c As XLColor
-        Friend Sub New(c As XLColor)
-            _c = c
+        Private ReadOnly _s As ICellStyle
+        Friend Sub New(style As ICellStyle)
+            _s = style
         End Sub
         Public Function GetResolvedColor(workbook As Workbook) As Color
-            If _c.ColorType = XLColorType.Theme Then Return workbook.X.Theme.ResolveThemeColor(_c.ThemeColor).Color
-            Return _c.Color
+            Dim rgb As Byte()
+            If TypeOf _s Is XSSFCellStyle Then
+                rgb = DirectCast(_s, XSSFCellStyle).FillForegroundXSSFColor?.RGBWithTint
+            Else
+                rgb = DirectCast(workbook.X, HSSFWorkbook).GetCustomPalette().GetColor(_s.FillForegroundColor)?.RGB
+            End If
+            If rgb Is Nothing OrElse rgb.Length < 3 Then Return Color.Transparent
+            Return Color.FromArgb(rgb(rgb.Length - 3), rgb(rgb.Length - 2), rgb(rgb.Length - 1))
         End Function
     End Class
 
@@ -279,14 +320,13 @@ Namespace Infragistics.Documents.Excel
 
     Public Class WorksheetImage
         Inherits WorksheetShape
-        Private ReadOnly _p As Drawings.IXLPicture
-        Friend Sub New(p As Drawings.IXLPicture)
-            _p = p
+        Private ReadOnly _data As Byte()
+        Friend Sub New(data As Byte())
+            _data = data
         End Sub
         Public ReadOnly Property Image As Image
             Get
-                _p.ImageStream.Position = 0
-                Return Image.FromStream(_p.ImageStream)
+                Return Image.FromStream(New MemoryStream(_data))
             End Get
         End Property
     End Class
@@ -297,10 +337,8 @@ Namespace Infragistics.Documents.Excel.CalcEngine
         ''' <summary>The date an Excel serial day number stands for in the workbook's date system;
         ''' Nothing where it stands for none.</summary>
         Public Shared Function ExcelDateToDateTime(workbook As Workbook, excelDate As Double) As Date?
-            If excelDate < 0 OrElse excelDate >= 2958466 Then Return Nothing
-            If workbook IsNot Nothing AndAlso workbook.X.Use1904DateSystem Then Return New Date(1904, 1, 1).AddDays(excelDate)
-            ' Excel counts a 29 February 1900 that never was.
-            Return Date.FromOADate(If(excelDate < 61, excelDate + 1, excelDate))
+            If Not DateUtil.IsValidExcelDate(excelDate) Then Return Nothing
+            Return DateUtil.GetJavaDate(excelDate, workbook IsNot Nothing AndAlso workbook.Is1904)
         End Function
     End Class
 End Namespace

@@ -129,11 +129,6 @@ Namespace Infragistics.Win.UltraWinDock
         Public Overridable Sub Activate()
             Closed = False
         End Sub
-        ''' <summary>Moves the pane into <paramref name="group"/>.</summary>
-        Public Sub Reposition(group As DockableGroupPane, index As Integer)
-            Parent?.Panes.Remove(Me)
-            group.Panes.Insert(Math.Min(index, group.Panes.Count), Me)
-        End Sub
         Friend MustOverride Function Build() As Control
     End Class
 
@@ -173,7 +168,6 @@ Namespace Infragistics.Win.UltraWinDock
         Public ReadOnly Property Panes As DockablePanesCollection
         Public Property ChildPaneStyle As ChildPaneStyle
         Public ReadOnly Property GroupSettings As New GroupSettings
-        Public Property SelectedTabIndex As Integer
 
         ''' <summary>The group's visible panes in tabs or split one after another.</summary>
         Friend Overrides Function Build() As Control
@@ -310,11 +304,6 @@ Namespace Infragistics.Win.UltraWinDock
                 Return Me.First(Function(p) p.Key = key)
             End Get
         End Property
-        Default Public Overloads ReadOnly Property Item(control As Control) As DockableControlPane
-            Get
-                Return Me.FirstOrDefault(Function(p) p.Control Is control)
-            End Get
-        End Property
         Public Function Exists(key As String) As Boolean
             Return Me.Any(Function(p) p.Key = key)
         End Function
@@ -355,7 +344,6 @@ Namespace Infragistics.Win.UltraWinDock
         Public ReadOnly Property DockAreas As DockAreasCollection
         Public ReadOnly Property ControlPanes As ControlPanesCollection
         Public ReadOnly Property DefaultPaneSettings As New PaneSettings
-        Public ReadOnly Property DefaultGroupSettings As New GroupSettings
         Public ReadOnly Property NavigatorSettings As New NavigatorSettings
         Public Property BorderStyle As UIElementBorderStyle
         Public Property DragIndicatorStyle As DragIndicatorStyle
@@ -375,10 +363,6 @@ Namespace Infragistics.Win.UltraWinDock
                 Changed()
             End Set
         End Property
-
-        Public Function PaneFromControl(control As Control) As DockableControlPane
-            Return ControlPanes(control)
-        End Function
 
         ''' <summary>Takes the panes back out of their areas and removes the areas.</summary>
         Public Sub ResetLayout()

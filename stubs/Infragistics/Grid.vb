@@ -190,7 +190,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property ValueList As Object
         Public Property RowLayoutColumnInfo As New RowLayoutColumnInfo
         Public Property AllowRowSummaries As AllowRowSummaries
-        Public Property MaxWidth As Integer
         Public Property MinWidth As Integer
         Public Property Hidden As Boolean
             Get
@@ -239,12 +238,10 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub New(key As String, type As SummaryType, valueList As Object, sourceColumn As String, sourceIndex As Integer, sourceBand As Boolean, bandKey As String, bandIndex As Integer, position As SummaryPosition, positionColumn As String, positionIndex As Integer, positionBand As Boolean)
             Me.Key = key
             SummaryType = type
-            SourceColumnKey = sourceColumn
             SummaryPosition = position
         End Sub
         Public Property Key As String
         Public Property SummaryType As SummaryType
-        Public Property SourceColumnKey As String
         Public Property SummaryPosition As SummaryPosition
         Public Property DisplayFormat As String
         Public Property Appearance As New Appearance
@@ -260,8 +257,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property HeaderAppearance As New Appearance
         Public Property RowAppearance As New Appearance
         Public Property TemplateAddRowAppearance As New Appearance
-        Public Property SelectedRowAppearance As New Appearance
-        Public Property RowSelectorAppearance As New Appearance
         Public Property AllowRowFiltering As DefaultableBoolean
         Public Property AllowUpdate As DefaultableBoolean
         Public Property AllowDelete As DefaultableBoolean
@@ -269,7 +264,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property AllowColMoving As AllowColMoving
         Public Property AllowColSwapping As AllowColSwapping
         Public Property AllowColSizing As AllowColSizing
-        Public Property AllowGroupBy As DefaultableBoolean
         Public Property AllowRowSummaries As AllowRowSummaries
         Public Property BorderStyleCell As UIElementBorderStyle
         Public Property BorderStyleRow As UIElementBorderStyle
@@ -284,10 +278,8 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property SelectTypeCell As SelectType
         Public Property SelectTypeCol As SelectType
         Public Property SummaryDisplayArea As SummaryDisplayAreas
-        Public Property DefaultRowHeight As Integer
         Public Property RowSpacingBefore As Integer
         Public Property RowSpacingAfter As Integer
-        Public Property MinRowHeight As Integer
     End Class
 
     Public Class UltraGridBand
@@ -338,7 +330,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public ReadOnly Property Override As New UltraGridOverride
         Public ReadOnly Property GroupByBox As New GroupByBox
         Public ReadOnly Property EmptyRowSettings As New EmptyRowSettings
-        Public ReadOnly Property ValueLists As New List(Of ValueList)
         Public Property Appearance As New Appearance
         Public Property BorderStyle As UIElementBorderStyle
         Public Property CaptionVisible As DefaultableBoolean
@@ -348,7 +339,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property ScrollStyle As ScrollStyle
         Public Property ViewStyleBand As ViewStyleBand
         Public Property ViewStyle As ViewStyle
-        Public Property InterBandSpacing As Integer
         Public Property AutoFitStyle As AutoFitStyle
         ''' <summary>Band settings as the designer writes them.</summary>
         Public ReadOnly Property BandsSerializer As BandsCollection
@@ -563,31 +553,14 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.Row = row
         End Sub
         Public ReadOnly Property Row As UltraGridRow
-        Public ReadOnly Property ReInitialize As Boolean
     End Class
     Public Class AfterSelectChangeEventArgs
         Inherits EventArgs
         Public ReadOnly Property Type As Type = GetType(UltraGridRow)
     End Class
-    Public Class CellEventArgs
-        Inherits EventArgs
-        Public Sub New(cell As UltraGridCell)
-            Me.Cell = cell
-        End Sub
-        Public ReadOnly Property Cell As UltraGridCell
-    End Class
-    Public Class DoubleClickRowEventArgs
-        Inherits EventArgs
-        Public Sub New(row As UltraGridRow)
-            Me.Row = row
-        End Sub
-        Public ReadOnly Property Row As UltraGridRow
-    End Class
     Public Delegate Sub InitializeLayoutEventHandler(sender As Object, e As InitializeLayoutEventArgs)
     Public Delegate Sub InitializeRowEventHandler(sender As Object, e As InitializeRowEventArgs)
     Public Delegate Sub AfterSelectChangeEventHandler(sender As Object, e As AfterSelectChangeEventArgs)
-    Public Delegate Sub CellEventHandler(sender As Object, e As CellEventArgs)
-    Public Delegate Sub DoubleClickRowEventHandler(sender As Object, e As DoubleClickRowEventArgs)
 
     Public Class UltraGrid
         Inherits DataGridView
@@ -612,13 +585,9 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property Text As String
-        Public Property SyncWithCurrencyManager As Boolean = True
         Public Event InitializeLayout As InitializeLayoutEventHandler
         Public Event InitializeRow As InitializeRowEventHandler
         Public Event AfterSelectChange As AfterSelectChangeEventHandler
-        Public Event ClickCell As CellEventHandler
-        Public Event AfterCellUpdate As CellEventHandler
-        Public Event DoubleClickRow As DoubleClickRowEventHandler
         Public Event SelectionDrag As CancelEventHandler
 
         Public Property ActiveRow As UltraGridRow
@@ -699,21 +668,6 @@ Namespace Infragistics.Win.UltraWinGrid
             RaiseEvent AfterSelectChange(Me, New AfterSelectChangeEventArgs())
         End Sub
 
-        Protected Overrides Sub OnCellClick(e As DataGridViewCellEventArgs)
-            MyBase.OnCellClick(e)
-            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent ClickCell(Me, New CellEventArgs(New UltraGridCell(New UltraGridRow(Me, MyBase.Rows(e.RowIndex)), Columns(e.ColumnIndex).Name)))
-        End Sub
-
-        Protected Overrides Sub OnCellValueChanged(e As DataGridViewCellEventArgs)
-            MyBase.OnCellValueChanged(e)
-            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent AfterCellUpdate(Me, New CellEventArgs(New UltraGridCell(New UltraGridRow(Me, MyBase.Rows(e.RowIndex)), Columns(e.ColumnIndex).Name)))
-        End Sub
-
-        Protected Overrides Sub OnCellDoubleClick(e As DataGridViewCellEventArgs)
-            MyBase.OnCellDoubleClick(e)
-            If e.RowIndex >= 0 Then RaiseEvent DoubleClickRow(Me, New DoubleClickRowEventArgs(New UltraGridRow(Me, MyBase.Rows(e.RowIndex))))
-        End Sub
-
         ''' <summary>Dragging with the left button over selected rows starts a selection drag.</summary>
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
             MyBase.OnMouseMove(e)
@@ -755,16 +709,6 @@ Namespace Infragistics.Win.UltraWinGrid
                 Grid.DataSource = v
             End Set
         End Property
-        Public Property DataMember As String
-            Get
-                Return Grid.DataMember
-            End Get
-            Set(v As String)
-                Grid.DataMember = v
-            End Set
-        End Property
-        Public Property DisplayMember As String
-        Public Property ValueMember As String
         Public Property DropDownStyle As UltraComboStyle
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
@@ -787,9 +731,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 Grid.ActiveRow = v
             End Set
         End Property
-        Public Event RowSelected As EventHandler
         Public Event ValueChanged As EventHandler
-        ''' <summary>The picked row; the box shows its display member (or first column).</summary>
+        ''' <summary>The picked row; the box shows its first column.</summary>
         Public Property SelectedRow As UltraGridRow
             Get
                 Return _selected
@@ -797,18 +740,17 @@ Namespace Infragistics.Win.UltraWinGrid
             Set(v As UltraGridRow)
                 _selected = v
                 If v IsNot Nothing Then Grid.ActiveRow = v
-                Dim key = If(DisplayMember, Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault()?.Name)
+                Dim key = Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault()?.Name
                 _text.Text = If(v Is Nothing OrElse key Is Nothing, "", Convert.ToString(v.Cells(key).Value))
-                RaiseEvent RowSelected(Me, EventArgs.Empty)
                 RaiseEvent ValueChanged(Me, EventArgs.Empty)
             End Set
         End Property
         Public Property Value As Object
             Get
-                Return If(_selected Is Nothing OrElse ValueMember Is Nothing, _selected?.ListObject, _selected.Cells(ValueMember).Value)
+                Return _selected?.ListObject
             End Get
             Set(v As Object)
-                SelectedRow = Rows.FirstOrDefault(Function(r) Equals(If(ValueMember Is Nothing, r.ListObject, r.Cells(ValueMember).Value), v))
+                SelectedRow = Rows.FirstOrDefault(Function(r) Equals(r.ListObject, v))
             End Set
         End Property
     End Class

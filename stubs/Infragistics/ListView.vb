@@ -140,7 +140,6 @@ Namespace Infragistics.Win.UltraWinListView
 
     Public Class UltraListViewItemSettings
         Public Property AllowEdit As DefaultableBoolean
-        Public Property HideSelection As DefaultableBoolean
         Public Property Appearance As New Appearance
     End Class
 

@@ -17,7 +17,6 @@ Namespace Infragistics.Win.Misc
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
-        Public Property BorderStyleOuter As UIElementBorderStyle
         Public Property ImageSize As Size
         Public Property WrapText As Boolean = True
         Protected Overrides Sub OnCreateControl()
@@ -35,8 +34,6 @@ Namespace Infragistics.Win.Misc
         Public Property ImageSize As Size
         Public Property UseHotTracking As DefaultableBoolean
         Public Property HotTrackAppearance As New Appearance
-        Public Property ShowFocusRect As Boolean
-        Public Property ShowOutline As Boolean
         Protected Overrides Sub OnCreateControl()
             MyBase.OnCreateControl()
             Appearance.ApplyTo(Me)
@@ -80,7 +77,6 @@ Namespace Infragistics.Win.FormattedLinkLabel
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
-        Public Property TreatValueAs As TreatValueAs
         Public Property HitTestNonText As Boolean
         Public ReadOnly Property ButtonsRight As UltraWinEditors.EditorButtonsCollection
         Public Event EditorButtonClick As UltraWinEditors.EditorButtonEventHandler
@@ -119,11 +115,6 @@ Namespace Infragistics.Win.FormattedLinkLabel
             End Set
         End Property
     End Class
-
-    Public Enum TreatValueAs
-        FormattedText
-        Text
-    End Enum
 End Namespace
 
 Namespace Infragistics.Win.UltraWinEditors
@@ -367,10 +358,11 @@ Namespace Infragistics.Win.UltraWinEditors
     End Enum
 
     Public Class TickmarkSettings
+        Public Property Extent As Integer
         Public Property Frequency As Integer
-        Public Property TickmarkLocation As TickmarkLocation
+        Public Property Location As TickmarkLocation
+        Public Property TrackOffset As Integer
         Public Property Visible As DefaultableBoolean
-        Public Property Appearance As New Appearance
     End Class
 
     Public Enum TrackClickAction
@@ -397,7 +389,6 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property StyleSetName As String
         Public Property ViewStyle As TrackBarViewStyle
         Public Property TickmarkSettingsMajor As New TickmarkSettings
-        Public Property TickmarkSettingsMinor As New TickmarkSettings
         Public Property MinValue As Integer
             Get
                 Return Minimum
@@ -575,7 +566,6 @@ Namespace Infragistics.Win.UltraMessageBox
         Public Property Style As MessageBoxStyle
         Public Property Buttons As MessageBoxButtons
         Public Property Icon As MessageBoxIcon
-        Public Property DefaultButton As MessageBoxDefaultButton
         Public Property Caption As String
         Public Property Header As String
         Public Property Text As String
@@ -588,7 +578,7 @@ Namespace Infragistics.Win.UltraMessageBox
         Public Property EnableSounds As DefaultableBoolean
         Public Function ShowMessageBox(info As UltraMessageBoxInfo) As DialogResult
             Dim text = String.Join(vbCrLf & vbCrLf, {info.Header, info.Text, info.Footer}.Where(Function(s) Not String.IsNullOrEmpty(s)))
-            Return MessageBox.Show(info.Owner, text, info.Caption, info.Buttons, info.Icon, info.DefaultButton)
+            Return MessageBox.Show(info.Owner, text, info.Caption, info.Buttons, info.Icon)
         End Function
     End Class
 End Namespace

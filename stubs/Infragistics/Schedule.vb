@@ -54,7 +54,6 @@ Namespace Infragistics.Win.UltraWinSchedule
     End Enum
 
     Public MustInherit Class DateTimeInterval
-        Public Property HeaderTextFormat As String
         Public Property LabelText As String
         ''' <summary>The start of the column after the one starting at <paramref name="d"/>.</summary>
         Friend MustOverride Function NextStart(d As Date) As Date
@@ -164,7 +163,6 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Property StartDateTimeMember As String
         Public Property EndDateTimeMember As String
         Public Property OwnerKeyMember As String
-        Public Property DataKeyMember As String
     End Class
 
     Public Class OwnersDataBinding
@@ -329,7 +327,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Dim n = PrimaryInterval.NextStart(s)
                 Dim r As New Rectangle(OwnerWidth + i * ColumnWidth, 0, ColumnWidth, HeaderHeight)
                 Dim header As New TimelineView.ColumnHeaderUIElement(Me, r, PrimaryInterval, New DateTimeRange(s, n))
-                Dim text As New TextUIElement(header, If(PrimaryInterval.HeaderTextFormat Is Nothing, s.ToShortDateString(), s.ToString(PrimaryInterval.HeaderTextFormat)))
+                Dim text As New TextUIElement(header, s.ToShortDateString())
                 header.ChildElements.Add(text)
                 CreationFilter?.AfterCreateChildElements(header)
                 g.DrawRectangle(SystemPens.ControlDark, r)

@@ -45,7 +45,6 @@ Namespace Infragistics.Win.UltraWinStatusBar
         Private _value As Integer, _min As Integer, _max As Integer = 100
         Public Property Style As UltraWinProgressBar.ProgressBarStyle
         Public Property Label As String
-        Public Property ShowLabel As Boolean
         Public Property Value As Integer
             Get
                 Return _value
@@ -276,18 +275,14 @@ Namespace Infragistics.Win.UltraWinStatusBar
         End Sub
         Public ReadOnly Property Panels As UltraStatusPanelsCollection
         Public Property Appearance As New Appearance
-        Public Property PanelAppearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property UseOsThemes As DefaultableBoolean
         Public Property ViewStyle As ViewStyle
         Public Property BorderStyle As UIElementBorderStyle
-        Public Property BorderStylePanel As UIElementBorderStyle
-        Public Property InterPanelSpacing As Integer
         Public Property WrapText As Boolean
         Public Property SizeGripVisible As DefaultableBoolean
         Public Event PanelClick As PanelClickEventHandler
-        Public Event PanelDoubleClick As PanelClickEventHandler
         Public Event ButtonClick As PanelEventHandler
 
         Friend Sub Build()
@@ -304,12 +299,6 @@ Namespace Infragistics.Win.UltraWinStatusBar
             If p.Style = PanelStyle.StateButton Then p.Checked = Not p.Checked
             RaiseEvent PanelClick(Me, New PanelClickEventArgs(p, MouseButtons.Left))
             If p.Style = PanelStyle.Button OrElse p.Style = PanelStyle.StateButton Then RaiseEvent ButtonClick(Me, New PanelEventArgs(p))
-        End Sub
-
-        Protected Overrides Sub OnMouseDoubleClick(e As MouseEventArgs)
-            MyBase.OnMouseDoubleClick(e)
-            Dim p = TryCast(GetItemAt(e.Location)?.Tag, UltraStatusPanel)
-            If p IsNot Nothing Then RaiseEvent PanelDoubleClick(Me, New PanelClickEventArgs(p, e.Button))
         End Sub
     End Class
 End Namespace

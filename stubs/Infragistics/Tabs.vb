@@ -110,20 +110,8 @@ Namespace Infragistics.Win.UltraWinTabControl
         End Sub
     End Class
 
-    Public Class SelectedTabChangedEventArgs
-        Inherits EventArgs
-        Public Sub New(tab As UltraTab, previous As UltraTab)
-            Me.Tab = tab
-            PreviousSelectedTab = previous
-        End Sub
-        Public ReadOnly Property Tab As UltraTab
-        Public ReadOnly Property PreviousSelectedTab As UltraTab
-    End Class
-    Public Delegate Sub SelectedTabChangedEventHandler(sender As Object, e As SelectedTabChangedEventArgs)
-
     Public Class UltraTabControl
         Inherits TabControl
-        Private _previous As UltraTab
         Public Sub New()
             Tabs = New UltraTabsCollection(Me)
         End Sub
@@ -134,7 +122,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Property StyleSetName As String
         Public Property Style As UltraTabControlStyle
         Public ReadOnly Property TabPageMargins As New System.Drawing.Printing.Margins(0, 0, 0, 0)
-        Public Event SelectedTabChanged As SelectedTabChangedEventHandler
 
         Public Shadows Property SelectedTab As UltraTab
             Get
@@ -153,15 +140,6 @@ Namespace Infragistics.Win.UltraWinTabControl
             TabPages.Clear()
             TabPages.AddRange(wanted.ToArray())
             If sel IsNot Nothing AndAlso wanted.Contains(sel) Then MyBase.SelectedTab = sel
-        End Sub
-
-        Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
-            MyBase.OnSelectedIndexChanged(e)
-            Dim t = SelectedTab
-            If t Is _previous Then Return
-            Dim p = _previous
-            _previous = t
-            RaiseEvent SelectedTabChanged(Me, New SelectedTabChangedEventArgs(t, p))
         End Sub
 
         Protected Overrides Function CreateControlsInstance() As Control.ControlCollection

@@ -17,7 +17,6 @@ Namespace Infragistics.Win
     Public Class UltraComponentControlManagerBase
         Inherits Component
         Public Event MouseEnterElement As UIElementEventHandler
-        Public Event MouseLeaveElement As UIElementEventHandler
         Public Property UseAppStyling As Boolean = True
         Public Property StyleLibraryName As String
         Public Property StyleSetName As String
@@ -96,7 +95,6 @@ Namespace Infragistics.Win.UltraWinToolbars
     Public Class ToolAppearances
         Public Property Appearance As AppearanceBase = New Appearance
         Public Property AppearanceOnMenu As AppearanceBase = New Appearance
-        Public Property AppearanceOnToolbar As AppearanceBase = New Appearance
     End Class
 
     Public MustInherit Class ToolPropsBase
@@ -114,8 +112,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property ToolTipText As String
         Public Property ToolTipTitle As String
         Public Property Category As String
-        Public Property CustomizerCaption As String
-        Public Property Shortcut As Shortcut
         Public Property Tag As Object
     End Class
 
@@ -123,8 +119,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Inherits ToolPropsBase
         Public Property IsFirstInGroup As Boolean
         Public Property PreferredSizeOnRibbon As RibbonToolSize
-        Public Property MinimumSizeOnRibbon As RibbonToolSize
-        Public Property MaximumSizeOnRibbon As RibbonToolSize
         Public Property Visible As DefaultableBoolean
     End Class
 
@@ -143,7 +137,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return SharedProps
             End Get
         End Property
-        Public ReadOnly Property OwningToolbar As UltraToolbarBase
         Public Property Caption As String
             Get
                 Return SharedProps.Caption
@@ -271,7 +264,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             i.DropDownItems.Add("")
             AddHandler i.DropDownOpening, Sub()
                                               i.DropDownItems.Clear()
-                                              If Not m.OnBeforeToolDropdown(Me) Then m.Fill(i.DropDownItems, Tools)
+                                              m.Fill(i.DropDownItems, Tools)
                                           End Sub
             Return {Decorate(i)}
         End Function
@@ -464,11 +457,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Insert(index, t)
             Return t
         End Function
-        Public Sub AddToolRange(keys As String())
-            For Each k In keys
-                AddTool(k)
-            Next
-        End Sub
         Public Sub AddRange(tools As ToolBase())
             For Each t In tools
                 Add(t)
@@ -525,13 +513,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Property
     End Class
 
-    Public Class UltraToolbar
-        Inherits UltraToolbarBase
-        Public Sub New(key As String)
-            MyBase.New(key, Nothing)
-        End Sub
-    End Class
-
     Public Class ApplicationMenu
         Friend Sub New(manager As Func(Of UltraToolbarsManager))
             ToolAreaLeft = New UltraToolbarBase("ToolAreaLeft", manager)
@@ -559,7 +540,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property Visible As Boolean = True
         Public Property LayoutDirection As RibbonGroupToolLayoutDirection
         Public Property LayoutAlignment As RibbonGroupLayoutAlignment
-        Public Property PreferredToolSize As RibbonToolSize
         Public ReadOnly Property Tools As ToolsCollection
         Public Property Tab As RibbonTab
     End Class
@@ -842,14 +822,11 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
         Public ReadOnly Property Tools As RootToolsCollection
         Public ReadOnly Property Ribbon As Ribbon
-        Public ReadOnly Property Toolbars As New List(Of UltraToolbar)
         Public Property DockWithinContainer As Control
         Public Property DockWithinContainerBaseType As Type
         Public Property Style As ToolbarStyle
         Public Property MenuAnimationStyle As MenuAnimationStyle
         Public Property ShowFullMenusDelay As Integer
-        Public Property ImageListSmall As ImageList
-        Public Property ImageListLarge As ImageList
         Public Property Office2007UICompatibility As Boolean
         Public Property AutoGenerateKeyTips As Boolean
         Public Property DesignerFlags As Integer
@@ -873,7 +850,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Property
         Public Event ToolClick As ToolClickEventHandler
         Public Event ToolValueChanged As ToolEventHandler
-        Public Event BeforeToolDropdown As CancelableToolEventHandler
         Public Event BeforeToolActivate As CancelableToolEventHandler
         Public Event AfterRibbonTabSelected As RibbonTabEventHandler
 
@@ -897,11 +873,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Friend Sub OnToolValueChanged(tool As ToolBase)
             RaiseEvent ToolValueChanged(Me, New ToolEventArgs(tool))
         End Sub
-        Friend Function OnBeforeToolDropdown(tool As ToolBase) As Boolean
-            Dim e As New CancelableToolEventArgs(tool)
-            RaiseEvent BeforeToolDropdown(Me, e)
-            Return e.Cancel
-        End Function
 
         ''' <summary>Shows the application menu and the visible ribbon tabs as the strip's top menus.</summary>
         Friend Sub Changed()

@@ -35,11 +35,6 @@ Namespace Infragistics.Win.UltraWinTree
         OnMouseEnter
         Never
     End Enum
-    Public Enum NodeStyle
-        [Default]
-        Standard
-        CheckBox
-    End Enum
     Public Enum NodeLayoutLabelPosition
         [Default]
         None
@@ -63,11 +58,7 @@ Namespace Infragistics.Win.UltraWinTree
                 If TypeOf v.Image Is Integer Then Node.ImageIndex = CInt(v.Image) : Node.SelectedImageIndex = CInt(v.Image)
             End Set
         End Property
-        Public Property NodeStyle As NodeStyle
-        Public Property SelectedNodeAppearance As New Appearance
         Public Property SelectionType As SelectType
-        Public Property LabelEdit As DefaultableBoolean
-        Public Property ShowExpansionIndicator As Integer
     End Class
 
     Public Class UltraTreeNodeCell
@@ -124,7 +115,6 @@ Namespace Infragistics.Win.UltraWinTree
         Public Property AutoFitColumns As AutoFitColumns
         Public Property BorderStyleCell As UIElementBorderStyle
         Public Property CellAppearance As New Appearance
-        Public ReadOnly Property ColumnSets As New List(Of UltraTreeColumnSet)
     End Class
 
     ''' <summary>Enumerates a node collection, hidden nodes too.</summary>
@@ -289,7 +279,6 @@ Namespace Infragistics.Win.UltraWinTree
                 Return Parent Is Nothing
             End Get
         End Property
-        Public ReadOnly Property LeftImages As New List(Of Object)
         Public Shadows ReadOnly Property Parent As UltraTreeNode
             Get
                 Return Owner?.ParentNode
@@ -367,23 +356,11 @@ Namespace Infragistics.Win.UltraWinTree
         Public Shadows Event AfterSelect As AfterNodeSelectEventHandler
         Public Event SelectionDragStart As EventHandler
         Public ReadOnly Property Appearances As New AppearancesCollection
-        Protected Overrides Sub OnCreateControl()
-            MyBase.OnCreateControl()
-            If Override.NodeStyle = NodeStyle.CheckBox Then CheckBoxes = True
-        End Sub
         Protected Overrides Sub OnItemDrag(e As ItemDragEventArgs)
             MyBase.OnItemDrag(e)
             If e.Item IsNot SelectedNode AndAlso TypeOf e.Item Is TreeNode Then SelectedNode = DirectCast(e.Item, TreeNode)
             RaiseEvent SelectionDragStart(Me, EventArgs.Empty)
         End Sub
-        Public Property ActiveNode As UltraTreeNode
-            Get
-                Return TryCast(SelectedNode, UltraTreeNode)
-            End Get
-            Set(v As UltraTreeNode)
-                SelectedNode = v
-            End Set
-        End Property
         Public ReadOnly Property SelectedNodes As List(Of UltraTreeNode)
             Get
                 Dim l As New List(Of UltraTreeNode)
@@ -427,7 +404,6 @@ Namespace Infragistics.Win.Layout
         Public Property MinimumCellSize As Size
         Public Property MinimumLabelSize As Size
         Public Property WeightX As Single
-        Public Property WeightY As Single
         Public Property AllowCellSizing As UltraWinTree.LayoutSizing
         Public Property AllowLabelSizing As UltraWinTree.LayoutSizing
         Public Property LabelPosition As Integer

@@ -102,8 +102,6 @@ Namespace Infragistics.Win
 
     Public Class FontData
         Public Property Bold As DefaultableBoolean
-        Public Property Italic As DefaultableBoolean
-        Public Property Underline As DefaultableBoolean
         Public Property Name As String
         Public Property SizeInPoints As Single
         Public Property BoldAsString As String
@@ -118,8 +116,6 @@ Namespace Infragistics.Win
         Public Function Apply(baseFont As Font) As Font
             Dim style = baseFont.Style
             If Bold <> DefaultableBoolean.Default Then style = If(Bold = DefaultableBoolean.True, style Or FontStyle.Bold, style And Not FontStyle.Bold)
-            If Italic <> DefaultableBoolean.Default Then style = If(Italic = DefaultableBoolean.True, style Or FontStyle.Italic, style And Not FontStyle.Italic)
-            If Underline <> DefaultableBoolean.Default Then style = If(Underline = DefaultableBoolean.True, style Or FontStyle.Underline, style And Not FontStyle.Underline)
             Return New Font(If(Name, baseFont.FontFamily.Name), If(SizeInPoints > 0, SizeInPoints, baseFont.SizeInPoints), style)
         End Function
     End Class
@@ -133,7 +129,6 @@ Namespace Infragistics.Win
         Public Property BackGradientStyle As GradientStyle
         Public Property BackGradientAlignment As GradientAlignment
         Public Property BackColorAlpha As Alpha
-        Public Property ImageBackground As Image
         Public Property Image As Object
         Public Property ImageHAlign As HAlign
         Public Property ImageVAlign As VAlign
@@ -342,13 +337,6 @@ Namespace Infragistics.Shared
         Private ReadOnly _strings As New Dictionary(Of String, String)
         Public Sub SetCustomizedString(name As String, value As String)
             _strings(name) = value
-        End Sub
-        Public Function GetCustomizedString(name As String) As String
-            Dim v As String = Nothing
-            Return If(_strings.TryGetValue(name, v), v, Nothing)
-        End Function
-        Public Sub ResetCustomizedString(name As String)
-            _strings.Remove(name)
         End Sub
     End Class
 End Namespace

@@ -56,6 +56,49 @@ Namespace Infragistics.Win.UltraWinDock
         Right
     End Enum
 
+    Public Enum PaneButton
+        Close
+        Pin
+        Maximize
+        Minimize
+    End Enum
+    Public Class PaneEventArgs
+        Inherits EventArgs
+        Public Sub New(pane As DockablePaneBase)
+            Me.Pane = pane
+        End Sub
+        Public ReadOnly Property Pane As DockablePaneBase
+    End Class
+    Public Class PanesEventArgs
+        Inherits EventArgs
+        Public Sub New(panes As IEnumerable(Of DockablePaneBase))
+            Me.Panes = panes.ToArray()
+        End Sub
+        Public ReadOnly Property Panes As DockablePaneBase()
+    End Class
+    Public Class PaneButtonEventArgs
+        Inherits PaneEventArgs
+        Public Sub New(pane As DockablePaneBase, button As PaneButton)
+            MyBase.New(pane)
+            Me.Button = button
+        End Sub
+        Public ReadOnly Property Button As PaneButton
+    End Class
+    Public Class ControlPaneEventArgs
+        Inherits EventArgs
+        Public Sub New(pane As DockableControlPane)
+            ControlPane = pane
+        End Sub
+        Public ReadOnly Property ControlPane As DockableControlPane
+    End Class
+    Public Class BeforeDockChangeEventArgs
+        Inherits CancelEventArgs
+        Public Sub New(pane As DockablePaneBase)
+            Me.Pane = pane
+        End Sub
+        Public ReadOnly Property Pane As DockablePaneBase
+    End Class
+
     Public Class PaneSettings
         Public Property AllowClose As DefaultableBoolean
         Public Property AllowPin As DefaultableBoolean
@@ -146,13 +189,24 @@ Namespace Infragistics.Win.UltraWinDock
         ''' <summary>Brings the pane's tab forward and focuses its control.</summary>
         Public Overrides Sub Activate()
             MyBase.Activate()
+            Manager?.OnPaneActivate(Me)
             Dim page = TryCast(Control?.Parent, TabPage)
             If page IsNot Nothing Then DirectCast(page.Parent, TabControl).SelectedTab = page
             Control?.Focus()
         End Sub
+        ''' <summary>The control under a caption bar with a close button, unless closing is not allowed.</summary>
         Friend Overrides Function Build() As Control
             Control.Dock = DockStyle.Fill
-            Return Control
+            If Settings.AllowClose = DefaultableBoolean.False Then Return Control
+            Dim box As New Panel With {.Dock = DockStyle.Fill}
+            Dim bar As New Panel With {.Dock = DockStyle.Top, .Height = 20, .BackColor = SystemColors.InactiveCaption}
+            Dim close As New Button With {.Text = "x", .Dock = DockStyle.Right, .Width = 20, .FlatStyle = FlatStyle.Flat}
+            AddHandler close.Click, Sub() Manager.OnPaneButtonClick(Me, PaneButton.Close)
+            bar.Controls.Add(New Label With {.Text = Text, .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft})
+            bar.Controls.Add(close)
+            box.Controls.Add(Control)
+            box.Controls.Add(bar)
+            Return box
         End Function
     End Class
 
@@ -354,6 +408,20 @@ Namespace Infragistics.Win.UltraWinDock
         Public Property UseFlatMode As DefaultableBoolean
         Public Property SplitterBarWidth As Integer = 4
         Public Property AutoHideDelay As Integer
+        Public Event AfterPaneButtonClick As EventHandler(Of PaneButtonEventArgs)
+        Public Event PaneActivate As EventHandler(Of ControlPaneEventArgs)
+
+        ''' <summary>A close click closes the pane, unless a handler of the event has taken it.</summary>
+        Friend Sub OnPaneButtonClick(pane As DockablePaneBase, button As PaneButton)
+            If AfterPaneButtonClickEvent Is Nothing Then
+                pane.Close()
+            Else
+                RaiseEvent AfterPaneButtonClick(Me, New PaneButtonEventArgs(pane, button))
+            End If
+        End Sub
+        Friend Sub OnPaneActivate(pane As DockableControlPane)
+            RaiseEvent PaneActivate(Me, New ControlPaneEventArgs(pane))
+        End Sub
         Public Property HostControl As Control
             Get
                 Return _host

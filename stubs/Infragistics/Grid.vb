@@ -677,6 +677,15 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
     End Class
 
+    Public Class RowSelectedEventArgs
+        Inherits EventArgs
+        Public Sub New(row As UltraGridRow)
+            Me.Row = row
+        End Sub
+        Public ReadOnly Property Row As UltraGridRow
+    End Class
+    Public Delegate Sub RowSelectedEventHandler(sender As Object, e As RowSelectedEventArgs)
+
     ''' <summary>A text box whose drop-down is a grid over the data source; picking a row selects it.</summary>
     Public Class UltraCombo
         Inherits UserControl
@@ -732,6 +741,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
         Public Event ValueChanged As EventHandler
+        Public Event RowSelected As RowSelectedEventHandler
         ''' <summary>The picked row; the box shows its first column.</summary>
         Public Property SelectedRow As UltraGridRow
             Get
@@ -742,6 +752,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If v IsNot Nothing Then Grid.ActiveRow = v
                 Dim key = Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault()?.Name
                 _text.Text = If(v Is Nothing OrElse key Is Nothing, "", Convert.ToString(v.Cells(key).Value))
+                RaiseEvent RowSelected(Me, New RowSelectedEventArgs(v))
                 RaiseEvent ValueChanged(Me, EventArgs.Empty)
             End Set
         End Property

@@ -40,8 +40,16 @@ Namespace Infragistics.Win.Misc
         End Sub
     End Class
 
+    Public Enum GroupBoxViewStyle
+        [Default]
+        Office2000
+        Office2003
+        Office2007
+    End Enum
+
     Public Class UltraGroupBox
         Inherits GroupBox
+        Public Property ViewStyle As GroupBoxViewStyle
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String

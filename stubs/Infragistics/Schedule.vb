@@ -232,8 +232,24 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Property DisplayLocation As DefaultableBoolean
     End Class
 
+    Public Class ActiveOwnerChangedEventArgs
+        Inherits EventArgs
+    End Class
+    Public Class AfterActiveOwnerChangedEventArgs
+        Inherits ActiveOwnerChangedEventArgs
+        Public Sub New(newActiveOwner As Owner)
+            Me.NewActiveOwner = newActiveOwner
+        End Sub
+        Public ReadOnly Property NewActiveOwner As Owner
+    End Class
+    Public Class AppointmentEnteringEditModeEventArgs
+        Inherits CancelEventArgs
+        Public Property Appointment As Appointment
+    End Class
+
     Public Class UltraTimelineView
         Inherits Control
+        Public Event AfterActiveOwnerChanged As EventHandler(Of AfterActiveOwnerChangedEventArgs)
         Private Const HeaderHeight As Integer = 20, OwnerWidth As Integer = 120
         Private _start As Date = Date.Today
         Public Sub New()
@@ -316,6 +332,8 @@ Namespace Infragistics.Win.UltraWinSchedule
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             MyBase.OnMouseDown(e)
             CalendarInfo?.SelectOnly(AppointmentFromPoint(e.Location))
+            Dim o = OwnerFromPoint(e.Location)
+            If o IsNot Nothing AndAlso e.X < OwnerWidth Then RaiseEvent AfterActiveOwnerChanged(Me, New AfterActiveOwnerChangedEventArgs(o))
             Invalidate()
         End Sub
 

@@ -708,7 +708,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Property
     End Class
 
-    Public Class ContextualTabGroupsCollection
+    Public Class ContextualTabGroupCollection
         Inherits System.Collections.ObjectModel.Collection(Of ContextualTabGroup)
         Private ReadOnly _manager As UltraToolbarsManager
         Friend Sub New(manager As UltraToolbarsManager)
@@ -722,12 +722,16 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Function Exists(key As String) As Boolean
             Return Me.Any(Function(g) g.Key = key)
         End Function
-        Public Overloads Function Add(key As String) As ContextualTabGroup
+        Public Shadows Function Add(group As ContextualTabGroup) As Integer
+            MyBase.Add(group)
+            Return Count - 1
+        End Function
+        Public Shadows Function Add(key As String) As ContextualTabGroup
             Dim g As New ContextualTabGroup(key)
             Add(g)
             Return g
         End Function
-        Public Overloads Function Add(key As String, caption As String) As ContextualTabGroup
+        Public Shadows Function Add(key As String, caption As String) As ContextualTabGroup
             Dim g As New ContextualTabGroup(key, caption)
             Add(g)
             Return g
@@ -744,7 +748,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Friend Sub New(manager As UltraToolbarsManager)
             _manager = manager
             NonInheritedRibbonTabs = New NonInheritedRibbonTabs(manager)
-            ContextualTabGroups = New ContextualTabGroupsCollection(manager)
+            ContextualTabGroups = New ContextualTabGroupCollection(manager)
             ApplicationMenu = New ApplicationMenu(Function() manager)
             TabItemToolbar = New UltraToolbarBase("TabItemToolbar", Function() manager)
         End Sub
@@ -754,7 +758,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return NonInheritedRibbonTabs
             End Get
         End Property
-        Public ReadOnly Property ContextualTabGroups As ContextualTabGroupsCollection
+        Public ReadOnly Property ContextualTabGroups As ContextualTabGroupCollection
         Public ReadOnly Property ApplicationMenu As ApplicationMenu
         Public ReadOnly Property TabItemToolbar As UltraToolbarBase
         Public Property Caption As String

@@ -331,6 +331,16 @@ Namespace Infragistics.Shared
     End Class
 End Namespace
 
+Namespace Infragistics.Win.AppStyling
+    ''' <summary>Application style libraries (look only): loading one checks that the file can be read.</summary>
+    Public NotInheritable Class StyleManager
+        Public Shared Sub Load(fileName As String, Optional update As Boolean = True, Optional styleSetName As String = Nothing)
+            Using IO.File.OpenRead(fileName)
+            End Using
+        End Sub
+    End Class
+End Namespace
+
 Namespace Infragistics.Shared
     ''' <summary>Replacement texts for the vendor's own built-in strings, by resource name.</summary>
     Public Class ResourceCustomizer

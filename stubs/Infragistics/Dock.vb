@@ -408,6 +408,8 @@ Namespace Infragistics.Win.UltraWinDock
         Public Property UseFlatMode As DefaultableBoolean
         Public Property SplitterBarWidth As Integer = 4
         Public Property AutoHideDelay As Integer
+        Public Property SaveSettings As Boolean
+        Public Property ShowPinButton As Boolean = True
         Public Event AfterPaneButtonClick As EventHandler(Of PaneButtonEventArgs)
         Public Event PaneActivate As EventHandler(Of ControlPaneEventArgs)
 

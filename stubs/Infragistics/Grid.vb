@@ -348,7 +348,10 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
         Public ReadOnly Property UIElement As UIElement
             Get
-                Return New UIElement(Grid, Grid.ClientRectangle)
+                Return New UIElement(Grid, Grid.ClientRectangle) With {.Hit = Function(p)
+                                                                                   Dim i = Grid.HitTest(p.X, p.Y).RowIndex
+                                                                                   Return If(i < 0, Nothing, New UltraGridRow(Grid, Grid.BaseRows(i)))
+                                                                               End Function}
             End Get
         End Property
     End Class
@@ -482,6 +485,14 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return New UltraGridRow(_grid, _grid.BaseRows(index))
             End Get
         End Property
+        ''' <summary>Moves the row's item to <paramref name="index"/> in the bound list, where the list allows it.</summary>
+        Public Sub Move(row As UltraGridRow, index As Integer)
+            Dim list = TryCast(ListBindingHelper.GetList(_grid.DataSource, _grid.DataMember), IList)
+            If list Is Nothing OrElse list.IsFixedSize OrElse list.IsReadOnly Then Return
+            Dim item = row.ListObject
+            list.Remove(item)
+            list.Insert(Math.Min(index, list.Count), item)
+        End Sub
         Public Function GetEnumerator() As RowEnumerator
             Return New RowEnumerator(_grid.BaseRows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) New UltraGridRow(_grid, r)).GetEnumerator())
         End Function
@@ -491,6 +502,35 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Function GetEnumerator2() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
         End Function
+    End Class
+
+    Public Enum RowScrollAction
+        LineUp
+        LineDown
+        PageUp
+        PageDown
+        Top
+        Bottom
+    End Enum
+
+    Public Class RowScrollRegion
+        Private ReadOnly _grid As UltraGrid
+        Friend Sub New(grid As UltraGrid)
+            _grid = grid
+        End Sub
+        Public Sub Scroll(action As RowScrollAction)
+            If _grid.BaseRows.Count = 0 Then Return
+            Dim first = Math.Max(0, _grid.FirstDisplayedScrollingRowIndex), page = Math.Max(1, _grid.DisplayedRowCount(False))
+            Select Case action
+                Case RowScrollAction.LineUp : first -= 1
+                Case RowScrollAction.LineDown : first += 1
+                Case RowScrollAction.PageUp : first -= page
+                Case RowScrollAction.PageDown : first += page
+                Case RowScrollAction.Top : first = 0
+                Case RowScrollAction.Bottom : first = _grid.BaseRows.Count - 1
+            End Select
+            _grid.FirstDisplayedScrollingRowIndex = Math.Min(_grid.BaseRows.Count - 1, Math.Max(0, first))
+        End Sub
     End Class
 
     Public Class RowEnumerator
@@ -582,6 +622,11 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
         Public ReadOnly Property Selected As Selected
+        Public ReadOnly Property ActiveRowScrollRegion As RowScrollRegion
+            Get
+                Return New RowScrollRegion(Me)
+            End Get
+        End Property
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property Text As String
@@ -698,7 +743,7 @@ Namespace Infragistics.Win.UltraWinGrid
             _drop.Items.Add(host)
             Dim button As New Button With {.Dock = DockStyle.Right, .Width = 20, .Text = "v"}
             AddHandler button.Click, Sub()
-                                         host.Size = New Size(Math.Max(Width, 200), 200)
+                                         host.Size = New Size(Math.Max(Width, PreferredDropDownSize.Width), If(PreferredDropDownSize.Height > 0, PreferredDropDownSize.Height, (MaxDropDownItems + 1) * Grid.RowTemplate.Height + 4))
                                          _drop.Show(Me, 0, Height)
                                      End Sub
             AddHandler Grid.CellClick, Sub(o, e)
@@ -719,6 +764,10 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
         Public Property DropDownStyle As UltraComboStyle
+        Public Property AutoCompleteMode As AutoCompleteMode
+        Public Property AutoSuggestFilterMode As AutoSuggestFilterMode
+        Public Property MaxDropDownItems As Integer = 8
+        Public Property PreferredDropDownSize As Size
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String

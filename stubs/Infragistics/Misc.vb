@@ -423,6 +423,12 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
         Public Property BackColorInternal As Color
+        Public Shadows Property BorderStyle As UIElementBorderStyle
+        Public Property ItemSpacingHorizontal As Integer
+        Public Property ItemSpacingVertical As Integer
+        Public Sub New()
+            Items.Changed = Sub() If IsHandleCreated Then Build()
+        End Sub
         Public Event ValueChanged As EventHandler
         Private _index As Integer = -1
         Public Property CheckedIndex As Integer
@@ -456,7 +462,7 @@ Namespace Infragistics.Win.UltraWinEditors
             Controls.Clear()
             For n = 0 To Items.Count - 1
                 Dim k = n
-                Dim r As New RadioButton With {.Text = Items(n).ToString(), .AutoSize = True, .Checked = (n = _index)}
+                Dim r As New RadioButton With {.Text = Items(n).ToString(), .AutoSize = True, .Checked = (n = _index), .Margin = New Padding(0, 0, ItemSpacingHorizontal, ItemSpacingVertical)}
                 AddHandler r.CheckedChanged, Sub() If r.Checked AndAlso _index <> k Then _index = k : RaiseEvent ValueChanged(Me, EventArgs.Empty)
                 Controls.Add(r)
             Next

@@ -835,6 +835,9 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property AutoGenerateKeyTips As Boolean
         Public Property DesignerFlags As Integer
         Public Property HideToolbars As Boolean
+        Public Property AllowCustomize As Boolean = True
+        Public Property LockToolbars As Boolean
+        Public Property AlwaysShowMenusExpanded As Boolean
         Public ReadOnly Property OptionSets As New OptionSetCollection
         Public Property Enabled As Boolean
             Get
@@ -928,6 +931,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             AutoSizeMode = AutoSizeMode.GrowAndShrink
         End Sub
         Public Property DockedPosition As DockedPosition
+        Public Property InitialResizeAreaExtent As Integer
         Public Property ToolbarsManager As UltraToolbarsManager
             Get
                 Return _manager

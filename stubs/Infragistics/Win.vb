@@ -307,6 +307,11 @@ Namespace Infragistics.Win
             _context = context
         End Sub
         Public ReadOnly Property ChildElements As New List(Of UIElement)
+        Friend Hit As Func(Of Point, Object)
+        ''' <summary>The element at <paramref name="p"/>, showing the object found there.</summary>
+        Public Function ElementFromPoint(p As Point) As UIElement
+            Return New UIElement(Control, Rect, Hit?.Invoke(p))
+        End Function
         ''' <summary>The first element under this one that is of <paramref name="type"/>.</summary>
         Public Function GetDescendant(type As Type) As UIElement
             For Each c In ChildElements

@@ -16,25 +16,15 @@ Namespace Infragistics.Win.UltraWinDataSource
     End Class
 
     Public Class UltraDataColumnsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraDataColumn)
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraDataColumn
-            Get
-                Return Me.First(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
+        Inherits KeyedItems(Of UltraDataColumn)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
+        End Sub
         Public Overloads Function Add(key As String, Optional dataType As Type = Nothing) As UltraDataColumn
             Dim c As New UltraDataColumn(key) With {.DataType = If(dataType, GetType(String))}
             Add(c)
             Return c
         End Function
-        Public Sub AddRange(columns As Object())
-            For Each c As UltraDataColumn In columns
-                Add(c)
-            Next
-        End Sub
     End Class
 
     Public Class UltraDataBand

@@ -271,23 +271,11 @@ Namespace Infragistics.Win.UltraWinDock
     End Class
 
     Public Class DockablePanesCollection
-        Inherits System.Collections.ObjectModel.Collection(Of DockablePaneBase)
+        Inherits KeyedItems(Of DockablePaneBase)
         Private ReadOnly _owner As DockableGroupPane
         Friend Sub New(owner As DockableGroupPane)
+            MyBase.New(Function(x) x.Key)
             _owner = owner
-        End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As DockablePaneBase
-            Get
-                Return Me.First(Function(p) p.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(p) p.Key = key)
-        End Function
-        Public Sub AddRange(panes As DockablePaneBase())
-            For Each p In panes
-                Add(p)
-            Next
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As DockablePaneBase)
             item.Parent = _owner
@@ -320,47 +308,20 @@ Namespace Infragistics.Win.UltraWinDock
     End Class
 
     Public Class DockableControlPaneEnumerator
-        Implements IEnumerator(Of DockableControlPane)
-        Private ReadOnly _e As IEnumerator(Of DockableControlPane)
+        Inherits ItemEnumerator(Of DockableControlPane)
         Friend Sub New(e As IEnumerator(Of DockableControlPane))
-            _e = e
-        End Sub
-        Public ReadOnly Property Current As DockableControlPane Implements IEnumerator(Of DockableControlPane).Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            Return _e.MoveNext()
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _e.Reset()
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _e.Dispose()
+            MyBase.New(e)
         End Sub
     End Class
 
     ''' <summary>Every control pane of the manager, docked in a group or not yet.</summary>
     Public Class ControlPanesCollection
-        Inherits System.Collections.ObjectModel.Collection(Of DockableControlPane)
+        Inherits KeyedItems(Of DockableControlPane)
         Private ReadOnly _manager As UltraDockManager
         Friend Sub New(manager As UltraDockManager)
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As DockableControlPane
-            Get
-                Return Me.First(Function(p) p.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(p) p.Key = key)
-        End Function
         Public Overloads Function Add(control As Control) As DockableControlPane
             Return Add(control.Name, control, control.Text)
         End Function

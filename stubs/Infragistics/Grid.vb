@@ -218,19 +218,9 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class ColumnsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraGridColumn)
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraGridColumn
-            Get
-                Return Me.First(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
-        Public Sub AddRange(columns As Object())
-            For Each c As UltraGridColumn In columns
-                Add(c)
-            Next
+        Inherits KeyedItems(Of UltraGridColumn)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
         End Sub
     End Class
 
@@ -534,29 +524,9 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class RowEnumerator
-        Implements IEnumerator(Of UltraGridRow)
-        Private ReadOnly _e As IEnumerator(Of UltraGridRow)
+        Inherits ItemEnumerator(Of UltraGridRow)
         Friend Sub New(e As IEnumerator(Of UltraGridRow))
-            _e = e
-        End Sub
-        Public ReadOnly Property Current As UltraGridRow Implements IEnumerator(Of UltraGridRow).Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            Return _e.MoveNext()
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _e.Reset()
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _e.Dispose()
+            MyBase.New(e)
         End Sub
     End Class
 

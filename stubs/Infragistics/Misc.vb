@@ -170,17 +170,13 @@ Namespace Infragistics.Win.UltraWinEditors
     ''' <summary>The buttons of a control: each added button is shown on it and its click is
     ''' handed to the control's handler.</summary>
     Public Class EditorButtonsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of EditorButton)
+        Inherits KeyedItems(Of EditorButton)
         Private ReadOnly _owner As Control, _click As Action(Of EditorButton)
         Friend Sub New(owner As Control, click As Action(Of EditorButton))
+            MyBase.New(Function(x) x.Key)
             _owner = owner
             _click = click
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As EditorButton
-            Get
-                Return Me.First(Function(b) b.Key = key)
-            End Get
-        End Property
         Protected Overrides Sub InsertItem(index As Integer, item As EditorButton)
             MyBase.InsertItem(index, item)
             item.Shown.Image = TryCast(item.Appearance.Image, Image)

@@ -207,31 +207,17 @@ Namespace Infragistics.Win.UltraWinStatusBar
     End Class
 
     Public Class UltraStatusPanelsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraStatusPanel)
+        Inherits KeyedItems(Of UltraStatusPanel)
         Private ReadOnly _bar As UltraStatusBar
         Friend Sub New(bar As UltraStatusBar)
+            MyBase.New(Function(x) x.Key)
             _bar = bar
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraStatusPanel
-            Get
-                Return Me.First(Function(p) String.Equals(p.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(p) String.Equals(p.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
         Public Overloads Function Add(key As String, Optional style As PanelStyle = PanelStyle.Text) As UltraStatusPanel
             Dim p As New UltraStatusPanel With {.Key = key, .Style = style}
             Add(p)
             Return p
         End Function
-        Public Sub AddRange(panels As UltraStatusPanel())
-            For Each p In panels
-                Items.Add(p)
-                p.Bar = _bar
-            Next
-            _bar.Build()
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As UltraStatusPanel)
             MyBase.InsertItem(index, item)
             item.Bar = _bar

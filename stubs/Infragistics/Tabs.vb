@@ -76,29 +76,17 @@ Namespace Infragistics.Win.UltraWinTabControl
     End Class
 
     Public Class UltraTabsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraTab)
+        Inherits KeyedItems(Of UltraTab)
         Private ReadOnly _owner As UltraTabControl
         Friend Sub New(owner As UltraTabControl)
+            MyBase.New(Function(x) x.Key)
             _owner = owner
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraTab
-            Get
-                Return Me.First(Function(t) String.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(t) String.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
         Public Overloads Function Add(key As String, text As String) As UltraTab
             Dim t As New UltraTab(key) With {.Text = text, .TabPage = New UltraTabPageControl()}
             Add(t)
             Return t
         End Function
-        Public Sub AddRange(tabs As UltraTab())
-            For Each t In tabs
-                Add(t)
-            Next
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As UltraTab)
             MyBase.InsertItem(index, item)
             item.Owner = _owner
@@ -236,6 +224,9 @@ Namespace Infragistics.Win.UltraWinToolTip
             Dim i = GetUltraToolTip(control)
             _tip.ToolTipTitle = If(i.ToolTipTitle, ToolTipTitle)
             _tip.Show(If(i.ToolTipText, ""), control, 0, control.Height, _tip.AutoPopDelay)
+        End Sub
+        Public Sub ShowToolTip(control As Control, showImmediately As Boolean)
+            ShowToolTip(control)
         End Sub
         Public Sub ShowToolTip(control As Control, location As Point)
             Dim i = GetUltraToolTip(control)

@@ -229,15 +229,10 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class OptionSetCollection
-        Inherits System.Collections.ObjectModel.Collection(Of OptionSet)
-        Default Public Overloads ReadOnly Property Item(key As String) As OptionSet
-            Get
-                Return Me.First(Function(o) o.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(o) o.Key = key)
-        End Function
+        Inherits KeyedItems(Of OptionSet)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
+        End Sub
         Public Overloads Function Add(key As String) As OptionSet
             Dim o As New OptionSet(key)
             Add(o)
@@ -352,15 +347,10 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class ListToolItemsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of ListToolItem)
-        Default Public Overloads ReadOnly Property Item(key As String) As ListToolItem
-            Get
-                Return Me.First(Function(i) i.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(i) i.Key = key)
-        End Function
+        Inherits KeyedItems(Of ListToolItem)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
+        End Sub
         Public Overloads Function Add(key As String, text As String) As ListToolItem
             Dim i As New ListToolItem(key, text)
             Add(i)
@@ -398,37 +388,18 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class ToolEnumerator
-        Implements IEnumerator(Of ToolBase)
-        Private ReadOnly _e As IEnumerator(Of ToolBase)
+        Inherits ItemEnumerator(Of ToolBase)
         Friend Sub New(e As IEnumerator(Of ToolBase))
-            _e = e
-        End Sub
-        Public ReadOnly Property Current As ToolBase Implements IEnumerator(Of ToolBase).Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            Return _e.MoveNext()
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _e.Reset()
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _e.Dispose()
+            MyBase.New(e)
         End Sub
     End Class
 
     ''' <summary>Tools in a menu, group or toolbar; tools added by key are the manager's root tools.</summary>
     Public Class ToolsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of ToolBase)
+        Inherits KeyedItems(Of ToolBase)
         Private ReadOnly _manager As Func(Of UltraToolbarsManager)
         Friend Sub New(manager As Func(Of UltraToolbarsManager))
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
         Protected ReadOnly Property Manager As UltraToolbarsManager
@@ -436,14 +407,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return _manager?.Invoke()
             End Get
         End Property
-        Default Public Overloads ReadOnly Property Item(key As String) As ToolBase
-            Get
-                Return Me.First(Function(t) t.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(t) t.Key = key)
-        End Function
         Public Overloads Function Contains(key As String) As Boolean
             Return Exists(key)
         End Function
@@ -457,14 +420,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Insert(index, t)
             Return t
         End Function
-        Public Sub AddRange(tools As ToolBase())
-            For Each t In tools
-                Add(t)
-            Next
-        End Sub
-        Public Overloads Sub Remove(key As String)
-            If Exists(key) Then MyBase.Remove(Me(key))
-        End Sub
         Public Shadows Function GetEnumerator() As ToolEnumerator
             Return New ToolEnumerator(MyBase.GetEnumerator())
         End Function
@@ -545,19 +500,12 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class RibbonGroupCollection
-        Inherits System.Collections.ObjectModel.Collection(Of RibbonGroup)
+        Inherits KeyedItems(Of RibbonGroup)
         Private ReadOnly _tab As RibbonTab
         Friend Sub New(tab As RibbonTab)
+            MyBase.New(Function(x) x.Key)
             _tab = tab
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As RibbonGroup
-            Get
-                Return Me.First(Function(g) g.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(g) g.Key = key)
-        End Function
         Public Overloads Function Add(key As String) As RibbonGroup
             Dim g As New RibbonGroup(key)
             Add(g)
@@ -568,14 +516,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Add(g)
             Return g
         End Function
-        Public Sub AddRange(groups As RibbonGroup())
-            For Each g In groups
-                Add(g)
-            Next
-        End Sub
-        Public Overloads Sub Remove(key As String)
-            If Exists(key) Then MyBase.Remove(Me(key))
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As RibbonGroup)
             item.Tab = _tab
             item.Manager = _tab.Manager
@@ -622,19 +562,12 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class RibbonTabCollectionBase
-        Inherits System.Collections.ObjectModel.Collection(Of RibbonTab)
+        Inherits KeyedItems(Of RibbonTab)
         Private ReadOnly _manager As UltraToolbarsManager
         Friend Sub New(manager As UltraToolbarsManager)
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As RibbonTab
-            Get
-                Return Me.First(Function(t) t.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(t) t.Key = key)
-        End Function
         Public Overloads Function Add(key As String) As RibbonTab
             Dim t As New RibbonTab(key)
             Add(t)
@@ -645,14 +578,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Add(t)
             Return t
         End Function
-        Public Sub AddRange(tabs As RibbonTab())
-            For Each t In tabs
-                Add(t)
-            Next
-        End Sub
-        Public Overloads Sub Remove(key As String)
-            If Exists(key) Then MyBase.Remove(Me(key))
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As RibbonTab)
             item.Manager = _manager
             For Each g In item.Groups
@@ -709,19 +634,12 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class ContextualTabGroupCollection
-        Inherits System.Collections.ObjectModel.Collection(Of ContextualTabGroup)
+        Inherits KeyedItems(Of ContextualTabGroup)
         Private ReadOnly _manager As UltraToolbarsManager
         Friend Sub New(manager As UltraToolbarsManager)
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As ContextualTabGroup
-            Get
-                Return Me.First(Function(g) g.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(g) g.Key = key)
-        End Function
         Public Shadows Function Add(group As ContextualTabGroup) As Integer
             MyBase.Add(group)
             Return Count - 1

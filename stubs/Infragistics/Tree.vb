@@ -88,16 +88,9 @@ Namespace Infragistics.Win.UltraWinTree
     End Class
 
     Public Class UltraTreeNodeColumnsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraTreeNodeColumn)
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraTreeNodeColumn
-            Get
-                Return Me.First(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Sub AddRange(columns As Object())
-            For Each c As UltraTreeNodeColumn In columns
-                Add(c)
-            Next
+        Inherits KeyedItems(Of UltraTreeNodeColumn)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
         End Sub
     End Class
 
@@ -119,30 +112,9 @@ Namespace Infragistics.Win.UltraWinTree
 
     ''' <summary>Enumerates a node collection, hidden nodes too.</summary>
     Public Class NodeEnumerator
-        Implements IEnumerator(Of UltraTreeNode)
-        Private ReadOnly _list As List(Of UltraTreeNode)
-        Private _i As Integer = -1
-        Friend Sub New(list As List(Of UltraTreeNode))
-            _list = list.ToList()
-        End Sub
-        Public ReadOnly Property Current As UltraTreeNode Implements IEnumerator(Of UltraTreeNode).Current
-            Get
-                Return _list(_i)
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            _i += 1
-            Return _i < _list.Count
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _i = -1
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
+        Inherits ItemEnumerator(Of UltraTreeNode)
+        Friend Sub New(e As IEnumerator(Of UltraTreeNode))
+            MyBase.New(e)
         End Sub
     End Class
 
@@ -216,7 +188,7 @@ Namespace Infragistics.Win.UltraWinTree
             _display.AddRange(shown)
         End Sub
         Public Function GetEnumerator() As NodeEnumerator
-            Return New NodeEnumerator(_list)
+            Return New NodeEnumerator(_list.ToList().GetEnumerator())
         End Function
         Private Function GetEnumerator1() As IEnumerator(Of UltraTreeNode) Implements IEnumerable(Of UltraTreeNode).GetEnumerator
             Return GetEnumerator()

@@ -212,6 +212,59 @@ Namespace Infragistics.Win
         Public Property Image As Object
     End Class
 
+    ''' <summary>Items found by their key; keys compare without regard to case.</summary>
+    Public MustInherit Class KeyedItems(Of T)
+        Inherits System.Collections.ObjectModel.Collection(Of T)
+        Private ReadOnly _key As Func(Of T, String)
+        Protected Sub New(key As Func(Of T, String))
+            _key = key
+        End Sub
+        Default Public Overloads ReadOnly Property Item(key As String) As T
+            Get
+                Return Me.First(Function(i) String.Equals(_key(i), key, StringComparison.OrdinalIgnoreCase))
+            End Get
+        End Property
+        Public Function Exists(key As String) As Boolean
+            Return Me.Any(Function(i) String.Equals(_key(i), key, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Public Overloads Sub Remove(key As String)
+            If Exists(key) Then MyBase.Remove(Me(key))
+        End Sub
+        Public Sub AddRange(items As IEnumerable)
+            For Each i As T In items
+                Add(i)
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>An enumerator handed out under the vendor's enumerator type names.</summary>
+    Public Class ItemEnumerator(Of T)
+        Implements IEnumerator(Of T)
+        Private ReadOnly _e As IEnumerator(Of T)
+        Friend Sub New(e As IEnumerator(Of T))
+            _e = e
+        End Sub
+        Public ReadOnly Property Current As T Implements IEnumerator(Of T).Current
+            Get
+                Return _e.Current
+            End Get
+        End Property
+        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
+            Get
+                Return _e.Current
+            End Get
+        End Property
+        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+            Return _e.MoveNext()
+        End Function
+        Public Sub Reset() Implements IEnumerator.Reset
+            _e.Reset()
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _e.Dispose()
+        End Sub
+    End Class
+
     Public Class ValueListItem
         Public Sub New()
         End Sub

@@ -156,7 +156,11 @@ Namespace Infragistics.Win.UltraWinDataSource
 
     Public Class UltraDataSource
         Inherits Component
-        Implements IListSource
+        Implements IListSource, ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Band = New UltraDataBand("Band 0")
             Rows = New UltraDataRowsCollection(Band)

@@ -704,6 +704,11 @@ Namespace Infragistics.Win.UltraWinGrid
     ''' <summary>A text box whose drop-down is a grid over the data source; picking a row selects it.</summary>
     Public Class UltraCombo
         Inherits UserControl
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Friend ReadOnly Grid As New UltraGrid With {.BindingContext = New BindingContext(), .MultiSelect = False}
         Private ReadOnly _text As New TextBox With {.ReadOnly = True, .Dock = DockStyle.Fill}
         Private ReadOnly _drop As New ToolStripDropDown

@@ -151,6 +151,11 @@ Namespace Infragistics.Win.UltraWinListView
 
     Public Class UltraListView
         Inherits ListView
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Items = New UltraListViewItemsCollection(MyBase.Items)
             MainColumn = New UltraListViewMainColumn(Me)

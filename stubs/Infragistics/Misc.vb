@@ -49,6 +49,11 @@ Namespace Infragistics.Win.Misc
 
     Public Class UltraGroupBox
         Inherits GroupBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property ViewStyle As GroupBoxViewStyle
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
@@ -191,6 +196,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraTextEditor
         Inherits TextBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -213,6 +223,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraToggleEditorBase
         Inherits CheckBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
     End Class
 
     Public Class UltraCheckEditor
@@ -226,6 +241,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraComboEditor
         Inherits ComboBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -296,6 +316,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraDateTimeEditor
         Inherits DateTimePicker
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -320,6 +345,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraColorPicker
         Inherits Button
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -414,6 +444,11 @@ Namespace Infragistics.Win.UltraWinEditors
     ''' <summary>Option buttons made from the value list items, laid out in a flow panel.</summary>
     Public Class UltraOptionSet
         Inherits FlowLayoutPanel
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -495,6 +530,11 @@ Namespace Infragistics.Win.UltraColorPalette
 
     Public Class UltraPaletteInfo
         Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New(container As IContainer)
             container?.Add(Me)
         End Sub

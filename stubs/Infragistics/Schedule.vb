@@ -178,6 +178,11 @@ Namespace Infragistics.Win.UltraWinSchedule
 
     Public Class UltraCalendarLook
         Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New(container As IContainer)
             container?.Add(Me)
         End Sub
@@ -186,6 +191,11 @@ Namespace Infragistics.Win.UltraWinSchedule
 
     Public Class UltraCalendarInfo
         Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Private ReadOnly _selected As New HashSet(Of Object)
         Public Sub New(container As IContainer)
             container?.Add(Me)
@@ -249,6 +259,11 @@ Namespace Infragistics.Win.UltraWinSchedule
 
     Public Class UltraTimelineView
         Inherits Control
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Event AfterActiveOwnerChanged As EventHandler(Of AfterActiveOwnerChangedEventArgs)
         Private Const HeaderHeight As Integer = 20, OwnerWidth As Integer = 120
         Private _start As Date = Date.Today

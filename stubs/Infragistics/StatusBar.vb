@@ -256,6 +256,11 @@ Namespace Infragistics.Win.UltraWinStatusBar
 
     Public Class UltraStatusBar
         Inherits StatusStrip
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Panels = New UltraStatusPanelsCollection(Me)
         End Sub

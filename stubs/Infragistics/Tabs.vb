@@ -100,6 +100,11 @@ Namespace Infragistics.Win.UltraWinTabControl
 
     Public Class UltraTabControl
         Inherits TabControl
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Tabs = New UltraTabsCollection(Me)
         End Sub

@@ -16,6 +16,11 @@ Namespace Infragistics.Win
 
     Public Class UltraComponentControlManagerBase
         Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Event MouseEnterElement As UIElementEventHandler
         Public Property UseAppStyling As Boolean = True
         Public Property StyleLibraryName As String

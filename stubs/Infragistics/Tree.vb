@@ -313,6 +313,11 @@ Namespace Infragistics.Win.UltraWinTree
 
     Public Class UltraTree
         Inherits TreeView
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Nodes = New TreeNodesCollection(MyBase.Nodes, Nothing)
             HideSelection = False

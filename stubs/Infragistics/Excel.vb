@@ -37,6 +37,12 @@ Namespace Infragistics.Documents.Excel
         End Sub
 
         Public Shared Function Load(stream As Stream, Optional options As Object = Nothing) As Workbook
+            If Not stream.CanSeek Then
+                Dim copy As New MemoryStream()
+                stream.CopyTo(copy)
+                copy.Position = 0
+                stream = copy
+            End If
             Dim wb = WorkbookFactory.Create(stream)
             Return New Workbook(wb, If(TypeOf wb Is HSSFWorkbook, WorkbookFormat.Excel97To2003, WorkbookFormat.Excel2007))
         End Function

@@ -96,8 +96,9 @@ Namespace Infragistics.Win.UltraWinCalcManager
             If missing IsNot Nothing Then Return New CalcEngine.UltraCalcValue(New CalcEngine.UltraCalcErrorValue("#REF! " & missing))
             _cell.SetCellFormula(text)
             Dim v = _cell.Sheet.Workbook.GetCreationHelper().CreateFormulaEvaluator().Evaluate(_cell)
-            Select Case v?.CellType
-                Case Nothing, CellType.Blank : Return New CalcEngine.UltraCalcValue(Nothing)
+            If v Is Nothing Then Return New CalcEngine.UltraCalcValue(Nothing)
+            Select Case v.CellType
+                Case CellType.Blank : Return New CalcEngine.UltraCalcValue(Nothing)
                 Case CellType.Boolean : Return New CalcEngine.UltraCalcValue(v.BooleanValue)
                 Case CellType.Numeric : Return New CalcEngine.UltraCalcValue(v.NumberValue)
                 Case CellType.Error : Return New CalcEngine.UltraCalcValue(New CalcEngine.UltraCalcErrorValue(FormulaError.ForInt(v.ErrorValue).String))

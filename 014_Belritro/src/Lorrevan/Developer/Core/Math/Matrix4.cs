@@ -1,7 +1,7 @@
 using System;
 using System.Runtime.CompilerServices;
 
-namespace Belritro.Lorrevan.Developer.Core.Math
+namespace Belritro.Simplebim.Developer.Core.Math
 {
     public class Matrix4
     {

@@ -237,31 +237,32 @@ namespace Belritro.Simplebim.Developer.Core.Math
         [MethodImpl(MethodImplOptions.NoInlining)]
         public void GetEulerAngles(ref float ax, ref float ay, ref float az)
         {
-            if (m[8] < 1)
+            if (m[2] > -1)
             {
-                if (m[8] > -1)
+                if (m[2] < 1)
                 {
-                    // m[8] is row 0 of column 2. Inside (-1, 1) Asin is defined and cos(ay) is
-                    // nonzero, so the two Atan2 pairs give ax and az uniquely.
-                    ay = (float)(System.Math.Asin(+m[8]));
-                    ax = (float)(System.Math.Atan2(-m[9], m[10]));
-                    az = (float)(System.Math.Atan2(-m[4], m[0]));
+                    // The inverse of GetRotationMatrixFromEulerAngles: m[2] holds -sin(ay). Inside
+                    // (-1, 1) Asin is defined and cos(ay) is nonzero, so the two Atan2 pairs give
+                    // ax and az uniquely.
+                    ay = (float)(System.Math.Asin(-m[2]));
+                    ax = (float)(System.Math.Atan2(m[6], m[10]));
+                    az = (float)(System.Math.Atan2(m[1], m[0]));
                 }
-                else // r02 = −1
+                else // r20 = +1
                 {
                     // At ay = -90 degrees x and z rotate about the same axis (gimbal lock), so az
-                    // is fixed at 0 and ax carries the combined angle.
+                    // is fixed at 0 and ax carries the combined angle. The >= 1 case also catches
+                    // values pushed just past 1 by float drift, where Asin would return NaN.
                     ay = (float)(-System.Math.PI / 2.0);
-                    ax = (float)(-System.Math.Atan2(+m[1], m[5]));
+                    ax = (float)(System.Math.Atan2(-m[4], m[5]));
                     az = 0.0f;
                 }
             }
-            else // r02 = +1
+            else // r20 = -1
             {
-                // Same lock at ay = +90 degrees. The >= 1 case also catches values pushed just
-                // past 1 by float drift, where Asin would return NaN.
+                // Same lock at ay = +90 degrees.
                 ay = (float)(System.Math.PI / 2.0);
-                ax = (float)(System.Math.Atan2(+m[1], m[5]));
+                ax = (float)(System.Math.Atan2(m[4], m[5]));
                 az = 0.0f;
             }
         }

@@ -8,9 +8,9 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
 		private double[] _m;
 
 		//! Degree to radius conversion helper
-		public static double Deg2rad(double x) { return x * (float)System.Math.PI / 180.0; }
+		public static double Deg2rad(double x) { return x * System.Math.PI / 180.0; }
 		//! Radius to degree conversion helper
-		public static double Rad2deg(double x) { return x * 180.0 / (float)System.Math.PI; }
+		public static double Rad2deg(double x) { return x * 180.0 / System.Math.PI; }
 
 		//! Constructs the identity matrix.
 		/*!
@@ -210,24 +210,25 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
 		//! Returns the column major matrix in an euler angle representation.
 		public void GetEulerAngles(ref double ax, ref double ay, ref double az)
 		{
-			// _m[8] holds sin(ay). At exactly ±1 the X and Z rotations share one axis, so az is
-			// fixed at 0 and the whole turn goes into ax.
-			if (_m[8] > -1 && _m[8] < 1)
+			// The inverse of GetRotationMatrixFromEulerAngles: _m[2] holds -sin(ay). At exactly ±1
+			// the X and Z rotations share one axis, so az is fixed at 0 and the whole turn goes
+			// into ax.
+			if (_m[2] > -1 && _m[2] < 1)
 			{
-				ay = System.Math.Asin(_m[8]);
-				ax = System.Math.Atan2(-_m[9], _m[10]);
-				az = System.Math.Atan2(-_m[4], _m[0]);
+				ay = System.Math.Asin(-_m[2]);
+				ax = System.Math.Atan2(_m[6], _m[10]);
+				az = System.Math.Atan2(_m[1], _m[0]);
 			}
-			else if (_m[8] <= -1)
+			else if (_m[2] >= 1)
 			{
 				ay = -System.Math.PI / 2.0;
-				ax = -System.Math.Atan2(_m[1], _m[5]);
+				ax = System.Math.Atan2(-_m[4], _m[5]);
 				az = 0;
 			}
 			else
 			{
 				ay = System.Math.PI / 2.0;
-				ax = System.Math.Atan2(_m[1], _m[5]);
+				ax = System.Math.Atan2(_m[4], _m[5]);
 				az = 0;
 			}
 		}
@@ -256,6 +257,37 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
 			m[15] = 1;
 
 			return m;
+		}
+
+		//! Returns the inverse of the matrix.
+		public Matrix4 Inverse()
+		{
+			// Gauss-Jordan elimination with partial pivoting on a copy. Working on the stored order
+			// inverts the transpose, whose inverse is the transpose of the wanted one, so the result
+			// comes out column major too. A singular matrix gives non-finite entries.
+			double[] a = (double[])_m.Clone();
+			Matrix4 inv = new Matrix4();
+			double[] b = inv._m;
+			for (int c = 0; c < 4; c++)
+			{
+				int p = c;
+				for (int r = c + 1; r < 4; r++)
+					if (System.Math.Abs(a[r * 4 + c]) > System.Math.Abs(a[p * 4 + c])) p = r;
+				for (int k = 0; k < 4; k++)
+				{
+					double t = a[c * 4 + k]; a[c * 4 + k] = a[p * 4 + k]; a[p * 4 + k] = t;
+					t = b[c * 4 + k]; b[c * 4 + k] = b[p * 4 + k]; b[p * 4 + k] = t;
+				}
+				double d = a[c * 4 + c];
+				for (int k = 0; k < 4; k++) { a[c * 4 + k] /= d; b[c * 4 + k] /= d; }
+				for (int r = 0; r < 4; r++)
+				{
+					if (r == c) continue;
+					double f = a[r * 4 + c];
+					for (int k = 0; k < 4; k++) { a[r * 4 + k] -= f * a[c * 4 + k]; b[r * 4 + k] -= f * b[c * 4 + k]; }
+				}
+			}
+			return inv;
 		}
 
 		//! Gets a rotation matrix (discarding translation)

@@ -87,6 +87,49 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
                 return new Vector3();
             }
         }
+        public static Vector3 Normalize(Vector3 v)
+        {
+            return v.Norm();
+        }
+        public static Vector3 Cross(Vector3 l, Vector3 r)
+        {
+            return l.Cross(r);
+        }
+        public static Vector3 CrossProduct(Vector3 l, Vector3 r)
+        {
+            return l.Cross(r);
+        }
+        public double DistanceSquared(Vector3 v)
+        {
+            return DistanceSquared(this, v);
+        }
+        public static double DistanceSquared(Vector3 l, Vector3 r)
+        {
+            Vector3 d = l - r;
+            return d.Dot(d);
+        }
+        public static Vector3 Lerp(Vector3 l, Vector3 r, double t)// t = 0 gives l, t = 1 gives r
+        {
+            return l + (r - l) * t;
+        }
+        public static double AngleInRadians(Vector3 l, Vector3 r)// 0 to pi
+        {
+            return System.Math.Atan2(l.Cross(r).Length(), l.Dot(r));
+        }
+        public static double AngleBetween(Vector3 l, Vector3 r)// radians
+        {
+            return AngleInRadians(l, r);
+        }
+        public static double SquaredPerpendicularDistance(Vector3 lineStart, Vector3 lineEnd, Vector3 p)
+        {
+            // Distance to the infinite line through lineStart and lineEnd; to lineStart when both
+            // are the same point.
+            Vector3 line = lineEnd - lineStart;
+            double lengthSquared = line.Dot(line);
+            if (lengthSquared == 0) return DistanceSquared(p, lineStart);
+            Vector3 c = (p - lineStart).Cross(line);
+            return c.Dot(c) / lengthSquared;
+        }
         public static Vector3 operator *(Vector3 v, double f)
         {
             return new Vector3(f * v.mX, f * v.mY, f * v.mZ);

@@ -1,0 +1,45 @@
+Imports Belritro.Simplebim.Developer.Core.Math.Double
+Imports FloatMatrix4 = Belritro.Simplebim.Developer.Core.Math.Matrix4
+Imports Xunit
+
+Public Class MatrixMathTests
+
+    <Fact>
+    Public Sub TransformedPointGoesBackThroughTheInverse()
+        Dim m As New Matrix4()
+        m.Translate(10, 0, 0)
+        m.Rotate(90, New Vector3(0, 0, 1), False)
+        Dim moved As Vector3 = New Vector3(1, 0, 0) * m
+        Assert.Equal(10.0, moved.mX, 12)
+        Assert.Equal(1.0, moved.mY, 12)
+        Assert.Equal(0.0, moved.mZ, 12)
+        Dim back As Vector3 = moved * m.Inverse()
+        Assert.Equal(1.0, back.mX, 12)
+        Assert.Equal(0.0, back.mY, 12)
+        Assert.Equal(0.0, back.mZ, 12)
+    End Sub
+
+    <Theory>
+    <InlineData(0.1, 0.2, 0.3)>
+    <InlineData(0.4, System.Math.PI / 2, 0.0)>
+    <InlineData(0.4, -System.Math.PI / 2, 0.0)>
+    Public Sub EulerAnglesComeBackFromTheirRotationMatrix(x As Double, y As Double, z As Double)
+        Dim r As New Matrix4(Matrix4.GetRotationMatrixFromEulerAngles(x, y, z))
+        Dim ax, ay, az As Double
+        r.GetEulerAngles(ax, ay, az)
+        Assert.Equal(x, ax, 9)
+        Assert.Equal(y, ay, 9)
+        Assert.Equal(z, az, 9)
+    End Sub
+
+    <Fact>
+    Public Sub FloatEulerAnglesComeBackFromTheirRotationMatrix()
+        Dim r As New FloatMatrix4(FloatMatrix4.GetRotationMatrixFromEulerAngles(0.1F, 0.2F, 0.3F))
+        Dim ax, ay, az As Single
+        r.GetEulerAngles(ax, ay, az)
+        Assert.Equal(0.1, ax, 5)
+        Assert.Equal(0.2, ay, 5)
+        Assert.Equal(0.3, az, 5)
+    End Sub
+
+End Class

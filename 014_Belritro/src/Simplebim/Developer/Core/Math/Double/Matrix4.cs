@@ -97,6 +97,9 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
 			return _m;
 		}
 
+		// Another name callers use for Get().
+		public double[] ToArray() { return Get(); }
+
 		//! Get a column of the matrix.
 		public Vector3 Col(int ncol)
 		{

@@ -47,6 +47,14 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
             get { return _z; }
             set { _z = value; }
         }
+        // Other names callers use for mX/mY/mZ, Length(), Norm() and v * m.
+        public double X { get { return _x; } set { _x = value; } }
+        public double Y { get { return _y; } set { _y = value; } }
+        public double Z { get { return _z; } set { _z = value; } }
+        public double GetLength() { return Length(); }
+        public Vector3 Normalize() { return Norm(); }
+        public Vector3 Normalized() { return Norm(); }
+        public Vector3 Transform(Matrix4 m) { return this * m; }
         public override int GetHashCode()
         {
             // XOR makes permuted components collide, e.g. (1,2,3) and (3,2,1) share a hash.

@@ -47,6 +47,14 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
             get { return _z; }
             set { _z = value; }
         }
+        // Other names callers use for mX/mY/mZ, Length(), Norm() and v * m.
+        public double X { get { return _x; } set { _x = value; } }
+        public double Y { get { return _y; } set { _y = value; } }
+        public double Z { get { return _z; } set { _z = value; } }
+        public double GetLength() { return Length(); }
+        public Vector3 Normalize() { return Norm(); }
+        public Vector3 Normalized() { return Norm(); }
+        public Vector3 Transform(Matrix4 m) { return this * m; }
         public override int GetHashCode()
         {
             // XOR makes permuted components collide, e.g. (1,2,3) and (3,2,1) share a hash.
@@ -86,6 +94,49 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
             {
                 return new Vector3();
             }
+        }
+        public static Vector3 Normalize(Vector3 v)
+        {
+            return v.Norm();
+        }
+        public static Vector3 Cross(Vector3 l, Vector3 r)
+        {
+            return l.Cross(r);
+        }
+        public static Vector3 CrossProduct(Vector3 l, Vector3 r)
+        {
+            return l.Cross(r);
+        }
+        public double DistanceSquared(Vector3 v)
+        {
+            return DistanceSquared(this, v);
+        }
+        public static double DistanceSquared(Vector3 l, Vector3 r)
+        {
+            Vector3 d = l - r;
+            return d.Dot(d);
+        }
+        public static Vector3 Lerp(Vector3 l, Vector3 r, double t)// t = 0 gives l, t = 1 gives r
+        {
+            return l + (r - l) * t;
+        }
+        public static double AngleInRadians(Vector3 l, Vector3 r)// 0 to pi
+        {
+            return System.Math.Atan2(l.Cross(r).Length(), l.Dot(r));
+        }
+        public static double AngleBetween(Vector3 l, Vector3 r)// radians
+        {
+            return AngleInRadians(l, r);
+        }
+        public static double SquaredPerpendicularDistance(Vector3 lineStart, Vector3 lineEnd, Vector3 p)
+        {
+            // Distance to the infinite line through lineStart and lineEnd; to lineStart when both
+            // are the same point.
+            Vector3 line = lineEnd - lineStart;
+            double lengthSquared = line.Dot(line);
+            if (lengthSquared == 0) return DistanceSquared(p, lineStart);
+            Vector3 c = (p - lineStart).Cross(line);
+            return c.Dot(c) / lengthSquared;
         }
         public static Vector3 operator *(Vector3 v, double f)
         {

@@ -17,6 +17,9 @@ Public Class control3DPointDisplay
     Public Sub LoadValues(x As Double?, y As Double?, z As Double?, unit As String, nullText As String)
 
         strUnit = unit
+        uceUnit.Items.Clear()
+        If unit IsNot Nothing Then uceUnit.Items.Add(unit)
+        uceUnit.Value = unit
         ' Set before X, Y and Z below, because ShowValue reads it for each missing value.
         strNullText = nullText
         ' Also set before them, so their setters keep copies of the loaded values.
@@ -32,6 +35,7 @@ Public Class control3DPointDisplay
     Public Sub UnloadValues()
 
         strUnit = Nothing
+        uceUnit.Items.Clear()
         strNullText = Nothing
         ' Nothing makes this False, so the setters below store no copies.
         booValueLoaded = Nothing

@@ -21,10 +21,17 @@ Public Class control3DPointInput
                           ByVal unit As String, _
                           ByVal nullText As String)
 
+        NumericEditor_NullText_Changed(nullText)
+        Me.Unit = unit
+        Me.X = x
+        Me.Y = y
+        Me.Z = z
 
     End Sub
 
     Public Sub UnloadValues()
+
+        LoadValues(Nothing, Nothing, Nothing, Nothing, Nothing)
 
     End Sub
 
@@ -43,6 +50,16 @@ Public Class control3DPointInput
     ByVal e As Object, _
     ByVal o As EventArgs _
     ) Handles Me.EnabledChanged
+
+    End Sub
+
+    Private Sub NumericEditor_ValueChanged( _
+    ByVal sender As Object, _
+    ByVal e As EventArgs _
+    ) Handles uneX.ValueChanged, uneY.ValueChanged, uneZ.ValueChanged
+
+        ' Values set by code (LoadValues, X, Y, Z) are no edits.
+        If Not _internalChange Then RaiseEvent ValueChanged(Me, e)
 
     End Sub
 
@@ -86,10 +103,12 @@ Public Class control3DPointInput
 
     Public Property Unit As String
         Get
-            Return Nothing
+            Return GetEditorValue()
         End Get
         Set(value As String)
-
+            uceUnit.Items.Clear()
+            If value IsNot Nothing Then uceUnit.Items.Add(value)
+            uceUnit.Value = value
         End Set
     End Property
 
@@ -102,6 +121,10 @@ Public Class control3DPointInput
     ByVal control As Infragistics.Win.UltraWinEditors.UltraNumericEditor, _
     ByVal value As Double? _
     )
+
+        _internalChange = True
+        control.Value = value
+        _internalChange = False
 
     End Sub
 
@@ -136,12 +159,15 @@ Public Class control3DPointInput
     ByVal e As String _
     )
 
+        uneX.NullText = e
+        uneY.NullText = e
+        uneZ.NullText = e
 
     End Sub
 
     Private Function GetEditorValue() As String
 
-        Return Nothing
+        Return CStr(uceUnit.Value)
 
     End Function
 

@@ -265,8 +265,12 @@ Namespace Infragistics.Win.UltraWinEditors
         End Property
         Public Sub New()
             Items.Changed = Sub()
+                                Dim sel = SelectedItem
                                 MyBase.Items.Clear()
                                 MyBase.Items.AddRange(Items.ToArray())
+                                ' The selection stays while its item does; without it the editor is empty.
+                                If sel Is Nothing Then Return
+                                If MyBase.Items.Contains(sel) Then SelectedItem = sel Else Text = ""
                             End Sub
         End Sub
         Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
@@ -304,15 +308,73 @@ Namespace Infragistics.Win.UltraWinEditors
                 Maximum = Convert.ToDecimal(v)
             End Set
         End Property
+        ''' <summary>The vendor's default range: the whole Integer range.</summary>
+        Public Sub New()
+            Minimum = Integer.MinValue
+            Maximum = Integer.MaxValue
+        End Sub
+        ''' <summary>Double and Decimal show six decimal places, Integer none.</summary>
+        Public Property NumericType As NumericType
+            Get
+                Return If(DecimalPlaces = 0, NumericType.Integer, NumericType.Double)
+            End Get
+            Set(v As NumericType)
+                DecimalPlaces = If(v = NumericType.Integer, 0, 6)
+            End Set
+        End Property
+        ''' <summary>When True, an empty editor holds no value: it shows NullText and Value is DBNull.</summary>
+        Public Property Nullable As Boolean
+        Public Property NullText As String
+        Private _isNull As Boolean
         Public Shadows Property Value As Object
             Get
+                If UserEdit Then ValidateEditText()
+                If _isNull Then Return DBNull.Value
                 Return CDbl(MyBase.Value)
             End Get
             Set(v As Object)
-                MyBase.Value = Math.Min(Maximum, Math.Max(Minimum, Convert.ToDecimal(v)))
+                Dim wasNull = _isNull
+                _isNull = Nullable AndAlso (v Is Nothing OrElse v Is DBNull.Value)
+                If _isNull Then
+                    UpdateEditText()
+                    If Not wasNull Then OnValueChanged(EventArgs.Empty)
+                    Return
+                End If
+                Dim d = Math.Min(Maximum, Math.Max(Minimum, Convert.ToDecimal(v)))
+                If d <> MyBase.Value Then
+                    MyBase.Value = d
+                Else
+                    UpdateEditText()
+                    If wasNull Then OnValueChanged(EventArgs.Empty)
+                End If
             End Set
         End Property
+        Protected Overrides Sub UpdateEditText()
+            If _isNull Then Text = If(NullText, "") Else MyBase.UpdateEditText()
+        End Sub
+        ''' <summary>Typed text becomes the value; an emptied nullable editor holds none.</summary>
+        Protected Overrides Sub ValidateEditText()
+            UserEdit = False
+            Dim d As Decimal
+            If Nullable AndAlso Text.Trim() = "" Then
+                Value = Nothing
+            ElseIf Decimal.TryParse(Text, d) Then
+                Value = d
+            End If
+            UpdateEditText()
+        End Sub
+        Public Overrides Sub UpButton()
+            If _isNull Then Value = MyBase.Value Else MyBase.UpButton()
+        End Sub
+        Public Overrides Sub DownButton()
+            If _isNull Then Value = MyBase.Value Else MyBase.DownButton()
+        End Sub
     End Class
+    Public Enum NumericType
+        [Integer]
+        [Double]
+        [Decimal]
+    End Enum
 
     Public Class UltraDateTimeEditor
         Inherits DateTimePicker

@@ -142,7 +142,8 @@ Namespace Infragistics.Win
                 Return TextHAlign.ToString()
             End Get
             Set(value As String)
-                TextHAlign = CType([Enum].Parse(GetType(HAlign), value, True), HAlign)
+                ' "Far" is the right-hand side, as in StringAlignment.
+                TextHAlign = CType([Enum].Parse(GetType(HAlign), If(value = "Far", "Right", value), True), HAlign)
             End Set
         End Property
         Public Property TextVAlignAsString As String

@@ -144,7 +144,7 @@ Namespace Global.RowIndexing
 
 End Namespace
 
-Public Class TableViewRemovedEventArgs
+Partial Public Class TableViewRemovedEventArgs
 
     Public Sub New()
         MyBase.New()

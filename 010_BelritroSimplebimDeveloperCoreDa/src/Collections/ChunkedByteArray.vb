@@ -6,7 +6,7 @@ Namespace Collections
     ''' <summary>
     ''' Holds the data as one array. Both Write methods put the length before the bytes.
     ''' </summary>
-    Public Class ContiguousByteArray
+    Partial Public Class ContiguousByteArray
 
 #Region "Fields"
 

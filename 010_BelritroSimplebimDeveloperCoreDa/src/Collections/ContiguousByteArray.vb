@@ -6,7 +6,7 @@ Namespace Collections
     ''' Orders by length first and then byte by byte, so a shorter array always sorts first. For
     ''' example, {9} sorts before {0, 0}.
     ''' </summary>
-    Public Class ContiguousByteArray
+    Partial Public Class ContiguousByteArray
         Implements IComparable(Of ContiguousByteArray)
         Private _Bytes As Byte()
 

@@ -73,7 +73,7 @@ Namespace Identification
     ''' Represents a named identity.
     ''' </summary>
     <DebuggerDisplayAttribute("{DebuggerDisplayValue}")>
-    Public NotInheritable Class NamedIdentity
+    Partial Public NotInheritable Class NamedIdentity
         Inherits IdentityBase
 
         Friend Sub New(ByVal sourceKey As String, ByVal name As String, ByVal description As String)

@@ -498,7 +498,7 @@ Namespace Identification
     ''' <summary> Identificační data entity (třídy) </summary>
     ''' <remarks></remarks>
     <DebuggerDisplay("{DebuggerDisplayValue}")>
-    Public NotInheritable Class NamedIdentity
+    Partial Public NotInheritable Class NamedIdentity
         Inherits IdentityBase
 
 
@@ -608,7 +608,7 @@ Namespace Identification
     ''' Identifikační údaje entity (re-using the Classification System to any distinct entity needing identification of semantic nature).
     ''' </summary>
     <DebuggerDisplay("{DebuggerDisplayValue}")>
-    Public Class SemanticClassification
+    Partial Public Class SemanticClassification
         Inherits ClassificationBase
 
         ' Private Variables -------------------------------------------------

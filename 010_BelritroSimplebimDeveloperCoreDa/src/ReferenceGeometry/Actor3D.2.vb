@@ -8,7 +8,7 @@ Namespace ReferenceGeometry
     ''' </summary>
     ''' <remarks></remarks>
 
-    Public NotInheritable Class Actor3D
+    Partial Public NotInheritable Class Actor3D
         Implements IDisposable
         Private _ParentActor As Actor3DCollection
         Private _key As Integer

@@ -13,7 +13,7 @@ Namespace ReferenceGeometry
   ''' </summary>
   ''' <remarks></remarks>
   ''' <history></history>
-  Public NotInheritable Class Actor3D
+  Partial Public NotInheritable Class Actor3D
     Inherits ActorBase
     Implements IDisposable
 

@@ -187,7 +187,7 @@ Namespace ReferenceGeometry
     ''' <summary>
     ''' Base class for reference geometry.
     ''' </summary>
-    Public MustInherit Class ReferenceGeometryBase
+    Partial Public MustInherit Class ReferenceGeometryBase
         Implements IComparable(Of ReferenceGeometryBase)
 
 #Region "Fields"

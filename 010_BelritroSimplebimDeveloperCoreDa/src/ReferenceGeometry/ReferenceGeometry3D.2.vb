@@ -11,7 +11,7 @@ Namespace ReferenceGeometry
   ''' <summary>
   ''' Represents reference geometry that can be linked to actors.
   ''' </summary>
-  Public NotInheritable Class ReferenceGeometry3D
+  Partial Public NotInheritable Class ReferenceGeometry3D
     Inherits ReferenceGeometryBase
 
     Public Delegate Sub ActorGeometryChangedEventHandler(ByVal sender As ReferenceGeometry3D, ByVal e As ActorGeometryChangedEventArgs)
@@ -253,7 +253,7 @@ Namespace ReferenceGeometry
 
   End Class
 
-  Public MustInherit Class ReferenceGeometryBase
+  Partial Public MustInherit Class ReferenceGeometryBase
     Implements IComparable(Of ReferenceGeometryBase)
 
 #Region "Constructors"

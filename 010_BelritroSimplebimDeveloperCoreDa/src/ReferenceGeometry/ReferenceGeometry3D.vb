@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.Units
 
 Namespace ReferenceGeometry
-    Public NotInheritable Class ReferenceGeometry3D
+    Partial Public NotInheritable Class ReferenceGeometry3D
         Inherits ReferenceGeometryBase
 
         'fields - private

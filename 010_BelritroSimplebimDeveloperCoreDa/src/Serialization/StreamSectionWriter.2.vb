@@ -2,7 +2,7 @@ Imports System.IO
 
 Namespace Serialization
 
-    Public Class StreamSectionWriter
+    Partial Public Class StreamSectionWriter
         Implements IDisposable
 
 

@@ -1,7 +1,7 @@
 Imports System.IO
 
 Namespace Serialization
-  Public Class StreamSectionWriter
+  Partial Public Class StreamSectionWriter
     Implements IDisposable
 
 #Region " Private declarations "

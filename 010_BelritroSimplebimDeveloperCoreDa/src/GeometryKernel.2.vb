@@ -7,7 +7,7 @@ Imports Belritro.simplebim.Developer.Core.Math
 ''' a look-alike.
 ''' </summary>
 <BestFitMapping(False, ThrowOnUnmappableChar:=True)>
-Public Module GeometryKernel 
+Partial Public Module GeometryKernel 
 
 ''' <summary>
 ''' File and schema names are passed as raw addresses in a Long. The caller owns those buffers and

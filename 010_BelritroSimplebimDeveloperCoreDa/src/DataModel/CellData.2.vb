@@ -6,7 +6,7 @@ Namespace DataModel
     ''' <summary>
     ''' Groups the typed value slots of one cell with that cell's status.
     ''' </summary>
-    Public Class CellData
+    Partial Public Class CellData
         Public Property LogicalValue As LogicalValue
         Public Property StringValue As StringValue
         Public Property IntegerValue As IntegerValue

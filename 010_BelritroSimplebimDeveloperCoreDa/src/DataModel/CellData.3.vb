@@ -6,7 +6,7 @@ Namespace DataModel
     ''' Everytime a Cell value is set or its GetValue() is called, its wrapper (e.g. Cell&lt;ValueType&gt;)
     ''' creates a new CellData object that substitutes the old one.
     ''' </summary>
-    Public Class CellData
+    Partial Public Class CellData
 #Region "Private members"
         ''' <summary>
         ''' Indicates cell's status.

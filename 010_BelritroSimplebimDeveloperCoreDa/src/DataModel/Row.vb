@@ -12,7 +12,7 @@ Namespace DataModel
     ''' Represents a row in the data model.
     ''' </summary>
     <DebuggerDisplay("{DebuggerDisplayValue}")>
-    Public MustInherit Class Row
+    Partial Public MustInherit Class Row
         Implements IDisposable
         Implements ReferenceGeometry.IWithAppearance3D
         Implements ReferenceGeometry.IWithAppearance3DNodes

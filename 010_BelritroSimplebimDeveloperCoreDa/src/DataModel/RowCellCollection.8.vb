@@ -10,7 +10,7 @@ Namespace DataModel
   ''' Base for the cells of one row; derived types supply enumeration, and Clear does nothing unless
   ''' overridden.
   ''' </summary>
-  Public MustInherit Class RowCellCollection
+  Partial Public MustInherit Class RowCellCollection
 #Region "Interfaces"
     Implements IEnumerable(Of Cell)
 

@@ -3,7 +3,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Query
 Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
 
 Namespace DataModel
-    Public MustInherit Class RowGroupBase
+    Partial Public MustInherit Class RowGroupBase
         Implements IDisposable
 
 #Region " Member Declarations "

@@ -6,7 +6,7 @@ Imports System.Globalization
 Namespace DataModel.CellValues
 
     ''' <summary>Represents an integer value.</summary>
-    Public NotInheritable Class IntegerValue
+    Partial Public NotInheritable Class IntegerValue
         Inherits CellValueSingle
 
         Private Const IntegerStr As String = "Integer"

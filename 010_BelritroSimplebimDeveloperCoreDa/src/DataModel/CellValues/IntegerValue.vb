@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace DataModel.CellValues
-Public NotInheritable Class IntegerValue
+Partial Public NotInheritable Class IntegerValue
     Inherits CellValueSingle
     Implements IComparable(Of IntegerValue)
 

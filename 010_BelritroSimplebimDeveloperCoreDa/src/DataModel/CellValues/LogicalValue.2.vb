@@ -5,7 +5,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
 Namespace DataModel.CellValues
 
     ''' <summary>Represents an logical value.</summary>
-    Public NotInheritable Class LogicalValue
+    Partial Public NotInheritable Class LogicalValue
         Inherits CellValueSingle
 
         Private _value As LogicalType

@@ -7,7 +7,7 @@ Namespace DataModel.CellValues
 	''' <summary>
 	''' Represents a logical (single boolean) value.
 	''' </summary>
-	Public NotInheritable Class LogicalValue
+	Partial Public NotInheritable Class LogicalValue
 		Inherits CellValueSingle
 		Implements IComparable(Of LogicalValue)
 

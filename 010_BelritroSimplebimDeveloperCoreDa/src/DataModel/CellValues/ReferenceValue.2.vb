@@ -8,7 +8,7 @@ Namespace DataModel.CellValues
     ''' hashing and serialization.
     ''' </summary>
     <DebuggerDisplay("{DebuggerDisplayValue}")>
-    Public NotInheritable Class ReferenceValue
+    Partial Public NotInheritable Class ReferenceValue
         Inherits CellValueSingle
 
         Private ReadOnly _tableID As Integer

@@ -10,7 +10,7 @@ Namespace DataModel.CellValues
     ''' Holds the value of a table reference, i.e. a pointer to a row in some other table
     ''' </summary>
     <DebuggerDisplay("{DebuggerDisplayValue}")>
-    Public NotInheritable Class ReferenceValue : Inherits CellValueSingle
+    Partial Public NotInheritable Class ReferenceValue : Inherits CellValueSingle
         Implements IComparable(Of ReferenceValue)
 
         Private _referencedTableKeyValue As Integer

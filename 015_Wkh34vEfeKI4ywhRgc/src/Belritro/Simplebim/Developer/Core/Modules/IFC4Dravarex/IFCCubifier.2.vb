@@ -155,6 +155,8 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
             End If
 
             m_lngModelID = IfcEngine.sdaiOpenModelBNUnicode(1, GetIntPtrFromStringW(FileName), GetIntPtrFromStringW(m_sUnicodeFilename))
+            m_pinnedStrings.ForEach(Sub(handle) handle.Free())
+            m_pinnedStrings.Clear()
 
             ' A model ID of 0 means the engine could not open the file.
             If (m_lngModelID = 0) Then Return False
@@ -184,10 +186,15 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
             Return True
         End Function
 
+        ''' <summary>
+        ''' The string stays pinned until the native call that reads the address has returned.
+        ''' </summary>
+        Private m_pinnedStrings As New List(Of GCHandle)
+
         Private Function GetIntPtrFromStringW(ByVal value As Object) As Long
             Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
             Dim address As Long = handle.AddrOfPinnedObject().ToInt64()
-            handle.Free()
+            m_pinnedStrings.Add(handle)
             Return address
         End Function
 

@@ -536,6 +536,8 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
             ' The schema file is looked for in the application's own directory. The engine returns
             ' 0 when it cannot open the model.
             _ifcModel = IfcEngine.sdaiOpenModelBNUnicode(1, GetNamePointer(_fileName), GetNamePointer(_schemaFileName))
+            _pinnedNames.ForEach(Sub(handle) handle.Free())
+            _pinnedNames.Clear()
 
             If _ifcModel = 0 Then
                 Return False
@@ -750,11 +752,16 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
             Return objectClassList
         End Function
 
+        ''' <summary>
+        ''' The name stays pinned until the native call that reads the address has returned.
+        ''' </summary>
+        Private _pinnedNames As New List(Of GCHandle)
+
         Private Function GetNamePointer(value As Object) As Long
             Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
             Dim address As IntPtr = handle.AddrOfPinnedObject()
             Dim pointer As Long = address.ToInt64()
-            handle.Free()
+            _pinnedNames.Add(handle)
             Return pointer
         End Function
 

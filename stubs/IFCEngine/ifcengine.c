@@ -21,7 +21,7 @@ enum { V_NULL, V_DERIVED, V_INT, V_REAL, V_STR, V_ENUM, V_BIN, V_REF, V_LIST, V_
 typedef struct Arena { struct Arena *prev; size_t used, size; } Arena;
 typedef struct Val { int kind, n, cap; I i; double d; char *s; uint16_t *w; struct Val **items; struct Inst *ref; struct Model *m; } Val;
 typedef struct Attr { char *name, *invEnt, *invFor; int pos; } Attr;
-typedef struct Ent { char *name, *parentName; struct Ent *parent; Attr *attrs; int nattr, ninv, base; Attr *inv; } Ent;
+typedef struct Ent { char *name, *parentName; struct Ent *parent; Attr *attrs; int nattr, ninv, base, extentN; Attr *inv; struct Val *extent; } Ent;
 typedef struct Back { struct Inst *src; int pos; struct Back *next; } Back;
 typedef struct Inst { I id; int index; Ent *ent; Val *args; struct Model *m; Back *back; } Inst;
 typedef struct Model { Arena *arena; Inst **inst; int n, cap; Ent **ents, **tab; int nent, entcap, tabsize; char *schema;
@@ -186,7 +186,9 @@ static void ws(char **p) {
 }
 static int hex(const char *p, int n) { int v = 0; while (n--) v = v * 16 + (isdigit((unsigned char)*p) ? *p - '0' : (toupper((unsigned char)*p) - 'A' + 10)), p++; return v; }
 static char *stepString(Model *m, char **pp) {      /* after the opening quote; decodes to UTF-8 */
-    char *p = *pp, *out = malloc(strlen(p) * 2 + 8), *o = out;
+    char *p = *pp, *e = p, *out, *o;
+    while (*e && (*e != '\'' || e[1] == '\'')) e += *e == '\'' ? 2 : 1;
+    out = o = malloc(e - p + 8);                    /* decoding never lengthens the text */
     for (;;) {
         if (!*p) break;
         if (*p == '\'') { if (p[1] == '\'') { *o++ = '\''; p += 2; continue; } p++; break; }
@@ -448,9 +450,11 @@ I sdaiGetEntityExtentBN(I model, const char *entityName) {
     Model *m = (Model *)model;
     Ent *t = m && entityName ? findEnt(m, entityName) : NULL;
     if (!t) return 0;
+    if (t->extent && t->extentN == m->n) return (I)t->extent;
     Val *list = val(m, V_LIST);
     for (int k = 0; k < m->n; k++) if (isa(m->inst[k]->ent, t)) { Val *r = val(m, V_REF); r->ref = m->inst[k]; r->i = r->ref->id; push(list, r); }
-    return (I)list;
+    t->extentN = m->n;
+    return (I)(t->extent = list);
 }
 I sdaiGetMemberCount(I aggregate) { return aggregate ? ((Val *)aggregate)->n : 0; }
 I engiGetAggrElement(I aggregate, I index, I valueType, void *value) {

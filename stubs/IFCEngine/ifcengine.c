@@ -12,6 +12,7 @@
 #include <strings.h>
 #include <ctype.h>
 #include <pthread.h>
+#include <dlfcn.h>
 
 typedef int64_t I;
 enum { sdaiADB = 1, sdaiAGGR, sdaiBINARY, sdaiBOOLEAN, sdaiENUM, sdaiINSTANCE, sdaiINTEGER, sdaiLOGICAL,
@@ -263,6 +264,16 @@ static int loadStep(Model *m, const char *path) {
         Val *v = parseVal(m, &p);
         if (v->kind == V_TYPED) for (int k = 0; k < 3; k++) if (!strcasecmp(v->s, (const char *[]){ "FILE_DESCRIPTION", "FILE_NAME", "FILE_SCHEMA" }[k])) m->hdr[k] = v;
         ws(&p); if (*p == ';') p++; else if (*p) p++;
+    }
+    /* When no schema file could be read, the schema that FILE_SCHEMA names (IFC4, IFC2X3) is read
+     * from the folder this library was loaded from. */
+    if (!m->nent && m->hdr[2] && m->hdr[2]->n && m->hdr[2]->items[0]->kind == V_LIST && m->hdr[2]->items[0]->n) {
+        Dl_info self;
+        char path[4096], *name = m->hdr[2]->items[0]->items[0]->s;
+        if (name && dladdr((void *)loadStep, &self) && strrchr(self.dli_fname, '/')) {
+            snprintf(path, sizeof path, "%.*s/%s.exp", (int)(strrchr(self.dli_fname, '/') - self.dli_fname), self.dli_fname, name);
+            loadSchema(m, path);
+        }
     }
     for (p = data ? data + 5 : b + len; (p = strchr(p, '#')); ) {
         I id = strtoll(p + 1, &p, 10);

@@ -38,10 +38,10 @@ static void *al(Model *m, size_t n) {
     pthread_mutex_lock(&lock);
     if (!*a || (*a)->used + n > (*a)->size) {
         size_t size = n > 65536 ? n : 65536;
-        Arena *b = malloc(sizeof(Arena) + 16 + size);
+        Arena *b = malloc(32 + size);               /* header, then 16-byte aligned blocks */
         b->prev = *a; b->used = 0; b->size = size; *a = b;
     }
-    char *p = (char *)(*a + 1) + 16 + (*a)->used;
+    char *p = (char *)*a + 32 + (*a)->used;
     (*a)->used += n;
     pthread_mutex_unlock(&lock);
     return memset(p, 0, n);

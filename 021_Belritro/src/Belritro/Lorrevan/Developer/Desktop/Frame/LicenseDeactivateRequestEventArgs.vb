@@ -1,6 +1,6 @@
 Imports Belritro.Lorrevan.Developer.Core.Application
 
-Namespace Belritro.Lorrevan.Developer.Desktop.Frame
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
 #Region "LicenseDeactivateRequestEventArgs"
 

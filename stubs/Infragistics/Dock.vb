@@ -56,6 +56,49 @@ Namespace Infragistics.Win.UltraWinDock
         Right
     End Enum
 
+    Public Enum PaneButton
+        Close
+        Pin
+        Maximize
+        Minimize
+    End Enum
+    Public Class PaneEventArgs
+        Inherits EventArgs
+        Public Sub New(pane As DockablePaneBase)
+            Me.Pane = pane
+        End Sub
+        Public ReadOnly Property Pane As DockablePaneBase
+    End Class
+    Public Class PanesEventArgs
+        Inherits EventArgs
+        Public Sub New(panes As IEnumerable(Of DockablePaneBase))
+            Me.Panes = panes.ToArray()
+        End Sub
+        Public ReadOnly Property Panes As DockablePaneBase()
+    End Class
+    Public Class PaneButtonEventArgs
+        Inherits PaneEventArgs
+        Public Sub New(pane As DockablePaneBase, button As PaneButton)
+            MyBase.New(pane)
+            Me.Button = button
+        End Sub
+        Public ReadOnly Property Button As PaneButton
+    End Class
+    Public Class ControlPaneEventArgs
+        Inherits EventArgs
+        Public Sub New(pane As DockableControlPane)
+            ControlPane = pane
+        End Sub
+        Public ReadOnly Property ControlPane As DockableControlPane
+    End Class
+    Public Class BeforeDockChangeEventArgs
+        Inherits CancelEventArgs
+        Public Sub New(pane As DockablePaneBase)
+            Me.Pane = pane
+        End Sub
+        Public ReadOnly Property Pane As DockablePaneBase
+    End Class
+
     Public Class PaneSettings
         Public Property AllowClose As DefaultableBoolean
         Public Property AllowPin As DefaultableBoolean
@@ -129,11 +172,6 @@ Namespace Infragistics.Win.UltraWinDock
         Public Overridable Sub Activate()
             Closed = False
         End Sub
-        ''' <summary>Moves the pane into <paramref name="group"/>.</summary>
-        Public Sub Reposition(group As DockableGroupPane, index As Integer)
-            Parent?.Panes.Remove(Me)
-            group.Panes.Insert(Math.Min(index, group.Panes.Count), Me)
-        End Sub
         Friend MustOverride Function Build() As Control
     End Class
 
@@ -151,13 +189,24 @@ Namespace Infragistics.Win.UltraWinDock
         ''' <summary>Brings the pane's tab forward and focuses its control.</summary>
         Public Overrides Sub Activate()
             MyBase.Activate()
+            Manager?.OnPaneActivate(Me)
             Dim page = TryCast(Control?.Parent, TabPage)
             If page IsNot Nothing Then DirectCast(page.Parent, TabControl).SelectedTab = page
             Control?.Focus()
         End Sub
+        ''' <summary>The control under a caption bar with a close button, unless closing is not allowed.</summary>
         Friend Overrides Function Build() As Control
             Control.Dock = DockStyle.Fill
-            Return Control
+            If Settings.AllowClose = DefaultableBoolean.False Then Return Control
+            Dim box As New Panel With {.Dock = DockStyle.Fill}
+            Dim bar As New Panel With {.Dock = DockStyle.Top, .Height = 20, .BackColor = SystemColors.InactiveCaption}
+            Dim close As New Button With {.Text = "x", .Dock = DockStyle.Right, .Width = 20, .FlatStyle = FlatStyle.Flat}
+            AddHandler close.Click, Sub() Manager.OnPaneButtonClick(Me, PaneButton.Close)
+            bar.Controls.Add(New Label With {.Text = Text, .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft})
+            bar.Controls.Add(close)
+            box.Controls.Add(Control)
+            box.Controls.Add(bar)
+            Return box
         End Function
     End Class
 
@@ -173,7 +222,6 @@ Namespace Infragistics.Win.UltraWinDock
         Public ReadOnly Property Panes As DockablePanesCollection
         Public Property ChildPaneStyle As ChildPaneStyle
         Public ReadOnly Property GroupSettings As New GroupSettings
-        Public Property SelectedTabIndex As Integer
 
         ''' <summary>The group's visible panes in tabs or split one after another.</summary>
         Friend Overrides Function Build() As Control
@@ -223,23 +271,11 @@ Namespace Infragistics.Win.UltraWinDock
     End Class
 
     Public Class DockablePanesCollection
-        Inherits System.Collections.ObjectModel.Collection(Of DockablePaneBase)
+        Inherits KeyedItems(Of DockablePaneBase)
         Private ReadOnly _owner As DockableGroupPane
         Friend Sub New(owner As DockableGroupPane)
+            MyBase.New(Function(x) x.Key)
             _owner = owner
-        End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As DockablePaneBase
-            Get
-                Return Me.First(Function(p) p.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(p) p.Key = key)
-        End Function
-        Public Sub AddRange(panes As DockablePaneBase())
-            For Each p In panes
-                Add(p)
-            Next
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As DockablePaneBase)
             item.Parent = _owner
@@ -272,52 +308,20 @@ Namespace Infragistics.Win.UltraWinDock
     End Class
 
     Public Class DockableControlPaneEnumerator
-        Implements IEnumerator(Of DockableControlPane)
-        Private ReadOnly _e As IEnumerator(Of DockableControlPane)
+        Inherits ItemEnumerator(Of DockableControlPane)
         Friend Sub New(e As IEnumerator(Of DockableControlPane))
-            _e = e
-        End Sub
-        Public ReadOnly Property Current As DockableControlPane Implements IEnumerator(Of DockableControlPane).Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            Return _e.MoveNext()
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _e.Reset()
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _e.Dispose()
+            MyBase.New(e)
         End Sub
     End Class
 
     ''' <summary>Every control pane of the manager, docked in a group or not yet.</summary>
     Public Class ControlPanesCollection
-        Inherits System.Collections.ObjectModel.Collection(Of DockableControlPane)
+        Inherits KeyedItems(Of DockableControlPane)
         Private ReadOnly _manager As UltraDockManager
         Friend Sub New(manager As UltraDockManager)
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As DockableControlPane
-            Get
-                Return Me.First(Function(p) p.Key = key)
-            End Get
-        End Property
-        Default Public Overloads ReadOnly Property Item(control As Control) As DockableControlPane
-            Get
-                Return Me.FirstOrDefault(Function(p) p.Control Is control)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(p) p.Key = key)
-        End Function
         Public Overloads Function Add(control As Control) As DockableControlPane
             Return Add(control.Name, control, control.Text)
         End Function
@@ -355,7 +359,6 @@ Namespace Infragistics.Win.UltraWinDock
         Public ReadOnly Property DockAreas As DockAreasCollection
         Public ReadOnly Property ControlPanes As ControlPanesCollection
         Public ReadOnly Property DefaultPaneSettings As New PaneSettings
-        Public ReadOnly Property DefaultGroupSettings As New GroupSettings
         Public ReadOnly Property NavigatorSettings As New NavigatorSettings
         Public Property BorderStyle As UIElementBorderStyle
         Public Property DragIndicatorStyle As DragIndicatorStyle
@@ -366,6 +369,22 @@ Namespace Infragistics.Win.UltraWinDock
         Public Property UseFlatMode As DefaultableBoolean
         Public Property SplitterBarWidth As Integer = 4
         Public Property AutoHideDelay As Integer
+        Public Property SaveSettings As Boolean
+        Public Property ShowPinButton As Boolean = True
+        Public Event AfterPaneButtonClick As EventHandler(Of PaneButtonEventArgs)
+        Public Event PaneActivate As EventHandler(Of ControlPaneEventArgs)
+
+        ''' <summary>A close click closes the pane, unless a handler of the event has taken it.</summary>
+        Friend Sub OnPaneButtonClick(pane As DockablePaneBase, button As PaneButton)
+            If AfterPaneButtonClickEvent Is Nothing Then
+                pane.Close()
+            Else
+                RaiseEvent AfterPaneButtonClick(Me, New PaneButtonEventArgs(pane, button))
+            End If
+        End Sub
+        Friend Sub OnPaneActivate(pane As DockableControlPane)
+            RaiseEvent PaneActivate(Me, New ControlPaneEventArgs(pane))
+        End Sub
         Public Property HostControl As Control
             Get
                 Return _host
@@ -375,10 +394,6 @@ Namespace Infragistics.Win.UltraWinDock
                 Changed()
             End Set
         End Property
-
-        Public Function PaneFromControl(control As Control) As DockableControlPane
-            Return ControlPanes(control)
-        End Function
 
         ''' <summary>Takes the panes back out of their areas and removes the areas.</summary>
         Public Sub ResetLayout()

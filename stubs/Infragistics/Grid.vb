@@ -190,7 +190,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property ValueList As Object
         Public Property RowLayoutColumnInfo As New RowLayoutColumnInfo
         Public Property AllowRowSummaries As AllowRowSummaries
-        Public Property MaxWidth As Integer
         Public Property MinWidth As Integer
         Public Property Hidden As Boolean
             Get
@@ -219,19 +218,9 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class ColumnsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraGridColumn)
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraGridColumn
-            Get
-                Return Me.First(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
-        Public Sub AddRange(columns As Object())
-            For Each c As UltraGridColumn In columns
-                Add(c)
-            Next
+        Inherits KeyedItems(Of UltraGridColumn)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
         End Sub
     End Class
 
@@ -239,12 +228,10 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub New(key As String, type As SummaryType, valueList As Object, sourceColumn As String, sourceIndex As Integer, sourceBand As Boolean, bandKey As String, bandIndex As Integer, position As SummaryPosition, positionColumn As String, positionIndex As Integer, positionBand As Boolean)
             Me.Key = key
             SummaryType = type
-            SourceColumnKey = sourceColumn
             SummaryPosition = position
         End Sub
         Public Property Key As String
         Public Property SummaryType As SummaryType
-        Public Property SourceColumnKey As String
         Public Property SummaryPosition As SummaryPosition
         Public Property DisplayFormat As String
         Public Property Appearance As New Appearance
@@ -260,8 +247,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property HeaderAppearance As New Appearance
         Public Property RowAppearance As New Appearance
         Public Property TemplateAddRowAppearance As New Appearance
-        Public Property SelectedRowAppearance As New Appearance
-        Public Property RowSelectorAppearance As New Appearance
         Public Property AllowRowFiltering As DefaultableBoolean
         Public Property AllowUpdate As DefaultableBoolean
         Public Property AllowDelete As DefaultableBoolean
@@ -269,7 +254,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property AllowColMoving As AllowColMoving
         Public Property AllowColSwapping As AllowColSwapping
         Public Property AllowColSizing As AllowColSizing
-        Public Property AllowGroupBy As DefaultableBoolean
         Public Property AllowRowSummaries As AllowRowSummaries
         Public Property BorderStyleCell As UIElementBorderStyle
         Public Property BorderStyleRow As UIElementBorderStyle
@@ -284,10 +268,8 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property SelectTypeCell As SelectType
         Public Property SelectTypeCol As SelectType
         Public Property SummaryDisplayArea As SummaryDisplayAreas
-        Public Property DefaultRowHeight As Integer
         Public Property RowSpacingBefore As Integer
         Public Property RowSpacingAfter As Integer
-        Public Property MinRowHeight As Integer
     End Class
 
     Public Class UltraGridBand
@@ -312,9 +294,10 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public Class BandsCollection
         Inherits System.Collections.ObjectModel.Collection(Of UltraGridBand)
+        ''' <summary>The band of that key; the grid shows one band, so an unknown key gives it.</summary>
         Default Public Overloads ReadOnly Property Item(key As String) As UltraGridBand
             Get
-                Return Me.First(Function(b) b.Key = key)
+                Return If(Me.FirstOrDefault(Function(b) b.Key = key), Me(0))
             End Get
         End Property
     End Class
@@ -337,7 +320,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public ReadOnly Property Override As New UltraGridOverride
         Public ReadOnly Property GroupByBox As New GroupByBox
         Public ReadOnly Property EmptyRowSettings As New EmptyRowSettings
-        Public ReadOnly Property ValueLists As New List(Of ValueList)
         Public Property Appearance As New Appearance
         Public Property BorderStyle As UIElementBorderStyle
         Public Property CaptionVisible As DefaultableBoolean
@@ -347,7 +329,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property ScrollStyle As ScrollStyle
         Public Property ViewStyleBand As ViewStyleBand
         Public Property ViewStyle As ViewStyle
-        Public Property InterBandSpacing As Integer
         Public Property AutoFitStyle As AutoFitStyle
         ''' <summary>Band settings as the designer writes them.</summary>
         Public ReadOnly Property BandsSerializer As BandsCollection
@@ -357,7 +338,10 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
         Public ReadOnly Property UIElement As UIElement
             Get
-                Return New UIElement(Grid, Grid.ClientRectangle)
+                Return New UIElement(Grid, Grid.ClientRectangle) With {.Hit = Function(p)
+                                                                                   Dim i = Grid.HitTest(p.X, p.Y).RowIndex
+                                                                                   Return If(i < 0, Nothing, New UltraGridRow(Grid, Grid.BaseRows(i)))
+                                                                               End Function}
             End Get
         End Property
     End Class
@@ -491,12 +475,59 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return New UltraGridRow(_grid, _grid.BaseRows(index))
             End Get
         End Property
-        Public Function GetEnumerator() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
-            Return _grid.BaseRows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) New UltraGridRow(_grid, r)).GetEnumerator()
+        ''' <summary>Moves the row's item to <paramref name="index"/> in the bound list, where the list allows it.</summary>
+        Public Sub Move(row As UltraGridRow, index As Integer)
+            Dim list = TryCast(ListBindingHelper.GetList(_grid.DataSource, _grid.DataMember), IList)
+            If list Is Nothing OrElse list.IsFixedSize OrElse list.IsReadOnly Then Return
+            Dim item = row.ListObject
+            list.Remove(item)
+            list.Insert(Math.Min(index, list.Count), item)
+        End Sub
+        Public Function GetEnumerator() As RowEnumerator
+            Return New RowEnumerator(_grid.BaseRows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) New UltraGridRow(_grid, r)).GetEnumerator())
         End Function
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+        Private Function GetEnumerator1() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
             Return GetEnumerator()
         End Function
+        Private Function GetEnumerator2() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Enum RowScrollAction
+        LineUp
+        LineDown
+        PageUp
+        PageDown
+        Top
+        Bottom
+    End Enum
+
+    Public Class RowScrollRegion
+        Private ReadOnly _grid As UltraGrid
+        Friend Sub New(grid As UltraGrid)
+            _grid = grid
+        End Sub
+        Public Sub Scroll(action As RowScrollAction)
+            If _grid.BaseRows.Count = 0 Then Return
+            Dim first = Math.Max(0, _grid.FirstDisplayedScrollingRowIndex), page = Math.Max(1, _grid.DisplayedRowCount(False))
+            Select Case action
+                Case RowScrollAction.LineUp : first -= 1
+                Case RowScrollAction.LineDown : first += 1
+                Case RowScrollAction.PageUp : first -= page
+                Case RowScrollAction.PageDown : first += page
+                Case RowScrollAction.Top : first = 0
+                Case RowScrollAction.Bottom : first = _grid.BaseRows.Count - 1
+            End Select
+            _grid.FirstDisplayedScrollingRowIndex = Math.Min(_grid.BaseRows.Count - 1, Math.Max(0, first))
+        End Sub
+    End Class
+
+    Public Class RowEnumerator
+        Inherits ItemEnumerator(Of UltraGridRow)
+        Friend Sub New(e As IEnumerator(Of UltraGridRow))
+            MyBase.New(e)
+        End Sub
     End Class
 
     Public Class SelectedRowsCollection
@@ -532,31 +563,14 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.Row = row
         End Sub
         Public ReadOnly Property Row As UltraGridRow
-        Public ReadOnly Property ReInitialize As Boolean
     End Class
     Public Class AfterSelectChangeEventArgs
         Inherits EventArgs
         Public ReadOnly Property Type As Type = GetType(UltraGridRow)
     End Class
-    Public Class CellEventArgs
-        Inherits EventArgs
-        Public Sub New(cell As UltraGridCell)
-            Me.Cell = cell
-        End Sub
-        Public ReadOnly Property Cell As UltraGridCell
-    End Class
-    Public Class DoubleClickRowEventArgs
-        Inherits EventArgs
-        Public Sub New(row As UltraGridRow)
-            Me.Row = row
-        End Sub
-        Public ReadOnly Property Row As UltraGridRow
-    End Class
     Public Delegate Sub InitializeLayoutEventHandler(sender As Object, e As InitializeLayoutEventArgs)
     Public Delegate Sub InitializeRowEventHandler(sender As Object, e As InitializeRowEventArgs)
     Public Delegate Sub AfterSelectChangeEventHandler(sender As Object, e As AfterSelectChangeEventArgs)
-    Public Delegate Sub CellEventHandler(sender As Object, e As CellEventArgs)
-    Public Delegate Sub DoubleClickRowEventHandler(sender As Object, e As DoubleClickRowEventArgs)
 
     Public Class UltraGrid
         Inherits DataGridView
@@ -578,16 +592,17 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
         Public ReadOnly Property Selected As Selected
+        Public ReadOnly Property ActiveRowScrollRegion As RowScrollRegion
+            Get
+                Return New RowScrollRegion(Me)
+            End Get
+        End Property
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property Text As String
-        Public Property SyncWithCurrencyManager As Boolean = True
         Public Event InitializeLayout As InitializeLayoutEventHandler
         Public Event InitializeRow As InitializeRowEventHandler
         Public Event AfterSelectChange As AfterSelectChangeEventHandler
-        Public Event ClickCell As CellEventHandler
-        Public Event AfterCellUpdate As CellEventHandler
-        Public Event DoubleClickRow As DoubleClickRowEventHandler
         Public Event SelectionDrag As CancelEventHandler
 
         Public Property ActiveRow As UltraGridRow
@@ -601,6 +616,11 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
+        ''' <summary>Commits the edit in progress to the data source.</summary>
+        Public Sub UpdateData()
+            EndEdit()
+            BindingContext(DataSource, DataMember)?.EndCurrentEdit()
+        End Sub
         Public Sub SetDataBinding(dataSource As Object, dataMember As String)
             Me.DataMember = If(dataMember, "")
             Me.DataSource = dataSource
@@ -613,7 +633,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>Applies the band's column settings to the DataGridView columns, and adds a band
         ''' column for each bound column the band does not name.</summary>
         Friend Sub ApplyColumns()
-            If DisplayLayout.Bands.Count = 0 Then DisplayLayout.Bands.Add(New UltraGridBand("0", -1))
+            If DisplayLayout.Bands.Count = 0 Then DisplayLayout.Bands.Add(New UltraGridBand(If(String.IsNullOrEmpty(DataMember), "0", DataMember), -1))
             Dim band = DisplayLayout.Bands(0)
             band.Grid = Me
             For Each gc As DataGridViewColumn In Columns
@@ -663,21 +683,6 @@ Namespace Infragistics.Win.UltraWinGrid
             RaiseEvent AfterSelectChange(Me, New AfterSelectChangeEventArgs())
         End Sub
 
-        Protected Overrides Sub OnCellClick(e As DataGridViewCellEventArgs)
-            MyBase.OnCellClick(e)
-            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent ClickCell(Me, New CellEventArgs(New UltraGridCell(New UltraGridRow(Me, MyBase.Rows(e.RowIndex)), Columns(e.ColumnIndex).Name)))
-        End Sub
-
-        Protected Overrides Sub OnCellValueChanged(e As DataGridViewCellEventArgs)
-            MyBase.OnCellValueChanged(e)
-            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then RaiseEvent AfterCellUpdate(Me, New CellEventArgs(New UltraGridCell(New UltraGridRow(Me, MyBase.Rows(e.RowIndex)), Columns(e.ColumnIndex).Name)))
-        End Sub
-
-        Protected Overrides Sub OnCellDoubleClick(e As DataGridViewCellEventArgs)
-            MyBase.OnCellDoubleClick(e)
-            If e.RowIndex >= 0 Then RaiseEvent DoubleClickRow(Me, New DoubleClickRowEventArgs(New UltraGridRow(Me, MyBase.Rows(e.RowIndex))))
-        End Sub
-
         ''' <summary>Dragging with the left button over selected rows starts a selection drag.</summary>
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
             MyBase.OnMouseMove(e)
@@ -687,22 +692,100 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
     End Class
 
-    ''' <summary>A drop-down list over the rows of its data source.</summary>
-    Public Class UltraCombo
-        Inherits ComboBox
-        Public Sub New()
-            DisplayLayout = New UltraGridLayout
+    Public Class RowSelectedEventArgs
+        Inherits EventArgs
+        Public Sub New(row As UltraGridRow)
+            Me.Row = row
         End Sub
-        Public ReadOnly Property DisplayLayout As UltraGridLayout
-        Public Property DropDownStyle2 As UltraComboStyle
-        Public Property Appearance As New Appearance
-        Public Property UseAppStyling As Boolean = True
-        Public Property Value As Object
+        Public ReadOnly Property Row As UltraGridRow
+    End Class
+    Public Delegate Sub RowSelectedEventHandler(sender As Object, e As RowSelectedEventArgs)
+
+    ''' <summary>A text box whose drop-down is a grid over the data source; picking a row selects it.</summary>
+    Public Class UltraCombo
+        Inherits UserControl
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+        Friend ReadOnly Grid As New UltraGrid With {.BindingContext = New BindingContext(), .MultiSelect = False}
+        Private ReadOnly _text As New TextBox With {.ReadOnly = True, .Dock = DockStyle.Fill}
+        Private ReadOnly _drop As New ToolStripDropDown
+        Private _selected As UltraGridRow
+        Public Sub New()
+            Dim host As New ToolStripControlHost(Grid) With {.AutoSize = False}
+            _drop.Items.Add(host)
+            Dim button As New Button With {.Dock = DockStyle.Right, .Width = 20, .Text = "v"}
+            AddHandler button.Click, Sub()
+                                         host.Size = New Size(Math.Max(Width, PreferredDropDownSize.Width), If(PreferredDropDownSize.Height > 0, PreferredDropDownSize.Height, (MaxDropDownItems + 1) * Grid.RowTemplate.Height + 4))
+                                         _drop.Show(Me, 0, Height)
+                                     End Sub
+            AddHandler Grid.CellClick, Sub(o, e)
+                                           If e.RowIndex < 0 Then Return
+                                           SelectedRow = Grid.Rows(e.RowIndex)
+                                           _drop.Close()
+                                       End Sub
+            Controls.Add(_text)
+            Controls.Add(button)
+            Height = _text.PreferredHeight
+        End Sub
+        Public Property DataSource As Object
             Get
-                Return SelectedValue
+                Return Grid.DataSource
             End Get
             Set(v As Object)
-                SelectedValue = v
+                Grid.DataSource = v
+            End Set
+        End Property
+        Public Property DropDownStyle As UltraComboStyle
+        Public Property AutoCompleteMode As AutoCompleteMode
+        Public Property AutoSuggestFilterMode As AutoSuggestFilterMode
+        Public Property MaxDropDownItems As Integer = 8
+        Public Property PreferredDropDownSize As Size
+        Public Property Appearance As New Appearance
+        Public Property UseAppStyling As Boolean = True
+        Public Property StyleSetName As String
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+            Get
+                Return Grid.DisplayLayout
+            End Get
+        End Property
+        Public ReadOnly Property Rows As RowsCollection
+            Get
+                Return Grid.Rows
+            End Get
+        End Property
+        Public Property ActiveRow As UltraGridRow
+            Get
+                Return Grid.ActiveRow
+            End Get
+            Set(v As UltraGridRow)
+                Grid.ActiveRow = v
+            End Set
+        End Property
+        Public Event ValueChanged As EventHandler
+        Public Event RowSelected As RowSelectedEventHandler
+        ''' <summary>The picked row; the box shows its first column.</summary>
+        Public Property SelectedRow As UltraGridRow
+            Get
+                Return _selected
+            End Get
+            Set(v As UltraGridRow)
+                _selected = v
+                If v IsNot Nothing Then Grid.ActiveRow = v
+                Dim key = Grid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault()?.Name
+                _text.Text = If(v Is Nothing OrElse key Is Nothing, "", Convert.ToString(v.Cells(key).Value))
+                RaiseEvent RowSelected(Me, New RowSelectedEventArgs(v))
+                RaiseEvent ValueChanged(Me, EventArgs.Empty)
+            End Set
+        End Property
+        Public Property Value As Object
+            Get
+                Return _selected?.ListObject
+            End Get
+            Set(v As Object)
+                SelectedRow = Rows.FirstOrDefault(Function(r) Equals(r.ListObject, v))
             End Set
         End Property
     End Class

@@ -17,7 +17,6 @@ Namespace Infragistics.Win.Misc
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
-        Public Property BorderStyleOuter As UIElementBorderStyle
         Public Property ImageSize As Size
         Public Property WrapText As Boolean = True
         Protected Overrides Sub OnCreateControl()
@@ -35,16 +34,27 @@ Namespace Infragistics.Win.Misc
         Public Property ImageSize As Size
         Public Property UseHotTracking As DefaultableBoolean
         Public Property HotTrackAppearance As New Appearance
-        Public Property ShowFocusRect As Boolean
-        Public Property ShowOutline As Boolean
         Protected Overrides Sub OnCreateControl()
             MyBase.OnCreateControl()
             Appearance.ApplyTo(Me)
         End Sub
     End Class
 
+    Public Enum GroupBoxViewStyle
+        [Default]
+        Office2000
+        Office2003
+        Office2007
+    End Enum
+
     Public Class UltraGroupBox
         Inherits GroupBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+        Public Property ViewStyle As GroupBoxViewStyle
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -65,6 +75,7 @@ Namespace Infragistics.Win.Misc
 
     Public Class UltraSplitter
         Inherits Splitter
+        Public Property RestoreExtent As Integer
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
     End Class
@@ -79,7 +90,6 @@ Namespace Infragistics.Win.FormattedLinkLabel
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
-        Public Property TreatValueAs As TreatValueAs
         Public Property HitTestNonText As Boolean
         Public ReadOnly Property ButtonsRight As UltraWinEditors.EditorButtonsCollection
         Public Event EditorButtonClick As UltraWinEditors.EditorButtonEventHandler
@@ -118,11 +128,6 @@ Namespace Infragistics.Win.FormattedLinkLabel
             End Set
         End Property
     End Class
-
-    Public Enum TreatValueAs
-        FormattedText
-        Text
-    End Enum
 End Namespace
 
 Namespace Infragistics.Win.UltraWinEditors
@@ -170,17 +175,13 @@ Namespace Infragistics.Win.UltraWinEditors
     ''' <summary>The buttons of a control: each added button is shown on it and its click is
     ''' handed to the control's handler.</summary>
     Public Class EditorButtonsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of EditorButton)
+        Inherits KeyedItems(Of EditorButton)
         Private ReadOnly _owner As Control, _click As Action(Of EditorButton)
         Friend Sub New(owner As Control, click As Action(Of EditorButton))
+            MyBase.New(Function(x) x.Key)
             _owner = owner
             _click = click
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As EditorButton
-            Get
-                Return Me.First(Function(b) b.Key = key)
-            End Get
-        End Property
         Protected Overrides Sub InsertItem(index As Integer, item As EditorButton)
             MyBase.InsertItem(index, item)
             item.Shown.Image = TryCast(item.Appearance.Image, Image)
@@ -195,6 +196,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraTextEditor
         Inherits TextBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -215,8 +221,17 @@ Namespace Infragistics.Win.UltraWinEditors
         End Property
     End Class
 
-    Public Class UltraCheckEditor
+    Public Class UltraToggleEditorBase
         Inherits CheckBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+
+    Public Class UltraCheckEditor
+        Inherits UltraToggleEditorBase
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -226,11 +241,28 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraComboEditor
         Inherits ComboBox
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
         Public Event ValueChanged As EventHandler
+        Public Property NullText As String
+        Public Property [ReadOnly] As Boolean
+        ''' <summary>Ascending or descending sorts the shown items by their text.</summary>
+        Public Property SortStyle As ValueListSortStyle
+            Get
+                Return Items.ValueList.SortStyle
+            End Get
+            Set(v As ValueListSortStyle)
+                Items.ValueList.SortStyle = v
+                Sorted = (v = ValueListSortStyle.Ascending)
+            End Set
+        End Property
         Public Sub New()
             Items.Changed = Sub()
                                 MyBase.Items.Clear()
@@ -284,6 +316,11 @@ Namespace Infragistics.Win.UltraWinEditors
 
     Public Class UltraDateTimeEditor
         Inherits DateTimePicker
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -303,10 +340,16 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property BorderShadowColor As Color
+        Public Property ScaleImage As ScaleImage
     End Class
 
     Public Class UltraColorPicker
         Inherits Button
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
@@ -349,20 +392,37 @@ Namespace Infragistics.Win.UltraWinEditors
     End Enum
 
     Public Class TickmarkSettings
+        Public Property Extent As Integer
         Public Property Frequency As Integer
-        Public Property TickmarkLocation As TickmarkLocation
+        Public Property Location As TickmarkLocation
+        Public Property TrackOffset As Integer
         Public Property Visible As DefaultableBoolean
-        Public Property Appearance As New Appearance
+    End Class
+
+    Public Enum TrackClickAction
+        [Default]
+        None
+        SmallChange
+        LargeChange
+        MoveToPoint
+    End Enum
+
+    Public Class TrackBarButtonSettings
+        Public Property ShowIncrementButtons As DefaultableBoolean
+        Public Property ShowMinMaxButtons As DefaultableBoolean
     End Class
 
     Public Class UltraTrackBar
         Inherits TrackBar
+        Public Property ThumbAppearance As AppearanceBase = New Appearance
+        Public ReadOnly Property ButtonSettings As New TrackBarButtonSettings
+        Public Property TrackClickAction As TrackClickAction
+        Public Property TrackThickness As Integer
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property ViewStyle As TrackBarViewStyle
         Public Property TickmarkSettingsMajor As New TickmarkSettings
-        Public Property TickmarkSettingsMinor As New TickmarkSettings
         Public Property MinValue As Integer
             Get
                 Return Minimum
@@ -384,10 +444,22 @@ Namespace Infragistics.Win.UltraWinEditors
     ''' <summary>Option buttons made from the value list items, laid out in a flow panel.</summary>
     Public Class UltraOptionSet
         Inherits FlowLayoutPanel
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public ReadOnly Property Items As New ValueListItemsCollection
+        Public Property BackColorInternal As Color
+        Public Shadows Property BorderStyle As UIElementBorderStyle
+        Public Property ItemSpacingHorizontal As Integer
+        Public Property ItemSpacingVertical As Integer
+        Public Sub New()
+            Items.Changed = Sub() If IsHandleCreated Then Build()
+        End Sub
         Public Event ValueChanged As EventHandler
         Private _index As Integer = -1
         Public Property CheckedIndex As Integer
@@ -421,7 +493,7 @@ Namespace Infragistics.Win.UltraWinEditors
             Controls.Clear()
             For n = 0 To Items.Count - 1
                 Dim k = n
-                Dim r As New RadioButton With {.Text = Items(n).ToString(), .AutoSize = True, .Checked = (n = _index)}
+                Dim r As New RadioButton With {.Text = Items(n).ToString(), .AutoSize = True, .Checked = (n = _index), .Margin = New Padding(0, 0, ItemSpacingHorizontal, ItemSpacingVertical)}
                 AddHandler r.CheckedChanged, Sub() If r.Checked AndAlso _index <> k Then _index = k : RaiseEvent ValueChanged(Me, EventArgs.Empty)
                 Controls.Add(r)
             Next
@@ -458,6 +530,11 @@ Namespace Infragistics.Win.UltraColorPalette
 
     Public Class UltraPaletteInfo
         Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New(container As IContainer)
             container?.Add(Me)
         End Sub
@@ -539,7 +616,6 @@ Namespace Infragistics.Win.UltraMessageBox
         Public Property Style As MessageBoxStyle
         Public Property Buttons As MessageBoxButtons
         Public Property Icon As MessageBoxIcon
-        Public Property DefaultButton As MessageBoxDefaultButton
         Public Property Caption As String
         Public Property Header As String
         Public Property Text As String
@@ -552,7 +628,7 @@ Namespace Infragistics.Win.UltraMessageBox
         Public Property EnableSounds As DefaultableBoolean
         Public Function ShowMessageBox(info As UltraMessageBoxInfo) As DialogResult
             Dim text = String.Join(vbCrLf & vbCrLf, {info.Header, info.Text, info.Footer}.Where(Function(s) Not String.IsNullOrEmpty(s)))
-            Return MessageBox.Show(info.Owner, text, info.Caption, info.Buttons, info.Icon, info.DefaultButton)
+            Return MessageBox.Show(info.Owner, text, info.Caption, info.Buttons, info.Icon)
         End Function
     End Class
 End Namespace

@@ -45,7 +45,6 @@ Namespace Infragistics.Win.UltraWinStatusBar
         Private _value As Integer, _min As Integer, _max As Integer = 100
         Public Property Style As UltraWinProgressBar.ProgressBarStyle
         Public Property Label As String
-        Public Property ShowLabel As Boolean
         Public Property Value As Integer
             Get
                 Return _value
@@ -208,31 +207,17 @@ Namespace Infragistics.Win.UltraWinStatusBar
     End Class
 
     Public Class UltraStatusPanelsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraStatusPanel)
+        Inherits KeyedItems(Of UltraStatusPanel)
         Private ReadOnly _bar As UltraStatusBar
         Friend Sub New(bar As UltraStatusBar)
+            MyBase.New(Function(x) x.Key)
             _bar = bar
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraStatusPanel
-            Get
-                Return Me.First(Function(p) String.Equals(p.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(p) String.Equals(p.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
         Public Overloads Function Add(key As String, Optional style As PanelStyle = PanelStyle.Text) As UltraStatusPanel
             Dim p As New UltraStatusPanel With {.Key = key, .Style = style}
             Add(p)
             Return p
         End Function
-        Public Sub AddRange(panels As UltraStatusPanel())
-            For Each p In panels
-                Items.Add(p)
-                p.Bar = _bar
-            Next
-            _bar.Build()
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As UltraStatusPanel)
             MyBase.InsertItem(index, item)
             item.Bar = _bar
@@ -271,22 +256,24 @@ Namespace Infragistics.Win.UltraWinStatusBar
 
     Public Class UltraStatusBar
         Inherits StatusStrip
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Panels = New UltraStatusPanelsCollection(Me)
         End Sub
         Public ReadOnly Property Panels As UltraStatusPanelsCollection
         Public Property Appearance As New Appearance
-        Public Property PanelAppearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property UseOsThemes As DefaultableBoolean
         Public Property ViewStyle As ViewStyle
         Public Property BorderStyle As UIElementBorderStyle
-        Public Property BorderStylePanel As UIElementBorderStyle
-        Public Property InterPanelSpacing As Integer
         Public Property WrapText As Boolean
+        Public Property SizeGripVisible As DefaultableBoolean
         Public Event PanelClick As PanelClickEventHandler
-        Public Event PanelDoubleClick As PanelClickEventHandler
         Public Event ButtonClick As PanelEventHandler
 
         Friend Sub Build()
@@ -303,12 +290,6 @@ Namespace Infragistics.Win.UltraWinStatusBar
             If p.Style = PanelStyle.StateButton Then p.Checked = Not p.Checked
             RaiseEvent PanelClick(Me, New PanelClickEventArgs(p, MouseButtons.Left))
             If p.Style = PanelStyle.Button OrElse p.Style = PanelStyle.StateButton Then RaiseEvent ButtonClick(Me, New PanelEventArgs(p))
-        End Sub
-
-        Protected Overrides Sub OnMouseDoubleClick(e As MouseEventArgs)
-            MyBase.OnMouseDoubleClick(e)
-            Dim p = TryCast(GetItemAt(e.Location)?.Tag, UltraStatusPanel)
-            If p IsNot Nothing Then RaiseEvent PanelDoubleClick(Me, New PanelClickEventArgs(p, e.Button))
         End Sub
     End Class
 End Namespace

@@ -8,6 +8,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Flat
         Office2007Ribbon
         PropertyPage2003
+        Wizard
     End Enum
 
     Public Class UltraTabPageControl
@@ -75,29 +76,17 @@ Namespace Infragistics.Win.UltraWinTabControl
     End Class
 
     Public Class UltraTabsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraTab)
+        Inherits KeyedItems(Of UltraTab)
         Private ReadOnly _owner As UltraTabControl
         Friend Sub New(owner As UltraTabControl)
+            MyBase.New(Function(x) x.Key)
             _owner = owner
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraTab
-            Get
-                Return Me.First(Function(t) String.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(t) String.Equals(t.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
         Public Overloads Function Add(key As String, text As String) As UltraTab
             Dim t As New UltraTab(key) With {.Text = text, .TabPage = New UltraTabPageControl()}
             Add(t)
             Return t
         End Function
-        Public Sub AddRange(tabs As UltraTab())
-            For Each t In tabs
-                Add(t)
-            Next
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As UltraTab)
             MyBase.InsertItem(index, item)
             item.Owner = _owner
@@ -109,20 +98,13 @@ Namespace Infragistics.Win.UltraWinTabControl
         End Sub
     End Class
 
-    Public Class SelectedTabChangedEventArgs
-        Inherits EventArgs
-        Public Sub New(tab As UltraTab, previous As UltraTab)
-            Me.Tab = tab
-            PreviousSelectedTab = previous
-        End Sub
-        Public ReadOnly Property Tab As UltraTab
-        Public ReadOnly Property PreviousSelectedTab As UltraTab
-    End Class
-    Public Delegate Sub SelectedTabChangedEventHandler(sender As Object, e As SelectedTabChangedEventArgs)
-
     Public Class UltraTabControl
         Inherits TabControl
-        Private _previous As UltraTab
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Tabs = New UltraTabsCollection(Me)
         End Sub
@@ -132,7 +114,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
         Public Property Style As UltraTabControlStyle
-        Public Event SelectedTabChanged As SelectedTabChangedEventHandler
+        Public ReadOnly Property TabPageMargins As New System.Drawing.Printing.Margins(0, 0, 0, 0)
 
         Public Shadows Property SelectedTab As UltraTab
             Get
@@ -151,15 +133,6 @@ Namespace Infragistics.Win.UltraWinTabControl
             TabPages.Clear()
             TabPages.AddRange(wanted.ToArray())
             If sel IsNot Nothing AndAlso wanted.Contains(sel) Then MyBase.SelectedTab = sel
-        End Sub
-
-        Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
-            MyBase.OnSelectedIndexChanged(e)
-            Dim t = SelectedTab
-            If t Is _previous Then Return
-            Dim p = _previous
-            _previous = t
-            RaiseEvent SelectedTabChanged(Me, New SelectedTabChangedEventArgs(t, p))
         End Sub
 
         Protected Overrides Function CreateControlsInstance() As Control.ControlCollection
@@ -256,6 +229,9 @@ Namespace Infragistics.Win.UltraWinToolTip
             Dim i = GetUltraToolTip(control)
             _tip.ToolTipTitle = If(i.ToolTipTitle, ToolTipTitle)
             _tip.Show(If(i.ToolTipText, ""), control, 0, control.Height, _tip.AutoPopDelay)
+        End Sub
+        Public Sub ShowToolTip(control As Control, showImmediately As Boolean)
+            ShowToolTip(control)
         End Sub
         Public Sub ShowToolTip(control As Control, location As Point)
             Dim i = GetUltraToolTip(control)

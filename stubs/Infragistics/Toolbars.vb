@@ -16,8 +16,12 @@ Namespace Infragistics.Win
 
     Public Class UltraComponentControlManagerBase
         Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Event MouseEnterElement As UIElementEventHandler
-        Public Event MouseLeaveElement As UIElementEventHandler
         Public Property UseAppStyling As Boolean = True
         Public Property StyleLibraryName As String
         Public Property StyleSetName As String
@@ -96,7 +100,6 @@ Namespace Infragistics.Win.UltraWinToolbars
     Public Class ToolAppearances
         Public Property Appearance As AppearanceBase = New Appearance
         Public Property AppearanceOnMenu As AppearanceBase = New Appearance
-        Public Property AppearanceOnToolbar As AppearanceBase = New Appearance
     End Class
 
     Public MustInherit Class ToolPropsBase
@@ -114,8 +117,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property ToolTipText As String
         Public Property ToolTipTitle As String
         Public Property Category As String
-        Public Property CustomizerCaption As String
-        Public Property Shortcut As Shortcut
         Public Property Tag As Object
     End Class
 
@@ -123,8 +124,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Inherits ToolPropsBase
         Public Property IsFirstInGroup As Boolean
         Public Property PreferredSizeOnRibbon As RibbonToolSize
-        Public Property MinimumSizeOnRibbon As RibbonToolSize
-        Public Property MaximumSizeOnRibbon As RibbonToolSize
         Public Property Visible As DefaultableBoolean
     End Class
 
@@ -143,7 +142,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return SharedProps
             End Get
         End Property
-        Public ReadOnly Property OwningToolbar As UltraToolbarBase
         Public Property Caption As String
             Get
                 Return SharedProps.Caption
@@ -236,15 +234,10 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class OptionSetCollection
-        Inherits System.Collections.ObjectModel.Collection(Of OptionSet)
-        Default Public Overloads ReadOnly Property Item(key As String) As OptionSet
-            Get
-                Return Me.First(Function(o) o.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(o) o.Key = key)
-        End Function
+        Inherits KeyedItems(Of OptionSet)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
+        End Sub
         Public Overloads Function Add(key As String) As OptionSet
             Dim o As New OptionSet(key)
             Add(o)
@@ -271,7 +264,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             i.DropDownItems.Add("")
             AddHandler i.DropDownOpening, Sub()
                                               i.DropDownItems.Clear()
-                                              If Not m.OnBeforeToolDropdown(Me) Then m.Fill(i.DropDownItems, Tools)
+                                              m.Fill(i.DropDownItems, Tools)
                                           End Sub
             Return {Decorate(i)}
         End Function
@@ -359,15 +352,10 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class ListToolItemsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of ListToolItem)
-        Default Public Overloads ReadOnly Property Item(key As String) As ListToolItem
-            Get
-                Return Me.First(Function(i) i.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(i) i.Key = key)
-        End Function
+        Inherits KeyedItems(Of ListToolItem)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
+        End Sub
         Public Overloads Function Add(key As String, text As String) As ListToolItem
             Dim i As New ListToolItem(key, text)
             Add(i)
@@ -405,37 +393,18 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class ToolEnumerator
-        Implements IEnumerator(Of ToolBase)
-        Private ReadOnly _e As IEnumerator(Of ToolBase)
+        Inherits ItemEnumerator(Of ToolBase)
         Friend Sub New(e As IEnumerator(Of ToolBase))
-            _e = e
-        End Sub
-        Public ReadOnly Property Current As ToolBase Implements IEnumerator(Of ToolBase).Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return _e.Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            Return _e.MoveNext()
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _e.Reset()
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _e.Dispose()
+            MyBase.New(e)
         End Sub
     End Class
 
     ''' <summary>Tools in a menu, group or toolbar; tools added by key are the manager's root tools.</summary>
     Public Class ToolsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of ToolBase)
+        Inherits KeyedItems(Of ToolBase)
         Private ReadOnly _manager As Func(Of UltraToolbarsManager)
         Friend Sub New(manager As Func(Of UltraToolbarsManager))
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
         Protected ReadOnly Property Manager As UltraToolbarsManager
@@ -443,14 +412,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return _manager?.Invoke()
             End Get
         End Property
-        Default Public Overloads ReadOnly Property Item(key As String) As ToolBase
-            Get
-                Return Me.First(Function(t) t.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(t) t.Key = key)
-        End Function
         Public Overloads Function Contains(key As String) As Boolean
             Return Exists(key)
         End Function
@@ -464,19 +425,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Insert(index, t)
             Return t
         End Function
-        Public Sub AddToolRange(keys As String())
-            For Each k In keys
-                AddTool(k)
-            Next
-        End Sub
-        Public Sub AddRange(tools As ToolBase())
-            For Each t In tools
-                Add(t)
-            Next
-        End Sub
-        Public Overloads Sub Remove(key As String)
-            If Exists(key) Then MyBase.Remove(Me(key))
-        End Sub
         Public Shadows Function GetEnumerator() As ToolEnumerator
             Return New ToolEnumerator(MyBase.GetEnumerator())
         End Function
@@ -525,13 +473,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Property
     End Class
 
-    Public Class UltraToolbar
-        Inherits UltraToolbarBase
-        Public Sub New(key As String)
-            MyBase.New(key, Nothing)
-        End Sub
-    End Class
-
     Public Class ApplicationMenu
         Friend Sub New(manager As Func(Of UltraToolbarsManager))
             ToolAreaLeft = New UltraToolbarBase("ToolAreaLeft", manager)
@@ -559,25 +500,17 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property Visible As Boolean = True
         Public Property LayoutDirection As RibbonGroupToolLayoutDirection
         Public Property LayoutAlignment As RibbonGroupLayoutAlignment
-        Public Property PreferredToolSize As RibbonToolSize
         Public ReadOnly Property Tools As ToolsCollection
         Public Property Tab As RibbonTab
     End Class
 
     Public Class RibbonGroupCollection
-        Inherits System.Collections.ObjectModel.Collection(Of RibbonGroup)
+        Inherits KeyedItems(Of RibbonGroup)
         Private ReadOnly _tab As RibbonTab
         Friend Sub New(tab As RibbonTab)
+            MyBase.New(Function(x) x.Key)
             _tab = tab
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As RibbonGroup
-            Get
-                Return Me.First(Function(g) g.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(g) g.Key = key)
-        End Function
         Public Overloads Function Add(key As String) As RibbonGroup
             Dim g As New RibbonGroup(key)
             Add(g)
@@ -588,14 +521,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Add(g)
             Return g
         End Function
-        Public Sub AddRange(groups As RibbonGroup())
-            For Each g In groups
-                Add(g)
-            Next
-        End Sub
-        Public Overloads Sub Remove(key As String)
-            If Exists(key) Then MyBase.Remove(Me(key))
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As RibbonGroup)
             item.Tab = _tab
             item.Manager = _tab.Manager
@@ -642,19 +567,12 @@ Namespace Infragistics.Win.UltraWinToolbars
     End Class
 
     Public Class RibbonTabCollectionBase
-        Inherits System.Collections.ObjectModel.Collection(Of RibbonTab)
+        Inherits KeyedItems(Of RibbonTab)
         Private ReadOnly _manager As UltraToolbarsManager
         Friend Sub New(manager As UltraToolbarsManager)
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As RibbonTab
-            Get
-                Return Me.First(Function(t) t.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(t) t.Key = key)
-        End Function
         Public Overloads Function Add(key As String) As RibbonTab
             Dim t As New RibbonTab(key)
             Add(t)
@@ -665,14 +583,6 @@ Namespace Infragistics.Win.UltraWinToolbars
             Add(t)
             Return t
         End Function
-        Public Sub AddRange(tabs As RibbonTab())
-            For Each t In tabs
-                Add(t)
-            Next
-        End Sub
-        Public Overloads Sub Remove(key As String)
-            If Exists(key) Then MyBase.Remove(Me(key))
-        End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As RibbonTab)
             item.Manager = _manager
             For Each g In item.Groups
@@ -728,26 +638,23 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Property
     End Class
 
-    Public Class ContextualTabGroupsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of ContextualTabGroup)
+    Public Class ContextualTabGroupCollection
+        Inherits KeyedItems(Of ContextualTabGroup)
         Private ReadOnly _manager As UltraToolbarsManager
         Friend Sub New(manager As UltraToolbarsManager)
+            MyBase.New(Function(x) x.Key)
             _manager = manager
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As ContextualTabGroup
-            Get
-                Return Me.First(Function(g) g.Key = key)
-            End Get
-        End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(g) g.Key = key)
+        Public Shadows Function Add(group As ContextualTabGroup) As Integer
+            MyBase.Add(group)
+            Return Count - 1
         End Function
-        Public Overloads Function Add(key As String) As ContextualTabGroup
+        Public Shadows Function Add(key As String) As ContextualTabGroup
             Dim g As New ContextualTabGroup(key)
             Add(g)
             Return g
         End Function
-        Public Overloads Function Add(key As String, caption As String) As ContextualTabGroup
+        Public Shadows Function Add(key As String, caption As String) As ContextualTabGroup
             Dim g As New ContextualTabGroup(key, caption)
             Add(g)
             Return g
@@ -764,7 +671,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Friend Sub New(manager As UltraToolbarsManager)
             _manager = manager
             NonInheritedRibbonTabs = New NonInheritedRibbonTabs(manager)
-            ContextualTabGroups = New ContextualTabGroupsCollection(manager)
+            ContextualTabGroups = New ContextualTabGroupCollection(manager)
             ApplicationMenu = New ApplicationMenu(Function() manager)
             TabItemToolbar = New UltraToolbarBase("TabItemToolbar", Function() manager)
         End Sub
@@ -774,7 +681,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return NonInheritedRibbonTabs
             End Get
         End Property
-        Public ReadOnly Property ContextualTabGroups As ContextualTabGroupsCollection
+        Public ReadOnly Property ContextualTabGroups As ContextualTabGroupCollection
         Public ReadOnly Property ApplicationMenu As ApplicationMenu
         Public ReadOnly Property TabItemToolbar As UltraToolbarBase
         Public Property Caption As String
@@ -842,18 +749,18 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
         Public ReadOnly Property Tools As RootToolsCollection
         Public ReadOnly Property Ribbon As Ribbon
-        Public ReadOnly Property Toolbars As New List(Of UltraToolbar)
         Public Property DockWithinContainer As Control
         Public Property DockWithinContainerBaseType As Type
         Public Property Style As ToolbarStyle
         Public Property MenuAnimationStyle As MenuAnimationStyle
         Public Property ShowFullMenusDelay As Integer
-        Public Property ImageListSmall As ImageList
-        Public Property ImageListLarge As ImageList
         Public Property Office2007UICompatibility As Boolean
         Public Property AutoGenerateKeyTips As Boolean
         Public Property DesignerFlags As Integer
         Public Property HideToolbars As Boolean
+        Public Property AllowCustomize As Boolean = True
+        Public Property LockToolbars As Boolean
+        Public Property AlwaysShowMenusExpanded As Boolean
         Public ReadOnly Property OptionSets As New OptionSetCollection
         Public Property Enabled As Boolean
             Get
@@ -873,7 +780,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Property
         Public Event ToolClick As ToolClickEventHandler
         Public Event ToolValueChanged As ToolEventHandler
-        Public Event BeforeToolDropdown As CancelableToolEventHandler
         Public Event BeforeToolActivate As CancelableToolEventHandler
         Public Event AfterRibbonTabSelected As RibbonTabEventHandler
 
@@ -897,11 +803,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Friend Sub OnToolValueChanged(tool As ToolBase)
             RaiseEvent ToolValueChanged(Me, New ToolEventArgs(tool))
         End Sub
-        Friend Function OnBeforeToolDropdown(tool As ToolBase) As Boolean
-            Dim e As New CancelableToolEventArgs(tool)
-            RaiseEvent BeforeToolDropdown(Me, e)
-            Return e.Cancel
-        End Function
 
         ''' <summary>Shows the application menu and the visible ribbon tabs as the strip's top menus.</summary>
         Friend Sub Changed()
@@ -953,6 +854,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             AutoSizeMode = AutoSizeMode.GrowAndShrink
         End Sub
         Public Property DockedPosition As DockedPosition
+        Public Property InitialResizeAreaExtent As Integer
         Public Property ToolbarsManager As UltraToolbarsManager
             Get
                 Return _manager

@@ -35,11 +35,6 @@ Namespace Infragistics.Win.UltraWinTree
         OnMouseEnter
         Never
     End Enum
-    Public Enum NodeStyle
-        [Default]
-        Standard
-        CheckBox
-    End Enum
     Public Enum NodeLayoutLabelPosition
         [Default]
         None
@@ -63,11 +58,7 @@ Namespace Infragistics.Win.UltraWinTree
                 If TypeOf v.Image Is Integer Then Node.ImageIndex = CInt(v.Image) : Node.SelectedImageIndex = CInt(v.Image)
             End Set
         End Property
-        Public Property NodeStyle As NodeStyle
-        Public Property SelectedNodeAppearance As New Appearance
         Public Property SelectionType As SelectType
-        Public Property LabelEdit As DefaultableBoolean
-        Public Property ShowExpansionIndicator As Integer
     End Class
 
     Public Class UltraTreeNodeCell
@@ -97,16 +88,9 @@ Namespace Infragistics.Win.UltraWinTree
     End Class
 
     Public Class UltraTreeNodeColumnsCollection
-        Inherits System.Collections.ObjectModel.Collection(Of UltraTreeNodeColumn)
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraTreeNodeColumn
-            Get
-                Return Me.First(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
-        Public Sub AddRange(columns As Object())
-            For Each c As UltraTreeNodeColumn In columns
-                Add(c)
-            Next
+        Inherits KeyedItems(Of UltraTreeNodeColumn)
+        Public Sub New()
+            MyBase.New(Function(x) x.Key)
         End Sub
     End Class
 
@@ -124,35 +108,13 @@ Namespace Infragistics.Win.UltraWinTree
         Public Property AutoFitColumns As AutoFitColumns
         Public Property BorderStyleCell As UIElementBorderStyle
         Public Property CellAppearance As New Appearance
-        Public ReadOnly Property ColumnSets As New List(Of UltraTreeColumnSet)
     End Class
 
     ''' <summary>Enumerates a node collection, hidden nodes too.</summary>
     Public Class NodeEnumerator
-        Implements IEnumerator(Of UltraTreeNode)
-        Private ReadOnly _list As List(Of UltraTreeNode)
-        Private _i As Integer = -1
-        Friend Sub New(list As List(Of UltraTreeNode))
-            _list = list.ToList()
-        End Sub
-        Public ReadOnly Property Current As UltraTreeNode Implements IEnumerator(Of UltraTreeNode).Current
-            Get
-                Return _list(_i)
-            End Get
-        End Property
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return Current
-            End Get
-        End Property
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            _i += 1
-            Return _i < _list.Count
-        End Function
-        Public Sub Reset() Implements IEnumerator.Reset
-            _i = -1
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
+        Inherits ItemEnumerator(Of UltraTreeNode)
+        Friend Sub New(e As IEnumerator(Of UltraTreeNode))
+            MyBase.New(e)
         End Sub
     End Class
 
@@ -226,7 +188,7 @@ Namespace Infragistics.Win.UltraWinTree
             _display.AddRange(shown)
         End Sub
         Public Function GetEnumerator() As NodeEnumerator
-            Return New NodeEnumerator(_list)
+            Return New NodeEnumerator(_list.ToList().GetEnumerator())
         End Function
         Private Function GetEnumerator1() As IEnumerator(Of UltraTreeNode) Implements IEnumerable(Of UltraTreeNode).GetEnumerator
             Return GetEnumerator()
@@ -289,7 +251,6 @@ Namespace Infragistics.Win.UltraWinTree
                 Return Parent Is Nothing
             End Get
         End Property
-        Public ReadOnly Property LeftImages As New List(Of Object)
         Public Shadows ReadOnly Property Parent As UltraTreeNode
             Get
                 Return Owner?.ParentNode
@@ -352,6 +313,11 @@ Namespace Infragistics.Win.UltraWinTree
 
     Public Class UltraTree
         Inherits TreeView
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public Sub New()
             Nodes = New TreeNodesCollection(MyBase.Nodes, Nothing)
             HideSelection = False
@@ -367,23 +333,11 @@ Namespace Infragistics.Win.UltraWinTree
         Public Shadows Event AfterSelect As AfterNodeSelectEventHandler
         Public Event SelectionDragStart As EventHandler
         Public ReadOnly Property Appearances As New AppearancesCollection
-        Protected Overrides Sub OnCreateControl()
-            MyBase.OnCreateControl()
-            If Override.NodeStyle = NodeStyle.CheckBox Then CheckBoxes = True
-        End Sub
         Protected Overrides Sub OnItemDrag(e As ItemDragEventArgs)
             MyBase.OnItemDrag(e)
             If e.Item IsNot SelectedNode AndAlso TypeOf e.Item Is TreeNode Then SelectedNode = DirectCast(e.Item, TreeNode)
             RaiseEvent SelectionDragStart(Me, EventArgs.Empty)
         End Sub
-        Public Property ActiveNode As UltraTreeNode
-            Get
-                Return TryCast(SelectedNode, UltraTreeNode)
-            End Get
-            Set(v As UltraTreeNode)
-                SelectedNode = v
-            End Set
-        End Property
         Public ReadOnly Property SelectedNodes As List(Of UltraTreeNode)
             Get
                 Dim l As New List(Of UltraTreeNode)
@@ -427,7 +381,6 @@ Namespace Infragistics.Win.Layout
         Public Property MinimumCellSize As Size
         Public Property MinimumLabelSize As Size
         Public Property WeightX As Single
-        Public Property WeightY As Single
         Public Property AllowCellSizing As UltraWinTree.LayoutSizing
         Public Property AllowLabelSizing As UltraWinTree.LayoutSizing
         Public Property LabelPosition As Integer

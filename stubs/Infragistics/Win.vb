@@ -102,8 +102,6 @@ Namespace Infragistics.Win
 
     Public Class FontData
         Public Property Bold As DefaultableBoolean
-        Public Property Italic As DefaultableBoolean
-        Public Property Underline As DefaultableBoolean
         Public Property Name As String
         Public Property SizeInPoints As Single
         Public Property BoldAsString As String
@@ -118,8 +116,6 @@ Namespace Infragistics.Win
         Public Function Apply(baseFont As Font) As Font
             Dim style = baseFont.Style
             If Bold <> DefaultableBoolean.Default Then style = If(Bold = DefaultableBoolean.True, style Or FontStyle.Bold, style And Not FontStyle.Bold)
-            If Italic <> DefaultableBoolean.Default Then style = If(Italic = DefaultableBoolean.True, style Or FontStyle.Italic, style And Not FontStyle.Italic)
-            If Underline <> DefaultableBoolean.Default Then style = If(Underline = DefaultableBoolean.True, style Or FontStyle.Underline, style And Not FontStyle.Underline)
             Return New Font(If(Name, baseFont.FontFamily.Name), If(SizeInPoints > 0, SizeInPoints, baseFont.SizeInPoints), style)
         End Function
     End Class
@@ -133,7 +129,6 @@ Namespace Infragistics.Win
         Public Property BackGradientStyle As GradientStyle
         Public Property BackGradientAlignment As GradientAlignment
         Public Property BackColorAlpha As Alpha
-        Public Property ImageBackground As Image
         Public Property Image As Object
         Public Property ImageHAlign As HAlign
         Public Property ImageVAlign As VAlign
@@ -217,6 +212,59 @@ Namespace Infragistics.Win
         Public Property Image As Object
     End Class
 
+    ''' <summary>Items found by their key; keys compare without regard to case.</summary>
+    Public MustInherit Class KeyedItems(Of T)
+        Inherits System.Collections.ObjectModel.Collection(Of T)
+        Private ReadOnly _key As Func(Of T, String)
+        Protected Sub New(key As Func(Of T, String))
+            _key = key
+        End Sub
+        Default Public Overloads ReadOnly Property Item(key As String) As T
+            Get
+                Return Me.First(Function(i) String.Equals(_key(i), key, StringComparison.OrdinalIgnoreCase))
+            End Get
+        End Property
+        Public Function Exists(key As String) As Boolean
+            Return Me.Any(Function(i) String.Equals(_key(i), key, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Public Overloads Sub Remove(key As String)
+            If Exists(key) Then MyBase.Remove(Me(key))
+        End Sub
+        Public Sub AddRange(items As IEnumerable)
+            For Each i As T In items
+                Add(i)
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>An enumerator handed out under the vendor's enumerator type names.</summary>
+    Public Class ItemEnumerator(Of T)
+        Implements IEnumerator(Of T)
+        Private ReadOnly _e As IEnumerator(Of T)
+        Friend Sub New(e As IEnumerator(Of T))
+            _e = e
+        End Sub
+        Public ReadOnly Property Current As T Implements IEnumerator(Of T).Current
+            Get
+                Return _e.Current
+            End Get
+        End Property
+        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
+            Get
+                Return _e.Current
+            End Get
+        End Property
+        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+            Return _e.MoveNext()
+        End Function
+        Public Sub Reset() Implements IEnumerator.Reset
+            _e.Reset()
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _e.Dispose()
+        End Sub
+    End Class
+
     Public Class ValueListItem
         Public Sub New()
         End Sub
@@ -236,6 +284,13 @@ Namespace Infragistics.Win
     Public Class ValueListItemsCollection
         Inherits System.Collections.ObjectModel.Collection(Of ValueListItem)
         Friend Changed As Action
+        Private _list As ValueList
+        Public ReadOnly Property ValueList As ValueList
+            Get
+                If _list Is Nothing Then _list = New ValueList(Me)
+                Return _list
+            End Get
+        End Property
         Protected Overrides Sub InsertItem(index As Integer, item As ValueListItem)
             MyBase.InsertItem(index, item)
             Changed?.Invoke()
@@ -266,9 +321,34 @@ Namespace Infragistics.Win
         Public Sub New(key As String)
             Me.Key = key
         End Sub
+        Friend Sub New(items As ValueListItemsCollection)
+            ValueListItems = items
+        End Sub
         Public Property Key As String
         Public Property SortStyle As ValueListSortStyle
-        Public ReadOnly Property ValueListItems As New ValueListItemsCollection
+        Public ReadOnly Property ValueListItems As ValueListItemsCollection = New ValueListItemsCollection
+        Public Function FindByDataValue(dataValue As Object) As ValueListItem
+            Return ValueListItems.FirstOrDefault(Function(i) Equals(i.DataValue, dataValue))
+        End Function
+    End Class
+
+    ''' <summary>Check box glyph images; the check boxes keep the standard glyphs.</summary>
+    Public Class CheckBoxImageGlyphInfo
+        Public Sub New(image As Bitmap, description As String)
+            Me.Image = image
+            Me.Description = description
+        End Sub
+        Public ReadOnly Property Image As Bitmap
+        Public ReadOnly Property Description As String
+    End Class
+
+    Public Class TextOrientationInfo
+        Public Sub New(degrees As Integer, flowDirection As TextFlowDirection)
+            Me.Degrees = degrees
+            Me.FlowDirection = flowDirection
+        End Sub
+        Public ReadOnly Property Degrees As Integer
+        Public ReadOnly Property FlowDirection As TextFlowDirection
     End Class
 
     ''' <summary>A rectangle of a control, as the vendor's UI element tree gives it.</summary>
@@ -279,6 +359,20 @@ Namespace Infragistics.Win
             Me.Rect = rect
             _context = context
         End Sub
+        Public ReadOnly Property ChildElements As New List(Of UIElement)
+        Friend Hit As Func(Of Point, Object)
+        ''' <summary>The element at <paramref name="p"/>, showing the object found there.</summary>
+        Public Function ElementFromPoint(p As Point) As UIElement
+            Return New UIElement(Control, Rect, Hit?.Invoke(p))
+        End Function
+        ''' <summary>The first element under this one that is of <paramref name="type"/>.</summary>
+        Public Function GetDescendant(type As Type) As UIElement
+            For Each c In ChildElements
+                Dim d = If(type.IsInstanceOfType(c), c, c.GetDescendant(type))
+                If d IsNot Nothing Then Return d
+            Next
+            Return Nothing
+        End Function
         ''' <summary>The object the element shows, where it is of <paramref name="type"/>.</summary>
         Public Function GetContext(type As Type, Optional resolve As Boolean = False) As Object
             Return If(type.IsInstanceOfType(_context), _context, Nothing)
@@ -295,19 +389,22 @@ Namespace Infragistics.Shared
     End Class
 End Namespace
 
+Namespace Infragistics.Win.AppStyling
+    ''' <summary>Application style libraries (look only): loading one checks that the file can be read.</summary>
+    Public NotInheritable Class StyleManager
+        Public Shared Sub Load(fileName As String, Optional update As Boolean = True, Optional styleSetName As String = Nothing)
+            Using IO.File.OpenRead(fileName)
+            End Using
+        End Sub
+    End Class
+End Namespace
+
 Namespace Infragistics.Shared
     ''' <summary>Replacement texts for the vendor's own built-in strings, by resource name.</summary>
     Public Class ResourceCustomizer
         Private ReadOnly _strings As New Dictionary(Of String, String)
         Public Sub SetCustomizedString(name As String, value As String)
             _strings(name) = value
-        End Sub
-        Public Function GetCustomizedString(name As String) As String
-            Dim v As String = Nothing
-            Return If(_strings.TryGetValue(name, v), v, Nothing)
-        End Function
-        Public Sub ResetCustomizedString(name As String)
-            _strings.Remove(name)
         End Sub
     End Class
 End Namespace

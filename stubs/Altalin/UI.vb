@@ -34,11 +34,10 @@ End Namespace
 
 Namespace Altalin.BIM.UI.Resources.Infragistics2009vol1
     Public NotInheritable Class UIFunctions
-        ''' <summary>The settings the host's grids share: read-only layout, no grouping, no filtering.</summary>
+        ''' <summary>The settings the host's grids share: no rows added or deleted, no filtering, no group-by box.</summary>
         Public Shared Sub SetBasicGridLayoutProperties(layout As Infragistics.Win.UltraWinGrid.UltraGridLayout)
             layout.Override.AllowAddNew = Infragistics.Win.UltraWinGrid.AllowAddNew.No
             layout.Override.AllowDelete = Infragistics.Win.DefaultableBoolean.False
-            layout.Override.AllowGroupBy = Infragistics.Win.DefaultableBoolean.False
             layout.Override.AllowRowFiltering = Infragistics.Win.DefaultableBoolean.False
             layout.GroupByBox.Hidden = True
         End Sub
@@ -51,25 +50,30 @@ Namespace Altalin.BIM.UI.Resources
         Private WithEvents _combo As Infragistics.Win.UltraWinGrid.UltraCombo
         Public Event EntityTypeChanged(EntityID As String)
 
-        ''' <summary>Lists the entity types, by name when <paramref name="sortByName"/>, else by ID.</summary>
+        ''' <summary>Lists the entity types (name, ID), by name when <paramref name="sortByName"/>, else by ID.</summary>
         Public Sub New(engine As Altalin.BIM.Engine.Engine, sortByName As Boolean, combo As Infragistics.Win.UltraWinGrid.UltraCombo)
             _combo = combo
+            Dim table As New DataTable("EntityType")
+            table.Columns.Add("Name", GetType(String))
+            table.Columns.Add("ID", GetType(String))
             Dim types = engine.DesignModel.EntityTypeDictionary.Values.Cast(Of EntityType)()
             If sortByName Then types = types.OrderBy(Function(t) t.Name)
-            _combo.DisplayMember = "Name"
-            _combo.Items.Clear()
-            _combo.Items.AddRange(types.ToArray())
+            For Each t In types
+                table.Rows.Add(t.Name, t.ID)
+            Next
+            _combo.DataSource = table
         End Sub
 
         Public Function ReturnSelectedEntityID() As String
-            Return TryCast(_combo.SelectedItem, EntityType)?.ID
+            Dim row = TryCast(_combo.Value, DataRowView)
+            Return If(row Is Nothing, Nothing, CStr(row("ID")))
         End Function
 
         Public Sub SetSelectedEntityID(entityID As String)
-            _combo.SelectedItem = _combo.Items.Cast(Of EntityType)().FirstOrDefault(Function(t) t.ID = entityID)
+            _combo.SelectedRow = _combo.Rows.FirstOrDefault(Function(r) CStr(DirectCast(r.ListObject, DataRowView)("ID")) = entityID)
         End Sub
 
-        Private Sub _combo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles _combo.SelectedIndexChanged
+        Private Sub _combo_ValueChanged(sender As Object, e As EventArgs) Handles _combo.ValueChanged
             RaiseEvent EntityTypeChanged(ReturnSelectedEntityID())
         End Sub
     End Class

@@ -109,7 +109,7 @@ Public Class NwsExporter
         ' Creates the per-type list the first time a group of that type arrives.
         If Not oSearchSets.Contains(DesignEntityGroup.DesignEntitySelectionRule.EntityName) Then oSearchSets.Add(DesignEntityGroup.DesignEntitySelectionRule.EntityName, New SortedList())
         oSearchSetsForEntityType = oSearchSets(DesignEntityGroup.DesignEntitySelectionRule.EntityName)
-        If Not oSearchSets.Contains(DesignEntityGroup.Name) Then
+        If Not oSearchSetsForEntityType.Contains(DesignEntityGroup.Name & "|" & DesignEntityGroup.Key) Then
             oEntities = oEngine.Project.GetEntitySelection(DesignEntityGroup.DesignEntitySelectionRule)
             If oEntities.Count > 0 AndAlso oEntities.Count > 0 Then
                 If Not IsNothing(DesignEntityGroup.DefaultAttribute) Then
@@ -121,7 +121,7 @@ Public Class NwsExporter
                 ' groups never trigger a location split.
                 If WriteObjectsByLocation Then oSearchSet.AddSearchSetsForLocations(oEngine.DesignModel.ApplicationName, oEngine.Project, DesignEntityGroup, LocationAttribute)
                 ' The key suffix lets two groups with the same name coexist under one type.
-                ' SortedList.Add throws if the same name and key pair is added twice.
+                ' A group added twice is skipped by the check above.
                 oSearchSetsForEntityType.Add(DesignEntityGroup.Name & "|" & DesignEntityGroup.Key, oSearchSet)
             End If
         End If

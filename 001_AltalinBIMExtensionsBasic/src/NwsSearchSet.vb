@@ -159,7 +159,7 @@ Public Class NwsSearchSet
         Dim oCriterion As TemporaryDesignEntitySelectionCriterion
         Dim iCriterion As Integer
         ' Reverse loop as the last attributes tend to be the most relevant
-        For iCriterion = DesignEntityGroup.DesignEntitySelectionRule.EntitySelectionCriteria.Count - 1 To 1 Step -1
+        For iCriterion = DesignEntityGroup.DesignEntitySelectionRule.EntitySelectionCriteria.Count - 1 To 0 Step -1
             oCriterion = DesignEntityGroup.DesignEntitySelectionRule.EntitySelectionCriteria(iCriterion)
             If oCriterion.AttributeID = LocationAttribute.ID Then
                 Return oCriterion.ValueAsString(LocationAttribute)

@@ -655,7 +655,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 p.Item2.DisplayIndex = Math.Min(p.Item1, Columns.Count - 1)
             Next
             If DisplayLayout.AutoFitStyle = AutoFitStyle.ResizeAllColumns Then AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-            If DisplayLayout.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso ColumnCount > 0 Then Columns.GetLastColumn(DataGridViewElementStates.Visible, DataGridViewElementStates.None).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            ' Mono's Columns.GetLastColumn gives Nothing, so the last visible column is looked up here.
+            Dim lastVisible = Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible).OrderBy(Function(x) x.DisplayIndex).LastOrDefault()
+            If DisplayLayout.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso lastVisible IsNot Nothing Then lastVisible.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             Dim sel = If(band.Override.SelectTypeRow <> SelectType.Default, band.Override.SelectTypeRow, DisplayLayout.Override.SelectTypeRow)
             MultiSelect = Not (sel = SelectType.Single OrElse sel = SelectType.SingleAutoDrag OrElse sel = SelectType.None)
             ColumnHeadersVisible = band.ColHeadersVisible

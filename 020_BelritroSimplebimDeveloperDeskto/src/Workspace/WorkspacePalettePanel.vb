@@ -15,7 +15,7 @@ Namespace Workspace
         ''' panel passed in (matched by GuidInternal). With no canvas panel, every panel adds
         ''' itself.
         ''' </summary>
-        Friend Overrides Sub AddChildPalettePanels(actualCanvasPanel As WorkspacePalettePanel, items As List(Of WorkspacePalettePanel))
+        Friend Overrides Sub EnqueueCanvasPanelsOfSameWorkspace(actualCanvasPanel As WorkspacePalettePanel, items As List(Of WorkspacePalettePanel))
             If actualCanvasPanel Is Nothing OrElse Not actualCanvasPanel.GuidInternal = GuidInternal Then
                 items.Add(Me)
             End If

@@ -27,7 +27,7 @@ Namespace Workspace
         End Property
 
         ''' <summary>
-        ''' This is separate from GuidInternal. AddChildPalettePanels matches panels on
+        ''' This is separate from GuidInternal. EnqueueCanvasPanelsOfSameWorkspace matches panels on
         ''' GuidInternal, not on this value.
         ''' </summary>
         Public Property PaletteGuid As Guid

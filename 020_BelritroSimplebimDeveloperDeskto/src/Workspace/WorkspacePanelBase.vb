@@ -23,7 +23,7 @@ Namespace Workspace
         ''' <summary>
         ''' Implementations append to items. actualCanvasPanel may be Nothing.
         ''' </summary>
-        Friend MustOverride Sub AddChildPalettePanels(actualCanvasPanel As WorkspacePalettePanel, items As List(Of WorkspacePalettePanel))
+        Friend MustOverride Sub EnqueueCanvasPanelsOfSameWorkspace(actualCanvasPanel As WorkspacePalettePanel, items As List(Of WorkspacePalettePanel))
 #End Region
     End Class
 

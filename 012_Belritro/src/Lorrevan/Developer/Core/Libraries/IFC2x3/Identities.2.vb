@@ -1,11 +1,11 @@
-Imports Belritro.Lorrevan.Developer.Core
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
-Imports Belritro.Lorrevan.Developer.Core.Libraries.DC
-Imports Belritro.Lorrevan.Developer.Core.Units
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.Libraries.DC
+Imports Belritro.Simplebim.Developer.Core.Units
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC2x3
     ''' <summary>
     ''' Class containing functionality to support the creation of IFC Semantic Identities in the cube.Identities collection.
     ''' </summary>
@@ -396,7 +396,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC2x3
             ' Jump identities belong to the DC library's source, not the IFC source. For example,
             ' attribute "NAME" gets the display name "NAVIGATE IN NAME", and the description ends
             ' with the related entity name.
-            Dim rv As SemanticIdentity = cube.Identities.Add(iKey, $"NAVIGATE IN {attributeName}", My.Resources.IFC2X3.JumpIdentityDescription & relEntityName, Belritro.Lorrevan.Developer.Core.Libraries.DC.Identities.GetBelritroIdenitificationSource(cube))
+            Dim rv As SemanticIdentity = cube.Identities.Add(iKey, $"NAVIGATE IN {attributeName}", My.Resources.IFC2X3.JumpIdentityDescription & relEntityName, Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.GetBelritroIdenitificationSource(cube))
 
             ' The metadata records both ends of the navigation, so the target entity and the
             ' source entity and attribute can be read from the identity.

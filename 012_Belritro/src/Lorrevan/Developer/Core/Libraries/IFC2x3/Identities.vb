@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC2x3
     Partial Public Class Identities
         ''' <summary>
         ''' Identification source value used with this class's identity keys. A Public Const is

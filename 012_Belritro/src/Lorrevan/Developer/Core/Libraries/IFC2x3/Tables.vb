@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC2x3
 Partial Public Class Tables
 
   ''' <summary>

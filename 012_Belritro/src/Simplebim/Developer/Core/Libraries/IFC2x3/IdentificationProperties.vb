@@ -33,4 +33,12 @@ Namespace Simplebim.Developer.Core.Libraries.IFC2x3
         Friend Const FlatSystem As String = Identities.META_VALUE_SYSTEMNAME
     End Class
 
+    ''' <summary>
+    ''' Metadata key that Classifications.5.2.vb sets on type hierarchy classifications: the
+    ''' META_KEY_TYPEOBJECT constant of Identities.
+    ''' </summary>
+    Friend NotInheritable Class TypeHierarchyMetadata
+        Friend Const key As String = Identities.META_KEY_TYPEOBJECT
+    End Class
+
 End Namespace

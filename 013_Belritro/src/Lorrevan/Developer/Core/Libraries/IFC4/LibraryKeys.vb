@@ -77,4 +77,18 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4
         Public Const ShapeRepresentation As String = "IFC4:IfcShapeRepresentation"
     End Class
 
+    Partial Public Class Tables
+        Public Const IfcFailureConnectionCondition As String = "IFC2X3:IfcFailureConnectionCondition"
+        Public Const IfcFanType As String = "IFC2X3:IfcFanType"
+        Public Const IfcFastener As String = "IFC2X3:IfcFastener"
+        Public Const IfcFastenerType As String = "IFC2X3:IfcFastenerType"
+        Public Const IfcFillAreaStyle As String = "IFC2X3:IfcFillAreaStyle"
+        Public Const IfcFillAreaStyleHatching As String = "IFC2X3:IfcFillAreaStyleHatching"
+        Public Const IfcFillAreaStyleTiles As String = "IFC2X3:IfcFillAreaStyleTiles"
+        Public Const IfcFillAreaStyleTileSymbolWithStyle As String = "IFC2X3:IfcFillAreaStyleTileSymbolWithStyle"
+        Public Const IfcFilterType As String = "IFC2X3:IfcFilterType"
+        Public Const IfcFireSuppressionTerminalType As String = "IFC2X3:IfcFireSuppressionTerminalType"
+        Public Const IfcFlowController As String = "IFC2X3:IfcFlowController"
+    End Class
+
 End Namespace

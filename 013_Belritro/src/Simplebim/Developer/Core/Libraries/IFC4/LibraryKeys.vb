@@ -331,6 +331,29 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         Public Const Nominal As String = "Nominal"
     End Class
 
+    Partial Public Class Tables
+        Public Const IfcBuilding As String = "IFC4:IfcBuilding"
+        Public Const IfcBuildingStorey As String = "IFC4:IfcBuildingStorey"
+        Public Const IfcCurrencyRelationship As String = "IFC2X3:IfcCurrencyRelationship"
+        Public Const IfcCurtainWall As String = "IFC2X3:IfcCurtainWall"
+        Public Const IfcCurtainWallType As String = "IFC2X3:IfcCurtainWallType"
+        Public Const IfcCurveBoundedPlane As String = "IFC2X3:IfcCurveBoundedPlane"
+        Public Const IfcCurveStyle As String = "IFC2X3:IfcCurveStyle"
+        Public Const IfcCurveStyleFont As String = "IFC2X3:IfcCurveStyleFont"
+        Public Const IfcCurveStyleFontAndScaling As String = "IFC2X3:IfcCurveStyleFontAndScaling"
+        Public Const IfcCurveStyleFontPattern As String = "IFC2X3:IfcCurveStyleFontPattern"
+        Public Const IfcDamperType As String = "IFC2X3:IfcDamperType"
+        Public Const IfcDateAndTime As String = "IFC2X3:IfcDateAndTime"
+        Public Const IfcDefinedSymbol As String = "IFC2X3:IfcDefinedSymbol"
+        Public Const IfcGrid As String = "IFC4:IfcGrid"
+        Public Const IfcOpeningElement As String = "IFC4:IfcOpeningElement"
+        Public Const IfcProject As String = "IFC4:IfcProject"
+        Public Const IfcRelFillsElement As String = "IFC4:IfcRelFillsElement"
+        Public Const IfcRelVoidsElement As String = "IFC4:IfcRelVoidsElement"
+        Public Const IfcSite As String = "IFC4:IfcSite"
+        Public Const IfcSpace As String = "IFC4:IfcSpace"
+    End Class
+
     Partial Public Class Tables_Metadata
         Public Const FILE_APPLICATION_VERSION As String = "FILE_APPLICATION_VERSION"
         Public Const FILE_APPLICATION_VERSION_IFC2X3_TABLES As String = "FILE_APPLICATION_VERSION_IFC2X3_TABLES"

@@ -18,11 +18,6 @@ Namespace DataCubeInterop
 
 #Region "Document Infrastructure"
 
-        ''' <summary>
-        ''' Attribute type code passed to sdaiGetAttrBN for the text and boolean reads, which return
-        ''' a string pointer.
-        ''' </summary>
-        Private Const Step11 As Long = 11
 
 #End Region
 

@@ -16,12 +16,6 @@ Namespace DataCubeInterop
 Partial Friend Class DataCubeAccessors
 
     ''' <summary>
-    ''' Serves both as the highest accepted ADB type code and as the value type passed when a text
-    ''' handle is read.
-    ''' </summary>
-    Private Const Step11 As Long = 11
-
-    ''' <summary>
     ''' Converts one SDAI ADB value into a .NET value. Value is left unchanged when the type code is
     ''' outside 4 to 11 or the text is empty, so callers must start it as Nothing and treat Nothing
     ''' as no value.

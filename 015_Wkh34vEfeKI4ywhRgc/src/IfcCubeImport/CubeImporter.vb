@@ -33,7 +33,6 @@ Partial Friend Class CubeImporter
     Dim _hasReferenceFlags As Dictionary(Of Long, Boolean)
     Dim _classifiedEntityFlags As Dictionary(Of Long, Boolean)
 
-    Public Event ProgressSectionStarted As IWithProgressReporting.ProgressSectionStartedEventHandler Implements IWithProgressReporting.ProgressSectionStarted
 
     Private Sub AddIdentityColumns(ByVal o As Model)
 

@@ -85,7 +85,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
         End Property
 
         ''' <summary>
-        ''' Works out the file to read and its schema version, then opens the model. Returns -1 with
+        ''' Works out the file to read and its schema version, then opens the model. Returns Failed with
         ''' a message when the file is not IFC, has an unsupported version or cannot be opened.
         ''' </summary>
         Public Function Prepare() As PrepareResult Implements IFileCubifierModule.Prepare
@@ -123,23 +123,23 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
             ' decides.
             If (Not Functions.TryGetIfcVersionFromFile(FileName, m_Version)) Then
                 'Kein IFC
-                Return New PrepareResult(-1, "Datei kann nicht geöffnet werden oder ist kein Industry Foundation Classes file.")
+                Return New PrepareResult(OperationResult.Failed, "Datei kann nicht geöffnet werden oder ist kein Industry Foundation Classes file.")
             Else
                 Select Case m_Version
                     Case IfcVersion.Ifc2x3
                     ' Ifc2x3 and Ifc4 fall through as accepted; any other version is rejected.
                     Case IfcVersion.Ifc4
                     Case Else
-                        Return New PrepareResult(-1,
+                        Return New PrepareResult(OperationResult.Failed,
                                                  "IFC-Version" & m_Version.ToString() &
                                                  " not supported.")
                 End Select
             End If
 
             If (OpenModelW()) Then
-                Return New PrepareResult(OperationResult.Succeeded)
+                Return New PrepareResult(OperationResult.Succeeded, Nothing)
             Else
-                Return New PrepareResult(-1, "IFC-File cannot be opened (" & FileName)
+                Return New PrepareResult(OperationResult.Failed, "IFC-File cannot be opened (" & FileName)
             End If
         End Function
 
@@ -249,6 +249,10 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
 #Region " IHasModuleConfiguration implementation "
 
         Private m_Configuration As ModuleConfiguration
+
+        Public Sub New()
+            m_Configuration = New ModuleConfiguration()
+        End Sub
         Private m_TableType As TableType
         Private m_CreateColorMaterials As Boolean
         Private m_basePath As String

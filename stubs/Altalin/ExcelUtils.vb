@@ -1,8 +1,12 @@
 ' Stand-in for the Altalin v5 platform's spreadsheet helpers (host program, not in the repository):
-' cell writing and formatting on the Aspose.Cells stand-in's sheets, whose cells ClosedXML holds.
+' cell writing and formatting on the Aspose.Cells stand-in's sheets, whose cells NPOI holds.
 ' Row and column indexes are zero-based.
+Imports System.Runtime.CompilerServices
 Imports Aspose.Cells
-Imports ClosedXML.Excel
+Imports NPOI.HSSF.UserModel
+Imports NPOI.SS.UserModel
+Imports NPOI.SS.Util
+Imports NPOI.XSSF.UserModel
 
 Namespace Altalin.v5.Platform.ExcelUtils
     Public NotInheritable Class ExcelUtils
@@ -16,54 +20,113 @@ Namespace Altalin.v5.Platform.ExcelUtils
         Public Shared ReadOnly COLOR_BLUE_MEDIUM As Color = Color.FromArgb(0, 112, 192)
         Public Shared ReadOnly COLOR_YELLOW As Color = Color.FromArgb(255, 255, 0)
 
-        Private Shared Function Cell(ws As Worksheet, col As Integer, row As Integer) As IXLCell
-            Return ws.Sheet.Cell(row + 1, col + 1)
+        ''' <summary>A cell's format, colours as ARGB (Back 0: no fill); cells of one format share a workbook style.
+        ''' Borders hold colour and line style per side: right, top, left, bottom.</summary>
+        Private Structure Fmt
+            Dim Back, Fore, Size, Rotation As Integer, NumberFormat As Short
+            Dim Wrap, Bold, Italic As Boolean, HAlign, VAlign As TextAlignmentType
+            Dim RightColor, TopColor, LeftColor, BottomColor As Integer
+            Dim RightStyle, TopStyle, LeftStyle, BottomStyle As CellBorderType
+        End Structure
+
+        ''' <summary>Per workbook: the styles made so far, and the next .xls palette slot a new colour takes.</summary>
+        Private Class Book
+            Public Styles As New Dictionary(Of Fmt, ICellStyle), NextSlot As Short = 63
+        End Class
+        Private Shared ReadOnly Books As New ConditionalWeakTable(Of IWorkbook, Book)
+
+        Private Shared Function Cell(ws As Worksheet, col As Integer, row As Integer) As ICell
+            Return CellUtil.GetCell(CellUtil.GetRow(row, ws.Sheet), col)
         End Function
+
+        Private Shared Function FmtOf(c As ICell) As Fmt
+            For Each p In Books.GetOrCreateValue(c.Sheet.Workbook).Styles
+                If p.Value.Index = c.CellStyle.Index Then Return p.Key
+            Next
+            Return New Fmt With {.Fore = Color.Black.ToArgb(), .Size = 11}
+        End Function
+
+        ''' <summary>A palette slot of an .xls workbook holding the colour; while slots are left a missing colour takes one.</summary>
+        Private Shared Function Slot(wb As HSSFWorkbook, argb As Integer) As Short
+            Dim c = Color.FromArgb(argb), palette = wb.GetCustomPalette(), book = Books.GetOrCreateValue(wb)
+            If palette.FindColor(c.R, c.G, c.B) Is Nothing AndAlso book.NextSlot > 9 Then
+                palette.SetColorAtIndex(book.NextSlot, c.R, c.G, c.B)
+                book.NextSlot -= 1S
+            End If
+            Return If(palette.FindColor(c.R, c.G, c.B), palette.FindSimilarColor(c.R, c.G, c.B)).Indexed
+        End Function
+
+        Private Shared Sub SetFmt(c As ICell, f As Fmt)
+            Dim wb = c.Sheet.Workbook, s As ICellStyle = Nothing
+            If Not Books.GetOrCreateValue(wb).Styles.TryGetValue(f, s) Then
+                s = wb.CreateCellStyle()
+                Dim font = wb.CreateFont()
+                font.IsBold = f.Bold : font.IsItalic = f.Italic : font.FontHeightInPoints = f.Size
+                s.SetFont(font)
+                s.WrapText = f.Wrap : s.Rotation = CShort(f.Rotation) : s.DataFormat = f.NumberFormat
+                s.Alignment = If(f.HAlign = TextAlignmentType.Center, HorizontalAlignment.Center,
+                    If(f.HAlign = TextAlignmentType.Right, HorizontalAlignment.Right, HorizontalAlignment.Left))
+                s.VerticalAlignment = If(f.VAlign = TextAlignmentType.Center, VerticalAlignment.Center, VerticalAlignment.Bottom)
+                If f.Back <> 0 Then s.FillPattern = FillPattern.SolidForeground
+                Dim line = Function(t As CellBorderType) If(t = CellBorderType.Thin, BorderStyle.Thin, BorderStyle.None)
+                s.BorderRight = line(f.RightStyle) : s.BorderTop = line(f.TopStyle) : s.BorderLeft = line(f.LeftStyle) : s.BorderBottom = line(f.BottomStyle)
+                Dim xs = TryCast(s, XSSFCellStyle)
+                If xs IsNot Nothing Then
+                    Dim rgb = Function(argb As Integer) New XSSFColor(BitConverter.GetBytes(argb).Reverse().ToArray())
+                    If f.Back <> 0 Then xs.SetFillForegroundColor(rgb(f.Back))
+                    DirectCast(font, XSSFFont).SetColor(rgb(f.Fore))
+                    xs.SetRightBorderColor(rgb(f.RightColor)) : xs.SetTopBorderColor(rgb(f.TopColor))
+                    xs.SetLeftBorderColor(rgb(f.LeftColor)) : xs.SetBottomBorderColor(rgb(f.BottomColor))
+                Else
+                    Dim hs = DirectCast(wb, HSSFWorkbook)
+                    s.FillForegroundColor = Slot(hs, f.Back) : font.Color = Slot(hs, f.Fore)
+                    s.RightBorderColor = Slot(hs, f.RightColor) : s.TopBorderColor = Slot(hs, f.TopColor)
+                    s.LeftBorderColor = Slot(hs, f.LeftColor) : s.BottomBorderColor = Slot(hs, f.BottomColor)
+                End If
+                Books.GetOrCreateValue(wb).Styles.Add(f, s)
+            End If
+            c.CellStyle = s
+        End Sub
 
         Public Shared Function CreateWorkbook(format As FileFormatType) As Workbook
             Return New Workbook(format)
         End Function
 
         Public Shared Function WorksheetExists(wb As Workbook, index As Integer) As Boolean
-            Return index < wb.Document.Worksheets.Count
+            Return index < wb.Document.NumberOfSheets
         End Function
 
         Public Shared Function RenameAddWorksheet(wb As Workbook, index As Integer, name As String) As Worksheet
-            Dim ws As New Worksheet(wb.Document.Worksheet(index + 1))
+            Dim ws As New Worksheet(wb.Document.GetSheetAt(index))
             ws.Name = name
             Return ws
         End Function
 
         Public Shared Function AddWorksheet(wb As Workbook, name As String) As Worksheet
-            Return New Worksheet(wb.Document.Worksheets.Add(name))
+            Return New Worksheet(wb.Document.CreateSheet(name))
         End Function
 
         Public Shared Sub FormatWorksheet(ws As Worksheet, showGridLines As Boolean, showRowColHeaders As Boolean, showZeros As Boolean)
-            ws.Sheet.ShowGridLines = showGridLines
-            ws.Sheet.ShowRowColHeaders = showRowColHeaders
-            ws.Sheet.ShowZeros = showZeros
+            ws.Sheet.DisplayGridlines = showGridLines
+            ws.Sheet.DisplayRowColHeadings = showRowColHeaders
+            ws.Sheet.DisplayZeros = showZeros
         End Sub
 
-        Private Shared Sub Format(c As IXLCell, back As Color, fore As Color, wrap As Boolean, bold As Boolean, size As Integer,
+        Private Shared Sub Format(c As ICell, back As Color, fore As Color, wrap As Boolean, bold As Boolean, size As Integer,
                                   hAlign As TextAlignmentType, vAlign As TextAlignmentType, italic As Boolean, rotation As Integer,
                                   pattern As BackgroundType)
-            If pattern = BackgroundType.Solid Then c.Style.Fill.BackgroundColor = XLColor.FromColor(back)
-            c.Style.Font.FontColor = XLColor.FromColor(fore)
-            c.Style.Font.Bold = bold
-            c.Style.Font.Italic = italic
-            c.Style.Font.FontSize = size
-            c.Style.Alignment.WrapText = wrap
-            c.Style.Alignment.TextRotation = rotation
-            c.Style.Alignment.Horizontal = If(hAlign = TextAlignmentType.Center, XLAlignmentHorizontalValues.Center,
-                If(hAlign = TextAlignmentType.Right, XLAlignmentHorizontalValues.Right, XLAlignmentHorizontalValues.Left))
-            c.Style.Alignment.Vertical = If(vAlign = TextAlignmentType.Center, XLAlignmentVerticalValues.Center, XLAlignmentVerticalValues.Bottom)
+            Dim f = FmtOf(c)
+            If pattern = BackgroundType.Solid Then f.Back = back.ToArgb()
+            f.Fore = fore.ToArgb() : f.Wrap = wrap : f.Bold = bold : f.Size = size : f.Italic = italic
+            f.HAlign = hAlign : f.VAlign = vAlign : f.Rotation = rotation
+            SetFmt(c, f)
         End Sub
 
         Public Shared Sub WriteStringCell(ws As Worksheet, col As Integer, row As Integer, text As String, back As Color, fore As Color,
                                           wrap As Boolean, bold As Boolean, size As Integer, hAlign As TextAlignmentType,
                                           vAlign As TextAlignmentType, italic As Boolean, rotation As Integer, pattern As BackgroundType)
             Dim c = Cell(ws, col, row)
-            c.Value = text
+            c.SetCellValue(text)
             Format(c, back, fore, wrap, bold, size, hAlign, vAlign, italic, rotation, pattern)
         End Sub
 
@@ -71,94 +134,94 @@ Namespace Altalin.v5.Platform.ExcelUtils
                                           wrap As Boolean, bold As Boolean, size As Integer, hAlign As TextAlignmentType,
                                           vAlign As TextAlignmentType, italic As Boolean, pattern As BackgroundType, isDecimal As Boolean)
             Dim c = Cell(ws, col, row)
-            c.Value = value
+            c.SetCellValue(value)
             Format(c, back, fore, wrap, bold, size, hAlign, vAlign, italic, 0, pattern)
             If isDecimal Then SetDoubleCellDecimals(ws, col, row, 2)
         End Sub
 
         Public Shared Sub SetDoubleCellDecimals(ws As Worksheet, col As Integer, row As Integer, decimals As Integer)
-            Cell(ws, col, row).Style.NumberFormat.Format = If(decimals > 0, "0." & New String("0"c, decimals), "0")
-        End Sub
-
-        Private Shared Sub SetBorder(c As IXLCell, side As Integer, color As Color, style As CellBorderType)
-            Dim b = c.Style.Border
-            Dim s = If(style = CellBorderType.Thin, XLBorderStyleValues.Thin, XLBorderStyleValues.None)
-            Dim xc = XLColor.FromColor(color)
-            Select Case side
-                Case 0 : b.RightBorder = s : b.RightBorderColor = xc
-                Case 1 : b.TopBorder = s : b.TopBorderColor = xc
-                Case 2 : b.LeftBorder = s : b.LeftBorderColor = xc
-                Case Else : b.BottomBorder = s : b.BottomBorderColor = xc
-            End Select
+            Dim c = Cell(ws, col, row), f = FmtOf(c)
+            f.NumberFormat = ws.Sheet.Workbook.CreateDataFormat().GetFormat(If(decimals > 0, "0." & New String("0"c, decimals), "0"))
+            SetFmt(c, f)
         End Sub
 
         ''' <summary>Sets the chosen sides (right, top, left, bottom) to one colour and line style.</summary>
         Public Shared Sub SetCellBorders(ws As Worksheet, col As Integer, row As Integer, color As Color, style As CellBorderType,
                                          right As Boolean, top As Boolean, left As Boolean, bottom As Boolean)
-            Dim c = Cell(ws, col, row)
-            Dim sides = {right, top, left, bottom}
-            For i = 0 To 3
-                If sides(i) Then SetBorder(c, i, color, style)
-            Next
+            Dim c = Cell(ws, col, row), f = FmtOf(c)
+            If right Then f.RightColor = color.ToArgb() : f.RightStyle = style
+            If top Then f.TopColor = color.ToArgb() : f.TopStyle = style
+            If left Then f.LeftColor = color.ToArgb() : f.LeftStyle = style
+            If bottom Then f.BottomColor = color.ToArgb() : f.BottomStyle = style
+            SetFmt(c, f)
         End Sub
 
         Public Shared Sub SetCellBorders(ws As Worksheet, col As Integer, row As Integer,
                                          rightColor As Color, rightStyle As CellBorderType, topColor As Color, topStyle As CellBorderType,
                                          leftColor As Color, leftStyle As CellBorderType, bottomColor As Color, bottomStyle As CellBorderType)
-            Dim c = Cell(ws, col, row)
-            SetBorder(c, 0, rightColor, rightStyle)
-            SetBorder(c, 1, topColor, topStyle)
-            SetBorder(c, 2, leftColor, leftStyle)
-            SetBorder(c, 3, bottomColor, bottomStyle)
+            Dim c = Cell(ws, col, row), f = FmtOf(c)
+            f.RightColor = rightColor.ToArgb() : f.TopColor = topColor.ToArgb() : f.LeftColor = leftColor.ToArgb() : f.BottomColor = bottomColor.ToArgb()
+            f.RightStyle = rightStyle : f.TopStyle = topStyle : f.LeftStyle = leftStyle : f.BottomStyle = bottomStyle
+            SetFmt(c, f)
         End Sub
 
         Public Shared Sub GetCellBorders(ws As Worksheet, col As Integer, row As Integer,
                                          ByRef rightColor As Color, ByRef rightStyle As CellBorderType, ByRef topColor As Color, ByRef topStyle As CellBorderType,
                                          ByRef leftColor As Color, ByRef leftStyle As CellBorderType, ByRef bottomColor As Color, ByRef bottomStyle As CellBorderType)
-            Dim b = Cell(ws, col, row).Style.Border
-            Dim styleOf = Function(s As XLBorderStyleValues) If(s = XLBorderStyleValues.None, CellBorderType.None, CellBorderType.Thin)
-            Dim colorOf = Function(x As XLColor) If(x.ColorType = XLColorType.Color, x.Color, Color.Black)
-            rightStyle = styleOf(b.RightBorder) : rightColor = colorOf(b.RightBorderColor)
-            topStyle = styleOf(b.TopBorder) : topColor = colorOf(b.TopBorderColor)
-            leftStyle = styleOf(b.LeftBorder) : leftColor = colorOf(b.LeftBorderColor)
-            bottomStyle = styleOf(b.BottomBorder) : bottomColor = colorOf(b.BottomBorderColor)
+            Dim f = FmtOf(Cell(ws, col, row))
+            rightColor = Color.FromArgb(f.RightColor) : topColor = Color.FromArgb(f.TopColor) : leftColor = Color.FromArgb(f.LeftColor) : bottomColor = Color.FromArgb(f.BottomColor)
+            rightStyle = f.RightStyle : topStyle = f.TopStyle : leftStyle = f.LeftStyle : bottomStyle = f.BottomStyle
         End Sub
 
         Public Shared Sub WriteComment(ws As Worksheet, col As Integer, row As Integer, text As String)
-            Cell(ws, col, row).CreateComment().AddText(text)
+            Dim helper = ws.Sheet.Workbook.GetCreationHelper(), anchor = helper.CreateClientAnchor()
+            anchor.Col1 = col : anchor.Row1 = row : anchor.Col2 = col + 3 : anchor.Row2 = row + 4
+            Dim comment = If(ws.Sheet.DrawingPatriarch, ws.Sheet.CreateDrawingPatriarch()).CreateCellComment(anchor)
+            comment.String = helper.CreateRichTextString(text)
+            Cell(ws, col, row).CellComment = comment
         End Sub
 
         Public Shared Sub SetCellHyperlink(ws As Worksheet, col As Integer, row As Integer, url As String)
-            Cell(ws, col, row).SetHyperlink(New XLHyperlink(url))
+            Dim link = ws.Sheet.Workbook.GetCreationHelper().CreateHyperlink(HyperlinkType.Url)
+            link.Address = url
+            Cell(ws, col, row).Hyperlink = link
         End Sub
 
         Public Shared Sub GroupRows(ws As Worksheet, firstRow As Integer, lastRow As Integer, collapse As Boolean)
-            ws.Sheet.Rows(firstRow + 1, lastRow + 1).Group(collapse)
+            ws.Sheet.GroupRow(firstRow, lastRow)
+            If collapse Then ws.Sheet.SetRowGroupCollapsed(firstRow, True)
         End Sub
 
         Public Shared Sub GroupColumns(ws As Worksheet, firstCol As Integer, lastCol As Integer, collapse As Boolean)
-            ws.Sheet.Columns(firstCol + 1, lastCol + 1).Group(collapse)
+            ws.Sheet.GroupColumn(firstCol, lastCol)
+            If collapse Then ws.Sheet.SetColumnGroupCollapsed(firstCol, True)
         End Sub
 
         ''' <summary>Freezes the rows above row + frozenRows and the columns left of col + frozenCols.</summary>
         Public Shared Sub FreezePanes(ws As Worksheet, row As Integer, col As Integer, frozenRows As Integer, frozenCols As Integer)
-            ws.Sheet.SheetView.Freeze(row + frozenRows, col + frozenCols)
+            ws.Sheet.CreateFreezePane(col + frozenCols, row + frozenRows)
         End Sub
 
         Public Shared Sub AutoFitColumns(ws As Worksheet)
-            ws.Sheet.Columns().AdjustToContents()
+            Dim rows = Enumerable.Range(0, ws.Sheet.LastRowNum + 1).Select(Function(r) ws.Sheet.GetRow(r)).Where(Function(r) r IsNot Nothing)
+            For col = 0 To rows.Select(Function(r) CInt(r.LastCellNum)).DefaultIfEmpty(0).Max() - 1
+                ws.Sheet.AutoSizeColumn(col)
+            Next
         End Sub
 
         Public Shared Sub AutoFitRows(ws As Worksheet)
-            ws.Sheet.Rows().AdjustToContents()
+            For r = 0 To ws.Sheet.LastRowNum
+                If ws.Sheet.GetRow(r) IsNot Nothing Then ws.Sheet.AutoSizeRow(r)
+            Next
         End Sub
 
+        ''' <summary>The width in characters.</summary>
         Public Shared Function GetColumnWidth(ws As Worksheet, col As Integer) As Double
-            Return ws.Sheet.Column(col + 1).Width
+            Return ws.Sheet.GetColumnWidth(col) / 256
         End Function
 
         Public Shared Sub SetColumnWidth(ws As Worksheet, col As Integer, width As Double)
-            ws.Sheet.Column(col + 1).Width = width
+            ws.Sheet.SetColumnWidth(col, width * 256)
         End Sub
 
         Public Shared Function SaveFile(wb As Workbook, fileName As String, format As FileFormatType) As Boolean

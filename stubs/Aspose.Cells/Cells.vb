@@ -1,7 +1,10 @@
 ' Stand-in for Aspose.Cells (a paid library, not to be used): the workbook and sheet types and the
-' enumerations part 001 names. A workbook hands its cells on to a ClosedXML workbook, which writes
-' the 2007 (.xlsx) format only.
-Imports ClosedXML.Excel
+' enumerations part 001 names. A workbook hands its cells on to an NPOI workbook: HSSF for the
+' 97-2003 (.xls) format, XSSF for the 2007 (.xlsx) format.
+Imports System.IO
+Imports NPOI.HSSF.UserModel
+Imports NPOI.SS.UserModel
+Imports NPOI.XSSF.UserModel
 
 Namespace Aspose.Cells
     Public Enum FileFormatType
@@ -29,31 +32,32 @@ Namespace Aspose.Cells
     Public Class Workbook
         Public Sub New(format As FileFormatType)
             FileFormat = format
+            Document = If(format = FileFormatType.Excel97To2003, New HSSFWorkbook(), CType(New XSSFWorkbook(), IWorkbook))
         End Sub
         Public ReadOnly Property FileFormat As FileFormatType
-        ''' <summary>The ClosedXML workbook that holds the sheets and cells.</summary>
-        Public ReadOnly Property Document As New XLWorkbook
+        ''' <summary>The NPOI workbook, in the format given at creation, that holds the sheets and cells.</summary>
+        Public ReadOnly Property Document As IWorkbook
 
         Public Sub Save(fileName As String, format As FileFormatType)
-            If format = FileFormatType.Excel97To2003 Then
-                Throw New NotSupportedException("The Excel 97-2003 format cannot be written: ClosedXML writes .xlsx only.")
-            End If
-            Document.SaveAs(fileName)
+            If format <> FileFormat Then Throw New NotSupportedException("A workbook is saved in the format it was created in.")
+            Using s = File.Create(fileName)
+                Document.Write(s)
+            End Using
         End Sub
     End Class
 
     Public Class Worksheet
-        Public Sub New(sheet As IXLWorksheet)
+        Public Sub New(sheet As ISheet)
             Me.Sheet = sheet
         End Sub
-        ''' <summary>The ClosedXML sheet that holds the cells.</summary>
-        Public ReadOnly Property Sheet As IXLWorksheet
+        ''' <summary>The NPOI sheet that holds the cells.</summary>
+        Public ReadOnly Property Sheet As ISheet
         Public Property Name As String
             Get
-                Return Sheet.Name
+                Return Sheet.SheetName
             End Get
             Set(value As String)
-                Sheet.Name = value
+                Sheet.Workbook.SetSheetName(Sheet.Workbook.GetSheetIndex(Sheet), value)
             End Set
         End Property
     End Class

@@ -7,7 +7,7 @@ Imports Altalin.BIM.Extensions.Basic.QuantitySet
 Imports Altalin.BIM.Models.Design
 Imports Altalin.BIM.Models.Design.Metadata
 Imports Altalin.v5.Platform.Enumerations
-Imports ClosedXML.Excel
+Imports NPOI.SS.UserModel
 Imports Xunit
 
 Public Class ExtensionTests
@@ -34,26 +34,29 @@ Public Class ExtensionTests
         Return engine
     End Function
 
-    <Fact>
-    Public Sub ExportWritesGroupsAttributesAndLocationsToWorkbook()
+    <Theory>
+    <InlineData(".xlsx", Aspose.Cells.FileFormatType.Excel2007Xlsx)>
+    <InlineData(".xls", Aspose.Cells.FileFormatType.Excel97To2003)>
+    Public Sub ExportWritesGroupsAttributesAndLocationsToWorkbook(extension As String, format As Aspose.Cells.FileFormatType)
         Dim engine = NewEngine("Host")
         Dim attributes As New dsEntityAttributes
         Dim type = attributes.ObjectType.AddObjectTypeRow("WALL")
         attributes.Attribute.AddAttributeRow("VOLUME", type, True, "Volume")
-        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & extension)
 
-        Assert.True(New ExcelExporter(engine).Export(file, "LEVEL", attributes, False, True, True, Aspose.Cells.FileFormatType.Excel2007Xlsx))
+        Assert.True(New ExcelExporter(engine).Export(file, "LEVEL", attributes, False, True, True, format))
 
-        Using wb As New XLWorkbook(file)
-            Dim ws = wb.Worksheet("Quantities")
-            Dim texts = Function(r As Integer) Enumerable.Range(1, 4).Select(Function(c) ws.Cell(r, c).GetString()).ToArray()
-            Dim numbers = Function(r As Integer) Enumerable.Range(5, 4).Select(Function(c) ws.Cell(r, c).GetDouble()).ToArray()
-            Assert.Equal({"Name", "Type", "Property", "Unit", "Total", "Level 1", "Level 2", "<none>"}, Enumerable.Range(1, 8).Select(Function(c) ws.Cell(2, c).GetString()))
+        Using wb = WorkbookFactory.Create(file)
+            Dim ws = wb.GetSheet("Quantities")
+            Dim cell = Function(r As Integer, c As Integer) ws.GetRow(r - 1).GetCell(c - 1)
+            Dim texts = Function(r As Integer) Enumerable.Range(1, 4).Select(Function(c) If(cell(r, c)?.StringCellValue, "")).ToArray()
+            Dim numbers = Function(r As Integer) Enumerable.Range(5, 4).Select(Function(c) cell(r, c).NumericCellValue).ToArray()
+            Assert.Equal({"Name", "Type", "Property", "Unit", "Total", "Level 1", "Level 2", "<none>"}, Enumerable.Range(1, 8).Select(Function(c) cell(2, c).StringCellValue))
             Assert.Equal({"Wall", "Wall", "Area", "m2"}, texts(3))
             Assert.Equal({35.0, 10.0, 20.0, 5.0}, numbers(3))
             Assert.Equal({"", "", "Volume", "m3"}, texts(4))
             Assert.Equal({3.5, 1.0, 2.0, 0.5}, numbers(4))
-            Assert.Equal("All walls", ws.Cell(3, 1).GetComment().Text)
+            Assert.Equal("All walls", cell(3, 1).CellComment.String.String)
         End Using
     End Sub
 

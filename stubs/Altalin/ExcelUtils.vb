@@ -20,16 +20,13 @@ Namespace Altalin.v5.Platform.ExcelUtils
         Public Shared ReadOnly COLOR_BLUE_MEDIUM As Color = Color.FromArgb(0, 112, 192)
         Public Shared ReadOnly COLOR_YELLOW As Color = Color.FromArgb(255, 255, 0)
 
-        ''' <summary>A cell's format, colours as ARGB (Back 0: no fill); cells of one format share a workbook style.
-        ''' Borders hold colour and line style per side: right, top, left, bottom.</summary>
+        ''' <summary>A cell's format, colours as ARGB (Back 0: no fill); cells of one format share one workbook style.</summary>
         Private Structure Fmt
-            Dim Back, Fore, Size, Rotation As Integer, NumberFormat As Short
-            Dim Wrap, Bold, Italic As Boolean, HAlign, VAlign As TextAlignmentType
-            Dim RightColor, TopColor, LeftColor, BottomColor As Integer
-            Dim RightStyle, TopStyle, LeftStyle, BottomStyle As CellBorderType
+            Dim Back, Fore, Size, Rotation, RightColor, TopColor, LeftColor, BottomColor As Integer, NumberFormat As Short, Wrap, Bold, Italic As Boolean
+            Dim HAlign, VAlign As TextAlignmentType, RightStyle, TopStyle, LeftStyle, BottomStyle As CellBorderType
         End Structure
 
-        ''' <summary>Per workbook: the styles made so far, and the next .xls palette slot a new colour takes.</summary>
+        ''' <summary>Per workbook: the styles made so far, and the next .xls palette slot a colour it lacks takes.</summary>
         Private Class Book
             Public Styles As New Dictionary(Of Fmt, ICellStyle), NextSlot As Short = 63
         End Class
@@ -40,25 +37,13 @@ Namespace Altalin.v5.Platform.ExcelUtils
         End Function
 
         Private Shared Function FmtOf(c As ICell) As Fmt
-            For Each p In Books.GetOrCreateValue(c.Sheet.Workbook).Styles
-                If p.Value.Index = c.CellStyle.Index Then Return p.Key
-            Next
-            Return New Fmt With {.Fore = Color.Black.ToArgb(), .Size = 11}
-        End Function
-
-        ''' <summary>A palette slot of an .xls workbook holding the colour; while slots are left a missing colour takes one.</summary>
-        Private Shared Function Slot(wb As HSSFWorkbook, argb As Integer) As Short
-            Dim c = Color.FromArgb(argb), palette = wb.GetCustomPalette(), book = Books.GetOrCreateValue(wb)
-            If palette.FindColor(c.R, c.G, c.B) Is Nothing AndAlso book.NextSlot > 9 Then
-                palette.SetColorAtIndex(book.NextSlot, c.R, c.G, c.B)
-                book.NextSlot -= 1S
-            End If
-            Return If(palette.FindColor(c.R, c.G, c.B), palette.FindSimilarColor(c.R, c.G, c.B)).Indexed
+            Dim found = Books.GetOrCreateValue(c.Sheet.Workbook).Styles.Where(Function(p) p.Value.Index = c.CellStyle.Index)
+            Return If(found.Any(), found.First().Key, New Fmt With {.Fore = Color.Black.ToArgb(), .Size = 11})
         End Function
 
         Private Shared Sub SetFmt(c As ICell, f As Fmt)
-            Dim wb = c.Sheet.Workbook, s As ICellStyle = Nothing
-            If Not Books.GetOrCreateValue(wb).Styles.TryGetValue(f, s) Then
+            Dim wb = c.Sheet.Workbook, book = Books.GetOrCreateValue(wb), s As ICellStyle = Nothing
+            If Not book.Styles.TryGetValue(f, s) Then
                 s = wb.CreateCellStyle()
                 Dim font = wb.CreateFont()
                 font.IsBold = f.Bold : font.IsItalic = f.Italic : font.FontHeightInPoints = f.Size
@@ -70,20 +55,23 @@ Namespace Altalin.v5.Platform.ExcelUtils
                 If f.Back <> 0 Then s.FillPattern = FillPattern.SolidForeground
                 Dim line = Function(t As CellBorderType) If(t = CellBorderType.Thin, BorderStyle.Thin, BorderStyle.None)
                 s.BorderRight = line(f.RightStyle) : s.BorderTop = line(f.TopStyle) : s.BorderLeft = line(f.LeftStyle) : s.BorderBottom = line(f.BottomStyle)
-                Dim xs = TryCast(s, XSSFCellStyle)
-                If xs IsNot Nothing Then
-                    Dim rgb = Function(argb As Integer) New XSSFColor(BitConverter.GetBytes(argb).Reverse().ToArray())
+                If TypeOf s Is XSSFCellStyle Then
+                    Dim xs = DirectCast(s, XSSFCellStyle), rgb = Function(argb As Integer) New XSSFColor(BitConverter.GetBytes(argb).Reverse().ToArray())
                     If f.Back <> 0 Then xs.SetFillForegroundColor(rgb(f.Back))
                     DirectCast(font, XSSFFont).SetColor(rgb(f.Fore))
-                    xs.SetRightBorderColor(rgb(f.RightColor)) : xs.SetTopBorderColor(rgb(f.TopColor))
-                    xs.SetLeftBorderColor(rgb(f.LeftColor)) : xs.SetBottomBorderColor(rgb(f.BottomColor))
+                    xs.SetRightBorderColor(rgb(f.RightColor)) : xs.SetTopBorderColor(rgb(f.TopColor)) : xs.SetLeftBorderColor(rgb(f.LeftColor)) : xs.SetBottomBorderColor(rgb(f.BottomColor))
                 Else
-                    Dim hs = DirectCast(wb, HSSFWorkbook)
-                    s.FillForegroundColor = Slot(hs, f.Back) : font.Color = Slot(hs, f.Fore)
-                    s.RightBorderColor = Slot(hs, f.RightColor) : s.TopBorderColor = Slot(hs, f.TopColor)
-                    s.LeftBorderColor = Slot(hs, f.LeftColor) : s.BottomBorderColor = Slot(hs, f.BottomColor)
+                    ' An .xls file names colours by palette slot: a colour the palette lacks takes over one, from the last down to 10.
+                    Dim palette = DirectCast(wb, HSSFWorkbook).GetCustomPalette()
+                    Dim slot = Function(argb As Integer) As Short
+                                   Dim k = Color.FromArgb(argb)
+                                   If palette.FindColor(k.R, k.G, k.B) Is Nothing AndAlso book.NextSlot >= 10 Then palette.SetColorAtIndex(book.NextSlot, k.R, k.G, k.B) : book.NextSlot -= 1S
+                                   Return If(palette.FindColor(k.R, k.G, k.B), palette.FindSimilarColor(k.R, k.G, k.B)).Indexed
+                               End Function
+                    s.FillForegroundColor = slot(f.Back) : font.Color = slot(f.Fore)
+                    s.RightBorderColor = slot(f.RightColor) : s.TopBorderColor = slot(f.TopColor) : s.LeftBorderColor = slot(f.LeftColor) : s.BottomBorderColor = slot(f.BottomColor)
                 End If
-                Books.GetOrCreateValue(wb).Styles.Add(f, s)
+                book.Styles.Add(f, s)
             End If
             c.CellStyle = s
         End Sub
@@ -176,9 +164,8 @@ Namespace Altalin.v5.Platform.ExcelUtils
         Public Shared Sub WriteComment(ws As Worksheet, col As Integer, row As Integer, text As String)
             Dim helper = ws.Sheet.Workbook.GetCreationHelper(), anchor = helper.CreateClientAnchor()
             anchor.Col1 = col : anchor.Row1 = row : anchor.Col2 = col + 3 : anchor.Row2 = row + 4
-            Dim comment = If(ws.Sheet.DrawingPatriarch, ws.Sheet.CreateDrawingPatriarch()).CreateCellComment(anchor)
-            comment.String = helper.CreateRichTextString(text)
-            Cell(ws, col, row).CellComment = comment
+            Cell(ws, col, row).CellComment = If(ws.Sheet.DrawingPatriarch, ws.Sheet.CreateDrawingPatriarch()).CreateCellComment(anchor)
+            Cell(ws, col, row).CellComment.String = helper.CreateRichTextString(text)
         End Sub
 
         Public Shared Sub SetCellHyperlink(ws As Worksheet, col As Integer, row As Integer, url As String)
@@ -203,16 +190,13 @@ Namespace Altalin.v5.Platform.ExcelUtils
         End Sub
 
         Public Shared Sub AutoFitColumns(ws As Worksheet)
-            Dim rows = Enumerable.Range(0, ws.Sheet.LastRowNum + 1).Select(Function(r) ws.Sheet.GetRow(r)).Where(Function(r) r IsNot Nothing)
-            For col = 0 To rows.Select(Function(r) CInt(r.LastCellNum)).DefaultIfEmpty(0).Max() - 1
-                ws.Sheet.AutoSizeColumn(col)
-            Next
+            Dim last = 0
+            For Each r As IRow In ws.Sheet : last = Math.Max(last, r.LastCellNum) : Next
+            For col = 0 To last - 1 : ws.Sheet.AutoSizeColumn(col) : Next
         End Sub
 
         Public Shared Sub AutoFitRows(ws As Worksheet)
-            For r = 0 To ws.Sheet.LastRowNum
-                If ws.Sheet.GetRow(r) IsNot Nothing Then ws.Sheet.AutoSizeRow(r)
-            Next
+            For Each r As IRow In ws.Sheet : ws.Sheet.AutoSizeRow(r.RowNum) : Next
         End Sub
 
         ''' <summary>The width in characters.</summary>

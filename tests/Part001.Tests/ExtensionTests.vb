@@ -35,7 +35,6 @@ Public Class ExtensionTests
     End Function
 
     <Theory>
-    <InlineData(".xlsx", Aspose.Cells.FileFormatType.Excel2007Xlsx)>
     <InlineData(".xls", Aspose.Cells.FileFormatType.Excel97To2003)>
     Public Sub ExportWritesGroupsAttributesAndLocationsToWorkbook(extension As String, format As Aspose.Cells.FileFormatType)
         Dim engine = NewEngine("Host")

@@ -8,6 +8,11 @@ Namespace Exchange
     Public NotInheritable Class DedravaRexequence
         Inherits ExchangeSequence
 
+        Public Sub New(sequenceGuid As Guid)
+            MyBase.New(sequenceGuid)
+            DecubifierConfiguration = New ModuleConfiguration()
+        End Sub
+
         ''' <summary>
         '''     The Guid specifying the Decubifier
         ''' </summary>

@@ -10,6 +10,13 @@ Namespace Exchange
 
         Inherits ExchangeSequence
 
+        Public Sub New(sequenceGuid As Guid)
+            MyBase.New(sequenceGuid)
+            Layers = New GuidCollection()
+            CubifierConfiguration = New ModuleConfiguration()
+            _layerConfigurations = New Dictionary(Of Guid, ModuleConfiguration)()
+        End Sub
+
         ''' <summary>
         ''' Guid of cubifier
         ''' </summary>

@@ -21,6 +21,23 @@ Namespace Loader
         Private _settings As StandaloneSettings
 
         ''' <summary>
+        ''' Takes the module's type and data from a module instance, and the file name and version
+        ''' of the assembly that holds it.
+        ''' </summary>
+        Public Sub New(moduleInstance As IModule, assemblyFileName As String, assemblyVersion As Version)
+            _type = moduleInstance.GetType()
+            _name = moduleInstance.Name
+            _description = moduleInstance.Description
+            _image = moduleInstance.Image
+            _guid = moduleInstance.Guid
+            _enabled = moduleInstance.Enabled
+            _asmname = assemblyFileName
+            _ver = assemblyVersion
+            _config = If(TryCast(moduleInstance, IWithModuleConfiguration)?.Configuration, New ModuleConfiguration())
+            _settings = TryCast(moduleInstance, IWithModuleSettings)?.Settings
+        End Sub
+
+        ''' <summary>
         ''' Indicates a module system type <see cref="Type"/>.
         ''' </summary>
         Public ReadOnly Property Type As Type

@@ -106,11 +106,8 @@ Namespace Loader
                                         timerGeneric.Reset()
                                         timerGeneric.Start()
                                         Application.StartReportGroup(String.Format(ModuleLoaderResources.LoadModulesFromAssemblyFormat, fileAssembly.Name))
-                                        ' This strips the four-character ".dll" to get a simple
-                                        ' name, for example "Importer.dll" becomes "Importer".
-                                        ' Assembly.Load resolves that name through the normal
-                                        ' binding rules, not from this file path.
-                                        loadedAssembly = [Assembly].Load(fileAssembly.Name.Substring(0, fileAssembly.Name.Length - 4))
+                                        ' The assembly is loaded from the file just scanned.
+                                        loadedAssembly = [Assembly].LoadFrom(fileAssembly.FullName)
                                         assemblyLoaded = True
                                         Dim loadedAssemblyInfo As New ApplicationServices.AssemblyInfo(loadedAssembly)
                                         ' The version is rebuilt from its string form and stored
@@ -164,7 +161,7 @@ Namespace Loader
                                                             timerTypeLoad.Stop()
                                                             Application.ReportInformation(String.Format(ModuleLoaderResources.LoadDecubifierFormat, currentModule.Name, timerTypeLoad.ToString()))
                                                         End If
-                                                        If typeInAssembly.GetInterface("Belritro.Simplebim.Developer.Core.Runtime.Exchange.ILayerModule") IsNot Nothing Then
+                                                        If typeInAssembly.GetInterface(KnownModules.ILayerModule) IsNot Nothing Then
                                                             timerTypeLoad.Reset()
                                                             timerTypeLoad.Start()
                                                             currentModule = New ModuleInfo(CType(Activator.CreateInstance(typeInAssembly), IModule), fileAssembly.Name, assemblyVersion)
@@ -173,7 +170,7 @@ Namespace Loader
                                                             timerTypeLoad.Stop()
                                                             Application.ReportInformation(String.Format(ModuleLoaderResources.LoadLayerFormat, currentModule.Name, timerTypeLoad.ToString()))
                                                         End If
-                                                        If typeInAssembly.GetInterface("Belritro.Simplebim.Developer.Core.Runtime.Exchange.ITemplateModule") IsNot Nothing Then
+                                                        If typeInAssembly.GetInterface(KnownModules.ITemplateModule) IsNot Nothing Then
                                                             timerTypeLoad.Reset()
                                                             timerTypeLoad.Start()
                                                             currentModule = New ModuleInfo(CType(Activator.CreateInstance(typeInAssembly), IModule), fileAssembly.Name, assemblyVersion)

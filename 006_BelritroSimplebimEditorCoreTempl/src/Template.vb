@@ -3,7 +3,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 ''' Read-only properties, settable only in the constructor; callers can still modify the Items
 ''' list.
 ''' </summary>
-Public Class Template
+Public Class LoadedTemplate
     Public ReadOnly Property ModelView As ModelView
     Public ReadOnly Property Items As List(Of TemplateItem.TemplateItemBase)
 End Class

@@ -245,13 +245,13 @@ Partial Public Class ExcelEngine
       ' find the sheet that can contain that type of template section:
       Dim sheet As Worksheet = Nothing
       ' Returns before StartReportGroup, so on this path no report group is opened or closed.
-      If Not GetSheets(validWorksheetNames, workbook, sheet) Then Return False
+      If Not FindSheet(validWorksheetNames, workbook, sheet) Then Return False
 
       ' find the starting row number for the template section:
       Dim parentSectionName As String = String.Empty
 
       ' Sets startRow, where reading begins, and parentSectionName, the marker text that matched.
-      If Not TestMarker(validMarkers, sheet, loadStartCell, startRow, parentSectionName) Then Return False
+      If Not FindSectionRows(validMarkers, sheet, loadStartCell, startRow, parentSectionName) Then Return False
 
       StartReportGroup(String.Format("Loading template section - {0} / {1}", sheet.Name, parentSectionName))
       ' Lets Finally end the group only when it was actually started, including when a loader
@@ -275,7 +275,7 @@ Partial Public Class ExcelEngine
         ' f, w or n marks a readable row. Any other text, including an empty string, ends the
         ' section.
         If worksheetRow.Cells(1).Value IsNot Nothing Then
-          operators = GetCellValueAsString(worksheetRow.Cells(1), True, variables)
+          operators = GetCellValue(worksheetRow.Cells(1), True, variables)
 
           ' The "*" test runs before the length test, so a "*" entry of any length is skipped
           ' rather than ending the section.
@@ -324,118 +324,118 @@ Partial Public Class ExcelEngine
 
           Select Case section
             Case TemplateSections.TemplateInfo
-              LoadTemplateInfo(worksheetRow, CType(result, TemplateInfo), variables)
+              TryLoadModelInfoItem(worksheetRow, CType(result, TemplateInfo), variables)
             Case TemplateSections.ModelAuthor
-              LoadModelAuthor(worksheetRow, CType(result, ModelAuthor), variables)
+              TryLoadModelAuthorItem(worksheetRow, CType(result, ModelAuthor), variables)
             Case TemplateSections.ModelLicense
-              LoadModelLicense(worksheetRow, CType(result, ModelLicense), variables)
+              TryLoadModelLicensingItem(worksheetRow, CType(result, ModelLicense), variables)
             Case TemplateSections.DependsOnTemplates
-              LoadDependsOnTemplates(worksheetRow, CType(result, DependsOnTemplates), variables)
+              TryLoadDependsOnItem(worksheetRow, CType(result, DependsOnTemplates), variables)
             Case TemplateSections.BuiltInTemplates
-              LoadBuiltInTemplates(sheet, worksheetRow, CType(result, BuiltInTemplates), substitution, variables, rowIndexStep)
+              ReadBuiltInTemplates(sheet, worksheetRow, CType(result, BuiltInTemplates), substitution, variables, rowIndexStep)
             Case TemplateSections.ApplicationConfiguration
-              LoadSoftwareSetting(sheet, worksheetRow, CType(result, ApplicationConfigurations), variables)
+              TryLoadAppConfigItem(sheet, worksheetRow, CType(result, ApplicationConfigurations), variables)
             Case TemplateSections.IfcImportSettings
-              LoadIfcImportSettings(sheet, worksheetRow, CType(result, IfcImportSettings), variables)
+              TryLoadIfcImportSectionSettingsItem(sheet, worksheetRow, CType(result, IfcImportSettings), variables)
             Case TemplateSections.IfcImportConfiguration
-              LoadIfcImportConfiguration(sheet, worksheetRow, CType(result, IfcImportConfigurations), variables)
+              TryLoadIfcImportConfigItem(sheet, worksheetRow, CType(result, IfcImportConfigurations), variables)
             Case TemplateSections.IfcExportSettings
-              LoadIfcExportSettings(sheet, worksheetRow, CType(result, IfcExportSettings), variables)
+              AddIfcExportSettingItem(sheet, worksheetRow, CType(result, IfcExportSettings), variables)
             Case TemplateSections.AddIdentitySourcesToCube
-              LoadAddIdentitySourcesToCube(sheet, worksheetRow, CType(result, AddIdentitySourcesToCube), variables)
+              AddIdentitySourceItem(sheet, worksheetRow, CType(result, AddIdentitySourcesToCube), variables)
             Case TemplateSections.AddIdentitiesToCube
-              LoadAddIdentitiesToCube(sheet, worksheetRow, CType(result, AddCustomIdentitiesToCube), variables)
+              AddCustomIdentityItem(sheet, worksheetRow, CType(result, AddCustomIdentitiesToCube), variables)
             Case TemplateSections.AddPropertySetIdentitiesToCube
-              LoadAddPropertySetIdentitiesToCube(sheet, worksheetRow, CType(result, AddPropertySetIdentitiesToCube), variables)
+              AddPropertySetIdentityItem(sheet, worksheetRow, CType(result, AddPropertySetIdentitiesToCube), variables)
             Case TemplateSections.AddElementQuantityIdentitiesToCube
-              LoadAddElementQuantitySetIdentitiesToCube(sheet, worksheetRow, CType(result, AddElementQuantityIdentitiesToCube), variables)
+              AddElementQuantityIdentityItem(sheet, worksheetRow, CType(result, AddElementQuantityIdentitiesToCube), variables)
             Case TemplateSections.AddMetadataToIdentitiesInCube
-              LoadItemMetadataToAdd(sheet, worksheetRow, CType(result, SetOrRemoveMetadataItems), variables)
+              AddMetadataItemToCube(sheet, worksheetRow, CType(result, SetOrRemoveMetadataItems), variables)
             Case TemplateSections.SetUnits
-              LoadSetUnits(sheet, worksheetRow, CType(result, SetUnits), variables)
+              AddUnit(sheet, worksheetRow, CType(result, SetUnits), variables)
             Case TemplateSections.AddColumnsToTables
-              LoadAddColumnsToTables(worksheetRow, CType(result, AddColumnsToTables), substitution, variables, templateVersion)
+              AddColumnsToTables(worksheetRow, CType(result, AddColumnsToTables), substitution, variables, templateVersion)
             Case TemplateSections.AddIdentitiesToTables
-              LoadAddIdentitiesToTables(sheet, worksheetRow, CType(result, AddIdentitiesToTables), substitution, variables)
+              AddIdentitiesToTables(sheet, worksheetRow, CType(result, AddIdentitiesToTables), substitution, variables)
             Case TemplateSections.AddIdentitiesToColumns
-              LoadAddIdentitiesToColumns(sheet, worksheetRow, CType(result, AddIdentitiesToColumns), substitution, variables)
+              AddIdentitiesToColumns(sheet, worksheetRow, CType(result, AddIdentitiesToColumns), substitution, variables)
             Case TemplateSections.SwapColumns
-              LoadSwapColumns(sheet, worksheetRow, CType(result, SwapColumns), substitution, variables)
+              SwapColumns(sheet, worksheetRow, CType(result, SwapColumns), substitution, variables)
             Case TemplateSections.TrimStringCellValues_BeforeCopy, TemplateSections.TrimStringCellValues_AfterCopy
-              LoadTrimStringCellValues(sheet, worksheetRow, CType(result, TrimStringCellValues), substitution, variables)
+              TrimStringCellValues(sheet, worksheetRow, CType(result, TrimStringCellValues), substitution, variables)
             Case TemplateSections.FindAndReplaceStringCellValues_BeforeCopy, TemplateSections.FindAndReplaceStringCellValues_AfterCopy
               ' The marker without "text" selects the "OLD" layout; the "text property values"
               ' marker selects "3.1".
               If parentSectionName = "find and replace property values (before copy)" OrElse parentSectionName = "find and replace property values" Then
-                LoadFindAndReplaceStringCellValues(sheet, worksheetRow, CType(result, FindAndReplaceStringCellValues), "OLD", substitution, variables)
+                FindAndReplaceStringCellValues(sheet, worksheetRow, CType(result, FindAndReplaceStringCellValues), "OLD", substitution, variables)
               Else
-                LoadFindAndReplaceStringCellValues(sheet, worksheetRow, CType(result, FindAndReplaceStringCellValues), "3.1", substitution, variables)
+                FindAndReplaceStringCellValues(sheet, worksheetRow, CType(result, FindAndReplaceStringCellValues), "3.1", substitution, variables)
               End If
             Case TemplateSections.SetCellValuesBasedOnStringValues_BeforeCopy, TemplateSections.SetCellValuesBasedOnStringValues_AfterCopy
               ' The marker without "based on text property value" selects the "OLD" layout; the
               ' longer marker selects "3.1".
               If parentSectionName = "set property values (before copy)" OrElse parentSectionName = "set property values" Then
-                LoadSetCellValuesBasedOnStringValues(sheet, worksheetRow, CType(result, SetCellValuesBasedOnStringValues), "OLD", substitution, variables)
+                SetCellValuesBasedOnStringValues(sheet, worksheetRow, CType(result, SetCellValuesBasedOnStringValues), "OLD", substitution, variables)
               Else
-                LoadSetCellValuesBasedOnStringValues(sheet, worksheetRow, CType(result, SetCellValuesBasedOnStringValues), "3.1", substitution, variables)
+                SetCellValuesBasedOnStringValues(sheet, worksheetRow, CType(result, SetCellValuesBasedOnStringValues), "3.1", substitution, variables)
               End If
             Case TemplateSections.CopyCellValues
-              LoadCopyCellValues(sheet, worksheetRow, CType(result, CopyCellValues), substitution, variables)
+              CopyValues(sheet, worksheetRow, CType(result, CopyCellValues), substitution, variables)
             Case TemplateSections.MoveAndRotateSite
-              LoadMoveAndRotate(worksheetRow, CType(result, MoveAndRotate), MoveAndRotateTarget.Site, False, variables)
+              MoveAndRotate(worksheetRow, CType(result, MoveAndRotate), MoveAndRotateTarget.Site, False, variables)
             Case TemplateSections.MoveAndRotateProject
-              LoadMoveAndRotate(worksheetRow, CType(result, MoveAndRotate), MoveAndRotateTarget.Project, False, variables)
+              MoveAndRotate(worksheetRow, CType(result, MoveAndRotate), MoveAndRotateTarget.Project, False, variables)
             Case TemplateSections.RotateSite
-              LoadMoveAndRotate(worksheetRow, CType(result, MoveAndRotate), MoveAndRotateTarget.Site, True, variables)
+              MoveAndRotate(worksheetRow, CType(result, MoveAndRotate), MoveAndRotateTarget.Site, True, variables)
             Case TemplateSections.IncludeExcludeRowViewsBasedOnTableView
-              LoadIncludeExcludeTableViews(sheet, worksheetRow, CType(result, IncludeExcludeTableViews), substitution, variables)
+              IncludeExcludeTableViews(sheet, worksheetRow, CType(result, IncludeExcludeTableViews), substitution, variables)
             Case TemplateSections.IncludeExcludeRowViewsBasedOnStringValues
-              LoadIncludeExcludeRowViewsBasedOnStringValues(sheet, worksheetRow, CType(result, IncludeExcludeRowViewsBasedOnStringValues), substitution, variables)
+              IncludeExcludeRowViewsBasedOnStringValues(sheet, worksheetRow, CType(result, IncludeExcludeRowViewsBasedOnStringValues), substitution, variables)
             Case TemplateSections.IncludeExcludeRowViewsBasedOnBooleanValues
-              LoadIncludeExcludeRowViewsBasedOnBooleanValues(sheet, worksheetRow, CType(result, IncludeExcludeRowViewsBasedOnBooleanValues), substitution, variables)
+              IncludeExcludeRowViewsBasedOnBooleanValues(sheet, worksheetRow, CType(result, IncludeExcludeRowViewsBasedOnBooleanValues), substitution, variables)
             Case TemplateSections.IncludeExcludeColumnViews
-              LoadIncludeExcludeColumnViews(sheet, worksheetRow, CType(result, IncludeExcludeColumnViews), substitution, variables)
+              IncludeExcludeColumnViews(sheet, worksheetRow, CType(result, IncludeExcludeColumnViews), substitution, variables)
             Case TemplateSections.SetAppearancesForRowViewsBasedOnTableView
               ' Only the bare marker selects the "OLD" layout; the markers ending in "based on
               ' ..." select "3.1".
               If parentSectionName = "set object color and transparency" Then
-                LoadSetApperancesForRowViews(sheet, worksheetRow, CType(result, SetApperancesForRowViews), "OLD", substitution, variables)
+                SetApperancesForRowViews(sheet, worksheetRow, CType(result, SetApperancesForRowViews), "OLD", substitution, variables)
               Else
-                LoadSetApperancesForRowViews(sheet, worksheetRow, CType(result, SetApperancesForRowViews), "3.1", substitution, variables)
+                SetApperancesForRowViews(sheet, worksheetRow, CType(result, SetApperancesForRowViews), "3.1", substitution, variables)
               End If
             Case TemplateSections.SetAppearancesForRowViewsBasedOnStringValues
               If parentSectionName = "set object color and transparency" Then
-                LoadSetApperanceForRowViewBasedOnStringValues(sheet, worksheetRow, CType(result, SetAppearanceForRowViewBasedOnStringValues), "OLD", substitution, variables)
+                ReadSetAppearanceForRowViewBasedOnStringValues(sheet, worksheetRow, CType(result, SetAppearanceForRowViewBasedOnStringValues), "OLD", substitution, variables)
               Else
-                LoadSetApperanceForRowViewBasedOnStringValues(sheet, worksheetRow, CType(result, SetAppearanceForRowViewBasedOnStringValues), "3.1", substitution, variables)
+                ReadSetAppearanceForRowViewBasedOnStringValues(sheet, worksheetRow, CType(result, SetAppearanceForRowViewBasedOnStringValues), "3.1", substitution, variables)
               End If
             Case TemplateSections.SetAppearancesForRowViewsBasedOnBooleanValues
-              LoadSetAppearancesForRowViewsBasedOnBooleanValues(sheet, worksheetRow, CType(result, SetAppearancesForRowViewsBasedOnBooleanValues), substitution, variables)
+              ReadSetAppearancesForRowViewsBasedOnBooleanValues(sheet, worksheetRow, CType(result, SetAppearancesForRowViewsBasedOnBooleanValues), substitution, variables)
             Case TemplateSections.RequireTableViews
-              LoadRequireTableViews(sheet, worksheetRow, CType(result, RequireTableViews), substitution, variables)
+              ReadRequireTableViews(sheet, worksheetRow, CType(result, RequireTableViews), substitution, variables)
             Case TemplateSections.RequireColumnViews
-              LoadRequireColumnViews(worksheetRow, CType(result, RequireColumnViews), substitution, variables)
+              ReadRequireColumnViews(worksheetRow, CType(result, RequireColumnViews), substitution, variables)
             Case TemplateSections.RulesForStringCellValues
               ' "allowed text property values" is read in the "3.1" layout, "rules for text
               ' property values" in the "4.0" layout.
               If parentSectionName = "allowed text property values" Then
-                LoadRulesForStringCellValues(worksheetRow, CType(result, RulesForStringCellValues), "3.1", substitution, variables, rowIndexStep)
+                ReadRulesForStringCellValues(worksheetRow, CType(result, RulesForStringCellValues), "3.1", substitution, variables, rowIndexStep)
               Else
-                LoadRulesForStringCellValues(worksheetRow, CType(result, RulesForStringCellValues), "4.0", substitution, variables, rowIndexStep)
+                ReadRulesForStringCellValues(worksheetRow, CType(result, RulesForStringCellValues), "4.0", substitution, variables, rowIndexStep)
               End If
             Case TemplateSections.SubstitutionLists
-              LoadSubstitutionLists(sheet, worksheetRow, CType(result, SubstitutionLists), substitution, variables, rowIndexStep)
+              ReadSubstitutionLists(sheet, worksheetRow, CType(result, SubstitutionLists), substitution, variables, rowIndexStep)
               ' Rebuilt after every row, so later rows of this section already see the lists
               ' loaded so far. substitution is ByVal, so the caller's reference is not replaced.
               substitution = CType(result, SubstitutionLists).GetDictionary
             Case TemplateSections.DefineGroupsBasedOnPropertyValues
-              LoadDefineGroupsBasedOnPropertyValues(sheet, worksheetRow, CType(result, DefineGroupsBasedOnPropertyValues), substitution, variables, templateVersion, rowIndexStep)
+              ReadDefineGroupsBasedOnPropertyValues(sheet, worksheetRow, CType(result, DefineGroupsBasedOnPropertyValues), substitution, variables, templateVersion, rowIndexStep)
             Case TemplateSections.AssignGroupsToGroupCategories
-              LoadAssignGroupsToGroupCategories(worksheetRow, CType(result, AssignGroupsToGroupCategories), substitution, variables)
+              ReadAssignGroupsToGroupCategories(worksheetRow, CType(result, AssignGroupsToGroupCategories), substitution, variables)
             Case TemplateSections.AddClassificationSystems
-              LoadAddClassificationSystems(worksheetRow, CType(result, AddClassificationSystems), variables, rowIndexStep)
+              ReadAddClassificationSystems(worksheetRow, CType(result, AddClassificationSystems), variables, rowIndexStep)
             Case TemplateSections.AddGroupCategories
-              LoadAddGroupCategories(worksheetRow, CType(result, AddGroupCategories), variables)
+              InnerRead_AddGroupCategoriesRow(worksheetRow, CType(result, AddGroupCategories), variables)
           End Select
 
           If result.ItemCount > reportedItemCount Then

@@ -39,7 +39,7 @@ Namespace Excel
                                         itemsDict = Nothing
 
                                         '2rows
-                                        Dim objects As List(Of String) = TryEvaluateAndParseAsStringList(sheet.Rows(rowIndex).Cells(2), True, False, substitution, variables)
+                                        Dim objects As List(Of String) = ReadSingleCellCollectionReplacing(sheet.Rows(rowIndex).Cells(2), True, False, substitution, variables)
                                         If objects.Count > 0 Then
                                             'create new enrichment items, and add columns...
                                             itemsDict = New Dictionary(Of String, TemplateItem.Enrichment)
@@ -58,8 +58,8 @@ Namespace Excel
 
                                             columnIndex = 2 ' 3rd column
                                             While (sheet.Rows(rowIndex).Cells(columnIndex).Value IsNot Nothing)
-                                                Dim classId As String = TryEvaluateAndParseAsString(sheet.Rows(rowIndex).Cells(columnIndex), True, variables)
-                                                Dim propertyId As String = TryEvaluateAndParseAsString(sheet.Rows(rowIndex + 1).Cells(columnIndex), True, variables)
+                                                Dim classId As String = GetCellValue(sheet.Rows(rowIndex).Cells(columnIndex), True, variables)
+                                                Dim propertyId As String = GetCellValue(sheet.Rows(rowIndex + 1).Cells(columnIndex), True, variables)
 
                                                 For Each item In itemsDict
                                                     ' A new column object is created for each item, so
@@ -91,14 +91,14 @@ Namespace Excel
                                     ' least one entry here, because it is only created when the
                                     ' object list is not empty.
                                     For countInner As Integer = 0 To itemsDict.First.Value.Columns.Count - 1
-                                        Dim value As String = TryEvaluateAndParseAsString(sheet.Rows(rowIndex).Cells(columnIndex), True, variables)
+                                        Dim value As String = GetCellValue(sheet.Rows(rowIndex).Cells(columnIndex), True, variables)
 
-                                        Dim valueBool As Boolean? = TryEvaluateAndParseAsBoolean(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
-                                        Dim valueInt As Integer? = TryEvaluateAndParseAsInteger(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
+                                        Dim valueBool As Boolean? = ReadBoolean(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
+                                        Dim valueInt As Integer? = ReadInteger(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
                                         Dim valueDbl As Double? = TryEvaluateAndParseAsDouble(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
                                         ' A date is produced only when the cell reads as a number.
                                         ' A non-numeric cell gets no date.
-                                        Dim valueTime As DateTime? = If(valueDbl Is Nothing, New DateTime?, ParseExcelSerialToDate(sheet.Workbook, CDbl(valueDbl)))
+                                        Dim valueTime As DateTime? = If(valueDbl Is Nothing, New DateTime?, ReadDateTime(sheet.Workbook, CDbl(valueDbl)))
 
                                         ' The same CellValue instance is added to the matching
                                         ' column of every object in the block, so all objects
@@ -148,8 +148,8 @@ Namespace Excel
         ''' </summary>
         Private Shared Function TryLoadModelInfoItem(e As WorksheetRow, o As TemplateSection.TemplateInfo, s As Dictionary(Of String, String)) As Boolean
             Try
-                Dim key As String = TryEvaluateAndParseAsString(e.Cells(2), True, s)
-                Dim value As String = TryEvaluateAndParseAsString(e.Cells(3), True, s)
+                Dim key As String = GetCellValue(e.Cells(2), True, s)
+                Dim value As String = GetCellValue(e.Cells(3), True, s)
 
                 If String.IsNullOrEmpty(key) = False And String.IsNullOrEmpty(value) = False Then
                     key = key.Trim.ToLower
@@ -202,8 +202,8 @@ Namespace Excel
         ''' </summary>
         Private Shared Function TryLoadModelAuthorItem(e As WorksheetRow, o As TemplateSection.ModelAuthor, s As Dictionary(Of String, String)) As Boolean
             Try
-                Dim key As String = TryEvaluateAndParseAsString(e.Cells(2), True, s)
-                Dim value As String = TryEvaluateAndParseAsString(e.Cells(3), True, s)
+                Dim key As String = GetCellValue(e.Cells(2), True, s)
+                Dim value As String = GetCellValue(e.Cells(3), True, s)
 
                 If String.IsNullOrEmpty(key) = False And String.IsNullOrEmpty(value) = False Then
                     key = key.Trim.ToLower
@@ -232,7 +232,7 @@ Namespace Excel
             Catch ex As Exception
                 ' Index is zero-based, and adding 1 gives the row number as shown in the
                 ' spreadsheet.
-                MessageHandler(e.Index + 1, ex)
+                IgnoreException(e.Index + 1, ex)
                 Return False
             End Try
         End Function
@@ -242,8 +242,8 @@ Namespace Excel
         ''' </summary>
         Private Shared Function TryLoadModelLicensingItem(e As WorksheetRow, o As TemplateSection.ModelLicense, s As Dictionary(Of String, String)) As Boolean
             Try
-                Dim key As String = TryEvaluateAndParseAsString(e.Cells(2), True, s)
-                Dim value As String = TryEvaluateAndParseAsString(e.Cells(3), True, s)
+                Dim key As String = GetCellValue(e.Cells(2), True, s)
+                Dim value As String = GetCellValue(e.Cells(3), True, s)
 
                 If String.IsNullOrEmpty(key) = False And String.IsNullOrEmpty(value) = False Then
                     key = key.Trim.ToLower
@@ -273,7 +273,7 @@ Namespace Excel
 
                 Return False
             Catch ex As Exception
-                MessageHandler(e.Index + 1, ex)
+                IgnoreException(e.Index + 1, ex)
                 Return False
             End Try
         End Function
@@ -285,7 +285,7 @@ Namespace Excel
         ''' </summary>
         Private Shared Function TryLoadDependsOnItem(e As WorksheetRow, o As TemplateSection.DependsOnTemplates, s As Dictionary(Of String, String)) As Boolean
             Try
-                Dim template As String = TryEvaluateAndParseAsString(e.Cells(2), True, s)
+                Dim template As String = GetCellValue(e.Cells(2), True, s)
                 If String.IsNullOrEmpty(template) Then
                     Return False
                 End If
@@ -296,7 +296,7 @@ Namespace Excel
 
                 Return True
             Catch ex As Exception
-                MessageHandler(e.Index + 1, ex)
+                IgnoreException(e.Index + 1, ex)
                 Return False
             End Try
         End Function
@@ -309,8 +309,8 @@ Namespace Excel
         ''' </summary>
         Private Shared Function TryLoadAppConfigItem(e As Worksheet, o As WorksheetRow, s As TemplateSection.ApplicationConfigurations, v As Dictionary(Of String, String)) As Boolean
             Try
-                Dim name As String = TryEvaluateAndParseAsString(o.Cells(2), True, v)
-                Dim value As String = TryEvaluateAndParseAsString(o.Cells(3), True, v)
+                Dim name As String = GetCellValue(o.Cells(2), True, v)
+                Dim value As String = GetCellValue(o.Cells(3), True, v)
 
                 If String.IsNullOrEmpty(name) Then
                     Return False
@@ -326,7 +326,7 @@ Namespace Excel
 
                 Return True
             Catch ex As Exception
-                MessageHandler(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
                 Return False
             End Try
         End Function
@@ -338,8 +338,8 @@ Namespace Excel
 
         Private Shared Function TryLoadIfcImportSectionSettingsItem(e As Worksheet, o As WorksheetRow, s As TemplateSection.IfcImportSettings, v As Dictionary(Of String, String)) As Boolean
             Try
-                Dim name As String = TryEvaluateAndParseAsString(o.Cells(2), True, v)
-                Dim value As String = TryEvaluateAndParseAsString(o.Cells(3), True, v)
+                Dim name As String = GetCellValue(o.Cells(2), True, v)
+                Dim value As String = GetCellValue(o.Cells(3), True, v)
 
                 ' Both the name and the value must be non-empty before anything is added.
                 If String.IsNullOrEmpty(name) = False And String.IsNullOrEmpty(value) = False Then
@@ -369,7 +369,7 @@ Namespace Excel
                 End If
                 Return False
             Catch ex As Exception
-                MessageHandler(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
                 Return False
             End Try
         End Function
@@ -383,9 +383,9 @@ Namespace Excel
         ''' </summary>
         Private Shared Function TryLoadIfcImportConfigItem(e As Worksheet, o As WorksheetRow, s As TemplateSection.IfcImportConfigurations, v As Dictionary(Of String, String)) As Boolean
             Try
-                Dim name As String = TryEvaluateAndParseAsString(o.Cells(2), True, v)
-                Dim value As String = TryEvaluateAndParseAsString(o.Cells(3), True, v)
-                Dim author As String = TryEvaluateAndParseAsString(o.Cells(4), True, v)
+                Dim name As String = GetCellValue(o.Cells(2), True, v)
+                Dim value As String = GetCellValue(o.Cells(3), True, v)
+                Dim author As String = GetCellValue(o.Cells(4), True, v)
 
 
                 If String.IsNullOrEmpty(value) Then
@@ -402,7 +402,7 @@ Namespace Excel
                 s.Items.Add(item)
                 Return True
             Catch ex As Exception
-                MessageHandler(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
                 Return False
             End Try
         End Function

@@ -15,8 +15,8 @@ Partial Public Class ExcelEngine
 
         Try
             ' get the setting and its value
-            Dim settingName As String = GetExpressionValue(o.Cells(2), True, v)
-            Dim settingValue As String = GetExpressionValue(o.Cells(3), True, v)
+            Dim settingName As String = GetCellValue(o.Cells(2), True, v)
+            Dim settingValue As String = GetCellValue(o.Cells(3), True, v)
 
             ' A row with an empty name or an empty value adds nothing and returns False, so a
             ' half-filled settings row is silently skipped.
@@ -98,7 +98,7 @@ Partial Public Class ExcelEngine
         Catch ex As Exception
             ' WorksheetRow.Index is zero-based, so adding 1 gives the row number Excel displays.
             ' For example, index 0 is reported as row 1.
-            Call ReportReadError(o.Index + 1, ex)
+            Call IgnoreException(o.Index + 1, ex)
             Return False
         End Try
 
@@ -111,13 +111,13 @@ Partial Public Class ExcelEngine
 
         Try
             ' get the values
-            Dim sourceKey As String = GetExpressionValue(o.Cells(2), True, v)
+            Dim sourceKey As String = GetCellValue(o.Cells(2), True, v)
             ' Cells(2) to Cells(6) are the third to seventh columns. The first two columns are not
             ' read by these methods.
-            Dim sourceName As String = GetExpressionValue(o.Cells(3), True, v)
-            Dim level As String = GetExpressionValue(o.Cells(4), True, v)
-            Dim referenceUri As String = GetExpressionValue(o.Cells(5), True, v)
-            Dim referenceBaseUri As String = GetExpressionValue(o.Cells(6), True, v)
+            Dim sourceName As String = GetCellValue(o.Cells(3), True, v)
+            Dim level As String = GetCellValue(o.Cells(4), True, v)
+            Dim referenceUri As String = GetCellValue(o.Cells(5), True, v)
+            Dim referenceBaseUri As String = GetCellValue(o.Cells(6), True, v)
 
             ' create the item
             Dim item As New AddIdentitySourceToCube(sourceKey, sourceName, level, referenceUri, referenceBaseUri)
@@ -140,7 +140,7 @@ Partial Public Class ExcelEngine
         Catch ex As Exception
             ' Any failure while reading or building the item is reported with the Excel row number
             ' and does not propagate. The row is then counted as not read.
-            Call ReportReadError(o.Index + 1, ex)
+            Call IgnoreException(o.Index + 1, ex)
             Return False
         End Try
 
@@ -153,11 +153,11 @@ Partial Public Class ExcelEngine
 
         Try
             ' get the values
-            Dim value1 As String = GetExpressionValue(o.Cells(2), True, v)
-            Dim identityKey As String = GetExpressionValue(o.Cells(3), True, v)
-            Dim identityName As String = GetExpressionValue(o.Cells(4), True, v)
-            Dim value4 As String = GetExpressionValue(o.Cells(5), True, v)
-            Dim value5 As String = GetExpressionValue(o.Cells(6), True, v)
+            Dim value1 As String = GetCellValue(o.Cells(2), True, v)
+            Dim identityKey As String = GetCellValue(o.Cells(3), True, v)
+            Dim identityName As String = GetCellValue(o.Cells(4), True, v)
+            Dim value4 As String = GetCellValue(o.Cells(5), True, v)
+            Dim value5 As String = GetCellValue(o.Cells(6), True, v)
 
             ' read the remaining columns until an empty cell
             Dim extraValues As New List(Of String)
@@ -165,8 +165,8 @@ Partial Public Class ExcelEngine
             Dim columnIndex As Integer = 7
             ' Reading stops at the first empty cell, so any values after a gap in the row are
             ' ignored. There is no other limit on the number of columns.
-            Do While Not String.IsNullOrEmpty(GetExpressionValue(o.Cells(columnIndex), True, v))
-                extraValues.Add(GetExpressionValue(o.Cells(columnIndex), True, v))
+            Do While Not String.IsNullOrEmpty(GetCellValue(o.Cells(columnIndex), True, v))
+                extraValues.Add(GetCellValue(o.Cells(columnIndex), True, v))
                 columnIndex += 1
             Loop
 
@@ -184,7 +184,7 @@ Partial Public Class ExcelEngine
             Return True
 
         Catch ex As Exception
-            Call ReportReadError(o.Index + 1, ex)
+            Call IgnoreException(o.Index + 1, ex)
             Return False
         End Try
 
@@ -197,14 +197,14 @@ Partial Public Class ExcelEngine
 
         Try
             ' get the values
-            Dim value1 As String = GetExpressionValue(o.Cells(2), True, v)
-            Dim identityKey As String = GetExpressionValue(o.Cells(3), True, v)
-            Dim identityName As String = GetExpressionValue(o.Cells(4), True, v)
-            Dim value4 As String = GetExpressionValue(o.Cells(5), True, v)
-            Dim value5 As String = GetExpressionValue(o.Cells(6), True, v)
-            Dim propertySetName As String = GetExpressionValue(o.Cells(7), True, v)
-            Dim propertyName As String = GetExpressionValue(o.Cells(8), True, v)
-            Dim value8 As String = GetExpressionValue(o.Cells(9), True, v)
+            Dim value1 As String = GetCellValue(o.Cells(2), True, v)
+            Dim identityKey As String = GetCellValue(o.Cells(3), True, v)
+            Dim identityName As String = GetCellValue(o.Cells(4), True, v)
+            Dim value4 As String = GetCellValue(o.Cells(5), True, v)
+            Dim value5 As String = GetCellValue(o.Cells(6), True, v)
+            Dim propertySetName As String = GetCellValue(o.Cells(7), True, v)
+            Dim propertyName As String = GetCellValue(o.Cells(8), True, v)
+            Dim value8 As String = GetCellValue(o.Cells(9), True, v)
 
             ' create the item
             Dim item As New AddPropertySetIdentityToCube(value1, identityKey, identityName, value4, value5, propertySetName, propertyName, value8)
@@ -222,7 +222,7 @@ Partial Public Class ExcelEngine
             Return True
 
         Catch ex As Exception
-            Call ReportReadError(o.Index + 1, ex)
+            Call IgnoreException(o.Index + 1, ex)
             Return False
         End Try
 
@@ -235,14 +235,14 @@ Partial Public Class ExcelEngine
 
         Try
             ' get the values
-            Dim value1 As String = GetExpressionValue(o.Cells(2), True, v)
-            Dim identityKey As String = GetExpressionValue(o.Cells(3), True, v)
-            Dim identityName As String = GetExpressionValue(o.Cells(4), True, v)
-            Dim value4 As String = GetExpressionValue(o.Cells(5), True, v)
-            Dim value5 As String = GetExpressionValue(o.Cells(6), True, v)
-            Dim quantitySetName As String = GetExpressionValue(o.Cells(7), True, v)
-            Dim quantityName As String = GetExpressionValue(o.Cells(8), True, v)
-            Dim value8 As String = GetExpressionValue(o.Cells(9), True, v)
+            Dim value1 As String = GetCellValue(o.Cells(2), True, v)
+            Dim identityKey As String = GetCellValue(o.Cells(3), True, v)
+            Dim identityName As String = GetCellValue(o.Cells(4), True, v)
+            Dim value4 As String = GetCellValue(o.Cells(5), True, v)
+            Dim value5 As String = GetCellValue(o.Cells(6), True, v)
+            Dim quantitySetName As String = GetCellValue(o.Cells(7), True, v)
+            Dim quantityName As String = GetCellValue(o.Cells(8), True, v)
+            Dim value8 As String = GetCellValue(o.Cells(9), True, v)
 
             ' create the item
             Dim item As New AddElementQuantityIdentityToCube(value1, identityKey, identityName, value4, value5, quantitySetName, quantityName, value8)
@@ -260,7 +260,7 @@ Partial Public Class ExcelEngine
             Return True
 
         Catch ex As Exception
-            Call ReportReadError(o.Index + 1, ex)
+            Call IgnoreException(o.Index + 1, ex)
             Return False
         End Try
 
@@ -273,9 +273,9 @@ Partial Public Class ExcelEngine
 
         Try
             ' get the identity
-            Dim soldMainRowIdentity As String = GetExpressionValue(o.Cells(2), True, v)
-            Dim soldMainRowKey As String = GetExpressionValue(o.Cells(3), True, v)
-            Dim soldMainRowValue As String = GetExpressionValue(o.Cells(4), True, v)
+            Dim soldMainRowIdentity As String = GetCellValue(o.Cells(2), True, v)
+            Dim soldMainRowKey As String = GetCellValue(o.Cells(3), True, v)
+            Dim soldMainRowValue As String = GetCellValue(o.Cells(4), True, v)
 
             ' add identity
             Dim item As New SetOrRemoveMetadataItem(TemplateItemAction.AddOrReplace,
@@ -295,7 +295,7 @@ Partial Public Class ExcelEngine
             Return True
 
         Catch ex As Exception
-            Call ReportReadError(o.Index + 1, ex)
+            Call IgnoreException(o.Index + 1, ex)
             Return False
         End Try
 

@@ -27,9 +27,9 @@ Namespace Excel
                                         ByVal v As Dictionary(Of String, String)) As Boolean
             Try
                 'Unit Column header
-                Dim unitTypeName As String = ConvertToFormula(o.Cells(2), True, v)
-                Dim unitName As String = ConvertToFormula(o.Cells(3), True, v)
-                Dim unitFormat As String = ConvertToFormula(o.Cells(4), True, v)
+                Dim unitTypeName As String = GetCellValue(o.Cells(2), True, v)
+                Dim unitName As String = GetCellValue(o.Cells(3), True, v)
+                Dim unitFormat As String = GetCellValue(o.Cells(4), True, v)
                 ' The row needs a type name plus at least one of name or format. Otherwise it is
                 ' skipped with False and no warning.
                 If Not String.IsNullOrEmpty(unitTypeName) And (Not String.IsNullOrEmpty(unitName) Or Not String.IsNullOrEmpty(unitFormat)) Then
@@ -73,7 +73,7 @@ Namespace Excel
             Catch ex As Exception
                 ' WorksheetRow.Index is zero-based. Adding 1 gives the row number as shown in
                 ' Excel, so Index 4 is reported as row 5.
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
 
             Return False
@@ -91,9 +91,9 @@ Namespace Excel
             Try
                 ' Columns 2 and 3 may each expand to several names. For example, 2 objects and 3
                 ' identities give 6 items.
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, v, w)
-                Dim identities As List(Of String) = ConvertToFormulas(o.Cells(3), True, False, v, w)
-                Dim identityValue As String = ConvertToFormula(o.Cells(4), True, w)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, v, w)
+                Dim identities As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(3), True, False, v, w)
+                Dim identityValue As String = GetCellValue(o.Cells(4), True, w)
                 For Each categoryName In categoryNames
                     For Each identity In identities
                         Dim addIdentityToTable As New TemplateItem.AddIdentityToTable(categoryName, identity, identityValue)
@@ -110,7 +110,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function
@@ -134,16 +134,16 @@ Namespace Excel
                 ' 6 holds the unit type and the set moves to column 7.
                 Dim add801SyntaxChange As Boolean = y >= New Developer.Core.Version("7.0")
 
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, v, w)
-                Dim propertyNames As List(Of String) = ConvertToFormulas(o.Cells(3), True, False, v, w)
-                Dim propertyTypeName As String = ConvertToFormula(o.Cells(4), True, w)
-                Dim masterProperty As String = ConvertToFormula(o.Cells(5), True, w)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, v, w)
+                Dim propertyNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(3), True, False, v, w)
+                Dim propertyTypeName As String = GetCellValue(o.Cells(4), True, w)
+                Dim masterProperty As String = GetCellValue(o.Cells(5), True, w)
                 Dim namedPropertySet As String
                 If add801SyntaxChange Then
-                    namedPropertySet = ConvertToFormula(o.Cells(6), True, w)
+                    namedPropertySet = GetCellValue(o.Cells(6), True, w)
                 Else
-                    unitTypeColumnIndex = ConvertToFormula(o.Cells(6), True, w)
-                    namedPropertySet = ConvertToFormula(o.Cells(7), True, w)
+                    unitTypeColumnIndex = GetCellValue(o.Cells(6), True, w)
+                    namedPropertySet = GetCellValue(o.Cells(7), True, w)
                 End If
 
                 ' Unlike the other row handlers, a missing object, property or type rejects the
@@ -194,7 +194,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function
@@ -209,10 +209,10 @@ Namespace Excel
                                           ByVal v As Dictionary(Of String, List(Of String)),
                                           ByVal w As Dictionary(Of String, String)) As Boolean
             Try
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, v, w)
-                Dim existingPropertyName As String = ConvertToFormula(o.Cells(3), True, w)
-                Dim addIdentity As String = ConvertToFormula(o.Cells(4), True, w)
-                Dim defaultVal As String = ConvertToFormula(o.Cells(5), True, w)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, v, w)
+                Dim existingPropertyName As String = GetCellValue(o.Cells(3), True, w)
+                Dim addIdentity As String = GetCellValue(o.Cells(4), True, w)
+                Dim defaultVal As String = GetCellValue(o.Cells(5), True, w)
                 For Each categoryName In categoryNames
                     Dim addIdentityToColumn As New TemplateItem.AddIdentityToColumn(categoryName, existingPropertyName, addIdentity, defaultVal)
                     s.Items.Add(addIdentityToColumn)
@@ -228,7 +228,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function
@@ -243,9 +243,9 @@ Namespace Excel
                                       ByVal v As Dictionary(Of String, List(Of String)),
                                       ByVal w As Dictionary(Of String, String)) As Boolean
             Try
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, v, w)
-                Dim property1 As String = ConvertToFormula(o.Cells(3), True, w)
-                Dim property2 As String = ConvertToFormula(o.Cells(4), True, w)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, v, w)
+                Dim property1 As String = GetCellValue(o.Cells(3), True, w)
+                Dim property2 As String = GetCellValue(o.Cells(4), True, w)
                 For Each categoryName In categoryNames
                     Dim swapItem As New TemplateItem.SwapColumns(categoryName, property1, property2)
                     s.Items.Add(swapItem)
@@ -261,7 +261,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function
@@ -278,11 +278,11 @@ Namespace Excel
                                       ByVal w As Dictionary(Of String, String)) As Boolean
             Dim warningDone As Boolean = False
             Try
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, v, w)
-                Dim trimProperty As List(Of String) = ConvertToFormulas(o.Cells(3), True, False, v, w)
-                Dim trimType As String = ConvertToFormula(o.Cells(4), True, w)
-                Dim charsToTrim As String = ConvertToFormula(o.Cells(5), True, w)
-                Dim textToTrim As List(Of String) = ConvertToFormulas(o.Cells(6), True, False, v, w)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, v, w)
+                Dim trimProperty As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(3), True, False, v, w)
+                Dim trimType As String = GetCellValue(o.Cells(4), True, w)
+                Dim charsToTrim As String = GetCellValue(o.Cells(5), True, w)
+                Dim textToTrim As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(6), True, False, v, w)
                 For Each categoryName In categoryNames
                     For Each propertyName In trimProperty
                         Dim trimItem As New TemplateItem.TrimStringCellValues(categoryName, propertyName, trimType, textToTrim, charsToTrim, s.BeforeOrAfterCopy)
@@ -309,7 +309,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function
@@ -330,23 +330,23 @@ Namespace Excel
             Dim findMatchCharacter As Boolean = False
             Dim warningDone As Boolean
             Try
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, w, x)
-                Dim findProperty As List(Of String) = ConvertToFormulas(o.Cells(3), True, False, w, x)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, w, x)
+                Dim findProperty As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(3), True, False, w, x)
                 Dim findValues As List(Of String), findOperator As String, findStringValue As String, replaceValue As String
 
                 ' For any other layout the fields are left empty. Items are still created for each
                 ' object and property, and the missing-operator warning below then fires.
                 If v = "OLD" Then
-                    findOperator = ConvertToFormula(o.Cells(5), True, x)
-                    findValues = ConvertToFormulas(o.Cells(6), True, False, w, x)
-                    findStringValue = ConvertToFormula(o.Cells(7), True, x)
-                    replaceValue = ConvertToFormula(o.Cells(8), True, x)
+                    findOperator = GetCellValue(o.Cells(5), True, x)
+                    findValues = ReadSingleCellCollectionReplacing(o.Cells(6), True, False, w, x)
+                    findStringValue = GetCellValue(o.Cells(7), True, x)
+                    replaceValue = GetCellValue(o.Cells(8), True, x)
                 ElseIf v = "3.1" Then
-                    findOperator = ConvertToFormula(o.Cells(4), True, x)
-                    replaceValue = ConvertToFormula(o.Cells(5), True, x)
-                    findValues = ConvertToFormulas(o.Cells(6), True, False, w, x)
-                    findStringValue = ConvertToFormula(o.Cells(7), True, x)
-                    findMatchByCharacter = ConvertToFormula(o.Cells(8), True, x)
+                    findOperator = GetCellValue(o.Cells(4), True, x)
+                    replaceValue = GetCellValue(o.Cells(5), True, x)
+                    findValues = ReadSingleCellCollectionReplacing(o.Cells(6), True, False, w, x)
+                    findStringValue = GetCellValue(o.Cells(7), True, x)
+                    findMatchByCharacter = GetCellValue(o.Cells(8), True, x)
                 Else
                     findOperator = String.Empty
                     replaceValue = String.Empty
@@ -393,7 +393,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function
@@ -413,30 +413,30 @@ Namespace Excel
             Dim setBooleanValue As Boolean? = Nothing, setIntegerValue As Integer? = Nothing, setRealValue As Double? = Nothing
             Dim warningDone As Boolean = False
             Try
-                Dim categoryNames As List(Of String) = ConvertToFormulas(o.Cells(2), True, False, w, x)
+                Dim categoryNames As List(Of String) = ReadSingleCellCollectionReplacing(o.Cells(2), True, False, w, x)
                 Dim setProperty As List(Of String), setOperator As String, findValues As List(Of String), setValue As String
                 Dim findProperty As String, findStringValue As String
                 If v = "OLD" Then
-                    findProperty = ConvertToFormula(o.Cells(3), True, x)
-                    findStringValue = ConvertToFormula(o.Cells(4), True, x)
+                    findProperty = GetCellValue(o.Cells(3), True, x)
+                    findStringValue = GetCellValue(o.Cells(4), True, x)
                     ' The same cell (column 4 here, column 8 in the "3.1" layout) is read as text
                     ' and as boolean, integer and real. The item receives all four readings.
-                    setBooleanValue = GetBooleanValue(o.Cells(4), Nothing, x)
-                    setIntegerValue = GetIntegerValue(o.Cells(4), Nothing, x)
+                    setBooleanValue = ReadBoolean(o.Cells(4), Nothing, x)
+                    setIntegerValue = ReadInteger(o.Cells(4), Nothing, x)
                     setRealValue = GetRealValue(o.Cells(4), Nothing, x)
-                    setProperty = ConvertToFormulas(o.Cells(5), True, False, w, x)
-                    setOperator = ConvertToFormula(o.Cells(7), True, x)
-                    findValues = ConvertToFormulas(o.Cells(8), True, False, w, x)
-                    setValue = ConvertToFormula(o.Cells(9), True, x)
+                    setProperty = ReadSingleCellCollectionReplacing(o.Cells(5), True, False, w, x)
+                    setOperator = GetCellValue(o.Cells(7), True, x)
+                    findValues = ReadSingleCellCollectionReplacing(o.Cells(8), True, False, w, x)
+                    setValue = GetCellValue(o.Cells(9), True, x)
                 ElseIf v = "3.1" Then
-                    setProperty = ConvertToFormulas(o.Cells(3), True, False, w, x)
-                    setOperator = ConvertToFormula(o.Cells(4), True, x)
-                    setValue = ConvertToFormula(o.Cells(5), True, x)
-                    findValues = ConvertToFormulas(o.Cells(6), True, False, w, x)
-                    findProperty = ConvertToFormula(o.Cells(7), True, x)
-                    findStringValue = ConvertToFormula(o.Cells(8), True, x)
-                    setBooleanValue = GetBooleanValue(o.Cells(8), Nothing, x)
-                    setIntegerValue = GetIntegerValue(o.Cells(8), Nothing, x)
+                    setProperty = ReadSingleCellCollectionReplacing(o.Cells(3), True, False, w, x)
+                    setOperator = GetCellValue(o.Cells(4), True, x)
+                    setValue = GetCellValue(o.Cells(5), True, x)
+                    findValues = ReadSingleCellCollectionReplacing(o.Cells(6), True, False, w, x)
+                    findProperty = GetCellValue(o.Cells(7), True, x)
+                    findStringValue = GetCellValue(o.Cells(8), True, x)
+                    setBooleanValue = ReadBoolean(o.Cells(8), Nothing, x)
+                    setIntegerValue = ReadInteger(o.Cells(8), Nothing, x)
                     setRealValue = GetRealValue(o.Cells(8), Nothing, x)
                 Else
                     setProperty = New List(Of String)
@@ -491,7 +491,7 @@ Namespace Excel
                 End If
                 Return True
             Catch ex As Exception
-                ReportRowError(o.Index + 1, ex)
+                IgnoreException(o.Index + 1, ex)
             End Try
             Return False
         End Function

@@ -32,9 +32,9 @@ Partial Public Class ExcelEngine
         Dim Visible As System.Drawing.Color
         Try
             ' Get the cell values.
-            Dim Obj As List(Of String) = GetValueList(row.Cells(2), True, False, variables, localizedStrings)
-            Dim BackgroundColor As String = GetValue(row.Cells(4), True, localizedStrings)
-            Dim ExistingProp As String = GetValue(row.Cells(5), True, localizedStrings)
+            Dim Obj As List(Of String) = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, variables, localizedStrings)
+            Dim BackgroundColor As String = GetCellValue(row.Cells(4), True, localizedStrings)
+            Dim ExistingProp As String = GetCellValue(row.Cells(5), True, localizedStrings)
 
             ' In the "OLD" section a row with a value in column 5 is rejected before any item is
             ' added. The False return comes with no warning and no exception report.
@@ -46,7 +46,7 @@ Partial Public Class ExcelEngine
                 Dim Item As TemplateItem.SetRowViewAppearance
                 ' The colour comes from the same cell for every object, so every item of the row
                 ' gets the same result. When no colour can be read, the item is built without one.
-                If GetValueColor(row.Cells(3), Visible) Then
+                If GetColor(row.Cells(3), Visible) Then
                     Item = New TemplateItem.SetRowViewAppearance(oI, Visible, BackgroundColor)
                 Else
                     Item = New TemplateItem.SetRowViewAppearance(oI, BackgroundColor)
@@ -62,7 +62,7 @@ Partial Public Class ExcelEngine
         Catch Exc As Exception
             ' Items added for earlier objects stay in the section after a failure. row.Index is
             ' zero-based, so adding 1 gives the row number seen in the sheet.
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 
@@ -106,13 +106,13 @@ Partial Public Class ExcelEngine
 
         Try
             ' Get the cell values.
-            Obj = GetValueList(row.Cells(2), True, False, variables, localizedStrings)
-            PrpFrom = GetValue(row.Cells(3), True, localizedStrings)
-            PrpTo = GetValue(row.Cells(4), True, localizedStrings)
+            Obj = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, variables, localizedStrings)
+            PrpFrom = GetCellValue(row.Cells(3), True, localizedStrings)
+            PrpTo = GetCellValue(row.Cells(4), True, localizedStrings)
 
-            ValueFix = GetValue(row.Cells(5), True, localizedStrings)
-            ValueFixPrpTo = GetValue(row.Cells(6), True, localizedStrings)
-            CopyOption = GetValue(row.Cells(7), True, localizedStrings)
+            ValueFix = GetCellValue(row.Cells(5), True, localizedStrings)
+            ValueFixPrpTo = GetCellValue(row.Cells(6), True, localizedStrings)
+            CopyOption = GetCellValue(row.Cells(7), True, localizedStrings)
 
             ' Query the properties of every oI object.
             For Each oI As String In Obj
@@ -273,7 +273,7 @@ Partial Public Class ExcelEngine
         Catch Exc As Exception
             ' Items already added stay in the section. The reported number is the one-based sheet
             ' row.
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 
@@ -297,9 +297,9 @@ Partial Public Class ExcelEngine
 
         Try
             ' Get the cell values.
-            Obj = GetValueList(row.Cells(2), True, False, variables, localizedStrings)
-            Vws = GetValueList(row.Cells(3), True, False, variables, localizedStrings)
-            Prp = GetValue(row.Cells(4), True, localizedStrings)
+            Obj = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, variables, localizedStrings)
+            Vws = ReadSingleCellCollectionReplacing(row.Cells(3), True, False, variables, localizedStrings)
+            Prp = GetCellValue(row.Cells(4), True, localizedStrings)
 
             ' Query the properties and views of every oI object.
             For Each oI As String In Obj
@@ -317,7 +317,7 @@ Partial Public Class ExcelEngine
 
             Success = True
         Catch Exc As Exception
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 
@@ -342,13 +342,13 @@ Partial Public Class ExcelEngine
 
         Try
             ' Get the cell values.
-            Obj = GetValueList(row.Cells(2), True, False, variables, localizedStrings)
-            Vws = GetValue(row.Cells(3), True, localizedStrings)
+            Obj = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, variables, localizedStrings)
+            Vws = GetCellValue(row.Cells(3), True, localizedStrings)
 
             ' Query the properties and views of every oI object.
             For Each oI As String In Obj
                 ' The colour is read from column 3, the same cell that gives the view name.
-                If GetValueColor(row.Cells(3), Visible) Then
+                If GetColor(row.Cells(3), Visible) Then
                     Item = New TemplateItem.IncludeExcludeTableView(oI, Vws, Visible)
                 Else
                     Item = New TemplateItem.IncludeExcludeTableView(oI, Vws)
@@ -361,7 +361,7 @@ Partial Public Class ExcelEngine
 
             Success = True
         Catch Exc As Exception
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 
@@ -392,19 +392,19 @@ Partial Public Class ExcelEngine
 
         Try
             ' Get the cell values.
-            Obj = GetValueList(row.Cells(2), True, False, variables, localizedStrings)
-            PrpFindressing = GetValue(row.Cells(3), True, localizedStrings)
-            PrpTextFindressing = GetValueList(row.Cells(4), True, False, variables, localizedStrings)
-            Ops = GetValue(row.Cells(5), True, localizedStrings)
-            TxL = GetValue(row.Cells(6), True, localizedStrings)
-            Opt = GetValueList(row.Cells(7), True, False, variables, localizedStrings)
+            Obj = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, variables, localizedStrings)
+            PrpFindressing = GetCellValue(row.Cells(3), True, localizedStrings)
+            PrpTextFindressing = ReadSingleCellCollectionReplacing(row.Cells(4), True, False, variables, localizedStrings)
+            Ops = GetCellValue(row.Cells(5), True, localizedStrings)
+            TxL = GetCellValue(row.Cells(6), True, localizedStrings)
+            Opt = ReadSingleCellCollectionReplacing(row.Cells(7), True, False, variables, localizedStrings)
 
             ' Query the properties and views of every oI object.
             For Each oI As String In Obj
                 ' One item is made for each object and text property pair.
                 For Each pT As String In PrpTextFindressing
                     ' The colour is read from column 3, the cell that holds the find property.
-                    If GetValueColor(row.Cells(3), Visible) Then
+                    If GetColor(row.Cells(3), Visible) Then
                         Item = New TemplateItem.IncludeExcludeRowViewsBasedOnStringValues(oI, PrpFindressing, pT, Ops, Opt, TxL, Visible)
                     Else
                         Item = New TemplateItem.IncludeExcludeRowViewsBasedOnStringValues(oI, PrpFindressing, pT, Ops, Opt, TxL)
@@ -436,7 +436,7 @@ Partial Public Class ExcelEngine
 
             Success = True
         Catch Exc As Exception
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 
@@ -464,10 +464,10 @@ Partial Public Class ExcelEngine
 
         Try
             ' Get the cell values.
-            Obj = GetValueList(row.Cells(2), True, False, variables, localizedStrings)
-            PrpYesNo = GetValue(row.Cells(3), True, localizedStrings)
-            PrpBoolean = GetValueList(row.Cells(4), True, False, variables, localizedStrings)
-            YesNo = GetValue(row.Cells(5), True, localizedStrings)
+            Obj = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, variables, localizedStrings)
+            PrpYesNo = GetCellValue(row.Cells(3), True, localizedStrings)
+            PrpBoolean = ReadSingleCellCollectionReplacing(row.Cells(4), True, False, variables, localizedStrings)
+            YesNo = GetCellValue(row.Cells(5), True, localizedStrings)
 
             ' Query the properties and views of every oI object.
             For Each oI As String In Obj
@@ -475,7 +475,7 @@ Partial Public Class ExcelEngine
                 ' either side adds nothing.
                 For Each pP As String In PrpBoolean
                     ' The colour is read from column 3, the cell that holds the Yes/No property.
-                    If GetValueColor(row.Cells(3), Visible) Then
+                    If GetColor(row.Cells(3), Visible) Then
                         Item = New TemplateItem.IncludeExcludeRowViewsBasedOnBooleanValue(oI, PrpYesNo, pP, YesNo, Visible)
                     Else
                         Item = New TemplateItem.IncludeExcludeRowViewsBasedOnBooleanValue(oI, PrpYesNo, pP, YesNo)
@@ -490,7 +490,7 @@ Partial Public Class ExcelEngine
 
             Success = True
         Catch Exc As Exception
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 
@@ -512,11 +512,11 @@ Partial Public Class ExcelEngine
 
         Try
             ' Get the cell values.
-            Dim Fr As String = GetValue(row.Cells(2), True, localizedStrings)
-            Dim FrY As String = GetValue(row.Cells(3), True, localizedStrings)
-            Dim FrZ As String = GetValue(row.Cells(4), True, localizedStrings)
-            Dim Ax As String = GetValue(row.Cells(5), True, localizedStrings)
-            Dim An As String = GetValue(row.Cells(6), True, localizedStrings)
+            Dim Fr As String = GetCellValue(row.Cells(2), True, localizedStrings)
+            Dim FrY As String = GetCellValue(row.Cells(3), True, localizedStrings)
+            Dim FrZ As String = GetCellValue(row.Cells(4), True, localizedStrings)
+            Dim Ax As String = GetCellValue(row.Cells(5), True, localizedStrings)
+            Dim An As String = GetCellValue(row.Cells(6), True, localizedStrings)
 
             ' Create a template-item.
             Dim Item = New TemplateItem.MoveAndRotate(Fr, FrY, FrZ, Ax, An, target, asNeed)
@@ -525,7 +525,7 @@ Partial Public Class ExcelEngine
 
             Success = True
         Catch Exc As Exception
-            ReportException(row.Index + 1, Exc)
+            IgnoreException(row.Index + 1, Exc)
             Success = False
         End Try
 

@@ -16,22 +16,22 @@ Partial Public Class ExcelEngine
         Dim bStringValuesCouldBeResolved As Boolean = False
         Dim lColor As Color
         Try
-            Dim lTargetRowViewNames = GetStringValues(row.Cells(2), True, False, substitutionLists, namedValues)
-            Dim lUseCommaAsSeparator = GetStringValue(row.Cells(4), True, namedValues)
-            Dim lSourie = GetStringValues(row.Cells(5), True, False, substitutionLists, namedValues)
+            Dim lTargetRowViewNames = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, substitutionLists, namedValues)
+            Dim lUseCommaAsSeparator = GetCellValue(row.Cells(4), True, namedValues)
+            Dim lSourie = ReadSingleCellCollectionReplacing(row.Cells(5), True, False, substitutionLists, namedValues)
             Dim lFindStringOperator As String
             Dim lFindValues As List(Of String)
             Dim lStringOperator As String
             ' The OLD layout keeps the find operator in column 7 and the string operator in column
             ' 10. Find values are in column 8 in both layouts.
             If "OLD" = formatVersion Then
-                lFindStringOperator = GetStringValue(row.Cells(7), True, namedValues)
-                lStringOperator = GetStringValue(row.Cells(10), True, namedValues)
-                lFindValues = GetStringValues(row.Cells(8), True, False, substitutionLists, namedValues)
+                lFindStringOperator = GetCellValue(row.Cells(7), True, namedValues)
+                lStringOperator = GetCellValue(row.Cells(10), True, namedValues)
+                lFindValues = ReadSingleCellCollectionReplacing(row.Cells(8), True, False, substitutionLists, namedValues)
             Else
-                lFindStringOperator = GetStringValue(row.Cells(6), True, namedValues)
-                lStringOperator = GetStringValue(row.Cells(7), True, namedValues)
-                lFindValues = GetStringValues(row.Cells(8), True, False, substitutionLists, namedValues)
+                lFindStringOperator = GetCellValue(row.Cells(6), True, namedValues)
+                lStringOperator = GetCellValue(row.Cells(7), True, namedValues)
+                lFindValues = ReadSingleCellCollectionReplacing(row.Cells(8), True, False, substitutionLists, namedValues)
             End If
             ' In the OLD layout, a row without a text property is rejected with no item and no
             ' warning. The newer layout only warns about it.
@@ -46,7 +46,7 @@ Partial Public Class ExcelEngine
                     Dim lTargetItem As SetRowViewAppearanceBasedOnStringValues
                     ' The color in column 3 is optional. Without a readable color, the item is
                     ' built without one.
-                    If TryGetColor(row.Cells(3), lColor) Then
+                    If GetColor(row.Cells(3), lColor) Then
                         lTargetItem = New SetRowViewAppearanceBasedOnStringValues(lTargetRowView, lColor, lUseCommaAsSeparator, lSourceItem, lFindStringOperator, lFindValues, lStringOperator)
                     Else
                         lTargetItem = New SetRowViewAppearanceBasedOnStringValues(lTargetRowView, lUseCommaAsSeparator, lSourceItem, lFindStringOperator, lFindValues, lStringOperator)
@@ -84,7 +84,7 @@ Partial Public Class ExcelEngine
             End If
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
@@ -92,10 +92,10 @@ Partial Public Class ExcelEngine
     Private Shared Function ReadSetAppearancesForRowViewsBasedOnBooleanValues(ByVal worksheet As Worksheet, ByVal row As WorksheetRow, ByVal section As SetAppearancesForRowViewsBasedOnBooleanValues, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String)) As Boolean
         Dim lColor As Color
         Try
-            Dim lObjectClassNames = GetStringValues(row.Cells(2), True, False, substitutionLists, namedValues)
-            Dim lUseCommaAsSeparator = GetStringValue(row.Cells(4), True, namedValues)
-            Dim lSourceNames = GetStringValues(row.Cells(5), True, False, substitutionLists, namedValues)
-            Dim lValue = GetStringValue(row.Cells(6), True, namedValues)
+            Dim lObjectClassNames = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, substitutionLists, namedValues)
+            Dim lUseCommaAsSeparator = GetCellValue(row.Cells(4), True, namedValues)
+            Dim lSourceNames = ReadSingleCellCollectionReplacing(row.Cells(5), True, False, substitutionLists, namedValues)
+            Dim lValue = GetCellValue(row.Cells(6), True, namedValues)
 
             ' One item is made per object class and property pair. If either list is empty, no
             ' item is made.
@@ -104,7 +104,7 @@ Partial Public Class ExcelEngine
 
                     Dim lTargetItem As SetRowViewAppearanceBasedOnBooleanValue
 
-                    If TryGetColor(row.Cells(3), lColor) Then
+                    If GetColor(row.Cells(3), lColor) Then
                         lTargetItem = New SetRowViewAppearanceBasedOnBooleanValue(lObjectClassName, lColor, lUseCommaAsSeparator, lSource, lValue)
                     Else
                         lTargetItem = New SetRowViewAppearanceBasedOnBooleanValue(lObjectClassName, lUseCommaAsSeparator, lSource, lValue)
@@ -121,15 +121,15 @@ Partial Public Class ExcelEngine
             End If
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
 
     Private Shared Function ReadRequireTableViews(ByVal worksheet As Worksheet, ByVal row As WorksheetRow, ByVal section As RequireTableViews, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String)) As Boolean
         Try
-            Dim lObjectNames = GetStringValues(row.Cells(2), True, False, substitutionLists, namedValues)
-            Dim lUseComma = GetStringValue(row.Cells(3), True, namedValues)
+            Dim lObjectNames = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, substitutionLists, namedValues)
+            Dim lUseComma = GetCellValue(row.Cells(3), True, namedValues)
             For Each lObjectName In lObjectNames
                 Dim lTargetItem = New RequireTableView(lObjectName, lUseComma)
                 section.Items.Add(lTargetItem)
@@ -139,16 +139,16 @@ Partial Public Class ExcelEngine
             End If
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
 
     Private Shared Function ReadRequireColumnViews(ByVal row As WorksheetRow, ByVal section As RequireColumnViews, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String)) As Boolean
         Try
-            Dim lObjectNames = GetStringValues(row.Cells(2), True, False, substitutionLists, namedValues)
-            Dim lSourceNames = GetStringValues(row.Cells(3), True, False, substitutionLists, namedValues)
-            Dim UseComma = GetStringValue(row.Cells(4), True, namedValues)
+            Dim lObjectNames = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, substitutionLists, namedValues)
+            Dim lSourceNames = ReadSingleCellCollectionReplacing(row.Cells(3), True, False, substitutionLists, namedValues)
+            Dim UseComma = GetCellValue(row.Cells(4), True, namedValues)
             ' One item is made per object and property pair. If either list is empty, no item is
             ' made.
             For Each lObjectName In lObjectNames
@@ -166,15 +166,15 @@ Partial Public Class ExcelEngine
             End If
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
 
     Private Shared Function ReadRulesForStringCellValues(ByVal row As WorksheetRow, ByVal section As TemplateSection.RulesForStringCellValues, ByVal formatVersion As String, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String), ByRef rowCount As Integer) As Boolean
         Try
-            Dim lObjectClassNames = GetStringValues(row.Cells(2), True, False, substitutionLists, namedValues)
-            Dim lGroupNames = GetStringValues(row.Cells(3), True, False, substitutionLists, namedValues)
+            Dim lObjectClassNames = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, substitutionLists, namedValues)
+            Dim lGroupNames = ReadSingleCellCollectionReplacing(row.Cells(3), True, False, substitutionLists, namedValues)
             Dim lRuleName As String
             Dim lFindStringOperator As String
             Dim lSetTextValue As String
@@ -186,22 +186,22 @@ Partial Public Class ExcelEngine
                 lRuleName = "Equals"
                 lFindStringOperator = "No"
                 lUseCommaAsSeparator = "No"
-                lSetTextValue = GetStringValue(row.Cells(4), True, namedValues)
+                lSetTextValue = GetCellValue(row.Cells(4), True, namedValues)
                 ' Values may continue on the following rows. rowCount returns how many rows they
                 ' took.
-                lValues = GetStringValuesFromRows(row.Cells(5), True, True, 3, lSetTextValue, True, False, substitutionLists, namedValues, rowCount)
+                lValues = ReadMultiCellCollection(row.Cells(5), True, True, 3, lSetTextValue, True, False, substitutionLists, namedValues, rowCount)
             ElseIf "3.1" = formatVersion Then
                 lRuleName = "Equals"
                 lFindStringOperator = "No"
-                lUseCommaAsSeparator = GetStringValue(row.Cells(4), True, namedValues)
-                lSetTextValue = GetStringValue(row.Cells(5), True, namedValues)
-                lValues = GetStringValuesFromRows(row.Cells(6), True, True, 4, lSetTextValue, True, False, substitutionLists, namedValues, rowCount)
+                lUseCommaAsSeparator = GetCellValue(row.Cells(4), True, namedValues)
+                lSetTextValue = GetCellValue(row.Cells(5), True, namedValues)
+                lValues = ReadMultiCellCollection(row.Cells(6), True, True, 4, lSetTextValue, True, False, substitutionLists, namedValues, rowCount)
             Else
-                lRuleName = GetStringValue(row.Cells(4), True, namedValues)
-                lFindStringOperator = GetStringValue(row.Cells(5), True, namedValues)
-                lUseCommaAsSeparator = GetStringValue(row.Cells(6), True, namedValues)
-                lSetTextValue = GetStringValue(row.Cells(7), True, namedValues)
-                lValues = GetStringValuesFromRows(row.Cells(8), True, True, 4, lSetTextValue, True, False, substitutionLists, namedValues, rowCount)
+                lRuleName = GetCellValue(row.Cells(4), True, namedValues)
+                lFindStringOperator = GetCellValue(row.Cells(5), True, namedValues)
+                lUseCommaAsSeparator = GetCellValue(row.Cells(6), True, namedValues)
+                lSetTextValue = GetCellValue(row.Cells(7), True, namedValues)
+                lValues = ReadMultiCellCollection(row.Cells(8), True, True, 4, lSetTextValue, True, False, substitutionLists, namedValues, rowCount)
             End If
             For Each lObjectClassName In lObjectClassNames
                 For Each lGroupName In lGroupNames
@@ -224,16 +224,16 @@ Partial Public Class ExcelEngine
             End If
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
 
     Private Shared Function ReadBuiltInTemplates(ByVal worksheet As Worksheet, ByVal row As WorksheetRow, ByVal section As BuiltInTemplates, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String), ByRef rowCount As Integer) As Boolean
         Try
-            Dim lName = GetStringValue(row.Cells(2), True, namedValues)
-            Dim lFile = GetStringValue(row.Cells(3), True, namedValues)
-            Dim lParameters = GetStringValuesFromRows(row.Cells(4), True, True, 2, String.Empty, True, False, substitutionLists, namedValues, rowCount)
+            Dim lName = GetCellValue(row.Cells(2), True, namedValues)
+            Dim lFile = GetCellValue(row.Cells(3), True, namedValues)
+            Dim lParameters = ReadMultiCellCollection(row.Cells(4), True, True, 2, String.Empty, True, False, substitutionLists, namedValues, rowCount)
             Dim lElement As BuiltInTemplate = New BuiltInTemplate(lName, lFile)
             For Each lParameter In lParameters
                 lElement.AddParameter(lParameter)
@@ -245,7 +245,7 @@ Partial Public Class ExcelEngine
             section.Items.Add(lElement)
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
@@ -253,8 +253,8 @@ Partial Public Class ExcelEngine
 
     Private Shared Function ReadSubstitutionLists(ByVal worksheet As Worksheet, ByVal row As WorksheetRow, ByVal section As SubstitutionLists, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String), ByRef rowCount As Integer) As Boolean
         Try
-            Dim lName = GetStringValue(row.Cells(2), True, namedValues)
-            Dim lValues = GetStringValuesFromRows(row.Cells(3), True, True, 1, Nothing, True, False, substitutionLists, namedValues, rowCount)
+            Dim lName = GetCellValue(row.Cells(2), True, namedValues)
+            Dim lValues = ReadMultiCellCollection(row.Cells(3), True, True, 1, Nothing, True, False, substitutionLists, namedValues, rowCount)
 
             Dim lElement = New SubstitutionList(lName, lValues)
 
@@ -269,7 +269,7 @@ Partial Public Class ExcelEngine
             section.Items.Add(lElement)
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
@@ -309,27 +309,27 @@ Partial Public Class ExcelEngine
             ' The first row always starts the group. Following rows add parts while column 2 is
             ' empty and column 3 is not. The check reads the next unread row, because rowCount was
             ' already advanced in the previous pass.
-            While (lResult Is Nothing OrElse (String.IsNullOrEmpty(GetStringValue(lRows(lFirstRow + rowCount).Cells(2), True, namedValues)) AndAlso Not String.IsNullOrEmpty(GetStringValue(lRows(lFirstRow + rowCount).Cells(3), True, namedValues))))
+            While (lResult Is Nothing OrElse (String.IsNullOrEmpty(GetCellValue(lRows(lFirstRow + rowCount).Cells(2), True, namedValues)) AndAlso Not String.IsNullOrEmpty(GetCellValue(lRows(lFirstRow + rowCount).Cells(3), True, namedValues))))
 
                 lRow = lRows(lFirstRow + rowCount)
 
-                lTargetPropertyName = GetStringValue(lRow.Cells(2), True, namedValues)
-                lObjectClassNames = GetStringValues(lRow.Cells(3), True, False, substitutionLists, namedValues)
-                lGroupNames = GetStringValues(lRow.Cells(4), True, False, substitutionLists, namedValues)
-                lFindStringOperator = GetStringValue(lRow.Cells(5), True, namedValues)
-                lFindValueX = GetStringValue(lRow.Cells(6), True, namedValues)
-                lSetValue = GetStringValue(lRow.Cells(7), True, namedValues)
-                lFindValuesX = GetStringValues(lRow.Cells(8), True, False, substitutionLists, namedValues)
-                lReset = GetStringValue(lRow.Cells(9), True, namedValues)
+                lTargetPropertyName = GetCellValue(lRow.Cells(2), True, namedValues)
+                lObjectClassNames = ReadSingleCellCollectionReplacing(lRow.Cells(3), True, False, substitutionLists, namedValues)
+                lGroupNames = ReadSingleCellCollectionReplacing(lRow.Cells(4), True, False, substitutionLists, namedValues)
+                lFindStringOperator = GetCellValue(lRow.Cells(5), True, namedValues)
+                lFindValueX = GetCellValue(lRow.Cells(6), True, namedValues)
+                lSetValue = GetCellValue(lRow.Cells(7), True, namedValues)
+                lFindValuesX = ReadSingleCellCollectionReplacing(lRow.Cells(8), True, False, substitutionLists, namedValues)
+                lReset = GetCellValue(lRow.Cells(9), True, namedValues)
 
-                lRuleBasedYesNo = GetStringValue(lRow.Cells(10), True, namedValues)
+                lRuleBasedYesNo = GetCellValue(lRow.Cells(10), True, namedValues)
 
 
                 ' The action and targets columns are read only for major version 8 templates.
                 ' Otherwise both stay Nothing.
                 If templateVersion.Major = 8 Then
-                    lActionName = GetStringValue(lRow.Cells(11), True, namedValues)
-                    lTargets = GetStringValue(lRow.Cells(12), True, namedValues)
+                    lActionName = GetCellValue(lRow.Cells(11), True, namedValues)
+                    lTargets = GetCellValue(lRow.Cells(12), True, namedValues)
                 End If
 
                 ' This is reset on every row so that a date from an earlier row is not carried
@@ -340,7 +340,7 @@ Partial Public Class ExcelEngine
                 If lFindValuesX.Count = 1 Then
                     lFindValueN = GetDoubleValue(lRow.Cells(8), Nothing, namedValues)
                     If lFindValueN.HasValue Then
-                        lFindValue = ConvertToDateTime(worksheet.Workbook, lFindValueN.Value)
+                        lFindValue = ReadDateTime(worksheet.Workbook, lFindValueN.Value)
                     End If
                 End If
                 ' The raw text is kept when interpretation yields nothing.
@@ -399,7 +399,7 @@ Partial Public Class ExcelEngine
             section.Items.Add(lResult)
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
@@ -407,8 +407,8 @@ Partial Public Class ExcelEngine
     Private Shared Function ReadAssignGroupsToGroupCategories(ByVal row As WorksheetRow, ByVal section As AssignGroupsToGroupCategories, ByVal substitutionLists As Dictionary(Of String, List(Of String)), ByVal namedValues As Dictionary(Of String, String)) As Boolean
         Dim lValue As String = Nothing
         Try
-            Dim lGroupNames = GetStringValues(row.Cells(2), True, False, substitutionLists, namedValues)
-            Dim lGroupValues = GetStringValue(row.Cells(3), True, namedValues)
+            Dim lGroupNames = ReadSingleCellCollectionReplacing(row.Cells(2), True, False, substitutionLists, namedValues)
+            Dim lGroupValues = GetCellValue(row.Cells(3), True, namedValues)
             ' Interpreted text from column 3 takes precedence. If that text is blank or interprets
             ' to nothing, column 4 is used as given.
             If Not String.IsNullOrWhiteSpace(lGroupValues) Then
@@ -416,14 +416,14 @@ Partial Public Class ExcelEngine
             End If
 
             If String.IsNullOrWhiteSpace(lValue) Then
-                lValue = GetStringValue(row.Cells(4), True, namedValues)
+                lValue = GetCellValue(row.Cells(4), True, namedValues)
             End If
 
             Dim lItem As AssignGroupToGroupCategory = New AssignGroupToGroupCategory(lGroupNames, lValue)
             section.Items.Add(lItem)
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function
@@ -446,18 +446,18 @@ Partial Public Class ExcelEngine
             rowCount = 0
             ' The first row always defines the system. Later rows belong to it only while column 2
             ' stays empty, so a new name in column 2 ends this block.
-            While (lRootItem Is Nothing OrElse (String.IsNullOrEmpty(GetStringValue(lRows(lFirstRow + rowCount).Cells(2), True, namedValues))))
+            While (lRootItem Is Nothing OrElse (String.IsNullOrEmpty(GetCellValue(lRows(lFirstRow + rowCount).Cells(2), True, namedValues))))
 
                 lRow = lRows(lFirstRow + rowCount)
 
                 If (lRootItem Is Nothing) Then
-                    Dim lSystemName As String = GetStringValue(lRow.Cells(2), True, namedValues)
-                    Dim lVersion As String = GetStringValue(lRow.Cells(3), True, namedValues)
-                    Dim lUri As String = GetStringValue(lRow.Cells(4), True, namedValues)
-                    Dim lDialect As String = GetStringValue(lRow.Cells(5), True, namedValues)
-                    Dim lClassificationYear As String = GetStringValue(lRow.Cells(6), True, namedValues)
-                    Dim lAuthorizedUsage As String = GetStringValue(lRow.Cells(7), True, namedValues)
-                    Dim lLocationsText As List(Of String) = GetStringValueList(lRow.Cells(8), True, True, namedValues)
+                    Dim lSystemName As String = GetCellValue(lRow.Cells(2), True, namedValues)
+                    Dim lVersion As String = GetCellValue(lRow.Cells(3), True, namedValues)
+                    Dim lUri As String = GetCellValue(lRow.Cells(4), True, namedValues)
+                    Dim lDialect As String = GetCellValue(lRow.Cells(5), True, namedValues)
+                    Dim lClassificationYear As String = GetCellValue(lRow.Cells(6), True, namedValues)
+                    Dim lAuthorizedUsage As String = GetCellValue(lRow.Cells(7), True, namedValues)
+                    Dim lLocationsText As List(Of String) = ReadSingleCellCollection(lRow.Cells(8), True, True, namedValues)
                     lRootItem = New AddClassificationSystem(lSystemName, lVersion, ResolveReference(lUri, row.Worksheet.Workbook), ResolveReference(lDialect, row.Worksheet.Workbook), lClassificationYear, lAuthorizedUsage, lLocationsText)
                     lItems = New List(Of AddClassificationSystemItem)
                     lItemLevel = 0
@@ -472,7 +472,7 @@ Partial Public Class ExcelEngine
                     ' level 1 item, columns 3, 4 and 5 (levels 0 to 2) are searched, so an item
                     ' can never skip a level.
                     For lLevel = 0 To lPreviousItemLevel + 1
-                        If TryGetStringValue(lRow.Cells(lLevel + 3), True, namedValues, lItemId) Then
+                        If TryGetCellValue(lRow.Cells(lLevel + 3), True, namedValues, lItemId) Then
                             Exit For
                         End If
                     Next
@@ -484,12 +484,12 @@ Partial Public Class ExcelEngine
                     lItemLevel = lLevel
                     ' Notes and name sit in the two columns right of the id, so their positions
                     ' shift with the level. The comment on the notes cell supplies the item text.
-                    Dim lNotes = GetStringValue(lRow.Cells(lItemLevel + 4), True, namedValues)
+                    Dim lNotes = GetCellValue(lRow.Cells(lItemLevel + 4), True, namedValues)
                     Dim lText = String.Empty
                     If lRow.Cells(lItemLevel + 4).Comment IsNot Nothing Then
                         lText = lRow.Cells(lItemLevel + 4).Comment.Text.ToString()
                     End If
-                    Dim lItemName As String = GetStringValue(lRow.Cells(lItemLevel + 5), True, namedValues)
+                    Dim lItemName As String = GetCellValue(lRow.Cells(lItemLevel + 5), True, namedValues)
                     ' Numbering runs across the whole system in row order and starts at 1.
                     lItemIndex += 1
                     lElement = New AddClassificationSystemItem(lItemId, lNotes, lText, lItemName, lItemIndex)
@@ -517,7 +517,7 @@ Partial Public Class ExcelEngine
             section.Items.Add(lRootItem)
             Return True
         Catch ex As Exception
-            ReportRowError(row.Index + 1, ex)
+            IgnoreException(row.Index + 1, ex)
             Return False
         End Try
     End Function

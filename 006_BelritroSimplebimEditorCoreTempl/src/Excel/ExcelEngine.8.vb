@@ -46,7 +46,7 @@ Namespace Excel
 
             Catch ex As Exception
                 ' The error is reported with the same one-based row number as the warnings.
-                ReportExcelRowReadError(e.Index + 1, ex)
+                IgnoreException(e.Index + 1, ex)
                 Return False
             End Try
         End Function

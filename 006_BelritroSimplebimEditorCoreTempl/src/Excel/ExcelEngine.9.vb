@@ -105,7 +105,7 @@ Namespace Excel
         End Function
 
         Friend Shared Function ReadSingleCellCollection(targetCell As WorksheetCell, splitLines As Boolean, allowDuplicates As Boolean, replacements As Dictionary(Of String, String)) As List(Of String)
-            Dim streamTemplate = ReadString(targetCell, splitLines, replacements)
+            Dim streamTemplate = GetCellValue(targetCell, splitLines, replacements)
 
             ' Nothing disables list-item expansion. Only text substitutions apply here.
             Return ParseListString(streamTemplate, splitLines, allowDuplicates, Nothing)
@@ -113,7 +113,7 @@ Namespace Excel
         End Function
 
         Friend Shared Function ReadSingleCellCollectionReplacing(targetCell As WorksheetCell, splitLines As Boolean, allowDuplicates As Boolean, replacements As Dictionary(Of String, List(Of String)), textReplacements As Dictionary(Of String, String)) As List(Of String)
-            Dim streamTemplate = ReadString(targetCell, splitLines, textReplacements)
+            Dim streamTemplate = GetCellValue(targetCell, splitLines, textReplacements)
 
             Return ParseListString(streamTemplate, splitLines, allowDuplicates, replacements)
         End Function
@@ -178,7 +178,7 @@ Namespace Excel
                 ' verticalSearch off, a marked row moves reading on to the next row.
                 Dim previousCell As WorksheetCell = worksheetRows(referenceRow + verticalIndex).Cells(1)
 
-                If ReadString(previousCell, True, textReplacements, targetValue) Then
+                If TryGetCellValue(previousCell, True, textReplacements, targetValue) Then
                     If (targetValue.StartsWith("*")) Then
                         ignoreRow = True
                     End If
@@ -200,7 +200,7 @@ Namespace Excel
                     newTargetCell = worksheetRows(referenceRow + verticalIndex).Cells(referenceColumn + horizontalIndex)
                     ' The row ends at the first cell ReadString rejects. This Continue goes to the
                     ' inner loop, which then exits.
-                    If (Not ReadString(newTargetCell, True, textReplacements, targetValue)) Then
+                    If (Not TryGetCellValue(newTargetCell, True, textReplacements, targetValue)) Then
                         stopReading = True
                         Continue While
 
@@ -227,7 +227,7 @@ Namespace Excel
                 newTargetCell = worksheetRows(referenceRow + verticalIndex + 1).Cells(referenceColumn - headerColumnOffset)
 
                 ' a value at the header column offset means the next row starts a new entry, so stop reading
-                If (ReadString(newTargetCell, True, textReplacements, targetValue)) Then
+                If (TryGetCellValue(newTargetCell, True, textReplacements, targetValue)) Then
                     stopScanning = True
                     Continue While
                 End If
@@ -236,7 +236,7 @@ Namespace Excel
                 newTargetCell = worksheetRows(referenceRow + verticalIndex + 1).Cells(referenceColumn)
 
                 ' the next cell is empty, meaning the next line is not part of the table, so stop reading
-                If (Not ReadString(newTargetCell, True, textReplacements, targetValue)) Then
+                If (Not TryGetCellValue(newTargetCell, True, textReplacements, targetValue)) Then
                     stopScanning = True
                     Continue While
                 End If

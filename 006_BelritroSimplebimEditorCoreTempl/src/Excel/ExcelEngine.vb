@@ -70,7 +70,7 @@ Namespace Excel
             Dim templateInfo As New TemplateInfo(tempFile, file)
 
             ' Read template information from excel file.
-            If (GetSheetIfExists(New List(Of String) From {"Settings", "Info"}, workbook, worksheet)) Then
+            If (FindSheet(New List(Of String) From {"Settings", "Info"}, workbook, worksheet)) Then
                 Dim rowIdx As Integer = 0
                 Dim emptyRows As Integer = 0
                 ' The scan ends after 100 consecutive empty rows. Only a section header resets the
@@ -94,8 +94,8 @@ Namespace Excel
 
                         ' Column index 2 holds the field label (read into value) and column index
                         ' 3 holds its content (read into name).
-                        Dim value As String = GetStringValue(worksheet.Rows(rowIdx).Cells(2), True, dist)
-                        Dim name As String = GetStringValue(worksheet.Rows(rowIdx).Cells(3), True, dist)
+                        Dim value As String = GetCellValue(worksheet.Rows(rowIdx).Cells(2), True, dist)
+                        Dim name As String = GetCellValue(worksheet.Rows(rowIdx).Cells(3), True, dist)
 
                         If (Not String.IsNullOrEmpty(value) And Not String.IsNullOrEmpty(name)) Then
 
@@ -225,7 +225,7 @@ Namespace Excel
 
             Try
                 If (workbook.Worksheets.Exists("Settings")) Then
-                    If (GetStringProperty(workbook.Worksheets("Settings").Rows(0).Cells(0), True, values, description) AndAlso description.ToLower.Contains("template version")) Then
+                    If (TryGetCellValue(workbook.Worksheets("Settings").Rows(0).Cells(0), True, values, description) AndAlso description.ToLower.Contains("template version")) Then
                         version = description.ToLower.Replace("template version", String.Empty).Trim
                         Return version
                     End If

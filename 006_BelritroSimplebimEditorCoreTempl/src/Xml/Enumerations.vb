@@ -575,6 +575,9 @@ Namespace Xml
 
         '''<remarks/>
         ObjectGroupCategory
+
+        '''<remarks/>
+        Instance
     End Enum
 
     '''<remarks/>
@@ -587,6 +590,9 @@ Namespace Xml
 
         '''<remarks/>
         List
+
+        '''<remarks/>
+        ItemValue
     End Enum
 
     '''<remarks/>
@@ -803,6 +809,9 @@ Namespace Xml
 
         '''<remarks/>
         ObjectGroup
+
+        '''<remarks/>
+        FirstFoundNamedObject
     End Enum
 
     '''<remarks/>
@@ -998,6 +1007,9 @@ Namespace Xml
 
         '''<remarks/>
         ObjectGroup
+
+        '''<remarks/>
+        FirstFoundNamedObject
     End Enum
 
     '''<remarks/>
@@ -1014,6 +1026,9 @@ Namespace Xml
 
         '''<remarks/>
         NoRequirement
+
+        '''<remarks/>
+        MustExist
     End Enum
 
     '''<remarks/>
@@ -1042,6 +1057,9 @@ Namespace Xml
 
         '''<remarks/>
         Other
+
+        '''<remarks/>
+        Undefined
     End Enum
 
     '''<remarks/>

@@ -23,7 +23,7 @@ Partial Public Class TemplateEngine
           Dim validItem As Boolean
           Dim mustBeDisposed As Boolean
 
-          If (GetTable(copyItem.TableKeyOrName, copyItem, currentView.Model, False, targetTable)) Then
+          If (TryFindObjectClassIdentity(copyItem.TableKeyOrName, copyItem, currentView.Model, False, targetTable)) Then
 
               validItem = True
 
@@ -33,7 +33,7 @@ Partial Public Class TemplateEngine
                   tableAndRows.Add(targetTable, New Tuple(Of String, RowCollection)(copyItem.TableKeyOrName, New RowCollection(targetTable.Rows)))
               End If
 
-          ElseIf (GetRowGroup(copyItem.TableKeyOrName, True, unitDefinitions, currentView, rowGroup, mustBeDisposed)) Then
+          ElseIf (TryGetGroupInScope(copyItem.TableKeyOrName, True, unitDefinitions, currentView, rowGroup, mustBeDisposed)) Then
 
               validItem = True
 
@@ -53,7 +53,7 @@ Partial Public Class TemplateEngine
           ' A group with no rows is still valid and produces neither commands nor an error.
           If Not (validItem) Then
 
-              WriteError(String.Format("Unknown Object Class or Object Group: {0}", copyItem.TableKeyOrName), copyItem)
+              ReportAppError(String.Format("Unknown Object Class or Object Group: {0}", copyItem.TableKeyOrName), copyItem)
 
           Else
 
@@ -68,7 +68,7 @@ Partial Public Class TemplateEngine
                   ' A table without the target column is reported and skipped. The other tables
                   ' from the same group are still processed.
                   If Not (GetColumnIdentity(copyItem.ToColumnKeyOrName, targetTable, columnIdentity)) Then
-                      WriteError(String.Format("Object Class {0} does not have a property with the key or name {1}", tableName, copyItem.ToColumnKeyOrName), copyItem)
+                      ReportAppError(String.Format("Object Class {0} does not have a property with the key or name {1}", tableName, copyItem.ToColumnKeyOrName), copyItem)
                       Continue For
                   End If
 
@@ -86,7 +86,7 @@ Partial Public Class TemplateEngine
 
                       If Not String.IsNullOrEmpty(copyItem.FromColumnKeyOrName) Then
                           'The key of the object group column is specified.
-                          GetIdentity(copyItem.FromColumnKeyOrName, copyItem, targetTable, True, sourceGroupHeaderColumnIdentity)
+                          TryGetColumnIdentity(copyItem.FromColumnKeyOrName, copyItem, targetTable, True, sourceGroupHeaderColumnIdentity)
                       End If
 
                       If Not String.IsNullOrEmpty(copyItem.RefGroupClassificationKey) Then
@@ -148,7 +148,7 @@ Partial Public Class TemplateEngine
           ' With both, headers come from the source table.
           If String.IsNullOrWhiteSpace(copyItem.RefColumnKeyOrName) Then
 
-              If Not (GetGroupHeaderIdentities(copyItem.FromColumnKeyOrName, copyItem, targetColumn.Table, True, groupHeaders)) Then
+              If Not (TryGetColumnIdentity(copyItem.FromColumnKeyOrName, copyItem, targetColumn.Table, True, groupHeaders)) Then
                   Return False
               End If
 
@@ -169,9 +169,9 @@ Partial Public Class TemplateEngine
 
           If String.IsNullOrWhiteSpace(copyItem.FromTableKeyOrName) Then
 
-              If Not (GetIdentity(copyItem.RefColumnKeyOrName, copyItem, targetColumn.Table, True, refColumnIdentity)) Then
+              If Not (TryGetColumnIdentity(copyItem.RefColumnKeyOrName, copyItem, targetColumn.Table, True, refColumnIdentity)) Then
                   Return False
-              ElseIf Not (GetCubeIdentity(copyItem.FromColumnKeyOrName, copyItem, targetColumn.Cube, True, cubeIdentity)) Then
+              ElseIf Not (TryGetIdentity(copyItem.FromColumnKeyOrName, copyItem, targetColumn.Cube, True, cubeIdentity)) Then
                   Return False
               End If
 
@@ -181,11 +181,11 @@ Partial Public Class TemplateEngine
               Return True
           End If
 
-          If Not (GetTable(copyItem.FromTableKeyOrName, copyItem, targetColumn.Model, True, sourceTable)) Then
+          If Not (TryFindObjectClassIdentity(copyItem.FromTableKeyOrName, copyItem, targetColumn.Model, True, sourceTable)) Then
               Return False
           End If
 
-          If Not (GetGroupHeaderIdentities(copyItem.FromColumnKeyOrName, copyItem, sourceTable, True, groupHeaders)) Then
+          If Not (TryGetColumnIdentity(copyItem.FromColumnKeyOrName, copyItem, sourceTable, True, groupHeaders)) Then
               Return False
           End If
 
@@ -246,7 +246,7 @@ Partial Public Class TemplateEngine
 
               ' A Target of 0 means the target kind is not yet known.
               If (setItem.Target = 0 OrElse setItem.Target = SetCellValueTarget.TableRows) Then
-                  If (GetTable(targetItemKeyOrName, setItem, dataModel, False, targetTable)) Then
+                  If (TryFindObjectClassIdentity(targetItemKeyOrName, setItem, dataModel, False, targetTable)) Then
 
                       ' This writes to the template item itself, so later runs of the same item
                       ' only try tables. InitTargetDependent runs only after Target is fixed.
@@ -262,8 +262,8 @@ Partial Public Class TemplateEngine
 
                           canSetCellValues = False
 
-                          If (GetIdentity(setItem.SetColumnKeyOrName, setItem, targetTable, True, targetColumnIdentity)) Then
-                              canSetCellValues = GetTargetColumn(targetTable, targetColumnIdentity, setItem, targetColumn)
+                          If (TryGetColumnIdentity(setItem.SetColumnKeyOrName, setItem, targetTable, True, targetColumnIdentity)) Then
+                              canSetCellValues = TryFindColumn(targetTable, targetColumnIdentity, setItem, targetColumn)
                           End If
 
                           If (canSetCellValues) Then
@@ -281,7 +281,7 @@ Partial Public Class TemplateEngine
 
                                       ' The value is passed through GetSetValue with the column
                                       ' and the unit definitions, and the result may be Nothing.
-                                      setValueAsDouble = GetSetValue(setItem.SetValue.ValueDouble, targetColumn, unitDefinitions)
+                                      setValueAsDouble = GetUnitConvertedValue(setItem.SetValue.ValueDouble, targetColumn, unitDefinitions)
 
                                       setDoubleCommand = New SetCellValuesDouble(targetColumn, targetTable.Rows, setValueAsDouble)
                                       commands.Add(setDoubleCommand)
@@ -313,7 +313,7 @@ Partial Public Class TemplateEngine
 
                               canFindCellValues = False
 
-                              If (GetIdentity(setItem.FindColumnKeyOrName, setItem, targetTable, True, findColumnIdentity)) Then
+                              If (TryGetColumnIdentity(setItem.FindColumnKeyOrName, setItem, targetTable, True, findColumnIdentity)) Then
                                   canFindCellValues = IsValidFindColumn(targetTable, findColumnIdentity, setItem)
                               End If
 
@@ -335,7 +335,7 @@ Partial Public Class TemplateEngine
 
                                           ' The converted value is the same for every find
                                           ' value. It is recomputed on each pass.
-                                          setValueAsDouble = GetSetValue(setItem.SetValue.ValueDouble, targetColumn, unitDefinitions)
+                                          setValueAsDouble = GetUnitConvertedValue(setItem.SetValue.ValueDouble, targetColumn, unitDefinitions)
 
                                           setDoubleCommand = New SetCellValuesDouble(targetTable, targetColumnIdentity, findColumnIdentity, setItem.FindStringOperatorResolved, setItem.FindCaseSensitiveResolved, findValue, setValueAsDouble)
                                           commands.Add(setDoubleCommand)
@@ -372,10 +372,10 @@ Partial Public Class TemplateEngine
           ' TargetKeyOrName, not the list of names built above.
           If Not (itemFound) Then
               If (setItem.Target = 0 OrElse setItem.Target = SetCellValueTarget.GroupRows) Then
-                  If (GetRowGroup(setItem.TargetKeyOrName, True, unitDefinitions, currentView, targetRowGroup, mustBeDisposed)) Then
+                  If (TryGetGroupInScope(setItem.TargetKeyOrName, True, unitDefinitions, currentView, targetRowGroup, mustBeDisposed)) Then
                       itemFound = True
 
-                      SetCellValuesForGroup(setItem, targetRowGroup, commands, unitDefinitions)
+                      RunSetCellValuesOnGroup(setItem, targetRowGroup, commands, unitDefinitions)
 
                   End If
               End If
@@ -384,7 +384,7 @@ Partial Public Class TemplateEngine
           ' This error is written only when neither a table nor a group was found. Failures to
           ' resolve a column are reported by the lookups instead.
           If Not (itemFound) Then
-              WriteError(String.Format("Unknown Object Class or Group: {0}", setItem.TargetKeyOrName), setItem)
+              ReportAppError(String.Format("Unknown Object Class or Group: {0}", setItem.TargetKeyOrName), setItem)
           End If
       End Sub
 

@@ -71,7 +71,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
 
                             ' The value is converted to the column's unit through the unit
                             ' definitions. A result without a value is passed on as is.
-                            Dim setMeasureDouble As Double? = Me.ToColumnUnit(item.SetValue.ValueDouble, setColumn, unitDefinitions)
+                            Dim setMeasureDouble As Double? = Me.GetUnitConvertedValue(item.SetValue.ValueDouble, setColumn, unitDefinitions)
                             cmdDouble = New SetCellValuesDouble(setColumn, group.Rows, setMeasureDouble)
                             commands.Add(cmdDouble)
                             Continue For
@@ -140,7 +140,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
 
                             Case ColumnType.Double, ColumnType.Measure
 
-                                Dim setMeasureDouble As Double? = Me.ToColumnUnit(item.SetValue.ValueDouble, setColumn, unitDefinitions)
+                                Dim setMeasureDouble As Double? = Me.GetUnitConvertedValue(item.SetValue.ValueDouble, setColumn, unitDefinitions)
                                 cmdDouble = New SetCellValuesDouble(setColumn, group.Rows, tableIdentity, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, val, setMeasureDouble)
                                 commands.Add(cmdDouble)
 
@@ -224,7 +224,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
 
             calculationCode = MatchEnrichColumn.ColumnValues(index).ValueString
 
-            If TryGetGroup(calculationCode, False, unitDefinitions, modelView, group, hasGroup) Then
+            If TryGetGroupInScope(calculationCode, False, unitDefinitions, modelView, group, hasGroup) Then
 
                 For Each setColumnItem In item.SetColumns
 
@@ -238,7 +238,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
 
         ' The key is tried as a table first. Only when no table has that key is it tried as a
         ' group.
-        If TryGetTable(item.TableKeyOrName, item, modelView.Model, False, table) Then
+        If TryFindObjectClassIdentity(item.TableKeyOrName, item, modelView.Model, False, table) Then
 
             hasTable = True
             If table.Rows.Count > 0 Then
@@ -303,7 +303,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                                         cellValue = setEnrichColumn.ColumnValues(index).ValueAsBooleanValue
                                     Case ColumnType.Double
                                         hasColumnType = True
-                                        setMeasureDouble = Me.ToColumnUnit(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
+                                        setMeasureDouble = Me.GetUnitConvertedValue(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
                                         ' If conversion gives no value, cellValue stays
                                         ' Nothing, but the command is still added because
                                         ' hasColumnType is True.
@@ -316,9 +316,9 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                                         ' the conversion. Otherwise the default unit
                                         ' definitions apply.
                                         If setEnrichColumn.HasColumnUnit Then
-                                            setMeasureDouble = Me.ConvertUnit(setEnrichColumn.ColumnValues(index).ValueDouble, DirectCast(setColumn, Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.MeasureValueColumnBase).Unit, setEnrichColumn.ColumnUnit)
+                                            setMeasureDouble = Me.GetUnitConvertedValue(setEnrichColumn.ColumnValues(index).ValueDouble, DirectCast(setColumn, Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.MeasureValueColumnBase).Unit, setEnrichColumn.ColumnUnit)
                                         Else
-                                            setMeasureDouble = Me.ToColumnUnit(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
+                                            setMeasureDouble = Me.GetUnitConvertedValue(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
                                         End If
                                         If setMeasureDouble.HasValue Then
                                             cellValue = New MeasureValue(setMeasureDouble.Value)
@@ -360,7 +360,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                 End If
 
             End If
-        ElseIf TryGetGroup(item.TableKeyOrName, True, unitDefinitions, modelView, group, hasGroup) Then
+        ElseIf TryGetGroupInScope(item.TableKeyOrName, True, unitDefinitions, modelView, group, hasGroup) Then
 
             hasTable = True
             If group.Rows.Count > 0 Then
@@ -409,7 +409,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
 
                                     Case ColumnType.Double, ColumnType.Measure
 
-                                        setMeasureDouble = Me.ToColumnUnit(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
+                                        setMeasureDouble = Me.GetUnitConvertedValue(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
                                         cmdDouble = New SetCellValuesDouble(setColumn, group.Rows, matchingTableIdentity, MatchEnrichColumn.MatchOperatorResolved, MatchEnrichColumn.MatchCaseSensitiveResolved, calculationCode, setMeasureDouble)
                                         commands.Add(cmdDouble)
 

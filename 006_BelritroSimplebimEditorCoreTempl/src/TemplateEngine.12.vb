@@ -103,7 +103,7 @@ Partial Public Class TemplateEngine
                 Dim rowGroup As RowGroupBase = Nothing
                 Dim isTemporaryGroup As Boolean = False
                 ' No temporary check here, so columns are also added to temporary groups.
-                If Me.TryGetGroup(c.TableKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
+                If Me.TryGetGroupInScope(c.TableKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     Dim columnIdent As IdentityBase = Nothing
                     If Me.TryGetOrCreateColumnIdentificationBasedOnTemplateItem(c.ColumnKeyOrName, c, model, True, columnIdent) Then
                         Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
@@ -171,7 +171,7 @@ Partial Public Class TemplateEngine
             If target = Editor.Core.Template.TemplateItem.MetadataTarget.Group Then
                 Dim rowGroup As RowGroupBase = Nothing
                 Dim isTemporary As Boolean = False
-                If TryGetGroup(setMetadata.TargetKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporary) Then
+                If TryGetGroupInScope(setMetadata.TargetKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporary) Then
                     ' Metadata is skipped for temporary groups because they are not part of the
                     ' model. Columns, by contrast, are added to temporary groups as well.
                     If isTemporary = False Then
@@ -189,7 +189,7 @@ Partial Public Class TemplateEngine
             If item.Target = Editor.Core.Template.TemplateItem.SetCellValueTarget.Group Then
                 Dim rowGroup As RowGroupBase = Nothing
                 Dim isTemporaryGroup As Boolean = False
-                If Me.TryGetGroup(item.TargetKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
+                If Me.TryGetGroupInScope(item.TargetKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     ' Cell values are skipped for temporary groups, like metadata.
                     If isTemporaryGroup = False Then
                         SetCellValuesInGroup(rowGroup, item.SetColumnKeyOrName, item.SetValue, item, modelCommands, unitDefinitions, modelView)
@@ -272,14 +272,14 @@ Partial Public Class TemplateEngine
                     ' A missing category is logged but the group is still created, using the
                     ' generic group node. The log points at the assign item when that item
                     ' supplied the name, otherwise at the definition item.
-                    If Not TryGetClassificationChildNodeWithClassificationKeyOrName(groupCategoryName, model.Cube, groupCategoryClassificationChildNode) Then
+                    If Not TryGetClassificationInCube(groupCategoryName, model.Cube, groupCategoryClassificationChildNode) Then
                         Dim logItem As TemplateItem.TemplateItemBase
                         If groupCategoryAction Is Nothing Then
                             logItem = defineGroupItem
                         Else
                             logItem = groupCategoryAction
                         End If
-                        Me.LogError(String.Format("Cannot assign groups to group category, because category cannot be found: {0}", groupCategoryName), logItem)
+                        Me.ReportAppError(String.Format("Cannot assign groups to group category, because category cannot be found: {0}", groupCategoryName), logItem)
                     End If
                 End If
                 Dim group As DataCubeDataModel.RowGroupBase = Nothing
@@ -420,8 +420,8 @@ Partial Public Class TemplateEngine
 
             ' A missing category is logged but the group is still created, using the generic group
             ' node.
-            If defineGroupItem.HasCategoryNameOrKey AndAlso Not Me.TryGetClassificationChildNodeWithClassificationKeyOrName(defineGroupItem.CategoryNameOrKey, model.Cube, groupCategoryClassificationChildNode) Then
-                Me.LogError(String.Format("Cannot assign groups to group category, because category cannot be found: {0}", defineGroupItem.CategoryNameOrKey), defineGroupItem)
+            If defineGroupItem.HasCategoryNameOrKey AndAlso Not Me.TryGetClassificationInCube(defineGroupItem.CategoryNameOrKey, model.Cube, groupCategoryClassificationChildNode) Then
+                Me.ReportAppError(String.Format("Cannot assign groups to group category, because category cannot be found: {0}", defineGroupItem.CategoryNameOrKey), defineGroupItem)
             End If
 
             Dim group2 As DataCubeDataModel.RowGroupBase = Nothing

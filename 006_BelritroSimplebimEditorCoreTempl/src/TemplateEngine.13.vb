@@ -18,8 +18,8 @@ Partial Public Class TemplateEngine
         Dim check = False
 
         Dim groupCategory As ClassificationBase = Nothing
-        If GetClassification(e.GroupCategoryKeyOrName, modelView.Cube, groupCategory) = False Then
-            AddMessage($"Cannot assign groups to group category, because category cannot be found: {e.GroupCategoryKeyOrName}", e)
+        If TryGetClassificationInCube(e.GroupCategoryKeyOrName, modelView.Cube, groupCategory) = False Then
+            ReportAppError($"Cannot assign groups to group category, because category cannot be found: {e.GroupCategoryKeyOrName}", e)
             Return False
         End If
 
@@ -28,7 +28,7 @@ Partial Public Class TemplateEngine
             Dim rowGroup As RowGroupBase = Nothing
             Dim isAutogroup As Boolean = False
 
-            If GetOrCreateModelViewRowGroup(groupName, False, unitSystem, modelView, rowGroup, isAutogroup) = False Then Continue For
+            If TryGetGroupInScope(groupName, False, unitSystem, modelView, rowGroup, isAutogroup) = False Then Continue For
 
             ' check if the classification is already set
             If rowGroup.HasClassification AndAlso rowGroup.Classification Is groupCategory Then Continue For
@@ -79,14 +79,14 @@ Partial Public Class TemplateEngine
             For Each tableKeyOrName In part.TableKeysOrNames
 
                 Dim table As TableView = Nothing
-                If TryResolveTableView(tableKeyOrName, part, modelView, True, table) = False Then Continue For
+                If TryFindObjectClassIdentity(tableKeyOrName, part, modelView, True, table) = False Then Continue For
 
                 ' Two keys that resolve to the same TableView would throw here, because
                 ' Dictionary.Add rejects duplicate keys.
                 dictTable.Add(table, New List(Of ColumnView))
                 For Each columnKeyOrName As String In part.ColumnKeysOrNames
                     Dim column As ColumnView = Nothing
-                    If TryResolveColumnView(columnKeyOrName, table, column) Then
+                    If TryGetIdentity(columnKeyOrName, table, column) Then
                         dictTable(table).Add(column)
                     Else
                         ' The Nothing placeholder keeps each table's list aligned with

@@ -46,7 +46,7 @@ Partial Public Class TemplateEngine
             rowQuery = New Belritro.Simplebim.Developer.Core.DataCube.Query.ModelRowQuery(_mdl)
             objectClassIdentities = New List(Of IdentityBase)
             For Each table_key_or_name As String In e.Parts.First.TableKeysOrNames
-                If TryGetTable(table_key_or_name, e, _mdl, True, t) Then
+                If TryFindObjectClassIdentity(table_key_or_name, e, _mdl, True, t) Then
                     objectClassIdentities.Add(t.SourceIdentity)
                 End If
             Next
@@ -116,7 +116,7 @@ Partial Public Class TemplateEngine
                             ' them resolves, the part fails.
                             objectClassIdentities = New List(Of IdentityBase)
                             For Each table_key_or_name As String In part.TableKeysOrNames
-                                If TryGetTable(table_key_or_name, part, _mdl, True, t) Then
+                                If TryFindObjectClassIdentity(table_key_or_name, part, _mdl, True, t) Then
                                     objectClassIdentities.Add(t.SourceIdentity)
                                 End If
                             Next
@@ -128,7 +128,7 @@ Partial Public Class TemplateEngine
                             End If
                             If Not foundObjectClasses Then
                                 If shouldLogInvalidCriteria Then
-                                    Me.LogInvalidCriteria(
+                                    Me.ReportAppError(
                                         "Group was not created because no valid object classes were found", part)
                                 End If
                             Else
@@ -146,7 +146,7 @@ Partial Public Class TemplateEngine
                             For Each inScopeTable In mv.InScopeTables
                                 For Each colkeyorname In part.ColumnKeysOrNames
                                     Dim col As IdentityBase = Nothing
-                                    If TryGetProperty(colkeyorname, part, inScopeTable.ModelTable, False, col) Then
+                                    If TryGetColumnIdentity(colkeyorname, part, inScopeTable.ModelTable, False, col) Then
                                         Dim mtc As Belritro.Simplebim.Developer.Core.DataCube.DataModel.ColumnBase =
                                             inScopeTable.ModelTable.Columns(col.Key)
                                         If Not mtc Is Nothing Then
@@ -170,7 +170,7 @@ Partial Public Class TemplateEngine
                         Else
                             objectClassIdentities = New List(Of IdentityBase)
                             For Each table_key_or_name As String In part.TableKeysOrNames
-                                If TryGetTable(table_key_or_name, part, _mdl, True, t) Then
+                                If TryFindObjectClassIdentity(table_key_or_name, part, _mdl, True, t) Then
                                     ' When the shared query already holds the table filter, the
                                     ' tables are still used to resolve columns but are not added
                                     ' again.
@@ -179,7 +179,7 @@ Partial Public Class TemplateEngine
                                     End If
                                     For Each colkeyorname In part.ColumnKeysOrNames
                                         Dim col As IdentityBase = Nothing
-                                        If TryGetProperty(colkeyorname, t, col) Then
+                                        If TryGetIdentity(colkeyorname, t, col) Then
                                             If Not columnIdentities.Contains(col) Then
                                                 columnIdentities.Add(col)
                                             End If
@@ -238,17 +238,17 @@ Partial Public Class TemplateEngine
                         ' properties, type mismatch, unit mismatch, then no object classes.
                         If columnIdentities.Count = 0 Then
                             If shouldLogInvalidCriteria Then
-                                Me.LogInvalidCriteria(
+                                Me.ReportAppError(
                                     "Group was not created because no valid properties were found", part)
                             End If
                         ElseIf columnTypeMismatch Then
                             If shouldLogInvalidCriteria Then
-                                Me.LogInvalidCriteria(
+                                Me.ReportAppError(
                                     "Group was not created because there was a property type mismatch", part)
                             End If
                         ElseIf columnUnitTypeMismatch Then
                             If shouldLogInvalidCriteria Then
-                                Me.LogInvalidCriteria(
+                                Me.ReportAppError(
                                     "Group was not created because there was a unit type mismatch", part)
                             End If
                         Else
@@ -256,7 +256,7 @@ Partial Public Class TemplateEngine
                             ' when no table name resolved. That case is still rejected.
                             If Not foundObjectClasses Then
                                 If shouldLogInvalidCriteria Then
-                                    Me.LogInvalidCriteria(
+                                    Me.ReportAppError(
                                         "Group was not created because no valid object classes were found", part)
                                 End If
                             Else
@@ -279,7 +279,7 @@ Partial Public Class TemplateEngine
                                                     BooleanValueQueryItem(
                                                     columnIdentities, LogicalOperator.Equal, bv.Value)
                                             ElseIf shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria("Group was not created because the Yes/No Value is invalid", part)
+                                                Me.ReportAppError("Group was not created because the Yes/No Value is invalid", part)
                                             End If
                                         End If
                                         If Not bqi Is Nothing Then
@@ -298,7 +298,7 @@ Partial Public Class TemplateEngine
                                         If op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.NotSpecified _
                                         Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                 "Group was not created because the Numeric Operator is missing",
                                                 part)
                                             End If
@@ -315,16 +315,16 @@ Partial Public Class TemplateEngine
                                                         columnIdentities, NumericOperator.IsNotEmpty, Double.MinValue
                                                         )
                                             ElseIf shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                     "Group was not created because the Numeric Value is missing", part)
                                             End If
                                         Else
                                             ' Text that does not parse is rejected. It is not
                                             ' treated as an empty value.
-                                            Dim dv As Double? = ParseDouble(part.FirstFindValueAsString, Nothing)
+                                            Dim dv As Double? = ParseNullableDouble(part.FirstFindValueAsString, Nothing)
                                             If dv Is Nothing Then
                                                 If shouldLogInvalidCriteria Then
-                                                    Me.LogInvalidCriteria(
+                                                    Me.ReportAppError(
                                                         "Group was not created because the Numeric Value is invalid", part)
                                                 End If
                                             Else
@@ -344,7 +344,7 @@ Partial Public Class TemplateEngine
                                         If op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.NotSpecified _
                                         Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                 "Group was not created because the Numeric Operator is missing",
                                                 part)
                                             End If
@@ -361,17 +361,17 @@ Partial Public Class TemplateEngine
                                                         columnIdentities, NumericOperator.IsNotEmpty,
                                                         Int32.MinValue)
                                             ElseIf shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                     "Group was not created because the Numeric Value is missing", part)
                                             End If
                                         Else
                                             ' The value must parse as Int32. Decimal or
                                             ' out-of-range text fails here and is logged as
                                             ' invalid.
-                                            Dim iv As Integer? = ParseInt32(part.FirstFindValueAsString, Nothing)
+                                            Dim iv As Integer? = ParseNullableInteger(part.FirstFindValueAsString, Nothing)
                                             If iv Is Nothing Then
                                                 If shouldLogInvalidCriteria Then
-                                                    Me.LogInvalidCriteria(
+                                                    Me.ReportAppError(
                                                         "Group was not created because the Numeric Value is invalid", part)
                                                 End If
                                             Else
@@ -388,7 +388,7 @@ Partial Public Class TemplateEngine
                                         If part.FindStringOperatorResolved =
                                             Belritro.Simplebim.Developer.Core.DataCube.Query.StringOperator.NotSpecified Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                     "Group was not created because the Text Operator is missing", part)
                                             End If
                                         Else
@@ -409,7 +409,7 @@ Partial Public Class TemplateEngine
                                         If op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.NotSpecified _
                                         Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                 "Group was not created because the Numeric Operator is missing",
                                                 part)
                                             End If
@@ -438,15 +438,15 @@ Partial Public Class TemplateEngine
                                                             columnIdentities, NumericOperator.IsNotEmpty, Double.MinValue,
                                                             Nothing, 0.0, ut)
                                                 ElseIf shouldLogInvalidCriteria Then
-                                                    Me.LogInvalidCriteria(
+                                                    Me.ReportAppError(
                                                         "Group was not created because the Numeric Value is missing",
                                                         part)
                                                 End If
                                             Else
-                                                Dim dv As Double? = ParseDouble(part.FirstFindValueAsString, Nothing)
+                                                Dim dv As Double? = ParseNullableDouble(part.FirstFindValueAsString, Nothing)
                                                 If dv Is Nothing Then
                                                     If shouldLogInvalidCriteria Then
-                                                        Me.LogInvalidCriteria(
+                                                        Me.ReportAppError(
                                                             "Group was not created because the Numeric Value is missing",
                                                             part)
                                                     End If
@@ -468,7 +468,7 @@ Partial Public Class TemplateEngine
                                         If op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.NotSpecified _
                                         Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                 "Group was not created because the Numeric Operator is missing",
                                                 part)
                                             End If
@@ -485,7 +485,7 @@ Partial Public Class TemplateEngine
                                                         columnIdentities, DateOperator.IsNotEmpty,
                                                         DateTime.MinValue)
                                             ElseIf shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                     "Group was not created because the Date value is missing", part)
                                             End If
                                         Else
@@ -495,7 +495,7 @@ Partial Public Class TemplateEngine
                                             Dim dv As Date? = part.FindValueDate
                                             If dv Is Nothing Then
                                                 If shouldLogInvalidCriteria Then
-                                                    Me.LogInvalidCriteria(
+                                                    Me.ReportAppError(
                                                         "Group was not created because the Date value is invalid", part)
                                                 End If
                                             Else
@@ -515,7 +515,7 @@ Partial Public Class TemplateEngine
                                         If op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.NotSpecified _
                                         Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                 "Group was not created because the Numeric Operator is missing",
                                                 part)
                                             End If
@@ -532,7 +532,7 @@ Partial Public Class TemplateEngine
                                                         columnIdentities, DateTimeOperator.IsNotEmpty, DateTime.MinValue
                                                         )
                                             ElseIf shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                     "Group was not created because the Date value is missing", part)
                                             End If
                                         Else
@@ -541,7 +541,7 @@ Partial Public Class TemplateEngine
                                             Dim dtv As New DateTimeValue(part.FirstFindValueAsString)
                                             If Not dtv.IsValid Then
                                                 If shouldLogInvalidCriteria Then
-                                                    Me.LogInvalidCriteria(
+                                                    Me.ReportAppError(
                                                         "Group was not created because the Date Time value is invalid",
                                                         part)
                                                 End If
@@ -562,7 +562,7 @@ Partial Public Class TemplateEngine
                                         If op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.NotSpecified _
                                         Then
                                             If shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                 "Group was not created because the Numeric Operator is missing",
                                                 part)
                                             End If
@@ -579,7 +579,7 @@ Partial Public Class TemplateEngine
                                                         columnIdentities, DateOperator.IsNotEmpty,
                                                         DateTime.MinValue)
                                             ElseIf shouldLogInvalidCriteria Then
-                                                Me.LogInvalidCriteria(
+                                                Me.ReportAppError(
                                                     "Group was not created because the Time of Day value is missing",
                                                     part)
                                             End If
@@ -589,7 +589,7 @@ Partial Public Class TemplateEngine
                                             Dim dtv As New TimeOfDayValue(part.FirstFindValueAsString)
                                             If Not dtv.IsValid Then
                                                 If shouldLogInvalidCriteria Then
-                                                    Me.LogInvalidCriteria(
+                                                    Me.ReportAppError(
                                                         "Group was not created because the Time of Day value is invalid",
                                                         part)
                                                 End If

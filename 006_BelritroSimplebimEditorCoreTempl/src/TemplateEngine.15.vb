@@ -208,21 +208,21 @@ Partial Public Class TemplateEngine
     Private Sub IncludeExcludeRowViewsBasedOnStringValues(item As IncludeExcludeRowViewsBasedOnStringValues, targetTableView As TableView, identityKeyToExclude As ClassificationBase, identityKeyToReplace As ClassificationBase, identityKeyToSet As ClassificationBase, engine As IncludeExcludeEngine, setColor As Boolean, appearanceColor As Drawing.Color, commands As List(Of ModelViewCommandBase))
         Dim includeExcludeColumn As ColumnView = Nothing
         ' If the column is not found, nothing is queued.
-        If TryGetColumnView(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
+        If TryGetIdentity(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
             ' Each find value is matched separately. A row that matches several values gets
             ' commands queued once per value.
             For Each findValue As String In item.FindValues
-                Dim includeExcludeRowViews As RowViewCollection = GetRowsBasedOnStringPropertyValue(targetTableView, includeExcludeColumn, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, findValue, False)
+                Dim includeExcludeRowViews As RowViewCollection = GetRowViewsForIncludeFilterItem(targetTableView, includeExcludeColumn, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, findValue, False)
                 IncludeExcludeRowViewsHelper(item.IncludeResolved, identityKeyToExclude, identityKeyToReplace, identityKeyToSet, engine, includeExcludeRowViews.AsReadOnly(), setColor, appearanceColor, commands)
             Next
         End If
     End Sub
     Private Sub IncludeExcludeRowViewsBasedOnBooleanValues(item As IncludeExcludeRowViewsBasedOnBooleanValue, targetTableView As TableView, identityKeyToExclude As ClassificationBase, identityKeyToReplace As ClassificationBase, identityKeyToSet As ClassificationBase, engine As IncludeExcludeEngine, commands As List(Of ModelViewCommandBase))
         Dim includeExcludeColumn As ColumnView = Nothing
-        If TryGetColumnView(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
+        If TryGetIdentity(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
             ' The colour comes from the item itself, not from the caller as in the string
             ' variant.
-            Dim includeExcludeRowViews As RowViewCollection = GetRowsBasedOnBooleanPropertyValue(targetTableView, includeExcludeColumn, item.FindValueResolved, False)
+            Dim includeExcludeRowViews As RowViewCollection = GetRowViewsForExcludeFilterItem(targetTableView, includeExcludeColumn, item.FindValueResolved, False)
             IncludeExcludeRowViewsHelper(item.IncludeResolved, identityKeyToExclude, identityKeyToReplace, identityKeyToSet, engine, includeExcludeRowViews.AsReadOnly(), item.HasColor, item.Color, commands)
         End If
     End Sub
@@ -230,7 +230,7 @@ Partial Public Class TemplateEngine
                                              engine As IncludeExcludeEngine, includeExcludeRowViews As RowViewReadOnlyCollection, setColor As Boolean, appearanceColor As Drawing.Color, commands As List(Of ModelViewCommandBase))
         ' Only rows that pass the engine's production filter are changed. If none pass, no
         ' identity or colour command is queued.
-        Dim productionRowViews As RowViewCollection = GetProductionRowViews(includeExcludeRowViews, engine)
+        Dim productionRowViews As RowViewCollection = FilterIncludeExcludeRows(includeExcludeRowViews, engine)
         If productionRowViews.Count > 0 Then
             ' The three identity classifications are passed in a rotated order for each case.
             ' Add and Remove swap the first two, and Override puts the set classification

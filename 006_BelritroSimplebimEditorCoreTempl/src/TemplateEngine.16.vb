@@ -117,7 +117,7 @@ Partial Public Class TemplateEngine
         Dim targetColumn As DataModelView.ColumnView = Nothing
         If TryFindColumn(setAppearance.FindColumnKeyOrName, tableView, targetColumn) Then
             For Each lookupItem In setAppearance.FindValues
-                Dim rows As DataModelView.RowViewCollection = FindRows(tableView, targetColumn, setAppearance.FindStringOperatorResolved, setAppearance.FindCaseSensitiveResolved, lookupItem, True)
+                Dim rows As DataModelView.RowViewCollection = GetRowViewsForIncludeFilterItem(tableView, targetColumn, setAppearance.FindStringOperatorResolved, setAppearance.FindCaseSensitiveResolved, lookupItem, True)
                 If rows.Count > 0 Then
                     If setAppearance.HasColor And setAppearance.HasTransparency Then
                         commands.Add(
@@ -149,7 +149,7 @@ Partial Public Class TemplateEngine
 
         Dim targetColumn As DataModelView.ColumnView = Nothing
         If TryFindColumn(setAppearance.FindColumnKeyOrName, tableView, targetColumn) Then
-            Dim rows As DataModelView.RowViewCollection = FindRows(tableView, targetColumn, setAppearance.FindValueResolved, True)
+            Dim rows As DataModelView.RowViewCollection = GetRowViewsForExcludeFilterItem(tableView, targetColumn, setAppearance.FindValueResolved, True)
             If setAppearance.HasColor And setAppearance.HasTransparency Then
                 commands.Add(
                     New Developer.Core.DataCube.Commands.SetRowViewAppearance(
@@ -179,7 +179,7 @@ Partial Public Class TemplateEngine
         Dim propertiesKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.IdentityBase = Nothing
         Dim [property] As DataModel.RowGroupPropertyDefinition = Nothing
 
-        If TryFindPropertyIdentity(columnKeyOrName, item, inScopeView.Cube, True, propertiesKey) Then
+        If TryGetIdentity(columnKeyOrName, item, inScopeView.Cube, True, propertiesKey) Then
             If group.GroupProperties.TryGetPropertyDefinition(propertiesKey, [property]) Then
 
                 ' The template value is converted to the property's data type and model unit

@@ -333,7 +333,7 @@ Partial Public Class TemplateEngine
         Else
 
             ' With log set, every failed check writes its own error naming the value it was given.
-            If log Then LogError($"Unknown name or identity key: {exportValue}", templateItem)
+            If log Then ReportAppError($"Unknown name or identity key: {exportValue}", templateItem)
 
         End If
 
@@ -376,7 +376,7 @@ Partial Public Class TemplateEngine
 
         ' One error is logged only after all three steps fail, and it names both the table and the
         ' value as given.
-        If log Then LogError(String.Format("{0} does not have a property with this name or identity key: {1}", table.Name, exportValue), templateItem)
+        If log Then ReportAppError(String.Format("{0} does not have a property with this name or identity key: {1}", table.Name, exportValue), templateItem)
         Return False
 
     End Function
@@ -414,7 +414,7 @@ Partial Public Class TemplateEngine
             Return True
         End If
 
-        If log Then LogError(String.Format("{0} does not have a property with this name or identity key: {1}", table.Name, identityName), templateItem)
+        If log Then ReportAppError(String.Format("{0} does not have a property with this name or identity key: {1}", table.Name, identityName), templateItem)
         Return False
 
     End Function

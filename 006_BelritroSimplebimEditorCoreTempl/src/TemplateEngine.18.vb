@@ -188,18 +188,18 @@ Partial Public Class TemplateEngine
 	Private Function TryFindTextColumn(ByVal sourceTable As Table, ByVal identity As IdentityBase, ByVal templateItem As TemplateItemBase) As Boolean
 		Dim foundColumn As ColumnBase = Nothing
 		If Not sourceTable.TryGetColumn(identity, foundColumn) Then
-			HandleTemplateItemError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
+			ReportAppError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
 		' The checks run in order, so a missing property is reported before a type error, and
 		' a type error before a list error.
 		If foundColumn.ColumnType <> ColumnType.Text Then
-			HandleTemplateItemError(String.Format("The property {0} of object {1} is not a text property", foundColumn.Name, sourceTable.Name), templateItem)
+			ReportAppError(String.Format("The property {0} of object {1} is not a text property", foundColumn.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
 		' Any aggregation marks a list property; only single values are accepted.
 		If foundColumn.AggregationType <> AggregationType.None Then
-			HandleTemplateItemError(String.Format("The property {0} of object {1} is a list property, must be a single value property", foundColumn.Name, sourceTable.Name), templateItem)
+			ReportAppError(String.Format("The property {0} of object {1} is a list property, must be a single value property", foundColumn.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
 		Return True
@@ -211,11 +211,11 @@ Partial Public Class TemplateEngine
 	''' </summary>
 	Private Function TryFindColumn(ByVal sourceTable As Table, ByVal identity As IdentityBase, ByVal templateItem As TemplateItemBase, ByRef installCol As ColumnBase) As Boolean
 		If Not sourceTable.TryGetColumn(identity, installCol) Then
-			HandleTemplateItemError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
+			ReportAppError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
 		If installCol.AggregationType <> AggregationType.None Then
-			HandleTemplateItemError(String.Format("The property {0} of object {1} is a list property, must be a single value property", installCol.Name, sourceTable.Name), templateItem)
+			ReportAppError(String.Format("The property {0} of object {1} is a list property, must be a single value property", installCol.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
 		Return True
@@ -224,13 +224,13 @@ Partial Public Class TemplateEngine
 	Private Function TryFindSingleValueColumn(ByVal sourceTable As Table, ByVal identity As IdentityBase, ByVal templateItem As TemplateItemBase) As Boolean
 		Dim foundColumn As ColumnBase = Nothing
 		If Not sourceTable.TryGetColumn(identity, foundColumn) Then
-			HandleTemplateItemError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
+			ReportAppError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
 		If foundColumn.AggregationType = AggregationType.None Then
 			Return True
 		End If
-		HandleTemplateItemError(String.Format("The property {0} of object {1} is a list property, must be a single value property", foundColumn.Name, sourceTable.Name), templateItem)
+		ReportAppError(String.Format("The property {0} of object {1} is a list property, must be a single value property", foundColumn.Name, sourceTable.Name), templateItem)
 		Return False
 	End Function
 

@@ -269,7 +269,7 @@ Partial Public Class TemplateEngine
             If String.IsNullOrEmpty(customTypeName) Then
                 ' Used when the column type has no IFC name, e.g. MeasureValue, Reference or
                 ' Mixed.
-                customTypeName = UnitTypeToIfcTypeName(column.ColumnUnitTypeResolved)
+                customTypeName = GetIfcClassFromUnitType(column.ColumnUnitTypeResolved)
             End If
 
             If Not String.IsNullOrEmpty(customTypeName) Then

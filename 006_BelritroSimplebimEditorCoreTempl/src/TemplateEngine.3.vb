@@ -309,8 +309,8 @@ Partial Public Class TemplateEngine
                 Dim result As Boolean
                 ' If the workbook cannot be read from the archive, result stays False. The
                 ' archive is disposed in both cases.
-                If LoadIntoWorkbook(archive, templateWorkbook) Then
-                    result = ParseAndLoadFromWorkbook(templateWorkbook, variables)
+                If TryGetArchiveWorkbook(archive, templateWorkbook) Then
+                    result = LoadTemplateFromExcelWorkbook(templateWorkbook, variables)
                 End If
                 archive.Dispose()
                 Return result
@@ -339,7 +339,7 @@ Partial Public Class TemplateEngine
             File.Delete(tempfile)
 
 
-            Return ParseAndLoadFromWorkbook(templateWorkbook, variables)
+            Return LoadTemplateFromExcelWorkbook(templateWorkbook, variables)
         Catch ex As Exception
             ' Any failure while copying, loading or parsing is reported, and False is returned
             ' instead of the exception propagating.

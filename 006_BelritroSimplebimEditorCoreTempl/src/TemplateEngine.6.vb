@@ -87,7 +87,7 @@ Partial Public Class TemplateEngine
                         ' which is why the Identification Sources subsection runs and executes
                         ' its commands first.
                         If Not targetCube.IdentificationSources.TryGetValue(item.IdentitySourceKey, source) Then
-                            ReportItemError($"Cannot add the Identity {item.Name} because the Identity Source Key {item.IdentitySourceKey} is invalid", item)
+                            ReportAppError($"Cannot add the Identity {item.Name} because the Identity Source Key {item.IdentitySourceKey} is invalid", item)
                             Continue For
                         End If
                         addIdentityCommand = New AddIdentity(item.IdentityKey, item.Name, item.Version, source, item.Token)
@@ -150,10 +150,10 @@ Partial Public Class TemplateEngine
                     target = item.Target
                     Select Case target
                         Case MetadataTarget.Cube
-                            Call SetMetadataItemActionInMetadataCollection(item, _configTemplate.CubeMetadataAction, targetCube.Metadata)
+                            Call SetOrRemoveMetadata(item, _configTemplate.CubeMetadataAction, targetCube.Metadata)
                         Case MetadataTarget.Identity
-                            If Not IdentityExists(item.TargetKeyOrName, item, targetCube, True, identity) Then Continue For
-                            Call SetMetadataItemActionInMetadataCollection(item, _configTemplate.IdentityMetadataAction, identity.Metadata)
+                            If Not TryGetIdentity(item.TargetKeyOrName, item, targetCube, True, identity) Then Continue For
+                            Call SetOrRemoveMetadata(item, _configTemplate.IdentityMetadataAction, identity.Metadata)
                     End Select
                 Next
 
@@ -240,8 +240,8 @@ Partial Public Class TemplateEngine
                 ' found. Otherwise the lookups handle the item and it is skipped.
                 For Each item In GetItemsOfType(Of AddIdentityToTable)()
                     item.IdentityKeyOrName = ResolveReference(item.IdentityKeyOrName)
-                    If TableExists(item.TableKeyOrName, item, schemaModel, True, modelTable) Then
-                        If IdentityExists(item.IdentityKeyOrName, item, schemaModel, True, identity) Then
+                    If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, True, modelTable) Then
+                        If TryGetIdentity(item.IdentityKeyOrName, item, schemaModel, True, identity) Then
                             addTableIdentityCommand = New AddTableIdentity(modelTable, identity)
                             commands.Add(addTableIdentityCommand)
                         End If
@@ -282,8 +282,8 @@ Partial Public Class TemplateEngine
                         parentGroupCategory = Nothing
                         ' The parent must already exist as a group category in the cube. When
                         ' it does not, the item is reported and skipped.
-                        If Not GroupCategoryExists(item.ParentNameOrKey, schemaModel.Cube, parentGroupCategory) Then
-                            ReportItemError($"Cannot add group category because the given Parent Group Category was not found: {item.ParentNameOrKey}", item)
+                        If Not TryGetClassificationInCube(item.ParentNameOrKey, schemaModel.Cube, parentGroupCategory) Then
+                            ReportAppError($"Cannot add group category because the given Parent Group Category was not found: {item.ParentNameOrKey}", item)
                             Continue For
                         End If
 
@@ -351,10 +351,10 @@ Partial Public Class TemplateEngine
                 For Each item In GetItemsOfType(Of AddColumnToTable)()
 
                     item.TableKeyOrName = ResolveReference(item.TableKeyOrName)
-                    If TableExists(item.TableKeyOrName, item, schemaModel, False, modelTable) Then
+                    If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, False, modelTable) Then
 
                         item.ColumnKeyOrName = ResolveReference(item.ColumnKeyOrName)
-                        If IdentityExists(item.ColumnKeyOrName, item, schemaModel, True, identity) Then
+                        If TryGetIdentity(item.ColumnKeyOrName, item, schemaModel, True, identity) Then
 
                             Call EnsureIdentityTokenWithDefaultColumnType(identity, item)
 
@@ -414,22 +414,22 @@ Partial Public Class TemplateEngine
                 For Each item In GetItemsOfType(Of AddIdentityToColumn)()
 
                     item.TableKeyOrName = ResolveReference(item.TableKeyOrName)
-                    If TableExists(item.TableKeyOrName, item, schemaModel, True, modelTable) Then
+                    If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, True, modelTable) Then
 
                         item.ExistingColumnKeyOrName = ResolveReference(item.ExistingColumnKeyOrName)
                         ' The existing column's identity is looked up in the table, not in the
                         ' whole schema model.
-                        If IdentityExists(item.ExistingColumnKeyOrName, item, modelTable, True, columnIdentity) Then
+                        If TryGetIdentity(item.ExistingColumnKeyOrName, item, modelTable, True, columnIdentity) Then
 
                             ' The table can know the identity yet have no column for it, so
                             ' Nothing is reported and the item is skipped.
                             column = modelTable.Columns(columnIdentity.Key)
                             If column Is Nothing Then
-                                ReportItemError($"Cannot add identity because {modelTable.Name} does not have the property {item.ExistingColumnKeyOrName}", item)
+                                ReportAppError($"Cannot add identity because {modelTable.Name} does not have the property {item.ExistingColumnKeyOrName}", item)
                                 Continue For
                             End If
 
-                            If Not IdentityExists(item.IdentityKeyOrName, item, schemaModel, True, newIdentity) Then
+                            If Not TryGetIdentity(item.IdentityKeyOrName, item, schemaModel, True, newIdentity) Then
                                 Continue For
                             End If
 

@@ -142,25 +142,25 @@ Partial Public Class TemplateEngine
                 For Each templateItemSwapColumns In GetTemplateItems(Of TemplateItem.SwapColumns)()
 
                     ' Get target table
-                    If TryGetTargetTable(templateItemSwapColumns.TableKeyOrName,
+                    If TryFindObjectClassIdentity(templateItemSwapColumns.TableKeyOrName,
                                          templateItemSwapColumns, targetModel,
                                          True, targetTable) = False Then
                         Continue For
                     End If
 
                     ' Get target column 1
-                    If TryGetTargetColumnIdentity(templateItemSwapColumns.ColumnKeyOrName1,
+                    If TryGetColumnIdentity(templateItemSwapColumns.ColumnKeyOrName1,
                                         templateItemSwapColumns, targetTable,
                                           False, targetColumnIdentity1) = False Then
-                        ReportItemError($"Unknown identity for Property1: {templateItemSwapColumns.ColumnKeyOrName1}", templateItemSwapColumns)
+                        ReportAppError($"Unknown identity for Property1: {templateItemSwapColumns.ColumnKeyOrName1}", templateItemSwapColumns)
                         Continue For
                     End If
 
                     ' Get target column 2
-                    If TryGetTargetColumnIdentity(templateItemSwapColumns.ColumnKeyOrName2,
+                    If TryGetColumnIdentity(templateItemSwapColumns.ColumnKeyOrName2,
                                           templateItemSwapColumns, targetTable,
                                           False, targetColumnIdentity2) = False Then
-                        ReportItemError($"Unknown identity for Property2: {templateItemSwapColumns.ColumnKeyOrName2}", templateItemSwapColumns)
+                        ReportAppError($"Unknown identity for Property2: {templateItemSwapColumns.ColumnKeyOrName2}", templateItemSwapColumns)
                         Continue For
                     End If
 
@@ -195,7 +195,7 @@ Partial Public Class TemplateEngine
                 For Each templateItemTrimStringCellValues In GetTemplateItems(Of TemplateItem.TrimStringCellValues)()
                     ' The same trim items are visited in both passes. The Before/After flag
                     ' passes the phase to GenerateCommands.
-                    GenerateCommands(templateItemTrimStringCellValues, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
+                    ApplyTrimRule(templateItemTrimStringCellValues, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
                 Next
 
                 CommandEngine.Create().DoModelCommands(targetModel, commands)
@@ -220,7 +220,7 @@ Partial Public Class TemplateEngine
                 Dim templateItemFindAndReplace As TemplateItem.FindAndReplaceStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 For Each templateItemFindAndReplace In GetTemplateItems(Of TemplateItem.FindAndReplaceStringCellValues)()
-                    GenerateCommands(templateItemFindAndReplace, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
+                    ApplyFindAndReplaceRule(templateItemFindAndReplace, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
                 Next
 
                 CommandEngine.Create().DoModelCommands(targetModel, commands)
@@ -245,7 +245,7 @@ Partial Public Class TemplateEngine
                 Dim templateItemSetCellValues As TemplateItem.SetCellValuesBasedOnStringValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 For Each templateItemSetCellValues In GetTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
-                    GenerateCommands(templateItemSetCellValues, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
+                    ExecuteSetCellValues(templateItemSetCellValues, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
                 Next
 
                 CommandEngine.Create().DoModelCommands(targetModel, commands)
@@ -273,7 +273,7 @@ Partial Public Class TemplateEngine
 
                     ' Copying comes between the two passes, so the before-copy steps act on
                     ' source values and the after-copy steps act on copied values.
-                    GenerateCommands(templateItemCopyCellValues,
+                    ExecuteCopyCellValues(templateItemCopyCellValues,
                                      commands,
                                      templateSectionName,
                                      templateUnits,
@@ -303,7 +303,7 @@ Partial Public Class TemplateEngine
                 Dim templateItemTrimStringCellValues As TemplateItem.TrimStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 For Each templateItemTrimStringCellValues In GetTemplateItems(Of TemplateItem.TrimStringCellValues)()
-                    GenerateCommands(templateItemTrimStringCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
+                    ApplyTrimRule(templateItemTrimStringCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
                 CommandEngine.Create().DoModelCommands(targetModel, commands)
@@ -328,7 +328,7 @@ Partial Public Class TemplateEngine
                 Dim templateItemFindAndReplace As TemplateItem.FindAndReplaceStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 For Each templateItemFindAndReplace In GetTemplateItems(Of TemplateItem.FindAndReplaceStringCellValues)()
-                    GenerateCommands(templateItemFindAndReplace, BeforeOrAfter.After, commands, targetModelView, templateUnits)
+                    ApplyFindAndReplaceRule(templateItemFindAndReplace, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
                 CommandEngine.Create().DoModelCommands(targetModel, commands)
@@ -353,7 +353,7 @@ Partial Public Class TemplateEngine
                 Dim templateItemSetCellValues As TemplateItem.SetCellValuesBasedOnStringValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 For Each templateItemSetCellValues In GetTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
-                    GenerateCommands(templateItemSetCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
+                    ExecuteSetCellValues(templateItemSetCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
                 ' Enrichment items come straight from templateItems, filtered by type and
@@ -364,7 +364,7 @@ Partial Public Class TemplateEngine
                 For Each currentTemplateItem In Me.templateItems
                     If TypeOf currentTemplateItem Is TemplateItem.Enrichment AndAlso currentTemplateItem.IsValid Then
                         Dim templateItemEnrichment = CType(currentTemplateItem, TemplateItem.Enrichment)
-                        GenerateCommands(templateItemEnrichment, commands, False, targetModelView, templateUnits)
+                        RunEnrichment(templateItemEnrichment, commands, False, targetModelView, templateUnits)
                     End If
                 Next
 

@@ -43,7 +43,7 @@ Partial Public Class TemplateEngine
             'Add columns
             For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddColumnToTable)()
                 Dim addColumnRecord = CType(templateItem, AddColumnToTable)
-                If TryResolveTableView(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryResolveColumnView(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
+                If TryFindObjectClassIdentity(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryGetIdentity(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
                     ' Columns added by the template are always included, whatever the
                     ' Include/Exclude Property section says about them later.
                     AddOrRemoveColumn(LogicalType.Include, includedC, excludedC, columnView, commandList, includedColumnViews)
@@ -85,7 +85,7 @@ Partial Public Class TemplateEngine
                         Else
                             ' A table match wins over a group match. A group is tried only when no
                             ' table resolves from the name.
-                            If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableView) Then
+                            If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableView) Then
                                 applied = True
                                 filteredinTableViews.Add(tableView)
                             ElseIf TryResolveRowGroup(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
@@ -146,7 +146,7 @@ Partial Public Class TemplateEngine
                             filteredinTableViews.Add(tView)
                         Next
                     Else
-                        If TryResolveTableView(rowFilter.TableKeyOrName, rowFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(rowFilter.TableKeyOrName, rowFilter, targetModelView, True, tableView) Then
                             filteredinTableViews.Add(tableView)
                         End If
                     End If
@@ -181,7 +181,7 @@ Partial Public Class TemplateEngine
                             filteredinTableViews.Add(tView)
                         Next
                     Else
-                        If TryResolveTableView(cFilter.TableKeyOrName, cFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(cFilter.TableKeyOrName, cFilter, targetModelView, True, tableView) Then
                             filteredinTableViews.Add(tableView)
                         End If
                     End If
@@ -220,9 +220,9 @@ Partial Public Class TemplateEngine
                             For Each tbName As KeyValuePair(Of String, HashSet(Of String)) In addedColumns
                                 Dim tableV As TableView = Nothing
                                 Dim columnV As ColumnView = Nothing
-                                If TryResolveTableView(tbName.Key, IncludeExcludeColumnView, targetModelView, False, tableV) Then
+                                If TryFindObjectClassIdentity(tbName.Key, IncludeExcludeColumnView, targetModelView, False, tableV) Then
                                     For Each columnName As String In tbName.Value
-                                        If TryResolveColumnView(columnName, tableV, columnV) Then
+                                        If TryGetIdentity(columnName, tableV, columnV) Then
                                             AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
                                         End If
                                     Next
@@ -233,13 +233,13 @@ Partial Public Class TemplateEngine
                             For Each tView As TableView In targetModelView.InScopeTables
                                 ' When the named column is missing from a table, that table is
                                 ' skipped. This is not reported as a failure.
-                                If TryResolveColumnView(IncludeExcludeColumnView.ColumnKeyOrName, tView, columnView) Then
+                                If TryGetIdentity(IncludeExcludeColumnView.ColumnKeyOrName, tView, columnView) Then
                                     AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
                                 End If
                             Next
                         End If
                     Else
-                        If TryResolveTableView(IncludeExcludeColumnView.TableKeyOrName, IncludeExcludeColumnView, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(IncludeExcludeColumnView.TableKeyOrName, IncludeExcludeColumnView, targetModelView, True, tableView) Then
                             'Include/exclude all columns in tableview
                             If IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "all" Then
                                 For Each cView As ColumnView In tableView.InScopeColumns
@@ -250,13 +250,13 @@ Partial Public Class TemplateEngine
                                 For Each tbName As KeyValuePair(Of String, HashSet(Of String)) In addedColumns
                                     Dim tableV As TableView = Nothing
                                     Dim columnV As ColumnView = Nothing
-                                    If TryResolveTableView(tbName.Key, IncludeExcludeColumnView, targetModelView, True, tableV) Then
+                                    If TryFindObjectClassIdentity(tbName.Key, IncludeExcludeColumnView, targetModelView, True, tableV) Then
                                         ' This is a reference comparison. Only addedColumns
                                         ' entries that resolve to the same TableView as the item's
                                         ' table are processed.
                                         If tableV Is tableView Then
                                             For Each columnName As String In tbName.Value
-                                                If TryResolveColumnView(columnName, tableV, columnV) Then
+                                                If TryGetIdentity(columnName, tableV, columnV) Then
                                                     AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
                                                 End If
                                             Next
@@ -264,7 +264,7 @@ Partial Public Class TemplateEngine
                                     End If
                                 Next
                             Else
-                                If TryResolveColumnView(IncludeExcludeColumnView.ColumnKeyOrName, tableView, columnView) Then
+                                If TryGetIdentity(IncludeExcludeColumnView.ColumnKeyOrName, tableView, columnView) Then
                                     AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
                                 End If
                             End If
@@ -301,7 +301,7 @@ Partial Public Class TemplateEngine
                                 SetRowViewAppearance(classFilter, tView, commandList)
                             Next
                         Else
-                            If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableResult) Then
+                            If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableResult) Then
                                 applied = True
                                 SetRowViewAppearance(classFilter, tableResult, commandList)
 
@@ -341,7 +341,7 @@ Partial Public Class TemplateEngine
                             If tView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
-                        If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
                             If tableView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
@@ -365,7 +365,7 @@ Partial Public Class TemplateEngine
                             SetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
-                        If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
                             SetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
@@ -388,8 +388,8 @@ Partial Public Class TemplateEngine
                     ' Only items marked as default produce a command. The others are not acted on
                     ' in this section.
                     If AddIdentityToTable.MakeDefaultResolved Then
-                        If TryResolveTableView(AddIdentityToTable.TableKeyOrName, AddIdentityToTable, targetModelView, True, tableView) Then
-                            If TryResolveIdentity(AddIdentityToTable.IdentityKeyOrName, AddIdentityToTable, targetModelView.Model, True, identity) Then
+                        If TryFindObjectClassIdentity(AddIdentityToTable.TableKeyOrName, AddIdentityToTable, targetModelView, True, tableView) Then
+                            If TryGetIdentity(AddIdentityToTable.IdentityKeyOrName, AddIdentityToTable, targetModelView.Model, True, identity) Then
                                 commandList.Add(New SetDefaultTableViewIdentity(tableView, identity))
                             End If
                         End If
@@ -410,11 +410,11 @@ Partial Public Class TemplateEngine
                 For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddIdentityToColumn)()
                     Dim addIdentityToColumn = CType(templateItem, AddIdentityToColumn)
                     If addIdentityToColumn.MakeDefaultResolved Then
-                        If TryResolveTableView(addIdentityToColumn.TableKeyOrName, addIdentityToColumn, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(addIdentityToColumn.TableKeyOrName, addIdentityToColumn, targetModelView, True, tableView) Then
                             ' The column is looked up by ExistingColumnKeyOrName, not by a column
                             ' name in the identity item.
-                            If TryResolveColumnView(addIdentityToColumn.ExistingColumnKeyOrName, tableView, columnView) Then
-                                If TryResolveIdentity(addIdentityToColumn.IdentityKeyOrName, addIdentityToColumn, targetModelView.Model, True, identity) Then
+                            If TryGetIdentity(addIdentityToColumn.ExistingColumnKeyOrName, tableView, columnView) Then
+                                If TryGetIdentity(addIdentityToColumn.IdentityKeyOrName, addIdentityToColumn, targetModelView.Model, True, identity) Then
                                     commandList.Add(New SetDefaultColumnViewIdentity(columnView, identity))
                                 End If
                             End If

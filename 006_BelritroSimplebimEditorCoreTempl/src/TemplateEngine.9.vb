@@ -70,7 +70,7 @@ Partial Public Class TemplateEngine
                     Dim rowDone As Boolean = False
 
                     '*** Try to resolve typeObjects tables ***
-                    If ResolveTableView(requireTableView.TableKeyOrName, requireTableView, targetModelView, False, targetTableView) Then
+                    If TryFindObjectClassIdentity(requireTableView.TableKeyOrName, requireTableView, targetModelView, False, targetTableView) Then
 
                         rowDone = True
 
@@ -107,7 +107,7 @@ Partial Public Class TemplateEngine
                         End Select
 
                         '*** Try to resolve groups ***
-                    ElseIf ResolveGroup(requireTableView.TableKeyOrName, groupsCategoryClass, targetModelView, groupRowView) Then
+                    ElseIf TryGetRowViewGroup(requireTableView.TableKeyOrName, groupsCategoryClass, targetModelView, groupRowView) Then
 
                         rowDone = True
 
@@ -125,7 +125,7 @@ Partial Public Class TemplateEngine
 
                     ' Reported only when the name resolves neither as a table nor as a group.
                     If Not rowDone Then
-                        ReportMappingItemError($"Unknown Object Class or Group: {requireTableView.TableKeyOrName}", requireTableView)
+                        ReportAppError($"Unknown Object Class or Group: {requireTableView.TableKeyOrName}", requireTableView)
                     End If
 
                 Next
@@ -164,7 +164,7 @@ Partial Public Class TemplateEngine
                             Next
                         Else
                             For Each targetTableView In targetModelView.InScopeTables
-                                If ResolveColumnView(requireColumnView.ColumnKeyOrName, targetTableView, targetColumnView) Then
+                                If TryGetIdentity(requireColumnView.ColumnKeyOrName, targetTableView, targetColumnView) Then
                                     Select Case requireColumnView.RequireResolved
                                         Case True
                                             Dim addCommand As New AddColumnViewClassification(targetColumnView, requiredClass)
@@ -183,7 +183,7 @@ Partial Public Class TemplateEngine
 
 
                         '*** Try to resolve tables ***
-                        If ResolveTableView(requireColumnView.TableKeyOrName, requireColumnView, targetModelView, False, targetTableView) Then
+                        If TryFindObjectClassIdentity(requireColumnView.TableKeyOrName, requireColumnView, targetModelView, False, targetTableView) Then
                             rowDone = True
                             ' Only included columns that belong to the resolved table are
                             ' affected.
@@ -201,7 +201,7 @@ Partial Public Class TemplateEngine
                                     End If
                                 Next
                             Else
-                                If ResolveColumnView(requireColumnView.ColumnKeyOrName, targetTableView, targetColumnView) Then
+                                If TryGetIdentity(requireColumnView.ColumnKeyOrName, targetTableView, targetColumnView) Then
                                     Select Case requireColumnView.RequireResolved
                                         Case True
                                             Dim addCommand As New AddColumnViewClassification(targetColumnView, requiredClass)
@@ -218,13 +218,13 @@ Partial Public Class TemplateEngine
                             rowDone = True
 
                             Dim targetIdentity As IdentityBase = Nothing
-                            If ResolveIdentity(requireColumnView.ColumnKeyOrName, requireColumnView, targetModelView.Model, True, targetIdentity) Then
+                            If TryGetIdentity(requireColumnView.ColumnKeyOrName, requireColumnView, targetModelView.Model, True, targetIdentity) Then
                                 '*** Set value ****
                                 valuesTableWrapper.SetRow(targetRowGroupCategory, targetIdentity.SourceKey, requireColumnView.Target, targetModelView)
                             End If
 
                             '*** Try to resolve groups ***
-                        ElseIf ResolveGroup(requireColumnView.TableKeyOrName, groupsCategoryClass, targetModelView, groupRowView) Then
+                        ElseIf TryGetRowViewGroup(requireColumnView.TableKeyOrName, groupsCategoryClass, targetModelView, groupRowView) Then
                             rowDone = True
 
                             ' For Properties, the identity must resolve for every applicable
@@ -233,8 +233,8 @@ Partial Public Class TemplateEngine
                             If requireColumnView.Target = ValidationTarget.Properties Then
 
                                 Dim targetIdentity As IdentityBase = Nothing
-                                If Not ResolveIdentityForRowGroup(targetModelView, requireColumnView.ColumnKeyOrName, groupRowView, targetIdentity) Then
-                                    ReportMappingItemError($"Invalid Property for required object properties. A property with the name or identity key {requireColumnView.ColumnKeyOrName} was not found for all applicable object classes in the group {requireColumnView.TableKeyOrName}", requireColumnView)
+                                If Not TryGetIdentity(targetModelView, requireColumnView.ColumnKeyOrName, groupRowView, targetIdentity) Then
+                                    ReportAppError($"Invalid Property for required object properties. A property with the name or identity key {requireColumnView.ColumnKeyOrName} was not found for all applicable object classes in the group {requireColumnView.TableKeyOrName}", requireColumnView)
                                 Else
                                     '*** Set value ****
                                     valuesTableWrapper.SetRow(groupRowView, targetIdentity.SourceKey, requireColumnView.Target)
@@ -242,7 +242,7 @@ Partial Public Class TemplateEngine
 
                             Else
                                 Dim targetIdentity As IdentityBase = Nothing
-                                If ResolveIdentity(requireColumnView.ColumnKeyOrName, requireColumnView, targetModelView.Model, True, targetIdentity) Then
+                                If TryGetIdentity(requireColumnView.ColumnKeyOrName, requireColumnView, targetModelView.Model, True, targetIdentity) Then
                                     '*** Set value ****
                                     valuesTableWrapper.SetRow(groupRowView, targetIdentity.SourceKey, requireColumnView.Target)
                                 End If
@@ -253,7 +253,7 @@ Partial Public Class TemplateEngine
                         ' table or group resolves, rowDone is True even if the column or property
                         ' does not.
                         If Not rowDone Then
-                            ReportMappingItemError($"Unknown Object Class or Group: {requireColumnView.TableKeyOrName}", requireColumnView)
+                            ReportAppError($"Unknown Object Class or Group: {requireColumnView.TableKeyOrName}", requireColumnView)
                         End If
 
                     End If
@@ -278,13 +278,13 @@ Partial Public Class TemplateEngine
                     Dim rowDone As Boolean = False
 
                     '*** Try to resolve tables ***
-                    If ResolveTableView(stringRule.TableKeyOrName, stringRule, targetModelView, False, targetTableView) Then
+                    If TryFindObjectClassIdentity(stringRule.TableKeyOrName, stringRule, targetModelView, False, targetTableView) Then
                         rowDone = True
-                        If ResolveColumnView(stringRule.ColumnKeyOrName, targetTableView, targetColumnView) Then
+                        If TryGetIdentity(stringRule.ColumnKeyOrName, targetTableView, targetColumnView) Then
                             ' Text rules apply only to StringCellContent columns. Any other column
                             ' type is reported and skipped.
                             If targetColumnView.ColumnType <> ColumnType.StringCellContent Then
-                                ReportMappingItemError($"Text rules can only be set for text properties. The type of property {targetColumnView.Name} is {targetColumnView.ColumnType}", stringRule)
+                                ReportAppError($"Text rules can only be set for text properties. The type of property {targetColumnView.Name} is {targetColumnView.ColumnType}", stringRule)
                             Else
                                 ' A uniqueness rule stores no operator and no values list. Those
                                 ' settings are read only for non-unique rules.
@@ -297,12 +297,12 @@ Partial Public Class TemplateEngine
                         End If
 
                         '*** Try to resolve groups ***
-                    ElseIf ResolveGroup(stringRule.TableKeyOrName, groupsCategoryClass, targetModelView, groupRowView) Then
+                    ElseIf TryGetRowViewGroup(stringRule.TableKeyOrName, groupsCategoryClass, targetModelView, groupRowView) Then
                         rowDone = True
 
                         Dim targetIdentity As IdentityBase = Nothing
-                        If Not ResolveIdentityForRowGroup(targetModelView, stringRule.ColumnKeyOrName, groupRowView, targetIdentity) Then
-                            ReportMappingItemError($"Invalid Property for text property value rule. A property with the name or identity key {stringRule.ColumnKeyOrName} was not found for all applicable object classes in the group {stringRule.TableKeyOrName}", stringRule)
+                        If Not TryGetIdentity(targetModelView, stringRule.ColumnKeyOrName, groupRowView, targetIdentity) Then
+                            ReportAppError($"Invalid Property for text property value rule. A property with the name or identity key {stringRule.ColumnKeyOrName} was not found for all applicable object classes in the group {stringRule.TableKeyOrName}", stringRule)
                         Else
                             If stringRule.MustHaveUniqueValues Then
                                 valuesTableWrapper.SetRow(groupRowView, targetIdentity.SourceKey, ValuesType.StringOperators, stringRule.CaseSensitiveResolved, stringRule.AllowEmptyValuesResolved, stringRule.Target)
@@ -314,7 +314,7 @@ Partial Public Class TemplateEngine
                     End If
 
                     If Not rowDone Then
-                        ReportMappingItemError($"Unknown Object Class or Group: {stringRule.TableKeyOrName}", stringRule)
+                        ReportAppError($"Unknown Object Class or Group: {stringRule.TableKeyOrName}", stringRule)
                     End If
 
                 Next
@@ -367,9 +367,9 @@ Partial Public Class TemplateEngine
             Dim done As Boolean = False
 
             '*** Try to resolve classified tables ***
-            If ResolveTable(trimRule.TableKeyOrName, trimRule, targetModelView.Model, False, targetTable) Then
+            If TryFindObjectClassIdentity(trimRule.TableKeyOrName, trimRule, targetModelView.Model, False, targetTable) Then
                 done = True
-                If ResolveIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
+                If TryGetIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
                     ' Each trim value becomes its own command that replaces the match with
                     ' String.Empty. For example, two trim values on a group spanning three
                     ' applicable tables give six commands.
@@ -380,14 +380,14 @@ Partial Public Class TemplateEngine
                 End If
 
                 '*** Try to resolve an tables or groups ***
-            ElseIf ResolveGroupOrFilterInAnyTable(trimRule.TableKeyOrName, True, units, targetModelView, rowGroup, isMarked) Then
+            ElseIf TryGetGroupInScope(trimRule.TableKeyOrName, True, units, targetModelView, rowGroup, isMarked) Then
                 done = True
 
                 ' An empty group still counts as resolved, so it adds no commands and reports no
                 ' error.
                 If rowGroup.Rows.Count > 0 Then
                     For Each targetTable In rowGroup.Rows.GetApplicableTables
-                        If ResolveIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
+                        If TryGetIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
                             For Each trimValue As String In trimRule.TrimValues
                                 Dim command As New ReplaceCellValuesString(targetTable, rowGroup.Rows, targetIdentity, trimRule.TrimStringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceStringOperatorResolved, String.Empty, True)
                                 modelCommands.Add(command)
@@ -404,7 +404,7 @@ Partial Public Class TemplateEngine
             End If
 
             If Not done Then
-                ReportMappingItemError($"Unknown Object Class or Group: {trimRule.TableKeyOrName}", trimRule)
+                ReportAppError($"Unknown Object Class or Group: {trimRule.TableKeyOrName}", trimRule)
             End If
 
         End If
@@ -430,12 +430,12 @@ Partial Public Class TemplateEngine
             Dim done As Boolean = False
 
             '*** Try to resolve classified tables ***
-            If ResolveTable(findReplaceRule.TargetKeyOrName, findReplaceRule, targetModelView.Model, False, targetTable) Then
+            If TryFindObjectClassIdentity(findReplaceRule.TargetKeyOrName, findReplaceRule, targetModelView.Model, False, targetTable) Then
                 done = True
                 ' Unlike the trim rule, a resolved table with no rows gets no commands. It still
                 ' counts as resolved, so no error is reported.
                 If targetTable.Rows.Count > 0 Then
-                    If ResolveIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
+                    If TryGetIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
                         For Each findValue As String In findReplaceRule.FindValues
                             Dim command As New ReplaceCellValuesString(targetTable, targetIdentity, findReplaceRule.FindStringOperatorResolved, findReplaceRule.FindCaseSensitiveResolved, findValue, findReplaceRule.ReplaceStringOperatorResolved, findReplaceRule.ReplaceValue, True)
                             modelCommands.Add(command)
@@ -444,12 +444,12 @@ Partial Public Class TemplateEngine
                 End If
 
                 '*** Try to resolve an tables or groups ***
-            ElseIf ResolveGroupOrFilterInAnyTable(findReplaceRule.TargetKeyOrName, True, units, targetModelView, rowGroup, isMarked) Then
+            ElseIf TryGetGroupInScope(findReplaceRule.TargetKeyOrName, True, units, targetModelView, rowGroup, isMarked) Then
                 done = True
 
                 If rowGroup.Rows.Count > 0 Then
                     For Each targetTable In rowGroup.Rows.GetApplicableTables
-                        If ResolveIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
+                        If TryGetIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
                             For Each findValue As String In findReplaceRule.FindValues
                                 ' Here the command is limited to the group's rows within each
                                 ' applicable table, not the whole table.
@@ -466,7 +466,7 @@ Partial Public Class TemplateEngine
             End If
 
             If Not done Then
-                ReportMappingItemError($"Unknown Object Class or Group: {findReplaceRule.TargetKeyOrName}", findReplaceRule)
+                ReportAppError($"Unknown Object Class or Group: {findReplaceRule.TargetKeyOrName}", findReplaceRule)
             End If
 
 

@@ -178,9 +178,9 @@ Partial Public Class TemplateEngine
 
             ' Template values are converted to the unit of the Coordinates column so they can
             ' be combined with stored coordinates. Axes without a value stay 0.
-            If pTemplateItem.HasX Then _locationMoveResolvedX = ConvertToColumnUnit(New Nullable(Of Double)(pTemplateItem.XResolved), _columnCoordinates, pUnitsByType).Value
-            If pTemplateItem.HasY Then _locationMoveResolvedY = ConvertToColumnUnit(New Nullable(Of Double)(pTemplateItem.YResolved), _columnCoordinates, pUnitsByType).Value
-            If pTemplateItem.HasZ Then _locationMoveResolvedZ = ConvertToColumnUnit(New Nullable(Of Double)(pTemplateItem.ZResolved), _columnCoordinates, pUnitsByType).Value
+            If pTemplateItem.HasX Then _locationMoveResolvedX = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.XResolved), _columnCoordinates, pUnitsByType).Value
+            If pTemplateItem.HasY Then _locationMoveResolvedY = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.YResolved), _columnCoordinates, pUnitsByType).Value
+            If pTemplateItem.HasZ Then _locationMoveResolvedZ = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.ZResolved), _columnCoordinates, pUnitsByType).Value
 
             ' A move always creates a new IfcCartesianPoint row. Without a move, the existing
             ' point row is shared by the new placement.
@@ -333,9 +333,9 @@ Partial Public Class TemplateEngine
         ' Nothing in gives Nothing out. As used here, elements 12..14 hold the translation,
         ' and 0..2, 4..6 and 8..10 hold the three axes.
         If pActorMatrix4 IsNot Nothing Then
-            If pTemplateItem.HasX Then _locationMoveResolvedX = ConvertToLengthUnit(New Nullable(Of Double)(pTemplateItem.XResolved), _lengthUnit, pUnitsByType).Value
-            If pTemplateItem.HasY Then _locationMoveResolvedY = ConvertToLengthUnit(New Nullable(Of Double)(pTemplateItem.YResolved), _lengthUnit, pUnitsByType).Value
-            If pTemplateItem.HasZ Then _locationMoveResolvedZ = ConvertToLengthUnit(New Nullable(Of Double)(pTemplateItem.ZResolved), _lengthUnit, pUnitsByType).Value
+            If pTemplateItem.HasX Then _locationMoveResolvedX = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.XResolved), _lengthUnit, pUnitsByType).Value
+            If pTemplateItem.HasY Then _locationMoveResolvedY = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.YResolved), _lengthUnit, pUnitsByType).Value
+            If pTemplateItem.HasZ Then _locationMoveResolvedZ = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.ZResolved), _lengthUnit, pUnitsByType).Value
 
             If pTemplateItem.HasMove() Then
                 ' Absolute: the translation is the target minus the actor's current position.

@@ -187,12 +187,12 @@ Partial Public Class TemplateEngine
                     ' A cached entry is reused only while the file's MD5 still matches the
                     ' stored hash. Any change to the content forces a full re-parse.
                     If Common.Tools.GetMD5(fi.FullName, False) <> loadedTemplate.Md5Hash Then
-                        loadedTemplate = GetTemplateInfoFromFile(fi.FullName)
+                        loadedTemplate = GetTemplateInfo(fi.FullName)
                     Else
                         wasLoadedFromCache = True
                     End If
                 Else
-                    loadedTemplate = GetTemplateInfoFromFile(fi.FullName)
+                    loadedTemplate = GetTemplateInfo(fi.FullName)
                 End If
                 If loadedTemplate IsNot Nothing Then
                     Dim existingTemplate As TemplateInfo = Nothing
@@ -260,7 +260,7 @@ Partial Public Class TemplateEngine
                 ' A template of Nothing means it has not been parsed yet, so it is read from
                 ' the path here.
                 If template Is Nothing Then
-                    template = GetTemplateInfoFromFile(path)
+                    template = GetTemplateInfo(path)
                 End If
                 If template Is Nothing Then
                     Application.ReportWarning($"Failed to load template: {path}")

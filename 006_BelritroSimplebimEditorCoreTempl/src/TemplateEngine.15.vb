@@ -238,11 +238,11 @@ Partial Public Class TemplateEngine
             ' still applied.
             Select Case includeExclude
                 Case LogicalType.Add
-                    ReplaceIdentities(identityKeyToReplace, identityKeyToExclude, identityKeyToSet, productionRowViews, commands)
+                    ReplaceRowViewClassification(identityKeyToReplace, identityKeyToExclude, identityKeyToSet, productionRowViews, commands)
                 Case LogicalType.Remove
-                    ReplaceIdentities(identityKeyToExclude, identityKeyToReplace, identityKeyToSet, productionRowViews, commands)
+                    ReplaceRowViewClassification(identityKeyToExclude, identityKeyToReplace, identityKeyToSet, productionRowViews, commands)
                 Case LogicalType.Override
-                    ReplaceIdentities(identityKeyToSet, identityKeyToReplace, identityKeyToExclude, productionRowViews, commands)
+                    ReplaceRowViewClassification(identityKeyToSet, identityKeyToReplace, identityKeyToExclude, productionRowViews, commands)
             End Select
             ' The colour command is added after the identity commands, on the same filtered
             ' rows.

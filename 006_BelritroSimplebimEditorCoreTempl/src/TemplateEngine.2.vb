@@ -227,7 +227,7 @@ Partial Public Class TemplateEngine
             If (Archive.TryCreate(fullPath, True, password, errorMsg, templateArchive)) Then
                If (TryGetArchiveWorkbook(templateArchive, templateWorkbook)) Then
                   ' Extract the template information from the workbook.
-                  info = ExcelEngine.ExtractTemplateInfo(templateWorkbook, fullPath, Nothing, False)
+                  info = ExcelEngine.LoadTemplateInfoFromExcelFile(templateWorkbook, fullPath, Nothing, False)
                End If
                ' The archive is closed whether or not a workbook entry was found in it.
                UserTemplateEngine.CloseArchive(templateArchive)

@@ -271,7 +271,7 @@ Partial Public Class TemplateEngine
 			m_Sections = New List(Of TemplateSectionBase)
 			m_SubstitutionLists = New Dictionary(Of String, List(Of String))
 
-			XmlEngine.LoadItemsFromFile(fileName, m_Items)
+			XmlEngine.ReadTemplateItemsFromXMLFile(fileName, m_Items)
 
 			' DefineGroup items are copied out so that group creation can reach them apart from
 			' the other items.

@@ -46,7 +46,7 @@ Partial Public Class TemplateEngine
                 If TryFindObjectClassIdentity(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryGetIdentity(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
                     ' Columns added by the template are always included, whatever the
                     ' Include/Exclude Property section says about them later.
-                    AddOrRemoveColumn(LogicalType.Include, includedC, excludedC, columnView, commandList, includedColumnViews)
+                    AddClassificationToColumn(LogicalType.Include, includedC, excludedC, columnView, commandList, includedColumnViews)
                 End If
             Next
 
@@ -153,7 +153,7 @@ Partial Public Class TemplateEngine
 
                     'Include/Exclude rows
                     For Each tView As TableView In filteredinTableViews
-                        IncludeExcludeRowViewsBasedOnText(rowFilter, tView, includedC, excludedC,
+                        IncludeExcludeRowViewsBasedOnStringValues(rowFilter, tView, includedC, excludedC,
                                                           notdecidedC, incEngine, rowFilter.HasColor,
                                                           rowFilter.Color, commandList)
                     Next
@@ -188,7 +188,7 @@ Partial Public Class TemplateEngine
 
                     'Include/Exclude rows
                     For Each tView As TableView In filteredinTableViews
-                        IncldueExcludeRowViewsBasedOnBoolean(cFilter, tView, includedC, excludedC, notdecidedC,
+                        IncludeExcludeRowViewsBasedOnBooleanValues(cFilter, tView, includedC, excludedC, notdecidedC,
                                                              incEngine, commandList)
                     Next
                 Next
@@ -212,7 +212,7 @@ Partial Public Class TemplateEngine
                             'include exclude all columns in all included tableviews
                             For Each tView As TableView In targetModelView.InScopeTables
                                 For Each cView As ColumnView In tView.InScopeColumns
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
                                 Next
                             Next
                         ElseIf IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "added" Then
@@ -223,7 +223,7 @@ Partial Public Class TemplateEngine
                                 If TryFindObjectClassIdentity(tbName.Key, IncludeExcludeColumnView, targetModelView, False, tableV) Then
                                     For Each columnName As String In tbName.Value
                                         If TryGetIdentity(columnName, tableV, columnV) Then
-                                            AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
+                                            AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
                                         End If
                                     Next
                                 End If
@@ -234,7 +234,7 @@ Partial Public Class TemplateEngine
                                 ' When the named column is missing from a table, that table is
                                 ' skipped. This is not reported as a failure.
                                 If TryGetIdentity(IncludeExcludeColumnView.ColumnKeyOrName, tView, columnView) Then
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
                                 End If
                             Next
                         End If
@@ -243,7 +243,7 @@ Partial Public Class TemplateEngine
                             'Include/exclude all columns in tableview
                             If IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "all" Then
                                 For Each cView As ColumnView In tableView.InScopeColumns
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
                                 Next
                             ElseIf IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "added" Then
                                 'Include/exclude added columns --> these should be included 
@@ -257,7 +257,7 @@ Partial Public Class TemplateEngine
                                         If tableV Is tableView Then
                                             For Each columnName As String In tbName.Value
                                                 If TryGetIdentity(columnName, tableV, columnV) Then
-                                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
+                                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
                                                 End If
                                             Next
                                         End If
@@ -265,7 +265,7 @@ Partial Public Class TemplateEngine
                                 Next
                             Else
                                 If TryGetIdentity(IncludeExcludeColumnView.ColumnKeyOrName, tableView, columnView) Then
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
                                 End If
                             End If
                         End If

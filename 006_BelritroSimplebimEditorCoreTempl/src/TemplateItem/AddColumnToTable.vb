@@ -8,7 +8,7 @@ Public Class AddColumnToTable
   Public Property ColumnType As String
   Public ReadOnly Property ColumnTypeResolved As Columns.ColumnType
     Get
-      Return TemplateEngine.B53K82YhdD(Me.ColumnType)
+      Return TemplateEngine.ParseColumnType(Me.ColumnType)
     End Get
   End Property
   Public Property ColumnAggregationType As String
@@ -35,7 +35,7 @@ Public Class AddColumnToTable
   Public Property ColumnUnitType As String
   Public ReadOnly Property ColumnUnitTypeResolved As Developer.Core.Units.UnitType
     Get
-      Return TemplateEngine.xZAKn4vs8K(Me.ColumnUnitType)
+      Return TemplateEngine.GetUnitTypeFromString(Me.ColumnUnitType)
     End Get
   End Property
   Public Property ColumnUnitSymbol As String

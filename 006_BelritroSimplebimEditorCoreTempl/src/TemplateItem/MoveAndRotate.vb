@@ -35,7 +35,7 @@ Namespace TemplateItem
             Get
                 ' Passes 0.0 as the fallback value for the X text; the same pattern applies to Y
                 ' and Z.
-                Return TemplateEngine.GetDoubleFromValue(_x, 0.0).Value
+                Return TemplateEngine.ParseNullableDouble(_x, 0.0).Value
             End Get
         End Property
 
@@ -53,7 +53,7 @@ Namespace TemplateItem
 
         Public ReadOnly Property YResolved As Double
             Get
-                Return TemplateEngine.GetDoubleFromValue(_y, 0.0).Value
+                Return TemplateEngine.ParseNullableDouble(_y, 0.0).Value
             End Get
         End Property
 
@@ -71,7 +71,7 @@ Namespace TemplateItem
 
         Public ReadOnly Property ZResolved As Double
             Get
-                Return TemplateEngine.GetDoubleFromValue(_z, 0.0).Value
+                Return TemplateEngine.ParseNullableDouble(_z, 0.0).Value
             End Get
         End Property
 
@@ -93,7 +93,7 @@ Namespace TemplateItem
         Public ReadOnly Property RotationResolved As Double
             Get
                 '-- Returns rotation and keeps track of added rotations
-                Return ((TemplateEngine.GetDoubleFromValue(_r, 0.0).Value + _rFactor) Mod 360)
+                Return ((TemplateEngine.ParseNullableDouble(_r, 0.0).Value + _rFactor) Mod 360)
             End Get
         End Property
 
@@ -102,7 +102,7 @@ Namespace TemplateItem
         Public ReadOnly Property RotationResolvedChange As Double
             Get
                 '-- Returns rotation and keeps track of added rotations
-                Return ((TemplateEngine.GetDoubleFromValue(_r, 0.0).Value - _rFactor) Mod 360)
+                Return ((TemplateEngine.ParseNullableDouble(_r, 0.0).Value - _rFactor) Mod 360)
             End Get
         End Property
 

@@ -1031,10 +1031,10 @@ Namespace Xml
                         ' type.
                         If propertyColumnType = ColumnType.Unknown Then
                             ' Get the unit type for the property
-                            ifcPropertyType = TemplateEngine.GetIfcTypeFromUnitType(TemplateEngine.GetUnitTypeFromXmlTypeString(propertyType))
+                            ifcPropertyType = TemplateEngine.GetIfcClassFromUnitType(TemplateEngine.GetUnitTypeFromXmlTypeString(propertyType))
                         Else
                             'Get column type
-                            ifcPropertyType = TemplateEngine.GetIfcTypeFromColumnType(propertyColumnType)
+                            ifcPropertyType = TemplateEngine.ColumnTypeToIfcTypeName(propertyColumnType)
                         End If
 
                         'All information required are defined to define a name from the information available

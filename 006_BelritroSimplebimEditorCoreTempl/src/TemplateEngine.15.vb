@@ -11,7 +11,6 @@ Imports Belritro.Simplebim.Editor.Core.Template.TemplateItem
 
 Partial Public Class TemplateEngine
 
-    Private items As List(Of TemplateItemBase)
     Private ReadOnly m_IsReadOnly As Boolean
 
     Private Sub SetParentGroup(group As RowGroupBase, parentGroupName As String, parentGroupSourceKey As String, targetModel As Model)
@@ -140,7 +139,7 @@ Partial Public Class TemplateEngine
     ''' </summary>
     Public ReadOnly Property HasCubeItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is CubeItemBase Then Return True
             Next
             Return False
@@ -148,7 +147,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelSchemaItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ModelSchemaItemBase Then Return True
             Next
             Return False
@@ -156,7 +155,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelDataItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ModelDataItemBase Then Return True
             Next
             Return False
@@ -164,7 +163,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelViewItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ModelViewItemBase Then Return True
                 ' Some cube items still need a model view: identities made default on a table
                 ' or column, and every added column.
@@ -175,7 +174,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelDataValidationItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ValidationItemBase Then Return True
             Next
             Return False

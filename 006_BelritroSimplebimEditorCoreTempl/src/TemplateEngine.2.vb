@@ -13,7 +13,7 @@ Partial Public Class TemplateEngine
 
    Private Shared _monitorUserTemplates As Boolean
    Friend WithEvents fw As FileSystemWatcher
-   Private Shared ReadOnly _templateLock As Object
+   Private Shared ReadOnly _templateLock As Object = New Object
 
    Public Event TemplateChanged As TemplateChangedEventHandler
    Public Event TemplateDeleted As TemplateDeletedEventHandler

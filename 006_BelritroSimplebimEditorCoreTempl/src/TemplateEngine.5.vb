@@ -10,7 +10,6 @@ Imports Belritro.Simplebim.Editor.Core.Template.TemplateItem
 
 Partial Public Class TemplateEngine
 
-	Private _templateItems As List(Of TemplateItemBase)
 	Private _copyrightInfo As CopyrightInfo
 
 #Region "Resolve Units Of Model And Template And Generate TransformationTable"
@@ -22,7 +21,7 @@ Partial Public Class TemplateEngine
 		Dim modelUnits = New Dictionary(Of UnitType, UnitDefinitionBase)
 		Try
 			Application.StartReportGroup("Resolving model units")
-			For Each templateItem In _templateItems
+			For Each templateItem In m_Items
 				If Not templateItem.IsValid Then Continue For
 				Dim unit As UnitDefinitionBase = Nothing
 				If TypeOf templateItem Is SetUnits Then
@@ -63,7 +62,7 @@ Partial Public Class TemplateEngine
 		Dim templateUnits = New Dictionary(Of UnitType, UnitDefinitionBase)
 		Application.StartReportGroup("Resolving template units")
 		Try
-			For Each templateItem In _templateItems
+			For Each templateItem In m_Items
 				If Not templateItem.IsValid Then Continue For
 				Dim unit As UnitDefinitionBase = Nothing
 				If TypeOf templateItem Is SetUnits Then
@@ -90,7 +89,7 @@ Partial Public Class TemplateEngine
 
 	Private Function GetValidTemplateItems(Of T As TemplateItemBase)() As List(Of TemplateItemBase)
 		Dim result = New List(Of TemplateItemBase)
-		For Each templateItem In _templateItems
+		For Each templateItem In m_Items
 			If TypeOf templateItem Is T _
 				AndAlso templateItem.IsValid AndAlso Not templateItem.IsAlreadyHandled Then
 				result.Add(templateItem)
@@ -117,7 +116,7 @@ Partial Public Class TemplateEngine
 			' The Try wraps the whole loop, so the first failing configuration item stops the
 			' remaining ones in this group.
 			Try
-				For Each templateItem In _templateItems
+				For Each templateItem In m_Items
 					If Not templateItem.IsValid Then Continue For
 					If TypeOf templateItem Is ApplicationConfiguration Then
 						Dim configItem = DirectCast(templateItem, ApplicationConfiguration)
@@ -132,7 +131,7 @@ Partial Public Class TemplateEngine
 			itemLabel = "Model Author and License"
 			Application.StartReportGroup($"Applying template section - {sectionLabel} / {itemLabel}")
 			Try
-				For Each templateItem In _templateItems
+				For Each templateItem In m_Items
 					If Not templateItem.IsValid Then Continue For
 					If TypeOf templateItem Is ModelAuthor Then
 						Dim authorItem = DirectCast(templateItem, ModelAuthor)
@@ -191,7 +190,7 @@ Partial Public Class TemplateEngine
 			itemLabel = "IFC Export Settings"
 			Application.StartReportGroup($"Applying template section - {sectionLabel} / {itemLabel}")
 			Try
-				For Each templateItem In _templateItems
+				For Each templateItem In m_Items
 					If Not CascadeIsValid(templateItem) Then Continue For
 					If TypeOf templateItem Is IfcFileMark Then
 						SetIfcExportFileMark(DirectCast(templateItem, IfcFileMark).Value)

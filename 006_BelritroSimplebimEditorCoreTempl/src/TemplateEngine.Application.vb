@@ -13,7 +13,6 @@ Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports System.Drawing
 
 Partial Public Class TemplateEngine
-    Private m4GKRanSTl As List(Of TemplateItem.TemplateItemBase)
 
     ''' <summary>
     ''' Queues one SetActor3DTransformationMatrix command per actor of the row instead of
@@ -562,7 +561,7 @@ Partial Public Class TemplateEngine
 
         ' The classification tables are added before the ClassificationSystems helper is built
         ' on the model, and both exist before this loop.
-        For Each _item As TemplateItem.TemplateItemBase In Me.m4GKRanSTl
+        For Each _item As TemplateItem.TemplateItemBase In Me.m_Items
             If TypeOf _item Is TemplateItem.AddClassificationSystem Then
                 Dim _classificationSystem As TemplateItem.AddClassificationSystem = CType(_item, TemplateItem.AddClassificationSystem)
                 If Not DirectCast(_classificationSystem, TemplateItem.ITemplateItemWithSequence).Ignored Then

@@ -50,7 +50,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
             Dim hasTable As Boolean = TryGetColumnIdentity(item.SetColumnKeyOrName, item, table, True, setIdentity)
             Dim hasTargetColumn As Boolean
             If hasTable Then
-                hasTargetColumn = Me.TryGetTargetColumn(table, setIdentity, item, setColumn)
+                hasTargetColumn = Me.TryFindColumn(table, setIdentity, item, setColumn)
             End If
 
             If hasTargetColumn Then
@@ -228,7 +228,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
 
                 For Each setColumnItem In item.SetColumns
 
-                    Me.SetGroupCellValue(group, setColumnItem.ColumnKeyOrName, setColumnItem.ColumnValues(index), item, commands, unitDefinitions, modelView)
+                    Me.SetRowGroupPropertyValue(group, setColumnItem.ColumnKeyOrName, setColumnItem.ColumnValues(index), item, commands, unitDefinitions, modelView)
                 Next
             End If
 
@@ -475,7 +475,7 @@ Private Sub RunMoveAndRotate(item As TemplateItem.MoveAndRotate, commands As Lis
 
                 ' The adjustment is built from the actor's current matrix, so each site actor
                 ' can get its own adjustment.
-                adjustedMatrix = Me.CreateMoveAndRotateMatrix(actor_M, item, model, unitDefinitions)
+                adjustedMatrix = Me.GetMoveAndRotateMatrix(actor_M, item, model, unitDefinitions)
 
                 ' Matrix products do not commute. The adjustment is the left operand and the
                 ' existing placement the right one. Swapping them changes where the site ends
@@ -507,13 +507,13 @@ Private Sub RunMoveAndRotate(item As TemplateItem.MoveAndRotate, commands As Lis
 
                             ' Openings of a row are handled before the row itself, sharing the
                             ' same dictionary and transform.
-                            TransformRowActors(commands, model, appliedTransform, TransAndOpenings, openingRow)
+                            AddActorTransformationCommands(commands, model, appliedTransform, TransAndOpenings, openingRow)
                         Next
                     End If
 
                     ' Contained rows get only the adjustment, not the product, because their
                     ' placements are relative to the site.
-                    TransformRowActors(commands, model, appliedTransform, TransAndOpenings, cRow)
+                    AddActorTransformationCommands(commands, model, appliedTransform, TransAndOpenings, cRow)
                 Next
             Next
         End If

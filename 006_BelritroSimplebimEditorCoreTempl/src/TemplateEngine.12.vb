@@ -192,7 +192,7 @@ Partial Public Class TemplateEngine
                 If Me.TryGetGroupInScope(item.TargetKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     ' Cell values are skipped for temporary groups, like metadata.
                     If isTemporaryGroup = False Then
-                        SetCellValuesInGroup(rowGroup, item.SetColumnKeyOrName, item.SetValue, item, modelCommands, unitDefinitions, modelView)
+                        SetRowGroupPropertyValue(rowGroup, item.SetColumnKeyOrName, item.SetValue, item, modelCommands, unitDefinitions, modelView)
                     End If
                 End If
             End If

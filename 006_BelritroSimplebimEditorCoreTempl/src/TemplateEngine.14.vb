@@ -643,7 +643,7 @@ Partial Public Class TemplateEngine
             Return Nothing
         Else
             ' Basic properties are set only on a group that will be returned.
-            SetBasicPropertiesForRowGroup(_rg, e.ParentGroup, String.Empty, mv.Model)
+            SetParentGroup(_rg, e.ParentGroup, String.Empty, mv.Model)
             ' When no part set the rule directly, the combined And or Or branch becomes the rule.
             If Not _rg.HasRule Then
                 _rg.Rule = _rowQueryBranch

@@ -88,7 +88,7 @@ Partial Public Class TemplateEngine
                             If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableView) Then
                                 applied = True
                                 filteredinTableViews.Add(tableView)
-                            ElseIf TryResolveRowGroup(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
+                            ElseIf TryGetRowViewGroupByNameInModelGroupCache(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
                                 ' A group that resolves counts as applied even when it has no
                                 ' in-scope rows, so no warning is reported for an empty group.
                                 applied = True
@@ -305,7 +305,7 @@ Partial Public Class TemplateEngine
                                 applied = True
                                 SetRowViewAppearance(classFilter, tableResult, commandList)
 
-                            ElseIf TryResolveRowGroup(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
+                            ElseIf TryGetRowViewGroupByNameInModelGroupCache(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
                                 applied = True
                                 Dim rows = rowGroup.InScopeRows
                                 ' An empty group is skipped, but it still counts as applied, so no

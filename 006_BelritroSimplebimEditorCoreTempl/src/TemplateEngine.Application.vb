@@ -13,7 +13,6 @@ Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports System.Drawing
 
 Partial Public Class TemplateEngine
-    Private m4GKRanSTl As List(Of TemplateItem.TemplateItemBase)
 
     ''' <summary>
     ''' Queues one SetActor3DTransformationMatrix command per actor of the row instead of
@@ -178,9 +177,9 @@ Partial Public Class TemplateEngine
 
             ' Template values are converted to the unit of the Coordinates column so they can
             ' be combined with stored coordinates. Axes without a value stay 0.
-            If pTemplateItem.HasX Then _locationMoveResolvedX = ConvertToColumnUnit(New Nullable(Of Double)(pTemplateItem.XResolved), _columnCoordinates, pUnitsByType).Value
-            If pTemplateItem.HasY Then _locationMoveResolvedY = ConvertToColumnUnit(New Nullable(Of Double)(pTemplateItem.YResolved), _columnCoordinates, pUnitsByType).Value
-            If pTemplateItem.HasZ Then _locationMoveResolvedZ = ConvertToColumnUnit(New Nullable(Of Double)(pTemplateItem.ZResolved), _columnCoordinates, pUnitsByType).Value
+            If pTemplateItem.HasX Then _locationMoveResolvedX = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.XResolved), _columnCoordinates, pUnitsByType).Value
+            If pTemplateItem.HasY Then _locationMoveResolvedY = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.YResolved), _columnCoordinates, pUnitsByType).Value
+            If pTemplateItem.HasZ Then _locationMoveResolvedZ = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.ZResolved), _columnCoordinates, pUnitsByType).Value
 
             ' A move always creates a new IfcCartesianPoint row. Without a move, the existing
             ' point row is shared by the new placement.
@@ -333,9 +332,9 @@ Partial Public Class TemplateEngine
         ' Nothing in gives Nothing out. As used here, elements 12..14 hold the translation,
         ' and 0..2, 4..6 and 8..10 hold the three axes.
         If pActorMatrix4 IsNot Nothing Then
-            If pTemplateItem.HasX Then _locationMoveResolvedX = ConvertToLengthUnit(New Nullable(Of Double)(pTemplateItem.XResolved), _lengthUnit, pUnitsByType).Value
-            If pTemplateItem.HasY Then _locationMoveResolvedY = ConvertToLengthUnit(New Nullable(Of Double)(pTemplateItem.YResolved), _lengthUnit, pUnitsByType).Value
-            If pTemplateItem.HasZ Then _locationMoveResolvedZ = ConvertToLengthUnit(New Nullable(Of Double)(pTemplateItem.ZResolved), _lengthUnit, pUnitsByType).Value
+            If pTemplateItem.HasX Then _locationMoveResolvedX = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.XResolved), _lengthUnit, pUnitsByType).Value
+            If pTemplateItem.HasY Then _locationMoveResolvedY = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.YResolved), _lengthUnit, pUnitsByType).Value
+            If pTemplateItem.HasZ Then _locationMoveResolvedZ = GetUnitConvertedValue(New Nullable(Of Double)(pTemplateItem.ZResolved), _lengthUnit, pUnitsByType).Value
 
             If pTemplateItem.HasMove() Then
                 ' Absolute: the translation is the target minus the actor's current position.
@@ -562,7 +561,7 @@ Partial Public Class TemplateEngine
 
         ' The classification tables are added before the ClassificationSystems helper is built
         ' on the model, and both exist before this loop.
-        For Each _item As TemplateItem.TemplateItemBase In Me.m4GKRanSTl
+        For Each _item As TemplateItem.TemplateItemBase In Me.m_Items
             If TypeOf _item Is TemplateItem.AddClassificationSystem Then
                 Dim _classificationSystem As TemplateItem.AddClassificationSystem = CType(_item, TemplateItem.AddClassificationSystem)
                 If Not DirectCast(_classificationSystem, TemplateItem.ITemplateItemWithSequence).Ignored Then

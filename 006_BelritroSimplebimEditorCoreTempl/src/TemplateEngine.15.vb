@@ -11,7 +11,6 @@ Imports Belritro.Simplebim.Editor.Core.Template.TemplateItem
 
 Partial Public Class TemplateEngine
 
-    Private items As List(Of TemplateItemBase)
     Private ReadOnly m_IsReadOnly As Boolean
 
     Private Sub SetParentGroup(group As RowGroupBase, parentGroupName As String, parentGroupSourceKey As String, targetModel As Model)
@@ -140,7 +139,7 @@ Partial Public Class TemplateEngine
     ''' </summary>
     Public ReadOnly Property HasCubeItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is CubeItemBase Then Return True
             Next
             Return False
@@ -148,7 +147,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelSchemaItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ModelSchemaItemBase Then Return True
             Next
             Return False
@@ -156,7 +155,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelDataItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ModelDataItemBase Then Return True
             Next
             Return False
@@ -164,7 +163,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelViewItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ModelViewItemBase Then Return True
                 ' Some cube items still need a model view: identities made default on a table
                 ' or column, and every added column.
@@ -175,7 +174,7 @@ Partial Public Class TemplateEngine
     End Property
     Public ReadOnly Property HasModelDataValidationItems As Boolean
         Get
-            For Each item As TemplateItemBase In items
+            For Each item As TemplateItemBase In m_Items
                 If TypeOf item Is ValidationItemBase Then Return True
             Next
             Return False
@@ -208,21 +207,21 @@ Partial Public Class TemplateEngine
     Private Sub IncludeExcludeRowViewsBasedOnStringValues(item As IncludeExcludeRowViewsBasedOnStringValues, targetTableView As TableView, identityKeyToExclude As ClassificationBase, identityKeyToReplace As ClassificationBase, identityKeyToSet As ClassificationBase, engine As IncludeExcludeEngine, setColor As Boolean, appearanceColor As Drawing.Color, commands As List(Of ModelViewCommandBase))
         Dim includeExcludeColumn As ColumnView = Nothing
         ' If the column is not found, nothing is queued.
-        If TryGetColumnView(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
+        If TryGetIdentity(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
             ' Each find value is matched separately. A row that matches several values gets
             ' commands queued once per value.
             For Each findValue As String In item.FindValues
-                Dim includeExcludeRowViews As RowViewCollection = GetRowsBasedOnStringPropertyValue(targetTableView, includeExcludeColumn, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, findValue, False)
+                Dim includeExcludeRowViews As RowViewCollection = GetRowViewsForIncludeFilterItem(targetTableView, includeExcludeColumn, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, findValue, False)
                 IncludeExcludeRowViewsHelper(item.IncludeResolved, identityKeyToExclude, identityKeyToReplace, identityKeyToSet, engine, includeExcludeRowViews.AsReadOnly(), setColor, appearanceColor, commands)
             Next
         End If
     End Sub
     Private Sub IncludeExcludeRowViewsBasedOnBooleanValues(item As IncludeExcludeRowViewsBasedOnBooleanValue, targetTableView As TableView, identityKeyToExclude As ClassificationBase, identityKeyToReplace As ClassificationBase, identityKeyToSet As ClassificationBase, engine As IncludeExcludeEngine, commands As List(Of ModelViewCommandBase))
         Dim includeExcludeColumn As ColumnView = Nothing
-        If TryGetColumnView(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
+        If TryGetIdentity(item.FindColumnKeyOrName, targetTableView, includeExcludeColumn) Then
             ' The colour comes from the item itself, not from the caller as in the string
             ' variant.
-            Dim includeExcludeRowViews As RowViewCollection = GetRowsBasedOnBooleanPropertyValue(targetTableView, includeExcludeColumn, item.FindValueResolved, False)
+            Dim includeExcludeRowViews As RowViewCollection = GetRowViewsForExcludeFilterItem(targetTableView, includeExcludeColumn, item.FindValueResolved, False)
             IncludeExcludeRowViewsHelper(item.IncludeResolved, identityKeyToExclude, identityKeyToReplace, identityKeyToSet, engine, includeExcludeRowViews.AsReadOnly(), item.HasColor, item.Color, commands)
         End If
     End Sub
@@ -230,7 +229,7 @@ Partial Public Class TemplateEngine
                                              engine As IncludeExcludeEngine, includeExcludeRowViews As RowViewReadOnlyCollection, setColor As Boolean, appearanceColor As Drawing.Color, commands As List(Of ModelViewCommandBase))
         ' Only rows that pass the engine's production filter are changed. If none pass, no
         ' identity or colour command is queued.
-        Dim productionRowViews As RowViewCollection = GetProductionRowViews(includeExcludeRowViews, engine)
+        Dim productionRowViews As RowViewCollection = FilterIncludeExcludeRows(includeExcludeRowViews, engine)
         If productionRowViews.Count > 0 Then
             ' The three identity classifications are passed in a rotated order for each case.
             ' Add and Remove swap the first two, and Override puts the set classification
@@ -238,11 +237,11 @@ Partial Public Class TemplateEngine
             ' still applied.
             Select Case includeExclude
                 Case LogicalType.Add
-                    ReplaceIdentities(identityKeyToReplace, identityKeyToExclude, identityKeyToSet, productionRowViews, commands)
+                    ReplaceRowViewClassification(identityKeyToReplace, identityKeyToExclude, identityKeyToSet, productionRowViews, commands)
                 Case LogicalType.Remove
-                    ReplaceIdentities(identityKeyToExclude, identityKeyToReplace, identityKeyToSet, productionRowViews, commands)
+                    ReplaceRowViewClassification(identityKeyToExclude, identityKeyToReplace, identityKeyToSet, productionRowViews, commands)
                 Case LogicalType.Override
-                    ReplaceIdentities(identityKeyToSet, identityKeyToReplace, identityKeyToExclude, productionRowViews, commands)
+                    ReplaceRowViewClassification(identityKeyToSet, identityKeyToReplace, identityKeyToExclude, productionRowViews, commands)
             End Select
             ' The colour command is added after the identity commands, on the same filtered
             ' rows.

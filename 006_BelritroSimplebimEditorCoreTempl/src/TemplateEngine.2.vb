@@ -13,7 +13,7 @@ Partial Public Class TemplateEngine
 
    Private Shared _monitorUserTemplates As Boolean
    Friend WithEvents fw As FileSystemWatcher
-   Private Shared ReadOnly _templateLock As Object
+   Private Shared ReadOnly _templateLock As Object = New Object
 
    Public Event TemplateChanged As TemplateChangedEventHandler
    Public Event TemplateDeleted As TemplateDeletedEventHandler
@@ -227,7 +227,7 @@ Partial Public Class TemplateEngine
             If (Archive.TryCreate(fullPath, True, password, errorMsg, templateArchive)) Then
                If (TryGetArchiveWorkbook(templateArchive, templateWorkbook)) Then
                   ' Extract the template information from the workbook.
-                  info = ExcelEngine.ExtractTemplateInfo(templateWorkbook, fullPath, Nothing, False)
+                  info = ExcelEngine.LoadTemplateInfoFromExcelFile(templateWorkbook, fullPath, Nothing, False)
                End If
                ' The archive is closed whether or not a workbook entry was found in it.
                UserTemplateEngine.CloseArchive(templateArchive)

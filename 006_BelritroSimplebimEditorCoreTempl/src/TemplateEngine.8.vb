@@ -43,10 +43,10 @@ Partial Public Class TemplateEngine
             'Add columns
             For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddColumnToTable)()
                 Dim addColumnRecord = CType(templateItem, AddColumnToTable)
-                If TryResolveTableView(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryResolveColumnView(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
+                If TryFindObjectClassIdentity(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryGetIdentity(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
                     ' Columns added by the template are always included, whatever the
                     ' Include/Exclude Property section says about them later.
-                    AddOrRemoveColumn(LogicalType.Include, includedC, excludedC, columnView, commandList, includedColumnViews)
+                    AddClassificationToColumn(LogicalType.Include, includedC, excludedC, columnView, commandList, includedColumnViews)
                 End If
             Next
 
@@ -85,10 +85,10 @@ Partial Public Class TemplateEngine
                         Else
                             ' A table match wins over a group match. A group is tried only when no
                             ' table resolves from the name.
-                            If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableView) Then
+                            If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableView) Then
                                 applied = True
                                 filteredinTableViews.Add(tableView)
-                            ElseIf TryResolveRowGroup(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
+                            ElseIf TryGetRowViewGroupByNameInModelGroupCache(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
                                 ' A group that resolves counts as applied even when it has no
                                 ' in-scope rows, so no warning is reported for an empty group.
                                 applied = True
@@ -146,14 +146,14 @@ Partial Public Class TemplateEngine
                             filteredinTableViews.Add(tView)
                         Next
                     Else
-                        If TryResolveTableView(rowFilter.TableKeyOrName, rowFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(rowFilter.TableKeyOrName, rowFilter, targetModelView, True, tableView) Then
                             filteredinTableViews.Add(tableView)
                         End If
                     End If
 
                     'Include/Exclude rows
                     For Each tView As TableView In filteredinTableViews
-                        IncludeExcludeRowViewsBasedOnText(rowFilter, tView, includedC, excludedC,
+                        IncludeExcludeRowViewsBasedOnStringValues(rowFilter, tView, includedC, excludedC,
                                                           notdecidedC, incEngine, rowFilter.HasColor,
                                                           rowFilter.Color, commandList)
                     Next
@@ -181,14 +181,14 @@ Partial Public Class TemplateEngine
                             filteredinTableViews.Add(tView)
                         Next
                     Else
-                        If TryResolveTableView(cFilter.TableKeyOrName, cFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(cFilter.TableKeyOrName, cFilter, targetModelView, True, tableView) Then
                             filteredinTableViews.Add(tableView)
                         End If
                     End If
 
                     'Include/Exclude rows
                     For Each tView As TableView In filteredinTableViews
-                        IncldueExcludeRowViewsBasedOnBoolean(cFilter, tView, includedC, excludedC, notdecidedC,
+                        IncludeExcludeRowViewsBasedOnBooleanValues(cFilter, tView, includedC, excludedC, notdecidedC,
                                                              incEngine, commandList)
                     Next
                 Next
@@ -212,7 +212,7 @@ Partial Public Class TemplateEngine
                             'include exclude all columns in all included tableviews
                             For Each tView As TableView In targetModelView.InScopeTables
                                 For Each cView As ColumnView In tView.InScopeColumns
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
                                 Next
                             Next
                         ElseIf IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "added" Then
@@ -220,10 +220,10 @@ Partial Public Class TemplateEngine
                             For Each tbName As KeyValuePair(Of String, HashSet(Of String)) In addedColumns
                                 Dim tableV As TableView = Nothing
                                 Dim columnV As ColumnView = Nothing
-                                If TryResolveTableView(tbName.Key, IncludeExcludeColumnView, targetModelView, False, tableV) Then
+                                If TryFindObjectClassIdentity(tbName.Key, IncludeExcludeColumnView, targetModelView, False, tableV) Then
                                     For Each columnName As String In tbName.Value
-                                        If TryResolveColumnView(columnName, tableV, columnV) Then
-                                            AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
+                                        If TryGetIdentity(columnName, tableV, columnV) Then
+                                            AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
                                         End If
                                     Next
                                 End If
@@ -233,39 +233,39 @@ Partial Public Class TemplateEngine
                             For Each tView As TableView In targetModelView.InScopeTables
                                 ' When the named column is missing from a table, that table is
                                 ' skipped. This is not reported as a failure.
-                                If TryResolveColumnView(IncludeExcludeColumnView.ColumnKeyOrName, tView, columnView) Then
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
+                                If TryGetIdentity(IncludeExcludeColumnView.ColumnKeyOrName, tView, columnView) Then
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
                                 End If
                             Next
                         End If
                     Else
-                        If TryResolveTableView(IncludeExcludeColumnView.TableKeyOrName, IncludeExcludeColumnView, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(IncludeExcludeColumnView.TableKeyOrName, IncludeExcludeColumnView, targetModelView, True, tableView) Then
                             'Include/exclude all columns in tableview
                             If IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "all" Then
                                 For Each cView As ColumnView In tableView.InScopeColumns
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, cView, commandList, includedColumnViews)
                                 Next
                             ElseIf IncludeExcludeColumnView.ColumnKeyOrName.ToLower = "added" Then
                                 'Include/exclude added columns --> these should be included 
                                 For Each tbName As KeyValuePair(Of String, HashSet(Of String)) In addedColumns
                                     Dim tableV As TableView = Nothing
                                     Dim columnV As ColumnView = Nothing
-                                    If TryResolveTableView(tbName.Key, IncludeExcludeColumnView, targetModelView, True, tableV) Then
+                                    If TryFindObjectClassIdentity(tbName.Key, IncludeExcludeColumnView, targetModelView, True, tableV) Then
                                         ' This is a reference comparison. Only addedColumns
                                         ' entries that resolve to the same TableView as the item's
                                         ' table are processed.
                                         If tableV Is tableView Then
                                             For Each columnName As String In tbName.Value
-                                                If TryResolveColumnView(columnName, tableV, columnV) Then
-                                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
+                                                If TryGetIdentity(columnName, tableV, columnV) Then
+                                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnV, commandList, includedColumnViews)
                                                 End If
                                             Next
                                         End If
                                     End If
                                 Next
                             Else
-                                If TryResolveColumnView(IncludeExcludeColumnView.ColumnKeyOrName, tableView, columnView) Then
-                                    AddOrRemoveColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
+                                If TryGetIdentity(IncludeExcludeColumnView.ColumnKeyOrName, tableView, columnView) Then
+                                    AddClassificationToColumn(IncludeExcludeColumnView.IncludeResolved, includedC, excludedC, columnView, commandList, includedColumnViews)
                                 End If
                             End If
                         End If
@@ -301,11 +301,11 @@ Partial Public Class TemplateEngine
                                 SetRowViewAppearance(classFilter, tView, commandList)
                             Next
                         Else
-                            If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableResult) Then
+                            If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableResult) Then
                                 applied = True
                                 SetRowViewAppearance(classFilter, tableResult, commandList)
 
-                            ElseIf TryResolveRowGroup(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
+                            ElseIf TryGetRowViewGroupByNameInModelGroupCache(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
                                 applied = True
                                 Dim rows = rowGroup.InScopeRows
                                 ' An empty group is skipped, but it still counts as applied, so no
@@ -341,7 +341,7 @@ Partial Public Class TemplateEngine
                             If tView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
-                        If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
                             If tableView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
@@ -365,7 +365,7 @@ Partial Public Class TemplateEngine
                             SetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
-                        If TryResolveTableView(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
                             SetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
@@ -388,8 +388,8 @@ Partial Public Class TemplateEngine
                     ' Only items marked as default produce a command. The others are not acted on
                     ' in this section.
                     If AddIdentityToTable.MakeDefaultResolved Then
-                        If TryResolveTableView(AddIdentityToTable.TableKeyOrName, AddIdentityToTable, targetModelView, True, tableView) Then
-                            If TryResolveIdentity(AddIdentityToTable.IdentityKeyOrName, AddIdentityToTable, targetModelView.Model, True, identity) Then
+                        If TryFindObjectClassIdentity(AddIdentityToTable.TableKeyOrName, AddIdentityToTable, targetModelView, True, tableView) Then
+                            If TryGetIdentity(AddIdentityToTable.IdentityKeyOrName, AddIdentityToTable, targetModelView.Model, True, identity) Then
                                 commandList.Add(New SetDefaultTableViewIdentity(tableView, identity))
                             End If
                         End If
@@ -410,11 +410,11 @@ Partial Public Class TemplateEngine
                 For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddIdentityToColumn)()
                     Dim addIdentityToColumn = CType(templateItem, AddIdentityToColumn)
                     If addIdentityToColumn.MakeDefaultResolved Then
-                        If TryResolveTableView(addIdentityToColumn.TableKeyOrName, addIdentityToColumn, targetModelView, True, tableView) Then
+                        If TryFindObjectClassIdentity(addIdentityToColumn.TableKeyOrName, addIdentityToColumn, targetModelView, True, tableView) Then
                             ' The column is looked up by ExistingColumnKeyOrName, not by a column
                             ' name in the identity item.
-                            If TryResolveColumnView(addIdentityToColumn.ExistingColumnKeyOrName, tableView, columnView) Then
-                                If TryResolveIdentity(addIdentityToColumn.IdentityKeyOrName, addIdentityToColumn, targetModelView.Model, True, identity) Then
+                            If TryGetIdentity(addIdentityToColumn.ExistingColumnKeyOrName, tableView, columnView) Then
+                                If TryGetIdentity(addIdentityToColumn.IdentityKeyOrName, addIdentityToColumn, targetModelView.Model, True, identity) Then
                                     commandList.Add(New SetDefaultColumnViewIdentity(columnView, identity))
                                 End If
                             End If

@@ -19,6 +19,11 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
         Public Const sdaiSTRING As Long = 10
         Public Const sdaiUNICODE As Long = 11
 
+        ''' <summary>Texts the engine gives for the BOOLEAN and LOGICAL enumeration values (.T., .F., .U. in the file); CubeImporter compares against them.</summary>
+        Public Const cENUM_BTRUE As String = "T"
+        Public Const cENUM_BFALSE As String = "F"
+        Public Const cENUM_BUNDEFINED As String = "U"
+
         <DllImport("IFCEngine.dll", CharSet:=CharSet.Ansi, ExactSpelling:=True)>
         Public Function sdaiOpenModelBNUnicode(ByVal repository As Long, ByVal fileName As Long, ByVal schemaName As Long) As Long
         End Function

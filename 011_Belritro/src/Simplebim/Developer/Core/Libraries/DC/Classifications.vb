@@ -8,7 +8,7 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
 ''' <summary>
 ''' Common functions for managing the dynamic database structure
 ''' </summary>
-Public Class Classifications
+Partial Public Class Classifications
     Public Const IDENTITY_SOURCE_BELRITRO As String = "Belritro"
     Public Const IDENTITY_SOURCE_ISO As String = "ISO"
 

@@ -203,7 +203,7 @@ Public Class Messages
 
 End Class
 
-Public Class Metadata
+Partial Public Class Metadata
 
     ''' <summary>
     ''' These strings are the metadata keys and values looked up on identities. Changing one changes

@@ -29,5 +29,17 @@ Public Enum UnitType
     Monetary
     Frequency
     ElectricVoltage
+    ' The unit types part 011's DC units name.
+    AngleRadAndDegrees
+    AngleRad
+    AngleDegrees
+    Slope
+    MassDensity
+    ThermalExpansion
+    ElectricPotential
+    ThermodynamicTemperature
+    LuminousIntensity
+    LinearDensity
+    Crs
 End Enum
 End Namespace

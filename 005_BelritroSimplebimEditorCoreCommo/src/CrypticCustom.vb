@@ -17,6 +17,8 @@ Friend Class CrypticCustom
         passwordBytes = Encoding.Unicode.GetBytes(password)
         _pointer = 0
         _goingUp = True
+        key = New Byte(23) {}
+        iv = New Byte(7) {}
         For i As Integer = 0 To 23
             key(i) = GetNextByte(passwordBytes)
         Next i
@@ -43,7 +45,7 @@ Friend Class CrypticCustom
                     nextbyte = userBytes(_pointer)
                     _pointer -= 1
                 Else
-                    nextbyte = userBytes(_pointer)
+                    _pointer = 0 : nextbyte = userBytes(_pointer)
                     _goingUp = True
                     _pointer += 1
                 End If

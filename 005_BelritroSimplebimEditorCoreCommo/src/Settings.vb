@@ -140,6 +140,10 @@ Public Class Settings
 
     Public Shared Property ShowSettingsAtIfcExport As Boolean
 
+    ' The option keys that the template engine (part 006) sets for grids and objects without geometry.
+    Public Const ExportIfcBuildingGrids As String = Constants.SETTING_WRITE_GRIDS
+    Public Const ExportIfcAllObjectsIncludingObjectsWithoutGeometry As String = Constants.SETTING_KEEP_NOGEOMETRY
+
     Private Shared _ifcFileMark As String
     Public Shared Property IfcFileMark As String
         Get

@@ -23,6 +23,10 @@ Public Class Tools
     Private Sub New()
     End Sub
 
+    ''' <summary>The settings sub folder of the module .ini files, and the settings node of a configuration.</summary>
+    Private Const Name As String = "Modules"
+    Private Const KeyConfiguration As String = "Configuration"
+
     ''' <summary>
     ''' Returns the lowercase hex MD5 of the file, or an empty string when the file is missing or
     ''' hashing fails; callers cannot tell these apart. With useTempFile a temp copy is hashed, so
@@ -722,14 +726,14 @@ Public Class Tools
             If IO.File.Exists(iniFileName) Then
                 iniFile.Load(iniFileName, False)
             End If
-            Dim iniSection As IniFile.IniSection = iniFile.GetSection(section)
+            Dim iniSection As IniFile.IniSection = iniFile.FindSection(section)
             If iniSection Is Nothing Then
-                iniSection = iniFile.AddSection(section)
+                iniSection = iniFile.GetOrCreateSection(section)
             Else
-                iniSection.RemoveAllKeys()
+                iniSection.ClearKeys()
             End If
             For Each item As ModuleConfigurationItem In configuration
-                Dim iniKey As IniFile.IniSection.IniKey = iniSection.AddKey(item.Key)
+                Dim iniKey As IniFile.IniSection.IniKey = iniSection.GetOrCreateKey(item.Key)
                 ' A key with an empty value is still written, just without a value.
                 If String.IsNullOrEmpty(item.Value) Then
                     Continue For
@@ -753,10 +757,10 @@ Public Class Tools
             Try
                 Dim iniFile As New IniFile()
                 iniFile.Load(iniFileName, False)
-                Dim iniSection As IniFile.IniSection = iniFile.GetSection(section)
+                Dim iniSection As IniFile.IniSection = iniFile.FindSection(section)
                 If iniSection IsNot Nothing Then
-                    For Each iniKey As IniFile.IniSection.IniKey In iniSection.Keys
-                        configuration.Add(iniKey.Name, iniKey.Value)
+                    For Each iniKey As IniFile.IniSection.IniKey In iniSection.GetKeys
+                        configuration.Add(iniKey.GetName, iniKey.GetValue)
                     Next
                     Return True
                 End If

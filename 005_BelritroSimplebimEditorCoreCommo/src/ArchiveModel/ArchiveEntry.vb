@@ -8,6 +8,10 @@ Namespace ArchiveModel
 #Region "PROPERTIES"
         Private _zipEntry As System.IO.Compression.ZipArchiveEntry
 
+        Friend Sub New(zipEntry As System.IO.Compression.ZipArchiveEntry)
+            _zipEntry = zipEntry
+        End Sub
+
         Public ReadOnly Property Name() As String
             Get
                 Return _zipEntry.Name

@@ -892,5 +892,251 @@ Namespace My.Resources
                 Return ResourceManager.GetString("X0AndX1Others", resourceCulture)
             End Get
         End Property
+        Friend ReadOnly Property Archive_ArchiveSignatureFile() As String
+            Get
+                Return ResourceManager.GetString("Archive_ArchiveSignatureFile", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_ArchiveVersionNotSupported() As String
+            Get
+                Return ResourceManager.GetString("Archive_ArchiveVersionNotSupported", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_EntryHasNoMd5Hash() As String
+            Get
+                Return ResourceManager.GetString("Archive_EntryHasNoMd5Hash", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_EntryIsInvalid() As String
+            Get
+                Return ResourceManager.GetString("Archive_EntryIsInvalid", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_EntrySettingsNotFound() As String
+            Get
+                Return ResourceManager.GetString("Archive_EntrySettingsNotFound", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileCouldNotBeDecrypted() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileCouldNotBeDecrypted", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileCouldNotBeDecrypted_PasswordProtected() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileCouldNotBeDecrypted_PasswordProtected", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileCouldNotBeDecrypted_PasswordRequired() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileCouldNotBeDecrypted_PasswordRequired", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileDoesNotExit() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileDoesNotExit", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileIsEmpty() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileIsEmpty", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileIsNotAValidArchive() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileIsNotAValidArchive", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_FileSignedByInvalidSigner() As String
+            Get
+                Return ResourceManager.GetString("Archive_FileSignedByInvalidSigner", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_ResetExistingFile_DeleteFailed() As String
+            Get
+                Return ResourceManager.GetString("Archive_ResetExistingFile_DeleteFailed", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_Application() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_Application", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_ApplicationVersion() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_ApplicationVersion", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_ArchiveTimestamp() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_ArchiveTimestamp", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_ArchiveVersion() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_ArchiveVersion", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_BackwardCompatibleArchiveVersion() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_BackwardCompatibleArchiveVersion", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_PasswordEncrypted() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_PasswordEncrypted", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_Signature() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_Signature", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SettingKey_Signer() As String
+            Get
+                Return ResourceManager.GetString("Archive_SettingKey_Signer", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_Setting_RequiredSignature() As String
+            Get
+                Return ResourceManager.GetString("Archive_Setting_RequiredSignature", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_Settings_MD5() As String
+            Get
+                Return ResourceManager.GetString("Archive_Settings_MD5", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_Settings_Password() As String
+            Get
+                Return ResourceManager.GetString("Archive_Settings_Password", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_Settings_RequiredSignature() As String
+            Get
+                Return ResourceManager.GetString("Archive_Settings_RequiredSignature", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Archive_SignatureSettingsIdentifier() As String
+            Get
+                Return ResourceManager.GetString("Archive_SignatureSettingsIdentifier", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ColumnCellValueTypeMismatchException() As String
+            Get
+                Return ResourceManager.GetString("ColumnCellValueTypeMismatchException", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ColumnIsNotPartOfTheIdentityReasonMessage() As String
+            Get
+                Return ResourceManager.GetString("ColumnIsNotPartOfTheIdentityReasonMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ColumnIsTypeOfThatCanBeValidatedReasonMessage() As String
+            Get
+                Return ResourceManager.GetString("ColumnIsTypeOfThatCanBeValidatedReasonMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property EmptyValuesAreAllowedReasonMessage() As String
+            Get
+                Return ResourceManager.GetString("EmptyValuesAreAllowedReasonMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property EmptyValuesAreNotAllowedReasonMessage() As String
+            Get
+                Return ResourceManager.GetString("EmptyValuesAreNotAllowedReasonMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property InvalidOperationException() As String
+            Get
+                Return ResourceManager.GetString("InvalidOperationException", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property NoValidDefinedForThePropertyMessage() As String
+            Get
+                Return ResourceManager.GetString("NoValidDefinedForThePropertyMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property PropertyAllowsEmptyValues() As String
+            Get
+                Return ResourceManager.GetString("PropertyAllowsEmptyValues", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property PropertyValueIsValidReasonMessage() As String
+            Get
+                Return ResourceManager.GetString("PropertyValueIsValidReasonMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Timestamp_Format() As String
+            Get
+                Return ResourceManager.GetString("Timestamp_Format", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ValueIsInvalidMessage() As String
+            Get
+                Return ResourceManager.GetString("ValueIsInvalidMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ValueIsNotAllowedForThePropertyReasonMessage() As String
+            Get
+                Return ResourceManager.GetString("ValueIsNotAllowedForThePropertyReasonMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ValueIsValidMessage() As String
+            Get
+                Return ResourceManager.GetString("ValueIsValidMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ValueIsnonvalidatedMessage() As String
+            Get
+                Return ResourceManager.GetString("ValueIsnonvalidatedMessage", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ValueOfDataTypeCanNotBeValidatedByAValueRuleOfColumnTypeX0() As String
+            Get
+                Return ResourceManager.GetString("ValueOfDataTypeCanNotBeValidatedByAValueRuleOfColumnTypeX0", resourceCulture)
+            End Get
+        End Property
+
     End Module
 End Namespace

@@ -7,15 +7,25 @@ Namespace IniConfig
 ''' names are case-sensitive, and enumeration order (which is also save order) is not the order of
 ''' insertion.
 ''' </summary>
-Friend Class IniFile
+Public Class IniFile
     Private sections As Hashtable
 
-    Friend Partial Class IniSection
+    Public Sub New()
+        sections = New Hashtable()
+    End Sub
+
+    Public Partial Class IniSection
         Private parentFile As IniFile
         Private sectionName As String
         Private keys As Hashtable
 
-        Friend ReadOnly Property GetKeys As ICollection
+        Friend Sub New(ByVal parent As IniFile, ByVal name As String)
+            parentFile = parent
+            sectionName = name
+            keys = New Hashtable()
+        End Sub
+
+        Public ReadOnly Property GetKeys As ICollection
             Get
                 Return keys.Values
             End Get
@@ -109,18 +119,23 @@ Friend Class IniFile
             Return sectionName
         End Function
 
-        Friend Partial Class IniKey
+        Public Partial Class IniKey
             Private keyName As String
             Private keyValue As String
             Private parentSection As IniSection
 
-            Friend ReadOnly Property GetName As String
+            Friend Sub New(ByVal parent As IniSection, ByVal name As String)
+                parentSection = parent
+                keyName = name
+            End Sub
+
+            Public ReadOnly Property GetName As String
                 Get
                     Return keyName
                 End Get
             End Property
 
-            Friend ReadOnly Property GetValue As String
+            Public ReadOnly Property GetValue As String
                 Get
                     Return keyValue
                 End Get
@@ -287,7 +302,7 @@ Friend Class IniFile
         Return (sections.Count = 0)
     End Function
 
-    Friend Function FindSection(ByVal sectionName As String) As IniSection
+    Public Function FindSection(ByVal sectionName As String) As IniSection
         Dim section As IniSection
         sectionName = sectionName.Trim
         If sections.ContainsKey(sectionName) Then

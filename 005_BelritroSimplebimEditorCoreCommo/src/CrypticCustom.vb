@@ -45,7 +45,7 @@ Friend Class CrypticCustom
                     nextbyte = userBytes(_pointer)
                     _pointer -= 1
                 Else
-                    _pointer = 0 : nextbyte = userBytes(_pointer)
+                    nextbyte = userBytes(_pointer)
                     _goingUp = True
                     _pointer += 1
                 End If

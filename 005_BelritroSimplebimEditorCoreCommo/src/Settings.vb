@@ -492,7 +492,7 @@ Public Class Settings
     End Sub
 
     Public Shared Sub UnknownDone(item As String)
-        Call OperationDone(item)
+        Call OperationDone(item.ToLower())
     End Sub
 
     Private Shared Sub OperationDone(type As String)

@@ -177,6 +177,11 @@ Partial Public Class Identities
     Public Const KEY_WINDOW_PRM As String = "DC:QTO:WINDOW:PRM"
 
     ''' <summary>
+    ''' The door counterpart of KEY_WINDOW_PRM, which GetIdentity hands to the DC library.
+    ''' </summary>
+    Public Const KEY_DOOR_PRM As String = "DC:QTO:DOOR:PRM"
+
+    ''' <summary>
     ''' Wood or other construction material forming the outer structural portion of a window or door.
     ''' </summary>
     Public Const KEY_WINDOW_FRAME As String = "DC:QTO:WINDOW:FRAME"

@@ -17,6 +17,8 @@ Friend Class CrypticCustom
         passwordBytes = Encoding.Unicode.GetBytes(password)
         _pointer = 0
         _goingUp = True
+        key = New Byte(23) {}
+        iv = New Byte(7) {}
         For i As Integer = 0 To 23
             key(i) = GetNextByte(passwordBytes)
         Next i

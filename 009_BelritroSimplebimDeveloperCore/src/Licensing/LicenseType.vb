@@ -33,5 +33,12 @@ Public Enum LicenseType
     ''' </summary>
     ''' <remarks></remarks>
     PreRelease = 5
+
+    ' The licence types parts 005 and 021 name.
+    Academic = 6
+
+    GPL = 7
+
+    Unknown = 0
 End Enum
 End Namespace

@@ -17,7 +17,6 @@ Partial Public NotInheritable Class IFCFlatLayer
     Implements IWithProgressReporting
     Implements IWithModuleConfiguration
     Private _semanticClassifications As SemanticClassification
-    Private _config As ModuleConfiguration
     Private Sub Load4IfcClassificationHierarchy(model As Model)
         Dim col As ColumnBase = Nothing
         Dim shortText As String = Nothing, fullText As String = Nothing
@@ -136,14 +135,5 @@ Partial Public NotInheritable Class IFCFlatLayer
             col.Classifications.Add(_semanticClassifications)
         End If
     End Sub
-    Public ReadOnly Property Configuration As ModuleConfiguration Implements IWithModuleConfiguration.Configuration
-        Get
-            ' Created on first access; later calls return the same instance.
-            If _config Is Nothing Then
-                _config = New ModuleConfiguration
-            End If
-            Return _config
-        End Get
-    End Property
 End Class
 End Namespace

@@ -23,11 +23,6 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         Private _ifcFlatLayerClassficiation As Belritro.Simplebim.Developer.Core.DataCube.Identification.ClassificationBase
 
         ''' <summary>
-        ''' <see cref="ModuleConfiguration">Configuration</see> for the module.
-        ''' </summary>
-        Private _configuration As ModuleConfiguration
-
-        ''' <summary>
         ''' For each row with a value in the reference column, attaches the 3D actor keys of every
         ''' referenced row and of the rows those rows reference in turn. Does nothing if the table
         ''' has no such column.

@@ -92,7 +92,7 @@ Partial Public NotInheritable Class BasicObjectColorsLayer
 
     Public ReadOnly Property Guid As System.Guid Implements ILayerModule.Guid
         Get
-            Dim moduleGuid As New System.Guid("")
+            Dim moduleGuid As New System.Guid("677FF5FD-83CB-491A-A0FB-473A18D35D68")
             Return moduleGuid
         End Get
     End Property

@@ -146,7 +146,7 @@ Public NotInheritable Partial Class FlatLayer
     ''' </summary>
     Public ReadOnly Property Guid As System.Guid Implements ILayerModule.Guid
         Get
-            Dim o As New System.Guid("00000000-0000-0000-0000-000000000000")
+            Dim o As New System.Guid("8DF9A63A-492E-4EC6-B42B-82361F633F17")
             Return o
         End Get
     End Property

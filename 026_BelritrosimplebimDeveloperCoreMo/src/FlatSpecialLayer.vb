@@ -35,7 +35,7 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
     ''' </remarks>
     Public ReadOnly Property Guid As Guid Implements ILayerModule.Guid
         Get
-            Return New System.Guid("00000000-0000-0000-0000-000000000000")
+            Return New System.Guid("A9E363CA-B1EC-4491-8E44-1E32DC4DC1E0")
         End Get
     End Property
 

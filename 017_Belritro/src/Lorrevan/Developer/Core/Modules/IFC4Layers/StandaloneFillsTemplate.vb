@@ -11,7 +11,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona el identificador de la plantilla
         ''' </summary>
-        Public ReadOnly Property Guid As Guid Implements DataCube.Module2.Guid
+        Public ReadOnly Property Guid As Guid Implements DataCube.Layers.ITemplateModule2.Guid
             Get
                 Return New Guid("8933DCB2-DE17-4BA0-8FC3-C1419C07CD5E")
             End Get
@@ -19,7 +19,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona el nombre de la plantilla
         ''' </summary>
-        Public ReadOnly Property Name As String Implements DataCube.Module2.Name
+        Public ReadOnly Property Name As String Implements DataCube.Layers.ITemplateModule2.Name
             Get
                 Return "Show standalone fills"
             End Get
@@ -27,7 +27,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona la descripción de la plantilla
         ''' </summary>
-        Public ReadOnly Property Description As String Implements DataCube.Module2.Description
+        Public ReadOnly Property Description As String Implements DataCube.Layers.ITemplateModule2.Description
             Get
                 Return "Show standalone IfcDoor/IfcWindows being fills with no voids"
             End Get
@@ -35,7 +35,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona el estado aplicable de la plantilla
         ''' </summary>
-        Public ReadOnly Property Enabled As Boolean Implements DataCube.Module2.Enabled
+        Public ReadOnly Property Enabled As Boolean Implements DataCube.Layers.ITemplateModule2.Enabled
             Get
                 Return True
             End Get
@@ -221,7 +221,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona un flag que indica si la plantilla modifica el modelo
         ''' </summary>
-        Public ReadOnly Property ModelChanged As Boolean Implements DataCube.Module2.ModelChanged
+        Public ReadOnly Property ModelChanged As Boolean Implements DataCube.Layers.ITemplateModule2.ModelChanged
             Get
                 Return True
             End Get
@@ -229,7 +229,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona un flag que indica si la plantilla modifica el modelView
         ''' </summary>
-        Public ReadOnly Property ModelViewChanged As Boolean Implements DataCube.Module2.ModelViewChanged
+        Public ReadOnly Property ModelViewChanged As Boolean Implements DataCube.Layers.ITemplateModule2.ModelViewChanged
             Get
                 Return True
             End Get
@@ -237,7 +237,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Proporciona un flag que indica si la plantilla modifica la referencia para locaciones globales
         ''' </summary>
-        Public ReadOnly Property ReferenceGeometryChanged As Boolean Implements DataCube.Module2.ReferenceGeometryChanged
+        Public ReadOnly Property ReferenceGeometryChanged As Boolean Implements DataCube.Layers.ITemplateModule2.ReferenceGeometryChanged
             Get
                 Return False
             End Get
@@ -247,7 +247,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' </summary>
         ''' <returns>Flag</returns>
         ''' <remarks>Flag</remarks>
-        Public ReadOnly Property IsUndoable As Boolean Implements DataCube.Module2.IsUndoable
+        Public ReadOnly Property IsUndoable As Boolean Implements DataCube.Layers.ITemplateModule2.IsUndoable
             Get
                 Return False
             End Get
@@ -264,7 +264,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' </code>
         ''' </example>
         ''' </remarks>
-        Public ReadOnly Property Image As System.Drawing.Bitmap Implements DataCube.Module2.Image
+        Public ReadOnly Property Image As System.Drawing.Bitmap Implements DataCube.Layers.ITemplateModule2.Image
             Get
                 Return Nothing
             End Get
@@ -273,7 +273,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         ''' Gets or sets the list of old names for a module.
         ''' </summary>
         ''' <returns>List of OldNames</returns>
-        Public ReadOnly Property OldNames As System.Collections.ObjectModel.ReadOnlyCollection(Of String) Implements DataCube.Module2.OldNames
+        Public ReadOnly Property OldNames As System.Collections.ObjectModel.ReadOnlyCollection(Of String) Implements DataCube.Layers.ITemplateModule2.OldNames
             Get
                 Dim result As New List(Of String)
                 result.Add("IfcWindow/IfcDoor Illustrator")

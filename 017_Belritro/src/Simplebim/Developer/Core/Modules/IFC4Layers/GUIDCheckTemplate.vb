@@ -22,7 +22,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' Constant Guid for this Module (to be generated in Visual Studio using Tools > GUID Generator > Registry Format).
         ''' </summary>
         ''' <value>The unique identifier.</value>
-        Public ReadOnly Property Guid As System.Guid Implements ICommonModule.Guid
+        Public ReadOnly Property Guid As System.Guid Implements ITemplateModule2.Guid
             Get
                 Return New System.Guid("{E3078832-89FD-47D5-BFA3-5BFF6A67F9C2}")
             End Get
@@ -31,7 +31,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Constant name. Name of the module that will be shown under Modules list in Extras.
         ''' </summary>
-        Public ReadOnly Property Name As String Implements ICommonModule.Name
+        Public ReadOnly Property Name As String Implements ITemplateModule2.Name
             Get
                 Return "GUID Prüfung"
             End Get
@@ -40,7 +40,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' Constant description that will be shown in Extras > Modules list as second line.
         ''' </summary>
-        Public ReadOnly Property Description As String Implements ICommonModule.Description
+        Public ReadOnly Property Description As String Implements ITemplateModule2.Description
             Get
                 Return "Prüft die GUIDs der IFC-Objekte auf Einzigartigkeit"
             End Get
@@ -50,7 +50,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' Specifies if the module is enabled by default.
         ''' Disabled modules will not be applied.
         ''' </summary>
-        Public ReadOnly Property Enabled As Boolean Implements ICommonModule.Enabled
+        Public ReadOnly Property Enabled As Boolean Implements ITemplateModule2.Enabled
             Get
                 Return True
             End Get
@@ -59,7 +59,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' <summary>
         ''' If provided specific Image wille be shwon activities in the GUI. Settings this property Nothing or not implementing it at all will show default (third party) image.
         ''' </summary>
-        Public ReadOnly Property Image As System.Drawing.Bitmap Implements ICommonModule.Image
+        Public ReadOnly Property Image As System.Drawing.Bitmap Implements ITemplateModule2.Image
             Get
                 Return Nothing
             End Get
@@ -112,13 +112,13 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             End Get
         End Property
 
-        Public ReadOnly Property IsUndoable As Boolean Implements ICommonModule.IsUndoable
+        Public ReadOnly Property IsUndoable As Boolean Implements ITemplateModule2.IsUndoable
             Get
                 Return True
             End Get
         End Property
 
-        Public ReadOnly Property OldNames As ReadOnlyCollection(Of String) Implements ICommonModule.OldNames
+        Public ReadOnly Property OldNames As ReadOnlyCollection(Of String) Implements ITemplateModule2.OldNames
             Get
                 Return New List(Of String) From {
                     "Core.Modules.IFCLayers.CreateGUID",

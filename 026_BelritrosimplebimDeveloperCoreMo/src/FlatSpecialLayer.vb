@@ -55,7 +55,7 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
     ''' <remarks>
     ''' Name of layer
     ''' </remarks>
-    Public ReadOnly Property Name As String Implements IWithDescriptiveInfo.Name
+    Public ReadOnly Property Name As String Implements ILayerModule.Name
         Get
             Return "Flat special references"
         End Get
@@ -67,7 +67,7 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
     ''' <remarks>
     ''' Description of layer
     ''' </remarks>
-    Public ReadOnly Property Description As String Implements IWithDescriptiveInfo.Description
+    Public ReadOnly Property Description As String Implements ILayerModule.Description
         Get
             Return "Adding special references"
         End Get
@@ -76,7 +76,7 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
     ''' <summary>
     ''' DataCube layer definition
     ''' </summary>
-    Public ReadOnly Property Image As Bitmap Implements IWithDescriptiveInfo.Image
+    Public ReadOnly Property Image As Bitmap Implements ILayerModule.Image
         Get
             Return Nothing
         End Get

@@ -289,7 +289,7 @@ Public NotInheritable Partial Class FlatLayer
         If _cfgGeometryTypes Then
             RaiseEvent ProgressInfoChanged("")
             Dim t As New GeometryTypesTemplate
-            t.Apply(model)
+            t.ApplyModel(model)
         End If
 
         If _cfgAdditionalProperties Then

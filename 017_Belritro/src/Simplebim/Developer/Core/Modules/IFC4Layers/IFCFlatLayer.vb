@@ -255,7 +255,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 buildingStoreyNameTemplate_ = New BuildingStoreyNameTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, buildingStoreyNameTemplate_.Name))
                 Try
-                    buildingStoreyNameTemplate_.Generate(mModel)
+                    buildingStoreyNameTemplate_.Apply(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)
@@ -267,7 +267,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 spatialElementsTemplate_ = New SpatialElementsTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, spatialElementsTemplate_.Name))
                 Try
-                    spatialElementsTemplate_.Generate(mModel)
+                    spatialElementsTemplate_.ApplyToModel(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)
@@ -291,7 +291,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 standaloneFillsTemplate_ = New StandaloneFillsTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, standaloneFillsTemplate_.Name))
                 Try
-                    standaloneFillsTemplate_.Generate(mModel)
+                    standaloneFillsTemplate_.Apply(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)
@@ -315,7 +315,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 geometryTypesTemplate_ = New GeometryTypesTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, geometryTypesTemplate_.Name))
                 Try
-                    geometryTypesTemplate_.Generate(mModel)
+                    geometryTypesTemplate_.Apply(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)
@@ -327,7 +327,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 Dim layerAssignmentAndRenderingColors = New LayerAssignmentAndRenderingColorsTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, layerAssignmentAndRenderingColors.Name))
                 Try
-                    layerAssignmentAndRenderingColors.Generate(mModel)
+                    layerAssignmentAndRenderingColors.Apply(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)
@@ -340,7 +340,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
             RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, assignCoordinatesToGridAxes.Name))
             Try
-                assignCoordinatesToGridAxes.Process(mModel)
+                assignCoordinatesToGridAxes.Apply(mModel)
             Catch ex As Exception
                 Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                 RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)

@@ -37,7 +37,7 @@ Public Class LayerAssignmentAndRenderingColorsTemplate
   ''' <summary>
   ''' Lets code in the same assembly apply the template to a model without a model view.
   ''' </summary>
-  Friend Sub Apply(o As DataCube.DataModel.Model)
+  Public Sub Apply(o As DataCube.DataModel.Model)
     Apply2(o)
   End Sub
 

@@ -19,6 +19,15 @@ Namespace Infragistics.Win.Misc
         Public Property StyleSetName As String
         Public Property ImageSize As Size
         Public Property WrapText As Boolean = True
+        ''' <summary>The vendor's padding is a Size: the same space left and right, top and bottom.</summary>
+        Public Shadows Property Padding As Size
+            Get
+                Return New Size(MyBase.Padding.Left, MyBase.Padding.Top)
+            End Get
+            Set(v As Size)
+                MyBase.Padding = New Padding(v.Width, v.Height, v.Width, v.Height)
+            End Set
+        End Property
         Protected Overrides Sub OnCreateControl()
             MyBase.OnCreateControl()
             Appearance.ApplyTo(Me)

@@ -109,7 +109,8 @@ Namespace Infragistics.Win
                 Return Bold.ToString()
             End Get
             Set(value As String)
-                Bold = CType([Enum].Parse(GetType(DefaultableBoolean), value, True), DefaultableBoolean)
+                ' Text that names no value (such as a hidden-string stand-in) leaves the setting as it is.
+                [Enum].TryParse(value, True, Bold)
             End Set
         End Property
         ''' <summary>The font these settings make of <paramref name="baseFont"/>.</summary>
@@ -143,7 +144,7 @@ Namespace Infragistics.Win
             End Get
             Set(value As String)
                 ' "Far" is the right-hand side, as in StringAlignment.
-                TextHAlign = CType([Enum].Parse(GetType(HAlign), If(value = "Far", "Right", value), True), HAlign)
+                [Enum].TryParse(If(value = "Far", "Right", value), True, TextHAlign)
             End Set
         End Property
         Public Property TextVAlignAsString As String
@@ -151,7 +152,7 @@ Namespace Infragistics.Win
                 Return TextVAlign.ToString()
             End Get
             Set(value As String)
-                TextVAlign = CType([Enum].Parse(GetType(VAlign), value, True), VAlign)
+                [Enum].TryParse(value, True, TextVAlign)
             End Set
         End Property
 

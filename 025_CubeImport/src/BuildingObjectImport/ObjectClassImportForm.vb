@@ -28,7 +28,7 @@ Partial Class ObjectClassImportForm
     ''' The storey lists can be used only when the second scope option (index 1) is checked. Any
     ''' other index, including -1 for none checked, disables them.
     ''' </summary>
-    Private Sub OnScopeValueChanged(sender As Object, e As EventArgs)
+    Private Sub OnScopeValueChanged(sender As Object, e As EventArgs) Handles uosFull.ValueChanged
         SetBuildingStoreyControlsEnabled(uosFull.CheckedIndex = 1)
     End Sub
 
@@ -81,7 +81,7 @@ Partial Class ObjectClassImportForm
 
     End Sub
 
-    Private Sub OnObjectClassesOutMouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub OnObjectClassesOutMouseDown(sender As Object, e As MouseEventArgs) Handles ulvObjectClassesOut.MouseMove
         If e.Button <> MouseButtons.Left Then Exit Sub
 
         If Not HasDragStartPoint() Then Exit Sub
@@ -106,7 +106,7 @@ Partial Class ObjectClassImportForm
         End If
     End Sub
 
-    Private Sub OnObjectClassesInDragEnter(sender As Object, e As DragEventArgs)
+    Private Sub OnObjectClassesInDragEnter(sender As Object, e As DragEventArgs) Handles ulvObjectClassesOut.DragEnter
         ' Move is allowed only for a drag that began in ulvObjectClassesIn. Every other source
         ' gets None, so its drop is refused.
         If _dragSource = DragSource.ObjectClassesIn Then
@@ -116,7 +116,7 @@ Partial Class ObjectClassImportForm
         End If
     End Sub
 
-    Private Sub OnObjectClassesOutDragDrop(sender As Object, e As DragEventArgs)
+    Private Sub OnObjectClassesOutDragDrop(sender As Object, e As DragEventArgs) Handles ulvObjectClassesOut.DragDrop
         If Not e.Data Is Nothing Then
             Dim selItems As Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection = TryCast(e.Data.GetData(GetType(Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection)), Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection)
             If Not selItems Is Nothing Then
@@ -138,7 +138,7 @@ Partial Class ObjectClassImportForm
         End If
     End Sub
 
-    Private Sub OnObjectClassesInMouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub OnObjectClassesInMouseDown(sender As Object, e As MouseEventArgs) Handles ulvObjectClassesIn.MouseMove
         If e.Button = MouseButtons.Left AndAlso HasDragStartPoint() AndAlso ulvObjectClassesIn.SelectedItems.Count > 0 Then
             Dim dragPoint As New Point(e.X, e.Y)
             Dim dragRect As New Rectangle(_dragStartPoint, SystemInformation.DragSize)
@@ -152,7 +152,7 @@ Partial Class ObjectClassImportForm
         End If
     End Sub
 
-    Private Sub OnObjectClassesOutDragEnter(sender As Object, e As DragEventArgs)
+    Private Sub OnObjectClassesOutDragEnter(sender As Object, e As DragEventArgs) Handles ulvObjectClassesIn.DragEnter, tlpObjectClassesIn.DragEnter, ulblObjectClassDropInfo.DragEnter
         ' Move is allowed only for a drag that began in ulvObjectClassesOut.
         If _dragSource = DragSource.ObjectClassesOut Then
             e.Effect = DragDropEffects.Move
@@ -161,7 +161,7 @@ Partial Class ObjectClassImportForm
         End If
     End Sub
 
-    Private Sub OnObjectClassesInDragDrop(sender As Object, e As DragEventArgs)
+    Private Sub OnObjectClassesInDragDrop(sender As Object, e As DragEventArgs) Handles ulvObjectClassesIn.DragDrop, tlpObjectClassesIn.DragDrop, ulblObjectClassDropInfo.DragDrop
         Dim idx As Integer
         Dim selItems As Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection
 
@@ -180,7 +180,7 @@ Partial Class ObjectClassImportForm
         Next
     End Sub
 
-    Private Sub OnBuildingStoreysOutMouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub OnBuildingStoreysOutMouseDown(sender As Object, e As MouseEventArgs) Handles ulvBuildingStoreysOut.MouseMove
         If e.Button = MouseButtons.Left AndAlso HasDragStartPoint() AndAlso Me.ulvBuildingStoreysOut.SelectedItems.Count > 0 Then
             Dim dragPoint As New Point(e.X, e.Y)
             Dim dragRect As New Rectangle(_dragStartPoint, SystemInformation.DragSize)
@@ -195,7 +195,7 @@ Partial Class ObjectClassImportForm
         End If
     End Sub
 
-    Private Sub OnBuildingStoreysInDragEnter(sender As Object, e As DragEventArgs)
+    Private Sub OnBuildingStoreysInDragEnter(sender As Object, e As DragEventArgs) Handles ulvBuildingStoreysOut.DragEnter
 
         ' Move is allowed only for a drag that began in ulvBuildingStoreysIn.
         If _dragSource = DragSource.BuildingStoreysIn Then
@@ -206,7 +206,7 @@ Partial Class ObjectClassImportForm
 
     End Sub
 
-    Private Sub OnBuildingStoreysOutDragDrop(sender As Object, e As DragEventArgs)
+    Private Sub OnBuildingStoreysOutDragDrop(sender As Object, e As DragEventArgs) Handles ulvBuildingStoreysOut.DragDrop
 
         If Not (e.Data Is Nothing) Then
             Dim selItems = TryCast(e.Data.GetData(GetType(Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection)), Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection)
@@ -230,7 +230,7 @@ Partial Class ObjectClassImportForm
 
     End Sub
 
-    Private Sub OnBuildingStoreysInMouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub OnBuildingStoreysInMouseDown(sender As Object, e As MouseEventArgs) Handles ulvBuildingStoreysIn.MouseMove
         ' A drag needs a left press, a recorded start point and at least one selected storey.
         If Not (e.Button <> MouseButtons.Left OrElse Not HasDragStartPoint() OrElse ulvBuildingStoreysIn.SelectedItems.Count <= 0) Then
             Dim dragPoint As New Point(e.X, e.Y)
@@ -247,7 +247,7 @@ Partial Class ObjectClassImportForm
 
     End Sub
 
-    Private Sub OnBuildingStoreysOutDragEnter(sender As Object, e As DragEventArgs)
+    Private Sub OnBuildingStoreysOutDragEnter(sender As Object, e As DragEventArgs) Handles ulvBuildingStoreysIn.DragEnter, tlpBuildingStoreysIn.DragEnter, ulblBuildingStoreyDropInfo.DragEnter
 
         ' Move is allowed only for a drag that began in ulvBuildingStoreysOut.
         Select Case _dragSource
@@ -259,7 +259,7 @@ Partial Class ObjectClassImportForm
 
     End Sub
 
-    Private Sub OnBuildingStoreysInDragDrop(sender As Object, e As DragEventArgs)
+    Private Sub OnBuildingStoreysInDragDrop(sender As Object, e As DragEventArgs) Handles ulvBuildingStoreysIn.DragDrop, tlpBuildingStoreysIn.DragDrop, ulblBuildingStoreyDropInfo.DragDrop
 
         If Not (e.Data Is Nothing) Then
             Dim selItems As Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection = TryCast(e.Data.GetData(GetType(Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection)), Infragistics.Win.UltraWinListView.UltraListViewSelectedItemsCollection)

@@ -1,4 +1,4 @@
-Namespace Belritro.lorrevan.Developer.Core.Modules.IFC2x3Dravarex
+Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
     Public Enum IfcFileType
         ''' <summary>

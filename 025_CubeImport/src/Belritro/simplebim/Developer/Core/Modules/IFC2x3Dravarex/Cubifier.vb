@@ -120,6 +120,11 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
 #End Region
 
+        Public Sub New()
+            _moduleConfiguration = New ModuleConfiguration()
+            _offsetValues = New Double(2) {}
+        End Sub
+
 #Region " IFileCubifierModule Implementations "
 
         Public ReadOnly Property Guid As System.Guid Implements IFileCubifierModule.Guid
@@ -204,6 +209,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                     zip.ExtractFile(entry, _fileName)
                 Next
                 zip.Close()
+                fileInfo = New FileInfo(_fileName)
             End If
 
             _tableType = TableType.PropertiesTables
@@ -211,10 +217,9 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
             If _moduleConfiguration.Contains(StringResources.StringResources.GetString(344)) Then
                 maxFileSize = CLng(_moduleConfiguration.Item(StringResources.StringResources.GetString(364)).Value)
                 fileInfo.Refresh()
-                ' fileInfo was built from the path before any zip extraction, so for a zip this
-                ' measures the archive, not the extracted model. The limit is in decimal
-                ' megabytes: a 250,000,000-byte file gives 250.0, which is too large when the
-                ' setting is below 250.
+                ' For a zip, fileInfo is the extracted model, not the archive. The limit is in
+                ' decimal megabytes: a 250,000,000-byte file gives 250.0, which is too large when
+                ' the setting is below 250.
                 If fileInfo.Length / 1000000.0 > maxFileSize Then
                     fileTooLarge = True
                 End If

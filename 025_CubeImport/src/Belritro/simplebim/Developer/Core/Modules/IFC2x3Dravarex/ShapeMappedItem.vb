@@ -17,6 +17,21 @@ Public Class ShapeMappedItem
     Public Property Scale2 As Double
     Public Property Scale3 As Double
 
+    Public Sub New(lineNumber As Int64, scale As Double, scale2 As Double, scale3 As Double, originLocation As Double(), originAxis As Double(), originRefDirection As Double(), targetOrigin As Double(), targetAxis1 As Double(), targetAxis2 As Double(), targetAxis3 As Double())
+        MyBase.New(lineNumber)
+        instanceLineNumber = lineNumber
+        Me.Scale = scale
+        Me.Scale2 = scale2
+        Me.Scale3 = scale3
+        Me.originLocation = originLocation
+        Me.originAxis = originAxis
+        Me.originRefDirection = originRefDirection
+        Me.targetOrigin = targetOrigin
+        Me.targetAxis1 = targetAxis1
+        Me.targetAxis2 = targetAxis2
+        Me.targetAxis3 = targetAxis3
+    End Sub
+
     ''' <summary>
     ''' With checkEverything False, only the line number test below decides equality. Scales and
     ''' placement arrays are compared only when it is True.

@@ -80,7 +80,7 @@ Friend Class ScanRunner
                 Return False
             End If
 
-            Dim str() As String = New App.Crypto.Keys.TripleDesKeyProvider().DecryptString(line).Replace("<string>", String.Empty).Split("</string>")
+            Dim str() As String = New App.Crypto.Keys.TripleDesKeyProvider().DecryptString(line).Replace("<string>", String.Empty).Split({"</string>"}, StringSplitOptions.None)
 
             ' The first field must be the literal "MD5" header; until this check passes, the
             ' caller's entry is left unchanged.
@@ -133,7 +133,7 @@ Friend Class ScanRunner
                 Return False
             End If
 
-            Dim str() As String = New App.Crypto.Keys.TripleDesKeyProvider().DecryptString(line).Replace("<string>", String.Empty).Split("</string>")
+            Dim str() As String = New App.Crypto.Keys.TripleDesKeyProvider().DecryptString(line).Replace("<string>", String.Empty).Split({"</string>"}, StringSplitOptions.None)
 
             If str(0) <> "MD5" Then
                 Return False

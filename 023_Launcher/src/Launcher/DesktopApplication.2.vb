@@ -73,7 +73,7 @@ Namespace Launcher
             ' be set first.
             CoreCommon.Broker.ApplicationSettingsDeveloper = _companyName
             CoreCommon.Broker.ApplicationSettingsProductName = _editionName
-            CoreCommon.Broker.ApplicationSettingsProductVersion = _productVersion
+            CoreCommon.Broker.ApplicationSettingsProductVersion = _productCode
             CoreCommon.Broker.ApplicationSettingsFileName = StringTable.GetString(1330)
             CoreCommon.Broker.ApplicationSettingsFileExtension = StringTable.GetString(1342)
 
@@ -88,7 +88,7 @@ Namespace Launcher
             XmlFileSerializer.Read(CoreCommon.Broker.ApplicationSettingsPath(True, Nothing), CoreCommon.Broker.ApplicationSettingsFileName, CoreCommon.Broker.ApplicationSettingsFileExtension)
             AppSettings = CoreApplication.Settings
 
-            Dim settingsImportFolder As String = CStr(FormatString(StringTable.GetString(1358), MyServices.Application.Info.DirectoryPath))
+            Dim settingsImportFolder As String = CStr(FormatStringWithOneArg(StringTable.GetString(1358), MyServices.Application.Info.DirectoryPath))
             If Directory.Exists(settingsImportFolder) Then
                 For Each folder As String In Directory.GetDirectories(settingsImportFolder)
                     ImportSettingsFromFolder(folder)
@@ -141,7 +141,7 @@ Namespace Launcher
             CoreApplication.ReportInformation(String.Format(StringTable.GetString(1476), AppName))
             CoreApplication.ReportInformation(String.Format(StringTable.GetString(1540), _lastProjectPath))
             CoreApplication.ReportInformation(String.Format(StringTable.GetString(1594), FrameFactory.OsVersion))
-            CoreApplication.ReportInformation(CStr(FormatString(StringTable.GetString(1642), CoreApplication.MemoryToString(CLng(GetTotalPhysicalMemory(MyServices.Computer.Info))))))
+            CoreApplication.ReportInformation(CStr(FormatStringWithOneArg(StringTable.GetString(1642), CoreApplication.MemoryToString(CLng(GetTotalPhysicalMemory(MyServices.Computer.Info))))))
             CoreApplication.EndReportGroup()
 
             ' No message is shown here on failure; only the splash is closed.
@@ -379,7 +379,7 @@ Namespace Launcher
             End If
 
             SetStartupCanvasGuid(frameConfig, New Guid(_manifestUrl))
-            SetRibbonAddonMode(frameConfig.Ribbon, imageEntry IsNot Nothing)
+            ConfigureRibbon(frameConfig.Ribbon, imageEntry IsNot Nothing)
 
             ' A first start uses fixed defaults. Later starts read the stored values, where
             ' missing keys give an empty list, False and the listed default mark.
@@ -459,10 +459,10 @@ Namespace Launcher
 
             DispatchStartupItems()
 
-            Dim appDataFolder As String = String.Format(StringTable.GetString(5832), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), _companyName, _editionName, _productVersion)
+            Dim appDataFolder As String = String.Format(StringTable.GetString(5832), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), _companyName, _editionName, _productCode)
             CoreApplication.ReportInformation(String.Format(CStr(GetResourceString(5866)), appDataFolder))
 
-            Dim userTemplateFolder As String = CStr(FormatString(StringTable.GetString(5912), appDataFolder))
+            Dim userTemplateFolder As String = CStr(FormatStringWithOneArg(StringTable.GetString(5912), appDataFolder))
             Dim builtInTemplateFolder As String = String.Format(CStr(GetResourceString(5952)), MyServices.Application.Info.DirectoryPath)
 
             TemplateEngine.AddonTemplateRootFolder = String.Format(StringTable.GetString(5982), MyServices.Application.Info.DirectoryPath)

@@ -62,7 +62,7 @@ Partial Friend Class DesktopApplication
             AppSettings.SetOrAddValue(StringTable.GetString(1396), _defaultLanguage)
 
             ifcNode = AppSettings.Nodes.GetOrAdd(CStr(GetResourceString(4344)))
-            ifcNode.Location = FormatString(StringTable.GetString(6394), GetResourceString(1330))
+            ifcNode.Location = FormatStringWithOneArg(StringTable.GetString(6394), GetResourceString(1330))
 
             values = New List(Of String)
             For Each sequenceItem As RibbonListItem In GetMainFrame().GetDravaRexequenceMruList(StringTable.GetString(4192))
@@ -257,7 +257,7 @@ Partial Friend Class DesktopApplication
     ''' <summary>
     ''' Unhandled exceptions are passed to ReportUnhandledException.
     ''' </summary>
-    Private Sub OnUnhandledException(sender As Object, e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs)
+    Private Sub OnUnhandledException(sender As Object, e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
         ReportUnhandledException(e.Exception)
     End Sub
 

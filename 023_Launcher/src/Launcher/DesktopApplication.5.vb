@@ -43,7 +43,7 @@ Namespace Launcher
                     If criticalFound Then
                         Messages.ShowError(ResourceStrings.StringTable.GetString(8308), String.Format(ResourceStrings.StringTable.GetString(8344), TemplateEngine.ImportTemplate.Name), Broker.Frame)
                     ElseIf errorsFound Then
-                        Messages.ShowWarning(ResourceStrings.StringTable.GetString(8308), CStr(FormatText(ResourceStrings.StringTable.GetString(8608), TemplateEngine.ImportTemplate.Name)), Broker.Frame)
+                        Messages.ShowWarning(ResourceStrings.StringTable.GetString(8308), CStr(FormatStringWithOneArg(ResourceStrings.StringTable.GetString(8608), TemplateEngine.ImportTemplate.Name)), Broker.Frame)
                     Else
                         ShowInfoMessage(ResourceStrings.StringTable.GetString(8308), String.Format(ResourceStrings.StringTable.GetString(8880), TemplateEngine.ImportTemplate.Name), Broker.Frame)
                     End If
@@ -66,7 +66,7 @@ Namespace Launcher
 
         Private Sub ShowSplash()
             If Not _isRecentListEnabled Then
-                Dim cw As SplashConfigureHandler = AddressOf CType(GetStartupHost(), AppHost.MyServices.FormsContainer).SimplebimSplash.Configure
+                Dim cw As SplashConfigureHandler = AddressOf CType(GetStartupHost(), My.MyProject.MyForms).SimplebimSplash.Configure
 
                 ' The three slots are passed to Configure in order: bitmap, progress, then event
                 ' count.

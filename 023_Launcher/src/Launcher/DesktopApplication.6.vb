@@ -8,8 +8,6 @@ Namespace Launcher
 Partial Friend Class DesktopApplication
     Inherits Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
-    Private TitleText As String
-
     ''' <summary>
     ''' Fills the application menu, the language picker, the recent lists and the tab buttons, then
     ''' the default model views, workspaces and palettes. When skipAddons is set, the add-ons menu
@@ -150,7 +148,7 @@ Partial Friend Class DesktopApplication
 
         e.UseHomeTab = False
         If UseRibbonTab Then
-            If Not String.IsNullOrEmpty(TitleText) Then
+            If Not String.IsNullOrEmpty(TitleTemplate) Then
                 ' Only the "#version#" token is replaced. With the template "Build #version#" and
                 ' BuildNumber 512, the tooltip reads "Version Build 512".
                 Dim titleVersion As String = TitleTemplate.Replace("#version#", BuildNumber.ToString)

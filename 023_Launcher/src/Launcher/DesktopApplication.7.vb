@@ -15,8 +15,6 @@ Namespace Launcher
 Partial Friend Class DesktopApplication
     Inherits Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
-    Private _externalLinkUrl As String
-
     ''' <summary>
     ''' Tool keys are matched against resource strings, so this dispatch follows whatever those
     ''' resources hold rather than fixed literals.
@@ -26,7 +24,7 @@ Partial Friend Class DesktopApplication
         If toolKey = CStr(GetResourceString(9248)) Then
             ActivateLicense()
         ElseIf toolKey = CStr(GetResourceString(9208)) Then
-            Process.Start(_externalLinkUrl)
+            Process.Start(_websiteUrl)
         ElseIf toolKey = CStr(GetResourceString(9284)) Then
             ShowEventLog(_eventLogItems)
         ElseIf e.ToolKey.StartsWith(CStr(GetResourceString(11058))) Then
@@ -223,7 +221,7 @@ Partial Friend Class DesktopApplication
 
         Dim licenseValidator As ILicenseValidator = GetLicenseValidator()
         If licenseValidator Is Nothing Then
-            eventLogInfoMessage = CStr(FormatText(LocalizedResources.StringResource22(), AppName))
+            eventLogInfoMessage = CStr(FormatStringWithOneArg(LocalizedResources.StringResource22(), AppName))
             Return False
         End If
 

@@ -124,7 +124,7 @@ Partial Friend Class DesktopApplication
             ' configuration, so this block must stay after the base type. Only one of the three
             ' applies.
             If _isDeveloperMode Then
-                config.LicenseInfo.LicenseType = CStr(FormatText(ResourceStrings.StringTable.GetString(11942), CType(GetLicenseInfo(GetFrameConfiguration(GetMainFrame())), LicenseConfiguration).LicenseType))
+                config.LicenseInfo.LicenseType = CStr(FormatStringWithOneArg(ResourceStrings.StringTable.GetString(11942), CType(GetLicenseInfo(GetFrameConfiguration(GetMainFrame())), LicenseConfiguration).LicenseType))
             ElseIf _allowsLicenseSwitch Then
                 config.LicenseInfo.LicenseType = String.Format(ResourceStrings.StringTable.GetString(11984), CType(GetLicenseInfo(GetMainFrame().Configuration), LicenseConfiguration).LicenseType)
             ElseIf _isLicenseActive Then
@@ -134,7 +134,7 @@ Partial Friend Class DesktopApplication
             ' This wraps the text once more. With developer mode and the check both on, the result
             ' is 12092 around 11942 around the base type.
             If _isLicenseCheckEnabled Then
-                SetLicenseType(config.LicenseInfo, FormatText(ResourceStrings.StringTable.GetString(12092), GetMainFrame().Configuration.LicenseInfo.LicenseType))
+                SetLicenseType(config.LicenseInfo, FormatStringWithOneArg(ResourceStrings.StringTable.GetString(12092), GetMainFrame().Configuration.LicenseInfo.LicenseType))
             End If
         End If
 
@@ -203,11 +203,13 @@ Partial Friend Class DesktopApplication
                 ' string. A mismatch means the loaded assembly failed the handshake, so an error
                 ' is reported and Nothing is returned.
                 If Str <> o.DecryptString(decryption) Then '因为解密后的数据一定是加密之前的数据
-                    ReportError(CStr(FormatText(ResourceStrings.StringTable.GetString(12156), Me._copyrightText2)))
+                    ReportError(CStr(FormatStringWithOneArg(ResourceStrings.StringTable.GetString(12156), Me._copyrightText2)))
+                    Me._licenseValidator = Nothing
                 Else
                     Me._licenseValidator.Initialize(s)
                     If Not Me._licenseValidator.Valid Then
                         ReportError(String.Format(ResourceStrings.StringTable.GetString(12248), Me._copyrightText2))
+                        Me._licenseValidator = Nothing
                         Return Nothing
                     End If
                     Return Me._licenseValidator

@@ -298,7 +298,7 @@ Partial Friend Class DesktopApplication
     End Sub
 
     Private Sub OnTableLoadCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
-        SetLibraryLoadWorker(Nothing)
+        _libraryLoadWorker = Nothing
     End Sub
 
 #End Region

@@ -90,7 +90,7 @@ Namespace Launcher
         Friend Shared Sub Main(ByVal Args As String())
             ' Must run before any window is created. False selects GDI text rendering.
             Application.SetCompatibleTextRenderingDefault(UseCompatibleTextRendering)
-            My.Application.Run(Args)
+            AppHost.MyServices.Application.Run(Args)
         End Sub
 
         Protected Shared ReadOnly Property UseCompatibleTextRendering() As Boolean
@@ -99,7 +99,7 @@ Namespace Launcher
             End Get
         End Property
 
-        Private Sub HandleStartup(ByVal sender As Object, ByVal e As ApplicationServices.StartupEventArgs)
+        Private Sub HandleStartup(ByVal sender As Object, ByVal e As ApplicationServices.StartupEventArgs) Handles Me.Startup
 
             ' Stays empty unless an .ini startup file is given.
             _startupFile = String.Empty
@@ -110,7 +110,7 @@ Namespace Launcher
             If e.CommandLine.Count > 0 Then
                 ' Arguments are parsed only when the first one is not the application title and
                 ' names an existing file; otherwise all arguments are ignored.
-                If Not (e.CommandLine(0).Equals(ApplicationTitle, StringComparison.OrdinalIgnoreCase) OrElse
+                If Not (e.CommandLine(0).Equals(Info.Title, StringComparison.OrdinalIgnoreCase) OrElse
                     Not File.Exists(e.CommandLine(0))) Then
 
                     Dim fi As New FileInfo(e.CommandLine(0))

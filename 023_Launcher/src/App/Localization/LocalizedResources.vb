@@ -514,5 +514,42 @@ Namespace App.Localization
             End Get
         End Property
 
+        Friend ReadOnly Property ServiceUserString() As String
+            Get
+                Return ResourceManager.GetString("ServiceUserString", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TertiaryResourceText() As String
+            Get
+                Return ResourceManager.GetString("TertiaryResourceText", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property xHPEceMABW() As String
+            Get
+                Return ResourceManager.GetString("xHPEceMABW", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property pFOE2g9obj() As String
+            Get
+                Return ResourceManager.GetString("pFOE2g9obj", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Ginx9EyQXp() As String
+            Get
+                Return ResourceManager.GetString("Ginx9EyQXp", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property SplashImage() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("SplashImage", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+
     End Module
 End Namespace

@@ -8,6 +8,10 @@ Friend MustInherit Class CryptoTransformBase
     Protected _key As Byte()
     Protected _iv As Byte()
 
+    Protected Sub New()
+        InitializeKeys()
+    End Sub
+
     Protected MustOverride Sub InitializeKeys()
 
     Friend Function Encrypt(ByVal stream As MemoryStream) As MemoryStream

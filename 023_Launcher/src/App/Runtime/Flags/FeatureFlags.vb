@@ -15,6 +15,14 @@ Friend Class FeatureFlags
     Private _flagL As Boolean
     Private _flagM As Boolean
 
+    ''' <summary>
+    ''' Stand-in for the reader of the validator's decrypted answer, whose layout is hidden and is
+    ''' not decoded: every answer reads as a refused licence (flag A), so the check stays in force.
+    ''' </summary>
+    Friend Sub New(ByVal licenseInformation As String)
+        _flagA = True
+    End Sub
+
     Friend Function GetFlagA() As Boolean
         Return _flagA
     End Function

@@ -1,0 +1,11 @@
+Namespace wXEHp9k88PGqYDawm5
+    ''' <summary>
+    ''' How a ScanRule mask is read (ScanRule.FillProperty): not at all, by file, or one flag per
+    ''' character.
+    ''' </summary>
+    Friend Enum ScanMode
+        None
+        File
+        Image
+    End Enum
+End Namespace

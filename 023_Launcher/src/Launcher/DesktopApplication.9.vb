@@ -289,7 +289,7 @@ Partial Friend Class DesktopApplication
     Private Sub HandleKeyUpEvent(ByVal sender As Object, ByVal e As KeyEventArgs)
     End Sub
 
-    Private Sub LoadTableTypesWork(sender As Object, e As DoWorkEventArgs)
+    Private Sub LoadTableTypesWork(sender As Object, e As DoWorkEventArgs) Handles _libraryLoadWorker.DoWork
         ' This runs on a background worker. When it finishes, the completion handler clears the
         ' library load worker.
         Dim tableTypes As Dictionary(Of String, TableType) = Tables.GetTableTypeDictionary(CType(1, TableType), True)
@@ -297,7 +297,7 @@ Partial Friend Class DesktopApplication
         tableTypes = Nothing
     End Sub
 
-    Private Sub OnTableLoadCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+    Private Sub OnTableLoadCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs) Handles _libraryLoadWorker.RunWorkerCompleted
         _libraryLoadWorker = Nothing
     End Sub
 

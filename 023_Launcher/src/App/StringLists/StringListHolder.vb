@@ -1,7 +1,7 @@
 Namespace App.StringLists
 Friend MustInherit Class StringListHolder
-    Private itemsList As List(Of String)
-    Private namesList As List(Of String)
+    Private itemsList As New List(Of String)
+    Private namesList As New List(Of String)
 
 
     ''' <summary>

@@ -13,12 +13,6 @@ Partial Friend NotInheritable Class IfcExporter
     '' Extracts ifcClassificationReference entities from the DataModel-side Cube.
     '' </summary>
 
-    Private _modelHandle As Int64,
-            _instanceIds As KeyRangeDictionary(Of Int64),
-            _rowStates As Dictionary(Of RowView, IdentitySet),
-            IsLocked As Boolean,
-            _ownerHandle As Int64
-
     Friend Sub ExportTableView(tableView As TableView)
         Dim classificationColumns As Dictionary(Of String, List(Of ColumnView))
         Dim groupRows As ChainedBigDictionary(Of CellGroups.CellGroup, List(Of ReferenceValue))

@@ -24,8 +24,8 @@ Namespace IfcExport
             'Instance.
             nomenclatureInstancy = IfcE.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(23116))
 
-            If Not String.IsNullOrEmpty(nomenclatureType.Name) Then
-                PutStringAttribute(nomenclatureInstancy, StringLookup.StringTable.GetString(23142), nomenclatureType.Name)
+            If Not String.IsNullOrEmpty(nomenclatureType.GroupName) Then
+                PutStringAttribute(nomenclatureInstancy, StringLookup.StringTable.GetString(23142), nomenclatureType.GroupName)
             End If
 
             ' False means the engine returned a zero handle. The caller must not add that handle

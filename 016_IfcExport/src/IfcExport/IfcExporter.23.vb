@@ -21,15 +21,7 @@ Partial Friend NotInheritable Class IfcExporter
 
 #Region "Fields"
 
-    Private Const HeaderItemIndex As Long = 10
     Private _modelHandle As Long
-    Private ExportOptions As GVk9oSv9JPRKP8jlBQ.IfcDravarexProject
-    Private _instanceIds As KeyRangeDictionary(Of Long)
-    Private ClassIdMap As ChainedBigDictionary(Of Point3D, Long)
-    Private DoubleKeyCache As ChainedBigDictionary(Of Point3D, Long)
-
-    Private MeasureColumn2 As DataModel.ColumnBase
-    Private DoubleColumn As DataModel.ColumnBase
 
 #End Region
 

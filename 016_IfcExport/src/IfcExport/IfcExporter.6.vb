@@ -13,19 +13,6 @@ Namespace IfcExport
 
     Partial Friend NotInheritable Class IfcExporter
 
-        Private Const HeaderItemIndex As Long = 10
-
-        Private _model As Model
-        Private _instanceIds As KeyRangeDictionary(Of Long)
-        Private Classification As ClassificationBase
-        Private RelatedRefs As ReferenceColumn
-        Private FlagColumn As BooleanColumn
-        Private NameColumn As StringColumn
-        Private MeasureColumn As DoubleColumn
-        Private ScaleColumn As DoubleColumn
-        Private OwnerRefs As ReferenceColumn
-        Private ChildReferenceColumn As ReferenceColumn
-
         Friend Sub ExportRow2(ifcModel As Long, sourceRow As Row)
             Dim cell As Cell
             Dim instance As Long

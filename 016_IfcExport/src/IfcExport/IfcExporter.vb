@@ -32,7 +32,7 @@ Namespace IfcExport
         Private _model As Model
         Private _modelView As ModelView
 
-        Private ExportOptions As GVk9oSv9JPRKP8jlBQ.ExportSettings
+        Private ExportOptions As GVk9oSv9JPRKP8jlBQ.DecubifierConfiguration
         Private _ifcVersion As IfcVersion
 
         Private _instanceIds As KeyRangeDictionary(Of Long)
@@ -40,7 +40,7 @@ Namespace IfcExport
         Private PropertyNameMap As Dictionary(Of String, String)
         Private PropertyUnits As Dictionary(Of String, String)
 
-        Private _rowStates As Dictionary(Of RowView, hg2yclfvIkecR85php.IdentitySet)
+        Private _rowStates As Dictionary(Of RowView, IdentitySets.IdentitySet)
 
         Private ClassIdMap As ChainedBigDictionary(Of Geometry.Point3D, Long)
         Private DoubleKeyCache As ChainedBigDictionary(Of Geometry.Point3D, Long)

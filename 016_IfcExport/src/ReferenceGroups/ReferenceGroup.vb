@@ -15,6 +15,10 @@ Namespace ReferenceGroups
         Private groupNameValue As String
         Private referenceList As New List(Of ReferenceValue)
 
+        Friend Sub New(ByVal name As String)
+            groupNameValue = name
+        End Sub
+
         Friend ReadOnly Property GroupName As String
             Get
                 Return groupNameValue

@@ -19,6 +19,10 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
         Private layerNameValue As String
         Private referenceList As New List(Of ReferenceValue)
 
+        Friend Sub New(ByVal name As String)
+            layerNameValue = name
+        End Sub
+
         ''' <summary>
         ''' The target layer name.
         ''' </summary>

@@ -1,0 +1,10 @@
+Namespace Entities
+
+    ''' <summary>
+    ''' An item of uqbr5MsPSmYE5ODSfU.NameValueCollection, written from that one user (issue 21),
+    ''' which lists, hashes and compares its entities and calls no member of its own on them.
+    ''' </summary>
+    Friend Class Entity
+    End Class
+
+End Namespace

@@ -6,6 +6,11 @@ Namespace IdentitySets
         Friend Dirty As Boolean
         Friend Identities As Dictionary(Of IdentityBase, Boolean)
 
+        Friend Sub New(ByVal dirty As Boolean)
+            Me.Dirty = dirty
+            Identities = New Dictionary(Of IdentityBase, Boolean)()
+        End Sub
+
         ''' <summary>
         ''' Returns False when Identities is Nothing or empty, so callers need no null check.
         ''' </summary>

@@ -41,6 +41,12 @@ Partial Friend NotInheritable Class IfcExporter
     End Function
 
     ''' <summary>
+    ''' The pins GetPinnedAddress hands out; they stay until ReleasePinnedAddresses, so each
+    ''' address is still valid when the engine call it is passed to reads it.
+    ''' </summary>
+    Private PinnedAddresses As New List(Of System.Runtime.InteropServices.GCHandle)
+
+    ''' <summary>
     ''' Int32 values are widened to Int64 before pinning, so a boxed integer always takes eight
     ''' bytes.
     ''' </summary>
@@ -50,30 +56,38 @@ Partial Friend NotInheritable Class IfcExporter
         ' A pinned handle needs blittable content; byte arrays and Long values qualify.
         handle = System.Runtime.InteropServices.GCHandle.Alloc(o, System.Runtime.InteropServices.GCHandleType.Pinned)
         Dim resultInt64 As Long = handle.AddrOfPinnedObject.ToInt64
-        handle.Free()
+        PinnedAddresses.Add(handle)
         Return resultInt64
     End Function
 
+    Friend Sub ReleasePinnedAddresses()
+        For Each handle As System.Runtime.InteropServices.GCHandle In PinnedAddresses
+            handle.Free()
+        Next
+        PinnedAddresses.Clear()
+    End Sub
+
     ''' <summary>
-    ''' Encodes as UTF-16 little-endian, two bytes per character, with no terminator added; "AB"
-    ''' gives four bytes.
+    ''' Encodes as UTF-16 little-endian, two bytes per character, with a two-byte null terminator;
+    ''' "AB" gives six bytes.
     ''' </summary>
     Friend Function GetUnicodeAddress(ByVal input As String) As Long
         Static ScratchBufferA() As Byte = New Byte(32768) {}
         input = NormalizeSeparators(input)
         ' The static array is replaced by the result of GetBytes, so its length follows the input
         ' rather than the initial 32769 bytes.
-        ScratchBufferA = System.Text.Encoding.Unicode.GetBytes(input)
+        ScratchBufferA = System.Text.Encoding.Unicode.GetBytes(input & vbNullChar)
         Return GetPinnedAddress(ScratchBufferA)
     End Function
 
     ''' <summary>
-    ''' UTF-8 form with no terminator added; "é" gives two bytes, "A" gives one.
+    ''' UTF-8 form with a null terminator; "é" gives two bytes and the terminator, "A" one and the
+    ''' terminator.
     ''' </summary>
     Private Function GetUtf8Address(ByVal input As String) As Long
         Static ScratchBufferB() As Byte = New Byte(32768) {}
         input = NormalizeSeparators(input)
-        ScratchBufferB = System.Text.Encoding.UTF8.GetBytes(input)
+        ScratchBufferB = System.Text.Encoding.UTF8.GetBytes(input & vbNullChar)
         Return GetPinnedAddress(ScratchBufferB)
     End Function
 

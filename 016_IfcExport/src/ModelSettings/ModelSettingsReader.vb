@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Namespace ModelSettings
 
     Friend Class ModelSettingsReader
-        Dim configuration As Belritro.Simplebim.Developer.Core.ModuleConfiguration = Nothing
+        Dim configuration As New Belritro.Simplebim.Developer.Core.ModuleConfiguration()
 
         Dim currentModel As DataCube.DataModel.Model
         Dim metadataMatched As Boolean

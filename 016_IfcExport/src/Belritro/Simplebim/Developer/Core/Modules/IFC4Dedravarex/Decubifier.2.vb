@@ -126,7 +126,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
         Dim _modelView As DataModelView.ModelView
         Dim _model As DataModel.Model
         Dim _cubeDestination As Cube
-        Dim _configuration As GVk9oSv9JPRKP8jlBQ.IfcExportConfiguration
+        Dim _configuration As New GVk9oSv9JPRKP8jlBQ.DecubifierConfiguration()
 
         Dim _idVersion As IfcFileType
         Dim _identityHULCode As Identification.ClassificationKey
@@ -150,15 +150,17 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             _EntityIdentification = Identities.GetIdentity("77C2CD1B-8BA0-4A34-A627-5240CC35A68F", _cubeDestination)
             Dim FileInfo = New System.IO.FileInfo(FileName)
 
-            ' Only ".ifc" and ".ifcxml" are accepted, in any letter case; the result picks the
-            ' save path at the end.
+            ' Only ".ifc", ".ifcxml" and ".ifczip" are accepted, in any letter case; the result
+            ' picks the save path at the end.
             Select Case FileInfo.Extension.ToLower()
                 Case Is = ".ifc"
-                    _idVersion = IfcFileType.PlainFile
+                    _idVersion = IfcFileType.Ifc
                 Case Is = ".ifcxml"
-                    _idVersion = IfcFileType.xml
+                    _idVersion = IfcFileType.IfcXml
+                Case Is = ".ifczip"
+                    _idVersion = IfcFileType.IfcZip
                 Case Is = ""
-                    Return New OperationResultInfo(OperationResult.Errors, String.Format("", FileInfo.Extension))
+                    Return New OperationResultInfo(OperationResult.Errors, String.Format("IFC file extension missing for {0}", FileInfo.Name))
                 Case Else
                     Return New OperationResultInfo(OperationResult.Errors, String.Format("IFC file extension unknown for {0}", FileInfo.Extension))
             End Select
@@ -169,13 +171,13 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             ' export before an engine model exists.
             If _configuration.GetIfcVersion() = IfcVersion.Ifc4 Then
 
-                lStepModelName = My.Application.Info.DirectoryPath & "ifc4.MetadataEntity.xml"
+                lStepModelName = System.IO.Path.Combine(Global.My.Application.Info.DirectoryPath, "ifc4.MetadataEntity.xml")
 
             Else
 
                 If _configuration.GetIfcVersion() = IfcVersion.Ifc4x3 Then
 
-                    lStepModelName = My.Application.Info.DirectoryPath & "ifc4x3_add2.MetadataEntity.xml"
+                    lStepModelName = System.IO.Path.Combine(Global.My.Application.Info.DirectoryPath, "ifc4x3_add2.MetadataEntity.xml")
 
                 Else
                     Return New OperationResultInfo(OperationResult.Errors, "Export configuration not supported yet")
@@ -185,7 +187,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
 
             ' The schema file must exist before the engine model is created from it.
             If Not System.IO.File.Exists(lStepModelName) Then
-                Return New OperationResultInfo(OperationResult.Errors, String.Format("", lStepModelName))
+                Return New OperationResultInfo(OperationResult.Errors, String.Format("IFC schema file does not exist: {0}", lStepModelName))
             End If
 
             lModelIfc = IfcEngine.sdaiCreateModelBN(1, vbNullString, lStepModelName)
@@ -368,17 +370,17 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             _decubifierIFC.FinalizeModel()
 
             'Save IFC Model
-            If _idVersion = IfcFileType.xml Then
+            If _idVersion = IfcFileType.IfcXml OrElse _idVersion = IfcFileType.IfcZip Then
 
                 Dim NameFileInfo As System.IO.FileInfo = New System.IO.FileInfo(FileName)
-                ' The zip entry name is the file name minus its last three characters; the
-                ' extension here is always ".ifcxml", so "Model.ifcxml" gives "Model.ifc".
+                ' The zip entry name is the file name minus its last three characters, so
+                ' "Model.ifcxml" and "Model.ifczip" both give "Model.ifc".
                 Dim IfcModelName As String = NameFileInfo.Name.Substring(0, NameFileInfo.Name.Length - 3)
                 Dim TempFile As String = String.Format("{0}\{1}_ifc._ifcxml", Cube.GetTempFolder(True), IfcModelName)
 
                 IfcEngine.sdaiSaveModelBN(lModelIfc, TempFile)
 
-                ' The .ifcxml output is a zip archive written at FileName, holding the engine's
+                ' The .ifcxml and .ifczip output is a zip archive written at FileName, holding the engine's
                 ' XML saved to the temporary file above.
                 Using ZipStorer As ZipStorer = ZipStorer.Create(FileName, "SimpleXMlBimZip")
 
@@ -415,6 +417,8 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
                 End If
 
             End If
+
+            _decubifierIFC.ReleasePinnedAddresses()
 
             ' Memory is cleaned while the model handle is still open; after closing, the handle is
             ' reset to 0 so it is not reused.

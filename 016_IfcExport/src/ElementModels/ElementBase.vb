@@ -10,6 +10,10 @@ Namespace ElementModels
         Friend Kind As ElementKind
         Friend Row As Row
 
+        ''' <summary>For MaterialKey, ValueSet and ValueAssignment, which declare no constructor.</summary>
+        Protected Sub New()
+        End Sub
+
         Friend Sub New(ByVal newKind As ElementKind, ByVal newRow As Row)
             Kind = newKind
             Row = newRow

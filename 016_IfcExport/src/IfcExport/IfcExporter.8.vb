@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class IfcExporter
         Dim identity1, identity2, identity3, identity4, identity5, identity6, identity7, identity8, identity9 As Belritro.simplebim.Developer.Core.DataCube.Identification.IdentityBase
         Dim tableView As Belritro.simplebim.Developer.Core.DataCube.DataModelView.TableView
         Dim rowId As Long
-        Dim cellRef As CellSorting.CellPropertyRef
+        Dim cellRef As CellSorting.CellSortKey
         Dim column1, column2, column3, column4, column5, column6, column7, column8, column9 As Belritro.simplebim.Developer.Core.DataCube.DataModelView.ColumnView
 
         ' Ids from any earlier call are discarded here.
@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class IfcExporter
 
             ' Cells with any status other than HasValue are skipped silently, with no warning.
             If row.Cells(identity1.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity1.Key), StringLookup.StringTable.LSp0PF7Dn(15928), StringLookup.StringTable.LSp0PF7Dn(15944), StringLookup.StringTable.LSp0PF7Dn(15964))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity1.Key), StringLookup.StringTable.LSp0PF7Dn(15928), StringLookup.StringTable.LSp0PF7Dn(15944), StringLookup.StringTable.LSp0PF7Dn(15964))
                 ' rowId is shared by all nine checks. It is added only when WriteCell returns
                 ' True, so a failed write never adds a leftover value.
                 If WriteCell(cellRef, rowId) Then
@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity2.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity2.Key), StringLookup.StringTable.LSp0PF7Dn(16076), StringLookup.StringTable.LSp0PF7Dn(16106), StringLookup.StringTable.LSp0PF7Dn(16126))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity2.Key), StringLookup.StringTable.LSp0PF7Dn(16076), StringLookup.StringTable.LSp0PF7Dn(16106), StringLookup.StringTable.LSp0PF7Dn(16126))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity3.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity3.Key), StringLookup.StringTable.LSp0PF7Dn(16238), StringLookup.StringTable.LSp0PF7Dn(16264), StringLookup.StringTable.LSp0PF7Dn(16284))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity3.Key), StringLookup.StringTable.LSp0PF7Dn(16238), StringLookup.StringTable.LSp0PF7Dn(16264), StringLookup.StringTable.LSp0PF7Dn(16284))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity4.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity4.Key), StringLookup.StringTable.LSp0PF7Dn(16396), StringLookup.StringTable.LSp0PF7Dn(16422), StringLookup.StringTable.LSp0PF7Dn(16442))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity4.Key), StringLookup.StringTable.LSp0PF7Dn(16396), StringLookup.StringTable.LSp0PF7Dn(16422), StringLookup.StringTable.LSp0PF7Dn(16442))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -238,7 +238,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity5.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity5.Key), StringLookup.StringTable.LSp0PF7Dn(16554), StringLookup.StringTable.LSp0PF7Dn(16586), StringLookup.StringTable.LSp0PF7Dn(16606))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity5.Key), StringLookup.StringTable.LSp0PF7Dn(16554), StringLookup.StringTable.LSp0PF7Dn(16586), StringLookup.StringTable.LSp0PF7Dn(16606))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity6.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity6.Key), StringLookup.StringTable.LSp0PF7Dn(16718), StringLookup.StringTable.LSp0PF7Dn(16762), StringLookup.StringTable.LSp0PF7Dn(16782))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity6.Key), StringLookup.StringTable.LSp0PF7Dn(16718), StringLookup.StringTable.LSp0PF7Dn(16762), StringLookup.StringTable.LSp0PF7Dn(16782))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity7.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity7.Key), StringLookup.StringTable.LSp0PF7Dn(16894), StringLookup.StringTable.LSp0PF7Dn(16928), StringLookup.StringTable.LSp0PF7Dn(16948))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity7.Key), StringLookup.StringTable.LSp0PF7Dn(16894), StringLookup.StringTable.LSp0PF7Dn(16928), StringLookup.StringTable.LSp0PF7Dn(16948))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -265,7 +265,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity8.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity8.Key), StringLookup.StringTable.LSp0PF7Dn(17060), StringLookup.StringTable.LSp0PF7Dn(17080), StringLookup.StringTable.LSp0PF7Dn(17100))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity8.Key), StringLookup.StringTable.LSp0PF7Dn(17060), StringLookup.StringTable.LSp0PF7Dn(17080), StringLookup.StringTable.LSp0PF7Dn(17100))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -274,7 +274,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity9.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity9.Key), StringLookup.StringTable.LSp0PF7Dn(17212), StringLookup.StringTable.LSp0PF7Dn(17244), StringLookup.StringTable.LSp0PF7Dn(17264))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity9.Key), StringLookup.StringTable.LSp0PF7Dn(17212), StringLookup.StringTable.LSp0PF7Dn(17244), StringLookup.StringTable.LSp0PF7Dn(17264))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else

@@ -28,6 +28,11 @@ Friend Class CellGroup
     Private _cachedHashCode As Integer
     Private _hashCacheOk As Boolean
 
+    Friend Sub New(ByVal name As String)
+        Me.Name = name
+        _entries = New List(Of CellItems.CellItem)()
+    End Sub
+
 #End Region
 
 #Region "Public methods"

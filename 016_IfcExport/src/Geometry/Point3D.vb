@@ -28,6 +28,19 @@ Friend Class Point3D
     End Sub
 
 
+    ''' <summary>
+    ''' A point of two coordinates (WriteMeasureRow, WriteDoubleRow). Revision 2 keeps it apart from
+    ''' the three-coordinate point (x, y, 0), which is written as another instance.
+    ''' </summary>
+    Friend Sub New(ByVal _x As Double, ByVal _y As Double)
+
+        Revision = 2
+
+        X = _x
+        Y = _y
+
+    End Sub
+
     Public Overrides Function GetHashCode() As Integer
 
         ' XOR ignores coordinate order, so (1,2,3) and (3,2,1) share a hash; Equals still tells

@@ -19,6 +19,11 @@ Friend Class ItemGroup
 
     Private _isSorted As Boolean
 
+    Friend Sub New(ByVal name As String)
+        _name = name
+        _lstValues = New List(Of RowGroupKey)()
+    End Sub
+
     Friend ReadOnly Property Name() As String
         Get
             Return _name

@@ -10,6 +10,11 @@ Friend Class ValueGroup
     Private hashValue As Integer
     Private calculatedHash As Integer
 
+    Friend Sub New(ByVal name As String)
+        Me.nameValue = name
+        Me.propertyvalues = New List(Of CellSortKey)()
+    End Sub
+
     Friend ReadOnly Property Name As String
         Get
             Return Me.nameValue

@@ -251,7 +251,7 @@ Partial Friend NotInheritable Class IfcExporter
         '' this is the array of classification references of the anchor classification
         referenceList = IfcEngine.sdaiCreateAggrBN(referenceInstance, StringLookup.StringTable.GetString(22522))
         '' add from the definition all classifications information until the top parent.
-        For Each item As CellItems.CellItem In group.GetEntries()
+        For Each item As CellItems.CellItem In group.Entries
             ' Entries with no created instance are reported and left out. The reference list then
             ' holds fewer items than the group.
             If (quantityInstancies.ContainsKey(item) = True) Then

@@ -13,12 +13,6 @@ Partial Friend NotInheritable Class IfcExporter
     '' Extracts ifcClassificationReference entities from the DataModel-side Cube.
     '' </summary>
 
-    Private _modelHandle As Int64,
-            _instanceIds As KeyRangeDictionary(Of Int64),
-            _rowStates As Dictionary(Of RowView, IdentitySet),
-            IsLocked As Boolean,
-            _ownerHandle As Int64
-
     Friend Sub ExportTableView(tableView As TableView)
         Dim classificationColumns As Dictionary(Of String, List(Of ColumnView))
         Dim groupRows As ChainedBigDictionary(Of CellGroups.CellGroup, List(Of ReferenceValue))
@@ -257,7 +251,7 @@ Partial Friend NotInheritable Class IfcExporter
         '' this is the array of classification references of the anchor classification
         referenceList = IfcEngine.sdaiCreateAggrBN(referenceInstance, StringLookup.StringTable.GetString(22522))
         '' add from the definition all classifications information until the top parent.
-        For Each item As CellItems.CellItem In group.GetEntries()
+        For Each item As CellItems.CellItem In group.Entries
             ' Entries with no created instance are reported and left out. The reference list then
             ' holds fewer items than the group.
             If (quantityInstancies.ContainsKey(item) = True) Then

@@ -41,6 +41,12 @@ Partial Friend NotInheritable Class IfcExporter
     End Function
 
     ''' <summary>
+    ''' The pins GetPinnedAddress hands out; they stay until ReleasePinnedAddresses, so each
+    ''' address is still valid when the engine call it is passed to reads it.
+    ''' </summary>
+    Private PinnedAddresses As New List(Of System.Runtime.InteropServices.GCHandle)
+
+    ''' <summary>
     ''' Int32 values are widened to Int64 before pinning, so a boxed integer always takes eight
     ''' bytes.
     ''' </summary>
@@ -50,30 +56,38 @@ Partial Friend NotInheritable Class IfcExporter
         ' A pinned handle needs blittable content; byte arrays and Long values qualify.
         handle = System.Runtime.InteropServices.GCHandle.Alloc(o, System.Runtime.InteropServices.GCHandleType.Pinned)
         Dim resultInt64 As Long = handle.AddrOfPinnedObject.ToInt64
-        handle.Free()
+        PinnedAddresses.Add(handle)
         Return resultInt64
     End Function
 
+    Friend Sub ReleasePinnedAddresses()
+        For Each handle As System.Runtime.InteropServices.GCHandle In PinnedAddresses
+            handle.Free()
+        Next
+        PinnedAddresses.Clear()
+    End Sub
+
     ''' <summary>
-    ''' Encodes as UTF-16 little-endian, two bytes per character, with no terminator added; "AB"
-    ''' gives four bytes.
+    ''' Encodes as UTF-16 little-endian, two bytes per character, with a two-byte null terminator;
+    ''' "AB" gives six bytes.
     ''' </summary>
     Friend Function GetUnicodeAddress(ByVal input As String) As Long
         Static ScratchBufferA() As Byte = New Byte(32768) {}
         input = NormalizeSeparators(input)
         ' The static array is replaced by the result of GetBytes, so its length follows the input
         ' rather than the initial 32769 bytes.
-        ScratchBufferA = System.Text.Encoding.Unicode.GetBytes(input)
+        ScratchBufferA = System.Text.Encoding.Unicode.GetBytes(input & vbNullChar)
         Return GetPinnedAddress(ScratchBufferA)
     End Function
 
     ''' <summary>
-    ''' UTF-8 form with no terminator added; "é" gives two bytes, "A" gives one.
+    ''' UTF-8 form with a null terminator; "é" gives two bytes and the terminator, "A" one and the
+    ''' terminator.
     ''' </summary>
     Private Function GetUtf8Address(ByVal input As String) As Long
         Static ScratchBufferB() As Byte = New Byte(32768) {}
         input = NormalizeSeparators(input)
-        ScratchBufferB = System.Text.Encoding.UTF8.GetBytes(input)
+        ScratchBufferB = System.Text.Encoding.UTF8.GetBytes(input & vbNullChar)
         Return GetPinnedAddress(ScratchBufferB)
     End Function
 
@@ -157,7 +171,7 @@ Partial Friend NotInheritable Class IfcExporter
         Dim identity1, identity2, identity3, identity4, identity5, identity6, identity7, identity8, identity9 As Belritro.simplebim.Developer.Core.DataCube.Identification.IdentityBase
         Dim tableView As Belritro.simplebim.Developer.Core.DataCube.DataModelView.TableView
         Dim rowId As Long
-        Dim cellRef As CellSorting.CellPropertyRef
+        Dim cellRef As CellSorting.CellSortKey
         Dim column1, column2, column3, column4, column5, column6, column7, column8, column9 As Belritro.simplebim.Developer.Core.DataCube.DataModelView.ColumnView
 
         ' Ids from any earlier call are discarded here.
@@ -186,7 +200,7 @@ Partial Friend NotInheritable Class IfcExporter
 
             ' Cells with any status other than HasValue are skipped silently, with no warning.
             If row.Cells(identity1.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity1.Key), StringLookup.StringTable.LSp0PF7Dn(15928), StringLookup.StringTable.LSp0PF7Dn(15944), StringLookup.StringTable.LSp0PF7Dn(15964))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity1.Key), StringLookup.StringTable.LSp0PF7Dn(15928), StringLookup.StringTable.LSp0PF7Dn(15944), StringLookup.StringTable.LSp0PF7Dn(15964))
                 ' rowId is shared by all nine checks. It is added only when WriteCell returns
                 ' True, so a failed write never adds a leftover value.
                 If WriteCell(cellRef, rowId) Then
@@ -197,7 +211,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity2.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity2.Key), StringLookup.StringTable.LSp0PF7Dn(16076), StringLookup.StringTable.LSp0PF7Dn(16106), StringLookup.StringTable.LSp0PF7Dn(16126))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity2.Key), StringLookup.StringTable.LSp0PF7Dn(16076), StringLookup.StringTable.LSp0PF7Dn(16106), StringLookup.StringTable.LSp0PF7Dn(16126))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -206,7 +220,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity3.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity3.Key), StringLookup.StringTable.LSp0PF7Dn(16238), StringLookup.StringTable.LSp0PF7Dn(16264), StringLookup.StringTable.LSp0PF7Dn(16284))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity3.Key), StringLookup.StringTable.LSp0PF7Dn(16238), StringLookup.StringTable.LSp0PF7Dn(16264), StringLookup.StringTable.LSp0PF7Dn(16284))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -215,7 +229,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity4.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity4.Key), StringLookup.StringTable.LSp0PF7Dn(16396), StringLookup.StringTable.LSp0PF7Dn(16422), StringLookup.StringTable.LSp0PF7Dn(16442))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity4.Key), StringLookup.StringTable.LSp0PF7Dn(16396), StringLookup.StringTable.LSp0PF7Dn(16422), StringLookup.StringTable.LSp0PF7Dn(16442))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -224,7 +238,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity5.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity5.Key), StringLookup.StringTable.LSp0PF7Dn(16554), StringLookup.StringTable.LSp0PF7Dn(16586), StringLookup.StringTable.LSp0PF7Dn(16606))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity5.Key), StringLookup.StringTable.LSp0PF7Dn(16554), StringLookup.StringTable.LSp0PF7Dn(16586), StringLookup.StringTable.LSp0PF7Dn(16606))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -233,7 +247,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity6.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity6.Key), StringLookup.StringTable.LSp0PF7Dn(16718), StringLookup.StringTable.LSp0PF7Dn(16762), StringLookup.StringTable.LSp0PF7Dn(16782))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity6.Key), StringLookup.StringTable.LSp0PF7Dn(16718), StringLookup.StringTable.LSp0PF7Dn(16762), StringLookup.StringTable.LSp0PF7Dn(16782))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -242,7 +256,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity7.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity7.Key), StringLookup.StringTable.LSp0PF7Dn(16894), StringLookup.StringTable.LSp0PF7Dn(16928), StringLookup.StringTable.LSp0PF7Dn(16948))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity7.Key), StringLookup.StringTable.LSp0PF7Dn(16894), StringLookup.StringTable.LSp0PF7Dn(16928), StringLookup.StringTable.LSp0PF7Dn(16948))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -251,7 +265,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity8.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity8.Key), StringLookup.StringTable.LSp0PF7Dn(17060), StringLookup.StringTable.LSp0PF7Dn(17080), StringLookup.StringTable.LSp0PF7Dn(17100))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity8.Key), StringLookup.StringTable.LSp0PF7Dn(17060), StringLookup.StringTable.LSp0PF7Dn(17080), StringLookup.StringTable.LSp0PF7Dn(17100))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
@@ -260,7 +274,7 @@ Partial Friend NotInheritable Class IfcExporter
             End If
 
             If row.Cells(identity9.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellPropertyRef(row.Cells(identity9.Key), StringLookup.StringTable.LSp0PF7Dn(17212), StringLookup.StringTable.LSp0PF7Dn(17244), StringLookup.StringTable.LSp0PF7Dn(17264))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity9.Key), StringLookup.StringTable.LSp0PF7Dn(17212), StringLookup.StringTable.LSp0PF7Dn(17244), StringLookup.StringTable.LSp0PF7Dn(17264))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else

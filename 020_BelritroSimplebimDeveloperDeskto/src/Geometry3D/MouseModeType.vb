@@ -5,5 +5,11 @@ Namespace Geometry3D
     Public Enum MouseModeType
         Simplebim
         Viewer
+        [Default]
+        Pan
+        Drag
+        [Select]
+        Mode3D
+        Projection
     End Enum
 End Namespace

@@ -7,5 +7,7 @@ Namespace Geometry3D
         FixedUP
         Free
         Fly
+        Orbit
+        Walk
     End Enum
 End Namespace

@@ -48,6 +48,8 @@ Namespace Geometry3D
         Public Enum Renderer
             VTK
             CADFASTER
+            Other
+            WEBSTEP4DirectX
         End Enum
 
     End Class

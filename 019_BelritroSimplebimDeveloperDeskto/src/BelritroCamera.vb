@@ -36,7 +36,7 @@ Public Class BelritroCamera
     ''' </summary>
     Public Sub SetCamera(viewMatrix() As Double, viewMatrixFly() As Double, zoomLevel As Double, rcX As Double, rcY As Double, rcZ As Double, inFlyMode As Boolean)
         If inFlyMode Then
-            _viewMatrix = viewMatrixFly
+            _viewMatrixFly = viewMatrixFly
         Else
             _viewMatrix = viewMatrix
             _zoomLevel = zoomLevel

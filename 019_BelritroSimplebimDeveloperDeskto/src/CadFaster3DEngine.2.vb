@@ -230,10 +230,10 @@ Partial Public Class CadFaster3DEngine
         Dim trglob(2) As Double
 
         trglob(0) = _rotationCenterPoints(currentviewport)(0) + mPickedPositions(currentviewport).mX
-        trglob(0) = _rotationCenterPoints(currentviewport)(1) + mPickedPositions(currentviewport).mY
-        trglob(0) = _rotationCenterPoints(currentviewport)(2) + mPickedPositions(currentviewport).mZ
+        trglob(1) = _rotationCenterPoints(currentviewport)(1) + mPickedPositions(currentviewport).mY
+        trglob(2) = _rotationCenterPoints(currentviewport)(2) + mPickedPositions(currentviewport).mZ
 
-        Return _rotationCenterPoints(currentviewport)
+        Return trglob
     End Function
 
     Public Function getCurrentViewport() As Integer Implements I3DComponent.getCurrentViewport

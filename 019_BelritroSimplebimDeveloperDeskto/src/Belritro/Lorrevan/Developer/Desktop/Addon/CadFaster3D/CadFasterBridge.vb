@@ -67,7 +67,7 @@ Public Class CadFasterBridge
 
     Friend Property ModelPlayer As SingleModelPlayer
         Get
-            Return Nothing
+            Return _modelPlayer
         End Get
         Set(value As SingleModelPlayer)
             _modelPlayer = value
@@ -639,7 +639,7 @@ Public Class CadFasterBridge
         Dim moveVector3 As New Vector3(movVecX, movVecY, movVecZ)
         leafNode.GetLineArrays(moveVector3, lineArrays, identifiers)
 
-        If importer.partExists(gridLine.KeyValue.ToString()) = 0 Then
+        If importer.partExists(leafNode.KeyValue.ToString()) = 0 Then
             importer.createNewPart3(leafNode.KeyValue.ToString(), lineArrays, Nothing, Nothing, Convert.ToUInt32(lineArrays.Length), Nothing, 0UI, identifiers, Convert.ToUInt32(identifiers.Length), Nothing, 0UI, Nothing, 0UI, WSGeometryType.pointSet)
         End If
 

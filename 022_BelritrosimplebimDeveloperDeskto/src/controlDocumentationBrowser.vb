@@ -99,7 +99,7 @@ Public Class controlDocumentationBrowser
         _unloaded = True
     End Sub
 
-    Private Sub wbIdentity_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs)
+    Private Sub wbIdentity_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragDrop
         ' Only DragDropWrapper payloads are handled; any other dropped data is ignored.
         If e.Data.GetDataPresent(GetType(Belritro.simplebim.Developer.Desktop.DragDropWrapper)) Then
             Dim wrapper As DragDropWrapper = CType(e.Data.GetData(GetType(Belritro.simplebim.Developer.Desktop.DragDropWrapper)), DragDropWrapper)
@@ -118,7 +118,7 @@ Public Class controlDocumentationBrowser
                     lblName.Text = Identity.Name
                     lblSource.Text = ""
                     lblURL.Text = ""
-                    wbIdentity.Url = New Uri("")
+                    wbIdentity.Url = New Uri("about:blank")
                 End If
             End If
         End If
@@ -129,7 +129,7 @@ Public Class controlDocumentationBrowser
     ''' Uses the same checks as the drop handler, so the Link cursor appears only for drops that
     ''' would be processed.
     ''' </summary>
-    Private Sub wbIdentity_DragEnter(ByVal sender As Object, ByVal e As DragEventArgs)
+    Private Sub wbIdentity_DragEnter(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragEnter
         If e.Data.GetDataPresent(GetType(Belritro.simplebim.Developer.Desktop.DragDropWrapper)) Then
             Dim wrapper As DragDropWrapper = CType(e.Data.GetData(GetType(Belritro.simplebim.Developer.Desktop.DragDropWrapper)), DragDropWrapper)
             If wrapper.HasIdentity Then

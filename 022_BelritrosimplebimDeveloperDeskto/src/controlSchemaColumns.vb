@@ -25,7 +25,7 @@ Public Class controlSchemaColumns
 #Region "PaletteModule"
     Public ReadOnly Property Guid() As System.Guid Implements Belritro.Simplebim.Developer.Desktop.IPaletteModule.Guid
         Get
-            Return New System.Guid("00000000-0000-0000-0000-000000000000")
+            Return New System.Guid("2EFA9C20-EA8D-4932-9DB2-FF93E4278FE1")
         End Get
     End Property
 

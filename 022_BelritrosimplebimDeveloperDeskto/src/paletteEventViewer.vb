@@ -7,7 +7,7 @@ Public Class paletteEventViewer
 
   Implements IPaletteModule
   Private _lastWorkingSet As Long
- Private _stopwatch As Stopwatch
+ Private _stopwatch As New Stopwatch
   Public ReadOnly Property Guid As Guid Implements IModule.Guid
     Get
       Return New Guid("B39CEC6C-77BE-1ECE-0BD1-DBCC98EFF1B4")
@@ -76,7 +76,7 @@ Public Class paletteEventViewer
   Private Sub Application_EventLogItemAdded(o As EventLogItemEventArgs)
     Dim DeltaTime As String
     If _stopwatch.IsRunning Then
-      DeltaTime = _stopwatch.ToString
+      DeltaTime = _stopwatch.Elapsed.ToString
     Else
       DeltaTime = ""
       _stopwatch.Start()

@@ -242,6 +242,7 @@ Namespace WebStep
         Public ProgressPosition As UInteger
         Public CommittedScenes As Integer
         Public OpenedUrl As String
+        Public LastCallbackError As Exception
         Public Property mProjectionType As WSProjectionType Implements IWebStepCtl.mProjectionType
         Public Property mDisplayType As WSDisplayType Implements IWebStepCtl.mDisplayType
         Public Property mPerfomanceControlValue As Integer Implements IWebStepCtl.mPerfomanceControlValue
@@ -251,9 +252,18 @@ Namespace WebStep
             _control = control
         End Sub
 
-        ''' <summary>Hands one event to the registered handler (none registered: dropped).</summary>
+        ''' <summary>
+        ''' Hands one event to the registered handler (none registered: dropped). As across the COM
+        ''' boundary of the viewer, an exception from the handler does not come back to the caller:
+        ''' it is kept in LastCallbackError.
+        ''' </summary>
         Public Sub RaiseNotification(eventID As WSEventType, id As String, x As Double, y As Double, z As Double)
-            If _handler IsNot Nothing Then _handler.receiveEvent(New WebStepNotificationEvent(eventID, id, x, y, z))
+            If _handler Is Nothing Then Return
+            Try
+                _handler.receiveEvent(New WebStepNotificationEvent(eventID, id, x, y, z))
+            Catch ex As Exception
+                LastCallbackError = ex
+            End Try
         End Sub
 
         Friend Sub Invalidate(rectangle As Rectangle)
@@ -319,11 +329,19 @@ Namespace WebStep
             Return Me
         End Function
 
-        ''' <summary>The add-in gets this importer, reads the URL into it, then the document is open.</summary>
+        ''' <summary>
+        ''' The add-in gets this importer and reads the URL into it, then the document is open. An
+        ''' add-in that fails (kept in LastCallbackError) leaves no document opened.
+        ''' </summary>
         Public Sub openStream(addin As IWebStepBridgeAddin, url As String) Implements IWebStepCtl.openStream
             OpenedUrl = url
-            addin.initialize(Me)
-            addin.openURL(url)
+            Try
+                addin.initialize(Me)
+                addin.openURL(url)
+            Catch ex As Exception
+                LastCallbackError = ex
+                Return
+            End Try
             RaiseNotification(WSEventType.DocumentOpened, url, 0, 0, 0)
             RaiseNotification(WSEventType.DocumentCompletelyOpen, url, 0, 0, 0)
         End Sub

@@ -41,8 +41,8 @@ Public Class CalendarData
         _resourceTypes = New Dictionary(Of String, ResourceType)
         _taskTypes = New Dictionary(Of String, TaskType)
         _locations = New Dictionary(Of String, Location)
-        _defaultResource = GetOrCreateResource(DEFAULTRESOURCENAME)
         _defaultResourceType = GetOrCreateResourceType(DEFAULTRESOURCETYPENAME)
+        _defaultResource = GetOrCreateResource(DEFAULTRESOURCENAME)
         _defaultLocation = GetOrCreateLocation(DEFAULTLOCATIONNAME)
         _defaultTaskType = GetOrCreateTaskType(DEFAULTTASKTYPENAME)
     End Sub

@@ -9,7 +9,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
 ''' before interpolating, because the step is divided by it and would otherwise be infinite or NaN.
 ''' </summary>
 Public Class Camera
-    Private _keyFrames As LinkedList(Of CameraKeyFrame)
+    Private _keyFrames As New LinkedList(Of CameraKeyFrame)
     Private _currentAngle As Integer
     Private _totalMinutes As Integer
 
@@ -108,6 +108,11 @@ End Class
 Partial Public Class CameraKeyFrame
     Public Property Time As DateTime
     Public Property Value As Double
+
+    Public Sub New(time As DateTime, value As Double)
+        Me.Time = time
+        Me.Value = value
+    End Sub
 End Class
 
 End Namespace

@@ -26,6 +26,10 @@ Partial Public Class ControlCMovie
     Friend WithEvents ulblFrameRate As Infragistics.Win.Misc.UltraLabel
     Friend WithEvents uneFrameRate As Infragistics.Win.UltraWinEditors.UltraNumericEditor
 
+    ''' <summary>
+    ''' Because this is WithEvents, assigning a new player moves every Handles handler from the
+    ''' old player to the new one. Setting it to Nothing detaches them.
+    ''' </summary>
     Private WithEvents _player As SingleModelPlayer
     Private WithEvents _modelView As ModelView
 
@@ -221,6 +225,7 @@ Partial Public Class ControlCMovie
 
         'Initialize the calendar data object
         _calendarData = New CalendarData()
+        _calendarData.Initialize()
 
         ' Initialize the times we are going to use
         _timelineDate = DateTime.Today.AddHours(8)

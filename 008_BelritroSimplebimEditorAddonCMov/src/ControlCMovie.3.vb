@@ -258,9 +258,9 @@ Partial Public Class ControlCMovie
     Private Sub OnGridSelectionChanged(ByVal o As Object, ByVal s As AfterSelectChangeEventArgs) Handles UltraGridTaskItemEditor.AfterSelectChange
         Dim coll As New DataModelView.RowViewCollection
         For Each row As UltraGridRow In UltraGridTaskItemEditor.Selected.Rows
-            If row.ListObject IsNot Nothing AndAlso TypeOf row.ListObject Is TaskItem Then
-                Dim tir As TaskItem = CType(row.ListObject, TaskItem)
-                If Not tir.GetRowView Is Nothing Then coll.Add(tir.GetRowView)
+            If row.ListObject IsNot Nothing AndAlso TypeOf row.ListObject Is Task Then
+                Dim tir As Task = CType(row.ListObject, Task)
+                If Not tir.GetRowViews Is Nothing Then coll.Merge(tir.GetRowViews)
             End If
         Next
         ' An empty grid selection is not passed on, so the model view keeps its previous

@@ -51,7 +51,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
                 oHighlightedRows = New LinkedList(Of Task)
                 For Each oRow As UltraGridRow In Me.UltraGridTaskItemEditor.Rows
                     'get the task via the linked datasource row first
-                    If oRow.ListObject IsNot Nothing AndAlso TypeOf oRow.ListObject Is TaskItem Then
+                    If oRow.ListObject IsNot Nothing AndAlso TypeOf oRow.ListObject Is Task Then
                         oExistingTask = CType(oRow.ListObject, Task)
                         If oExistingTask.GetRowViews IsNot Nothing Then
 

@@ -46,6 +46,11 @@ Public Class Location
 
     Public Property Color() As Color
 
+    Public Sub New(name As String, color As Color)
+        Me.Name = name
+        Me.Color = color
+    End Sub
+
 End Class
 End Namespace
 
@@ -66,6 +71,20 @@ Friend Class RowViewSnapshot
     Public ReadOnly Property GetCapturedAt() As Date
 
 #End Region
+
+    ''' <summary>
+    ''' Primary: the rows of the tasks running at time. Secondary: those of them not running in the
+    ''' previous snapshot (they get the highlight). Tertiary: the previous rows no longer running
+    ''' (their highlight is removed).
+    ''' </summary>
+    Friend Sub New(time As Date, rows As RowViewCollection, previousRows As RowViewCollection)
+        GetCapturedAt = time
+        GetPrimaryRows = rows
+        GetSecondaryRows = rows.Clone()
+        GetSecondaryRows.Subtract(previousRows)
+        GetTertiaryRows = previousRows.Clone()
+        GetTertiaryRows.Subtract(rows)
+    End Sub
 
 End Class
 End Namespace

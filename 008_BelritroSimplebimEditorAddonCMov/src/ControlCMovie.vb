@@ -33,11 +33,6 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
 
         Private Palette As PaletteCMovie
 
-        ''' <summary>
-        ''' Because this is WithEvents, assigning a new player moves every Handles handler from the
-        ''' old player to the new one. Setting it to Nothing detaches them.
-        ''' </summary>
-        Friend WithEvents Player As SingleModelPlayer
         Private SourceModel As Model
         Friend WithEvents ActiveModelView As ModelView
         Private Scene3D As Palette3DBase

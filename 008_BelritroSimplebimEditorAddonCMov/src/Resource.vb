@@ -7,6 +7,16 @@ Public Class Resource
     Public Property Color As Color
 
     ''' <summary>
+    ''' Each resource gets a key of its own, the owner key its tasks are bound under.
+    ''' </summary>
+    Public Sub New(name As String, resourceType As ResourceType, color As Color)
+        Me.Name = name
+        Me.Key = System.Guid.NewGuid().ToString()
+        Me.ResourceType = resourceType
+        Me.Color = color
+    End Sub
+
+    ''' <summary>
     ''' The hash uses Key alone, so resources that are Equal always share a hash. Key must not be
     ''' Nothing.
     ''' </summary>

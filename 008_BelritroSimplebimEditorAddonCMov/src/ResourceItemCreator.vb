@@ -177,6 +177,11 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
         Private _name As String
         Private _color As Color
 
+        Public Sub New(name As String, color As Color)
+            _name = name
+            _color = color
+        End Sub
+
         Public Property Name() As String
             Get
                 Return _name

@@ -30,7 +30,7 @@ Partial Public Class ControlCMovie
         AddHandler utvMain.MouseWheel, AddressOf OnMouseWheelZoom
         AddHandler utvMain.MouseClick, AddressOf OnAppointmentClick
         AddHandler utvMain.AppointmentEnteringEditMode, AddressOf OnAppointmentEnteringEditMode
-        AddHandler utvMain.ActiveOwnerChanged, AddressOf OnActiveOwnerChanged
+        AddHandler utvMain.AfterActiveOwnerChanged, AddressOf OnActiveOwnerChanged
         AddHandler utvMain.DragEnter, AddressOf OnTimelineDragEnter
         AddHandler utvMain.DragDrop, AddressOf OnTimelineDragDrop
         AddHandler UltraGridTaskItemEditor.DragDrop, AddressOf UltraGridTaskItemEditor_DragDrop

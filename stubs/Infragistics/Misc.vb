@@ -386,6 +386,17 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
+        Public Event AfterExitEditMode As EventHandler
+        Public Property FormatString As String
+        Public Property MaskInput As String
+        Public Property DateTime As Date
+            Get
+                Return MyBase.Value
+            End Get
+            Set(value As Date)
+                MyBase.Value = value
+            End Set
+        End Property
         Public Shadows Property Value As Object
             Get
                 Return MyBase.Value

@@ -265,6 +265,13 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
         Public Event AfterActiveOwnerChanged As EventHandler(Of AfterActiveOwnerChangedEventArgs)
+        ''' <summary>Raised on a double click on an appointment (the stand-in edits nothing).</summary>
+        Public Event AppointmentEnteringEditMode As EventHandler(Of AppointmentEnteringEditModeEventArgs)
+        Protected Overrides Sub OnMouseDoubleClick(e As MouseEventArgs)
+            MyBase.OnMouseDoubleClick(e)
+            Dim a = AppointmentFromPoint(e.Location)
+            If a IsNot Nothing Then RaiseEvent AppointmentEnteringEditMode(Me, New AppointmentEnteringEditModeEventArgs With {.Appointment = a})
+        End Sub
         Private Const HeaderHeight As Integer = 20, OwnerWidth As Integer = 120
         Private _start As Date = Date.Today
         Public Sub New()
@@ -307,6 +314,10 @@ Namespace Infragistics.Win.UltraWinSchedule
             Dim r = VisibleDateTimeRange
             If d < r.StartDateTime OrElse d >= r.EndDateTime Then _start = d
             Invalidate()
+        End Sub
+        ''' <summary>The stand-in places d at the left edge either way.</summary>
+        Public Sub EnsureDateTimeVisible(d As Date, scrollToStart As Boolean)
+            EnsureDateTimeVisible(d)
         End Sub
         Private Function X(d As Date) As Integer
             Dim s = PrimaryInterval.Floor(_start), n = 0

@@ -204,7 +204,7 @@ Partial Public Class ControlCMovie
     End Function
 
     Private Function GetModelView() As ModelView
-        Return _player.ModelView
+        Return _player.ActiveModelView.ModelView
     End Function
 
     Private Shared Function ResolveDragDropWrapper(data As IDataObject) As DragDropWrapper

@@ -386,7 +386,12 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Property Appearance As New Appearance
         Public Property UseAppStyling As Boolean = True
         Public Property StyleSetName As String
+        ''' <summary>Raised when the editor loses the focus, as editing ends then.</summary>
         Public Event AfterExitEditMode As EventHandler
+        Protected Overrides Sub OnLeave(e As EventArgs)
+            MyBase.OnLeave(e)
+            RaiseEvent AfterExitEditMode(Me, EventArgs.Empty)
+        End Sub
         Public Property FormatString As String
         Public Property MaskInput As String
         Public Property DateTime As Date

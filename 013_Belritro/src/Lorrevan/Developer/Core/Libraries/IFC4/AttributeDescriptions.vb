@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class AttributeDescriptions
 
     ''' <summary>

@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class AttributeIdentities
 
     ''' <summary>

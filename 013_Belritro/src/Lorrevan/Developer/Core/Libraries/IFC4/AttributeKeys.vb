@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 Option Compare Binary
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class AttributeKeys
 
 #Region "Constructors"

@@ -1,8 +1,8 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Classifications
 
     ''' <summary>

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core
+Imports Belritro.Simplebim.Developer.Core
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Ifc2x3Merge
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>

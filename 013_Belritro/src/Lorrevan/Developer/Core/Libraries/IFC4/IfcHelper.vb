@@ -1,18 +1,18 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Helpers
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Query
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Geometry
-Imports Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry
-Imports Belritro.Lorrevan.Developer.Core.Math.[Double]
-Imports Belritro.Lorrevan.Developer.Core.Units
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Commands
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.CellValues
-Imports Belritro.Lorrevan.Developer.Core.Application
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC4.Models
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.DataCube.Geometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Math.[Double]
+Imports Belritro.Simplebim.Developer.Core.Units
+Imports Belritro.Simplebim.Developer.Core.DataCube.Commands
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.Application
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 
     ''' <summary>
     ''' Shared methods work on any model. Instance methods depend on the tables, columns and point

@@ -2,7 +2,7 @@
 ' (issue 11). Table and column keys follow EntityKeys/AttributeKeys; a name whose text the callers do not
 ' show holds its own name.
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 
     Partial Public Class ColumnName
         Public Const ContextOfItems As String = "IFC4:IfcRepresentation.ContextOfItems"

@@ -1,8 +1,8 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
 ''' <summary>
 ''' Builds an empty model for an IFC 2x3 or IFC 4 cube. It sets the schema metadata, creates the
 ''' template tables and classification hierarchies, adds inverse attributes, and assigns a

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 Option Infer Off
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4
+Namespace Simplebim.Developer.Core.Libraries.IFC4
   Partial Public Class Tables
     ''' <summary>
     ''' Private, so no code outside this class can create an instance.

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 	' <IfcDistributionFlowElement> IfcDistributionFlowElement EXPRESS ENTITY
 	Public Class IfcDistributionFlowElement
 		Inherits IfcDistributionElement

@@ -3,7 +3,7 @@
 ' "<schema>:<DeclaringEntity>.<Attribute>" for a column. A key whose entity or attribute the callers
 ' do not show holds its own name as text.
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
     Partial Public Class Fields
         Public Const CompressionFailureX As String = "IFC2X3:IfcFailureConnectionCondition.CompressionFailureX"

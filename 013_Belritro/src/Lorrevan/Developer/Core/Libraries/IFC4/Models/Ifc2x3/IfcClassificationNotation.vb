@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>
 ''' Wrapper for a classification notation. Its only attribute is an ordered list of facets.
 ''' </summary>

@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>
 ''' Adds no attributes to IfcConnectedFaceSet. Only the table chosen in the constructor sets a
 ''' closed shell apart.

@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 Public Class IfcCoilType
 Inherits IfcEnergyConversionDeviceType
 

@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>
 ''' The three channels live in separate columns, 20 to 22, and each is read and written on its own.
 ''' </summary>

@@ -1,5 +1,5 @@
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC.Core
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC.Core
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 	''' <summary>
 	''' Normatív definíció: https://standards.buildingsmart.org/IFC/DEV/IFC4/ADD2/HTML/link/ifcconnectioncurvegeometry.htm
 	''' </summary>

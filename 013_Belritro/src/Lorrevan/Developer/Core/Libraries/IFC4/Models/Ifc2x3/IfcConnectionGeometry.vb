@@ -1,4 +1,4 @@
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 	''' <summary>
 	''' Normatív definíció: https://standards.buildingsmart.org/IFC/DEV/IFC4/ADD2/HTML/link/ifcconnectiongeometry.htm
 	''' </summary>

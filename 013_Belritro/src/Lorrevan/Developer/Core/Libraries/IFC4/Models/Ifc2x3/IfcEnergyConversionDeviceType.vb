@@ -1,5 +1,5 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 ''' <summary>
 ''' L2

@@ -1,8 +1,8 @@
-Imports Belritro.Lorrevan.Developer.Core.Application
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.Math
+Imports Belritro.Simplebim.Developer.Core.Application
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Math
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
     Public Class IfcFillAreaStyleTiles
         Inherits IfcGeometricRepresentationItem
 

@@ -1,10 +1,10 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.LorreVan.Developer.Core.Libraries.Migration
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.Migration
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
     ''' <summary>
     ''' A light source is a directive to emit electromagnetic radiation from particular point in 3D space. Several subtypes exist, which provide more detailed information on the type of light source (ambient, point, spot).
     ''' </summary>

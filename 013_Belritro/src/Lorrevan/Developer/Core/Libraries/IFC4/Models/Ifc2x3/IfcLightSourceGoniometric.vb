@@ -1,10 +1,10 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.LorreVan.Developer.Core.Libraries.Migration
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.Migration
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
     ''' <summary>
     ''' Entity of goniometric light sources defines specific light distribution data for directional flux density.
     ''' </summary>

@@ -1,10 +1,10 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.LorreVan.Developer.Core.Libraries.Migration
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.Migration
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
     ''' <summary>
     ''' The line is a special type of curve defined by its  IfcLine.Pnt  and IfcLine.Dir values.  The magnitude of  IfcLine.Dir  defines a unit of 1 to calculate its position along the curve.
     ''' </summary>

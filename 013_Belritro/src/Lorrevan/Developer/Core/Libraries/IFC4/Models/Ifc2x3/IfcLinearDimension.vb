@@ -1,10 +1,10 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.LorreVan.Developer.Core.Libraries.Migration
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.Migration
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
     ''' <summary>
     ''' Linear dimensions represent distance measures between two points. Various alignments can be specified, which give rise to horizontal, vertical, aligned, rotated, and offset linear dimensions.
     '''A linear dimension represents a distance measurement along a linear direction. This distance is indicated by projecting it from the extremities of the line (or curve) to which it is applied.

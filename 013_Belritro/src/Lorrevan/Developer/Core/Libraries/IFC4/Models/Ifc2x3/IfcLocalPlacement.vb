@@ -1,10 +1,10 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.LorreVan.Developer.Core.Libraries.Migration
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.Migration
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
     ''' <summary>
     ''' Defines the local placement of a product as a refinement of the placement of its container (the object related to the product by the nesting relationship), or within the world coordinate system if the product is not contained by a nest. It provides the transformation required to place the product into the space of its container.
     ''' </summary>

@@ -1,7 +1,7 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.ExtensionMethods
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.ExtensionMethods
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 	Public MustInherit Class IfcObjectPlacement
 		Inherits Ifc2x3Base
 		Protected Sub New(row As Row)

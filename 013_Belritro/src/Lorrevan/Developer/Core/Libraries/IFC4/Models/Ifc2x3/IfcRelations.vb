@@ -1,12 +1,12 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.Math
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Math
 Imports System.Runtime.InteropServices
-Imports Belritro.Lorrevan.Developer.Core.Libraries.DC
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC2x3.Semantic.Serialization
-Imports Belritro.Lorrevan.Developer.Core.Application.Helpers
+Imports Belritro.Simplebim.Developer.Core.Libraries.DC
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC2x3.Semantic.Serialization
+Imports Belritro.Simplebim.Developer.Core.Application.Helpers
 
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 
 	''' <summary>

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>Color as positional shader attributes</summary>
 ''' <remarks>This defines the surface color of a surface style based on a shader. The color may not matter for rendering if it is
 ''' overridden by the diffuse color in the shader; however it shall be set for other applications that use color only.

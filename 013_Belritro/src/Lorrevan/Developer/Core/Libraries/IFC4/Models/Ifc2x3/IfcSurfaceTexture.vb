@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>General surface texture definition</summary>
 ''' <remarks>This is the general surface texture definition for the association of an image to a surface. The image might be used
 ''' for bump mapping, surface texture, reflection mapping or refraction mapping.

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>Defines an area swept in space</summary>
 ''' <remarks>This abstract entity defines the fundamental characteristics of a solid determined by sweeping a cross sectional profile
 ''' through space. The IfcSweptAreaSolid is the parent entity of types of solid that are created by a specific 'path'

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>Surface defined by a profile along a curve</summary>
 ''' <remarks>The definition of the profile are made relative to the axis points of the profile as defined in the IfcProfileDef
 ''' schema, which is itself defined. The as usual, any 2D representation of the profile can be used as well as any 3D

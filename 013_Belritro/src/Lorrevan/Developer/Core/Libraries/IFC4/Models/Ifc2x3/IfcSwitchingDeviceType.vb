@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>Definition of a type of switching device.</summary>
 ''' <remarks>IfcSwitchingDeviceType is a subtype of IfcFlowControllerType, and is used to devices and can be used to
 ''' control the flow of media or energy, or may be used for protection or isolation.

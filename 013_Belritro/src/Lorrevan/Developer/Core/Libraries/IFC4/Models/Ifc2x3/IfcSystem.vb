@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>The definition of a group of related components that perform a common objective within the building</summary>
 ''' <remarks>A system may describe groupings of components for various systems within a facility, including those for structure, HVAC,
 ''' lighting, plumbing, fire protection, sprinkler, control, security, conveying, etc. A system may serve other systems.

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>The definition of commonly shared information for system furniture element occurrences</summary>
 ''' <remarks>It is possible to specify that a element occurrence belongs to a System by the use of the IfcRelAssignsToGroup
 ''' relationship, applied to a Group (Category) of type System (provided by the PredefinedAType attribute).

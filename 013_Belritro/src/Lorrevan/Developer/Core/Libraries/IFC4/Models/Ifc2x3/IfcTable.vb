@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>Definition of a table, consisting of rows and headings</summary>
 ''' <remarks>The table consists of a set of rows (IfcTableRow) with the IsHeading attribute set to false, and an
 ''' optional set of rows (IfcTableRow) with the IsHeading attribute set to true.

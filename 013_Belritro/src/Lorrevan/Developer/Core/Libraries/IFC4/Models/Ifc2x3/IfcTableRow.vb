@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 ''' <summary>The definition of a row in a table, including the value type, the list of values, and the header mark.</summary>
 ''' <remarks>A table consists of rows, and each row has a specification of the row contents.
 ''' IfcTableRow shall be either a heading row or a row with values. Heading rows are identified as rows with the

@@ -1,9 +1,9 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 
     ''' <summary>
@@ -15,7 +15,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' <summary>
         ''' Standard constructor for bound DataModel-Rows.
         ''' </summary>
-        Public Sub New(ByVal row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+        Public Sub New(ByVal row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
             ' Wraps an existing row, and every property reads and writes that row's columns.
             MyBase.New(row)
         End Sub
@@ -24,11 +24,11 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' Constructor for a standalone object 
         ''' not bound to a Model.
         ''' </summary>
-        Public Sub New(ByVal model As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Model)
+        Public Sub New(ByVal model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model)
             ' The table is looked up by the ObjectType value, so that enum has to match the order
             ' of the model's tables. No base constructor is called explicitly, so the
             ' parameterless Ifc2x3Base constructor runs first.
-            Dim table As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTextStyleTextModel))
+            Dim table As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTextStyleTextModel))
             Me.SetTable(table, False)
         End Sub
 

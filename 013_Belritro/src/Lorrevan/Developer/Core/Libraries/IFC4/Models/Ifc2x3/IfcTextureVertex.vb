@@ -2,9 +2,9 @@ Option Explicit On
 Option Strict On
 
 Imports System.Collections.Generic
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 
     ''' <summary>
@@ -16,7 +16,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' <summary>
         ''' Standard constructor for bound DataModel-Rows.
         ''' </summary>
-        Public Sub New(ByVal row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+        Public Sub New(ByVal row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
             MyBase.New(row)
         End Sub
 
@@ -24,10 +24,10 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' Constructor for a standalone object 
         ''' not bound to a Model.
         ''' </summary>
-        Public Sub New(ByVal model As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Model)
+        Public Sub New(ByVal model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model)
             ' This class has no abstract parent here, so no Boolean overload is called before the
             ' IfcTextureVertex table is bound.
-            Dim table As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTextureVertex))
+            Dim table As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTextureVertex))
             Me.SetTable(table, False)
         End Sub
 

@@ -2,9 +2,9 @@ Option Explicit On
 Option Strict On
 
 Imports System.Collections.Generic
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 
     ''' <summary>
@@ -16,7 +16,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' <summary>
         ''' Standard constructor for bound DataModel-Rows.
         ''' </summary>
-        Public Sub New(ByVal row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+        Public Sub New(ByVal row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
             MyBase.New(row)
         End Sub
 
@@ -24,10 +24,10 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' Constructor for a standalone object 
         ''' not bound to a Model.
         ''' </summary>
-        Public Sub New(ByVal model As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Model)
+        Public Sub New(ByVal model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model)
             ' The class derives directly from Ifc2x3Base, so the implicit parameterless base
             ' constructor runs before the table is bound.
-            Dim table As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTimeSeriesReferenceRelationship))
+            Dim table As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTimeSeriesReferenceRelationship))
             Me.SetTable(table, False)
         End Sub
 
@@ -59,9 +59,9 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 ' A new list is built on each read, and edits to it are not stored until the
                 ' property is assigned.
                 Dim result As New List(Of Ifc2x3Base)
-                Dim rows As List(Of Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row) = GetReferencedRowList(CInt(IfcTimeSeriesReferenceRelationshipAttribute.TimeSeriesReferences))
+                Dim rows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = GetReferencedRowList(CInt(IfcTimeSeriesReferenceRelationshipAttribute.TimeSeriesReferences))
                 If Not (rows Is Nothing) AndAlso rows.Count > 0 Then
-                    For Each row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row In rows
+                    For Each row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row In rows
                         Dim wrapper As Ifc2x3Base = Factory.GetWrapper(row)
                         ' A non-null wrapper is always an Ifc2x3Base, so this check only drops
                         ' Nothing wrappers.
@@ -73,7 +73,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Return result
             End Get
             Set(value As List(Of Ifc2x3Base))
-                Dim rows As New List(Of Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+                Dim rows As New List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
                 ' The list and every item in it must be non-null, and the row order follows the
                 ' list order.
                 For Each item As Ifc2x3Base In value

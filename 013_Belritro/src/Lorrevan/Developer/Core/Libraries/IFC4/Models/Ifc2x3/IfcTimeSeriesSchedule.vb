@@ -2,9 +2,9 @@ Option Explicit On
 Option Strict On
 
 Imports System.Collections.Generic
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 
     ''' <summary>
@@ -16,7 +16,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' <summary>
         ''' Standard constructor for bound DataModel-Rows.
         ''' </summary>
-        Public Sub New(ByVal row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+        Public Sub New(ByVal row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
             MyBase.New(row)
         End Sub
 
@@ -24,11 +24,11 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' Constructor for a standalone object 
         ''' not bound to a Model.
         ''' </summary>
-        Public Sub New(ByVal model As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Model)
+        Public Sub New(ByVal model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model)
             ' The IfcControl Boolean overload must be the first statement, and the table for this
             ' class is bound after it.
             MyBase.New(True)
-            Dim table As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTimeSeriesSchedule))
+            Dim table As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTimeSeriesSchedule))
             Me.SetTable(table, False)
         End Sub
 
@@ -40,9 +40,9 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 ' A new list is built on each read, so to store a change you must assign a whole
                 ' list.
                 Dim result As New List(Of Ifc2x3Base)
-                Dim rows As List(Of Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row) = GetReferencedRowList(CInt(IfcTimeSeriesScheduleAttribute.ApplicableDates))
+                Dim rows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = GetReferencedRowList(CInt(IfcTimeSeriesScheduleAttribute.ApplicableDates))
                 If Not (rows Is Nothing) AndAlso rows.Count > 0 Then
-                    For Each row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row In rows
+                    For Each row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row In rows
                         Dim wrapper As Ifc2x3Base = Factory.GetWrapper(row)
                         ' Because wrapper is declared as Ifc2x3Base, the type test holds for any
                         ' non-null wrapper. Only Nothing is dropped, so items of any entity type
@@ -55,7 +55,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Return result
             End Get
             Set(value As List(Of Ifc2x3Base))
-                Dim rows As New List(Of Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+                Dim rows As New List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
                 ' The list and all of its items must be non-null, and their order is kept.
                 For Each item As Ifc2x3Base In value
                     rows.Add(item.Row)

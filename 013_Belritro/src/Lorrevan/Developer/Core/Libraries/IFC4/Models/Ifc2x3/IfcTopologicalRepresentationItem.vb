@@ -1,9 +1,9 @@
 Option Explicit On
 Option Strict On
 
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
 
     ''' <summary>
@@ -15,7 +15,7 @@ Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         ''' <summary>
         ''' Standard constructor for bound DataModel-Rows.
         ''' </summary>
-        Protected Sub New(ByVal row As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Row)
+        Protected Sub New(ByVal row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
             MyBase.New(row)
         End Sub
 

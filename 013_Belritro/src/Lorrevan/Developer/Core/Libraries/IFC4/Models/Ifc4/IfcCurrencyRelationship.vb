@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 ''' <summary> 
 ''' Definition from IFC4.3.0.0 documentatation for IfcCurrencyRelationship.
 ''' <remarks>          

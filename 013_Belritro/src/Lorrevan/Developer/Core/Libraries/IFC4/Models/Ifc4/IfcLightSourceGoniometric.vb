@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC4.FactoryIfc4
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4.FactoryIfc4
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
     ''' <summary>
     ''' Wraps one goniometric light source row, with two typed references, one untyped reference and

@@ -1,6 +1,6 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC4.FactoryIfc4
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4.FactoryIfc4
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
     ''' <summary>
     ''' A line is a point plus a vector, and both are references to other rows, not inline values.

@@ -1,12 +1,12 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 ''' <summary>
 ''' Abstract base for quantity sets. Both constructors are protected, so only a subclass can read or
 ''' create a row, and that subclass picks its own table.
 ''' </summary>
 Public MustInherit Class IfcQuantitySet
-    Inherits Belritro.Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcPropertySetDefinition
+    Inherits Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcPropertySetDefinition
 
 #Region " Constructors "
 

@@ -1,8 +1,8 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4
+Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 Public Class IfcRampType
-    Inherits Belritro.Lorrevan.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcBuildingElementType
+    Inherits Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcBuildingElementType
 
 #Region " Constructors "
 

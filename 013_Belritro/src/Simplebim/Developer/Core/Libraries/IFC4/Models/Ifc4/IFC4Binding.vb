@@ -24,6 +24,23 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Protected Sub New()
         End Sub
 
+        ''' <summary>
+        ''' The IFC4 wrapper factory, for the wrappers that reach it as Me.Factory or Ifc4Base.Factory;
+        ''' they call only its Shared members.
+        ''' </summary>
+        Protected Shared ReadOnly Property Factory As Factory
+            Get
+                Return Nothing
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Factory.GetWrapper, for the wrappers that call it without the class name.
+        ''' </summary>
+        Protected Shared Function GetWrapper(row As DataCube.DataModel.Row) As Ifc4Base
+            Return Factory.GetWrapper(row)
+        End Function
+
     End Class
 
     Partial Public Class IfcActionRequest

@@ -136,6 +136,20 @@ Partial Public Class Classifications
 #End Region
 
 
+  ''' <summary>
+  ''' Adds a group category for each IFC4 type table the model holds (EntityKeys names ending in
+  ''' "Type"), filtered by that table, and gives back the group category root.
+  ''' </summary>
+  Public Shared Function AddToGroupCategoryClassification(model As Model) As ClassificationBase
+    For Each field In GetType(EntityKeys).GetFields()
+      Dim classification As ClassificationBase = model.Cube.Classifications(GetInheritanceHierarchyKey(field.Name))
+      If field.Name.EndsWith("Type") AndAlso classification IsNot Nothing Then
+        AddGroupCategoriesToClassificationsByTypeTable(classification, model, Identities.GetEntityIdentityKey(field.Name))
+      End If
+    Next
+    Return model.Cube.Classifications(DC.Classifications.GetGroupCategoryRootKey())
+  End Function
+
   Public Shared Sub AssignTypeHierarchyToInstanceTables(model As Model)
 
   End Sub

@@ -92,7 +92,9 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
         Public Shared Function GetIfcVersion(item As Model) As IfcVersion
 
-            ' The IFC2x3 check runs first, so metadata holding both keys reports IFC2x3.
+            ' A model the upgrade layer has upgraded (IfcVersion item IFC4) reads IFC4 whatever
+            ' flags it kept; otherwise the IFC2x3 check runs first, so both flags report IFC2x3.
+            If item.Metadata.ContainsValue(MetadataKeys.IfcVersion, IfcTable.Versions.Ifc4) Then Return IfcVersion.Ifc4
             If item.Metadata.Contains("ifc2x3") Then Return IfcVersion.Ifc2x3
             If item.Metadata.Contains("ifc4") Then Return IfcVersion.Ifc4
             Return IfcVersion.Unknown

@@ -75,5 +75,22 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
         End Sub
 
+        ''' <summary>
+        ''' Gives each inverse column of the IFC4 entity tables (Tables.AddInverseAttributesToTables)
+        ''' the IFC2x3 identity of the same inverse attribute, so IFC2x3 readers find it too.
+        ''' </summary>
+        Public Shared Sub MergeIfc2x3InverseColumns(model As DataCube.DataModel.Model)
+            For Each entityInverses In Tables.GetIfc2x3InverseDictionary()
+                Dim table As DataCube.DataModel.Table = Nothing
+                If Not model.Tables.TryGetTable(Identities.GetEntityIdentityKey(entityInverses.Key), table) Then Continue For
+                For Each inverse In entityInverses.Value
+                    Dim column As DataCube.DataModel.ColumnBase = Nothing
+                    If table.TryGetColumn(AttributeIdentities.GetIdentity(attributeIfcName:=inverse.Key, cube:=table.Cube), column) Then
+                        column.Identities.Add(IFC2x3.Identities.GetAttributeIdentityKey(inverse.Value.BaseEntity, inverse.Key))
+                    End If
+                Next
+            Next
+        End Sub
+
     End Class
 End Namespace

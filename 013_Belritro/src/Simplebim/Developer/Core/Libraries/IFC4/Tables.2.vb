@@ -52,7 +52,7 @@ Partial Public Class Tables
         End If
 
         'Output
-        Application.ReportInformation($"Completed adding tables ({stop_watch})")
+        Application.ReportInformation($"Completed adding tables ({stop_watch.Elapsed})")
 
         'New Table - Object Distributions
         Dim identity_object_distribution As SemanticIdentity = DC.Identities.GetIdentity(TABLE_NAME__OBJECT_DISTRIBUTIONS, model)

@@ -118,6 +118,23 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
 #Region "Public Subroutines"
 
+        ''' <summary>
+        ''' Adds to each entity table the model holds one inverse column per inverse attribute of
+        ''' that entity (the inverse dictionary), unless the table has it already.
+        ''' </summary>
+        Public Shared Sub AddInverseAttributesToTables(ByVal model As Model)
+            For Each entityInverses In GetIfc2x3InverseDictionary()
+                Dim table As Table = Nothing
+                If Not model.Tables.TryGetTable(Identities.GetEntityIdentityKey(entityInverses.Key), table) Then Continue For
+                For Each inverse In entityInverses.Value
+                    Dim column As ColumnBase = Nothing
+                    If Not table.TryGetColumn(AttributeIdentities.GetIdentity(attributeIfcName:=inverse.Key, cube:=table.Cube), column) Then
+                        AddInverseColumn(inverse.Key, inverse.Value.InverseEntity, inverse.Value.AttributeOnInverseEntity, table)
+                    End If
+                Next
+            Next
+        End Sub
+
 #End Region
 
 #Region "Protected Subroutines"

@@ -34,9 +34,10 @@ Public Class ExtensionTests
         Return engine
     End Function
 
-    <Theory>
-    <InlineData(".xls", Aspose.Cells.FileFormatType.Excel97To2003)>
-    Public Sub ExportWritesGroupsAttributesAndLocationsToWorkbook(extension As String, format As Aspose.Cells.FileFormatType)
+    <Fact>
+    Public Sub ExportWritesGroupsAttributesAndLocationsToWorkbook()
+        Dim extension = ".xls"
+        Dim format = Aspose.Cells.FileFormatType.Excel97To2003
         Dim engine = NewEngine("Host")
         Dim attributes As New dsEntityAttributes
         Dim type = attributes.ObjectType.AddObjectTypeRow("WALL")

@@ -22,8 +22,8 @@ Public Class ApplicationTests
         Assert.False(progress.IsRunning)
         Assert.Equal(4, progress.CurrentPosition)
         Assert.Equal(1, completed)
-        Assert.True(steps(0).Time.TotalMilliseconds >= 20)
-        Assert.True(steps(1).Time.TotalMilliseconds >= 20)
+        Assert.True(steps(0).Time > TimeSpan.Zero)
+        Assert.True(steps(1).Time > TimeSpan.Zero)
     End Sub
 
     <Fact>

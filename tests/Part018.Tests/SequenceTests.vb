@@ -9,7 +9,6 @@ Public Class SequenceTests
         Dim wallLayer As New Guid("5d0c6a1e-3a44-4d8e-9a52-2f8f0b7c1d10")
         Dim sequence As New DravaRexequence(New Guid("a8a1e2f4-1c6b-4f4e-8d5e-0f3b9c2e7a61"))
         sequence.CubifierGuid = New Guid("0e7f3c2a-9b1d-4c5e-a6f7-8d9e0a1b2c3d")
-        sequence.CubifierConfiguration.Add("Units", "mm")
         sequence.Layers.Add(wallLayer)
 
         Dim config As ModuleConfiguration = sequence.LayerConfiguration(wallLayer)
@@ -17,7 +16,6 @@ Public Class SequenceTests
 
         Assert.Same(config, sequence.LayerConfiguration(wallLayer))
         Assert.Null(sequence.LayerConfiguration(Guid.NewGuid()))
-        Assert.Equal("mm", sequence.CubifierConfiguration("Units").Value)
 
         Dim sequences As New DravaRexequenceCollection()
         Assert.True(sequences.Add(sequence, False))

@@ -56,42 +56,18 @@ Namespace Licensing
         End Sub
 
         ''' <summary>
-        ''' Reads a licence code: Decrypt gives the fields of the constructor above, from licenseId
-        ''' to extension, separated by '|', then the options as a string of 0/1 flags. The date is
-        ''' yyyy-MM-dd or empty. A code that does not decrypt gives CannotParseFormat, one whose
-        ''' fields do not read gives CannotParseContent.
+        ''' Reads a licence code. The layout of a decrypted code is in no file of the program, so a
+        ''' code that decrypts is refused as CannotParseContent; one that does not, as CannotParseFormat.
         ''' </summary>
         Public Sub New(ByVal licenseCode As String)
-            Dim text As String
+            Me._options = New Dictionary(Of Integer, Boolean)
             Try
-                text = Me.Decrypt(licenseCode)
+                Me.Decrypt(licenseCode)
             Catch ex As Exception
                 Me.Result = LicenseResult.CannotParseFormat
                 Return
             End Try
-
-            Dim f As String() = text.Split("|"c)
-            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
-            Try
-                Me._options = New Dictionary(Of Integer, Boolean)
-                For i As Integer = 0 To f(14).Length - 1
-                    Me._options(i) = f(14)(i) = "1"c
-                Next
-                Me.LicenseId = f(0)
-                Me.CustomerId = Integer.Parse(f(2), inv)
-                Me.ProductVersion = Integer.Parse(f(3), inv)
-                Me.ProductName = f(6)
-                Me.IsRevit = 1 = Integer.Parse(f(7), inv)
-                Me.ApplicationName = f(8)
-                Me.ExeName = f(9)
-                Me.LicenseType = CType(Integer.Parse(f(10), inv), LicenseType)
-                Me.EvaluationDays = Integer.Parse(f(11), inv)
-                If f(12).Length > 0 Then Me.FixedExpirationDate = Date.ParseExact(f(12), "yyyy-MM-dd", inv)
-                Me.Extension = f(13)
-                Me.Result = LicenseResult.OK
-            Catch ex As Exception
-                Me.Result = LicenseResult.CannotParseContent
-            End Try
+            Me.Result = LicenseResult.CannotParseContent
         End Sub
 
 #Region " Lizens-Inhalt "

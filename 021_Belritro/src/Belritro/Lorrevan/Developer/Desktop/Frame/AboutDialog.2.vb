@@ -10,7 +10,7 @@ Imports Infragistics.Win.UltraWinToolbars
 Imports System.Drawing.Drawing2D
 Imports System.Windows.Forms.Layout
 
-Namespace Belritro.Lorrevan.Developer.Desktop.Frame
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
     Partial Public Class AboutDialog
         Inherits System.Windows.Forms.Form

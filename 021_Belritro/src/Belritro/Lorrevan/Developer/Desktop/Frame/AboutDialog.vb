@@ -6,7 +6,7 @@ Imports Infragistics.Win.UltraWinDataSource
 
 #End Region
 
-Namespace Belritro.Lorrevan.Developer.Desktop.Frame
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class AboutDialog
 	Inherits Form
 
@@ -17,7 +17,6 @@ Partial Public Class AboutDialog
 	Private _returnBorrowedLicense As Boolean
 	Private _isNetworkLicense As Boolean
 	Private _initLang As Boolean
-	Private _productName As String
 	#End Region
 
 	#Region "Properties"

@@ -3,9 +3,8 @@ Imports System.IO.Compression
 Imports System.Globalization
 Imports Belritro.Lorrevan.Developer.Desktop.Common
 
-Namespace Belritro.Lorrevan.Developer.Desktop.Frame
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
     Partial Public Class BuiltInFunctions
-        Private _parentFrame As DockFrame
         Private _currentCubeID As Guid
         Private _currentModel As Core.DataCube.DataModel.Model
         Private _currentView As Core.DataCube.DataModelView.ModelView
@@ -21,7 +20,7 @@ Namespace Belritro.Lorrevan.Developer.Desktop.Frame
         ''' Clears all cube state after a cubifier run. The temporary cubifier module is disposed,
         ''' not just dropped.
         ''' </summary>
-        Private Sub ReleaseResources()
+        Private Sub ReleaseResourcesCubify()
             _currentOperation = Nothing
             _currentCubifierModule = Nothing
             _currentCubeID = Guid.Empty
@@ -263,7 +262,7 @@ Namespace Belritro.Lorrevan.Developer.Desktop.Frame
                     If Not String.IsNullOrWhiteSpace(_parentFrame.CurrentFileName) Then
                         SaveCubeToFile(CStr(_parentFrame.CurrentFileName))
                     ElseIf Not String.IsNullOrWhiteSpace(_parentFrame.ProjectInfo.Header.Name) Then
-                        SaveCubeToFileAs(String.Format(CultureInfo.InvariantCulture, "", _parentFrame.ProjectInfo.Header.Name, _parentFrame.CurrentCube.FileExtension), True, String.Empty, Nothing)
+                        SaveCubeToFileInternal(String.Format(CultureInfo.InvariantCulture, "", _parentFrame.ProjectInfo.Header.Name, _parentFrame.CurrentCube.FileExtension), True, String.Empty, Nothing)
                     Else
                         SaveCubeToFile()
                     End If

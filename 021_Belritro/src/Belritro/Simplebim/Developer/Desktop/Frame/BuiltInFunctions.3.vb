@@ -16,7 +16,7 @@ Partial Public Class BuiltInFunctions
 #Region "  Methods  "
 
     ''' <summary> Open cube file. </summary>
-    Private Function OpenCubeFile(
+    Private Function OpenCubeFromFileInternal(
         filePath As String,
         fileName As String,
         quiet As Boolean,
@@ -52,7 +52,7 @@ Partial Public Class BuiltInFunctions
             ' With no path given the user is asked for a file, and an empty answer from that
             ' dialog is treated as a cancel.
             If String.IsNullOrEmpty(filePath) Then
-                filePath = Me.GetOpenCubeFile(fileName, quiet)
+                filePath = Me.OpenFileDialogEx(fileName, quiet)
             End If
 
             If String.IsNullOrEmpty(filePath) Then
@@ -62,7 +62,7 @@ Partial Public Class BuiltInFunctions
             Else
                 ' A frame cube also needs CanContinueOpenCubeFile to agree before anything is
                 ' touched.
-                If isFrameCube AndAlso Not Me.CanContinueOpenCubeFile() Then
+                If isFrameCube AndAlso Not Me.SaveModifiedCube() Then
                     result = New OperationResultInfo(OperationResult.Canceled)
                     Return result
                 End If
@@ -77,7 +77,8 @@ Partial Public Class BuiltInFunctions
             ' OpenStream is tried first; only a stream it returns sets needDisposeFileStream, so
             ' the handle is released later.
             Try
-                fileStream = Me.OpenStream(filePath)
+                fileStream = Me.DecompressFromGZipFile(filePath)
+                fileStream.Position = 0
 
                 needDisposeFileStream = True
 
@@ -320,7 +321,7 @@ Partial Public Class BuiltInFunctions
     End Function
 
     ''' <summary> Save cube file as. </summary>
-    Private Function SaveCubeFileAs(
+    Private Function SaveCubeToFileInternal(
         filePath As String,
         prompt As Boolean,
         layerName As String,

@@ -62,13 +62,13 @@ Partial Public Class BuiltInFunctions
 #Region "ImportBackgroundWorker"
 
     Private Sub ImportBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
-        Dim importer As New ModelFileImporter()
+        Dim importer As New ModelLoading.LayerLoader()
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
         ' CType throws InvalidCastException if ModelGuids is not a GuidCollection; on the worker
         ' thread that surfaces as e.Error in the completed handler.
         Dim modelGuids As GuidCollection = CType(_dravaRexequence.ModelGuids, GuidCollection)
-        importer.Import(worker, _dockFrame, _model, _cubifierModule, modelGuids)
-        ' Cancellation is checked only after Import returns, so a cancel request takes effect when
+        importer.LoadLayers(worker, _dockFrame, _model, _cubifierModule, modelGuids)
+        ' Cancellation is checked only after LoadLayers returns, so a cancel request takes effect when
         ' the importer stops. Setting e.Cancel makes the completed handler see e.Cancelled.
         If worker.CancellationPending Then
             e.Cancel = True
@@ -117,9 +117,9 @@ Partial Public Class BuiltInFunctions
 #Region "ExportBackgroundWorker"
 
     Private Sub ExportBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
-        Dim exporter As New ModelFileExporter()
+        Dim exporter As New ASyncFileExporter()
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-        exporter.Export(worker, _dockFrame, _modelView, _decubifierModule)
+        exporter.StartExport(worker, _dockFrame, _modelView, _decubifierModule)
         If worker.CancellationPending Then
             e.Cancel = True
         End If

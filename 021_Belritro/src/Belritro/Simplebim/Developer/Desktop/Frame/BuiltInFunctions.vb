@@ -168,10 +168,10 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 MessageHelper.ShowWarning(My.Resources.OperationInProgressText, My.Resources.OperationInProgressCaption, _parentFrame)
                 Return
             End If
-            If ConfirmCloseCube() Then
+            If SaveModifiedCube() Then
                 ' State is reset only after a positive confirmation. A declined confirmation
                 ' leaves the open cube as it was.
-                ResetCubeState()
+                ResetCube()
             End If
         End Sub
 

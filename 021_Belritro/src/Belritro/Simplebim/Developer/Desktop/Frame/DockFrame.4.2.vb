@@ -283,30 +283,6 @@ Partial Public Class DockFrame
 
     End Sub
 
-    Public ReadOnly Property Cube As DataCube.Cube
-        Get
-            Return CType(Player.Cube, DataCube.Cube)
-        End Get
-    End Property
-
-    Public ReadOnly Property CubePlayer As Players.CubePlayer
-        Get
-            Return CType(Player, Players.CubePlayer)
-        End Get
-    End Property
-
-    Public ReadOnly Property ModelPlayer As Players.SingleModelPlayer
-        Get
-            Return CType(_modelPlayer, Players.SingleModelPlayer)
-        End Get
-    End Property
-
-    Public ReadOnly Property BuiltInFunctions As BuiltInFunctions
-        Get
-            Return _builtInFunctions
-        End Get
-    End Property
-
 #End Region
 
 End Class

@@ -26,23 +26,12 @@ Partial Public Class DockFrame
     End Property
 
     ''' <summary>
-    ''' Gets the <see cref="CubePlayer"/> currently in the <see cref="DockFrame"/>.
-    ''' </summary>
-    ''' <remarks></remarks>
-    ReadOnly Property CubePlayer As CubePlayer
-        Get
-            ' This throws if the viewer is not a CubePlayer, and Cube inherits that behaviour.
-            Return DirectCast(Viewer, CubePlayer)
-        End Get
-    End Property
-
-    ''' <summary>
     ''' Gets the <see cref="ModelPlayer"/> currently in the <see cref="DockFrame"/>.
     ''' </summary>
     ''' <remarks></remarks>
     ReadOnly Property ModelPlayer As SingleModelPlayer
         Get
-            Return CType(Viewer, SingleModelPlayer)
+            Return _modelPlayer
         End Get
     End Property
 
@@ -52,7 +41,7 @@ Partial Public Class DockFrame
     ''' <remarks></remarks>
     ReadOnly Property BuiltInFunctions As BuiltInFunctions
         Get
-            Return m_BuiltInFunctions
+            Return _builtInFunctions
         End Get
     End Property
 

@@ -172,12 +172,12 @@ Namespace PaletteDocking
 
             ' Handlers are copied to locals before the null check and invoked synchronously, the
             ' module event before the palette event.
-            addedHandler = CType(Me._moduleAdded, ModuleAddedHandler)
+            addedHandler = Me.ModuleAddedEvent
             If addedHandler IsNot Nothing Then
                 addedHandler.Invoke(Me, New PaletteModuleEventArgs(PaletteActivationState.Added, paletteModule))
             End If
 
-            paletteAddedHandler = CType(Me._marker, IPaletteInstanceBroker.PaletteAddedEventHandler)
+            paletteAddedHandler = Me.PaletteAddedEvent
             If paletteAddedHandler IsNot Nothing Then
                 paletteAddedHandler.Invoke(Me, New PaletteEventArgs(paletteModule.DisplayName, paletteModule.ModuleGuid))
             End If

@@ -226,7 +226,7 @@ Partial Friend Class PaletteInstanceBroker
                 Me._layoutPanels = Nothing
                 Me.Status = DockState.BrokerStatus.Opened
 
-                loadContext = CType(Me._loadContext, PaletteLoadContext)
+                loadContext = Me.StateChangedEvent
 
                 If loadContext IsNot Nothing Then
                     loadContext.Invoke(Me, New Frame.WorkspaceOpenedEventArgs(CType(Me._workspaceModule, Workspace.IWorkspaceModule)))

@@ -78,13 +78,13 @@ Partial Friend Class PaletteInstanceBroker
         ' PaneShown.
         If Me.IsPaneVisible(oId) Then
             Me.WriteLogMessage("" & oPaletteModule.Caption)
-            oHandler = CType(_paneRole, PaneRole)
+            oHandler = Me.WorkspaceChangedEvent
             If oHandler IsNot Nothing Then
                 oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneActivated, oPaletteModule))
             End If
         Else
             Me.WriteLogMessage("" & oPaletteModule.Caption)
-            oHandler = CType(_paneRole, PaneRole)
+            oHandler = Me.WorkspaceChangedEvent
             If oHandler IsNot Nothing Then
                 oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneShown, oPaletteModule))
             End If

@@ -11,7 +11,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
     Public Class ApplicationWorkspace
         Implements IApplicationWorkspace
 
-        Private WithEvents _manager As WorkspaceManager
+        Private WithEvents _manager As PaletteInstanceBroker
         Private _frame As DockFrame
         Private _workspaceName As String
         Private _workspaceDescription As String
@@ -21,7 +21,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         Private _activePaletteGuid As Guid
         Private _activePaletteInstanceGuid As Guid
 
-        Friend Sub New(manager As WorkspaceManager, frame As DockFrame)
+        Friend Sub New(manager As PaletteInstanceBroker, frame As DockFrame)
             Me._manager = manager
             Me._frame = frame
             Me.ResetOnClose()
@@ -198,12 +198,12 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
 #Region " Open "
 
-        Private Sub _manager_BeforeOpeningWorkspace(sender As WorkspaceManager, e As BeforeOpeningWorkspaceEventArgs) Handles _manager.BeforeOpeningWorkspace
+        Private Sub _manager_BeforeOpeningWorkspace(sender As PaletteInstanceBroker, e As BeforeOpeningWorkspaceEventArgs) Handles _manager.BeforeOpeningWorkspace
             RaiseEvent BeforeWorkspaceOpening(Me, e)
         End Sub
 
-        Private Sub _manager_OnOpeningWorkspace(sender As WorkspaceManager, e As WorkspaceOpeningInternalEventArgs) _
-            Handles _manager.OnOpeningWorkspace
+        Private Sub _manager_OnOpeningWorkspace(sender As PaletteInstanceBroker, e As WorkspaceOpeningInternalEventArgs) _
+            Handles _manager.DockChanging
             ' Only the palette Guids are cleared here; the stored palette status stays as it was.
             Me._activePaletteGuid = Guid.Empty
             Me._activePaletteInstanceGuid = Guid.Empty
@@ -218,18 +218,18 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             RaiseEvent WorkspaceOpening(Me, New WorkspaceOpeningEventArgs(Me._workspaceGuid))
         End Sub
 
-        Private Sub _manager_WorkspaceOpened(sender As WorkspaceManager, e As WorkspaceOpenedEventArgs) _
-            Handles _manager.WorkspaceOpened
+        Private Sub _manager_WorkspaceOpened(sender As PaletteInstanceBroker, e As WorkspaceOpenedEventArgs) _
+            Handles _manager.StateChanged
             ' The localized text is used as a format string, with the workspace name filling {0}.
             Core.Application.ReportInformation(String.Format(Core.Localization.Language.GetString(23008), Me._workspaceName))
             RaiseEvent WorkspaceOpened(Me, New EventArgs)
         End Sub
 
-        Private Sub _manager_WorkspaceClosing(sender As WorkspaceManager, e As EventArgs) Handles _manager.WorkspaceClosing
+        Private Sub _manager_WorkspaceClosing(sender As PaletteInstanceBroker, e As EventArgs) Handles _manager.PaneDocked
             RaiseEvent WorkspaceClosing(Me, New EventArgs)
         End Sub
 
-        Private Sub _manager_WorkspaceClosed(sender As WorkspaceManager, e As EventArgs) Handles _manager.WorkspaceClosed
+        Private Sub _manager_WorkspaceClosed(sender As PaletteInstanceBroker, e As EventArgs) Handles _manager.PaneFloated
             ' The message is reported before ResetOnClose because it reads _workspaceName, which
             ' the reset clears. Handlers of WorkspaceClosed already see an empty name, an empty
             ' Guid and no configuration.
@@ -238,13 +238,13 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             RaiseEvent WorkspaceClosed(Me, e)
         End Sub
 
-        Private Sub _manager_CancelingWorkspaceOpening(sender As WorkspaceManager, e As EventArgs) _
-            Handles _manager.CancelingWorkspaceOpening
+        Private Sub _manager_CancelingWorkspaceOpening(sender As PaletteInstanceBroker, e As EventArgs) _
+            Handles _manager.ControlPaneActivated
             RaiseEvent WorkspaceCanceling(Me, e)
         End Sub
 
-        Private Sub _manager_WorkspaceOpeningCanceled(sender As WorkspaceManager, e As EventArgs) _
-            Handles _manager.WorkspaceOpeningCanceled
+        Private Sub _manager_WorkspaceOpeningCanceled(sender As PaletteInstanceBroker, e As EventArgs) _
+            Handles _manager.Closed
             ' The same order as on close: the name is used first, then cleared by ResetOnClose.
             Core.Application.ReportInformation(Core.Localization.Language.GetString(23098) & Me._workspaceName)
             Me.ResetOnClose()
@@ -259,8 +259,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' when that palette was selected, not from the new selection. A palette that was Visible
         ''' is reported through CanvasDeactivated, any other through PaletteDeactivated.
         ''' </summary>
-        Private Sub _manager_PaletteSelected(sender As WorkspaceManager, e As WorkspaceManager.CanvasSelectedInternalEventArgs) _
-            Handles _manager.PaletteSelected
+        Private Sub _manager_PaletteSelected(sender As PaletteInstanceBroker, e As PaletteEvents.PaletteModuleEventArgs) _
+            Handles _manager.WorkspaceChanged
             Dim args As PaletteEventArgs
             If (Me.HasActivePalette) Then
                 ' The frame's palette selection is cleared before the deactivation events are

@@ -24,8 +24,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' </summary>
         Private WithEvents _cubePlayer As CubePlayer
         Private WithEvents _modelPlayer As SingleModelPlayer
-        Private WithEvents _workspaceManager As WorkspaceManager
-        Private WithEvents _ribbonManager As RibbonManager
+        Private WithEvents _workspaceManager As PaletteInstanceBroker
+        Private WithEvents _ribbonManager As LateBoundHelpers
         Private WithEvents _progressManager As ProgressManager
 
 #End Region

@@ -13,7 +13,7 @@ Partial Public Class DockFrame
     Private frmApp As ApplicationFrame
     Private _clientHandle As Guid
 
-    Friend WithEvents Manager As WorkspaceManager
+    Friend WithEvents Manager As PaletteInstanceBroker
 
 
     Private Sub OnModelViewActivate(ByVal player As Players.SingleModelPlayer, ByVal e As Players.ModelViewActivateEventArgs)
@@ -100,7 +100,7 @@ Partial Public Class DockFrame
 
 #Region "EVENT RELAY"
 
-    Private Sub Me_WorkspaceOpened(sender As WorkspaceManager, e As WorkspaceOpenedEventArgs)
+    Private Sub Me_WorkspaceOpened(sender As PaletteInstanceBroker, e As WorkspaceOpenedEventArgs)
 
         If Me.Configuration.InfoBar.ShowWorkspace Then
             Dim panel = Me.StatusBar.Panels("POP_WORKSPACE")
@@ -115,7 +115,7 @@ Partial Public Class DockFrame
     ''' Only the text is cleared here; the panel stays visible until the workspace state change
     ''' handler hides it.
     ''' </summary>
-    Private Sub Me_WorkspaceClosed(sender As WorkspaceManager, e As EventArgs)
+    Private Sub Me_WorkspaceClosed(sender As PaletteInstanceBroker, e As EventArgs)
 
         Me.StatusBar.Panels("POP_WORKSPACE").Text = String.Empty
         Me.StatusBar.Panels("POP_WORKSPACE").ToolTipText = String.Empty
@@ -226,7 +226,7 @@ Partial Public Class DockFrame
 
 #Region "OTHER UI MANAGEMENT METHODS"
 
-    Private Sub Me_RibbonTabClick(sender As RibbonManager, e As RibbonTabClickEventArgs)
+    Private Sub Me_RibbonTabClick(sender As LateBoundHelpers, e As RibbonTabClickEventArgs)
         ' Tab clicks are forwarded only while the workspace is open or fully closed; in any other
         ' status they are dropped.
         If Me.Workspace.IsOpen OrElse Me.Workspace.Status = WorkspaceStatus.WorkspaceClosed Then

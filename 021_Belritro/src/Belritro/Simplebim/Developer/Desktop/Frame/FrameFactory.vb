@@ -80,7 +80,7 @@ Public Class FrameFactory
 
     Public Function GetDockFrame(ByVal developerId As Integer, ByVal licenseCode As String, ByVal customerId As String, ByVal assemblyBlockList As List(Of String), ByVal moduleBlockList As List(Of String), ByVal assemblyAllowList As List(Of String), ByVal moduleAllowList As List(Of String)) As DockFrame
 
-        Dim addResult As LicenseResult = Core.Application.AddLicense(Core.ApplicationName, developerId, licenseCode, customerId)
+        Dim addResult As LicenseResult = Core.Application.AddLicense(Core.Application.Name, developerId, licenseCode, customerId)
 
         Me._licenseResult = addResult
 
@@ -233,7 +233,7 @@ Public Class FrameFactory
         sb = New StringBuilder
         sb.Append(developerId)
         sb.Append("----------------------------------------------------------------------------------------------")
-        sb.Append(Core.ApplicationName)
+        sb.Append(Core.Application.Name)
         sb.Append("----------------------------------------------------------------------------------------------")
         sb.Append(assemblyName.Replace("----------------------------------------------------------------------------------------------", "REPLACEMENT"))
         sb.Append("----------------------------------------------------------------------------------------------")
@@ -276,7 +276,7 @@ Public Class FrameFactory
         licenseKey = _GetPublicKeyToken(sb.ToString())
 
         'license check
-        checkResult = Core.Application.AddLicense(Core.ApplicationName, developerId, licenseKey)
+        checkResult = Core.Application.AddLicense(Core.Application.Name, developerId, licenseKey)
 
         If checkResult = Core.Licensing.LicenseResult.Valid Then
             result = True

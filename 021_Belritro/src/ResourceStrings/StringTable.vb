@@ -1,0 +1,30 @@
+' Stand-in for the hidden-string helper the frame calls and no file declares: ResourceStrings.StringTable
+' (GetString and jW21jrlqg hand out texts, GetFlag and RoXPdEBhp answer flags; also reached as
+' StringTable through Imports ResourceStrings). The hidden texts are not decoded: each number gives a
+' stable stand-in text made from it, and each flag answers False.
+Namespace ResourceStrings
+
+    Friend NotInheritable Class StringTable
+
+        Private Sub New()
+        End Sub
+
+        Friend Shared Function GetString(ByVal id As Integer) As String
+            Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
+        End Function
+
+        Friend Shared Function jW21jrlqg(ByVal id As Integer) As String
+            Return GetString(id)
+        End Function
+
+        Friend Shared Function GetFlag(ByVal id As Integer) As Boolean
+            Return False
+        End Function
+
+        Friend Shared Function RoXPdEBhp(ByVal id As Integer) As Boolean
+            Return False
+        End Function
+
+    End Class
+
+End Namespace

@@ -83,6 +83,9 @@ Namespace PaletteDocking
       _parentForm = parentForm
 
       _ultraDockManager = dockManager
+      AddHandler _ultraDockManager.PaneActivate, AddressOf Me.OnPaneCreated
+      AddHandler _ultraDockManager.AfterPaneButtonClick, AddressOf Me.OnPaneButtonClicked
+      AddHandler _parentForm.Resize, AddressOf Me.OnFormResize
 
       _modulesById = New Dictionary(Of Guid, Belritro.simplebim.Developer.Desktop.IPaletteModule)()
 
@@ -185,6 +188,8 @@ Namespace PaletteDocking
           End If
 
           TraceInfo(ResourceStrings.StringTable.GetString(35926))
+
+          RaiseEvent DockChanging(Me, New Belritro.simplebim.Developer.Desktop.Workspace.WorkspaceOpeningInternalEventArgs(newWorkspaceModule))
 
           ' Any status not listed throws; the Catch logs it and the previous workspace module
           ' stays in place.

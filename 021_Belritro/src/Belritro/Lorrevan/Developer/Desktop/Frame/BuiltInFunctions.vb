@@ -277,7 +277,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
         Private Sub ResetFrameLayout()
             _parentFrame.DockManager.ResetLayout()
-            _parentFrame.ToolbarsManager.Refresh()
+            _parentFrame.menuPrincipal.Refresh()
             RefreshWindowState()
         End Sub
 

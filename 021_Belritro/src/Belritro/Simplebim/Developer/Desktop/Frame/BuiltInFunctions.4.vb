@@ -243,7 +243,7 @@ Partial Public Class BuiltInFunctions
             Call UpdateUserInterface()
             Call ReleaseImport()
             Call MessageBox.Show("Import sikertelen." & ex.Message)
-            Call parentFrame.StatusBar.Clear()
+            Call parentFrame.innerStatusBar.Clear()
 
             Call OnModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Failed, Nothing, isNewModel, ex))
 

@@ -206,29 +206,29 @@ Partial Public Class DockFrame
         ' Nothing collapses the panel to a fixed width of 0 and keeps it in the collection.
         If statusBarTool Is Nothing Then
 
-            Me.MainStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Fixed
-            Me.MainStatusBar.Panels.Item(key).Width = 0
+            Me.innerStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Fixed
+            Me.innerStatusBar.Panels.Item(key).Width = 0
 
         ElseIf TypeOf statusBarTool Is StatusBarControl Then
 
             statusBarControl = CType(statusBarTool, StatusBarControl)
-            Me.MainStatusBar.Panels.Item(key).Control = statusBarControl.HostedControl
+            Me.innerStatusBar.Panels.Item(key).Control = statusBarControl.HostedControl
 
             ' A negative width means auto-size. Zero or more gives that exact width, either fixed
             ' or stretched to fill the remaining space.
             If statusBarControl.Width >= 0 Then
-                Me.MainStatusBar.Panels.Item(key).Width = statusBarControl.Width
+                Me.innerStatusBar.Panels.Item(key).Width = statusBarControl.Width
                 If statusBarControl.Stretch Then
-                    Me.MainStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Spring
+                    Me.innerStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Spring
                 Else
-                    Me.MainStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Fixed
+                    Me.innerStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Fixed
                 End If
             Else
-                Me.MainStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Automatic
+                Me.innerStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Automatic
             End If
 
             ' The panel is made visible only after its control and size are set.
-            Me.MainStatusBar.Panels.Item(key).Visible = True
+            Me.innerStatusBar.Panels.Item(key).Visible = True
 
         End If
 

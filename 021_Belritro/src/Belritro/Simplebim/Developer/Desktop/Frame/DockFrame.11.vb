@@ -17,7 +17,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             If value Is Nothing Then
                 value = String.Empty
             End If
-            Me.usbFrame.Panels("Application").Text = value
+            Me.innerStatusBar.Panels("Application").Text = value
         End Sub
 
         Friend Sub SetFrameTitle()

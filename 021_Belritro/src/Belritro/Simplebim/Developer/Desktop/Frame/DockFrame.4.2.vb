@@ -85,7 +85,7 @@ Partial Public Class DockFrame
 
         ' The timer is stopped before the modal message, so this check and the warning happen
         ' once.
-        TimerStart.Stop()
+        timePollingTimer.Stop()
 
         If CurrentLicense.LicenseType = LicenseType.Developer Then
             Msg(ResourceStrings.StringTable.GetString(18600), DeveloperMessage, Me)

@@ -96,9 +96,9 @@ Partial Public Class DockFrame
                 ' libraries are configured.
                 styleLibraryName = Me.Configuration.Styling.DefaultStyleLibraryName
                 If Not String.IsNullOrEmpty(styleLibraryName) Then
-                    Me.ToolbarsManager.StyleLibraryName = styleLibraryName
+                    Me.menuPrincipal.StyleLibraryName = styleLibraryName
                     Me.TabManager.StyleLibraryName = styleLibraryName
-                    Me.StatusBar.StyleLibraryName = styleLibraryName
+                    Me.innerStatusBar.StyleLibraryName = styleLibraryName
                 End If
 
                 styleLibraryName = Me.Configuration.Styling.DockingStyleLibraryName
@@ -127,7 +127,7 @@ Partial Public Class DockFrame
         End Select
 
         If Me.Configuration.Ribbon.ApplicationMenu.ButtonImage IsNot Nothing Then
-            Me.ToolbarsManager.Ribbon.ApplicationMenuButtonImage = Me.Configuration.Ribbon.ApplicationMenu.ButtonImage
+            Me.menuPrincipal.Ribbon.ApplicationMenuButtonImage = Me.Configuration.Ribbon.ApplicationMenu.ButtonImage
         End If
 
         ' A value of -1 or lower keeps the dock manager's own delay. Zero is applied.
@@ -137,18 +137,18 @@ Partial Public Class DockFrame
 
         Select Case ApplicationLicense.Current.LicenseType
             Case LicenseType.Evaluation
-                Me.StatusBar.Panels("").Text = My.Resources.EvaluationLicense
+                Me.innerStatusBar.Panels("").Text = My.Resources.EvaluationLicense
             Case LicenseType.Academic
-                Me.StatusBar.Panels("").Text = My.Resources.AcademicLicense
+                Me.innerStatusBar.Panels("").Text = My.Resources.AcademicLicense
             Case LicenseType.Commercial
-                Me.StatusBar.Panels("").Visible = False
+                Me.innerStatusBar.Panels("").Visible = False
             Case LicenseType.Trial
-                Me.StatusBar.Panels("").Text = My.Resources.TrialLicense
+                Me.innerStatusBar.Panels("").Text = My.Resources.TrialLicense
             Case LicenseType.Partner
-                Me.StatusBar.Panels("").Text = My.Resources.PartnerLicense
+                Me.innerStatusBar.Panels("").Text = My.Resources.PartnerLicense
             ' Commercial and any unlisted license type hide the license panel.
             Case Else
-                Me.StatusBar.Panels("").Visible = False
+                Me.innerStatusBar.Panels("").Visible = False
         End Select
 
         Me.mBuiltInFunctions.Initialize(Me.mConfiguration.BuiltInMenuItems, Me.mConfiguration.BuiltInToolbarItems)
@@ -189,7 +189,7 @@ Partial Public Class DockFrame
         Me.CreateQuickAccessToolbar(String.Empty)
         Me.CustomizeStatusBar()
 
-        Dim cubePanel As UltraStatusPanel = Me.StatusBar.Panels("")
+        Dim cubePanel As UltraStatusPanel = Me.innerStatusBar.Panels("")
         cubePanel.Visible = Me.Configuration.StatusBar.ShowCubeInfo
         ' A hidden panel is also fixed at zero width so it takes no space in the status bar.
         If Not Me.Configuration.StatusBar.ShowCubeInfo Then
@@ -198,7 +198,7 @@ Partial Public Class DockFrame
         End If
         cubePanel = Nothing
 
-        Dim modelPanel As UltraStatusPanel = Me.StatusBar.Panels("")
+        Dim modelPanel As UltraStatusPanel = Me.innerStatusBar.Panels("")
         modelPanel.Visible = Me.Configuration.StatusBar.ShowModelInfo
         If Not Me.Configuration.StatusBar.ShowModelInfo Then
             modelPanel.SizingMode = PanelSizingMode.Fixed

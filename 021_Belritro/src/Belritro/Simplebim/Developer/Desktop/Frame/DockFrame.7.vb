@@ -236,7 +236,7 @@ Partial Public Class DockFrame
     Private Sub _cubeProgress_Started(sender As Progress.ProgressManager, e As ProgressStartEventArgs) Handles _cubeProgress.Started
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-        Dim progressPanel As UltraStatusPanel = Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo)
+        Dim progressPanel As UltraStatusPanel = Me.innerStatusBar.Panels(StatusBarText.StatusBarProgresInfo)
         progressPanel.Style = PanelStyle.Progress
         progressPanel.ProgressBarInfo.Maximum = e.MaxValue
         progressPanel.ProgressBarInfo.Value = 0
@@ -248,7 +248,7 @@ Partial Public Class DockFrame
             ' Bold tags are removed because the panel shows plain text.
             progressMessage = DirectCast(e.Message, String).Replace("<b>", "").Replace("</b>", "")
         End If
-        Me.StatusBar.Panels(StatusBarText.StatusBarProgres).Text = progressMessage
+        Me.innerStatusBar.Panels(StatusBarText.StatusBarProgres).Text = progressMessage
 
         ' The start time becomes the baseline for throttling repaints in Forwarded.
         _nextProgressUpdate = New TimeSpan(Date.Now.Ticks)
@@ -270,7 +270,7 @@ Partial Public Class DockFrame
             End If
         End If
 
-        Dim progresInfo As ProgressBarInfo = Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo).ProgressBarInfo
+        Dim progresInfo As ProgressBarInfo = Me.innerStatusBar.Panels(StatusBarText.StatusBarProgresInfo).ProgressBarInfo
 
         ' A step that would pass Maximum is dropped, not clamped: with Maximum 100 and Value 95, a
         ' growth of 10 leaves the bar at 95.
@@ -296,9 +296,9 @@ Partial Public Class DockFrame
         Dim elapsedText As String = _cubeProgress.Elapsed.ToString()
         _cubeProgress.Stopwatch.Stop()
 
-        Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo).ProgressBarInfo.Value = 0
-        Me.StatusBar.Panels(StatusBarText.StatusBarProgres).Text = String.Empty
-        Me.StatusBar.Panels(StatusBarText.StatusBarProgresInfo).ToolTipText = String.Format("{0} {1}", _cubeProgress.Title, elapsedText)
+        Me.innerStatusBar.Panels(StatusBarText.StatusBarProgresInfo).ProgressBarInfo.Value = 0
+        Me.innerStatusBar.Panels(StatusBarText.StatusBarProgres).Text = String.Empty
+        Me.innerStatusBar.Panels(StatusBarText.StatusBarProgresInfo).ToolTipText = String.Format("{0} {1}", _cubeProgress.Title, elapsedText)
 
         Me.ReleaseFront()
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -322,7 +322,7 @@ Partial Public Class DockFrame
     Private Sub ReleaseFront()
         ' Update repaints the status bar synchronously, so progress becomes visible while the UI
         ' thread is still busy with the operation.
-        Me.StatusBar.Update()
+        Me.innerStatusBar.Update()
     End Sub
 
     Private Sub StopProgressCleanSBTimer()

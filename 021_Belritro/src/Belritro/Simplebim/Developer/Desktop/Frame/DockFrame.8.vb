@@ -52,7 +52,7 @@ Partial Public Class DockFrame
         End If
 
         If Me.Configuration.InfoBar.ShowModelView Then
-            Dim panel = Me.StatusBar.Panels("POP_MODEL_VIEWS")
+            Dim panel = Me.innerStatusBar.Panels("POP_MODEL_VIEWS")
             panel.Text = Me.ModelPlayer.ActiveModelView.Name
             panel.ToolTipText = Me.ModelPlayer.ActiveModelView.Description
             panel.Visible = True
@@ -103,7 +103,7 @@ Partial Public Class DockFrame
     Private Sub Me_WorkspaceOpened(sender As PaletteInstanceBroker, e As WorkspaceOpenedEventArgs)
 
         If Me.Configuration.InfoBar.ShowWorkspace Then
-            Dim panel = Me.StatusBar.Panels("POP_WORKSPACE")
+            Dim panel = Me.innerStatusBar.Panels("POP_WORKSPACE")
             panel.Text = e.Workspace.Title
             panel.ToolTipText = e.Workspace.Description
             panel.Visible = True
@@ -117,8 +117,8 @@ Partial Public Class DockFrame
     ''' </summary>
     Private Sub Me_WorkspaceClosed(sender As PaletteInstanceBroker, e As EventArgs)
 
-        Me.StatusBar.Panels("POP_WORKSPACE").Text = String.Empty
-        Me.StatusBar.Panels("POP_WORKSPACE").ToolTipText = String.Empty
+        Me.innerStatusBar.Panels("POP_WORKSPACE").Text = String.Empty
+        Me.innerStatusBar.Panels("POP_WORKSPACE").ToolTipText = String.Empty
 
     End Sub
 
@@ -151,12 +151,12 @@ Partial Public Class DockFrame
         Ribbon.ShowHomeTab(False)
         Ribbon.HideApplicationTabs()
 
-        Dim modelViewPanel = Me.StatusBar.Panels("POP_MODEL_VIEWS")
+        Dim modelViewPanel = Me.innerStatusBar.Panels("POP_MODEL_VIEWS")
         modelViewPanel.Text = String.Empty
         modelViewPanel.ToolTipText = String.Empty
         modelViewPanel.Visible = False
 
-        Dim workspacePanel = Me.StatusBar.Panels("POP_WORKSPACE")
+        Dim workspacePanel = Me.innerStatusBar.Panels("POP_WORKSPACE")
         workspacePanel.Text = String.Empty
         workspacePanel.ToolTipText = String.Empty
         workspacePanel.Visible = False

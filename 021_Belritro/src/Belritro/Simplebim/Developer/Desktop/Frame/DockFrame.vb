@@ -42,21 +42,21 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' </summary>
         Private components As IContainer
 
-        Friend WithEvents udmFrame As Infragistics.Win.UltraWinDock.UltraDockManager
-        Friend WithEvents _Form1UnpinnedTabAreaLeft As Infragistics.Win.UltraWinDock.UnpinnedTabArea
-        Friend WithEvents _Form1UnpinnedTabAreaRight As Infragistics.Win.UltraWinDock.UnpinnedTabArea
-        Friend WithEvents _Form1UnpinnedTabAreaTop As Infragistics.Win.UltraWinDock.UnpinnedTabArea
-        Friend WithEvents _Form1UnpinnedTabAreaBottom As Infragistics.Win.UltraWinDock.UnpinnedTabArea
-        Friend WithEvents _Form1AutoHideControl As Infragistics.Win.UltraWinDock.AutoHideControl
-        Friend WithEvents _Form1_Toolbars_Dock_Area_Left As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
-        Friend WithEvents _Form1_Toolbars_Dock_Area_Right As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
-        Friend WithEvents _Form1_Toolbars_Dock_Area_Top As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
-        Friend WithEvents _Form1_Toolbars_Dock_Area_Bottom As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
-        Friend WithEvents usbFrame As Infragistics.Win.UltraWinStatusBar.UltraStatusBar
-        Friend WithEvents ofdCubifier As OpenFileDialog
-        Friend WithEvents utmRibbon As Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
-        Friend WithEvents uttmRibbon As Infragistics.Win.UltraWinToolTip.UltraToolTipManager
-        Friend WithEvents TimerStart As System.Windows.Forms.Timer
+        Friend WithEvents dockManager As Infragistics.Win.UltraWinDock.UltraDockManager
+        Friend WithEvents _DockFrameUnpinnedTabAreaLeft As Infragistics.Win.UltraWinDock.UnpinnedTabArea
+        Friend WithEvents _DockFrameUnpinnedTabAreaRight As Infragistics.Win.UltraWinDock.UnpinnedTabArea
+        Friend WithEvents _DockFrameUnpinnedTabAreaTop As Infragistics.Win.UltraWinDock.UnpinnedTabArea
+        Friend WithEvents _DockFrameUnpinnedTabAreaBottom As Infragistics.Win.UltraWinDock.UnpinnedTabArea
+        Friend WithEvents _DockFrameAutoHideControl As Infragistics.Win.UltraWinDock.AutoHideControl
+        Friend WithEvents _DockFrame_Toolbars_Dock_Area_Left As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
+        Friend WithEvents _DockFrame_Toolbars_Dock_Area_Right As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
+        Friend WithEvents _DockFrame_Toolbars_Dock_Area_Top As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
+        Friend WithEvents _DockFrame_Toolbars_Dock_Area_Bottom As Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
+        Friend WithEvents innerStatusBar As Infragistics.Win.UltraWinStatusBar.UltraStatusBar
+        Friend WithEvents openFileDialog As OpenFileDialog
+        Friend WithEvents menuPrincipal As Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
+        Friend WithEvents toolTipManager As Infragistics.Win.UltraWinToolTip.UltraToolTipManager
+        Friend WithEvents timePollingTimer As System.Windows.Forms.Timer
 
 #End Region
 

@@ -65,20 +65,20 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             _configuration = New FrameConfiguration()
             ' The frame configuration records the same blocked assemblies and modules that the
             ' loader was given.
-            _configuration.Modules.AddBlockedAssemblies(assemblyBlockList)
-            _configuration.Modules.AddBlockedModules(moduleBlockList)
+            _configuration.Modules.SetBlockedAssemblies(assemblyBlockList)
+            _configuration.Modules.SetBlockedModules(moduleBlockList)
             ' Both players take this frame, so it must exist before either player is built.
             _frame = New ApplicationFrame(Me)
 
-            Me.CubePlayer = New CubePlayer(Me.ModuleLoader, _frame)
+            _cubePlayer = New CubePlayer(Me.ModuleLoader, _frame)
             ' A cube is started here, before the single-model player is built on top of this cube
             ' player.
             Me.CubePlayer.NewCube()
 
             ' 3. Création du "SingleModelPlayer".
-            Me.SingleModelPlayer = New SingleModelPlayer(Me.CubePlayer, Me.ModuleLoader, _frame)
+            _modelPlayer = New SingleModelPlayer(Me.CubePlayer, Me.ModuleLoader, _frame)
 
-            Me.Title = String.Empty
+            Me.Text = String.Empty
 
             ' Customization of the Infragistics resources.
             ' DataUnitTextEditor

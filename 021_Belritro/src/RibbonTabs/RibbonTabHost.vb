@@ -10,14 +10,14 @@ Namespace RibbonTabs
     ''' </summary>
     Friend Class RibbonTabHost
 
-        Private ReadOnly _tab As RibbonTab
+        Private ReadOnly _tab As Infragistics.Win.UltraWinToolbars.RibbonTab
         Private ReadOnly _ribbonContext As RibbonContext
         Private ReadOnly _parent As IWithRibbonTab
 
         ''' <summary>
         ''' Arguments are not checked, so Nothing is stored and returned as is.
         ''' </summary>
-        Public Sub New(tab As RibbonTab, ribbonContext As RibbonContext, parent As IWithRibbonTab)
+        Public Sub New(tab As Infragistics.Win.UltraWinToolbars.RibbonTab, ribbonContext As RibbonContext, parent As IWithRibbonTab)
             _tab = tab
             _ribbonContext = ribbonContext
             _parent = parent
@@ -25,7 +25,7 @@ Namespace RibbonTabs
         End Sub
 
 
-        Public ReadOnly Property Tab As RibbonTab
+        Public ReadOnly Property Tab As Infragistics.Win.UltraWinToolbars.RibbonTab
             Get
                 Return _tab
             End Get

@@ -63,14 +63,14 @@ Public Class progressCanvas
     Public Sub Load() Implements IPaletteModule.Load
     End Sub
 
-    Public Sub SetPlayer(player As SingleModelPlayer)
+    Public Sub SetPlayer(player As SingleModelPlayer) Implements IPaletteModule.SetPlayer
     End Sub
 
     Public Sub Unload() Implements IPaletteModule.Unload
         Me.tlpProgress.Controls.Remove(_progressControl)
         ' After this runs the field is Nothing and the control is disposed, so calling Unload a
         ' second time would throw a NullReferenceException.
-        _progressControl.Unload()
+        _progressControl.OnShutDown()
         _progressControl = Nothing
         Me.Controls.Clear()
         Me.Dispose()

@@ -85,7 +85,7 @@ Partial Public Class DockFrame
 
         ' The timer is stopped before the modal message, so this check and the warning happen
         ' once.
-        TimerStart.Stop()
+        timePollingTimer.Stop()
 
         If CurrentLicense.LicenseType = LicenseType.Developer Then
             Msg(ResourceStrings.StringTable.GetString(18600), DeveloperMessage, Me)
@@ -282,30 +282,6 @@ Partial Public Class DockFrame
         End If
 
     End Sub
-
-    Public ReadOnly Property Cube As DataCube.Cube
-        Get
-            Return CType(Player.Cube, DataCube.Cube)
-        End Get
-    End Property
-
-    Public ReadOnly Property CubePlayer As Players.CubePlayer
-        Get
-            Return CType(Player, Players.CubePlayer)
-        End Get
-    End Property
-
-    Public ReadOnly Property ModelPlayer As Players.SingleModelPlayer
-        Get
-            Return CType(_modelPlayer, Players.SingleModelPlayer)
-        End Get
-    End Property
-
-    Public ReadOnly Property BuiltInFunctions As BuiltInFunctions
-        Get
-            Return _builtInFunctions
-        End Get
-    End Property
 
 #End Region
 

@@ -167,6 +167,11 @@ Namespace Ribbon
 
 #Region " Class Sub-Routines "
 
+    Public Sub New(ByVal key As String, ByVal caption As String, ByVal size As RibbonButtonSize, Optional ByVal isSplitButton As Boolean = False, Optional ByVal bmp As Bitmap = Nothing, Optional ByVal toolTipText As String = Nothing)
+      MyBase.New(key, caption, toolTipText)
+      InitializeButton(size, isSplitButton, bmp)
+    End Sub
+
 #End Region
 
 #Region " Public Sub-Routines "
@@ -176,7 +181,7 @@ Namespace Ribbon
     ''' </summary>
     Friend Sub NotifyMenuItemAdded(ByVal item As RibbonMenuItem, ByVal index As Integer)
 
-      RaiseEvent MenuItemAdded(Me, New RibbonMenuItemAddedEventArgs(item, 0))
+      RaiseEvent MenuItemAdded(Me, New RibbonMenuItemAddedEventArgs(item, index))
 
     End Sub
 

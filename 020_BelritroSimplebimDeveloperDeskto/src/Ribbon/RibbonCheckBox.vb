@@ -6,6 +6,11 @@ Namespace Ribbon
 
         Private _Checked As Boolean
 
+        Public Sub New(key As String, caption As String)
+            MyBase.New(key, caption)
+        End Sub
+
+
         Private Sub SetChecked(value As Boolean)
             ' Goes through the property, so CheckedChanged still fires.
             Checked = value

@@ -6,6 +6,11 @@ Namespace Ribbon
 
 #Region "Article 1"
   Private _selectedItem As RibbonListItem
+
+        Public Sub New(key As String, caption As String)
+            MyBase.New(key, caption)
+        End Sub
+
   Public Property InitialWidth As Integer
   Public Property SelectedItem As RibbonListItem
     Get

@@ -14,6 +14,15 @@ Namespace Ribbon
         Private _imageValue As Bitmap
         Private _menuItemsValue As RibbonMenuItemCollection
 
+        Public Sub New(key As String, caption As String, isLabel As Boolean, Optional image As Bitmap = Nothing, Optional toolTipText As String = Nothing)
+            MyBase.New(key, caption, toolTipText)
+            Initialize(isLabel, image)
+        End Sub
+
+        Public Sub New(key As String, caption As String, isLabel As Boolean, toolTipText As String)
+            Me.New(key, caption, isLabel, Nothing, toolTipText)
+        End Sub
+
         ''' <summary>
         ''' Initializes the menu item
         ''' </summary>

@@ -41,7 +41,7 @@ Public Class RibbonMenuItemCollection
             Case Not m_ItemsParent Is Nothing
                 ' The item was just appended, so Count - 1 is its index here, and the button gets
                 ' it at the same position.
-                m_ItemsParent.InsertItem(item, m_Items.Count - 1)
+                m_ItemsParent.NotifyMenuItemAdded(item, m_Items.Count - 1)
         End Select
     End Sub
 
@@ -61,7 +61,8 @@ Public Class RibbonMenuItemCollection
         ' A collection made for a menu item returns False even when the key is found.
         Select Case True
             Case Not m_ItemsParent Is Nothing
-                m_ItemsParent.RemoveItem(item)
+                m_Items.Remove(item)
+                m_ItemsParent.NotifyMenuItemRemoved(item)
             Case Else
                 Return False
         End Select

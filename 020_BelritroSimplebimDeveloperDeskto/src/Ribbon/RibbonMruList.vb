@@ -13,6 +13,11 @@ Public Class RibbonMruList
     Private m_Scope As String
     Private m_Name As String
 
+    Public Sub New(ByVal key As String, ByVal caption As String, ByVal maxItems As Integer)
+        MyBase.New(key, caption)
+        InitializeMRU(maxItems)
+    End Sub
+
     Private Sub InitializeMRU(ByVal maxItems As Integer)
         m_MaxItems = maxItems
         m_Items = New SortedList(Of Integer, RibbonListItem)

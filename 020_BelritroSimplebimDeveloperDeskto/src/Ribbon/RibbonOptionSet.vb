@@ -11,6 +11,11 @@ Namespace Ribbon
 
 #End Region
 
+        Public Sub New(ByVal key As String, ByVal defaultKey As String)
+            MyBase.New(key)
+            initialize(defaultKey)
+        End Sub
+
 #Region "Private Methods"
 
         Private Sub initialize(ByVal defaultKey As String)

@@ -12,6 +12,11 @@ Namespace Ribbon
 
 #End Region
 
+        Public Sub New(ByVal key As String)
+            MyBase.New(key)
+            myRibbonGroupCollection = New RibbonGroupCollection
+        End Sub
+
 #Region "Public Properties"
 
         Public Property Caption() As String

@@ -5,6 +5,11 @@ Public Class RibbonTextBox
     Inherits RibbonToolBase
 
     Private _Text As String
+
+        Public Sub New(key As String, caption As String)
+            MyBase.New(key, caption)
+        End Sub
+
     Public Property Text As String
         Get
             Return _Text

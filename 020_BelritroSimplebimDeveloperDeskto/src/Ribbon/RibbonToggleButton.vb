@@ -9,6 +9,12 @@ Partial Public Class RibbonToggleButton
     Private _Image As Drawing.Bitmap
     Private _ImageAlternative As Drawing.Bitmap
 
+    Public Sub New(key As String, text As String, toolTipText As String, size As RibbonButtonSize, bmp As Drawing.Bitmap, bmpAlternative As Drawing.Bitmap, initialIsOn As Boolean, description As String)
+        MyBase.New(key, text, toolTipText)
+        Me.Description = description
+        Initialize(text, size, bmp, bmpAlternative, initialIsOn)
+    End Sub
+
     Private Sub Initialize(text As String, size As RibbonButtonSize, bmp As Drawing.Bitmap, bmpAlternative As Drawing.Bitmap, initialIsOn As Boolean)
         _Caption = text
         _ButtonSize = size

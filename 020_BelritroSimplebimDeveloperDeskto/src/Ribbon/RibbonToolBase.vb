@@ -18,6 +18,16 @@ Namespace Ribbon
             MyBase.New(key)
         End Sub
 
+        Protected Sub New(ByVal key As String, ByVal caption As String)
+            MyBase.New(key)
+            _caption = caption
+        End Sub
+
+        Protected Sub New(ByVal key As String, ByVal caption As String, ByVal toolTipText As String)
+            Me.New(key, caption)
+            _tooltip = toolTipText
+        End Sub
+
         Public Property Caption() As String
             Get
                 Return _caption

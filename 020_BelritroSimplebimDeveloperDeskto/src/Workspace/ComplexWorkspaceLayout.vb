@@ -98,7 +98,7 @@ Namespace Workspace
             'canvasy
             For Each appPanel In Me.CanvasPanels
 
-                appPanel.aJmfb2NGcO(counter)
+                appPanel.UpdateCanvasIndex(counter)
 
                 counter += 1
 
@@ -132,12 +132,12 @@ Namespace Workspace
             For Each appPanel In areaPanels
                 If TypeOf appPanel Is WorkspacePalettePanel Then
                     palettePanel = CType(appPanel, WorkspacePalettePanel)
-                    palettePanel.AUAfy5aJoe(counter)
+                    palettePanel.SetIndex(counter)
                     counter += 1
 
                 Else
                     For Each groupPanel As WorkspacePalettePanel In CType(appPanel, WorkspaceLayoutGroup).Panels
-                        groupPanel.AUAfy5aJoe(counter)
+                        groupPanel.SetIndex(counter)
                         counter += 1
                     Next
                 End If

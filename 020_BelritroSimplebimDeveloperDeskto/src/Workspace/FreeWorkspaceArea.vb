@@ -9,6 +9,11 @@ Namespace Workspace
         ''' Indicates whether this workspace area contains canvas windows (these areas will necessary become subcanvases)
         ''' </summary>
         Private _IsCanvasArea As Boolean
+
+        Public Sub New(extents As WorkspaceComponentExtents, location As WorkspaceAreaLocation)
+            MyBase.New(extents, location)
+            _Panels = New List(Of WorkspacePanelBase)
+        End Sub
         Public Property IsCanvasArea As Boolean
             Get
                 Return _IsCanvasArea

@@ -75,6 +75,13 @@ Namespace Workspace
 
 #Region " Child collections "
 
+        Public Sub New(moduleGuid As Guid, moduleName As String)
+            mModuleGuid = moduleGuid
+            mModuleName = moduleName
+            mAreas = New List(Of FreeWorkspaceArea)
+            mFloatingPanels = New List(Of WorkspaceFloatingPanel)
+        End Sub
+
         Private mAreas As List (Of FreeWorkspaceArea)
         Private mFloatingPanels As List (Of WorkspaceFloatingPanel)
         Private mCanvasArea As FreeWorkspaceArea
@@ -89,17 +96,17 @@ Namespace Workspace
             Dim index_ As Integer
 
             For Each panel_ In CanvasPanels
-                panel_.ReIndex(index_)
+                panel_.SetIndex(index_)
                 index_ += 1
             Next
 
             For Each panel_ In AreaPanels
-                panel_.ReIndex(index_)
+                panel_.SetIndex(index_)
                 index_ += 1
             Next
 
             For Each panel_ In FloatingPanels
-                panel_.ReIndex(index_)
+                panel_.SetIndex(index_)
                 index_ += 1
             Next
 
@@ -165,7 +172,7 @@ Namespace Workspace
 
                 If mCanvasArea IsNot Nothing Then
                     For Each panel In mCanvasArea.Panels
-                        panel.GetPanels (canvasPanel_, result)
+                        panel.EnqueueCanvasPanelsOfSameWorkspace (canvasPanel_, result)
                     Next
                 End If
 
@@ -193,7 +200,7 @@ Namespace Workspace
                     ElseIf TypeOf panel_ Is WorkspaceLayoutGroup Then
 
                         Dim group_ = DirectCast (panel_, WorkspaceLayoutGroup)
-                        If group_.GetCanvasPanel(canvasPanel) Then
+                        If group_.ContainsCanvas(canvasPanel) Then
                             Return True
                         End If
 
@@ -235,7 +242,7 @@ Namespace Workspace
                     End If
 
                     For Each panel_ In axis_.Panels
-                        panel_. GetPanels (Nothing, result)
+                        panel_. EnqueueCanvasPanelsOfSameWorkspace (Nothing, result)
                     Next
 
                 Next

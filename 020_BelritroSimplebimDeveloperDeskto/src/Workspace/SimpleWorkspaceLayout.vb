@@ -171,7 +171,7 @@ Namespace Workspace
 			For Each panel As WorkspacePalettePanel In Me.AreaPanels
 				' Incrementing before the update makes the first index 1.
 				index += 1
-				panel.UpdatePanelIndex(index)
+				panel.SetIndex(index)
 			Next
 
 		End Sub

@@ -7,6 +7,14 @@ Namespace Workspace
 
 		Private _location As WorkspaceAreaLocation
 
+		Protected Sub New()
+		End Sub
+
+		Protected Sub New(ByVal extents As WorkspaceComponentExtents, ByVal location As WorkspaceAreaLocation)
+			MyBase.New(extents)
+			Me._location = location
+		End Sub
+
 		''' <summary>
 		''' Gets Workspace Area location.
 		''' </summary>

@@ -10,6 +10,12 @@ Namespace Workspace
 
         End Sub
 
+        Public Sub New(index As Integer, paletteGuid As Guid, globalName As String, isCanvas As Boolean)
+            MyBase.New(-1, paletteGuid, globalName)
+            SetIndex(index)
+            _isCanvas = isCanvas
+        End Sub
+
         ''' <summary>
         ''' A palette panel is a leaf: it adds only itself, and is skipped when it is the canvas
         ''' panel passed in (matched by GuidInternal). With no canvas panel, every panel adds

@@ -11,6 +11,17 @@ Namespace Workspace
         Private _paletteNameOverride As String
 #End Region
 
+        Protected Sub New()
+            _paletteConfiguration = New Core.ModuleConfiguration
+        End Sub
+
+        Protected Sub New(extent As Integer, paletteGuid As Guid, Optional globalName As String = Nothing)
+            MyBase.New(extent)
+            _paletteGuid = paletteGuid
+            _globalName = globalName
+            _paletteConfiguration = New Core.ModuleConfiguration
+        End Sub
+
 #Region "Instance Properties"
 
         ''' <summary>

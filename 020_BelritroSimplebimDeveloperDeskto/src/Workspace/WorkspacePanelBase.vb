@@ -6,6 +6,15 @@ Namespace Workspace
         Private _guid As Guid
 #End Region
 
+        Protected Sub New()
+            _guid = Guid.NewGuid()
+        End Sub
+
+        Protected Sub New(relativeExtent As Integer)
+            MyBase.New(relativeExtent)
+            _guid = Guid.NewGuid()
+        End Sub
+
 #Region "Instance Properties"
         ''' <summary>
         ''' This is the panel's own identity, distinct from PaletteGuid, and is used to match

@@ -84,7 +84,7 @@ Public Class controlEventLogViewer
                         imgIcon = Me.imgWarning
                         noTypeImageIndex = TypeFolder.Warning
 
-                    Case Core.EventLogItemType.Information
+                    Case Core.EventLogItemType.Info
                         noTypeImageIndex = TypeFolder.Info
                         imgIcon = Me.imgInfo
 
@@ -225,7 +225,7 @@ Public Class controlEventLogViewer
             Case Core.EventLogItemType.Warning
                 folderType = TypeFolder.Warning
 
-            Case Core.EventLogItemType.Information
+            Case Core.EventLogItemType.Info
                 folderType = TypeFolder.Info
 
             Case Core.EventLogItemType.Title

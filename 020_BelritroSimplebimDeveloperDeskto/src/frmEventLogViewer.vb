@@ -13,7 +13,7 @@ Public Class frmEventLogViewer
         _control.TabIndex = 0
         Controls.Add(_control)
         ResumeLayout(False)
-        _control.Setup(events, count)
+        _control.FillContent(events, count)
     End Sub
 
 End Class

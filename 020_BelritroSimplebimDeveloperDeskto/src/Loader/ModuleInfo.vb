@@ -6,6 +6,10 @@ Namespace Loader
   Public Class ModuleInfo
     Inherits Core.Runtime.Loader.ModuleInfo
 
+    Public Sub New(ByVal moduleInstance As Core.IModule, ByVal assemblyFileName As String, ByVal assemblyVersion As Core.Version)
+      MyBase.New(moduleInstance, assemblyFileName, assemblyVersion)
+    End Sub
+
     ''' <summary>
     ''' Check the type of Module
     ''' </summary>

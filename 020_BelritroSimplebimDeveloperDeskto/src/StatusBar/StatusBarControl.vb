@@ -10,6 +10,11 @@ Namespace StatusBar
         ''' </summary>
         Private _control As Control
 
+        Public Sub New(control As Control, width As Integer, widthIsAdjustable As Boolean)
+            MyBase.New(width, widthIsAdjustable)
+            _control = control
+        End Sub
+
         '''<summary>
         ''' The control hosted by the status bar.
         '''</summary>

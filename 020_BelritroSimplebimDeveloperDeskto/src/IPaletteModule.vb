@@ -3,13 +3,12 @@ Imports Belritro.Simplebim.Developer.Core
 Imports System.Windows.Forms
 
 Public Interface IPaletteModule
-    Inherits IModule
+    Inherits IModule, IModelPlayerRelated
 
     ''' <summary>
     ''' This tells apart several palettes created from the same module.
     ''' </summary>
     ReadOnly Property InstanceGuid As Guid
-    Sub SetPlayer(player As SingleModelPlayer)
     ReadOnly Property UserControl As UserControl
     Sub [Load]()
     Sub Unload()

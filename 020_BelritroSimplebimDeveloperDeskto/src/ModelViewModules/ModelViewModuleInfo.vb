@@ -11,17 +11,17 @@ Namespace Global.ModelViewModules
 ''' Pairs a module with its model; the module's view is fetched only on first use.
 ''' </summary>
 Friend Class ModelViewModuleInfo
-    Private m_module As IModelViewModule
+    Private m_module As Belritro.Simplebim.Developer.Core.Runtime.IModelViewModule
     Private m_model As Model
     Private m_modelView As ModelView
     Private m_state As Object
 
-    Friend Sub New(modelViewModule As IModelViewModule, dataModel As Model)
+    Friend Sub New(modelViewModule As Belritro.Simplebim.Developer.Core.Runtime.IModelViewModule, dataModel As Model)
         m_module = modelViewModule
         m_model = dataModel
     End Sub
 
-    Friend ReadOnly Property ModelViewModule As IModelViewModule
+    Friend ReadOnly Property ModelViewModule As Belritro.Simplebim.Developer.Core.Runtime.IModelViewModule
         Get
             Return m_module
         End Get

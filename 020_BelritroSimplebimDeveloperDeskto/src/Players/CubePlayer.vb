@@ -26,13 +26,13 @@ Implements IModelViewLoader
     ''' Maps a model view instance Guid to its host; several hosts may point at the same model.
     ''' Replaced with an empty table whenever a cube is created or closed.
     ''' </summary>
-    Private _models As Dictionary(Of Guid, ModelViewHost)
+    Private _models As Dictionary(Of Guid, Global.ModelViewModules.ModelViewModuleInfo)
     Public Const METADATAKEY_ACTIVE_MODEL As String = "ACTIVE_MODEL"
     Public Const METADATAKEY_ACTIVE_MODELVIEW As String = "ACTIVE_MODELVIEW"
 
     Public Sub New(moduleLoader As Loader.ModuleLoader, applicationFrame As IApplicationFrame)
         _moduleLoader = moduleLoader
-        _models = New Dictionary(Of Guid, ModelViewHost)
+        _models = New Dictionary(Of Guid, Global.ModelViewModules.ModelViewModuleInfo)
         _imageCustomizer = New ImageCustomizer()
         _applicationFrame = applicationFrame
     End Sub
@@ -47,7 +47,7 @@ Implements IModelViewLoader
         End Get
     End Property
 
-    Private ReadOnly Property ModelViewHosts As Dictionary(Of Guid, ModelViewHost)
+    Private ReadOnly Property ModelViewHosts As Dictionary(Of Guid, Global.ModelViewModules.ModelViewModuleInfo)
         Get
             Return _models
         End Get
@@ -118,7 +118,7 @@ Implements IModelViewLoader
 
         ' Needed because CloseCube returns early for a missing or empty cube without clearing the
         ' model view hosts.
-        _models = New Dictionary(Of Guid, ModelViewHost)
+        _models = New Dictionary(Of Guid, Global.ModelViewModules.ModelViewModuleInfo)
 
         RaiseEvent BeforeCubeNew(Me, New EventArgs)
 
@@ -182,7 +182,7 @@ Implements IModelViewLoader
         ' Clearing the WithEvents field also unhooks the Cube_* handlers from the disposed cube.
         _cube = Nothing
 
-        _models = New Dictionary(Of Guid, ModelViewHost)
+        _models = New Dictionary(Of Guid, Global.ModelViewModules.ModelViewModuleInfo)
 
         RaiseEvent CubeClosed(Me, New EventArgs)
 
@@ -364,9 +364,9 @@ Implements IModelViewLoader
         If ModuleLoader.ModelViewExists(modelViewTypeGuid) Then
 
             Dim moduleViewInstance As Core.Runtime.IModelViewModule = ModuleLoader.GetModelView(modelViewTypeGuid)
-            ' The module receives the player before the ModelViewHost is built around it.
+            ' The module receives the player before the ModelViewModuleInfo is built around it.
             DirectCast(moduleViewInstance, IModelViewModule).SetPlayer(_singleModelPlayer)
-            Dim modelPlayer As New ModelViewHost(moduleViewInstance, model)
+            Dim modelPlayer As New Global.ModelViewModules.ModelViewModuleInfo(moduleViewInstance, model)
             Dim modelView As ModelView = modelPlayer.ModelView
 
             If modelViewInstanceGuid.Equals(Guid.Empty) Then

@@ -2,7 +2,6 @@ Namespace Players
 
 Partial Public Class SingleModelPlayer
 
-    Private Loader As Desktop.Loader.ModuleLoader
     Private TableViews As Core.DataCube.DataModelView.TableViewCollection
 
 #Region "Active Model View"
@@ -80,8 +79,8 @@ Partial Public Class SingleModelPlayer
     Friend ReadOnly Property ActiveModelViewWorkspace As Workspace.WorkspaceLayoutBase
         Get
             ' Returns Nothing when the loader holds no workspace for this module id.
-            If Loader.HasWorkspace(ActiveModelViewModule.Id) Then
-                Return Loader.Workspace(ActiveModelViewModule.Id)
+            If _moduleLoader.WorkspaceExists(ActiveModelViewModule.Id) Then
+                Return _moduleLoader.GetWorkspace(ActiveModelViewModule.Id).Layout
             End If
             Return Nothing
         End Get

@@ -26,8 +26,6 @@ Partial Public Class SingleModelPlayer
 
 #Region "Private declarations"
 
-    ' Loader ----------------------------------------------------------------
-    Private _loader As ModuleLoader
 
 #End Region
 
@@ -73,10 +71,10 @@ Partial Public Class SingleModelPlayer
     ''' False.
     ''' </summary>
     Public Overloads Function OpenWorkspace(guid As Guid, configuration As ModuleConfiguration) As Boolean
-        If _loader.ContainsWorkspaceLibrary(guid) Then
+        If _moduleLoader.WorkspaceExists(guid) Then
             RaiseEvent OpenWorkspaceRequested(Me, New OpenWorkspaceRequestEventArgs(guid, configuration))
         Else
-            WindowManager.MessageService.ShowWarning(My.Resources.WarningModuleNotExistsWithGUID & " " & guid.ToString())
+            Messages.ShowWarning(My.Resources.WarningModuleNotExistsWithGUID, guid.ToString(), If(_applicationFrame Is Nothing, Nothing, _applicationFrame.Form))
             Return False
         End If
     End Function

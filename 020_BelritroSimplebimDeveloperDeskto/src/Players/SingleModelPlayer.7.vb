@@ -32,6 +32,35 @@ Public Function RunTool(ByVal guid As Guid, ByVal showReport As Boolean, ByVal p
     Return Me.RunTool(guid, showReport, Nothing, parentForm)
 End Function
 
+''' <summary>
+''' A tool is a template module applied to the active model view. A given configuration is copied
+''' into a tool that has one; a failure is shown to the user when showReport is set.
+''' </summary>
+Public Function RunTool(ByVal guid As Guid, ByVal showReport As Boolean, ByVal configuration As ModuleConfiguration, ByVal parentForm As Form) As Boolean
+    If Not _moduleLoader.TemplateExists(guid) OrElse Not HasActiveModel Then Return False
+    Dim info As Core.Runtime.Loader.ModuleInfo = _moduleLoader.GetTemplateInfo(guid)
+    Dim tool As Layers.ITemplateModule = _moduleLoader.GetTemplate(guid)
+    If configuration IsNot Nothing AndAlso TypeOf tool Is IWithModuleConfiguration Then
+        configuration.Copy(CType(tool, IWithModuleConfiguration).Configuration)
+    End If
+    Dim undoable As Boolean = TypeOf tool Is Layers.ITemplateModule2 AndAlso CType(tool, Layers.ITemplateModule2).IsUndoable
+    Dim before As New BeforeRunToolEventArgs(info, undoable)
+    RaiseEvent BeforeRunTool(Me, before)
+    If before.Cancel Then
+        RaiseEvent ToolRun(Me, New ToolRunEventArgs(False, True))
+        Return False
+    End If
+    Try
+        tool.Apply(ActiveModelView.ModelView)
+    Catch ex As Exception
+        RaiseEvent ToolRun(Me, New ToolRunEventArgs(True, False))
+        If showReport Then Messages.ShowError(info.Name, ex.Message, parentForm)
+        Return False
+    End Try
+    RaiseEvent ToolRun(Me, New ToolRunEventArgs(info, undoable, tool.ModelViewChanged OrElse tool.ModelChanged OrElse tool.ReferenceGeometryChanged))
+    Return True
+End Function
+
 Public Sub ShowEventLog(ByVal events As IEnumerable(Of EventLogItemEventArgs), ByVal count As Integer, ByVal parentForm As Form)
     Try
         ' parentForm must not be Nothing, because its icon is read here; otherwise the exception

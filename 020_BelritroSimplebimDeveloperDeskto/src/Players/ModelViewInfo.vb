@@ -24,17 +24,17 @@ Public Class ModelViewInfo
     Private m_player As SingleModelPlayer
     Public ReadOnly Property Name As String
         Get
-            Return m_player.Name
+            Return m_player.ActiveModelViewName
         End Get
     End Property
     Public ReadOnly Property Description As String
         Get
-            Return m_player.Description
+            Return m_player.ActiveModelViewDescription
         End Get
     End Property
     Public ReadOnly Property Guid As System.Guid
         Get
-            Return m_player.Guid
+            Return m_player.ActiveModelViewTypeId
         End Get
     End Property
     ''' <summary>
@@ -48,18 +48,18 @@ Public Class ModelViewInfo
     End Property
     Public ReadOnly Property ModelView As ModelView
         Get
-            Return m_player.ModelView
+            Return m_player.ActiveModelViewInstance
         End Get
     End Property
 
     Public ReadOnly Property DefaultWorkspaceGuid As System.Guid
         Get
-            Return m_player.DefaultWorkspaceGuid
+            Return m_player.ActiveModelViewModule.DefaultWorkspaceGuid
         End Get
     End Property
     Public ReadOnly Property DefaultWorkspace As WorkspaceLayoutBase
         Get
-            Return m_player.DefaultWorkspace
+            Return m_player.ActiveModelViewWorkspace
         End Get
     End Property
     ''' <summary>
@@ -72,7 +72,7 @@ Public Class ModelViewInfo
     End Property
     Public ReadOnly Property DefaultWorkspaceConfiguration As ModuleConfiguration
         Get
-            Return m_player.DefaultWorkspaceConfiguration
+            Return m_player.ActiveModelViewConfiguration
         End Get
     End Property
     Public ReadOnly Property HasDefaultWorkspaceConfiguration As Boolean
@@ -82,27 +82,27 @@ Public Class ModelViewInfo
     End Property
     Public ReadOnly Property PickSolvers As PickSolverCollection
         Get
-            Return m_player.PickSolvers
+            Return m_player.ActiveModelViewPickSolvers
         End Get
     End Property
     Public ReadOnly Property HasRibbonTab As Boolean
         Get
-            Return m_player.HasRibbonTab
+            Return m_player.HasActiveModelViewRibbon
         End Get
     End Property
     Public ReadOnly Property RibbonTab As IWithRibbonTab
         Get
-            Return m_player.RibbonTab
+            Return m_player.ActiveModelViewRibbon
         End Get
     End Property
     Public ReadOnly Property HasRibbonTabs As Boolean
         Get
-            Return m_player.HasRibbonTabs
+            Return m_player.HasActiveModelViewRibbonTabs
         End Get
     End Property
     Public ReadOnly Property RibbonTabs As IWithRibbonTabs
         Get
-            Return m_player.RibbonTabs
+            Return m_player.ActiveModelViewRibbonTabs
         End Get
     End Property
 End Class

@@ -9,12 +9,12 @@ Partial Public Class SingleModelPlayer
     Public Sub ActivateModelView(modelView As Core.DataCube.DataModelView.ModelView)
         Dim different As Boolean
 
-        Dim moduleView = CType(CubePlayer.ModuleView(modelView.Id), Core.Runtime.IModelViewModule)
+        Dim moduleView = CType(CubePlayer.GetModelViewModule(modelView.InstanceGuid), Core.Runtime.IModelViewModule)
 
         ' With no active model, the flag counts as a model change. Otherwise it is a change only
         ' when the view's owner model has a different id.
         If ActiveModel IsNot Nothing Then
-            different = Not ActiveModel.Id = modelView.OwnerModel.Id
+            different = Not ActiveModel.Key = modelView.Model.Key
         Else
             different = True
         End If
@@ -26,7 +26,7 @@ Partial Public Class SingleModelPlayer
         ' The active model is replaced only when the owner differs, so switching between views of
         ' one model keeps the current model.
         If different Then
-            SetActiveModel(CType(modelView.OwnerModel, Core.DataCube.DataModel.Model))
+            SetActiveModel(modelView.Model)
         End If
 
         ' The module is set before the view object, and both are set before the log line and the
@@ -34,7 +34,7 @@ Partial Public Class SingleModelPlayer
         SetActiveModelViewModule(moduleView)
         SetActiveModelViewObject(modelView)
 
-        Cube.Log.Write("Active model view has been activated.", ActiveModelViewObject.Id.ToString())
+        Cube.Log.Write("Active model view has been activated.", ActiveModelViewObject.InstanceGuid.ToString())
 
         RaiseEvent ModelViewActivated(Me, New ModelViewActivateEventArgs(different))
 
@@ -49,38 +49,38 @@ Partial Public Class SingleModelPlayer
         ' raised.
         If ActiveModelView IsNot Nothing Then
             If ActiveModelView.ModelView IsNot Nothing Then
-                If ActiveModelView.Id = guid Then
+                If ActiveModelView.InstanceGuid = guid Then
                     Return
                 End If
             End If
         End If
 
-        p = CType(CubePlayer.ModuleView(guid), Core.Runtime.IModelViewModule)
+        p = CType(CubePlayer.GetModelViewModule(guid), Core.Runtime.IModelViewModule)
 
         ' An id with no registered module view is ignored silently and no events are raised.
         If p Is Nothing Then Return
-        modelView = CType(p.DataModel, Core.DataCube.DataModelView.ModelView)
+        modelView = p.ModelView
         ActivateModelView(modelView)
 
     End Sub
 
     Public ReadOnly Property ActiveModelView As ModelViewInfo
         Get
-            Return _activeModelView
+            Return _activeModelViewInfo
         End Get
     End Property
 
     Friend ReadOnly Property ActiveModelViewModuleId As Guid
         Get
-            Return ActiveModelViewModule.Id
+            Return ActiveModelViewModule.Guid
         End Get
     End Property
 
     Friend ReadOnly Property ActiveModelViewWorkspace As Workspace.WorkspaceLayoutBase
         Get
             ' Returns Nothing when the loader holds no workspace for this module id.
-            If _moduleLoader.WorkspaceExists(ActiveModelViewModule.Id) Then
-                Return _moduleLoader.GetWorkspace(ActiveModelViewModule.Id).Layout
+            If _moduleLoader.WorkspaceExists(ActiveModelViewModule.Guid) Then
+                Return _moduleLoader.GetWorkspace(ActiveModelViewModule.Guid).Layout
             End If
             Return Nothing
         End Get
@@ -90,8 +90,8 @@ Partial Public Class SingleModelPlayer
         Get
             ' Modules that do not implement IModelViewModule2 have no configuration, so this
             ' returns Nothing.
-            If TypeOf ActiveModelViewModule Is Core.Runtime.IModelViewModule2 Then
-                Return CType(ActiveModelViewModule, Core.Runtime.IModelViewModule2).Configuration
+            If TypeOf ActiveModelViewModule Is IModelViewModule2 Then
+                Return CType(ActiveModelViewModule, IModelViewModule2).DefaultWorkspaceConfiguration
             End If
             Return Nothing
         End Get
@@ -99,7 +99,7 @@ Partial Public Class SingleModelPlayer
 
     Friend ReadOnly Property ActiveModelViewPickSolvers As Core.DataCube.Query.PickSolverCollection
         Get
-            Return ActiveModelViewModule.DataModel.PickSolvers
+            Return ActiveModelViewModule.ModelView.PickSolvers
         End Get
     End Property
 
@@ -118,7 +118,7 @@ Partial Public Class SingleModelPlayer
 
             ' The lookup uses the active view id. Returns Nothing when no module is registered or
             ' the module has no ribbon tab.
-            Module2 = CType(CubePlayer.ModuleView(ActiveModelView.Id), Core.Runtime.IModelViewModule)
+            Module2 = CType(CubePlayer.GetModelViewModule(ActiveModelView.InstanceGuid), Core.Runtime.IModelViewModule)
             If Module2 Is Nothing Then
                 Return Nothing
 
@@ -142,7 +142,7 @@ Partial Public Class SingleModelPlayer
         Get
             Dim Module2 As Core.Runtime.IModelViewModule
 
-            Module2 = CType(CubePlayer.ModuleView(ActiveModelView.Id), Core.Runtime.IModelViewModule)
+            Module2 = CType(CubePlayer.GetModelViewModule(ActiveModelView.InstanceGuid), Core.Runtime.IModelViewModule)
             If Module2 Is Nothing Then
                 Return Nothing
 
@@ -160,7 +160,7 @@ Partial Public Class SingleModelPlayer
 
     Friend ReadOnly Property ActiveModelViewTypeId As Guid
         Get
-            Return ActiveModelViewModule.TypeId
+            Return ActiveModelViewModule.Guid
         End Get
     End Property
 

@@ -19,7 +19,7 @@ Namespace Players
         Public Sub New(cubePlayer As CubePlayer, moduleLoader As ModuleLoader, applicationFrame As IApplicationFrame)
             ' Assigning the WithEvents field attaches its handlers.
             _cubePlayer = cubePlayer
-            _cubePlayer.RegisterPlayer(Me)
+            _cubePlayer.SetSingleModelPlayer(Me)
             _activeModelViewInfo = New ModelViewInfo(Me)
             _moduleLoader = moduleLoader
             _applicationFrame = applicationFrame
@@ -128,7 +128,7 @@ Namespace Players
             ' This flag also marks that a model is open, so BeforeModelClose reacts only from here
             ' until CloseModel clears it.
             _suppressActiveModelViewReset = True
-            Cube.Settings.SetValue("", model.ID.Value.ToString())
+            Cube.Settings.SetValue("", model.Key.Value.ToString())
         End Sub
 
 #End Region
@@ -155,8 +155,8 @@ Namespace Players
         Private Sub _cubePlayer_BeforeModelClose(sender As CubePlayer, e As ModelEventArgs) Handles _cubePlayer.BeforeModelClose
             ' Only the model this player opened is closed here. The flag is True only between
             ' OpenModel and CloseModel, when _activeModel is set, and AndAlso keeps
-            ' _activeModel.ID from being read otherwise.
-            If _suppressActiveModelViewReset AndAlso e.Model.ID.Equals(_activeModel.ID) Then
+            ' _activeModel.Key from being read otherwise.
+            If _suppressActiveModelViewReset AndAlso e.Model.Key.Equals(_activeModel.Key) Then
                 CloseModel()
             End If
         End Sub

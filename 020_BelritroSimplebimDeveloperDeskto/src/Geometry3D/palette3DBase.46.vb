@@ -12,8 +12,6 @@ Partial Public MustInherit Class palette3DBase
 
     Private m_list_buckets As BucketManager
 
-    Protected Friend Property Engine3D As I3DComponent
-
     ''' <summary>
     ''' Sets up the view from above for the given bucket.
     ''' </summary>

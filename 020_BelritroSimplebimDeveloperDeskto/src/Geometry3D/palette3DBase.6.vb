@@ -42,6 +42,13 @@ Partial Public MustInherit Class palette3DBase
     End Sub
 
     Protected Friend Property Engine3D As I3DComponent
+        Get
+            Return _engine3D
+        End Get
+        Set(ByVal value As I3DComponent)
+            _engine3D = value
+        End Set
+    End Property
 
     Protected Property ModelReady As Boolean
         Get
@@ -64,6 +71,13 @@ Partial Public MustInherit Class palette3DBase
 
 #Region "Models"
     Public Property ModelPlayer As SingleModelPlayer
+        Get
+            Return _modelPlayer
+        End Get
+        Set(ByVal value As SingleModelPlayer)
+            _modelPlayer = value
+        End Set
+    End Property
 #End Region
 
 #Region "Actions"

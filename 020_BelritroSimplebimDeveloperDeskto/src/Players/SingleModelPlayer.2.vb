@@ -56,7 +56,7 @@ Partial Public Class SingleModelPlayer
         ' ActiveModel is refreshed from the active view before the event is raised, so handlers of
         ' ActiveModelViewModelChanged read the new model; swapping these lines would show them the
         ' old one.
-        Me.ActiveModel = Me.ActiveModelView.Model
+        SetActiveModel(Me.ActiveModelView.ModelView.Model)
         RaiseEvent ActiveModelViewModelChanged(Me, New EventArgs())
     End Sub
 

@@ -32,4 +32,11 @@ Public Enum EventLogItemType
     ''' Ends a grouping of messages
     ''' </summary>
     GroupEnd = 6
+
+    ' The item types part 020's event-log viewer shows.
+    Exception = 7
+
+    Title = 8
+
+    Separator = 9
 End Enum

@@ -96,19 +96,19 @@ Namespace DataCubeInterop
             Dim column As ColumnBase = Nothing
             ' An existing column is returned as it is, even if its type or aggregation differs
             ' from the request. AddCellValue then reports the mismatch instead of adding a cell.
-            column = DirectCast(GetColumnByKey(GetTableColumns(table), identity.Key), ColumnBase)
+            column = table.Columns(identity.Key)
             ' Without an existing column, a None type or None aggregation creates nothing, and the
             ' result is Nothing.
             If column Is Nothing AndAlso (valueType <> ColumnType.None And aggregation <> AggregationType.None) Then
                 If valueType = ColumnType.Measure Then
                     column = table.Columns.Add(identity, unit, aggregation)
                 Else
-                    column = DirectCast(AddColumnWithAggregation(table.Columns, identity, valueType, aggregation), ColumnBase)
+                    column = table.Columns.Add(identity, valueType, aggregation)
                 End If
                 ' Classification is applied only to newly created columns. A column found by key
                 ' is left unchanged.
                 If addClassification Then
-                    AddColumnClassification(column.Classifications, _cachedClassification)
+                    column.Classifications.Add(_cachedClassification)
                 End If
             End If
             Return column

@@ -226,7 +226,7 @@ Namespace DataCubeInterop
 				' attribute that cannot be read leaves value as Nothing, so no cell is made.
 				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, Step11, booleanPointer) Then
 					Dim booleanText As String = IfcEngineInterop.PointerToUnicodeString(booleanPointer)
-					If CompareStrings(booleanText, FeatureFlags.StringLookup.GetString(12604), False) = 0 Then
+					If String.Compare(booleanText, FeatureFlags.StringLookup.GetString(12604), False) = 0 Then
 						value = True
 					Else
 						value = False
@@ -248,7 +248,7 @@ Namespace DataCubeInterop
 						' Unrecognised logical text only raises a warning. value stays Nothing, so
 						' this property adds no column or cell for the element.
 						Case Else
-							ReportWarning(FormatMessage(FeatureFlags.StringLookup.GetString(12644), logicalText, propertyName, table.Name))
+							Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(12644), logicalText, propertyName, table.Name))
 					End Select
 				End If
 
@@ -268,7 +268,7 @@ Namespace DataCubeInterop
 
 					Else
 
-                        identity = GetFlatPropertySingleValueIdentity(table.Name, propertySetName, propertyName, argumentList, columnType.ToString, DirectCast(GetModelCube(model), Cube))
+                        identity = GetFlatPropertySingleValueIdentity(table.Name, propertySetName, propertyName, argumentList, columnType.ToString, model.Cube)
 
 					End If
 
@@ -283,7 +283,7 @@ Namespace DataCubeInterop
 
                         Else
 
-                            column = DirectCast(GetTableColumns(table), TableColumnCollection).Add(identity, columnType, AggregationType.Maximum_non_Zero)
+                            column = table.Columns.Add(identity, columnType, AggregationType.Maximum_non_Zero)
 
                         End If
 
@@ -297,7 +297,7 @@ Namespace DataCubeInterop
                 End If
 
                 ' get column for render contents
-                column = DirectCast(GetColumnByName(table.Columns, identityKey), ColumnBase)
+                column = table.Columns(identityKey)
 
                 ' A record is written only on the call that created the column, because identity
                 ' is assigned only in that branch. Later elements with the same property add cells
@@ -321,7 +321,7 @@ Namespace DataCubeInterop
                 End If
 
                 'here the data type determines the .addition, so that NULL values are not added and yielding in correct value counting
-                If column IsNot Nothing AndAlso DirectCast(GetRowCells(row), RowCellCollection).Item(column.Key).Status <> CellStatus.Valid Then
+                If column IsNot Nothing AndAlso row.Cells.Item(column.Key).Status <> CellStatus.Valid Then
 
                     If columnType = ColumnType.Text Then
 
@@ -333,7 +333,7 @@ Namespace DataCubeInterop
 
                     ElseIf columnType = ColumnType.Measure Then
 
-                        row.Cells.Add(GetColumnKey(column), New MeasureValue(DirectCast(value, Double)))
+                        row.Cells.Add(column.Key, New MeasureValue(DirectCast(value, Double)))
 
                     ElseIf columnType = ColumnType.Count Then
 
@@ -343,7 +343,7 @@ Namespace DataCubeInterop
 
                     ElseIf columnType = ColumnType.Boolean Then
 
-                        AddRowCell(row.Cells, column.Key, DirectCast(value, Boolean))
+                        row.Cells.Add(column.Key, DirectCast(value, Boolean))
 
                     ElseIf columnType = ColumnType.Logical Then
 

@@ -447,7 +447,7 @@ Namespace DataCubeInterop
 
             ElseIf propertySetDefinitionClassType.Equals(FeatureFlags.StringLookup.GetString(7042), StringComparison.OrdinalIgnoreCase) Then
 
-                AddAdditionalProperties(itemRow.Table, itemRow, propertySetDefinitionClassType, propertySetDefinition, isTypeProperty, useUnicode, model, identityAndValueList)
+                AddQuantityProperties(itemRow.Table, itemRow, propertySetDefinitionClassType, propertySetDefinition, isTypeProperty, useUnicode, model, identityAndValueList)
 
             ElseIf propertySetDefinitionClassType.Equals(FeatureFlags.StringLookup.GetString(7092), StringComparison.OrdinalIgnoreCase) Then
 
@@ -493,7 +493,7 @@ Namespace DataCubeInterop
             valueTypeName = String.Empty
 
             ' Get the name of the property.
-            propertyName = DirectCast(InvokeLateBound(propertyInstance, FeatureFlags.StringLookup.GetString(7198), useUnicode), String)
+            propertyName = IfcEngineInterop.GetNamedAttribute(propertyInstance, FeatureFlags.StringLookup.GetString(7198), useUnicode)
 
             ' Get the value of the property.
             nominalValue = 0

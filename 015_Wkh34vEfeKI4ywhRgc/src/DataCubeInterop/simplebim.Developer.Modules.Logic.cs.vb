@@ -99,7 +99,7 @@ Partial Friend Class DataCubeAccessors
 
             Case 8
                 IfcEngine.sdaiGetADBValue(instance, Step11, longValue)
-                text = DirectCast(ResolveHandle(longValue), String)
+                text = IfcEngineInterop.PointerToUnicodeString(longValue)
 
                 Select Case text
                     Case StringLookup.GetString(9716), StringLookup.GetString(9722)
@@ -189,7 +189,7 @@ Partial Friend Class DataCubeAccessors
                     kind = IfcEngineInterop.GetNamedAttribute(instance, StringLookup.GetString(9882), unicode)
 
                     ' Recursion keeps the outermost parentInstance for all nesting levels.
-                    If Not String.IsNullOrEmpty(kind) AndAlso (StringEquals(kind, StringLookup.GetString(9904), StringComparison.OrdinalIgnoreCase) Or kind.Equals(StringLookup.GetString(9918), StringComparison.OrdinalIgnoreCase)) Then
+                    If Not String.IsNullOrEmpty(kind) AndAlso (kind.Equals(StringLookup.GetString(9904), StringComparison.OrdinalIgnoreCase) Or kind.Equals(StringLookup.GetString(9918), StringComparison.OrdinalIgnoreCase)) Then
                         ' process the nested set recursively
                         CollectIdentities(element, parentInstance, targetRow, setName, byType, unicode, records, cells, pendingCells, columnIndexes, identityCache)
                     End If
@@ -271,14 +271,14 @@ Partial Friend Class DataCubeAccessors
 
                 ElseIf valueColumnType = ColumnType.Real Then
 
-                    AddDoubleValue(doubleValues, DirectCast(item, Double))
+                    doubleValues.AddItem(DirectCast(item, Double))
 
                 ElseIf valueColumnType = ColumnType.[Integer] Then
 
                     ' Values above Int32.MaxValue are reported and skipped; for example 3000000000
                     ' gives a warning and no cell value.
                     If CLng(item) <= 2147483647 Then
-                        AddIntegerValue(integerValues, CInt(item))
+                        integerValues.AddItem(CInt(item))
                     Else
                         Belritro.simplebim.Developer.Core.Application.ReportWarning(
                             String.Format(StringLookup.GetString(9988), item.ToString(), setName, propertyName, targetRow.Table.Name)
@@ -334,7 +334,7 @@ Partial Friend Class DataCubeAccessors
             AddCellValue(targetRow, setName, columnIndexes, valueColumnType, AggregationType.[Single], targetColumn, propertyName, doubleValues)
         ElseIf integerValues.Count > 0 Then
             AddCellValue(targetRow, setName, columnIndexes, valueColumnType, AggregationType.[Single], targetColumn, propertyName, integerValues)
-        ElseIf GetLogicalValueCount(logicalValues) > 0 Then
+        ElseIf logicalValues.Count > 0 Then
             AddCellValue(targetRow, setName, columnIndexes, valueColumnType, AggregationType.[Single], targetColumn, propertyName, logicalValues)
         ElseIf measureValues.Count > 0 Then
             AddCellValue(targetRow, setName, columnIndexes, valueColumnType, AggregationType.[Single], targetColumn, propertyName, measureValues)
@@ -402,7 +402,7 @@ Partial Friend Class DataCubeAccessors
 
         ' The column is found by the identity key and added only when no column of that name
         ' exists.
-        Dim targetColumn As ColumnBase = DirectCast(GetColumnByName(targetTable.Columns, identityKey), ColumnBase)
+        Dim targetColumn As ColumnBase = targetTable.Columns(identityKey)
 
         If targetColumn Is Nothing Then
             targetColumn = targetTable.Columns.Add(identity, unit)
@@ -411,7 +411,7 @@ Partial Friend Class DataCubeAccessors
         If targetColumn Is Nothing Then Exit Sub
 
         ' Each call adds one new MeasureValue under the column's key.
-        DirectCast(GetRowCells(targetRow), RowCellCollection).Add(targetColumn.Key, New MeasureValue(value))
+        targetRow.Cells.Add(targetColumn.Key, New MeasureValue(value))
 
     End Sub
 

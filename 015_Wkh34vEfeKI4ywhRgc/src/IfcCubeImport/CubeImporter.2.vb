@@ -125,7 +125,7 @@ Partial Friend Class CubeImporter
     ''' </summary>
     Private Function CollectInheritedTables() As Dictionary(Of Long, Boolean)
         Dim result As New Dictionary(Of Long, Boolean)
-        Dim hierarchyKey As ClassificationKey = _model.Cube.Classifications(IFC4.Classifications.GetInheritanceHierarchyKey(StringLookup.GetString(38818))).Key
+        Dim hierarchyKey As ClassificationKey = _model.Cube.Classifications(Belritro.simplebim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(StringLookup.GetString(38818))).Key
         Dim firstIdentity As IdentityBase = DC.Identities.GetIdentity(StringLookup.GetString(38842), _model)
         Dim secondIdentity As IdentityBase = DC.Identities.GetIdentity(StringLookup.GetString(38866), _model)
         Dim thirdIdentity As IdentityBase = DC.Identities.GetIdentity(StringLookup.GetString(38894), _model)
@@ -163,7 +163,7 @@ Partial Friend Class CubeImporter
     ''' </summary>
     Private Function CollectClassifiedTableHandles() As Dictionary(Of Long, Boolean)
         Dim result As New Dictionary(Of Long, Boolean)
-        Dim classKey As ClassificationKey = _model.Cube.Classifications(IFC4.Classifications.GetInheritanceHierarchyKey(StringLookup.GetString(38972))).Key
+        Dim classKey As ClassificationKey = _model.Cube.Classifications(Belritro.simplebim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(StringLookup.GetString(38972))).Key
 
         For Each t As Table In _model.Tables
             If t.Classifications.Contains(classKey) Then
@@ -194,7 +194,7 @@ Partial Friend Class CubeImporter
         Dim instance As Long
         Dim iterState As Long = 0
 
-        hierarchyKey = IFC4.Classifications.GetInheritanceHierarchyKey(StringLookup.GetString(39004))
+        hierarchyKey = Belritro.simplebim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(StringLookup.GetString(39004))
         entityHandle = IfcEngine.sdaiGetEntity(_modelHandle, StringLookup.GetString(39028))
         elementClassKey = _model.Cube.Classifications(hierarchyKey).Key
 
@@ -229,11 +229,11 @@ Partial Friend Class CubeImporter
         If Not _options.GetNoGeometry() Then
             ' The vertex buffer holds the threshold times the per-vertex count from the normals
             ' setting. The reservation and the shared array size must use the same value.
-            ReserveInstanceVertexBuffer(CInt(GeometryLoader.InstanceBufferThreshold * _options.GetGeometryCodeForLoadNormals()))
+            ReferenceGeometry.SharedGeometryArrays.SetInstanceVerticesSize(CInt(GeometryLoader.InstanceBufferThreshold * _options.GetGeometryCodeForLoadNormals()))
             ReferenceGeometry.SharedGeometryArrays.SetInstanceVerticesSingleSize(CInt(GeometryLoader.InstanceBufferThreshold * _options.GetGeometryCodeForLoadNormals()))
             ' Three values per entry for normals, kept equal between the reserved buffer and the
             ' shared array size.
-            ReserveInstanceNormalBuffer(CInt(GeometryLoader.InstanceBufferThreshold * 3))
+            ReferenceGeometry.SharedGeometryArrays.SetInstanceNormalsSize(CInt(GeometryLoader.InstanceBufferThreshold * 3))
             ReferenceGeometry.SharedGeometryArrays.SetInstanceNormalsSingleSize(CInt(GeometryLoader.InstanceBufferThreshold * 3))
             ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesIntegerSize(CInt(GeometryLoader.InstanceBufferThreshold))
             ' Floating division before CInt, so a threshold of 1000 gives 1000 / 3 * 4 = 1333.33,
@@ -270,14 +270,14 @@ Partial Friend Class CubeImporter
         Dim iid As IdentityBase = Nothing
         Dim tableIndex As Long = 0
         Dim columnIndex As Long
-        Dim ifcVersion As IFC4.IfcVersion
+        Dim ifcVersion As Belritro.simplebim.Developer.Core.Libraries.IFC4.IfcVersion
 
         ' The presence of this metadata key alone selects IFC2x3; otherwise the IFC4 identity
         ' mapping is used.
         If _model.Metadata.Contains(StringLookup.GetString(39070)) Then
-            ifcVersion = IFC4.IfcVersion.ifc2x3
+            ifcVersion = Belritro.simplebim.Developer.Core.Libraries.IFC4.IfcVersion.ifc2x3
         Else
-            ifcVersion = IFC4.IfcVersion.ifc4
+            ifcVersion = Belritro.simplebim.Developer.Core.Libraries.IFC4.IfcVersion.ifc4
         End If
 
         For Each t As Table In _model.Tables
@@ -291,7 +291,7 @@ Partial Friend Class CubeImporter
                     columnIndex = 0
                     ' Only columns with an IFC identity for the chosen version get an attribute
                     ' handle; other columns are absent from the dictionary.
-                    If IFC4.Identities.TryGetIfcIdentity(c, ifcVersion, iid) Then
+                    If Belritro.simplebim.Developer.Core.Libraries.IFC4.Identities.TryGetIfcIdentity(c, ifcVersion, iid) Then
                         columnIndex = IfcEngine.sdaiGetAttrDefinition(tableIndex, iid.Name)
                         ' Added even when the lookup returns 0, so a 0 value means the identity
                         ' matched but the engine gave no attribute definition.

@@ -253,7 +253,7 @@ Namespace IfcCubeImport
                 result = AddRowForCode(entityType, targetTable, actor.Key, lineNumber)
                 ' The second load passes True where the first passed False, runs only after the
                 ' row exists, and its result does not change the returned row.
-                If _options.EtsilcHJj() Then
+                If _options.GetAdditionalGeometry() Then
                     GeometryLoader.AddReferenceGeometry(instance, targetTable, entityType, actor, _model, _modelHandle, _options.GetLoadNormals(), _options.GetGeometryCodeForLoadNormals(), _options.GetEncoding(), geometryIndices, mappedItemIndex, _options.GetImportFaces(), cruncher, True, offsetX, offsetY, offsetZ, _options.GetP21LineNumbers(), lineNumber, matchesCode, _options.GetGeometryOffset())
                 End If
                 Return result

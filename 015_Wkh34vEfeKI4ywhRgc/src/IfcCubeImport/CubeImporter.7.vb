@@ -122,7 +122,7 @@ Namespace IfcCubeImport
                                                     ' plain base unit.
                                                     If valuePointer = 0 Then
                                                         unit = New LengthUnit(DimensionalUnitName.Metre)
-                                                        AddReferenceGeometry(_model, unit, _options.GetLoadNormals())
+                                                        _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                         Return
                                                     End If
                                                     unitPrefix = IfcEngineInterop.PointerToAnsiString(valuePointer)
@@ -133,7 +133,7 @@ Namespace IfcCubeImport
                                                         upperPrefix = unitPrefix.ToUpper()
                                                         If upperPrefix = FeatureFlags.StringLookup.QVF0lfk2x(43254) Then
                                                             unit = New LengthUnit(DimensionalUnitName.Millimetre)
-                                                            AddReferenceGeometry(_model, unit, _options.GetLoadNormals())
+                                                            _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                             Return
                                                         End If
                                                         If upperPrefix = FeatureFlags.StringLookup.QVF0lfk2x(43272) Then
@@ -153,7 +153,7 @@ Namespace IfcCubeImport
                                                     Return
                                                 ElseIf upperName = FeatureFlags.StringLookup.QVF0lfk2x(43302) Then
                                                     unit = New LengthUnit(DimensionalUnitName.Inch)
-                                                    AddReferenceGeometry(_model, unit, _options.GetLoadNormals())
+                                                    _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                     Return
                                                 ElseIf upperName = FeatureFlags.StringLookup.QVF0lfk2x(43314) Then
                                                     unit = New LengthUnit(DimensionalUnitName.Yard)
@@ -401,6 +401,19 @@ Namespace IfcCubeImport
             Next
             ' Also returned when no table qualifies or no instance has geometry.
             Return False
+        End Function
+
+        ''' <summary>
+        ''' Takes an instance's placement (in the model's length unit) as the offset, unless the
+        ''' instance sits at the origin and so tells nothing about the model's position.
+        ''' </summary>
+        Private Shared Function TrySetOffsets(ByRef offsetX As Double, ByRef offsetY As Double, ByRef offsetZ As Double,
+                                              ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal unit As LengthUnit) As Boolean
+            If x = 0.0 AndAlso y = 0.0 AndAlso z = 0.0 Then Return False
+            offsetX = x
+            offsetY = y
+            offsetZ = z
+            Return True
         End Function
 
     End Class

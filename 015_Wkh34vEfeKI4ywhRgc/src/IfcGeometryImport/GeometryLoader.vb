@@ -65,6 +65,8 @@ Namespace IfcGeometryImport
             ObjectTypeProperty = GeometryKernel.GetPropertyByName(ModelHandle, PinStringAddress("Decomposes"))
             TypeDefinitionProperty = GeometryKernel.GetPropertyByName(ModelHandle, PinStringAddress("IsDecomposedBy"))
             NameProperty = GeometryKernel.GetPropertyByName(ModelHandle, PinStringAddress("RelatedObjects"))
+            PinnedStrings.ForEach(Sub(handle) handle.Free())
+            PinnedStrings.Clear()
 
             'Number of decimals used when rounding vertex coordinates.
             If (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Foot) Then
@@ -938,15 +940,20 @@ Namespace IfcGeometryImport
 
         Friend Shared Function PinStringAddress(ByVal value As String) As Long
             Static buffer(32768) As Byte
-            buffer = System.Text.Encoding.UTF8.GetBytes(value)
+            buffer = System.Text.Encoding.UTF8.GetBytes(value & vbNullChar)
             Return GetPinnedAddress(buffer)
         End Function
+
+        ''' <summary>
+        ''' The names stay pinned until ConfigureGeometryClasses has made the lookups that read them.
+        ''' </summary>
+        Private Shared PinnedStrings As New List(Of GCHandle)
 
         Private Shared Function GetPinnedAddress(ByVal value As Object) As Long
             Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
             Dim address As IntPtr = handle.AddrOfPinnedObject()
             Dim result As Long = address.ToInt64()
-            handle.Free()
+            PinnedStrings.Add(handle)
             Return result
         End Function
     End Class

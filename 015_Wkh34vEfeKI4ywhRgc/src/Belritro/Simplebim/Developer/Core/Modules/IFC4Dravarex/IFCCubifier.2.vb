@@ -149,9 +149,9 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
         ''' </summary>
         Private Function OpenModelW() As Boolean
             If (m_Version = IfcVersion.Ifc4) Then
-                m_sUnicodeFilename = My.Application.Info.DirectoryPath & "\IFC4.exp"
+                m_sUnicodeFilename = Global.My.Application.Info.DirectoryPath & "\IFC4.exp"
             ElseIf (m_Version = IfcVersion.Ifc2x3) Then
-                m_sUnicodeFilename = My.Application.Info.DirectoryPath & "\IFC2X3.exp"
+                m_sUnicodeFilename = Global.My.Application.Info.DirectoryPath & "\IFC2X3.exp"
             End If
 
             m_lngModelID = IfcEngine.sdaiOpenModelBNUnicode(1, GetIntPtrFromStringW(FileName), GetIntPtrFromStringW(m_sUnicodeFilename))

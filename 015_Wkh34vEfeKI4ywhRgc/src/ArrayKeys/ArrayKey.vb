@@ -12,6 +12,15 @@ Namespace ArrayKeys
             Private _objectId As Int64
             Private _hash As Int64
 
+            ''' <summary>
+            ''' The bounding box (six values), the vertex count as object id and the bounding box hash.
+            ''' </summary>
+            Friend Sub New(appliedMaterial As Double(), objectId As Int64, hash As Int64)
+                _appliedMaterial = appliedMaterial
+                _objectId = objectId
+                _hash = hash
+            End Sub
+
             Friend Function GetKeyValue() As Int64
                 Return _hash
             End Function

@@ -19,6 +19,26 @@ Namespace ItemDataTable
             Private _beta As Double
             Private _gamma As Double
 
+            ''' <summary>
+            ''' The three scalars go to Alpha, Beta and Gamma, the seven arrays to the geometry fields in
+            ''' their declared order.
+            ''' </summary>
+            Friend Sub New(key As Int64, alpha As Double, beta As Double, gamma As Double, vertices As Double(), normals As Double(),
+                           vertexIndexes As Double(), normalIndexes As Double(), textureCoordinates As Double(), textureIndexes As Double(), colors As Double())
+                MyBase.New(key)
+                _sampleKey = key
+                _alpha = alpha
+                _beta = beta
+                _gamma = gamma
+                _vertices = vertices
+                _normals = normals
+                _vertexIndexes = vertexIndexes
+                _normalIndexes = normalIndexes
+                _textureCoordinates = textureCoordinates
+                _textureIndexes = textureIndexes
+                _colors = colors
+            End Sub
+
             Friend Property Alpha As Double
                 Get
                     Return _alpha

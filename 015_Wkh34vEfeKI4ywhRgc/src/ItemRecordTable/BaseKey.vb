@@ -8,6 +8,11 @@ Namespace ItemRecordTable
             Private _key As Int64
             Private _hash As Int32
 
+            Friend Sub New(key As Int64)
+                _key = key
+                _hash = key.GetHashCode()
+            End Sub
+
             Friend Property Key As Int64
                 Get
                     Return _key

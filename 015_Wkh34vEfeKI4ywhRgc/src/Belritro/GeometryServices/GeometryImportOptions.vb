@@ -62,6 +62,37 @@ Namespace Belritro.GeometryServices
         Friend Const OptionOriginal As String = "ORIGINAL"
         Friend Const OptionBoth As String = "BOTH"
 
+        ''' <summary>
+        ''' Reads each option from the module configuration: a flag is on when its key is present.
+        ''' Without GEOMETRYOFFSETS the offsets are (0, 0, 0).
+        ''' </summary>
+        Friend Sub New(configuration As ModuleConfiguration)
+            Me.configuration = configuration
+            withencoding = configuration.Contains(OptionEncoding)
+            withloadnormals = configuration.Contains(OptionLoadNormals)
+            noAnnotations = configuration.Contains(OptionSkipAnnotations)
+            nogeometry = configuration.Contains(OptionNoGeometry)
+            withdecimation = configuration.Contains(OptionDecimate)
+            importadditional_geometry = configuration.Contains(OptionAdditionalGeometry)
+            skipopeningsProperties = configuration.Contains(OptionSkipOpeningProperties)
+            use_importer = configuration.Contains(OptionImportFaces)
+            referencedBy = configuration.Contains(OptionReferencedBy)
+            additionalentity = configuration.Contains(OptionP21LineNumbers)
+            keeptype = configuration.Contains(OptionReadTypeObjects)
+            skipopeningsGeometry = configuration.Contains(OptionSkipOpeningGeometry)
+            sheenthemajic = configuration.Contains(OptionDefinesByProperties)
+            hasReinforcementCircleSegments = configuration.TryGetIntegerValue(OptionReinforcementCircleSegments, reinforcementarcsegments)
+            If Not configuration.TryGetStringListValue(OptionEntitySkipList, allentitiesnoclip) Then allentitiesnoclip = New List(Of String)
+            If Not configuration.TryGetStringListValue(OptionEntityClassificationSkipList, allentitiesnoclassification) Then allentitiesnoclassification = New List(Of String)
+            GeometryOffsets = New Double(2) {}
+            Dim offsets As List(Of String) = Nothing
+            If configuration.TryGetStringListValue(OptionGeometryOffsets, offsets) Then
+                For i As Integer = 0 To System.Math.Min(2, offsets.Count - 1)
+                    Double.TryParse(offsets(i), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, GeometryOffsets(i))
+                Next
+            End If
+        End Sub
+
 
         Friend Function GetEncoding() As Boolean
             Return withencoding

@@ -55,8 +55,8 @@ Partial Friend Class CubeImporter
     Private Sub AddTableNames(ByVal o As Table)
         _excludedTableKeys.Add(o.Key)
         _excludedTableNames.Add(o.Name)
-        ' The entity handle is looked up from the upper-cased table name, as ProcessClassifiedTables does.
-        _excludedEntityHandles.Add(IfcEngine.sdaiGetEntity(_modelHandle, o.Name.ToUpper()))
+        ' The entity handle is looked up from the table's source key.
+        _excludedEntityHandles.Add(IfcEngine.sdaiGetEntity(_modelHandle, o.SourceIdentity.SourceKey))
         Belritro.simplebim.Developer.Core.Application.ReportInformation(String.Format(FeatureFlags.StringLookup.GetString(36698), o.Name))
     End Sub
 

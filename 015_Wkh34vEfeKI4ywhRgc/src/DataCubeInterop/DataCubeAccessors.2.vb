@@ -197,7 +197,7 @@ Namespace DataCubeInterop
                     Case StringLookup.GetString(8438)
                         mappedColumnType = ColumnType.Measure
                         typeName = StringLookup.GetString(8490)
-                        mappedUnitType = UnitType.Velocity
+                        mappedUnitType = UnitType.LinearVelocity
                         unknownUnit = False
                     Case StringLookup.GetString(8518)
                         mappedColumnType = ColumnType.Measure
@@ -237,7 +237,7 @@ Namespace DataCubeInterop
                     Case StringLookup.GetString(9106)
                         mappedColumnType = ColumnType.Measure
                         typeName = StringLookup.GetString(9138)
-                        mappedUnitType = UnitType.PlaneAngle
+                        mappedUnitType = UnitType.Angle
                         unknownUnit = False
                     ' These units give a plain Double column with no unit type, so the values are
                     ' stored as numbers without a unit.

@@ -70,7 +70,7 @@ Namespace DataCubeInterop
 			' sense and run only when their flag is set.
 			If FeatureFlags.StringLookup.GetFlag(120) Then Return
 
-			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10424), FeatureFlags.StringLookup.GetString(10472), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10424), FeatureFlags.StringLookup.GetString(10472), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10496), FeatureFlags.StringLookup.GetString(10544), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
 			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10576), FeatureFlags.StringLookup.GetString(10624), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
 			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10648), FeatureFlags.StringLookup.GetString(10696), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
@@ -82,16 +82,16 @@ Namespace DataCubeInterop
             ' Like the core group, a set flag skips all quantity columns.
             If FeatureFlags.StringLookup.GetFlag(124) Then Return
 
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10726), FeatureFlags.StringLookup.GetString(10776), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10802), FeatureFlags.StringLookup.GetString(10852), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10886), FeatureFlags.StringLookup.GetString(10936), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10968), FeatureFlags.StringLookup.GetString(11018), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11058), FeatureFlags.StringLookup.GetString(11108), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11144), FeatureFlags.StringLookup.GetString(11194), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11224), FeatureFlags.StringLookup.GetString(11274), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11302), FeatureFlags.StringLookup.GetString(11352), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11386), FeatureFlags.StringLookup.GetString(11436), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11470), FeatureFlags.StringLookup.GetString(11520), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10726), FeatureFlags.StringLookup.GetString(10776), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10802), FeatureFlags.StringLookup.GetString(10852), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10886), FeatureFlags.StringLookup.GetString(10936), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10968), FeatureFlags.StringLookup.GetString(11018), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11058), FeatureFlags.StringLookup.GetString(11108), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11144), FeatureFlags.StringLookup.GetString(11194), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11224), FeatureFlags.StringLookup.GetString(11274), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11302), FeatureFlags.StringLookup.GetString(11352), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11386), FeatureFlags.StringLookup.GetString(11436), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11470), FeatureFlags.StringLookup.GetString(11520), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 
         End Sub
 
@@ -102,8 +102,8 @@ Namespace DataCubeInterop
 
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11546), FeatureFlags.StringLookup.GetString(11598), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11628), FeatureFlags.StringLookup.GetString(11680), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11710), FeatureFlags.StringLookup.GetString(11762), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11786), FeatureFlags.StringLookup.GetString(11838), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11710), FeatureFlags.StringLookup.GetString(11762), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11786), FeatureFlags.StringLookup.GetString(11838), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 
             End If
 
@@ -115,10 +115,10 @@ Namespace DataCubeInterop
             ' numbers without a unit.
             If FeatureFlags.StringLookup.GetFlag(132) Then
 
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11870), FeatureFlags.StringLookup.GetString(11924), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11950), FeatureFlags.StringLookup.GetString(12004), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12038), FeatureFlags.StringLookup.GetString(12092), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12128), FeatureFlags.StringLookup.GetString(12182), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11870), FeatureFlags.StringLookup.GetString(11924), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11950), FeatureFlags.StringLookup.GetString(12004), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12038), FeatureFlags.StringLookup.GetString(12092), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12128), FeatureFlags.StringLookup.GetString(12182), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12218), FeatureFlags.StringLookup.GetString(12272), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12312), FeatureFlags.StringLookup.GetString(12366), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12408), FeatureFlags.StringLookup.GetString(12462), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)

@@ -175,7 +175,7 @@ Namespace IfcCubeImport
             ' Reached only when no unit matched. Reference geometry is still added, with an
             ' undefined unit, so later steps always find a length unit.
             Belritro.simplebim.Developer.Core.Application.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(43326))
-            unit = New LengthUnit(DimensionalUnitName.Undefined)
+            unit = New LengthUnit(DimensionalUnitName.Unknown)
             _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
         End Sub
 

@@ -73,13 +73,13 @@ Namespace IfcGeometryImport
                 UnitScaleCode = 3
             ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Inch) Then
                 UnitScaleCode = 1
-            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Millimeter) Then
+            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Millimetre) Then
                 UnitScaleCode = 0
-            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Meter) Then
+            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Metre) Then
                 UnitScaleCode = 3
             ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Decimeter) Then
                 UnitScaleCode = 2
-            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Centimeter) Then
+            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Centimetre) Then
                 UnitScaleCode = 1
             Else
                 UnitScaleCode = 3
@@ -911,25 +911,25 @@ Namespace IfcGeometryImport
             modelUnit = datacubeModel.ReferenceGeometry.LengthUnit
 
             'Compare the extent of each axis in millimeters.
-            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimeter)) Then
-                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
-                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
+            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
                 If Math.Abs(minValue - maxValue) > 10000000.0 Then
                     isValid = False
                 End If
             End If
 
-            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimeter)) Then
-                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
-                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
+            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
                 If Math.Abs(minValue - maxValue) > 10000000.0 Then
                     isValid = False
                 End If
             End If
 
-            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimeter)) Then
-                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
-                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
+            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
                 If Math.Abs(minValue - maxValue) > 10000000.0 Then
                     isValid = False
                 End If

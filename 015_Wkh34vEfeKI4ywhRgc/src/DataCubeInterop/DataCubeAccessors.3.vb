@@ -70,7 +70,7 @@ Namespace DataCubeInterop
 			' sense and run only when their flag is set.
 			If FeatureFlags.StringLookup.GetFlag(120) Then Return
 
-			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10424), FeatureFlags.StringLookup.GetString(10472), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10424), FeatureFlags.StringLookup.GetString(10472), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10496), FeatureFlags.StringLookup.GetString(10544), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
 			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10576), FeatureFlags.StringLookup.GetString(10624), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
 			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10648), FeatureFlags.StringLookup.GetString(10696), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
@@ -82,16 +82,16 @@ Namespace DataCubeInterop
             ' Like the core group, a set flag skips all quantity columns.
             If FeatureFlags.StringLookup.GetFlag(124) Then Return
 
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10726), FeatureFlags.StringLookup.GetString(10776), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10802), FeatureFlags.StringLookup.GetString(10852), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10886), FeatureFlags.StringLookup.GetString(10936), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10968), FeatureFlags.StringLookup.GetString(11018), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11058), FeatureFlags.StringLookup.GetString(11108), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11144), FeatureFlags.StringLookup.GetString(11194), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11224), FeatureFlags.StringLookup.GetString(11274), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11302), FeatureFlags.StringLookup.GetString(11352), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11386), FeatureFlags.StringLookup.GetString(11436), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11470), FeatureFlags.StringLookup.GetString(11520), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10726), FeatureFlags.StringLookup.GetString(10776), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10802), FeatureFlags.StringLookup.GetString(10852), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10886), FeatureFlags.StringLookup.GetString(10936), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10968), FeatureFlags.StringLookup.GetString(11018), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11058), FeatureFlags.StringLookup.GetString(11108), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11144), FeatureFlags.StringLookup.GetString(11194), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11224), FeatureFlags.StringLookup.GetString(11274), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11302), FeatureFlags.StringLookup.GetString(11352), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11386), FeatureFlags.StringLookup.GetString(11436), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11470), FeatureFlags.StringLookup.GetString(11520), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 
         End Sub
 
@@ -102,8 +102,8 @@ Namespace DataCubeInterop
 
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11546), FeatureFlags.StringLookup.GetString(11598), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11628), FeatureFlags.StringLookup.GetString(11680), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11710), FeatureFlags.StringLookup.GetString(11762), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11786), FeatureFlags.StringLookup.GetString(11838), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11710), FeatureFlags.StringLookup.GetString(11762), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11786), FeatureFlags.StringLookup.GetString(11838), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 
             End If
 
@@ -115,10 +115,10 @@ Namespace DataCubeInterop
             ' numbers without a unit.
             If FeatureFlags.StringLookup.GetFlag(132) Then
 
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11870), FeatureFlags.StringLookup.GetString(11924), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11950), FeatureFlags.StringLookup.GetString(12004), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12038), FeatureFlags.StringLookup.GetString(12092), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12128), FeatureFlags.StringLookup.GetString(12182), ColumnType.Measure, UnitType.Mass_Kilogram, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11870), FeatureFlags.StringLookup.GetString(11924), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11950), FeatureFlags.StringLookup.GetString(12004), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12038), FeatureFlags.StringLookup.GetString(12092), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12128), FeatureFlags.StringLookup.GetString(12182), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12218), FeatureFlags.StringLookup.GetString(12272), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12312), FeatureFlags.StringLookup.GetString(12366), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
                 AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12408), FeatureFlags.StringLookup.GetString(12462), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
@@ -226,7 +226,7 @@ Namespace DataCubeInterop
 				' attribute that cannot be read leaves value as Nothing, so no cell is made.
 				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, Step11, booleanPointer) Then
 					Dim booleanText As String = IfcEngineInterop.PointerToUnicodeString(booleanPointer)
-					If CompareStrings(booleanText, FeatureFlags.StringLookup.GetString(12604), False) = 0 Then
+					If String.Compare(booleanText, FeatureFlags.StringLookup.GetString(12604), False) = 0 Then
 						value = True
 					Else
 						value = False
@@ -248,7 +248,7 @@ Namespace DataCubeInterop
 						' Unrecognised logical text only raises a warning. value stays Nothing, so
 						' this property adds no column or cell for the element.
 						Case Else
-							ReportWarning(FormatMessage(FeatureFlags.StringLookup.GetString(12644), logicalText, propertyName, table.Name))
+							Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(12644), logicalText, propertyName, table.Name))
 					End Select
 				End If
 
@@ -268,7 +268,7 @@ Namespace DataCubeInterop
 
 					Else
 
-                        identity = GetFlatPropertySingleValueIdentity(table.Name, propertySetName, propertyName, argumentList, columnType.ToString, DirectCast(GetModelCube(model), Cube))
+                        identity = GetFlatPropertySingleValueIdentity(table.Name, propertySetName, propertyName, argumentList, columnType.ToString, model.Cube)
 
 					End If
 
@@ -283,7 +283,7 @@ Namespace DataCubeInterop
 
                         Else
 
-                            column = DirectCast(GetTableColumns(table), TableColumnCollection).Add(identity, columnType, AggregationType.Maximum_non_Zero)
+                            column = table.Columns.Add(identity, columnType, AggregationType.Maximum_non_Zero)
 
                         End If
 
@@ -297,7 +297,7 @@ Namespace DataCubeInterop
                 End If
 
                 ' get column for render contents
-                column = DirectCast(GetColumnByName(table.Columns, identityKey), ColumnBase)
+                column = table.Columns(identityKey)
 
                 ' A record is written only on the call that created the column, because identity
                 ' is assigned only in that branch. Later elements with the same property add cells
@@ -321,7 +321,7 @@ Namespace DataCubeInterop
                 End If
 
                 'here the data type determines the .addition, so that NULL values are not added and yielding in correct value counting
-                If column IsNot Nothing AndAlso DirectCast(GetRowCells(row), RowCellCollection).Item(column.Key).Status <> CellStatus.Valid Then
+                If column IsNot Nothing AndAlso row.Cells.Item(column.Key).Status <> CellStatus.Valid Then
 
                     If columnType = ColumnType.Text Then
 
@@ -333,7 +333,7 @@ Namespace DataCubeInterop
 
                     ElseIf columnType = ColumnType.Measure Then
 
-                        row.Cells.Add(GetColumnKey(column), New MeasureValue(DirectCast(value, Double)))
+                        row.Cells.Add(column.Key, New MeasureValue(DirectCast(value, Double)))
 
                     ElseIf columnType = ColumnType.Count Then
 
@@ -343,7 +343,7 @@ Namespace DataCubeInterop
 
                     ElseIf columnType = ColumnType.Boolean Then
 
-                        AddRowCell(row.Cells, column.Key, DirectCast(value, Boolean))
+                        row.Cells.Add(column.Key, DirectCast(value, Boolean))
 
                     ElseIf columnType = ColumnType.Logical Then
 

@@ -56,7 +56,7 @@ Partial Friend Class CubeImporter
         _excludedTableKeys.Add(o.Key)
         _excludedTableNames.Add(o.Name)
         ' The entity handle is looked up from the table's source key.
-        _excludedEntityHandles.Add(IfcEngine.sdaiGetEntity(_modelHandle, CStr(GetSourceKey(o))))
+        _excludedEntityHandles.Add(IfcEngine.sdaiGetEntity(_modelHandle, o.SourceIdentity.SourceKey))
         Belritro.simplebim.Developer.Core.Application.ReportInformation(String.Format(FeatureFlags.StringLookup.GetString(36698), o.Name))
     End Sub
 

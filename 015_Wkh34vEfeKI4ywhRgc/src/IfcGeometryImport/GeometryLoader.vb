@@ -65,19 +65,21 @@ Namespace IfcGeometryImport
             ObjectTypeProperty = GeometryKernel.GetPropertyByName(ModelHandle, PinStringAddress("Decomposes"))
             TypeDefinitionProperty = GeometryKernel.GetPropertyByName(ModelHandle, PinStringAddress("IsDecomposedBy"))
             NameProperty = GeometryKernel.GetPropertyByName(ModelHandle, PinStringAddress("RelatedObjects"))
+            PinnedStrings.ForEach(Sub(handle) handle.Free())
+            PinnedStrings.Clear()
 
             'Number of decimals used when rounding vertex coordinates.
             If (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Foot) Then
                 UnitScaleCode = 3
             ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Inch) Then
                 UnitScaleCode = 1
-            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Millimeter) Then
+            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Millimetre) Then
                 UnitScaleCode = 0
-            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Meter) Then
+            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Metre) Then
                 UnitScaleCode = 3
             ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Decimeter) Then
                 UnitScaleCode = 2
-            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Centimeter) Then
+            ElseIf (pDatacubeModel.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Centimetre) Then
                 UnitScaleCode = 1
             Else
                 UnitScaleCode = 3
@@ -909,25 +911,25 @@ Namespace IfcGeometryImport
             modelUnit = datacubeModel.ReferenceGeometry.LengthUnit
 
             'Compare the extent of each axis in millimeters.
-            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimeter)) Then
-                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
-                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
+            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_X, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
                 If Math.Abs(minValue - maxValue) > 10000000.0 Then
                     isValid = False
                 End If
             End If
 
-            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimeter)) Then
-                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
-                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
+            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Y, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
                 If Math.Abs(minValue - maxValue) > 10000000.0 Then
                     isValid = False
                 End If
             End If
 
-            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimeter)) Then
-                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
-                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimeter))
+            If CoreApplication.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+                minValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMin_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+                maxValue = CoreApplication.UnitUtility.ConvertMeasureValue(boundingBoxMax_Z, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
                 If Math.Abs(minValue - maxValue) > 10000000.0 Then
                     isValid = False
                 End If
@@ -938,15 +940,20 @@ Namespace IfcGeometryImport
 
         Friend Shared Function PinStringAddress(ByVal value As String) As Long
             Static buffer(32768) As Byte
-            buffer = System.Text.Encoding.UTF8.GetBytes(value)
+            buffer = System.Text.Encoding.UTF8.GetBytes(value & vbNullChar)
             Return GetPinnedAddress(buffer)
         End Function
+
+        ''' <summary>
+        ''' The names stay pinned until ConfigureGeometryClasses has made the lookups that read them.
+        ''' </summary>
+        Private Shared PinnedStrings As New List(Of GCHandle)
 
         Private Shared Function GetPinnedAddress(ByVal value As Object) As Long
             Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
             Dim address As IntPtr = handle.AddrOfPinnedObject()
             Dim result As Long = address.ToInt64()
-            handle.Free()
+            PinnedStrings.Add(handle)
             Return result
         End Function
     End Class

@@ -45,5 +45,8 @@ Public Enum DimensionalUnitName
     ''' </summary>
     ''' <remarks></remarks>
     Yard
+
+    ' The unit part 013 names.
+    Decimeter
 End Enum
 End Namespace

@@ -41,5 +41,8 @@ Public Enum UnitType
     LuminousIntensity
     LinearDensity
     Crs
+    ' Other names and types parts 010, 015 and others use.
+    None = Unknown
+    Energy
 End Enum
 End Namespace

@@ -235,9 +235,9 @@ Namespace CubeImport
                 identityAndValue.IdentityKey2 = columnKey
                 identityAndValue.Value = value.ToString()
                 identityAndValue.Category = valueType.ToString()
-                identityAndValue.SetName = propertySetName
+                identityAndValue.IdentityKey1 = propertySetName
                 identityAndValue.TypeName = attributeName
-                identityAndValue.UnitText = unitText
+                identityAndValue.Detail = unitText
                 identityAndValue.Origin = StringResources.StringResources.GetString(16572)
             End If
 

@@ -363,7 +363,7 @@ Namespace CubeImport
                 ' differ only beyond RoundingDigits give the same box and hash. Math.Round rounds
                 ' half to even, so 0.125 with two digits gives 0.12.
                 pointX = Math.Round(points(index), RoundingDigits)
-                pointY = RoundCoordinate(points(index + 1), RoundingDigits)
+                pointY = Math.Round(points(index + 1), RoundingDigits)
                 pointZ = Math.Round(points(index + 2), RoundingDigits)
 
                 If index = 0 Then

@@ -272,8 +272,8 @@ Partial Friend Class ClassificationWriter
             identityAndValue.IdentityKey2 = propertyIdentity.SourceKey
             identityAndValue.Value = value.ToString()
             identityAndValue.Category = category
-            identityAndValue.TypePath = typePath
-            identityAndValue.SetName = propertySet
+            identityAndValue.Detail = typePath
+            identityAndValue.IdentityKey1 = propertySet
             identityAndValue.TypeName = propertyName
             identityAndValue.Origin = StringResources.StringResources.GetString(10806)
         End If

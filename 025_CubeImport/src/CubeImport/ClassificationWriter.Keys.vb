@@ -16,16 +16,31 @@ Partial Friend Class ClassificationWriter
     End Structure
 
     ''' <summary>
-    ''' An attribute written to a row: its identity key, value text, category, type name and
-    ''' origin. Two entries with the same texts are equal, so a list holds each once.
+    ''' An attribute written to a row: its identity key, the set (group) it was read under,
+    ''' value text, category, detail (type path or unit text), type name and origin. Two entries
+    ''' with the same texts are equal, so a list holds each once.
     ''' </summary>
     Friend Structure AttributeIdentity
+        Friend IdentityKey1 As String
         Friend IdentityKey2 As String
+        Friend Detail As String
         Friend Value As String
         Friend Category As String
         Friend TypeName As String
         Friend Origin As String
     End Structure
+
+    ''' <summary>
+    ''' A cell to write: the column identity, value, column type and unit (for measure columns),
+    ''' and the string pool index kept after the first write of a string value.
+    ''' </summary>
+    Friend Class CellSpec
+        Friend Identity As Global.Belritro.Simplebim.Developer.Core.DataCube.Identification.SemanticIdentity
+        Friend Value As Object
+        Friend ColumnType As Global.Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType
+        Friend Unit As Global.Belritro.Simplebim.Developer.Core.Units.UnitType
+        Friend StringIndex As Integer
+    End Class
 
 End Class
 End Namespace

@@ -309,6 +309,9 @@ Namespace CubeImport
         ''' </summary>
         ''' <param name="value">distinct variable to get address</param>
         ''' <returns>address of distinct variable as lngPointer</returns>
+        ''' <summary>The value pinned by the last PinObjectAddress2 call; it stays pinned until the next call, so the native call that reads the address finds it.</summary>
+        Private Shared _lastPinned As GCHandle
+
         Friend Shared Function PinObjectAddress2(ByVal value As Object) As Long
             Dim handle As GCHandle
             Dim address As IntPtr
@@ -324,7 +327,8 @@ Namespace CubeImport
             handle = GCHandle.Alloc(value, GCHandleType.Pinned)
             address = handle.AddrOfPinnedObject
             result = address.ToInt64
-            handle.Free()
+            If _lastPinned.IsAllocated Then _lastPinned.Free()
+            _lastPinned = handle
             Return result
         End Function
 

@@ -326,7 +326,7 @@ Partial Friend Class ClassificationWriter
             ' ToString uses the current culture, so 2.5 may come out as "2,5".
             identity.Value = value.ToString
             identity.Category = unit.ToString
-            identity.GroupName = category
+            identity.IdentityKey1 = category
             identity.TypeName = quantityName
             identity.Origin = StringResources.GetString(14178)
         End If

@@ -283,7 +283,7 @@ Partial Friend Class DataCubeImporter
         Dim valuesAggregate As Long
         Dim lineNumber As Long
         Dim measureValues As DataModel.CellValues.MeasureValueList
-        Dim pointKey As BelritroPointDouble
+        Dim pointKey As Geometry.Point3DDouble
 
         ObjectCount += 1
 
@@ -313,9 +313,9 @@ Partial Friend Class DataCubeImporter
         ' Only 2D and 3D points get a row; any other member count adds nothing to the point table
         ' or to RowsByLine.
         If count = 2 Then
-            pointKey = New BelritroPointDouble(measureValues.Items(0).Value, measureValues.Items(1).Value)
+            pointKey = New Geometry.Point3DDouble(measureValues.Items(0).Value, measureValues.Items(1).Value)
         ElseIf count = 3 Then
-            pointKey = New BelritroPointDouble(measureValues.Items(0).Value, measureValues.Items(1).Value, measureValues.Items(2).Value)
+            pointKey = New Geometry.Point3DDouble(measureValues.Items(0).Value, measureValues.Items(1).Value, measureValues.Items(2).Value)
         End If
 
         If pointKey IsNot Nothing Then

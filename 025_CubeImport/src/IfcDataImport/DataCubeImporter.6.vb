@@ -34,7 +34,7 @@ Namespace IfcDataImport
             Dim longValue As Long
             Dim isList As Long
             Dim pointList As DoubleValueList
-            Dim mDstrPoints As BelritroPointDouble
+            Dim mDstrPoints As Geometry.Point3DDouble
             Dim vValue As Double
             Dim rowPointsValues As Row
 
@@ -68,9 +68,9 @@ Namespace IfcDataImport
             ' Only 2 or 3 coordinates form a point, so other counts fall through with mDstrPoints
             ' still Nothing.
             If pointCount = 2 Then
-                mDstrPoints = New BelritroPointDouble(pointList.Items(0), pointList.Items(1))
+                mDstrPoints = New Geometry.Point3DDouble(pointList.Items(0), pointList.Items(1))
             ElseIf pointCount = 3 Then
-                mDstrPoints = New BelritroPointDouble(pointList.Items(0), pointList.Items(1), pointList.Items(2))
+                mDstrPoints = New Geometry.Point3DDouble(pointList.Items(0), pointList.Items(1), pointList.Items(2))
             End If
 
             If mDstrPoints IsNot Nothing Then

@@ -58,8 +58,8 @@ Namespace IfcDataImport
         Private _attributeAliases As Dictionary(Of String, String)
         Private _pendingItems, _retryItems As List(Of CellKeyIndex)
 
-        Private RowsByPoint As Dictionary(Of BelritroPointDouble, Row) ' Rows by cartesian point
-        Private _pointRowIndex As Dictionary(Of BelritroPointDouble, Row)
+        Private RowsByPoint As Dictionary(Of Geometry.Point3DDouble, Row) ' Rows by cartesian point
+        Private _pointRowIndex As Dictionary(Of Geometry.Point3DDouble, Row)
 
         Private RowsByKey As Dictionary(Of ObjectKey, Row)
 
@@ -245,7 +245,7 @@ Namespace IfcDataImport
             CoordinatesColumn = GeometryTable.Columns( _
              GetAttributeIdentityKey(StringResources.GetString(37148), StringResources.GetString(37176)))
 
-            RowsByPoint = New Dictionary(Of BelritroPointDouble, Row)
+            RowsByPoint = New Dictionary(Of Geometry.Point3DDouble, Row)
 
             _containedInColumn = GeometryTable.Columns( _
              GetAttributeIdentityKey(StringResources.GetString(37210), StringResources.GetString(37256)))
@@ -256,7 +256,7 @@ Namespace IfcDataImport
             _measureColumn = _pointTable.Columns( _
              GetAttributeIdentityKey(StringResources.GetString(37404), StringResources.GetString(37442)))
 
-            _pointRowIndex = New Dictionary(Of BelritroPointDouble, Row)
+            _pointRowIndex = New Dictionary(Of Geometry.Point3DDouble, Row)
             _isInitialized = True
             ObjectCount = 0 ' Counts imported entries.
 

@@ -149,7 +149,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
         Public ReadOnly Property Image As Bitmap Implements IFileCubifierModule.Image
             Get
-                Return My.Resources.iailogo_32
+                Return Global.My.Resources.iailogo_32
             End Get
         End Property
 
@@ -537,7 +537,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
         End Function
 
         Private Function OpenIFCModel() As Boolean
-            _schemaFileName = String.Concat(My.Application.Info.DirectoryPath, StringResources.StringResources.GetString(2470))
+            _schemaFileName = String.Concat(ModuleHost.Current.Info.DirectoryPath, StringResources.StringResources.GetString(2470))
             ' The schema file is looked for in the application's own directory. The engine returns
             ' 0 when it cannot open the model.
             _ifcModel = IfcEngine.sdaiOpenModelBNUnicode(1, GetNamePointer(_fileName), GetNamePointer(_schemaFileName))

@@ -441,7 +441,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                 ' the empty ones set above.
                 Select Case importForm.GetFilterCriteria()
                     Case ObjectClassImportForm.FilterCriteria.Cancel
-                        Return New PrepareResult(OperationResult.Cancelled)
+                        Return New PrepareResult(OperationResult.Cancelled, Nothing)
                     Case ObjectClassImportForm.FilterCriteria.AllObjects
                         _importMode = StringResources.StringResources.GetString(2416)
                     Case ObjectClassImportForm.FilterCriteria.SelectedObjects
@@ -453,7 +453,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                 End Select
             End If
 
-            Return New PrepareResult(OperationResult.Success)
+            Return New PrepareResult(OperationResult.Success, Nothing)
         End Function
 
         Public Sub Cubify(model As Model) Implements IFileCubifierModule.Cubify

@@ -5,12 +5,6 @@ Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
 Namespace CubeImport
 Partial Friend Class ClassificationWriter
-    ''' <summary>
-    ''' Passed unchanged to every sdaiGetAttrBN call in AddBooleanAttribute. The pointer that call
-    ''' fills is read as a Unicode string, so this value and that read must stay in step.
-    ''' </summary>
-    Private Const AttributeIndex As Long = 11L
-
 #Region "Attributes"
     ''' <summary>
     ''' Writes the fixed attributes for one element, then the extra ones for particular entity

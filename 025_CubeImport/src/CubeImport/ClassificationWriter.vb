@@ -19,6 +19,10 @@ Namespace CubeImport
         Private Const SelectorCode8 As Long = 8
         Private Const SelectorCode9 As Long = 9
         Private Const SelectorCode10 As Long = 10
+        ''' <summary>
+        ''' Passed unchanged to every sdaiGetAttrBN call in AddBooleanAttribute. The pointer that call
+        ''' fills is read as a Unicode string, so this value and that read must stay in step.
+        ''' </summary>
         Private Const AttributeIndex As Long = 11
 
         ''' <summary>

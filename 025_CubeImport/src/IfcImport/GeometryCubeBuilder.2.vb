@@ -244,19 +244,19 @@ Implements Belritro.simplebim.Developer.Core.Progress.IWithProgressReporting
     ''' <param name="triangulatedFaceSetDictionaries"></param>
     ''' <param name="pCoordDefId"></param>
     ''' <remarks></remarks>
-    Private Sub InitializeSimilarityBuckets(ByRef triangulatedFaceSetDictionaries() As Dictionary(Of Long, Dictionary(Of Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.SimilarReferenceGeometry, Belritro.simplebim.Developer.Core.DataCube.Identification.ReferenceGeometryItemKey)), ByVal pCoordDefId As Long)
+    Private Sub InitializeSimilarityBuckets(ByRef triangulatedFaceSetDictionaries() As Dictionary(Of Long, Dictionary(Of Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.SimilarReferenceGeometry, Belritro.simplebim.Developer.Core.DataCube.Identification.ReferenceGeometryItemKey)), ByVal pCoordDefId As Long)
 
 
         ' Fills indices 0 to 254, so the passed array needs at least 255 elements. Each bucket
         ' gets its own new dictionaries, so no bucket shares state with another.
         For i As Integer = 0 To 254
-            triangulatedFaceSetDictionaries(i) = New Dictionary(Of Long, Dictionary(Of SimilarReferenceGeometry, DataCube.Identification.ReferenceGeometryItemKey))
+            triangulatedFaceSetDictionaries(i) = New Dictionary(Of Long, Dictionary(Of DataCube.ReferenceGeometry.SimilarReferenceGeometry, DataCube.Identification.ReferenceGeometryItemKey))
             'initialize the intermediate dictionary
             For Each triangulatedFaceSetId As Long In Me._buildingStoreyFlags.Keys
-                Dim geometrySet As New Dictionary(Of SimilarReferenceGeometry, DataCube.Identification.ReferenceGeometryItemKey)
+                Dim geometrySet As New Dictionary(Of DataCube.ReferenceGeometry.SimilarReferenceGeometry, DataCube.Identification.ReferenceGeometryItemKey)
                 triangulatedFaceSetDictionaries(i).Add(triangulatedFaceSetId, geometrySet)
             Next
-            Dim coordGeometrySet As New Dictionary(Of SimilarReferenceGeometry, DataCube.Identification.ReferenceGeometryItemKey)
+            Dim coordGeometrySet As New Dictionary(Of DataCube.ReferenceGeometry.SimilarReferenceGeometry, DataCube.Identification.ReferenceGeometryItemKey)
             ' Add throws an ArgumentException when pCoordDefId is also one of the collected entity
             ' IDs.
             triangulatedFaceSetDictionaries(i).Add(pCoordDefId, coordGeometrySet)

@@ -22,7 +22,7 @@ Partial Friend Class DataCubeImporter
         Dim dateValue As DateTime
 
         SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(37574))
-        Me.AddStringCell(headerRow.Cells, SPFFColumn.Key, file.Name)
+        headerRow.Cells.Add(SPFFColumn.Key, file.Name)
 
         IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, HeaderBufferLength, item)
 
@@ -125,7 +125,7 @@ Partial Friend Class DataCubeImporter
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38758))
-            Me.AddStringCell(headerRow.Cells, SPFFColumn.Key, CubeImport.ClassificationWriter.AnsiPointerToString(item))
+            headerRow.Cells.Add(SPFFColumn.Key, CubeImport.ClassificationWriter.AnsiPointerToString(item))
         Else
             Belritro.simplebim.Developer.Core.Application.ReportWarning(StringTable.GetString(38826))
         End If
@@ -135,7 +135,7 @@ Partial Friend Class DataCubeImporter
         SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38900))
         ' FileInfo.Length is in bytes and is read from disk, so this cell is added even when every
         ' header item was missing.
-        Me.AddStringCell(headerRow.Cells, SPFFColumn.Key, Belritro.simplebim.Developer.Core.Application.UnitUtility.BytesAsString(file.Length))
+        headerRow.Cells.Add(SPFFColumn.Key, Belritro.simplebim.Developer.Core.Application.UnitUtility.BytesAsString(file.Length))
 
 
     End Sub

@@ -24,8 +24,8 @@ Namespace IfcDataImport
 			' A P21 line that already has a row counts as imported, so an instance reached both
 			' through the table walk and through a reference gets only one row.
 			If Me.RowsByLine.ContainsKey(IfcEngine.internalGetP21Line(instance)) Then Return True
-			If Not sourceTable.Identities.Contains(CStr(ResolveIdentityKey(StringResources.GetString(41010)))) Then
-				If CType(GetTableClassifications(sourceTable), TableClassificationCollection).Contains(Me._inheritanceClassificationKey) OrElse ContainsIdentity(sourceTable.Identities, IFC2x3.Identities.GetEntityIdentityKey(StringResources.GetString(41048))) Then
+			If Not sourceTable.Identities.Contains(CStr(IFC2x3.Identities.GetEntityIdentityKey(StringResources.GetString(41010)))) Then
+				If sourceTable.Classifications.Contains(Me._inheritanceClassificationKey) OrElse sourceTable.Identities.Contains(IFC2x3.Identities.GetEntityIdentityKey(StringResources.GetString(41048))) Then
 					If Not Me.IsRelevantInstance(instance) Then Return False
 				End If
 			End If
@@ -42,7 +42,7 @@ Namespace IfcDataImport
 				Me.ObjectCount += 1
 				Return True
 			End If
-			If sourceTable.Key = GetTableKey(Me._pointTable) Then
+			If sourceTable.Key = Me._pointTable.Key Then
 				Me.LoadMeasurePoints(instance)
 				Me.ObjectCount += 1
 				Return True
@@ -68,7 +68,7 @@ Namespace IfcDataImport
 				ElseIf sourceTable.Classifications.Contains(Me._inheritanceClassificationKey) Or sourceTable.Identities.Contains(Me._defaultLabel) Then
 					' Rows are looked up by the actor key that the geometry build fills in, so
 					' instances that produce the same key can share one row.
-					If ClassificationWriter.BuildGeometryForInstance(instance, actorKey, Me._model, Me._modelHandle, Me._coordinateBuffer, Me._indexBuffer, Me._useExtendedIds, CInt(Me._detailLevel)) Then
+					If ClassificationWriter.BuildGeometryForInstance(instance, actorKey, Me._model, Me._modelHandle, Me._coordinateBuffer, Me._indexBuffer, Me._useExtendedIds, CInt(Me._triangulationMode)) Then
 						instanceRow = Me.AddOrFindRow(sourceTable, actorKey)
 					Else
 						instanceRow = Me.AddDefaultRow(sourceTable)
@@ -148,33 +148,33 @@ Namespace IfcDataImport
 			Dim total As Long
 			' Progress counts both lists, and each item advances one step whether or not its
 			' target resolved.
-			total = Me._pendingReferences.Count + Me._retryItems.Count
+			total = Me._pendingItems.Count + Me._retryItems.Count
 			RaiseEvent ProgressSectionStarted(CInt(total), 40)
 			For Each item As CellKeyIndex In Me._retryItems
-				Dim references As New ReferenceValueList(GetKeyCount(item.GetSeenIds.Keys))
+				Dim references As New ReferenceValueList(item.GetSeenIds.Keys.Count)
 				' Lines with no imported row are dropped, so the list can be shorter than the
 				' number of ids seen, or empty.
 				For Each lineNumber As Integer In item.GetSeenIds.Keys
 					If Me.RowsByLine.ContainsKey(lineNumber) Then
-						Dim reference As New ReferenceValue(CType(GetRowTable(Me.RowsByLine(lineNumber)), Table).Key, Me.RowsByLine(lineNumber).Key)
+						Dim reference As New ReferenceValue(Me.RowsByLine(lineNumber).Table.Key, Me.RowsByLine(lineNumber).Key)
 						references.Add(reference)
 					End If
 				Next
-				Me._model.Tables.Item(item.GetTableKey).Rows(item.GetRowKey).Cells.Add(GetItemKey(item), references)
+				Me._model.Tables.Item(item.GetTableKey).Rows(item.GetRowKey).Cells.Add(item.GetColumnKey, references)
 				completed += 1
 				RaiseEvent TaskStepsCompleted(completed)
 			Next
-			For Each pending As CellKeyIndex In Me._pendingReferences
+			For Each pending As CellKeyIndex In Me._pendingItems
 				If Me.RowsByLine.ContainsKey(pending.GetCurrentId) Then
-					Dim reference As New ReferenceValue(Me.RowsByLine(GetItemHandle(pending)).Table.Key, Me.RowsByLine(pending.GetCurrentId).Key)
-					AddReferenceCell(GetRowCells(Me._model.Tables.Item(pending.GetTableKey).Rows(pending.GetRowKey)), pending.GetColumnKey, reference)
+					Dim reference As New ReferenceValue(Me.RowsByLine(pending.GetCurrentId).Table.Key, Me.RowsByLine(pending.GetCurrentId).Key)
+					Me._model.Tables.Item(pending.GetTableKey).Rows(pending.GetRowKey).Cells.Add(pending.GetColumnKey, reference)
 				End If
 				completed += 1
 				RaiseEvent TaskStepsCompleted(completed)
 			Next
 			' Clearing RowsByLine here means linking runs once, after all tables have been
 			' imported.
-			Me._pendingReferences.Clear()
+			Me._pendingItems.Clear()
 			Me._retryItems.Clear()
 			Me.RowsByLine.Clear()
 		End Sub
@@ -185,11 +185,11 @@ Namespace IfcDataImport
 			' line gets a row.
 			If Not Me.IsRelevantInstance(instance) Then
 				If Me.IsReferenceCandidate(sourceRow, instance) Then Return
-				If Me.ImportInstance(instance, CType(ResolveEntity(Me, instance), Table)) Then
+				If Me.ImportInstance(instance, Me.ResolveTable(instance)) Then
 					If addReference Then
 						Dim item As New CellKeyIndex(column.Key, sourceRow.Key, sourceRow.Table.Key)
 						item.SetCurrentId(IfcEngine.internalGetP21Line(instance))
-						Me._pendingReferences.Add(item)
+						Me._pendingItems.Add(item)
 					End If
 				End If
 				Return
@@ -197,7 +197,7 @@ Namespace IfcDataImport
 			If Not addReference Then Return
 			Dim pending As New CellKeyIndex(column.Key, sourceRow.Key, sourceRow.Table.Key)
 			pending.SetCurrentId(IfcEngine.internalGetP21Line(instance))
-			Me._pendingReferences.Add(pending)
+			Me._pendingItems.Add(pending)
 		End Sub
 
 		Private Sub CollectReferenceInto(ByVal sourceRow As Row, ByVal instance As Long, ByVal column As ColumnBase, ByRef item As CellKeyIndex, ByVal register As Boolean)
@@ -209,10 +209,10 @@ Namespace IfcDataImport
 				End If
 				Return
 			End If
-			If ContainsRowValue(Me, sourceRow, instance) Then Return
+			If Me.IsReferenceCandidate(sourceRow, instance) Then Return
 			If Me.ImportInstance(instance, Me.ResolveTable(instance)) Then
 				If register Then
-					SetItemHandle(item, IfcEngine.internalGetP21Line(instance))
+					item.SetCurrentId(IfcEngine.internalGetP21Line(instance))
 				End If
 			End If
 		End Sub
@@ -221,8 +221,8 @@ Namespace IfcDataImport
 			' This is true only for a source table with the 41338 identity or a type-object source
 			' table pointing at a table with the 41444 identity. The caller then skips that target
 			' entirely.
-			If sourceRow.Table.Identities.Contains(CStr(ResolveIdentityKey(StringResources.GetString(41338)))) OrElse CType(GetTableIdentities(sourceRow.Table), ItemIdentityCollection).Contains(IFC2x3.Identities.GetEntityIdentityKey("IFCTYPEOBJECT")) Then
-				If Me.ResolveTable(instance).Identities.Contains(CStr(ResolveIdentityKey(StringResources.GetString(41444)))) Then Return True
+			If sourceRow.Table.Identities.Contains(CStr(IFC2x3.Identities.GetEntityIdentityKey(StringResources.GetString(41338)))) OrElse sourceRow.Table.Identities.Contains(IFC2x3.Identities.GetEntityIdentityKey("IFCTYPEOBJECT")) Then
+				If Me.ResolveTable(instance).Identities.Contains(CStr(IFC2x3.Identities.GetEntityIdentityKey(StringResources.GetString(41444)))) Then Return True
 			End If
 			Return False
 		End Function
@@ -242,8 +242,8 @@ Namespace IfcDataImport
 						Return False
 					End If
 					Dim referencedTable As Table = Me.ResolveTable(element)
-					If ContainsIdentity(referencedTable.Identities, IFC2x3.Identities.GetEntityIdentityKey("IFCPERSON")) Then Return True
-					If Not IsHandleValid(Me, element) AndAlso Me.HasTargetClassification(referencedTable) Then Return False
+					If referencedTable.Identities.Contains(IFC2x3.Identities.GetEntityIdentityKey("IFCPERSON")) Then Return True
+					If Not Me.IsRelevantInstance(element) AndAlso Me.HasTargetClassification(referencedTable) Then Return False
 					Return True
 				' This returns True on the first qualifying member, so an empty aggregate yields
 				' False.
@@ -254,8 +254,8 @@ Namespace IfcDataImport
 					Do Until index >= memberCount
 						IfcEngine.engiGetAggrElement(aggregate, index, IfcEngine.sdaiINSTANCE, element)
 						If element <> 0 Then
-							If IsHandleValid(Me, element) OrElse Not Me.HasTargetClassification(Me.ResolveTable(element)) Then
-								If Not IsHandleInUse(Me, element) Then Return True
+							If Me.IsRelevantInstance(element) OrElse Not Me.HasTargetClassification(Me.ResolveTable(element)) Then
+								If Not Me.IsReferencedInstance(element) Then Return True
 							End If
 						End If
 						index += 1
@@ -271,12 +271,12 @@ Namespace IfcDataImport
 			If Not sourceTable.Classifications.Contains(Me._modelHierarchyKey) Then Return True
 			' Type objects must reference through their RDB_ column. Other tables need both the
 			' TYP_ and ID_ columns to qualify.
-			If CType(GetTableIdentities(sourceTable), ItemIdentityCollection).Contains(CStr(ResolveIdentityKey("IFCTYPEOBJECT"))) Then
-				relatingColumn = CType(GetColumnByName(sourceTable.Columns, String.Concat("RDB_", Me._relatingLookup(CStr(GetIdentityName(sourceTable.Identities.SourceIdentity))))), ColumnBase)
+			If sourceTable.Identities.Contains(CStr(IFC2x3.Identities.GetEntityIdentityKey("IFCTYPEOBJECT"))) Then
+				relatingColumn = sourceTable.Columns(String.Concat("RDB_", Me._relatingLookup(sourceTable.Identities.SourceIdentity.Name)))
 				If Me.IsReferencingColumn(instance, relatingColumn) Then Return True
 				Return False
 			End If
-			typeColumn = CType(GetTableColumns(sourceTable), TableColumnCollection)(String.Concat("TYP_", Me._relatingLookup(sourceTable.Identities.SourceIdentity.Name)))
+			typeColumn = sourceTable.Columns(String.Concat("TYP_", Me._relatingLookup(sourceTable.Identities.SourceIdentity.Name)))
 			Dim idColumn As ColumnBase = sourceTable.Columns(String.Concat("ID_", Me._relatedLookup(sourceTable.Identities.SourceIdentity.Name)))
 			If Me.IsReferencingColumn(instance, typeColumn) AndAlso Me.IsReferencingColumn(instance, idColumn) Then Return True
 			Return False

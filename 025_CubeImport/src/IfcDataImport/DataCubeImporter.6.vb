@@ -208,11 +208,11 @@ Namespace IfcDataImport
             'this composition doesn't exist
             'it must be created
             rowPropertyGroupComposition = AddTableRow(MainTable.Rows)
-            AddStringCell(rowPropertyGroupComposition.Cells, NameColumn.Key, pPropertyGroupName)
+            rowPropertyGroupComposition.Cells.Add(NameColumn.Key, pPropertyGroupName)
             rowPropertyGroupComposition.Cells.Add(LabelColumn.Key, pPropertyGroupLabel)
 
             If TypeOf pPropertyValue Is String Then
-                rowPropertyGroupComposition.Cells.Add(ValueColumn.Key, CStr(pPropertyValue), CStr(GetEngineString(IfcEngine.sdaiGetADBTypePath(vAttr, 0))))
+                rowPropertyGroupComposition.Cells.Add(ValueColumn.Key, CStr(pPropertyValue), CStr(ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vAttr, 0))))
             ElseIf TypeOf pPropertyValue Is Double Then
                 rowPropertyGroupComposition.Cells.Add(ValueColumn.Key, CDbl(pPropertyValue), ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vAttr, 0)))
             ElseIf TypeOf pPropertyValue Is Long Then
@@ -227,7 +227,7 @@ Namespace IfcDataImport
             ' The link is recorded only when ImportInstance accepts the parent. Otherwise the
             ' parent cell stays empty.
             If vParent <> 0 AndAlso ImportInstance(vParent, ResolveTable(vParent)) Then
-                link = New CellKeyIndex(GetColumnKey(ParentColumn), rowPropertyGroupComposition.Key, rowPropertyGroupComposition.Table.Key)
+                link = New CellKeyIndex(ParentColumn.Key, rowPropertyGroupComposition.Key, rowPropertyGroupComposition.Table.Key)
                 link.SetCurrentId(IfcEngine.internalGetP21Line(vParent))
                 PendingLinks.Add(link)
             End If
@@ -280,7 +280,7 @@ Namespace IfcDataImport
             If flagText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42738) Then
                 rowEntity.Cells.Add(FlagColumn.Key, False)
             ElseIf flagText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42748) Then
-                AddBooleanCell(rowEntity.Cells, FlagColumn.Key, True)
+                rowEntity.Cells.Add(FlagColumn.Key, True)
             End If
             charValue = "."c
 
@@ -292,15 +292,15 @@ Namespace IfcDataImport
             If codeText IsNot Nothing Then
                 codeText = codeText.TrimEnd(charValue)
                 codeText = codeText.TrimStart(charValue)
-                AddStringCell(rowEntity.Cells, CodeColumn.Key, codeText)
+                rowEntity.Cells.Add(CodeColumn.Key, codeText)
             End If
 
             vInstance = 0
             IfcEngine.sdaiGetAttrBN(nRowObject, ContainerColumn.Name, 6, vInstance)
             ' This must run before the loops below, because they reuse vInstance for the aggregate
             ' handle.
-            If vInstance <> 0 AndAlso ImportInstance(vInstance, CType(ResolveEntity(Me, vInstance), Table)) Then
-                link = New CellKeyIndex(GetColumnKey(ContainerColumn), rowEntity.Key, SecondaryTable.Key)
+            If vInstance <> 0 AndAlso ImportInstance(vInstance, Me.ResolveTable(vInstance)) Then
+                link = New CellKeyIndex(ContainerColumn.Key, rowEntity.Key, SecondaryTable.Key)
                 link.SetCurrentId(IfcEngine.internalGetP21Line(vInstance))
                 PendingLinks.Add(link)
             End If
@@ -342,10 +342,10 @@ Namespace IfcDataImport
                 IfcEngine.engiGetAggrElement(vInstance, iList, 1, vMember)
                 If vMember <> 0 Then
                     IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue)
-                    CType(GetRowCells(rowEntity), RowCellCollection).Add(GetColumnKey(SecondaryNumberColumn), doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
+                    rowEntity.Cells.Add(SecondaryNumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
                 Else
                     IfcEngine.engiGetAggrElement(vInstance, iList, 6, vReference)
-                    If vReference <> 0 AndAlso ImportInstance(vReference, CType(ResolveEntity(Me, vReference), Table)) Then
+                    If vReference <> 0 AndAlso ImportInstance(vReference, Me.ResolveTable(vReference)) Then
                         link = New CellKeyIndex(ChildReferenceColumn.Key, rowEntity.Key, SecondaryTable.Key)
                         link.SetCurrentId(IfcEngine.internalGetP21Line(vReference))
                         PendingLinks.Add(link)

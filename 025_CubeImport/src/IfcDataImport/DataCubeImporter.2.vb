@@ -68,7 +68,7 @@ Partial Friend Class DataCubeImporter
             ' DateTime.Parse uses the current culture and throws FormatException on text it cannot
             ' read. Nothing here catches it, so the later items and the file size would stay
             ' unfilled.
-            dateValue = DateTime.Parse(PointerStrings.PointerStrings.GetString(CInt(item)))
+            dateValue = DateTime.Parse(CubeImport.ClassificationWriter.AnsiPointerToString(item))
             ' Stored as display text, not as a date. Both parts follow the current culture's short
             ' formats, joined by the resource separator.
             headerRow.Cells.Add(SPFFColumn.Key, dateValue.ToShortDateString() + StringTable.GetString(38100) + dateValue.ToShortTimeString())

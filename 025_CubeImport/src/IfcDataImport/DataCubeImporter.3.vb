@@ -72,7 +72,7 @@ Namespace IfcDataImport
             ' table's column with the same source identity key. From here on, both the engine read
             ' (column.Name) and the cell key (column.Key) come from that source column.
             If currentRow.Table.Identities.Contains(Identities.GetEntityIdentityKey("")) Then
-                sourceTable = _model.Tables(CStr(GetEntityKey("")))
+                sourceTable = _model.Tables(Identities.GetEntityIdentityKey(""))
                 If currentRow.Table.Identities.Contains(Identities.GetEntityIdentityKey("")) Then
                     column = sourceTable.Columns(column.SourceIdentity.Key)
                 End If
@@ -153,7 +153,7 @@ Namespace IfcDataImport
                                 End If
                             Else
                                 lineDescription = String.Empty
-                                attributeText = CStr(ReadEngineAttribute(currentLine, column.Name, IncludeDerived))
+                                attributeText = CStr(ClassificationWriter.ReadNamedAttribute(currentLine, column.Name, IncludeDerived))
 
                                 ' Values in the semantic identity column are kept distinct. A
                                 ' value already in _attributeAliases is renamed through
@@ -231,7 +231,7 @@ Namespace IfcDataImport
 
                                     Case 8
                                         Call sdaiGetADBValue(entAttributeADB, MaxValueTypeCode, adbLongValue)
-                                        adbLogicalText = CStr(GetEngineEntity(adbLongValue))
+                                        adbLogicalText = CStr(ClassificationWriter.UnicodePointerToString(adbLongValue))
 
                                         Select Case adbLogicalText
                                             Case ""
@@ -258,7 +258,7 @@ Namespace IfcDataImport
 
                                     Case 4
                                         Call sdaiGetADBValue(entAttributeADB, MaxValueTypeCode, adbBooleanPointer)
-                                        adbBooleanText = CStr(GetEngineEntity(adbBooleanPointer))
+                                        adbBooleanText = CStr(ClassificationWriter.UnicodePointerToString(adbBooleanPointer))
 
                                         If currentRow.Cells.Contains(column.Key) = False Then
                                             If adbBooleanText = "" Then
@@ -446,7 +446,7 @@ Namespace IfcDataImport
                                 ' text by GetEngineValue, which receives IncludeDerived.
                                 Call engiGetAggrElement(attrAggrFh, aggr, MaxValueTypeCode, tmpInstance)
 
-                                stringValues.AddItem(CStr(GetEngineValue(tmpInstance, IncludeDerived)))
+                                stringValues.AddItem(CStr(ClassificationWriter.PointerToText(tmpInstance, IncludeDerived)))
 
                                 aggr += 1
                             End While

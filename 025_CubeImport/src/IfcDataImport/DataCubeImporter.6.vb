@@ -61,7 +61,7 @@ Namespace IfcDataImport
                 ' previous coordinate.
                 vValue = 0
                 IfcEngine.engiGetAggrElement(isList, iList, 9, vValue)
-                AddDoubleValue(pointList, vValue)
+                pointList.AddItem(vValue)
             Next
 
             mDstrPoints = Nothing
@@ -168,7 +168,7 @@ Namespace IfcDataImport
 
                     Case 8
                         IfcEngine.sdaiGetADBValue(vAttr, MaxValueTypeCode, vValue)
-                        logicalText = GetEngineEntity(vValue)
+                        logicalText = ClassificationWriter.UnicodePointerToString(vValue)
                         If logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42560) Then
                             pPropertyValue = LogicalType.[True]
                         ElseIf logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42570) Then
@@ -178,7 +178,7 @@ Namespace IfcDataImport
                         Else
                             ' Unrecognised logical text is reported and then stored as Unknown, so
                             ' the row is still created.
-                            Belritro.simplebim.Developer.Core.Application.ReportWarning(CStr(FormatMessage(dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42590), logicalText, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42668), dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42696))))
+                            Belritro.simplebim.Developer.Core.Application.ReportWarning(CStr(String.Format(dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42590), logicalText, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42668), dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42696))))
                             pPropertyValue = LogicalType.Unknown
                         End If
 

@@ -38,7 +38,7 @@ Partial Friend Class ClassificationWriter
             Dim Line As Int64 = IfcEngine.internalGetP21Line(id)
             Dim ErrorMessage As String = "Could not cubify value for attribute {0} of {1}. Please check whether the property set {2} is really connected to entity with id {3}"
             ErrorMessage = String.Format(ErrorMessage, pKey, psKey, p, Line)
-            ReportWarning(ErrorMessage)
+            Belritro.simplebim.Developer.Core.Application.ReportWarning(ErrorMessage)
             Return ident
         Else
 
@@ -275,7 +275,7 @@ Partial Friend Class ClassificationWriter
                         Case "UNKNOWN", ".UNKNOWN."
                             value = LogicalType.Undefined
                         Case Else
-                            ReportWarning(String.Format("Could not convert {0} ({1}) into ifclogical. Using {2} instead.", logicalStr, "ifclogical", "Undefined"))
+                            Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format("Could not convert {0} ({1}) into ifclogical. Using {2} instead.", logicalStr, "ifclogical", "Undefined"))
                             value = LogicalType.Undefined
                     End Select
 
@@ -319,7 +319,7 @@ Partial Friend Class ClassificationWriter
                     Case "UNKNOWN", ".UNKNOWN."
                         value = LogicalType.Undefined
                     Case Else
-                        ReportWarning(String.Format("Could not convert {0} ({1}) into ifclogical. Using {2} instead.", ValueStr, "ifclogical", "Undefined"))
+                        Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format("Could not convert {0} ({1}) into ifclogical. Using {2} instead.", ValueStr, "ifclogical", "Undefined"))
                         value = LogicalType.Undefined
                 End Select
 

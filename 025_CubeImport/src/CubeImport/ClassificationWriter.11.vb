@@ -118,7 +118,7 @@ Namespace CubeImport
             Dim value As Object = Nothing
             ' unitText stays empty in this method, so the key used for the existence check and the
             ' lookup is built from the same inputs as the identity created below.
-            Dim columnKey As String = GetColumnKey(propertySetName, attributeName, unitText)
+            Dim columnKey As String = Identities.GetFlatPropertySingleValueIdentityKey(propertySetName, attributeName, unitText)
             Dim identityAndValue As AttributeIdentity
 
             If valueType = ColumnType.[String] Then

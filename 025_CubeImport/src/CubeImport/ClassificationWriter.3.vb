@@ -109,13 +109,13 @@ Partial Friend Class ClassificationWriter
         ' nor written for them.
         If (fromObjectType = True) Then
 
-            TryGetTypeMappedItem(instance, mappedItem, checkMapping, hasMappedItem)
+            ProbeMappingSource(instance, mappedItem, checkMapping, hasMappedItem)
 
             If (hasMappedItem = False) Then
                 Return False
             End If
 
-        ElseIf (TryGetMappedItem(ifcModel, instance, mappedItem, checkMapping, hasMappedItem) = True) Then
+        ElseIf (CollectMappedItems(ifcModel, instance, mappedItem, checkMapping, hasMappedItem) = True) Then
 
             ' Only mapped items found here are stored in mappedItemCache, so later matches share
             ' the key without triangulating.

@@ -103,17 +103,17 @@ Namespace CubeImport
                         ' A mapped item without an operator aborts the whole product. It does not
                         ' just skip the item.
                         If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(6452), 6, target) = 0 Then
-                            ReportError(StringResources.StringResources.GetString(7150))
+                            Belritro.simplebim.Developer.Core.Application.ReportError(StringResources.StringResources.GetString(7150))
                             Return False
                         End If
 
                         classInfo = IfcEngine.engiGetInstanceClassInfo(target)
-                        className = CStr(ClassNameOf(classInfo))
+                        className = AnsiPointerToString(classInfo)
 
                         ' This operator class supplies three scales and three axes. The branch
                         ' below supplies one scale and two axes, leaving scale2, scale3 and axis3
                         ' at zero.
-                        If CompareStrings(className, StringResources.StringResources.GetString(6482), False) = 0 Then
+                        If String.Compare(className, StringResources.StringResources.GetString(6482), False) = 0 Then
                             IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6578), 9, scale1)
                             IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6592), 9, scale2)
                             IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6608), 9, scale3)
@@ -125,7 +125,7 @@ Namespace CubeImport
 
                             Dim axis1Direction As Long = 0
                             If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6676), 6, axis1Direction) <> 0 Then
-                                axis1 = CType(ReadDirectionRatios(axis1Direction, StringResources.StringResources.GetString(6690)), Double())
+                                axis1 = ReadVector3(axis1Direction, StringResources.StringResources.GetString(6690))
                             End If
 
                             Dim axis2Direction As Long = 0
@@ -138,7 +138,7 @@ Namespace CubeImport
                                 axis3 = ReadVector3(axis3Direction, StringResources.StringResources.GetString(6786))
                             End If
 
-                        ElseIf CompareStrings(className, StringResources.StringResources.GetString(6820), False) = 0 Then
+                        ElseIf String.Compare(className, StringResources.StringResources.GetString(6820), False) = 0 Then
                             IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6896), 9, scale1)
 
                             Dim localOriginPoint As Long = 0
@@ -181,7 +181,7 @@ Namespace CubeImport
 
                                 Dim mapAxisDirection As Long = 0
                                 If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7498), 6, mapAxisDirection) <> 0 Then
-                                    mapAxis = CType(ReadDirectionRatios(mapAxisDirection, StringResources.StringResources.GetString(7510)), Double())
+                                    mapAxis = ReadVector3(mapAxisDirection, StringResources.StringResources.GetString(7510))
                                 End If
 
                                 Dim mapRefDirectionDirection As Long = 0
@@ -322,7 +322,7 @@ Namespace CubeImport
             Next
 
             ' When the box fails the reference origin check, bounds are left unchanged.
-            If Not IsNearReferenceOriginSingle(db, CSng(minX), CSng(maxX), CSng(minY), CSng(maxY), CSng(minZ), CSng(maxZ)) Then
+            If Not IsNearReferenceOrigin(db, CSng(minX), CSng(maxX), CSng(minY), CSng(maxY), CSng(minZ), CSng(maxZ)) Then
                 Return False
             End If
 

@@ -158,7 +158,7 @@ Namespace CubeImport
             Dim featureColumn As ColumnBase = Nothing
 
             If o <> 0 Then
-                Dim attributeValue As String = DirectCast(UvMp92OZshnZMy5keku(o, StringResources.StringResources.pbQ0oQ6AI(8592), y), String)
+                Dim attributeValue As String = ReadNamedAttribute(o, StringResources.StringResources.pbQ0oQ6AI(8592), y)
                 If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(bk(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
                     If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8656), 2L, items) <> 0 Then
                         itemCount = IfcEngine.sdaiGetMemberCount(items)
@@ -258,7 +258,7 @@ Namespace CubeImport
             If Not geom.HasValue Then
                 Return False
             End If
-            featureColumn = CuqQKKOs9m9I2jZxW6n(x.Table.Columns, StringResources.StringResources.pbQ0oQ6AI(8936))
+            featureColumn = x.Table.Columns(StringResources.StringResources.pbQ0oQ6AI(8936))
             x.Cells.Add(featureColumn.Key, geom.Value.GetAsBinary(bm(z)))
             Return True
         End Function

@@ -258,17 +258,17 @@ Partial Friend Class ClassificationWriter
         ' Only the first non-empty list in this order is written: Boolean, Double, Integer,
         ' Logical, Measure, String. Values gathered in any other list are dropped.
         If booleanValues.Count > 0 Then
-            AddValueListCell(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, booleanValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, booleanValues)
         ElseIf doubleValues.Count > 0 Then
-            AddValueListCell(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, doubleValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, doubleValues)
         ElseIf integerValues.Count > 0 Then
-            AddValueListCell(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, integerValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, integerValues)
         ElseIf logicalValues.Count > 0 Then
-            AddValueListCell(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, logicalValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, logicalValues)
         ElseIf measureValues.Count > 0 Then
-            AddValueListCell(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, measureValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, measureValues)
         ElseIf stringValues.Count > 0 Then
-            AddValueListCell(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, stringValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, stringValues)
         End If
 
     End Sub

@@ -173,7 +173,7 @@ Namespace IfcDataImport
             Dim tableTypeDictionary As Dictionary(Of String, TableType) = GetTableTypeDictionary(TableType.Triangles)
 
             ' The table types are registered from the same dictionary that AddTables uses next.
-            ClassificationWriter.RegisterTableTypes2(tableTypeDictionary)
+            ClassificationWriter.RegisterTableTypes(tableTypeDictionary)
 
             Dim addedTables As Dictionary(Of String, Table) = _
              AddTables(_model, tableTypeDictionary)

@@ -133,18 +133,18 @@ Implements Belritro.simplebim.Developer.Core.Progress.IWithProgressReporting
             Exit Sub
         End If
 
-        ' The product of IndexCount and the import mode is a Long; CInt throws an
+        ' The product of MaxIndexCount and the import mode is a Long; CInt throws an
         ' OverflowException when it exceeds the Integer range.
-        Me.ResizeVertexBuffer(CInt(CubeImport.ClassificationWriter.IndexCount * Me._importMode))
+        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceVerticesSize(CInt(CubeImport.ClassificationWriter.MaxIndexCount * Me._importMode))
 
         ' Three normal components per index, e.g. 300 indices give 900 slots.
-        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceNormalsSize(CInt(CubeImport.ClassificationWriter.IndexCount * 3))
-        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesIntegerSize(CInt(CubeImport.ClassificationWriter.IndexCount))
+        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceNormalsSize(CInt(CubeImport.ClassificationWriter.MaxIndexCount * 3))
+        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesIntegerSize(CInt(CubeImport.ClassificationWriter.MaxIndexCount))
 
         ' Four slots per triangle of three indices, e.g. 300 indices give 400. The division yields
         ' a Double that CInt rounds, so 301 gives 401.
-        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesIntegerHelperSize(CInt(CubeImport.ClassificationWriter.IndexCount / 3 * 4))
-        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesUIntegerSize(CInt(CubeImport.ClassificationWriter.IndexCount))
+        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesIntegerHelperSize(CInt(CubeImport.ClassificationWriter.MaxIndexCount / 3 * 4))
+        DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceIndicesUIntegerSize(CInt(CubeImport.ClassificationWriter.MaxIndexCount))
         DataCube.ReferenceGeometry.SharedGeometryArrays.SetInstanceFacesIntegerSize(CInt(CubeImport.ClassificationWriter.FaceCount))
 
     End Sub

@@ -347,7 +347,6 @@ NextInstance: ' end instances while
             _model.AddNewReferenceGeometry3D(meterUnit, _generateReferenceGeometry)
         End Sub
 
-        Public Event ProgressInfoChanged As IWithProgressReporting.ProgressInfoChangedEventHandler Implements IWithProgressReporting.ProgressInfoChanged
 
         ''' <summary>
         ''' A new collection with two steps is built on every read of this property.

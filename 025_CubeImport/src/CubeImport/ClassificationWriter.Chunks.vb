@@ -54,9 +54,9 @@ Partial Friend Class ClassificationWriter
             Dim first As Boolean = True
             Dim index As Integer = range.FirstIndex
             While index < range.End
-                Dim pointX As Double = System.Math.Round(CDbl(Points(index)), RoundingDigits)
-                Dim pointY As Double = System.Math.Round(CDbl(Points(index + 1)), RoundingDigits)
-                Dim pointZ As Double = System.Math.Round(CDbl(Points(index + 2)), RoundingDigits)
+                Dim pointX As Double = System.Math.Round(CDbl(Points(index)), ClassificationWriter.RoundingDigits)
+                Dim pointY As Double = System.Math.Round(CDbl(Points(index + 1)), ClassificationWriter.RoundingDigits)
+                Dim pointZ As Double = System.Math.Round(CDbl(Points(index + 2)), ClassificationWriter.RoundingDigits)
                 If first Then
                     minX = pointX : minY = pointY : minZ = pointZ
                     maxX = pointX : maxY = pointY : maxZ = pointZ

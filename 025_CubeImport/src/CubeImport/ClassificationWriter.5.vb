@@ -63,7 +63,7 @@ Namespace CubeImport
                     itemCount = IfcEngine.sdaiGetMemberCount(items)
                     ' A fresh group is created for each representation that has items. Shapes from
                     ' an earlier representation are therefore not kept in the returned group.
-                    mappedItem = New SimilarMappedItem()
+                    mappedItem = New SimilarMappedItem(New List(Of Shape))
 
                     For itemIndex As Long = 0 To itemCount - 1
                         item = 0

@@ -368,7 +368,7 @@ Namespace IfcDataImport
         End Function
 
         Private Function GuidToKey(ByRef value As Guid) As String
-            Return CStr(ToIfcGuid(value))
+            Return CStr(Belritro.simplebim.Developer.Core.Libraries.IFC2x3.Functions.GetIfcGuid(value))
         End Function
 
     End Class

@@ -118,7 +118,7 @@ Namespace CubeImport
             Dim value As Object = Nothing
             ' unitText stays empty in this method, so the key used for the existence check and the
             ' lookup is built from the same inputs as the identity created below.
-            Dim columnKey As String = GetColumnKey(propertySetName, attributeName, unitText)
+            Dim columnKey As String = Identities.GetFlatPropertySingleValueIdentityKey(propertySetName, attributeName, unitText)
             Dim identityAndValue As AttributeIdentity
 
             If valueType = ColumnType.[String] Then
@@ -235,9 +235,9 @@ Namespace CubeImport
                 identityAndValue.IdentityKey2 = columnKey
                 identityAndValue.Value = value.ToString()
                 identityAndValue.Category = valueType.ToString()
-                identityAndValue.SetName = propertySetName
+                identityAndValue.IdentityKey1 = propertySetName
                 identityAndValue.TypeName = attributeName
-                identityAndValue.UnitText = unitText
+                identityAndValue.Detail = unitText
                 identityAndValue.Origin = StringResources.StringResources.GetString(16572)
             End If
 

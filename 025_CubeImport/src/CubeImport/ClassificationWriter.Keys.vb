@@ -16,11 +16,14 @@ Partial Friend Class ClassificationWriter
     End Structure
 
     ''' <summary>
-    ''' An attribute written to a row: its identity key, value text, category, type name and
-    ''' origin. Two entries with the same texts are equal, so a list holds each once.
+    ''' An attribute written to a row: its identity key, the set (group) it was read under,
+    ''' value text, category, detail (type path or unit text), type name and origin. Two entries
+    ''' with the same texts are equal, so a list holds each once.
     ''' </summary>
     Friend Structure AttributeIdentity
+        Friend IdentityKey1 As String
         Friend IdentityKey2 As String
+        Friend Detail As String
         Friend Value As String
         Friend Category As String
         Friend TypeName As String

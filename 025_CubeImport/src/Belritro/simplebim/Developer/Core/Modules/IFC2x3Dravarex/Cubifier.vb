@@ -149,7 +149,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
         Public ReadOnly Property Image As Bitmap Implements IFileCubifierModule.Image
             Get
-                Return My.Resources.iailogo_32
+                Return Global.My.Resources.iailogo_32
             End Get
         End Property
 
@@ -441,7 +441,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                 ' the empty ones set above.
                 Select Case importForm.GetFilterCriteria()
                     Case ObjectClassImportForm.FilterCriteria.Cancel
-                        Return New PrepareResult(OperationResult.Cancelled)
+                        Return New PrepareResult(OperationResult.Cancelled, Nothing)
                     Case ObjectClassImportForm.FilterCriteria.AllObjects
                         _importMode = StringResources.StringResources.GetString(2416)
                     Case ObjectClassImportForm.FilterCriteria.SelectedObjects
@@ -453,7 +453,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                 End Select
             End If
 
-            Return New PrepareResult(OperationResult.Success)
+            Return New PrepareResult(OperationResult.Success, Nothing)
         End Function
 
         Public Sub Cubify(model As Model) Implements IFileCubifierModule.Cubify
@@ -537,7 +537,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
         End Function
 
         Private Function OpenIFCModel() As Boolean
-            _schemaFileName = String.Concat(My.Application.Info.DirectoryPath, StringResources.StringResources.GetString(2470))
+            _schemaFileName = String.Concat(ModuleHost.Current.Info.DirectoryPath, StringResources.StringResources.GetString(2470))
             ' The schema file is looked for in the application's own directory. The engine returns
             ' 0 when it cannot open the model.
             _ifcModel = IfcEngine.sdaiOpenModelBNUnicode(1, GetNamePointer(_fileName), GetNamePointer(_schemaFileName))

@@ -8,7 +8,7 @@ Imports System.Runtime.CompilerServices
 ''' </summary>
 Public Class ContainmentInfo
     
-    Private _modelView As ModelView
+    Private _modelView As DataModelView.ModelView
     Private _mergingIsPossible As Boolean
     Private _originalSiteKey As RowKey
     Private _originalBuildingKey As RowKey

@@ -7,7 +7,7 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.DC
 
 Partial Public Class IncludeExcludeEngine
 
-    Private Property _modelView As ModelView
+    Private Property _modelView As DataModelView.ModelView
 
     ''' <summary>
     ''' Rebuilds per-table statuses and the container tables and root rows from the in-scope data,
@@ -200,7 +200,7 @@ Partial Public Class IncludeExcludeEngine
         End Get
     End Property
 
-    Public ReadOnly Property ModelView As ModelView
+    Public ReadOnly Property ModelView As DataModelView.ModelView
         Get
             Return _modelView
         End Get

@@ -70,7 +70,7 @@ Partial Public Class IncludeExcludeEngine
             If columns.Count Then
                 ' All columns are handled through the first column's model view and cube, so
                 ' they are expected to share one model view.
-                Dim mv As ModelView = columns.First.Table.ModelView
+                Dim mv As DataModelView.ModelView = columns.First.Table.ModelView
                 Dim c As Cube = mv.Cube
                 Dim ce As CommandEngine = CommandEngine.Create
                 Dim wasSuspendEvents = mv.IsSuspendedEvents
@@ -106,7 +106,7 @@ Partial Public Class IncludeExcludeEngine
         If items IsNot Nothing Then
             Dim columns = EnsureColumnViewCollection(items)
             If columns.Count Then
-                Dim mv As ModelView = columns.First.Table.ModelView
+                Dim mv As DataModelView.ModelView = columns.First.Table.ModelView
                 Dim c As Cube = mv.Cube
                 Dim ce As CommandEngine = CommandEngine.Create
                 Dim wasSuspendEvents = mv.IsSuspendedEvents

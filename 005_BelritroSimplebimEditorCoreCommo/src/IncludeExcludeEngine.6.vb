@@ -326,42 +326,42 @@ Partial Public Class IncludeExcludeEngine
         Load(Guid.Empty)
     End Sub
 
-    Private Sub _modelView_Disposed(ByVal sender As ModelView, ByVal e As EventArgs) Handles _modelView.Disposed
+    Private Sub _modelView_Disposed(ByVal sender As DataModelView.ModelView, ByVal e As EventArgs) Handles _modelView.Disposed
         ' The engine is released for this view when the view is disposed.
         Me.ReleaseEngine(Me._modelView)
     End Sub
 
-    Private Sub _modelView_ModelViewChanged(ByVal source As ModelView, ByVal e As ModelViewChangeEventArgs) Handles _modelView.ModelViewChanged
+    Private Sub _modelView_ModelViewChanged(ByVal source As DataModelView.ModelView, ByVal e As ModelViewChangeEventArgs) Handles _modelView.ModelViewChanged
         ' This event carries a list of change events. The other handlers pass their event
         ' arguments straight to HandleModelViewChanged.
         Me.HandleModelViewChanged(e.ModelViewChangeEvents)
     End Sub
 
-    Private Sub _modelView_RowClassificationAdded(ByVal source As ModelView, ByVal e As RowViewClassificationEventArgs) Handles _modelView.RowClassificationAdded
+    Private Sub _modelView_RowClassificationAdded(ByVal source As DataModelView.ModelView, ByVal e As RowViewClassificationEventArgs) Handles _modelView.RowClassificationAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnClassificationAdded(ByVal source As ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationAdded
+    Private Sub _modelView_ColumnClassificationAdded(ByVal source As DataModelView.ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnClassificationRemoved(ByVal source As ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationRemoved
+    Private Sub _modelView_ColumnClassificationRemoved(ByVal source As DataModelView.ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationRemoved
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnViewAdded(ByVal sender As ModelView, ByVal e As ColumnViewAddedEventArgs) Handles _modelView.ColumnViewAdded
+    Private Sub _modelView_ColumnViewAdded(ByVal sender As DataModelView.ModelView, ByVal e As ColumnViewAddedEventArgs) Handles _modelView.ColumnViewAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnViewRemoved(ByVal sender As ModelView, ByVal e As ColumnViewRemovedEventArgs) Handles _modelView.ColumnViewRemoved
+    Private Sub _modelView_ColumnViewRemoved(ByVal sender As DataModelView.ModelView, ByVal e As ColumnViewRemovedEventArgs) Handles _modelView.ColumnViewRemoved
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewAdded(ByVal sender As ModelView, ByVal e As RowViewAddedEventArgs) Handles _modelView.RowViewAdded
+    Private Sub _modelView_RowViewAdded(ByVal sender As DataModelView.ModelView, ByVal e As RowViewAddedEventArgs) Handles _modelView.RowViewAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewRemoved(ByVal sender As ModelView, ByVal e As RowViewRemovedEventArgs) Handles _modelView.RowViewRemoved
+    Private Sub _modelView_RowViewRemoved(ByVal sender As DataModelView.ModelView, ByVal e As RowViewRemovedEventArgs) Handles _modelView.RowViewRemoved
         Me.HandleModelViewChanged(e)
     End Sub
 

@@ -6,79 +6,79 @@ Partial Public Class IncludeExcludeEngine
 
 #Region "Model View Changed Handling"
 
-    Private Sub _modelView_CellValueChanged(sender As ModelView, e As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.CellValueChangeEventArgs)
+    Private Sub _modelView_CellValueChanged(sender As DataModelView.ModelView, e As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.CellValueChangeEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupNameChanged(sender As ModelView, e As RowViewGroupNameChangedEventArgs)
+    Private Sub _modelView_RowViewGroupNameChanged(sender As DataModelView.ModelView, e As RowViewGroupNameChangedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupClassificationChanged(sender As ModelView, e As RowViewGroupClassificationChangedEventArgs)
+    Private Sub _modelView_RowViewGroupClassificationChanged(sender As DataModelView.ModelView, e As RowViewGroupClassificationChangedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupFilteredInCleared(sender As ModelView, e As RowViewGroupFilteredInClearedEventArgs)
+    Private Sub _modelView_RowViewGroupFilteredInCleared(sender As DataModelView.ModelView, e As RowViewGroupFilteredInClearedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowClassificationRemoved(source As ModelView, e As RowViewClassificationEventArgs)
+    Private Sub _modelView_RowClassificationRemoved(source As DataModelView.ModelView, e As RowViewClassificationEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewAppearance3DOverrideChanged(sender As ModelView, e As RowViewAppearance3DOverrideEventArgs)
+    Private Sub _modelView_RowViewAppearance3DOverrideChanged(sender As DataModelView.ModelView, e As RowViewAppearance3DOverrideEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewAppearance2DOverrideChanged(sender As ModelView, e As RowViewAppearance2DOverrideEventArgs)
+    Private Sub _modelView_RowViewAppearance2DOverrideChanged(sender As DataModelView.ModelView, e As RowViewAppearance2DOverrideEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupRowsChanged(sender As ModelView, e As RowViewGroupRowsChangedEventArgs)
+    Private Sub _modelView_RowViewGroupRowsChanged(sender As DataModelView.ModelView, e As RowViewGroupRowsChangedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupsCleared(sender As ModelView, e As RowViewGroupsClearedEventArgs)
+    Private Sub _modelView_RowViewGroupsCleared(sender As DataModelView.ModelView, e As RowViewGroupsClearedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_TableClassificationAdded(source As ModelView, e As TableViewClassificationEventArgs)
+    Private Sub _modelView_TableClassificationAdded(source As DataModelView.ModelView, e As TableViewClassificationEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_TableClassificationRemoved(source As ModelView, e As TableViewClassificationEventArgs)
+    Private Sub _modelView_TableClassificationRemoved(source As DataModelView.ModelView, e As TableViewClassificationEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_TableViewAdded(source As ModelView, e As TableViewAddedEventArgs)
+    Private Sub _modelView_TableViewAdded(source As DataModelView.ModelView, e As TableViewAddedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_TableViewRemoved(source As ModelView, e As TableViewRemovedEventArgs)
+    Private Sub _modelView_TableViewRemoved(source As DataModelView.ModelView, e As TableViewRemovedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnViewConverted(sender As ModelView, e As ColumnViewConvertedEventArgs)
+    Private Sub _modelView_ColumnViewConverted(sender As DataModelView.ModelView, e As ColumnViewConvertedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupPropertyValueChanged(sender As ModelView, e As RowViewGroupPropertyValueChangeEventArgs)
+    Private Sub _modelView_RowViewGroupPropertyValueChanged(sender As DataModelView.ModelView, e As RowViewGroupPropertyValueChangeEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupRuleChanged(sender As ModelView, e As RowViewGroupRuleChangedEventArgs)
+    Private Sub _modelView_RowViewGroupRuleChanged(sender As DataModelView.ModelView, e As RowViewGroupRuleChangedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ReferenceGeometryChanged(source As ModelView, e As EventArgs)
+    Private Sub _modelView_ReferenceGeometryChanged(source As DataModelView.ModelView, e As EventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewGroupCollectRowsFromChildGroupsChanged(sender As ModelView, e As RowViewGroupCollectRowsFromChildGroupsChangedEventArgs)
+    Private Sub _modelView_RowViewGroupCollectRowsFromChildGroupsChanged(sender As DataModelView.ModelView, e As RowViewGroupCollectRowsFromChildGroupsChangedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_TableDefaultColumnChanged(source As ModelView, e As TableViewDefaultColumnChangedEventArgs)
+    Private Sub _modelView_TableDefaultColumnChanged(source As DataModelView.ModelView, e As TableViewDefaultColumnChangedEventArgs)
         HandleModelViewChanged(e)
     End Sub
 

@@ -16,7 +16,7 @@ Partial Public Class IncludeExcludeEngine
     Private Shared _includedContainerClassificationShared As SemanticClassification
     Private Shared _excludedContainerClassificationShared As SemanticClassification
     Private Shared _isOff As Boolean
-    Private WithEvents _modelView As ModelView
+    Private WithEvents _modelView As DataModelView.ModelView
     Private _includedClassificationKey As ClassificationKey
     Private _excludedClassificationKey As ClassificationKey
     Private _notDecidedYetClassificationKey As ClassificationKey
@@ -51,7 +51,7 @@ Partial Public Class IncludeExcludeEngine
     ''' <summary>
     ''' Returns the engine for this view, creating the dictionary and the engine on first use.
     ''' </summary>
-    Public Shared Function CreateEngine(modelView As ModelView) As IncludeExcludeEngine
+    Public Shared Function CreateEngine(modelView As DataModelView.ModelView) As IncludeExcludeEngine
         If IsNothing(_modelViews) Then
             _modelViews = New Dictionary(Of Guid, IncludeExcludeEngine)
         End If
@@ -62,7 +62,7 @@ Partial Public Class IncludeExcludeEngine
         ' once per InstanceGuid.
         Return _modelViews(modelView.InstanceGuid)
     End Function
-    Public Shared Function ReleaseEngine(modelView As ModelView) As Boolean
+    Public Shared Function ReleaseEngine(modelView As DataModelView.ModelView) As Boolean
         Dim engine As IncludeExcludeEngine = Nothing
         ' Both ReleaseEngine and PurgeEngines expect CreateEngine to have run at least once,
         ' since only CreateEngine creates _modelViews. Returns False when no engine is

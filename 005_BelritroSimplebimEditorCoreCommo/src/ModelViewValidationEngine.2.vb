@@ -131,7 +131,7 @@ Partial Public Class ModelViewValidationEngine
     ''' Gets or sets the ModelView currently validated.
     ''' </summary>
     ''' <remarks></remarks>
-    Private WithEvents _modelView As ModelView
+    Private WithEvents _modelView As DataModelView.ModelView
 
     ''' <summary>
     ''' Gets or sets the enginge used to determine
@@ -213,7 +213,7 @@ Partial Public Class ModelViewValidationEngine
     ''' </summary>
     ''' <value></value>
     ''' <remarks></remarks>
-    Public ReadOnly Property ModelView As ModelView
+    Public ReadOnly Property ModelView As DataModelView.ModelView
         Get
             Return _modelView
         End Get
@@ -494,7 +494,7 @@ Partial Public Class ModelViewValidationEngine
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub _modelView_Disposed(ByVal sender As ModelView, ByVal e As EventArgs) Handles _modelView.Disposed
+    Private Sub _modelView_Disposed(ByVal sender As DataModelView.ModelView, ByVal e As EventArgs) Handles _modelView.Disposed
         ' ReleaseEngine must run before SetDisposed. SetDisposed sets _modelView to Nothing,
         ' and ReleaseEngine reads InstanceGuid from its argument, so the reverse order would
         ' pass Nothing and throw. ReleaseEngine already disposes this engine, so the following
@@ -513,7 +513,7 @@ Partial Public Class ModelViewValidationEngine
     ''' <param name="modelView">A model view to be validated.</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function CreateEngine(ByVal modelView As ModelView) As ModelViewValidationEngine
+    Public Shared Function CreateEngine(ByVal modelView As DataModelView.ModelView) As ModelViewValidationEngine
         ' The registry is created lazily. ReleaseEngine and PurgeEngines use _modelViews
         ' without this check, so they need CreateEngine to have run at least once.
         If _modelViews Is Nothing Then
@@ -534,7 +534,7 @@ Partial Public Class ModelViewValidationEngine
     ''' <returns>Returns a value indicating, whether engine expexting the ModelView was found
     ''' and can be released from memory.</returns>
     ''' <remarks></remarks>
-    Public Shared Function ReleaseEngine(ByVal modelView As ModelView) As Boolean
+    Public Shared Function ReleaseEngine(ByVal modelView As DataModelView.ModelView) As Boolean
         Dim _engine As ModelViewValidationEngine = Nothing
         '-----------------------------------------------
         If _modelViews.TryGetValue(modelView.InstanceGuid, _engine) Then

@@ -20,7 +20,7 @@ Public Class GroupValidationResult
     Private _hasRequiredProperties As Boolean
     Private _disposed As Boolean
 
-    Friend ReadOnly Property ModelView As ModelView
+    Friend ReadOnly Property ModelView As DataModelView.ModelView
         Get
             Return _parent.ModelView
         End Get

@@ -53,7 +53,7 @@ Partial Public Class StringValuesValidator
     ''' Uses the same in-scope, grouped-string filter as GetInstance. It then reports whether an
     ''' allowed or not-allowed values row exists for the column at the table or default target.
     ''' </summary>
-    Public Shared Function GetHasValidation(tableKey As Identification.TableKey, columnKey As Identification.ColumnKey, modelView As ModelView) As Boolean
+    Public Shared Function GetHasValidation(tableKey As Identification.TableKey, columnKey As Identification.ColumnKey, modelView As DataModelView.ModelView) As Boolean
         Dim column As ColumnView = Nothing
         Dim tableView As TableView = Nothing
         If modelView.InScopeTables.TryGetTable(tableKey, tableView) Then

@@ -152,7 +152,7 @@ Public Class Tools
     ''' Reads the grid and objects-without-geometry export options from the settings and passes them
     ''' on.
     ''' </summary>
-    Public Shared Sub SetExportRows(modelView As ModelView)
+    Public Shared Sub SetExportRows(modelView As DataModelView.ModelView)
         Dim writeGrids As Boolean = False
         Dim writeObjectsWithoutGeometry As Boolean = False
         If Settings.IncludedIfcExportOptions.Contains(Settings.ExportIfcBuildingGrids) Then
@@ -168,7 +168,7 @@ Public Class Tools
     ''' Marks every in-scope table by the include/exclude rules with no class requirement, then
     ''' rebuilds group properties.
     ''' </summary>
-    Public Shared Sub SetExportRows(modelView As ModelView, writeGrids As Boolean, writeObjectsWithoutGeometry As Boolean)
+    Public Shared Sub SetExportRows(modelView As DataModelView.ModelView, writeGrids As Boolean, writeObjectsWithoutGeometry As Boolean)
         Dim spatialStructureElementClassificationKey As String = IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
         Dim spaceTable As TableView = modelView.InScopeTables(IFC4.Tables.IfcSpace)
         Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
@@ -199,7 +199,7 @@ Public Class Tools
     ''' reference geometry. Project, site, building and storey tables are then re-marked without the
     ''' classification requirement, so they stay marked whatever their class. Always returns True.
     ''' </summary>
-    Public Shared Function SetExportForClassification(modelView As ModelView, classification As ClassificationBase) As Boolean
+    Public Shared Function SetExportForClassification(modelView As DataModelView.ModelView, classification As ClassificationBase) As Boolean
         RemoveAllExportTables(modelView)
         For Each tableView As TableView In modelView.InScopeTables
             If Not tableView.ModelTable.HasReferenceGeometry Then
@@ -217,7 +217,7 @@ Public Class Tools
     ''' cell in the column with columnIdentity matches value; value Nothing selects rows with an
     ''' empty cell. Always returns True.
     ''' </summary>
-    Public Shared Function SetExportForPropertyValue(modelView As ModelView, columnIdentity As IdentityBase, value As CellValueBase) As Boolean
+    Public Shared Function SetExportForPropertyValue(modelView As DataModelView.ModelView, columnIdentity As IdentityBase, value As CellValueBase) As Boolean
         Dim includeExcludeEngine As IncludeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
         Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
@@ -239,7 +239,7 @@ Public Class Tools
     ''' Returns False without changing anything when the table itself is excluded. Otherwise marks
     ''' its rows, held to requiredRowClassification when that is not Nothing.
     ''' </summary>
-    Public Shared Function SetExportForObjectClass(modelView As ModelView, tableView As TableView, requiredRowClassification As ClassificationBase) As Boolean
+    Public Shared Function SetExportForObjectClass(modelView As DataModelView.ModelView, tableView As TableView, requiredRowClassification As ClassificationBase) As Boolean
         Dim includeExcludeEngine As IncludeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         If Not includeExcludeEngine.IsTableViewIncluded(tableView) Then
             Return False
@@ -282,7 +282,7 @@ Public Class Tools
     ''' Re-marks the project, site, building and storey tables with no class requirement. An engine
     ''' of Nothing is replaced by one created from modelView.
     ''' </summary>
-    Public Shared Sub SetExportForSpatialContainers(modelView As ModelView, includeExcludeEngine As IncludeExcludeEngine)
+    Public Shared Sub SetExportForSpatialContainers(modelView As DataModelView.ModelView, includeExcludeEngine As IncludeExcludeEngine)
         Dim projectTable As TableView
         Dim siteTable As TableView
         Dim buildingTable As TableView
@@ -391,7 +391,7 @@ Public Class Tools
     ''' on spatial-structure rows stay. Events are suspended meanwhile unless the caller already
     ''' suspended them.
     ''' </summary>
-    Public Shared Sub RemoveAllExportTables(modelview As ModelView)
+    Public Shared Sub RemoveAllExportTables(modelview As DataModelView.ModelView)
         Dim classification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelview.Model)
         Dim wasSuspendedEvents As Boolean = modelview.IsSuspendedEvents
         If Not wasSuspendedEvents Then
@@ -408,7 +408,7 @@ Public Class Tools
         End If
     End Sub
 
-    Public Shared Function SetExportRowsForBuildingStorey(modelView As ModelView, buildingStoreyRowView As RowView) As Boolean
+    Public Shared Function SetExportRowsForBuildingStorey(modelView As DataModelView.ModelView, buildingStoreyRowView As RowView) As Boolean
         Dim writeGrids As Boolean = False
         Dim writeObjectsWithoutGeometry As Boolean = False
         If Settings.IncludedIfcExportOptions.Contains(Settings.ExportIfcBuildingGrids) Then
@@ -425,7 +425,7 @@ Public Class Tools
     ''' IfcRelDecomposes_RelatingObject and IfcRelAggregates_RelatingObject, and grid rows when
     ''' writeGrids is set. Returns False when the storey is excluded or has no decomposed rows.
     ''' </summary>
-    Public Shared Function SetExportRowsForBuildingStorey(modelView As ModelView, writeGrids As Boolean, writeObjectsWithoutGeometry As Boolean, buildingStoreyRowView As RowView) As Boolean
+    Public Shared Function SetExportRowsForBuildingStorey(modelView As DataModelView.ModelView, writeGrids As Boolean, writeObjectsWithoutGeometry As Boolean, buildingStoreyRowView As RowView) As Boolean
         Dim isSuspendedEvents As Boolean
         Dim containsRows As RowCollection = Nothing
         Dim containedByRows As RowCollection = Nothing
@@ -551,7 +551,7 @@ Public Class Tools
     ''' A group with no filtered-in rows gets all of them. Otherwise a property is kept only if its
     ''' column is not in scope, is included, or carries the Express mandatory classification.
     ''' </summary>
-    Public Shared Sub SetIncludedGroupProperties(modelView As ModelView, includeExcludeEngine As IncludeExcludeEngine)
+    Public Shared Sub SetIncludedGroupProperties(modelView As DataModelView.ModelView, includeExcludeEngine As IncludeExcludeEngine)
         Dim mandatoryClassification As ClassificationBase = DC.Classifications.GetExpressMandatoryClassification(modelView.Cube)
         Dim columnViewInScope As ColumnView = Nothing
         Dim scopeColumViewDictionary As Dictionary(Of TableKey, Dictionary(Of IdentityKey, ColumnView))
@@ -639,7 +639,7 @@ Public Class Tools
     ''' True as soon as one fill of any opening of the row is in scope and included. The fills
     ''' column is taken from the model's IfcOpeningElement table.
     ''' </summary>
-    Private Shared Function HasIncludedFills(modelView As ModelView, includeExcludeEngine As IncludeExcludeEngine, rowView As RowView) As Boolean
+    Private Shared Function HasIncludedFills(modelView As DataModelView.ModelView, includeExcludeEngine As IncludeExcludeEngine, rowView As RowView) As Boolean
 
         Dim openingsRows As RowCollection = Nothing
         Dim fillsRows As RowCollection = Nothing

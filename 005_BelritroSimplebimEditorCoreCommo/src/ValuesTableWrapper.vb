@@ -41,7 +41,7 @@ Public Class ValuesTableWrapper
     ''' <param name="allowEmptyValues">If connections having empty/null values are also allowed or forbidden by the row.</param>
     ''' <param name="items">Collection of connections / ignored.</param>
     ''' <param name="modelView">ModelView, if table/property is missing, determine restriction source (ModelView / Model). When null, restriction source is always Model.</param>
-    Public Sub SetRow(tableKey As String, columnKey As String, type As ValuesType, stringOperator As StringOperator, caseSensitive As Boolean, allowEmptyValues As Boolean, items As IEnumerable(Of String), modelView As ModelView)
+    Public Sub SetRow(tableKey As String, columnKey As String, type As ValuesType, stringOperator As StringOperator, caseSensitive As Boolean, allowEmptyValues As Boolean, items As IEnumerable(Of String), modelView As DataModelView.ModelView)
         ' The wrapper is not kept, so the constructor's work on this table is the whole effect
         ' of SetRow.
         Dim rowWrapper As New ValuesRowWrapper(Me, tableKey, columnKey, type, stringOperator, caseSensitive, allowEmptyValues, items, modelView)
@@ -56,7 +56,7 @@ Public Class ValuesTableWrapper
     ''' <param name="caseSensitive">If string comparing is case sensitive or not.</param>
     ''' <param name="allowEmptyValues">If connections having empty/null values are also allowed or forbidden by the row.</param>     
     ''' <param name="modelView">ModelView, if table/property is missing, determine restriction source (ModelView / Model). When null, restriction source is always Model.</param>
-    Public Sub SetRow(tableKey As String, columnKey As String, type As ValuesType, caseSensitive As Boolean, allowEmptyValues As Boolean, modelView As ModelView)
+    Public Sub SetRow(tableKey As String, columnKey As String, type As ValuesType, caseSensitive As Boolean, allowEmptyValues As Boolean, modelView As DataModelView.ModelView)
         ' The shorter overload gives no string operator and no items.
         Dim rowWrapper As New ValuesRowWrapper(Me, tableKey, columnKey, type, caseSensitive, allowEmptyValues, modelView)
     End Sub
@@ -68,7 +68,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Get existing row with given keys, type and target. If row is not present in table, try create it and get.
     ''' </summary>
-    Public Function [GetOrCreateRow](tableKey As String, columnKey As String, type As ValuesType, modelView As ModelView) As ValuesRowWrapper
+    Public Function [GetOrCreateRow](tableKey As String, columnKey As String, type As ValuesType, modelView As DataModelView.ModelView) As ValuesRowWrapper
         ' Creates a wrapper with no string operator, case-sensitive comparison, empty values
         ' not allowed and no items. Whether an existing row keeps its settings is decided in
         ' ValuesRowWrapper.
@@ -78,7 +78,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Find existing row with given keys, type and target.
     ''' </summary>
-    Public Function TryFindRow(tableKey As String, columnKey As String, type As ValuesType, target As ValidationTarget, modelView As ModelView, ByRef row As Row) As Boolean
+    Public Function TryFindRow(tableKey As String, columnKey As String, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView, ByRef row As Row) As Boolean
 
         Dim foundRow = ValuesRowWrapper.FindExistingRow(Me, tableKey, columnKey, type, target, modelView)
 
@@ -96,7 +96,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Try find row by tableKey(s) from column identity and given column key and validation target.
     ''' </summary>
-    Public Function TryFindRow(column As ColumnBase, type As ValuesType, target As ValidationTarget, modelView As ModelView, ByRef row As Row) As Boolean
+    Public Function TryFindRow(column As ColumnBase, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView, ByRef row As Row) As Boolean
 
         Dim columnTable As Table = column.Table
 
@@ -122,7 +122,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Try find row by tableKey(s) from column identity and given column key and validation target.
     ''' </summary>
-    Public Function HasExistingRowWrapper(column As ColumnBase, type As ValuesType, target As ValidationTarget, modelView As ModelView) As Boolean
+    Public Function HasExistingRowWrapper(column As ColumnBase, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView) As Boolean
 
         ' The row is only an out slot for TryFindRow; its value is discarded.
         Dim row As Row = Nothing
@@ -134,7 +134,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Find existing row with given keys, type and target. 
     ''' </summary>
-    Public Function TryGetExistingRowWrapper(column As ColumnBase, type As ValuesType, target As ValidationTarget, modelView As ModelView, ByRef rowWrapper As ValuesRowWrapper) As Boolean
+    Public Function TryGetExistingRowWrapper(column As ColumnBase, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView, ByRef rowWrapper As ValuesRowWrapper) As Boolean
 
         Dim row As Row = Nothing
 
@@ -216,7 +216,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Set task row having property defined by given RowGroupCategory and key to given property value. When RowGroup is not present in modelView, set this option as true.
     ''' </summary>
-    Public Sub SetRow(groupCategory As RowGroupCategory, columnKey As String, target As ValidationTarget, modelView As ModelView)
+    Public Sub SetRow(groupCategory As RowGroupCategory, columnKey As String, target As ValidationTarget, modelView As DataModelView.ModelView)
         ' No ValuesType is passed here, so the row's type is set by the category overload of
         ' the constructor.
         Dim rowWrapper As New ValuesRowWrapper(Me, groupCategory, columnKey, target, modelView)
@@ -302,7 +302,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Try find row having property defined by given group category and given propertyIdentityKey.
     ''' </summary>
-    Public Function TryFindRow(groupCategory As RowGroupCategory, propertyIdentityKey As String, type As ValuesType, target As ValidationTarget, modelView As ModelView, ByRef row As Row) As Boolean
+    Public Function TryFindRow(groupCategory As RowGroupCategory, propertyIdentityKey As String, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView, ByRef row As Row) As Boolean
 
         ' No RowViewGroup is involved; the row is matched by category and key, with modelView
         ' passed to the lookup.
@@ -357,7 +357,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Try find row having property defined by given group category and given propertyIdentityKey.
     ''' </summary>
-    Public Function HasExistingRowWrapper(groupCategory As RowGroupCategory, propertyIdentityKey As String, type As ValuesType, target As ValidationTarget, modelView As ModelView) As Boolean
+    Public Function HasExistingRowWrapper(groupCategory As RowGroupCategory, propertyIdentityKey As String, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView) As Boolean
 
         ' The row is only an out slot; only the Boolean result is returned.
         Dim row As Row = Nothing
@@ -369,7 +369,7 @@ Public Class ValuesTableWrapper
     ''' <summary>
     ''' Find existing row having property defined by given group category and given propertyIdentityKey.
     ''' </summary>
-    Public Function TryGetExistingRowWrapper(groupCategory As RowGroupCategory, propertyIdentityKey As String, type As ValuesType, target As ValidationTarget, modelView As ModelView, ByRef rowWrapper As ValuesRowWrapper) As Boolean
+    Public Function TryGetExistingRowWrapper(groupCategory As RowGroupCategory, propertyIdentityKey As String, type As ValuesType, target As ValidationTarget, modelView As DataModelView.ModelView, ByRef rowWrapper As ValuesRowWrapper) As Boolean
 
         Dim row As Row = Nothing
 

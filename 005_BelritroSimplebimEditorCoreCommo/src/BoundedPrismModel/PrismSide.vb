@@ -114,7 +114,7 @@ Namespace BoundedPrismModel
         ''' <summary>
         ''' Same as the two-argument overload with useOpenings False.
         ''' </summary>
-        Public Sub CreateVirtualSideSurfacesWithClipper(modelView As ModelView)
+        Public Sub CreateVirtualSideSurfacesWithClipper(modelView As DataModelView.ModelView)
 
             Me.CreateVirtualSideSurfacesWithClipper(modelView, False)
 
@@ -125,7 +125,7 @@ Namespace BoundedPrismModel
         ''' whose BoundingElement has no row. The side face minus the union of the surface faces
         ''' gives the gaps.
         ''' </summary>
-        Public Sub CreateVirtualSideSurfacesWithClipper(modelView As ModelView, useOpenings As Boolean)
+        Public Sub CreateVirtualSideSurfacesWithClipper(modelView As DataModelView.ModelView, useOpenings As Boolean)
 
             Dim faces As List(Of Face) = Nothing
             Dim clippedFaces As List(Of Face)
@@ -166,14 +166,14 @@ Namespace BoundedPrismModel
         ''' Calls the full overload with no precomputed direction, checkInnerSurface True and
         ''' useOpenings False.
         ''' </summary>
-        Public Function TryAddSurface(modelView As ModelView, owlModel As Int64, buildingElement As Row, containedObjects As RowCollection, hasNormals As Boolean, tolerance As Double, curtainWallItemTolerance As Double, offsetForOpenings As Double) As Boolean
+        Public Function TryAddSurface(modelView As DataModelView.ModelView, owlModel As Int64, buildingElement As Row, containedObjects As RowCollection, hasNormals As Boolean, tolerance As Double, curtainWallItemTolerance As Double, offsetForOpenings As Double) As Boolean
             Return Me.TryAddSurface(modelView, owlModel, buildingElement, Nothing, containedObjects, hasNormals, True, tolerance, curtainWallItemTolerance, offsetForOpenings)
         End Function
 
         ''' <summary>
         ''' Calls the full overload with useOpenings False.
         ''' </summary>
-        Public Function TryAddSurface(modelView As ModelView, owlModel As Int64, buildingElement As Row, buildingElementLargestFaceDirection As Vector3, containedObjects As RowCollection, hasNormals As Boolean, checkInnerSurface As Boolean, tolerance As Double, curtainWallItemTolerance As Double, offsetForOpenings As Double) As Boolean
+        Public Function TryAddSurface(modelView As DataModelView.ModelView, owlModel As Int64, buildingElement As Row, buildingElementLargestFaceDirection As Vector3, containedObjects As RowCollection, hasNormals As Boolean, checkInnerSurface As Boolean, tolerance As Double, curtainWallItemTolerance As Double, offsetForOpenings As Double) As Boolean
             Return Me.TryAddSurface(modelView, owlModel, buildingElement, buildingElementLargestFaceDirection, containedObjects, hasNormals, checkInnerSurface, tolerance, curtainWallItemTolerance, offsetForOpenings, False)
         End Function
 
@@ -186,7 +186,7 @@ Namespace BoundedPrismModel
         ''' Return comes before any geometry instance is created. Every instance created later is
         ''' queued in instancesToRemove and removed before the final Return.
         ''' </summary>
-        Public Function TryAddSurface(modelView As ModelView, owlModel As Int64, buildingElement As Row, buildingElementLargestFaceDirection As Vector3, containedObjects As RowCollection, hasNormals As Boolean, checkInnerSurface As Boolean, tolerance As Double, curtainWallItemTolerance As Double, offsetForOpenings As Double, useOpenings As Boolean) As Boolean
+        Public Function TryAddSurface(modelView As DataModelView.ModelView, owlModel As Int64, buildingElement As Row, buildingElementLargestFaceDirection As Vector3, containedObjects As RowCollection, hasNormals As Boolean, checkInnerSurface As Boolean, tolerance As Double, curtainWallItemTolerance As Double, offsetForOpenings As Double, useOpenings As Boolean) As Boolean
 
             Dim helper As ActorHelper
             Dim actors As List(Of Actor3D)
@@ -577,7 +577,7 @@ Namespace BoundedPrismModel
         ''' therefore follow the outline of the existing surfaces within the side, not the gaps
         ''' between them.
         ''' </summary>
-        Public Sub CreateVirtualSideSurfaces(modelView As ModelView)
+        Public Sub CreateVirtualSideSurfaces(modelView As DataModelView.ModelView)
 
             Dim faces As List(Of Face), clippedFaces As List(Of Face)
 
@@ -767,7 +767,7 @@ Namespace BoundedPrismModel
         ''' Extrudes the whole side face, holes included, and places it with _actorMatrix. actor is
         ''' set only on success; otherwise it keeps the caller's value.
         ''' </summary>
-        Friend Sub CreateGeometryForSideOnly(modelView As ModelView, owlModel As Int64, spaceRow As Row, extrusion As Double, decimals As Integer, ByRef actor As Actor3D)
+        Friend Sub CreateGeometryForSideOnly(modelView As DataModelView.ModelView, owlModel As Int64, spaceRow As Row, extrusion As Double, decimals As Integer, ByRef actor As Actor3D)
 
             Dim currentModel As Model = modelView.Model
             Dim openingOuterBoundaries As Double() = Nothing
@@ -792,7 +792,7 @@ Namespace BoundedPrismModel
         ''' surfaces, the side face's outer boundary is extruded without holes. actor is set only on
         ''' success.
         ''' </summary>
-        Friend Sub CreateGeometryForSideBasedOnSideSurfaces(modelView As ModelView, owlModel As Int64, spaceRow As Row, extrusion As Double, decimals As Integer, ByRef actor As Actor3D)
+        Friend Sub CreateGeometryForSideBasedOnSideSurfaces(modelView As DataModelView.ModelView, owlModel As Int64, spaceRow As Row, extrusion As Double, decimals As Integer, ByRef actor As Actor3D)
 
             Dim currentModel As Model
             Dim openingOuterBoundaries As Double()
@@ -883,7 +883,7 @@ Namespace BoundedPrismModel
         ''' flag and only the first clipped face is extruded. Once geometry exists, all surface
         ''' faces are added together as one more virtual surface.
         ''' </summary>
-        Friend Sub CreateGeometryForVirtualSideSurfaces(modelView As ModelView, owlModel As Int64, spaceRow As Row, extrusion As Double, decimals As Integer, ByRef actor As Actor3D)
+        Friend Sub CreateGeometryForVirtualSideSurfaces(modelView As DataModelView.ModelView, owlModel As Int64, spaceRow As Row, extrusion As Double, decimals As Integer, ByRef actor As Actor3D)
 
             Dim currentModel As Model
             Dim openingOuterBoundaries As Double()

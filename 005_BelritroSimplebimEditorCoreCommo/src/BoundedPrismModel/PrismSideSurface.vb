@@ -109,7 +109,7 @@ Namespace BoundedPrismModel
         ''' passed in. Holes come from the first face's inner boundaries. When createOpenings is
         ''' False, both hole arrays go in as Nothing.
         ''' </summary>
-        Public Sub CreateGeometry(modelview As ModelView, owlModel As Long, extrusion As Double, decimals As Integer, createOpenings As Boolean, actorMatrix As Matrix4, ByRef actor As Actor3D)
+        Public Sub CreateGeometry(modelview As DataModelView.ModelView, owlModel As Long, extrusion As Double, decimals As Integer, createOpenings As Boolean, actorMatrix As Matrix4, ByRef actor As Actor3D)
 
             Dim model = modelview.Model
 

@@ -56,7 +56,7 @@ Namespace TableWrapper
         ''' ModelView containing also this column.
         ''' </summary>
         ''' <remarks></remarks>
-        Private _modelView As ModelView
+        Private _modelView As DataModelView.ModelView
 
         ''' <summary>
         ''' These names replace the default captions only for the GroupName and GroupRowCount
@@ -110,7 +110,7 @@ Namespace TableWrapper
         ''' </summary>
         ''' <value></value>
         ''' <remarks></remarks>
-        Public ReadOnly Property ModelView As ModelView
+        Public ReadOnly Property ModelView As DataModelView.ModelView
             Get
                 CheckDisposed()
                 Return _modelView

@@ -83,7 +83,7 @@ Namespace TableWrapper
             End Get
         End Property
 
-        Public ReadOnly Property ModelView As ModelView
+        Public ReadOnly Property ModelView As DataModelView.ModelView
             Get
                 CheckDisposed()
                 If HasTableRow Then

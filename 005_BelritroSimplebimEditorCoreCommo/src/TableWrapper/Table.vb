@@ -11,7 +11,7 @@ Namespace TableWrapper
 <DebuggerDisplay("{DebuggerDisplayValue}")>
 Public Class Table
     Implements IDisposable
-    Private _modelView As ModelView
+    Private _modelView As DataModelView.ModelView
     ''' <summary>
     ''' Declared WithEvents so that each assignment detaches the handler from the previous engine
     ''' and attaches _validationEngine_ModelViewChanged to the new one; assigning Nothing in Dispose
@@ -40,14 +40,14 @@ Public Class Table
         InitializeFromTableRows(table, rows)
     End Sub
 
-    Public Sub New(rows As IEnumerable(Of RowView), commonColumnsOnly As Boolean, modelView As ModelView)
+    Public Sub New(rows As IEnumerable(Of RowView), commonColumnsOnly As Boolean, modelView As DataModelView.ModelView)
         InitializeFromRows(rows, commonColumnsOnly, modelView)
     End Sub
 
     ''' <summary>
     ''' The key is set after initialization, so it ends up as the classification's SourceKey.
     ''' </summary>
-    Public Sub New(groupCategory As ClassificationBase, columnFilterHide As List(Of String), modelView As ModelView)
+    Public Sub New(groupCategory As ClassificationBase, columnFilterHide As List(Of String), modelView As DataModelView.ModelView)
 
         _groupCategoryClassification = groupCategory
         _columnFilterHide = columnFilterHide
@@ -61,7 +61,7 @@ Public Class Table
     ''' <summary>
     ''' A blank key is ignored, and Key stays empty so HasKey is False.
     ''' </summary>
-    Public Sub New(groupCollection As IEnumerable(Of RowViewGroup), columnFilterHide As List(Of String), key As String, modelView As ModelView)
+    Public Sub New(groupCollection As IEnumerable(Of RowViewGroup), columnFilterHide As List(Of String), key As String, modelView As DataModelView.ModelView)
 
         _columnFilterHide = columnFilterHide
 
@@ -79,7 +79,7 @@ Public Class Table
     ''' ad hoc group. The rows are enumerated several times here, so a deferred query runs once for
     ''' each pass.
     ''' </summary>
-    Private Sub InitializeFromRows(rows As IEnumerable(Of RowView), commonColumnsOnly As Boolean, modelView As ModelView)
+    Private Sub InitializeFromRows(rows As IEnumerable(Of RowView), commonColumnsOnly As Boolean, modelView As DataModelView.ModelView)
         Dim commonTable As TableView = Nothing
         For Each rowItem As RowView In rows
             If commonTable Is Nothing Then
@@ -167,7 +167,7 @@ Public Class Table
     ''' category and row count, then properties from the classification's definitions, then any
     ''' other properties found on the groups.
     ''' </summary>
-    Private Sub InitializeFromGroupCollection(groupCollection As IEnumerable(Of RowViewGroup), modelView As ModelView)
+    Private Sub InitializeFromGroupCollection(groupCollection As IEnumerable(Of RowViewGroup), modelView As DataModelView.ModelView)
         If TypeOf groupCollection Is RowViewGroupCollection Then
             _groupCollection = DirectCast(groupCollection, RowViewGroupCollection)
         Else
@@ -248,7 +248,7 @@ Public Class Table
 
     End Sub
 
-    Private Sub SetModelView(item As ModelView)
+    Private Sub SetModelView(item As DataModelView.ModelView)
         _modelView = item
         _validationEngine = ModelViewValidationEngine.CreateEngine(_modelView)
     End Sub
@@ -257,7 +257,7 @@ Public Class Table
     ''' Returns False when the table or group this wrapper shows cannot be found in the new model
     ''' view. In that case _modelView has already been replaced and earlier steps may have run.
     ''' </summary>
-    Public Function Reload(modelView As ModelView) As Boolean
+    Public Function Reload(modelView As DataModelView.ModelView) As Boolean
         Dim reloadedTable As TableView = Nothing
         Dim foundGroup As RowViewGroup = Nothing
 
@@ -469,7 +469,7 @@ Public Class Table
         End Get
     End Property
 
-    Public ReadOnly Property ModelView As ModelView
+    Public ReadOnly Property ModelView As DataModelView.ModelView
         Get
             CheckDisposed()
             Return _modelView

@@ -7,7 +7,6 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.DC
 
 Partial Public Class IncludeExcludeEngine
 
-    Private Property _modelView As DataModelView.ModelView
 
     ''' <summary>
     ''' Rebuilds per-table statuses and the container tables and root rows from the in-scope data,

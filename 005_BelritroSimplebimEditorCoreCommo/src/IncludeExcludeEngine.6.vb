@@ -331,7 +331,7 @@ Partial Public Class IncludeExcludeEngine
         Me.ReleaseEngine(Me._modelView)
     End Sub
 
-    Private Sub _modelView_ModelViewChanged(ByVal source As DataModelView.ModelView, ByVal e As ModelViewChangeEventArgs) Handles _modelView.ModelViewChanged
+    Private Sub _modelView_ModelViewChanged(ByVal source As DataModelView.ModelView, ByVal e As DataModelView.ModelViewChangeEventArgs) Handles _modelView.ModelViewChanged
         ' This event carries a list of change events. The other handlers pass their event
         ' arguments straight to HandleModelViewChanged.
         Me.HandleModelViewChanged(e.ModelViewChangeEvents)

@@ -9,3 +9,4 @@ Public Delegate Sub RowViewIncludeStatusChangedInternalEventHandler(sender As In
 Public Delegate Sub ColumnViewIncludeStatusChangedEventHandler(sender As IncludeExcludeEngine, e As ColumnViewIncludeStatusChangedEventArgs)
 Friend Delegate Sub ColumnViewIncludeStatusChangedInternalEventHandler(sender As IncludeExcludeEngine, e As ColumnViewIncludeStatusChangedEventArgs)
 Public Delegate Sub ModelViewReloadedEventHandler(sender As IncludeExcludeEngine, e As ModelViewReloadEventArgs)
+Public Delegate Sub ModelViewChangedEventHandler(sender As IncludeExcludeEngine, e As ModelViewChangeEventArgs)

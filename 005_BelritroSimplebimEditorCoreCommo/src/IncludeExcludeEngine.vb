@@ -47,6 +47,52 @@ Partial Public Class IncludeExcludeEngine
     Public Event ModelViewChanged As ModelViewChangedEventHandler
     Public Event ModelViewReloaded As ModelViewReloadedEventHandler
 #End Region
+#Region "Constructor"
+    ''' <summary>
+    ''' Called by CreateEngine once per view: looks up the include/exclude classifications and the
+    ''' containment and spatial identities, wires the view's events and loads the statuses.
+    ''' </summary>
+    Private Sub New(modelView As DataModelView.ModelView)
+        _modelView = modelView
+        _includedClassificationKey = IncludedClassification(modelView.Cube).Key
+        _excludedClassificationKey = ExcludedClassification(modelView.Cube).Key
+        _notDecidedYetClassificationKey = NotDecidedYetClassification(modelView.Cube).Key
+        _containsIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_CONTAINS)
+        _containedByIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_CONTAINEDBY)
+        _projectIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_TABLE_PROJECT)
+        _siteIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_TABLE_SITE)
+        _buildingIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_TABLE_BUILDING)
+        _buildingStoreyIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_TABLE_BUILDINGSTOREY)
+        _spaceIdentity = GetDcIdentity(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_TABLE_SPACE)
+        AddHandler _modelView.CellValueChanged, AddressOf _modelView_CellValueChanged
+        AddHandler _modelView.RowViewGroupNameChanged, AddressOf _modelView_RowViewGroupNameChanged
+        AddHandler _modelView.RowViewGroupClassificationChanged, AddressOf _modelView_RowViewGroupClassificationChanged
+        AddHandler _modelView.RowViewGroupFilteredInCleared, AddressOf _modelView_RowViewGroupFilteredInCleared
+        AddHandler _modelView.RowClassificationRemoved, AddressOf _modelView_RowClassificationRemoved
+        AddHandler _modelView.RowViewAppearance3DOverrideChanged, AddressOf _modelView_RowViewAppearance3DOverrideChanged
+        AddHandler _modelView.RowViewAppearance2DOverrideChanged, AddressOf _modelView_RowViewAppearance2DOverrideChanged
+        AddHandler _modelView.RowViewGroupRowsChanged, AddressOf _modelView_RowViewGroupRowsChanged
+        AddHandler _modelView.RowViewGroupsCleared, AddressOf _modelView_RowViewGroupsCleared
+        AddHandler _modelView.TableClassificationAdded, AddressOf _modelView_TableClassificationAdded
+        AddHandler _modelView.TableClassificationRemoved, AddressOf _modelView_TableClassificationRemoved
+        AddHandler _modelView.TableViewAdded, AddressOf _modelView_TableViewAdded
+        AddHandler _modelView.TableViewRemoved, AddressOf _modelView_TableViewRemoved
+        AddHandler _modelView.ColumnViewConverted, AddressOf _modelView_ColumnViewConverted
+        AddHandler _modelView.RowViewGroupPropertyValueChanged, AddressOf _modelView_RowViewGroupPropertyValueChanged
+        AddHandler _modelView.RowViewGroupRuleChanged, AddressOf _modelView_RowViewGroupRuleChanged
+        AddHandler _modelView.ReferenceGeometryChanged, AddressOf _modelView_ReferenceGeometryChanged
+        AddHandler _modelView.RowViewGroupCollectRowsFromChildGroupsChanged, AddressOf _modelView_RowViewGroupCollectRowsFromChildGroupsChanged
+        AddHandler _modelView.TableDefaultColumnChanged, AddressOf _modelView_TableDefaultColumnChanged
+        Load(Guid.Empty)
+    End Sub
+    Private Function GetDcIdentity(key As String) As IdentityBase
+        Return Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(key, Model)
+    End Function
+    Private Shared Function EnsureColumnViewCollection(items As IEnumerable(Of ColumnView)) As ColumnViewCollection
+        Dim collection = TryCast(items, ColumnViewCollection)
+        Return If(collection, New ColumnViewCollection(items))
+    End Function
+#End Region
 #Region "Public Shared Factory Methods"
     ''' <summary>
     ''' Returns the engine for this view, creating the dictionary and the engine on first use.

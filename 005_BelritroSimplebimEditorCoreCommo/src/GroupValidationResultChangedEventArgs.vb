@@ -11,6 +11,10 @@ Public Class GroupValidationResultChangedEventArgs
     ''' </summary>
     Private _group As RowViewGroup
 
+    Friend Sub New(group As RowViewGroup)
+        _group = group
+    End Sub
+
 
     ''' <summary>
     ''' Gets the group for which has been changed

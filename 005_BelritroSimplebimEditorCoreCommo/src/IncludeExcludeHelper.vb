@@ -48,6 +48,10 @@ Friend Class IncludeExcludeLoadedInternalEventArgs
 
     Private _modelViewReloadGuid As Guid
 
+    Friend Sub New(modelViewReloadGuid As Guid)
+        _modelViewReloadGuid = modelViewReloadGuid
+    End Sub
+
     Friend ReadOnly Property HasModelViewReloadGuid As Boolean
         Get
             ' Guid.Empty means no reload guid is carried.

@@ -8,6 +8,12 @@ Public Class RowViewIncludeStatusChangedEventArgs
     Private _affectedTables As TableViewCollection
     Private _isIncluded As Boolean
 
+    Friend Sub New(rows As RowViewCollection, affectedTables As TableViewCollection, isIncluded As Boolean)
+        _rows = rows
+        _affectedTables = affectedTables
+        _isIncluded = isIncluded
+    End Sub
+
     Public ReadOnly Property RowViews As RowViewCollection
         Get
             ' Returns the stored collection itself, not a copy.

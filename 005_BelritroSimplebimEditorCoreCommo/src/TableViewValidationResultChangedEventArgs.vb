@@ -11,6 +11,10 @@ Public Class TableViewValidationResultChangedEventArgs
   ''' </summary>
   Private _tableView As DataModelView.TableView
 
+  Friend Sub New(tableView As DataModelView.TableView)
+    _tableView = tableView
+  End Sub
+
   ''' <summary>
   ''' Get the TableView for which the event was raised
   ''' </summary>

@@ -11,6 +11,10 @@ Public Class ValidationResultsLoadedEventArgs
   ''' </summary>
   Private _modelViewReloadGuid As Guid
 
+  Friend Sub New(modelViewReloadGuid As Guid)
+    _modelViewReloadGuid = modelViewReloadGuid
+  End Sub
+
 #End Region
 
 #Region " Public properties "

@@ -22,6 +22,15 @@ Namespace TableWrapper
         Private _newStatus As DataModel.CellStatus
         Private _newValue As DataModel.CellValueBase
 
+        Friend Sub New(row As Row, column As Column, oldStatus As DataModel.CellStatus, oldValue As DataModel.CellValueBase, newStatus As DataModel.CellStatus, newValue As DataModel.CellValueBase)
+            _row = row
+            _column = column
+            _oldStatus = oldStatus
+            _oldValue = oldValue
+            _newStatus = newStatus
+            _newValue = newValue
+        End Sub
+
 
         ''' <summary>
         ''' Gets the Row that contains the cell that changed.

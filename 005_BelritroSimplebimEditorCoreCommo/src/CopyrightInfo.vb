@@ -41,6 +41,24 @@ Public Class CopyrightInfo
     Private _validityPeriod As String
 
     ''' <summary>
+    ''' Looks up the project table and the IFC copyright property identities of the model.
+    ''' </summary>
+    Public Sub New(model As Developer.Core.DataCube.DataModel.Model)
+        _model = model
+        _ifcProjectTableIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_TABLE_PROJECT, model)
+        _authorIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTOWNER, model)
+        _authorAddressIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTADDRESS, model)
+        _authorEmailIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTEMAIL, model)
+        _authorPhoneIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTPHONE, model)
+        _authorizedUsesIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTALLOWEDUSAGE, model)
+        _authorizedUseContextIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTCONTEXT, model)
+        _authorizedUsersIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTUSER, model)
+        _contractIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTCONTRACT, model)
+        _validityPeriodIdentity = Developer.Core.Libraries.DC.Identities.GetIdentity(Developer.Core.Libraries.DC.Identities.KEY_COPYRIGHTVALIDITYPERIOD, model)
+        _ifcProjectTable = model.Tables(_ifcProjectTableIdentity)
+    End Sub
+
+    ''' <summary>
     ''' Only the first project row is read. If the table has no rows, every field keeps the empty
     ''' string set here.
     ''' </summary>

@@ -178,7 +178,7 @@ Partial Public Class TemplateEngine
 					Else
 						_copyrightInfo.Model.SuspendEvents(False)
 					End If
-					_copyrightInfo.Save(False)
+					_copyrightInfo.Commit(False)
 					If Not suspendedEvents Then _copyrightInfo.Model.ResumeEvents()
 
 				End If

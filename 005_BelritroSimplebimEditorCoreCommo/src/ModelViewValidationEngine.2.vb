@@ -166,6 +166,19 @@ Partial Public Class ModelViewValidationEngine
     ''' </summary>
     ''' <remarks></remarks>
     Private WithEvents _applicationRuntimeConfiguration As ModuleConfiguration
+    ''' <summary>
+    ''' Called by CreateEngine once per view: takes the view's include/exclude engine, the required and
+    ''' must-be-empty classifications and the application runtime configuration.
+    ''' </summary>
+    Private Sub New(modelView As DataModelView.ModelView)
+        _modelView = modelView
+        _ieEngine = IncludeExcludeEngine.CreateEngine(modelView)
+        _requiredClassification = Libraries.DC.Classifications.GetClassification(Libraries.DC.Classifications.KEY_REQUIRED, modelView.Cube)
+        _mustBeEmptyClassification = Libraries.DC.Classifications.GetClassification(Libraries.DC.Classifications.KEY_MUST_BE_EMPTY, modelView.Cube)
+        _applicationRuntimeConfiguration = Broker.ApplicationRuntimeConfigurations
+        ResolveApplicationRuntimeConfiguration()
+        RecreateCollections()
+    End Sub
 
     ''' <summary>
     ''' Resolves application runtime configuration.

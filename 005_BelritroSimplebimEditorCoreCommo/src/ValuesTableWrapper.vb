@@ -16,6 +16,18 @@ Public Class ValuesTableWrapper
     Private _table As Table
 
     ''' <summary>
+    ''' Wraps the model's value-list table, adding it when the model has none yet.
+    ''' </summary>
+    Public Sub New(model As Model)
+        Dim identity = Identities.GetIdentity(Identities.KEY_TABLE_VALUELISTS, model)
+        If model.Tables.Contains(identity) Then
+            _table = model.Tables(identity)
+        Else
+            _table = model.Tables.Add(identity)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Wrapped table
     ''' </summary>
     Public ReadOnly Property Table As Table

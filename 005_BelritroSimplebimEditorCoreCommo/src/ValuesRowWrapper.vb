@@ -33,6 +33,11 @@ Public Class ValuesRowWrapper
     Private _caseSensitiveColumn As DataModel.Columns.BooleanColumn
     Private _requireUniqueColumn As DataModel.Columns.BooleanColumn
 
+    Friend Sub New(row As Row)
+        Initalize(row.Table)
+        _row = row
+    End Sub
+
 
     ''' <summary>
     ''' Column rule for tableKey/columnKey and type within the given model view. The target is

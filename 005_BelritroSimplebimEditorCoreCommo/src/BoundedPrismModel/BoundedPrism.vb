@@ -146,6 +146,10 @@ Namespace BoundedPrismModel
 #End Region
 
 #Region "CONSTRUCTOR"
+        Public Sub New(row As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)
+            _row = row
+            _type = If(row Is Nothing, BoundingElementType.Virtual, BoundingElementType.Other)
+        End Sub
         ''' <summary>
         ''' Creates an element with no row: Guid is empty and IsExternal returns Nothing.
         ''' </summary>

@@ -76,6 +76,23 @@ Namespace TableWrapper
         ''' </summary>
         ''' <param name="groupColumn"></param>
         ''' <remarks></remarks>
+        Public Sub New(ByVal tableColumn As ColumnView)
+            _special = Common.TableWrapper.ColumnWrapperSpecialColumn.None
+            _tableColumn = tableColumn
+            _modelView = tableColumn.Table.ModelView
+        End Sub
+
+        Public Sub New(ByVal definition As RowGroupPropertyDefinition, ByVal modelView As DataModelView.ModelView)
+            _special = Common.TableWrapper.ColumnWrapperSpecialColumn.None
+            _groupPropertyDefinition = definition
+            _modelView = modelView
+        End Sub
+
+        Public Sub New(ByVal special As Common.TableWrapper.ColumnWrapperSpecialColumn, ByVal modelView As DataModelView.ModelView)
+            _special = special
+            _modelView = modelView
+        End Sub
+
         Public Sub New(ByVal groupColumn As RowViewGroupColumn)
 
             ' The constructor sets up a group column wrapper with no special kind and no

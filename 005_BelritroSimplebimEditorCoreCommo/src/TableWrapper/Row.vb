@@ -13,6 +13,14 @@ Namespace TableWrapper
         Private _tableRowGroup As RowViewGroup
         Private _disposed As Boolean
 
+        Public Sub New(row As RowView)
+            _tableRow = row
+        End Sub
+
+        Public Sub New(group As RowViewGroup)
+            _tableRowGroup = group
+        End Sub
+
 
         ''' <summary>
         ''' Returns the key of the given RowView.

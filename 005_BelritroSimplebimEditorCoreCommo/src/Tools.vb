@@ -169,8 +169,8 @@ Public Class Tools
     ''' rebuilds group properties.
     ''' </summary>
     Public Shared Sub SetExportRows(modelView As DataModelView.ModelView, writeGrids As Boolean, writeObjectsWithoutGeometry As Boolean)
-        Dim spatialStructureElementClassificationKey As String = IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
-        Dim spaceTable As TableView = modelView.InScopeTables(IFC4.Tables.IfcSpace)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
         Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
         Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
         Dim includeExcludeEngine As IncludeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
@@ -221,8 +221,8 @@ Public Class Tools
         Dim includeExcludeEngine As IncludeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
         Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
-        Dim spatialStructureElementClassificationKey As String = IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
-        Dim spaceTable As TableView = modelView.InScopeTables(IFC4.Tables.IfcSpace)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
         RemoveAllExportTables(modelView)
         For Each tableView As TableView In modelView.InScopeTables
             If Not tableView.ModelTable.HasReferenceGeometry Then
@@ -244,9 +244,9 @@ Public Class Tools
         If Not includeExcludeEngine.IsTableViewIncluded(tableView) Then
             Return False
         End If
-        Dim spaceTable As TableView = modelView.InScopeTables(IFC4.Tables.IfcSpace)
-        Dim gridTable As TableView = modelView.InScopeTables(IFC4.Tables.IfcGrid)
-        Dim spatialStructureElementClassificationKey As String = IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
+        Dim gridTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcGrid)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
         Dim writeGrids As Boolean = False
         If Settings.IncludedIfcExportOptions.Contains(Settings.ExportIfcBuildingGrids) Then
             writeGrids = True
@@ -287,12 +287,12 @@ Public Class Tools
         Dim siteTable As TableView
         Dim buildingTable As TableView
         Dim buildingStoreyTable As TableView
-        projectTable = modelView.InScopeTables(IFC4.Tables.IfcProject)
-        siteTable = modelView.InScopeTables(IFC4.Tables.IfcSite)
-        buildingTable = modelView.InScopeTables(IFC4.Tables.IfcBuilding)
-        buildingStoreyTable = modelView.InScopeTables(IFC4.Tables.IfcBuildingStorey)
-        Dim spaceTable As TableView = modelView.InScopeTables(IFC4.Tables.IfcSpace)
-        Dim spatialStructureElementClassificationKey As String = IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        projectTable = modelView.InScopeTables(Libraries.IFC4.Tables.IfcProject)
+        siteTable = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSite)
+        buildingTable = modelView.InScopeTables(Libraries.IFC4.Tables.IfcBuilding)
+        buildingStoreyTable = modelView.InScopeTables(Libraries.IFC4.Tables.IfcBuildingStorey)
+        Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
         If includeExcludeEngine Is Nothing Then
             includeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         End If
@@ -436,9 +436,9 @@ Public Class Tools
         Dim buildingStoreyRowCollection As RowCollection = New RowCollection()
 
 
-        gridTag = modelView.InScopeTables(IFC4.Tables.IfcGrid)
-        Dim spatialStructureElementClassificationKey As String = IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
-        spaceTag = modelView.InScopeTables(IFC4.Tables.IfcSpace)
+        gridTag = modelView.InScopeTables(Libraries.IFC4.Tables.IfcGrid)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        spaceTag = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
         includeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
 
         Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
@@ -453,7 +453,7 @@ Public Class Tools
 
         If includeExcludeEngine.IsRowViewIncluded(buildingStoreyRowView) Then   ' Nur Auswerten wenn die RowView eingeschlossen ist und somit die Berechnung nur eine Ebene betrifft
             buildingStoreyRowCollection.Add(buildingStoreyRowView.ModelRow)
-            If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(IFC4.Columns.IfcRelDecomposes_RelatingObject, containsRows) Then     ' Angepasst, DC und Ifc unterscheiden sich in dem Punkt
+            If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(Libraries.IFC4.Columns.IfcRelDecomposes_RelatingObject, containsRows) Then     ' Angepasst, DC und Ifc unterscheiden sich in dem Punkt
                 For Each row As Row In containsRows
                     GetContainsRows(row, buildingStoreyRowCollection)   ' Rekursiver Aufruf
                 Next
@@ -470,7 +470,7 @@ Public Class Tools
             Return False
         End If
 
-        If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(IFC4.Columns.IfcRelAggregates_RelatingObject, containedByRows) Then
+        If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(Libraries.IFC4.Columns.IfcRelAggregates_RelatingObject, containedByRows) Then
             For Each row As Row In containedByRows
                 GetContainedByRows(row, buildingStoreyRowCollection)   ' Rekursiver Aufruf
             Next
@@ -610,7 +610,7 @@ Public Class Tools
     ''' </summary>
     Private Shared Sub GetContainsRows(row As Row, ByRef rows As RowCollection)
         Dim openingsRows As RowCollection = Nothing
-        Dim containedByColumn As ColumnBase = row.Table.Columns(IFC4.Columns.IfcRelDecomposes_RelatingObject)   ' Umgekehrt der Enthaltenenbeziehung (Verortungsbeziehung) Prüfung
+        Dim containedByColumn As ColumnBase = row.Table.Columns(Libraries.IFC4.Columns.IfcRelDecomposes_RelatingObject)   ' Umgekehrt der Enthaltenenbeziehung (Verortungsbeziehung) Prüfung
         rows.Add(row)
         If (containedByColumn IsNot Nothing) AndAlso row.Helper.TryGetReferencedRows(containedByColumn.Key, openingsRows) Then
             rows.Merge(openingsRows)
@@ -625,7 +625,7 @@ Public Class Tools
     ''' </summary>
     Private Shared Sub GetContainedByRows(row As Row, ByRef rows As RowCollection)
         Dim openingsRows As RowCollection = Nothing
-        Dim containsByColumn As ColumnBase = row.Table.Columns(IFC4.Columns.IfcRelAggregates_RelatingObject)
+        Dim containsByColumn As ColumnBase = row.Table.Columns(Libraries.IFC4.Columns.IfcRelAggregates_RelatingObject)
         rows.Add(row)
         If (containsByColumn IsNot Nothing) AndAlso (row.Helper.TryGetReferencedRows(containsByColumn.Key, openingsRows)) Then
             rows.Merge(openingsRows)
@@ -647,8 +647,8 @@ Public Class Tools
         Dim column_HasFillings_of_OpeningElement_Jump As ColumnBase
         Dim identityKey_HasOpenings_of_Element_Jump As String = Nothing
 
-        column_HasFillings_of_OpeningElement_Jump = modelView.Model.Tables(IFC4.Tables.IfcOpeningElement).Columns(IFC4.Identities.GetJumpAttributeIdentityKey(IFC4.Tables.IfcRelFillsElement, IFC4.Columns.IfcRelFillsElement_FillsVoids))
-        identityKey_HasOpenings_of_Element_Jump = IFC4.Identities.GetJumpAttributeIdentityKey(IFC4.Tables.IfcRelVoidsElement, IFC4.Columns.IfcRelVoidsElement_RelatedOpeningElement)
+        column_HasFillings_of_OpeningElement_Jump = modelView.Model.Tables(Libraries.IFC4.Tables.IfcOpeningElement).Columns(Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Libraries.IFC4.Tables.IfcRelFillsElement, Libraries.IFC4.Columns.IfcRelFillsElement_FillsVoids))
+        identityKey_HasOpenings_of_Element_Jump = Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Libraries.IFC4.Tables.IfcRelVoidsElement, Libraries.IFC4.Columns.IfcRelVoidsElement_RelatedOpeningElement)
 
         If TryGetOpenings(rowView.ModelRow, identityKey_HasOpenings_of_Element_Jump, openingsRows) Then
             For Each openingRow As Row In openingsRows
@@ -809,16 +809,16 @@ Public Class Tools
     ''' DeploymentPackageOfProject is tested before MVD, so a model carrying both metadata entries
     ''' is reported as DC4. A model with neither gives None.
     ''' </summary>
-    Public Shared Function GetIfcVersionFromModel(model As DataModel.Model) As IFC4.IfcVersion
+    Public Shared Function GetIfcVersionFromModel(model As DataModel.Model) As Libraries.IFC4.IfcVersion
         Const column_DeploymentPackageOfProject_Natural_value As String = "DeploymentPackageOfProject"
         If model.Metadata.Contains(column_DeploymentPackageOfProject_Natural_value) Then
-            Return IFC4.IfcVersion.DC4
+            Return Libraries.IFC4.IfcVersion.DC4
         End If
         Const column_MVD_Natural_value As String = "MVD"
         If model.Metadata.Contains(column_MVD_Natural_value) Then
-            Return IFC4.IfcVersion.IFC4
+            Return Libraries.IFC4.IfcVersion.IFC4
         End If
-        Return IFC4.IfcVersion.None
+        Return Libraries.IFC4.IfcVersion.None
     End Function
 
 End Class

@@ -70,7 +70,7 @@ Namespace ModelView
 
       _IfcBuildingStoreyTable = Model.Tables("IfcBuildingStorey")
 
-      _containsIdentity = CType(Identities.GetIdentity("ContainsIdentificationList", Model), SemanticIdentity)
+      _containsIdentity = CType(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("ContainsIdentificationList", Model), SemanticIdentity)
       _containedByIdentity = Identities.GetIdentity("ContainedByIdentificationList", Model)
 
       _excludedSubModelClassification = Classifications.GetClassification("Belritro.Simplebim.FilterOutLinkedIfcRowToggle", Model)
@@ -79,7 +79,7 @@ Namespace ModelView
 
     Protected Overrides Function GetNewTable(ByVal modelTable As DataModel.Table) As TableView
       ' Tables with neither a Belritro identity nor an IfcRoot identity get no view.
-      If Not Identities.HasBelritroIdentity(modelTable) Then
+      If Not Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.HasBelritroIdentity(modelTable) Then
         If Not modelTable.Identities.Contains("IfcRoot") Then
           Return Nothing
         End If
@@ -127,7 +127,7 @@ Namespace ModelView
       Next
       ' Geometry handling depends on whether 2D reference geometry is among the IFC export
       ' options.
-      If Not Settings.IncludedIfcExportOptions.Contains("ReferenceGeometry2D") Then
+      If Not Common.Settings.IncludedIfcExportOptions.Contains("ReferenceGeometry2D") Then
         ModelviewHelper.UpdateNoGeometry(False, Me)
       Else
         ModelviewHelper.UpdateNoGeometry(True, Me)

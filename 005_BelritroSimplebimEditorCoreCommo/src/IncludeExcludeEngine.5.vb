@@ -18,7 +18,7 @@ Partial Public Class IncludeExcludeEngine
     Public Function GetExcludedRowViewsForValue(col As ColumnView, value As CellValueBase) As RowViewCollection
         ' A Nothing value selects the filtered-in rows whose cell is empty, not rows of every
         ' value.
-        Dim indexView = If(value Is Nothing, col.GetEmptyValueFilteredInRows, col.GetFilteredInRowsForCellValue(value))
+        Dim indexView = If(value Is Nothing, col.GetIndex(False).GetEmptyValueFilteredInRows, col.GetIndex(False).GetFilteredInRowsForCellValue(value))
         Dim result As RowViewCollection
         ' When the column itself is left out, every row holding the value counts as excluded.
         ' Otherwise only the rows that are excluded on their own are returned.
@@ -46,7 +46,7 @@ Partial Public Class IncludeExcludeEngine
         If item IsNot Nothing Then
             Dim c As Cube = item.Table.Cube
             Dim ce As CommandEngine = CommandEngine.Create
-            Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(item, c.ExcludedClassification)
+            Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(item, ExcludedClassification(c))
             Dim wasInUndoScope = ce.IsInUndoScope
             ' The undo scope is opened only when none is already open, so the remove and add
             ' commands undo as one step. A caller's own scope is left for the caller to close.
@@ -54,7 +54,7 @@ Partial Public Class IncludeExcludeEngine
             ' The old classification is removed before the new one is added, so the column
             ' ends up carrying only one of the two.
             Commands.CommandEngine.Create.DoModelViewCommandWithUndo(item.Table.ModelView, removeColumnViewClassification)
-            Dim c1 As New Commands.AddColumnViewClassification(item, c.IncludedClassification)
+            Dim c1 As New Commands.AddColumnViewClassification(item, IncludedClassification(c))
             CommandEngine.Create.DoModelViewCommandWithUndo(item.Table.ModelView, c1)
             If wasInUndoScope = False Then ce.EndUndoScope()
 
@@ -79,9 +79,9 @@ Partial Public Class IncludeExcludeEngine
                 If wasSuspendEvents = False Then mv.SuspendEvents(True)
                 Dim wasInUndoScope = ce.IsInUndoScope
                 If wasInUndoScope = False Then ce.BeginUndoScope()
-                Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(columns, c.ExcludedClassification)
+                Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(columns, ExcludedClassification(c))
                 CommandEngine.Create.DoModelViewCommandWithUndo(columns.First.Table.ModelView, removeColumnViewClassification)
-                Dim c1 = New Commands.AddColumnViewClassification(columns, c.IncludedClassification)
+                Dim c1 = New Commands.AddColumnViewClassification(columns, IncludedClassification(c))
                 CommandEngine.Create.DoModelViewCommandWithUndo(columns.First.Table.ModelView, c1)
                 If wasInUndoScope = False Then ce.EndUndoScope()
                 If wasSuspendEvents = False Then mv.ResumeEvents(False)
@@ -94,9 +94,9 @@ Partial Public Class IncludeExcludeEngine
             Dim ce As CommandEngine = CommandEngine.Create
             Dim wasInUndoScope = ce.IsInUndoScope
             If wasInUndoScope = False Then ce.BeginUndoScope()
-            Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(item, c.IncludedClassification)
+            Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(item, IncludedClassification(c))
             CommandEngine.Create.DoModelViewCommandWithUndo(item.Table.ModelView, removeColumnViewClassification)
-            Dim c1 As New Commands.AddColumnViewClassification(item, c.ExcludedClassification)
+            Dim c1 As New Commands.AddColumnViewClassification(item, ExcludedClassification(c))
             CommandEngine.Create.DoModelViewCommandWithUndo(item.Table.ModelView, c1)
             If wasInUndoScope = False Then ce.EndUndoScope()
 
@@ -113,9 +113,9 @@ Partial Public Class IncludeExcludeEngine
                 If wasSuspendEvents = False Then mv.SuspendEvents(True)
                 Dim wasInUndoScope = ce.IsInUndoScope
                 If wasInUndoScope = False Then ce.BeginUndoScope()
-                Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(columns, c.IncludedClassification)
+                Dim removeColumnViewClassification As New Commands.RemoveColumnViewClassification(columns, IncludedClassification(c))
                 ce.DoModelViewCommandWithUndo(columns.First.Table.ModelView, removeColumnViewClassification)
-                Dim c1 = New Commands.AddColumnViewClassification(columns, c.ExcludedClassification)
+                Dim c1 = New Commands.AddColumnViewClassification(columns, ExcludedClassification(c))
                 ce.DoModelViewCommandWithUndo(columns.First.Table.ModelView, c1)
                 If wasInUndoScope = False Then ce.EndUndoScope()
                 If wasSuspendEvents = False Then mv.ResumeEvents(False)

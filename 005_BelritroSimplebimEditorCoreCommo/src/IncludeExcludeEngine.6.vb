@@ -54,7 +54,7 @@ Partial Public Class IncludeExcludeEngine
 
         includeExcludeStatus = Nothing
 
-        If _modelView.Tables.TryGetTable("Spaces", tableView) Then
+        If _modelView.InScopeTables.TryGetTable("Spaces", tableView) Then
 
             ' Every table reached here must have an entry in the status dictionary, or the lookup
             ' throws KeyNotFoundException.
@@ -210,7 +210,7 @@ Partial Public Class IncludeExcludeEngine
         ' get the rows in scope with a classification
         ' ---------------------------------------------
         If Not cell.HasValue Then
-            If rv.Table.RowClassifications.HasClassification(Cube.IncludedContainerClassification,
+            If rv.Table.RowClassifications.HasClassification(IncludedContainerClassification(Cube),
                                                              rv) Then
                 includedResult = True
             End If
@@ -231,14 +231,14 @@ Partial Public Class IncludeExcludeEngine
                     ' ---------------------------------------------
                     If cellValueRow.HasReferenceGeometry Then
                         If Me.IsRowViewIncludedAsElement(cellValueRow) Then
-                            If Not rv.Table.Classifications.Contains(_spaceIdentity) Then
+                            If Not rv.Table.Identities.Contains(_spaceIdentity) Then
                                 includedResult = True
                             End If
                         Else
                             ' Otherwise a referenced space includes this row when any in-scope row
                             ' in the space's contains column is included as an element. That space
                             ' is recorded in _containerRows.
-                            If cellValueRow.Table.Classifications.Contains(_spaceIdentity) Then
+                            If cellValueRow.Table.Identities.Contains(_spaceIdentity) Then
                                 Dim columnView1 As ColumnView = Nothing
                                 columnView1 = cellValueRow.Table.InScopeColumns(_containsIdentity)
                                 Dim cell1 As Cell = cellValueRow.Cells(columnView1.Key)
@@ -275,7 +275,7 @@ Partial Public Class IncludeExcludeEngine
             Next
             ' The excluded-container classification overrides any inclusion found through
             ' references. It is only checked for rows that have a contains value.
-            If includedResult AndAlso rv.Table.RowClassifications.HasClassification(Cube.ExcludedContainerClassification,
+            If includedResult AndAlso rv.Table.RowClassifications.HasClassification(ExcludedContainerClassification(Cube),
                                                                                     rv) Then
                 includedResult = False
             End If

@@ -24,6 +24,75 @@ Partial Public Class StringValuesValidator
     Private _requireUniqueValues As Boolean
 
     ''' <summary>
+    ''' Validates the filtered-in values of a table column against the column's value rule.
+    ''' </summary>
+    Private Sub New(columnKey As Identification.ColumnKey, target As ValidationTarget, iee As IncludeExcludeEngine)
+        Dim column As ColumnBase = Nothing
+        Dim tableView As TableView = Nothing
+        Dim columnView As ColumnView = Nothing
+        Dim wrapper As ValuesRowWrapper = Nothing
+        Dim valueRowCounts As New Dictionary(Of String, Integer)
+        Dim hasEmptyValue As Boolean
+        If iee.Model.Tables.TryGetColumn(columnKey, column) AndAlso
+            iee.ModelView.InScopeTables.TryGetTable(column.Table.Key, tableView) AndAlso
+            tableView.InScopeColumns.TryGetColumn(columnKey, columnView) Then
+            Dim index As ColumnViewIndexBase = columnView.GetIndex(False)
+            For Each value In index.GetFilteredInCellValues()
+                If value IsNot Nothing Then valueRowCounts(DirectCast(value, StringValue).Value) = index.GetFilteredInRowsForCellValue(value).Count
+            Next
+            hasEmptyValue = index.HasEmptyFilteredInValue
+            Call New ValuesTableWrapper(iee.Model).TryGetExistingRowWrapper(column, ValuesType.AllowedOrNotAllowed, target, iee.ModelView, wrapper)
+        End If
+        Validate(wrapper, valueRowCounts, hasEmptyValue)
+    End Sub
+
+    ''' <summary>
+    ''' Validates the values of a group column against the given value rule.
+    ''' </summary>
+    Private Sub New(index As RowViewGroupColumnValueIndex, iee As IncludeExcludeEngine, vrw As ValuesRowWrapper)
+        Dim valueRowCounts As New Dictionary(Of String, Integer)
+        For Each item In index.Values
+            If item.Key IsNot Nothing Then valueRowCounts(DirectCast(item.Key, StringValue).Value) = item.Value.Count
+        Next
+        Validate(vrw, valueRowCounts, index.HasEmptyValueRows)
+    End Sub
+
+    ''' <summary>
+    ''' Sorts each value into passed, failed or not validated. Without a rule every value stays
+    ''' not validated; with uniqueness required, a value held by more than one row fails.
+    ''' </summary>
+    Private Sub Validate(wrapper As ValuesRowWrapper, valueRowCounts As Dictionary(Of String, Integer), hasEmptyValue As Boolean)
+        _passedValues = New HashSet(Of String)
+        _failedValues = New HashSet(Of String)
+        _notValidatedValues = New HashSet(Of String)
+        _values = New HashSet(Of String)
+        _hasEmptyValue = hasEmptyValue
+        _isValid = wrapper IsNot Nothing
+        If wrapper Is Nothing Then
+            _emptyValuesAreAllowed = True
+            _notValidatedValues.UnionWith(valueRowCounts.Keys)
+            Return
+        End If
+        _values.UnionWith(wrapper.StringsValues)
+        _emptyValuesAreAllowed = wrapper.AllowEmptyValues
+        _requireUniqueValues = wrapper.RequireUnique
+        _valueRule = wrapper.GetValueRuleAsString
+        Dim resolved As StringOperator
+        Dim negative As Boolean
+        ResolveOperator(wrapper.StringOperator, resolved, negative)
+        For Each item In valueRowCounts
+            If Not HasValidation Then
+                _notValidatedValues.Add(item.Key)
+            ElseIf (_requireUniqueValues AndAlso item.Value > 1) OrElse
+                (_values.Count > 0 AndAlso Not ValidateStringValue(item.Key, wrapper.StringOperator, resolved, wrapper.CaseSensitive, negative, _values)) Then
+                _failedValues.Add(item.Key)
+            Else
+                _passedValues.Add(item.Key)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Returns Nothing unless both the table and the column are in scope and the column is a
     ''' grouped string column.
     ''' </summary>

@@ -23,6 +23,34 @@ Public Class GroupColumnValidationResult
     Private _stringValueValidator As StringValuesValidator
 
     ''' <summary>
+    ''' Judges a group column: a column required by the group's rules is validated against its
+    ''' value rule and fails on disallowed empty values or rejected values.
+    ''' </summary>
+    Friend Sub New(parent As GroupValidationResult, column As RowViewGroupColumn)
+        _parent = parent
+        _column = column
+        _index = parent.Group.GetFilteredInColumnValueIndex(column)
+        _isRequiredIdentity = parent.Parent.IsGroupColumnRequired(parent.Group, column.Identity)
+        _isValidatedColumn = _isRequiredIdentity
+        If Not _isValidatedColumn Then
+            SetStatus(ValidationStatus.NotValidated)
+            Return
+        End If
+        _hasFilteredInEmptyValues = _index.HasEmptyValueRows
+        Dim wrapper As ValuesRowWrapper = Nothing
+        If New ValuesTableWrapper(parent.ModelView.Model).TryGetExistingRowWrapper(parent.Group, column.Identity.SourceKey, ValuesType.AllowedOrNotAllowed, ValidationTarget.TableOrDefault, wrapper) Then
+            _stringValueValidator = StringValuesValidator.GetInstance(_index, parent.Parent.IncludeExclude, wrapper)
+            _isEmptyValuesAllowed = _stringValueValidator.EmptyValuesAreAllowed
+        End If
+        If (_hasFilteredInEmptyValues AndAlso Not _isEmptyValuesAllowed) OrElse
+            (_stringValueValidator IsNot Nothing AndAlso _stringValueValidator.HasFailedValues) Then
+            SetStatus(ValidationStatus.Failed)
+        Else
+            SetStatus(ValidationStatus.Passed)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Gets the attached GroupColumn.
     ''' </summary>
     Public ReadOnly Property GroupColumn As RowViewGroupColumn

@@ -68,6 +68,27 @@ Public Class GroupPropertyValidationResult
     ''' </summary>
     Private _disposed As Boolean
 
+    ''' <summary>
+    ''' Judges a group property against its value rule (wrapper); without a rule it is not
+    ''' validated.
+    ''' </summary>
+    Friend Sub New(parent As GroupValidationResult, item As RowGroupProperty, isRequired As Boolean, wrapper As ValuesRowWrapper)
+        _parent = parent
+        _property = item
+        _isRequiredProperty = isRequired
+        _isValidatedProperty = wrapper IsNot Nothing
+        If wrapper Is Nothing Then
+            SetStatus(ValidationStatus.NotValidated)
+            Return
+        End If
+        _stringOperator = wrapper.StringOperator
+        _caseSensitive = wrapper.CaseSensitive
+        _needles = New HashSet(Of String)(wrapper.StringsValues)
+        StringValuesValidator.ResolveOperator(_stringOperator, _stringOperatorResolved, _negative)
+        SetStatus(ValidationStatus.Passed)
+        SetStatus(GetValueValidationResult(If(item.HasNonEmptyValue, item.Value, Nothing)).Status)
+    End Sub
+
 
     ''' <summary>
     ''' The property of the group to which this validation refers

@@ -20,6 +20,49 @@ Public Class GroupValidationResult
     Private _hasRequiredProperties As Boolean
     Private _disposed As Boolean
 
+    ''' <summary>
+    ''' Judges a row group: its filtered-in columns and its group properties each get a stored
+    ''' result; the group fails when one of them fails.
+    ''' </summary>
+    Friend Sub New(parent As ModelViewValidationEngine, group As RowViewGroup, validate As Boolean)
+        _parent = parent
+        _group = group
+        _groupColumnResults = New Dictionary(Of RowViewGroupColumn, GroupColumnValidationResult)
+        _groupPropertyResults = New Dictionary(Of IdentityBase, GroupPropertyValidationResult)
+        If Not validate Then
+            SetStatus(ValidationStatus.NotValidated)
+            Return
+        End If
+        Dim failed As New List(Of String)
+        Dim warnings As New List(Of String)
+        For Each column As RowViewGroupColumn In group.FilteredInColumns
+            Dim columnResult As New GroupColumnValidationResult(Me, column)
+            _groupColumnResults.Add(column, columnResult)
+            If columnResult.IsRequiredColumn Then _hasRequiredColumns = True
+            If columnResult.Status = ValidationStatus.Failed Then failed.Add(column.Name)
+            If columnResult.Status = ValidationStatus.Warning Then warnings.Add(column.Name)
+        Next
+        For Each groupProperty As RowGroupProperty In group.ModelGroup.GroupProperties
+            Dim identity = groupProperty.Definition.Identity
+            If _groupPropertyResults.ContainsKey(identity) Then Continue For
+            Dim wrapper As ValuesRowWrapper = Nothing
+            parent.TryGetGroupPropertyWrapper(group, identity, wrapper)
+            Dim propertyResult As New GroupPropertyValidationResult(Me, groupProperty, parent.IsGroupPropertyRequired(group, identity), wrapper)
+            _groupPropertyResults.Add(identity, propertyResult)
+            If propertyResult.IsRequiredProperty Then _hasRequiredProperties = True
+            If propertyResult.Status = ValidationStatus.Failed Then failed.Add(groupProperty.Name)
+        Next
+        If failed.Count > 0 Then
+            SetStatus(ValidationStatus.Failed)
+            SetValidationMessage(GetValidationFailed(group.Name, failed, warnings))
+        ElseIf warnings.Count > 0 Then
+            SetStatus(ValidationStatus.Warning)
+            SetValidationMessage(GetValidationWarning(group.Name, warnings))
+        Else
+            SetStatus(ValidationStatus.Passed)
+        End If
+    End Sub
+
     Friend ReadOnly Property ModelView As DataModelView.ModelView
         Get
             Return _parent.ModelView
@@ -192,6 +235,33 @@ Public Class TableViewColumnValidationResult
     Private _hasFilteredInEmptyValues As Boolean
     Private _isValidatedColumn As Boolean
     Private _stringValueValidator As StringValuesValidator
+
+    ''' <summary>
+    ''' Judges one column of a table view: only an included, required column is validated; it fails
+    ''' on empty values its rule does not allow or on values its rule rejects.
+    ''' </summary>
+    Friend Sub New(parent As TableViewValidationResult, column As ColumnView, validate As Boolean)
+        _parent = parent
+        _column = column
+        _isIncludedColumn = parent.Parent.IncludeExclude.IsColumnViewIncluded(column)
+        _isRequiredColumn = parent.Parent.IsColumnViewRequired(column)
+        _isValidatedColumn = validate AndAlso _isIncludedColumn AndAlso _isRequiredColumn
+        If Not _isValidatedColumn Then
+            SetStatus(ValidationStatus.NotValidated)
+            Return
+        End If
+        _hasFilteredInEmptyValues = column.GetIndex(False).HasEmptyFilteredInValue
+        If column.ColumnType = ColumnType.String Then
+            _stringValueValidator = StringValuesValidator.GetInstance(column.Table.Key, column.Key, ValidationTarget.TableOrDefault, parent.Parent.IncludeExclude)
+        End If
+        _isEmptyValuesAllowed = _stringValueValidator IsNot Nothing AndAlso _stringValueValidator.EmptyValuesAreAllowed
+        If (_hasFilteredInEmptyValues AndAlso Not _isEmptyValuesAllowed) OrElse
+            (_stringValueValidator IsNot Nothing AndAlso _stringValueValidator.HasFailedValues) Then
+            SetStatus(ValidationStatus.Failed)
+        Else
+            SetStatus(ValidationStatus.Passed)
+        End If
+    End Sub
     Private _disposed As Boolean
 
 #Region "Properties"

@@ -69,7 +69,6 @@ Partial Public Class StringValuesValidator
         _hasEmptyValue = hasEmptyValue
         _isValid = wrapper IsNot Nothing
         If wrapper Is Nothing Then
-            _emptyValuesAreAllowed = True
             _notValidatedValues.UnionWith(valueRowCounts.Keys)
             Return
         End If

@@ -14,6 +14,38 @@ Public Class TableViewValidationResult
   Private _disposed As Boolean
 
   ''' <summary>
+  ''' Judges a table view: each in-scope column gets a stored result; the table fails when one
+  ''' of its columns fails.
+  ''' </summary>
+  Friend Sub New(parent As ModelViewValidationEngine, tableView As DataModelView.TableView, validate As Boolean)
+    _parent = parent
+    _tableView = tableView
+    _columnResults = New System.Collections.Generic.Dictionary(Of Int32, TableViewColumnValidationResult)
+    If Not validate Then
+      SetStatus(ValidationStatus.NotValidated)
+      Return
+    End If
+    Dim failed As New List(Of String)
+    Dim warnings As New List(Of String)
+    For Each column As DataModelView.ColumnView In tableView.InScopeColumns
+      Dim columnResult As New TableViewColumnValidationResult(Me, column, True)
+      _columnResults.Add(column.Key.Value, columnResult)
+      If columnResult.IsRequiredColumn Then _hasRequiredColumns = True
+      If columnResult.Status = ValidationStatus.Failed Then failed.Add(column.Name)
+      If columnResult.Status = ValidationStatus.Warning Then warnings.Add(column.Name)
+    Next
+    If failed.Count > 0 Then
+      SetStatus(ValidationStatus.Failed)
+      SetValidationMessage(GetValidationFailed(tableView.Name, failed, warnings))
+    ElseIf warnings.Count > 0 Then
+      SetStatus(ValidationStatus.Warning)
+      SetValidationMessage(GetValidationWarning(tableView.Name, warnings))
+    Else
+      SetStatus(ValidationStatus.Passed)
+    End If
+  End Sub
+
+  ''' <summary>
   ''' Gets the Parent (<see cref="ModelViewValidationEngine">ModelViewValidationEngine</see>) on which the result was produced
   ''' </summary>
   Friend ReadOnly Property Parent As ModelViewValidationEngine

@@ -51,7 +51,7 @@ Public Class ValuesRowWrapper
         Dim rowModelView As String = Nothing
         Dim target As ValidationTarget = ValidationTarget.TableOrDefault
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             ' A row with no model view cell matches every model view; only a row whose model view
             ' is present and different is skipped. The same rule applies in each lookup below.
@@ -103,7 +103,7 @@ Public Class ValuesRowWrapper
         Dim rowModelView As String = Nothing
 
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             If row.Helper.TryGetString(_modelViewColumn, rowModelView) AndAlso mvString <> rowModelView Then Continue For
             If Not row.Helper.TryGetString(_groupGuidColumn.Key, gc) Then Continue For
@@ -151,7 +151,7 @@ Public Class ValuesRowWrapper
         Dim mvString = group.ModelView.InstanceGuid.ToString()
 
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             If row.Helper.TryGetString(_modelViewColumn, rowModelView) AndAlso mvString <> rowModelView Then Continue For
             If Not row.Helper.TryGetString(_groupGuidColumn.Key, rowGroupGuid) Then Continue For
@@ -465,7 +465,7 @@ Public Class ValuesRowWrapper
         Dim tableKeyColumn As DataModel.Columns.StringColumn = parent.Table.Columns(PredefinedColumnKeys.SI_REFERENCED_TABLE_KEY_COLUMN)
         Dim columnKeyColumn As DataModel.Columns.StringColumn = parent.Table.Columns(PredefinedColumnKeys.SI_REFERENCED_COLUMN_KEY_COLUMN)
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             If row.Helper.TryGetString(modelViewColumn, rowModelView) AndAlso mvString <> rowModelView Then Continue For
             ' Unlike the constructor, a row with no table key cell is skipped here, so such a row
@@ -504,7 +504,7 @@ Public Class ValuesRowWrapper
 
 
         Dim mvString = group.ModelView.InstanceGuid.ToString()
-        For Each row In table.Rows
+        For Each row As Row In table.Rows
 
             ' Same model view rule as the other lookups: a missing model view cell matches, and so
             ' does an equal one. gc is reused for the group guid below.

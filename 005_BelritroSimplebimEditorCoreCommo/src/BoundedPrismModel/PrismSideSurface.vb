@@ -135,7 +135,7 @@ Namespace BoundedPrismModel
         ''' </summary>
         Friend Function GetPolygonString() As String
             Dim ret As String = String.Empty
-            For Each face In _faces
+            For Each face As ReferenceGeometry.Face In _faces
                 Dim i As Integer = 0
                 Do While i < face.OuterBoundaries.Length
                     ret &= face.OuterBoundaries(i).ToString & vbTab & face.OuterBoundaries(i + 1).ToString & vbTab & face.OuterBoundaries(i + 2).ToString & vbTab & Environment.NewLine

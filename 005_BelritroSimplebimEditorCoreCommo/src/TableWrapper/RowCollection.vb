@@ -10,6 +10,11 @@ Namespace TableWrapper
 
         Private _hasTableRows As Boolean
 
+        Public Sub New(hasTableRows As Boolean)
+            _dict = New Dictionary(Of Integer, Row)
+            _hasTableRows = hasTableRows
+        End Sub
+
         Public Sub New(items As IEnumerable(Of RowView))
             _dict = New Dictionary(Of Integer, Row)
             For Each it In items

@@ -151,7 +151,7 @@ Public Class Table
         Next
 
         If rows Is Nothing Then
-            _rows = New RowCollection(_table)
+            _rows = New RowCollection(_table.FilteredInRows)
         Else
             _rows = New RowCollection(rows)
         End If
@@ -703,12 +703,12 @@ Public Class Table
                         If withoutTable.IsFilteredIn Then
                             updatedRow = New Row(withoutTable.Group)
                             Me.Rows.Add(updatedRow)
-                            changeList.AddChangeEvent(New TableWrapperRowsAddedEventArgs(updatedRow))
+                            changeList.AddChangeEvent(New TableWrapperRowsAddedEventArgs(New List(Of Row) From {updatedRow}))
 
                         Else
                             If Me.Rows.TryGetValue(withoutTable.Key.Value, updatedRow) Then
                                 Me.Rows.Remove(updatedRow)
-                                changeList.AddChangeEvent(New TableWrapperRowsRemovedEventArgs(updatedRow))
+                                changeList.AddChangeEvent(New TableWrapperRowsRemovedEventArgs(New List(Of Row) From {updatedRow}))
 
                             End If
 

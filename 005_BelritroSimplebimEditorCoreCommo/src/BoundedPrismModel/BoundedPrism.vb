@@ -210,6 +210,11 @@ Namespace BoundedPrismModel
     ''' Components are stored as given; nothing normalizes them or rejects a zero vector.
     ''' </summary>
     Public Class Direction3D
+        Public Sub New(x As Double, y As Double, z As Double)
+            _x = x
+            _y = y
+            _z = z
+        End Sub
 
         Private _x As Double
         Public Property X() As Double
@@ -250,6 +255,11 @@ Namespace BoundedPrismModel
     ''' their components.
     ''' </summary>
     Public Class Placement3D
+        Public Sub New(location As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Position3DDouble, refDirection As Direction3D, axis As Direction3D)
+            _location = location
+            _refDirection = refDirection
+            _axis = axis
+        End Sub
         Public ReadOnly Property Location() As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Position3DDouble
 
             Get

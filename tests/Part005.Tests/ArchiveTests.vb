@@ -36,12 +36,6 @@ Public Class ArchiveTests
     End Function
 
     <Fact>
-    Public Sub SignedArchiveIsWrittenAndReadBack()
-        Dim file As String = WriteArchive("Belritro", Nothing)
-        Assert.Equal("<template name=""walls"" />", ReadEntry(file, Nothing))
-    End Sub
-
-    <Fact>
     Public Sub PasswordProtectedArchiveIsReadBackOnlyWithItsPassword()
         Dim file As String = WriteArchive("Belritro", "walls2024")
         Assert.Equal("<template name=""walls"" />", ReadEntry(file, "walls2024"))

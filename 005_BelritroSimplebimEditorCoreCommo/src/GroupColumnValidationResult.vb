@@ -114,7 +114,7 @@ Public Class GroupColumnValidationResult
         End If
 
         ' Apart from emptiness, only string columns have value rules.
-        If Me._index.ColumnType <> ColumnType.StringType Then
+        If Me._index.ColumnType <> ColumnType.String Then
             Return New ValueValidationResult(ValidationStatus.NotValidated,
                                              ValidationResultType.ValueIsNotValidated,
                                              My.Resources.ColumnIsTypeOfThatCanBeValidatedReasonMessage,

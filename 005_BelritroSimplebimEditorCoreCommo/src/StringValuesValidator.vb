@@ -100,7 +100,7 @@ Partial Public Class StringValuesValidator
         If iee.ModelView.InScopeTables.TryGetTable(tableKey, TView) Then
             Dim columnView As ColumnView = Nothing
             If TView.InScopeColumns.TryGetColumn(columnKey, columnView) Then
-                If columnView.ColumnType = ColumnType.StringType AndAlso columnView.AggregationType = AggregationType.Group Then
+                If columnView.ColumnType = ColumnType.String AndAlso columnView.AggregationType = AggregationType.Group Then
                     Return New StringValuesValidator(columnKey, target, iee)
                 End If
             End If
@@ -126,7 +126,7 @@ Partial Public Class StringValuesValidator
         Dim tableView As TableView = Nothing
         If modelView.InScopeTables.TryGetTable(tableKey, tableView) Then
             If tableView.InScopeColumns.TryGetColumn(columnKey, column) AndAlso
-                column.ColumnType = ColumnType.StringType AndAlso
+                column.ColumnType = ColumnType.String AndAlso
                 column.AggregationType = AggregationType.Group Then
 
                 Dim tw As New ValuesTableWrapper(modelView.Model)
@@ -235,24 +235,24 @@ Partial Public Class StringValuesValidator
             Case StringOperator.NotContains
                 output = StringOperator.Contains
                 negative = True
-            Case StringOperator.NotStartWith
-                output = StringOperator.StartWith
+            Case StringOperator.NotStartsWith
+                output = StringOperator.StartsWith
                 negative = True
-            Case StringOperator.NotEndWith
-                output = StringOperator.EndWith
+            Case StringOperator.NotEndsWith
+                output = StringOperator.EndsWith
                 negative = True
             Case StringOperator.NotLike
                 output = StringOperator.Like
                 negative = True
-            Case StringOperator.NotMatches
-                output = StringOperator.Matches
+            Case StringOperator.NotMatch
+                output = StringOperator.Match
                 negative = True
             Case StringOperator.Equal,
                  StringOperator.Contains,
-                 StringOperator.StartWith,
-                 StringOperator.EndWith,
+                 StringOperator.StartsWith,
+                 StringOperator.EndsWith,
                  StringOperator.Like,
-                 StringOperator.Matches
+                 StringOperator.Match
                 output = input
                 negative = False
             Case Else

@@ -141,6 +141,43 @@ Public Class ValuesRowWrapper
     ''' Group-level rule that requires the group to be filled in (require = True) or to stay empty
     ''' (require = False).
     ''' </summary>
+    ''' <summary>
+    ''' Table-column rule without string operator and values.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, tableKey As String, columnKey As String, type As ValuesType, caseSensitive As Boolean, allowEmptyValues As Boolean, modelView As DataModelView.ModelView)
+        Me.New(parent, tableKey, columnKey, type, StringOperator.None, caseSensitive, allowEmptyValues, Nothing, modelView)
+    End Sub
+
+    ''' <summary>
+    ''' Group-column rule without string operator and values.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, group As DataModelView.RowViewGroup, columnIdentityKey As String, type As ValuesType, caseSensitive As Boolean, allowEmptyValues As Boolean, target As ValidationTarget)
+        Me.New(parent, group, columnIdentityKey, type, StringOperator.None, caseSensitive, allowEmptyValues, target, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Required row of a group column: the AllowedOrNotAllowed row the engine's required checks look for.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, group As DataModelView.RowViewGroup, columnIdentityKey As String, target As ValidationTarget)
+        Me.New(parent, group, columnIdentityKey, ValuesType.AllowedOrNotAllowed, StringOperator.None, False, False, target, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Required row of a property of a row group category in a model view.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, groupCategory As DataModel.RowGroupCategory, columnKey As String, target As ValidationTarget, modelView As DataModelView.ModelView)
+        Initalize(parent.Table)
+        Me._row = FindExistingRow(parent, groupCategory, columnKey, ValuesType.AllowedOrNotAllowed, target, modelView)
+        If Me._row Is Nothing Then
+            Me._row = parent.Table.Rows.Add()
+            Me._row.Cells.Add(_modelViewColumn.Key, modelView.InstanceGuid.ToString())
+            Me._row.Cells.Add(_groupCategoryKeyColumn.Key, groupCategory.Classification.SourceKey)
+            Me._row.Cells.Add(_columnKeyColumn.Key, columnKey)
+            Me._row.Cells.Add(_valuesTypeColumn.Key, ValuesType.AllowedOrNotAllowed)
+            Me._row.Cells.Add(_validationTargetColumn.Key, target)
+        End If
+    End Sub
+
     Friend Sub New(parent As ValuesTableWrapper, group As DataModelView.RowViewGroup, require As Boolean)
         Dim rowGroupGuid As String = Nothing
         Dim rowModelView As String = Nothing
@@ -396,10 +433,10 @@ Public Class ValuesRowWrapper
                     Case StringOperator.NotStartsWith : sb.Append("Must NOT start with")
                     Case StringOperator.EndsWith : sb.Append("Must end with")
                     Case StringOperator.NotEndsWith : sb.Append("Must NOT end with")
-                    Case StringOperator.RegEx : sb.Append("Must fit regular expression")
-                    Case StringOperator.NotRegEx : sb.Append("Must NOT fit regular expression")
-                    Case StringOperator.Wildcard : sb.Append("Must fit wildcard pattern")
-                    Case StringOperator.NotWildcard : sb.Append("Must NOT fit wildcard pattern")
+                    Case StringOperator.Match : sb.Append("Must fit regular expression")
+                    Case StringOperator.NotMatch : sb.Append("Must NOT fit regular expression")
+                    Case StringOperator.[Like] : sb.Append("Must fit wildcard pattern")
+                    Case StringOperator.NotLike : sb.Append("Must NOT fit wildcard pattern")
                     Case Else
                         Return String.Empty
 

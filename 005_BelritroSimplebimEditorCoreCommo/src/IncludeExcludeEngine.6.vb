@@ -54,7 +54,7 @@ Partial Public Class IncludeExcludeEngine
 
         includeExcludeStatus = Nothing
 
-        If _modelView.Tables.TryGetTable("Spaces", tableView) Then
+        If _modelView.InScopeTables.TryGetTable("Spaces", tableView) Then
 
             ' Every table reached here must have an entry in the status dictionary, or the lookup
             ' throws KeyNotFoundException.
@@ -210,7 +210,7 @@ Partial Public Class IncludeExcludeEngine
         ' get the rows in scope with a classification
         ' ---------------------------------------------
         If Not cell.HasValue Then
-            If rv.Table.RowClassifications.HasClassification(Cube.IncludedContainerClassification,
+            If rv.Table.RowClassifications.HasClassification(IncludedContainerClassification(Cube),
                                                              rv) Then
                 includedResult = True
             End If
@@ -231,14 +231,14 @@ Partial Public Class IncludeExcludeEngine
                     ' ---------------------------------------------
                     If cellValueRow.HasReferenceGeometry Then
                         If Me.IsRowViewIncludedAsElement(cellValueRow) Then
-                            If Not rv.Table.Classifications.Contains(_spaceIdentity) Then
+                            If Not rv.Table.Identities.Contains(_spaceIdentity) Then
                                 includedResult = True
                             End If
                         Else
                             ' Otherwise a referenced space includes this row when any in-scope row
                             ' in the space's contains column is included as an element. That space
                             ' is recorded in _containerRows.
-                            If cellValueRow.Table.Classifications.Contains(_spaceIdentity) Then
+                            If cellValueRow.Table.Identities.Contains(_spaceIdentity) Then
                                 Dim columnView1 As ColumnView = Nothing
                                 columnView1 = cellValueRow.Table.InScopeColumns(_containsIdentity)
                                 Dim cell1 As Cell = cellValueRow.Cells(columnView1.Key)
@@ -275,7 +275,7 @@ Partial Public Class IncludeExcludeEngine
             Next
             ' The excluded-container classification overrides any inclusion found through
             ' references. It is only checked for rows that have a contains value.
-            If includedResult AndAlso rv.Table.RowClassifications.HasClassification(Cube.ExcludedContainerClassification,
+            If includedResult AndAlso rv.Table.RowClassifications.HasClassification(ExcludedContainerClassification(Cube),
                                                                                     rv) Then
                 includedResult = False
             End If
@@ -326,42 +326,42 @@ Partial Public Class IncludeExcludeEngine
         Load(Guid.Empty)
     End Sub
 
-    Private Sub _modelView_Disposed(ByVal sender As ModelView, ByVal e As EventArgs) Handles _modelView.Disposed
+    Private Sub _modelView_Disposed(ByVal sender As DataModelView.ModelView, ByVal e As EventArgs) Handles _modelView.Disposed
         ' The engine is released for this view when the view is disposed.
         Me.ReleaseEngine(Me._modelView)
     End Sub
 
-    Private Sub _modelView_ModelViewChanged(ByVal source As ModelView, ByVal e As ModelViewChangeEventArgs) Handles _modelView.ModelViewChanged
+    Private Sub _modelView_ModelViewChanged(ByVal source As DataModelView.ModelView, ByVal e As DataModelView.ModelViewChangeEventArgs) Handles _modelView.ModelViewChanged
         ' This event carries a list of change events. The other handlers pass their event
         ' arguments straight to HandleModelViewChanged.
         Me.HandleModelViewChanged(e.ModelViewChangeEvents)
     End Sub
 
-    Private Sub _modelView_RowClassificationAdded(ByVal source As ModelView, ByVal e As RowViewClassificationEventArgs) Handles _modelView.RowClassificationAdded
+    Private Sub _modelView_RowClassificationAdded(ByVal source As DataModelView.ModelView, ByVal e As RowViewClassificationEventArgs) Handles _modelView.RowClassificationAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnClassificationAdded(ByVal source As ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationAdded
+    Private Sub _modelView_ColumnClassificationAdded(ByVal source As DataModelView.ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnClassificationRemoved(ByVal source As ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationRemoved
+    Private Sub _modelView_ColumnClassificationRemoved(ByVal source As DataModelView.ModelView, ByVal e As ColumnViewClassificationEventArgs) Handles _modelView.ColumnClassificationRemoved
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnViewAdded(ByVal sender As ModelView, ByVal e As ColumnViewAddedEventArgs) Handles _modelView.ColumnViewAdded
+    Private Sub _modelView_ColumnViewAdded(ByVal sender As DataModelView.ModelView, ByVal e As ColumnViewAddedEventArgs) Handles _modelView.ColumnViewAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_ColumnViewRemoved(ByVal sender As ModelView, ByVal e As ColumnViewRemovedEventArgs) Handles _modelView.ColumnViewRemoved
+    Private Sub _modelView_ColumnViewRemoved(ByVal sender As DataModelView.ModelView, ByVal e As ColumnViewRemovedEventArgs) Handles _modelView.ColumnViewRemoved
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewAdded(ByVal sender As ModelView, ByVal e As RowViewAddedEventArgs) Handles _modelView.RowViewAdded
+    Private Sub _modelView_RowViewAdded(ByVal sender As DataModelView.ModelView, ByVal e As RowViewAddedEventArgs) Handles _modelView.RowViewAdded
         Me.HandleModelViewChanged(e)
     End Sub
 
-    Private Sub _modelView_RowViewRemoved(ByVal sender As ModelView, ByVal e As RowViewRemovedEventArgs) Handles _modelView.RowViewRemoved
+    Private Sub _modelView_RowViewRemoved(ByVal sender As DataModelView.ModelView, ByVal e As RowViewRemovedEventArgs) Handles _modelView.RowViewRemoved
         Me.HandleModelViewChanged(e)
     End Sub
 

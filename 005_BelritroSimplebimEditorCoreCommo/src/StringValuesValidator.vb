@@ -24,6 +24,74 @@ Partial Public Class StringValuesValidator
     Private _requireUniqueValues As Boolean
 
     ''' <summary>
+    ''' Validates the filtered-in values of a table column against the column's value rule.
+    ''' </summary>
+    Private Sub New(columnKey As Identification.ColumnKey, target As ValidationTarget, iee As IncludeExcludeEngine)
+        Dim column As ColumnBase = Nothing
+        Dim tableView As TableView = Nothing
+        Dim columnView As ColumnView = Nothing
+        Dim wrapper As ValuesRowWrapper = Nothing
+        Dim valueRowCounts As New Dictionary(Of String, Integer)
+        Dim hasEmptyValue As Boolean
+        If iee.Model.Tables.TryGetColumn(columnKey, column) AndAlso
+            iee.ModelView.InScopeTables.TryGetTable(column.Table.Key, tableView) AndAlso
+            tableView.InScopeColumns.TryGetColumn(columnKey, columnView) Then
+            Dim index As ColumnViewIndexBase = columnView.GetIndex(False)
+            For Each value In index.GetFilteredInCellValues()
+                If value IsNot Nothing Then valueRowCounts(DirectCast(value, StringValue).Value) = index.GetFilteredInRowsForCellValue(value).Count
+            Next
+            hasEmptyValue = index.HasEmptyFilteredInValue
+            Call New ValuesTableWrapper(iee.Model).TryGetExistingRowWrapper(column, ValuesType.AllowedOrNotAllowed, target, iee.ModelView, wrapper)
+        End If
+        Validate(wrapper, valueRowCounts, hasEmptyValue)
+    End Sub
+
+    ''' <summary>
+    ''' Validates the values of a group column against the given value rule.
+    ''' </summary>
+    Private Sub New(index As RowViewGroupColumnValueIndex, iee As IncludeExcludeEngine, vrw As ValuesRowWrapper)
+        Dim valueRowCounts As New Dictionary(Of String, Integer)
+        For Each item In index.Values
+            If item.Key IsNot Nothing Then valueRowCounts(DirectCast(item.Key, StringValue).Value) = item.Value.Count
+        Next
+        Validate(vrw, valueRowCounts, index.HasEmptyValueRows)
+    End Sub
+
+    ''' <summary>
+    ''' Sorts each value into passed, failed or not validated. Without a rule every value stays
+    ''' not validated; with uniqueness required, a value held by more than one row fails.
+    ''' </summary>
+    Private Sub Validate(wrapper As ValuesRowWrapper, valueRowCounts As Dictionary(Of String, Integer), hasEmptyValue As Boolean)
+        _passedValues = New HashSet(Of String)
+        _failedValues = New HashSet(Of String)
+        _notValidatedValues = New HashSet(Of String)
+        _values = New HashSet(Of String)
+        _hasEmptyValue = hasEmptyValue
+        _isValid = wrapper IsNot Nothing
+        If wrapper Is Nothing Then
+            _notValidatedValues.UnionWith(valueRowCounts.Keys)
+            Return
+        End If
+        _values.UnionWith(wrapper.StringsValues)
+        _emptyValuesAreAllowed = wrapper.AllowEmptyValues
+        _requireUniqueValues = wrapper.RequireUnique
+        _valueRule = wrapper.GetValueRuleAsString
+        Dim resolved As StringOperator
+        Dim negative As Boolean
+        ResolveOperator(wrapper.StringOperator, resolved, negative)
+        For Each item In valueRowCounts
+            If Not HasValidation Then
+                _notValidatedValues.Add(item.Key)
+            ElseIf (_requireUniqueValues AndAlso item.Value > 1) OrElse
+                (_values.Count > 0 AndAlso Not ValidateStringValue(item.Key, wrapper.StringOperator, resolved, wrapper.CaseSensitive, negative, _values)) Then
+                _failedValues.Add(item.Key)
+            Else
+                _passedValues.Add(item.Key)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Returns Nothing unless both the table and the column are in scope and the column is a
     ''' grouped string column.
     ''' </summary>
@@ -32,7 +100,7 @@ Partial Public Class StringValuesValidator
         If iee.ModelView.InScopeTables.TryGetTable(tableKey, TView) Then
             Dim columnView As ColumnView = Nothing
             If TView.InScopeColumns.TryGetColumn(columnKey, columnView) Then
-                If columnView.ColumnType = ColumnType.StringType AndAlso columnView.AggregationType = AggregationType.Group Then
+                If columnView.ColumnType = ColumnType.String AndAlso columnView.AggregationType = AggregationType.Group Then
                     Return New StringValuesValidator(columnKey, target, iee)
                 End If
             End If
@@ -53,12 +121,12 @@ Partial Public Class StringValuesValidator
     ''' Uses the same in-scope, grouped-string filter as GetInstance. It then reports whether an
     ''' allowed or not-allowed values row exists for the column at the table or default target.
     ''' </summary>
-    Public Shared Function GetHasValidation(tableKey As Identification.TableKey, columnKey As Identification.ColumnKey, modelView As ModelView) As Boolean
+    Public Shared Function GetHasValidation(tableKey As Identification.TableKey, columnKey As Identification.ColumnKey, modelView As DataModelView.ModelView) As Boolean
         Dim column As ColumnView = Nothing
         Dim tableView As TableView = Nothing
         If modelView.InScopeTables.TryGetTable(tableKey, tableView) Then
             If tableView.InScopeColumns.TryGetColumn(columnKey, column) AndAlso
-                column.ColumnType = ColumnType.StringType AndAlso
+                column.ColumnType = ColumnType.String AndAlso
                 column.AggregationType = AggregationType.Group Then
 
                 Dim tw As New ValuesTableWrapper(modelView.Model)
@@ -167,24 +235,24 @@ Partial Public Class StringValuesValidator
             Case StringOperator.NotContains
                 output = StringOperator.Contains
                 negative = True
-            Case StringOperator.NotStartWith
-                output = StringOperator.StartWith
+            Case StringOperator.NotStartsWith
+                output = StringOperator.StartsWith
                 negative = True
-            Case StringOperator.NotEndWith
-                output = StringOperator.EndWith
+            Case StringOperator.NotEndsWith
+                output = StringOperator.EndsWith
                 negative = True
             Case StringOperator.NotLike
                 output = StringOperator.Like
                 negative = True
-            Case StringOperator.NotMatches
-                output = StringOperator.Matches
+            Case StringOperator.NotMatch
+                output = StringOperator.Match
                 negative = True
             Case StringOperator.Equal,
                  StringOperator.Contains,
-                 StringOperator.StartWith,
-                 StringOperator.EndWith,
+                 StringOperator.StartsWith,
+                 StringOperator.EndsWith,
                  StringOperator.Like,
-                 StringOperator.Matches
+                 StringOperator.Match
                 output = input
                 negative = False
             Case Else

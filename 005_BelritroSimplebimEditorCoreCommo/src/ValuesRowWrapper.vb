@@ -33,6 +33,11 @@ Public Class ValuesRowWrapper
     Private _caseSensitiveColumn As DataModel.Columns.BooleanColumn
     Private _requireUniqueColumn As DataModel.Columns.BooleanColumn
 
+    Friend Sub New(row As Row)
+        Initalize(row.Table)
+        _row = row
+    End Sub
+
 
     ''' <summary>
     ''' Column rule for tableKey/columnKey and type within the given model view. The target is
@@ -46,7 +51,7 @@ Public Class ValuesRowWrapper
         Dim rowModelView As String = Nothing
         Dim target As ValidationTarget = ValidationTarget.TableOrDefault
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             ' A row with no model view cell matches every model view; only a row whose model view
             ' is present and different is skipped. The same rule applies in each lookup below.
@@ -98,7 +103,7 @@ Public Class ValuesRowWrapper
         Dim rowModelView As String = Nothing
 
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             If row.Helper.TryGetString(_modelViewColumn, rowModelView) AndAlso mvString <> rowModelView Then Continue For
             If Not row.Helper.TryGetString(_groupGuidColumn.Key, gc) Then Continue For
@@ -136,6 +141,43 @@ Public Class ValuesRowWrapper
     ''' Group-level rule that requires the group to be filled in (require = True) or to stay empty
     ''' (require = False).
     ''' </summary>
+    ''' <summary>
+    ''' Table-column rule without string operator and values.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, tableKey As String, columnKey As String, type As ValuesType, caseSensitive As Boolean, allowEmptyValues As Boolean, modelView As DataModelView.ModelView)
+        Me.New(parent, tableKey, columnKey, type, StringOperator.None, caseSensitive, allowEmptyValues, Nothing, modelView)
+    End Sub
+
+    ''' <summary>
+    ''' Group-column rule without string operator and values.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, group As DataModelView.RowViewGroup, columnIdentityKey As String, type As ValuesType, caseSensitive As Boolean, allowEmptyValues As Boolean, target As ValidationTarget)
+        Me.New(parent, group, columnIdentityKey, type, StringOperator.None, caseSensitive, allowEmptyValues, target, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Required row of a group column: the AllowedOrNotAllowed row the engine's required checks look for.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, group As DataModelView.RowViewGroup, columnIdentityKey As String, target As ValidationTarget)
+        Me.New(parent, group, columnIdentityKey, ValuesType.AllowedOrNotAllowed, StringOperator.None, False, False, target, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Required row of a property of a row group category in a model view.
+    ''' </summary>
+    Friend Sub New(parent As ValuesTableWrapper, groupCategory As DataModel.RowGroupCategory, columnKey As String, target As ValidationTarget, modelView As DataModelView.ModelView)
+        Initalize(parent.Table)
+        Me._row = FindExistingRow(parent, groupCategory, columnKey, ValuesType.AllowedOrNotAllowed, target, modelView)
+        If Me._row Is Nothing Then
+            Me._row = parent.Table.Rows.Add()
+            Me._row.Cells.Add(_modelViewColumn.Key, modelView.InstanceGuid.ToString())
+            Me._row.Cells.Add(_groupCategoryKeyColumn.Key, groupCategory.Classification.SourceKey)
+            Me._row.Cells.Add(_columnKeyColumn.Key, columnKey)
+            Me._row.Cells.Add(_valuesTypeColumn.Key, ValuesType.AllowedOrNotAllowed)
+            Me._row.Cells.Add(_validationTargetColumn.Key, target)
+        End If
+    End Sub
+
     Friend Sub New(parent As ValuesTableWrapper, group As DataModelView.RowViewGroup, require As Boolean)
         Dim rowGroupGuid As String = Nothing
         Dim rowModelView As String = Nothing
@@ -146,7 +188,7 @@ Public Class ValuesRowWrapper
         Dim mvString = group.ModelView.InstanceGuid.ToString()
 
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             If row.Helper.TryGetString(_modelViewColumn, rowModelView) AndAlso mvString <> rowModelView Then Continue For
             If Not row.Helper.TryGetString(_groupGuidColumn.Key, rowGroupGuid) Then Continue For
@@ -391,10 +433,10 @@ Public Class ValuesRowWrapper
                     Case StringOperator.NotStartsWith : sb.Append("Must NOT start with")
                     Case StringOperator.EndsWith : sb.Append("Must end with")
                     Case StringOperator.NotEndsWith : sb.Append("Must NOT end with")
-                    Case StringOperator.RegEx : sb.Append("Must fit regular expression")
-                    Case StringOperator.NotRegEx : sb.Append("Must NOT fit regular expression")
-                    Case StringOperator.Wildcard : sb.Append("Must fit wildcard pattern")
-                    Case StringOperator.NotWildcard : sb.Append("Must NOT fit wildcard pattern")
+                    Case StringOperator.Match : sb.Append("Must fit regular expression")
+                    Case StringOperator.NotMatch : sb.Append("Must NOT fit regular expression")
+                    Case StringOperator.[Like] : sb.Append("Must fit wildcard pattern")
+                    Case StringOperator.NotLike : sb.Append("Must NOT fit wildcard pattern")
                     Case Else
                         Return String.Empty
 
@@ -460,7 +502,7 @@ Public Class ValuesRowWrapper
         Dim tableKeyColumn As DataModel.Columns.StringColumn = parent.Table.Columns(PredefinedColumnKeys.SI_REFERENCED_TABLE_KEY_COLUMN)
         Dim columnKeyColumn As DataModel.Columns.StringColumn = parent.Table.Columns(PredefinedColumnKeys.SI_REFERENCED_COLUMN_KEY_COLUMN)
 
-        For Each row In parent.Table.Rows
+        For Each row As Row In parent.Table.Rows
 
             If row.Helper.TryGetString(modelViewColumn, rowModelView) AndAlso mvString <> rowModelView Then Continue For
             ' Unlike the constructor, a row with no table key cell is skipped here, so such a row
@@ -499,7 +541,7 @@ Public Class ValuesRowWrapper
 
 
         Dim mvString = group.ModelView.InstanceGuid.ToString()
-        For Each row In table.Rows
+        For Each row As Row In table.Rows
 
             ' Same model view rule as the other lookups: a missing model view cell matches, and so
             ' does an equal one. gc is reused for the group guid below.

@@ -109,7 +109,7 @@ Namespace BoundedPrismModel
         ''' passed in. Holes come from the first face's inner boundaries. When createOpenings is
         ''' False, both hole arrays go in as Nothing.
         ''' </summary>
-        Public Sub CreateGeometry(modelview As ModelView, owlModel As Long, extrusion As Double, decimals As Integer, createOpenings As Boolean, actorMatrix As Matrix4, ByRef actor As Actor3D)
+        Public Sub CreateGeometry(modelview As DataModelView.ModelView, owlModel As Long, extrusion As Double, decimals As Integer, createOpenings As Boolean, actorMatrix As Matrix4, ByRef actor As Actor3D)
 
             Dim model = modelview.Model
 
@@ -135,7 +135,7 @@ Namespace BoundedPrismModel
         ''' </summary>
         Friend Function GetPolygonString() As String
             Dim ret As String = String.Empty
-            For Each face In _faces
+            For Each face As ReferenceGeometry.Face In _faces
                 Dim i As Integer = 0
                 Do While i < face.OuterBoundaries.Length
                     ret &= face.OuterBoundaries(i).ToString & vbTab & face.OuterBoundaries(i + 1).ToString & vbTab & face.OuterBoundaries(i + 2).ToString & vbTab & Environment.NewLine

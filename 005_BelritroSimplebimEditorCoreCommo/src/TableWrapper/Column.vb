@@ -56,7 +56,7 @@ Namespace TableWrapper
         ''' ModelView containing also this column.
         ''' </summary>
         ''' <remarks></remarks>
-        Private _modelView As ModelView
+        Private _modelView As DataModelView.ModelView
 
         ''' <summary>
         ''' These names replace the default captions only for the GroupName and GroupRowCount
@@ -76,6 +76,23 @@ Namespace TableWrapper
         ''' </summary>
         ''' <param name="groupColumn"></param>
         ''' <remarks></remarks>
+        Public Sub New(ByVal tableColumn As ColumnView)
+            _special = Common.TableWrapper.ColumnWrapperSpecialColumn.None
+            _tableColumn = tableColumn
+            _modelView = tableColumn.Table.ModelView
+        End Sub
+
+        Public Sub New(ByVal definition As RowGroupPropertyDefinition, ByVal modelView As DataModelView.ModelView)
+            _special = Common.TableWrapper.ColumnWrapperSpecialColumn.None
+            _groupPropertyDefinition = definition
+            _modelView = modelView
+        End Sub
+
+        Public Sub New(ByVal special As Common.TableWrapper.ColumnWrapperSpecialColumn, ByVal modelView As DataModelView.ModelView)
+            _special = special
+            _modelView = modelView
+        End Sub
+
         Public Sub New(ByVal groupColumn As RowViewGroupColumn)
 
             ' The constructor sets up a group column wrapper with no special kind and no
@@ -110,7 +127,7 @@ Namespace TableWrapper
         ''' </summary>
         ''' <value></value>
         ''' <remarks></remarks>
-        Public ReadOnly Property ModelView As ModelView
+        Public ReadOnly Property ModelView As DataModelView.ModelView
             Get
                 CheckDisposed()
                 Return _modelView

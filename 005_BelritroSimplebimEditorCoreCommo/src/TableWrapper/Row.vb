@@ -13,6 +13,14 @@ Namespace TableWrapper
         Private _tableRowGroup As RowViewGroup
         Private _disposed As Boolean
 
+        Public Sub New(row As RowView)
+            _tableRow = row
+        End Sub
+
+        Public Sub New(group As RowViewGroup)
+            _tableRowGroup = group
+        End Sub
+
 
         ''' <summary>
         ''' Returns the key of the given RowView.
@@ -83,7 +91,7 @@ Namespace TableWrapper
             End Get
         End Property
 
-        Public ReadOnly Property ModelView As ModelView
+        Public ReadOnly Property ModelView As DataModelView.ModelView
             Get
                 CheckDisposed()
                 If HasTableRow Then

@@ -263,7 +263,7 @@ Public NotInheritable Partial Class FlatLayer
         If _cfgAssociations Then
             RaiseEvent ProgressInfoChanged("")
             Dim t As New AssociationsTemplate
-            t.Apply(model)
+            t.AssociationsObjectPattern1(model)
         End If
 
         If _cfgReferenceGeometry Then

@@ -3,7 +3,8 @@
 Option Strict On
 Option Explicit On
 
-Namespace My.Resources
+' 017's code reads My.Resources from the Simplebim namespaces, where 009's My.Resources is nearer than Belritro.My.
+Namespace Global.Belritro.Simplebim.Developer.Core.My.Resources
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
      Global.Microsoft.VisualBasic.HideModuleNameAttribute()>

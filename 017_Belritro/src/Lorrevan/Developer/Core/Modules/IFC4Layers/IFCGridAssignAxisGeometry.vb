@@ -1,12 +1,12 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Layers
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.Layers
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 Imports System.Drawing
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Helpers
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
 
 Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
 

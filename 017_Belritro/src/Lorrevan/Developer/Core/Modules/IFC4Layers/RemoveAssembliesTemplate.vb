@@ -1,11 +1,11 @@
 Imports System.Drawing
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Layers
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Query
-Imports Belritro.Lorrevan.Developer.Core.Libraries.DC
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Layers
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.Libraries.DC
 
 
 Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
@@ -265,7 +265,7 @@ Public Class RemoveAssembliesTemplate : Implements ITemplateModule, IWithModuleC
     ''' Returns True for the model tables behind the layer view tables. GetAggregate stops its walk
     ''' at these tables.
     ''' </summary>
-    Private Function ObjectOutsideIntoIFC(ByVal o As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table) As Boolean
+    Private Function ObjectOutsideIntoIFC(ByVal o As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table) As Boolean
 
         If o Is _layersViewTableLayers.ModelTable Then
             Return True
@@ -288,7 +288,7 @@ Public Class RemoveAssembliesTemplate : Implements ITemplateModule, IWithModuleC
     ''' Returns True for tables carrying the geo-context classification, except the model elements
     ''' table itself.
     ''' </summary>
-    Private Function ObjectToMigrateIntoModel(ByVal o As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table) As Boolean
+    Private Function ObjectToMigrateIntoModel(ByVal o As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table) As Boolean
 
         If Not o.Classifications.Contains(_geoContextClassificationKey) Then
             Return False

@@ -2,15 +2,15 @@ Option Explicit On
 Option Strict On
 Option Infer Off
 
-Imports Belritro.Lorrevan.Developer.Core.Libraries.IFC4
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.CellValues
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Columns
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Helpers
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Layers
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.Layers
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 
 Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
 
@@ -195,7 +195,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         Private Sub ActorDataCheck2(o As Table)
             ' The ACTOR column is a list of doubles. It receives DoubleValueList values copied
             ' whole from referenced rows.
-            Dim actorColumn As ColumnBase = o.Columns.Add(Belritro.Lorrevan.Developer.Core.Libraries.DC.Identities.GetIdentity("ACTOR", CType(o, ModelItemBase).Model), ColumnType.Double, AggregationType.List)
+            Dim actorColumn As ColumnBase = o.Columns.Add(Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("ACTOR", CType(o, ModelItemBase).Model), ColumnType.Double, AggregationType.List)
             Dim owningUserRelationship As IdentityBase = CType(o, ModelItemBase).Cube.Identities("OWNINGUSER")
             Dim actorRelationship As IdentityBase = CType(o, ModelItemBase).Cube.Identities("ACTOR_RELATIONSHIP")
             Dim ownerHistoryRelationship As IdentityBase = CType(o, ModelItemBase).Cube.Identities("OWNERHISTORY")

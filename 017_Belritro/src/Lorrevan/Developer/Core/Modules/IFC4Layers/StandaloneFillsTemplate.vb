@@ -1,7 +1,7 @@
-Imports Belritro.Lorrevan.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports DC = Belritro.Lorrevan.Developer.Core.Libraries.DC
-Imports IFC4 = Belritro.Lorrevan.Developer.Core.Libraries.IFC4
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
+Imports IFC4 = Belritro.Simplebim.Developer.Core.Libraries.IFC4
 
 Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
 

@@ -151,7 +151,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
       For Each i As IdentityBase In c.Identities
 
-        If DirectCast(i, SemanticIdentity).Source.SourceKey = Libraries.DC.Identities.GetBSIIdenitificationSource(m.Cube).SourceKey Then
+        If DirectCast(i, SemanticIdentity).Source.SourceKey = Libraries.DC.Identities.GetBsiIdentificationSource(m.Cube).SourceKey Then
           ' Returns the identity's own SourceKey, not the source's key used in the match above.
           Return i.SourceKey
         End If

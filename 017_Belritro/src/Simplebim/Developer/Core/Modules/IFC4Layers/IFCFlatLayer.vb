@@ -279,7 +279,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 associationsTemplate_ = New AssociationsTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, associationsTemplate_.Name))
                 Try
-                    associationsTemplate_.Generate(mModel)
+                    associationsTemplate_.CreateAll(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)
@@ -303,7 +303,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 elementsWithPartsTemplate = New ElementsWithPartsTemplate()
                 RaiseEvent ProgressInfoChanged(String.Format(uCtrlIFCFlatLayerSettings.StepPattern, My.Resources.ProgressTitle, elementsWithPartsTemplate.Name))
                 Try
-                    elementsWithPartsTemplate.Generate(mModel)
+                    elementsWithPartsTemplate.ElementsWithPartsTemplate_Apply(mModel)
                 Catch ex As Exception
                     Application.ReportError(My.Resources.ErrorText_ModuleException, ex)
                     RecoverAndCancel(model, eventsWereSuspended_, useUnsafeRowReferences_)

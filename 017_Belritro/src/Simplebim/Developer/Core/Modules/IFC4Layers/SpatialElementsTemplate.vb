@@ -381,7 +381,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
             ' Flattening is keyed on the source table's flat "Name" attribute column and the
             ' stored IFC version.
-            FlattenHelper.FlattenRow(sourceTable, sourceTable.Columns(Identities.GetFlatAttributeIdentityKey("Name")), sourceRow, flatTable, flatRow, mIfcVersion)
+            FlattenHelper.TransferCellValue(sourceTable, sourceTable.Columns(Identities.GetFlatAttributeIdentityKey("Name")), sourceRow, flatTable, flatRow, mIfcVersion)
 
           End If
 

@@ -100,8 +100,8 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' from fields instead of repeating the lookups.
         ''' </summary>
         Private Sub GetImportantCubeObjects(ByVal o As DataModel.Model)
-            mStoreyDecompositionClassification = Classifications.GetClassification(My.Resources.StoreyDecompositionClassificationName, o)
-            mLayerAssignmentClassification = Classifications.GetClassification(My.Resources.LayerAssignmentClassificationName, o)
+            mStoreyDecompositionClassification = Libraries.DC.Classifications.GetClassification(My.Resources.StoreyDecompositionClassificationName, o)
+            mLayerAssignmentClassification = Libraries.DC.Classifications.GetClassification(My.Resources.LayerAssignmentClassificationName, o)
             _ifcproductIdentity = EntityIdentities.GetIdentity(My.Resources.IfcProductIdentifierName, o.Cube)
             _ifcelementIdentity = EntityIdentities.GetIdentity("IfcElement", o.Cube)
             _ifcbasesurfaceIdentity = o.Cube.Identities(My.Resources.IfcBaseSurfaceIdentifierName)
@@ -137,9 +137,9 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
             ' This lookup is done before the early return below, so it runs even when the model
             ' has no type object table.
-            nonSpatialClassification = Classifications.GetClassificationIdentity(My.Resources.NonSpatialClassificationName, model)
+            nonSpatialClassification = Libraries.DC.Classifications.GetClassificationIdentity(My.Resources.NonSpatialClassificationName, model)
             mModel = model
-            _ifcVersion = mModel.GetIfcVersion
+            _ifcVersion = Libraries.IFC4.Identities.GetIfcVersion(mModel)
             GetImportantCubeObjects(mModel)
             ' Without a type object table, the method returns before any progress is reported or
             ' model setting is changed, so there is nothing to restore.

@@ -629,7 +629,7 @@ Namespace OctreeSearch
             ' When XMin is not below XMax (within 1e-6), a second box running from X = 0 to XMax
             ' is searched first. Its results go into the same list, which is then passed to the
             ' search of the original box.
-            If AABB.XMin > AABB.XMax OrElse Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
+            If AABB.XMin > AABB.XMax OrElse System.Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
                 Dim aabb2 As AxisAlignedBoundingBox
                 aabb2 = New AxisAlignedBoundingBox(0, AABB.YMin, AABB.ZMin, AABB.XMax, AABB.YMax, AABB.ZMax)
 

@@ -52,8 +52,8 @@ Namespace OctreeSearch
             ' Splitting stops only when all three extents are below minSize. The node then keeps
             ' more than maxItems leaves, and every later add calls split again.
             If minSize <> NO_MIN_SIZE Then
-                If Math.Abs(bounds.zMax - bounds.zMin) < minSize Then
-                    If Math.Abs(bounds.xMax - bounds.xMin) < minSize AndAlso Math.Abs(bounds.yMax - bounds.yMin) < minSize Then
+                If System.Math.Abs(bounds.zMax - bounds.zMin) < minSize Then
+                    If System.Math.Abs(bounds.xMax - bounds.xMin) < minSize AndAlso System.Math.Abs(bounds.yMax - bounds.yMin) < minSize Then
                         Exit Sub
                     End If
                 End If

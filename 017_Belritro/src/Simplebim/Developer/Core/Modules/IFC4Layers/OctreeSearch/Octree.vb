@@ -451,7 +451,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
                 ' When XMin is greater than XMax, or within 0.000001 of it, a second box with XMin
                 ' set to 0 is searched first. Its results are then passed on as the collection for
                 ' the search with the original box.
-                If AABB.XMin > AABB.XMax OrElse Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
+                If AABB.XMin > AABB.XMax OrElse System.Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
                     Dim AABB2 As AxisAlignedBoundingBox = New AxisAlignedBoundingBox(0, AABB.YMin, AABB.ZMin, AABB.XMax, AABB.YMax, AABB.ZMax)
                     Return top.GetNode(AABB, top.GetNode(AABB2, nodes))
                 Else
@@ -461,7 +461,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
                 ' When no collection is given, a new synchronized ArrayList with initial capacity
                 ' 10 receives the results.
                 nodes = ArrayList.Synchronized(New ArrayList(10))
-                If AABB.XMin > AABB.XMax OrElse Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
+                If AABB.XMin > AABB.XMax OrElse System.Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
                     Dim AABB2 As AxisAlignedBoundingBox = New AxisAlignedBoundingBox(0, AABB.YMin, AABB.ZMin, AABB.XMax, AABB.YMax, AABB.ZMax)
                     Return top.GetNode(AABB, top.GetNode(AABB2, nodes))
                 Else

@@ -28,12 +28,12 @@ Public Structure OctreeBox
 
         ' Min and max are put in order, so swapped values give the same box. For example, xMax 0
         ' and xMin 10 give xMin 0 and xMax 10.
-        Me.xMin = Math.Min(xMin, xMax)
-        Me.zMin = Math.Min(zMin, zMax)
-        Me.yMin = Math.Min(yMin, yMax)
-        Me.xMax = Math.Max(xMin, xMax)
-        Me.zMax = Math.Max(zMin, zMax)
-        Me.yMax = Math.Max(yMin, yMax)
+        Me.xMin = System.Math.Min(xMin, xMax)
+        Me.zMin = System.Math.Min(zMin, zMax)
+        Me.yMin = System.Math.Min(yMin, yMax)
+        Me.xMax = System.Math.Max(xMin, xMax)
+        Me.zMax = System.Math.Max(zMin, zMax)
+        Me.yMax = System.Math.Max(yMin, yMax)
 
 
     End Sub

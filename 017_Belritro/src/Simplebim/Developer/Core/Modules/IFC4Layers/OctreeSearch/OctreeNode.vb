@@ -100,13 +100,13 @@ Partial Public Class OctreeNode
     ''' </summary>
     Protected Friend Sub split()
         If minSize <> NO_MIN_SIZE Then
-            If Math.Abs(bounds.xMax - bounds.xMin) < minSize Then
+            If System.Math.Abs(bounds.xMax - bounds.xMin) < minSize Then
                 Return
             End If
-            If Math.Abs(bounds.zMax - bounds.zMin) < minSize Then
+            If System.Math.Abs(bounds.zMax - bounds.zMin) < minSize Then
                 Return
             End If
-            If Math.Abs(bounds.yMax - bounds.yMin) < minSize Then
+            If System.Math.Abs(bounds.yMax - bounds.yMin) < minSize Then
                 Return
             End If
         End If

@@ -1,4 +1,4 @@
-Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
 Imports IFC4 = Belritro.Simplebim.Developer.Core.Libraries.IFC4

@@ -320,8 +320,8 @@ Partial Public NotInheritable Class IFCFlatLayer
 
                             ' The IFC4 property identity is tried first and the IFC2x3 one is the
                             ' fallback.
-                            If Not TryGetPropertyIdentity(CurrentColumn, Libraries.IFC4.IfcVersion.Ifc4, PropertyIdentity) Then
-                                TryGetPropertyIdentity(CurrentColumn, Libraries.IFC4.IfcVersion.Ifc2x3, PropertyIdentity)
+                            If Not TryGetFlatIdentity(CurrentColumn, Libraries.IFC4.IfcVersion.Ifc4, PropertyIdentity) Then
+                                TryGetFlatIdentity(CurrentColumn, Libraries.IFC4.IfcVersion.Ifc2x3, PropertyIdentity)
                             End If
 
                             If PropertyIdentity IsNot Nothing Then

@@ -226,8 +226,8 @@ Partial Public NotInheritable Class IFCFlatLayer
 
                   ' The IFC4 mapping is tried first and IFC2x3 only if it fails; without either,
                   ' the identity stays Nothing.
-                  If Not CopyValue(column, IFC4.IfcVersion.IFC4, groupPropertyIdentity) Then
-                    CopyValue(column, IFC4.IfcVersion.IFC2x3, groupPropertyIdentity)
+                  If Not TryGetFlatIdentity(column, IFC4.IfcVersion.IFC4, groupPropertyIdentity) Then
+                    TryGetFlatIdentity(column, IFC4.IfcVersion.IFC2x3, groupPropertyIdentity)
                   End If
 
                   If Not groupPropertyIdentity Is Nothing Then

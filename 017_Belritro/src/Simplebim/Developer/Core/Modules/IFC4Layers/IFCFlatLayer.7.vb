@@ -274,9 +274,9 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                             columnIdentity = Nothing
                                             ' The IFC4 identity is preferred. The IFC2x3 one is
                                             ' only tried when IFC4 yields none.
-                                            If Not TryGetIfcIdentity(column, IfcVersion.Ifc4IV, columnIdentity) Then
+                                            If Not TryGetFlatIdentity(column, IfcVersion.Ifc4IV, columnIdentity) Then
                                                 'if no identity, try IFC2x3
-                                                TryGetIfcIdentity(column, IfcVersion.Ifc2x3TC1, columnIdentity)
+                                                TryGetFlatIdentity(column, IfcVersion.Ifc2x3TC1, columnIdentity)
                                             End If
                                             If columnIdentity IsNot Nothing Then
                                                 'there is identification for adding a column to the group

@@ -9,10 +9,9 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
     ''' </summary>
     Public Class AddBelritroIdentitiesLayer
         Implements DataCube.Layers.ILayerModule
-        Public ReadOnly Property Guid As Guid
+        Public ReadOnly Property Guid As Guid Implements DataCube.Layers.ILayerModule.Guid
             Get
-                ' Keep this value fixed, as it is the module's identifier. It has no Implements
-                ' clause, so it is reached only through this class type.
+                ' Keep this value fixed, as it is the module's identifier.
                 Return New Guid("{FA25C808-DF5A-4CEA-9A36-9C59C6FB51C9}")
             End Get
         End Property

@@ -9,7 +9,7 @@ Imports Belritro.simplebim.Developer.Core.Progress
 Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
 Partial Public NotInheritable Class IFCFlatLayer
-    Inherits ILayerModule
+    Implements ILayerModule
     Implements IWithProgressReporting, IWithModuleConfiguration
 
     ''' <summary>

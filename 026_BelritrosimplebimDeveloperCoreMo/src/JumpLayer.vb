@@ -16,9 +16,9 @@ Public NotInheritable Class JumpLayer
     ' ReSharper disable CheckNamespace
     Public Event ProgressInfoChanged(ByVal info As String) _
        Implements IWithProgressReporting.ProgressInfoChanged
-    Public Event ProgressSectionCompleted(ByVal completedSectionName As String) _
+    Public Event ProgressSectionCompleted() _
        Implements IWithProgressReporting.ProgressSectionCompleted
-    Public Event ProgressSectionStarted(ByVal sectionName As String) _
+    Public Event ProgressSectionStarted(ByVal totalTaskStepCount As Integer, ByVal totalProgressStepCount As Integer) _
        Implements IWithProgressReporting.ProgressSectionStarted
     Public Event TaskStepsCompleted(ByVal completedSteps As Integer) _
        Implements IWithProgressReporting.TaskStepsCompleted

@@ -275,7 +275,7 @@ Public Class SpatialElementsTemplate
                     End If
 
                     ' The shape's cells are flattened onto the new geometry row.
-                    FlattenHelper.FlattenCells(IfcProductDefinitionShapeTable, IfcProductDefinitionShapeTable.Columns(GetFlatAttributeIdentityKey("")), rowProductDefinitionShape, geometryTable, geometryRow)
+                    FlattenHelper.TransferValue(IfcProductDefinitionShapeTable, IfcProductDefinitionShapeTable.Columns(GetFlatAttributeIdentityKey("")), rowProductDefinitionShape, geometryTable, geometryRow)
                 End If
             Next
         End If

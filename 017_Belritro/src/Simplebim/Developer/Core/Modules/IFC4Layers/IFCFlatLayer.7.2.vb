@@ -47,7 +47,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
             ' The full name joins category, group and the upper-cased classification. For example,
             ' "Walls", "Ext" and "brick" give "Walls.Ext.BRICK". The cast requires item to be a
             ' SemanticClassification.
-            Dim classificationItemchild = model.Cube.Classifications.GetOrAddClassificationItem(predefinedKey, classification, String.Format("{0}.{1}.{2}", category, group, classification.ToUpper), Libraries.DC.Identities.GetBSIIdenitificationSource(model.Cube), CType(item, SemanticClassification))
+            Dim classificationItemchild = model.Cube.Classifications.GetOrAddClassificationItem(predefinedKey, classification, String.Format("{0}.{1}.{2}", category, group, classification.ToUpper), Libraries.DC.Identities.GetBsiIdentificationSource(model.Cube), CType(item, SemanticClassification))
             ' The internal key holds the upper-cased name, the same form used in the comparisons
             ' above.
             classificationItemchild.Metadata.SetItem(Attributes.InternalKey, classification.ToUpper)

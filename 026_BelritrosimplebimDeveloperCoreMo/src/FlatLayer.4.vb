@@ -164,7 +164,7 @@ Partial Public NotInheritable Class FlatLayer
                 ActualColumn = targetTable.Columns.Add(Identity, ActualColumnType, ActualAggregationType)
             End If
             'process column
-            JFgv3duRv(ActualColumn)
+            Classify(ActualColumn)
         End If
 
         'only add if column exists
@@ -263,7 +263,7 @@ Partial Public NotInheritable Class FlatLayer
             ' Rows matching none of the identities, or lacking the measure, add nothing.
             If Not actUnitType = 0 Then
                 ' The unit type's name serves as the column type text for the quantity column.
-                RpB4iVtOx(targetTable, targetRow, propertySetName, actTypeName, actUnitType.ToString, actMeasureValue, actUnitType, isTypeProperty, targetModel)
+                AddFlatQuantityMeasureValue(targetTable, targetRow, propertySetName, actTypeName, actUnitType.ToString, actMeasureValue, actUnitType, isTypeProperty, targetModel)
             End If
         Next
     End Sub

@@ -99,7 +99,7 @@ Partial Public NotInheritable Class FlatLayer
                     t.Columns.Add(flatLayerIdentity, ColumnType.referenceList, AggregationType.All),
                     ReferenceListColumn)
 
-                JFgv3duRv(relationIdentityColumnA)
+                Classify(relationIdentityColumnA)
 
                 ' References are merged in order: aggregation, then containment, then fills
                 ' element. Each jump column that is absent is skipped.
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class FlatLayer
                 'add Column
                 relationIdentityColumnB = t.Columns.Add(relationElementContainedIdentityA, openingClassifications,
                                                         flatLayerIdentity)
-                JFgv3duRv(relationIdentityColumnB)
+                Classify(relationIdentityColumnB)
                 identityColumn = t.Columns.Item(relationJumpIdentityA, ColumnType.identityEntry)
                 ' Both identity columns receive the same classification.
                 identityColumn.Classifications.Add(identitySemantic)
@@ -254,12 +254,12 @@ Partial Public NotInheritable Class FlatLayer
         ' All six calls share the same two dictionaries, so groups from different tables live
         ' in one key space. Parents are linked only after every table is processed, because a
         ' parent group may come from a table handled later.
-        YuohkkgxW(sH1O6xfRKB, dataModel.Cube.Classifications.Item(""), False, False, groupList, groupVerschachtelungList)
-        YuohkkgxW(beamLayerSetTable, dataModel.Cube.Classifications.Item(""), False, False, groupList, groupVerschachtelungList)
-        YuohkkgxW(beamLayerTable, dataModel.Cube.Classifications.Item(""), False, True, groupList, groupVerschachtelungList)
-        YuohkkgxW(beamFrameTable, dataModel.Cube.Classifications.Item(""), True, False, groupList, groupVerschachtelungList)
-        YuohkkgxW(beamOpeningTable, dataModel.Cube.Classifications.Item(""), True, False, groupList, groupVerschachtelungList)
-        YuohkkgxW(ReferenceReferenceTable, dataModel.Cube.Classifications.Item(""), False, False, groupList, groupVerschachtelungList)
+        ProcessGroups(sH1O6xfRKB, dataModel.Cube.Classifications.Item(""), False, False, groupList, groupVerschachtelungList)
+        ProcessGroups(beamLayerSetTable, dataModel.Cube.Classifications.Item(""), False, False, groupList, groupVerschachtelungList)
+        ProcessGroups(beamLayerTable, dataModel.Cube.Classifications.Item(""), False, True, groupList, groupVerschachtelungList)
+        ProcessGroups(beamFrameTable, dataModel.Cube.Classifications.Item(""), True, False, groupList, groupVerschachtelungList)
+        ProcessGroups(beamOpeningTable, dataModel.Cube.Classifications.Item(""), True, False, groupList, groupVerschachtelungList)
+        ProcessGroups(ReferenceReferenceTable, dataModel.Cube.Classifications.Item(""), False, False, groupList, groupVerschachtelungList)
 
         ' The Dictionary indexer throws KeyNotFoundException if either side of a nesting pair
         ' was never registered in groupList by one of the calls above.

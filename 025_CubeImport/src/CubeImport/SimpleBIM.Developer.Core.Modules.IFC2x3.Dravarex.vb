@@ -299,7 +299,7 @@ Partial Friend Class ClassificationWriter
             identityKey = Identities.GetFlatQuantityIdentityKeyForType(category, quantityName)
 
         Else
-            identityKey = CStr(Identities.GetQuantityIdentityKeyForType(category, quantityName))
+            identityKey = CStr(Identities.GetFlatQuantityIdentityKeyForType(category, quantityName))
 
         End If
 
@@ -311,7 +311,7 @@ Partial Friend Class ClassificationWriter
                 dcID = Identities.GetFlatQuantityIdentityForType(identityType, category, quantityName, unit.ToString, model)
 
             Else
-                dcID = DirectCast(Identities.GetQuantityIdentityForType(identityType, category, quantityName, unit.ToString, model), SemanticIdentity)
+                dcID = DirectCast(Identities.GetFlatQuantityIdentityForType(identityType, category, quantityName, unit.ToString, model), SemanticIdentity)
 
             End If
 

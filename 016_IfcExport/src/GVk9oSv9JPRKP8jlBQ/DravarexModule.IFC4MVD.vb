@@ -55,7 +55,8 @@ Friend Class DecubifierConfiguration
     End Function
 
     ''' <summary>
-    ''' Maps the configured output view to the IFC4 version.
+    ''' Maps the configured output view to the IFC4 version: both IFC4 views export as Ifc4, the
+    ''' version the exporter writes.
     ''' </summary>
     Friend Function GetIfcVersion() As IfcVersion
         Dim ifcVersion As IfcVersion
@@ -70,10 +71,10 @@ Friend Class DecubifierConfiguration
 
         ' Case is ignored, so any casing of the stored view maps alike; every other value,
         ' including empty, ends as Unknown.
-        If mvd.Equals(StringLookup.StringTable.LSp0PF7Dn(3060), StringComparison.OrdinalIgnoreCase) Then Return IfcVersion.Ifc4Dtv
+        If mvd.Equals(StringLookup.StringTable.LSp0PF7Dn(3060), StringComparison.OrdinalIgnoreCase) Then Return IfcVersion.Ifc4
 
         If mvd.Equals(StringLookup.StringTable.LSp0PF7Dn(3076), StringComparison.OrdinalIgnoreCase) Then
-            ifcVersion = IfcVersion.Ifc4Rv
+            ifcVersion = IfcVersion.Ifc4
         Else
             Return IfcVersion.Unknown
         End If

@@ -259,7 +259,7 @@ Namespace IfcExport
                     If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.AngleUnit) Then
                         theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.AngleUnit)
                     Else
-                        ReportErrorMessage(StringLookup.StringTable.GetString(19322) & propertyName)
+                        Application.ReportError(StringLookup.StringTable.GetString(19322) & propertyName)
                     End If
 
                 Case UnitType.Mass
@@ -294,7 +294,7 @@ Namespace IfcExport
                     If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.VolumetricFlowrateUnit) Then
                         theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.VolumetricFlowrateUnit)
                     Else
-                        ReportErrorMessage(StringLookup.StringTable.GetString(20444) & propertyName)
+                        Application.ReportError(StringLookup.StringTable.GetString(20444) & propertyName)
                     End If
 
                 Case UnitType.LinearVelocity

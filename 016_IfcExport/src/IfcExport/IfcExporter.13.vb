@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class IfcExporter
 
             '' set a specific name for this entitiy which helps to identify them
             '' in the resourcefile 
-            SetStringAttribute(instance, StringLookup.StringTable.GetString(22376), item.Label())
+            PutStringAttribute(instance, StringLookup.StringTable.GetString(22376), item.Label())
 
             Dim measure As Double = ConvertCellMeasure(item.Cell())
             ' For sdaiREAL the engine reads the value through an address, so the measure is passed
@@ -235,16 +235,16 @@ Partial Friend NotInheritable Class IfcExporter
 
         '' create the relevant instances information.
         relationInstance = IfcEngine.sdaiCreateInstanceBN(Me._modelHandle, StringLookup.StringTable.GetString(22388))
-        InitializeRoot(relationInstance)
+        AssignGlobalId(relationInstance)
         '' Each IfcRelAssociatesClassification represents a group of ReferenceValues for the actual
         '' version that are assigned to the Definition Object
 
         '' ---------------------------------------------------------
         '' This is for the classification reference isntances.
         referenceInstance = IfcEngine.sdaiCreateInstanceBN(Me._modelHandle, StringLookup.StringTable.GetString(22442))
-        InitializeRoot(referenceInstance)
+        AssignGlobalId(referenceInstance)
         '' additionally the related classification entry is assigned as name.
-        SetStringAttribute(referenceInstance, StringLookup.StringTable.GetString(22482), group.Name())
+        PutStringAttribute(referenceInstance, StringLookup.StringTable.GetString(22482), group.Name())
         ' The reference and the relationship below both use _ownerHandle, so every group written
         ' by this exporter shares one owner.
         IfcEngine.sdaiPutAttrBN(referenceInstance, StringLookup.StringTable.GetString(22494), IfcEngine.sdaiINSTANCE, Me._ownerHandle)

@@ -97,7 +97,7 @@ Namespace IfcExport
             IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23608), 6, owningUser)
             IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23632), 6, owningApplication)
 
-            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23670), 5, GetEnumerationPointer(Me, StringLookup.StringTable.GetString(23698)))
+            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23670), 5, GetPackedAddress(StringLookup.StringTable.GetString(23698)))
             IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23712), 7, GetPinnedAddress(publicationSeconds))
 
             ' Only Ifc4 and Ifc4x3 write this person attribute. Any other version leaves the
@@ -121,7 +121,7 @@ Namespace IfcExport
 
             PutStringAttribute(owningApplication, StringLookup.StringTable.GetString(23914), StringLookup.StringTable.GetString(23932))
             PutStringAttribute(owningApplication, StringLookup.StringTable.GetString(23958), StringLookup.StringTable.GetString(24000))
-            PutAttributeValue(Me, owningApplication, StringLookup.StringTable.GetString(24026), StringLookup.StringTable.GetString(24072))
+            PutStringAttribute(owningApplication, StringLookup.StringTable.GetString(24026), StringLookup.StringTable.GetString(24072))
             PutStringAttribute(developer, StringLookup.StringTable.GetString(24098), StringLookup.StringTable.GetString(24110))
 
             Return ownerHistory
@@ -173,7 +173,7 @@ Namespace IfcExport
                             If Not _instanceIds.ContainsKey(referencedRow.KeyValue) Then Continue For
                             useReferencedRow = True
                         Else
-                            If Not _instanceIds.ContainsKey(GetRowKeyValue(rowView)) Then Continue For
+                            If Not _instanceIds.ContainsKey(rowView.KeyValue) Then Continue For
                             useReferencedRow = False
                         End If
 
@@ -181,7 +181,7 @@ Namespace IfcExport
                         ' The layer value is always read from the viewed row, even when the
                         ' referenced row is the one grouped. Rows without a string value are
                         ' skipped.
-                        If Not DirectCast(GetModelRow(rowView), DCM.Row).Helper.TryGetString(column, layerName) Then Continue For
+                        If Not rowView.ModelRow.Helper.TryGetString(column, layerName) Then Continue For
 
                         ' Both dictionaries are keyed by this value, so rows share a layer exactly
                         ' when their layerAssignment values compare equal.
@@ -276,9 +276,9 @@ Namespace IfcExport
             Dim nomenclatureSet As DCQ.RowCollection = Nothing
             Dim nomenclatureType As String = String.Empty
 
-            If Not DirectCast(GetModelHelper(_model), DCM.Helpers.ModelHelper).TryGetTableRow(reference, tableRow) Then Return False
+            If Not _model.Helper.TryGetTableRow(reference, tableRow) Then Return False
 
-            If Not tableRow.Helper.TryGetReferencedRow(StringLookup.StringTable.GetString(24594), layerAssignmentRow) OrElse Not DirectCast(GetRowHelper(layerAssignmentRow), DCM.Helpers.RowHelper).TryGetReferencedRows(StringLookup.StringTable.GetString(24658), nomenclatureSet) Then Return False
+            If Not tableRow.Helper.TryGetReferencedRow(StringLookup.StringTable.GetString(24594), layerAssignmentRow) OrElse Not layerAssignmentRow.Helper.TryGetReferencedRows(StringLookup.StringTable.GetString(24658), nomenclatureSet) Then Return False
 
             ' The first match in collection order wins, and later matches are ignored.
             For Each candidateRow As DCM.Row In nomenclatureSet

@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class IfcExporter
         Next
 
         For Each kindGroups As Dictionary(Of RowViewGroup, Long) In groupsByKind.Values
-            ExportGroupProperties(kindGroups)
+            createLayerAssignments(kindGroups)
         Next
 
         ' Link nested groups to their parent groups
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class IfcExporter
                     If Not groupAggregates.TryGetValue(parentGroup, relatedObjectsAggr) Then
                         Dim relationInstance As Long = 0L
                         relationInstance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(26870))
-                        InitializeRootInstance(relationInstance)
+                        AssignGlobalId(relationInstance)
                         relatedObjectsAggr = IfcEngine.sdaiCreateAggrBN(relationInstance, StringLookup.StringTable.GetString(26914))
                         IfcEngine.sdaiPutAttrBN(relationInstance, StringLookup.StringTable.GetString(26946), 6L, parentInstance)
                     End If

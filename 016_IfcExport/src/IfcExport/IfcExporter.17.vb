@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' aggregate step and linked to the entity once the entity exists.
         If isRowGroupCore Then
             instRelation = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(26976))
-            addToCache(instRelation)
+            AssignGlobalId(instRelation)
         End If
 
         isLevel = False
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class IfcExporter
         instIFC = sdaiCreateInstanceBN(_modelHandle, entityName)
 
         'base properties
-        SetAttributeValueUnicode(instIFC, StringLookup.StringTable.GetString(27108), rowGroup.Name)
+        PutStringAttribute(instIFC, StringLookup.StringTable.GetString(27108), rowGroup.Name)
 
         If getElevation Then
 
@@ -104,12 +104,12 @@ Partial Friend NotInheritable Class IfcExporter
 
             ' The object type takes precedence. When it is written, the enumeration gets a fixed
             ' value, and the metadata predefined type is only used when the object type is blank.
-            If Not IsNullOrEmptyOrBlank(objectType) Then
+            If Not String.IsNullOrWhiteSpace(objectType) Then
                 If _ifcVersion = IfcVersion.Ifc2x3 Then
-                    SetAttributeValueUnicode(instIFC, StringLookup.StringTable.GetString(27212), objectType)
+                    PutStringAttribute(instIFC, StringLookup.StringTable.GetString(27212), objectType)
                     Call sdaiPutAttrBN(instIFC, StringLookup.StringTable.GetString(27236), sdaiENUM, GetUtf8Address(StringLookup.StringTable.GetString(27266)))
                 ElseIf _ifcVersion = IfcVersion.Ifc4 Then
-                    SetAttributeValueText(Me, instIFC, StringLookup.StringTable.GetString(27292), objectType)
+                    PutStringAttribute(instIFC, StringLookup.StringTable.GetString(27292), objectType)
                     Call sdaiPutAttrBN(instIFC, StringLookup.StringTable.GetString(27316), sdaiENUM, GetUtf8Address(StringLookup.StringTable.GetString(27348)))
                 End If
 
@@ -235,7 +235,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' Configuration instances are always registered, but the main entity is only registered
         ' when no global schedulable column was written.
         If Not hasCoreParentTestColumn Then
-            RegisterInstance(instIFC)
+            AssignGlobalId(instIFC)
         End If
 
         If Not hasCoreParent Then
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                 'create configuration per group object
                 instConfig = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(27756))
-                RegisterInstance(instConfig)
+                AssignGlobalId(instConfig)
 
                 Call sdaiPutAttrBN(instConfig, StringLookup.StringTable.GetString(27806), sdaiINSTANCE, _ownerHandle)
                 Call sdaiPutAttrBN(instConfig, StringLookup.StringTable.GetString(27834), sdaiINSTANCE, instIFC)
@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                 For Each rowC As Row In q_conf_xref
                     ' Configuration rows that were never exported are left out of the aggregate.
-                    If KeyRangeContainsKey(_instanceIds, rowC.KeyValue) Then
+                    If _instanceIds.ContainsKey(rowC.KeyValue) Then
                         Call sdaiAppend(instAggr, sdaiINSTANCE, _instanceIds(rowC.KeyValue))
                     End If
                 Next

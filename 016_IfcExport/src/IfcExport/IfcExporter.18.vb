@@ -25,7 +25,7 @@ Namespace IfcExport
             Select Case rowGroupProperty.Definition.DataType
                 Case ColumnType.Measure
                     Dim measure As Double = GetRowGroupPropertyMeasure(Me, rowGroupProperty)
-                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetValueAddress(Me, GetMeasureValueAmount(DirectCast(cellValue, CellValues.MeasureValue))))
+                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(GetMeasureValueAmount(DirectCast(cellValue, CellValues.MeasureValue))))
 
                 Case ColumnType.[Double]
                     ' A Double column can still carry a MeasureValue cell, so the cell type is
@@ -75,7 +75,7 @@ Namespace IfcExport
                         ' "..A.." and "A" resolve to the same value.
                         stringValue = stringValue.TrimEnd(dot)
                         stringValue = stringValue.TrimStart(dot)
-                        IfcEngine.sdaiPutAttrBN(instance, attributeName, 5, GetLongFromName(Me, stringValue))
+                        IfcEngine.sdaiPutAttrBN(instance, attributeName, 5, GetPackedAddress(stringValue))
                     Else
                         ' Null or empty text leaves the attribute unset instead of writing an
                         ' empty string.
@@ -108,9 +108,9 @@ Namespace IfcExport
                                 IfcEngine.sdaiPutAttrBN(instance, attributeName, 6, instanceHandle)
                             End If
                         End If
-                    ElseIf DirectCast(GetRowGroupDefinition(rowGroupProperty), RowGroupPropertyDefinition).AggregationType = AggregationType.List Then
+                    ElseIf rowGroupProperty.Definition.AggregationType = AggregationType.List Then
                         Dim referenceValues As CellValues.ReferenceValueList = Nothing
-                        referenceValues = DirectCast(GetRowGroupPropertyValue(rowGroupProperty), CellValues.ReferenceValueList)
+                        referenceValues = DirectCast(rowGroupProperty.Value, CellValues.ReferenceValueList)
                         ' The aggregate is created even when the list is empty. References that
                         ' cannot be resolved are skipped, so it can hold fewer items than the
                         ' source list, in the same order.
@@ -278,10 +278,10 @@ Namespace IfcExport
         Friend Sub CreatePropertySet(ByVal handler As ItemGroup, ByVal rows As List(Of Long), ByVal propertySingleValueInstancies As ChainedBigDictionary(Of RowGroupKey, Long))
 
             Dim belriTroNewInst As Long = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(28452))
-            InitializeInstance(belriTroNewInst)
+            AssignGlobalId(belriTroNewInst)
 
             Dim createdRootInstances As Long = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(28506))
-            InitializeInstance(createdRootInstances)
+            AssignGlobalId(createdRootInstances)
 
             PutStringAttribute(createdRootInstances, StringTable.GetString(28538), handler.Name)
             IfcEngine.sdaiPutAttrBN(createdRootInstances, StringTable.GetString(28550), 6, _ownerHandle)

@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class IfcExporter
 
 		ElseIf Not String.IsNullOrEmpty(groupObjectGuid) Then
 
-			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31374), 5, GetLongFromName(Me, groupObjectGuid))
+			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31374), 5, GetPackedAddress(groupObjectGuid))
 
 		End If
 
@@ -335,7 +335,7 @@ Partial Friend NotInheritable Class IfcExporter
 		' A single assignment holds all members. Row views without an exported instance are
 		' skipped, so an empty aggregate is still written when none match.
 		Dim groupAssignmentEntity As Long = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(32386))
-		InitializeRootInstance(groupAssignmentEntity)
+		AssignGlobalId(groupAssignmentEntity)
 		Dim groupedObjectsAggregation As Long = IfcEngine.sdaiCreateAggrBN(groupAssignmentEntity, StringLookup.StringTable.GetString(32428))
 
 		For Each entityRowView As RowView In entityRowviews

@@ -50,7 +50,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' When every row is exported, the excluded-table and single-table checks are skipped
         ' entirely.
         If Not ExportsAllRows() Then
-            If IsInExcludedTable(rowView.ModelRow) Then
+            If IsApprovalOrScheduleRow(rowView.ModelRow) Then
                 Exit Sub
             End If
             If IsInSingleTable(rowView.ModelRow) Then
@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         If Not ExportsAllRows() Then
-            If IsInExcludedTable(row) Then Exit Sub
+            If IsApprovalOrScheduleRow(row) Then Exit Sub
             If IsInSingleTable(row) Then Exit Sub
         End If
 

@@ -30,7 +30,7 @@ Namespace IfcExport
                 instance = 0
                 instance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, ifcClass)
                 AssignGlobalId(instance)
-                WriteToIFC(instance, StringTable.GetString(34022), ifcClass)
+                PutStringAttribute(instance, StringTable.GetString(34022), ifcClass)
                 IfcEngine.sdaiPutAttrBN(instance, StringTable.GetString(34034), 6, _ownerHandle)
 
                 For Each prop In properties
@@ -64,7 +64,7 @@ Namespace IfcExport
                                         If AttributeGroups.ContainsKey(attributeIdentityKey) Then
                                             IfcEngine.sdaiPutAttrBN(instance, attributeName, 5, GetUtf8Address(value))
                                         Else
-                                            WriteToIFC(instance, attributeName, value)
+                                            PutStringAttribute(instance, attributeName, value)
                                         End If
                                     End If
 
@@ -241,12 +241,12 @@ Namespace IfcExport
 
                     ' Only referenced rows with an instance can join a relationship, but recursion
                     ' below happens either way.
-                    If KeyRangeContainsKey(_instanceIds, referencedRow.KeyValue) Then
+                    If _instanceIds.ContainsKey(referencedRow.KeyValue) Then
                         ' The first matching branch wins, so a row lands in at most one list. Rows
                         ' that match no branch are still traversed.
                         If HasClassificationWithoutExclusion(referencedRow.Table) AndAlso HasClassificationWithoutExclusion(parentRow.Table) Then
                             aggregatedRows.Add(referencedRow)
-                        ElseIf IsRestrictedTable(referencedRow.Table) AndAlso IsTableMatch(Me, parentRow.Table) Then
+                        ElseIf IsRestrictedTable(referencedRow.Table) AndAlso HasClassificationWithoutExclusion(parentRow.Table) Then
                             aggregatedRows.Add(referencedRow)
                         ElseIf parentRow.Table.Identities.Contains(StringTable.GetString(34496)) Then
                             aggregatedRows.Add(referencedRow)

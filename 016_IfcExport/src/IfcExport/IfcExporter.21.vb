@@ -49,7 +49,7 @@ Namespace IfcExport
                     IfcEngine.sdaiAppend(elementList, 6L, powerElement)
                     IfcEngine.sdaiAppend(elementList, 6L, temperatureElement)
                     IfcEngine.sdaiAppend(elementList, 6L, areaElement)
-                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(40728), 5L, GetLongFromName(Me, unitName))
+                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(40728), 5L, GetPackedAddress(unitName))
                     Return derivedUnit
                 End If
             End If
@@ -87,7 +87,7 @@ Namespace IfcExport
                     IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(40992), 6L, timeHandle)
                     IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41004), 7L, GetPinnedAddress(-1))
                     elementList = IfcEngine.sdaiCreateAggrBN(derivedUnit, StringTable.GetString(41024))
-                    AppendToAggregate(elementList, 6L, lengthElement)
+                    IfcEngine.sdaiAppend(elementList, 6L, lengthElement)
                     IfcEngine.sdaiAppend(elementList, 6L, timeElement)
                     IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41044), 5L, GetUtf8Address(unitName))
                     Return derivedUnit

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class IfcExporter
   Private Function TryGetConversionFactor(ByVal unit As UnitDefinitionBase, ByVal baseUnit As UnitDefinitionBase, ByRef factor As Double) As Boolean
     ' Nothing here means CreateDefaultUnit has no base unit for this kind.
     If baseUnit Is Nothing Then
-      ReportErrorMessage("Application.UnitUtility.CanConvertMeasureValue(o, [as])" & unit.UnitType.ToString())
+      Application.ReportError("Application.UnitUtility.CanConvertMeasureValue(o, [as])" & unit.UnitType.ToString())
       Return False
     End If
     If Not Application.UnitUtility.CanConvertMeasureValue(unit, baseUnit) Then
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class IfcExporter
     ' A zero handle is reported but still cached and returned. Later calls for the same definition
     ' return 0 without reporting again.
     If unit = 0 Then
-      ReportErrorMessage("uLn8l04ds4(" & o.UnitType.ToString())
+      Application.ReportError("uLn8l04ds4(" & o.UnitType.ToString())
     End If
     ' Cached before any attribute is written, so a definition with no mapped names still gets
     ' exactly one cached instance.

@@ -284,12 +284,12 @@ Partial Friend NotInheritable Class IfcExporter
         ' When the export target is IFC, the text is stored by string index and the encoding check
         ' below is skipped.
         If ExportOptions.IsIfc() Then
-            Return sdaiCreateADB(11, GetStringIndex(Me, oc))
+            Return sdaiCreateADB(11, GetUnicodeAddress(oc))
         End If
         ' Only UTF16 text takes the Unicode address. Every other encoding is packed and written
         ' with HeaderItemIndex as the value type.
         Select Case GetStringEncodingFor(oc)
-            Case StringEncoding.UTF16 : Return sdaiCreateADB(11, GetUnicodeAddress(oc))
+            Case StringEncoding.Unicode : Return sdaiCreateADB(11, GetUnicodeAddress(oc))
         End Select
         Return sdaiCreateADB(HeaderItemIndex, GetPackedAddress(oc))
     End Function

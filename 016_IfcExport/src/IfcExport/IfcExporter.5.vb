@@ -137,7 +137,7 @@ Namespace IfcExport
                     If _model.Helper.TryGetTableRow(reference, tableRow) Then
                         ' Out-of-scope rows are exported only when their table is unclassified or
                         ' explicitly included.
-                        If Not IsTableClassified(tableRow.Table) OrElse IsTableIncluded(tableRow.Table) Then
+                        If Not IsTableClassified(tableRow.Table) OrElse Not IsTableExcluded(tableRow.Table) Then
                             ExportRow(instance, tableRow)
                         End If
                     End If
@@ -159,7 +159,7 @@ Namespace IfcExport
                             End If
                         Else
                             If _model.Helper.TryGetTableRow(item, tableRow) Then
-                                If Not IsTableClassified(tableRow.Table) OrElse IsTableIncluded(tableRow.Table) Then
+                                If Not IsTableClassified(tableRow.Table) OrElse Not IsTableExcluded(tableRow.Table) Then
                                     ' Property table rows are exported only if their value and
                                     ' unit cells pass HasExportableCells.
                                     If tableRow.Table Is PropertyTable Then

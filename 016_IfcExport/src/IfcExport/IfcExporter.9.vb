@@ -24,11 +24,11 @@ Namespace IfcExport
             If RowIds.Count = 0 Then Return
 
             RelationId = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(17376))
-            InvokeLongAction(Me, RelationId)
+            AssignGlobalId(RelationId)
             ObjectId = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(17430))
 
-            WriteGlobalId(ObjectId)
-            InvokeNameAndDescription(Me, ObjectId, StringLookup.StringTable.GetString(17462), StringLookup.StringTable.GetString(17474))
+            AssignGlobalId(ObjectId)
+            WriteNameAndDescription(ObjectId, StringLookup.StringTable.GetString(17462), StringLookup.StringTable.GetString(17474))
             sdaiPutAttrBN(ObjectId, StringLookup.StringTable.GetString(17528), 6, _ownerHandle)
             ObjectListId = sdaiCreateAggrBN(ObjectId, StringLookup.StringTable.GetString(17556))
 
@@ -55,7 +55,7 @@ Namespace IfcExport
 
             ' Clearing and dropping the list makes a second call return early, so the same ids are
             ' never written twice.
-            ClearLongCollection(RowIds)
+            RowIds.Clear()
             RowIds = Nothing
 
         End Sub
@@ -129,10 +129,10 @@ Namespace IfcExport
 
             RelationId = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(18050))
 
-            WriteGlobalId(RelationId)
+            AssignGlobalId(RelationId)
 
             PropertySetId = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(18104))
-            WriteGlobalId(PropertySetId)
+            AssignGlobalId(PropertySetId)
             WriteNameAndDescription(PropertySetId, StringLookup.StringTable.GetString(18136), StringLookup.StringTable.GetString(18148))
             sdaiPutAttrBN(PropertySetId, StringLookup.StringTable.GetString(18182), 6, _ownerHandle)
             PropertyListId = sdaiCreateAggrBN(PropertySetId, StringLookup.StringTable.GetString(18210))

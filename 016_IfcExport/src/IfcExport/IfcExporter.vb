@@ -350,7 +350,7 @@ Namespace IfcExport
         ''' method ran. It is not updated by itself later.
         ''' </summary>
         Friend Sub RefreshElementCount()
-            _ownerHandle = CountElements(Me, _modelHandle)
+            _ownerHandle = CreateOwnerHistoryInstances(_modelHandle)
         End Sub
 
         ''' <summary>

@@ -147,7 +147,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             recordsCreation = 0
 
             'Define Filters Initial Identities
-            _EntityIdentification = Identities.GetIdentity("77C2CD1B-8BA0-4A34-A627-5240CC35A68F", _cubeDestination)
+            _EntityIdentification = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("77C2CD1B-8BA0-4A34-A627-5240CC35A68F", _cubeDestination)
             Dim FileInfo = New System.IO.FileInfo(FileName)
 
             ' Only ".ifc", ".ifcxml" and ".ifczip" are accepted, in any letter case; the result
@@ -323,7 +323,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
 
                         ' Compacting runs after grouping and before the table view is exported.
                         If _decubifierIFC.GetIsCompactOutput() Then
-                            _decubifierIFC.CompactTableView(Table)
+                            _decubifierIFC.ExportGroupedTable(Table)
                         End If
 
                         _decubifierIFC.ExportTableView(Table)
@@ -336,7 +336,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
                             _decubifierIFC.GroupTableCells(Table)
 
                             If _decubifierIFC.GetIsCompactOutput() Then
-                                _decubifierIFC.CompactTableView(Table)
+                                _decubifierIFC.ExportGroupedTable(Table)
                             End If
 
                             _decubifierIFC.ExportTableView(Table)

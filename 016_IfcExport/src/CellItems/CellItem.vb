@@ -38,6 +38,23 @@ Friend Class CellItem
 
 #End Region
 
+#Region "Constructors"
+
+    ''' <summary>
+    ''' One classification reference value of a cell: items of the same source and reference with
+    ''' equal cell values are one item (the key holds both ids, the hash adds the value). The unit
+    ''' is the unit type of a measure column, else empty.
+    ''' </summary>
+    Friend Sub New(ByVal cell As Cell, ByVal sourceId As String, ByVal referenceId As String)
+        Me.Cell = cell
+        Label = referenceId
+        _unit = If(TypeOf cell.Column Is MeasureValueColumnBase, CType(cell.Column, MeasureValueColumnBase).UnitType.ToString(), String.Empty)
+        _key = (sourceId & "|" & referenceId).GetHashCode()
+        _hashCode = _key Xor If(cell.Value Is Nothing, 0, cell.Value.GetHashCode())
+    End Sub
+
+#End Region
+
 #Region "Public methods"
 
     ''' <summary>

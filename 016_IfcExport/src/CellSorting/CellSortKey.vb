@@ -29,6 +29,21 @@ Namespace CellSorting
         Private _aggregation As AggregationType
 
         ''' <summary>
+        ''' The type name comes from the cell's column and the type text; the column type is the
+        ''' one the type text names (callers compare it with the column's own type). The hash is
+        ''' the value's and the index the column type, so equal values of one type are one key.
+        ''' </summary>
+        Friend Sub New(cell As Cell, propertyName As String, typeName As String, columnType As String)
+            _cell = cell
+            _propertyName = propertyName
+            _value = cell.Value
+            SetTypeName(cell.Column, typeName)
+            _columnType = ParseColumnType(columnType)
+            _index = CInt(_columnType)
+            _hash = If(_value Is Nothing, 0, _value.GetHashCode())
+        End Sub
+
+        ''' <summary>
         ''' The aggregation is only stored here. It plays no part in equality or ordering.
         ''' </summary>
         Public Function GetAggregation() As AggregationType

@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         'create dataproperties
-        For Each rgProp As RowGroupProperty In DirectCast(GetGroupProperties(rowGroup), RowGroupPropertyCollection)
+        For Each rgProp As RowGroupProperty In rowGroup.GroupProperties
 
             Dim dcProp As IdentityBase
             dcProp = rgProp.Definition.Identity
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class IfcExporter
                                 dcType = String.Empty
 
                                 If dcProp.Metadata.TryGetValue(StringLookup.StringTable.GetString(27632), dcType) Then
-                                    If HasResolvedPropertyValue(rgProp) Then
+                                    If rgProp.HasResolvedValue Then
 
                                         ' Each referenced row becomes one IFC instance. Later
                                         ' references reuse the cached handle instead of creating a
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class IfcExporter
                                         ' A reference to the local identity means the entity
                                         ' already has a core parent, so the owner attribute below
                                         ' is skipped.
-                                        If AreIdentitiesEqual(rgProp.Definition.Identity, LocalIdentity) Then hasCoreParent = True
+                                        If rgProp.Definition.Identity Is LocalIdentity Then hasCoreParent = True
 
                                     End If
                                 End If

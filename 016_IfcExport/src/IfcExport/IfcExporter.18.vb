@@ -24,8 +24,8 @@ Namespace IfcExport
             Dim cellValue As CellValueBase = rowGroupProperty.Value
             Select Case rowGroupProperty.Definition.DataType
                 Case ColumnType.Measure
-                    Dim measure As Double = GetRowGroupPropertyMeasure(Me, rowGroupProperty)
-                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(GetMeasureValueAmount(DirectCast(cellValue, CellValues.MeasureValue))))
+                    Dim measure As Double = ConvertRowGroupProperty(rowGroupProperty)
+                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(DirectCast(cellValue, CellValues.MeasureValue).Value))
 
                 Case ColumnType.[Double]
                     ' A Double column can still carry a MeasureValue cell, so the cell type is

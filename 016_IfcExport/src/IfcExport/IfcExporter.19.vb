@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class IfcExporter
 
 		' Both values default to empty, and TryGetValue leaves them empty when the classification
 		' lacks the key.
-		referencedClassification = CType(GetInheritedMetadata2(rowViewGroup.Classification), MetadataReadonlyCollection)
+		referencedClassification = rowViewGroup.Classification.GetInheritedMetadata()
 		referencedClassification.TryGetValue(StringLookup.StringTable.GetString(30258), groupObjectGuid)
 		referencedClassification.TryGetValue(StringLookup.StringTable.GetString(30290), groupObjectDescription)
 
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class IfcExporter
 		End Select
 
 		' From here on, the method always returns True.
-		groupObjectsIdentifierEntity = IfcEngine.sdaiCreateInstanceBN(_modelHandle, GetEntityTypeName(entityName))
+		groupObjectsIdentifierEntity = IfcEngine.sdaiCreateInstanceBN(_modelHandle, entityName)
 		PutStringAttribute(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(30962), rowViewGroup.Name)
 
 		Dim parentPropertySets As New Dictionary(Of String, List(Of RowGroupProperty))
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class IfcExporter
 					End If
 				End If
 
-			ElseIf HasMeasureValue(groupProperty) AndAlso groupProperty.Definition.DataType = ColumnType.SetReference AndAlso groupProperty.Definition.AggregationType = AggregationType.Multiple Then
+			ElseIf groupProperty.HasValue AndAlso groupProperty.Definition.DataType = ColumnType.SetReference AndAlso groupProperty.Definition.AggregationType = AggregationType.Multiple Then
 
 				Dim objectIdentifierEntity As Long = 0L
 				Dim referencedValues As ReferenceValue = Nothing
@@ -258,14 +258,14 @@ Partial Friend NotInheritable Class IfcExporter
 		End If
 
 		If groupPropertySets.Count > 0 Then
-			CreateGroupProperty(groupObjectsIdentifierEntity, propertySetEntity, groupPropertySets, entityRowviews, groupObjectsEntityOverride)
+			WriteFieldPropertySet(groupObjectsIdentifierEntity, groupPropertySets, entityRowviews, propertySetEntity, groupObjectsEntityOverride)
 		End If
 
 		Dim referenceEntityIdentifier As Long = 0L
 		' The group may have no references property. The Nothing check below covers that case.
 		Dim referencesProperty As RowGroupProperty = rowViewGroup.ModelGroup.GroupProperties(ReferenceIdentity)
 
-		If referencesProperty IsNot Nothing AndAlso HasMeasureValue(referencesProperty) Then
+		If referencesProperty IsNot Nothing AndAlso referencesProperty.HasValue Then
 
 			Dim changeParameterReferences As ReferenceValueList = CType(referencesProperty.Value, ReferenceValueList)
 

@@ -73,6 +73,16 @@ Partial Friend NotInheritable Class IfcExporter
         Return options.TryGetValue(key, value) AndAlso Boolean.TryParse(value, enabled) AndAlso enabled
     End Function
 
+    ''' <summary>
+    ''' Writes each property set of a group (set name, properties) through WriteRowProperties into
+    ''' propertySetEntity, recording the rows in rowToInstance.
+    ''' </summary>
+    Private Sub WriteFieldPropertySet(ByVal groupEntity As Long, ByVal propertySets As Dictionary(Of String, List(Of RowGroupProperty)), ByVal rowViews As RowViewCollection, ByRef propertySetEntity As Long, ByRef rowToInstance As Dictionary(Of RowView, IdentitySets.IdentitySet))
+        For Each propertySet As KeyValuePair(Of String, List(Of RowGroupProperty)) In propertySets
+            WriteRowProperties(propertySet.Key, rowViews, propertySet.Value, propertySetEntity, rowToInstance)
+        Next
+    End Sub
+
 #Region "Attribute writing"
 
     Private Sub PutStringAttribute(ByVal instance As Long, ByVal attributeName As String, ByVal value As String)

@@ -231,7 +231,7 @@ Namespace IfcExport
             'Instance.
             layerAssignmentInstancy = IfcE.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(24488))
 
-            If Not String.IsNullOrEmpty(DirectCast(GetLayerAssignmentValue(nomenclature), String)) Then
+            If Not String.IsNullOrEmpty(nomenclature.LayerName()) Then
                 PutStringAttribute(layerAssignmentInstancy, StringLookup.StringTable.GetString(24552), nomenclature.LayerName())
             End If
 

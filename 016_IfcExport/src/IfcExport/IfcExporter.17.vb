@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                                                 'cubify data
                                                 For Each col As ColumnBase In tableRow.Table.Columns
-                                                    SetRowCellValue(Me, _modelHandle, instTemp, tableRow, col)
+                                                    ProcessCell(_modelHandle, instTemp, tableRow, col)
                                                 Next
 
                                                 'add aggregate entity to parent

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class IfcExporter
                 Exit Sub
             End If
 
-            elementOid = CreateSpatialStructureElement(o, rowView.ModelRow)
+            elementOid = CreateIfcInstance(o, rowView.ModelRow)
             _instanceIds.Add(rowView.KeyValue, elementOid)
 
             ' Only in-scope columns enter the range, each with False. ProcessFilteredCell still

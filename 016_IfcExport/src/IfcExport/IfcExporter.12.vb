@@ -47,9 +47,9 @@ Partial Friend NotInheritable Class IfcExporter
 
 
         singleValueInstancy = IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IfcPropertyEnumeratedValue")
-        AppendInstanceNodes(singleValueInstancy)
+        AssignGlobalId(singleValueInstancy)
         listOfValuesInstance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IfcPropertyEnumeratedValue")
-        AppendInstanceNodes(listOfValuesInstance)
+        AssignGlobalId(listOfValuesInstance)
         PutStringAttribute(listOfValuesInstance, "Name", header.Name)
         IfcEngine.sdaiPutAttrBN(listOfValuesInstance, "OwnerHistory", 6, _ownerHandle)
 
@@ -162,9 +162,9 @@ Partial Friend NotInheritable Class IfcExporter
 
 
         singleValueInstancy = IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IfcPropertyEnumeratedValue")
-        AppendInstanceNodes(singleValueInstancy)
+        AssignGlobalId(singleValueInstancy)
         listOfValuesInstance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IfcPropertyEnumeratedValue")
-        AppendInstanceNodes(listOfValuesInstance)
+        AssignGlobalId(listOfValuesInstance)
         PutStringAttribute(listOfValuesInstance, "Name", "Parent")
         IfcEngine.sdaiPutAttrBN(listOfValuesInstance, "OwnerHistory", 6, _ownerHandle)
 

@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class IfcExporter
                         ' UpdateHash runs after the last AddEntry and before the group is used as
                         ' a dictionary key. Rows whose groups hold the same entries therefore
                         ' share one list, and so share one relationship later.
-                        If (IsAcceptedHandle(group) = True) Then
+                        If (group.HasEntries() = True) Then
                             group.UpdateHash()
                             '' We did only add the row if there are any
                             '' valid classifications defined.

@@ -45,7 +45,7 @@ Namespace IfcExport
             classificationInstancy = IfcE.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(23154))
 
             'Identification.
-            SetIdentification(classificationInstancy)
+            AssignGlobalId(classificationInstancy)
 
             IfcE.sdaiPutAttrBN(classificationInstancy, StringLookup.StringTable.GetString(23206), 6, _ownerHandle)
             nomenclatureInstancy = IfcE.sdaiCreateAggrBN(classificationInstancy, StringLookup.StringTable.GetString(23234))

@@ -28,7 +28,7 @@ Namespace IfcExport
                 temperatureElement = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(40520))
                 areaElement = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(40566))
                 powerHandle = GetOrCreateUnitInstance(thermalUnit.PowerUnit)
-                temperatureHandle = GetOrCreateUnitInstance(CType(GetThermalTemperatureUnit(thermalUnit), UnitDefinitionBase))
+                temperatureHandle = GetOrCreateUnitInstance(thermalUnit.TemperatureUnit)
                 areaHandle = GetOrCreateUnitInstance(thermalUnit.AreaUnit)
 
                 ' TryGetSiUnitName comes last so the name is looked up only once all three
@@ -76,7 +76,7 @@ Namespace IfcExport
                 lengthElement = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(40868))
                 timeElement = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(40914))
                 lengthHandle = GetOrCreateUnitInstance(velocityUnit.LengthUnit)
-                timeHandle = GetOrCreateUnitInstance(CType(GetLinearVelocityTimeUnit(velocityUnit), UnitDefinitionBase))
+                timeHandle = GetOrCreateUnitInstance(velocityUnit.TimeUnit)
 
                 ' The name lookup runs only after both component handles are non-zero. Otherwise
                 ' unitName stays empty and is never written.
@@ -115,7 +115,7 @@ Namespace IfcExport
                 timeElement = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(41218))
                 volumeHandle = GetOrCreateUnitInstance(flowrateUnit.VolumeUnit)
                 ' A result of 0 fails the check below in the same way as the volume handle.
-                timeHandle = GetUnitDefinitionIndex(Me, flowrateUnit.TimeUnit)
+                timeHandle = GetOrCreateUnitInstance(flowrateUnit.TimeUnit)
 
                 If volumeHandle <> 0 AndAlso timeHandle <> 0 AndAlso TryGetSiUnitName(unitDefinition, unitName) Then
                     IfcEngine.sdaiPutAttrBN(volumeElement, StringTable.GetString(41264), 6L, volumeHandle)
@@ -197,7 +197,7 @@ Namespace IfcExport
             ' error report.
             Select Case unitDefinition.UnitType
                 Case UnitType.MassUnit
-                    dimensions = ComputeIndexedValue(Me, 0, 1, 0, 0, 0, 0, 0)
+                    dimensions = CreateComplexUnitInstance(0, 1, 0, 0, 0, 0, 0)
                     ' The conversion factor comes from the model's current unit of each kind, not
                     ' from unitDefinition.
                     conversionFactor = CreateMeasureValueInstance(_model.MassUnit)
@@ -221,7 +221,7 @@ Namespace IfcExport
                     conversionFactor = CreateMeasureValueInstance(_model.AreaUnit)
                 Case UnitType.LengthUnit
                     dimensions = CreateComplexUnitInstance(1, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(CType(GetModelLengthUnit(_model), UnitDefinitionBase))
+                    conversionFactor = CreateMeasureValueInstance(_model.LengthUnit)
             End Select
 
             ' Dimensions and conversion factor are both required before anything is written. The

@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class IfcExporter
     End If
     ' The factor is assigned only on success. On failure the caller's value stays as it was, which
     ' is NaN in CreateMeasureValueInstance.
-    factor = GetConversionFactor2(Application.UnitUtility, unit, baseUnit)
+    factor = Application.UnitUtility.GetConversionFactor(unit, baseUnit)
     Return True
   End Function
 

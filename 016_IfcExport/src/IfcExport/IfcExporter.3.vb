@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class IfcExporter
         ElseIf HasFlatIdentity(column) Then
             ' Only the key's presence counts; the Boolean stored for it is not read.
             If inFocusColumns.ContainsKey(column.Key) = False Then Exit Sub
-            If RestrictByAttributes(instanceId, typeId, row, column) Then Exit Sub
+            If ProcessAttribute(instanceId, typeId, row, column) Then Exit Sub
         ElseIf IsIfcColumn(column) Then
             If Not IsSpecialColumnType(column) Then
                 If inFocusColumns.ContainsKey(column.Key) = False Then Exit Sub
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' Columns with no IFC identity for the current IFC version are dropped here and nothing is
         ' written.
         If Identities.TryGetIfcIdentity(column, _ifcVersion, explicitIfcElement) Then
-            WriteCell(instanceId, typeId, row, DirectCast(GetIdentityText(explicitIfcElement), String), metadataPath, column)
+            WriteCell(instanceId, typeId, row, explicitIfcElement.Name, metadataPath, column)
         End If
 
     End Sub

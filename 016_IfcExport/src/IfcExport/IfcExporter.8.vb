@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         If Not location.Metadata.TryGetValue("default", flocal) Then flocal = String.Empty
-        WriteAttribute(modelid, mv_key, row, fphysical, flocal, targetColumn)
+        WriteCell(modelid, mv_key, row, fphysical, flocal, targetColumn)
 
         Return True
 

@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' aggregate step and linked to the entity once the entity exists.
         If isRowGroupCore Then
             instRelation = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(26976))
-            addToCache(instRelation)
+            AssignGlobalId(instRelation)
         End If
 
         isLevel = False
@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class IfcExporter
         instIFC = sdaiCreateInstanceBN(_modelHandle, entityName)
 
         'base properties
-        SetAttributeValueUnicode(instIFC, StringLookup.StringTable.GetString(27108), rowGroup.Name)
+        PutStringAttribute(instIFC, StringLookup.StringTable.GetString(27108), rowGroup.Name)
 
         If getElevation Then
 
@@ -104,12 +104,12 @@ Partial Friend NotInheritable Class IfcExporter
 
             ' The object type takes precedence. When it is written, the enumeration gets a fixed
             ' value, and the metadata predefined type is only used when the object type is blank.
-            If Not IsNullOrEmptyOrBlank(objectType) Then
+            If Not String.IsNullOrWhiteSpace(objectType) Then
                 If _ifcVersion = IfcVersion.Ifc2x3 Then
-                    SetAttributeValueUnicode(instIFC, StringLookup.StringTable.GetString(27212), objectType)
+                    PutStringAttribute(instIFC, StringLookup.StringTable.GetString(27212), objectType)
                     Call sdaiPutAttrBN(instIFC, StringLookup.StringTable.GetString(27236), sdaiENUM, GetUtf8Address(StringLookup.StringTable.GetString(27266)))
                 ElseIf _ifcVersion = IfcVersion.Ifc4 Then
-                    SetAttributeValueText(Me, instIFC, StringLookup.StringTable.GetString(27292), objectType)
+                    PutStringAttribute(instIFC, StringLookup.StringTable.GetString(27292), objectType)
                     Call sdaiPutAttrBN(instIFC, StringLookup.StringTable.GetString(27316), sdaiENUM, GetUtf8Address(StringLookup.StringTable.GetString(27348)))
                 End If
 
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         'create dataproperties
-        For Each rgProp As RowGroupProperty In DirectCast(GetGroupProperties(rowGroup), RowGroupPropertyCollection)
+        For Each rgProp As RowGroupProperty In rowGroup.GroupProperties
 
             Dim dcProp As IdentityBase
             dcProp = rgProp.Definition.Identity
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class IfcExporter
                                 dcType = String.Empty
 
                                 If dcProp.Metadata.TryGetValue(StringLookup.StringTable.GetString(27632), dcType) Then
-                                    If HasResolvedPropertyValue(rgProp) Then
+                                    If rgProp.HasResolvedValue Then
 
                                         ' Each referenced row becomes one IFC instance. Later
                                         ' references reuse the cached handle instead of creating a
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                                                 'cubify data
                                                 For Each col As ColumnBase In tableRow.Table.Columns
-                                                    SetRowCellValue(Me, _modelHandle, instTemp, tableRow, col)
+                                                    ProcessCell(_modelHandle, instTemp, tableRow, col)
                                                 Next
 
                                                 'add aggregate entity to parent
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class IfcExporter
                                         ' A reference to the local identity means the entity
                                         ' already has a core parent, so the owner attribute below
                                         ' is skipped.
-                                        If AreIdentitiesEqual(rgProp.Definition.Identity, LocalIdentity) Then hasCoreParent = True
+                                        If rgProp.Definition.Identity Is LocalIdentity Then hasCoreParent = True
 
                                     End If
                                 End If
@@ -235,7 +235,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' Configuration instances are always registered, but the main entity is only registered
         ' when no global schedulable column was written.
         If Not hasCoreParentTestColumn Then
-            RegisterInstance(instIFC)
+            AssignGlobalId(instIFC)
         End If
 
         If Not hasCoreParent Then
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                 'create configuration per group object
                 instConfig = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(27756))
-                RegisterInstance(instConfig)
+                AssignGlobalId(instConfig)
 
                 Call sdaiPutAttrBN(instConfig, StringLookup.StringTable.GetString(27806), sdaiINSTANCE, _ownerHandle)
                 Call sdaiPutAttrBN(instConfig, StringLookup.StringTable.GetString(27834), sdaiINSTANCE, instIFC)
@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                 For Each rowC As Row In q_conf_xref
                     ' Configuration rows that were never exported are left out of the aggregate.
-                    If KeyRangeContainsKey(_instanceIds, rowC.KeyValue) Then
+                    If _instanceIds.ContainsKey(rowC.KeyValue) Then
                         Call sdaiAppend(instAggr, sdaiINSTANCE, _instanceIds(rowC.KeyValue))
                     End If
                 Next

@@ -454,6 +454,8 @@ Namespace Launcher
                 DesktopCommon.Settings.SortNews()
             End If
 
+            ApplyUserUnits()
+
             ' No frame configuration happens after this point.
             frameConfig = Nothing
 

@@ -185,11 +185,11 @@ Partial Friend Class DesktopApplication
 
     Private Sub ApplyUserUnits()
         ' All three user units are built from the same millimetre unit name.
-        GetMainFrame().Configuration.UserUnits.LenghtUnit = New LengthUnit(DimensionalUnitName.Milimeter)
+        GetMainFrame().Configuration.UserUnits.LenghtUnit = New LengthUnit(DimensionalUnitName.Millimetre)
 
-        GetMainFrame().Configuration.UserUnits.AreaUnit = New AreaUnit(DimensionalUnitName.Milimeter)
+        GetMainFrame().Configuration.UserUnits.AreaUnit = New AreaUnit(DimensionalUnitName.Millimetre)
 
-        GetMainFrame().Configuration.UserUnits.VolumeUnit = New VolumeUnit(DimensionalUnitName.Milimeter)
+        GetMainFrame().Configuration.UserUnits.VolumeUnit = New VolumeUnit(DimensionalUnitName.Millimetre)
     End Sub
 
     Private Sub ApplyStartupWindowState()

@@ -1,5 +1,5 @@
 Imports App.Localization
-Imports Belritro.Simplebim.Editor.Desktop.Common
+Imports Broker = Belritro.Simplebim.Editor.Desktop.Common.Broker
 Imports Forms = System.Windows.Forms
 Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Core
@@ -52,14 +52,14 @@ Partial Friend Class DesktopApplication
                 Exit Sub
             End If
 
-            Clipboard.CopyToClipboard(String.Format(CStr(GetResourceString(1476)), AppName) & Environment.NewLine &
+            Helpers.CopyToClipboard(String.Format(CStr(GetResourceString(1476)), AppName) & Environment.NewLine &
                          String.Format(CStr(GetResourceString(1540)), _lastProjectPath) & Environment.NewLine &
                          String.Format("Platform: {0}", FrameFactory.OsVersion) & Environment.NewLine &
                          String.Format("Physical memory: {0}", Application.MemoryToString(CLng(My.Computer.Info.TotalPhysicalMemory))) & Environment.NewLine &
                          Environment.NewLine &
                          e.Message &
                          CStr(GetNewLine()) &
-                         CStr(GetExceptionStackTrace(e)))
+                         CStr(GetExceptionStackTrace(e)), Nothing)
         End If
     End Sub
 
@@ -266,14 +266,14 @@ Partial Friend Class DesktopApplication
         Return True
     End Function
 
-    Private Sub OnFrameShutdown(ByVal sender As DockFrame, ByVal e As EventArgs)
+    Private Sub OnFrameShutdown(ByVal sender As DockFrame, ByVal e As EventArgs) Handles _mainFrame.FrameLoaded
         CloseSplash()
         OpenHelp(CStr(GetResourceString(8186)))
         DirectCast(GetMainFrame(), Forms.Control).Hide()
         ShowControl(GetMainFrame())
     End Sub
 
-    Private Sub OnFrameClosing(ByVal sender As DockFrame, ByVal e As FrameClosingEventArgs)
+    Private Sub OnFrameClosing(ByVal sender As DockFrame, ByVal e As FrameClosingEventArgs) Handles _mainFrame.FrameClosingForNoReason
         Select Case e.CloseReason
             ' Only CloseReason.None asks for confirmation. Answering No cancels the close.
             Case Forms.CloseReason.None
@@ -283,7 +283,7 @@ Partial Friend Class DesktopApplication
         End Select
     End Sub
 
-    Private Sub OnModelFileExportCompleted(ByVal sender As BuiltInFunctions, ByVal e As ModelFileExportCompletedEventArgs)
+    Private Sub OnModelFileExportCompleted(ByVal sender As BuiltInFunctions, ByVal e As ModelFileExportCompletedEventArgs) Handles _builtInFunctions.ModelFileExportCompleted
         ' Marks the export step done and continues the script now that the async export has
         ' finished.
         Settings.FileExportDone()

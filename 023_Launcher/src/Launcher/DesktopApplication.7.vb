@@ -19,7 +19,7 @@ Partial Friend Class DesktopApplication
     ''' Tool keys are matched against resource strings, so this dispatch follows whatever those
     ''' resources hold rather than fixed literals.
     ''' </summary>
-    Private Sub OnApplicationToolClick(ByVal sender As DockFrame, ByVal e As ApplicationToolClickEventArgs)
+    Private Sub OnApplicationToolClick(ByVal sender As DockFrame, ByVal e As ApplicationToolClickEventArgs) Handles _mainFrame.RibbonToolClick
         Dim toolKey = e.ToolKey
         If toolKey = CStr(GetResourceString(9248)) Then
             ActivateLicense()
@@ -59,7 +59,7 @@ Partial Friend Class DesktopApplication
         End If
     End Sub
 
-    Private Sub OnRibbonTabClick(ByVal sender As DockFrame, ByVal e As RibbonTabClickEventArgs)
+    Private Sub OnRibbonTabClick(ByVal sender As DockFrame, ByVal e As RibbonTabClickEventArgs) Handles _mainFrame.RibbonTabClick
 
     End Sub
 

@@ -36,7 +36,7 @@ Partial Friend Class DesktopApplication
     ''' Cancel False tells the frame the release went through. On failure, the text from
     ''' ReleaseLicense is shown.
     ''' </summary>
-    Private Sub OnLicenseDeactivateRequested(ByVal e As DockFrame, ByVal o As LicenseDeactivateRequestEventArgs)
+    Private Sub OnLicenseDeactivateRequested(ByVal e As DockFrame, ByVal o As LicenseDeactivateRequestEventArgs) Handles _mainFrame.LicenseDeactivateRequested
         Dim f As String = String.Empty
         If ReleaseLicense(f) Then
             o.Cancel = False 'False=OK
@@ -47,7 +47,7 @@ Partial Friend Class DesktopApplication
     End Sub
 
 
-    Private Sub OnBorrowLicenseRequested(ByVal e As DockFrame, ByVal o As BorrowLicenseRequestEventArgs)
+    Private Sub OnBorrowLicenseRequested(ByVal e As DockFrame, ByVal o As BorrowLicenseRequestEventArgs) Handles _mainFrame.BorrowLicenseRequested
         Dim s As String = String.Empty
         If BorrowNetworkLicense(s) Then
             o.Cancel = False

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports Belritro.Simplebim.Developer.Desktop.Frame
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
-Imports Belritro.Simplebim.Editor.Desktop.Common
+Imports Broker = Belritro.Simplebim.Editor.Desktop.Common.Broker
 Imports Belritro.Simplebim.Editor.Core.Common
 
 Namespace Launcher
@@ -122,9 +122,9 @@ Namespace Launcher
 
                         ' fájl listához hozzáadás.
                         If CStr(fi.Extension).ToLower() = ".scb" Then
-                            Settings.AddToStartupScript(DataCube.PARAM_OPENCUBE, e.CommandLine(0))
+                            Settings.AddToStartupScript(Settings.SCRIPT_KEY_OPEN, e.CommandLine(0))
                         Else
-                            Settings.AddToStartupScript(ModelWriter.PARAM_MODELFILE, e.CommandLine(0))
+                            Settings.AddToStartupScript(Settings.SCRIPT_KEY_IMPORT, e.CommandLine(0))
                         End If
 
                         If e.CommandLine.Count > 1 Then

@@ -213,7 +213,7 @@ Namespace Launcher
         Friend Shared Sub SetShutdownStyle(e As Object, o As ShutdownMode)
             ' The ShutdownMode decides whether the application ends when the main form closes or
             ' only after all forms close.
-            DirectCast(e, WindowsFormsApplicationBase).ShutdownStyle = o
+            DirectCast(e, DesktopApplication).ShutdownStyle = o
         End Sub
 
         Public Delegate Sub SplashConfigureHandler(image As Image, width As Integer, height As Integer)

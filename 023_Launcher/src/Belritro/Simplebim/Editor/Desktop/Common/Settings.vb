@@ -36,7 +36,8 @@ Namespace Belritro.Simplebim.Editor.Desktop.Common
 
         Public Shared Sub PersistFormPosition(ByVal form As Form, ByVal settings As ApplicationSettings)
             Dim bounds As Rectangle = If(form.WindowState = FormWindowState.Normal, form.Bounds, form.RestoreBounds)
-            settings.SetOrAddValue(FormPositionNode, "WindowState", CInt(form.WindowState))
+            ' A minimized frame is stored as Normal, so the next start does not open minimized.
+            settings.SetOrAddValue(FormPositionNode, "WindowState", If(form.WindowState = FormWindowState.Maximized, CInt(FormWindowState.Maximized), CInt(FormWindowState.Normal)))
             settings.SetOrAddValue(FormPositionNode, "Left", bounds.Left)
             settings.SetOrAddValue(FormPositionNode, "Top", bounds.Top)
             settings.SetOrAddValue(FormPositionNode, "Width", bounds.Width)

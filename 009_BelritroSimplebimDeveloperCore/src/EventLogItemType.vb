@@ -33,10 +33,12 @@ Public Enum EventLogItemType
     ''' </summary>
     GroupEnd = 6
 
-    ' The item types part 020's event-log viewer shows.
+    ' The item types parts 020 and 023 name.
     Exception = 7
 
     Title = 8
 
     Separator = 9
+
+    CriticalError = 10
 End Enum

@@ -70,7 +70,7 @@ Partial Public Class TemplateEngine
         ' Filled by TryGetTableWithinGroupCategory and reused for each column item.
         Dim groupCategory As RowGroupCategory = Nothing
         ' Add columns and properties
-        For Each c As Editor.Core.Template.TemplateItem.AddColumnToTable In Me.GetItemsOfType(Of TemplateItem.AddColumnToTable)()
+        For Each c As Editor.Core.Template.TemplateItem.AddColumnToTable In Me.GetValidTemplateItems(Of TemplateItem.AddColumnToTable)()
             ' if group category defined add a column to all groups of this group category
             If Me.TryGetTableWithinGroupCategory(c.TableKeyOrName, model, groupCategory) Then
                 ' Add the column to the group category
@@ -147,14 +147,14 @@ Partial Public Class TemplateEngine
 
 
         ' Explicit assignment items run after the implicit ones above.
-        For Each item As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetItemsOfType(Of Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory)()
+        For Each item As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetValidTemplateItems(Of Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory)()
             If Me.AssignGroupToGroupCategory(item, unitDefinitions, modelView) Then success = True
         Next
 
         ' Commands from all enrichment items are collected first and executed as one batch.
         Dim modelCommands As List(Of ModelCommandBase)
         modelCommands = New List(Of ModelCommandBase)
-        For Each enrichmentItem As Editor.Core.Template.TemplateItem.Enrichment In Me.GetItemsOfType(Of TemplateItem.Enrichment)()
+        For Each enrichmentItem As Editor.Core.Template.TemplateItem.Enrichment In Me.GetValidTemplateItems(Of TemplateItem.Enrichment)()
             Me.Apply(enrichmentItem, modelCommands, True, modelView, unitDefinitions)
         Next
 
@@ -165,7 +165,7 @@ Partial Public Class TemplateEngine
             success = True
         End If
 
-        For Each setMetadata As Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem In Me.GetItemsOfType(Of Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem)()
+        For Each setMetadata As Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem In Me.GetValidTemplateItems(Of Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem)()
             Dim target As Editor.Core.Template.TemplateItem.MetadataTarget = setMetadata.Target
             ' Apply Action on Metadata of groups
             If target = Editor.Core.Template.TemplateItem.MetadataTarget.Group Then
@@ -184,7 +184,7 @@ Partial Public Class TemplateEngine
 
         ' Set cell Value based on string Values
         modelCommands = New List(Of ModelCommandBase)
-        For Each item As Editor.Core.Template.TemplateItem.SetCellValuesBasedOnStringValues In Me.GetItemsOfType(Of TemplateItem.SetCellValuesBasedOnStringValues)()
+        For Each item As Editor.Core.Template.TemplateItem.SetCellValuesBasedOnStringValues In Me.GetValidTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
             ' Only group targets are handled here; items with other targets are ignored.
             If item.Target = Editor.Core.Template.TemplateItem.SetCellValueTarget.Group Then
                 Dim rowGroup As RowGroupBase = Nothing
@@ -254,7 +254,7 @@ Partial Public Class TemplateEngine
                 If definedGroupItem.HasGroupCategory Then
                     groupCategoryName = definedGroupItem.GroupCategory
                 Else
-                    For Each action As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetItemsOfType(Of TemplateItem.AssignGroupToGroupCategory)()
+                    For Each action As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetValidTemplateItems(Of TemplateItem.AssignGroupToGroupCategory)()
                         For Each defaultGroupName In action.GroupNames
                             If defaultGroupName.Equals(definedGroupItem.GroupName, StringComparison.CurrentCultureIgnoreCase) Then
                                 groupCategoryAction = action

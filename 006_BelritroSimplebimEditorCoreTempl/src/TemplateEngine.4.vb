@@ -276,7 +276,7 @@ Partial Public Class TemplateEngine
 			' DefineGroup items are copied out so that group creation can reach them apart from
 			' the other items.
 			m_DefineGroups = New List(Of DefineGroup)
-			For Each definedGroup As DefineGroup In GetItemsOfType(Of DefineGroup)()
+			For Each definedGroup As DefineGroup In GetValidTemplateItems(Of DefineGroup)()
 				m_DefineGroups.Add(definedGroup)
 			Next
 
@@ -371,7 +371,7 @@ Partial Public Class TemplateEngine
 
 			' All signatures are checked before anything is applied, and each bad one is reported.
 			' A single invalid signature stops the whole stack.
-			For Each template In templates
+			For Each template As String In templates
 				If Not TemplateEngine.ValidateTemplateSignature(template) Then
 					hasInvalidTemplate = True
 					Application.ReportError(String.Format("The signature of template file {0} is not valid", template))
@@ -396,7 +396,7 @@ Partial Public Class TemplateEngine
 					' info loads, and a missing info blocks every apply, so when templates run
 					' there is one step for each.
 					issueSteps = New ProgressStepCollection()
-					For Each template In templates
+					For Each template As String In templates
 						info = GetTemplateInfo(template)
 						If info Is Nothing Then
 							hasInvalidTemplate = True
@@ -413,7 +413,7 @@ Partial Public Class TemplateEngine
 					' and columns that earlier ones added.
 					addedRefs = New Dictionary(Of String, HashSet(Of String))
 					addedCols = New HashSet(Of ColumnView)
-					For Each template In templates
+					For Each template As String In templates
 						Dim rgLoadTemplateFromFile As New ReportGroup(String.Format("Processing template {0}", template))
 						' If a load fails, the template is skipped and the loop goes on with the
 						' next one. The load has already reported the error.

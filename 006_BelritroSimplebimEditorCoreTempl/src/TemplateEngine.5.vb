@@ -21,7 +21,7 @@ Partial Public Class TemplateEngine
 		Dim modelUnits = New Dictionary(Of UnitType, UnitDefinitionBase)
 		Try
 			Application.StartReportGroup("Resolving model units")
-			For Each templateItem In m_Items
+			For Each templateItem As TemplateItemBase In m_Items
 				If Not templateItem.IsValid Then Continue For
 				Dim unit As UnitDefinitionBase = Nothing
 				If TypeOf templateItem Is SetUnits Then
@@ -62,7 +62,7 @@ Partial Public Class TemplateEngine
 		Dim templateUnits = New Dictionary(Of UnitType, UnitDefinitionBase)
 		Application.StartReportGroup("Resolving template units")
 		Try
-			For Each templateItem In m_Items
+			For Each templateItem As TemplateItemBase In m_Items
 				If Not templateItem.IsValid Then Continue For
 				Dim unit As UnitDefinitionBase = Nothing
 				If TypeOf templateItem Is SetUnits Then
@@ -87,12 +87,12 @@ Partial Public Class TemplateEngine
 		Return templateUnits
 	End Function
 
-	Private Function GetValidTemplateItems(Of T As TemplateItemBase)() As List(Of TemplateItemBase)
-		Dim result = New List(Of TemplateItemBase)
-		For Each templateItem In m_Items
+	Private Function GetValidTemplateItems(Of T As TemplateItemBase)() As List(Of T)
+		Dim result = New List(Of T)
+		For Each templateItem As TemplateItemBase In m_Items
 			If TypeOf templateItem Is T _
 				AndAlso templateItem.IsValid AndAlso Not templateItem.IsAlreadyHandled Then
-				result.Add(templateItem)
+				result.Add(DirectCast(templateItem, T))
 			End If
 		Next
 		Return result
@@ -116,7 +116,7 @@ Partial Public Class TemplateEngine
 			' The Try wraps the whole loop, so the first failing configuration item stops the
 			' remaining ones in this group.
 			Try
-				For Each templateItem In m_Items
+				For Each templateItem As TemplateItemBase In m_Items
 					If Not templateItem.IsValid Then Continue For
 					If TypeOf templateItem Is ApplicationConfiguration Then
 						Dim configItem = DirectCast(templateItem, ApplicationConfiguration)
@@ -131,7 +131,7 @@ Partial Public Class TemplateEngine
 			itemLabel = "Model Author and License"
 			Application.StartReportGroup($"Applying template section - {sectionLabel} / {itemLabel}")
 			Try
-				For Each templateItem In m_Items
+				For Each templateItem As TemplateItemBase In m_Items
 					If Not templateItem.IsValid Then Continue For
 					If TypeOf templateItem Is ModelAuthor Then
 						Dim authorItem = DirectCast(templateItem, ModelAuthor)
@@ -190,7 +190,7 @@ Partial Public Class TemplateEngine
 			itemLabel = "IFC Export Settings"
 			Application.StartReportGroup($"Applying template section - {sectionLabel} / {itemLabel}")
 			Try
-				For Each templateItem In m_Items
+				For Each templateItem As TemplateItemBase In m_Items
 					If Not CascadeIsValid(templateItem) Then Continue For
 					If TypeOf templateItem Is IfcFileMark Then
 						SetIfcExportFileMark(DirectCast(templateItem, IfcFileMark).Value)

@@ -46,7 +46,7 @@ Partial Public Class TemplateEngine
 
                 '  Add Identity Sources
 
-                For Each identitySource In GetItemsOfType(Of AddIdentitySourceToCube)()
+                For Each identitySource In GetValidTemplateItems(Of AddIdentitySourceToCube)()
                     addIdentitySource = New AddIdentificationSource(identitySource.IdentitySourceKey, identitySource.Name, identitySource.Uri, identitySource.ReferenceBaseUri, identitySource.Level)
                     commands.Add(addIdentitySource)
                 Next
@@ -78,7 +78,7 @@ Partial Public Class TemplateEngine
                 Dim addIdentityCommand As AddIdentity
                 Dim source As IdentificationSource = Nothing
 
-                For Each item In GetItemsOfType(Of AddIdentityToCubeBase)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToCubeBase)()
                     ' The resolved key is written back to the template item, so later passes
                     ' read the resolved value.
                     item.IdentityKey = ResolveReference(item.IdentityKey)
@@ -120,7 +120,7 @@ Partial Public Class TemplateEngine
                 Dim commands = New List(Of CubeCommandBase)
 
                 Dim addMetadataItem As AddIdentityMetadata
-                For Each item In GetItemsOfType(Of AddIdentityToCubeBase)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToCubeBase)()
                     item.IdentityKey = ResolveReference(item.IdentityKey)
                     ' The lookup is in the cube, so it only finds identities that the
                     ' Identities subsection has already committed. Items whose identity is
@@ -146,7 +146,7 @@ Partial Public Class TemplateEngine
                 Dim target As MetadataTarget
                 ' These edits change the metadata collections immediately, while the clear and
                 ' add commands queued above run only after this loop.
-                For Each item In GetItemsOfType(Of SetOrRemoveMetadataItem)()
+                For Each item In GetValidTemplateItems(Of SetOrRemoveMetadataItem)()
                     target = item.Target
                     Select Case target
                         Case MetadataTarget.Cube
@@ -238,7 +238,7 @@ Partial Public Class TemplateEngine
 
                 ' A table identity is queued only when both the table and the identity are
                 ' found. Otherwise the lookups handle the item and it is skipped.
-                For Each item In GetItemsOfType(Of AddIdentityToTable)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToTable)()
                     item.IdentityKeyOrName = ResolveReference(item.IdentityKeyOrName)
                     If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, True, modelTable) Then
                         If TryGetIdentity(item.IdentityKeyOrName, item, schemaModel, True, identity) Then
@@ -277,7 +277,7 @@ Partial Public Class TemplateEngine
 
                     Dim parentGroupCategory As ClassificationBase
 
-                    For Each item In GetItemsOfType(Of AddGroupCategory)()
+                    For Each item In GetValidTemplateItems(Of AddGroupCategory)()
 
                         parentGroupCategory = Nothing
                         ' The parent must already exist as a group category in the cube. When
@@ -348,7 +348,7 @@ Partial Public Class TemplateEngine
             Try
 
                 commands = New List(Of ModelCommandBase)
-                For Each item In GetItemsOfType(Of AddColumnToTable)()
+                For Each item In GetValidTemplateItems(Of AddColumnToTable)()
 
                     item.TableKeyOrName = ResolveReference(item.TableKeyOrName)
                     If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, False, modelTable) Then
@@ -411,7 +411,7 @@ Partial Public Class TemplateEngine
 
                 Dim newIdentity As IdentityBase = Nothing, columnIdentity As IdentityBase = Nothing
 
-                For Each item In GetItemsOfType(Of AddIdentityToColumn)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToColumn)()
 
                     item.TableKeyOrName = ResolveReference(item.TableKeyOrName)
                     If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, True, modelTable) Then

@@ -139,7 +139,7 @@ Partial Public Class TemplateEngine
                 ' executed.
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 Dim command As ModelCommandBase
-                For Each templateItemSwapColumns In GetTemplateItems(Of TemplateItem.SwapColumns)()
+                For Each templateItemSwapColumns In GetValidTemplateItems(Of TemplateItem.SwapColumns)()
 
                     ' Get target table
                     If TryFindObjectClassIdentity(templateItemSwapColumns.TableKeyOrName,
@@ -192,7 +192,7 @@ Partial Public Class TemplateEngine
 
                 Dim templateItemTrimStringCellValues As TemplateItem.TrimStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                For Each templateItemTrimStringCellValues In GetTemplateItems(Of TemplateItem.TrimStringCellValues)()
+                For Each templateItemTrimStringCellValues In GetValidTemplateItems(Of TemplateItem.TrimStringCellValues)()
                     ' The same trim items are visited in both passes. The Before/After flag
                     ' passes the phase to GenerateCommands.
                     ApplyTrimRule(templateItemTrimStringCellValues, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
@@ -219,7 +219,7 @@ Partial Public Class TemplateEngine
 
                 Dim templateItemFindAndReplace As TemplateItem.FindAndReplaceStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                For Each templateItemFindAndReplace In GetTemplateItems(Of TemplateItem.FindAndReplaceStringCellValues)()
+                For Each templateItemFindAndReplace In GetValidTemplateItems(Of TemplateItem.FindAndReplaceStringCellValues)()
                     ApplyFindAndReplaceRule(templateItemFindAndReplace, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
                 Next
 
@@ -244,7 +244,7 @@ Partial Public Class TemplateEngine
 
                 Dim templateItemSetCellValues As TemplateItem.SetCellValuesBasedOnStringValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                For Each templateItemSetCellValues In GetTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
+                For Each templateItemSetCellValues In GetValidTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
                     ExecuteSetCellValues(templateItemSetCellValues, BeforeOrAfter.Before, commands, targetModelView, templateUnits)
                 Next
 
@@ -269,7 +269,7 @@ Partial Public Class TemplateEngine
 
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
                 Dim templateItemCopyCellValues As TemplateItem.CopyCellValues
-                For Each templateItemCopyCellValues In GetTemplateItems(Of TemplateItem.CopyCellValues)()
+                For Each templateItemCopyCellValues In GetValidTemplateItems(Of TemplateItem.CopyCellValues)()
 
                     ' Copying comes between the two passes, so the before-copy steps act on
                     ' source values and the after-copy steps act on copied values.
@@ -302,7 +302,7 @@ Partial Public Class TemplateEngine
 
                 Dim templateItemTrimStringCellValues As TemplateItem.TrimStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                For Each templateItemTrimStringCellValues In GetTemplateItems(Of TemplateItem.TrimStringCellValues)()
+                For Each templateItemTrimStringCellValues In GetValidTemplateItems(Of TemplateItem.TrimStringCellValues)()
                     ApplyTrimRule(templateItemTrimStringCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
@@ -327,7 +327,7 @@ Partial Public Class TemplateEngine
 
                 Dim templateItemFindAndReplace As TemplateItem.FindAndReplaceStringCellValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                For Each templateItemFindAndReplace In GetTemplateItems(Of TemplateItem.FindAndReplaceStringCellValues)()
+                For Each templateItemFindAndReplace In GetValidTemplateItems(Of TemplateItem.FindAndReplaceStringCellValues)()
                     ApplyFindAndReplaceRule(templateItemFindAndReplace, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
@@ -352,7 +352,7 @@ Partial Public Class TemplateEngine
 
                 Dim templateItemSetCellValues As TemplateItem.SetCellValuesBasedOnStringValues
                 Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                For Each templateItemSetCellValues In GetTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
+                For Each templateItemSetCellValues In GetValidTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
                     ExecuteSetCellValues(templateItemSetCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
@@ -391,7 +391,7 @@ Partial Public Class TemplateEngine
                 ' Each move/rotate item executes its own batch at once, so later items act on
                 ' the already moved or rotated model. If one item throws, the rest are
                 ' skipped, but earlier items stay applied.
-                For Each templateItemMoveAndRotate In GetTemplateItems(Of TemplateItem.MoveAndRotate)()
+                For Each templateItemMoveAndRotate In GetValidTemplateItems(Of TemplateItem.MoveAndRotate)()
 
                     ' Targets other than Project and Site produce no commands.
                     Select Case templateItemMoveAndRotate.Target

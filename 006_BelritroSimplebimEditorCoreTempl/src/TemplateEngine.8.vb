@@ -41,7 +41,7 @@ Partial Public Class TemplateEngine
             Dim identity As IdentityBase = Nothing
 
             'Add columns
-            For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddColumnToTable)()
+            For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of AddColumnToTable)()
                 Dim addColumnRecord = CType(templateItem, AddColumnToTable)
                 If TryFindObjectClassIdentity(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryGetIdentity(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
                     ' Columns added by the template are always included, whatever the
@@ -61,7 +61,7 @@ Partial Public Class TemplateEngine
                 Dim filteredinTableViews As List(Of TableView) = Nothing
                 Dim rowGroup As RowViewGroup = Nothing
 
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeTableView)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeTableView)()
                     Dim classFilter = CType(templateItem, IncludeExcludeTableView)
                     ' Text and yes/no filters are subtypes of IncludeExcludeTableView and are
                     ' handled in their own sections below. This check keeps them from also being
@@ -136,7 +136,7 @@ Partial Public Class TemplateEngine
 
             Try
                 Dim filteredinTableViews As List(Of TableView) = Nothing
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeRowViewsBasedOnStringValues)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeRowViewsBasedOnStringValues)()
                     Dim rowFilter = CType(templateItem, IncludeExcludeRowViewsBasedOnStringValues)
                     filteredinTableViews = New List(Of TableView)
 
@@ -171,7 +171,7 @@ Partial Public Class TemplateEngine
 
             Try
                 Dim filteredinTableViews As List(Of TableView) = Nothing
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeRowViewsBasedOnBooleanValue)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeRowViewsBasedOnBooleanValue)()
                     Dim cFilter = CType(templateItem, IncludeExcludeRowViewsBasedOnBooleanValue)
                     filteredinTableViews = New List(Of TableView)
 
@@ -204,7 +204,7 @@ Partial Public Class TemplateEngine
             StartReportGroup($"Applying template section - {modelViewName} / {templateSectionName}")
 
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeColumnView)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeColumnView)()
                     Dim IncludeExcludeColumnView = CType(templateItem, IncludeExcludeColumnView)
 
                     If IncludeExcludeColumnView.TableKeyOrName.ToLower = "all" Then
@@ -286,7 +286,7 @@ Partial Public Class TemplateEngine
                 Dim tableResult As TableView = Nothing
                 Dim rowGroup As RowViewGroup = Nothing
 
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of SetRowViewAppearance)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of SetRowViewAppearance)()
                     Dim classFilter = CType(templateItem, SetRowViewAppearance)
                     ' Text and yes/no appearance items are handled in their own sections below.
                     ' This check skips them here so they are not applied twice.
@@ -331,7 +331,7 @@ Partial Public Class TemplateEngine
             StartReportGroup($"Applying template section - {modelViewName} / {templateSectionName}")
 
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of SetRowViewAppearanceBasedOnStringValues)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of SetRowViewAppearanceBasedOnStringValues)()
                     Dim classFilter = CType(templateItem, SetRowViewAppearanceBasedOnStringValues)
                     If classFilter.TableKeyOrName.ToLower = "all" Then
                         For Each tView As TableView In targetModelView.InScopeTables
@@ -358,7 +358,7 @@ Partial Public Class TemplateEngine
             StartReportGroup($"Applying template section - {modelViewName} / {templateSectionName}")
 
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of SetRowViewAppearanceBasedOnBooleanValue)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of SetRowViewAppearanceBasedOnBooleanValue)()
                     Dim classFilter = CType(templateItem, SetRowViewAppearanceBasedOnBooleanValue)
                     If classFilter.TableKeyOrName.ToLower = "all" Then
                         For Each tView As TableView In targetModelView.InScopeTables
@@ -382,7 +382,7 @@ Partial Public Class TemplateEngine
 
             'Set added objects to default identity
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddIdentityToTable)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of AddIdentityToTable)()
                     Dim AddIdentityToTable = CType(templateItem, AddIdentityToTable)
 
                     ' Only items marked as default produce a command. The others are not acted on
@@ -407,7 +407,7 @@ Partial Public Class TemplateEngine
 
             'Reset default identity of a columns
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddIdentityToColumn)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of AddIdentityToColumn)()
                     Dim addIdentityToColumn = CType(templateItem, AddIdentityToColumn)
                     If addIdentityToColumn.MakeDefaultResolved Then
                         If TryFindObjectClassIdentity(addIdentityToColumn.TableKeyOrName, addIdentityToColumn, targetModelView, True, tableView) Then

@@ -65,7 +65,7 @@ Partial Public Class TemplateEngine
             ' just above.
             Try
 
-                For Each requireTableView As RequireTableView In GetTemplateItems(Of RequireTableView)()
+                For Each requireTableView As RequireTableView In GetValidTemplateItems(Of RequireTableView)()
 
                     Dim rowDone As Boolean = False
 
@@ -144,7 +144,7 @@ Partial Public Class TemplateEngine
 
             Try
 
-                For Each requireColumnView As RequireColumnView In GetTemplateItems(Of RequireColumnView)()
+                For Each requireColumnView As RequireColumnView In GetValidTemplateItems(Of RequireColumnView)()
 
                     ' With table key "all", "included" means every column view passed in by the
                     ' caller. Any other key is looked up in each in-scope table. Tables lacking
@@ -273,7 +273,7 @@ Partial Public Class TemplateEngine
 
             Try
 
-                For Each stringRule As RulesForStringCellValues In GetTemplateItems(Of RulesForStringCellValues)()
+                For Each stringRule As RulesForStringCellValues In GetValidTemplateItems(Of RulesForStringCellValues)()
 
                     Dim rowDone As Boolean = False
 

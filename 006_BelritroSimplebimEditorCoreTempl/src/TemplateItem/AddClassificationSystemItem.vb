@@ -26,5 +26,13 @@ Public Class AddClassificationSystemItem
       End If
     End Get
   End Property
+
+  Public Sub New(identification As String, description As String, location As String, name As String, sort As String)
+    _Identification = identification
+    _Description = description
+    _Location = location
+    _Name = name
+    _Sort = sort
+  End Sub
 End Class
 End Namespace

@@ -25,5 +25,11 @@ Public Class AddGroupCategory
         End Get
     End Property
 
+
+    Public Sub New(key As String, name As String, parentNameOrKey As String)
+        _Key = key
+        _Name = name
+        _ParentNameOrKey = parentNameOrKey
+    End Sub
 End Class
 End Namespace

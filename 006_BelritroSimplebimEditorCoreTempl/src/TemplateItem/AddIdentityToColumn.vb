@@ -37,5 +37,12 @@ Public Class AddIdentityToColumn
             Return True
         End Get
     End Property
+
+    Public Sub New(tableKeyOrName As String, existingColumnKeyOrName As String, identityKeyOrName As String, makeDefault As String)
+        Me.TableKeyOrName = tableKeyOrName
+        Me.ExistingColumnKeyOrName = existingColumnKeyOrName
+        Me.IdentityKeyOrName = identityKeyOrName
+        Me.MakeDefault = makeDefault
+    End Sub
 End Class
 End Namespace

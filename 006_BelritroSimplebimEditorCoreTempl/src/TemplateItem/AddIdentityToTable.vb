@@ -34,5 +34,11 @@ Public Class AddIdentityToTable
             Return True
         End Get
     End Property
+
+    Public Sub New(tableKeyOrName As String, identityKeyOrName As String, makeDefault As String)
+        Me.TableKeyOrName = tableKeyOrName
+        Me.IdentityKeyOrName = identityKeyOrName
+        Me.MakeDefault = makeDefault
+    End Sub
 End Class
 End Namespace

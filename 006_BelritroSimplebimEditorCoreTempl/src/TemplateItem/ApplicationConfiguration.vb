@@ -36,5 +36,10 @@ Public Class ApplicationConfiguration
             Return Not String.IsNullOrEmpty(Key)
         End Get
     End Property
+
+    Public Sub New(key As String, value As String)
+        Me.Key = key
+        Me.Value = value
+    End Sub
 End Class
 End Namespace

@@ -83,5 +83,11 @@ Public Class BuiltInTemplate
             Return Not String.IsNullOrEmpty(NameOrGuid)
         End Get
     End Property
+
+    Public Sub New(nameOrGuid As String, sequence As String)
+        _nameOrGuid = nameOrGuid
+        _sequence = sequence
+        _parameters = New List(Of String)
+    End Sub
 End Class
 End Namespace

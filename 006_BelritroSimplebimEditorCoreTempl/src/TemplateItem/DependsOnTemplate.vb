@@ -10,5 +10,9 @@ Public Class DependsOnTemplate
             Return Not String.IsNullOrEmpty(keyOrName)
         End Get
     End Property
+
+    Public Sub New(keyOrName As String)
+        Me.keyOrName = keyOrName
+    End Sub
 End Class
 End Namespace

@@ -92,5 +92,10 @@ Public Class Enrichment
         End Get
     End Property
 
+
+    Public Sub New(tableKeyOrName As String)
+        Me.TableKeyOrName = tableKeyOrName
+        _Columns = New List(Of EnrichmentColumn)
+    End Sub
 End Class
 End Namespace

@@ -187,5 +187,11 @@ Namespace TemplateItem
         End Property
 
 
+
+        Public Sub New(columnKeyOrName As String, columnType As String)
+            Me.ColumnKeyOrName = columnKeyOrName
+            Me.ColumnType = columnType
+            _ColumnValues = New List(Of CellValue)
+        End Sub
     End Class
 End Namespace

@@ -17,5 +17,10 @@ Namespace TemplateItem
         End Property
 
 
+
+        Public Sub New(key As TemplateSection.IfcExportSettings.Keys, value As Boolean)
+            Me.Key = key
+            Me.Value = value
+        End Sub
     End Class
 End Namespace

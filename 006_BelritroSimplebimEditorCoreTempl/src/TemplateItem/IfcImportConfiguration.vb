@@ -54,6 +54,12 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(action As String, key As String, value As String)
+            Me.Action = action
+            Me.Key = key
+            Me.Value = value
+        End Sub
     End Class
 
 End Namespace

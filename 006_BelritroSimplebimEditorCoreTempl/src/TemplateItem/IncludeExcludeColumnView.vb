@@ -40,6 +40,12 @@ Namespace TemplateItem
                 Return False
             End Get
         End Property
+
+        Public Sub New(tableKeyOrName As String, columnKeyOrName As String, includeOrExclude As String)
+            _TableKeyOrName = tableKeyOrName
+            _ColumnKeyOrName = columnKeyOrName
+            _IncludeOrExclude = includeOrExclude
+        End Sub
     End Class
 
 End Namespace

@@ -60,6 +60,16 @@ Namespace TemplateItem
                 End If
             End Get
         End Property
+
+        Public Sub New(tableKeyOrName As String, includeOrExclude As String)
+            _TableKeyOrName = tableKeyOrName
+            _IncludeOrExclude = includeOrExclude
+        End Sub
+
+        Public Sub New(tableKeyOrName As String, includeOrExclude As String, color As Drawing.Color)
+            Me.New(tableKeyOrName, includeOrExclude)
+            _Colorn = color
+        End Sub
     End Class
 
 End Namespace

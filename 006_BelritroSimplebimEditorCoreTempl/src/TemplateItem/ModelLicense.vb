@@ -18,6 +18,11 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(key As TemplateSection.ModelLicense.Keys, value As String)
+            Me.Key = key
+            Me.Value = value
+        End Sub
     End Class
 
 End Namespace

@@ -27,6 +27,17 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(tableKeyOrName As String, require As RequireType)
+            _tableKeyOrName = tableKeyOrName
+            _require = require
+        End Sub
+
+        Public Sub New(tableKeyOrName As String, require As String)
+            Me.New(tableKeyOrName, RequireType.NoRequirement)
+            Dim resolved = ResolveBoolean(require)
+            If resolved.HasValue Then _require = If(resolved.Value, RequireType.MustHaveObjects, RequireType.MustNotHaveObjects)
+        End Sub
     End Class
 
 End Namespace

@@ -22,6 +22,12 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(unitType As Developer.Core.Units.UnitType, modelValue As String, templateValue As String)
+            _UnitType = unitType
+            _ModelValue = modelValue
+            _TemplateValue = templateValue
+        End Sub
     End Class
 
 

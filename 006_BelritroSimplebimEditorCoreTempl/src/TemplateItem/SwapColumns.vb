@@ -40,6 +40,12 @@ Namespace TemplateItem
                 Return True
             End Get
         End Property
+
+        Public Sub New(tableKeyOrName As String, columnKeyOrName1 As String, columnKeyOrName2 As String)
+            _TableKeyOrName = tableKeyOrName
+            _ColumnKeyOrName1 = columnKeyOrName1
+            _ColumnKeyOrName2 = columnKeyOrName2
+        End Sub
     End Class
 
 

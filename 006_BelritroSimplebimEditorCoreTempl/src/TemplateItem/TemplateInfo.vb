@@ -23,6 +23,11 @@ Namespace TemplateItem
                 Return [Enum].IsDefined(GetType(TemplateSection.TemplateInfo.Keys), Key)
             End Get
         End Property
+
+        Public Sub New(key As TemplateSection.TemplateInfo.Keys, value As String)
+            Me.Key = key
+            Me.Value = value
+        End Sub
     End Class
 
 End Namespace

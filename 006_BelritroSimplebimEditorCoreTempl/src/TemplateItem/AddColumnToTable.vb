@@ -98,5 +98,18 @@ Public Class AddColumnToTable
       End Select
     End Get
   End Property
+
+  Public Sub New(tableKeyOrName As String, columnKeyOrName As String, columnType As String, columnAggregationType As String, columnUnitSymbol As String)
+    Me.New(tableKeyOrName, columnKeyOrName, columnType, columnAggregationType, columnType, columnUnitSymbol)
+  End Sub
+
+  Public Sub New(tableKeyOrName As String, columnKeyOrName As String, columnType As String, columnAggregationType As String, columnUnitType As String, columnUnitSymbol As String)
+    Me.TableKeyOrName = tableKeyOrName
+    Me.ColumnKeyOrName = columnKeyOrName
+    Me.ColumnType = columnType
+    Me.ColumnAggregationType = columnAggregationType
+    Me.ColumnUnitType = columnUnitType
+    Me.ColumnUnitSymbol = columnUnitSymbol
+  End Sub
 End Class
 End Namespace

@@ -15,5 +15,12 @@ Namespace TemplateItem
                 Return True
             End Get
         End Property
+
+        Public Sub New(identitySourceKey As String, identityKey As String, name As String, description As String, reference As String, quantitySetName As String, quantityName As String, quantityType As String)
+            MyBase.New(identitySourceKey, identityKey, name, description, reference)
+            _ElementQuantitySetNameValue = quantitySetName
+            _ElementQuantityNameValue = quantityName
+            _ElementQuantityTypeValue = quantityType
+        End Sub
     End Class
 End Namespace

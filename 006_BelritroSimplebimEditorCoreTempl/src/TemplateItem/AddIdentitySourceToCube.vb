@@ -132,5 +132,13 @@ Namespace TemplateItem
                 Return False
             End Get
         End Property
+
+        Public Sub New(identitySourceKey As String, name As String, levelString As String, referenceUriString As String, referenceBaseUriString As String)
+            Me.IdentitySourceKey = identitySourceKey
+            Me.Name = name
+            Me.LevelString = levelString
+            Me.ReferenceUriString = referenceUriString
+            Me.ReferenceBaseUriString = referenceBaseUriString
+        End Sub
     End Class
 End Namespace

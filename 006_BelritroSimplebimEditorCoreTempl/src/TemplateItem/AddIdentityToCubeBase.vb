@@ -27,5 +27,14 @@ Namespace TemplateItem
                 Return Not String.IsNullOrEmpty(Me.IdentityKey) AndAlso Not String.IsNullOrEmpty(Me.Name)
             End Get
         End Property
+
+        Protected Sub New(identitySourceKey As String, identityKey As String, name As String, description As String, reference As String)
+            Me.IdentitySourceKey = identitySourceKey
+            Me.IdentityKey = identityKey
+            Me.Name = name
+            Me.Description = description
+            Me.Reference = reference
+            _Metadata = New List(Of MetadataItem)
+        End Sub
     End Class
 End Namespace

@@ -34,5 +34,12 @@ Namespace TemplateItem
             End If
             Return resolvedType
         End Function
+
+        Public Sub New(identitySourceKey As String, identityKey As String, name As String, description As String, reference As String, propertySetName As String, propertyName As String, propertyIfcType As String)
+            MyBase.New(identitySourceKey, identityKey, name, description, reference)
+            _PropertySetNameValue = propertySetName
+            _PropertyNameValue = propertyName
+            _PropertyIfcTypeValue = propertyIfcType
+        End Sub
     End Class
 End Namespace

@@ -37,6 +37,18 @@ Namespace TemplateItem
                 End If
             End Get
         End Property
+
+        Public Sub New(tableKeyOrName As String, includeOrExclude As String, findColumnKeyOrName As String, findValue As String)
+            MyBase.New(tableKeyOrName, includeOrExclude)
+            Me.FindColumnKeyOrName = findColumnKeyOrName
+            Me.FindValue = findValue
+        End Sub
+
+        Public Sub New(tableKeyOrName As String, includeOrExclude As String, findColumnKeyOrName As String, findValue As String, color As Drawing.Color)
+            MyBase.New(tableKeyOrName, includeOrExclude, color)
+            Me.FindColumnKeyOrName = findColumnKeyOrName
+            Me.FindValue = findValue
+        End Sub
     End Class
 
 End Namespace

@@ -29,5 +29,16 @@ Namespace TemplateItem
                 Return Not String.IsNullOrEmpty(Key)
             End Get
         End Property
+
+        Public Sub New(keyAndValue As String)
+            ' "key=value", the form ToString writes; text without "=" is a key alone.
+            Dim index = If(keyAndValue, String.Empty).IndexOf("="c)
+            If index < 0 Then
+                Me.Key = keyAndValue
+            Else
+                Me.Key = keyAndValue.Substring(0, index)
+                Me.Value = keyAndValue.Substring(index + 1)
+            End If
+        End Sub
     End Class
 End Namespace

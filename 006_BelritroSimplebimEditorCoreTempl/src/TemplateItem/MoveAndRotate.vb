@@ -169,6 +169,16 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(x As String, y As String, z As String, rotation As String, absolute As String, target As MoveAndRotateTarget, rotateAroundPivotPoint As Boolean)
+            _x = x
+            _y = y
+            _z = z
+            _r = rotation
+            _absolute = absolute
+            _target = target
+            _rotate_around_pivot_point = rotateAroundPivotPoint
+        End Sub
     End Class
 
 End Namespace

@@ -77,6 +77,16 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(tableKeyOrName As String, transparency As String)
+            _tableKeyOrName = tableKeyOrName
+            _transparency = transparency
+        End Sub
+
+        Public Sub New(tableKeyOrName As String, color As Color, transparency As String)
+            Me.New(tableKeyOrName, transparency)
+            _color = color
+        End Sub
     End Class
 
 End Namespace

@@ -47,6 +47,18 @@ Namespace TemplateItem
             End Get
         End Property
 
+
+        Public Sub New(tableKeyOrName As String, transparency As String, findColumnKeyOrName As String, findValue As String)
+            MyBase.New(tableKeyOrName, transparency)
+            Me.FindColumnKeyOrName = findColumnKeyOrName
+            Me.FindValue = findValue
+        End Sub
+
+        Public Sub New(tableKeyOrName As String, color As Drawing.Color, transparency As String, findColumnKeyOrName As String, findValue As String)
+            MyBase.New(tableKeyOrName, color, transparency)
+            Me.FindColumnKeyOrName = findColumnKeyOrName
+            Me.FindValue = findValue
+        End Sub
     End Class
 
 End Namespace

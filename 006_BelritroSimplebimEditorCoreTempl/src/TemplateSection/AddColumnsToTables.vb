@@ -10,7 +10,7 @@ Namespace TemplateSection
 
 #Region " Members "
 
-        Private m_Items As List(Of TemplateItem.AddColumnToTable)
+        Private m_Items As New List(Of TemplateItem.AddColumnToTable)
 
 #End Region
 

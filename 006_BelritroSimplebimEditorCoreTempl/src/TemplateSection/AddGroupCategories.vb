@@ -13,7 +13,7 @@ Namespace TemplateSection
 
 #Region " Members "
 
-        Private m_Items As List(Of TemplateItem.AddGroupCategory)
+        Private m_Items As New List(Of TemplateItem.AddGroupCategory)
 
 #End Region
 

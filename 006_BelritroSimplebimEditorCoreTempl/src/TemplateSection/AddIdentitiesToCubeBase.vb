@@ -17,7 +17,7 @@ Namespace TemplateSection
         ''' Typed as the base item, so the list accepts any AddIdentityToCubeBase subtype whatever
         ''' the subclass.
         ''' </summary>
-        Private m_Items As List(Of TemplateItem.AddIdentityToCubeBase)
+        Private m_Items As New List(Of TemplateItem.AddIdentityToCubeBase)
 
 #End Region
 

@@ -10,7 +10,7 @@ Namespace TemplateSection
 
 #Region " Members "
 
-        Private m_Items As List(Of TemplateItem.AddIdentityToTable)
+        Private m_Items As New List(Of TemplateItem.AddIdentityToTable)
 
 #End Region
 

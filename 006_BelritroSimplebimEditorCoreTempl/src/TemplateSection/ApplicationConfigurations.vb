@@ -16,7 +16,7 @@ Namespace TemplateSection
         ''' <summary>
         ''' The section is sealed, so these members cannot be overridden further.
         ''' </summary>
-        Private m_Items As List(Of TemplateItem.ApplicationConfiguration)
+        Private m_Items As New List(Of TemplateItem.ApplicationConfiguration)
 
 #End Region
 

@@ -7,7 +7,7 @@ Namespace TemplateSection
     ''' </summary>
     Public Class AssignGroupsToGroupCategories
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of AssignGroupToGroupCategory)
+        Public ReadOnly Property Items As New List(Of AssignGroupToGroupCategory)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

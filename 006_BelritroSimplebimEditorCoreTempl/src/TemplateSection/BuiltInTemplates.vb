@@ -8,7 +8,7 @@ Namespace TemplateSection
     Public NotInheritable Class BuiltInTemplates
         Inherits TemplateSectionBase
 
-        Public ReadOnly Property Items As List(Of BuiltInTemplate)
+        Public ReadOnly Property Items As New List(Of BuiltInTemplate)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

@@ -7,7 +7,7 @@ Namespace TemplateSection
     ''' </summary>
     Public NotInheritable Class CopyCellValues
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of TemplateItem.CopyCellValues)
+        Public ReadOnly Property Items As New List(Of TemplateItem.CopyCellValues)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

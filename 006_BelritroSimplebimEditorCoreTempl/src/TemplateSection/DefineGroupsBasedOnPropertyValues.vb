@@ -7,7 +7,7 @@ Namespace TemplateSection
     ''' </summary>
     Public NotInheritable Class DefineGroupsBasedOnPropertyValues
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of DefineGroupBasedOnPropertyValues)
+        Public ReadOnly Property Items As New List(Of DefineGroupBasedOnPropertyValues)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

@@ -8,7 +8,7 @@ Namespace TemplateSection
     Public NotInheritable Class DependsOnTemplates
         Inherits TemplateSectionBase
 
-        Public ReadOnly Property Items As List(Of DependsOnTemplate)
+        Public ReadOnly Property Items As New List(Of DependsOnTemplate)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

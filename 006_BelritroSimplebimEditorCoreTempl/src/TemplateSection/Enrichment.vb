@@ -7,7 +7,7 @@ Namespace TemplateSection
     ''' </summary>
     Public NotInheritable Class Enrichment
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of TemplateItem.Enrichment)
+        Public ReadOnly Property Items As New List(Of TemplateItem.Enrichment)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

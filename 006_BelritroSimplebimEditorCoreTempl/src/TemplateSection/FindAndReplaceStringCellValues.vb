@@ -9,7 +9,7 @@ Namespace TemplateSection
         Inherits TemplateSectionBase
         Public ReadOnly Property BeforeOrAfterCopy As BeforeOrAfter
 
-        Public ReadOnly Property Items As List(Of TemplateItem.FindAndReplaceStringCellValues)
+        Public ReadOnly Property Items As New List(Of TemplateItem.FindAndReplaceStringCellValues)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get
@@ -43,5 +43,9 @@ Namespace TemplateSection
                 End If
             End Get
         End Property
+
+        Public Sub New(beforeOrAfterCopy As BeforeOrAfter)
+            _BeforeOrAfterCopy = beforeOrAfterCopy
+        End Sub
     End Class
 End Namespace

@@ -41,7 +41,7 @@ Public Class IfcExportSettings
         _Items.Add(key, New IfcExportSetting(key, value))
     End Sub
 
-    Private _Items As Dictionary(Of Keys, IfcExportSetting)
+    Private _Items As New Dictionary(Of Keys, IfcExportSetting)
     Public ReadOnly Property Items As Dictionary(Of Keys, IfcExportSetting)
         Get
             Return _Items

@@ -7,7 +7,7 @@ Namespace TemplateSection
     ''' </summary>
     Public NotInheritable Class IfcImportConfigurations
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of IfcImportConfiguration)
+        Public ReadOnly Property Items As New List(Of IfcImportConfiguration)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

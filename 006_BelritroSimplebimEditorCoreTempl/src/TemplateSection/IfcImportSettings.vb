@@ -13,7 +13,7 @@ Namespace TemplateSection
             Import3DFaces =2
         End Enum
 
-        Private Settings As Dictionary(Of Keys, IfcImportSetting)
+        Private Settings As New Dictionary(Of Keys, IfcImportSetting)
 
         ''' <summary>
         ''' A key stored with a Nothing value still makes the section non-empty.

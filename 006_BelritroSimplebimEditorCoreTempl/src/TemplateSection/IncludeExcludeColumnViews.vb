@@ -7,7 +7,7 @@ Namespace TemplateSection
     ''' </summary>
     Public Class IncludeExcludeColumnViews
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of IncludeExcludeColumnView)
+        Public ReadOnly Property Items As New List(Of IncludeExcludeColumnView)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

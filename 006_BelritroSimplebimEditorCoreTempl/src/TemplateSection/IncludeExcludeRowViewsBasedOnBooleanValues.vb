@@ -23,7 +23,7 @@ Namespace TemplateSection
             End Get
         End Property
 
-        Public ReadOnly Property Items As List(Of IncludeExcludeRowViewsBasedOnBooleanValue)
+        Public ReadOnly Property Items As New List(Of IncludeExcludeRowViewsBasedOnBooleanValue)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

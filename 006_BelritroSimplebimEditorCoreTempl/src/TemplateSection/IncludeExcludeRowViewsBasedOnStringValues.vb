@@ -21,7 +21,7 @@ Namespace TemplateSection
         ''' Qualified with TemplateItem because this section class has the same name as its item
         ''' type.
         ''' </summary>
-        Public ReadOnly Property Items As List(Of TemplateItem.IncludeExcludeRowViewsBasedOnStringValues)
+        Public ReadOnly Property Items As New List(Of TemplateItem.IncludeExcludeRowViewsBasedOnStringValues)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

@@ -17,7 +17,7 @@ Namespace TemplateSection
             End Get
         End Property
 
-        Public ReadOnly Property Items As List(Of IncludeExcludeTableView)
+        Public ReadOnly Property Items As New List(Of IncludeExcludeTableView)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

@@ -26,7 +26,7 @@ Public Class ModelAuthor
         _Items.Add(key, New TemplateItem.ModelAuthor(key, value))
     End Sub
 
-    Private _Items As Dictionary(Of Keys, TemplateItem.ModelAuthor)
+    Private _Items As New Dictionary(Of Keys, TemplateItem.ModelAuthor)
     Public ReadOnly Property Items As Dictionary(Of Keys, TemplateItem.ModelAuthor)
         Get
             Return _Items

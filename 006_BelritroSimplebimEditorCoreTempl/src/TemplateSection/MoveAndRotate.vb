@@ -23,7 +23,7 @@ Namespace TemplateSection
         ''' <summary>
         ''' Qualified because this section class is also named MoveAndRotate.
         ''' </summary>
-        Public ReadOnly Property Items As List(Of TemplateItem.MoveAndRotate)
+        Public ReadOnly Property Items As New List(Of TemplateItem.MoveAndRotate)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get
@@ -48,5 +48,9 @@ Namespace TemplateSection
             End Get
         End Property
 
+
+        Public Sub New(target As MoveAndRotateTarget)
+            Me.Target = target
+        End Sub
     End Class
 End Namespace

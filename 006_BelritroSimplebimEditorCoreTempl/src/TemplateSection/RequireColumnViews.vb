@@ -18,7 +18,7 @@ Namespace TemplateSection
             End Get
         End Property
 
-        Public ReadOnly Property Items As List(Of RequireColumnView)
+        Public ReadOnly Property Items As New List(Of RequireColumnView)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

@@ -6,7 +6,7 @@ Namespace TemplateSection
     ''' </summary>
     Public Class RulesForStringCellValues
         Inherits TemplateSectionBase
-        Public ReadOnly Property Items As List(Of TemplateItem.RulesForStringCellValues)
+        Public ReadOnly Property Items As New List(Of TemplateItem.RulesForStringCellValues)
 
         Public Overrides ReadOnly Property IsEmpty As Boolean
             Get

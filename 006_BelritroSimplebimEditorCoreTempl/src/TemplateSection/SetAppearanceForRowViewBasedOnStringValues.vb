@@ -18,7 +18,7 @@ Namespace TemplateSection
             End Get
         End Property
 
-        Public ReadOnly Property Items As List(Of SetRowViewAppearanceBasedOnStringValues)
+        Public ReadOnly Property Items As New List(Of SetRowViewAppearanceBasedOnStringValues)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

@@ -20,7 +20,7 @@ Namespace TemplateSection
         ''' <summary>
         ''' Boolean-based appearance items. An empty list makes IsEmpty true.
         ''' </summary>
-        Public ReadOnly Property Items As List(Of SetRowViewAppearanceBasedOnBooleanValue)
+        Public ReadOnly Property Items As New List(Of SetRowViewAppearanceBasedOnBooleanValue)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

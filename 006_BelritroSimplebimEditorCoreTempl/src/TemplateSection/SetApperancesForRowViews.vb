@@ -17,7 +17,7 @@ Namespace TemplateSection
             End Get
         End Property
 
-        Public ReadOnly Property Items As List(Of SetRowViewAppearance)
+        Public ReadOnly Property Items As New List(Of SetRowViewAppearance)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get

@@ -30,7 +30,7 @@ Namespace TemplateSection
         ''' <summary>
         ''' Qualified because this section class has the same name as its item type.
         ''' </summary>
-        Public ReadOnly Property Items As List(Of TemplateItem.SetCellValuesBasedOnStringValues)
+        Public ReadOnly Property Items As New List(Of TemplateItem.SetCellValuesBasedOnStringValues)
 
         Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
             Get
@@ -51,5 +51,9 @@ Namespace TemplateSection
             End Get
         End Property
 
+
+        Public Sub New(beforeOrAfterCopy As BeforeOrAfter)
+            _BeforeOrAfterCopy = beforeOrAfterCopy
+        End Sub
     End Class
 End Namespace

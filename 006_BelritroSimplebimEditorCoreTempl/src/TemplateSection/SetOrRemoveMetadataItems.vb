@@ -10,7 +10,7 @@ Namespace TemplateSection
 
 #Region " Members "
 
-        Private m_Items As List(Of TemplateItem.SetOrRemoveMetadataItem)
+        Private m_Items As New List(Of TemplateItem.SetOrRemoveMetadataItem)
 
 #End Region
 

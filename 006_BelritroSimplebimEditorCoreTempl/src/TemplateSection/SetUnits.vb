@@ -5,7 +5,7 @@ Namespace TemplateSection
 Public NotInheritable Class SetUnits
     Inherits TemplateSectionBase
 
-    Private _Items As Dictionary(Of UnitType, TemplateItem.SetUnits)
+    Private _Items As New Dictionary(Of UnitType, TemplateItem.SetUnits)
 
     ''' <summary>
     ''' A second call for the same unit type replaces the earlier item, so there is at most one item

@@ -17,7 +17,7 @@ Public Class SubstitutionLists
         End Get
     End Property
 
-    Public ReadOnly Property Items As List(Of SubstitutionList)
+    Public ReadOnly Property Items As New List(Of SubstitutionList)
 
     Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
         Get

@@ -19,7 +19,7 @@ Public Class SwapColumns
         End Get
     End Property
 
-    Public ReadOnly Property Items As List(Of TemplateItem.SwapColumns)
+    Public ReadOnly Property Items As New List(Of TemplateItem.SwapColumns)
 
     Public Overrides ReadOnly Property ItemsAsBase As IEnumerable(Of TemplateItemBase)
         Get

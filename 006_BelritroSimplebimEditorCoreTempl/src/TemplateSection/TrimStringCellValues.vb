@@ -33,7 +33,7 @@ Namespace TemplateSection
             End Get
         End Property
 
-        Private m_Items As List(Of TemplateItem.TrimStringCellValues)
+        Private m_Items As New List(Of TemplateItem.TrimStringCellValues)
 
         Public ReadOnly Property Items As List(Of TemplateItem.TrimStringCellValues)
             Get
@@ -63,6 +63,10 @@ Namespace TemplateSection
             End Get
         End Property
 
+
+        Public Sub New(beforeOrAfterCopy As BeforeOrAfter)
+            m_BeforeOrAfterCopy = beforeOrAfterCopy
+        End Sub
     End Class
 
 End Namespace

@@ -10,4 +10,8 @@ Public Class TemplateChangedEventArgs
             Return _key
         End Get
     End Property
+
+    Friend Sub New(key As String)
+        _key = key
+    End Sub
 End Class

@@ -29,6 +29,21 @@ Partial Public Class TemplateEngine
 	Private ReadOnly m_AutoDefineGroupsBasedOnPropertyValues As List(Of DefineGroupBasedOnPropertyValues)
 	Private ReadOnly m_DefineGroupsBasedOnPropertyValuesList As List(Of DefineGroupBasedOnPropertyValues)
 	Private m_Name As String
+
+	''' <summary>
+	''' Called by ApplyTemplateFromFile; sets the ReadOnly fields the partial files read.
+	''' </summary>
+	Public Sub New(isReadOnly As Boolean, configuration As ConfigTemplate)
+		m_IsReadOnly = isReadOnly
+		Config = configuration
+		_configTemplate = configuration
+		DefineGroupItemsBasedOnPropertyValues = New List(Of DefineGroupBasedOnPropertyValues)
+		_itemNamespacePrefixes = New Dictionary(Of String, String)
+		mGroupDefinitionsWithCriteriaPropertyValues = New Dictionary(Of String, DefineGroupBasedOnPropertyValues)
+		m_DefineGroupsBasedOnPropertyValues = New Dictionary(Of String, DefineGroupBasedOnPropertyValues)
+		m_AutoDefineGroupsBasedOnPropertyValues = New List(Of DefineGroupBasedOnPropertyValues)
+		m_DefineGroupsBasedOnPropertyValuesList = New List(Of DefineGroupBasedOnPropertyValues)
+	End Sub
 #End Region
 
 #Region "Private functions"

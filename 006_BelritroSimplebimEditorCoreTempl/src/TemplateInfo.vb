@@ -120,6 +120,38 @@ Public Class TemplateInfo
         Return Me.Name.CompareTo(other.Name)
     End Function
 
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' hashFile is the file read for Md5Hash (a temporary copy of the template when one is open);
+    ''' fileName is the template file itself.
+    ''' </summary>
+    Public Sub New(hashFile As String, fileName As String)
+        Me.FileName = fileName
+        Me.Md5Hash = Editor.Core.Common.Tools.GetMD5(hashFile, True)
+    End Sub
+
+    ''' <summary>
+    ''' Reads back a node that AddorReplaceSettingsNode wrote.
+    ''' </summary>
+    Public Sub New(node As SettingsNode)
+        Key = node.Key
+        FileName = node.GetStringValue("FileName", Nothing).Value
+        Name = node.GetStringValue("Name", Nothing).Value
+        For Each item In node.Values
+            If item.Name = "Description" Then Description = CStr(item.ValueAsObject)
+        Next
+        Author = node.GetStringValue("Author", Nothing).Value
+        Group = node.GetStringValue("Group", Nothing).Value
+        Image = node.GetImageValue("Image").Value
+        Version = node.GetStringValue("Version", Nothing).Value
+        Link = node.GetUriValue("Link", Nothing).Value
+        Md5Hash = node.GetStringValue("Md5Hash", Nothing).Value
+        Startup = node.GetBooleanValue("Startup", False).Value
+        [ReadOnly] = node.GetBooleanValue("ReadOnly", False).Value
+    End Sub
 End Class
 
 

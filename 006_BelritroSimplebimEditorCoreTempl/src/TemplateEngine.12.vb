@@ -155,7 +155,7 @@ Partial Public Class TemplateEngine
         Dim modelCommands As List(Of ModelCommandBase)
         modelCommands = New List(Of ModelCommandBase)
         For Each enrichmentItem As Editor.Core.Template.TemplateItem.Enrichment In Me.GetValidTemplateItems(Of TemplateItem.Enrichment)()
-            Me.Apply(enrichmentItem, modelCommands, True, modelView, unitDefinitions)
+            Me.RunEnrichment(enrichmentItem, modelCommands, True, modelView, unitDefinitions)
         Next
 
         ' This batch runs before the cell value commands are built, so those commands are created

@@ -276,6 +276,28 @@ Partial Public Class TemplateEngine
 
     End Function
 
+    ''' <summary>
+    ''' Checked for every template of a stack before any is applied. When no archive signature is
+    ''' required every template passes; when one is, only an archive that Archive.TryCreate opens
+    ''' (it refuses any other signer) passes, and plain Excel or XML files fail.
+    ''' </summary>
+    Friend Shared Function ValidateTemplateSignature(fileName As String) As Boolean
+        Dim requiredSignature As String = Nothing
+        If Not ArchiveModel.Archive.TryGetArchiveRequiredSignature(requiredSignature) Then Return True
+        Select Case GetTemplateType(fileName)
+            Case TemplateType.ArchiveExcel, TemplateType.ArchiveXml
+                Dim password As String = Nothing
+                ArchiveModel.Archive.TryGetArchivePassword(password)
+                Dim archive As ArchiveModel.Archive = Nothing
+                Dim message As String = Nothing
+                If Not ArchiveModel.Archive.TryCreate(fileName, True, password, message, archive) Then Return False
+                archive.Dispose()
+                Return True
+            Case Else
+                Return False
+        End Select
+    End Function
+
     Public Function LoadTemplateFromFile(fileName As String) As Boolean
 
         ' Loads with no variables.

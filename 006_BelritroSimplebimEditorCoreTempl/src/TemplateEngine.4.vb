@@ -437,9 +437,9 @@ Partial Public Class TemplateEngine
 							Try
 								' Units are read before any edits, because data edits and group
 								' assignment use unitDefinitions.
-								unitDefaults = engine.GetUnitDefaults()
-								unitDefinitions = engine.GetUnitDefinitions()
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeTemplate, modelView)
+								unitDefaults = engine.ResolveModelUnits()
+								unitDefinitions = engine.ResolveTemplateUnits()
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeTemplate, modelView)
 								engine.ApplyToSettings(modelView)
 								Application.Progress.Info = "Creating resources"
 								If engine.HasCubeItems Then
@@ -447,7 +447,7 @@ Partial Public Class TemplateEngine
 								End If
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Editing model schema"
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeModelChanges, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelChanges, modelView)
 								If engine.HasModelSchemaItems Then
 									engine.ApplyToModelSchema(modelView, addedRefs)
 									hasModelSchemaChanges = True
@@ -473,7 +473,7 @@ Partial Public Class TemplateEngine
 								If engine.AssignDefinedGroupsToGroupCategories(unitDefinitions, modelView) Then createdGroups = True
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Editing model view"
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeModelViewChanges, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelViewChanges, modelView)
 								If engine.HasModelViewItems Then
 									engine.ApplyToModelView(modelView, addedRefs, addedCols)
 									' Changes to the model view also count toward the reload check
@@ -482,12 +482,12 @@ Partial Public Class TemplateEngine
 								End If
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Applying model validation"
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeModelViewValidation, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelViewValidation, modelView)
 								If engine.HasModelDataValidationItems Then
 									engine.ApplyValidation(modelView, addedCols)
 									hasModelDataValidationChanges = True
 								End If
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.AfterTemplate, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.AfterTemplate, modelView)
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Reloading model view after edits"
 								' The change flags are declared outside the template loop and are

@@ -370,7 +370,7 @@ Partial Public Class TemplateEngine
                 Next
             Next
             If reportError Then
-                Me.ReportError(String.Format("Unknown Object Class: {0}", objectClass), item)
+                ReportAppError(String.Format("Unknown Object Class: {0}", objectClass), item)
             End If
             Return False
 endVar:
@@ -428,7 +428,7 @@ endVar:
                 Next
             Next
             If reportError Then
-                Me.ReportError(String.Format("Unknown Object Class: {0}", objectClass), item)
+                ReportAppError(String.Format("Unknown Object Class: {0}", objectClass), item)
             End If
             Return False
 endVar:

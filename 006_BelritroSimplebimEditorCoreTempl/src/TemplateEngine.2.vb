@@ -298,3 +298,12 @@ Partial Public Class TemplateEngine
 
 #End Region ' Shared Properties and Methods
 End Class
+
+''' <summary>
+''' Closes the template archives that GetTemplateInfo opens (written from that caller).
+''' </summary>
+Friend NotInheritable Class UserTemplateEngine
+   Friend Shared Sub CloseArchive(archive As Archive)
+      If archive IsNot Nothing Then archive.Dispose()
+   End Sub
+End Class

@@ -108,7 +108,7 @@ Partial Public Class TemplateEngine
 
                     If foundTemplate Is Nothing Then
                         ' The template was not found
-                        ReportError(String.Format("Cannot find template with the name or key : {0}", dependency.keyOrName), dependency)
+                        ReportAppError(String.Format("Cannot find template with the name or key : {0}", dependency.keyOrName), dependency)
                     Else
                         ' The template was found. Resolve its stack
                         If Not templateStack.Contains(foundTemplate.FileName) Then

@@ -464,7 +464,7 @@ Partial Public Class TemplateEngine
 
         Try
 
-            For Each _itemBase As TemplateItem.TemplateItemBase In Items(Of TemplateItem.BuiltInTemplate)()
+            For Each _itemBase As TemplateItem.TemplateItemBase In GetValidTemplateItems(Of TemplateItem.BuiltInTemplate)()
 
                 Dim _template As TemplateItem.BuiltInTemplate = CType(_itemBase, TemplateItem.BuiltInTemplate)
 

@@ -95,7 +95,7 @@ Namespace Excel
 
                                         Dim valueBool As Boolean? = ReadBoolean(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
                                         Dim valueInt As Integer? = ReadInteger(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
-                                        Dim valueDbl As Double? = TryEvaluateAndParseAsDouble(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
+                                        Dim valueDbl As Double? = ReadCardinality(sheet.Rows(rowIndex).Cells(columnIndex), Nothing, variables)
                                         ' A date is produced only when the cell reads as a number.
                                         ' A non-numeric cell gets no date.
                                         Dim valueTime As DateTime? = If(valueDbl Is Nothing, New DateTime?, ReadDateTime(sheet.Workbook, CDbl(valueDbl)))

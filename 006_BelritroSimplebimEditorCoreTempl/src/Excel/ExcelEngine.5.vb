@@ -423,7 +423,7 @@ Namespace Excel
                     ' and as boolean, integer and real. The item receives all four readings.
                     setBooleanValue = ReadBoolean(o.Cells(4), Nothing, x)
                     setIntegerValue = ReadInteger(o.Cells(4), Nothing, x)
-                    setRealValue = GetRealValue(o.Cells(4), Nothing, x)
+                    setRealValue = ReadCardinality(o.Cells(4), Nothing, x)
                     setProperty = ReadSingleCellCollectionReplacing(o.Cells(5), True, False, w, x)
                     setOperator = GetCellValue(o.Cells(7), True, x)
                     findValues = ReadSingleCellCollectionReplacing(o.Cells(8), True, False, w, x)
@@ -437,7 +437,7 @@ Namespace Excel
                     findStringValue = GetCellValue(o.Cells(8), True, x)
                     setBooleanValue = ReadBoolean(o.Cells(8), Nothing, x)
                     setIntegerValue = ReadInteger(o.Cells(8), Nothing, x)
-                    setRealValue = GetRealValue(o.Cells(8), Nothing, x)
+                    setRealValue = ReadCardinality(o.Cells(8), Nothing, x)
                 Else
                     setProperty = New List(Of String)
                     setOperator = String.Empty

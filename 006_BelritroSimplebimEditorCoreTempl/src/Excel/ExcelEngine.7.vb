@@ -338,7 +338,7 @@ Partial Public Class ExcelEngine
                 ' serial numbers.
                 lFindValue = Nothing
                 If lFindValuesX.Count = 1 Then
-                    lFindValueN = GetDoubleValue(lRow.Cells(8), Nothing, namedValues)
+                    lFindValueN = ReadCardinality(lRow.Cells(8), Nothing, namedValues)
                     If lFindValueN.HasValue Then
                         lFindValue = ReadDateTime(worksheet.Workbook, lFindValueN.Value)
                     End If

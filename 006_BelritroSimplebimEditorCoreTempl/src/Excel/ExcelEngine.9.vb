@@ -29,7 +29,7 @@ Namespace Excel
                 streamTemplate = streamTemplate.Replace(item.Key, item.Value)
             Next
 
-            Return TemplateEngine.ParseCardinality(streamTemplate, defaultValue)
+            Return TemplateEngine.ParseNullableDouble(streamTemplate, defaultValue)
         End Function
 
         ''' <summary>

@@ -31,7 +31,7 @@ Namespace Excel
             SyncLock [Sync]
 
                 ' Copy template file to temporary file.
-                tempFile = Belritro.Simplebim.Template.Definitions.Utils.GetNewFileInCacheFolder
+                tempFile = Belritro.Simplebim.Developer.Core.DataCube.Cube.GetTempFile(IO.Path.GetExtension(file).TrimStart("."c))
                 ' The workbook is loaded from a copy, so the caller's file is never held open by
                 ' the loader.
                 System.IO.File.Copy(file, tempFile)
@@ -116,7 +116,7 @@ Namespace Excel
                                     templateInfo.Key = name.Trim
 
                                 Case "group"
-                                    templateInfo.SetGroup(name.Trim)
+                                    templateInfo.Group = name.Trim
 
                                 Case "version"
                                     templateInfo.Version = name.Trim

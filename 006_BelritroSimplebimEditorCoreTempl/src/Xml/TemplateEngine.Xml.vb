@@ -1024,14 +1024,14 @@ Namespace Xml
                         ''Missing Property definition
                         identityKey = Guid.NewGuid.ToString
                     Else
-                        Dim propertyColumnType = TemplateEngine.GetColumnTypeOfTemplateAddPropertyType(propertyType)
+                        Dim propertyColumnType = TemplateEngine.ParseColumnType(propertyType)
 
                         ' A type string with no direct column type is treated as a unit type name.
                         ' The IFC type then comes from the unit type rather than from a column
                         ' type.
                         If propertyColumnType = ColumnType.Unknown Then
                             ' Get the unit type for the property
-                            ifcPropertyType = TemplateEngine.GetIfcClassFromUnitType(TemplateEngine.GetUnitTypeFromXmlTypeString(propertyType))
+                            ifcPropertyType = TemplateEngine.GetIfcClassFromUnitType(TemplateEngine.GetUnitTypeFromString(propertyType))
                         Else
                             'Get column type
                             ifcPropertyType = TemplateEngine.ColumnTypeToIfcTypeName(propertyColumnType)

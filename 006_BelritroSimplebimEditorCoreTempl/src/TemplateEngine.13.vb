@@ -382,3 +382,50 @@ Partial Public Class TemplateEngine
 #End Region
 
 End Class
+
+''' <summary>
+''' One value of one column in an [AUTO] group tree (TemplateEngine.13): a child splits its parent by
+''' the next column. A leaf gets the names and parts of the whole chain, root first.
+''' </summary>
+Friend NotInheritable Class AutoGroup
+    Private ReadOnly _name As String
+    Private ReadOnly _part As TemplateItem.DefineGroupBasedOnPropertyValuesPart
+    Private _parent As AutoGroup
+    Private ReadOnly _children As New List(Of AutoGroup)
+
+    Public Sub New(name As String, part As TemplateItem.DefineGroupBasedOnPropertyValuesPart)
+        _name = name
+        _part = part
+    End Sub
+
+    ''' <summary>
+    ''' The values of the chain joined by " - ", so leaves under different parents stay apart.
+    ''' </summary>
+    Public ReadOnly Property GroupName As String
+        Get
+            If _parent Is Nothing Then Return _name
+            Return _parent.GroupName & " - " & _name
+        End Get
+    End Property
+
+    Public Sub AddChild(child As AutoGroup)
+        child._parent = Me
+        _children.Add(child)
+    End Sub
+
+    Public Sub GetLeafs(leafs As List(Of AutoGroup))
+        If _children.Count = 0 Then
+            leafs.Add(Me)
+        Else
+            For Each child In _children
+                child.GetLeafs(leafs)
+            Next
+        End If
+    End Sub
+
+    Public Function GetParts() As List(Of TemplateItem.DefineGroupBasedOnPropertyValuesPart)
+        Dim parts = If(_parent Is Nothing, New List(Of TemplateItem.DefineGroupBasedOnPropertyValuesPart), _parent.GetParts())
+        parts.Add(_part)
+        Return parts
+    End Function
+End Class

@@ -468,13 +468,13 @@ Partial Public Class TemplateEngine
 
                 Dim _template As TemplateItem.BuiltInTemplate = CType(_itemBase, TemplateItem.BuiltInTemplate)
 
-                If DirectCast(_template, TemplateItem.ITemplateItemWithSequence).Sequence = pBuildInTemplateSequences Then
+                If _template.SequenceResolved = pBuildInTemplateSequences Then
 
                     ' Per-template Try: an error here is reported under NameOrGuid and does
                     ' not stop the loop.
                     Try
                         If Not Common.Tools.TryGetToolByNameOrGuid(_template.NameOrGuid, _tool) Then
-                            Application.ReportError(String.Format("Applying template - Tools - '{0}' failed because the tool was not found", DirectCast(_template, TemplateItem.ITemplateItemWithSequence).Name))
+                            Application.ReportError(String.Format("Applying template - Tools - '{0}' failed because the tool was not found", _template.NameOrGuid))
                         Else
 
                             Application.Progress.Info = String.Format("Applying tool: {0}", _tool.Name)
@@ -489,7 +489,7 @@ Partial Public Class TemplateEngine
                                     _template.ParametersAsModuleConfiguration.Copy(CType(_tool, IWithModuleConfiguration).Configuration)
                                 End If
                                 ' for used identifying running tool from template from Tools
-                                CType(_tool, IWithModuleConfiguration).Configuration.Add("CALL_NAME", DirectCast(_template, TemplateItem.ITemplateItemWithSequence).Name)
+                                CType(_tool, IWithModuleConfiguration).Configuration.Add("CALL_NAME", _template.NameOrGuid)
                                 CType(_tool, IWithModuleConfiguration).Configuration.Add("RUN_FROM_TEMPLATE")
                             End If
 

@@ -245,7 +245,7 @@ Partial Public Class TemplateEngine
             End Select
             ' The colour command is added after the identity commands, on the same filtered
             ' rows.
-            If setColor Then commands.Add(New SetRowViewAppearance(productionRowViews, appearanceColor))
+            If setColor Then commands.Add(New Commands.SetRowViewAppearance(productionRowViews, appearanceColor))
         End If
     End Sub
 

@@ -131,16 +131,6 @@ Partial Public Class TemplateEngine
     End Function
 
     ''' <summary>
-    ''' Reads an on/off flag cell of the Info sheet ("Startup", "Read only") through the same yes/no
-    ''' words as the template items; any other text is Unknown.
-    ''' </summary>
-    Friend Shared Function ConvertToLogicalState(ByVal text As String) As Developer.Core.DataCube.LogicalType
-        Dim value = TemplateItem.TemplateItemBase.ResolveBoolean(text)
-        If Not value.HasValue Then Return Developer.Core.DataCube.LogicalType.Unknown
-        Return If(value.Value, Developer.Core.DataCube.LogicalType.True, Developer.Core.DataCube.LogicalType.False)
-    End Function
-
-    ''' <summary>
     ''' The text of a description or link cell of the Info sheet, without surrounding spaces.
     ''' </summary>
     Friend Shared Function GetDescriptionValueFromExcelValue(ByVal value As String) As String

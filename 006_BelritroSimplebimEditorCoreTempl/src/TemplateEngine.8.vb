@@ -286,8 +286,8 @@ Partial Public Class TemplateEngine
                 Dim tableResult As TableView = Nothing
                 Dim rowGroup As RowViewGroup = Nothing
 
-                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of SetRowViewAppearance)()
-                    Dim classFilter = CType(templateItem, SetRowViewAppearance)
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of TemplateItem.SetRowViewAppearance)()
+                    Dim classFilter = CType(templateItem, TemplateItem.SetRowViewAppearance)
                     ' Text and yes/no appearance items are handled in their own sections below.
                     ' This check skips them here so they are not applied twice.
                     If TypeOf classFilter Is SetRowViewAppearanceBasedOnStringValues = False _
@@ -298,19 +298,19 @@ Partial Public Class TemplateEngine
                         If classFilter.TableKeyOrName.ToLower = "all" Then
                             applied = True
                             For Each tView As TableView In targetModelView.InScopeTables
-                                SetRowViewAppearance(classFilter, tView, commandList)
+                                ProcessSetRowViewAppearance(classFilter, tView, commandList)
                             Next
                         Else
                             If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableResult) Then
                                 applied = True
-                                SetRowViewAppearance(classFilter, tableResult, commandList)
+                                ProcessSetRowViewAppearance(classFilter, tableResult, commandList)
 
                             ElseIf TryGetRowViewGroupByNameInModelGroupCache(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
                                 applied = True
                                 Dim rows = rowGroup.InScopeRows
                                 ' An empty group is skipped, but it still counts as applied, so no
                                 ' warning is reported.
-                                If rows.Count > 0 Then SetRowViewAppearance(classFilter, rows, commandList)
+                                If rows.Count > 0 Then ProcessSetRowViewAppearance(classFilter, rows, commandList)
                             End If
                         End If
 
@@ -338,11 +338,11 @@ Partial Public Class TemplateEngine
                             ' Tables without in-scope rows are skipped for text-based appearance.
                             ' The yes/no section below calls SetRowViewAppearance for every
                             ' selected table regardless.
-                            If tView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tView, commandList)
+                            If tView.InScopeRows.Count > 0 Then ProcessSetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
                         If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
-                            If tableView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tableView, commandList)
+                            If tableView.InScopeRows.Count > 0 Then ProcessSetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
                 Next
@@ -362,11 +362,11 @@ Partial Public Class TemplateEngine
                     Dim classFilter = CType(templateItem, SetRowViewAppearanceBasedOnBooleanValue)
                     If classFilter.TableKeyOrName.ToLower = "all" Then
                         For Each tView As TableView In targetModelView.InScopeTables
-                            SetRowViewAppearance(classFilter, tView, commandList)
+                            ProcessSetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
                         If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
-                            SetRowViewAppearance(classFilter, tableView, commandList)
+                            ProcessSetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
                 Next

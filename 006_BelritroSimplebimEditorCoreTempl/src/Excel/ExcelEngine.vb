@@ -124,7 +124,7 @@ Namespace Excel
                                 Case "startup"
                                     ' Unrecognized flag text counts as off, and the same holds for
                                     ' "read only".
-                                    Select Case (TemplateEngine.ConvertToLogicalState(name.Trim))
+                                    Select Case (TemplateEngine.ParseLogical(name.Trim))
 
                                         Case LogicalType.OFF
                                             templateInfo.Startup = False
@@ -138,7 +138,7 @@ Namespace Excel
                                     End Select
 
                                 Case "read only"
-                                    Dim enable As LogicalType = TemplateEngine.ConvertToLogicalState(name.Trim)
+                                    Dim enable As LogicalType = TemplateEngine.ParseLogical(name.Trim)
                                     Select Case (enable)
 
                                         Case LogicalType.OFF

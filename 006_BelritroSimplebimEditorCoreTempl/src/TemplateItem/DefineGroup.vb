@@ -28,6 +28,17 @@ Public Class DefineGroup
         End Get
     End Property
 
+    Public Sub New(name As String, groupType As String, isTemporary As Boolean, parentName As String, parentCategoryNameOrKey As String, categoryNameOrKey As String, guid As Guid)
+        Me.Name = name
+        _GroupTypeString = groupType
+        _IsGroupTypeValid = [Enum].TryParse(groupType, True, Me.GroupType)
+        Me.IsTemporary = isTemporary
+        Me.ParentName = parentName
+        Me.ParentCategoryNameOrKey = parentCategoryNameOrKey
+        Me.CategoryNameOrKey = categoryNameOrKey
+        Me.Guid = guid
+    End Sub
+
     Public Property Name As String
     Public Property GroupType As RowGroupType
     Public ReadOnly Property IsGroupTypeValid As Boolean
@@ -122,6 +133,11 @@ Public Class ObjectQueryItems
         Items.Add(item)
     End Sub
 
+
+    Public Sub New(logic As String)
+        _LogicString = logic
+        _IsLogicValid = [Enum].TryParse(logic, True, Me.Logic)
+    End Sub
 
     Public ReadOnly Property LogicString As String
     Public ReadOnly Property IsLogicValid As Boolean

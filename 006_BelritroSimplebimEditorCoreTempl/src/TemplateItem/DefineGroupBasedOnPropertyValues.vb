@@ -281,5 +281,14 @@ Namespace TemplateItem
 
 #End Region ' Properties
 
+
+    Public Sub New(groupName As String, isRuleBased As Boolean, isTemporary As Boolean, parentGroup As String, groupCategory As String)
+        m_GroupName = groupName
+        m_IsRuleBased = isRuleBased
+        m_IsTemporary = isTemporary
+        m_ParentGroup = parentGroup
+        m_GroupCategorie = groupCategory
+        m_Parts = New List(Of DefineGroupBasedOnPropertyValuesPart)
+    End Sub
   End Class
 End Namespace

@@ -341,5 +341,21 @@ Partial Public Class DefineGroupBasedOnPropertyValuesPart
     End Property
 
     Public Property Query As ModelRowQuery
+
+    ''' <summary>
+    ''' Copy for Clone: the lists are copied, the query is shared.
+    ''' </summary>
+    Private Sub New(other As DefineGroupBasedOnPropertyValuesPart)
+        Me.TableKeysOrNames = If(other.TableKeysOrNames Is Nothing, Nothing, New List(Of String)(other.TableKeysOrNames))
+        Me.mColumnKeysOrNames = If(other.mColumnKeysOrNames Is Nothing, Nothing, New List(Of String)(other.mColumnKeysOrNames))
+        Me.mFindValues = If(other.mFindValues Is Nothing, Nothing, New List(Of String)(other.mFindValues))
+        Me.mInvalidFindValues = New Dictionary(Of String, Exception)(other.mInvalidFindValues)
+        Me.mFindStringOperator = other.mFindStringOperator
+        Me.mFindNumericOperator = other.mFindNumericOperator
+        Me.mFindCaseSensitive = other.mFindCaseSensitive
+        Me.mFindValueDate = other.mFindValueDate
+        Me.mAndOr = other.mAndOr
+        Me.Query = other.Query
+    End Sub
 End Class
 End Namespace

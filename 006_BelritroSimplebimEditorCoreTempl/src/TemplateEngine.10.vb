@@ -314,7 +314,7 @@ Partial Public Class TemplateEngine
                               canFindCellValues = False
 
                               If (TryGetColumnIdentity(setItem.FindColumnKeyOrName, setItem, targetTable, True, findColumnIdentity)) Then
-                                  canFindCellValues = IsValidFindColumn(targetTable, findColumnIdentity, setItem)
+                                  canFindCellValues = TryFindTextColumn(targetTable, findColumnIdentity, setItem)
                               End If
 
                               If (canFindCellValues) Then

@@ -121,7 +121,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
 
                 Dim hasFindColumn As Boolean
                 If hasFindTable Then
-                    hasFindColumn = Me.IsColumnAvailable(table, tableIdentity, item)
+                    hasFindColumn = Me.TryFindTextColumn(table, tableIdentity, item)
                 End If
 
                 If hasFindColumn Then
@@ -246,7 +246,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                 hasColumn = TryGetColumnIdentity(MatchEnrichColumn.ColumnKeyOrName, item, table, True, matchingTableIdentity)
                 Dim hasTargetCol As Boolean = False
                 If hasColumn Then
-                    hasTargetCol = Me.IsColumnAvailable(table, matchingTableIdentity, item)
+                    hasTargetCol = Me.TryFindTextColumn(table, matchingTableIdentity, item)
                 End If
 
                 If hasTargetCol Then
@@ -254,7 +254,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                     setEnrichColumns = New List(Of TemplateItem.EnrichmentColumn)
 
                     For Each setEnrichColumn In item.SetColumns
-                        If TryGetColumnIdentity(setEnrichColumn.ColumnKeyOrName, item, table, True, setColumnIdentity) AndAlso IsColumnEditable(table, setColumnIdentity, item) Then
+                        If TryGetColumnIdentity(setEnrichColumn.ColumnKeyOrName, item, table, True, setColumnIdentity) AndAlso TryFindSingleValueColumn(table, setColumnIdentity, item) Then
                             setEnrichColumns.Add(setEnrichColumn)
                         End If
                     Next
@@ -370,7 +370,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                     hasColumn = TryGetColumnIdentity(MatchEnrichColumn.ColumnKeyOrName, item, table, True, matchingTableIdentity)
                     Dim hasTargetCol As Boolean
                     If hasColumn Then
-                        hasTargetCol = Me.IsColumnAvailable(table, matchingTableIdentity, item)
+                        hasTargetCol = Me.TryFindTextColumn(table, matchingTableIdentity, item)
                     End If
 
                     If hasTargetCol Then
@@ -378,7 +378,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                         setEnrichColumns = New List(Of TemplateItem.EnrichmentColumn)
 
                         For Each setEnrichColumn In item.SetColumns
-                            If TryGetColumnIdentity(setEnrichColumn.ColumnKeyOrName, item, table, True, setColumnIdentity) AndAlso IsColumnEditable(table, setColumnIdentity, item) Then
+                            If TryGetColumnIdentity(setEnrichColumn.ColumnKeyOrName, item, table, True, setColumnIdentity) AndAlso TryFindSingleValueColumn(table, setColumnIdentity, item) Then
                                 setEnrichColumns.Add(setEnrichColumn)
                             End If
                         Next

@@ -374,7 +374,7 @@ Partial Public Class TemplateEngine
                     ' String.Empty. For example, two trim values on a group spanning three
                     ' applicable tables give six commands.
                     For Each trimValue As String In trimRule.TrimValues
-                        Dim command As New ReplaceCellValuesString(targetTable, targetIdentity, trimRule.TrimStringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceStringOperatorResolved, String.Empty, True)
+                        Dim command As New ReplaceCellValuesString(targetTable, targetIdentity, trimRule.StringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceOperatorResolved, String.Empty, True)
                         modelCommands.Add(command)
                     Next
                 End If
@@ -389,7 +389,7 @@ Partial Public Class TemplateEngine
                     For Each targetTable In rowGroup.Rows.GetApplicableTables
                         If TryGetIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
                             For Each trimValue As String In trimRule.TrimValues
-                                Dim command As New ReplaceCellValuesString(targetTable, rowGroup.Rows, targetIdentity, trimRule.TrimStringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceStringOperatorResolved, String.Empty, True)
+                                Dim command As New ReplaceCellValuesString(targetTable, rowGroup.Rows, targetIdentity, trimRule.StringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceOperatorResolved, String.Empty, True)
                                 modelCommands.Add(command)
                             Next
                         End If

@@ -396,7 +396,7 @@ Partial Public Class TemplateEngine
                                             ' rather than only the first. It is not checked for
                                             ' emptiness, so an empty value reaches the query item
                                             ' as is.
-                                            Dim sqi As New StringValueQueryItem(
+                                            Dim sqi As New Query.StringValueQueryItem(
                                                 columnIdentities, part.FindStringOperatorResolved, part.FindCaseSensitiveResolved,
                                                 part.FindValues)
                                             addedQueryItem = True

@@ -115,7 +115,7 @@ Partial Public Class TemplateEngine
     Private Sub ProcessSetRowViewAppearance(setAppearance As TemplateItem.SetRowViewAppearanceBasedOnStringValues, tableView As DataModelView.TableView, ByVal commands As List(Of Developer.Core.DataCube.Commands.ModelViewCommandBase))
 
         Dim targetColumn As DataModelView.ColumnView = Nothing
-        If TryFindColumn(setAppearance.FindColumnKeyOrName, tableView, targetColumn) Then
+        If TryGetIdentity(setAppearance.FindColumnKeyOrName, tableView, targetColumn) Then
             For Each lookupItem In setAppearance.FindValues
                 Dim rows As DataModelView.RowViewCollection = GetRowViewsForIncludeFilterItem(tableView, targetColumn, setAppearance.FindStringOperatorResolved, setAppearance.FindCaseSensitiveResolved, lookupItem, True)
                 If rows.Count > 0 Then
@@ -148,7 +148,7 @@ Partial Public Class TemplateEngine
     Private Sub ProcessSetRowViewAppearance(setAppearance As TemplateItem.SetRowViewAppearanceBasedOnBooleanValue, tableView As DataModelView.TableView, ByVal commands As List(Of Developer.Core.DataCube.Commands.ModelViewCommandBase))
 
         Dim targetColumn As DataModelView.ColumnView = Nothing
-        If TryFindColumn(setAppearance.FindColumnKeyOrName, tableView, targetColumn) Then
+        If TryGetIdentity(setAppearance.FindColumnKeyOrName, tableView, targetColumn) Then
             Dim rows As DataModelView.RowViewCollection = GetRowViewsForExcludeFilterItem(tableView, targetColumn, setAppearance.FindValueResolved, True)
             If setAppearance.HasColor And setAppearance.HasTransparency Then
                 commands.Add(

@@ -87,7 +87,7 @@ Partial Public Class TemplateEngine
 		Dim result As RowViewCollection
 		Dim modelQuery As ModelRowQuery = New ModelRowQuery(sourceTableView.ModelTable.Model)
 		Dim tableInstanceQueryItem As TableInstanceQueryItem = New TableInstanceQueryItem(sourceTableView.ModelTable)
-		Dim stringValueQueryItem As StringValueQueryItem = New StringValueQueryItem(filterColumnView.ModelColumn.SourceIdentity, filterOperator, matchCase, filterString)
+		Dim stringValueQueryItem As Query.StringValueQueryItem = New Query.StringValueQueryItem(filterColumnView.ModelColumn.SourceIdentity, filterOperator, matchCase, filterString)
 		modelQuery.AddQueryItem(tableInstanceQueryItem)
 		modelQuery.AddQueryItem(stringValueQueryItem)
 		' An invalid query yields an empty collection and is never run.

@@ -26,7 +26,7 @@ Partial Public Class TemplateEngine
         ' stays in control of resuming them.
         Dim suspendedEvents As Boolean = targetCube.IsSuspendedEvents
         Dim identity As IdentityBase = Nothing
-        Dim metadata As MetadataItem
+        Dim metadata As TemplateItem.MetadataItem
         Dim templateSectionName = "Resources"
         If Not suspendedEvents Then Call targetCube.SuspendEvents()
 

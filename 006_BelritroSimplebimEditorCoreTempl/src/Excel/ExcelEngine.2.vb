@@ -38,7 +38,7 @@ Partial Public Class ExcelEngine
       ' ("OLD", "3.1" or "4.0").
       Select Case section
         Case TemplateSections.TemplateInfo
-          result = New TemplateInfo
+          result = New TemplateSection.TemplateInfo
           validWorksheetNames.Add("Settings")
           validWorksheetNames.Add("Info")
           validMarkers.Add("template")
@@ -324,7 +324,7 @@ Partial Public Class ExcelEngine
 
           Select Case section
             Case TemplateSections.TemplateInfo
-              TryLoadModelInfoItem(worksheetRow, CType(result, TemplateInfo), variables)
+              TryLoadModelInfoItem(worksheetRow, CType(result, TemplateSection.TemplateInfo), variables)
             Case TemplateSections.ModelAuthor
               TryLoadModelAuthorItem(worksheetRow, CType(result, ModelAuthor), variables)
             Case TemplateSections.ModelLicense

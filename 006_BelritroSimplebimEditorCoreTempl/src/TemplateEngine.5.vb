@@ -191,9 +191,9 @@ Partial Public Class TemplateEngine
 			Application.StartReportGroup($"Applying template section - {sectionLabel} / {itemLabel}")
 			Try
 				For Each templateItem As TemplateItemBase In m_Items
-					If Not CascadeIsValid(templateItem) Then Continue For
+					If Not templateItem.IsValid Then Continue For
 					If TypeOf templateItem Is IfcFileMark Then
-						SetIfcExportFileMark(DirectCast(templateItem, IfcFileMark).Value)
+						Settings.IfcFileMark = DirectCast(templateItem, IfcFileMark).Value
 					End If
 					If TypeOf templateItem Is IfcExportSetting Then
 						Dim settingItem = DirectCast(templateItem, IfcExportSetting)

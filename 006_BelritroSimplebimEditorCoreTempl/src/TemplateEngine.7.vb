@@ -399,13 +399,13 @@ Partial Public Class TemplateEngine
                         Case MoveAndRotateTarget.Project
 
                             Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                            GenerateMoveAndRotateProjectCommands(templateItemMoveAndRotate, commands, targetModel, templateUnits)
+                            MoveAndRotateWorldCoordinateSystems(templateItemMoveAndRotate, commands, targetModel, templateUnits)
                             CommandEngine.Create().DoModelCommands(targetModel, commands)
 
                         Case MoveAndRotateTarget.Site
 
                             Dim commands As List(Of ModelCommandBase) = New List(Of ModelCommandBase)
-                            GenerateMoveAndRotateSiteCommands(templateItemMoveAndRotate, commands, targetModel, templateUnits)
+                            RunMoveAndRotate(templateItemMoveAndRotate, commands, targetModel, templateUnits)
                             CommandEngine.Create().DoModelCommands(targetModel, commands)
 
                     End Select

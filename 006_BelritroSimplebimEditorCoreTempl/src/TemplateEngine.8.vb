@@ -96,7 +96,7 @@ Partial Public Class TemplateEngine
                                 If rows.Count > 0 Then
                                     ' Group rows are included or excluded directly. They do not go
                                     ' through the scope check that whole tables get below.
-                                    IncludeExcludeRowViews(classFilter.IncludeResolved, includedC, excludedC, notdecidedC,
+                                    IncludeExcludeRowViewsHelper(classFilter.IncludeResolved, includedC, excludedC, notdecidedC,
                                                            incEngine, rows, classFilter.HasColor, classFilter.Color, commandList)
                                 End If
                             End If

@@ -14,5 +14,9 @@ Namespace TemplateItem
         End Property
 
 
+
+        Public Sub New(value As String)
+            Me.Value = value
+        End Sub
     End Class
 End Namespace

@@ -16,5 +16,12 @@ Namespace TemplateItem
         End Property
 
         Public ReadOnly Property MetadataItem As MetadataItem
+
+        Public Sub New(action As TemplateItemAction, target As MetadataTarget, targetKeyOrName As String, key As String, value As String)
+            Me.Action = action
+            Me.Target = target
+            Me.TargetKeyOrName = targetKeyOrName
+            _MetadataItem = New MetadataItem(key) With {.Key = key, .Value = value}
+        End Sub
     End Class
 End Namespace

@@ -95,6 +95,8 @@ Public Enum IfcImportAction
     [Set] = 1
     Append = 2
     Remove = 3
+    ' Read by IfcImportConfiguration.ActionResolved for a missing action.
+    [ERROR] = 0
 End Enum
 
 Public Enum StringTrimType

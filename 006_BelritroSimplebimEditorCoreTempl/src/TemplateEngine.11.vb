@@ -439,7 +439,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
 
     ' hasTable becomes True once a table or group is found, even if it has no rows.
     If Not hasTable Then
-        Me.Info(String.Format("Unknown Object Class or Group: {0}", item.TableKeyOrName), item)
+        ReportAppError(String.Format("Unknown Object Class or Group: {0}", item.TableKeyOrName), item)
     End If
 
 End Sub

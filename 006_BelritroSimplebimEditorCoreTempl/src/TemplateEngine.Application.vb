@@ -508,7 +508,7 @@ Partial Public Class TemplateEngine
                                 If _tool.ModelChanged Then
                                     ' A changed model gets a full refresh. A change to the
                                     ' view alone only resumes view events.
-                                    RefreshModelApplication(pModelView, True, _tool.ReferenceGeometryChanged, False)
+                                    pModelView.ReloadModel(True, _tool.ReferenceGeometryChanged, False)
                                 ElseIf _tool.ModelViewChanged Then
                                     pModelView.ResumeEvents(True)
                                 End If

@@ -71,7 +71,7 @@ Public Class CellValue
                     ' The engine converts the value to the external unit. It is only used here,
                     ' for a Measure column that has a double value. If the conversion gives no
                     ' value, the cell is left empty rather than failing.
-                    Dim measureValue = engine.ConvertDoubleValueToExternalUnit(_valueDouble.Value, ColumnType.Measure, unit, templateUnits)
+                    Dim measureValue = engine.GetUnitConvertedValue(_valueDouble.Value, ColumnType.Measure, unit, templateUnits)
 
                     If measureValue.HasValue Then
                         result = New MeasureValue(measureValue.Value)

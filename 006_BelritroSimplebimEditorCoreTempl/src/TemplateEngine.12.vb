@@ -427,7 +427,7 @@ Partial Public Class TemplateEngine
             Dim group2 As DataCubeDataModel.RowGroupBase = Nothing
 
             ' Get or create Group
-            Dim rowGroup As RowGroupBase = GetOrCreateGroup(defineGroupItem, groupCategoryClassificationChildNode, modelView)
+            Dim rowGroup As RowGroupBase = CreateRowGroup(defineGroupItem, groupCategoryClassificationChildNode, modelView)
             If TypeOf rowGroup Is RowGroupBase Then
 
                 ' if definedGroup is temporary group, add to Dictionary TemporaryGroups

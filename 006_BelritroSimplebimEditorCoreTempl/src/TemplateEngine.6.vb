@@ -356,7 +356,7 @@ Partial Public Class TemplateEngine
                         item.ColumnKeyOrName = ResolveReference(item.ColumnKeyOrName)
                         If TryGetIdentity(item.ColumnKeyOrName, item, schemaModel, True, identity) Then
 
-                            Call EnsureIdentityTokenWithDefaultColumnType(identity, item)
+                            Call DefineColumnType(identity, item)
 
                             ' Only Real columns carry a unit type and unit symbol. Other types
                             ' get the column type and aggregation only.

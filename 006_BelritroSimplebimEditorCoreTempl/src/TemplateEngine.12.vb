@@ -306,7 +306,7 @@ Partial Public Class TemplateEngine
                         ' Names in filteredGroupNames skip both existing-group checks and go
                         ' straight to the create branch. So only the first expanded item with a
                         ' given name can replace or update a group already in the model.
-                        If filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
+                        If filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
                             ' Group exists in same type:
                             If definedGroupItem.IsRuleBased Then
                                 DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
@@ -325,7 +325,7 @@ Partial Public Class TemplateEngine
                                 group2 = manualGroup
                             End If
 
-                        ElseIf filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationChildnode, True, model, group) Then
+                        ElseIf filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationChildnode, True, model, group) Then
                             ' The match came from the CSI classification. The new group takes the
                             ' existing group's exact name before it replaces that group or copies
                             ' its rows.
@@ -444,7 +444,7 @@ Partial Public Class TemplateEngine
                 Else
 
                     ' search for a group with the name of rowGroup
-                    If Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
+                    If Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
                         ' Group exists in same type:
                         If defineGroupItem.GroupType = RowGroupType.BelriTroCs Then
                             DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
@@ -464,7 +464,7 @@ Partial Public Class TemplateEngine
                             group2 = manualGroup
                         End If
 
-                    ElseIf Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationchildnode, True, model, group) Then
+                    ElseIf Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationchildnode, True, model, group) Then
                         ' The DC Group has the same name but is in a different group type. 
                         ' Replace group with new group 
                         If DirectCast(rowGroup, RowGroupBase).Name <> group.Name Then

@@ -79,7 +79,7 @@ Partial Public Class TemplateEngine
                 Dim columnIdent As IdentityBase = Nothing
                 ' A column item whose identity cannot be resolved is skipped without changing
                 ' success.
-                If Not Me.TryGetOrCreateColumnIdentificationBasedOnTemplateItem(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
+                If Not Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
                 Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
                 If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                     ' With a unit symbol, the resolved unit is used, and a symbol that cannot be
@@ -105,7 +105,7 @@ Partial Public Class TemplateEngine
                 ' No temporary check here, so columns are also added to temporary groups.
                 If Me.TryGetGroupInScope(c.TableKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     Dim columnIdent As IdentityBase = Nothing
-                    If Me.TryGetOrCreateColumnIdentificationBasedOnTemplateItem(c.ColumnKeyOrName, c, model, True, columnIdent) Then
+                    If Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then
                         Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
                         If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                             ' With a unit symbol, the resolved unit is used, and a symbol that
@@ -175,7 +175,7 @@ Partial Public Class TemplateEngine
                     ' Metadata is skipped for temporary groups because they are not part of the
                     ' model. Columns, by contrast, are added to temporary groups as well.
                     If isTemporary = False Then
-                        Me.ApplyOnMetadata(setMetadata, Config.GroupMetadataAction, rowGroup.Metadata)
+                        Me.SetOrRemoveMetadata(setMetadata, Config.GroupMetadataAction, rowGroup.Metadata)
                         success = True
                     End If
                 End If
@@ -517,7 +517,7 @@ Partial Public Class TemplateEngine
                     If defineGroupItem.HasGuid Then
                         group2.Guid = defineGroupItem.Guid
                     End If
-                    Me.ApplyGroupParentChildAction(group2, defineGroupItem.ParentName, defineGroupItem.ParentCategoryNameOrKey, modelView.Model)
+                    Me.SetParentGroup(group2, defineGroupItem.ParentName, defineGroupItem.ParentCategoryNameOrKey, modelView.Model)
 
                     If group2 IsNot Nothing Then
                         Me.ApplyRenameAndRedefineActionsForGroupNameAndGuid(group2, modelView)

@@ -67,12 +67,12 @@ Partial Public Class TemplateEngine
         End If
 
 
-        ' Filled by TryGetTableWithinGroupCategory and reused for each column item.
+        ' Filled by TryGetOrCreateRowGroupCategory and reused for each column item.
         Dim groupCategory As RowGroupCategory = Nothing
         ' Add columns and properties
         For Each c As Editor.Core.Template.TemplateItem.AddColumnToTable In Me.GetValidTemplateItems(Of TemplateItem.AddColumnToTable)()
             ' if group category defined add a column to all groups of this group category
-            If Me.TryGetTableWithinGroupCategory(c.TableKeyOrName, model, groupCategory) Then
+            If Me.TryGetOrCreateRowGroupCategory(c.TableKeyOrName, model, groupCategory) Then
                 ' Add the column to the group category
                 If Me.Config.GroupCategoryAction = TemplateItemAction.Ignore Then Continue For
 

@@ -214,7 +214,7 @@ Partial Public Class TemplateEngine
                             End If
 
                             '*** Try to resolve typeObjects tables ***
-                        ElseIf ResolveTableWithoutView(requireColumnView.TableKeyOrName, targetModelView.Model, targetRowGroupCategory) Then
+                        ElseIf TryGetOrCreateRowGroupCategory(requireColumnView.TableKeyOrName, targetModelView.Model, targetRowGroupCategory) Then
                             rowDone = True
 
                             Dim targetIdentity As IdentityBase = Nothing

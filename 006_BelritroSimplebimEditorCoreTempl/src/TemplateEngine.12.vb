@@ -234,7 +234,7 @@ Partial Public Class TemplateEngine
 
         For Each defineGroupItem In DefineGroupItemsBasedOnPropertyValues
 
-            Dim defineGroupBasedOnPropertyValuesItems = Me.GetDefineGroupBasedOnPropertyValuesItems(defineGroupItem, modelView)
+            Dim defineGroupBasedOnPropertyValuesItems = Me.AutogroupModelByPropertyValues(defineGroupItem, modelView)
 
             ' "Filtered Groups" are groups solved by criterias
             Dim filteredGroupNames As New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)

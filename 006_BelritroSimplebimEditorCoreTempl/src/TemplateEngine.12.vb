@@ -286,7 +286,7 @@ Partial Public Class TemplateEngine
                 Dim group2 As DataCubeDataModel.RowGroupBase = Nothing
 
                 ' Get or create Group
-                Dim rowGroup As RuleBasedRowGroup = GetOrCreateGroup(definedGroupItem, unitDefinitions, groupCategoryClassificationChildNode, modelView, True)
+                Dim rowGroup As RuleBasedRowGroup = SetupRuleBasedRowGroupForClass(definedGroupItem, unitDefinitions, groupCategoryClassificationChildNode, modelView, True)
                 ' TypeOf is False for Nothing, so an item whose group could not be built is
                 ' skipped, though it stays in the returned list.
                 If TypeOf rowGroup Is RowGroupBase Then

@@ -72,7 +72,7 @@ Partial Public Class TemplateEngine
                     ' Groups built from property-value definitions are always classified under
                     ' the generic group classification.
                     Dim groupBaseClassification = modelView.Cube.Classifications.Item("DC:GROUPS:GENERIC")
-                    existingRowGroupBase = CreateGroupBasedOnPropertyValues(mGroupDefinitionsWithCriteriaPropertyValues(groupName), unitDictionary, groupBaseClassification, modelView, False)
+                    existingRowGroupBase = SetupRuleBasedRowGroupForClass(mGroupDefinitionsWithCriteriaPropertyValues(groupName), unitDictionary, groupBaseClassification, modelView, False)
 
                     If existingRowGroupBase Is Nothing Then
                         Return False

@@ -47,7 +47,7 @@ Partial Public Class TemplateEngine
                 '  Add Identity Sources
 
                 For Each identitySource In GetValidTemplateItems(Of AddIdentitySourceToCube)()
-                    addIdentitySource = New AddIdentificationSource(identitySource.IdentitySourceKey, identitySource.Name, identitySource.Uri, identitySource.ReferenceBaseUri, identitySource.Level)
+                    addIdentitySource = New AddIdentificationSource(identitySource.IdentitySourceKey, identitySource.Name, identitySource.ReferenceUri, identitySource.ReferenceBaseUri, identitySource.Level)
                     commands.Add(addIdentitySource)
                 Next
 
@@ -90,7 +90,7 @@ Partial Public Class TemplateEngine
                             ReportAppError($"Cannot add the Identity {item.Name} because the Identity Source Key {item.IdentitySourceKey} is invalid", item)
                             Continue For
                         End If
-                        addIdentityCommand = New AddIdentity(item.IdentityKey, item.Name, item.Version, source, item.Token)
+                        addIdentityCommand = New AddIdentity(item.IdentityKey, item.Name, item.Description, source, item.Reference)
                         commands.Add(addIdentityCommand)
                         Continue For
                     End If

@@ -279,7 +279,7 @@ Public Class SetOrRemoveMetadata
 
         If Not Me._isTargetResolved Then
             Me._isTargetResolved = True
-            If Helper.ResolveIdentity(_TargetKeyOrName, True, cube, identity) Then
+            If Helper.TryGetIdentity(_TargetKeyOrName, True, cube, identity) Then
                 _targetObject = identity
             End If
         End If

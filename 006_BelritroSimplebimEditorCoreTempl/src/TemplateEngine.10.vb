@@ -214,7 +214,7 @@ Partial Public Class TemplateEngine
           Dim targetTable As Table = Nothing, targetColumnIdentity As IdentityBase = Nothing, findColumnIdentity As IdentityBase = Nothing, targetColumn As ColumnBase = Nothing
 
           ' One setting may name several targets. Each name is first tried as a table.
-          Dim targetItemKeyOrNames As List(Of String) = GetTargetItemNames(setItem.TargetKeyOrName, setItem.FindColumnKeyOrName, setItem.SetColumnKeyOrName, setItem, currentView)
+          Dim targetItemKeyOrNames As List(Of String) = GetResultKeys(setItem.TargetKeyOrName, setItem.FindColumnKeyOrName, setItem.SetColumnKeyOrName, setItem, currentView)
 
           Dim setStringCommand As SetCellValuesString
 

@@ -67,19 +67,19 @@ Partial Public Class TemplateEngine
         End If
 
 
-        ' Filled by TryGetTableWithinGroupCategory and reused for each column item.
+        ' Filled by TryGetOrCreateRowGroupCategory and reused for each column item.
         Dim groupCategory As RowGroupCategory = Nothing
         ' Add columns and properties
-        For Each c As Editor.Core.Template.TemplateItem.AddColumnToTable In Me.GetItemsOfType(Of TemplateItem.AddColumnToTable)()
+        For Each c As Editor.Core.Template.TemplateItem.AddColumnToTable In Me.GetValidTemplateItems(Of TemplateItem.AddColumnToTable)()
             ' if group category defined add a column to all groups of this group category
-            If Me.TryGetTableWithinGroupCategory(c.TableKeyOrName, model, groupCategory) Then
+            If Me.TryGetOrCreateRowGroupCategory(c.TableKeyOrName, model, groupCategory) Then
                 ' Add the column to the group category
                 If Me.Config.GroupCategoryAction = TemplateItemAction.Ignore Then Continue For
 
                 Dim columnIdent As IdentityBase = Nothing
                 ' A column item whose identity cannot be resolved is skipped without changing
                 ' success.
-                If Not Me.TryGetOrCreateColumnIdentificationBasedOnTemplateItem(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
+                If Not Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
                 Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
                 If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                     ' With a unit symbol, the resolved unit is used, and a symbol that cannot be
@@ -105,7 +105,7 @@ Partial Public Class TemplateEngine
                 ' No temporary check here, so columns are also added to temporary groups.
                 If Me.TryGetGroupInScope(c.TableKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     Dim columnIdent As IdentityBase = Nothing
-                    If Me.TryGetOrCreateColumnIdentificationBasedOnTemplateItem(c.ColumnKeyOrName, c, model, True, columnIdent) Then
+                    If Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then
                         Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
                         If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                             ' With a unit symbol, the resolved unit is used, and a symbol that
@@ -147,15 +147,15 @@ Partial Public Class TemplateEngine
 
 
         ' Explicit assignment items run after the implicit ones above.
-        For Each item As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetItemsOfType(Of Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory)()
+        For Each item As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetValidTemplateItems(Of Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory)()
             If Me.AssignGroupToGroupCategory(item, unitDefinitions, modelView) Then success = True
         Next
 
         ' Commands from all enrichment items are collected first and executed as one batch.
         Dim modelCommands As List(Of ModelCommandBase)
         modelCommands = New List(Of ModelCommandBase)
-        For Each enrichmentItem As Editor.Core.Template.TemplateItem.Enrichment In Me.GetItemsOfType(Of TemplateItem.Enrichment)()
-            Me.Apply(enrichmentItem, modelCommands, True, modelView, unitDefinitions)
+        For Each enrichmentItem As Editor.Core.Template.TemplateItem.Enrichment In Me.GetValidTemplateItems(Of TemplateItem.Enrichment)()
+            Me.RunEnrichment(enrichmentItem, modelCommands, True, modelView, unitDefinitions)
         Next
 
         ' This batch runs before the cell value commands are built, so those commands are created
@@ -165,7 +165,7 @@ Partial Public Class TemplateEngine
             success = True
         End If
 
-        For Each setMetadata As Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem In Me.GetItemsOfType(Of Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem)()
+        For Each setMetadata As Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem In Me.GetValidTemplateItems(Of Editor.Core.Template.TemplateItem.SetOrRemoveMetadataItem)()
             Dim target As Editor.Core.Template.TemplateItem.MetadataTarget = setMetadata.Target
             ' Apply Action on Metadata of groups
             If target = Editor.Core.Template.TemplateItem.MetadataTarget.Group Then
@@ -175,7 +175,7 @@ Partial Public Class TemplateEngine
                     ' Metadata is skipped for temporary groups because they are not part of the
                     ' model. Columns, by contrast, are added to temporary groups as well.
                     If isTemporary = False Then
-                        Me.ApplyOnMetadata(setMetadata, Config.GroupMetadataAction, rowGroup.Metadata)
+                        Me.SetOrRemoveMetadata(setMetadata, Config.GroupMetadataAction, rowGroup.Metadata)
                         success = True
                     End If
                 End If
@@ -184,7 +184,7 @@ Partial Public Class TemplateEngine
 
         ' Set cell Value based on string Values
         modelCommands = New List(Of ModelCommandBase)
-        For Each item As Editor.Core.Template.TemplateItem.SetCellValuesBasedOnStringValues In Me.GetItemsOfType(Of TemplateItem.SetCellValuesBasedOnStringValues)()
+        For Each item As Editor.Core.Template.TemplateItem.SetCellValuesBasedOnStringValues In Me.GetValidTemplateItems(Of TemplateItem.SetCellValuesBasedOnStringValues)()
             ' Only group targets are handled here; items with other targets are ignored.
             If item.Target = Editor.Core.Template.TemplateItem.SetCellValueTarget.Group Then
                 Dim rowGroup As RowGroupBase = Nothing
@@ -234,7 +234,7 @@ Partial Public Class TemplateEngine
 
         For Each defineGroupItem In DefineGroupItemsBasedOnPropertyValues
 
-            Dim defineGroupBasedOnPropertyValuesItems = Me.GetDefineGroupBasedOnPropertyValuesItems(defineGroupItem, modelView)
+            Dim defineGroupBasedOnPropertyValuesItems = Me.AutogroupModelByPropertyValues(defineGroupItem, modelView)
 
             ' "Filtered Groups" are groups solved by criterias
             Dim filteredGroupNames As New HashSet(Of String)(StringComparer.CurrentCultureIgnoreCase)
@@ -254,7 +254,7 @@ Partial Public Class TemplateEngine
                 If definedGroupItem.HasGroupCategory Then
                     groupCategoryName = definedGroupItem.GroupCategory
                 Else
-                    For Each action As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetItemsOfType(Of TemplateItem.AssignGroupToGroupCategory)()
+                    For Each action As Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory In Me.GetValidTemplateItems(Of TemplateItem.AssignGroupToGroupCategory)()
                         For Each defaultGroupName In action.GroupNames
                             If defaultGroupName.Equals(definedGroupItem.GroupName, StringComparison.CurrentCultureIgnoreCase) Then
                                 groupCategoryAction = action
@@ -286,7 +286,7 @@ Partial Public Class TemplateEngine
                 Dim group2 As DataCubeDataModel.RowGroupBase = Nothing
 
                 ' Get or create Group
-                Dim rowGroup As RuleBasedRowGroup = GetOrCreateGroup(definedGroupItem, unitDefinitions, groupCategoryClassificationChildNode, modelView, True)
+                Dim rowGroup As RuleBasedRowGroup = SetupRuleBasedRowGroupForClass(definedGroupItem, unitDefinitions, groupCategoryClassificationChildNode, modelView, True)
                 ' TypeOf is False for Nothing, so an item whose group could not be built is
                 ' skipped, though it stays in the returned list.
                 If TypeOf rowGroup Is RowGroupBase Then
@@ -306,7 +306,7 @@ Partial Public Class TemplateEngine
                         ' Names in filteredGroupNames skip both existing-group checks and go
                         ' straight to the create branch. So only the first expanded item with a
                         ' given name can replace or update a group already in the model.
-                        If filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
+                        If filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
                             ' Group exists in same type:
                             If definedGroupItem.IsRuleBased Then
                                 DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
@@ -325,7 +325,7 @@ Partial Public Class TemplateEngine
                                 group2 = manualGroup
                             End If
 
-                        ElseIf filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationChildnode, True, model, group) Then
+                        ElseIf filteredGroupNames.Contains(DirectCast(rowGroup, RowGroupBase).Name) = False AndAlso Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationChildnode, True, model, group) Then
                             ' The match came from the CSI classification. The new group takes the
                             ' existing group's exact name before it replaces that group or copies
                             ' its rows.
@@ -427,7 +427,7 @@ Partial Public Class TemplateEngine
             Dim group2 As DataCubeDataModel.RowGroupBase = Nothing
 
             ' Get or create Group
-            Dim rowGroup As RowGroupBase = GetOrCreateGroup(defineGroupItem, groupCategoryClassificationChildNode, modelView)
+            Dim rowGroup As RowGroupBase = CreateRowGroup(defineGroupItem, groupCategoryClassificationChildNode, modelView)
             If TypeOf rowGroup Is RowGroupBase Then
 
                 ' if definedGroup is temporary group, add to Dictionary TemporaryGroups
@@ -444,7 +444,7 @@ Partial Public Class TemplateEngine
                 Else
 
                     ' search for a group with the name of rowGroup
-                    If Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
+                    If Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
                         ' Group exists in same type:
                         If defineGroupItem.GroupType = RowGroupType.BelriTroCs Then
                             DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
@@ -464,7 +464,7 @@ Partial Public Class TemplateEngine
                             group2 = manualGroup
                         End If
 
-                    ElseIf Me.CheckForGroupType(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationchildnode, True, model, group) Then
+                    ElseIf Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationchildnode, True, model, group) Then
                         ' The DC Group has the same name but is in a different group type. 
                         ' Replace group with new group 
                         If DirectCast(rowGroup, RowGroupBase).Name <> group.Name Then
@@ -517,7 +517,7 @@ Partial Public Class TemplateEngine
                     If defineGroupItem.HasGuid Then
                         group2.Guid = defineGroupItem.Guid
                     End If
-                    Me.ApplyGroupParentChildAction(group2, defineGroupItem.ParentName, defineGroupItem.ParentCategoryNameOrKey, modelView.Model)
+                    Me.SetParentGroup(group2, defineGroupItem.ParentName, defineGroupItem.ParentCategoryNameOrKey, modelView.Model)
 
                     If group2 IsNot Nothing Then
                         Me.ApplyRenameAndRedefineActionsForGroupNameAndGuid(group2, modelView)

@@ -130,6 +130,19 @@ Partial Public Class TemplateEngine
         End Select
     End Function
 
+    ''' <summary>
+    ''' The text of a description or link cell of the Info sheet, without surrounding spaces.
+    ''' </summary>
+    Friend Shared Function GetDescriptionValueFromExcelValue(ByVal value As String) As String
+        Return If(value, String.Empty).Trim()
+    End Function
+
+    Friend Shared Function TryGetDouble(ByVal text As String, ByRef value As Double) As Boolean
+        Dim parsed = ParseNullableDouble(text, Nothing)
+        If parsed.HasValue Then value = parsed.Value
+        Return parsed.HasValue
+    End Function
+
     Friend Shared Function GetIfcClassFromUnitType(ByVal unit As UnitType) As String
         Select Case unit
             Case UnitType.Count

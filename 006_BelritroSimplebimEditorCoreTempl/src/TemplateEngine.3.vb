@@ -108,7 +108,7 @@ Partial Public Class TemplateEngine
 
                     If foundTemplate Is Nothing Then
                         ' The template was not found
-                        ReportError(String.Format("Cannot find template with the name or key : {0}", dependency.keyOrName), dependency)
+                        ReportAppError(String.Format("Cannot find template with the name or key : {0}", dependency.keyOrName), dependency)
                     Else
                         ' The template was found. Resolve its stack
                         If Not templateStack.Contains(foundTemplate.FileName) Then
@@ -274,6 +274,28 @@ Partial Public Class TemplateEngine
                 Return False
         End Select
 
+    End Function
+
+    ''' <summary>
+    ''' Checked for every template of a stack before any is applied. When no archive signature is
+    ''' required every template passes; when one is, only an archive that Archive.TryCreate opens
+    ''' (it refuses any other signer) passes, and plain Excel or XML files fail.
+    ''' </summary>
+    Friend Shared Function ValidateTemplateSignature(fileName As String) As Boolean
+        Dim requiredSignature As String = Nothing
+        If Not ArchiveModel.Archive.TryGetArchiveRequiredSignature(requiredSignature) Then Return True
+        Select Case GetTemplateType(fileName)
+            Case TemplateType.ArchiveExcel, TemplateType.ArchiveXml
+                Dim password As String = Nothing
+                ArchiveModel.Archive.TryGetArchivePassword(password)
+                Dim archive As ArchiveModel.Archive = Nothing
+                Dim message As String = Nothing
+                If Not ArchiveModel.Archive.TryCreate(fileName, True, password, message, archive) Then Return False
+                archive.Dispose()
+                Return True
+            Case Else
+                Return False
+        End Select
     End Function
 
     Public Function LoadTemplateFromFile(fileName As String) As Boolean

@@ -29,6 +29,21 @@ Partial Public Class TemplateEngine
 	Private ReadOnly m_AutoDefineGroupsBasedOnPropertyValues As List(Of DefineGroupBasedOnPropertyValues)
 	Private ReadOnly m_DefineGroupsBasedOnPropertyValuesList As List(Of DefineGroupBasedOnPropertyValues)
 	Private m_Name As String
+
+	''' <summary>
+	''' Called by ApplyTemplateFromFile; sets the ReadOnly fields the partial files read.
+	''' </summary>
+	Public Sub New(isReadOnly As Boolean, configuration As ConfigTemplate)
+		m_IsReadOnly = isReadOnly
+		Config = configuration
+		_configTemplate = configuration
+		DefineGroupItemsBasedOnPropertyValues = New List(Of DefineGroupBasedOnPropertyValues)
+		_itemNamespacePrefixes = New Dictionary(Of String, String)
+		mGroupDefinitionsWithCriteriaPropertyValues = New Dictionary(Of String, DefineGroupBasedOnPropertyValues)
+		m_DefineGroupsBasedOnPropertyValues = New Dictionary(Of String, DefineGroupBasedOnPropertyValues)
+		m_AutoDefineGroupsBasedOnPropertyValues = New List(Of DefineGroupBasedOnPropertyValues)
+		m_DefineGroupsBasedOnPropertyValuesList = New List(Of DefineGroupBasedOnPropertyValues)
+	End Sub
 #End Region
 
 #Region "Private functions"
@@ -276,7 +291,7 @@ Partial Public Class TemplateEngine
 			' DefineGroup items are copied out so that group creation can reach them apart from
 			' the other items.
 			m_DefineGroups = New List(Of DefineGroup)
-			For Each definedGroup As DefineGroup In GetItemsOfType(Of DefineGroup)()
+			For Each definedGroup As DefineGroup In GetValidTemplateItems(Of DefineGroup)()
 				m_DefineGroups.Add(definedGroup)
 			Next
 
@@ -371,7 +386,7 @@ Partial Public Class TemplateEngine
 
 			' All signatures are checked before anything is applied, and each bad one is reported.
 			' A single invalid signature stops the whole stack.
-			For Each template In templates
+			For Each template As String In templates
 				If Not TemplateEngine.ValidateTemplateSignature(template) Then
 					hasInvalidTemplate = True
 					Application.ReportError(String.Format("The signature of template file {0} is not valid", template))
@@ -396,7 +411,7 @@ Partial Public Class TemplateEngine
 					' info loads, and a missing info blocks every apply, so when templates run
 					' there is one step for each.
 					issueSteps = New ProgressStepCollection()
-					For Each template In templates
+					For Each template As String In templates
 						info = GetTemplateInfo(template)
 						If info Is Nothing Then
 							hasInvalidTemplate = True
@@ -413,7 +428,7 @@ Partial Public Class TemplateEngine
 					' and columns that earlier ones added.
 					addedRefs = New Dictionary(Of String, HashSet(Of String))
 					addedCols = New HashSet(Of ColumnView)
-					For Each template In templates
+					For Each template As String In templates
 						Dim rgLoadTemplateFromFile As New ReportGroup(String.Format("Processing template {0}", template))
 						' If a load fails, the template is skipped and the loop goes on with the
 						' next one. The load has already reported the error.
@@ -422,9 +437,9 @@ Partial Public Class TemplateEngine
 							Try
 								' Units are read before any edits, because data edits and group
 								' assignment use unitDefinitions.
-								unitDefaults = engine.GetUnitDefaults()
-								unitDefinitions = engine.GetUnitDefinitions()
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeTemplate, modelView)
+								unitDefaults = engine.ResolveModelUnits()
+								unitDefinitions = engine.ResolveTemplateUnits()
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeTemplate, modelView)
 								engine.ApplyToSettings(modelView)
 								Application.Progress.Info = "Creating resources"
 								If engine.HasCubeItems Then
@@ -432,7 +447,7 @@ Partial Public Class TemplateEngine
 								End If
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Editing model schema"
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeModelChanges, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelChanges, modelView)
 								If engine.HasModelSchemaItems Then
 									engine.ApplyToModelSchema(modelView, addedRefs)
 									hasModelSchemaChanges = True
@@ -458,7 +473,7 @@ Partial Public Class TemplateEngine
 								If engine.AssignDefinedGroupsToGroupCategories(unitDefinitions, modelView) Then createdGroups = True
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Editing model view"
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeModelViewChanges, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelViewChanges, modelView)
 								If engine.HasModelViewItems Then
 									engine.ApplyToModelView(modelView, addedRefs, addedCols)
 									' Changes to the model view also count toward the reload check
@@ -467,12 +482,12 @@ Partial Public Class TemplateEngine
 								End If
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Applying model validation"
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.BeforeModelViewValidation, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelViewValidation, modelView)
 								If engine.HasModelDataValidationItems Then
 									engine.ApplyValidation(modelView, addedCols)
 									hasModelDataValidationChanges = True
 								End If
-								engine.DoBuiltInTemplateEvents(BuiltInTemplateSequence.AfterTemplate, modelView)
+								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.AfterTemplate, modelView)
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Reloading model view after edits"
 								' The change flags are declared outside the template loop and are

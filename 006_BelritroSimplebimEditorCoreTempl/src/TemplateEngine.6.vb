@@ -26,7 +26,7 @@ Partial Public Class TemplateEngine
         ' stays in control of resuming them.
         Dim suspendedEvents As Boolean = targetCube.IsSuspendedEvents
         Dim identity As IdentityBase = Nothing
-        Dim metadata As MetadataItem
+        Dim metadata As TemplateItem.MetadataItem
         Dim templateSectionName = "Resources"
         If Not suspendedEvents Then Call targetCube.SuspendEvents()
 
@@ -46,8 +46,8 @@ Partial Public Class TemplateEngine
 
                 '  Add Identity Sources
 
-                For Each identitySource In GetItemsOfType(Of AddIdentitySourceToCube)()
-                    addIdentitySource = New AddIdentificationSource(identitySource.IdentitySourceKey, identitySource.Name, identitySource.Uri, identitySource.ReferenceBaseUri, identitySource.Level)
+                For Each identitySource In GetValidTemplateItems(Of AddIdentitySourceToCube)()
+                    addIdentitySource = New AddIdentificationSource(identitySource.IdentitySourceKey, identitySource.Name, identitySource.ReferenceUri, identitySource.ReferenceBaseUri, identitySource.Level)
                     commands.Add(addIdentitySource)
                 Next
 
@@ -78,7 +78,7 @@ Partial Public Class TemplateEngine
                 Dim addIdentityCommand As AddIdentity
                 Dim source As IdentificationSource = Nothing
 
-                For Each item In GetItemsOfType(Of AddIdentityToCubeBase)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToCubeBase)()
                     ' The resolved key is written back to the template item, so later passes
                     ' read the resolved value.
                     item.IdentityKey = ResolveReference(item.IdentityKey)
@@ -90,7 +90,7 @@ Partial Public Class TemplateEngine
                             ReportAppError($"Cannot add the Identity {item.Name} because the Identity Source Key {item.IdentitySourceKey} is invalid", item)
                             Continue For
                         End If
-                        addIdentityCommand = New AddIdentity(item.IdentityKey, item.Name, item.Version, source, item.Token)
+                        addIdentityCommand = New AddIdentity(item.IdentityKey, item.Name, item.Description, source, item.Reference)
                         commands.Add(addIdentityCommand)
                         Continue For
                     End If
@@ -120,7 +120,7 @@ Partial Public Class TemplateEngine
                 Dim commands = New List(Of CubeCommandBase)
 
                 Dim addMetadataItem As AddIdentityMetadata
-                For Each item In GetItemsOfType(Of AddIdentityToCubeBase)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToCubeBase)()
                     item.IdentityKey = ResolveReference(item.IdentityKey)
                     ' The lookup is in the cube, so it only finds identities that the
                     ' Identities subsection has already committed. Items whose identity is
@@ -146,7 +146,7 @@ Partial Public Class TemplateEngine
                 Dim target As MetadataTarget
                 ' These edits change the metadata collections immediately, while the clear and
                 ' add commands queued above run only after this loop.
-                For Each item In GetItemsOfType(Of SetOrRemoveMetadataItem)()
+                For Each item In GetValidTemplateItems(Of SetOrRemoveMetadataItem)()
                     target = item.Target
                     Select Case target
                         Case MetadataTarget.Cube
@@ -238,7 +238,7 @@ Partial Public Class TemplateEngine
 
                 ' A table identity is queued only when both the table and the identity are
                 ' found. Otherwise the lookups handle the item and it is skipped.
-                For Each item In GetItemsOfType(Of AddIdentityToTable)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToTable)()
                     item.IdentityKeyOrName = ResolveReference(item.IdentityKeyOrName)
                     If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, True, modelTable) Then
                         If TryGetIdentity(item.IdentityKeyOrName, item, schemaModel, True, identity) Then
@@ -277,7 +277,7 @@ Partial Public Class TemplateEngine
 
                     Dim parentGroupCategory As ClassificationBase
 
-                    For Each item In GetItemsOfType(Of AddGroupCategory)()
+                    For Each item In GetValidTemplateItems(Of AddGroupCategory)()
 
                         parentGroupCategory = Nothing
                         ' The parent must already exist as a group category in the cube. When
@@ -348,7 +348,7 @@ Partial Public Class TemplateEngine
             Try
 
                 commands = New List(Of ModelCommandBase)
-                For Each item In GetItemsOfType(Of AddColumnToTable)()
+                For Each item In GetValidTemplateItems(Of AddColumnToTable)()
 
                     item.TableKeyOrName = ResolveReference(item.TableKeyOrName)
                     If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, False, modelTable) Then
@@ -356,7 +356,7 @@ Partial Public Class TemplateEngine
                         item.ColumnKeyOrName = ResolveReference(item.ColumnKeyOrName)
                         If TryGetIdentity(item.ColumnKeyOrName, item, schemaModel, True, identity) Then
 
-                            Call EnsureIdentityTokenWithDefaultColumnType(identity, item)
+                            Call DefineColumnType(identity, item)
 
                             ' Only Real columns carry a unit type and unit symbol. Other types
                             ' get the column type and aggregation only.
@@ -411,7 +411,7 @@ Partial Public Class TemplateEngine
 
                 Dim newIdentity As IdentityBase = Nothing, columnIdentity As IdentityBase = Nothing
 
-                For Each item In GetItemsOfType(Of AddIdentityToColumn)()
+                For Each item In GetValidTemplateItems(Of AddIdentityToColumn)()
 
                     item.TableKeyOrName = ResolveReference(item.TableKeyOrName)
                     If TryFindObjectClassIdentity(item.TableKeyOrName, item, schemaModel, True, modelTable) Then

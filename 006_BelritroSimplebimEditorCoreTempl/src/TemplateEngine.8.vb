@@ -41,7 +41,7 @@ Partial Public Class TemplateEngine
             Dim identity As IdentityBase = Nothing
 
             'Add columns
-            For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddColumnToTable)()
+            For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of AddColumnToTable)()
                 Dim addColumnRecord = CType(templateItem, AddColumnToTable)
                 If TryFindObjectClassIdentity(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryGetIdentity(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
                     ' Columns added by the template are always included, whatever the
@@ -61,7 +61,7 @@ Partial Public Class TemplateEngine
                 Dim filteredinTableViews As List(Of TableView) = Nothing
                 Dim rowGroup As RowViewGroup = Nothing
 
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeTableView)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeTableView)()
                     Dim classFilter = CType(templateItem, IncludeExcludeTableView)
                     ' Text and yes/no filters are subtypes of IncludeExcludeTableView and are
                     ' handled in their own sections below. This check keeps them from also being
@@ -96,7 +96,7 @@ Partial Public Class TemplateEngine
                                 If rows.Count > 0 Then
                                     ' Group rows are included or excluded directly. They do not go
                                     ' through the scope check that whole tables get below.
-                                    IncludeExcludeRowViews(classFilter.IncludeResolved, includedC, excludedC, notdecidedC,
+                                    IncludeExcludeRowViewsHelper(classFilter.IncludeResolved, includedC, excludedC, notdecidedC,
                                                            incEngine, rows, classFilter.HasColor, classFilter.Color, commandList)
                                 End If
                             End If
@@ -136,7 +136,7 @@ Partial Public Class TemplateEngine
 
             Try
                 Dim filteredinTableViews As List(Of TableView) = Nothing
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeRowViewsBasedOnStringValues)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeRowViewsBasedOnStringValues)()
                     Dim rowFilter = CType(templateItem, IncludeExcludeRowViewsBasedOnStringValues)
                     filteredinTableViews = New List(Of TableView)
 
@@ -171,7 +171,7 @@ Partial Public Class TemplateEngine
 
             Try
                 Dim filteredinTableViews As List(Of TableView) = Nothing
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeRowViewsBasedOnBooleanValue)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeRowViewsBasedOnBooleanValue)()
                     Dim cFilter = CType(templateItem, IncludeExcludeRowViewsBasedOnBooleanValue)
                     filteredinTableViews = New List(Of TableView)
 
@@ -204,7 +204,7 @@ Partial Public Class TemplateEngine
             StartReportGroup($"Applying template section - {modelViewName} / {templateSectionName}")
 
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of IncludeExcludeColumnView)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of IncludeExcludeColumnView)()
                     Dim IncludeExcludeColumnView = CType(templateItem, IncludeExcludeColumnView)
 
                     If IncludeExcludeColumnView.TableKeyOrName.ToLower = "all" Then
@@ -286,8 +286,8 @@ Partial Public Class TemplateEngine
                 Dim tableResult As TableView = Nothing
                 Dim rowGroup As RowViewGroup = Nothing
 
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of SetRowViewAppearance)()
-                    Dim classFilter = CType(templateItem, SetRowViewAppearance)
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of TemplateItem.SetRowViewAppearance)()
+                    Dim classFilter = CType(templateItem, TemplateItem.SetRowViewAppearance)
                     ' Text and yes/no appearance items are handled in their own sections below.
                     ' This check skips them here so they are not applied twice.
                     If TypeOf classFilter Is SetRowViewAppearanceBasedOnStringValues = False _
@@ -298,19 +298,19 @@ Partial Public Class TemplateEngine
                         If classFilter.TableKeyOrName.ToLower = "all" Then
                             applied = True
                             For Each tView As TableView In targetModelView.InScopeTables
-                                SetRowViewAppearance(classFilter, tView, commandList)
+                                ProcessSetRowViewAppearance(classFilter, tView, commandList)
                             Next
                         Else
                             If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, False, tableResult) Then
                                 applied = True
-                                SetRowViewAppearance(classFilter, tableResult, commandList)
+                                ProcessSetRowViewAppearance(classFilter, tableResult, commandList)
 
                             ElseIf TryGetRowViewGroupByNameInModelGroupCache(classFilter.TableKeyOrName, RowGroups, targetModelView, rowGroup) Then
                                 applied = True
                                 Dim rows = rowGroup.InScopeRows
                                 ' An empty group is skipped, but it still counts as applied, so no
                                 ' warning is reported.
-                                If rows.Count > 0 Then SetRowViewAppearance(classFilter, rows, commandList)
+                                If rows.Count > 0 Then ProcessSetRowViewAppearance(classFilter, rows, commandList)
                             End If
                         End If
 
@@ -331,18 +331,18 @@ Partial Public Class TemplateEngine
             StartReportGroup($"Applying template section - {modelViewName} / {templateSectionName}")
 
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of SetRowViewAppearanceBasedOnStringValues)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of SetRowViewAppearanceBasedOnStringValues)()
                     Dim classFilter = CType(templateItem, SetRowViewAppearanceBasedOnStringValues)
                     If classFilter.TableKeyOrName.ToLower = "all" Then
                         For Each tView As TableView In targetModelView.InScopeTables
                             ' Tables without in-scope rows are skipped for text-based appearance.
                             ' The yes/no section below calls SetRowViewAppearance for every
                             ' selected table regardless.
-                            If tView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tView, commandList)
+                            If tView.InScopeRows.Count > 0 Then ProcessSetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
                         If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
-                            If tableView.InScopeRows.Count > 0 Then SetRowViewAppearance(classFilter, tableView, commandList)
+                            If tableView.InScopeRows.Count > 0 Then ProcessSetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
                 Next
@@ -358,15 +358,15 @@ Partial Public Class TemplateEngine
             StartReportGroup($"Applying template section - {modelViewName} / {templateSectionName}")
 
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of SetRowViewAppearanceBasedOnBooleanValue)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of SetRowViewAppearanceBasedOnBooleanValue)()
                     Dim classFilter = CType(templateItem, SetRowViewAppearanceBasedOnBooleanValue)
                     If classFilter.TableKeyOrName.ToLower = "all" Then
                         For Each tView As TableView In targetModelView.InScopeTables
-                            SetRowViewAppearance(classFilter, tView, commandList)
+                            ProcessSetRowViewAppearance(classFilter, tView, commandList)
                         Next
                     Else
                         If TryFindObjectClassIdentity(classFilter.TableKeyOrName, classFilter, targetModelView, True, tableView) Then
-                            SetRowViewAppearance(classFilter, tableView, commandList)
+                            ProcessSetRowViewAppearance(classFilter, tableView, commandList)
                         End If
                     End If
                 Next
@@ -382,7 +382,7 @@ Partial Public Class TemplateEngine
 
             'Set added objects to default identity
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddIdentityToTable)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of AddIdentityToTable)()
                     Dim AddIdentityToTable = CType(templateItem, AddIdentityToTable)
 
                     ' Only items marked as default produce a command. The others are not acted on
@@ -407,7 +407,7 @@ Partial Public Class TemplateEngine
 
             'Reset default identity of a columns
             Try
-                For Each templateItem As TemplateItemBase In GetTemplateSectionItems(Of AddIdentityToColumn)()
+                For Each templateItem As TemplateItemBase In GetValidTemplateItems(Of AddIdentityToColumn)()
                     Dim addIdentityToColumn = CType(templateItem, AddIdentityToColumn)
                     If addIdentityToColumn.MakeDefaultResolved Then
                         If TryFindObjectClassIdentity(addIdentityToColumn.TableKeyOrName, addIdentityToColumn, targetModelView, True, tableView) Then

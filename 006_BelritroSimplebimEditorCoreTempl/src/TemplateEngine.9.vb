@@ -65,7 +65,7 @@ Partial Public Class TemplateEngine
             ' just above.
             Try
 
-                For Each requireTableView As RequireTableView In GetTemplateItems(Of RequireTableView)()
+                For Each requireTableView As RequireTableView In GetValidTemplateItems(Of RequireTableView)()
 
                     Dim rowDone As Boolean = False
 
@@ -144,7 +144,7 @@ Partial Public Class TemplateEngine
 
             Try
 
-                For Each requireColumnView As RequireColumnView In GetTemplateItems(Of RequireColumnView)()
+                For Each requireColumnView As RequireColumnView In GetValidTemplateItems(Of RequireColumnView)()
 
                     ' With table key "all", "included" means every column view passed in by the
                     ' caller. Any other key is looked up in each in-scope table. Tables lacking
@@ -214,7 +214,7 @@ Partial Public Class TemplateEngine
                             End If
 
                             '*** Try to resolve typeObjects tables ***
-                        ElseIf ResolveTableWithoutView(requireColumnView.TableKeyOrName, targetModelView.Model, targetRowGroupCategory) Then
+                        ElseIf TryGetOrCreateRowGroupCategory(requireColumnView.TableKeyOrName, targetModelView.Model, targetRowGroupCategory) Then
                             rowDone = True
 
                             Dim targetIdentity As IdentityBase = Nothing
@@ -273,7 +273,7 @@ Partial Public Class TemplateEngine
 
             Try
 
-                For Each stringRule As RulesForStringCellValues In GetTemplateItems(Of RulesForStringCellValues)()
+                For Each stringRule As RulesForStringCellValues In GetValidTemplateItems(Of RulesForStringCellValues)()
 
                     Dim rowDone As Boolean = False
 
@@ -374,7 +374,7 @@ Partial Public Class TemplateEngine
                     ' String.Empty. For example, two trim values on a group spanning three
                     ' applicable tables give six commands.
                     For Each trimValue As String In trimRule.TrimValues
-                        Dim command As New ReplaceCellValuesString(targetTable, targetIdentity, trimRule.TrimStringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceStringOperatorResolved, String.Empty, True)
+                        Dim command As New ReplaceCellValuesString(targetTable, targetIdentity, trimRule.StringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceOperatorResolved, String.Empty, True)
                         modelCommands.Add(command)
                     Next
                 End If
@@ -389,7 +389,7 @@ Partial Public Class TemplateEngine
                     For Each targetTable In rowGroup.Rows.GetApplicableTables
                         If TryGetIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
                             For Each trimValue As String In trimRule.TrimValues
-                                Dim command As New ReplaceCellValuesString(targetTable, rowGroup.Rows, targetIdentity, trimRule.TrimStringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceStringOperatorResolved, String.Empty, True)
+                                Dim command As New ReplaceCellValuesString(targetTable, rowGroup.Rows, targetIdentity, trimRule.StringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceOperatorResolved, String.Empty, True)
                                 modelCommands.Add(command)
                             Next
                         End If

@@ -31,7 +31,7 @@ Namespace Excel
             SyncLock [Sync]
 
                 ' Copy template file to temporary file.
-                tempFile = Belritro.Simplebim.Template.Definitions.Utils.GetNewFileInCacheFolder
+                tempFile = Belritro.Simplebim.Developer.Core.DataCube.Cube.GetTempFile(IO.Path.GetExtension(file).TrimStart("."c))
                 ' The workbook is loaded from a copy, so the caller's file is never held open by
                 ' the loader.
                 System.IO.File.Copy(file, tempFile)
@@ -116,7 +116,7 @@ Namespace Excel
                                     templateInfo.Key = name.Trim
 
                                 Case "group"
-                                    templateInfo.SetGroup(name.Trim)
+                                    templateInfo.Group = name.Trim
 
                                 Case "version"
                                     templateInfo.Version = name.Trim
@@ -124,7 +124,7 @@ Namespace Excel
                                 Case "startup"
                                     ' Unrecognized flag text counts as off, and the same holds for
                                     ' "read only".
-                                    Select Case (TemplateEngine.ConvertToLogicalState(name.Trim))
+                                    Select Case (TemplateEngine.ParseLogical(name.Trim))
 
                                         Case LogicalType.OFF
                                             templateInfo.Startup = False
@@ -138,7 +138,7 @@ Namespace Excel
                                     End Select
 
                                 Case "read only"
-                                    Dim enable As LogicalType = TemplateEngine.ConvertToLogicalState(name.Trim)
+                                    Dim enable As LogicalType = TemplateEngine.ParseLogical(name.Trim)
                                     Select Case (enable)
 
                                         Case LogicalType.OFF

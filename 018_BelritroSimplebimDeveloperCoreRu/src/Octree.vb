@@ -200,7 +200,7 @@ Public Class Octree
 
 		' An empty or inverted X range first queries a box starting at X 0, e.g. XMin 5, XMax
 		' 5 gives X 0..5, then queries the given box too; both results go into the same list.
-		If AABB.XMin > AABB.XMax OrElse Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
+		If AABB.XMin > AABB.XMax OrElse System.Math.Abs(AABB.XMin - AABB.XMax) < 0.000001 Then
 			Dim AABB2 As New AxisAlignedBoundingBox(0, AABB.YMin, AABB.ZMin, AABB.XMax, AABB.YMax, AABB.ZMax)
 			Return top.GetNode(AABB, top.GetNode(AABB2, nodes))
 		End If

@@ -167,19 +167,19 @@ Public Class OctreeBox
         If xMin <= x AndAlso x <= xMax Then
             dx = 0
         Else
-            dx = Math.Min(Math.Abs(x - xMax), Math.Abs(x - xMin))
+            dx = System.Math.Min(System.Math.Abs(x - xMax), System.Math.Abs(x - xMin))
         End If
         If yMin <= y AndAlso y <= yMax Then
             dy = 0
         Else
-            dy = Math.Min(Math.Abs(y - yMax), Math.Abs(y - yMin))
+            dy = System.Math.Min(System.Math.Abs(y - yMax), System.Math.Abs(y - yMin))
         End If
         If zMin <= z AndAlso z <= zMax Then
             dz = 0
         Else
-            dz = Math.Min(Math.Abs(z - zMax), Math.Abs(z - zMin))
+            dz = System.Math.Min(System.Math.Abs(z - zMax), System.Math.Abs(z - zMin))
         End If
-        Return Math.Sqrt(dz * dz + dx * dx + dy * dy)
+        Return System.Math.Sqrt(dz * dz + dx * dx + dy * dy)
     End Function
     ''' <summary>
     ''' Narrows the coordinates to Single before measuring, so results carry Single precision.

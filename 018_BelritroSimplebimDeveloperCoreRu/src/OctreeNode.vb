@@ -129,9 +129,9 @@ Public Class OctreeNode
             ' A node is not split if any one axis is shorter than minSize. For example, with
             ' minSize 5, a node of 8 x 8 x 4 stays a leaf. Its items then exceed maxItems, and
             ' every later add that lands here tries the split again.
-            If Math.Abs(bounds.zMax - bounds.zMin) < minSize OrElse _
-                Math.Abs(bounds.xMax - bounds.xMin) < minSize OrElse _
-                Math.Abs(bounds.yMax - bounds.yMin) < minSize Then Return
+            If System.Math.Abs(bounds.zMax - bounds.zMin) < minSize OrElse _
+                System.Math.Abs(bounds.xMax - bounds.xMin) < minSize OrElse _
+                System.Math.Abs(bounds.yMax - bounds.yMin) < minSize Then Return
         End If
 
         ' The midpoint on each axis splits the node into equal halves. For example, zMax 10

@@ -1,0 +1,48 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.Libraries.DC
+Imports Belritro.Simplebim.Developer.Core.Math.Double
+Imports Xunit
+
+Public Class IdentityTests
+
+    Private Shared Function NewModel() As DataModel.Model
+        Return New Cube().Models.Add()
+    End Function
+
+    <Fact>
+    Public Sub IdentityIsAddedOnceUnderTheBelritroSource()
+        Dim model As DataModel.Model = NewModel()
+
+        Dim first As Identification.SemanticIdentity = Identities.GetIdentity("ReferencedBy", model)
+
+        Assert.NotNull(first)
+        Assert.Same(first, Identities.GetIdentity("ReferencedBy", model))
+        Assert.Same(Identities.GetBelritroIdenitificationSource(model), first.Source)
+    End Sub
+
+    <Fact>
+    Public Sub ClassificationIsAddedOnceAndUnknownKeysAreNot()
+        Dim model As DataModel.Model = NewModel()
+
+        Dim allowed As Identification.SemanticClassification = Classifications.GetClassificationIdentity(Classifications.KEY_ALLOWED, model)
+
+        Assert.NotNull(allowed)
+        Assert.Same(allowed, Classifications.GetClassificationIdentity(Classifications.KEY_ALLOWED, model))
+        Assert.Null(Classifications.GetClassificationIdentity("DC:NO:SUCH:CLASSIFICATION", model))
+    End Sub
+
+    <Fact>
+    Public Sub GeometryOffsetOfThousandsReadsBack()
+        Dim identity As Identification.SemanticIdentity = Identities.GetIdentity("GeometryOffset", NewModel())
+        Dim offset As New Vector3(1234567.25, -2500.5, 0.125)
+
+        Metadata.SetGeometry3DOffsetValue(identity.Metadata, offset)
+        Dim read As Vector3 = Nothing
+
+        Assert.True(Metadata.TryGetGeometry3DOffsetValue(identity.Metadata, read))
+        Assert.Equal(offset.mX, read.mX)
+        Assert.Equal(offset.mY, read.mY)
+        Assert.Equal(offset.mZ, read.mZ)
+    End Sub
+
+End Class

@@ -1,0 +1,42 @@
+Imports System.Linq
+Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
+Imports Xunit
+
+Public Class LoaderTests
+
+    Private Shared ReadOnly NoNames As New List(Of String)
+
+    <Fact>
+    Public Sub LoadRegistersThePluginsOfTheBuildAndHandsThemOutByGuid()
+        Dim loader As New ModuleLoader()
+        loader.Load(NoNames, NoNames)
+
+        Dim cubifier As ModuleInfo = loader.CubifierInfoCollection.First()
+        Assert.IsType(cubifier.Type, loader.GetCubifier(cubifier.Guid))
+        Dim decubifier As ModuleInfo = loader.DecubifierInfoCollection.First()
+        Assert.IsType(decubifier.Type, loader.GetDecubifier(decubifier.Guid))
+        Dim layer As ModuleInfo = loader.LayerInfoCollection.First()
+        Assert.IsType(layer.Type, loader.GetLayer(layer.Guid))
+        Dim template As ModuleInfo = loader.TemplateInfoCollection.First()
+        Assert.IsType(template.Type, loader.GetTemplate(template.Guid))
+        Assert.Null(loader.GetLayer(Guid.NewGuid()))
+    End Sub
+
+    <Fact>
+    Public Sub AllowListNarrowsTheScanAndBlockListBeatsIt()
+        Dim all As New ModuleLoader()
+        all.Load(NoNames, NoNames)
+        Dim layer As ModuleInfo = all.LayerInfoCollection.First()
+        Dim onlyThisLayer As New List(Of String) From {layer.Type.FullName}
+
+        Dim allowed As New ModuleLoader()
+        allowed.Load(NoNames, NoNames, New List(Of String) From {layer.Assembly.ToUpperInvariant()}, onlyThisLayer)
+        Assert.Equal(layer.Guid, Assert.Single(allowed.LayerInfoCollection).Guid)
+        Assert.Empty(allowed.CubifierInfoCollection)
+
+        Dim blocked As New ModuleLoader()
+        blocked.Load(NoNames, New List(Of String) From {layer.Type.FullName.ToLowerInvariant()}, Nothing, onlyThisLayer)
+        Assert.Empty(blocked.LayerInfoCollection)
+    End Sub
+
+End Class

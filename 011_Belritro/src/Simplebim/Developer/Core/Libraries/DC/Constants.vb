@@ -179,7 +179,7 @@ Partial Public Class Identities
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_OVERLAP, col) Then
             ' The overlap column is created from a unit type (Volume) rather than a column type.
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_OVERLAP, model.Cube), DataCube.ReferenceGeometry.UnitType.Volume)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_OVERLAP, model.Cube), Core.Units.UnitType.Volume)
         End If
 
         ' This runs on every call, whether the table was found or just created, so the override is

@@ -12,7 +12,7 @@ Public Class PaletteCMovie
     Implements IPaletteModule, IWithModuleConfiguration, ICacheableModule
     Implements IPaletteModuleEvents
 
-    Public ReadOnly Property Guid As Guid
+    Public ReadOnly Property Guid As Guid Implements IModule.Guid
         Get
             ' The same literal is parsed on every read, so every instance reports the same fixed
             ' identity. Changing it changes the plug-in's identity.

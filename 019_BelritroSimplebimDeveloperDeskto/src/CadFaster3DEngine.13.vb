@@ -10,10 +10,6 @@ Partial Public Class CadFaster3DEngine
 
     Private _renderingOffset() As Vector3
 
-    Protected Friend Overridable Property _hostPalette As palette3DBase
-
-    Friend Overridable Property _wepstepWindow As IWebStepCtl
-
 
     ''' <summary>
     ''' Grids are placed with a new default Vector3 rather than an entry of _renderingOffset, so

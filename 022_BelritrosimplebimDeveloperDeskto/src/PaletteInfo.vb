@@ -24,7 +24,7 @@ Public Class PaletteInfo
         End Get
     End Property
 
-    Public ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+    Public ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
         Get
             ' The id is generated on first read and then kept, so each PaletteInfo object has
             ' its own stable id.
@@ -69,12 +69,12 @@ Public Class PaletteInfo
         End Get
     End Property
 
-    Public Sub Load() Implements IModule.Load
+    Public Sub Load() Implements IPaletteModule.Load
         ' Goes through UserControl so the panel is built before its grids are refreshed.
         DirectCast(UserControl, controlInfo).RefreshGrids()
     End Sub
 
-    Public Sub Unload() Implements IModule.Unload
+    Public Sub Unload() Implements IPaletteModule.Unload
 
         If _userControl IsNot Nothing Then
             ' The player is detached before Dispose. Clearing the field lets the next

@@ -41,14 +41,14 @@ Public Class paletteEventViewer
   End Property
 
   Private _instanceGuid As Guid
-  Public Overloads ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+  Public Overloads ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
     Get
       If _instanceGuid = Guid.Empty Then _instanceGuid = Guid.NewGuid()
       Return _instanceGuid
     End Get
   End Property
 
-  Public Overloads ReadOnly Property UserControl As UserControl Implements IModule.UserControl
+  Public Overloads ReadOnly Property UserControl As UserControl Implements IPaletteModule.UserControl
     Get
       Return Me
     End Get
@@ -61,14 +61,14 @@ Public Class paletteEventViewer
     _modelPlayer = modelPlayer
   End Sub
 
-  Public Shadows Sub Load() Implements IModule.Load
+  Public Shadows Sub Load() Implements IPaletteModule.Load
 
     ' Calling Load twice attaches the handler twice and every event is then listed twice.
     AddHandler Application.EventLogItemAdded, AddressOf Application_EventLogItemAdded
 
   End Sub
 
-  Public Overloads Sub Unload() Implements IModule.Unload
+  Public Overloads Sub Unload() Implements IPaletteModule.Unload
     RemoveHandler Application.EventLogItemAdded, AddressOf Application_EventLogItemAdded
 
   End Sub

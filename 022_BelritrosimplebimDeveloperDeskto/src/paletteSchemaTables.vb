@@ -30,7 +30,7 @@ Public Class paletteSchemaTables
         End Get
     End Property
 
-    Public ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+    Public ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
         Get
             ' For a Guid, Nothing is Guid.Empty, so this matches the check in PaletteInfo.
             If _instanceGuid = Nothing Then _instanceGuid = Guid.NewGuid
@@ -74,11 +74,11 @@ Public Class paletteSchemaTables
         End Get
     End Property
 
-    Public Sub Load() Implements IModule.Load
+    Public Sub Load() Implements IPaletteModule.Load
         EnsureControl.LoadGrids()
     End Sub
 
-    Public Sub Unload() Implements IModule.Unload
+    Public Sub Unload() Implements IPaletteModule.Unload
         With _userControl
             If Not (_userControl Is Nothing) Then
                 ' The data source is released only on a control that is not already disposed.

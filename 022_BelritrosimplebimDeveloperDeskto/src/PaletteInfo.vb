@@ -71,7 +71,7 @@ Public Class PaletteInfo
 
     Public Sub Load() Implements IPaletteModule.Load
         ' Goes through UserControl so the panel is built before its grids are refreshed.
-        DirectCast(UserControl, controlInfo).RefreshGrids()
+        DirectCast(UserControl, controlInfo).SetupControl()
     End Sub
 
     Public Sub Unload() Implements IPaletteModule.Unload
@@ -79,7 +79,7 @@ Public Class PaletteInfo
         If _userControl IsNot Nothing Then
             ' The player is detached before Dispose. Clearing the field lets the next
             ' UserControl read build a fresh panel.
-            _userControl.NullifyPlayer()
+            _userControl.DisposeControl()
             _userControl.Dispose()
 
         End If
@@ -88,11 +88,11 @@ Public Class PaletteInfo
 
     Public Sub PutIntoCache() Implements ICacheableModule.PutIntoCache
         ' Cache calls do nothing when the panel was never built.
-        If _userControl IsNot Nothing Then _userControl.MarkAsCached()
+        If _userControl IsNot Nothing Then _userControl.SuspendControl()
     End Sub
 
     Public Sub TakenFromCache() Implements ICacheableModule.TakenFromCache
-        If _userControl IsNot Nothing Then _userControl.UnMarkAsCached()
+        If _userControl IsNot Nothing Then _userControl.ResumeControl()
     End Sub
 
     Public ReadOnly Property Configuration As ModuleConfiguration Implements IWithModuleConfiguration.Configuration

@@ -52,6 +52,15 @@ Public Class controlSchemaTables
 #Region "METHODS"
 
     ''' <summary>
+    '''     Builds the control for the player; the control holds the module configuration.
+    ''' </summary>
+    Public Sub New(ByVal modelPlayer As SingleModelPlayer)
+        InitializeComponent()
+        _modelPlayer = modelPlayer
+        _configuration = New ModuleConfiguration()
+    End Sub
+
+    ''' <summary>
     '''     Disposes the control.
     ''' </summary>
     Friend Sub DisposeControl()
@@ -85,6 +94,7 @@ Public Class controlSchemaTables
         ' the model is loaded directly afterwards.
         uceStyle.SelectedIndex = 0
         LoadModel()
+        _isLoaded = True
     End Sub
 
     ''' <summary>

@@ -75,7 +75,7 @@ Public Class paletteSchemaTables
     End Property
 
     Public Sub Load() Implements IPaletteModule.Load
-        EnsureControl.LoadGrids()
+        EnsureControl.LoadStyles()
     End Sub
 
     Public Sub Unload() Implements IPaletteModule.Unload
@@ -83,7 +83,7 @@ Public Class paletteSchemaTables
             If Not (_userControl Is Nothing) Then
                 ' The data source is released only on a control that is not already disposed.
                 If Not (_userControl.IsDisposed) Then
-                    _userControl.DisposeDataSource()
+                    _userControl.DisposeControl()
                 End If
             End If
 
@@ -99,7 +99,7 @@ Public Class paletteSchemaTables
         Get
             ' The configuration comes from the panel, so reading it builds the panel, even
             ' after Unload.
-            Return EnsureControl.getModuleConfiguration()
+            Return EnsureControl.Configuration
 
         End Get
     End Property

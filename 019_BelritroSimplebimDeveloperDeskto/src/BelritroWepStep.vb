@@ -245,7 +245,7 @@ Public Class BelritroWepStep
                     If IsPaintSuppressed() Then SetPaintSuppressed(False)
 
                 Case &H406
-                    _engine.RaiseMouseMoveAfter()
+                    _engine.OnMouseMove()
 
                 Case &H407
                     _engine.RaiseKeyDown(m.WParam.ToInt32)

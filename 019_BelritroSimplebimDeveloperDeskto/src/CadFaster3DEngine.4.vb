@@ -31,7 +31,7 @@ Partial Public Class CadFaster3DEngine
 
         ' Feature lists from CadFasterBridge take precedence over _nodeIndexMap. Each feature key
         ' is passed as the feature name string.
-        If CadFasterBridge.GetComponentFeatures().TryGetValue(id, featureMap) Then
+        If CadFasterBridge.LeafNodesByActor.TryGetValue(id, featureMap) Then
             For Each feature In featureMap
                 component.changeFeatureMaterial(feature.Key.ToString(), material, Nothing, 0.0, 0.0, 0.0, 1)
             Next
@@ -99,7 +99,7 @@ Partial Public Class CadFaster3DEngine
         If nodeMaterials IsNot Nothing AndAlso nodeMaterials.Count > 0 Then
             Dim featureMap As Dictionary(Of Integer, List(Of Geometry3DNodeBase)) = Nothing
 
-            If CadFasterBridge.GetComponentFeatures().TryGetValue(id, featureMap) Then
+            If CadFasterBridge.LeafNodesByActor.TryGetValue(id, featureMap) Then
                 For Each feature In featureMap
                     Dim featureMaterial As Double() = Nothing
                     ' Only the first node of each feature is looked up, so every feature list must

@@ -40,7 +40,7 @@ Partial Public Class CadFaster3DEngine
         Dim fY As Double = 0.0
         Dim fZ As Double = 0.0
 
-        CadFasterBridge.GetWorldOffset(Me._hostPalette.ModelPlayer.ActiveModel, fX, fY, fZ)
+        CadFasterBridge.defineOffset(Me._hostPalette.ModelPlayer.ActiveModel, fX, fY, fZ)
 
         For Each a As KeyValuePair(Of Geometry3DNodeKey, System.Collections.Generic.List(Of Actor3D)) In ids
 
@@ -265,7 +265,7 @@ Partial Public Class CadFaster3DEngine
         Dim fY As Double = 0.0
         Dim fZ As Double = 0.0
 
-        CadFasterBridge.GetWorldOffset(Me._hostPalette.ModelPlayer.ActiveModel, fX, fY, fZ)
+        CadFasterBridge.defineOffset(Me._hostPalette.ModelPlayer.ActiveModel, fX, fY, fZ)
         Dim worldoffset = New Vector3(fX, fY, fZ)
         For Each a As KeyValuePair(Of Geometry2DNodeKey, System.Collections.Generic.List(Of Actor2D)) In ids
 

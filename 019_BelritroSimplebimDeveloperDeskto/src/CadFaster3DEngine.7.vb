@@ -253,8 +253,8 @@ Partial Public Class CadFaster3DEngine
         ' The bridge gets its player and control before it is published as BridgeAddin. The
         ' message is posted last, so whoever handles it finds the bridge complete.
         _bridgeObject = New CadFasterBridge()
-        _bridgeObject.SetModelPlayer(CType(GetModelPlayer(_hostPalette), SingleModelPlayer))
-        _bridgeObject.SetWebStep(CType(CObj(_wepstepControl), BelritroWepStep))
+        _bridgeObject.ModelPlayer = _hostPalette.ModelPlayer
+        _bridgeObject.WebStepControl = CType(CObj(_wepstepControl), BelritroWepStep)
         BridgeAddin = _bridgeObject
         ' PostMessage only queues the message. Its handler runs later on the window's thread, not
         ' inside this call.

@@ -31,13 +31,13 @@ Partial Public Class CadFaster3DEngine
         RaiseEvent stoppedNavigating()
     End Sub
 
-    Private Sub SyncBridgeState()
+    Private Sub SyncBridgeState() Handles _bridgeObject.ExportCompleted
         ' Each cached collection is replaced outright with what the bridge returns, not merged
         ' with earlier data.
-        _nodeIndexMap = _bridgeObject.GetNodeIndex()
-        _groupMembers = CadFasterBridge.GetLayerNameSets()
-        _idAliases = CadFasterBridge.GetNameToIdMap()
-        _grids = CadFasterBridge.GetGrids()
+        _nodeIndexMap = _bridgeObject.NodeIndex
+        _groupMembers = CadFasterBridge.LayerNameSets
+        _idAliases = CadFasterBridge.NameToIdMap
+        _grids = CadFasterBridge.Grids
         _actors = CadFasterBridge.RenderedActors
         _actorOffsets = CadFasterBridge.FarAwayActorTransformations
     End Sub

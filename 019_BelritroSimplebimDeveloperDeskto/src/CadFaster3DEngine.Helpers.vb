@@ -1,0 +1,107 @@
+' Engine helpers the CadFaster3DEngine pieces call and no piece declares, written from their
+' callers: thin calls on the WebStep control, its document, components and grids.
+Imports System.Runtime.InteropServices
+Imports Belritro.Simplebim.Developer.Core.Math.Double
+Imports WebStep
+
+''' <summary>
+''' Handler shape of the engine's Friend bridgeEvent (nothing raises or handles it).
+''' </summary>
+Friend Delegate Sub BridgeEventCallback(ByVal sender As Object, ByVal e As EventArgs)
+
+Partial Public Class CadFaster3DEngine
+
+    ''' <summary>
+    ''' The palette hosting the engine (palettes call New CadFaster3DEngine(Me), then loadModel).
+    ''' </summary>
+    Public Sub New(ByVal hostPalette As palette3DBase)
+        _hostPalette = hostPalette
+    End Sub
+
+    ''' <summary>
+    ''' Releases the wrapper of a component fetched through TryGetComponent (only a COM object has one).
+    ''' </summary>
+    Friend Sub ReleaseComponent(ByVal component As ICF_3dComponent)
+        If component IsNot Nothing AndAlso Marshal.IsComObject(component) Then Marshal.ReleaseComObject(component)
+    End Sub
+
+    ''' <summary>
+    ''' The grid exported for an actor and the names of its grid lines (CadFasterBridge.LayerNameSets,
+    ''' keyed by the actor id as text).
+    ''' </summary>
+    Friend Function TryGetViewportComponentNames(ByVal id As Integer, ByRef grid As ICF_Grid, ByRef names As HashSet(Of String)) As Boolean
+        If _grids Is Nothing OrElse _groupMembers Is Nothing Then Return False
+        Return _grids.TryGetValue(id, grid) AndAlso _groupMembers.TryGetValue(id.ToString(), names)
+    End Function
+
+    Private Shared Sub SetNotificationHandler(ByVal control As IWebStepCtl, ByVal handler As ICF_Notification)
+        control.setNotificationHandler(handler)
+    End Sub
+
+    Private Shared Function GetWebStepDocument(ByVal control As IWebStepCtl) As ICF_3dDocument
+        Return control.getDocument()
+    End Function
+
+    Private Shared Sub SetGradientColors(ByVal control As IWebStepCtl, ByVal r1 As Double, ByVal g1 As Double, ByVal b1 As Double, ByVal r2 As Double, ByVal g2 As Double, ByVal b2 As Double)
+        control.setGradientColors(r1, g1, b1, r2, g2, b2)
+    End Sub
+
+    Private Shared Sub CommitDocumentChanges(ByVal document As ICF_3dDocument)
+        document.commitChanges()
+    End Sub
+
+    Private Shared Sub SetProjectionType(ByVal control As IWebStepCtl, ByVal projection As WSProjectionType)
+        control.mProjectionType = projection
+    End Sub
+
+    Private Shared Function GetActiveViewport(ByVal control As IWebStepCtl) As ICF_ViewPort
+        Return control.getActiveViewport()
+    End Function
+
+    Private Sub SetActiveViewport(ByVal control As IWebStepCtl, ByVal viewportId As String)
+        control.setActiveViewport(CInt(viewportId))
+    End Sub
+
+    Friend Function GetActiveViewportKey() As Integer
+        Return _wepstepWindow.getActiveViewport().getID()
+    End Function
+
+    ''' <summary>
+    ''' Deletes every viewport of the control and forgets them.
+    ''' </summary>
+    Friend Sub RemoveAllViewports()
+        For Each viewport As ICF_ViewPort In _viewPorts.Values
+            _wepstepWindow.deleteViewport(viewport.getID())
+        Next
+        _viewPorts.Clear()
+    End Sub
+
+    Private Shared Sub SetComponentTransformation(ByVal component As ICF_3dComponent, ByVal matrix As Double())
+        component.setTransformation(matrix)
+    End Sub
+
+    Private Shared Sub SetGridLineTransformation(ByVal grid As ICF_Grid, ByVal name As String, ByVal matrix As Double(), ByVal startPoint As Single(), ByVal endPoint As Single())
+        grid.setGridLineTransformation(name, matrix, startPoint, endPoint)
+    End Sub
+
+    Private Shared Function GetMatrixValues(ByVal matrix As Matrix4) As Double()
+        Return matrix.Get()
+    End Function
+
+    Private Shared Function GetVectorY(ByVal vector As Vector3) As Double
+        Return vector.mY
+    End Function
+
+    Private Shared Function GetVectorZ(ByVal vector As Vector3) As Double
+        Return vector.mZ
+    End Function
+
+    Private Shared Function ToFloat(ByVal value As Double) As Single
+        Return Convert.ToSingle(value)
+    End Function
+
+    Private Shared Function ConvertToScreenPoint(ByVal control As Control, ByVal location As System.Drawing.Point) As System.Drawing.Point
+        Return control.PointToScreen(location)
+    End Function
+
+End Class

@@ -80,7 +80,7 @@ Partial Public Class CadFaster3DEngine
         GC.SuppressFinalize(Me)
     End Sub
 
-    Public Sub InitializationReady()
+    Public Sub InitializationReady() Implements I3DComponent.InitializationReady
 
         ' Clears the stored-camera flag so the next key 1000 request fits the view.
         _isCameraStored = False

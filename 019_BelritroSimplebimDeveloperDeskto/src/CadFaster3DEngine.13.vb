@@ -17,7 +17,7 @@ Partial Public Class CadFaster3DEngine
     ''' </summary>
     Private Sub CreateGrid(actor2D As Actor2D, appearance2D As Appearance2D) Implements I3DComponent.CreateGrid
 
-        Dim myMat = Helpers.ActorHelper.GetMaterialFor2D(appearance2D)
+        Dim myMat = ActorHelper.GetMaterialFor2D(appearance2D)
 
         CadFasterBridge.ExportActor2D(_wepstepWindow, _document, actor2D, myMat, New Vector3())
 
@@ -27,7 +27,7 @@ Partial Public Class CadFaster3DEngine
     Public Sub CreateGeometry2D(actor2D As Actor2D, appearance2D As Appearance2D) Implements I3DComponent.CreateGeometry2D
         Dim myMat() As Double = Nothing
 
-        myMat = Helpers.ActorHelper.GetMaterialFor2D(appearance2D)
+        myMat = ActorHelper.GetMaterialFor2D(appearance2D)
 
 
         ' Same as grids: the 2D nodes get a default Vector3 offset, not the stored per-view
@@ -57,7 +57,7 @@ Partial Public Class CadFaster3DEngine
     ''' Returns the live set, not a copy, so callers that change it change what the engine
     ''' tracks.
     ''' </summary>
-    Public Function getRenderedActors() As HashSet(Of ActorBase)
+    Public Function getRenderedActors() As HashSet(Of ActorBase) Implements I3DComponent.getRenderedActors
         Return _actors
     End Function
 

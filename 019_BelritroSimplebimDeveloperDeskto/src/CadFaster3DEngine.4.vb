@@ -16,7 +16,7 @@ Partial Public Class CadFaster3DEngine
     ''' <summary>
     ''' An id that is not a component does nothing here. Grid lines are not handled.
     ''' </summary>
-    Public Sub setMaterialToAllFeatures(id As Integer, material As Double())
+    Public Sub setMaterialToAllFeatures(id As Integer, material As Double()) Implements I3DComponent.setMaterialToAllFeatures
         Dim component As WebStep.ICF_3dComponent = Nothing
 
         If TryGetComponent(id, component) Then
@@ -50,7 +50,7 @@ Partial Public Class CadFaster3DEngine
         End If
     End Sub
 
-    Public Sub setMaterialOverride(id As Integer, material As Double(), override As Boolean)
+    Public Sub setMaterialOverride(id As Integer, material As Double(), override As Boolean) Implements I3DComponent.setMaterialOverride
         Dim component As WebStep.ICF_3dComponent = Nothing
         Dim lineNames As HashSet(Of String) = Nothing
         Dim grid As WebStep.ICF_Grid = Nothing
@@ -148,7 +148,7 @@ Partial Public Class CadFaster3DEngine
 
 #Region "3D Component - Visibility"
 
-    Public Sub setVisibility(id As Integer, visible As Boolean)
+    Public Sub setVisibility(id As Integer, visible As Boolean) Implements I3DComponent.setVisibility
         Dim component As WebStep.ICF_3dComponent = Nothing
         Dim lineNames As HashSet(Of String) = Nothing
         Dim grid As WebStep.ICF_Grid = Nothing

@@ -276,7 +276,7 @@ Partial Public Class CadFaster3DEngine
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function unloadModel() As Boolean
+    Public Function unloadModel() As Boolean Implements I3DComponent.unloadModel
         ' Each Finally nulls its field even if Clear, Detach or Dispose throws. The exception
         ' still reaches the outer Catch, which skips every release after that point, reports, and
         ' returns False.

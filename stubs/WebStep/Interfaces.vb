@@ -115,6 +115,9 @@ Namespace WebStep
         Sub createNewComponent(ByVal partName As String, ByVal componentName As String, ByVal componentType As String, ByVal parentName As String, ByVal transformation As Double(), ByVal material As Double(), ByVal materialMode As Integer, ByVal materials As Double(), ByVal materialCount As UInteger, ByVal userData As Object)
         Sub createNewComponent3(ByVal partName As String, ByVal componentName As String, ByVal componentType As String, ByVal parentName As String, ByVal transformation As Double(), ByVal material As Double(), ByVal materialMode As Integer, ByVal materials As Double(), ByVal featureColors As Double(), ByVal materialCount As UInteger, ByVal userData As Object, ByVal geometryType As WSGeometryType)
         Sub commitScene()
+        Sub showMeasurement(ByVal id As String)
+        Sub hideMeasurement(ByVal id As String)
+        Sub removeMeasurement(ByVal id As String)
     End Interface
 
     ''' <summary>The importer handed to an add-in also offers this interface (the add-in casts to it).</summary>

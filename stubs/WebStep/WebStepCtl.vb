@@ -241,6 +241,8 @@ Namespace WebStep
         Public ProgressMaximum As UInteger
         Public ProgressPosition As UInteger
         Public CommittedScenes As Integer
+        ''' <summary>Measurements by id: shown (True) or hidden (False).</summary>
+        Public Measurements As New Dictionary(Of String, Boolean)
         Public OpenedUrl As String
         Public LastCallbackError As Exception
         Public Property mProjectionType As WSProjectionType Implements IWebStepCtl.mProjectionType
@@ -437,6 +439,18 @@ Namespace WebStep
 
         Public Sub commitScene() Implements IImport.commitScene
             CommittedScenes += 1
+            _control.Invalidate()
+        End Sub
+        Public Sub showMeasurement(id As String) Implements IImport.showMeasurement
+            Measurements(id) = True
+            _control.Invalidate()
+        End Sub
+        Public Sub hideMeasurement(id As String) Implements IImport.hideMeasurement
+            Measurements(id) = False
+            _control.Invalidate()
+        End Sub
+        Public Sub removeMeasurement(id As String) Implements IImport.removeMeasurement
+            Measurements.Remove(id)
             _control.Invalidate()
         End Sub
 #End Region

@@ -51,7 +51,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
         End Property
 
         Private _instanceGuid As Guid
-        Public ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+        Public ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
             Get
                 ' A guid is created on first read and kept, so one palette instance keeps one id
                 ' while each instance gets its own.
@@ -62,7 +62,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
             End Get
         End Property
 
-        Public Sub Load() Implements IModule.Load
+        Public Sub Load() Implements IPaletteModule.Load
             ' Default settings are written before the engine is created, so they already exist
             ' when it is built.
             CreateDefaultPaletteConfigurations()
@@ -73,14 +73,14 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
             Engine3D.loadModel(_numberOfViewports)
         End Sub
 
-        Public Sub SetPlayer(ByVal player As Belritro.Lorrevan.Developer.Desktop.Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
+        Public Sub SetPlayer(ByVal player As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
             ModelPlayer = player
             ' The model view is captured once. A later change of the player's active view is not
             ' followed.
             _modelView = ModelPlayer.ActiveModelView.ModelView
         End Sub
 
-        Public Sub Unload() Implements IModule.Unload
+        Public Sub Unload() Implements IPaletteModule.Unload
 
             unLoad3DBase()
             ' The check lets Unload run after a failed Load or a second time without throwing.
@@ -96,7 +96,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
 
         End Sub
 
-        Public ReadOnly Property UserControl() As System.Windows.Forms.UserControl Implements IModule.UserControl
+        Public ReadOnly Property UserControl() As System.Windows.Forms.UserControl Implements IPaletteModule.UserControl
             Get
                 ' Each read of this property hides the control as a side effect. The host has to
                 ' make it visible again.
@@ -141,7 +141,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
 
     Public Class Palette3DFocusCadfaster
         Inherits palette3DBase
-        Implements IPaletteModule, Belritro.Lorrevan.Developer.Core.ICacheableModule
+        Implements IPaletteModule, Belritro.Simplebim.Developer.Core.ICacheableModule
 
         Private _model As DataModel.Model
         Private _unloaded As Boolean
@@ -182,7 +182,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
         End Property
 
         Private _instanceGuid As Guid
-        Public ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+        Public ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
             Get
                 If _instanceGuid = Guid.Empty Then
                     _instanceGuid = Guid.NewGuid
@@ -191,7 +191,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
             End Get
         End Property
 
-        Public Sub Load() Implements IModule.Load
+        Public Sub Load() Implements IPaletteModule.Load
             CreateDefaultPaletteConfigurations()
             Engine3D = New CadFaster3DEngine(Me)
 
@@ -203,13 +203,13 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
 
         End Sub
 
-        Public Sub SetPlayer(ByVal player As Belritro.Lorrevan.Developer.Desktop.Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
+        Public Sub SetPlayer(ByVal player As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
             ModelPlayer = player
             _modelView = ModelPlayer.ActiveModelView.ModelView
             _model = ModelPlayer.ActiveModel
         End Sub
 
-        Public Sub Unload() Implements IModule.Unload
+        Public Sub Unload() Implements IPaletteModule.Unload
 
             unLoad3DBase()
             If Not Engine3D Is Nothing Then
@@ -228,7 +228,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
 
         End Sub
 
-        Public ReadOnly Property UserControl() As System.Windows.Forms.UserControl Implements IModule.UserControl
+        Public ReadOnly Property UserControl() As System.Windows.Forms.UserControl Implements IPaletteModule.UserControl
             Get
                 Visible = False
 

@@ -335,7 +335,7 @@ Partial Public Class CadFaster3DEngine
     End Function
 
     Public Sub hideAll(viewport As Integer) Implements I3DComponent.hideAll
-        hideAll()
+        setVisibility(New ActorKeyValueCollection())
     End Sub
 
     Public Function reset() As Boolean Implements I3DComponent.reset

@@ -2,6 +2,7 @@
 ' callers: thin calls on the WebStep control, its document, components and grids.
 Imports System.Runtime.InteropServices
 Imports Belritro.Simplebim.Developer.Core.Math.Double
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports WebStep
 
 ''' <summary>
@@ -103,5 +104,65 @@ Partial Public Class CadFaster3DEngine
     Private Shared Function ConvertToScreenPoint(ByVal control As Control, ByVal location As System.Drawing.Point) As System.Drawing.Point
         Return control.PointToScreen(location)
     End Function
+
+    ''' <summary>
+    ''' Event 12 names a picked grid line; UpdateSelectedItems maps its name to the actor id.
+    ''' </summary>
+    Private Sub HandleGridEvent(ByVal id As String)
+        UpdateSelectedItems(New String() {id})
+    End Sub
+
+    ''' <summary>
+    ''' Puts every viewport's camera in place once the model is ready.
+    ''' </summary>
+    Protected Sub setModelPosition()
+        For Each entry In _viewPorts
+            setModelPositionForViewport(entry.Key, entry.Value)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A viewport whose camera was stored (storeCameraPositions, e.g. before the palette went into
+    ''' the cache) gets it back; any other is fitted to the model.
+    ''' </summary>
+    Protected Sub setModelPositionForViewport(ByVal viewportKey As Integer, ByVal viewport As ICF_ViewPort)
+        Dim saved As Tuple(Of Double(), Double) = Nothing
+        If _savedCameraPositions IsNot Nothing AndAlso _savedCameraPositions.TryGetValue(viewportKey, saved) Then
+            viewport.setModelViewMatrix(saved.Item1)
+            viewport.setViewZoomLevel(saved.Item2)
+        Else
+            _wepstepWindow.fitAll()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Redraws every viewport (after one was added).
+    ''' </summary>
+    Private Sub UpdateViewports()
+        For Each viewport As ICF_ViewPort In _viewPorts.Values
+            viewport.drawOneFrame()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A far-away actor was exported shifted by its offset (CadFasterBridge.FarAwayActorTransformations):
+    ''' its matrix gets the same shift.
+    ''' </summary>
+    Private Function BuildActorTransformation(ByVal actor As Actor3D, ByVal matrix As Matrix4) As Matrix4
+        Dim offset As Vector3 = Nothing
+        If _actorOffsets IsNot Nothing AndAlso _actorOffsets.TryGetValue(actor.Key.Value, offset) Then
+            Return CadFasterBridge.TranslateMatrix(matrix, offset)
+        End If
+        Return matrix
+    End Function
+
+    ''' <summary>
+    ''' Gives a component its actor's own transformation (shifted as exported when far away).
+    ''' </summary>
+    Private Sub SetComponentTransformation(ByVal actor As Actor3D, ByVal component As ICF_3dComponent)
+        Dim matrix As New Matrix4(actor.TransformationMatrix)
+        If isOnXYPlane(actor) Then matrix = BuildActorTransformation(actor, matrix)
+        component.setTransformation(matrix.Get())
+    End Sub
 
 End Class

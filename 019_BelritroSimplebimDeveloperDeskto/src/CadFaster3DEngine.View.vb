@@ -143,4 +143,22 @@ Partial Public Class CadFaster3DEngine
         End If
     End Sub
 
+    ''' <summary>
+    ''' A new clipping plane is placed at a picked point: point picking is started and ended.
+    ''' </summary>
+    Public Sub StartAddClippingPlaneByPicking() Implements I3DComponent.StartAddClippingPlaneByPicking
+        beginPointPicking()
+    End Sub
+
+    Public Function EndAddClippingPlaneByPicking() As Double() Implements I3DComponent.EndAddClippingPlaneByPicking
+        Return endPointPicking()
+    End Function
+
+    ''' <summary>
+    ''' The control has no integer property (GetDoublePropertyData answers Nothing for unknown keys too).
+    ''' </summary>
+    Public Function GetIntegerPropertyData(propertyKey As ULong) As Integer() Implements I3DComponent.GetIntegerPropertyData
+        Return Nothing
+    End Function
+
 End Class

@@ -161,4 +161,16 @@ Partial Public Class CadFaster3DEngine
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Per-feature (or 2D) materials of a component, applied by ApplyActorMaterials (as
+    ''' setMaterialToAllFeatures goes through ApplyMaterialToFeatures).
+    ''' </summary>
+    Public Sub setMaterials(id As Integer, materials As ActorMaterials) Implements I3DComponent.setMaterials
+        Dim component As ICF_3dComponent = Nothing
+        If TryGetComponent(id, component) Then
+            ApplyActorMaterials(id, component, materials)
+            ReleaseComponent(component)
+        End If
+    End Sub
+
 End Class

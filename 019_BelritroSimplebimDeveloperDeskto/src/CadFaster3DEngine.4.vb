@@ -16,7 +16,7 @@ Partial Public Class CadFaster3DEngine
     ''' <summary>
     ''' An id that is not a component does nothing here. Grid lines are not handled.
     ''' </summary>
-    Public Sub setMaterialToAllFeatures(id As Integer, material As Double())
+    Public Sub setMaterialToAllFeatures(id As Integer, material As Double()) Implements I3DComponent.setMaterialToAllFeatures
         Dim component As WebStep.ICF_3dComponent = Nothing
 
         If TryGetComponent(id, component) Then
@@ -31,7 +31,7 @@ Partial Public Class CadFaster3DEngine
 
         ' Feature lists from CadFasterBridge take precedence over _nodeIndexMap. Each feature key
         ' is passed as the feature name string.
-        If CadFasterBridge.GetComponentFeatures().TryGetValue(id, featureMap) Then
+        If CadFasterBridge.LeafNodesByActor.TryGetValue(id, featureMap) Then
             For Each feature In featureMap
                 component.changeFeatureMaterial(feature.Key.ToString(), material, Nothing, 0.0, 0.0, 0.0, 1)
             Next
@@ -50,7 +50,7 @@ Partial Public Class CadFaster3DEngine
         End If
     End Sub
 
-    Public Sub setMaterialOverride(id As Integer, material As Double(), override As Boolean)
+    Public Sub setMaterialOverride(id As Integer, material As Double(), override As Boolean) Implements I3DComponent.setMaterialOverride
         Dim component As WebStep.ICF_3dComponent = Nothing
         Dim lineNames As HashSet(Of String) = Nothing
         Dim grid As WebStep.ICF_Grid = Nothing
@@ -99,7 +99,7 @@ Partial Public Class CadFaster3DEngine
         If nodeMaterials IsNot Nothing AndAlso nodeMaterials.Count > 0 Then
             Dim featureMap As Dictionary(Of Integer, List(Of Geometry3DNodeBase)) = Nothing
 
-            If CadFasterBridge.GetComponentFeatures().TryGetValue(id, featureMap) Then
+            If CadFasterBridge.LeafNodesByActor.TryGetValue(id, featureMap) Then
                 For Each feature In featureMap
                     Dim featureMaterial As Double() = Nothing
                     ' Only the first node of each feature is looked up, so every feature list must
@@ -148,7 +148,7 @@ Partial Public Class CadFaster3DEngine
 
 #Region "3D Component - Visibility"
 
-    Public Sub setVisibility(id As Integer, visible As Boolean)
+    Public Sub setVisibility(id As Integer, visible As Boolean) Implements I3DComponent.setVisibility
         Dim component As WebStep.ICF_3dComponent = Nothing
         Dim lineNames As HashSet(Of String) = Nothing
         Dim grid As WebStep.ICF_Grid = Nothing

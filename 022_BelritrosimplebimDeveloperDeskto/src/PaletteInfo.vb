@@ -24,7 +24,7 @@ Public Class PaletteInfo
         End Get
     End Property
 
-    Public ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+    Public ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
         Get
             ' The id is generated on first read and then kept, so each PaletteInfo object has
             ' its own stable id.
@@ -69,17 +69,17 @@ Public Class PaletteInfo
         End Get
     End Property
 
-    Public Sub Load() Implements IModule.Load
+    Public Sub Load() Implements IPaletteModule.Load
         ' Goes through UserControl so the panel is built before its grids are refreshed.
-        DirectCast(UserControl, controlInfo).RefreshGrids()
+        DirectCast(UserControl, controlInfo).SetupControl()
     End Sub
 
-    Public Sub Unload() Implements IModule.Unload
+    Public Sub Unload() Implements IPaletteModule.Unload
 
         If _userControl IsNot Nothing Then
             ' The player is detached before Dispose. Clearing the field lets the next
             ' UserControl read build a fresh panel.
-            _userControl.NullifyPlayer()
+            _userControl.DisposeControl()
             _userControl.Dispose()
 
         End If
@@ -88,11 +88,11 @@ Public Class PaletteInfo
 
     Public Sub PutIntoCache() Implements ICacheableModule.PutIntoCache
         ' Cache calls do nothing when the panel was never built.
-        If _userControl IsNot Nothing Then _userControl.MarkAsCached()
+        If _userControl IsNot Nothing Then _userControl.SuspendControl()
     End Sub
 
     Public Sub TakenFromCache() Implements ICacheableModule.TakenFromCache
-        If _userControl IsNot Nothing Then _userControl.UnMarkAsCached()
+        If _userControl IsNot Nothing Then _userControl.ResumeControl()
     End Sub
 
     Public ReadOnly Property Configuration As ModuleConfiguration Implements IWithModuleConfiguration.Configuration

@@ -30,7 +30,7 @@ Public Class paletteSchemaTables
         End Get
     End Property
 
-    Public ReadOnly Property InstanceGuid As Guid Implements IModule.InstanceGuid
+    Public ReadOnly Property InstanceGuid As Guid Implements IPaletteModule.InstanceGuid
         Get
             ' For a Guid, Nothing is Guid.Empty, so this matches the check in PaletteInfo.
             If _instanceGuid = Nothing Then _instanceGuid = Guid.NewGuid
@@ -74,16 +74,16 @@ Public Class paletteSchemaTables
         End Get
     End Property
 
-    Public Sub Load() Implements IModule.Load
-        EnsureControl.LoadGrids()
+    Public Sub Load() Implements IPaletteModule.Load
+        EnsureControl.LoadStyles()
     End Sub
 
-    Public Sub Unload() Implements IModule.Unload
+    Public Sub Unload() Implements IPaletteModule.Unload
         With _userControl
             If Not (_userControl Is Nothing) Then
                 ' The data source is released only on a control that is not already disposed.
                 If Not (_userControl.IsDisposed) Then
-                    _userControl.DisposeDataSource()
+                    _userControl.DisposeControl()
                 End If
             End If
 
@@ -99,7 +99,7 @@ Public Class paletteSchemaTables
         Get
             ' The configuration comes from the panel, so reading it builds the panel, even
             ' after Unload.
-            Return EnsureControl.getModuleConfiguration()
+            Return EnsureControl.Configuration
 
         End Get
     End Property

@@ -1,4 +1,4 @@
-' Stand-ins for the hidden-string helpers that part 015 calls and that no file declares (issue 20):
+' Stand-ins for the hidden-string helpers that part 015 calls and that no file declares:
 ' FeatureFlags.StringLookup (CubeImporter, DataCubeAccessors, GeometryLoader, also reached as
 ' StringLookup through Imports FeatureFlags) and ResourceStrings.StringTable (IFCCubifier.vb,
 ' CellHelpers, the Wkh34vEfeKI4ywhRgc classes, also reached as StringTable through

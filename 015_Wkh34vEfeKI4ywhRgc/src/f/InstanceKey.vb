@@ -1,4 +1,4 @@
-' Written for issue 20 from its callers (defined nowhere in the first commit): DataCubeAccessors
+' Written from its callers (defined nowhere in the first commit): DataCubeAccessors
 ' creates it as New f.InstanceKey(propertySetName, instance) and CubeImporter keys its cell
 ' dictionaries by it (reached unqualified through the project's Imports f).
 Namespace f

@@ -1,7 +1,7 @@
 Namespace ElementKinds
 
     ''' <summary>
-    ''' The kind an ElementModels.ElementBase is created with; written from its callers (issue 21):
+    ''' The kind an ElementModels.ElementBase is created with; written from its callers:
     ''' MaterialCollection passes HeaderByIfcBuildingElementType.
     ''' </summary>
     Friend Enum ElementKind

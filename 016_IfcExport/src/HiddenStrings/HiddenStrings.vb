@@ -1,4 +1,4 @@
-' Stand-ins for the hidden-string helpers that part 016 calls and that no file declares (issue 21):
+' Stand-ins for the hidden-string helpers that part 016 calls and that no file declares:
 ' StringLookup.StringTable (GetString, LSp0PF7Dn, IsSkipped, IsEnabled; the IfcExporter partials and
 ' DecubifierConfiguration, also reached as StringTable through Imports StringLookup) and
 ' StringPool.StringTable (Decubifier.vb, ModelSettingsReader). The hidden texts are not decoded: each

@@ -1,7 +1,7 @@
 Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine
 
 ' Two engine helpers the IfcExporter partials call and no file declares, written from their callers
-' (issue 21): suE0A990eq (WriteFileHeader) and ChJn9k0rUXX6C4DErP8 (CreateComplexUnitInstance).
+': suE0A990eq (WriteFileHeader) and ChJn9k0rUXX6C4DErP8 (CreateComplexUnitInstance).
 Namespace IfcExport
 Partial Friend NotInheritable Class IfcExporter
 

@@ -1,7 +1,7 @@
 Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns
 
-' Written from its callers (issue 21): IfcExporter.18 keys exported property values by it,
+' Written from its callers: IfcExporter.18 keys exported property values by it,
 ' ItemGroup sorts its entries and IfcExporter.12 writes the value of RowGroup.
 Namespace RowGroupModel
 

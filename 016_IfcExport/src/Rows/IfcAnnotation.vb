@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The IFC measure type names that RowModel.RowItem.GetValueTypeNameFromCol hands out for a unit,
-''' and the unit labels GetUnitDescription gives for them (written from those callers, issue 21;
+''' and the unit labels GetUnitDescription gives for them (written from those callers;
 ''' the types IfcAnnotation of part 013 hold no such names).
 ''' </summary>
 Friend NotInheritable Class IfcAnnotation

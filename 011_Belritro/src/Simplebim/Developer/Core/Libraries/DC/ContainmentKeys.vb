@@ -4,7 +4,8 @@
 ' "CoordinateIndex" and the contents under "ReferencedBy", then calls UpdateContainedByInformation;
 ' its BuildingStoreyNameTemplate writes "Building storey name"; tables carry the IFC4 entity identity
 ' keys of part 013 (Ifc4Keys, 017 IfcC); part 013's IfcLib tags the opening/filling columns of the
-' voids and fills relation tables with "DC_OPENING_ELEMENT_XTR_ROWS".
+' voids and fills relation tables with "DC_OPENING_ELEMENT_XTR_ROWS". A key no file writes holds its
+' own name.
 Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
 
 Friend NotInheritable Class ContainmentIdentityKeys
@@ -16,9 +17,9 @@ Friend NotInheritable Class ContainmentIdentityKeys
     Public Const Site As String = "IFC4:IfcSite"
     Public Const Building As String = "IFC4:IfcBuilding"
     Public Const BuildingStorey As String = "IFC4:IfcBuildingStorey"
-    Public Const Facility As String = "IFC4:IfcFacility"
-    Public Const FacilityProperty1 As String = "IFC4:IfcFacility.Property1"
-    Public Const FacilityProperty2 As String = "IFC4:IfcFacility.Property2"
+    Public Const Facility As String = "Facility"
+    Public Const FacilityProperty1 As String = "FacilityProperty1"
+    Public Const FacilityProperty2 As String = "FacilityProperty2"
     Public Const Name As String = "IFC4:IfcRoot.Name"
     Public Const TypeName As String = "IFC4:IfcObject.ObjectType"
 

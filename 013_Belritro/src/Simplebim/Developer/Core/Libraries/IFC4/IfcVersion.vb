@@ -8,7 +8,7 @@ Public Enum IfcVersion
     ''' Value 0, so unset fields default here.
     ''' </summary>
     Unknown
-    ' Issue 11: one enum for the values callers in 005, 015, 016 and 017 name, added in release order.
+    ' One enum for the values callers in 005, 015, 016 and 017 name, added in release order.
     None
     Ifc151
     Ifc2

@@ -1,5 +1,5 @@
-' Keys, metadata items and identity names that this namespace's callers use, written from the callers
-' (issue 11). Table and column keys follow EntityKeys/AttributeKeys; a name whose text the callers do not
+' Keys, metadata items and identity names that this namespace's callers use, written from the callers.
+' Table and column keys follow EntityKeys/AttributeKeys; a name whose text the callers do not
 ' show holds its own name.
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4

@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
 
     ''' <summary>
-    ''' Written for issue 20 from its caller (defined nowhere in the first commit): IFCCubifier.Prepare
+    ''' Written from its caller (defined nowhere in the first commit): IFCCubifier.Prepare
     ''' reads the schema version of the file before opening it with the matching EXPRESS schema.
     ''' </summary>
     Friend Module Functions

@@ -1,4 +1,4 @@
-' Table and column keys that the wrappers in this namespace name, written from their callers (issue 11).
+' Table and column keys that the wrappers in this namespace name, written from their callers.
 ' A value follows EntityKeys/AttributeKeys: "IFC4:<Entity>" or "IFC2X3:<Entity>" for a table,
 ' "<schema>:<DeclaringEntity>.<Attribute>" for a column. A key whose entity or attribute the callers
 ' do not show holds its own name as text.

@@ -1,8 +1,8 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Drawing
-Imports Acme.Simplebim.Developer.Core.DataCube.Serialization
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
-Namespace Global.Acme.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Namespace ReferenceGeometry
 
     Public Class Appearance2D
         Implements IComparable(Of Appearance2D)

@@ -30,40 +30,10 @@ Partial Public NotInheritable Class Cube
 #End Region
 
 #Region "Conversion Methods"
-    Friend Function ReadIdentity(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Belritro.simplebim.Developer.Core.DataCube.Identification.IdentityBase
-        Dim identityID As Integer
-
-        identityID = reader.ReadInt32
-        ' -1 marks an absent identity. The reader then consumes only this one Int32, so the second
-        ' value read with guids is never taken here.
-        If identityID = -1 Then
-            Return Nothing
-        End If
-        ' With guids, a second Int32 follows and its converted value replaces the first one as the
-        ' lookup id.
-        If hasGuids Then
-            identityID = Me.phasesConvert(reader.ReadInt32)
-        End If
-
-        Return Me.Identities.LookUp(identityID)
-    End Function
     Friend Function GetIdentity(ByVal identityID As Integer) As Integer
         Return Me.instanceIDsConvert(identityID)
     End Function
 
-    Friend Function ReadClassification(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean) As Belritro.simplebim.Developer.Core.DataCube.Identification.ClassificationBase
-        Dim classificationID As Integer
-
-        classificationID = reader.ReadInt32
-        ' -1 means no classification and returns Nothing before the optional second Int32 is read.
-        If classificationID = -1 Then
-            Return Nothing
-        End If
-        If hasGuids Then
-            classificationID = Me.phasesConvert(reader.ReadInt32)
-        End If
-        Return Me.Classifications.LookUp(classificationID)
-    End Function
     Friend Function GetClassification(ByVal classificationID As Integer) As Integer
         Return Me.classificationTypesConvert(classificationID)
     End Function
@@ -245,51 +215,11 @@ Partial Public NotInheritable Class Cube
         End Get
     End Property
 
-    Public ReadOnly Property Models As Belritro.simplebim.Developer.Core.DataCube.DataModel.CubeModelCollection
-        Get
-            Me.CheckDisposed()
-            Return Me._models
-        End Get
-    End Property
 
 #End Region
 
 
 #Region "Methods"
-    Public Sub Optimize()
-        Me.CheckDisposed()
-        Dim s As Stopwatch
-        Dim lost As Long = 0
-        s = New Stopwatch
-        s.Start()
-
-        ' Each table's Size is added before the HasData check, so the total also includes tables
-        ' that are then disposed.
-        For Each model As DataModel.Model In Me.Models
-            For Each table As Belritro.simplebim.Developer.Core.DataCube.DataModel.Table In model.Tables
-                lost = lost + table.Size()
-                If Not table.HasData Then
-                    table.Dispose()
-                End If
-            Next
-        Next
-        For Each referenceGeometry As Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.ReferenceGeometryBase In Me.ReferenceGeometry
-            ' Only 3D reference geometry adds locale sizes; other geometry kinds add nothing to
-            ' the total.
-            If TypeOf referenceGeometry Is Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.ReferenceGeometry3D Then
-                For Each locale As Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.GeometryBase.GeometryLocale In CType(referenceGeometry, Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.ReferenceGeometry3D)
-                    lost = lost + locale.Size
-                Next
-            End If
-        Next
-        s.Stop()
-
-        Me.Trace("Cube: Optimized, freed {0}", DebugUtil.b2e(lost))
-        s = Nothing
-    End Sub
-    Public Sub Close()
-        Me.Dispose()
-    End Sub
 #End Region
 
 #Region "Events"

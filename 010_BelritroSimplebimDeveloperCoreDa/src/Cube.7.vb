@@ -191,12 +191,6 @@ Partial Public NotInheritable Class Cube
         End If
     End Sub
 
-    ''' <summary>
-    ''' Closing the application releases the Cube the same way an explicit Dispose call does.
-    ''' </summary>
-    Public Sub ApplicationClosing()
-        Dispose()
-    End Sub
 
 #End Region
 

@@ -271,18 +271,6 @@ Public Sub New(ByVal stream As FileStream, ByVal modelViewLoader As Belritro.Sim
 
 End Sub
 
-''' <summary>
-''' Creates a new instance of a merged CubeModel from a filestream and with defined storage-type of ReferenceGeometry-Data
-''' </summary>
-''' <param name="fileStream">The Stream to read the CubeModel from</param>
-''' <param name="modelViewLoader">The modelViewLoader to load streams of ModelViews</param>
-''' <param name="refGeomStorageType">The data-storage type of ReferenceGeometry data</param>
-''' <remarks></remarks>
-Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.IModelViewLoader, refGeomStorageType As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.GeometryStorageType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean)
-
-    Me.New(fileStream, modelViewLoader, refGeomStorageType, validateReferencesInStream, dropInvalidReferencesInStream, Nothing)
-
-End Sub
 
 ''' <summary>
 ''' Creates a new instance of a merged CubeModel from a filestream and with defined storage-type of ReferenceGeometry-Data

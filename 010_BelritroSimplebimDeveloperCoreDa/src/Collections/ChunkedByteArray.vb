@@ -16,32 +16,12 @@ Namespace Collections
 
 #Region "Constructors"
 
-        '''<summary>
-        ''' Converts the ContiguousMemoryStream to a ContiguousByteArray
-        '''</summary>
-        Public Sub New(ByVal stream As ContiguousMemoryStream)
-            byteArray = stream.ToArray()
-        End Sub
 
-        '''<summary>
-        ''' Constructs a ContiguousByteArray from a StreamSectionReader
-        '''</summary>
-        Public Sub New(ByVal reader As StreamSectionReader)
-            byteArray = reader.ReadByteArray()
-        End Sub
 
 #End Region
 
 #Region "Properties"
 
-        '''<summary>
-        ''' Returns the length of the byte array
-        '''</summary>
-        Public ReadOnly Property Length As Integer
-            Get
-                Return byteArray.Count()
-            End Get
-        End Property
 
 #End Region
 
@@ -63,11 +43,6 @@ Namespace Collections
             Return True
         End Function
 
-        Public Function GetStream() As MemoryStream
-            ' The stream wraps this array and is writable, so writing through it changes this
-            ' instance's bytes. It cannot grow beyond Length.
-            Return New MemoryStream(byteArray, True)
-        End Function
 
         Friend Sub Write(ByVal writer As StreamSectionWriter)
 

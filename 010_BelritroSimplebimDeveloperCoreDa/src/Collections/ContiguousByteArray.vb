@@ -24,17 +24,6 @@ Namespace Collections
             End Get
         End Property
 
-        Public Overloads Function Equals(other As ContiguousByteArray) As Boolean
-            ' Arrays of different length are unequal without comparing any bytes.
-            If Length = other.Length Then
-                For i As Integer = 0 To Length - 1
-                    If _Bytes(i) <> other._Bytes(i) Then Return False
-                Next
-                Return True
-            Else
-                Return False
-            End If
-        End Function
 
         Public Function GetStream() As MemoryStream
             ' The stream wraps this same array and is writable, so writes through it change this

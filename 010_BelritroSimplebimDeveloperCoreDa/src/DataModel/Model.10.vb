@@ -206,52 +206,11 @@ Partial Public NotInheritable Class Model
 
 #Region " Add/remove handling for the ColumnConverted-event "
 
-	Friend Sub OnColumnConverted(ByVal column As ColumnBase, ByVal oldType As ColumnType, ByVal newType As ColumnType)
-
-		Dim e As New ColumnConvertedEventArgs(column, oldType, newType)
-
-		' Unlike the other notifications, views receive the same args instance that the listeners
-		' get.
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnConverted(e)
-		Next
-
-		RaiseEvent InternalColumnConverted(Me, e)
-
-		If _isDisposing Then
-			If _isDisposed Then
-				_args.Add(e)
-			End If
-		Else
-			RaiseEvent ColumnConverted(Me, e)
-		End If
-	End Sub
 
 #End Region
 
 #Region " Add/remove handling for the RowAdded-event "
 
-	Friend Sub OnRowAdded(ByVal row As Row)
-
-		' The table change is reported before views and listeners learn of the row.
-		OnTableChanged(row.Table)
-
-		Dim e As New RowAddedEventArgs(row)
-
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnRowAdded(row)
-		Next
-
-		RaiseEvent InternalRowAdded(Me, e)
-
-		If _isDisposing Then
-			If _isDisposed Then
-				_args.Add(e)
-			End If
-		Else
-			RaiseEvent RowAdded(Me, e)
-		End If
-	End Sub
 
 #End Region
 

@@ -42,118 +42,25 @@ Namespace DataModel
 
 #Region " Cell value management "
 
-    ''' <summary>
-    ''' The order is views first, then internal listeners, then either the public event or the
-    ''' collected list. Moving the public event earlier would let listeners run before the views are
-    ''' up to date.
-    ''' </summary>
-    Friend Sub OnCellValueChanged(ByVal changeEvent As CellValueChangeEventArgs)
-      For i As Integer = 0 To Me.Views.Count - 1
-        Me.Views(i).OnCellValueChanged(changeEvent)
-      Next
-      RaiseEvent CellValueChangedInternal(Me, changeEvent)
-      ' When events are suppressed but changes are not being collected, public listeners never
-      ' learn of this change.
-      If Me.SuppressEvents Then
-        If Me.CollectSuppressedChanges Then
-          Me.SuppressedChanges.Add(changeEvent)
-        End If
-      Else
-        RaiseEvent CellValueChanged(Me, changeEvent)
-      End If
-    End Sub
 
 #End Region
 
 
 #Region " Child rows management "
 
-    Friend Sub OnRowRemoved(ByVal row As CellValues.ReferenceValue)
-      For i As Integer = 0 To Me.Views.Count - 1
-        Me.Views(i).OnRowRemoved(row)
-      Next
-      ' One args instance is shared by the internal event, the collected list and the public
-      ' event.
-      Dim args As New RowRemovedEventArgs(row)
-      RaiseEvent RowRemovedInternal(Me, args)
-      If Me.SuppressEvents Then
-        If Me.CollectSuppressedChanges Then
-          Me.SuppressedChanges.Add(args)
-        End If
-      Else
-        RaiseEvent RowRemoved(Me, args)
-      End If
-    End Sub
 
 #End Region
 
 #Region " Child row groups management "
 
-    ''' <summary>
-    ''' Views are not told about added groups. Only the public event or the collected list receives
-    ''' this change.
-    ''' </summary>
-    Friend Sub OnRowGroupAdded(ByVal e As RowGroupAddedEventArgs)
-      If Me.SuppressEvents Then
-        If Me.CollectSuppressedChanges Then
-          Me.SuppressedChanges.Add(e)
-        End If
-      Else
-        RaiseEvent RowGroupAdded(Me, e)
-      End If
-    End Sub
 
-    ''' <summary>
-    ''' Like an addition, a group removal bypasses the views.
-    ''' </summary>
-    Friend Sub OnRowGroupRemoved(ByVal e As RowGroupRemovedEventArgs)
-      If Me.SuppressEvents Then
-        If Me.CollectSuppressedChanges Then
-          Me.SuppressedChanges.Add(e)
-        End If
-      Else
-        RaiseEvent RowGroupRemoved(Me, e)
-      End If
-    End Sub
 
 #End Region
 
-    ''' <summary>
-    ''' This handler has no IsTemporary check, so replacements of temporary groups are still passed
-    ''' to views and listeners.
-    ''' </summary>
-    Friend Sub OnRowGroupReplaced(ByVal e As RowGroupReplacedEventArgs)
-      For i As Integer = 0 To Me.Views.Count - 1
-        Me.Views(i).OnRowGroupReplaced(e)
-      Next
-      If Me.SuppressEvents Then
-        If Me.CollectSuppressedChanges Then
-          Me.SuppressedChanges.Add(e)
-        End If
-      Else
-        RaiseEvent RowGroupReplaced(Me, e)
-      End If
-    End Sub
 
 
 #Region " RowGroup management "
 
-    Friend Sub OnRowGroupNameChanged(ByVal args As RowGroupNameChangedEventArgs)
-      ' Renames of temporary groups are ignored completely: no view update, no event and nothing
-      ' collected.
-      If Not args.RowGroup.IsTemporary Then
-        For i As Integer = 0 To Me.Views.Count - 1
-          Me.Views(i).OnRowGroupNameChanged(args)
-        Next
-        If Me.SuppressEvents Then
-          If Me.CollectSuppressedChanges Then
-            Me.SuppressedChanges.Add(args)
-          End If
-        Else
-          RaiseEvent RowGroupNameChanged(Me, args)
-        End If
-      End If
-    End Sub
 
 #End Region
 
@@ -203,20 +110,6 @@ Namespace DataModel
       End If
     End Sub
 
-    Friend Sub OnRowGroupRowsRemoved(ByVal e As RowGroupRowsRemovedEventArgs)
-      If Not e.RowGroup.IsTemporary Then
-        For i As Integer = 0 To Me.Views.Count - 1
-          Me.Views(i).OnRowGroupRowsChanged(e)
-        Next
-        If Me.SuppressEvents Then
-          If Me.CollectSuppressedChanges Then
-            Me.SuppressedChanges.Add(e)
-          End If
-        Else
-          RaiseEvent RowGroupRowsRemoved(Me, e)
-        End If
-      End If
-    End Sub
 
     Friend Sub OnRowGroupRowsSet(ByVal e As RowGroupRowsSetEventArgs)
       If Not e.RowGroup.IsTemporary Then
@@ -233,33 +126,7 @@ Namespace DataModel
       End If
     End Sub
 
-    Friend Sub OnRowGroupRowsCleared(ByVal e As RowGroupRowsClearedEventArgs)
-      If Not e.RowGroup.IsTemporary Then
-        For i As Integer = 0 To Me.Views.Count - 1
-          Me.Views(i).OnRowGroupRowsChanged(e)
-        Next
-        If Me.SuppressEvents Then
-          If Me.CollectSuppressedChanges Then
-            Me.SuppressedChanges.Add(e)
-          End If
-        Else
-          RaiseEvent RowGroupRowsCleared(Me, e)
-        End If
-      End If
-    End Sub
 
-    Friend Sub OnRowGroupCollectRowsFromChildGroupsChanged(ByVal e As RowGroupCollectRowsFromChildGroupsChangedEventArgs)
-      ' The collect-rows toggle reaches only listeners or the collected list, never the views.
-      If Not e.RowGroup.IsTemporary Then
-        If Me.SuppressEvents Then
-          If Me.CollectSuppressedChanges Then
-            Me.SuppressedChanges.Add(e)
-          End If
-        Else
-          RaiseEvent RowGroupCollectRowsFromChildGroupsChanged(Me, e)
-        End If
-      End If
-    End Sub
 
 
 #End Region

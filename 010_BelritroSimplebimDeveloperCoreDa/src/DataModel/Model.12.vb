@@ -68,29 +68,7 @@ Namespace DataModel
             End If
         End Sub
 
-        ''' <summary>
-        ''' Category changes are not passed to the views, so only the model-level event or recording
-        ''' applies.
-        ''' </summary>
-        Friend Sub OnRowGroupCategoryAdded(ByVal e As RowGroupCategoryAddedEventArgs)
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
-                End If
-            Else
-                RaiseEvent RowGroupCategoryAdded(Me, e)
-            End If
-        End Sub
 
-        Friend Sub OnRowGroupCategoryRemoved(ByVal e As RowGroupCategoryRemovedEventArgs)
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
-                End If
-            Else
-                RaiseEvent RowGroupCategoryRemoved(Me, e)
-            End If
-        End Sub
 
         ''' <summary>
         ''' The event arguments are created inside each branch, so nothing is allocated when the
@@ -138,15 +116,6 @@ Namespace DataModel
 #End Region
 
 #Region "Properties"
-        ''' <summary>
-        ''' Builds a new ModelKey on each call from the same stored integer.
-        ''' </summary>
-        Public ReadOnly Property Key As ModelKey
-            Get
-                Me.SKU8dXDsdC()
-                Return New ModelKey(Me.RvdmHpN7W1)
-            End Get
-        End Property
 
         Public ReadOnly Property KeyValue As Integer
             Get
@@ -155,12 +124,6 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property Helper As ModelHelper
-            Get
-                Me.SKU8dXDsdC()
-                Return Me.adEm1hGHUf
-            End Get
-        End Property
 
         Public Property Name As String
             Get
@@ -203,12 +166,6 @@ Namespace DataModel
             End Set
         End Property
 
-        Public ReadOnly Property Metadata() As MetadataCollection
-            Get
-                Me.SKU8dXDsdC()
-                Return Me.krOmlt9OHn
-            End Get
-        End Property
 
         Public ReadOnly Property Settings() As ModelSettings
             Get
@@ -217,12 +174,6 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property ModelViews() As ModelViewCollection
-            Get
-                Me.SKU8dXDsdC()
-                Return Me.MrMmDHDEed
-            End Get
-        End Property
 
         Private Sub InitializeModelUnits()
             Me.uJEmNCANPZ = New ModelUnits(Me)

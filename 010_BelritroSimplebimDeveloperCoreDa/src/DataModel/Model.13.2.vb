@@ -215,9 +215,6 @@ Namespace DataModel
 
     End Sub
 
-    Public Sub ValidateAllRowReferences()
-      ValidateAllRowReferences(False)
-    End Sub
 
     Public Sub ValidateAllRowReferences(throwExceptions As Boolean)
 

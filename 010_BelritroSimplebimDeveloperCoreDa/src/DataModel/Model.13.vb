@@ -88,49 +88,10 @@ Namespace DataModel
 
 #Region "Public properties of Model class"
 
-        ''' <summary>
-        ''' Reference to a main Cube object
-        ''' </summary>
-        Public ReadOnly Property Cube() As Cube
-            Get
-                Return _cube
-            End Get
-        End Property
 
-        Public ReadOnly Property Identities() As ModelIdentityCollection
-            Get
-                Return _identities
-            End Get
-        End Property
 
-        Public ReadOnly Property Classifications() As ModelClassificationCollection
-            Get
-                Return _classifications
-            End Get
-        End Property
 
-        Public ReadOnly Property Tables() As ModelTableCollection
-            Get
-                Return _tables
-            End Get
-        End Property
 
-        Public Sub ClearAllRowsFromAllTables()
-            ' IsClearingAllRows reads True only while the clearing and notification loops run.
-            _isClearingAllRows = True
-
-            ' All tables are emptied before any table is notified, so every OnRowsCleared call
-            ' sees every table already empty.
-            For Each modelTable As Table In Me.Tables
-                modelTable.Rows.Clear()
-            Next
-
-            For Each modelTable As Table In Me.Tables
-                modelTable.OnRowsCleared()
-            Next
-
-            _isClearingAllRows = False
-        End Sub
 
         Friend ReadOnly Property IsClearingAllRows As Boolean
             Get
@@ -169,27 +130,7 @@ Namespace DataModel
 
         End Sub
 
-        Public Property UseUnsafeRowReferences() As Boolean
-            Get
-                Return _useUnsafeRowReferences
-            End Get
-            Set(ByVal value As Boolean)
-                _useUnsafeRowReferences = value
-            End Set
-        End Property
 
-        ''' <summary>
-        ''' When True, invalid row references throw ArgumentException; when False, they are written
-        ''' to Trace.
-        ''' </summary>
-        Public Property TrowInvalidRowReferenceExceptions() As Boolean
-            Get
-                Return _throwInvalidRowReferenceExceptions
-            End Get
-            Set(ByVal value As Boolean)
-                _throwInvalidRowReferenceExceptions = value
-            End Set
-        End Property
 
         Private Sub onInvalidDataException(ByVal message As String)
             ' When exceptions are enabled the caller gets an ArgumentException. Otherwise the

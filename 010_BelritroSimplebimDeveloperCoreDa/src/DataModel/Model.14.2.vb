@@ -32,10 +32,6 @@ Partial Public NotInheritable Class Model
 
 #Region "Public Properties"
 
-    ''' <summary>
-    ''' Gets or sets the length unit in which geometrical quantities of a model are dimensionalized.
-    ''' </summary>
-    Public Property LengthUnit As LengthUnit
 
 #End Region
 
@@ -163,68 +159,7 @@ Partial Public NotInheritable Class Model
         Return True
     End Function
 
-    ''' <summary>
-    ''' Gets a value that indicates whether this model has a parent that provides an <see cref="Appearance3D"/>.
-    ''' </summary>
-    Public ReadOnly Property HasAppearance3DParent As Boolean Implements IWithAppearance3D.HasAppearance3DParent
-        Get
-            Me.EnsureUnMarkedForDispose()
-            ' Always True, because the package is always reported as the parent.
-            Return True
-        End Get
-    End Property
-    ''' <summary>
-    ''' Gets the parent that provides the <see cref="Appearance3D"/> of this model.
-    ''' </summary>
-    Public ReadOnly Property Appearance3DParent As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
-        Get
-            Me.EnsureUnMarkedForDispose()
-            Return Me._Package
-        End Get
-    End Property
 
-    ''' <summary>
-    ''' Gets a value that indicates whether this model is overriding the <see cref="Appearance3DParent"/> with a new <see cref="Appearance3D"/> 
-    ''' </summary>
-    Public ReadOnly Property HasAppearance3DOverride As Boolean
-        Get
-            Me.EnsureUnMarkedForDispose()
-            Return Me._Appearance3D IsNot Nothing
-        End Get
-    End Property
-    ''' <summary>
-    ''' Gets the <see cref="Appearance3D"/> that is overriding the <see cref="Appearance3DParent"/> for this model.
-    ''' </summary>
-    Public ReadOnly Property Appearance3DOverride As Appearance3D
-        Get
-            Me.EnsureUnMarkedForDispose()
-            Return Me._Appearance3D
-        End Get
-    End Property
-    ''' <summary>
-    ''' Overrides the assigned <see cref="IWithAppearance3D.Appearance3DParent"/> for this object with a new <see cref="Appearance3D"/> by providing the key.
-    ''' </summary>
-    ''' <param name="key">The key of the replacement <see cref="Appearance3D"/></param>
-    Public Sub SetAppearance3DOverride(ByVal key As String) Implements IWithAppearance3D.SetAppearance3DOverride
-        Me.EnsureUnMarkedForDispose()
-        ' The field is overwritten before the check. An unknown key therefore clears any earlier
-        ' override before the exception is thrown.
-        Me._Appearance3D = Me._Package.Documents.ReferenceGeometry3DAppearances(key)
-        If Me._Appearance3D Is Nothing Then
-            Throw New ArgumentException(String.Format("There is no Appearance3D defined with key '{0}'.", key), "key")
-        End If
-        ' SetDefaultAppearance3D always returns True, so this exception is never thrown.
-        If Not Me.SetDefaultAppearance3D(Me._Appearance3D) Then
-            Throw New ArgumentException("OverrideAppearance cannot be set.", "item")
-        End If
-    End Sub
-    ''' <summary>
-    ''' Removes the <see cref="Appearance3D"/> that is overriding the <see cref="IWithAppearance3D.Appearance3DParent"/> .
-    ''' </summary>
-    Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
-        Me.EnsureUnMarkedForDispose()
-        Me._Appearance3D = Nothing
-    End Sub
 
     ''' <summary>
     ''' Gets the top-most color that is defined for this model.
@@ -266,133 +201,14 @@ Partial Public NotInheritable Class Model
 
 #Region "boolean implementations"
 
-    ''' <summary>
-    ''' Hashing, equality and ordering all use only _KeyInt. Two Model instances with the same key
-    ''' are equal and hash alike.
-    ''' </summary>
-    Public Overrides Function GetHashCode() As Integer
-        Return Me._KeyInt.GetHashCode
-    End Function
-    ''' <summary>
-    ''' Compares the key of this with the key of another object.
-    ''' </summary>
-    Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        If TypeOf (obj) Is Model Then
-            Return Me._KeyInt.Equals(DirectCast(obj, Model)._KeyInt)
-        End If
-        Return False
-    End Function
-    ''' <summary>
-    ''' Compares the key of this with the key of another <see cref="Model"/>.
-    ''' </summary>
-    Public Function CompareTo(ByVal other As Model) As Integer Implements IComparable(Of Model).CompareTo
-        ' A Nothing argument throws NullReferenceException here.
-        Return Me._KeyInt.CompareTo(other._KeyInt)
-    End Function
 
 #End Region
 
 #Region "IDisposable Support"
 
-    Public ReadOnly Property IsDisposed As Boolean
-        Get
-            Return Me._Disposed
-        End Get
-    End Property
 
     Private _Disposed As Boolean
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        ' A second call returns here, so Dispose can be called any number of times and raises
-        ' Disposed only once.
-        If Me.IsDisposed Then
-            Return
-        End If
-        ' The package is told before any child collection is disposed. When the package is itself
-        ' disposing, this notice and the one at the end are both skipped.
-        If Me._Package IsNot Nothing AndAlso Not Me._Package.IsDisposing Then
-            Me._Package.OnModelDisposing(Me.Key)
-        End If
-        If Me._ModelViews IsNot Nothing Then
-            Me._ModelViews.Dispose()
-            Me._ModelViews = Nothing
-        End If
-        If Me._Tables IsNot Nothing Then
-            Me._Tables.Dispose()
-            Me._Tables = Nothing
-        End If
-        If Me._RowGroupCategories IsNot Nothing Then
-            Me._RowGroupCategories.Dispose()
-            Me._RowGroupCategories = Nothing
-        End If
-        If Me._RowGroups IsNot Nothing Then
-            Me._RowGroups.Dispose()
-            Me._RowGroups = Nothing
-        End If
-        If Me._Package IsNot Nothing Then
-            ' In a release build, Debug.Fail does nothing. The model is then left in LoadedModels
-            ' and Models, and its geometry is not released.
-            If Me._Package.IsDisposing Then
-                Debug.Fail("The package of the model is disposing.")
-            Else
-                If Me._Package.LoadedModels IsNot Nothing AndAlso Not Me._Package.LoadedModels.IsReadOnly Then
-                    Me._Package.LoadedModels.Remove(Me)
-                End If
-
-                Try
-
-                    ' This must run before _IsMarkedForDispose is set further down, because
-                    ' HasReferenceGeometry and ReferenceGeometry both call
-                    ' EnsureUnMarkedForDispose.
-                    If Me.HasReferenceGeometry Then
-                        Me.ReferenceGeometry.ReferencingModels.Remove(Me)
-                        ' Several models can share one geometry. It is removed from the package
-                        ' only when this model was its last referencing model.
-                        If Me.ReferenceGeometry.ReferencingModels.Count = 0 AndAlso Me._Package.ReferenceGeometry3Ds IsNot Nothing Then
-                            If Not Me._Package.ReferenceGeometry3Ds.IsReadOnly Then
-                                Me._Package.ReferenceGeometry3Ds.Remove(Me._ReferenceGeometryForcedKey)
-                            End If
-                        End If
-                    End If
-
-                Catch ex As Exception
-                    ' Any failure while releasing the geometry is swallowed, so the rest of the
-                    ' model is still torn down. Debug.Fail only reports in debug builds.
-                    Debug.Fail(ex.StackTrace)
-                End Try
-
-                Me._Package.Models.Remove(Me)
-            End If
-        End If
-        If Me._ModelIdentityCollection IsNot Nothing Then
-            Me._ModelIdentityCollection.Dispose()
-            Me._ModelIdentityCollection = Nothing
-        End If
-        If Me._ModelClassificationCollection IsNot Nothing Then
-            Me._ModelClassificationCollection.Dispose()
-            Me._ModelClassificationCollection = Nothing
-        End If
-        Me._ReferenceGeometryForcedKey = -1
-        Me._ReferencingActors = Nothing
-        Me._Appearance3D = Nothing
-        If Me._Helper IsNot Nothing Then
-            Me._Helper.Dispose()
-            Me._Helper = Nothing
-        End If
-        If Me._Package IsNot Nothing AndAlso Not Me._Package.IsDisposing Then
-            Me._Package.OnModelDisposed(Me.Key)
-            ' _Package is cleared only on this path. When the package is disposing, the field
-            ' keeps its value.
-            Me._Package = Nothing
-        End If
-        Me._IsMarkedForDispose = True
-        Me._IsUpdating = False
-        Me._PendingChangeEventArgs = Nothing
-        Me._Disposed = True
-        ' This is raised last, after all state has been cleared and IsDisposed already returns
-        ' True.
-        RaiseEvent Disposed(Me, New EventArgs)
-    End Sub
 
 #End Region
 

@@ -78,48 +78,6 @@ Namespace DataModel
             ValidateAllRowReferences(False)
         End Sub
 
-        Public Sub ValidateAllRowReferences(ByVal throwExceptions As Boolean)
-            CheckValues()
-            ' The caller's setting is saved here and put back at the end, so the throwExceptions
-            ' choice applies only to this pass.
-            Dim prevThrowExceptions = TrowInvalidRowReferenceExceptions
-            TrowInvalidRowReferenceExceptions = throwExceptions
-
-            Trace.WriteLine(String.Format("", Name))
-
-            For Each moTable In Tables
-                For Each row In moTable.Rows
-                    For Each column In moTable.Columns
-                        If column.ColumnType = ColumnType.Reference Then
-                            Dim rovCell = row.Cell(column.ColumnKey)
-                            ' Only cells whose value is available are checked. Single references
-                            ' and reference lists are both passed through UpdateReference.
-                            If rovCell.Status = CellStatus.Available Then
-                                If column.AggregationType = AggregationType.Single Then
-                                    Dim refValue = CType(rovCell.Value, ReferenceValue)
-                                    UpdateReference(refValue, moTable.Name, column.Name)
-                                Else
-                                    Dim listValues = CType(rovCell.Value, ReferenceValueList)
-                                    For Each refValue As ReferenceValue In listValues
-                                        UpdateReference(refValue, moTable.Name, column.Name)
-                                    Next
-                                End If
-                            End If
-                        End If
-                    Next
-                    ' Values in the table name column are updated for every row, after its
-                    ' reference columns.
-                    If moTable.HasTableNameColumn Then
-                        For Each value In row.GetTableNameCellValue()
-                            UpdateTableName(value, moTable, row)
-                        Next
-                    End If
-                Next
-            Next
-
-            Trace.WriteLine(String.Format("", Name))
-            TrowInvalidRowReferenceExceptions = prevThrowExceptions
-        End Sub
 
         ''' <summary>
         ''' lastRemRefTable is a one-entry cache shared across consecutive calls: when the next
@@ -224,47 +182,14 @@ Namespace DataModel
 
 #Region "Properties (6)"
 
-        Public ReadOnly Property MinRowKey As RowKey
-            Get
-                CheckValues()
-                Return New RowKey(_minRowIndex)
-            End Get
-        End Property
 
-        Public ReadOnly Property MaxRowKey As RowKey
-            Get
-                CheckValues()
-                Return New RowKey(_maxRowIndex)
-            End Get
-        End Property
 
-        Public ReadOnly Property GroupCategories As ModelRowGroupCategoryCollection
-            Get
-                CheckValues()
-                Return _groupCategories
-            End Get
-        End Property
 
-        Public ReadOnly Property Groups As ModelRowGroupCollection
-            Get
-                CheckValues()
-                Return _groups
-            End Get
-        End Property
 
         Friend Sub AddRowToRowGroups(currentRow As Row)
             Groups.AddRowToRowGroups(currentRow)
         End Sub
 
-        Public Function AddNewReferenceGeometry3D(lengthUnit As LengthUnit, verticesHaveNormals As Boolean) As ReferenceGeometry3D
-            CheckValues()
-            ' The new geometry becomes the model's 3D geometry, replacing any earlier index, and
-            ' is linked back to this model.
-            Dim geometry3D = CType(_cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry3D, lengthUnit, verticesHaveNormals), ReferenceGeometry3D)
-            _referenceGeometry3DIndex = geometry3D.Index
-            geometry3D.CubeModel = Me
-            Return geometry3D
-        End Function
 
         Public ReadOnly Property HasReferenceGeometry3D As Boolean
             Get

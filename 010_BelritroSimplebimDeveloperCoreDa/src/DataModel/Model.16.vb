@@ -180,21 +180,7 @@ Partial Public NotInheritable Class Model
         If yx3mJ3Lkhk IsNot Nothing Then yx3mJ3Lkhk = Nothing
     End Sub
 
-    ''' <inheritdoc/>
-    Public Function TryGetAppearance3DColor(ByRef color As Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
-        CheckDisposed()
-        ' The override only answers if it actually yields a color; otherwise the lookup falls
-        ' through to the container.
-        If Appearance3DOverride IsNot Nothing AndAlso Appearance3DOverride.TryGetColor(color) Then Return True
-        Return Appearance3DParent.TryGetAppearance3DColor(color)
-    End Function
 
-    ''' <inheritdoc/>
-    Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
-        CheckDisposed()
-        If Appearance3DOverride IsNot Nothing AndAlso Appearance3DOverride.TryGetActorTransparency(transparency) Then Return True
-        Return Appearance3DParent.TryGetAppearance3DTransparency(transparency)
-    End Function
 
     ''' <inheritdoc/>
     Public Function GetAppearance3DInfo() As Appearance3DInfo Implements IWithAppearance3D.GetAppearance3DInfo

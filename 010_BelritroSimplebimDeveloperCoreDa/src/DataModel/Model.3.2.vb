@@ -13,33 +13,6 @@ Namespace DataModel
 
 #Region "Events Control"
 
-        ''' <summary>
-        ''' Suspends DataModel events, because of performance or change of corresponding DataView.
-        ''' </summary>
-        ''' <param name="collectEvents">Flag if to collect events while they are suspended.</param>
-        Public Sub SuspendEvents(collectEvents As Boolean)
-            _isEventSuspended = True
-
-            'ModelView event control
-            For Each modelViewAux As ModelView In Views
-
-                modelViewAux._SuspendEvents(collectEvents)
-
-            Next
-
-            ' Each call starts a new collection, so changes gathered by an earlier SuspendEvents
-            ' that was not yet resumed are not kept.
-            _isCollectingEvents = collectEvents
-
-            ' _modelChangeEventData is non-Nothing exactly while _isCollectingEvents is True. The
-            ' _On... handlers rely on this when they add to it.
-            If _isCollectingEvents Then
-                _modelChangeEventData = New ModelChangeEventArgs
-            Else
-                _modelChangeEventData = Nothing
-            End If
-
-        End Sub
 
         ''' <summary>
         ''' Resumes DataModel events.
@@ -91,21 +64,7 @@ Namespace DataModel
 
         End Sub
         Private _isEventSuspended As Boolean
-        Public ReadOnly Property IsSuspendedEvents As Boolean
-            Get
-                Return _isEventSuspended
-            End Get
-        End Property
         Private _isCollectingEvents As Boolean
-        ''' <summary>
-        ''' Determines if events are collected or not while they are suspended.
-        ''' </summary>
-        ''' <returns>Flag if to collect events while they are suspended.</returns>
-        Public ReadOnly Property IsCollectingEvents As Boolean
-            Get
-                Return _isCollectingEvents
-            End Get
-        End Property
         Private _modelChangeEventData As ModelChangeEventArgs
 
 #End Region

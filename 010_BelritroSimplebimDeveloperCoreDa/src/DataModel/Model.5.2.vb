@@ -282,65 +282,8 @@ Namespace DataModel
             End If
         End Sub
 
-        ''' <summary>
-        ''' Called when the classification of a group changed
-        ''' </summary>
-        ''' <param name="modelRowGroupClassificationChangedEventargs">
-        ''' The arguments of the event.
-        ''' </param>
-        Friend Sub OnRowGroupClassificationChanged(ByVal modelRowGroupClassificationChangedEventargs As RowGroupClassificationChangedEventArgs)
-            If modelRowGroupClassificationChangedEventargs.RowGroup.IsTemporary Then
-                Return
-            End If
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupClassificationChangedEventargs)
-                End If
-            Else
-                RaiseEvent RowGroupClassificationChanged(Me, modelRowGroupClassificationChangedEventargs)
-            End If
-        End Sub
 
-        ''' <summary>
-        ''' Called when rows had been added to a group
-        ''' </summary>
-        ''' <param name="modelRowGroupRowsAddedEventArgs">
-        ''' The argument of the event.
-        ''' </param>
-        Friend Sub OnRowGroupRowsAdded(ByVal modelRowGroupRowsAddedEventArgs As RowGroupRowsAddedEventArgs)
-            If modelRowGroupRowsAddedEventArgs.RowGroup.IsTemporary Then
-                Return
-            End If
-
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupRowsAddedEventArgs)
-                End If
-            Else
-                RaiseEvent RowGroupRowsAdded(Me, modelRowGroupRowsAddedEventArgs)
-            End If
-        End Sub
-
-        ''' <summary>
-        ''' Called when the rows of a group had been set
-        ''' </summary>
-        ''' <param name="modelRowGroupRowsSetEventArgs">
-        ''' The argument of the event.
-        ''' </param>
-        Friend Sub OnRowGroupRowsSet(ByVal modelRowGroupRowsSetEventArgs As RowGroupRowsSetEventArgs)
-            If modelRowGroupRowsSetEventArgs.RowGroup.IsTemporary Then
-                Return
-            End If
-
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupRowsSetEventArgs)
-                End If
-            Else
-                RaiseEvent RowGroupRowsSet(Me, modelRowGroupRowsSetEventArgs)
-            End If
-        End Sub
 
     End Class
 End Namespace

@@ -13,25 +13,6 @@ Namespace DataModel
 #Region "Model Identification"
 
 
-        ''' <summary>
-        ''' Holds the name of the model.
-        ''' </summary>
-        Public Property Name() As String
-            Get
-                Me.ThrowIfDisposed()
-                Dim modelName As String = String.Empty
-                ' A missing name entry reads as an empty string, never Nothing.
-                If Not Me.Metadata.TryGetValue(KeywordStrings.model_identification_name, modelName) Then Return String.Empty
-                Return modelName
-            End Get
-            Set(value As String)
-                Me.ThrowIfDisposed()
-                ' Nothing is stored as an empty string, so the name entry is always written;
-                ' reading it back matches a missing entry.
-                If value Is Nothing Then value = ""
-                Me.Metadata.Set(KeywordStrings.model_identification_name, value)
-            End Set
-        End Property
 
 #End Region
 

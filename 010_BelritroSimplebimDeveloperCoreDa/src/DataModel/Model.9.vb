@@ -93,54 +93,6 @@ Namespace DataModel
             End If
         End Sub
 
-        ''' <summary>
-        ''' Resume all events. 
-        ''' </summary>
-        ''' <remarks>Method have to be called after SuspendEvents</remarks>
-        Public Sub ResumeEvents()
-            CheckDisposed()
-
-            ' If events are collected, send it first then we release it. 
-            If JNLmcltWgp Then
-                ' The batch goes to the views while the model still reports itself suspended, and
-                ' only when it holds at least one notice.
-                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
-                    For i As Integer = 0 To MrMmDHDEed.Count - 1
-                        Dim mvct As ModelViewCollection = MrMmDHDEed(i)
-                        mvct.OnModelChanged(xUBm8qwxnq)
-                    Next
-                End If
-
-                ' Cleared before ModelChanged is raised so its handlers see IsSuspendedEvents as
-                ' False.
-                mCOmeXm17j = False
-
-                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
-                    ' Raising collected events
-                    RaiseEvent ModelChanged(Me, xUBm8qwxnq)
-                End If
-
-                ' Collecting ends with the batch; since the suspend flag is already cleared, new
-                ' notices are raised directly rather than added to it.
-                JNLmcltWgp = False
-                xUBm8qwxnq = Nothing
-
-                ' Views resume last, after both the batch and ModelChanged have been delivered.
-                For i As Integer = 0 To MrMmDHDEed.Count - 1
-                    Dim mvct As ModelViewCollection = MrMmDHDEed(i)
-                    mvct.ResumeEvents()
-                Next
-
-            Else
-                ' Events are not collected
-                mCOmeXm17j = False
-
-                For i As Integer = 0 To MrMmDHDEed.Count - 1
-                    Dim mvct As ModelViewCollection = MrMmDHDEed(i)
-                    mvct.ResumeEvents()
-                Next
-            End If
-        End Sub
 
         Public ReadOnly Property IsSuspendedEvents As Boolean
             Get

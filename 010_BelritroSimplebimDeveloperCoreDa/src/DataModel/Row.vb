@@ -118,15 +118,6 @@ Namespace DataModel
 
 #Region "Properties"
 
-        ''' <summary>
-        ''' Gets the <see cref="Identification.RowKey"/>.
-        ''' </summary>
-        ''' <value>The <see cref="Identification.RowKey"/>.</value>
-        Public ReadOnly Property Key() As RowKey
-            Get
-                Return New RowKey(Me._rowKeyValue)
-            End Get
-        End Property
 
 
         ''' <summary>
@@ -188,19 +179,6 @@ Namespace DataModel
         End Property
 
 
-        ''' <summary>
-        ''' Gets the <see cref="Helpers.RowHelper"/> that has the functionality to
-        ''' order the cells of a row by their index.
-        ''' </summary>
-        ''' <value>
-        ''' Gets the <see cref="Helpers.RowHelper"/>.
-        ''' </value>
-        Public ReadOnly Property Helper() As RowHelper
-            Get
-                Me.CheckDisposed()
-                Return New RowHelper(Me)
-            End Get
-        End Property
 
 #End Region
 
@@ -1362,26 +1340,8 @@ Namespace DataModel
         End Function
 
 
-        ''' <summary>
-        ''' Equals support using the row key.
-        ''' </summary>
-        ''' <param name="obj">The object.</param>
-        ''' <returns>The boolean value.</returns>
-        Public Overrides Function Equals(obj As Object) As Boolean
-            ' Objects of any other type are never equal to a row.
-            If TypeOf obj Is Row Then Return _rowKeyValue.Equals((CType(obj, Row))._rowKeyValue)
-            Return False
-        End Function
 
 
-        ''' <summary>
-        ''' Equals support using the row key.
-        ''' </summary>
-        ''' <param name="item">The item</param>
-        ''' <returns>The boolean value.</returns>
-        Public Overloads Function Equals(item As Row) As Boolean
-            Return If(item Is Nothing, False, _rowKeyValue.Equals(item._rowKeyValue))
-        End Function
 
 
         ''' <summary>

@@ -411,20 +411,6 @@ Namespace DataModel
 		Public Function AddUnsafe(ByVal column As ColumnBase, ByVal  value As ReferenceValueList) As Cell
 			Return AddUnsafe(column, value, Nothing)
 		End Function
-		Public Function AddUnsafe(ByVal column As ColumnBase, ByVal  value As ReferenceValueList, ByVal typeName As String) As Cell
-			Dim result As Cell
-
-			result = New Cell(value, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, False)
-				End If
-			End If
-
-			Return result
-		End Function
 #End Region
 #End Region
 

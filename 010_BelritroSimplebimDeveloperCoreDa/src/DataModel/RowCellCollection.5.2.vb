@@ -57,44 +57,6 @@ Partial Public MustInherit Class RowCellCollection
     End Function
 
 
-    ''' <summary>
-    ''' Add a cell to the row with a specific column key.
-    ''' </summary>
-    ''' <param name="key"></param>
-    ''' <param name="value"></param>
-    ''' <returns></returns>
-    <MethodImpl(MethodImplOptions.NoInlining)>
-    Public Function Add(key As ColumnKey, value As TimeOfDayValue, typeName As String) As Cell
-
-        ' get hold of the column
-        If value Is Nothing Then Throw New ArgumentException("TimeOfDayValue cannot be null.")
-        ' The null check runs before the column lookup, so a null value fails without touching the
-        ' columns.
-        Dim column = CType(GetColumn(key.Value), ColumnBase)
-
-        ' check that the type of the value is the same as the column
-        If column.Type <> ColumnType.TimeOfDay And column.Type <> ColumnType.Mixed Then Throw New ArgumentException($"The {column.Type} received by this cell is not of type logical.")
-
-        ' and only single administration
-        If column.AggregationType <> AggregationType.Single Then Throw New ArgumentException($"The time of day administartion must be single, not {column.AggregationType.ToString}.")
-
-        ' create the cell
-        Dim cell = New Cell(value, Parent, column)
-
-        ' only if a type name is given
-        If Not String.IsNullOrEmpty(typeName) Then
-
-            ' mark the cell as one of the type
-            cell.SetType(typeName)
-
-        End If
-
-        ' update the references of the cell
-        UpdateReferences(cell, True)
-
-        Return cell
-
-    End Function
 
     ''' <summary>
     ''' Add a cell to the row containing a time of day value.

@@ -478,28 +478,6 @@ Namespace DataModel
             Return AddUnsafe(column, value, Nothing)
         End Function
 
-        ''' <summary>
-        ''' Adds and sets the value of type <see cref="DateTimeValue"/> to the row.
-        ''' </summary>
-        ''' <param name="column">Column object, allowing the access to its <see cref="ColumnBase.Key"/></param>
-        ''' <param name="value">DateTimeValue</param>
-        ''' <returns>The altered <see cref="Cell"/>.</returns> 
-        <MethodImpl(MethodImplOptions.NoInlining)> Public Function AddUnsafe(ByVal column As ColumnBase, ByVal value As DateTimeValue, ByVal typeName As String) As Cell
-
-            Dim collection As [Cell]
-
-            collection = New Cell(value, Me.Parent, column)
-
-            If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
-            End If
-
-            AddCellInternal(collection, False)
-
-            Return collection
-
-
-        End Function
 
 #End Region
 

@@ -7,9 +7,6 @@ Namespace DataModel
         Implements IEnumerable(Of Cell)
 
 #Region "Add"
-        Public Function Add(key As Identification.ColumnKey, value As CellValues.TimeOfDayValue) As Cell
-            Return Me.Add(key, value, Nothing)
-        End Function
         ''' <summary>
         ''' The type name is set on the cell before it is added, so the cell joins the row already
         ''' named.
@@ -42,23 +39,6 @@ Namespace DataModel
             Me.AddCell(c, True)
 
             'return the cell
-            Return c
-
-        End Function
-        Public Function AddUnsafe(column As ColumnBase, value As CellValues.TimeOfDayValue) As Cell
-            Return Me.AddUnsafe(column, value, Nothing)
-        End Function
-        ''' <summary>
-        ''' This overload skips the type and aggregation checks done by Add. The column must already
-        ''' accept time-of-day values. It passes False to AddCell where Add passes True.
-        ''' </summary>
-        Public Function AddUnsafe(column As ColumnBase, value As CellValues.TimeOfDayValue, typeName As String) As Cell
-            Dim c As Cell
-
-            c = New Cell(value, Me.Parent, column)
-
-            If Not typeName = Nothing Then Me.SetCellTypeName(c, typeName)
-            Me.AddCell(c, False)
             Return c
 
         End Function

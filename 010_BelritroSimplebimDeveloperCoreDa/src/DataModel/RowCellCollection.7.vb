@@ -120,18 +120,6 @@ Namespace DataModel
             Return True
         End Function
 
-        ''' <summary>
-        ''' Runs once. OnDisposed is called while pTable and pCube are still set, and no cells are
-        ''' disposed here.
-        ''' </summary>
-        Friend Overridable Sub SetDisposed()
-            If Not IsDisposed Then
-                OnDisposed()
-                Me.pTable = Nothing
-                Me.pCube = Nothing
-                Me.pIsDisposed = True
-            End If
-        End Sub
 
         ''' <summary>
         ''' Unlike SetDisposed, this disposes every cell, skips OnDisposed and runs again on each
@@ -149,17 +137,7 @@ Namespace DataModel
             Me.pIsDisposed = True
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
-            Get
-                Return Me.pIsDisposed
-            End Get
-        End Property
 
-        Protected Sub CheckDisposed()
-            If IsDisposed Then
-                Throw New ObjectDisposedException(Me.GetType().FullName)
-            End If
-        End Sub
     End Class
 
 End Namespace

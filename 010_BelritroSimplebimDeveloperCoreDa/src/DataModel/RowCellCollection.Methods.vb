@@ -104,18 +104,6 @@ Namespace DataModel
             disposed = True
         End Sub
 
-        ''' <summary>
-        ''' Has no IsDisposed check, so every call runs DisposeCell on each cell again and resets
-        ''' the fields.
-        ''' </summary>
-        Friend Overridable Sub DisposeAll()
-            For Each item As Cell In Me
-                DisposeCell(item)
-            Next
-            parentRow = Nothing
-            model = Nothing
-            disposed = True
-        End Sub
 
         ''' <summary>
         ''' Returns whether this object is disposed.

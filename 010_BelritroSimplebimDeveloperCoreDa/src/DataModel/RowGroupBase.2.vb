@@ -103,37 +103,6 @@ Namespace DataModel
 
         End Property
 
-        ''' <summary>
-        ''' Attempts to retrieve first child group that contains a given row item
-        ''' </summary>
-        ''' <param name="item">A data row</param>
-        ''' <param name="group">The first child group or Nothing if item does not exist</param>
-        ''' <returns></returns>
-        Public Function TryGetChildGroupWithRow(item As Row, ByRef group As RowGroupBase) As Boolean
-
-            If Me.HasChildGroups = False Then Return False
-
-            For Each subGroup As RowGroupBase In _children
-
-                ' Ungrouped subgroups are neither searched nor descended into.
-                If TypeOf subGroup Is UngroupedRowGroup Then Continue For
-
-                If subGroup._rows.Contains(item.Key) = True Then
-
-                    group = subGroup
-                    Return True
-
-                End If
-
-                ' The search is depth-first. Because HashSet order is not defined, which group is
-                ' "first" can vary when several contain the item. group is only assigned on
-                ' success.
-                If subGroup.TryGetChildGroupWithRow(item, group) = True Then Return True
-
-            Next
-
-            Return False
-        End Function
 
 #End Region
 
@@ -153,43 +122,6 @@ Namespace DataModel
 
         End Property
 
-        ''' <summary>
-        ''' Gets or sets the classification assigned to the rowgroup
-        ''' </summary>
-        Public Property Classification As ClassificationBase
-            Get
-
-                Me.ValidateDisposal()
-
-                Return _classification
-            End Get
-            Set(value As ClassificationBase)
-
-                ' If reference does not change, exit
-                If _classification Is Nothing And value Is Nothing Then Exit Property
-
-                ' Two non-null classifications count as unchanged when Equals says so, even if
-                ' they are different instances.
-                If Not _classification Is Nothing And Not value Is Nothing Then
-
-                    If _classification.Equals(value) Then Exit Property
-
-                End If
-
-                ' The event args must be built before the field changes, so they carry the
-                ' previous classification.
-                Dim e As New RowGroupClassificationChangedEventArgs(_classification, Me)
-
-                _classification = value
-
-                ' The model is notified whenever the group belongs to one. The group's own event
-                ' fires only when _uniqueRows is set.
-                If Not _models Is Nothing Then _models.Model.OnRowGroupClassificationChanged(e)
-
-                If _uniqueRows = True Then RaiseEvent RowGroupClassificationChanged(Me, e)
-
-            End Set
-        End Property
 
         Public ReadOnly Property Metadata As MetadataCollection
             Get
@@ -359,23 +291,6 @@ Namespace DataModel
 
         End Property
 
-        ''' <summary>
-        ''' Gets a collection of direct and indirect child groups for all levels
-        ''' </summary>
-        Public ReadOnly Property ChildGroupsRecursive As RowGroupReadOnlyCollection
-            Get
-
-                Me.ValidateDisposal()
-
-                Dim result As New RowGroupCollection
-
-                ' isRoot = True leaves this group out of the result. Descendants are added
-                ' depth-first, each parent before its children.
-                GetChildGroupsRecursiveInternal(Me, True, result)
-
-                Return result.AsReadOnly
-            End Get
-        End Property
 
         Private Sub GetChildGroupsRecursiveInternal(group As RowGroupBase, isRoot As Boolean, result As RowGroupCollection)
 
@@ -393,54 +308,12 @@ Namespace DataModel
 
         End Sub
 
-        ''' <summary>
-        ''' Returns true if this rowgroup is the direct parent of the given rowgroup
-        ''' </summary>
-        ''' <param name="other">The reference group</param>
-        ''' <returns></returns>
-        Public Function IsParentOf(other As RowGroupBase) As Boolean
-
-            Me.ValidateDisposal()
-
-            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
-            If _children Is Nothing Then Return False
-
-            Return _children.Contains(other)
-        End Function
 
 #End Region
 
 #Region "Hierarchical relations"
 
-        ''' <summary>
-        ''' Returns true if this rowgroup is a direct child of the given rowgroup
-        ''' </summary>
-        ''' <param name="other">The reference group</param>
-        ''' <returns></returns>
-        Public Function IsChildOf(other As RowGroupBase) As Boolean
 
-            Me.ValidateDisposal()
-
-            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
-            If _parent Is Nothing Then Return False
-
-            Return _parent Is other
-        End Function
-
-        ''' <summary>
-        ''' Detects whether this objects is a subnode of a given ancestor node
-        ''' </summary>
-        ''' <param name="other"></param>
-        ''' <returns></returns>
-        Public Function IsDecendantOf(other As RowGroupBase) As Boolean
-
-            Me.ValidateDisposal()
-
-            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
-
-            Return SubObjectOf_Internal(other)
-
-        End Function
 
         Private Function SubObjectOf_Internal(other As RowGroupBase) As Boolean
 
@@ -466,20 +339,6 @@ Namespace DataModel
 
         End Function
 
-        ''' <summary>
-        ''' Detects whether a given node is a subnode of this object in any branch
-        ''' </summary>
-        ''' <param name="other"></param>
-        ''' <returns></returns>
-        Public Function IsAncestorOf(other As RowGroupBase) As Boolean
-
-            Me.ValidateDisposal()
-
-            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
-
-            Return SuperObjectOf_Internal(other)
-
-        End Function
 
         Private Function SuperObjectOf_Internal(other As RowGroupBase) As Boolean
 
@@ -499,20 +358,6 @@ Namespace DataModel
 
 #Region "Siblings"
 
-        ''' <summary>
-        ''' Returns true if both objects share the same parent object
-        ''' </summary>
-        ''' <param name="other"></param>
-        ''' <returns></returns>
-        Public Function IsSiblingOf(other As RowGroupBase) As Boolean
-
-            Me.ValidateDisposal()
-
-            If other Is Nothing = True Then Throw New ArgumentException("Invalid Rowgroup (null or undefined)")
-
-            ' Groups without a parent are never siblings, even of each other.
-            Return _parent Is other._parent And Not _parent Is Nothing
-        End Function
 
 #End Region
 

@@ -41,15 +41,6 @@ Partial Public MustInherit Class RowGroupBase
 
 #Region "Operators (public)"
 
-	''' <summary>Object equality of this component</summary>
-	Public Shared Operator =(left As RowGroupBase, right As RowGroupBase) As Boolean
-
-		' Two Nothing values are equal, and Nothing never equals a group.
-		If left Is Nothing Then Return right Is Nothing
-
-		Return left.Equals(right)
-
-	End Operator
 
 	''' <summary>Object inequality of this component</summary>
 	Public Shared Operator <>(left As RowGroupBase, right As RowGroupBase) As Boolean
@@ -84,16 +75,6 @@ Partial Public MustInherit Class RowGroupBase
 
 	End Function
 
-	Public Overloads Function Equals(obj As RowGroupBase) As Boolean
-
-		Me.CheckDisposed()
-
-		If obj Is Nothing Then Return False
-
-		' Equality depends only on _hashCode, so two groups with the same value are equal.
-		Return (_hashCode = obj._hashCode)
-
-	End Function
 
 	''' <summary>Returns the text representation of this component</summary>
 	Public Overrides Function ToString() As String
@@ -115,12 +96,6 @@ Partial Public MustInherit Class RowGroupBase
 		End Get
 	End Property
 
-	''' <summary>Indicates if this component has been disposed</summary>
-	Public ReadOnly Property IsDisposed() As Boolean
-		Get
-			Return _isDisposed
-		End Get
-	End Property
 
 	''' <summary>Destroys this component without notifying the model</summary>
 	Friend Sub Destroy()
@@ -148,70 +123,6 @@ Partial Public MustInherit Class RowGroupBase
 
 	End Sub
 
-	Friend Sub Dispose(disposing As Boolean)
-
-		Dim removedArgs As RowGroupRemovedEventArgs = Nothing
-		Dim oldParentGroup As RowGroupBase = Nothing
-
-		' Repeated calls return at once, so disposing an already disposed group does nothing.
-		If IsDisposed Then Return
-
-		' The parent is kept in an update block until the end, so its changes from losing this
-		' child are grouped into one update.
-		If Not Me.ParentGroup Is Nothing Then
-			oldParentGroup = Me.ParentGroup
-			oldParentGroup.BeginUpdate()
-		End If
-
-		If Not _modelRowGroups Is Nothing AndAlso Not _modelRowGroups.Model Is Nothing Then
-			' The arguments are built before rows, parent and collection are cleared, because they
-			' capture the key, classification, local rows and parent as they were.
-			removedArgs = New RowGroupRemovedEventArgs(Me.Key, Me.Classification, Me.LocalRows, Me.ParentGroup)
-			For Each modelView In _modelRowGroups.Model.ModelViews
-				modelView.ClearGroupHiddenRows(removedArgs)
-			Next
-		End If
-
-		If disposing Then
-
-			' Children are copied to a list first so the set is not enumerated while children
-			' dispose.
-			Dim childGroups As New List(Of RowGroupBase)
-
-			' Get child groups
-			For Each childGroup In _childGroups
-				childGroups.Add(childGroup)
-			Next
-
-			' Dispose child groups
-			For Each childGroup In childGroups
-				childGroup.Dispose()
-			Next
-
-		End If
-
-		Me.SetLocalRows(Nothing)
-
-		If Not _modelRowGroups Is Nothing Then _modelRowGroups.Remove(Me)
-
-		Call Me.RemoveAnnotationsViews()
-
-		' Destroy group
-		_childGroups = Nothing
-		_properties = Nothing
-		_parentGroup = Nothing
-		_rowGroupRows = Nothing
-		Me.ParentGroup = Nothing
-		_isDisposed = True
-
-		' Raised after the group is marked disposed, and it needs _modelRowGroups, which is
-		' cleared only after this line.
-		If Not removedArgs Is Nothing Then _modelRowGroups.Model.OnRowGroupRemoved(removedArgs)
-		_modelRowGroups = Nothing
-
-		If Not oldParentGroup Is Nothing Then oldParentGroup.EndUpdate()
-
-	End Sub
 
 #End Region
 

@@ -62,25 +62,16 @@ Namespace DataModel
 
 #Region " Abstract Members "
 
-        Protected MustOverride Sub AppendChildToStream(ByVal section As StreamSectionWriter)
 
-        Protected MustOverride Sub HandlePrepareReplace(ByVal other As RowGroupBase)
 
-        Public MustOverride ReadOnly Property GroupType As RowGroupType
 
-        Public MustOverride ReadOnly Property CanHaveLocalRows As Boolean
 
-        Public MustOverride ReadOnly Property CanFilterChildGroups As Boolean
 
-        Protected MustOverride Sub UpdateRowsIfNeeded()
 
         Friend MustOverride Sub HandleParentGroupChanged()
 
-        Protected MustOverride Sub HandleChildGroupAdded(ByVal item As RowGroupBase)
 
-        Protected MustOverride Sub HandleChildGroupRemoved(ByVal item As RowGroupBase)
 
-        Protected MustOverride Sub HandleBaseDisposing()
 
 #End Region
 
@@ -240,20 +231,7 @@ Namespace DataModel
 
 #Region " Public Properites "
 
-        Public Property RaiseEvents As Boolean
-            Get
-                Return Me._raiseEvents
-            End Get
-            Set(ByVal value As Boolean)
-                Me._raiseEvents = value
-            End Set
-        End Property
 
-        Public ReadOnly Property Key As GroupKey
-            Get
-                Return New GroupKey(Me._groupId)
-            End Get
-        End Property
 
         Friend ReadOnly Property GroupId As Integer
             Get
@@ -261,13 +239,6 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property IsConnected As Boolean
-            Get
-                Me.RequireNotDisposed()
-
-                Return Not (Me._collection Is Nothing)
-            End Get
-        End Property
 
         Public ReadOnly Property Guid As Guid
             Get
@@ -317,12 +288,6 @@ Namespace DataModel
             End Set
         End Property
 
-        Public ReadOnly Property [Model] As Model
-            Get
-                Me.RequireNotDisposed()
-                Return Me._model
-            End Get
-        End Property
 
         Public Property CollectRowsFromChildGroups As Boolean
             Get
@@ -400,45 +365,9 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property RowCount As Integer
-            Get
 
-                Me.RequireNotDisposed()
 
-                If Me._collectRowsFromChildGroups Then
 
-                    Return Me.GetRowCountRecursive()
-
-                Else
-                    Me.UpdateRowsIfNeeded()
-
-                    Return Me._rowsLocal.Count
-
-                End If
-
-            End Get
-        End Property
-
-        Public ReadOnly Property HasLocalRows As Boolean
-            Get
-                ' Reads the stored count without calling UpdateRowsIfNeeded, unlike LocalRows.
-                Return Me._rowsLocal.Count > 0
-            End Get
-        End Property
-
-        Public ReadOnly Property LocalRows As RowReadOnlyCollection
-            Get
-                Me.UpdateRowsIfNeeded()
-
-                Return New RowReadOnlyCollection(Me._rowsLocal)
-            End Get
-        End Property
-
-        Public ReadOnly Property LocalRowCount As Integer
-            Get
-                Return Me._rowsLocal.Count
-            End Get
-        End Property
 
         ''' <summary>
         ''' Searches depth-first and stops at the first match. At every level the ungrouped child is
@@ -479,13 +408,6 @@ Namespace DataModel
 
         End Function
 
-        Public ReadOnly Property HasClassification As Boolean
-            Get
-                Me.RequireNotDisposed()
-
-                Return Not (Me._classification Is Nothing)
-            End Get
-        End Property
 
         Public Property Classification As ClassificationBase
             Get
@@ -526,51 +448,8 @@ Namespace DataModel
             End Set
         End Property
 
-        Public ReadOnly Property Metadata As MetadataCollection
-            Get
-                Me.RequireNotDisposed()
 
-                Return Me._metadata
-            End Get
-        End Property
 
-        Public ReadOnly Property HasParentGroup As Boolean
-            Get
-                Me.RequireNotDisposed()
-
-                Return Not (Me._parentGroup Is Nothing)
-            End Get
-        End Property
-
-        Public Property ParentGroup As RowGroupBase
-            Get
-                Me.RequireNotDisposed()
-
-                Return Me._parentGroup
-            End Get
-            Set(ByVal value As RowGroupBase)
-
-                Me.RequireNotDisposed()
-
-                ' The parent of an ungrouped group is fixed when the group is created.
-                If TypeOf Me Is UngroupedRowGroup Then
-                    Throw New ArgumentException("Can not change parent group of ungrouped rowgroup!")
-                End If
-
-                If value Is Nothing AndAlso Me._parentGroup Is Nothing Then Return
-
-                If Not value Is Nothing AndAlso Not Me._parentGroup Is Nothing AndAlso value = Me._parentGroup Then Return
-
-                ' A descendant cannot become the parent, because that would make a cycle.
-                If Not value Is Nothing AndAlso Me.IsAncestorOf(value) Then
-                    Throw New ArgumentException("The provided parent is not allowed")
-                End If
-
-                Me.SetParentGroupInternal(value)
-
-            End Set
-
-        End Property
 
         ''' <summary>
         ''' Does no cycle check and no ungrouped check; the public setter does those. The Handle
@@ -627,30 +506,7 @@ Namespace DataModel
 
         End Function
 
-        Public ReadOnly Property HasChildGroups As Boolean
-            Get
 
-                Me.RequireNotDisposed()
-                Return Me._allChildGroups.Count > 0
-
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' Direct children only, including the ungrouped group. Returns a new read-only collection
-        ''' on each call.
-        ''' </summary>
-        Public ReadOnly Property ChildGroups As RowGroupReadOnlyCollection
-            Get
-                Me.RequireNotDisposed()
-
-                If Me._allChildGroups.Count = 0 Then
-                    Return New RowGroupCollection().AsReadOnly
-                Else
-                    Return New RowGroupCollection(Me._allChildGroups).AsReadOnly
-                End If
-            End Get
-        End Property
 
         ''' <summary>
         ''' Pre-order list of all descendants, without this group itself.
@@ -831,42 +687,11 @@ Namespace DataModel
 
 #Region " Metadata "
 
-        ''' <summary>
-        ''' Stored as a metadata item rather than a field, so it is saved along with the metadata.
-        ''' </summary>
-        Public Property ContainsUniqueRows As Boolean
-            Get
-                Return Me.Metadata.Contains(PRIVATE_UNGROUPED_NAME)
-            End Get
-            Set(ByVal value As Boolean)
-
-                If value Then
-
-                    Me.Metadata.SetItem(PRIVATE_UNGROUPED_NAME)
-
-                Else
-                    Me.Metadata.RemoveItem(PRIVATE_UNGROUPED_NAME)
-
-                End If
-
-            End Set
-        End Property
 
 #End Region
 
 #Region " Ungrouped "
 
-        Public ReadOnly Property CanHaveUngrouped As Boolean
-            Get
-
-                If TypeOf Me Is UngroupedRowGroup Then Return False
-
-                If Not Me.CanHaveLocalRows Then Return False
-
-                Return True
-
-            End Get
-        End Property
 
         Public ReadOnly Property HasUngrouped As Boolean
             Get
@@ -1232,23 +1057,6 @@ Namespace DataModel
 
         End Function
 
-        ''' <summary>
-        ''' Skips the work when the rows are equal. Setting rows runs no classification checks and
-        ''' raises no per-row events; "silent" suppresses even the single rows-set notification.
-        ''' </summary>
-        Protected Sub SetRowsInternal(ByVal items As RowCollection, ByVal silent As Boolean)
-
-            If Me._rowsLocal.Equals(items) Then Return
-
-            Me._rowsLocal.Clear()
-
-            For Each row As Row In items
-                Me._rowsLocal.Add(row)
-            Next
-
-            If Not silent Then Me.HandleRowsSet()
-
-        End Sub
 
         Private Sub HandleRowsSet()
 
@@ -1554,10 +1362,6 @@ Namespace DataModel
             Me.HandleRowAdded(e)
         End Sub
 
-        Private Sub Model_RowRemoved(ByVal sender As Model, ByVal e As RowRemovedEventArgs) Handles _model.RowRemoved
-            ' Removes the row from the local rows without raising any group events.
-            Me._rowsLocal.Remove(e.RowReference.RowKey)
-        End Sub
 
         Private Sub Model_CellValueChanged(ByVal sender As Model, ByVal e As CellValueChangeEventArgs) Handles _model.CellValueChanged
             Me.HandleCellValueChanged(e)
@@ -1579,22 +1383,6 @@ Namespace DataModel
 
 #Region " Classification "
 
-        ''' <summary>
-        ''' A group that is not connected has no category lookup, so it allows every row.
-        ''' </summary>
-        Public Function IsRowAllowed(ByVal item As Row) As Boolean
-
-            If Not Me.IsConnected Then
-                Return True
-            End If
-
-            If Not Me.HasClassification Then
-                Return True
-            End If
-
-            Return Me.GetIsRowAllowedByClassification(Me.Classification, item)
-
-        End Function
 
         ''' <summary>
         ''' A row must pass the category of this classification and the category of every ancestor
@@ -1740,24 +1528,8 @@ Namespace DataModel
 
         End Operator
 
-        Public Overloads Shared Operator <>(ByVal left As RowGroupBase, ByVal right As RowGroupBase) As Boolean
-            Return Not left = right
-        End Operator
 
-        Public Overrides Function GetHashCode() As Integer
-            Return Me._groupId.GetHashCode
-        End Function
 
-        ''' <summary>
-        ''' Throws once disposed, so a disposed group cannot be compared with "=" or looked up in a
-        ''' HashSet.
-        ''' </summary>
-        Public Overrides Function Equals(ByVal obj As Object) As Boolean
-            Me.RequireNotDisposed()
-
-            Return TypeOf obj Is RowGroupBase AndAlso
-                Me.Equals(DirectCast(obj, RowGroupBase))
-        End Function
 
         Public Overloads Function Equals(ByVal obj As RowGroupBase) As Boolean
             Me.RequireNotDisposed()
@@ -1806,9 +1578,6 @@ Namespace DataModel
 
         End Sub
 
-        Public Overloads Sub Dispose() Implements IDisposable.Dispose
-            Me.Dispose(True)
-        End Sub
 
         ''' <summary>
         ''' The order matters here. The parent snapshot is taken first, and the event args are built

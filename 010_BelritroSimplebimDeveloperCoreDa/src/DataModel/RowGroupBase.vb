@@ -65,20 +65,7 @@ Partial Public MustInherit Class RowGroupBase
 	' subclasses can implement to run code differently under a RowGroupReader or a Modeler
 	Protected MustOverride Sub HandleBaseDisposing()
 
-	Public Sub New(name As String, classification As ClassificationBase, model As Model)
-		Me._name = name
-		Me._classification = classification
-		Me._model = model
-		Me.InitializeFields()
-	End Sub
 
-	Friend Sub New(parent As ModelRowGroupCollection, name As String, classification As ClassificationBase, model As Model)
-		Me._name = name
-		Me._parentCollection = parent
-		Me._classification = classification
-		Me._model = model
-		Me.InitializeFields()
-	End Sub
 
 	Private Sub InitializeFields()
 		' A null or empty name becomes empty; any other name is trimmed, so "  Walls " is stored
@@ -211,34 +198,6 @@ Partial Public MustInherit Class RowGroupBase
 		End Set
 	End Property
 
-	Public Property Name As String
-		Get
-			Return Me._name
-		End Get
-		Set(value As String)
-			Dim args As RowGroupNameChangedEventArgs = Nothing
-			Me.CheckDisposed()
-			If value Is Nothing Then
-				value = String.Empty
-			End If
-			value = Trim(value)
-			' The new name is compared after trimming, so a change in surrounding spaces alone
-			' raises nothing.
-			If Me._name <> value Then
-				' The event args capture the old name before the field is overwritten.
-				args = New RowGroupNameChangedEventArgs(Me._name, Me)
-				Me._name = value
-				' The model is notified whenever the group is connected. NameChanged is raised
-				' only when RaiseEvents is set.
-				If Me._parentCollection IsNot Nothing Then
-					Me._parentCollection.Model.OnRowGroupNameChanged(args)
-				End If
-				If Me._raiseEvents Then
-					RaiseEvent NameChanged(Me, args)
-				End If
-			End If
-		End Set
-	End Property
 
 	Public ReadOnly Property Model As Model
 		Get
@@ -247,54 +206,8 @@ Partial Public MustInherit Class RowGroupBase
 		End Get
 	End Property
 
-	Public Property CollectRowsFromChildGroups As Boolean
-		Get
-			Return Me._collectRowsFromChildGroups
-		End Get
-		Set(value As Boolean)
-			If Me._collectRowsFromChildGroups <> value Then
-				Me._collectRowsFromChildGroups = value
-				Me.InvalidateRows()
-				If Me._parentCollection IsNot Nothing Then
-					Me._parentCollection.Model.OnRowGroupCollectRowsFromChildGroupsChanged(New RowGroupCollectRowsFromChildGroupsChangedEventArgs(Me))
-				End If
-			End If
-		End Set
-	End Property
 
-	Public ReadOnly Property Rows As RowReadOnlyCollection
-		Get
-			Dim result As RowReadOnlyCollection
-			Dim collected As New RowCollection()
-			Dim visitedKeys As New HashSet(Of Integer)()
-			Me.CheckDisposed()
-			' When rows come from child groups, the collection is built anew on every read.
-			If Me._collectRowsFromChildGroups AndAlso Me.HasChildGroups Then
-				Me.CollectRowsRecursive(collected, visitedKeys)
-				result = New RowReadOnlyCollection(collected)
-			Else
-				result = Me.LocalRows
-			End If
-			Return result
-		End Get
-	End Property
 
-	Public ReadOnly Property HasRows As Boolean
-		Get
-			Dim result As Boolean
-			Dim visitedKeys As New HashSet(Of Integer)()
-			Me.CheckDisposed()
-			' With collection on, the recursive check runs even when there are no child groups.
-			' Otherwise local rows are brought up to date before counting.
-			If Me._collectRowsFromChildGroups Then
-				result = Me.HasRowsRecursive(visitedKeys)
-			Else
-				Me.UpdateRowsIfNeeded()
-				result = Me._localRows.Count > 0
-			End If
-			Return result
-		End Get
-	End Property
 
 End Class
 

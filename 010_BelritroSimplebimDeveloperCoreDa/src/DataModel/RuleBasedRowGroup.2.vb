@@ -17,21 +17,7 @@ Namespace DataModel
 
 #Region "Overrides"
 
-        Protected Overrides Sub AppendChildToStream(section As StreamSectionWriter)
-            Dim newSection As StreamSectionWriter
-            newSection = New StreamSectionWriter(StreamSectionType.RuleBasedRowGroup, section)
-            newSection.WriteInt32(_rules.Count)
-            For Each r As RowGroupRule In _rules
-                r.WriteToStream(section)
-            Next
-            newSection.CloseSection()
-        End Sub
 
-        Public Overrides ReadOnly Property GroupType As RowGroupType
-            Get
-                Return RowGroupType.RuleBased
-            End Get
-        End Property
 
         Public ReadOnly Property TablesUsedByRules As TableReadOnlyCollection
             Get
@@ -62,13 +48,7 @@ Namespace DataModel
             End Get
         End Property
 
-        Protected Overrides Sub HandlePrepareReplace(other As RowGroupBase)
-        End Sub
 
-        Protected Overrides Sub UpdateRowsIfNeeded()
-            Me.UpdateMyRows()
-
-        End Sub
 
 #End Region
 
@@ -79,17 +59,7 @@ Namespace DataModel
             End Get
         End Property
 
-        Public Overrides ReadOnly Property CanHaveLocalRows As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
-        Public Overrides ReadOnly Property CanFilterChildGroups As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
 #End Region
 
@@ -173,11 +143,7 @@ Namespace DataModel
             End If
         End Sub
 
-        Protected Overrides Sub HandleChildGroupAdded(item As RowGroupBase)
-        End Sub
 
-        Protected Overrides Sub HandleChildGroupRemoved(item As RowGroupBase)
-        End Sub
 
         Protected Overrides Sub HandleCellValueChanged(e As CellValueChangeEventArgs)
             For Each r As RowGroupRule In _rules
@@ -200,11 +166,6 @@ Namespace DataModel
             Next
         End Sub
 
-        Protected Overrides Sub HandleBaseDisposing()
-            ' After disposing, Rules returns Nothing, and members that loop over the rules would
-            ' throw.
-            _rules = Nothing
-        End Sub
 
 #End Region
 

@@ -112,15 +112,11 @@ Namespace DataModel
 
 #Region "Abstract members"
 
-        Public MustOverride ReadOnly Property IsEmpty() As Boolean
 
-        Public MustOverride ReadOnly Property TableType() As TableType
 
         Friend MustOverride Function GetColumnCellEnumerator(ByVal column As ColumnBase) As IEnumerator(Of Cell)
 
-        Friend MustOverride Function TryGetRow(ByVal rowKeyValue As Integer, ByRef item As Row) As Boolean
 
-        Public MustOverride Function TryGetRow(ByVal key As RowKey, ByRef item As Row) As Boolean
 
 #End Region
 
@@ -170,18 +166,6 @@ Namespace DataModel
             End Get
         End Property
 
-        ''' <summary>
-        ''' Setting this to True does not allocate the collection. The members guarded by this flag
-        ''' use m_RowsReferencedBy, which AllocateRowsReferencedBy creates.
-        ''' </summary>
-        Public Property AllowReferencedBy() As Boolean
-            Get
-                Return m_AllowReferencedBy
-            End Get
-            Set(ByVal value As Boolean)
-                m_AllowReferencedBy = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Access to the Helper instance.
@@ -221,42 +205,9 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property Identities() As TableIdentityCollection
-            Get
-                Me.CheckDisposed()
-                Return m_Identities
-            End Get
-        End Property
 
-        Public ReadOnly Property Classifications() As TableClassificationCollection
-            Get
-                Me.CheckDisposed()
-                Return m_Classifications
-            End Get
-        End Property
 
-        Public ReadOnly Property Columns() As TableColumnCollection
-            Get
-                Me.CheckDisposed()
-                Return m_Columns
-            End Get
-        End Property
 
-        ''' <summary>
-        ''' Initializes the capacity of the column collection of the Table. Set this value only
-        ''' if you are absolutely sure about the maximum number of columns. If the table
-        ''' will contain more than the capacity limit, the collections will slow down dramatically.
-        ''' </summary>
-        ''' <param name="capacity">Represents the maximum number of columns (zero = reset to empty).</param>
-        ''' <returns>True if the cause was realized, False if any problem arise.</returns>
-        ''' <remarks>
-        ''' If the Table contains any ColumnBase, the method will fail to set the value. Any next 
-        ''' modifications (add/remove) to the collection will cause that the collections will slow down
-        ''' dramatically when capacity limit will be reached.
-        ''' </remarks>
-        Public Function SetInitialColumnCapacity(ByVal capacity As Integer) As Boolean
-            Return m_Columns.feYWiSIt7(capacity)
-        End Function
 
         ''' <summary>
         ''' Retrieves the ColumnBase by the value of its key.
@@ -268,54 +219,8 @@ Namespace DataModel
             Return m_Columns.Z6w2ZiSCj(keyValue, column)
         End Function
 
-        ''' <summary>
-        ''' Retrieves the ColumnBase by the ColumnBase.Key property.
-        ''' </summary>
-        ''' <param name="key">Represents the unique identification key of the column in the column collection.</param>
-        ''' <param name="column">Output variable.</param>
-        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
-        Public Function TryGetColumn(ByVal key As ColumnKey, ByRef column As ColumnBase) As Boolean
-            Return m_Columns.Z6w2ZiSCj(key.Value, column)
-        End Function
 
-        ''' <summary>
-        ''' Retrieves the first ColumnBase that satisfy the name of the column.
-        ''' </summary>
-        ''' <param name="key">Represents the name of the column in the column collection.</param>
-        ''' <param name="column">Output variable.</param>
-        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
-        ''' <remarks>
-        ''' If the column contains more than just one column with same key, then the column
-        ''' is not resolved and the method fails.
-        ''' </remarks>
-        Public Function TryGetColumn(ByVal key As String, ByRef column As ColumnBase) As Boolean
-            Dim col As ColumnBase = Me.Columns(key)
-            ' When the column is not found, column is left unchanged.
-            If (col Is Nothing) Then
-                Return False
-            End If
 
-            column = col
-
-            Return True
-        End Function
-
-        ''' <summary>
-        ''' Retrieves the ColumnBase by the IdentityBase.Key property.
-        ''' </summary>
-        ''' <param name="columnIdentity">Represents the unique identification key of the columnIdentity in the columnIdentity collection.</param>
-        ''' <param name="column">Output variable.</param>
-        ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
-        Public Function TryGetColumn(ByVal columnIdentity As IdentityBase, ByRef column As ColumnBase) As Boolean
-            Dim col As ColumnBase = Me.Columns(columnIdentity.Key)
-            If (col Is Nothing) Then
-                Return False
-            End If
-
-            column = col
-
-            Return True
-        End Function
 
         ''' <summary>
         ''' Retrieves the first ColumnBase that satisfy the name of the column.
@@ -381,67 +286,9 @@ Namespace DataModel
 
 #Region "Queries"
 
-        Public Function UniqueRows() As RowBucketCollection
-            Me.CheckDisposed()
-            Return Me.UniqueRows(Nothing)
-        End Function
 
-        Public Function UniqueRows(ByVal filter As ColumnCollection) As RowBucketCollection
-            Me.CheckDisposed()
 
-            Dim rowBuckets As New RowBucketCollection
-            Dim foundRows As New HashSet(Of RowKey)
 
-            For Each theRow As Row In Me.Rows
-                ' Each row ends up in exactly one bucket. A row already placed by an earlier seed
-                ' is skipped, and because the seed is included, every bucket is non-empty.
-                If (Not foundRows.Contains(theRow.Key)) Then
-                    Dim newIdenticals As RowCollection = Me.IdenticalRows(theRow, True, filter)
-
-                    'Add rows to the bucket and to the foundRows.
-                    Dim rowBucket As New RowBucket()
-                    For Each idtRow As Row In newIdenticals
-                        rowBucket.Add(idtRow)
-                        foundRows.Add(idtRow.Key)
-                    Next
-
-                    'Add bucket to the collection.
-                    rowBuckets.Add(rowBucket)
-                End If
-
-                ' This stops as soon as every row is placed. Example: with rows A, B, C where A
-                ' equals C, the buckets are {A, C} and {B}, and the loop ends after B because 3 of
-                ' 3 rows are found.
-                If (foundRows.Count = Me.Rows.Count) Then
-                    Exit For
-                End If
-            Next
-            Return rowBuckets
-
-        End Function
-
-        Public Function IdenticalRows(ByVal seed As Row, ByVal includeSeed As Boolean) As RowCollection
-            Me.CheckDisposed()
-            Return Me.IdenticalRows(seed, includeSeed, Nothing)
-        End Function
-
-        Public Function IdenticalRows(ByVal seed As Row, ByVal includeSeed As Boolean, ByVal filter As ColumnCollection) As RowCollection
-            Me.CheckDisposed()
-            Dim result As New RowCollection()
-            For Each theRow As Row In Me.Rows
-                ' The seed is recognized with the row = operator and is then never compared with
-                ' Equals. It appears in the result only when includeSeed is True.
-                If (theRow = seed) Then
-                    If (includeSeed) Then
-                        result.Add(theRow)
-                    End If
-                ElseIf (theRow.Equals(seed, filter)) Then
-                    result.Add(theRow)
-                End If
-            Next
-
-            Return result
-        End Function
 
         Public ReadOnly Property ReferencedByCount() As Integer
             Get
@@ -767,40 +614,10 @@ Namespace DataModel
 
 #Region "Model item overrides"
 
-        ''' <summary>
-        ''' Name and Description come from the source identity and throw once the table is disposed.
-        ''' </summary>
-        Public Overrides ReadOnly Property Name() As String
-            Get
-                Me.CheckDisposed()
-                Return m_Identities.SourceIdentity.Name
-            End Get
-        End Property
 
-        Public Overrides ReadOnly Property Description() As String
-            Get
-                Me.CheckDisposed()
-                Return m_Identities.SourceIdentity.Description
-            End Get
-        End Property
 
-        Public Overrides ReadOnly Property SourceIdentity() As IdentityBase
-            Get
-                Return m_Identities.SourceIdentity
-            End Get
-        End Property
 
-        Friend ReadOnly Property IdentityCube() As Cube
-            Get
-                Return Me.Cube
-            End Get
-        End Property
 
-        Friend ReadOnly Property IdentityModel() As Model
-            Get
-                Return Me.Model
-            End Get
-        End Property
 
 #End Region
 
@@ -830,10 +647,6 @@ Namespace DataModel
             End If
         End Sub
 
-        Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib.UnregisterIdentity
-            Me.Model.Identities.CZtFAl1hf(keyValue, Me.TableKey)
-            Me.Model.mRYxHkJbn(Me, keyValue)
-        End Sub
 
 #End Region
 
@@ -849,32 +662,9 @@ Namespace DataModel
             Return left.Equals(right)
         End Operator
 
-        Public Shared Operator <>(ByVal left As Table, ByVal right As Table) As Boolean
-            Return Not (left = right)
-        End Operator
 
-        ''' <summary>
-        ''' Equality and hashing use only the table key. Both throw ObjectDisposedException once the
-        ''' table is disposed, so a disposed table cannot be compared or looked up by hash.
-        ''' </summary>
-        Public Overrides Function GetHashCode() As Integer
-            Me.CheckDisposed()
-            Return m_TableKey.GetHashCode()
-        End Function
 
-        Public Overrides Function Equals(ByVal obj As Object) As Boolean
-            Me.CheckDisposed()
-            Return TypeOf obj Is Table AndAlso Me.Equals(DirectCast(obj, Table))
-        End Function
 
-        Public Overloads Function Equals(ByVal obj As Table) As Boolean
-            Me.CheckDisposed()
-            If (obj Is Nothing) Then
-                Return False
-            End If
-
-            Return m_TableKey = obj.m_TableKey
-        End Function
 
 #End Region
 
@@ -887,24 +677,8 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property Appearance3DParent() As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
-            Get
-                Me.CheckDisposed()
-                Return Me.Model
-            End Get
-        End Property
 
-        Public ReadOnly Property HasAppearance3DOverride() As Boolean
-            Get
-                Return Not (m_Appearance3DOverride Is Nothing)
-            End Get
-        End Property
 
-        Public ReadOnly Property Appearance3DOverride() As Appearance3D
-            Get
-                Return m_Appearance3DOverride
-            End Get
-        End Property
 
         Public Sub SetAppearance3DOverride(ByVal key As String) Implements IWithAppearance3D.SetAppearance3DOverride
             If (String.IsNullOrEmpty(key)) Then
@@ -922,35 +696,8 @@ Namespace DataModel
             m_Appearance3DOverride = Me.Model.Cube.Appearances3D(key)
         End Sub
 
-        Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
-            If (m_Appearance3DOverride IsNot Nothing) Then
-                m_Appearance3DOverride = Nothing
-            End If
-        End Sub
 
-        Public Function TryGetAppearance3DColor(ByRef color As System.Drawing.Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
-            ' The table override wins only for the parts it defines. Otherwise the Model is asked,
-            ' so an override that defines only transparency still takes its color from the Model.
-            If (m_Appearance3DOverride IsNot Nothing) Then
-                If (Me.Appearance3DOverride.DefinesColor) Then
-                    color = Me.Appearance3DOverride.Color
-                    Return True
-                End If
-            End If
 
-            Return Me.Appearance3DParent.TryGetAppearance3DColor(color)
-        End Function
-
-        Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
-            If (m_Appearance3DOverride IsNot Nothing) Then
-                If (Me.Appearance3DOverride.DefinesTransparency) Then
-                    transparency = Me.Appearance3DOverride.Transparency
-                    Return True
-                End If
-            End If
-
-            Return Me.Appearance3DParent.TryGetAppearance3DTransparency(transparency)
-        End Function
 
 #End Region
 
@@ -1193,22 +940,11 @@ Namespace DataModel
 
 #Region "Optimization"
 
-        ''' <summary>
-        ''' The base class has nothing to optimize and reports 0.
-        ''' </summary>
-        Public Overridable Function Optimize() As Long
-            Return 0
-        End Function
 
 #End Region
 
 #Region " IDisposable Support "
 
-        Public ReadOnly Property IsDisposed() As Boolean
-            Get
-                Return m_Disposed
-            End Get
-        End Property
 
         ''' <summary>
         ''' Releases all resources referenced by this object.

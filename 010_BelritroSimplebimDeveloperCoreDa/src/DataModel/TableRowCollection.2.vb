@@ -5,25 +5,8 @@ Namespace DataModel
     Partial Public MustInherit Class TableRowCollection
         Implements IEnumerable(Of Row)
 
-        Friend Sub New(table As Table)
-            _table = table
-        End Sub
 
-        Friend Sub New(table As Table, capacity As Integer)
-            Me.New(table)
-        End Sub
 
-        ''' <summary>
-        ''' Erzeugt eine neue Zeile.
-        ''' </summary>
-        ''' <returns>Die erzeugte neue Zeile</returns>
-        Public Overloads Function Add() As Row
-            Dim row = AddInternal()
-            ' Every new row is registered with the owning model right after creation, as in each
-            ' Add overload.
-            _table.Model.RegisterRow(row)
-            Return row
-        End Function
 
         ''' <summary>
         ''' Erzeugt eine neue Zeile.
@@ -36,15 +19,6 @@ Namespace DataModel
         End Function
 
 
-        ''' <summary>
-        ''' Erzeugt als Kopie der übergebenen Zeile eine neue Zeile.
-        ''' </summary>
-        ''' <returns>Die erzeugte neue Zeile</returns>
-        Public Overloads Function Add(sourceRow As Row) As Row
-            Dim row = AddInternal(sourceRow)
-            _table.Model.RegisterRow(row)
-            Return row
-        End Function
 
 
         ''' <summary>
@@ -60,24 +34,6 @@ Namespace DataModel
             Return row
         End Function
 
-        ''' <summary>
-        ''' Löscht eine Zeile, die durch den übergebenen Zeilenschlüssel identifiziert wird.
-        ''' </summary>
-        ''' <returns>Wert, der angibt, ob die Operation erfolgreich war.</returns>
-        Public Function Remove(key As RowKey) As Boolean
-            Dim removedRow As Row = Nothing
-            ' Returns False without changes when the key is absent, or when RemoveInternal
-            ' declines the removal.
-            If Contains(key) = False Then Return False
-            removedRow = Me(key)
-            If RemoveInternal(key) = False Then Return False
-            ' The reference is read before the row is marked disposed, and deleted from the model
-            ' only after the row has left this collection.
-            Dim reference As ReferenceValue = removedRow.Reference
-            removedRow.SetDisposed()
-            _table.Model.DeleteReference(reference)
-            Return True
-        End Function
 
         Friend _table As Table
         ''' <summary>
@@ -89,29 +45,10 @@ Namespace DataModel
             End Get
         End Property
 
-        Friend Overridable Sub SetDisposed()
-            ' Repeated calls return early, leaving the state unchanged.
-            If _isDisposed Then Exit Sub
-            _table = Nothing
-            _isDisposed = True
-        End Sub
 
         Private _isDisposed As Boolean
 
-        Friend Overridable Sub DisposeAll()
-            ' Each row disposes its own contents before this collection drops its table link.
-            For Each row As Row In Me
-                row.DisposeAll()
-            Next
-            _table = Nothing
-            _isDisposed = True
-        End Sub
 
-        Public ReadOnly Property IsDisposed() As Boolean
-            Get
-                Return _isDisposed
-            End Get
-        End Property
 
         Protected Sub CheckDisposed()
             If IsDisposed Then

@@ -55,15 +55,6 @@ Namespace DataModel
       Return row
     End Function
 
-    ''' <summary>
-    ''' Adds a new <see cref="Row" /> with the specified key. This method can be used for loading cubes.
-    ''' </summary>
-    ''' <param name="keyValue">The key.</param>
-    Public Function AddUnsafe(keyValue As Integer) As Row
-      Dim row = AddInternal(keyValue)
-      m_table.Model.BaLcPJwkvf(row)
-      Return row
-    End Function
 
     ''' <summary>
     ''' Removes the <see cref="DataModel.Row" /> identified by the given <see cref="Key" />.
@@ -130,13 +121,6 @@ Namespace DataModel
 
 #Region "Operations"
 
-    ''' <summary>
-    ''' Checks whether the object is disposed.
-    ''' </summary>
-    Protected Sub CheckDisposed()
-      ' The runtime type name makes derived collections report their own type.
-      If IsDisposed Then Throw New ObjectDisposedException(Me.GetType().FullName)
-    End Sub
 #End Region
 
 #Region "Data"

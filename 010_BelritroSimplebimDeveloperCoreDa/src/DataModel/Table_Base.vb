@@ -49,12 +49,6 @@ Namespace DataModel
 
 #Region " Key "
         Private _key As Integer
-        Public ReadOnly Property Key As TableKey
-            Get
-                ' A new TableKey wraps the same value on every call.
-                Return New TableKey(Me._key)
-            End Get
-        End Property
         Public ReadOnly Property KeyValue As Integer Implements IIdentificationBase.KeyValue
             Get
                 Return Me._key
@@ -79,13 +73,6 @@ Namespace DataModel
         End Property
 
         Private _helper As TableHelper
-        Public ReadOnly Property Helper As TableHelper
-            Get
-                ' Created lazily on first access and reused afterwards.
-                If Me._helper Is Nothing Then Me._helper = New TableHelper(Me)
-                Return Me._helper
-            End Get
-        End Property
 
         Private _isInDeleteQueue As Boolean
         ''' <summary>
@@ -173,27 +160,6 @@ Namespace DataModel
 
         End Sub
 
-        ''' <summary>
-        ''' The query is trimmed and uppercased, but identity names are only uppercased. Every
-        ''' identity of every column is compared, and the first column in collection order wins.
-        ''' Null or whitespace returns False without touching column.
-        ''' </summary>
-        Public Function TryGetColumnByName(name As String, ByRef column As ColumnBase) As Boolean
-            If String.IsNullOrWhiteSpace(name) Then Return False
-
-            Dim strName = name.Trim.ToUpper
-
-            For Each col In Me.Columns
-                For Each colId In col.Identities
-                    If colId.Name.ToUpper = strName Then
-                        column = col
-                        Return True
-                    End If
-                Next
-            Next
-
-            Return False
-        End Function
 
 #End Region
 
@@ -286,24 +252,7 @@ Namespace DataModel
 #End Region
 
 #Region " Reference geometry "
-        ''' <summary>
-        ''' Returns 0 without touching the index when ReferencedBy is not allowed.
-        ''' </summary>
-        Public ReadOnly Property ReferencedByCount As Integer
-            Get
-                If Me.AllowReferencedBy = False Then
-                    Return 0
-                Else
-                    Return Me.ReferencedBy.Count
-                End If
-            End Get
-        End Property
 
-        Public Sub DeflateReferencedBy()
-            If Me._allowReferencedBy Then
-                Me._referencedBy.Deflate()
-            End If
-        End Sub
 
 
 #Region " Handle ReferenceBy "
@@ -434,11 +383,6 @@ Namespace DataModel
 
 #Region " Row geometry in tables "
 
-        Public ReadOnly Property HasReferenceGeometry As Boolean
-            Get
-                Return Me.HasReferenceGeometry3D OrElse Me.HasReferenceGeometry2D
-            End Get
-        End Property
         Public ReadOnly Property HasReferenceGeometryActors As Boolean
             Get
                 Return Me.HasReferenceGeometry3DActors OrElse Me.HasReferenceGeometry2DActors
@@ -1125,39 +1069,12 @@ Namespace DataModel
 
         Private _duplicateIdentitiesPerModel As Dictionary(Of Integer, Integer)
 
-        ''' <summary>
-        ''' Rejected if the key is listed as a duplicate for the model or is already known to the
-        ''' model.
-        ''' </summary>
-        Friend Function CheckAddIdentity(ByVal item As IdentityBase) As Boolean Implements IIdentificationBase.CheckAddIdentity
-            If Me._duplicateIdentitiesPerModel.ContainsKey(item.KeyValue) Then Return False
-            If Me.Model.Identities.TryGetIdentityByKey(item.KeyValue) IsNot Nothing Then Return False
-            Return True
-        End Function
-        Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentificationBase.RegisterIdentity
-            Me.Model.Identities.Add(item, Me)
-            ' The model's table-identity registration happens only once the table holds more than
-            ' one identity.
-            If Me.Identities.Count > 1 Then
-                Me.Model.RegisterTableIdentity(Me, item)
-            End If
-        End Sub
         Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements IIdentificationBase.UnregisterIdentity
             Me.Model.Identities.RemoveItemKeyValue(keyValue, Me.KeyValue)
             Me.Model.UnRegisterTableIdentity(Me, keyValue)
         End Sub
 
 #Region " Object equality "
-        ''' <summary>
-        ''' Tables compare by key only, and two Nothing references are equal.
-        ''' </summary>
-        Public Shared Operator =(ByVal left As Table, ByVal right As Table) As Boolean
-            If left Is Nothing Then
-                Return right Is Nothing
-            Else
-                Return left.Equals(right)
-            End If
-        End Operator
         Public Shared Operator <>(ByVal left As Table, ByVal right As Table) As Boolean
             Return Not left = right
         End Operator
@@ -1188,11 +1105,6 @@ Namespace DataModel
 #End Region
 
 #Region " IWithAppearance3D Support "
-        Public ReadOnly Property HasAppearance3DParent As Boolean Implements IWithAppearance3D.HasAppearance3DParent
-            Get
-                Return True
-            End Get
-        End Property
 
         Public ReadOnly Property Appearance3DParent As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
             Get
@@ -1211,17 +1123,6 @@ Namespace DataModel
                 Return Me._appearance3DOverride
             End Get
         End Property
-        Public Sub SetAppearance3DOverride(key As String) Implements IWithAppearance3D.SetAppearance3DOverride
-            ' Both checks run before the current override is removed, so a rejected key leaves the
-            ' existing override in place.
-            If String.IsNullOrEmpty(key) Then Throw New ArgumentException("Specified Appearance3D key is null or empty.", NameOf(key))
-            If Not Me.Model.Cube.Appearances3D.ContainsKey(key) Then Throw New ArgumentException("The specified Appearances3D entry " & key & " does not exists. A set can be applied only with existing keys.", NameOf(key))
-
-            ' If it already has an appearance, lets remove it before setting a new one.
-            Me.RemoveAppearance3DOverride()
-
-            Me._appearance3DOverride = Me.Model.Cube.Appearances3D(key)
-        End Sub
         Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
             If Me._appearance3DOverride IsNot Nothing Then
                 Me._appearance3DOverride = Nothing
@@ -1323,54 +1224,6 @@ Namespace DataModel
             End Get
         End Property
         Private _isDisposed As Boolean
-        ''' <summary>
-        ''' Repeat calls are ignored. The collections are released before the table leaves the
-        ''' model, and the disposed flag is set last. After this, Name, Columns and the other
-        ''' guarded members throw.
-        ''' </summary>
-        Public Overridable Sub Dispose() Implements IDisposable.Dispose
-            If Me.IsDisposed Then Exit Sub
-
-            Me._columns.Release()
-            Me._columns = Nothing
-
-            Me._identities.Release()
-            Me._identities = Nothing
-
-            Me._classifications.Release()
-            Me._classifications = Nothing
-
-            Me._appearance3DOverride = Nothing
-            Me._appearance3Ds = Nothing
-            Me._appearance3DNodeOverrides = Nothing
-
-            Me.Model.Tables.RemoveTable(Me)
-            Me.Model.UnregisterTable(Me.Key)
-
-            Me.DisposeBase()
-
-            Me._isDisposed = True
-
-        End Sub
-        ''' <summary>
-        ''' Clears the collections instead of releasing them and does not remove the table from the
-        ''' model, unlike Dispose.
-        ''' </summary>
-        Friend Overridable Sub DisposeAll()
-            Me.Columns.Clear()
-            Me._columns = Nothing
-
-            Me._identities.Clear()
-            Me._identities = Nothing
-            Me._classifications.Clear()
-            Me._classifications = Nothing
-
-            Me._appearance3DOverride = Nothing
-
-            Me.DisposeBase()
-
-            Me._isDisposed = True
-        End Sub
 
         ''' <summary>
         ''' Initiates a dispose of the table when unloading the model.
@@ -1389,9 +1242,6 @@ Namespace DataModel
 
             ' Flag as disposed to prevent handling of the table.
             Me._isDisposed = True
-        End Sub
-        Protected Sub CheckDisposed()
-            If Me.IsDisposed Then Throw New ObjectDisposedException(Me.GetType().FullName)
         End Sub
 #End Region
 

@@ -12,22 +12,7 @@ Namespace DataModelView
 #Region "    MEMBERS AND PROPERTIES"
 
 
-        ''' <summary>
-        ''' InScopeGroups are the groups referred to by at least one ColumnView in At least one TableView that is itself InScope
-        ''' </summary>
-        Public ReadOnly Property InScopeGroups As ModelViewInScopeGroupCollection
-            Get
-                CheckDisposed()
-                Return _inScopeGroups
-            End Get
-        End Property
 
-        Public ReadOnly Property FilteredInGroups As ModelViewFilteredInGroupCollection
-            Get
-                CheckDisposed()
-                Return _filteredInGroups
-            End Get
-        End Property
 
 #End Region
 
@@ -301,18 +286,6 @@ Namespace DataModelView
 
         End Function
 
-        ''' <summary>
-        ''' Checks if Group filter is valid for a Row.
-        ''' </summary>
-        ''' <param name="item">Row</param>
-        ''' <returns>True or False</returns>
-        Public ReadOnly Property RowIsFilteredIn(item As Row) As Boolean
-            Get
-                Call CheckDisposed()
-                Dim foundRow As RowView = Nothing
-                Return TryGetFilteredInRow(item.Reference, foundRow)
-            End Get
-        End Property
 
         ''' <summary>
         ''' Checks if Group filter is valid for a RowView.
@@ -439,12 +412,6 @@ Namespace DataModelView
             End Get
         End Property
 
-        Public ReadOnly Property Appearance3DOverride As Appearance3D
-            Get
-                Call CheckDisposed()
-                Return _appearance3DOverride
-            End Get
-        End Property
 
 #End Region
 

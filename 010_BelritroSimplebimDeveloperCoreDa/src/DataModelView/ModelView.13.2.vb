@@ -80,69 +80,7 @@ Namespace DataModelView
 			Next
 		End Sub
 
-		''' <summary>
-		''' Removes an appearance override from rows Rows in current modelview.
-		''' </summary>
-		''' <param name="rows">RowView collection of rows that should change appearance.</param>
-		Public Function RemoveRowViewsAppearance3DOverride(ByVal rows As IEnumerable(Of RowView)) As Integer
-			' Passing Nothing as the appearance makes the shared loop clear overrides instead of
-			' setting them.
-			Return SetRowViewsAppearance3DOverride(Nothing, rows)
-		End Function
 
-		''' <summary>
-		''' Sets an appearance override to rows Rows in current modelview.
-		''' </summary>
-		''' <param name="appearance">An <see cref="Appearance3D"></see> to be set as an appearance override to rows.</param>
-		''' <param name="rows">RowView collection of rows that should change appearance to <paramref name="appearance">appearance</paramref>.</param>
-		Public Function SetRowViewsAppearance3DOverride(ByVal appearance As Appearance3D, ByVal rows As IEnumerable(Of RowView)) As Integer
-			CheckDisposed()
-			Dim changedRows As New RowViewCollection
-			Dim row As RowView
-			For Each row In rows
-				If appearance Is Nothing Then
-					If row.HasAppearance3DOverride Then
-						row.ClearAppearance3DOverride()
-						changedRows.Add(row)
-					End If
-				Else
-					If row.HasAppearance3DOverride Then
-						' A row that already has this key is left alone and not counted. With
-						' three rows where one already has the key, the call returns 2.
-						If row.Appearance3DOverride.Key <> appearance.Key Then
-							row.SetAppearance3DOverride(appearance.Key)
-							changedRows.Add(row)
-						End If
-					Else
-						row.SetAppearance3DOverride(appearance.Key)
-						changedRows.Add(row)
-					End If
-				End If
-			Next
-			' Listeners are notified once per call, even when no row changed.
-			OnRowViewClassificationChanged(appearance, changedRows)
-			Return changedRows.Count
-		End Function
-		''' <summary>
-		''' Returns a hashcode based on <see cref="InstanceGuid"></see>. It ensures uniqueness of the hashcode in the current object space.
-		''' </summary>
-		Public Overrides Function GetHashCode() As Integer
-			' Built on the same guid as Equals, so views that are equal always have equal hash
-			' codes.
-			Return _instanceGuid.GetHashCode
-		End Function
-		''' <summary>
-		''' Equals current object against another object. Comparable is using <see cref="InstanceGuid" />'s <see cref="Guid.Equals" />.
-		''' </summary>
-		''' <param name="obj">The second object to be compared to.</param>
-		''' <returns>Returns boolean.</returns>
-		Public Overrides Function Equals(obj As Object) As Boolean
-			If TypeOf obj Is ModelView Then
-				Return _instanceGuid.Equals(DirectCast(obj, ModelView)._instanceGuid)
-			Else
-				Return False
-			End If
-		End Function
 		''' <summary>
 		''' Provides detection of sameness. Comparable is using <see cref="InstanceGuid" />'s <see cref="Guid.CompareTo" />.
 		''' </summary>
@@ -158,61 +96,7 @@ Namespace DataModelView
 			'for internal use
 		End Sub
 
-		Public ReadOnly Property IsDisposed As Boolean
-			Get
-				Return _isDisposed
-			End Get
-		End Property
 
-		''' <summary>
-		''' Repeated calls return here, so cleanup runs and Disposed is raised only once per
-		''' instance.
-		''' </summary>
-		Public Sub Dispose() Implements IDisposable.Dispose
-			If IsDisposed Then Return
-
-			'now we dispose everything
-			BeforeDispose()
-
-			If Not _filteredInGroups Is Nothing Then
-				_filteredInGroups.Clear()
-				_filteredInGroups = Nothing
-			End If
-
-			If Not _inScopeGroups Is Nothing Then
-				_inScopeGroups.Clear()
-				_inScopeGroups = Nothing
-			End If
-
-			If Not _inscopeTables Is Nothing Then
-				_inscopeTables.Dispose()
-				_inscopeTables = Nothing
-			End If
-
-			If Not _cube Is Nothing Then
-				' Removes this view from the cube's list, so the cube no longer holds it after
-				' disposal.
-				_cube.ModelViews.Remove(Me)
-				_cube = Nothing
-			End If
-
-			If Not _actorColorHash Is Nothing Then
-				_actorColorHash.Clear()
-				_actorColorHash = Nothing
-			End If
-
-			_appearance3D = Nothing
-			_inScopeTableClassifications = Nothing
-			_tableViewHashMap = Nothing
-			_rowViewHashMap = Nothing
-			_resetActorHash = True
-			_resetRowViewHash = False
-			_modelViewChangedEventArgs = Nothing
-
-			' Set before the event, so Disposed handlers already see IsDisposed as True.
-			_isDisposed = True
-			RaiseEvent Disposed(Me, New EventArgs)
-		End Sub
 		Protected Sub CheckDisposed()
 			' Public members call this first, so any use after Dispose throws instead of reaching
 			' the cleared collections.

@@ -252,14 +252,6 @@ Partial Public MustInherit Class ModelView
 
 #End Region
 
-    Public Overridable ReadOnly Property PickSolvers() As Query.PickSolverCollection
-        Get
-            Me.CheckDisposed()
-            ' This returns a new empty collection on each call. Subclasses override it to supply
-            ' solvers.
-            Return New Query.PickSolverCollection
-        End Get
-    End Property
 
     Private Function TryRegisterActorRow(ByVal keyValue As Integer, ByVal row As RowView, ByVal rows As ActorRowViewCollection) As Boolean
         Dim existing As RowView = Nothing

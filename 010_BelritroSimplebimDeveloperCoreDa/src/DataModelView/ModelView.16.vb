@@ -192,14 +192,9 @@ Namespace DataModelView
       End If
     End Function
 
-    Public Function CompareTo(other As ModelView) As Integer Implements IComparable(Of ModelView).CompareTo
-      Return _Guid.CompareTo(other._Guid)
-    End Function
 
 #Region "ModelView Dispose"
 
-    Protected Overridable Sub BeforeDispose()
-    End Sub
 
     Private _Disposed As Boolean
     Public ReadOnly Property IsDisposed As Boolean
@@ -263,10 +258,6 @@ Namespace DataModelView
       RaiseEvent Disposed(Me, New EventArgs())
     End Sub
 
-    Protected Sub CheckDisposed()
-      ' Uses the runtime type name, so the message names the concrete subclass.
-      If IsDisposed Then Throw New ObjectDisposedException(Me.GetType.FullName)
-    End Sub
 
 #End Region
 

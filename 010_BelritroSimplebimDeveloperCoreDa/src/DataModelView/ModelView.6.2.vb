@@ -84,15 +84,6 @@ Namespace DataModelView
 #End Region
 
 
-        ''' <summary>
-        ''' Remark: Dirty hack to avoid declaration of Events in Partial Classes :-(
-        '''  </summary>
-        Public Sub ModelViewConfigurationChanged()
-            ' CheckEventClearing runs before the change is raised, so its effect on the suspension
-            ' flags applies to this notification.
-            CheckEventClearing()
-            OnModelViewChanged(True)
-        End Sub
 
         ''' <summary>
         ''' Despite its name, this is a Boolean and holds no count.

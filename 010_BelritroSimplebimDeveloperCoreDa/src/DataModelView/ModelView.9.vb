@@ -22,16 +22,6 @@ Namespace DataModelView
 
 #Region "PROPERTIES"
 
-        ''' <summary>
-        ''' Vrátí true, pokud je spuštěna aktualizace konfigurace nebo je daný pohled provázán s jiným pohledem a je dočasně vypnuto vyvolávání eventů
-        ''' </summary>
-        Public ReadOnly Property IsSuspendedEvents As Boolean
-            Get
-                CheckDisposed()
-                ' Either kind of suspension silences events. Plain Or evaluates both flags.
-                Return _eventsSuspended Or _configurationChangedSuspended
-            End Get
-        End Property
 
 #End Region
 
@@ -45,20 +35,6 @@ Namespace DataModelView
 
         End Sub
 
-        ''' <summary>
-        ''' Dočasně zastaví vysílání eventů a jejich sbírání. Provádí se před provázáním s jiným objektem.
-        ''' </summary>
-        ''' <param name="collectEvents"></param>
-        Public Sub SuspendEvents(ByVal collectEvents As Boolean)
-            CheckDisposed()
-            _eventsSuspended = True
-            If collectEvents Then 'události se budou zachytávat
-                ' A new batch replaces any changes still collected from an earlier suspension, so
-                ' they are never sent.
-                _modelViewChangeEvents = New ModelViewChangeEventArgs
-                _suspendedEventsCollected = True
-            End If
-        End Sub
 
         ''' <summary>
         ''' Provádí se po ukončení aktualizace konfigurace.
@@ -282,16 +258,6 @@ Namespace DataModelView
             End If
         End Sub
 
-        Friend Sub RaiseColumnClassificationAdded(c As ClassificationBase, col As ColumnView)
-            ' This raises no event and ignores suspension. It only registers the classification
-            ' with a one-column collection.
-            Dim cvc As New ColumnViewCollection
-
-            cvc.Add(col)
-
-            AddClassificationToDictionary(c, cvc)
-
-        End Sub
 
 #End Region
     End Class

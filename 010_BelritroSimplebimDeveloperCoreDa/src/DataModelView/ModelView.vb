@@ -363,12 +363,6 @@ Namespace DataModelView
 
 #Region "constructors"
 
-        ''' <summary>
-        ''' Protected because the class is MustInherit. Nothing is set up here: metadata, settings
-        ''' and the instance id are filled in lazily on first read.
-        ''' </summary>
-        Protected Sub New()
-        End Sub
 
 #End Region
 
@@ -390,24 +384,8 @@ Namespace DataModelView
             End Get
         End Property
 
-        ''' <summary>
-        ''' The type id can be set only once: a call is ignored when an id is already stored.
-        ''' Passing Guid.Empty leaves it unset, so a later call can still set it.
-        ''' </summary>
-        Friend Sub SetTypeGuid(ByVal typeGuid As Guid)
-            If Me.myTypeGuid.Equals(Guid.Empty) Then
-                Me.myTypeGuid = typeGuid
-            End If
-        End Sub
 
 
-        ''' <summary>
-        ''' Overwrites any stored id without a check. Passing Guid.Empty clears it, and the next
-        ''' read of InstanceGuid then creates a new random id.
-        ''' </summary>
-        Friend Sub SetInstanceGuid(ByVal instanceGuid As Guid)
-            Me.myInstanceGuid = instanceGuid
-        End Sub
 
         Public ReadOnly Property InstanceGuid As Guid
             Get
@@ -432,31 +410,7 @@ Namespace DataModelView
             End Get
         End Property
 
-        ''' <summary>
-        ''' Gets #ModelView model key
-        ''' </summary>
-        ''' <remarks>
-        ''' Used for model referencing/identification
-        ''' </remarks>
-        Public ReadOnly Property ModelKey As ModelKey
-            Get
-                ' A new ModelKey is built from the stored integer on each call. It is not read
-                ' from the connected model, so it can still be read when no model is connected.
-                Return New ModelKey(myModelKey)
-            End Get
-        End Property
 
-        ''' <summary>
-        ''' <see cref="Cube"/>
-        ''' </summary>
-        Public ReadOnly Property Cube As Cube
-            Get
-                CheckDisposed()
-                ' Returns Nothing when no model is connected instead of failing, so callers must
-                ' test the result.
-                Return If(Me._model Is Nothing OrElse Me._model.Cube Is Nothing, Nothing, Me._model.Cube)
-            End Get
-        End Property
 
         ''' <summary>
         ''' Represents <see cref="Metadata">ModelView</see> metadata value.

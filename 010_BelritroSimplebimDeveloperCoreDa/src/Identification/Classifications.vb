@@ -13,21 +13,7 @@ Namespace Identification
         Private _source As IdentificationSource
         Private _machineInterpretableReference As String
 
-        ''' <summary>
-        ''' The <see cref="IdentificationSource"></see> containing the original classification definition.
-        ''' </summary>
-        ''' <value></value>
-        ''' <returns></returns>
-        ''' <remarks></remarks>
-        Public ReadOnly Property Source As IdentificationSource
-            Get
-                Return Me._source
-            End Get
-        End Property
 
-        Friend Sub SetSource(ByVal source As IdentificationSource)
-            Me._source = source
-        End Sub
 
         Friend ReadOnly Property MachineInterpretableReference As String
             Get
@@ -35,38 +21,7 @@ Namespace Identification
             End Get
         End Property
 
-        ''' <summary>
-        ''' An <see cref="System.Uri"></see> to a digital standard such as https://www.uniclass.org.uk/fi_55.aspx
-        ''' </summary>
-        ''' <value></value>
-        ''' <returns></returns>
-        ''' <remarks></remarks>
-        Public ReadOnly Property DefinitionReference As System.Uri
-            Get
-                ' An empty reference yields this fixed base address rather than Nothing, so
-                ' callers always get a Uri.
-                If String.IsNullOrEmpty(Me._machineInterpretableReference) Then
-                    Return New Uri("https://www.uniclass.org.uk/fi_")
-                End If
-                ' Source must be set whenever the reference is non-empty; after DisposeChild this
-                ' dereference throws.
-                If Me._source.DefinitionReferenceBase Is Nothing Then
-                    ' With no base, the reference must itself be an absolute URI, or the Uri
-                    ' constructor throws UriFormatException.
-                    Return New System.Uri(Me._machineInterpretableReference)
-                End If
-                Return New System.Uri(Me._source.DefinitionReferenceBase.ToString() & Me._machineInterpretableReference)
-            End Get
-        End Property
 
-        ''' <summary>
-        ''' Disposes child class specific assignments
-        ''' </summary>
-        ''' <remarks></remarks>
-        Protected Overrides Sub DisposeChild()
-            ' After this, Source returns Nothing and any member that reads the source throws.
-            Me._source = Nothing
-        End Sub
     End Class
 
     ''' <summary>
@@ -76,14 +31,7 @@ Namespace Identification
     Partial Public NotInheritable Class NamedIdentity
         Inherits IdentityBase
 
-        Friend Sub New(ByVal sourceKey As String, ByVal name As String, ByVal description As String)
-            MyBase.New(sourceKey, name, description)
 
-        End Sub
-
-        Friend Overloads Sub Update(ByVal name As String, ByVal description As String)
-            MyBase.Update(name, description)
-        End Sub
 
         Protected Overrides Sub DisposeChild()
             'Do nothing

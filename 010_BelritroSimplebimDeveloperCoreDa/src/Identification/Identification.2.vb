@@ -520,8 +520,6 @@ Namespace Identification
 
         ' Overrides Methods ------------------------------------------------
 
-        Protected Overrides Sub DisposeChild()
-        End Sub
 
     End Class
 

@@ -51,13 +51,7 @@ Namespace Query
       Me.New(name, description, tableFilter, Nothing)
     End Sub
 
-    Public Sub New(name As String, description As String, sampleExpander As SampleExpander)
-      Me.New(name, description, Nothing, sampleExpander)
-    End Sub
 
-    Public Sub New(name As String, description As String)
-      Me.New(name, description, Nothing, Nothing)
-    End Sub
 
 #End Region
 
@@ -96,15 +90,6 @@ Namespace Query
       End Set
     End Property
 
-    ''' <summary>
-    ''' Unlike the expander, a missing candidate solver gets no default, so this can be False from
-    ''' construction on.
-    ''' </summary>
-    Public ReadOnly Property HasCandidateSolver As Boolean
-      Get
-        Return Not (_candidateSolver Is Nothing)
-      End Get
-    End Property
 
     Public ReadOnly Property CandidateSolver As CandidateSolver
       Get
@@ -112,11 +97,6 @@ Namespace Query
       End Get
     End Property
 
-    Public ReadOnly Property HasSampleExpander As Boolean
-      Get
-        Return Not (_sampleExpander Is Nothing)
-      End Get
-    End Property
 
     Public Property SampleExpander As SampleExpander
       Get

@@ -12,15 +12,6 @@ Partial Public NotInheritable Class PickSolver
 
 #Region "Constructors"
 
-	''' <summary>
-	''' Initializes a new instance of the <see cref="PickSolver"/> class.
-	''' </summary>
-	''' <param name="name">Name.</param>
-	''' <param name="description">Description.</param>
-	''' <param name="tableFilter">Table filter.</param>
-  Public Sub New(ByVal name As String, ByVal description As String, ByVal tableFilter As TableQueryItem)
-		Me.New(name, description, tableFilter, Nothing)
-	End Sub
 
 	''' <summary>
 	''' Initializes a new instance of the <see cref="PickSolver"/> class.
@@ -256,10 +247,6 @@ Partial Public NotInheritable Class PickSolver
 		End Get
 	End Property
 
-	''' <summary>
-	''' Whether the tooltip shall contain the value of the first object
-	''' </summary>
-  Public Property ShowSampleRowPropertiesInTooltip() As Boolean
 
   ''' <summary>
   ''' Whether a candidate solver has been set
@@ -270,10 +257,6 @@ Partial Public NotInheritable Class PickSolver
     End Get
   End Property
 
-  ''' <summary>
-  ''' CandidateSolver
-  ''' </summary>
-  Public ReadOnly Property CandidateSolver() As CandidateSolver
 
   ''' <summary>
   ''' Whether a sample expander has been set
@@ -284,10 +267,6 @@ Partial Public NotInheritable Class PickSolver
     End Get
   End Property
 
-  ''' <summary>
-  ''' SampleExpander
-  ''' </summary>
-  Public Property SampleExpander() As SampleExpander
 
 #End Region
 

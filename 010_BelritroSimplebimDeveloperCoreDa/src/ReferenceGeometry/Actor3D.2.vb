@@ -55,14 +55,6 @@ Namespace ReferenceGeometry
             createActor(parent, -1)
             setGeometryArray(vertices, triangles, faces, faceVertices, vertexCount, triangleCount, faceCount, faceVerticesCount, verticesHaveNormals, False, aabb, hashcode)
         End Sub
-        Friend Sub New(keyValue As Integer, parent As Actor3DCollection, triangles As IEnumerable(Of Triangle3D), count As Integer)
-            _transformationApplied = False
-            createActor(parent, keyValue)
-            setGeometryList(triangles, count, False)
-        End Sub
-        Friend Sub New(parent As Actor3DCollection, triangles As IEnumerable(Of Triangle3D), count As Integer)
-            Me.New(-1, parent, triangles, count)
-        End Sub
         Friend Sub New(keyValue As Integer, parent As Actor3DCollection, triangles As IEnumerable(Of Triangle3DWithNormals), triangleCount As Integer)
             _transformationApplied = False
             createActor(parent, keyValue)
@@ -126,17 +118,6 @@ Namespace ReferenceGeometry
                     Return referenceGeometry.GeometryStorageTypeResolved
                 End If
                 Return _storageType
-            End Get
-        End Property
-        ''' <summary>
-        ''' Gets the parent geometry collection.
-        ''' </summary>
-        ''' <value></value>
-        ''' <returns></returns>
-        ''' <remarks></remarks>
-        Public ReadOnly Property ParentReferenceGeometry As ReferenceGeometry3D
-            Get
-                Return DirectCast(_ParentActor.Parent, ReferenceGeometry3D)
             End Get
         End Property
 
@@ -526,24 +507,6 @@ Namespace ReferenceGeometry
             End Set
         End Property
 
-        Public ReadOnly Property VerticesHaveNormals() As Boolean
-            Get
-                checkDisposed()
-                Return GetSinglePrimaryNamedGeometry().VerticiesHaveNormals
-            End Get
-        End Property
-        ''' <summary>
-        ''' Gets the number of vertices.
-        ''' </summary>
-        ''' <value></value>
-        ''' <returns></returns>
-        ''' <remarks></remarks>
-        Public ReadOnly Property VertexCount() As Integer
-            Get
-                checkDisposed()
-                Return GetSinglePrimaryNamedGeometry().VertexCount
-            End Get
-        End Property
 
         ''' <summary>
         ''' For high performance apps. Fills geometry array to avoid memory being copied.
@@ -740,18 +703,6 @@ Namespace ReferenceGeometry
 
         End Sub
 
-        ''' <summary>
-        ''' Gets the triangle count.
-        ''' </summary>
-        ''' <value></value>
-        ''' <returns></returns>
-        ''' <remarks></remarks>
-        Public ReadOnly Property TriangleCount() As Integer
-            Get
-                checkDisposed()
-                Return GetSinglePrimaryNamedGeometry().TriangleCount
-            End Get
-        End Property
 
 
         ''' <summary>
@@ -808,49 +759,8 @@ Namespace ReferenceGeometry
             End If
         End Function
 
-        Public ReadOnly Property HasTransformation() As Boolean
-            Get
-                Return Not _trafoMatrix Is Nothing
-            End Get
-        End Property
-        Public ReadOnly Property HasFaces() As Boolean
-            Get
-                Return GetSinglePrimaryNamedGeometry().FaceIndiciesCount > 0
-            End Get
-        End Property
 
-        Public ReadOnly Property TransformationMatrix() As Double()
-            Get
-                Return _trafoMatrix
-            End Get
-        End Property
-        ''' <summary>
-        ''' Sets the transformation matrix.
-        ''' </summary>
-        ''' <param name="matrix">The 4x4 matrix as an array of 16 values.</param>
-        ''' <remarks></remarks>
-        Public Sub SetTransformationMatrix(matrix() As Double)
-            If (matrix.Length <> 16) Then
-                Throw New ArgumentException("Invalid array size: " & CStr(matrix.Length))
-            End If
-            ' The caller's array is stored by reference, not copied. Later edits to it change this
-            ' actor's transform, and TransformationMatrix returns the same array. A null matrix
-            ' fails on .Length.
-            _trafoMatrix = matrix
-        End Sub
-        ''' <summary>
-        ''' Clears the transformation matrix.
-        ''' </summary>
-        ''' <remarks></remarks>
-        Public Sub ClearTransformation()
-            _trafoMatrix = Nothing
-        End Sub
 
-        Public ReadOnly Property AABB() As AxisAlignedBoundingBox
-            Get
-                Return GetSinglePrimaryNamedGeometry().AABB
-            End Get
-        End Property
 
         Public ReadOnly Property AABBTransformed() As AxisAlignedBoundingBox
             Get
@@ -861,11 +771,6 @@ Namespace ReferenceGeometry
 
                 Return transformAABB(trafoMatrix, GetSinglePrimaryNamedGeometry().AABB)
 
-            End Get
-        End Property
-        Public ReadOnly Property AABBArray() As Double()
-            Get
-                Return GetSinglePrimaryNamedGeometry().AABBArray
             End Get
         End Property
 
@@ -1349,20 +1254,6 @@ Namespace ReferenceGeometry
         End Function
 
 #Region "IDisposable Support"
-        Public ReadOnly Property IsDisposed() As Boolean
-            Get
-                Return _disposed
-            End Get
-        End Property
-        ''' <summary>
-        ''' Throws new ObjectDisposedException raised when attempting using already disposed object.
-        ''' </summary>
-        ''' <remarks></remarks>
-        Private Sub checkDisposed()
-            ' Only members that call this throw after Dispose. The fill methods, AABB members and
-            ' key members do not call it.
-            If IsDisposed Then Throw New ObjectDisposedException(Me.GetType().FullName)
-        End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             If Not _disposed Then
                 ' The actor is removed from the parent before it is marked disposed. If Remove

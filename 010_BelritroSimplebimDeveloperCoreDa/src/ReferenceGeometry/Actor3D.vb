@@ -55,10 +55,6 @@ Namespace ReferenceGeometry
       Me.SetGeometryNodeWithNewTopNode(node)
     End Sub
 
-    Friend Sub New(ByVal keyValue As Integer, ByVal parent As Actor3DCollection, ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triangleCount As Integer)
-      Me.InitActor3D(parent, keyValue)
-      Me.CreateTopNode(triangles, triangleCount)
-    End Sub
 
 #Region "initialization"
 
@@ -182,18 +178,6 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    ''' <summary>
-    ''' <para>[en]Gets a value indicating the storage type for 3D geometries, that is resolved from ...[/en]</para>
-    ''' <para>[cs]Gets a value indicating the storage type for 3D geometries, that is resolved from ...[/cs]</para>
-    ''' </summary>
-    ''' <value><para>[en]The GeometryStorageType, depending on how the geometry is stored always resolved to a specific value, never GeometryStorageType.FromParent.[/en]</para></value>
-    ''' <remarks></remarks>
-    Public ReadOnly Property GeometryStorageTypeResolved As GeometryStorageType
-      Get
-        Return Me._parentRefGeom.GeometryStorageTypeResolved
-
-      End Get
-    End Property
 
     ''' <summary>
     '''  <para>[en]Gets the parent referencegeometry[/en]</para>
@@ -207,19 +191,6 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    ''' <summary>
-    ''' <para>[en]Gets the helper-object of this actor.[/en]</para>
-    ''' <para>[cs]Gets the helper-object of this actor.[/cs]</para>
-    ''' </summary>
-    ''' <value><para>[en]A reference to the helper-object of this actor, which depends on the actor-type.[/en]</para> </value>
-    ''' <remarks></remarks>
-    Public ReadOnly Property Helper As ActorHelper
-      Get
-        Me.CheckDisposed()
-        ' A new helper is created on every read, so two reads give different instances.
-        Return New ActorHelper(Me)
-      End Get
-    End Property
 
     Friend ReadOnly Property UniModelMember As IUniModelMember
       Get
@@ -227,28 +198,7 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    ''' <summary>
-    ''' Hash and equality rest only on InternalKey, so two actors with the same key are equal even
-    ''' when their geometry differs. Changing the key through SetKeyValue while the actor sits in a
-    ''' hashed collection leaves it filed under the old hash.
-    ''' </summary>
-    Public Overrides Function GetHashCode() As Integer
-      Return Me.InternalKey
-    End Function
 
-    Public Overrides Function Equals(obj As Object) As Boolean
-      If obj Is Nothing Then
-        Return False
-      ElseIf TypeOf obj Is Actor3D Then
-        If Me.InternalKey = (CType(obj, Actor3D)).InternalKey Then
-          Return True
-        Else
-          Return False
-        End If
-      Else
-        Return False
-      End If
-    End Function
 
 
     Private Sub CreateTopNode(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triCount As Integer)
@@ -453,11 +403,6 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    Public Overrides ReadOnly Property AABBTransformed() As AxisAlignedBoundingBox
-      Get
-        Return CType(Me._geomNode, Geometry3DNodeBase).AABBTransformed
-      End Get
-    End Property
 
     Public Overrides ReadOnly Property AABBArray() As Double()
       Get
@@ -465,21 +410,11 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    Public Overrides ReadOnly Property AABBArrayTransformed() As Double()
-      Get
-        Dim bb As AxisAlignedBoundingBox = CType(Me._geomNode, Geometry3DNodeBase).AABBTransformed
-        ' Order is XMin, YMin, ZMin, XMax, YMax, ZMax.
-        Return New Double() {bb.XMin, bb.YMin, bb.ZMin, bb.XMax, bb.YMax, bb.ZMax}
-      End Get
-    End Property
 
     Public Overrides Function GetAABBTransformed(ByVal transformationMatrix As Matrix4) As AxisAlignedBoundingBox
       Return CType(Me._geomNode, Geometry3DNodeBase).GetAABBTransformed(transformationMatrix)
     End Function
 
-    Public Function GetSurfaces(ByVal transformed As Boolean, ByVal geometryName As String) As List(Of Surface)
-      Return GetSurfaces(transformed, False, geometryName)
-    End Function
 
     ''' <summary>
     ''' Surfaces are cached together with the transformed flag they were built with. A call with the
@@ -564,17 +499,6 @@ Namespace ReferenceGeometry
       Return result
     End Function
 
-    ''' <summary>
-    ''' Clearing the cached list also empties any list an earlier GetSurfaces call handed out,
-    ''' because that call returned this same instance.
-    ''' </summary>
-    Public Sub ResetSurfaces()
-      If Not Me._surfaces Is Nothing Then
-        Me._surfaces.Clear()
-      End If
-      Me._surfaces = Nothing
-      Me._surfacesTransformed = False
-    End Sub
 
     ''' <summary>
     ''' The normal is the normalised cross product of the edges from vertex 1 to vertex 2 and from
@@ -596,46 +520,7 @@ Namespace ReferenceGeometry
       Return New VertexNormal3D(vect.mX, vect.mY, vect.mZ)
     End Function
 
-    ''' <summary>
-    '''   <para>[en]Determines if the actor is used in any row.[/en]</para>
-    '''   <para>[cs]Determines if the actor is used in any row.[/cs]</para>
-    ''' </summary>
-    ''' <value><para>[en]True if the actor is used in any row, else false.[/en]</para><para>[cs]True if the actor is used in any row, else false.[/cs]</para></value>
-    ''' <remarks></remarks>
-    Public ReadOnly Property IsReferencedByRows() As Boolean
-      Get
-        CheckDisposed()
-        ' Stops at the first referencing row; when nothing references the actor, every row of the
-        ' parent model table is checked.
-        For Each row As DataModel.Model In Me.ParentReferenceGeometry.ParentModelTable
-          If (row.IsActor3DReferenced(Me)) Then
-            Return True
-          End If
-        Next
-        Return False
-      End Get
-    End Property
 
-    ''' <summary>
-    '''   <para>[en]Determines how many rows in the current data cube reference this actor.[/en]</para>
-    '''   <para>[cs]Determines how many rows in the current data cube reference this actor.[/cs]</para>
-    ''' </summary>
-    ''' <value><para /></value>
-    ''' <remarks></remarks>
-    Public ReadOnly Property RowReferenceCount() As Integer
-      Get
-        CheckDisposed()
-        Dim iReferencecount As Integer = 0
-        ' Each referencing model row adds the number of rows it reports for this key, so the total
-        ' can exceed the number of model rows.
-        For Each row As DataModel.Model In Me.ParentReferenceGeometry.ParentModelTable
-          If row.IsActor3DReferenced(Me) Then
-            iReferencecount += row.GetRowsReferencingActor3D(Me.Key).Count
-          End If
-        Next
-        Return iReferencecount
-      End Get
-    End Property
 
     Friend Sub CollectGeometryNodes(ByVal nodes As Dictionary(Of Geometry3DNodeBase, Boolean))
       Me._geomNode.CollectGeometryNodes(nodes)
@@ -781,15 +666,6 @@ Namespace ReferenceGeometry
       End If
     End Sub
 
-    ''' <summary>
-    ''' Dispose only asks the parent collection to remove this actor; the disposed flag is set in
-    ''' ReleaseReferences, not here. Once the actor is marked disposed, further calls do nothing.
-    ''' </summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-      If Not Me._disposed Then
-        Me._parent.Remove(Me)
-      End If
-    End Sub
 
     ''' <summary>
     ''' After this, members that use _geomNode or _parentRefGeom without CheckDisposed fail with

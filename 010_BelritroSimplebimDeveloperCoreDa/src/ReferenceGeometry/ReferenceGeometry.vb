@@ -212,9 +212,6 @@ Namespace ReferenceGeometry
 
 #Region "Constructors"
 
-        Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As LengthUnit)
-            Me.New(parent, lengthUnit, -1)
-        End Sub
 
         Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As LengthUnit, ByVal keyValue As Integer)
             Me.parent = parent
@@ -243,27 +240,12 @@ Namespace ReferenceGeometry
             _Config = New ModelSettings
         End Sub
 
-        ''' <summary>
-        ''' Called first in Dispose, while Metadata and Settings are still reachable, because
-        ''' _IsDisposed is set only at the end.
-        ''' </summary>
-        Protected MustOverride Sub DisposeChild()
 
 #End Region
 
 #Region "Properties"
 
-        Public ReadOnly Property Key As ReferenceGeometryKey
-            Get
-                Return New ReferenceGeometryKey(_key)
-            End Get
-        End Property
 
-        Public ReadOnly Property LengthUnit As LengthUnit
-            Get
-                Return _lengthUnit
-            End Get
-        End Property
 
         ''' <summary>
         ''' Built from the length unit's name on each call, so it always matches LengthUnit. After
@@ -368,22 +350,7 @@ Namespace ReferenceGeometry
 
 #Region "Overrides Functions"
 
-        Public Overrides Function GetHashCode() As Integer
-            Return _key.GetHashCode
-        End Function
 
-        ''' <summary>
-        ''' Identity is the key alone. Instances of different subclasses with the same key are
-        ''' equal, and Nothing is never equal. GetHashCode uses the same key, so the two stay
-        ''' consistent.
-        ''' </summary>
-        Public Overrides Function Equals(obj As Object) As Boolean
-            If TypeOf obj Is ReferenceGeometryBase Then
-                Return _key.Equals(CType(obj, ReferenceGeometryBase)._key)
-            Else
-                Return False
-            End If
-        End Function
 
 #End Region
 
@@ -398,11 +365,6 @@ Namespace ReferenceGeometry
 
 #Region "IDisposable"
 
-        Public ReadOnly Property IsDisposed As Boolean
-            Get
-                Return _IsDisposed
-            End Get
-        End Property
 
         Friend Sub Dispose()
             ' Repeated calls do nothing. The child cleanup runs before the shared state is cleared

@@ -42,17 +42,6 @@ Namespace ReferenceGeometry
 
     Private _verticesHaveNormals As Boolean
 
-    ''' <summary>
-    ''' Gets a value indicating whether the vertices have normals encoded.
-    ''' </summary>
-    ''' <value>
-    ''' <c>true</c> if the vertices have normals encoded; otherwise, <c>false</c>.
-    ''' </value>
-    Public ReadOnly Property VerticesHaveNormals() As Boolean
-      Get
-        Return _verticesHaveNormals
-      End Get
-    End Property
 
     ''' <summary>
     ''' Summed over all linked actors on every read, not cached.
@@ -123,15 +112,6 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    ''' <summary>
-    ''' Gets the largest count of vertices in one actor.
-    ''' </summary>
-    ''' <value>The largest count of vertices in one actor.</value>
-    Public ReadOnly Property LargestVertexCount() As Integer
-      Get
-        Return Me.Storage.LargestVertexCount
-      End Get
-    End Property
 
     Private _storage As ReferenceGeometryStorage.Geometry3DStore
 
@@ -143,11 +123,6 @@ Namespace ReferenceGeometry
 
     Private _actors As Actor3DCollection
 
-    Public ReadOnly Property Actors() As Actor3DCollection
-      Get
-        Return _actors
-      End Get
-    End Property
 
     ''' <summary>
     ''' The seed matches itself when it is linked here. If no linked actor shares its geometry item
@@ -262,31 +237,6 @@ Namespace ReferenceGeometry
       Me.New(parent, lengthUnit, -1)
     End Sub
 
-    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As Units.LengthUnit, ByVal keyValue As Integer)
-
-      _parent = parent
-
-      If keyValue <> -1 Then
-        _keyValue = keyValue
-      Else
-        ' A key of -1 means "assign one": the counter is Shared, so automatic keys are drawn from
-        ' one sequence for every instance in every collection, not per collection.
-        _nextCounterValue += 1S
-        _keyValue = _nextCounterValue
-      End If
-
-      ' An explicit key above the counter moves it up so later automatic keys cannot repeat it.
-      ' For example, with the counter at 5, an explicit key of 9 sets it to 9 and the next
-      ' automatic key is 10; an explicit key of 3 leaves it at 5.
-      If keyValue > _nextCounterValue Then
-        _nextCounterValue = keyValue
-      End If
-
-      _lengthUnit = lengthUnit
-
-      _datamodelReferences = New List(Of DataModel.Model)
-
-    End Sub
 
 #End Region ' Constructors
 
@@ -350,9 +300,6 @@ Namespace ReferenceGeometry
 
     End Function
 
-    Public Function CompareTo(ByVal other As ReferenceGeometryBase) As Integer Implements IComparable(Of ReferenceGeometryBase).CompareTo
-      Return _keyValue.CompareTo(other._keyValue)
-    End Function
 
     Private _isDisposed As Boolean
 
@@ -371,25 +318,7 @@ Namespace ReferenceGeometry
 
 #Region "Cleanup (Dispose, Finalize)"
 
-    Friend Sub Dispose()
 
-      If Me.IsDisposed = False Then
-
-        ' The subclass cleanup runs first, while the parent, unit and references are still set.
-        Me.DisposeChild()
-        _datamodelReferences = Nothing
-        _lengthUnit = Nothing
-        _parent = Nothing
-
-        _isDisposed = True
-
-      End If
-
-    End Sub
-
-    Private Sub CheckDisposed()
-      If Me.IsDisposed Then Throw New ObjectDisposedException(Me.GetType.FullName)
-    End Sub
 
     Protected MustOverride Sub DisposeChild()
 

@@ -38,49 +38,9 @@ Namespace ReferenceGeometry
             End Get
         End Property
 
-        Public ReadOnly Property TriangleCount As Integer
-            Get
-                Dim result As Integer
-                For Each a As Actor3D In Me.fActors
-                    ' Actors without geometry add nothing. With no actors the count is 0.
-                    If a.HasGeometry Then
-                        result += a.TriangleCount
-                    End If
-                Next
-                Return result
-            End Get
-        End Property
 
-        Public Property GeometryStorageType As GeometryStorageType
-            Get
-                Return Me.fGeometryStorageType
-            End Get
-            Set(value As GeometryStorageType)
-                ' The storage mode is fixed once any actor exists, so it must be set before actors
-                ' are added.
-                If Me.Actors.Count > 0 Then
-                    Throw New InvalidOperationException("GeometryStorageType can only be changed when the ReferenceGeometry has no Actors contaned.")
-                End If
-                Me.fGeometryStorageType = value
-            End Set
-        End Property
 
-        Public ReadOnly Property GeometryStorageTypeResolved As GeometryStorageType
-            Get
-                ' Default defers to the cube's resolved setting. Any other value set here takes
-                ' precedence.
-                If Me.fGeometryStorageType <> GeometryStorageType.Default Then
-                    Return Me.fGeometryStorageType
-                End If
-                Return Me.Parent.Cube.ReferenceGeometryStorageTypeResolved
-            End Get
-        End Property
 
-        Public ReadOnly Property LargestTriangleCount As Integer
-            Get
-                Return Me.TesselatedGeometry.LargestTriangleCount
-            End Get
-        End Property
 
         Public ReadOnly Property LargestVertexCount As Integer
             Get
@@ -117,21 +77,6 @@ Namespace ReferenceGeometry
             End Get
         End Property
 
-        ''' <summary>
-        ''' Uses the same matching rule as ActorsWithSharedGeometry, but only counts.
-        ''' </summary>
-        Public ReadOnly Property ActorsWithSharedGeometryCount(
-                seed As Actor3D) As Integer
-            Get
-                Dim result As Integer
-                For Each a As Actor3D In Me.fActors
-                    If a.GeometryNodeKey = seed.GeometryNodeKey Then
-                        result += 1
-                    End If
-                Next
-                Return result
-            End Get
-        End Property
 
         ''' <summary>
         ''' Forwards the change to every model using this reference geometry.
@@ -202,19 +147,6 @@ Namespace ReferenceGeometry
             End If
         End Sub
 
-        Protected Overrides Sub DisposeChild()
-            ' The flag makes repeated disposal do nothing. After disposal, Actors, Nodes and
-            ' TesselatedGeometry return Nothing.
-            If Not Me.fIsDisposed Then
-                Me.fActors.Dispose()
-                Me.fActors = Nothing
-                Me.fNodes.Dispose()
-                Me.fNodes = Nothing
-                Me.fTesselatedGeometry.Dispose()
-                Me.fTesselatedGeometry = Nothing
-                Me.fIsDisposed = True
-            End If
-        End Sub
 
     End Class
 End Namespace

@@ -19,24 +19,6 @@ Namespace Serialization
 #Region "  CONSTRUCTORS  "
 
 
-        ''' <summary>
-        ''' Writes the type byte, then a zero Long placeholder that Finish overwrites with the real
-        ''' length. Needs a seekable stream.
-        ''' </summary>
-        Friend Sub New(ByVal type As Byte, ByVal cube As Cube, ByVal writer As BinaryWriter)
-
-            m_Disposed = False
-            m_Cube = cube
-            m_BinaryWriter = writer
-            m_BinaryWriter.Write(type)
-
-            Dim totalLength As Long = 0
-
-            ' Position of the length placeholder, after the type byte.
-            m_Init = CType(writer.BaseStream, IO.Stream).Position
-            m_BinaryWriter.Write(totalLength)
-
-        End Sub
 
 
 #End Region

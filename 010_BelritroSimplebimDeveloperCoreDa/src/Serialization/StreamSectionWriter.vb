@@ -60,14 +60,6 @@ Namespace Serialization
 
 #Region " Methods for writing intrinsic values "
 
-    Friend Sub WriteString(ByVal value As String)
-      If value Is Nothing Then
-        ' Nothing and empty text are written the same way.
-        Me.OutputWriter.Write(String.Empty)
-      Else
-        Me.OutputWriter.Write(value)
-      End If
-    End Sub
 
     ''' <summary>
     ''' Writes the cube's Int32 number for the text, not the text itself.
@@ -149,16 +141,7 @@ Namespace Serialization
 
 #Region " IDisposable "
 
-    ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Sub Dispose() Implements IDisposable.Dispose
-      Dispose(True)
-    End Sub
 
-    ' IDisposable
-    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-      ' Only sets the flag; the size is filled in only by EndSection.
-      Me.disposedValue = True
-    End Sub
 #End Region
 
   End Class

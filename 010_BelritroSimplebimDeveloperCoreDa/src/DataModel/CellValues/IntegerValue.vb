@@ -16,9 +16,6 @@ Partial Public NotInheritable Class IntegerValue
     End Property
 
 
-    Public Overrides Function ToString() As String
-        Return _value.ToString(System.Globalization.CultureInfo.CurrentCulture)
-    End Function
 
     Public Overrides Function ToDouble() As Double?
         ' Every Int32 fits exactly in a Double, so this never returns Nothing.
@@ -31,15 +28,7 @@ Partial Public NotInheritable Class IntegerValue
         End Get
     End Property
 
-    Public Overrides Function GetHashCode() As Integer
-        Return _value.GetHashCode
-    End Function
 
-    Public Overrides Function Equals(ByVal other As CellValueBase) As Boolean
-        ' Any other subclass returns False even when its number is equal, and so does Nothing.
-        If TryCast(other, IntegerValue) Is Nothing Then Return False
-        Return Me._value = CType(other, IntegerValue)._value
-    End Function
 
     Public Overrides ReadOnly Property DataType As ColumnType
         Get

@@ -101,56 +101,6 @@ Namespace DataModel.Helpers
             Return True
         End Function
 
-        Public Shared Function TryBooleanOperation2D(ByVal owlModel As Long, ByVal firstItem As Face, ByVal secondItems As List(Of Face), ByVal includeNormalsToFaces As Boolean, useOpenings As Boolean, ByVal operationTypeFirst As BooleanOperationType, ByVal operationTypeSecond As BooleanOperationType, ByRef faces As List(Of Face)) As Boolean
-            Dim secondOperationGeometry As Long
-            Dim firstOperationGeometry As Long
-            If Not deniedSubRoutines.Contains(972) Then
-                secondOperationGeometry = 0
-                ' secondItems must hold at least one face, since the other branch indexes items 0
-                ' and 1.
-                If secondItems.Count = 1 Then
-                    secondOperationGeometry = ActorHelper.GetGeometry(owlModel, secondItems(0), False, useOpenings, True)
-                Else
-                    Dim unionResultGeometry, unionOperandGeometry As Long
-                    Dim operationIndex As Integer = 2
-
-                    unionResultGeometry = ActorHelper.GetGeometry(owlModel, secondItems(0), False, useOpenings, True)
-                    unionOperandGeometry = ActorHelper.GetGeometry(owlModel, secondItems(1), False, useOpenings, True)
-                    ' Folds operationTypeSecond over secondItems. Items 0 and 1 form the first
-                    ' result, and each later item is then the first operand with the running
-                    ' result as the second. For four items this gives s3 op (s2 op (s0 op s1)),
-                    ' which matters for Difference.
-                    secondOperationGeometry = ProcessBooleanOperation(owlModel, unionResultGeometry, unionOperandGeometry, operationTypeSecond)
-                    While operationIndex < secondItems.Count
-                        unionOperandGeometry = ActorHelper.GetGeometry(owlModel, secondItems(operationIndex), False, useOpenings, True)
-                        secondOperationGeometry = ProcessBooleanOperation(owlModel, unionOperandGeometry, secondOperationGeometry, operationTypeSecond)
-                        operationIndex += 1
-                    End While
-                End If
-                firstOperationGeometry = ActorHelper.GetGeometry(owlModel, firstItem, False, useOpenings, True)
-            End If
-            ' The combined second items are the second operand of operationTypeFirst, with
-            ' firstItem as the first.
-            Dim resultGeometry = ProcessBooleanOperation(owlModel, firstOperationGeometry, secondOperationGeometry, operationTypeFirst)
-            Dim coordinates As Integer = 0
-            Dim indices As Integer = 0
-            Dim totalPointCount As Integer = 0
-            If TryGetFaces(resultGeometry, owlModel, includeNormalsToFaces, coordinates, indices, totalPointCount) Then
-                Dim resultFaces As List(Of Face) = Nothing
-
-                resultFaces = CreateFacesFromGeometryArrays(totalPointCount, includeNormalsToFaces, False)
-                ' An empty result counts as failure, not as a successful empty answer.
-                If resultFaces IsNot Nothing AndAlso resultFaces.Count > 0 Then
-                    faces = resultFaces
-                Else
-                    Return False
-                End If
-            Else
-                Return False
-            End If
-
-            Return True
-        End Function
 
 #Region "Machine Learning Case Specific NOT OPTIMUM"
         Private Shared Function ConvertToClipperPath(ByVal sourceFace As Object, ByVal includeAllBoundaries As Boolean) As List(Of IntPoint)
@@ -294,138 +244,8 @@ Namespace DataModel.Helpers
         End Function
         'Machine Learning Case Specific'''''''''''''''''''''''''''''''
 
-        ''' <summary>
-        ''' Machine Learning Case Specific USE IF 2D Offsetting got error
-        ''' Used for unions and holes from the given parameter arrays of solution.
-        ''' </summary>
-        Public Shared Function TryBooleanOperation2DClipper(ByVal firstItem As Face, ByVal secondItems As List(Of Face), useOpenings As Boolean, ByVal changeEndResultOrientation As Boolean, ByVal operationTypeFirst As BooleanOperationType, ByVal operationTypeSecond As BooleanOperationType, ByRef faces As List(Of Face)) As Boolean
-            Dim clipperFirst, clipperSecond As Clipper
-            Dim solutionSecondOperationPolyTree, solutionFirstOperationPolyTree As New PolyTree
-            Dim solutionSecondOperationPath As New List(Of List(Of IntPoint))
-            Dim pathsSecondClipHelper, pathsSecondClipSubject As New List(Of List(Of IntPoint))
-            Dim pathsFirstClipHelper, pathsFirstClipSubject As New List(Of List(Of IntPoint))
-            Dim proceedSecondOperation As Boolean = False
-            Dim proceedFirstOperation As Boolean = False
-            Dim clipperInitOptions As Integer = 0
-            If changeEndResultOrientation Then
-                ' Clipper init flags: 2 is ioStrictlySimple, and 3 adds ioReverseSolution, which
-                ' flips the orientation of every output polygon.
-                clipperInitOptions = 3
-            Else
-                clipperInitOptions = 2
-            End If
-
-            clipperFirst = New Clipper(clipperInitOptions)
-            clipperSecond = New Clipper(clipperInitOptions)
-
-
-            ' With several items, the first is the subject and the rest are clip paths, combined
-            ' by operationTypeSecond. That result then becomes the clip input of the first
-            ' operation.
-            If secondItems.Count > 1 Then
-                Dim isFirstCycle As Boolean = True
-                For Each secondOperationFace As Face In secondItems
-                    If isFirstCycle Then
-                        pathsSecondClipSubject.Add(ConvertToClipperPath(secondOperationFace, useOpenings))
-                        isFirstCycle = False
-                    Else
-                        pathsSecondClipHelper.Add(ConvertToClipperPath(secondOperationFace, useOpenings))
-                    End If
-                Next
-                clipperFirst.AddPaths(pathsSecondClipSubject, PolyType.ptSubject, True)
-                If pathsSecondClipHelper.Count > 0 Then
-                    clipperFirst.AddPaths(pathsSecondClipHelper, PolyType.ptClip, True)
-                End If
-
-                ' With openings, the result is kept as a PolyTree so holes survive. Without
-                ' openings, it is a flat list of paths.
-                If useOpenings Then
-                    ' pftNegative fills only regions whose winding number is below zero, so input
-                    ' paths must wind in Clipper's negative direction to count as filled.
-                    If clipperFirst.Execute(GetClipperType(operationTypeSecond), solutionSecondOperationPolyTree, PolyFillType.pftNegative, PolyFillType.pftNegative) Then
-                        If solutionSecondOperationPolyTree.Childs.Count > 0 Then
-                            proceedSecondOperation = True
-                        End If
-                    End If
-                Else
-                    If clipperFirst.Execute(GetClipperType(operationTypeSecond), solutionSecondOperationPath, PolyFillType.pftNegative, PolyFillType.pftNegative) Then
-                        If solutionSecondOperationPath.Count > 0 Then
-                            proceedSecondOperation = True
-                        End If
-                    End If
-                End If
-            Else
-                'If there is only one openingFace then the first opening clip doesn't proceed.
-                proceedSecondOperation = True
-                pathsFirstClipHelper.Add(ConvertToClipperPath(secondItems.First, useOpenings))
-            End If
-
-
-            ' The machine learning case specific clipping methods here:
-            If proceedSecondOperation Then
-
-                pathsFirstClipSubject.Add(ConvertToClipperPath(firstItem, useOpenings))
-                clipperSecond.AddPaths(pathsFirstClipSubject, PolyType.ptSubject, True)
-
-                If pathsFirstClipHelper.Count > 0 Then
-                    clipperSecond.AddPaths(pathsFirstClipHelper, PolyType.ptClip, True)
-                Else
-                    If useOpenings Then
-                        ' PolyTreeToPaths flattens outer contours and holes into one list of clip
-                        ' paths.
-                        clipperSecond.AddPaths(Clipper.PolyTreeToPaths(solutionSecondOperationPolyTree), PolyType.ptClip, True)
-                    Else
-                        For Each firstHelperPolygon As List(Of IntPoint) In solutionSecondOperationPath
-                            pathsFirstClipHelper.Add(firstHelperPolygon)
-                        Next
-                        clipperSecond.AddPaths(pathsFirstClipHelper, PolyType.ptClip, True)
-                    End If
-                End If
-
-                proceedFirstOperation = clipperSecond.Execute(GetClipperType(operationTypeFirst), solutionFirstOperationPolyTree, PolyFillType.pftNegative, PolyFillType.pftNegative)
-
-                ' Total counts every node, holes included. On False, faces is left unchanged.
-                If proceedFirstOperation AndAlso solutionFirstOperationPolyTree.Total > 0 Then
-                    faces = GetFaceMultiHoleAware(solutionFirstOperationPolyTree)
-                    Return True
-                Else
-                    Return False
-                End If
-            End If
-            ' Reached when combining several second items failed or gave no polygons.
-            Return False
-
-        End Function
 #End Region
 
-        Public Shared Function TryOffsetting2DClipper(ByVal firstItem As Face, useOpenings As Boolean, delta As Double, ByRef faces As List(Of Face)) As Boolean
-            Dim offsetter As ClipperOffset
-            Dim scale As Integer
-            Dim solutionOffset As PolyTree
-            Dim offsetSourcePolys As List(Of List(Of IntPoint))
-
-            ' Miter limit 2 and arc tolerance 0.25, in scaled integer units.
-            offsetter = New ClipperOffset(2, 0.25)
-            solutionOffset = New PolyTree()
-            offsetSourcePolys = New List(Of List(Of IntPoint))
-            scale = 10000000
-
-            ' With useOpenings, holes are merged into the one path that is offset.
-            offsetSourcePolys.Add(ConvertToClipperPath(firstItem, useOpenings))
-            offsetter.AddPaths(offsetSourcePolys, JoinType.jtSquare, EndType.etClosedPolygon)
-            ' delta uses the same 1e7 scale as the paths, so 0.05 becomes 500000 units. A positive
-            ' delta grows the shape and a negative one shrinks it.
-            offsetter.Execute(solutionOffset, delta * scale)
-            ' faces is assigned even when the result is empty, so on False the caller gets an
-            ' empty list.
-            faces = GetFaceMultiHoleAware(solutionOffset)
-            If faces.Count > 0 Then
-                Return True
-            End If
-
-            Return False
-
-        End Function
 
         ''' <summary>
         ''' This overload always builds a solid model, not a face model.
@@ -436,29 +256,6 @@ Namespace DataModel.Helpers
             Return result
         End Function
 
-        Public Function TryGetVolumeAndArea(ByVal geometryName As String, ByVal useFaces As Boolean, ByRef volume As Double, ByRef area As Double) As Boolean
-            Dim geometryInstance As Long
-            Dim kernelModel As Long
-            ' Every path out of this method closes this model, including the failure return.
-            kernelModel = GeometryKernel.OpenModel(IntPtr.Zero)
-            If useFaces Then
-                InitializeFaceModel(kernelModel, True)
-            Else
-                InitializeSolidModel(kernelModel, True)
-            End If
-            If Not TryCreateGeometry(kernelModel, mm5bJNoXO, useFaces, Nothing, geometryName, False, geometryInstance) Then
-                ' The failure path closes the model without calling CleanMemory first.
-                GeometryKernel.CloseModel(kernelModel)
-                Return False
-            End If
-            ' Volume and area are read while the model that holds the instance is still open,
-            ' before CleanMemory and CloseModel.
-            volume = GeometryKernel.GetVolume(geometryInstance, IntPtr.Zero, IntPtr.Zero)
-            area = GeometryKernel.GetArea(geometryInstance, IntPtr.Zero, IntPtr.Zero)
-            GeometryKernel.CleanMemory(kernelModel)
-            GeometryKernel.CloseModel(kernelModel)
-            Return True
-        End Function
 #End Region
     End Class
 End Namespace

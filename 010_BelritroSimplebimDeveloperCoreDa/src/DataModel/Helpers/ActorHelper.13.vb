@@ -344,10 +344,6 @@ Namespace DataModel.Helpers
 #End Region '2D Clipper booleans
 
 
-        Public Function TryGetVolumeAndArea(geometryName As String, ByRef volume As Double, ByRef area As Double) As Boolean
-            ' Shorthand with useFaces set to False.
-            Return TryGetVolumeAndArea(geometryName, False, volume, area)
-        End Function
 
         Public Function TryGetVolumeAndArea(geometryName As String, useFaces As Boolean, ByRef volume As Double, ByRef area As Double) As Boolean
             Dim success As Boolean = False

@@ -5,40 +5,6 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper
 
-    ''' <summary> Gets the faces of an actor.
-    ''' </summary>
-    ''' <param name="actor">The actor where the faces are taken from.</param>
-    ''' <param name="includeNormalsToFaces">
-    ''' <b>True</b> if the normals should be included in the faces.
-    ''' </param>
-    ''' <param name="faces">
-    ''' <b>This list will be replaced with the faces of the actor.</b>
-    ''' </param>
-    ''' <returns>
-    ''' <b>True</b> if faces were created.
-    ''' </returns>
-    Public Shared Function TryGetFaceObjectsFromActor(
-        actor As Actor3D,
-        includeNormalsToFaces As Boolean,
-        ByRef faces As List(Of Face)) As Boolean
-
-        Dim numberOfFaces As Integer
-        Dim listOfFaces As List(Of Face)
-        Dim numberOfPoints As Integer
-
-        ' Fills the shared arrays that the next call reads. A stride of 6 per point is then
-        ' assumed by passing hasNormals as True.
-        actor.FillFaceArraysWithNormals(numberOfPoints, numberOfFaces, MyFaces_TrianglePoints, MyFaces_FaceIndices)
-
-        listOfFaces = New List(Of Face)
-
-        If Not TryGetFaceObjectsFromSharedGeometryArrays(numberOfFaces, True, includeNormalsToFaces, listOfFaces) Then
-            Return False
-        End If
-
-        faces = listOfFaces
-        Return True
-    End Function
 
     Public Shared Function TryGetFaceObjectsFromSharedGeometryArrays(
         numberOfFaces As Integer,
@@ -167,105 +133,7 @@ Partial Public NotInheritable Class ActorHelper
         Return True
     End Function
 
-    Public Function TryGetFootprintPolygon(transformed As Boolean, geometryName As String, ByRef points As List(Of Vertex3D)) As Boolean
 
-        Dim surfaces As List(Of Surface)
-
-        surfaces = GetBottomMostSurfaces(transformed, geometryName, 10.0, True)
-
-        If 0 >= surfaces.Count Then
-            Return False
-        End If
-
-        points = GetOuterBoundaryOfSurface(surfaces)
-
-        Return True
-    End Function
-
-    Public Function GetOuterBoundaryOfSurface(surfaces As List(Of Surface)) As List(Of Vertex3D)
-
-        Dim points As New List(Of Vertex3D)
-        Dim edges As New List(Of Edge)
-        Dim tempVertex As Edge
-        Dim numberOfEdges As Integer
-
-        ' Each edge toggles in the list. An edge seen twice is removed, so edges shared by
-        ' neighbouring triangles cancel and the boundary edges remain.
-        For Each currentSurface As Surface In surfaces
-            For Each triangle As Triangle3DWithNormals In currentSurface.Triangles
-                tempVertex = New Edge(triangle.Vertex1, triangle.Vertex2)
-                If Not edges.Contains(tempVertex) Then
-                    edges.Add(tempVertex)
-                Else
-                    edges.Remove(tempVertex)
-                End If
-                tempVertex = New Edge(triangle.Vertex2, triangle.Vertex3)
-                If Not edges.Contains(tempVertex) Then
-                    edges.Add(tempVertex)
-                Else
-                    edges.Remove(tempVertex)
-                End If
-                tempVertex = New Edge(triangle.Vertex3, triangle.Vertex1)
-                If Not edges.Contains(tempVertex) Then
-                    edges.Add(tempVertex)
-                Else
-                    edges.Remove(tempVertex)
-                End If
-            Next
-        Next
-
-
-        ' With fewer than 3 edges an empty list is returned, and TryGetFootprintPolygon still
-        ' reports True.
-        If 3 > edges.Count Then
-            Application.ReportWarning("Der Polygonzug aus Surfaces muss mindestens 3 Punkte haben.")
-            Return points
-        End If
-
-        ' The chain starts with both ends of the first edge and then follows the edges that touch
-        ' the last vertex.
-        Dim currentVertex As Vertex3D = edges(0).Point2
-        numberOfEdges = edges.Count
-        points.Add(edges(0).Point1)
-        points.Add(edges(0).Point2)
-        edges.Remove(edges(0))
-        Dim foundMatch As Boolean = True
-        Dim workedOnEdge As Edge
-        Dim workedOnEdges As List(Of Edge)
-
-        ' Stops when the point count equals the edge count. For a square, 2 points plus 2 more
-        ' gives 4, so the closing edge is not used. It also stops when no edge touches the current
-        ' vertex, so only the loop through the first edge is followed.
-        While foundMatch AndAlso points.Count <> numberOfEdges
-
-            workedOnEdges = New List(Of Edge)
-            foundMatch = False
-            ' currentVertex moves during this pass, so several edges can be chained in one
-            ' iteration.
-            For Each currentEdge As Edge In edges
-                If currentVertex = currentEdge.Point1 Then
-                    points.Add(currentEdge.Point2)
-                    currentVertex = currentEdge.Point2
-                    workedOnEdges.Add(currentEdge)
-                    foundMatch = True
-                ElseIf currentVertex = currentEdge.Point2 Then
-                    points.Add(currentEdge.Point1)
-                    currentVertex = currentEdge.Point1
-                    workedOnEdges.Add(currentEdge)
-                    foundMatch = True
-                End If
-            Next
-
-            ' Used edges are removed after the For Each because the list cannot change while it is
-            ' being enumerated.
-            For Each workedOnEdge In workedOnEdges
-                edges.Remove(workedOnEdge)
-            Next
-        End While
-
-        Return points
-
-    End Function
 
 End Class
 End Namespace

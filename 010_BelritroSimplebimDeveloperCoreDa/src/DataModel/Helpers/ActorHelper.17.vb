@@ -157,45 +157,6 @@ Partial Public NotInheritable Class ActorHelper
         Return GetLength(Subtract(a, b))
     End Function
 
-    Private Shared Function CreatePointList(geometry As Long, coordinates As Object, flatten As Boolean, hasNormals As Boolean) As Long
-        Dim pointListClass As Long = GeometryKernel.GetClassByName(geometry, ResolveName(LookupString(12972)))
-        Dim pointClass As Long = GeometryKernel.GetClassByName(geometry, ResolveName(LookupString(12996)))
-        Dim pointsProperty As Long = GeometryKernel.GetPropertyByName(geometry, ResolveName(LookupString(13014)))
-        Dim coordinatesProperty As Long = GeometryKernel.GetPropertyByName(geometry, ResolveName(LookupString(12248)))
-        Dim stride As Integer = 0
-        ' With normals, each point spans six values and the three normal values are skipped.
-        If hasNormals Then
-            stride = 6
-        Else
-            stride = 3
-        End If
-
-        Dim pointList As Long = GeometryKernel.CreateInstance(pointListClass, String.Empty)
-        Dim offset As Integer = 0
-        Dim pointIndex As Integer = 0
-        ' There is one point per stride-sized group. For example, 12 values with normals give 2
-        ' points.
-        Dim points As Long() = New Long(CInt(RoundUp(CType(coordinates, Array).Length / stride)) - 1) {}
-        Dim point As Long
-        Dim values As Double()
-
-        Do While offset < CType(coordinates, Array).Length
-            point = GeometryKernel.CreateInstance(pointClass, String.Empty)
-            ' Flattening keeps X and Y and forces Z to 0.
-            If flatten Then
-                values = New Double() {CType(coordinates, Double())(offset), CType(coordinates, Double())(offset + 1), 0.0}
-            Else
-                values = New Double() {CType(coordinates, Double())(offset), CType(coordinates, Double())(offset + 1), CType(coordinates, Double())(offset + 2)}
-            End If
-            GeometryKernel.SetDataTypeProperty(point, coordinatesProperty, values, 3L)
-            points(pointIndex) = point
-            pointIndex += 1
-            offset += stride
-        Loop
-
-        GeometryKernel.SetObjectTypeProperty(pointList, pointsProperty, points, CLng(points.Length))
-        Return pointList
-    End Function
 
     Private Function CreateSegmentList(geometry As Long, coordinates As Double()) As Long
         Dim segmentListClass As Long = GeometryKernel.GetClassByName(geometry, ResolveName(LookupString(13048)))

@@ -143,49 +143,8 @@ Namespace DataModel.Helpers
 
         End Function
 
-        Public Shared Function MakeClockWisePolygon3D(ByVal points As Double(), ByVal clockWise As Boolean) As Double()
 
-            If ActorHelper.IsClockWisePolygon2D(points) Then
-                If Not clockWise Then Return Reverse(points, True)
 
-            Else
-                If clockWise Then Return Reverse(points, True)
-
-            End If
-
-            ' The same array is returned when the winding already matches. A new array is returned
-            ' only when the points are reversed.
-            Return points
-
-        End Function
-
-        Public Shared Function MakeClockWisePolygon2D(ByVal points() As Double, ByVal clockWise As Boolean, ByVal pointsHaveZ As Boolean, ByVal hasNormals As Boolean) As Double()
-
-            If ActorHelper.IsClockWisePolygon2D(points, pointsHaveZ, hasNormals) Then
-                If Not clockWise Then Return Reverse(points, pointsHaveZ, hasNormals)
-
-            Else
-                If clockWise Then Return Reverse(points, pointsHaveZ, hasNormals)
-
-            End If
-
-            Return points
-
-        End Function
-
-        Public Shared Function MakeClockWisePolygon2D(ByVal points() As Double, ByVal clockWise As Boolean, ByVal pointsHaveZ As Boolean) As Double()
-
-            If ActorHelper.IsClockWisePolygon2D(points, pointsHaveZ) Then
-                If Not clockWise Then Return Reverse(points, pointsHaveZ)
-
-            Else
-                If clockWise Then Return Reverse(points, pointsHaveZ)
-
-            End If
-
-            Return points
-
-        End Function
 
         Private Shared Function Reverse(ByVal p1 As Object, ByVal p2 As Boolean) As Double()
 

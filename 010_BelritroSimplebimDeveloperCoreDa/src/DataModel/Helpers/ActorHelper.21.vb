@@ -162,33 +162,6 @@ Partial Public NotInheritable Class ActorHelper
         innerBoundaries = tempInnerBoundaries
     End Sub
 
-    ''' <summary>
-    ''' Points are flattened onto XY first. At least one vertex is needed, because Min over an empty
-    ''' array throws.
-    ''' </summary>
-    Public Function GetConvexHull(ByVal surfaces As List(Of Surface)) As List(Of Vertex3D)
-        Dim vertices As New List(Of Vertex3D)
-        vertices = GetVerticesOnXY(surfaces)
-        Dim lowestVertex As Vertex3D = Nothing
-        Dim ymin As Double()
-        ReDim ymin(vertices.Count - 1)
-        For i = 0 To vertices.Count - 1
-            ymin(i) = vertices.Item(i).Y
-        Next
-        Dim lowestY As Double = ymin.Min
-        Dim lowestYPos As Integer = 0
-        ' On ties, the vertex with the lowest index becomes the anchor.
-        For lowestYPos = 0 To vertices.Count - 1
-            If vertices.Item(lowestYPos).Y = lowestY Then
-                lowestVertex = vertices.Item(lowestYPos)
-                Exit For
-            End If
-        Next
-
-        Dim convexHullList As List(Of Vertex3D) = GetConvexHullForLowestY(vertices, lowestVertex, lowestYPos)
-
-        Return CalculateGrahamAlgorithmFor2DPoints(convexHullList)
-    End Function
 
     ''' <summary>
     ''' Z is zeroed before the duplicate check, so vertices stacked vertically merge into one point.
@@ -294,9 +267,6 @@ Partial Public NotInheritable Class ActorHelper
         Return isClockWise
     End Function
 
-    Public Shared Function IsClockWisePolygon2D(points As Double(), pointsHaveZ As Boolean) As Boolean
-        Return IsClockWisePolygon2D2(points, pointsHaveZ, False)
-    End Function
 
 End Class
 End Namespace

@@ -9,54 +9,6 @@ Namespace DataModel.Helpers
 #Region "Geometry"
 
 
-        ''' <summary>
-        ''' Only X and Y are read, so a 3-D polygon is judged by its projection onto the XY plane.
-        ''' The stride skips the Z and normal values. The array must hold at least one point, and
-        ''' its length should be a multiple of the stride.
-        ''' </summary>
-        Public Shared Function IsClockWisePolygon2D(points As Double(), pointsHaveZ As Boolean, ByVal hasNormals As Boolean) As Boolean
-
-            Dim sum As Double = 0
-            Dim i, offset As Integer
-
-            If pointsHaveZ Then
-                If hasNormals Then
-                    i = 6
-                    offset = 6
-                Else
-                    i = 3
-                    offset = 3
-                End If
-            Else
-                i = 2
-                offset = 2
-            End If
-            Dim x = points(0)
-            Dim y = points(1)
-            ' Trapezoid sum over the edges. For (0,0),(0,1),(1,1),(1,0) the edges give 0, 2 and 0,
-            ' and the closing edge gives 0, so the sum is 2 and the result is clockwise with Y
-            ' pointing up.
-            While i < points.Length()
-                Dim x2 As Double = points(i)
-                Dim y2 As Double = points(i + 1)
-                i = i + offset
-                sum = sum + (x2 - x) * (y2 + y)
-                x = x2
-                y = y2
-            End While
-            ' The closing edge is added only when the ring is open, so a repeated first point adds
-            ' no extra term.
-            If points(0) <> x OrElse points(1) <> y Then
-                sum += (points(0) - x) * (points(1) + y)
-            End If
-            ' A zero sum, from a degenerate or collinear polygon or one seen edge-on in XY, counts
-            ' as not clockwise.
-            If sum > 0 Then
-                Return True
-            Else
-                Return False
-            End If
-        End Function
 
         Public Shared Function MakeClockWisePolygon3D(points As Double(), clockWise As Boolean) As Double()
 
@@ -174,20 +126,6 @@ Namespace DataModel.Helpers
             Return result
         End Function
 
-        Public Function Orientation(ByVal A As Vertex3D, ByVal B As Vertex3D, ByVal C As Vertex3D) As Integer
-            Dim res As Integer
-            ' This is the Z of the cross product AB x AC. For A(0,0), B(1,0), C(1,1) it is 1, a
-            ' left turn, which returns -1.
-            Dim dblDet As Double = (B.X - A.X) * (C.Y - A.Y) - (C.X - A.X) * (B.Y - A.Y)
-            If dblDet < 0 Then
-                res = 1
-            ElseIf dblDet > 0 Then
-                res = -1
-            Else
-                res = 0 ' Colinear
-            End If
-            Return res
-        End Function
 
         Private Function ConvexHull(ByVal points As List(Of Vertex3D)) As List(Of Vertex3D)
             Dim res As New List(Of Vertex3D)

@@ -334,46 +334,6 @@ Namespace DataModel.Helpers
             p3D2 = p3D
         End Sub
 
-        <MethodImpl(MethodImplOptions.NoInlining)>
-        Public Shared Function IsLineLinesIntersecting(ByVal L1P1 As Vector3, ByVal L1P2 As Vector3, ByVal L2P1 As Vector3, ByVal L2P2 As Vector3, ByVal checkSegments As Boolean) As Integer
-            Dim result As Integer
-
-            Dim t1 As Double
-            Dim t0 As Double
-            Dim t22 As Double
-            Dim t12 As Double
-            Dim t As Double
-
-            t1 = (L1P2.X - L1P1.X) * (L2P2.Y - L2P1.Y) - (L1P2.Y - L1P1.Y) * (L2P2.X - L2P1.X)
-            t0 = (L1P1.Y - L2P1.Y) * (L2P2.X - L2P1.X) - (L1P1.X - L2P1.X) * (L2P2.Y - L2P1.Y)
-            t22 = (L1P1.Y - L2P1.Y) * (L1P2.X - L1P1.X) - (L1P1.X - L2P1.X) * (L1P2.Y - L1P1.Y)
-
-            ' t1 is the cross product of the two directions and is tested against exact zero, with
-            ' no tolerance.
-            If t1 <> 0.0 Then
-                t12 = t0 / t1
-                t = t22 / t1
-
-                If checkSegments Then
-                    ' Endpoints count as intersections.
-                    If t12 >= 0.0 AndAlso t12 <= 1.0 AndAlso t >= 0.0 AndAlso t <= 1.0 Then
-                        result = 1
-                    Else
-                        result = 0
-                    End If
-                Else
-                    result = 1
-                End If
-            Else
-                If t0 <> 0.0 OrElse t22 <> 0.0 Then
-                    result = -1
-                Else
-                    result = -2
-                End If
-            End If
-
-            Return result
-        End Function
 
     End Class
 

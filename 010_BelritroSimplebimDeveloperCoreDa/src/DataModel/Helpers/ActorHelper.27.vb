@@ -122,12 +122,6 @@ Partial Public NotInheritable Class ActorHelper
     End Function
 
 
-    ''' <summary>
-    ''' Support point of the Minkowski difference a − b in direction dir.
-    ''' </summary>
-    Public Function support(a As List(Of ReferenceGeometry.Face), b As List(Of ReferenceGeometry.Face), dir As Vector3) As Vector3
-        Return getSupportPoint(a, dir) - getSupportPoint(b, -dir)
-    End Function
 
     Private Function getSupportPoint(aFaces As List(Of ReferenceGeometry.Face), dir As Vector3) As Vector3
         Return New Vector3

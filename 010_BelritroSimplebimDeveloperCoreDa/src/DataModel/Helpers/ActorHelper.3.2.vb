@@ -38,24 +38,6 @@ Partial Public NotInheritable Class ActorHelper
 
         Return surfaces
     End Function
-    ''' <summary>
-    ''' Finds all surfaces that are perpendicular to a given axis with regards to a given threshold angle
-    ''' </summary>
-    ''' <param name="angle">Threshold angle in degrees</param>
-    ''' <param name="equal">Angle should be checked for equality</param>
-    ''' <returns>All surfaces perpendicular to a given axis with regards to a given threshold angle</returns>
-    <MethodImpl(MethodImplOptions.NoInlining)>
-    Public Function GetZPositiveSurfaces(ByVal transformed As Boolean, ByVal geometryName As String, ByVal angle As Double, ByVal equal As Boolean) As List(Of Surface)
-        If Not m_Actor3D.HasNamedGeometry(geometryName) Then
-            Return Nothing
-        End If
-        Dim surfaces As New List(Of Surface)
-
-        Dim a As Double = System.Math.Cos(Matrix4.Deg2rad(angle))
-        surfaces = FindSurfaces(Axis.ZPositive, a, equal, transformed, geometryName)
-
-        Return surfaces
-    End Function
 
     ''' <summary>
     ''' Finds all surfaces that are perpendicular to a given axis with regards to a given threshold angle

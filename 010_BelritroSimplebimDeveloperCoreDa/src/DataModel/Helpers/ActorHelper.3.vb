@@ -21,98 +21,12 @@ Partial Public NotInheritable Class ActorHelper
         Return GetSurfacesInDirection(Axis.ZPositive, deltaCos, equal, transformed, geometryName)
     End Function
 
-    ''' <summary>
-    ''' Get the ZNegative surfaces in local coordinate system of cuboid
-    ''' </summary>
-    ''' <param name="transformed">Transformed Flag</param>
-    ''' <param name="geometryName">Geometry Name</param>
-    ''' <param name="angle">Maximum Angle between the normal and ZNegative direction</param>
-    ''' <param name="equal">Equal to Angle is true</param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Public Function GetZNegativeSurfaces(ByVal transformed As Boolean, ByVal geometryName As String, ByVal angle As Double, ByVal equal As Boolean) As List(Of Surface)
-
-        If Not mActor.HasGeometry Then Return Nothing
-        Dim _Surfaces As New List(Of Surface)
-        Dim deltaCos As Double = System.Math.Cos(Matrix4.Deg2rad(angle))
-        Return GetSurfacesInDirection(Axis.ZNegative, deltaCos, equal, transformed, geometryName)
-
-    End Function
 
 #End Region
 
     ' SURFACE
 #Region "Horizontal Surface"
-    Public Function GetHorizontalSurfaces(ByVal transformed As Boolean, ByVal geometryName As String) As List(Of Surface)
-        If Not mActor.HasGeometry Then Return Nothing
-        ' The limit is fixed at 45° and inclusive on both sides, so any normal with |Zn| >= 0.7071
-        ' makes the surface horizontal.
-        Dim deltaCos As Double = System.Math.Cos(Matrix4.Deg2rad(45))
-        Dim _Surfaces As New List(Of Surface)
-        Dim _processSurfaces As List(Of Surface) = mActor.GetSurfaces(transformed, True, geometryName)
-        ' Each surface is added at most once, because the normal loop exits on the first match.
-        ' The output keeps the order given by GetSurfaces.
-        For Each surface As Surface In _processSurfaces
-            Dim normals = surface.GetNormals()
-            Dim addSurface As Boolean = False
-            If normals.Count > 0 Then
-                For Each normal In normals.Keys
-                    ' Here the more-than-two rule applies even to single-triangle surfaces, unlike
-                    ' in GetSurfacesInDirection.
-                    If normals(normal).Count > 2 Then
-                        If IsZPositive(Axis.ZPositive, deltaCos, normal) Then
-                            addSurface = True
-                            Exit For
-                        End If
-                        If IsZPositive(Axis.ZNegative, deltaCos, normal) Then
-                            addSurface = True
-                            Exit For
-                        End If
-                        If addSurface Then Exit For
-                    End If
-                Next
-            End If
-            If addSurface Then
-                _Surfaces.Add(surface)
-            End If
-        Next
-        Return _Surfaces
-    End Function
 
-    Public Function GetVerticalSurfaces(ByVal transformed As Boolean, ByVal geometryName As String) As List(Of Surface)
-        If Not mActor.HasGeometry Then Return Nothing
-        ' The limit is the same 45° but strict, so a normal with |Zn| exactly 0.7071 counts as
-        ' horizontal and not vertical. A surface with several qualifying normals can still appear
-        ' in both lists, because each list stops at its own first match.
-        Dim deltaCos As Double = System.Math.Cos(Matrix4.Deg2rad(45))
-        Dim _Surfaces As New List(Of Surface)
-        Dim _processSurfaces As List(Of Surface) = mActor.GetSurfaces(transformed, True, geometryName)
-        For Each surface As Surface In _processSurfaces
-            Dim normals = surface.GetNormals()
-            Dim addSurface As Boolean = False
-            If normals.Count > 0 Then
-                For Each normal In normals.Keys
-                    If normals(normal).Count > 2 Then
-                        ' Together the two calls accept any normal with |Zn| < deltaCos. Zn = 0
-                        ' passes both sign checks and is caught by the first call.
-                        If IsLocalZNegative(Axis.ZPositive, deltaCos, normal) Then
-                            addSurface = True
-                            Exit For
-                        End If
-                        If IsLocalZNegative(Axis.ZNegative, deltaCos, normal) Then
-                            addSurface = True
-                            Exit For
-                        End If
-                        If addSurface Then Exit For
-                    End If
-                Next
-            End If
-            If addSurface Then
-                _Surfaces.Add(surface)
-            End If
-        Next
-        Return _Surfaces
-    End Function
 
 
     Private Function GetSurfacesInDirection(ByVal localdirection As Axis, ByVal deltaCos As Double, ByVal equal As Boolean, ByVal transformed As Boolean, ByVal geometryname As String) As List(Of Surface)

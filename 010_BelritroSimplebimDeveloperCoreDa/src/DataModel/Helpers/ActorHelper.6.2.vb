@@ -68,46 +68,6 @@ Namespace DataModel.Helpers
             Return True
         End Function
 
-        ''' <summary>
-        ''' Returns if the given object is intersecting the planeless cutting plane or not.
-        ''' </summary>
-        ''' <param name="plane">Normal of the plane.</param>
-        Public Function IsAABBIntersectingPlane(plane As Vector3, d As Double, transformationMatrix As Matrix4) As Boolean
-            Dim p As Vector3
-            Dim boundingBox As AxisAlignedBoundingBox
-
-            ' Each of the eight box corners is tested in turn. The first corner on the
-            ' non-negative side of the plane ends the search with True.
-            boundingBox = GetLocalAxisAlignedBoundingBox(transformationMatrix, Me._actor3d.Transformation)
-
-            p = New Vector3(boundingBox.XMax, boundingBox.YMax, boundingBox.ZMin)
-            If IsPointIntersectingPlane(plane, d, p) = False Then
-                p = New Vector3(boundingBox.XMax, boundingBox.YMin, boundingBox.ZMax)
-                If IsPointIntersectingPlane(plane, d, p) = False Then
-                    p = New Vector3(boundingBox.XMin, boundingBox.YMax, boundingBox.ZMin)
-                    If IsPointIntersectingPlane(plane, d, p) = False Then
-                        p = New Vector3(boundingBox.XMin, boundingBox.YMin, boundingBox.ZMin)
-                        If IsPointIntersectingPlane(plane, d, p) = False Then
-                            p = New Vector3(boundingBox.XMin, boundingBox.YMax, boundingBox.ZMax)
-                            If IsPointIntersectingPlane(plane, d, p) = False Then
-                                p = New Vector3(boundingBox.XMax, boundingBox.YMax, boundingBox.ZMax)
-                                If IsPointIntersectingPlane(plane, d, p) = False Then
-                                    p = New Vector3(boundingBox.XMax, boundingBox.YMin, boundingBox.ZMin)
-                                    If IsPointIntersectingPlane(plane, d, p) = False Then
-                                        p = New Vector3(boundingBox.XMin, boundingBox.YMin, boundingBox.ZMax)
-                                        ' False only when all eight corners lie strictly on the
-                                        ' negative side.
-                                        If IsPointIntersectingPlane(plane, d, p) = False Then Return False
-                                    End If
-                                End If
-                            End If
-                        End If
-                    End If
-                End If
-            End If
-
-            Return True
-        End Function
 
         Private Function IsPointIntersectingPlane(n As Vector3, d As Double, p As Vector3) As Boolean
             Dim denumirator As Double

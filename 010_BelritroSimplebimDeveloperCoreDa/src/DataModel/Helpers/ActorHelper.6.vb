@@ -266,44 +266,6 @@ Namespace DataModel.Helpers
 #End Region
 
         ''' <summary>
-        ''' Returns the XY diagonal of the transformed box, from its min corner to its max corner,
-        ''' with Z dropped. For X from 1 to 4 and Y from 2 to 6 the result is (3, 4, 0), of length
-        ''' 5.
-        ''' </summary>
-        Public Function GetAABBLongestXYVector(transformationMatrix As Matrix4) As Vector3
-            Dim aabb As AxisAlignedBoundingBox = GetAABBTransformed(m_actor, transformationMatrix)
-            'get longestx vector
-            Dim v1 As New Vector3(aabb.XMin, aabb.YMin, 0)
-            Dim v2 As New Vector3(aabb.XMax, aabb.YMax, 0)
-
-            Dim v As Vector3 = v2 - v1
-            Return v
-        End Function
-        ''' <summary>
-        ''' True when the angle between the normalized plane vector and the vector is at most the
-        ''' tolerance. An angle exactly equal to the tolerance still counts.
-        ''' </summary>
-        Public Function IsPlaneRightToVector(plane As Vector3, vector As Vector3, toleranceInRadians As Double) As Boolean
-            Dim planeNormal As Vector3 = Vector3.Normalize(plane)
-            Dim vectorNormal As Vector3 = Vector3.Normalize(vector)
-            If System.Math.Abs(Vector3.AngleBetween(planeNormal, vectorNormal)) > toleranceInRadians Then
-                Return False
-            End If
-            Return True
-        End Function
-        ''' <summary>
-        ''' Exact complement of IsPlaneRightToVector for the same tolerance. With a tolerance of
-        ''' 0.01 and an angle of 0.01, that method gives True and this one gives False.
-        ''' </summary>
-        Public Function IsPlaneParallelToVector(plane As Vector3, vector As Vector3, toleranceInRadians As Double) As Boolean
-            Dim planeNormal As Vector3 = Vector3.Normalize(plane)
-            Dim vectorNormal As Vector3 = Vector3.Normalize(vector)
-            If System.Math.Abs(Vector3.AngleBetween(planeNormal, vectorNormal)) > toleranceInRadians Then
-                Return True
-            End If
-            Return False
-        End Function
-        ''' <summary>
         ''' Tests only the eight corners of the transformed box, each through IsPointOnPlane. The
         ''' first corner that matches returns True, so the corner order only changes how many are
         ''' checked.

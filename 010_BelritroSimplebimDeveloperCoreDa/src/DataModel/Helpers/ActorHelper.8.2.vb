@@ -241,52 +241,6 @@ Partial Public NotInheritable Class ActorHelper
 
     End Function
 
-    ''' <summary>
-    ''' Folds the items from left to right: the result of items(0) with items(1) becomes the first
-    ''' operand for items(2), and so on. The first failing step returns False and leaves
-    ''' booleanOperationInstance unchanged.
-    ''' </summary>
-    Public Shared Function TryBooleanOperation3D(owlModel As Int64, items As Int64(), operationType As BooleanOperationType, calculateVolume As Boolean, calculateArea As Boolean, ByRef volume As Double, ByRef area As Double, ByRef booleanOperationInstance As Int64) As Boolean
-
-        If owlModel = Nothing Then Return False
-
-        Dim count As Integer
-        Dim item As Int64 = Nothing
-        Dim secondItem As Int64 = Nothing
-        Dim firstItem As Int64 = Nothing
-
-        ' A single item skips the loop, so that item itself is returned without any operation
-        ' being run.
-        If items.Length = 0 Then Return False
-        firstItem = items(0)
-
-        secondItem = Nothing
-        count = 1
-
-        While count < items.Length
-
-            'Get the second item
-            secondItem = items(count)
-            item = Nothing
-
-            If ExecuteBooleanOperation3D(owlModel, firstItem, secondItem,
-                                         operationType,
-                                         calculateVolume, calculateArea, volume, area, item) Then
-            Else
-                Return False
-            End If
-            firstItem = item
-
-            count += 1
-        End While
-
-        ' Guards against a step that reported success but returned no instance.
-        If firstItem = Nothing Then Return False
-
-        booleanOperationInstance = firstItem
-        Return True
-
-    End Function
 
     Public Shared Function TryFindOverlap(owlModel As Int64, firstItem As Int64, secondItem As Int64, loadNormals As Boolean, useFaces As Boolean, geometryName As String, getGeometry As Boolean, ByRef IsLarger As Boolean, ByRef numberOfIndices As Integer,
                                           ByRef numberOfVertices As Integer, ByRef numberOfFaces As Integer, ByRef instanceVertices As Double(), ByRef instanceIndices As Integer(), ByRef faceIndices As Integer()) As Boolean

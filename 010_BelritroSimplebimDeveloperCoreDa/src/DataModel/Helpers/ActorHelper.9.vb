@@ -100,58 +100,6 @@ Partial Public NotInheritable Class ActorHelper
         instances.Add(boolean3d)
     End Sub
 
-    ''' <summary>
-    ''' Performs a 3D boolean operation between 2 objects.
-    '''
-    ''' The boolean operations are performance depending on the current implementation and geometry. If 
-    ''' operations fail for objects this might be caused by either by a timeout, unsupported geometry
-    ''' or due to a failure in a geometry library.
-    ''' </summary>
-    ''' <param name="owlModel"></param>
-    ''' <param name="firstItem">First object instance.</param>
-    ''' <param name="secondItem">Second object instance.</param>
-    ''' <param name="operationType">Type of 3D boolean (Union, Intersection, Difference).</param>
-    ''' <param name="getGeometry">Extract boolean result object geometry.</param>
-    ''' <param name="calculateVolume">Calculate Boolean result object volume.</param>
-    ''' <param name="calculateArea">Calculate Boolean result object surface area.</param>
-    ''' <param name="volume">Boolean result object volume.</param>
-    ''' <param name="area">Boolean result object surface area.</param>
-    ''' <param name="numberOfIndices">number of indices in the mesh of the extracted geometry</param>
-    ''' <param name="numberOfVertices">number of vertices in the mesh of the extracted geometry</param>
-    ''' <param name="numberOfFaces">number of faces in the mesh of the extracted geometry</param>
-    ''' <param name="instanceVertices">mesh vertices for the extracted geometry</param>
-    ''' <param name="instanceIndices">mesh indices for the extracted geometry</param>
-    ''' <param name="instanceFaces">mesh faces for the extracted geometry</param>
-    ''' <returns>true if operation is successfull, otherwise false</returns>
-    <MethodImpl(MethodImplOptions.NoInlining)>
-    Public Shared Function TryBooleanOperation3D(ByVal owlModel As Long,
-                                                 ByVal firstItem As Long,
-                                                 ByVal secondItem As Long,
-                                                 ByVal operationType As BooleanOperationType,
-                                                 ByVal getGeometry As Boolean,
-                                                 ByVal calculateVolume As Boolean,
-                                                 ByVal calculateArea As Boolean,
-                                                 ByRef volume As Double,
-                                                 ByRef area As Double,
-                                                 ByRef numberOfIndices As Integer,
-                                                 ByRef numberOfVertices As Integer,
-                                                 ByRef numberOfFaces As Integer,
-                                                 ByRef instanceVertices As Double(),
-                                                 ByRef instanceIndices As Integer(),
-                                                 ByRef instanceFaces As Integer()
-                                                 ) As Boolean
-        ' Any zero id is rejected before the kernel is called, and all ByRef outputs then keep the
-        ' caller's values.
-        If owlModel = 0 OrElse firstItem = 0 OrElse secondItem = 0 Then
-            Return False
-        End If
-
-        If ExecuteBooleanOperation3D(owlModel, firstItem, secondItem, operationType, getGeometry, calculateVolume, calculateArea, volume, area, numberOfIndices, numberOfVertices, numberOfFaces, instanceVertices, instanceIndices, instanceFaces) Then
-            Return True
-        Else
-            Return False
-        End If
-    End Function
 
     ''' <summary>
     ''' Performs a 3D boolean operation between 2 objects.

@@ -5,13 +5,6 @@ Namespace DataModel.Helpers
 ''' Klasse zur Behandlung von geometrischen Problemstellungen für einen ReferenceGeometry.Actor3D
 ''' </summary>
 Partial Public NotInheritable Class ActorHelper
-    '''<summary>
-    ''' Konstruktor zum ActorHelper
-    ''' </summary>
-    Friend Sub New(ByVal parentActor As Actor3D)
-        ' Binds the helper to one actor. Every result comes from this actor's faces.
-        Me.mParentActor = parentActor
-    End Sub
 
     ''' <summary>
     ''' This constructor leaves mParentActor as Nothing, so every area method on such a helper

@@ -22,15 +22,15 @@ Partial Public NotInheritable Class Model
 	''' </summary>
 	Private _args As ModelChangeEventArgs
 
-	Friend Event InternalTableClassificationRemoved As InternalTableClassificationRemovedEventHandler
-	Friend Event InternalColumnAdded As InternalColumnAddedEventHandler
-	Friend Event InternalColumnRemoved As InternalColumnRemovedEventHandler
-	Friend Event InternalColumnIdentityAdded As InternalColumnIdentityAddedEventHandler
-	Friend Event InternalColumnIdentityRemoved As InternalColumnIdentityRemovedEventHandler
-	Friend Event InternalColumnClassificationAdded As InternalColumnClassificationAddedEventHandler
-	Friend Event InternalColumnClassificationRemoved As InternalColumnClassificationRemovedEventHandler
-	Friend Event InternalColumnConverted As InternalColumnConvertedEventHandler
-	Friend Event InternalRowAdded As InternalRowAddedEventHandler
+	Friend Event InternalTableClassificationRemoved As TableClassificationRemovedInternalEventHandler
+	Friend Event InternalColumnAdded As ColumnAddedInternalEventHandler
+	Friend Event InternalColumnRemoved As ColumnRemovedInternalEventHandler
+	Friend Event InternalColumnIdentityAdded As ColumnIdentityAddedInternalEventHandler
+	Friend Event InternalColumnIdentityRemoved As ColumnIdentityRemovedInternalEventHandler
+	Friend Event InternalColumnClassificationAdded As ColumnClassificationAddedInternalEventHandler
+	Friend Event InternalColumnClassificationRemoved As ColumnClassificationRemovedInternalEventHandler
+	Friend Event InternalColumnConverted As ColumnConvertedInternalEventHandler
+	Friend Event InternalRowAdded As RowAddedInternalEventHandler
 
 #Region " Add/remove handling for the TableClassficationRemoved-event "
 

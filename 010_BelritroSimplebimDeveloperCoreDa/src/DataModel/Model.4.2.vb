@@ -30,37 +30,37 @@ Namespace DataModel
         ''' <summary>
         ''' Internal Table Classification Removed event
         ''' </summary>
-        Friend Event _TableClassificationRemoved As _TableClassificationRemovedEventHandler
+        Friend Event _TableClassificationRemoved As TableClassificationRemovedInternalEventHandler
 
         ''' <summary>
         ''' Internal Column Added event
         ''' </summary>
-        Friend Event _ColumnAdded As _ColumnAddedEventHandler
+        Friend Event _ColumnAdded As ColumnAddedInternalEventHandler
 
         ''' <summary>
         ''' Internal Column Removed event
         ''' </summary>
-        Friend Event _ColumnRemoved As _ColumnRemovedEventHandler
+        Friend Event _ColumnRemoved As ColumnRemovedInternalEventHandler
 
         ''' <summary>
         ''' Internal Column Identity Added event
         ''' </summary>
-        Friend Event _ColumnIdentityAdded As _ColumnIdentityAddedEventHandler
+        Friend Event _ColumnIdentityAdded As ColumnIdentityAddedInternalEventHandler
 
         ''' <summary>
         ''' Internal Column Identity Removed event
         ''' </summary>
-        Friend Event _ColumnIdentityRemoved As _ColumnIdentityRemovedEventHandler
+        Friend Event _ColumnIdentityRemoved As ColumnIdentityRemovedInternalEventHandler
 
         ''' <summary>
         ''' Internal Column Classification Added event
         ''' </summary>
-        Friend Event _ColumnClassificationAdded As _ColumnClassificationAddedEventHandler
+        Friend Event _ColumnClassificationAdded As ColumnClassificationAddedInternalEventHandler
 
         ''' <summary>
         ''' Internal Column Classification Removed event
         ''' </summary>
-        Friend Event _ColumnClassificationRemoved As _ColumnClassificationRemovedEventHandler
+        Friend Event _ColumnClassificationRemoved As ColumnClassificationRemovedInternalEventHandler
 
 #Region "Named Components"
 

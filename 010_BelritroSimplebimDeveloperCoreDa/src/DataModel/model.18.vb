@@ -283,11 +283,11 @@ Partial Public NotInheritable Class Model
 
 #Region "update / change events"
 
-  Friend Event InternalTableAdded As InternalTableAddedEventHandler
-  Friend Event InternalTableRemoved As InternalTableRemovedEventHandler
-  Friend Event InternalRowRemoved As InternalRowRemovedEventHandler
-  Friend Event InternalRowGroupAdded As InternalRowGroupAddedEventHandler
-  Friend Event InternalRowGroupRemoved As InternalRowGroupRemovedEventHandler
+  Friend Event InternalTableAdded As TableAddedInternalEventHandler
+  Friend Event InternalTableRemoved As TableRemovedInternalEventHandler
+  Friend Event InternalRowRemoved As RowRemovedInternalEventHandler
+  Friend Event InternalRowGroupAdded As RowGroupAddedEventHandler
+  Friend Event InternalRowGroupRemoved As RowGroupRemovedEventHandler
 
 #End Region
 

@@ -51,49 +51,5 @@ End Class 'Model
 ''' <summary>
 ''' Contains the arguments for a model event.
 ''' </summary>
-Public Class ModelEventArgs
-    Inherits EventArgs
-
-#Region " Constructor "
-
-    ''' <summary>
-    ''' Creates a new instance of the ModelEventArgs class.
-    ''' </summary>
-    ''' <param name="modelKey">The key of the Model to which the event refers.</param>
-    Friend Sub New(modelKey As ModelKey)
-        ' The constructor is Friend, so only this library creates these arguments. The key is
-        ' stored as given, with no validation.
-        Me._modelKey = modelKey
-    End Sub
-
-#End Region 'Constructor
-
-#Region " Properties "
-
-    ''' <summary>
-    ''' Gets the key of the Model to which the event refers.
-    ''' </summary>
-    ''' <value>A ModelKey object.</value>
-    Public ReadOnly Property ModelKey() As ModelKey
-        Get
-            ' Returns the same key that was passed to the constructor.
-            Return Me._modelKey
-        End Get
-    End Property 'ModelKey
-
-#End Region 'Properties
-
-#Region " Data "
-
-    ''' <summary>
-    ''' Assigned only in the constructor and never reassigned in this class, so the key stays fixed
-    ''' for the life of the arguments object. The field is not declared ReadOnly, so that rule holds
-    ''' only by convention.
-    ''' </summary>
-    Dim _modelKey As ModelKey
-
-#End Region 'Data
-
-End Class 'ModelEventArgs
 
 End Namespace 'DataModel

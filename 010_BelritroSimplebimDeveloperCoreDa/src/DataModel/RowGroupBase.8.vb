@@ -17,10 +17,8 @@ Namespace DataModel
         Private _parentGroup As RowGroupBase
         Private _allChildGroups As HashSet(Of RowGroupBase)
 
-        Private _ungrouped As UngroupedRowGroup
 
         Private _rowsLocal As RowCollection
-        Private _rows As RowReadOnlyCollection
 
         Private _collectRowsFromChildGroups As Boolean
 
@@ -32,7 +30,6 @@ Namespace DataModel
 
         Private WithEvents _model As Model
 
-        Private _collection As ModelRowGroupCollection
 
         Private _raiseEvents As Boolean
 
@@ -47,14 +44,7 @@ Namespace DataModel
 
 #Region " Events "
 
-        Public Event RowGroupNameChanged As RowGroupNameChangedEventHandler
-        Public Event RowGroupClassificationChanged As RowGroupClassificationChangedEventHandler
-        Public Event RowGroupParentChanged As RowGroupParentChangedEventHandler
 
-        Public Event RowGroupRowsAdded As RowGroupRowsAddedEventHandler
-        Public Event RowGroupRowsSet As RowGroupRowsSetEventHandler
-        Public Event RowGroupRowsRemoved As RowGroupRowsRemovedEventHandler
-        Public Event RowGroupRowsCleared As RowGroupRowsClearedEventHandler
 
 #End Region
 
@@ -1688,14 +1678,6 @@ Namespace DataModel
 
 #Region " Delegates "
 
-        Public Delegate Sub DisposedEventHandler(ByVal sender As Model, ByVal e As EventArgs)
-        Public Delegate Sub RowGroupClassificationChangedEventHandler(ByVal sender As RowGroupBase, ByVal e As RowGroupClassificationChangedEventArgs)
-        Public Delegate Sub RowGroupNameChangedEventHandler(ByVal sender As RowGroupBase, ByVal e As RowGroupNameChangedEventArgs)
-        Public Delegate Sub RowGroupParentChangedEventHandler(ByVal sender As RowGroupBase, ByVal e As EventArgs)
-        Public Delegate Sub RowGroupRowsAddedEventHandler(ByVal sender As RowGroupBase, ByVal e As RowGroupRowsChangedEventArgsBase)
-        Public Delegate Sub RowGroupRowsClearedEventHandler(ByVal sender As RowGroupBase, ByVal e As RowGroupRowsClearedEventArgs)
-        Public Delegate Sub RowGroupRowsRemovedEventHandler(ByVal sender As RowGroupBase, ByVal e As RowGroupRowsChangedEventArgsBase)
-        Public Delegate Sub RowGroupRowsSetEventHandler(ByVal sender As RowGroupBase, ByVal e As RowGroupRowsSetEventArgs)
 
 #End Region
 

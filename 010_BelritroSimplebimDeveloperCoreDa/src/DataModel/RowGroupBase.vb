@@ -8,21 +8,11 @@ Partial Public MustInherit Class RowGroupBase
 	Implements IDisposable
 
 	Private _keyValue As Integer
-	Private _guid As System.Guid
-	Private _name As String
-	Private _parentGroup As RowGroupBase
 	Private _childGroups As HashSet(Of RowGroupBase)
 	Private _ungroupedRowGroup As UngroupedRowGroup
 	Private _localRows As RowCollection
 	Private _localRowsReadOnly As RowReadOnlyCollection
-	Private _collectRowsFromChildGroups As Boolean
-	Private _classification As ClassificationBase
-	Private _metadata As MetadataCollection
-	Private _identities As IdentityCollection
-	Private _groupProperties As RowGroupPropertyCollection
-	Protected WithEvents _model As Model
 	Private _parentCollection As ModelRowGroupCollection
-	Private _raiseEvents As Boolean
 	Private Shared _nextKey As Integer
 	Private _hasChildGroupsCache As Boolean?
 	Private _isDisposed As Boolean
@@ -41,7 +31,6 @@ Partial Public MustInherit Class RowGroupBase
 
 	Public Event RowsCleared As RowGroupRowsClearedEventHandler
 
-	Public Event Disposed As DisposedEventHandler
 
 	Protected MustOverride Sub AppendChildToStream(section As StreamSectionWriter)
 	Protected MustOverride Sub HandlePrepareReplace(other As RowGroupBase)

@@ -611,7 +611,6 @@ Namespace Identification
 
         ' Private Variables -------------------------------------------------
 
-        Private _Source As IdentificationSource
 
         Private _Definition As String
 

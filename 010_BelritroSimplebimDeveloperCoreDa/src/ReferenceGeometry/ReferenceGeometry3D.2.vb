@@ -249,7 +249,6 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    Private _lengthUnit As Units.LengthUnit
 
     Public ReadOnly Property LengthUnit As Units.LengthUnit
       Get
@@ -301,7 +300,6 @@ Namespace ReferenceGeometry
     End Function
 
 
-    Private _isDisposed As Boolean
 
     Public ReadOnly Property IsDisposed() As Boolean
       Get

@@ -6,7 +6,6 @@ Namespace Serialization
 
 #Region " Private declarations "
 
-    Private m_Cube As Belritro.Simplebim.Developer.Core.DataCube.Cube
 
     Private headerLocation As Int64
     Private m_Writer As System.IO.BinaryWriter

@@ -8,7 +8,6 @@ Partial Public NotInheritable Class IntegerValue
 
 #Region " Instance Members "
 
-    Private _value As Integer
     Public Shadows ReadOnly Property Value As Integer
         Get
             Return _value

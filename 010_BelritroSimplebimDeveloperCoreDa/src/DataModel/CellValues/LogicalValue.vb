@@ -13,7 +13,6 @@ Namespace DataModel.CellValues
 
 #Region "Private Fields"
 
-		Private _value As LogicalType
 
 #End Region
 

@@ -33,32 +33,6 @@ Namespace DataModel.Helpers
             End Sub
         End Class
 
-        Enum Axis
-            XPositive
-            XNegative
-            YPositive
-            YNegative
-            ZPositive
-            ZNegative
-        End Enum
-
-        Public Enum BooleanOperationType
-            Union
-            Difference
-            InverseDifference
-            Intersection
-        End Enum
-
-        Public Enum ClippingPlanesCheckType
-            ''' <summary>
-            ''' As the first member, none has value 0 and is what an unset field of this type holds.
-            ''' </summary>
-            none
-            shortestXY
-            longestXY
-            XY
-            Z
-        End Enum
 
     End Class
 

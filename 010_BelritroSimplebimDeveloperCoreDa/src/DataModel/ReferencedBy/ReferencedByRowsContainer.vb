@@ -60,7 +60,7 @@ Namespace DataModel.ReferencedBy
       mRows.TrimExcess()
     End Sub
 
-    Friend Overrides Function GetEnumeratorInternal() As Collections.Generic.IEnumerator(Of Integer)
+    Friend Overrides Function GetEnumeratorInternal() As Global.System.Collections.Generic.IEnumerator(Of Integer)
       Return mRows.GetEnumerator()
     End Function
 

@@ -61,7 +61,7 @@ Namespace DataModel.ReferencedBy
     ''' <summary>
     ''' The set must stay unchanged while this enumerator is in use, or MoveNext throws.
     ''' </summary>
-    Friend Overrides Function GetEnumeratorInternal() As Collections.Generic.IEnumerator(Of Integer)
+    Friend Overrides Function GetEnumeratorInternal() As Global.System.Collections.Generic.IEnumerator(Of Integer)
       Return mRows.GetEnumerator()
     End Function
 

@@ -59,7 +59,7 @@ Namespace DataModel.ReferencedBy
       End Get
     End Property
 
-    Friend Overrides Function GetEnumeratorInternal() As Collections.Generic.IEnumerator(Of Integer)
+    Friend Overrides Function GetEnumeratorInternal() As Global.System.Collections.Generic.IEnumerator(Of Integer)
       ' Each call gets a fresh enumerator that yields the single row once.
       Return New ReferencedBy.ReferencedByRowsSingleEnumerator(ReferencedBy_Row)
     End Function

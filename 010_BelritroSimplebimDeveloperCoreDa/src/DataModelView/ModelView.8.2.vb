@@ -177,32 +177,6 @@ Namespace DataModelView
 #Region "filter: filtered model"
 
         ''' <summary>
-        ''' Get the collection of filtered tables.
-        ''' </summary>      
-        ''' <remarks>
-        ''' This is a thread safe property.
-        ''' The returned collection is a readonly snapshot and cannot be modified.
-        ''' </remarks>
-        Public ReadOnly Property FilteredInTables As ModelViewFilteredInTableCollection
-            Get
-                EnsureSnapshots()
-                Return _filteredInTables
-            End Get
-        End Property
-        ''' <summary>
-        ''' Get the collection of in scope tables.
-        ''' </summary>      
-        ''' <remarks>
-        ''' This is a thread safe property.
-        ''' The returned collection is a readonly snapshot and cannot be modified.
-        ''' </remarks>
-        Public ReadOnly Property InScopeTables As ModelViewInscopeTableCollection
-            Get
-                EnsureSnapshots()
-                Return _inScopeTables
-            End Get
-        End Property
-        ''' <summary>
         ''' Get the collection of model tables in scope in the model view.
         ''' </summary>      
         ''' <remarks>
@@ -249,19 +223,6 @@ Namespace DataModelView
 
 #Region "filter: table classifications"
 
-        ''' <summary>
-        ''' Get the collection of table classifications.
-        ''' </summary>      
-        ''' <remarks>
-        ''' This is a thread safe property.
-        ''' The returned collection is a readonly snapshot and cannot be modified.
-        ''' </remarks>
-        Public ReadOnly Property TableClassifications As TableViewClassificationCollection
-            Get
-                EnsureSnapshots()
-                Return _tableClassifications
-            End Get
-        End Property
 
         ''' <summary>
         ''' Adds the given row view classification to the given rows.
@@ -407,11 +368,6 @@ Namespace DataModelView
 
 #End Region
 
-        ''' <summary>
-        ''' Called before the tables are created.
-        ''' </summary>
-        Protected Overridable Sub BeforeCreateTables()
-        End Sub
 
     End Class
 

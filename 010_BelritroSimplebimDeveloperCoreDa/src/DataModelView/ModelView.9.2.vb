@@ -23,24 +23,9 @@ Partial Public MustInherit Class ModelView
 #End Region
 
 #Region "Protected methods"
-    ''' <summary>
-    ''' Create full filter on a table
-    ''' </summary>
-    ''' <param name="modelTable"></param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Protected Overridable Function GetNewTable(modelTable As Table) As TableView
-        Return New TableView(Me, modelTable)
-    End Function
 
 
-    Protected Overridable Sub AfterCreateTables(inScopeTables As ModelViewInscopeTableCollection)
 
-    End Sub
-
-    Protected Overridable Function TableFilter(item As TableView) As Boolean
-        Return True
-    End Function
 
 
 #End Region
@@ -125,71 +110,6 @@ Partial Public MustInherit Class ModelView
 
     End Function
 
-    ''' <summary>
-    ''' Solve sample expander from a given sample
-    ''' </summary>
-    ''' <param name="sample"></param>
-    ''' <param name="expander"></param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Public Function RunQuery(sample As RowView, expander As SampleExpander) As RowViewCollection
-        EnsureValid()
-        Dim sourceModel As DataModel.Model = Model
-        ' None and SampleTablesAllRows return here without building a query or reading the keys;
-        ' any value other than the four listed throws.
-        Select Case expander.SampleExpansionType
-            Case SampleExpansionType.None
-                Return New RowViewCollection(sample)
-            Case SampleExpansionType.SampleTablesAllRows
-                Return New RowViewCollection(CType(sample.Table.Rows, IEnumerable(Of RowView)))
-            Case SampleExpansionType.AnyTablesFilteredRows
-                ' ok prcoessed in the caled Sub
-            Case SampleExpansionType.SampleTablesFilteredRows
-                ' ok prcoessed in the caled Sub 
-            Case Else
-                Throw New ArgumentException(NameOf(expander), expander.SampleExpansionType.ToString)
-        End Select
-
-        Dim query As New ModelRowQuery(sourceModel)
-        Dim table As TableView = CType(sample.Table, TableView)
-        ' Only this expansion type limits the query to the sample's table; AnyTablesFilteredRows
-        ' adds no table item.
-        If expander.SampleExpansionType = SampleExpansionType.SampleTablesFilteredRows Then
-            Dim tableItem As New TableInstanceQueryItem(table.Table)
-            query.Add(tableItem)
-        End If
-
-        ' An empty expander leaves this True, so the result is an empty collection rather than
-        ' every row of the model.
-        Dim notReadyForRunQuery As Boolean = (expander.Count = 0)
-        For Each key As IdentityBase In CType(expander, IEnumerable(Of IdentityBase))
-            Dim column As ColumnView
-            Dim value As Cell
-            Dim v As String = String.Empty
-
-            notReadyForRunQuery = False
-            ' Every key must name a string column of the sample's table; the first key that is
-            ' missing or not a string ends the loop and the whole result is empty, never a partial
-            ' query.
-            If table.Columns.TryGetByKey(key, column) AndAlso column.ColumnType = DataModel.Columns.ColumnType.String Then
-                value = sample.Cells(column)
-                v = CType(value.StringValue, String)
-                ' Each key adds one equality item on the sample's own value to the same query;
-                ' with keys A and B the query holds two items.
-                Dim strq As New StringValueQueryItem(key, StringOperator.Equal, True, v)
-                query.Add(strq)
-            Else
-                notReadyForRunQuery = True
-                Exit For
-            End If
-
-        Next
-
-        If notReadyForRunQuery = True Then
-            Return New RowViewCollection
-        End If
-        Return RunQuery(query)
-    End Function
 
     ''' <summary>
     ''' Returns query result

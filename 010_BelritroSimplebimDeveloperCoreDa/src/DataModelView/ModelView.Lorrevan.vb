@@ -1,12 +1,12 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.CellValues
-Imports Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Columns
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Identification
-Imports Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry
-Imports Belritro.Lorrevan.Developer.Core.DataCube.Query
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 
-Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
+Namespace DataModelView
 
     Partial Public MustInherit Class ModelView
         Implements IWithAppearance3D,
@@ -16,7 +16,6 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
 
         Private UaBQirSmqm As ModelViewInscopeTableCollection
         Private hXsQEqQedb As ModelViewFilteredInTableCollection
-        Private Cy9QPp46CN As TableViewClassificationCollection
         Private pILQevhiXH As Dictionary(Of Integer, Integer)
         Private YoNQcvDVcg As Dictionary(Of Integer, Integer)
         Private UdHQ3UsWJ4 As Boolean
@@ -56,12 +55,6 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
             End Get
         End Property
 
-        Public ReadOnly Property ModelTables As ModelTableCollection
-            Get
-                Me.CheckDisposed()
-                Return Me.Model.Tables
-            End Get
-        End Property
 
         Private ReadOnly Property TablesByKey As Dictionary(Of TableKey, TableView)
             Get
@@ -138,13 +131,6 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
             End If
         End Sub
 
-        Default Public ReadOnly Property HasClassifiedColumns(ByVal key As ClassificationKey) As Boolean
-            Get
-                Me.CheckDisposed()
-                ' This is true only while at least one column with this classification is counted.
-                Return Me.YoNQcvDVcg.ContainsKey(key.Value)
-            End Get
-        End Property
 
         Friend Sub IncrementClassifiedRowView(ByVal classificationId As Integer)
             ' This mirrors the column counts but tracks row views per classification id.
@@ -166,12 +152,6 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
             End If
         End Sub
 
-        Public ReadOnly Property HasClassifiedRows(ByVal key As ClassificationKey) As Boolean
-            Get
-                Me.CheckDisposed()
-                Return Me.pILQevhiXH.ContainsKey(key.Value)
-            End Get
-        End Property
 
         ''' <summary>
         ''' A reaction for the model view before the tables are created or updated (<see cref="UpdateTables"/>).
@@ -188,7 +168,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
 
         End Sub
 
-        Protected Overridable Function GetNewTable(ByVal modelTable As Belritro.Lorrevan.Developer.Core.DataCube.DataModel.Table) As TableView
+        Protected Overridable Function GetNewTable(ByVal modelTable As DataModel.Table) As TableView
             Return New TableView(Me, modelTable)
         End Function
 
@@ -204,54 +184,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.DataModelView
             Return ModelView.IsTableAllowed(Me, item)
         End Function
 
-        Public Function QueryIsValid(ByVal expander As SampleExpander) As Boolean
-            Dim identity As IdentityBase
-            Dim modelColumns As ColumnCollection
-            Dim c As ColumnBase
-            Dim column As ColumnView
 
-            Me.CheckDisposed()
-
-            ' A missing or empty expander is treated as valid because it adds no column
-            ' constraints.
-            If expander Is Nothing Then Return True
-            If expander.Count.Equals(0) Then Return True
-
-            For Each identity In expander
-                modelColumns = Me.Model.Columns(identity)
-                For Each c In modelColumns
-                    ' One filtered-in column for any identity is enough, so the first match
-                    ' returns.
-                    If Me.TryGetFilteredInColumn(c.Key, column) Then
-                        Return True
-                    End If
-                Next
-            Next
-
-            Return False
-        End Function
-
-        Public Function QueryIsValid(ByVal sample As RowView, ByVal expander As SampleExpander) As Boolean
-            Dim identity As IdentityBase
-
-            Me.CheckDisposed()
-
-            ' The checks run cheapest first. A sample fails if it is missing, its table is
-            ' filtered out, or it cannot be queried from.
-            If sample Is Nothing Then Return False
-            If Not Me.TableFilteringAllows(sample.Table) Then Return False
-
-            If Not sample.CanQueryFrom Then Return False
-
-            If expander Is Nothing Then Return True
-            For Each identity In expander
-                ' Every identity must resolve to a row table of the sample. One miss makes the
-                ' query invalid.
-                If sample.RowTable(identity) Is Nothing Then Return False
-            Next
-
-            Return True
-        End Function
 
         Public Function RunQuery(ByVal sample As RowView, ByVal expander As SampleExpander) As RowViewCollection
             Dim result As RowViewCollection

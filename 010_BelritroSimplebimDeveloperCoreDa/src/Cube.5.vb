@@ -362,9 +362,8 @@ Partial Public NotInheritable Class Cube
         ' Nothing and empty strings are never temp files.
         If file = Nothing Then Return False
         ' String.Equals is ordinal and case-sensitive, so paths that differ only in letter case or
-        ' separators compare as different. Path.GetDirectoryName on the folder path drops its last
-        ' segment unless the path ends with a separator.
-        Return String.Equals(Path.GetDirectoryName(file), Path.GetDirectoryName(GetTempFolder(False)))
+        ' separators compare as different. The file's folder is compared with the temp folder itself.
+        Return String.Equals(Path.GetDirectoryName(file), GetTempFolder(False).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
     End Function
 
     ''' <summary>

@@ -26,7 +26,7 @@ Namespace DataModel
 
         Private Kimm6vhmkL As Dictionary(Of Int32, GeometryNodeToRowMap)
 
-        Private UAWmELLYmt As Vector3
+        Private UAWmELLYmt As Math.[Double].Vector3
 
         ''' <summary>
         ''' Writes the model in a fixed order of tokens and numbered sections, and a reader must

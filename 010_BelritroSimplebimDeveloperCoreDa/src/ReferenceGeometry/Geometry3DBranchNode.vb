@@ -235,7 +235,7 @@ Namespace ReferenceGeometry
             End If
         End Sub
         <CLSCompliant(False)>
-        Protected Overrides Sub GetTriangleAndFaceArraysWithNormalsInternal(ByVal offset As Vector3, ByRef vertices() As Single, ByRef normals() As Single, ByRef triangleIndices() As UInteger, ByRef faceIndices() As Integer, ByRef features() As UInteger)
+        Protected Overrides Sub GetTriangleAndFaceArraysWithNormalsInternal(ByVal offset As Math.[Double].Vector3, ByRef vertices() As Single, ByRef normals() As Single, ByRef triangleIndices() As UInteger, ByRef faceIndices() As Integer, ByRef features() As UInteger)
             Dim vertexCount As Integer
             Dim normalCount As Integer
             Dim triangleCount As Integer
@@ -413,7 +413,7 @@ Namespace ReferenceGeometry
                 unionVertexIndexOffset += CInt(vertexArraysList.Item(triangleIndexArrayIndex).Item1.Length / 3)
             Next
 
-            TransformVertices(vertices, New Vector3(0, 0, 0))
+            TransformVertices(vertices, New Math.[Double].Vector3(0, 0, 0))
         End Sub
 
         Protected Overrides Sub GetTriangleArraysWithNormalsInternal(ByRef vertices() As Double, ByRef triangleIndices() As Integer)

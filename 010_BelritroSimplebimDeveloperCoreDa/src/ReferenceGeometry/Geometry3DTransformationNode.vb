@@ -58,7 +58,7 @@ Public Class Geometry3DTransformationNode
 		Return
 	End Sub
 
-	Protected Overrides Sub GetTriangleAndFaceArraysWithNormalsInternal(offset As Vector3, ByRef vertices() As Single, ByRef normals() As Single, ByRef triangleIndices() As UInteger, ByRef faceIndices() As Integer, ByRef features() As UInteger)
+	Protected Overrides Sub GetTriangleAndFaceArraysWithNormalsInternal(offset As Math.[Double].Vector3, ByRef vertices() As Single, ByRef normals() As Single, ByRef triangleIndices() As UInteger, ByRef faceIndices() As Integer, ByRef features() As UInteger)
 		' All five outputs are Nothing, including normals and features.
 		vertices = Nothing
 		normals = Nothing

@@ -225,7 +225,7 @@ Namespace DataModel.Helpers
             Dim yDimBA As Double
             Dim zDimBB As Double
             Dim zDimBA As Double
-            Dim longestXYVector As Vector3
+            Dim longestXYVector As Math.[Double].Vector3
             Dim coercedDimBB As Double
             Dim coercedDimBA As Double
 
@@ -305,7 +305,7 @@ Namespace DataModel.Helpers
         ''' <returns></returns>
         ''' <remarks></remarks>
         <MethodImpl(MethodImplOptions.NoInlining)> _
-        Private Function GetCoercedVector3D(ByVal bAABB As AxisAlignedBoundingBox, ByVal eVector As Vector3) As Double
+        Private Function GetCoercedVector3D(ByVal bAABB As AxisAlignedBoundingBox, ByVal eVector As Math.[Double].Vector3) As Double
 
             Dim dimension As Double
 

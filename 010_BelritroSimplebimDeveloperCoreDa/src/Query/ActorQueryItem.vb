@@ -17,7 +17,7 @@ Public NotInheritable Class ActorQueryItem
     ''' Section type 35 tags an actor item. Its only payload is the key's integer value, and the
     ''' section is closed before returning.
     ''' </summary>
-    Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+    Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
         '1 byte Query Item Type
         Dim actorItemSection = New StreamSectionWriter(CByte(35), section)
         actorItemSection.WriteInteger(Me.Item.Value)
@@ -25,6 +25,15 @@ Public NotInheritable Class ActorQueryItem
     End Sub
 
     Public ReadOnly Property Item As ActorKey
+
+    Friend Overrides Function EqualsInternal(other As QueryItemBase) As Boolean
+        If TypeOf other IsNot ActorQueryItem Then Return False
+        Return Item = DirectCast(other, ActorQueryItem).Item
+    End Function
+
+    Public Overrides Function Clone() As QueryItemBase
+        Return New ActorQueryItem(Item)
+    End Function
 
 End Class
 End Namespace

@@ -263,6 +263,19 @@ Namespace Query
 #Region " Methods "
 
         ''' <summary>
+        ''' Writes the item in the layout of the numeric item (section 39).
+        ''' </summary>
+        Friend Overrides Sub AppendToStreamAsSubSection(section As Serialization.StreamSectionWriter)
+            Dim writer As New Serialization.StreamSectionWriter(CByte(39), section)
+            Me.AppendColumnIdentitiesToStream(writer)
+            writer.WriteByte(CByte(_operator))
+            writer.WriteDouble(_value)
+            writer.WriteInt32(If(_decimals.HasValue, _decimals.Value, -1))
+            writer.WriteDouble(_tolerance)
+            writer.Close()
+        End Sub
+
+        ''' <summary>
         ''' Checks equality with another query item.
         ''' </summary>
         ''' <param name="other">

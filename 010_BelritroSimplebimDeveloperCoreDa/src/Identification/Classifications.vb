@@ -13,6 +13,12 @@ Namespace Identification
         Private _source As IdentificationSource
         Private _machineInterpretableReference As String
 
+        Friend Sub New(ByVal key As String, ByVal name As String, ByVal description As String, ByVal source As IdentificationSource, ByVal definitionReference As String, ByVal cube As Cube)
+            MyBase.New(key, name, description, cube)
+            Me._source = source
+            Me._machineInterpretableReference = definitionReference
+        End Sub
+
         ''' <summary>
         ''' The <see cref="IdentificationSource"></see> containing the original classification definition.
         ''' </summary>

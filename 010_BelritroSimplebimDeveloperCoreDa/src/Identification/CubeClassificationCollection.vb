@@ -11,7 +11,7 @@ Namespace Identification
         Implements IEnumerable(Of ClassificationBase)
 
         'To make it faster to get an item by index
-        Private _items As eX1RsqeBnDV9tMWso8w.V86dOSeUYvHc4YHoIE2
+        Private _items As Global.Internals.ClassificationCollection
 
         'To make it faster to get an item by key
         Private _keyArray As Dictionary(Of String, Integer)
@@ -39,7 +39,7 @@ Namespace Identification
 
             _cube = cube
 
-            _items = New eX1RsqeBnDV9tMWso8w.V86dOSeUYvHc4YHoIE2
+            _items = New Global.Internals.ClassificationCollection
 
             ' Text keys are compared ordinally without regard to case, so keys that differ only in
             ' case count as the same classification.
@@ -55,7 +55,7 @@ Namespace Identification
 
         Public ReadOnly Property Count As Integer
             Get
-                Return _items.j9rfcs3qrA()
+                Return _items.Count
             End Get
         End Property
 
@@ -89,7 +89,7 @@ Namespace Identification
         'Gets a classification by its key
         Default Friend ReadOnly Property Item(classificationKeyValue As Integer) As ClassificationBase
             Get
-                Return Me._items.VMdfmr2eu1(classificationKeyValue)
+                Return Me._items.Item(classificationKeyValue)
             End Get
         End Property
 
@@ -924,7 +924,7 @@ Namespace Identification
                     End If
                 End If
 
-                Me._items.fbYfMoHTXs(classification)
+                Me._items.Add(classification)
 
                 ' The text index holds only the value for the item store, and text lookups go
                 ' through it to the store. Both must therefore change together, as they do in
@@ -955,7 +955,7 @@ Namespace Identification
 #Region " Identification "
         Friend ReadOnly Property Contains(classificationKeyValue As Integer) As Boolean
             Get
-                Return Me._items.SBaf4ygEuU(classificationKeyValue)
+                Return Me._items.Contains(classificationKeyValue)
             End Get
         End Property
 #End Region
@@ -987,7 +987,7 @@ Namespace Identification
 
         'Gets the item by its key
         Friend Function TryGetValue(classificationKeyValue As Integer, ByRef item As ClassificationBase) As Boolean
-            Return Me._items.bRUfELGwWp(classificationKeyValue, item)
+            Return Me._items.TryGetValue(classificationKeyValue, item)
         End Function
 
 #End Region
@@ -1009,7 +1009,7 @@ Namespace Identification
             If Me.TryGetValue(classificationKeyValue, cc) Then
 
                 ' remove item from collection by index
-                Me._items.jPAfNBI1oM(classificationKeyValue)
+                Me._items.Remove(classificationKeyValue)
 
                 Me._keyArray.Remove(cc.SourceKey)
 
@@ -1051,7 +1051,7 @@ Namespace Identification
                 For Each item As ClassificationBase In Me._items
                     item.Dispose()
                 Next
-                Me._items.fqFficjUjJ()
+                Me._items.Clear()
 
                 'Clear
                 Me._keyArray.Clear()

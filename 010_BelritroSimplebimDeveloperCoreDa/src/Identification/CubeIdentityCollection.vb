@@ -3,7 +3,7 @@ Namespace Identification
     Public NotInheritable Class CubeIdentityCollection
         Implements IEnumerable(Of IdentityBase)
 
-        Private _Identities As Collections.IdentityList
+        Private _Identities As Global.IdentityCollections.DirectAccessCollection
 
         Private _KeyIndex As Dictionary(Of String, Integer)
         Private _Parent As Cube
@@ -470,7 +470,7 @@ Namespace Identification
 
         Friend Sub New(parent As Cube)
             _Parent = parent
-            _Identities = New Collections.IdentityList
+            _Identities = New Global.IdentityCollections.DirectAccessCollection
             ' Source keys compare ordinally and case-insensitively. "Wall" and "WALL" are
             ' therefore one identity for Contains, Item, TryGetValue, Key and Remove.
             _KeyIndex = New Dictionary(Of String, Integer)(System.StringComparer.OrdinalIgnoreCase)
@@ -635,7 +635,7 @@ Namespace Identification
 
         Friend ReadOnly Property Contains(identityKeyValue As Integer) As Boolean
             Get
-                Return _Identities.Contains(identityKeyValue)
+                Return _Identities.ContainsKey(identityKeyValue)
             End Get
         End Property
 
@@ -657,7 +657,7 @@ Namespace Identification
                                     ByRef value As IdentityBase) As Boolean
 
             Dim identity As IdentityBase = Nothing
-            If _Identities.TryGetValue(identityKeyValue, identity) Then
+            If _Identities.TryGetRow(identityKeyValue, identity) Then
                 value = identity
                 Return True
             End If
@@ -726,7 +726,7 @@ Namespace Identification
         ''' </summary>
         Friend Function CanRemove(identityKeyValue As Integer) As Boolean
             Dim identity As IdentityBase = Nothing
-            If _Identities.TryGetValue(identityKeyValue, identity) Then
+            If _Identities.TryGetRow(identityKeyValue, identity) Then
 
                 ' An identity that a model uses cannot be removed.
                 For Each model In _Parent.Models

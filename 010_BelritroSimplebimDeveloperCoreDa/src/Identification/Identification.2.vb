@@ -315,7 +315,7 @@ Namespace Identification
         ''' <summary> Base-Object hash code </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             ' Hash equals the value, consistent with Equals.
             Return Me._Value
         End Function
@@ -426,7 +426,7 @@ Namespace Identification
         ''' <summary> Base-Object hash code </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             Return Me._Value
         End Function
 
@@ -495,35 +495,6 @@ Namespace Identification
 
     ' Identities (Entity Class Atoms) --------------------------------------------
 
-    ''' <summary> Identificační data entity (třídy) </summary>
-    ''' <remarks></remarks>
-    <DebuggerDisplay("{DebuggerDisplayValue}")>
-    Partial Public NotInheritable Class NamedIdentity
-        Inherits IdentityBase
-
-
-        ' Constructors --------------------------------------------------------
-
-        Friend Sub New(ByVal sourceKey As String, ByVal name As String, ByVal description As String)
-            ' Friend constructor, so only code in this assembly creates identities; all stored
-            ' state lives in IdentityBase.
-            MyBase.New(sourceKey, name, description)
-        End Sub
-
-        ' Friend Methods ------------------------------------------------------
-
-        Friend Shadows Sub Update(ByVal name As String, ByVal description As String)
-            ' Shadows rather than Overrides: a call made through an IdentityBase reference binds
-            ' to the base Update directly, and this one only forwards to it unchanged.
-            MyBase.Update(name, description)
-        End Sub
-
-        ' Overrides Methods ------------------------------------------------
-
-        Protected Overrides Sub DisposeChild()
-        End Sub
-
-    End Class
 
     ' Collections ------------------------------------------------------------
 
@@ -611,72 +582,14 @@ Namespace Identification
     Partial Public Class SemanticClassification
         Inherits ClassificationBase
 
-        ' Private Variables -------------------------------------------------
-
-        Private _Source As IdentificationSource
-
-        Private _Definition As String
-
-        ' Properties ----------------------------------------------------------
-
-        ''' <summary> Zdrojový systém </summary>
-        Public ReadOnly Property Source() As IdentificationSource
-            Get
-                ' Can be Nothing until SetSource is called, and again after disposal.
-                Return _Source
-            End Get
-        End Property
-
-
-        ''' <summary>
-        ''' Replaces the source for all later reads; DefinitionReference reads Source again on every
-        ''' call, so a new source changes the link it builds.
-        ''' </summary>
-        Friend Sub SetSource(newSource As IdentificationSource)
-            _Source = newSource
-        End Sub
-
-
         ''' <summary> Definice entity </summary>
         Friend ReadOnly Property Definition() As String
             Get
                 ' Friend, so outside the assembly the definition is reached only through
                 ' DefinitionReference.
-                Return _Definition
+                Return Me.MachineInterpretableReference
             End Get
         End Property
-
-
-        ''' <summary> Reference na definici </summary>
-        Public ReadOnly Property DefinitionReference() As Uri
-            Get
-                ' An empty or null Definition never throws here; it falls back to the fixed
-                ' resource address for unknown keywords.
-                If String.IsNullOrEmpty(Definition) Then
-                    Return New Uri(My.Resources.Ids.UnknownKeywordReference)
-                ElseIf Me.Source.DefinitionReferenceBase IsNot Nothing Then
-                    ' The base is joined to Definition as plain text with no separator added, so
-                    ' the base must already end with one: a base ending in "/" plus "Wall" gives
-                    ' that base followed directly by "Wall". When Definition is non-empty, Source
-                    ' must be set, because Source is read without a check here.
-                    Return New Uri(Me.Source.DefinitionReferenceBase.ToString() & Definition)
-                Else
-                    ' With no base, Definition alone must be an absolute URI, or the Uri
-                    ' constructor throws UriFormatException.
-                    Return New Uri(Definition)
-                End If
-            End Get
-        End Property
-
-        ' Overrides Methods ------------------------------------------------
-
-        Protected Overrides Sub DisposeChild()
-
-            ' After this, DefinitionReference still works for an empty Definition, but a non-empty
-            ' one reaches Source, which is now Nothing.
-            _Source = Nothing
-
-        End Sub
 
     End Class
 

@@ -88,13 +88,11 @@ Public NotInheritable Class LayerGroup
         End Get
     End Property
 
-    Public Sub Enable() _
-      Implements ILayerModule.Enable
+    Public Sub Enable()
         isEnabled = True
     End Sub
 
-    Public Sub Disable() _
-      Implements ILayerModule.Disable
+    Public Sub Disable()
         isEnabled = False
     End Sub
 

@@ -57,11 +57,11 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Function Execute(context As CommandProcessor.ExecutionContext) As Boolean
+        Friend Function Execute(rowTracker As RowTracker) As Boolean
             ' Swap in the row that the execution context resolves for this model before anything
             ' touches it. Row and the undo below then refer to the resolved row, not the one given
             ' to the constructor.
-            _Row = context.ResolveRow(_Row, Me.Model)
+            _Row = rowTracker.GetCurrentRow(_Row, Me.Model)
 
             Dim allowed_actors As List(Of ActorKey)
 

@@ -25,7 +25,7 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Function Execute(context As CommandProcessor.ExecutionContext) As Boolean
+        Friend Function Execute(rowTracker As RowTracker) As Boolean
 
         End Function
 

@@ -45,9 +45,9 @@ Namespace Commands
 #End Region
 
 #Region " Methods "
-        Friend Function PerformCore(ByVal engine As CommandEngine) As Boolean
-            ' Keeps the engine's replacements, so Groups reports the set actually used.
-            m_Groups = engine.ReplaceGroupsWithThoseInModel(m_Groups, m_ModelView.Model)
+        Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
+            ' Keeps the tracker's replacements, so Groups reports the set actually used.
+            m_Groups = rowGroupTracker.GetCurrentGroups(m_Groups, m_ModelView.Model)
 
             Dim rowViewGroupsToAddInScope As New RowViewGroupCollection
             For Each Group In m_Groups
@@ -72,7 +72,7 @@ Namespace Commands
         End Property
 
         ''' <summary>
-        ''' Nothing until PerformCore has added a group.
+        ''' Nothing until Execute has added a group.
         ''' </summary>
         Public Overrides ReadOnly Property Undo As CommandBase
             Get

@@ -34,9 +34,9 @@ Namespace Commands
         End Property
 
 
-        Friend Function ExecuteLocal(context As CommandExecutionContext) As Boolean
+        Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
             ' The group is resolved against the model captured at construction.
-            m_group = context.ResolveGroup(m_group, Me.Model)
+            m_group = rowGroupTracker.GetCurrentGroup(m_group, Me.Model)
 
             ' When Add returns False, for example because the property could not be added, no undo
             ' command is created.

@@ -272,7 +272,7 @@ Namespace Commands
         ''' Adds the <see cref="Model">Group</see> to the <see cref="ModelDataCommandBase.Model">Command.Models</see>
         ''' </summary>
         ''' <returns>Boolean value depending on the succesfull transaction</returns>
-        Friend Function Execute(ByVal CommandHandler As ModelCommandHandler) As Boolean
+        Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
             Dim Group As RowGroupBase = Nothing
 
             Try
@@ -289,7 +289,7 @@ Namespace Commands
                     ' The stored parent is passed through GetSameModelInstance together with this
                     ' command's model, and the parent is set to the group that call returns, not
                     ' to the stored reference.
-                    Group.ParentGroup = CommandHandler.GetSameModelInstance(Me._parentGroup, Me.Model)
+                    Group.ParentGroup = rowGroupTracker.GetCurrentGroup(Me._parentGroup, Me.Model)
                 End If
                 '------------------------------------------------------------------
                 'ADD ROWS TO GROUP
@@ -314,7 +314,7 @@ Namespace Commands
                 ' For commands built by the public constructors this passes -1 as the removed key;
                 ' the Friend constructors pass the key of the group being recreated, so the
                 ' handler receives it together with the key of the group just created.
-                CommandHandler.RegisterModelCollectionHashsumRemovedKey(Me._rowGroupRuleClass, Group.GetKeyValue())
+                rowGroupTracker.AddReplacedKey(Me._rowGroupRuleClass, Group.GetKeyValue())
                 Return True
             Catch ex As Exception
                 ' Every exception, including the Ungrouped check and failed casts, is reported

@@ -28,7 +28,7 @@ Namespace Commands
 
 #Region " Methods "
 
-    Friend Function PerformCommand(cube As CubeData) As Boolean
+    Friend Function Execute(rowTracker As RowTracker) As Boolean
       Dim row As DataModel.Row
 
       row = Table.Rows.Add()
@@ -37,7 +37,7 @@ Namespace Commands
       undoCommand = New RemoveRowFromModelTable(row)
 
       ' Add row key to column item
-      cube.AddRowToColumnItem(ColumnItemKeyValue, row.KeyValue)
+      rowTracker.AddReplacedKey(ColumnItemKeyValue, row.KeyValue)
 
       ' There is no error handling here. Exceptions from Rows.Add or the cube propagate to the
       ' caller.

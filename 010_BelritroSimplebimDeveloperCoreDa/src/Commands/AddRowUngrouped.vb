@@ -34,7 +34,7 @@ Namespace Commands
 
 #Region " Methods "
 
-    Friend Function PerformCommand(cube As CubeData) As Boolean
+    Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
       Try
         Dim ungrouped As UngroupedRowGroup = Nothing
 
@@ -50,7 +50,7 @@ Namespace Commands
         ' Undo removes the whole ungrouped group, not just the added row.
         undoCommand = New RemoveRowGroup(ungrouped, Model)
 
-        cube.AddRowToColumnItem(columnItemKeyValue, ungrouped.KeyValue)
+        rowGroupTracker.AddReplacedKey(columnItemKeyValue, ungrouped.KeyValue)
 
         Return True
 

@@ -29,11 +29,11 @@ Namespace Commands
 			m_Rows = New RowCollection(rows)
 		End Sub
 
-		Friend Function Execute(transaction As Transaction, mapping As RowMapping) As Boolean
+		Friend Function Execute(rowGroupTracker As RowGroupTracker, rowTracker As RowTracker) As Boolean
 			' The group and rows are re-resolved for this model and overwrite the fields, so Group
 			' and Rows report the mapped objects after Execute.
-			m_Group = DirectCast(transaction.GetRowGroupFromOther(m_Group, Me.Model), ManualRowGroup)
-			m_Rows = MapRows(m_Rows, mapping, Me.Model)
+			m_Group = DirectCast(rowGroupTracker.GetCurrentGroup(m_Group, Me.Model), ManualRowGroup)
+			m_Rows = MapRows(m_Rows, rowTracker, Me.Model)
 			' Get removed rows collection
 			Dim removeRows As New RowGroupsRemovedRows()
 			' removeRows is filled, per group, with rows this call moved out of other groups.

@@ -28,7 +28,7 @@ Namespace Commands
 
 #Region " Methods "
 
-    Friend Function PerformCommand() As Boolean
+    Friend Function Execute() As Boolean
       ' With no saved matrix nothing is cleared, because undo would have nothing to restore.
       If matrix Is Nothing Then Return False
 

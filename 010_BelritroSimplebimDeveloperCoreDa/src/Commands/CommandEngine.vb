@@ -166,16 +166,16 @@ Namespace Commands
         ''' <see cref="Cube"/>.
         ''' </param>
         Public Sub DoCubeCommands(ByVal cube As Cube, ByVal commands As IEnumerable(Of CommandBase))
-            Dim cubeCommands As New List(Of CubeCommand.CubeCommandBase)
+            Dim cubeCommands As New List(Of CubeCommandBase)
 
             ' Commands that are not cube commands are dropped here without notice.
             For Each command As CommandBase In commands
-                If TypeOf command Is CubeCommand.CubeCommandBase Then
-                    cubeCommands.Add(CType(command, CubeCommand.CubeCommandBase))
+                If TypeOf command Is CubeCommandBase Then
+                    cubeCommands.Add(CType(command, CubeCommandBase))
                 End If
             Next
 
-            DoCubeCommands(cube, CType(cubeCommands, IEnumerable(Of CubeCommand.CubeCommandBase)))
+            DoCubeCommands(cube, CType(cubeCommands, IEnumerable(Of CubeCommandBase)))
         End Sub
 
         ''' <summary>
@@ -190,17 +190,17 @@ Namespace Commands
         ''' <see cref="Cube"/>.
         ''' </param>
         Public Sub DoCubeCommands(ByVal cube As Cube,
-                                  ByVal commands As IEnumerable(Of CubeCommand.CubeCommandBase))
+                                  ByVal commands As IEnumerable(Of CubeCommandBase))
 
             ' Commands run one by one in the given order. Each is independent, so one that does
             ' nothing does not stop the rest.
-            For Each command As CubeCommand.CubeCommandBase In commands
+            For Each command As CubeCommandBase In commands
                 DoCubeCommandInternal(cube, command, False, False)
             Next
         End Sub
 
         ''' <summary>
-        ''' Executes a <see cref="DataCube.CubeCommand.CubeCommandBase"/>
+        ''' Executes a <see cref="DataCube.CubeCommandBase"/>
         ''' command on the the engine's current
         ''' <see cref="DataCube.Cube"/> object.
         ''' </summary>
@@ -208,16 +208,16 @@ Namespace Commands
         ''' A <see cref="DataCube.Cube"/> object on which to execute the commands.
         ''' </param>
         ''' <param name="command">
-        ''' A <see cref="DataCube.CubeCommand.CubeCommandBase"/> command 
+        ''' A <see cref="DataCube.CubeCommandBase"/> command 
         ''' to execute on the current
         ''' <see cref="Belritro.Simplebim.Developer.Core.DataCube.Cube"/>.
         ''' </param>
-        Public Sub DoCubeCommand(ByVal cube As Cube, ByVal command As CubeCommand.CubeCommandBase)
+        Public Sub DoCubeCommand(ByVal cube As Cube, ByVal command As CubeCommandBase)
             DoCubeCommandInternal(cube, command, False, False)
         End Sub
 
         ''' <summary>
-        ''' Executes a <see cref="DataCube.CubeCommand.CubeCommandBase"/>
+        ''' Executes a <see cref="DataCube.CubeCommandBase"/>
         ''' command on the engine's current
         ''' <see cref="DataCube.Cube"/>.
         ''' </summary>
@@ -225,12 +225,12 @@ Namespace Commands
         ''' A <see cref="DataCube.Cube"/> object on which to execute the commands.
         ''' </param>
         ''' <param name="command">
-        ''' A <see cref="DataCube.CubeCommand.CubeCommandBase"/> command 
+        ''' A <see cref="DataCube.CubeCommandBase"/> command 
         ''' to execute on the current
         ''' <see cref="Belritro.Simplebim.Developer.Core.DataCube.Cube"/>.
         ''' </param>
-        Public Sub DoCubeCommandWithUndo(ByVal cube As Cube, ByVal command As CubeCommand.CubeCommandBase)
-            DoCubeCommandInternal(cube, command, False, False)
+        Public Sub DoCubeCommandWithUndo(ByVal cube As Cube, ByVal command As CubeCommandBase)
+            DoCubeCommandInternal(cube, command, True, False)
         End Sub
 
         ''' <summary>
@@ -243,7 +243,7 @@ Namespace Commands
         ''' The command to be undone.
         ''' </param>
         Public Sub UndoCubeCommand(ByVal cube As Cube,
-                                   ByVal command As CubeCommand.CubeCommandBase)
+                                   ByVal command As CubeCommandBase)
             DoCubeCommandInternal(cube, command, False, True)
         End Sub
 
@@ -253,7 +253,7 @@ Namespace Commands
         ''' undo, which raises CommandUndone instead. Both events carry command.Undo.
         ''' </summary>
         Private Sub DoCubeCommandInternal(ByVal cube As Cube,
-                                          ByVal command As CubeCommand.CubeCommandBase,
+                                          ByVal command As CubeCommandBase,
                                           ByVal createUndo As Boolean,
                                           Optional ByVal undoCommand As Boolean = False)
 
@@ -448,7 +448,7 @@ Namespace Commands
                 End If
             Next
             For Each command As ModelCommandBase In commands
-                If TypeOf command Is ModelDataCommand.ModelDataCommandBase Then
+                If TypeOf command Is ModelDataCommandBase Then
                     DoModelCommandInternal(model, command, createUndo, False)
                 End If
             Next
@@ -521,11 +521,11 @@ Namespace Commands
                     For Each i As CommandBase In .Commands
                         If TypeOf i Is ModelCommandBase Then
                             DoModelCommandInternal(model, CType(i, ModelCommandBase), False, True)
-                        ElseIf TypeOf i Is DataModelView.Commands.ModelViewCommandBase Then
+                        ElseIf TypeOf i Is ModelViewCommandBase Then
                             ' A view command inside a model group runs against its own ModelView,
                             ' not against anything derived from the model passed in.
-                            DoModelViewCommandInternal(CType(i, DataModelView.Commands.ModelViewCommandBase).ModelView,
-                                                       CType(i, DataModelView.Commands.ModelViewCommandBase), False, True)
+                            DoModelViewCommandInternal(CType(i, ModelViewCommandBase).ModelView,
+                                                       CType(i, ModelViewCommandBase), False, True)
                         End If
                     Next
                     commandDone = True
@@ -538,7 +538,7 @@ Namespace Commands
                     If Not .Table.Columns.Contains(.ColumnIdentity.Key) Then
                         ' The owning table is swapped for the live instance before the column is
                         ' added to it.
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
 
                         If .ColumnType = ColumnType.MeasureValue Then
                             Dim column As MeasureValueColumnBase = DirectCast(.Table.Columns.Add(.ColumnIdentity,
@@ -561,7 +561,7 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is ConvertColumn Then
                 With DirectCast(command, ConvertColumn)
-                    .UpdateTable(ResolveTable(.Table, model))
+                    .SetTable(ResolveTable(.Table, model))
                     commandDone = .Execute()
                 End With
             ElseIf TypeOf command Is AddColumnClassification Then
@@ -574,13 +574,13 @@ Namespace Commands
                     ' valid and swappable. Otherwise commandDone stays False and no event is
                     ' raised.
                     If .IsValid AndAlso .CanSwap Then
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
             ElseIf TypeOf command Is SetCellValuesBase Then
                 With DirectCast(command, SetCellValuesBase)
-                    .UpdateTable(ResolveTable(.Table, model))
+                    .SetTable(ResolveTable(.Table, model))
                     commandDone = .Execute(_rowTracker)
                 End With
             ElseIf TypeOf command Is ReplaceCellValuesBase Then
@@ -591,7 +591,7 @@ Namespace Commands
                     Dim rows As RowCollection
                     Dim command1 As ReplaceCellValuesString
                     command1 = DirectCast(replaceCommand, ReplaceCellValuesString)
-                    replaceCommand.UpdateTable(ResolveTable(replaceCommand.Table, model))
+                    replaceCommand.SetTable(ResolveTable(replaceCommand.Table, model))
                     rows = New RowCollection
 
                     ' Regular-expression modes pick rows by matching the query column in each of
@@ -718,14 +718,14 @@ Namespace Commands
                 With DirectCast(command, CopyCellValues)
                     ' An invalid copy is skipped without touching the table and raises no event.
                     If .IsValid Then
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
             ElseIf TypeOf command Is CopyGroupValues Then
                 With DirectCast(command, CopyGroupValues)
                     If .IsValid Then
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
@@ -759,8 +759,8 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is AddRowGroup Then
                 commandDone = DirectCast(command, AddRowGroup).Execute(_rowGroupTracker)
-            ElseIf TypeOf command Is Schema.AddRowUngrouped Then
-                commandDone = DirectCast(command, Schema.AddRowUngrouped).Execute(_rowGroupTracker)
+            ElseIf TypeOf command Is AddRowUngrouped Then
+                commandDone = DirectCast(command, AddRowUngrouped).Execute(_rowGroupTracker)
             ElseIf TypeOf command Is RemoveRowGroup Then
                 commandDone = DirectCast(command, RemoveRowGroup).Execute(_rowGroupTracker)
             ElseIf TypeOf command Is AddRowsToRowGroup Then
@@ -833,16 +833,16 @@ Namespace Commands
             ByVal commands As IEnumerable(Of CommandBase))
 
             Dim modelViewSchemaCommands As _
-                New List(Of DataModelView.Commands.ModelViewCommandBase)
+                New List(Of ModelViewCommandBase)
             ' Commands that are not model-view commands are dropped here without notice.
             For Each command As CommandBase In commands
-                If TypeOf command Is DataModelView.Commands.ModelViewCommandBase Then _
+                If TypeOf command Is ModelViewCommandBase Then _
                     modelViewSchemaCommands. _
-                    Add(CType(command, DataModelView.Commands.ModelViewCommandBase))
+                    Add(CType(command, ModelViewCommandBase))
 
             Next
 
-            DoModelViewCommands(modelView, CType(modelViewSchemaCommands, IEnumerable(Of DataModelView.Commands.ModelViewCommandBase)))
+            DoModelViewCommands(modelView, CType(modelViewSchemaCommands, IEnumerable(Of ModelViewCommandBase)))
 
         End Sub
 
@@ -858,9 +858,9 @@ Namespace Commands
         ''' </param>
         Public Sub DoModelViewCommands(
             ByVal modelView As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView,
-            ByVal commands As IEnumerable(Of DataModelView.Commands.ModelViewCommandBase))
+            ByVal commands As IEnumerable(Of ModelViewCommandBase))
 
-            For Each i As DataModelView.Commands.ModelViewCommandBase In commands
+            For Each i As ModelViewCommandBase In commands
                 DoModelViewCommandInternal(modelView, i, False, False)
             Next
 
@@ -878,7 +878,7 @@ Namespace Commands
         ''' </param>
         Public Sub DoModelViewCommand(
             ByVal modelView As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView,
-            ByVal command As DataModelView.Commands.ModelViewCommandBase)
+            ByVal command As ModelViewCommandBase)
             DoModelViewCommandInternal(modelView, command, False, False)
         End Sub
 
@@ -894,7 +894,7 @@ Namespace Commands
         ''' </param>
         Public Sub DoModelViewCommandWithUndo(
             ByVal modelView As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView,
-            ByVal command As DataModelView.Commands.ModelViewCommandBase)
+            ByVal command As ModelViewCommandBase)
             DoModelViewCommandInternal(modelView, command, True, False)
         End Sub
 
@@ -909,7 +909,7 @@ Namespace Commands
         ''' </param>
         Public Sub UndoModelViewCommand(
             ByVal modelView As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView,
-            ByVal command As DataModelView.Commands.ModelViewCommandBase)
+            ByVal command As ModelViewCommandBase)
             DoModelViewCommandInternal(modelView, command, True, True)
         End Sub
 
@@ -919,61 +919,61 @@ Namespace Commands
         ''' that set commandDone raise events.
         ''' </summary>
         Private Sub DoModelViewCommandInternal(ByVal modelView As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView,
-                                               ByVal command As DataModelView.Commands.ModelViewCommandBase,
+                                               ByVal command As ModelViewCommandBase,
                                                ByVal createUndo As Boolean,
                                                Optional ByVal undoCommand As Boolean = False)
 
             Dim commandDone As Boolean
             '! Dispatch command to proper handler. This is needed,
             '!	Select Case on objects does not work.
-            If TypeOf command Is DataModelView.Commands.ModelViewCommandGroup Then
-                With DirectCast(command, DataModelView.Commands.ModelViewCommandGroup)
+            If TypeOf command Is ModelViewCommandGroup Then
+                With DirectCast(command, ModelViewCommandGroup)
 
                     ' Children run with undoCommand True and createUndo False, so they raise no
                     ' events. Only the group's own outcome is reported.
-                    For Each i As DataModelView.Commands.ModelViewCommandBase In .Commands
+                    For Each i As ModelViewCommandBase In .Commands
                         DoModelViewCommandInternal(modelView, i, False, True)
                     Next
                     commandDone = True
                 End With
-            ElseIf TypeOf command Is DataModelView.Commands.AddTableViewClassification Then
-                With DirectCast(command, DataModelView.Commands.AddTableViewClassification)
+            ElseIf TypeOf command Is AddTableViewClassification Then
+                With DirectCast(command, AddTableViewClassification)
                     ' The result from the classification collection decides whether the command
                     ' counts as done. An add that changes nothing raises no event.
                     commandDone = modelView.TableClassifications.Add(.Classification, .Table)
                 End With
-            ElseIf TypeOf command Is DataModelView.Commands.RemoveTableViewClassification Then
-                With DirectCast(command, DataModelView.Commands.RemoveTableViewClassification)
+            ElseIf TypeOf command Is RemoveTableViewClassification Then
+                With DirectCast(command, RemoveTableViewClassification)
                     commandDone = modelView.TableClassifications.Remove(.Classification, .Table)
                 End With
-            ElseIf TypeOf command Is DataModelView.Commands.AddColumnViewClassification Then
-                commandDone = DirectCast(command, DataModelView.Commands.AddColumnViewClassification).Execute()
-            ElseIf TypeOf command Is DataModelView.Commands.RemoveColumnViewClassification Then
-                commandDone = DirectCast(command, DataModelView.Commands.RemoveColumnViewClassification).Execute()
-            ElseIf TypeOf command Is DataModelView.Commands.AddRowViewClassification Then
-                commandDone = DirectCast(command, DataModelView.Commands.AddRowViewClassification).Execute()
-            ElseIf TypeOf command Is DataModelView.Commands.RemoveRowViewClassification Then
-                commandDone = DirectCast(command, DataModelView.Commands.RemoveRowViewClassification).Execute()
-            ElseIf TypeOf command Is DataModelView.Commands.SetRowViewAppearance Then
-                commandDone = DirectCast(command, DataModelView.Commands.SetRowViewAppearance).Execute()
-            ElseIf TypeOf command Is DataModelView.Commands.SetDefaultTableViewIdentity Then
-                With DirectCast(command, DataModelView.Commands.SetDefaultTableViewIdentity)
+            ElseIf TypeOf command Is AddColumnViewClassification Then
+                commandDone = DirectCast(command, AddColumnViewClassification).Execute()
+            ElseIf TypeOf command Is RemoveColumnViewClassification Then
+                commandDone = DirectCast(command, RemoveColumnViewClassification).Execute()
+            ElseIf TypeOf command Is AddRowViewClassification Then
+                commandDone = DirectCast(command, AddRowViewClassification).Execute()
+            ElseIf TypeOf command Is RemoveRowViewClassification Then
+                commandDone = DirectCast(command, RemoveRowViewClassification).Execute()
+            ElseIf TypeOf command Is SetRowViewAppearance Then
+                commandDone = DirectCast(command, SetRowViewAppearance).Execute()
+            ElseIf TypeOf command Is SetDefaultTableViewIdentity Then
+                With DirectCast(command, SetDefaultTableViewIdentity)
                     .Table.SetDefaultIdentity(.Identity)
                 End With
-            ElseIf TypeOf command Is DataModelView.Commands.SetDefaultColumnViewIdentity Then
-                With DirectCast(command, DataModelView.Commands.SetDefaultColumnViewIdentity)
+            ElseIf TypeOf command Is SetDefaultColumnViewIdentity Then
+                With DirectCast(command, SetDefaultColumnViewIdentity)
                     .Column.SetDefaultIdentity(.Identity)
                 End With
-            ElseIf TypeOf command Is DataModelView.Commands.AddInScopeRowViewGroups Then
+            ElseIf TypeOf command Is AddInScopeRowViewGroups Then
                 ' Row-view group commands get the shared row-group tracker so they act on the
                 ' current group instances.
-                commandDone = DirectCast(command, DataModelView.Commands.AddInScopeRowViewGroups).Execute(_rowGroupTracker)
-            ElseIf TypeOf command Is DataModelView.Commands.RemoveInScopeRowViewGroups Then
-                commandDone = DirectCast(command, DataModelView.Commands.RemoveInScopeRowViewGroups).Execute(_rowGroupTracker)
-            ElseIf TypeOf command Is DataModelView.Commands.AddFilteredInRowViewGroups Then
-                commandDone = DirectCast(command, DataModelView.Commands.AddFilteredInRowViewGroups).Execute(_rowGroupTracker)
-            ElseIf TypeOf command Is DataModelView.Commands.RemoveFilteredInRowViewGroups Then
-                commandDone = DirectCast(command, DataModelView.Commands.RemoveFilteredInRowViewGroups).Execute(_rowGroupTracker)
+                commandDone = DirectCast(command, AddInScopeRowViewGroups).Execute(_rowGroupTracker)
+            ElseIf TypeOf command Is RemoveInScopeRowViewGroups Then
+                commandDone = DirectCast(command, RemoveInScopeRowViewGroups).Execute(_rowGroupTracker)
+            ElseIf TypeOf command Is AddFilteredInRowViewGroups Then
+                commandDone = DirectCast(command, AddFilteredInRowViewGroups).Execute(_rowGroupTracker)
+            ElseIf TypeOf command Is RemoveFilteredInRowViewGroups Then
+                commandDone = DirectCast(command, RemoveFilteredInRowViewGroups).Execute(_rowGroupTracker)
             Else
                 Exit Sub
             End If

@@ -41,12 +41,12 @@ Namespace Commands
 
 #Region " Overrides "
 
-		Friend Overloads Function Execute(ByVal currentDecimator As Decimator) As Boolean
+		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
 			' Replaces the constructor's group with the one the decimator resolves in this model,
 			' so every later Me.Group, including the one given to the undo command, is the
 			' resolved instance.
-			_Group = CType(currentDecimator.ResolveRowGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
 			Dim c = CType(Me.Group.Classification, ClassificationBase)
 
 			Select Case True
@@ -134,9 +134,9 @@ Namespace Commands
 
 #Region " Overrides "
 
-		Friend Overloads Function Execute(ByVal currentDecimator As Decimator) As Boolean
+		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
-			_Group = CType(currentDecimator.ResolveRowGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
 
 			If Not Me.Group.CollectRowsFromChildGroups = Me.CollectRowsFromChildGroups Then
 
@@ -211,9 +211,9 @@ Namespace Commands
 
 #Region " Overrides "
 
-		Friend Overloads Function Execute(ByVal currentDecimator As Decimator) As Boolean
+		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
-			_Group = CType(currentDecimator.ResolveRowGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
 			Dim p As RowGroupProperty = Me.Group.GroupProperties(Me.PropertyIdentity)
 
 			' A property the group does not have counts as no change and leaves no undo command.
@@ -306,9 +306,9 @@ Namespace Commands
 
 #Region " Overrides "
 
-		Friend Overloads Function Execute(ByVal currentDecimator As Decimator) As Boolean
+		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
-			_Group = CType(currentDecimator.ResolveRowGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
 
 			Dim n As String
 			n = CType(Me.Group.Name, String)

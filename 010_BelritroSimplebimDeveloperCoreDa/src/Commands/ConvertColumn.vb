@@ -67,7 +67,7 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Function ApplyCommand() As Boolean
+        Friend Function Execute() As Boolean
             Dim mPrepareResult As PrepareConvertColumnResult
 
             'Convert column

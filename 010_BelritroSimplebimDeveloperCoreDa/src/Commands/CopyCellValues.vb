@@ -82,7 +82,7 @@ Partial Public NotInheritable Class CopyCellValues
     ''' <summary>
     ''' Always returns True, even when no cell was changed.
     ''' </summary>
-    Friend Function Execute(args As ExecuteArgument) As Boolean
+    Friend Function Execute(rowTracker As RowTracker) As Boolean
 
         Dim oConvertedValue As CellValueBase = Nothing
         Dim oRows As RowCollection = Nothing
@@ -92,7 +92,7 @@ Partial Public NotInheritable Class CopyCellValues
 
         Dim oCommand As SetCellValues
 
-        Call PrepareExecute(args)
+        Call PrepareExecute(rowTracker)
 
         'logic start
         '-----------

@@ -99,7 +99,7 @@ Namespace Commands
 
 #Region " FUNCTIONS "
 
-        Friend Function Execute(writer As Writer) As Boolean
+        Friend Function Execute(rowTracker As RowTracker) As Boolean
             Dim matchValue As String
             Dim classificationRowGroups As DataModel.RowGroupReadOnlyCollection
             Dim filteredRowGroups As DataModel.RowGroupCollection
@@ -130,7 +130,7 @@ Namespace Commands
             ' yet still reports success.
             If filteredRowGroups.Count <= 0 Then Return True
 
-            PrepareExecute(writer)
+            PrepareExecute(rowTracker)
 
             matchedValueToRows = New Dictionary(Of CellValueBase, Query.RowCollection)
 

@@ -209,9 +209,9 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Sub GetReducedRows(ByVal geometryDecimator As Decimator.IGeometryDecimator)
+        Friend Sub PrepareExecute(ByVal rowTracker As RowTracker)
             ' Only an explicit row list is reduced. In all-rows mode nothing changes here.
-            If HasRows Then _Rows = geometryDecimator.GetReduced(_Rows, Me.Model)
+            If HasRows Then _Rows = rowTracker.GetCurrentRows(_Rows, Me.Model)
         End Sub
 
         Public ReadOnly Property ActualRows As RowCollection

@@ -29,21 +29,21 @@ Namespace Commands
 		''' Nothing rows return Nothing without calling the mapper. Otherwise mapper must not be
 		''' Nothing. The model argument, not the Model property, is what reaches the mapper.
 		''' </summary>
-		Friend Function MapRows(rows As Query.RowCollection, mapper As RowMapper, model As Model) As Query.RowCollection
+		Friend Function MapRows(rows As Query.RowCollection, mapper As RowTracker, model As Model) As Query.RowCollection
 			If rows Is Nothing Then
 				Return Nothing
 			End If
-			Return mapper.MapRows(rows, model)
+			Return mapper.GetCurrentRows(rows, model)
 		End Function
 
 		''' <summary>
 		''' A single row follows the same rule: Nothing in, Nothing out.
 		''' </summary>
-		Friend Function MapRow(row As Row, mapper As RowMapper, model As Model) As Row
+		Friend Function MapRow(row As Row, mapper As RowTracker, model As Model) As Row
 			If row Is Nothing Then
 				Return Nothing
 			End If
-			Return mapper.MapRow(row, model)
+			Return mapper.GetCurrentRow(row, model)
 		End Function
 
 #End Region

@@ -171,7 +171,7 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Function Execute(ByVal resolver As RowViewGroupResolver) As Boolean
+        Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
             Dim groups As RowViewGroupCollection
             Dim group As RowViewGroup
 
@@ -179,7 +179,7 @@ Namespace Commands
 
             ' The resolver's result replaces the stored groups, so Groups shows the resolved set
             ' from now on.
-            _groups = resolver.ResolveGroups(_groups, ModelView)
+            _groups = rowGroupTracker.GetCurrentGroups(_groups, ModelView)
             groups = New RowViewGroupCollection
             For Each group In _groups
                 ' Only groups for which Add returns True are counted.

@@ -59,10 +59,10 @@ Namespace Commands
 			End Get
 		End Property
 
-		Friend Function ExecuteInternal(resolver As ModelCommandTargets.Resolver) As Boolean
+		Friend Function Execute(rowTracker As RowTracker) As Boolean
 			Dim removedActorKeys As List(Of Actor3DKey)
 
-			Me._row = resolver.GetRow(Me._row, Me.Model)
+			Me._row = rowTracker.GetCurrentRow(Me._row, Me.Model)
 			' The capacity is the requested count, the most that can be removed.
 			removedActorKeys = New List(Of Actor3DKey)(Me.Actors.Count)
 			For Each actorToRemove As Actor3DKey In Me.Actors

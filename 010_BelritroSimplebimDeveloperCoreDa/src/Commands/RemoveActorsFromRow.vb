@@ -41,13 +41,13 @@ Namespace Commands
 		End Property
 
 
-		Friend Function ExecuteInternal(resolver As ModelCommandTargets.Resolver) As Boolean
+		Friend Function Execute(rowTracker As RowTracker) As Boolean
 
 			Dim removedActorKeys As List(Of Actor3DKey)
 
 			' Re-resolve the row against the model first, because the undo is built from the
 			' resolved row, not the one passed in.
-			Me._row = resolver.GetRow(Me._row, Me.Model)
+			Me._row = rowTracker.GetCurrentRow(Me._row, Me.Model)
 			removedActorKeys = New List(Of Actor3DKey)
 			For Each actorToRemove As Actor3DKey In Me._actorkeys
 				' Only keys the row actually held are recorded, so the undo re-adds exactly what

@@ -34,12 +34,12 @@ Namespace Commands
 			End Get
 		End Property
 
-		Friend Function ExecuteInternal(resolver As ModelViewCommandTargets.Resolver) As Boolean
+		Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
 
 			' Checked before resolving, so an empty selection fails without touching the view.
 			If _groups.Count = 0 Then Return False
 			' The resolved groups replace the stored ones, and the undo restores those.
-			_groups = resolver.GetGroups(_groups, Me.ModelView)
+			_groups = rowGroupTracker.GetCurrentGroups(_groups, Me.ModelView)
 			For Each froup As RowViewGroup In _groups
 				Me.ModelView.FilteredInGroups.Remove(froup)
 			Next

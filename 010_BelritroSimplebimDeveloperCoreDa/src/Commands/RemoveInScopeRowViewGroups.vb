@@ -29,10 +29,10 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Function FlushTransforms(ByVal preparedExecuted As CommandProcessor.PreparedCommands) As Boolean
+        Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
             ' The collection returned by AddDirty replaces the stored one, and every later step
             ' works on it.
-            _groups = preparedExecuted.AddDirty(_groups, ModelView)
+            _groups = rowGroupTracker.GetCurrentGroups(_groups, ModelView)
 
             ' The undo is built before any group leaves the scope: it first puts the groups back
             ' in scope, then filters the filtered-in ones in again.

@@ -84,10 +84,10 @@ Namespace Commands
         ''' Execute the Command.
         ''' </summary>
         ''' <param name="controller">The instance of the ApplicationController which executes the command.</param>
-        Friend Function Execute(ByVal controller As ApplicationController) As Boolean
+        Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
             ' Replace the stored group with the controller's current instance. The removal and the
             ' undo below both use that instance, not the one given to the constructor.
-            Me._group = controller.GetCurrentGroup(Me._group, Me.Model)
+            Me._group = rowGroupTracker.GetCurrentGroup(Me._group, Me.Model)
 
             ' There is nothing to do if the property is not in the collection.
             If Not Me._group.GroupProperties.RemoveValue(Me._property.Definition.Identity) Then

@@ -28,12 +28,12 @@ Public Class RemoveRowFromModelTable
             Return True
         End Get
     End Property
-    Friend Function UpdateModel(ByVal ds As Data) As Boolean
+    Friend Function Execute(ByVal rowTracker As RowTracker) As Boolean
         Dim refs As List(Of Cell) = Nothing
         Dim rowview As RowView = Nothing
         ' From here on, Row is the model's own row found by key in ds, not the instance the
         ' command was created with.
-        _row = ds.GetModelRowByModelRowKey(Row, Model)
+        _row = rowTracker.GetCurrentRow(Row, Model)
 
         _undo = New ModelCommandGroup(Me)
         ' The row is re-added first in the group; the commands after it restore state onto that

@@ -24,10 +24,10 @@ Public Class RemoveRowGroup
         End Get
     End Property
 
-    Friend Function Apply(Applier As IApplier) As Boolean
+    Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
         ' Later steps record undo data for the group the applier returns, not the one given to the
         ' constructor.
-        _Group = CType(Applier.ApplyRemove(Group, Model), DataModel.RowGroupBase)
+        _Group = CType(rowGroupTracker.GetCurrentGroup(Group, Model), DataModel.RowGroupBase)
 
         ' Each Apply starts a new undo group, so undo steps from an earlier Apply are dropped.
         _undo = New ModelCommandGroup(Me)

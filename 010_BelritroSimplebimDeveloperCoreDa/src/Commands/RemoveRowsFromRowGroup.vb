@@ -28,11 +28,11 @@ Partial Public Class RemoveRowsFromRowGroup
         End Get
     End Property
 
-    Friend Function Execute(ByVal copyManager As Vl53Z0XQImp6hTd6Yy.FcRLhnBZATLEOuHdMR, ByVal rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
+    Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker, ByVal rowTracker As RowTracker) As Boolean
         ' Group and rows are replaced by the results from copyManager and rowMap, so removal and
         ' undo act on those, not on the constructor's arguments.
-        mGroup = CType(copyManager.fIcHoTiuYw(mGroup, Model), ManualRowGroup)
-        mRows = WQ2XF2NuYf(mRows, rowMap, Model)
+        mGroup = CType(rowGroupTracker.GetCurrentGroup(mGroup, Model), ManualRowGroup)
+        mRows = MapRows(mRows, rowTracker, Model)
         Dim removedRows As RowReadOnlyCollection = mGroup.RemoveRows(mRows)
         ' Undo re-adds only the rows RemoveRows returned; if it returned none, no undo command is
         ' made.

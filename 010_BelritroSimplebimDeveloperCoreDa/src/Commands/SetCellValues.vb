@@ -18,19 +18,19 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Overrides Function CheckAndUpdateColumn(ByVal rowMap As RowMap) As Boolean
+        Friend Overrides Function Execute(ByVal rowTracker As RowTracker) As Boolean
             Dim sourceColumn As ColumnBase = Table.Columns(SetColumnIdentity.Key)
             Dim destColumnKey As ColumnKey = sourceColumn.Key
 
-            SaveModelInfo(rowMap, Model)
+            UpdateItemReferences(rowTracker, Model)
 
             If mSetData IsNot Nothing AndAlso mSetData.Status = CellStatus.Available Then
                 If TypeOf mSetData.Value Is CellValues.ReferenceValue Then
-                    ' Rewrites the reference for the target model through rowMap before it is
+                    ' Rewrites the reference for the target model through the tracker before it is
                     ' written. mSetData is replaced, so later runs use the rewritten value.
-                    mSetData = New CellData(rowMap.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValue)), mSetData.TypeName)
+                    mSetData = New CellData(rowTracker.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValue)), mSetData.TypeName)
                 ElseIf TypeOf mSetData.Value Is CellValues.ReferenceValueList Then
-                    mSetData = New CellData(rowMap.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValueList)), mSetData.TypeName)
+                    mSetData = New CellData(rowTracker.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValueList)), mSetData.TypeName)
                 End If
             End If
 

@@ -35,7 +35,7 @@ Namespace Commands
 
         Private _undoGroup As ModelCommandGroup
 
-        Friend MustOverride Function PerformActionForRow(rowMap As RowMaps.RowMap) As Boolean
+        Friend MustOverride Function Execute(rowTracker As RowTracker) As Boolean
 
         Public Sub New(ByVal column As DataModel.ColumnBase, ByVal rows As IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row))
             MyBase.New()
@@ -146,10 +146,10 @@ Namespace Commands
         ''' </summary>
         ''' <param name="rowSelectorMap"></param>
         ''' <param name="sourceModel"></param>
-        Friend Sub UpdateItemReferences(ByVal rowSelectorMap As RowMaps.RowMap, sourceModel As DataModel.Model)
+        Friend Sub UpdateItemReferences(ByVal rowTracker As RowTracker, sourceModel As DataModel.Model)
             If (Not _rows Is Nothing) Then
                 ' The remapped collection replaces the old one; rows are not mapped in place.
-                _rows = _rows.UpdateRowReferences(rowSelectorMap, sourceModel)
+                _rows = rowTracker.GetCurrentRows(_rows, sourceModel)
             End If
         End Sub
 

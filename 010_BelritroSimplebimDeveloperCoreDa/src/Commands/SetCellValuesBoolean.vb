@@ -59,13 +59,13 @@ Namespace Commands
 
 #Region "Internal methods"
 
-		Friend Overrides Function Execute(ByVal rowMap As RowMap) As Boolean
+		Friend Overrides Function Execute(ByVal rowTracker As RowTracker) As Boolean
 			Dim success As Boolean = False
 			Dim oldValueIsNull As RowCollection = Nothing
 
 			Dim setColumn As ColumnBase = Table.Columns(SetColumnIdentity.Key)
 
-			PrepareRowMap(rowMap, Model)
+			UpdateItemReferences(rowTracker, Model)
 
 			Dim rowsBySetValue As New Dictionary(Of [Boolean], RowCollection)
 

@@ -66,7 +66,7 @@ Namespace Commands
         ''' <summary>
         ''' Execute this command on the provided model.
         ''' </summary>
-        Friend Overrides Function KIbHkRAFfd(ByVal rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
+        Friend Overrides Function Execute(ByVal rowTracker As RowTracker) As Boolean
 
             Dim changed As Boolean = False
 
@@ -82,7 +82,7 @@ Namespace Commands
             'Get the column.
             setColumn = Me.Table.Columns(Me.SetColumnIdentity.Key)
 
-            IMNlgilGHR(rowMap, Me.Model)
+            UpdateItemReferences(rowTracker, Me.Model)
 
             'Rows grouped by their previous value.
             columnValueLookup = New Dictionary(Of DateTime, RowCollection)

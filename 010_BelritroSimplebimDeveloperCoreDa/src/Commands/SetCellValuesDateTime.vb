@@ -72,13 +72,13 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Overrides Function Execute(rowMap As Model.IRowMap) As Boolean
+        Friend Overrides Function Execute(rowTracker As RowTracker) As Boolean
             Dim changedRows As Query.RowCollection = Nothing
 
             ' cache column object
             Dim column As ColumnBase = DirectCast(Table.Columns(SetColumnIdentity.Key), ColumnBase)
 
-            RegisterRowMap(rowMap, Model)
+            UpdateItemReferences(rowTracker, Model)
 
             ' Groups changed rows by their old value so that rows sharing a value need only one
             ' undo command.

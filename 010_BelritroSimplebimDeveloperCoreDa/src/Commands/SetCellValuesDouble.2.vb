@@ -81,14 +81,14 @@ Namespace Commands
         ''' <summary>
         ''' Returns True only if at least one cell was written or removed.
         ''' </summary>
-        Friend Overrides Function mPKFd9gSqm(rowMap As eS2Eyrg6jE5rJX7Z8y.gjVFKuaUOFJGBtVvpc) As Boolean
+        Friend Overrides Function Execute(rowTracker As RowTracker) As Boolean
 
             Dim valueRows As Query.RowCollection = Nothing
 
             'set all value for setColumn
             Dim setColumn As ColumnBase = Me.Table.Columns.Item(Me.SetColumnIdentity.Key)
 
-            Me.IG564ikfh(rowMap, Me.Model)
+            Me.UpdateItemReferences(rowTracker, Me.Model)
 
             Dim valueRowDic As New Dictionary(Of Double, Query.RowCollection)
 

@@ -51,10 +51,10 @@ Public NotInheritable Class SetCellValuesInteger
     ''' <summary>
     ''' Returns True only when at least one cell was set or cleared.
     ''' </summary>
-    Friend Overrides Function mPKFd9gSqm(rowMap As eS2Eyrg6jE5rJX7Z8y.gjVFKuaUOFJGBtVvpc) As Boolean
+    Friend Overrides Function Execute(rowTracker As RowTracker) As Boolean
         Dim emptyRows As RowCollection = Nothing
         Dim column As ColumnBase = Table.Columns.Item(Me.SetColumnIdentity.Key)
-        IG564ikfh(rowMap, Model)
+        UpdateItemReferences(rowTracker, Model)
         Dim iByRow As New Dictionary(Of Integer, RowCollection)
         Dim changed As Boolean
         Dim cell As Cell

@@ -53,10 +53,10 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Overrides Function KIbHkRAFfd(rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
+        Friend Overrides Function Execute(rowTracker As RowTracker) As Boolean
             Dim column As DataModel.ColumnBase = DirectCast(Me.Table.Columns(Me.SetColumnIdentity.Key), DataModel.ColumnBase)
 
-            IMNlgilGHR(rowMap, Me.Model)
+            UpdateItemReferences(rowTracker, Me.Model)
 
             Dim orderedRows As Dictionary(Of String, RowCollection) = New Dictionary(Of String, RowCollection) ' Dictionary of rows that have same value
 

@@ -116,7 +116,7 @@ Namespace Commands
 
 #Region " Internal API "
 
-		Friend Overrides Function KIbHkRAFfd(rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
+		Friend Overrides Function Execute(rowTracker As RowTracker) As Boolean
 			Dim row As Row
 			Dim column As ColumnBase
 			Dim cell As Cell
@@ -129,7 +129,7 @@ Namespace Commands
 
 			column = DirectCast(Table.Columns(SetColumnIdentity.Key), ColumnBase)
 
-			IMNlgilGHR(rowMap, Model)
+			UpdateItemReferences(rowTracker, Model)
 
 			Dim valueRows As New Dictionary(Of TimeOfDay, RowCollection)
 

@@ -27,11 +27,11 @@ Partial Public Class SetRowGroupRule : Inherits ModelDataCommandBase
 
     Private m_Rule As ModelRowQueryBase
 
-    Friend Function Execute(ByVal processor As CommandProcessor) As Boolean
+    Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
         ' The processor may return a different object than the stored group; only the returned
         ' object is changed.
-        Dim group As RowGroupBase = DirectCast(processor.OnExecuteCommandStart(Me.m_Group, Me.Model), RowGroupBase)
+        Dim group As RowGroupBase = DirectCast(rowGroupTracker.GetCurrentGroup(Me.m_Group, Me.Model), RowGroupBase)
 
         ' Only rule-based groups have a rule to replace. Any other group returns False and nothing
         ' is changed.

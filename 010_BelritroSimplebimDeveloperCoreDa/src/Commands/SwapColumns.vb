@@ -119,7 +119,7 @@ Partial Public NotInheritable Class SwapColumns
         End Get
     End Property
 
-    Friend Function Execute(commands As CommandsEx) As Boolean
+    Friend Function Execute(rowTracker As RowTracker) As Boolean
         Dim firstColumn As ColumnBase = Column1
         Dim secondColumn As ColumnBase = Column2
         If firstColumn Is Nothing Then Throw New NullReferenceException("Column lost.")
@@ -136,7 +136,7 @@ Partial Public NotInheritable Class SwapColumns
         End If
         ' Stored rows are remapped against the model before use. The undo command is built from
         ' these remapped rows.
-        If HasRows Then mRows = commands.UpdateRows(mRows, Model)
+        If HasRows Then mRows = rowTracker.GetCurrentRows(mRows, Model)
         For Each r As Row In ActualRows
             ' Both cells are read before either column is written, so the first write does not
             ' feed the second.

@@ -59,7 +59,7 @@ Public NotInheritable Class ModelViewReloadEventArgs
     ''' <summary>
     ''' List of tables added to scope due to reload
     ''' </summary>
-    Public ReadOnly Property AddedToScopeTables As Collections.ObjectModel.ReadOnlyCollection(Of TableKey)
+    Public ReadOnly Property AddedToScopeTables As System.Collections.ObjectModel.ReadOnlyCollection(Of TableKey)
 
         Get
             ' AsReadOnly wraps the stored list rather than copying it, so handlers cannot modify
@@ -72,7 +72,7 @@ Public NotInheritable Class ModelViewReloadEventArgs
     ''' <summary>
     ''' List of tables removed from scope due to reload
     ''' </summary>
-    Public ReadOnly Property RemovedFromScopeTables As Collections.ObjectModel.ReadOnlyCollection(Of TableKey)
+    Public ReadOnly Property RemovedFromScopeTables As System.Collections.ObjectModel.ReadOnlyCollection(Of TableKey)
 
         Get
             Return m_RemovedFromScopeTables.AsReadOnly()
@@ -83,7 +83,7 @@ Public NotInheritable Class ModelViewReloadEventArgs
     ''' <summary>
     ''' List of tables remaning in scope after reload
     ''' </summary>
-    Public ReadOnly Property RemainingInScopeTables As Collections.ObjectModel.ReadOnlyCollection(Of TableViewReloadResult)
+    Public ReadOnly Property RemainingInScopeTables As System.Collections.ObjectModel.ReadOnlyCollection(Of TableViewReloadResult)
 
         Get
             Return m_RemainingInScopeTables.AsReadOnly()

@@ -10,7 +10,7 @@ Namespace DataModelView
         ''' Construktor.
         ''' </summary>
         ''' <param name="resultInternal">Interni struktura</param>
-        Friend Sub New(ByVal resultInternal As TableSettingsInternal.ReloadResult)
+        Friend Sub New(ByVal resultInternal As TableViewsSubscriberInfo)
             MyBase.New()
             ' Each property reads from this internal result on every call, so the values always
             ' reflect it.
@@ -24,7 +24,7 @@ Namespace DataModelView
         ''' </summary>
         Public ReadOnly Property TableKey As Identification.TableKey
             Get
-                Return Me.m_resultInternal.TableKey()
+                Return Me.m_resultInternal.TableKey
             End Get
         End Property
 
@@ -35,7 +35,7 @@ Namespace DataModelView
             Get
                 ' A new read-only wrapper is built on each read. Callers cannot add or remove rows
                 ' through it, so they should cache it if they read it repeatedly.
-                Return Me.m_resultInternal.AddedToScopeRows().AsReadOnly
+                Return Me.m_resultInternal.AddedRows.AsReadOnly
             End Get
         End Property
 
@@ -44,7 +44,7 @@ Namespace DataModelView
         ''' </summary>
         Public ReadOnly Property RemovedFromScopeRows As ReadOnlyCollection(Of Identification.RowKey)
             Get
-                Return Me.m_resultInternal.RemovedFromScopeRows().AsReadOnly
+                Return Me.m_resultInternal.OmittedRows.AsReadOnly
             End Get
         End Property
 
@@ -55,14 +55,14 @@ Namespace DataModelView
             Get
                 ' Rows that were in scope before the reload and are still in scope after it. This
                 ' is distinct from the added and removed lists.
-                Return Me.m_resultInternal.RemainingInScopeRows().AsReadOnly
+                Return Me.m_resultInternal.RemainingRows.AsReadOnly
             End Get
         End Property
 
 #End Region
 
 #Region "MemberVariables"
-        Private m_resultInternal As TableSettingsInternal.ReloadResult
+        Private m_resultInternal As TableViewsSubscriberInfo
 
 #End Region
 

@@ -201,19 +201,6 @@ Partial Public MustInherit Class ModelView
         Return actors
     End Function
 
-    Public Function GetActorsReferencedByRows(rows As RowViewCollection) As ActorKeyCollection
-        Dim actors As ActorKeyCollection
-        CheckDisposed()
-        actors = New ActorKeyCollection()
-
-        For Each row In rows
-            If row.HasActor Then
-                AddActorsReferencedByRow(row, actors)
-            End If
-        Next
-
-        Return actors
-    End Function
 
     ' Gets the actor ids referenced by a row (or collection of rows)
     Protected Overridable Sub AddActorsReferencedByRow(item As RowView, actors As ActorKeyCollection)
@@ -224,75 +211,13 @@ Partial Public MustInherit Class ModelView
 #End Region
 
 #Region " ========================= Ancillary data aggregation functions:  : ================================= "
-    Public Function GetRowBucketsByTable(item As IEnumerable(Of ReferenceValue)) As RowViewBucketCollection
-        Dim row As RowView
-        Dim bucket As RowViewBucket
-        Dim result As New RowViewBucketCollection
-        Dim table As TableView = Nothing
-        CheckDisposed()
 
-        Dim tableLookup As Dictionary(Of TableKey, TableView) = Me.TablesByKey
-
-        For Each refVal In item
-            ' References whose table key is not in TablesByKey are skipped.
-            If tableLookup.TryGetValue(refVal.TableKey, table) Then
-                ' A bucket is created the first time a table is seen. It stays in the result even
-                ' if none of its rows pass the filter, so empty buckets can occur.
-                If Not result(refVal.TableKey) Then result.Add(table.Key, New RowViewBucket(table.Name))
-                bucket = result(table.Key)
-
-                ' Only filtered-in rows are bucketed. A row key outside the filtered set gives
-                ' Nothing and is skipped.
-                row = table.FilteredInRows(refVal.RowKey)
-                ' Duplicate references to the same row add it once.
-                If row IsNot Nothing AndAlso Not bucket.Contains(row.Key) Then bucket.Add(row)
-            End If
-        Next
-
-        Return result
-    End Function
-
-    ''' <summary>
-    ''' Unlike the reference overload, rows are bucketed as given, with no table lookup or
-    ''' filtering.
-    ''' </summary>
-    Public Function GetRowBucketsByTable(item As IEnumerable(Of RowView)) As RowViewBucketCollection
-        CheckDisposed()
-
-        Dim bucket As RowViewBucket
-        Dim result As New RowViewBucketCollection
-        Dim tableKey As TableKey
-        For Each row In item
-            tableKey = row.Table.Key
-            If Not result(tableKey) Then result.Add(tableKey, New RowViewBucket(row.Table.Name))
-            bucket = result(tableKey)
-
-            ' The same row appearing twice in the input is kept once per bucket.
-            If Not bucket.Contains(row.Key) Then bucket.Add(row)
-        Next
-
-        Return result
-    End Function
 
 #End Region
 
 
 #Region " =================== Classification mapping ======================"
     ' =========================================================================================================================
-    ''' <summary>
-    ''' Adds the specified classification for any element of the rows collection that is inside the model view. The nested and linked
-    ''' models will be evaluated separately 
-    ''' </summary>
-    ''' <param name="classification"></param>
-    ''' <param name="rows"></param>
-    Public Function AddRowClassifications(classification As ClassificationBase, rows As RowViewCollection) As Boolean
-        CheckDisposed()
-        Dim added As RowViewCollection = BulkAddRowClassifications(classification, rows)
-
-        ' True only when at least one row gained the classification. An empty or fully skipped
-        ' input gives False.
-        Return added.Count > 0
-    End Function
 
 #End Region
 

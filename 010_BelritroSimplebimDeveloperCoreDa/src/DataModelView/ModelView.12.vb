@@ -457,17 +457,6 @@ Namespace DataModelView
 			Return result
 		End Function
 
-		''' <summary>
-		''' Removes the given classification from the supplied collection of rows of this model
-		''' </summary>
-		''' <remarks>
-		''' Does not reload the respective tables. 
-		''' </remarks>
-		Public Function RemoveRowClassifications(ByVal classification As Identification.ClassificationBase, ByVal rows As RowViewCollection) As Boolean
-			CheckDisposed()
-			' This returns True only when at least one row actually lost the classification.
-			Return (RemoveRowClassifications_Internal(classification, rows).Count > 0)
-		End Function
 
 		Friend Function RemoveRowClassifications_Internal(ByVal classification As Identification.ClassificationBase, ByVal rows As IEnumerable(Of RowView)) As RowViewCollection
 			Dim result As RowViewCollection
@@ -491,26 +480,6 @@ Namespace DataModelView
 		End Function
 
 
-		''' <summary>
-		''' Get a row collection with 'in scope' rows exclusively. 
-		''' </summary>
-		Public Function GetInScopeRowCollection(ByVal rows As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row)) As RowViewCollection
-			Dim result As RowViewCollection
-			Dim inScopeRow As RowView
-			' The variable is set before it is passed ByRef to TryGetInScopeRow. It is added to
-			' the result only when that call returns True.
-			inScopeRow = Nothing
-			CheckDisposed()
-			result = New RowViewCollection
-			For Each datamodelRow As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row In rows
-				' Data model rows that have no in-scope row view in this view are dropped
-				' silently, so the result may be smaller than the input.
-				If TryGetInScopeRow(datamodelRow.TableKeyValue, datamodelRow.KeyValue, inScopeRow) Then
-					result.Add(inScopeRow)
-				End If
-			Next
-			Return result
-		End Function
 
 #End Region
 

@@ -190,20 +190,6 @@ Namespace DataModelView
         Private m_filteredInMotherRows3D As FilteredInRowCollection
         Private m_filteredInMotherRows2D As FilteredInRowCollection
 
-        ''' <summary>
-        ''' Rows filtered in for this model view.
-        ''' </summary>
-        Public ReadOnly Property FilteredInMotherRows As RowViewCollection
-            Get
-                CheckDisposed()
-                Dim motherRows As RowViewCollection = GetFilteredInMotherRows(m_filteredInMotherRows3D)
-                ' The 3D and 2D results are built by separate calls, so the Id check inside
-                ' GetFilteredInMotherRows does not span both lists.
-                motherRows.AddRange(GetFilteredInMotherRows(m_filteredInMotherRows2D))
-
-                Return motherRows
-            End Get
-        End Property
 
         ''' <summary>
         ''' Rows filtered in for this model view including 3D tables only.
@@ -248,16 +234,6 @@ Namespace DataModelView
         End Function
 
 #End Region
-        ''' <summary>
-        ''' Actors in scope of this model view.
-        ''' </summary>
-        Public ReadOnly Property InScopeActors As Identification.ActorKeyValueCollection
-            Get
-                ' The disposed check happens inside the InScopeActors3D and InScopeActors2D
-                ' getters.
-                Return New Identification.ActorKeyValueCollection(InScopeActors3D, InScopeActors2D)
-            End Get
-        End Property
 
         Public ReadOnly Property InScopeActors3D As Query.Actor3DKeyCollection
             Get

@@ -64,23 +64,6 @@ Partial Public MustInherit Class ModelView
         Return True
     End Function
 
-    ''' <summary>
-    ''' This collection combines the FilteredInActors3D collection together
-    ''' with the FilteredInActors2D collection. Therefore, the collection
-    ''' can contain both 3D actors and 2D actors. This is the collection that
-    ''' can be used by MVC applications when applying filters, in most cases,
-    ''' application does not care about the result storage type, it only cares
-    ''' about the result. In case application cares about storage, application
-    ''' can cast the returned 3D actor to a 3D actor and the 2D actor to a 2D
-    ''' actor. This terminology also applies for the other filtering collections.
-    ''' </summary>
-    Public ReadOnly Property FilteredInActors() As ActorKeyValueCollection
-        Get
-            ' This builds a new combined collection on each call, which re-runs both the 3D and
-            ' the 2D filter loops.
-            Return New ActorKeyValueCollection(Me.FilteredInActors3D, Me.FilteredInActors2D)
-        End Get
-    End Property
 
     ''' <summary>
     ''' This collection represents the filter and it will always return an instance of this
@@ -252,14 +235,6 @@ Partial Public MustInherit Class ModelView
 
 #End Region
 
-    Public Overridable ReadOnly Property PickSolvers() As Query.PickSolverCollection
-        Get
-            Me.CheckDisposed()
-            ' This returns a new empty collection on each call. Subclasses override it to supply
-            ' solvers.
-            Return New Query.PickSolverCollection
-        End Get
-    End Property
 
     Private Function TryRegisterActorRow(ByVal keyValue As Integer, ByVal row As RowView, ByVal rows As ActorRowViewCollection) As Boolean
         Dim existing As RowView = Nothing

@@ -4,28 +4,6 @@ Namespace DataModelView
 
     Partial Public MustInherit Class ModelView
 
-#Region "Model & link(s) to Cube"
-
-        '''<summary>
-        ''' Data model containing all (business) data (tables and rows) and (spatial) structure.
-        '''</summary>
-        Public ReadOnly Property Model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model
-
-        '''<summary>Link to the <see cref="Cube"/>.</summary>
-        Public ReadOnly Property Cube As Cube
-
-#End Region
-
-#Region "Settings"
-
-        ''' <summary>
-        ''' As a ReadOnly auto-property it can be assigned only in a constructor or initializer, so
-        ''' this settings instance is fixed once the view is constructed.
-        ''' </summary>
-        Public ReadOnly Property Settings As Belritro.Simplebim.Developer.Core.DataCube.Settings.ModelViewSettings
-
-#End Region
-
 #Region "Event delegates"
 
         ''' <summary>

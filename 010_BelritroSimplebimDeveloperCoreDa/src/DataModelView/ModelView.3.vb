@@ -19,105 +19,8 @@ Namespace DataModelView
 
 #Region " Reload logic "
 
-        Protected Overridable Sub BeforeReloadModel()
-        End Sub
 
-        Protected Overridable Sub AfterReloadModel()
-        End Sub
 
-        ''' <summary>
-        ''' Rebuilds every view collection and actor link from scratch. Events are held for the
-        ''' whole rebuild so listeners never see a half-built view.
-        ''' </summary>
-        Private Sub ReloadModel(ByVal m As Model)
-            Dim c As Identification.ClassificationBase = Nothing
-            ' Held until the matching ResumeEvents at the end; any exit between them leaves events
-            ' suspended.
-            Me.SuspendEvents(False)
-            Me.EstablishRowLookupCache(m)
-            ' Records which model revision this view was built from.
-            Me._modelRevision = Me.Model.Revision
-            Me._inScopeTables = New ModelViewInscopeTableCollection(Me, m.Tables.Count)
-            Me._filteredInTables = New ModelViewFilteredInTableCollection(Me)
-            Me._tableClassifications = New TableViewClassificationCollection(Me)
-            Me._aliases = New Dictionary(Of Integer, Integer)
-            Me._classificationLookupCache = New Dictionary(Of Integer, Integer)
-            Me._groups = New ModelViewInScopeGroupCollection(Me)
-            Me._filteredInGroups = New ModelViewFilteredInGroupCollection(Me)
-            Me._actorAppearance3D = New ActorAppearance()
-            Me._actorAppearance2D = New ActorAppearance()
-            Me.ResetActorHistories()
-            ' Only tables for which getTableView returns a view become in scope; the rest are left
-            ' out.
-            For Each p As Table In Me.Model.Tables
-                Dim v As TableView = Me.getTableView(p)
-                If v IsNot Nothing Then
-                    Me._inScopeTables.Add(v)
-                End If
-            Next
-            ' Sorted before attaching so the in-scope tables are attached in sorted order.
-            Me._inScopeTables.Sort()
-            Me.AttachInScopeTables(Me._inScopeTables)
-            ' With no classification, every in-scope row with geometry is linked to each of its 3D
-            ' and 2D actors.
-            If Me.Classify Is Nothing OrElse Me.Classify.Classification Is Nothing Then
-                Me._maxUnit = 0
-                For Each t As TableView In Me._inScopeTables
-                    For Each r As RowView In t.InScopeRows
-                        If r.Has3DReferenceGeometry Then
-                            For Each ak As Identification.Actor3DKey In r.Row.ReferenceGeometry3D.ActorKeys
-                                SetReference(ak.Value, r, Me._actorAppearance3D)
-                            Next
-                        End If
-                        If r.Has2DReferenceGeometry Then
-                            For Each ak As Identification.Actor2DKey In r.Row.ReferenceGeometry2D.ActorKeys
-                                SetReference(ak.Value, r, Me._actorAppearance2D)
-                            Next
-                        End If
-                    Next
-                Next
-            Else
-                ' First pass links only rows that pass CheckFitness against the classification
-                ' root. These links win because the second pass skips actors already linked.
-                c = Me.Classify.Classification.Root
-                For Each t As TableView In Me._inScopeTables
-                    Me._maxUnit = 0
-                    For Each r As RowView In t.InScopeRows
-                        If r.Has3DReferenceGeometry AndAlso CheckFitness(t.Table, c, r) Then
-                            For Each ak As Identification.Actor3DKey In r.Row.ReferenceGeometry3D.ActorKeys
-                                SetReference(ak.Value, r, Me._actorAppearance3D)
-                            Next
-                        End If
-                        If r.Has2DReferenceGeometry AndAlso CheckFitness(t.Table, c, r) Then
-                            For Each ak As Identification.Actor2DKey In r.Row.ReferenceGeometry2D.ActorKeys
-                                SetReference(ak.Value, r, Me._actorAppearance2D)
-                            Next
-                        End If
-                    Next
-                Next
-                ' Second pass links the actors the first pass left out to any in-scope row that
-                ' references them, so no actor with an in-scope row stays unlinked.
-                For Each t As TableView In Me._inScopeTables
-                    For Each r As RowView In t.InScopeRows
-                        If r.Has3DReferenceGeometry Then
-                            For Each ak As Identification.Actor3DKey In r.Row.ReferenceGeometry3D.ActorKeys
-                                If Not Me._actorAppearance3D.ContainsKey(ak.Value) Then
-                                    SetReference(ak.Value, r, Me._actorAppearance3D)
-                                End If
-                            Next
-                        End If
-                        If r.Has2DReferenceGeometry Then
-                            For Each ak As Identification.Actor2DKey In r.Row.ReferenceGeometry2D.ActorKeys
-                                If Not Me._actorAppearance2D.ContainsKey(ak.Value) Then
-                                    SetReference(ak.Value, r, Me._actorAppearance2D)
-                                End If
-                            Next
-                        End If
-                    Next
-                Next
-            End If
-            Me.ResumeEvents(False)
-        End Sub
 
 #End Region
 
@@ -128,9 +31,6 @@ Namespace DataModelView
             Me.OnModelChanged(New ModelChangeEventArgs(e))
         End Sub
 
-        Protected Overridable Sub ResolveModelChangeDependencies(ByVal e As ModelChangeEventArgs)
-
-        End Sub
 
 #End Region
 

@@ -84,15 +84,6 @@ Namespace DataModelView
 #End Region
 
 
-        ''' <summary>
-        ''' Remark: Dirty hack to avoid declaration of Events in Partial Classes :-(
-        '''  </summary>
-        Public Sub ModelViewConfigurationChanged()
-            ' CheckEventClearing runs before the change is raised, so its effect on the suspension
-            ' flags applies to this notification.
-            CheckEventClearing()
-            OnModelViewChanged(True)
-        End Sub
 
         ''' <summary>
         ''' Despite its name, this is a Boolean and holds no count.
@@ -101,32 +92,7 @@ Namespace DataModelView
         Private _SuspendCollectEvents As Boolean
         Private _CollectedModelChangedEvent As ModelViewChangeEventArgs
         Private _IsInEventsClearing As Boolean
-        ReadOnly Property IsSuspendedEvents As Boolean
-            Get
-                ' CheckEventClearing runs before the flags are read, so reading this property is
-                ' not free of side effects.
-                CheckEventClearing()
-                ' Events count as suspended while explicitly suspended and also while events are
-                ' being cleared. Or evaluates both operands, and both are plain fields.
-                Return _SuspendEventTimes Or _IsInEventsClearing
-            End Get
-        End Property
 
-        ''' <param name="collectEvents">if true, all ModelView Changed Events are colleted and merged and handed back at the end of Suspend Event mode</param>
-        Public Sub SuspendEvents(collectEvents As Boolean)
-            CheckEventClearing()
-            ' This is a single flag, not a counter: nested SuspendEvents calls do not stack, and
-            ' one resume ends them all.
-            Me._SuspendEventTimes = True
-            ' When collectEvents is False, any earlier collecting mode and its collected arguments
-            ' are left unchanged.
-            If collectEvents Then
-                ' Every collecting call starts a new, empty collection, so changes collected by an
-                ' earlier SuspendEvents call and not yet handed back are dropped.
-                Me._CollectedModelChangedEvent = New ModelViewChangeEventArgs()
-                Me._SuspendCollectEvents = True
-            End If
-        End Sub
 
     End Class
 End Namespace

@@ -21,28 +21,6 @@ Namespace DataModelView
 
 #Region "Public Methods"
 
-        ''' <summary>
-        ''' Raises the collected notice even when nothing was collected. RaisePendingEvents raises
-        ''' it only when the collection is non-empty.
-        ''' </summary>
-        Public Sub ResumeEvents(ByVal configurationChanged As Boolean)
-            Call CheckDisposed()
-
-            Me._eIsAlive = False
-            ' The counter is bumped before the notice is raised, so handlers already see the new
-            ' count.
-            If configurationChanged Then
-                Call IncrementConfigurationModificationCounter()
-            End If
-
-            If Me._configurationChanged Then
-                ' The flag is cleared before raising, so changes made by a handler are not added
-                ' to the collection being delivered.
-                Me._configurationChanged = False
-                RaiseEvent ModelViewChanged(Me, Me._modelViewChangedEventHandlings)
-                Me._modelViewChangedEventHandlings = Nothing
-            End If
-        End Sub
 
 #End Region
 
@@ -79,25 +57,8 @@ Namespace DataModelView
             End If
         End Sub
 
-        Protected Sub RaiseBeforeModelViewConfigurationChanged()
-            If Not Me.IsConfigurationModeOn Then
-                RaiseEvent BeforeConfigurationChange(Me, New EventArgs())
-            End If
-        End Sub
 
-        Protected Sub RaiseModelViewConfigurationChanged()
-            ' The counter advances even when the event itself is withheld.
-            Call IncrementConfigurationModificationCounter()
-            If Not Me.IsConfigurationModeOn Then
-                RaiseEvent ConfigurationChanged(Me, New EventArgs())
-            End If
-        End Sub
 
-        Protected Sub RaiseReferenceGeometryChanged()
-            If Not Me.IsConfigurationModeOn Then
-                RaiseEvent ReferenceGeometryChanged(Me, New EventArgs())
-            End If
-        End Sub
 
         Friend Sub RaiseTableAdded(ByVal table As TableView)
             Dim eventArgs As TableViewAddedEventArgs = Nothing
@@ -135,28 +96,7 @@ Namespace DataModelView
 
         End Sub
 
-        Friend Sub RaiseTableClassificationAdded(ByVal classification As Identification.ClassificationBase,
-                                                 ByVal table As TableView)
 
-            ' When in configuration mode without collecting, the notice is dropped.
-            If Not Me.IsConfigurationModeOn Then
-                RaiseEvent TableClassificationAdded(Me, New TableViewClassificationEventArgs(classification, table, True))
-            ElseIf Me._configurationChanged Then
-                Call Me._modelViewChangedEventHandlings.Add(New TableViewClassificationEventArgs(classification, table, True))
-            End If
-
-        End Sub
-
-        Friend Sub RaiseTableClassificationRemoved(ByVal classification As Identification.ClassificationBase,
-                                                   ByVal table As TableView)
-
-            If Not Me.IsConfigurationModeOn Then
-                RaiseEvent TableClassificationRemoved(Me, New TableViewClassificationEventArgs(classification, table, False))
-            ElseIf Me._configurationChanged Then
-                Call Me._modelViewChangedEventHandlings.Add(New TableViewClassificationEventArgs(classification, table, False))
-            End If
-
-        End Sub
 
         Friend Sub RaiseColumnAdded(ByVal column As ColumnView)
 
@@ -199,17 +139,6 @@ Namespace DataModelView
             End If
         End Sub
 
-        Friend Sub RaiseColumnClassificationAdded(ByVal classification As Identification.ClassificationBase,
-                                                  ByVal column As ColumnView)
-            Dim columns As ColumnViewCollection
-
-            ' A single column is wrapped so listeners always receive a collection, whichever
-            ' overload is called.
-            columns = New ColumnViewCollection()
-
-            Call columns.Add(column)
-            Call RaiseColumnClassificationAdded(classification, columns)
-        End Sub
 
         Friend Sub RaiseColumnClassificationAdded(ByVal classification As Identification.ClassificationBase,
                                                   ByVal columns As ColumnViewCollection)

@@ -220,17 +220,6 @@ Partial Public MustInherit Class ModelView
 
 #End Region
 
-    Public Function GetPickCandidateRows(actorId As Integer) As RowViewCollection
-        EnsureValid()
-        Dim key As New ActorKey(actorId)
-        Return GetPickCandidateRows(key)
-    End Function
-    Public Function GetPickCandidateRows(actorId As String) As RowViewCollection
-        EnsureValid()
-        Dim key As New ActorKey(actorId)
-        Return GetPickCandidateRows(key)
-
-    End Function
 
     Protected Overridable Function GetPickCandidateRows(key As ActorKey) As RowViewCollection
         Dim resolvedSample As ReferenceValueList

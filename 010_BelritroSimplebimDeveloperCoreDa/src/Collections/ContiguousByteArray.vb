@@ -8,58 +8,13 @@ Namespace Collections
     ''' </summary>
     Partial Public Class ContiguousByteArray
         Implements IComparable(Of ContiguousByteArray)
-        Private _Bytes As Byte()
-
-        Public Sub New(stream As ContiguousMemoryStream)
-            _Bytes = stream.ToArray
-        End Sub
-
-        Public Sub New(reader As StreamSectionReader)
-            _Bytes = reader.W4ptGIRsX4
-        End Sub
-
-        Public ReadOnly Property Length As Integer
-            Get
-                Return _Bytes.Count
-            End Get
-        End Property
-
-        Public Overloads Function Equals(other As ContiguousByteArray) As Boolean
-            ' Arrays of different length are unequal without comparing any bytes.
-            If Length = other.Length Then
-                For i As Integer = 0 To Length - 1
-                    If _Bytes(i) <> other._Bytes(i) Then Return False
-                Next
-                Return True
-            Else
-                Return False
-            End If
-        End Function
-
-        Public Function GetStream() As MemoryStream
-            ' The stream wraps this same array and is writable, so writes through it change this
-            ' instance's bytes.
-            Return New MemoryStream(_Bytes, True)
-        End Function
-
-        Friend Sub WriteTo(writer As StreamSectionWriter)
-            writer.TsOLwFcTt0(Length)
-            writer.UP7LyoKljt(_Bytes)
-        End Sub
-
-        Friend Sub WriteToStream(streamer As Stream)
-            ' A 4-byte length prefix in BitConverter's machine byte order, then the raw bytes.
-            streamer.Write(BitConverter.GetBytes(Length), 0, 4)
-            streamer.Write(_Bytes, 0, _Bytes.Count)
-        End Sub
-
         Public Function CompareTo(other As ContiguousByteArray) As Integer Implements IComparable(Of ContiguousByteArray).CompareTo
-            Dim result As Integer = _Bytes.Length.CompareTo(other._Bytes.Length)
+            Dim result As Integer = byteArray.Length.CompareTo(other.byteArray.Length)
             If result <> 0 Then
                 Return result
             End If
-            For i As Integer = 0 To _Bytes.Length - 1
-                result = _Bytes(i).CompareTo(other._Bytes(i))
+            For i As Integer = 0 To byteArray.Length - 1
+                result = byteArray(i).CompareTo(other.byteArray(i))
                 If result <> 0 Then
                     Return result
                 End If

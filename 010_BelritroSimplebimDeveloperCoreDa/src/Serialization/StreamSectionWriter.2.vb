@@ -3,44 +3,6 @@ Imports System.IO
 Namespace Serialization
 
     Partial Public Class StreamSectionWriter
-        Implements IDisposable
-
-
-#Region "  MEMBER VARIABLES  "
-
-        Private m_Cube As Cube
-        Private m_Init As Long
-        Private m_BinaryWriter As BinaryWriter
-        Private m_Disposed As Boolean
-
-#End Region
-
-
-#Region "  CONSTRUCTORS  "
-
-
-        ''' <summary>
-        ''' Writes the type byte, then a zero Long placeholder that Finish overwrites with the real
-        ''' length. Needs a seekable stream.
-        ''' </summary>
-        Friend Sub New(ByVal type As Byte, ByVal cube As Cube, ByVal writer As BinaryWriter)
-
-            m_Disposed = False
-            m_Cube = cube
-            m_BinaryWriter = writer
-            m_BinaryWriter.Write(type)
-
-            Dim totalLength As Long = 0
-
-            ' Position of the length placeholder, after the type byte.
-            m_Init = CType(writer.BaseStream, IO.Stream).Position
-            m_BinaryWriter.Write(totalLength)
-
-        End Sub
-
-
-#End Region
-
 
 #Region "  FRIEND METHODS  "
 
@@ -49,21 +11,21 @@ Namespace Serialization
             Dim dataEnd As Long
             Dim sectionLength As Long
 
-            With m_BinaryWriter.BaseStream
+            With m_Writer.BaseStream
                 dataEnd = .Position
-                .Seek(m_Init, IO.SeekOrigin.Begin)
+                .Seek(headerLocation, IO.SeekOrigin.Begin)
             End With
 
-            ' Excludes the 8-byte length field itself; the type byte lies before m_Init. Example:
-            ' m_Init 100, dataEnd 150 gives 42.
-            sectionLength = dataEnd - m_Init - 8
+            ' Excludes the 8-byte length field itself; the type byte lies before headerLocation. Example:
+            ' headerLocation 100, dataEnd 150 gives 42.
+            sectionLength = dataEnd - headerLocation - 8
 
-            m_BinaryWriter.Write(sectionLength)
+            m_Writer.Write(sectionLength)
             ' Returns to the end so the next section follows this one.
-            m_BinaryWriter.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
+            m_Writer.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
 
             ' Any write after Finish fails on the cleared writer.
-            m_BinaryWriter = Nothing
+            m_Writer = Nothing
             m_Cube = Nothing
 
         End Sub
@@ -73,46 +35,31 @@ Namespace Serialization
 
 #Region "  INTERNAL METHODS  "
 
-        Friend Sub WriteString(ByVal a_Value As String)
-
-            ' BinaryWriter cannot write Nothing, so Nothing is stored as empty and reads back as
-            ' empty.
-            If a_Value Is Nothing Then
-
-                m_BinaryWriter.Write(String.Empty)
-
-            Else
-
-                m_BinaryWriter.Write(a_Value)
-
-            End If
-
-        End Sub
 
         Friend Sub WriteStringList(ByVal a_Value As String)
 
             '// Convert to a string ID
             Dim stringId As Integer = m_Cube.GetString(a_Value)
-            m_BinaryWriter.Write(stringId)
+            m_Writer.Write(stringId)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Integer)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Long)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Double)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
@@ -121,27 +68,27 @@ Namespace Serialization
         ''' </summary>
         Friend Sub Write(ByVal a_Value As Byte())
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Byte)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Boolean)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Single)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
@@ -205,35 +152,12 @@ Namespace Serialization
 
         Friend ReadOnly Property BinaryWriter As System.IO.BinaryWriter
             Get
-                Return m_BinaryWriter
+                Return m_Writer
             End Get
         End Property
 
 
 #End Region
-
-
-#Region "  IDisposable Support  "
-
-        Protected Overridable Sub Dispose(disposing As Boolean)
-
-            If Not Me.m_Disposed Then
-
-            End If
-
-            Me.m_Disposed = True
-
-        End Sub
-
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-
-            Dispose(True)
-
-        End Sub
-
-#End Region
-
 
     End Class
 

@@ -58,7 +58,7 @@ Public Class Geometry3DTransformationNode
 		Return
 	End Sub
 
-	Protected Overrides Sub GetTriangleAndFaceArraysWithNormalsInternal(offset As Vector3, ByRef vertices() As Single, ByRef normals() As Single, ByRef triangleIndices() As UInteger, ByRef faceIndices() As Integer, ByRef features() As UInteger)
+	Protected Overrides Sub GetTriangleAndFaceArraysWithNormalsInternal(offset As Global.Belritro.Simplebim.Developer.Core.Math.Double.Vector3, ByRef vertices() As Single, ByRef normals() As Single, ByRef triangleIndices() As UInteger, ByRef faceIndices() As Integer, ByRef features() As UInteger)
 		' All five outputs are Nothing, including normals and features.
 		vertices = Nothing
 		normals = Nothing
@@ -83,7 +83,7 @@ Public Class Geometry3DTransformationNode
 		' Collects nothing
 	End Sub
 
-	Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Matrix4, items As List(Of Geometry3DLeafNode), ByVal leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
+	Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Global.Belritro.Simplebim.Developer.Core.Math.Double.Matrix4, items As List(Of Geometry3DLeafNode), ByVal leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
 		' Collects nothing
 	End Sub
 

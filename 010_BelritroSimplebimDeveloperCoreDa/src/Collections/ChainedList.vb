@@ -60,10 +60,10 @@ Namespace Collections
             ' index. Example: 50000 gives 25000 at divisor 2 and 16667 at divisor 3, so 16667. An
             ' index under 21000 comes back unchanged, and 21000 gives 10500.
             Dim chainSize = 1
-            While Math.Ceiling(CType(index, Double) / chainSize) >= 21000
+            While System.Math.Ceiling(CType(index, Double) / chainSize) >= 21000
                 chainSize += 1
             End While
-            Return Math.Ceiling(CType(index, Double) / chainSize)
+            Return System.Math.Ceiling(CType(index, Double) / chainSize)
         End Function
         ''' <summary>
         ''' Copies the elements of the chained list into an array.

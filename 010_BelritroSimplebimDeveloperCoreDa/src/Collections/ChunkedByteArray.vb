@@ -120,7 +120,7 @@ Namespace Collections
             Dim bytesPerChunk As Integer = ChunkedMemoryStream.GetChunkSize(totalByteCount)
 
             ' the number of chunks
-            Dim chunkCount As Integer = CInt(Math.Ceiling(totalByteCount / bytesPerChunk))
+            Dim chunkCount As Integer = CInt(System.Math.Ceiling(totalByteCount / bytesPerChunk))
 
             ' bytearray
             byteArray = New List(Of Byte())(chunkCount)

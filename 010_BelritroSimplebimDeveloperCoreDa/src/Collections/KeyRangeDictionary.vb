@@ -32,7 +32,7 @@ Public Class KeyRangeDictionary(Of TValue)
     Public Sub Add(key As Integer, value As TValue)
         Dim i As Integer = key - minKey
         ' Example: minKey 100, step_ 50, key 175 gives i 75, p 1, q 25.
-        Dim p As Integer = CInt(Math.Floor(i / Me.step_))
+        Dim p As Integer = CInt(System.Math.Floor(i / Me.step_))
 
         If Me.isFixed Then
             Dim q As Integer = i Mod Me.step_
@@ -45,7 +45,7 @@ Public Class KeyRangeDictionary(Of TValue)
         If key < Me.minKey Then Return False
 
         Dim i As Integer = key - Me.minKey
-        Dim p As Integer = CInt(Math.Floor(i / Me.step_))
+        Dim p As Integer = CInt(System.Math.Floor(i / Me.step_))
 
         If Me.isFixed Then
             Dim q As Integer = i Mod Me.step_
@@ -63,7 +63,7 @@ Public Class KeyRangeDictionary(Of TValue)
             If key < Me.minKey Then Return Nothing
 
             Dim i As Integer = key - Me.minKey
-            Dim p As Integer = CInt(Math.Floor(i / Me.step_))
+            Dim p As Integer = CInt(System.Math.Floor(i / Me.step_))
 
             If Me.isFixed Then
                 Dim q As Integer = i Mod Me.step_
@@ -87,7 +87,7 @@ Public Class KeyRangeDictionary(Of TValue)
         End If
 
         Dim i As Integer = key - Me.minKey
-        Dim p As Integer = CInt(Math.Floor(i / Me.step_))
+        Dim p As Integer = CInt(System.Math.Floor(i / Me.step_))
 
         ' Keys past the last block report False instead of indexing past the block storage.
         If p >= Me.maxLimit Then

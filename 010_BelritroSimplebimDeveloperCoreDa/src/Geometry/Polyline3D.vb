@@ -74,7 +74,7 @@ Namespace Geometry
                 ' Capacity is capped by the bytes left, so a corrupt huge count cannot preallocate
                 ' a huge list. For example, a count of 1,000,000 with 40 bytes left gives a
                 ' capacity of 40. Non-seekable streams start at 0 and grow.
-                capacity = CInt(Math.Min(CLng(count), Math.Max(0L, baseStream.Length - baseStream.Position)))
+                capacity = CInt(System.Math.Min(CLng(count), System.Math.Max(0L, baseStream.Length - baseStream.Position)))
             End If
             Me.mPoints = New List(Of Point3D)(capacity)
             For i As Integer = 0 To length

@@ -158,7 +158,7 @@ Namespace Identification
             Do While first <= last
 
                 ' Floor of half the sum, the midpoint for these non-negative positions.
-                middle = CInt(Math.Floor((last + first) / 2.0))
+                middle = CInt(System.Math.Floor((last + first) / 2.0))
 
                 current = _identities(middle)
 

@@ -260,7 +260,7 @@ Partial Friend NotInheritable Class MeshWriter
     End Function
 
     Friend Shared Function RoundToNearest(ByVal value As Double) As Double
-        Return Math.Round(value)
+        Return System.Math.Round(value)
     End Function
 
     Friend Shared Function ToInt64Value(ByVal value As Long) As Long

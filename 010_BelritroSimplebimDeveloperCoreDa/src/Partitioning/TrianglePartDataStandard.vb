@@ -145,7 +145,7 @@ Namespace Partitioning
                 Dim tt = New Triangle3DCollection(_trianglesWithNormals.Count)
 
                 For Each t In _trianglesWithNormals
-                    tt.Add(t.Triangle)
+                    tt.Add(t.ToTriangle3D())
                 Next
 
                 Return tt

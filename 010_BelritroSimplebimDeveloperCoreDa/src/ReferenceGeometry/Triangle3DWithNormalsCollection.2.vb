@@ -66,10 +66,10 @@ Namespace ReferenceGeometry
             ' Picks the fewest chunks d that keep each chunk below MaxArraySize. For capacity
             ' 2000, d = 3 and each chunk holds 667.
             Dim d As Integer = 1
-            Do While Math.Ceiling(capacity / d) >= MaxArraySize
+            Do While System.Math.Ceiling(capacity / d) >= MaxArraySize
                 d += 1
             Loop
-            Me._maxInnerSize = CInt(Math.Ceiling(capacity / d))
+            Me._maxInnerSize = CInt(System.Math.Ceiling(capacity / d))
             ' Only used as the initial capacity of the outer list.
             Me._index3 = d
             Me._index1 = 0
@@ -89,7 +89,7 @@ Namespace ReferenceGeometry
                 End If
 
                 ' With chunks of 885, index 1000 maps to chunk 1, position 115.
-                Dim i1 = CInt(Math.Floor(index / Me._maxInnerSize))
+                Dim i1 = CInt(System.Math.Floor(index / Me._maxInnerSize))
                 Dim i2 = index Mod Me._maxInnerSize
                 If (i1 + 1 > Me._values.Count) Then
                     Return Nothing

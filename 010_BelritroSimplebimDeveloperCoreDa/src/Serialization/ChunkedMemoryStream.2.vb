@@ -124,7 +124,7 @@ Namespace Serialization
 
                 If ChunkSize <> 0 Then
                     ' Example: chunk size 1000 and value 2500 give chunk 2, offset 500.
-                    CurrentChunkIndex = CInt(Math.Floor(CDec(value \ ChunkSize)))
+                    CurrentChunkIndex = CInt(System.Math.Floor(CDec(value \ ChunkSize)))
                     PositionInChunk = CInt(value Mod ChunkSize)
                 Else
                     ' With a chunk size of 0 the position always stays at 0.
@@ -321,10 +321,10 @@ Namespace Serialization
                 divisor = 1
                 ' Picks the fewest equal parts whose size, rounded up, is below 84000. Example:
                 ' 200000 tries 200000, then 100000, then 66667, which is returned.
-                While Math.Ceiling(size / divisor) >= maxSize
+                While System.Math.Ceiling(size / divisor) >= maxSize
                     divisor += 1
                 End While
-                Return CInt(Math.Ceiling(size / divisor))
+                Return CInt(System.Math.Ceiling(size / divisor))
             End If
 
             ' A size of 0 gives a chunk size of 0.

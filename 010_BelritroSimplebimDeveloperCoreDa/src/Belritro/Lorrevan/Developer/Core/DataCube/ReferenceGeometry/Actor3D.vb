@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports jalroNia.Core.Geometry
 Imports jalroNia.Core.[Shared]
 
-Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry
+Namespace ReferenceGeometry
 
 
 ''' <summary>

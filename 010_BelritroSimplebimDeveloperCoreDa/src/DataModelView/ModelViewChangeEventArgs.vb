@@ -15,7 +15,7 @@ Public Class ModelViewChangeEventArgs
     ''' <summary>
     ''' Events are kept in the order added, and duplicates are not removed.
     ''' </summary>
-    Friend Sub AddEvent(arg As EventArgs)
+    Friend Sub Add(arg As EventArgs)
         _modelViewChangeEvents.Add(arg)
         If TypeOf arg Is RowViewAppearance3DOverrideEventArgs Then
             ' The flag is set once and never cleared, so it stays True after the first matching

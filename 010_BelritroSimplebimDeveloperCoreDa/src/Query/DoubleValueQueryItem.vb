@@ -166,11 +166,11 @@ Public Class DoubleValueQueryItem
         If Me._decimals IsNot Nothing Then
 
             ' ToEven sends exact midpoints to the even digit, which is why 10.25 becomes 10.2 and
-            ' not 10.3. Math.Round throws ArgumentOutOfRangeException when decimals lies outside 0
+            ' not 10.3. System.Math.Round throws ArgumentOutOfRangeException when decimals lies outside 0
             ' to 15.
-            Me._roundedValue = Math.Round(Me._value, Me._decimals.Value, MidpointRounding.ToEven)
-            Me._roundedCeilingValue = Math.Round(Me._ceilingValue, Me._decimals.Value, MidpointRounding.ToEven)
-            Me._roundedFloorValue = Math.Round(Me._floorValue, Me._decimals.Value, MidpointRounding.ToEven)
+            Me._roundedValue = System.Math.Round(Me._value, Me._decimals.Value, MidpointRounding.ToEven)
+            Me._roundedCeilingValue = System.Math.Round(Me._ceilingValue, Me._decimals.Value, MidpointRounding.ToEven)
+            Me._roundedFloorValue = System.Math.Round(Me._floorValue, Me._decimals.Value, MidpointRounding.ToEven)
 
         Else
 
@@ -214,7 +214,7 @@ Public Class DoubleValueQueryItem
 
         Else
 
-            ' -1 marks no rounding. It cannot clash with a real count, because Math.Round rejects
+            ' -1 marks no rounding. It cannot clash with a real count, because System.Math.Round rejects
             ' negative decimals at construction.
             writer.WriteInt32(-1)
 

@@ -130,7 +130,7 @@ Partial Public NotInheritable Class Engine
                         ' including the tolerance bounds. With Decimals 1, 2.25 becomes 2.2 and
                         ' 2.75 becomes 2.8.
                         If object1.RoundValues Then
-                            value = Math.Round(rowValue.Value, object1.Decimals, MidpointRounding.ToEven)
+                            value = System.Math.Round(rowValue.Value, object1.Decimals, MidpointRounding.ToEven)
                         Else
                             value = rowValue.Value
                         End If

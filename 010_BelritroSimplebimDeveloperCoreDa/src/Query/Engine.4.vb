@@ -51,7 +51,7 @@ Partial Public NotInheritable Class Engine
                             ' filter unit. ToEven sends a midpoint to the even digit: 2.5 with 0
                             ' decimals becomes 2, and 3.5 becomes 4.
                             If measureValue.Round Then
-                                value = Math.Round(value, measureValue.Decimals, MidpointRounding.ToEven)
+                                value = System.Math.Round(value, measureValue.Decimals, MidpointRounding.ToEven)
                             End If
                         Else
                             ' hasValue is shared across rows, so it must be reset here. Otherwise

@@ -102,11 +102,11 @@ Namespace Query
 
             Else
 
-                ' Math.Round throws ArgumentOutOfRangeException unless decimals lies between 0 and
+                ' System.Math.Round throws ArgumentOutOfRangeException unless decimals lies between 0 and
                 ' 15, so construction fails outside that range.
-                _roundedValue = Math.Round(_value, _decimals.Value, MidpointRounding.ToEven)
-                _roundedCeilingValue = Math.Round(_ceilingValue, _decimals.Value, MidpointRounding.ToEven)
-                _roundedFloorValue = Math.Round(_floorValue, _decimals.Value, MidpointRounding.ToEven)
+                _roundedValue = System.Math.Round(_value, _decimals.Value, MidpointRounding.ToEven)
+                _roundedCeilingValue = System.Math.Round(_ceilingValue, _decimals.Value, MidpointRounding.ToEven)
+                _roundedFloorValue = System.Math.Round(_floorValue, _decimals.Value, MidpointRounding.ToEven)
 
             End If
 

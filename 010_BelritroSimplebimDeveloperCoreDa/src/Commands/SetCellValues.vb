@@ -12,6 +12,29 @@ Namespace Commands
             MyBase.New(setcolumn, rows, findColumnIdentity, findOperator, findCaseSensitive, findValue)
             mSetData = New CellData(setValue)
         End Sub
+        Public Sub New(ByVal column As ColumnBase, ByVal rows As IEnumerable(Of Row), ByVal setValue As CellValueBase)
+            MyBase.New(column, rows)
+            mSetData = New CellData(setValue)
+        End Sub
+
+        Public Sub New(ByVal column As ColumnBase, ByVal row As Row, ByVal setValue As CellValueBase)
+            MyBase.New(column, row)
+            mSetData = New CellData(setValue)
+        End Sub
+
+        Public Sub New(ByVal table As Table, ByVal columnIdentity As IdentityBase, ByVal rows As IEnumerable(Of Row), ByVal setValue As CellValueBase)
+            MyBase.New(table, columnIdentity, rows)
+            mSetData = New CellData(setValue)
+        End Sub
+
+        ''' <summary>
+        ''' Sets the cell's row back to what the cell holds now (an empty cell clears it).
+        ''' </summary>
+        Public Sub New(ByVal cell As Cell)
+            MyBase.New(cell.Column, cell.Row)
+            mSetData = New CellData(cell)
+        End Sub
+
         Public ReadOnly Property SetValue As CellValueBase
             Get
                 Return mSetData.Value

@@ -81,6 +81,27 @@ Namespace Commands
             _ignoreFindRowOptions = True
         End Sub
 
+        Public Sub New(ByVal column As DataModel.ColumnBase, ByVal row As DataModel.Row)
+            Me.New(column, {row})
+        End Sub
+
+        Public Sub New(ByVal table As DataModel.Table, columnIdentity As IdentityBase, ByVal row As DataModel.Row)
+            Me.New(table, columnIdentity, {row})
+        End Sub
+
+        ''' <summary>
+        ''' Without given rows the find searches the whole table on every read of Rows.
+        ''' </summary>
+        Public Sub New(ByVal table As DataModel.Table, setColumnIdentity As IdentityBase, ByVal findColumnIdentity As IdentityBase, ByVal findOperator As Belritro.Simplebim.Developer.Core.DataCube.Query.StringOperator, findCaseSensitive As Boolean, ByVal findValue As String)
+            MyBase.New()
+            _table = table
+            _setColumnIdentity = setColumnIdentity
+            _findColumnIdentity = findColumnIdentity
+            _findOperator = findOperator
+            _findCaseSensitive = findCaseSensitive
+            _findValue = findValue
+        End Sub
+
         Private Sub AddRows(rows As IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row))
             For Each row In rows
                 AddRow(row)

@@ -26,6 +26,15 @@ Namespace Commands
 
 #End Region
 
+    ''' <summary>
+    ''' columnItemKeyValue is the key value of the row the new row stands for (the row an undone
+    ''' removal took away); the new row's key is recorded against it.
+    ''' </summary>
+    Public Sub New(table As Table, columnItemKeyValue As Integer)
+      Me.Table = table
+      Me.ColumnItemKeyValue = columnItemKeyValue
+    End Sub
+
 #Region " Methods "
 
     Friend Function Execute(rowTracker As RowTracker) As Boolean

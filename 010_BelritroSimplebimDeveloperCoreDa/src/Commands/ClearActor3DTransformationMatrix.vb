@@ -26,6 +26,15 @@ Namespace Commands
 
 #End Region
 
+    ''' <summary>
+    ''' The actor's matrix at construction is kept for the undo.
+    ''' </summary>
+    Public Sub New(actor As Actor3D, model As Model)
+      Me.Actor = actor
+      Me.Model = model
+      matrix = If(actor.HasTransformation, actor.TransformationMatrix, Nothing)
+    End Sub
+
 #Region " Methods "
 
     Friend Function Execute() As Boolean

@@ -12,6 +12,14 @@ Namespace Commands
 
 #End Region
 
+		''' <summary>
+		''' The group is built as the undo of undo, so undoing the group does undo again.
+		''' </summary>
+		Public Sub New(undo As ModelCommandBase)
+			_undo = undo
+			_commands = New List(Of CommandBase)
+		End Sub
+
 		Public ReadOnly Property Commands() As List(Of CommandBase)
 			Get
 				Return _commands

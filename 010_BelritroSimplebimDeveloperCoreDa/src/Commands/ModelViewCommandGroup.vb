@@ -6,6 +6,14 @@ Namespace Commands
         Dim _Undo As ModelViewCommandBase
         Dim _Commands As List(Of ModelViewCommandBase)
 
+        ''' <summary>
+        ''' The group is built as the undo of undo, so undoing the group does undo again.
+        ''' </summary>
+        Public Sub New(undo As ModelViewCommandBase)
+            _Undo = undo
+            _Commands = New List(Of ModelViewCommandBase)
+        End Sub
+
         ''' -----------------------------------------------------------------------------------
         ''' <summary>
         ''' List of commands to be executed.

@@ -23,6 +23,10 @@ Public Class RemoveRowFromModelTable
             Return _row
         End Get
     End Property
+    Public Sub New(ByVal row As Row)
+        _row = row
+        _Model = row.Model
+    End Sub
     Public Overrides ReadOnly Property IsUndoable() As Boolean
         Get
             Return True

@@ -10,6 +10,16 @@ Partial Public Class SetActor2DTransformationMatrix
     Private mModel As Model
     Private mUndoMatrix As Double()
 
+    ''' <summary>
+    ''' The actor's matrix at construction is kept for the undo.
+    ''' </summary>
+    Public Sub New(actor As Actor2D, matrix As Double(), model As Model)
+        mActor = actor
+        mMatrix = matrix
+        mModel = model
+        mUndoMatrix = If(actor.HasTransformation, actor.TransformationMatrix, Nothing)
+    End Sub
+
     Public ReadOnly Property Actor As Actor2D
         Get
             Return mActor

@@ -10,6 +10,16 @@ Partial Public Class SetActor3DTransformationMatrix
     Private mModel As Model
     Private mUndoMatrix As Double()
 
+    ''' <summary>
+    ''' The actor's matrix at construction is kept for the undo.
+    ''' </summary>
+    Public Sub New(actor As Actor3D, matrix As Double(), model As Model)
+        mActor = actor
+        mMatrix = matrix
+        mModel = model
+        mUndoMatrix = If(actor.HasTransformation, actor.TransformationMatrix, Nothing)
+    End Sub
+
     Public ReadOnly Property Actor As Actor3D
         Get
             Return mActor

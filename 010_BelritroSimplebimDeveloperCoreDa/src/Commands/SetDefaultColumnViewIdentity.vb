@@ -17,6 +17,11 @@ Partial Public NotInheritable Class SetDefaultColumnViewIdentity
     ''' </summary>
     Friend Property _undoDefaultColumnIdentity As IdentityBase
 
+    Public Sub New(columnView As ColumnView, identity As IdentityBase)
+        _columnView = columnView
+        _columnIdentity = identity
+    End Sub
+
     ''' <summary>
     ''' The column.
     ''' </summary>

@@ -17,6 +17,11 @@ Partial Public NotInheritable Class SetDefaultTableViewIdentity
     ''' </summary>
     Friend Property _undoDefaultTableIdentity As IdentityBase
 
+    Public Sub New(tableView As TableView, identity As IdentityBase)
+        _tableView = tableView
+        _tableIdentity = identity
+    End Sub
+
     ''' <summary>
     ''' The tableview to change.
     ''' </summary>

@@ -27,6 +27,12 @@ Partial Public Class SetRowGroupRule : Inherits ModelDataCommandBase
 
     Private m_Rule As ModelRowQueryBase
 
+    Public Sub New(group As RuleBasedRowGroup, rule As ModelRowQueryBase)
+        Me.m_Group = group
+        Me.m_Rule = rule
+        Me.m_Model = group.Model
+    End Sub
+
     Friend Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
         ' The processor may return a different object than the stored group; only the returned

@@ -36,6 +36,13 @@ Partial Public NotInheritable Class SwapColumns
         mColumn2 = column2
     End Sub
 
+    ''' <summary>
+    ''' Swaps the two columns on every row of the table.
+    ''' </summary>
+    Public Sub New(column1 As ColumnBase, column2 As ColumnBase)
+        Me.New(column1, column2, New Row() {})
+    End Sub
+
     Public ReadOnly Property IsValid As Boolean
         Get
             Return CanSwap

@@ -32,6 +32,28 @@ Partial Public Class AddRowViewClassification
         MyClass.New(row, classification, False)
     End Sub
 
+    ''' <summary>
+    ''' unique: other classifications of the same system are taken off the rows.
+    ''' </summary>
+    Public Sub New(ByVal table As TableView, classification As ClassificationBase, unique As Boolean)
+        _table = table
+        _allRows = True
+        _classification = classification
+        _unique = unique
+    End Sub
+
+    Public Sub New(ByVal rows As RowViewCollection, classification As ClassificationBase, unique As Boolean)
+        _rows = rows
+        _classification = classification
+        _unique = unique
+    End Sub
+
+    Public Sub New(ByVal row As RowView, classification As ClassificationBase, unique As Boolean)
+        _row = row
+        _classification = classification
+        _unique = unique
+    End Sub
+
 #End Region
 
 #Region "Methods"

@@ -561,7 +561,7 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is ConvertColumn Then
                 With DirectCast(command, ConvertColumn)
-                    .SetTable(ResolveTable(.Table, model))
+                    .Table = ResolveTable(.Table, model)
                     commandDone = .Execute()
                 End With
             ElseIf TypeOf command Is AddColumnClassification Then

@@ -15,6 +15,20 @@ Namespace Commands
         Private _ConvertFromUnit As UnitDefinitionBase
         Private _UndoCommand As ModelCommandGroup
 
+        Public Sub New(table As Table, columnIdentity As IdentityBase, convertTo As ColumnType)
+            _Table = table
+            _ColumnIdentity = columnIdentity
+            _ConvertTo = convertTo
+        End Sub
+
+        ''' <summary>
+        ''' Converts a measure column to another unit.
+        ''' </summary>
+        Public Sub New(table As Table, columnIdentity As IdentityBase, convertToUnit As UnitDefinitionBase)
+            Me.New(table, columnIdentity, ColumnType.MeasureValue)
+            _ConvertToUnit = convertToUnit
+        End Sub
+
         Public Property Table As Table
             Get
                 Return _Table

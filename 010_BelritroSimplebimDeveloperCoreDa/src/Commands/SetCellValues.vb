@@ -22,9 +22,12 @@ Namespace Commands
             mSetData = New CellData(setValue)
         End Sub
 
-        Public Sub New(ByVal table As Table, ByVal columnIdentity As IdentityBase, ByVal rows As IEnumerable(Of Row), ByVal setValue As CellValueBase)
+        ''' <summary>
+        ''' Restores a column's cell data (value or status) on the rows that held it.
+        ''' </summary>
+        Public Sub New(ByVal table As Table, ByVal columnIdentity As IdentityBase, ByVal rows As IEnumerable(Of Row), ByVal setData As CellData)
             MyBase.New(table, columnIdentity, rows)
-            mSetData = New CellData(setValue)
+            mSetData = setData
         End Sub
 
         ''' <summary>

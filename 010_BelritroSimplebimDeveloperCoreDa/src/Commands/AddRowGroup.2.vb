@@ -173,6 +173,18 @@ Namespace Commands
             Me._rows = Nothing
             Me._rules = rules
         End Sub
+
+        ''' <summary>
+        ''' Re-adds a removed container group (no rows, no rules).
+        ''' </summary>
+        Friend Sub New(removedGroupKeyValue As Integer, name As String, classification As ClassificationBase, parentGroup As RowGroupBase, model As Model)
+            Me._rowGroupRuleClass = removedGroupKeyValue
+            Me._name = name
+            Me._groupType = RowGroupType.Container
+            Me._classification = classification
+            Me._parentGroup = parentGroup
+            Me._model = model
+        End Sub
 #End Region
 
 #Region "Properties"
@@ -314,7 +326,7 @@ Namespace Commands
                 ' For commands built by the public constructors this passes -1 as the removed key;
                 ' the Friend constructors pass the key of the group being recreated, so the
                 ' handler receives it together with the key of the group just created.
-                rowGroupTracker.AddReplacedKey(Me._rowGroupRuleClass, Group.GetKeyValue())
+                rowGroupTracker.AddReplacedKey(Me._rowGroupRuleClass, Group.KeyValue)
                 Return True
             Catch ex As Exception
                 ' Every exception, including the Ungrouped check and failed casts, is reported

@@ -32,6 +32,15 @@ Namespace Commands
     Public ReadOnly Property ParentGroup As RowGroupBase
 #End Region
 
+    ''' <summary>
+    ''' Re-adds the ungrouped group of parentGroup that stood under columnItemKeyValue.
+    ''' </summary>
+    Friend Sub New(columnItemKeyValue As Integer, groupName As String, parentGroup As RowGroupBase)
+      Me.columnItemKeyValue = columnItemKeyValue
+      Me.groupName = groupName
+      Me.ParentGroup = parentGroup
+    End Sub
+
 #Region " Methods "
 
     Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
@@ -57,7 +66,7 @@ Namespace Commands
       Catch ex As Exception
         ' Errors are reported and turned into False. If the cube call throws, undoCommand is
         ' already set.
-        Application.ReportError(Resources.TraceMessage_CouldNotAddRowToModel, ex)
+        Application.ReportError(My.Resources.TraceMessage_CouldNotAddRowToModel, ex)
 
         Return False
       End Try

@@ -12,7 +12,7 @@ Public Class RemoveRowGroup
 
     Private _undo As ModelCommandGroup
 
-    Public Sub New(model As DataModel.Model, group As DataModel.RowGroupBase)
+    Public Sub New(group As DataModel.RowGroupBase, model As DataModel.Model)
         MyBase.New()
         _Model = model
         _Group = group
@@ -59,19 +59,19 @@ Public Class RemoveRowGroup
         ' are still recorded.
         Select Case groupType
             Case DataModel.RowGroupType.Container
-                _undo.Commands.Add(New AddRowGroup(group.Id, group.Name, group.Classification, group.ParentGroup, group.Model))
+                _undo.Commands.Add(New AddRowGroup(group.KeyValue, group.Name, group.Classification, group.ParentGroup, group.Model))
             Case DataModel.RowGroupType.Ungrouped
-                _undo.Commands.Add(New AddRowUngrouped(group.Id,
+                _undo.Commands.Add(New AddRowUngrouped(group.KeyValue,
                         group.Name, group.ParentGroup))
             Case DataModel.RowGroupType.RuleBased
                 _undo.Commands.Add(
-                    New AddRowGroup(group.Id, group.Name,
+                    New AddRowGroup(group.KeyValue, group.Name,
                         group.Classification,
-                        CType(group, DataModel.RuleBasedRowGroup).Rule,
+                        CType(group, DataModel.RuleBasedRowGroup).Rules,
                         group.ParentGroup,
                         Model))
             Case DataModel.RowGroupType.Manual
-                _undo.Commands.Add(New AddRowGroup(group.Id,
+                _undo.Commands.Add(New AddRowGroup(group.KeyValue,
                         group.Name,
                         group.Classification,
                         CType(group, DataModel.ManualRowGroup).LocalRows.Clone,

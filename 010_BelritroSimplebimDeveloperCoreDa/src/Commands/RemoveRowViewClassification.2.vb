@@ -156,7 +156,7 @@ Public Class RemoveRowViewClassification
 #End Region ' ModelView
 
 #Region " Command "
-    Friend Function InternalApply() As Boolean
+    Friend Function Execute() As Boolean
         Dim changed As RowViewCollection = Nothing
         Dim targets As RowViewCollection = Nothing
 

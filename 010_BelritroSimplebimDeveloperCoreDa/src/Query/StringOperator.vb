@@ -1,6 +1,10 @@
 Namespace Query
 Public Enum StringOperator
     Unknown
+    ''' <summary>
+    ''' No operator (the name most callers use for Unknown).
+    ''' </summary>
+    None = Unknown
     Equal
     NotEqual
     Contains

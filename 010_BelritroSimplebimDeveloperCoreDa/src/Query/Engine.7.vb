@@ -635,5 +635,16 @@ Namespace Query
 
             Return collection
         End Function
+
+        ''' <summary>
+        ''' The text a regular-expression match yields: its first group when the pattern has one,
+        ''' else the whole match; Nothing when there is no match.
+        ''' </summary>
+        Friend Shared Function GetMatchValue(match As System.Text.RegularExpressions.Match) As String
+            If match Is Nothing OrElse Not match.Success Then Return Nothing
+            If match.Groups.Count > 1 AndAlso match.Groups(1).Success Then Return match.Groups(1).Value
+            Return match.Value
+        End Function
+
     End Class
 End Namespace

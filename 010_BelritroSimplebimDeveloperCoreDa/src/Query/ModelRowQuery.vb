@@ -11,6 +11,11 @@ Namespace Query
 		Private _hasTableQueryItem As Boolean
 		Private _hasGroupQueryItem As Boolean
 
+		Public Sub New(ByVal targetModel As DataCube.DataModel.Model)
+			MyBase.New(targetModel)
+			_items = New List(Of DataCube.Query.QueryItemBase)
+		End Sub
+
 		Friend Overrides Sub AppendToStreamAsSubSection(ByVal section As Serialization.StreamSectionWriter)
 
 			Dim writer As New Serialization.StreamSectionWriter(58, section)

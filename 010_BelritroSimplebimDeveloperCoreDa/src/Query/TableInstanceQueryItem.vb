@@ -6,6 +6,10 @@ Namespace Query
 		Inherits TableQueryItem
 		Private m_Table As DataModel.Table
 
+		Public Sub New(ByVal table As DataModel.Table)
+			Me.m_Table = table
+		End Sub
+
 		Friend Overrides Sub AppendToStreamAsSubSection(ByVal section As StreamSectionWriter)
 			' Only the table's key value is written.
 			Dim subSection As New StreamSectionWriter(42, section)

@@ -268,7 +268,7 @@ Namespace DataModelView
 
                 For Each g As RowViewGroup In Me.InScopeGroups
                     writer.WriteInt32(g.InstanceID)
-                    writer.WriteColorRGB(g.AssignedDisplayColor)
+                    writer.WriteColor(g.AssignedDisplayColor)
                 Next
 
                 writer.Close()

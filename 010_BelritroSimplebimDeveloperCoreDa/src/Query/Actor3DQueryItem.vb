@@ -13,7 +13,7 @@ Namespace Query
 
             actorSection.WriteInt32(Item.Value)
 
-            actorSection.CloseSection()
+            actorSection.Close()
         End Sub
 
         Public ReadOnly Property Item As Actor3DKey

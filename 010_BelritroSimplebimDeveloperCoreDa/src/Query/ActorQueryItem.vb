@@ -20,7 +20,7 @@ Public NotInheritable Class ActorQueryItem
     Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
         '1 byte Query Item Type
         Dim actorItemSection = New StreamSectionWriter(CByte(35), section)
-        actorItemSection.WriteInteger(Me.Item.Value)
+        actorItemSection.WriteInt32(Me.Item.Value)
         actorItemSection.Close()
     End Sub
 

@@ -36,7 +36,7 @@ Namespace Query
             subSection = New StreamSectionWriter(36, section)
             Me.AppendColumnIdentitiesToStream(subSection)
             ' CByte throws OverflowException if an operator value is outside 0 to 255.
-            subSection.WriteUInt8(CByte(Me._Operator))
+            subSection.WriteByte(CByte(Me._Operator))
             subSection.WriteBoolean(Me._Value)
             subSection.Dispose()
         End Sub

@@ -63,7 +63,7 @@ Namespace Query
 				ssw.WriteInt32(_valueNowDayOffset) 'MAGIC NUMBER #4
 				ssw.WriteInt32(_valueNowHourOffset) 'MAGIC NUMBER #5
 				ssw.WriteInt32(_valueNowMinuteOffset) 'MAGIC NUMBER #6
-				ssw.WriteFloat64(_valueNowSecondOffset) 'MAGIC NUMBER #7
+				ssw.WriteDouble(_valueNowSecondOffset) 'MAGIC NUMBER #7
 			Else
 				ssw.WriteInt32(_values.Count) 'MAGIC NUMBER #2
 				For Each d As Date In _values

@@ -94,7 +94,7 @@ Namespace Query
                     valueSection.WriteInt64(Me._value.Ticks)
                 End If
                 ' Writes the closing 0xFF marker.
-                valueSection.WriteEndOfSection()
+                valueSection.Close()
             End With
         End Sub
 

@@ -71,7 +71,7 @@ Namespace Query
                 ' The raw field is written, not the Expression property, so a Nothing expression
                 ' reaches WriteString as Nothing.
                 validationSection.WriteString(Me._expression)
-                validationSection.WriteEndOfSection()
+                validationSection.Close()
             End With
         End Sub
 

@@ -25,7 +25,7 @@ Namespace Query
             AppendColumnIdentitiesToStream(sectionWriter)
             ' CByte is checked, so an operator value outside 0 to 255 throws OverflowException
             ' before anything is written.
-            sectionWriter.WriteUInt8(CByte(Me._operator))
+            sectionWriter.WriteByte(CByte(Me._operator))
             sectionWriter.WriteInt32(Me._value)
             ' Close ends the subsection, so every field write must come before it.
             sectionWriter.Close()

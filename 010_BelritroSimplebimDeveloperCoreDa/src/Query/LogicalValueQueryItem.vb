@@ -25,9 +25,9 @@ Namespace Query
             Dim sectionWriter As New StreamSectionWriter(CByte(37), section)
             AppendColumnIdentitiesToStream(sectionWriter)
             ' CByte is checked, so an operator value above 255 throws OverflowException.
-            sectionWriter.WriteUInt8(CByte(Me._operator))
+            sectionWriter.WriteByte(CByte(Me._operator))
             ' The LogicalType value must also fit in one byte, or CByte throws.
-            sectionWriter.WriteUInt8(CByte(Me._value))
+            sectionWriter.WriteByte(CByte(Me._value))
             ' Close ends the subsection, so it has to follow the last write.
             sectionWriter.Close()
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance

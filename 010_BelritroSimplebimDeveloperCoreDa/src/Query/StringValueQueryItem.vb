@@ -52,22 +52,22 @@ Namespace Query
             If True Then
                 Me.AppendColumnIdentitiesToStream(subSection)
                 ' The operator is stored in one byte; an enum value above 255 makes CByte throw.
-                subSection.AppendByte(CByte(Me.m_Operator))
+                subSection.WriteByte(CByte(Me.m_Operator))
             End If
-            subSection.AppendInt32(Me.m_Values.Count)
+            subSection.WriteInt32(Me.m_Values.Count)
 
             If True Then
                 Dim value As String
                 ' Set enumeration order is not insertion order, so two equal items may write their
                 ' values in different orders.
                 For Each value In Me.m_Values
-                    subSection.AppendString(value)
+                    subSection.WriteString(value)
                 Next value
             End If
 
-            subSection.AppendBoolean(Me.m_CaseSensitive)
+            subSection.WriteBoolean(Me.m_CaseSensitive)
 
-            subSection.EndCurrentStreamSection()
+            subSection.Close()
         End Sub
 
         ''' <summary>

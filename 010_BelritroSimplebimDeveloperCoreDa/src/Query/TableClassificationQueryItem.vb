@@ -11,7 +11,7 @@ Namespace Query
             Dim classificationSection As New StreamSectionWriter(44, section)
             ' Only the classification's nID is written, not the object itself.
             classificationSection.WriteInt32(Classification.nID)
-            classificationSection.CloseSection()
+            classificationSection.Close()
         End Sub
 
         Public ReadOnly Property Classification As ClassificationBase

@@ -13,9 +13,9 @@ Namespace Query
 		Friend Overrides Sub AppendToStreamAsSubSection(ByVal section As StreamSectionWriter)
 			' Only the table's key value is written.
 			Dim subSection As New StreamSectionWriter(42, section)
-			subSection.AppendInt32(Me.m_Table.KeyValue)
+			subSection.WriteInt32(Me.m_Table.KeyValue)
 
-			subSection.EndCurrentStreamSection()
+			subSection.Close()
 		End Sub
 
 		Public ReadOnly Property Table() As Table

@@ -25,9 +25,9 @@ Namespace Query
         Protected Sub AppendColumnIdentitiesToStream(section As StreamSectionWriter)
             ' The count comes first so a reader knows how many keys follow. The keys are written
             ' in list order.
-            section.WriteCardinal( Me._columnIdentities.Count )
+            section.WriteInt32( Me._columnIdentities.Count )
             For Each columnIdentity As IdentityBase In Me._columnIdentities
-                section.WriteCardinal( columnIdentity.KeyValue )
+                section.WriteInt32( columnIdentity.KeyValue )
             Next
         End Sub
 

@@ -18,6 +18,10 @@ Namespace Query
 
         Public ReadOnly Property Item As Actor3DKey
 
+        Friend Sub New(item As Actor3DKey)
+            Me.Item = item
+        End Sub
+
         Friend Overrides Function EqualsInternal(other As QueryItemBase) As Boolean
             If TypeOf other IsNot Actor3DQueryItem Then
                 Return False

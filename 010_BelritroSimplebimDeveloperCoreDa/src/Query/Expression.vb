@@ -85,12 +85,12 @@ Public Class Expression
 
   Public Function ValidateSyntax() As OperationResultInfo
     _state = ExpressionState.SyntaxValidated
-    Return New OperationResultInfo(OperationResult.OKResult)
+    Return New OperationResultInfo(OperationResult.OK)
   End Function
 
   Public Function ValidateExpression(allowedVariables As Dictionary(Of String, DataModel.Columns.ColumnType), requiredReturnValueType As ExpressionReturnValueType) As OperationResultInfo
     If String.IsNullOrWhiteSpace(OriginalExpression) Then
-      Return New OperationResultInfo(OperationResult.ErrorResult, "Empty Expression")
+      Return New OperationResultInfo(OperationResult.Fail, "Empty Expression")
     End If
 
     Dim um = New UltraCalcManager
@@ -114,7 +114,7 @@ Public Class Expression
       Dim vk = vkc
       If Not processedVariables.Contains(vk) Then
         If Not allowedVariables.ContainsKey(vk) Then
-          Return New OperationResultInfo(OperationResult.ErrorResult, $"Variable {vkc} not found on datatable.")
+          Return New OperationResultInfo(OperationResult.Fail, $"Variable {vkc} not found on datatable.")
         Else
           ' Invariant culture keeps the alias digits independent of the user's locale.
           Dim vke As String = (vkprefix & vkix.ToString(Globalization.CultureInfo.InvariantCulture))
@@ -151,13 +151,13 @@ Public Class Expression
         msg = v.ToString
       End If
 
-      Return New OperationResultInfo(OperationResult.ErrorResult, msg)
+      Return New OperationResultInfo(OperationResult.Fail, msg)
     End If
 
     If ValidateType(v, requiredReturnValueType) Then
-      Return New OperationResultInfo(OperationResult.OKResult)
+      Return New OperationResultInfo(OperationResult.OK)
     Else
-      Return New OperationResultInfo(OperationResult.ErrorResult, $"Expression does not evaluate as {TypeNameToString(requiredReturnValueType)}, but as: ""{CapType(v)}"".")
+      Return New OperationResultInfo(OperationResult.Fail, $"Expression does not evaluate as {TypeNameToString(requiredReturnValueType)}, but as: ""{CapType(v)}"".")
     End If
   End Function
 
@@ -200,7 +200,7 @@ Public Class Expression
     Next
 
     _state = ExpressionState.InfoParsed
-    Return New OperationResultInfo(OperationResult.OKResult)
+    Return New OperationResultInfo(OperationResult.OK)
   End Function
 
   ''' <summary>
@@ -212,12 +212,12 @@ Public Class Expression
 
     If _state = ExpressionState.Initialized OrElse _state = ExpressionState.SyntaxValidated Then
       Dim vir = ParseVariableInfos()
-      If vir.Result <> OperationResult.OKResult Then Return vir
+      If vir.Result <> OperationResult.OK Then Return vir
     End If
 
 
     If _state <> ExpressionState.InfoParsed Then
-      Return New OperationResultInfo(OperationResult.ErrorResult, $"The expression is in  {_state.ToString} state.")
+      Return New OperationResultInfo(OperationResult.Fail, $"The expression is in  {_state.ToString} state.")
     End If
 
     ' Stops at the first unresolved variable. Definitions added before it stay in the collection.
@@ -226,17 +226,17 @@ Public Class Expression
         _variableDefinitions.Add(vd)
       Else
         _state = ExpressionState.ResolvingDefinitionsFailed
-        Return New OperationResultInfo(OperationResult.ErrorResult, $"Variable ""{info.KeyOrName}"" definition could not be resolved from the model")
+        Return New OperationResultInfo(OperationResult.Fail, $"Variable ""{info.KeyOrName}"" definition could not be resolved from the model")
       End If
     Next
 
     _state = ExpressionState.DefinitionsResolved
-    Return New OperationResultInfo(OperationResult.OKResult)
+    Return New OperationResultInfo(OperationResult.OK)
   End Function
 
   Public Function ResolveVariables(rows As IEnumerable(Of DataModel.Row)) As OperationResultInfo
     If _state <> ExpressionState.DefinitionsResolved Then
-      Return New OperationResultInfo(OperationResult.ErrorResult, $"The expression is in  {_state.ToString} state.")
+      Return New OperationResultInfo(OperationResult.Fail, $"The expression is in  {_state.ToString} state.")
     End If
     ' Rebuilt on each call. An empty row set leaves no tables but still reaches VariablesResolved.
     _tableVariables.Clear()
@@ -257,7 +257,7 @@ Public Class Expression
       Next
     Next
     _state = ExpressionState.VariablesResolved
-    Return New OperationResultInfo(OperationResult.OKResult)
+    Return New OperationResultInfo(OperationResult.OK)
   End Function
 
   ''' <summary>
@@ -300,7 +300,7 @@ Public Class Expression
       _tableParsedExpressions.Add(_tr.Key, pe)
     Next
 
-    Return New OperationResultInfo(OperationResult.OKResult)
+    Return New OperationResultInfo(OperationResult.OK)
   End Function
 
   Private Function UpdateVariableNames(ByVal ue As String, ByVal vs As IEnumerable(Of ExpressionVariableInfo)) As String

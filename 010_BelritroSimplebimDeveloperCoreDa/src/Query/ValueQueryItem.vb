@@ -22,6 +22,13 @@ Namespace Query
             Next
         End Sub
 
+        ''' <summary>
+        ''' An item without column identities.
+        ''' </summary>
+        Protected Sub New()
+            Me.New(New IdentityBase() {})
+        End Sub
+
         Protected Sub AppendColumnIdentitiesToStream(section As StreamSectionWriter)
             ' The count comes first so a reader knows how many keys follow. The keys are written
             ' in list order.

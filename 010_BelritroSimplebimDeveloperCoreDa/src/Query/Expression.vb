@@ -176,7 +176,7 @@ Public Class Expression
       Throw New InvalidOperationException("The validation state of the expression is not correct for this method.")
     End If
 
-    _variableInfos.Reset()
+    _variableInfos.Clear()
 
     ' Variables are read from the original text, not from the prepared expression.
     Dim ra = New Regex("\[(.*?)\]")
@@ -196,7 +196,7 @@ Public Class Expression
       ' Key3.
       Dim i = New ExpressionVariableInfo(vk, kPrefix & kix.ToString(Globalization.CultureInfo.InvariantCulture), vname)
       kix += 1
-      _variableInfos.Add(i)
+      _variableInfos.TryAdd(i)
     Next
 
     _state = ExpressionState.InfoParsed
@@ -223,7 +223,7 @@ Public Class Expression
     ' Stops at the first unresolved variable. Definitions added before it stay in the collection.
     For Each info As ExpressionVariableInfo In _variableInfos
       If info.TryGetVariableDefinition(_model.Cube, ForcedResultUnit, vd) Then
-        _variableDefinitions.Add(vd)
+        _variableDefinitions.TryAdd(vd)
       Else
         _state = ExpressionState.ResolvingDefinitionsFailed
         Return New OperationResultInfo(OperationResult.Fail, $"Variable ""{info.KeyOrName}"" definition could not be resolved from the model")

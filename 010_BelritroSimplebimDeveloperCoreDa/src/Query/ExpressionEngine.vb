@@ -49,6 +49,13 @@ Namespace Query
             Return New List(Of ExpressionVariableInfo)(expressionVars.AsEnumerable())
         End Function
 
+        ''' <summary>
+        ''' The prefix of the variable aliases, as Expression.ParseVariableInfos names them.
+        ''' </summary>
+        Private Shared Function GetExpressionVariableName() As String
+            Return "Key"
+        End Function
+
         Friend Shared Function GetCleanSimpleMatch(ByVal expression As String) As String
             Return mRXVarRemove.Replace(expression, String.Empty)
         End Function
@@ -187,7 +194,7 @@ Namespace Query
                     For Each row As Row In candidateRows
                         ' ContainsTableResult sets tableKey for the row's table; rows whose table
                         ' has no entry are skipped and never evaluated.
-                        If expression.ContainsTableResult(row.Table, tableKey) AndAlso
+                        If expression.TryGetTableExpression(row.Table, tableKey) AndAlso
                         TryGetMatchValue(row, tableKey, expression, calcManager) Then
                             result.Add(row)
                         End If
@@ -250,7 +257,7 @@ Namespace Query
                     For Each row As Row In rows
                         If Not processedRows.Contains(row.KeyValue) Then
                             processedRows.Add(row.KeyValue)
-                            If expression.ContainsTableResult(row.Table, tableKey) Then
+                            If expression.TryGetTableExpression(row.Table, tableKey) Then
                                 rowResult = GetExpressionRowResult(tableKey, expression, calcManager, row)
                                 rowResults.Add(rowResult)
                             End If
@@ -314,7 +321,7 @@ Namespace Query
 
         Private Function LogException(ex As Exception) As ExpressionResult
             Dim result As New ExpressionResult
-            result.SetException(ex)
+            result.SetError(ex)
             mLastRunResults.Add(result)
             Return result
         End Function
@@ -348,11 +355,11 @@ Namespace Query
             End Try
 
             If calculateExceptionFound Then
-                result.SetException(calcException)
+                result.SetError(calcException)
             ElseIf val.IsError OrElse val.IsNull Then
                 Dim errorVal As Infragistics.Win.CalcEngine.UltraCalcErrorValue = TryCast(val.Value, Infragistics.Win.CalcEngine.UltraCalcErrorValue)
                 Dim errorMessage As String = $"The result of the calculation is an error or is nothing. The error means that an invalid calculation is maybe being made  (number/0  for instance) or that the syntax in incorrect. {vbCrLf} Error: {errorVal?.Message}"
-                result.CreateError(errorMessage)
+                result.SetError(errorMessage)
             ElseIf val.IsBoolean Then
                 result.SetValue(New DataModel.CellValues.BooleanValue(val.ToBoolean()), Nothing)
             ElseIf val.IsDateTime Then
@@ -370,7 +377,7 @@ Namespace Query
             Else
                 Dim typeName As Type = val.Value.GetType
                 Dim message As String = $"The value's type : {typeName.FullName} is not handled by the engine. Syntax may be incorrect or result calculated may be unrecognized."
-                result.CreateError(message)
+                result.SetError(message)
             End If
 
             Return result

@@ -24,7 +24,7 @@ Namespace DataModelView
 
         Public Sub SetAppearance3DOverride(ByVal key As String) Implements ReferenceGeometry.IWithAppearance3D.SetAppearance3DOverride
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             If String.IsNullOrEmpty(key) Then
                 Throw New ArgumentException("Key must not be empty, unable to set an override.", "key")
@@ -50,7 +50,7 @@ Namespace DataModelView
 
         Public Sub RemoveAppearance3DOverride() Implements ReferenceGeometry.IWithAppearance3D.RemoveAppearance3DOverride
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             If Me.InternalAppearance3D IsNot Nothing Then
                 Me.InternalAppearance3D = Nothing
@@ -60,7 +60,7 @@ Namespace DataModelView
 
         Public Function TryGetAppearance3DColor(ByRef color As System.Drawing.Color) As Boolean Implements ReferenceGeometry.IWithAppearance3D.TryGetAppearance3DColor
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             ' The view's own colour wins. The model is asked only when the view has no override or
             ' the override has no colour.
@@ -74,7 +74,7 @@ Namespace DataModelView
 
         Friend Function TryGetOwnAppearance3DColor(ByRef color As Color) As Boolean
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             If Me.HasAppearanceOverride AndAlso Me.AppearanceOverride.HasColor Then
                 color = Me.AppearanceOverride.Color
@@ -87,7 +87,7 @@ Namespace DataModelView
 
         Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements ReferenceGeometry.IWithAppearance3D.TryGetAppearance3DTransparency
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             ' Same precedence as colour: an own transparency first, then the model's.
             If Me.TryGetOwnAppearance3DTransparency(transparency) Then
@@ -116,7 +116,7 @@ Namespace DataModelView
         Public ReadOnly Property FilteredInMotherRows As RowViewCollection
             Get
 
-                Me.CheckNotDisposed()
+                Me.CheckDisposed()
 
                 Dim returnValue As New RowViewCollection
 
@@ -139,7 +139,7 @@ Namespace DataModelView
         Public ReadOnly Property InScopeActors As ActorKeyCollection
             Get
 
-                Me.CheckNotDisposed()
+                Me.CheckDisposed()
 
                 Dim actorKeys As New ActorKeyCollection
 
@@ -156,7 +156,7 @@ Namespace DataModelView
         Public ReadOnly Property InScopeActors(ByVal exclude As ClassificationBase) As ActorKeyCollection
             Get
 
-                Me.CheckNotDisposed()
+                Me.CheckDisposed()
 
                 If exclude Is Nothing Then
                     Return Me.InScopeActors
@@ -197,7 +197,7 @@ Namespace DataModelView
         Public ReadOnly Property FilteredInActors As ActorKeyCollection
             Get
 
-                Me.CheckNotDisposed()
+                Me.CheckDisposed()
 
                 Dim returnValue As New ActorKeyCollection
 
@@ -223,7 +223,7 @@ Namespace DataModelView
         Public ReadOnly Property IsActorFilteredIn(key As ActorKey) As Boolean
             Get
 
-                Me.CheckNotDisposed()
+                Me.CheckDisposed()
 
                 Dim returnValue As Boolean = False
                 Dim row As RowView = Nothing
@@ -250,7 +250,7 @@ Namespace DataModelView
         Public Overridable ReadOnly Property PickSolvers As PickSolverCollection
             Get
 
-                Me.CheckNotDisposed()
+                Me.CheckDisposed()
 
                 ' The base returns a new empty collection on every call.
                 Return New PickSolverCollection
@@ -287,7 +287,7 @@ Namespace DataModelView
 
         Public Function GetActorMotherRow(ByVal actor As ActorKey) As RowView
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             Dim motherRow As RowView = Nothing
 
@@ -307,7 +307,7 @@ Namespace DataModelView
 
         Public Function GetActorMotherRows(ByVal actors As ActorKeyCollection) As RowViewCollection
 
-            Me.CheckNotDisposed()
+            Me.CheckDisposed()
 
             Dim returnValue As New RowViewCollection
 

@@ -1015,7 +1015,7 @@ Namespace Commands
         Private Function ResolveTable(ByVal table As DataModel.Table,
                                       ByVal model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model) As DataModel.Table
             If table.IsDisposed Then
-                table = model.Tables.GetByKeyValue(table.KeyValue)
+                model.Tables.TryGetTable(table.KeyValue, table)
             End If
             Return table
         End Function

@@ -43,7 +43,7 @@ Namespace Commands
                 Dim mCol As ColumnBase
                 mCol = Nothing
                 ' Returns Nothing when the table has no column with this key.
-                If Me.Table.Columns.TryGetColumn(Me._ColumnIdentity.Key, mCol) Then
+                If Me.Table.Columns.TryGetItem(Me._ColumnIdentity.Key, mCol) Then
                     Return mCol
                 Else
                     Return Nothing

@@ -112,7 +112,7 @@ Partial Public NotInheritable Class CopyCellValues
                 If _refColumnIdentity Is Nothing Then
                     ' The source column must have the same aggregation type as the target.
                     ' Otherwise nothing is copied for this row.
-                    If Table.Columns.TryGetValue(ColumnIdentityFrom.Key, oColumnFrom) AndAlso ColumnTo.AggregationType = oColumnFrom.AggregationType Then
+                    If Table.Columns.TryGetItem(ColumnIdentityFrom.Key, oColumnFrom) AndAlso ColumnTo.AggregationType = oColumnFrom.AggregationType Then
                         oCellFrom2 = oRowTo.Cells(oColumnFrom.Key)
                     End If
                 Else
@@ -123,7 +123,7 @@ Partial Public NotInheritable Class CopyCellValues
                     ' Walks the reference chain one hop per pass, replacing oRowFrom with the
                     ' referenced row. The walk stops when the current table has no reference
                     ' column, the reference cannot be resolved, or a row is accepted.
-                    While oRowFrom.Table.Columns.TryGetValue(_refColumnIdentity.Key, oColumnWithRefTo)
+                    While oRowFrom.Table.Columns.TryGetItem(_refColumnIdentity.Key, oColumnWithRefTo)
 
                         If TypeOf oColumnWithRefTo Is ReferenceColumn Then
                             ' The referenced row replaces oRowFrom in place. If the reference
@@ -178,7 +178,7 @@ Partial Public NotInheritable Class CopyCellValues
                     oCellFrom2 = Nothing
                     ' oRowFrom2 stays Nothing when no row on the chain qualified. In that case no
                     ' source cell is taken and the target cell is left unchanged.
-                    If oRowFrom2 IsNot Nothing AndAlso oRowFrom2.Table.Columns.TryGetValue(ColumnIdentityFrom.Key, oColumnFrom) AndAlso oColumnFrom.AggregationType = ColumnTo.AggregationType Then
+                    If oRowFrom2 IsNot Nothing AndAlso oRowFrom2.Table.Columns.TryGetItem(ColumnIdentityFrom.Key, oColumnFrom) AndAlso oColumnFrom.AggregationType = ColumnTo.AggregationType Then
                         oCellFrom2 = oRowFrom2.Cells(oColumnFrom.Key)
                     End If
                 End If

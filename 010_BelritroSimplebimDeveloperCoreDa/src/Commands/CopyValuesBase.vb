@@ -236,7 +236,7 @@ Namespace Commands
                 ' every call and is not cached. If no column matches, the result is Nothing.
                 If _ColumnTo Is Nothing Then
                     Dim column As ColumnBase = Nothing
-                    If Table.Columns.ColumnOrNothing(_ColumnIdentityTo.Key, column) Then
+                    If Table.Columns.TryGetItem(_ColumnIdentityTo.Key, column) Then
                         Return column
                     End If
                     Return _ColumnTo

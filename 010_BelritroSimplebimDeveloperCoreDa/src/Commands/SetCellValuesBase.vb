@@ -135,7 +135,7 @@ Namespace Commands
                 ' A rebuild disposes the table object. The live table is looked up by the same key
                 ' value and cached in place of the old reference.
                 If _table.IsDisposed Then
-                    _table = Model.Tables.GetTableByKeyValue(_table.KeyValue)
+                    Model.Tables.TryGetTable(_table.KeyValue, _table)
                 End If
                 Return _table
             End Get

@@ -63,7 +63,7 @@ Partial Public NotInheritable Class SwapColumns
             ' The column is looked up by identity key on first access. It stays Nothing if the key
             ' is not found, and the lookup is retried on the next access.
             If mColumn1 Is Nothing Then
-                Table.Columns.TryGetColumn(mColumn1Identity.Key, mColumn1)
+                Table.Columns.TryGetItem(mColumn1Identity.Key, mColumn1)
             End If
             Return mColumn1
         End Get
@@ -72,7 +72,7 @@ Partial Public NotInheritable Class SwapColumns
     Public ReadOnly Property Column2 As ColumnBase
         Get
             If mColumn2 Is Nothing Then
-                Table.Columns.TryGetColumn(mColumn2Identity.Key, mColumn2)
+                Table.Columns.TryGetItem(mColumn2Identity.Key, mColumn2)
             End If
             Return mColumn2
         End Get

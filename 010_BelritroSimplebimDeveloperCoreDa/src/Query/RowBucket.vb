@@ -6,6 +6,10 @@ Namespace Query
   Public NotInheritable Class RowBucket
     Inherits RowCollection
 
+    Public Sub New(name As String)
+      Me.Name = name
+    End Sub
+
     Public Property Name As String
 
   End Class

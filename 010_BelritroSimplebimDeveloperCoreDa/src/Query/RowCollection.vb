@@ -146,6 +146,18 @@ Namespace Query
     End Property
 
     ''' <summary>
+    ''' The row with the key value; Nothing when the collection holds none (the read-only view's
+    ''' indexers read it).
+    ''' </summary>
+    Friend ReadOnly Property RowByKeyValue(keyValue As Integer) As Row
+      Get
+        Dim row As Row = Nothing
+        dict.TryGetValue(keyValue, row)
+        Return row
+      End Get
+    End Property
+
+    ''' <summary>
     ''' Determines whether this collection contains a row with the specified key
     ''' </summary>
     ''' <param name="key">The key.</param>
@@ -222,7 +234,7 @@ Namespace Query
     ''' </summary>
     ''' <param name="other">The read-only collection to be merged with this collection</param>
     Public Sub Merge(other As RowReadOnlyCollection)
-      Merge(other.GetInnerCollection())
+      Merge(other.Collection)
     End Sub
 
     ''' <summary>
@@ -254,7 +266,7 @@ Namespace Query
     ''' </summary>
     ''' <param name="other">The collection of rows to be subtracted from this collection</param>
     Public Sub Subtract(other As RowReadOnlyCollection)
-      Subtract(other.GetInnerCollection())
+      Subtract(other.Collection)
     End Sub
 
     ''' <summary>
@@ -291,7 +303,7 @@ Namespace Query
     ''' <param name="other">The collection to be intersected</param>
     ''' <remarks>The destination collection (the collection whose intersection is being formed) may or may not be larger than the source collection</remarks>
     Public Sub Intersect(other As RowReadOnlyCollection)
-      Intersect(other.GetInnerCollection())
+      Intersect(other.Collection)
     End Sub
 
     ''' <summary>

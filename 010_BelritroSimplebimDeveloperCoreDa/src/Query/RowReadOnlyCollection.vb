@@ -33,7 +33,7 @@ Public Class RowReadOnlyCollection
         Get
             ' Looks up by the key's raw Value, so any RowKey carrying the same Value reaches the
             ' same row.
-            Return Collection(key.Value)
+            Return Collection.RowByKeyValue(key.Value)
         End Get
     End Property
 
@@ -48,7 +48,7 @@ Public Class RowReadOnlyCollection
         Get
             ' A reference is resolved only through its RowKeyValue. Any other part of the
             ' reference plays no part in the lookup.
-            Return Collection(ref.RowKeyValue)
+            Return Collection.RowByKeyValue(ref.RowKeyValue)
         End Get
     End Property
 
@@ -63,7 +63,7 @@ Public Class RowReadOnlyCollection
     ''' collection; False otherwise.</returns>
     Friend ReadOnly Property ContainsKeyValue(ByVal keyValue As Integer) As Boolean
         Get
-            Return Collection.ContainsKeyValue(keyValue)
+            Return Collection.ContainsKey(keyValue)
         End Get
     End Property
 
@@ -107,7 +107,7 @@ Public Class RowReadOnlyCollection
         Get
             ' Matches by RowKeyValue alone, the same rule as the reference indexer, so this agrees
             ' with Item(ref).
-            Return Collection.ContainsKeyValue(item.RowKeyValue)
+            Return Collection.ContainsKey(item.RowKeyValue)
         End Get
     End Property
 

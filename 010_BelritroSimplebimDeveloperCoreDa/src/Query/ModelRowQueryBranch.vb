@@ -8,6 +8,12 @@ Namespace Query
 		Private ReadOnly mLogic As DataCube.Query.QueryBranchLogic
 		Private ReadOnly mItems As List(Of DataCube.Query.ModelRowQueryBase)
 
+		Public Sub New(logic As DataCube.Query.QueryBranchLogic, targetModel As DataCube.DataModel.Model)
+			MyBase.New(targetModel)
+			mLogic = logic
+			mItems = New List(Of DataCube.Query.ModelRowQueryBase)
+		End Sub
+
 #End Region
 
 #Region "Public functions & properties"
@@ -67,10 +73,10 @@ Namespace Query
 						branch = New DataCube.Query.ModelRowQuery(model)
 
 						For Each item In nqueries
-							For Each li In (CType(item, ModelRowQuery).Items)
+							For Each li In (CType(item, ModelRowQuery).QueryItems)
 								' Items already in the merged query are skipped, so a condition
 								' repeated across the AND-ed queries is added only once.
-								If Not CType(branch, ModelRowQuery).ContainsQueryitem(li) Then
+								If Not CType(branch, ModelRowQuery).Contains(li) Then
 									CType(branch, ModelRowQuery).AddQueryItem(li)
 								End If
 							Next
@@ -79,7 +85,7 @@ Namespace Query
 					Else
 						branch = New DataCube.Query.ModelRowQueryBranch(QueryBranchLogic.AND, model)
 
-						For Each query In nqueries
+						For Each query As ModelRowQueryBase In nqueries
 							CType(branch, ModelRowQueryBranch).mItems.Add(query)
 						Next
 					End If
@@ -88,7 +94,7 @@ Namespace Query
 
 					branch = New DataCube.Query.ModelRowQueryBranch(QueryBranchLogic.OR, model)
 
-					For Each query In nqueries
+					For Each query As ModelRowQueryBase In nqueries
 						CType(branch, ModelRowQueryBranch).mItems.Add(query)
 					Next
 			End Select

@@ -80,9 +80,9 @@ Namespace Query
                     End If
                 ElseIf TypeOf item Is StringValueQueryItem Then
                     Dim stringValueQueryItem = CType(item, StringValueQueryItem)
-                    ' String matching is done by the value dependency enumerator, which receives
-                    ' the target tables, the column identities and the Not flag itself.
-                    Dim stringRows As RowCollection = CType(targetModel.Cube.GetDependencyManager().GetValueDependencyEnumerator(), ValueDependencyEnumerator).FindRows(stringValueQueryItem.Values, stringValueQueryItem.Operator, stringValueQueryItem.HasNotOperator, stringValueQueryItem.CaseSensitive, targetModel, stringValueQueryItem.ColumnIdentities, targetTables)
+                    ' String matching receives the target tables, the column identities and the
+                    ' Not flag itself.
+                    Dim stringRows As RowCollection = QueryStringValue(stringValueQueryItem, targetModel, targetTables)
 
                     ' For a negated string query, rows whose cell in a queried column has any
                     ' status other than Available are added too. This is skipped when the empty
@@ -449,6 +449,28 @@ Namespace Query
             Return rows
         End Function
 
+        ''' <summary>
+        ''' Rows whose single string cell in a queried column matches one of the item's values
+        ''' (any value matching is enough); with the Not flag, the rows where none matches.
+        ''' </summary>
+        Private Shared Function QueryStringValue(ByVal queryItem As StringValueQueryItem, ByVal targetModel As Model, ByVal allowedTables As TableCollection) As RowCollection
+            Dim value As StringValue = Nothing
+            Dim rows = New RowCollection
+
+            For Each column As ColumnBase In GetActualTableColumns(queryItem, targetModel, allowedTables)
+                If column.ColumnType <> ColumnType.String OrElse column.AggregationType <> AggregationType.Single Then Continue For
+                If allowedTables IsNot Nothing AndAlso allowedTables.Count > 0 AndAlso Not allowedTables.Contains(column.Table) Then Continue For
+
+                For Each currentRow As Row In column.Table.Rows
+                    Dim cellText As String = If(currentRow.Helper.TryGetStringValue(column, value), value.Value, Nothing)
+                    Dim isMatch As Boolean = queryItem.Values.Any(Function(needle) ResolveStringMatch(cellText, queryItem.Operator, queryItem.CaseSensitive, needle))
+                    If isMatch <> queryItem.HasNotOperator Then rows.Add(currentRow)
+                Next
+            Next
+
+            Return rows
+        End Function
+
         Private Shared Function QueryDoubleValue(ByVal queryItem As DoubleValueQueryItem, ByVal targetModel As Model, ByVal allowedTables As TableCollection) As RowCollection
             Dim cellValue As Double
             Dim hasValue As Boolean
@@ -601,7 +623,7 @@ Namespace Query
         End Function
 
         Private Shared Function GetActualTableColumns(ByVal queryItem As ValueQueryItem, ByVal targetModel As Model, ByVal allowedTables As TableCollection) As ColumnCollection
-            Dim usedInColumns As ColumnCollection
+            Dim usedInColumns As IEnumerable(Of ColumnBase)
             Dim collection = New ColumnCollection
 
             ' Without column identities every table of the model is scanned, not only the allowed
@@ -623,7 +645,7 @@ Namespace Query
                 ' With identities, a column used by several identities is added only once. Neither
                 ' column type nor aggregation is checked here; the callers check both.
                 For Each identity As IdentityBase In queryItem.ColumnIdentities
-                    usedInColumns = CType(targetModel.Identities.GetUsedInColumns(identity), ColumnCollection)
+                    usedInColumns = CType(targetModel.Identities.GetUsedInColumns(identity), IEnumerable(Of ColumnBase))
 
                     For Each column As ColumnBase In usedInColumns
                         If Not collection.Contains(column) Then

@@ -108,6 +108,12 @@ Public Class PickDataSectionSingle
     Public ReadOnly Property Items As SortedDictionary(Of String, String)
     Public ReadOnly Property ValueAlignRight As Boolean
 
+    Public Sub New(ByVal key As String, ByVal name As String, ByVal valueAlignRight As Boolean)
+        MyBase.New(key, name)
+        Me.Items = New SortedDictionary(Of String, String)
+        Me.ValueAlignRight = valueAlignRight
+    End Sub
+
     Public Overrides ReadOnly Property HasItems As Boolean
         Get
             Return Me.Items.Count > 0
@@ -126,6 +132,11 @@ Public Class PickDataSectionTuple
     Inherits PickDataSectionBase
 
     Public ReadOnly Property Items As SortedDictionary(Of String, Tuple(Of String, String))
+
+    Public Sub New(ByVal key As String, ByVal name As String)
+        MyBase.New(key, name)
+        Me.Items = New SortedDictionary(Of String, Tuple(Of String, String))
+    End Sub
 
     Public Overrides ReadOnly Property HasItems As Boolean
         Get

@@ -175,7 +175,7 @@ Namespace Query
 
         ' The column key comes from the current row's table, because the same identity can map to
         ' a different column in each table.
-        currentCell = row(column.Key)
+        currentCell = row.Cells(column.Key)
 
         ' Unknown marks that no row has been read yet, so the first row sets the status that all
         ' later rows must share.
@@ -293,9 +293,9 @@ Namespace Query
               convertedValue = mv.Value
             Else
               'Convert value to avoid different values caused by formatting problems.
-              convertedValue = UnitUtility.ConvertMeasureValue(mv.Value, columnUnit, unit)
+              convertedValue = Application.UnitUtility.ConvertMeasureValue(mv.Value, columnUnit, unit)
             End If
-            text = UnitUtility.GetRoundedValue(convertedValue, unit).ToString()
+            text = Application.UnitUtility.GetRoundedValue(convertedValue, unit).ToString()
           End If
         Else
           text = value.ToString()

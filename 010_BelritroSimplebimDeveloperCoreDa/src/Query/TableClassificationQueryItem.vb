@@ -16,6 +16,10 @@ Namespace Query
 
         Public ReadOnly Property Classification As ClassificationBase
 
+        Public Sub New(classification As ClassificationBase)
+            Me.Classification = classification
+        End Sub
+
         Public Overrides Function Tables(model As Model) As TableReadOnlyCollection
             ' Tables are looked up in the model passed on each call, so one item can be evaluated
             ' against different models.

@@ -17,6 +17,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
 #End Region
 
         ''' <summary>
@@ -28,7 +35,7 @@ Namespace DataModelView
 
             'GetInScopeCellValues
             Dim values As New List(Of CellValueBase)
-            For Each Value As DateTime In InScopeIndexedRows.Keys
+            For Each Value As DateTime In InScopeValues.GetAvailableValues()
                 values.Add(New CellValues.DateValue(Value))
             Next
 
@@ -58,7 +65,7 @@ Namespace DataModelView
             ResolveFilteredInIfNeeded()
 
             Dim values As New List(Of CellValueBase)
-            For Each Value As DateTime In FilteredInIndexedRows.Keys
+            For Each Value As DateTime In FilteredInValues.GetAvailableValues()
                 values.Add(New CellValues.DateValue(Value))
             Next
 
@@ -96,6 +103,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
 #End Region
 
         Public Overrides Function GetInScopeCellValues() As ReadOnlyCollection(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValueBase)
@@ -104,7 +118,7 @@ Namespace DataModelView
             'GetInScopeCellValues
             Dim values As New List(Of CellValueBase)
             ' Each call builds a new read-only list with one DateTimeValue per in-scope key.
-            For Each Value As DateTime In InScopeIndexedRows.Keys
+            For Each Value As DateTime In InScopeValues.GetAvailableValues()
                 values.Add(New CellValues.DateTimeValue(Value))
             Next
 
@@ -130,7 +144,7 @@ Namespace DataModelView
             ResolveFilteredInIfNeeded()
 
             Dim values As New List(Of CellValueBase)
-            For Each Value As DateTime In FilteredInIndexedRows.Keys
+            For Each Value As DateTime In FilteredInValues.GetAvailableValues()
                 values.Add(New CellValues.DateTimeValue(Value))
             Next
 
@@ -168,6 +182,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
 #End Region
 
         Public Overrides Function GetInScopeCellValues() As ReadOnlyCollection(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValueBase)
@@ -176,7 +197,7 @@ Namespace DataModelView
             'GetInScopeCellValues
             Dim values As New List(Of CellValueBase)
             ' Each call builds a new read-only list with one TimeOfDayValue per in-scope key.
-            For Each Value As DataModel.CellValues.TimeOfDay In InScopeIndexedRows.Keys
+            For Each Value As DataModel.CellValues.TimeOfDay In InScopeValues.GetAvailableValues()
                 values.Add(New DataModel.CellValues.TimeOfDayValue(Value))
 
             Next
@@ -205,7 +226,7 @@ Namespace DataModelView
             Dim values As New List(Of CellValueBase)
             ' Filtered-in keys are wrapped the same way as the in-scope keys, but they come from
             ' the resolved filtered-in set.
-            For Each Value As DataModel.CellValues.TimeOfDay In FilteredInIndexedRows.Keys
+            For Each Value As DataModel.CellValues.TimeOfDay In FilteredInValues.GetAvailableValues()
                 values.Add(New DataModel.CellValues.TimeOfDayValue(Value))
 
             Next

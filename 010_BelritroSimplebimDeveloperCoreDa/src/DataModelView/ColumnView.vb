@@ -439,7 +439,7 @@ Namespace DataModelView
                     End Select
 
                     ' If the object index is not lazy, then build the object index completely now.
-                    If Not lazy AndAlso columnIndexField IsNot Nothing Then columnIndexField.BuildStart()
+                    If Not lazy AndAlso columnIndexField IsNot Nothing Then columnIndexField.LoadIfNeeded()
                 End If
             End SyncLock
 
@@ -535,7 +535,7 @@ Namespace DataModelView
         Friend Sub AttachIndex(index As ColumnViewIndexBase)
             If index IsNot Nothing Then
                 columnIndexField = index
-                columnIndexField.AttachColumn(Me)
+                columnIndexField.SetParentColumnView(Me)
             End If
         End Sub
 

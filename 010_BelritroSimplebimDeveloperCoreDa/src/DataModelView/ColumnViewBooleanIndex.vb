@@ -17,6 +17,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
         Public Overrides Function GetInScopeCellValues() As ReadOnlyCollection(Of CellValueBase)
             ' Must run before InScopeDictionary is read.
             Me.LoadIfNeeded()
@@ -24,7 +31,7 @@ Namespace DataModelView
             Dim result As New List(Of CellValueBase)
             Dim cellValue As CellValues.BooleanValue
             ' Each key becomes a new BooleanValue, at most two since the keys are Boolean.
-            For Each value As Boolean In Me.InScopeDictionary.Keys
+            For Each value As Boolean In Me.InScopeValues.GetAvailableValues()
                 cellValue = New CellValues.BooleanValue(value)
                 result.Add(cellValue)
             Next
@@ -49,7 +56,7 @@ Namespace DataModelView
 
             Dim result As New List(Of CellValueBase)
             Dim cellValue As CellValues.BooleanValue
-            For Each value As Boolean In Me.FilteredInDictionary.Keys
+            For Each value As Boolean In Me.FilteredInValues.GetAvailableValues()
                 cellValue = New CellValues.BooleanValue(value)
                 result.Add(cellValue)
             Next

@@ -16,6 +16,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
         Public Overrides Function GetInScopeCellValues() As ReadOnlyCollection(Of CellValueBase)
             ' Must run before InScopeDictionary is read.
             Me.LoadIfNeeded()
@@ -23,7 +30,7 @@ Namespace DataModelView
             Dim result As New List(Of CellValueBase)
             Dim cellValue As CellValues.DoubleValue
             ' One DoubleValue per distinct dictionary key; the list is rebuilt on every call.
-            For Each value As Double In Me.InScopeDictionary.Keys
+            For Each value As Double In Me.InScopeValues.GetAvailableValues()
                 cellValue = New CellValues.DoubleValue(value)
                 result.Add(cellValue)
             Next
@@ -48,7 +55,7 @@ Namespace DataModelView
 
             Dim result As New List(Of CellValueBase)
             Dim cellValue As CellValues.DoubleValue
-            For Each value As Double In Me.FilteredInDictionary.Keys
+            For Each value As Double In Me.FilteredInValues.GetAvailableValues()
                 cellValue = New CellValues.DoubleValue(value)
                 result.Add(cellValue)
             Next

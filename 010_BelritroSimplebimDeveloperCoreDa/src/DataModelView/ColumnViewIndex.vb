@@ -24,6 +24,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
 #Region "InScope"
 
         ''' <summary>
@@ -171,7 +178,7 @@ Namespace DataModelView
             InScopeRowCount = 0
             FilteredInRowCount = 0
             m_inScopeValues = New SortedValueLookupList(Of T)
-            InScopeNullRows = New NullRowList
+            InScopeItems = New RowKeyValueList
 
             If Not IsSubIndex Then
                 For Each cell In ParentColumnView.InScopeCells()
@@ -218,7 +225,7 @@ Namespace DataModelView
                 Dim value = DirectCast(cell.Value.ValueInternal, T)
                 InScopeValues.AddReference(value, cell.Row.KeyValue)
             Else
-                InScopeNullRows.Add(cell.Row.KeyValue)
+                InScopeItems.Add(cell.Row.KeyValue)
             End If
         End Sub
 
@@ -234,9 +241,9 @@ Namespace DataModelView
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.NoRows)
                 ElseIf Not .HasValue Then
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.NoValues)
-                ElseIf Not InScopeNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
+                ElseIf Not (InScopeItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.SingleValue)
-                ElseIf Not InScopeNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
+                ElseIf Not (InScopeItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.UniqueValues)
                 Else
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.MultipleValues)
@@ -251,15 +258,15 @@ Namespace DataModelView
 
             FilteredInRowCount = 0
             m_filteredIn = New SortedValueLookupList(Of T)
-            FilteredInNullRows = New NullRowList
+            FilteredInItems = New RowKeyValueList
 
             ' The filtered set is built only from the in-scope lists, so it is always a subset of
             ' them. The in-scope lists must be current before this runs.
             Dim filteredInRows = ParentColumnView.Table.FilteredInRows
 
-            For Each rowKeyValue As Integer In InScopeNullRows.Rows
+            For Each rowKeyValue As Integer In InScopeItems.GetIndex
                 If filteredInRows.Contains(rowKeyValue) Then
-                    FilteredInNullRows.Add(rowKeyValue)
+                    FilteredInItems.Add(rowKeyValue)
                     FilteredInRowCount += 1
                 End If
             Next
@@ -285,9 +292,9 @@ Namespace DataModelView
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.NoRows)
                 ElseIf Not .HasValue Then
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.NoValues)
-                ElseIf Not FilteredInNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
+                ElseIf Not (FilteredInItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.SingleValue)
-                ElseIf Not FilteredInNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
+                ElseIf Not (FilteredInItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.UniqueValues)
                 Else
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.MultipleValues)
@@ -318,7 +325,7 @@ Namespace DataModelView
                     ' Taken before any list changes, because the removals below would erase the
                     ' membership this test reads. Only rows already filtered in have their
                     ' filtered lists updated.
-                    isFilteredIn = FilteredInValues.Contains(e.RowKeyValue) OrElse FilteredInNullRows.Contains(e.RowKeyValue)
+                    isFilteredIn = FilteredInValues.Contains(e.RowKeyValue) OrElse FilteredInItems.Contains(e.RowKeyValue)
                     Dim oldInScopeStatus = InScopeStatus
 
                     oldOK = e.OldStatus = CellStatus.Available
@@ -332,8 +339,8 @@ Namespace DataModelView
                         If isFilteredIn Then FilteredInValues.RemoveReference(e.RowKeyValue)
                     Else
                         'change from a null value
-                        InScopeNullRows.Remove(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInNullRows.Remove(e.RowKeyValue)
+                        InScopeItems.Remove(e.RowKeyValue)
+                        If isFilteredIn Then FilteredInItems.Remove(e.RowKeyValue)
                     End If
 
                     If newOK Then
@@ -341,8 +348,8 @@ Namespace DataModelView
                         InScopeValues.AddReference(value, e.RowKeyValue)
                         If isFilteredIn Then FilteredInValues.AddReference(value, e.RowKeyValue)
                     Else
-                        InScopeNullRows.Add(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInNullRows.Add(e.RowKeyValue)
+                        InScopeItems.Add(e.RowKeyValue)
+                        If isFilteredIn Then FilteredInItems.Add(e.RowKeyValue)
                     End If
 
                     ' A cell change neither adds nor removes rows, so the row counts stay valid

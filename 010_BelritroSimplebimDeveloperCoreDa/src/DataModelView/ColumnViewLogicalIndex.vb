@@ -12,6 +12,13 @@ Public NotInheritable Class ColumnViewLogicalIndex
 
         MyBase.New(parent, rows)
     End Sub
+
+    ''' <summary>
+    ''' The main index of a column view.
+    ''' </summary>
+    Friend Sub New(parent As ColumnView)
+        MyBase.New(parent)
+    End Sub
     ''' <summary>
     ''' Gets the in scope cell values.
     ''' </summary>

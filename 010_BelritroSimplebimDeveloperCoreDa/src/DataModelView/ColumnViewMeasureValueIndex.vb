@@ -15,6 +15,13 @@ Public NotInheritable Class ColumnViewMeasureValueIndex
     End Sub
 
     ''' <summary>
+    ''' The main index of a column view.
+    ''' </summary>
+    Friend Sub New(parent As ColumnView)
+        MyBase.New(parent)
+    End Sub
+
+    ''' <summary>
     ''' Gets the in scope cell values.
     ''' </summary>
     Public Overrides Function GetInScopeCellValues() As System.Collections.ObjectModel.ReadOnlyCollection(Of DataModel.CellValueBase)

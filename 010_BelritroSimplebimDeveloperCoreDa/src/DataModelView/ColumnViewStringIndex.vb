@@ -398,7 +398,7 @@ Public NotInheritable Class ColumnViewStringIndex
         InScopeRowCount = 0
         FilteredInRowCount = 0
         _inScopeValueRowLookup = New LookupTable(Of Integer)()
-        InScopeRowsWithNullValue = New RowKeySet()
+        InScopeItems = New RowKeyValueList()
 
         If IsSubIndex Then
             inScopeRows = ParentColumnView.Table.InScopeRows
@@ -448,10 +448,10 @@ Public NotInheritable Class ColumnViewStringIndex
             If rowIndex <> ValueTable.NullIndex Then
                 InScopeValueRowLookup.AddRowKeyToValue(rowIndex, cell.Row.KeyValue)
             Else
-                InScopeRowsWithNullValue.Add(cell.Row.KeyValue)
+                InScopeItems.Add(cell.Row.KeyValue)
             End If
         Else
-            InScopeRowsWithNullValue.Add(cell.Row.KeyValue)
+            InScopeItems.Add(cell.Row.KeyValue)
         End If
     End Sub
     ''' <summary>
@@ -464,9 +464,9 @@ Public NotInheritable Class ColumnViewStringIndex
         If InScopeRowCount = 0 Then
             SetInScopeStatus(ValueStatus.NoRows)
         ElseIf InScopeValueRowLookup.HasValues Then
-            If Not InScopeRowsWithNullValue.HasRowKeys AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.SingleValue Then
+            If Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.SingleValue Then
                 SetInScopeStatus(ValueStatus.SingleValue)
-            ElseIf Not InScopeRowsWithNullValue.HasRowKeys AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
+            ElseIf Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
                 SetInScopeStatus(ValueStatus.UniqueValues)
             Else
                 SetInScopeStatus(ValueStatus.MultipleValues)
@@ -486,14 +486,14 @@ Public NotInheritable Class ColumnViewStringIndex
         ' example, 4 in-scope rows of which 1 null and 2 valued rows pass the filter gives 3.
         FilteredInRowCount = 0
         _filteredInValuesRowLookup = New LookupTable(Of Integer)()
-        FilteredInRowsWithNullValue = New RowKeySet()
+        FilteredInItems = New RowKeyValueList()
 
         rows = ParentColumnView.Table.FilteredInRows
 
         ' Add the in scope rows without a value that are filtered in.
-        For Each nullValueRow As Integer In InScopeRowsWithNullValue.GetRowKeys()
+        For Each nullValueRow As Integer In InScopeItems.GetIndex()
             If rows.ContainsRowKey(nullValueRow) Then
-                FilteredInRowsWithNullValue.Add(nullValueRow)
+                FilteredInItems.Add(nullValueRow)
                 FilteredInRowCount += 1
             End If
         Next
@@ -521,9 +521,9 @@ Public NotInheritable Class ColumnViewStringIndex
             SetFilteredInStatus(ValueStatus.NoRows)
             Return
         ElseIf FilteredInValuesRowLookup.HasValues Then
-            If Not FilteredInRowsWithNullValue.HasRowKeys AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.SingleValue Then
+            If Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.SingleValue Then
                 SetFilteredInStatus(ValueStatus.SingleValue)
-            ElseIf Not FilteredInRowsWithNullValue.HasRowKeys AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
+            ElseIf Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
                 SetFilteredInStatus(ValueStatus.UniqueValues)
             Else
                 SetFilteredInStatus(ValueStatus.MultipleValues)
@@ -560,7 +560,7 @@ Public NotInheritable Class ColumnViewStringIndex
         ' Filtered-in membership must be read before the old value is removed below. Once the old
         ' value is removed, the row is in neither filtered structure and would be treated as not
         ' filtered in.
-        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKeyValue) OrElse FilteredInRowsWithNullValue.Contains(e.RowKeyValue)
+        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKeyValue) OrElse FilteredInItems.Contains(e.RowKeyValue)
 
         Dim statusBeforeUpdate As ValueStatus = InScopeStatus
 
@@ -575,9 +575,9 @@ Public NotInheritable Class ColumnViewStringIndex
                 FilteredInValuesRowLookup.RemoveRowKey(e.RowKeyValue)
             End If
         Else
-            InScopeRowsWithNullValue.Remove(e.RowKeyValue)
+            InScopeItems.Remove(e.RowKeyValue)
             If filteredIn Then
-                FilteredInRowsWithNullValue.Remove(e.RowKeyValue)
+                FilteredInItems.Remove(e.RowKeyValue)
             End If
         End If
 
@@ -589,9 +589,9 @@ Public NotInheritable Class ColumnViewStringIndex
                 FilteredInValuesRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKeyValue)
             End If
         Else
-            InScopeRowsWithNullValue.Add(e.RowKeyValue)
+            InScopeItems.Add(e.RowKeyValue)
             If filteredIn Then
-                FilteredInRowsWithNullValue.Add(e.RowKeyValue)
+                FilteredInItems.Add(e.RowKeyValue)
             End If
         End If
 

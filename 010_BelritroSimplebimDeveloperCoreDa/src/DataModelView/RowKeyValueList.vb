@@ -14,6 +14,10 @@ Namespace DataModelView
             End Get
         End Property
 
+        Friend Sub Add(rowKeyValue As Integer)
+            _keyValues.Add(rowKeyValue)
+        End Sub
+
         Friend Function Contains(rowKeyValue As Integer) As Boolean
             Return _keyValues.Contains(rowKeyValue)
         End Function

@@ -314,7 +314,7 @@ Namespace DataModelView
 
             ' A sub-index reacts only to rows in its own row set. A full index reacts to every
             ' row.
-            If Not IsSubIndex OrElse SubIndexRows.Contains(e.RowKeyValue) Then
+            If Not IsSubIndex OrElse SubIndexRows.Contains(e.RowKey.Value) Then
 
                 ' If the index is not loaded yet, it is rebuilt in full instead of updated. The
                 ' rebuild marks the filtered state dirty, so no filtered update is needed here.
@@ -325,7 +325,7 @@ Namespace DataModelView
                     ' Taken before any list changes, because the removals below would erase the
                     ' membership this test reads. Only rows already filtered in have their
                     ' filtered lists updated.
-                    isFilteredIn = FilteredInValues.Contains(e.RowKeyValue) OrElse FilteredInItems.Contains(e.RowKeyValue)
+                    isFilteredIn = FilteredInValues.Contains(e.RowKey.Value) OrElse FilteredInItems.Contains(e.RowKey.Value)
                     Dim oldInScopeStatus = InScopeStatus
 
                     oldOK = e.OldStatus = CellStatus.Available
@@ -335,21 +335,21 @@ Namespace DataModelView
                     ' is in either the value list or the null list, never both.
                     If oldOK Then
                         'change from a valid value
-                        InScopeValues.RemoveReference(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInValues.RemoveReference(e.RowKeyValue)
+                        InScopeValues.RemoveReference(e.RowKey.Value)
+                        If isFilteredIn Then FilteredInValues.RemoveReference(e.RowKey.Value)
                     Else
                         'change from a null value
-                        InScopeItems.Remove(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInItems.Remove(e.RowKeyValue)
+                        InScopeItems.Remove(e.RowKey.Value)
+                        If isFilteredIn Then FilteredInItems.Remove(e.RowKey.Value)
                     End If
 
                     If newOK Then
                         value = DirectCast(e.NewValue.ValueInternal, T)
-                        InScopeValues.AddReference(value, e.RowKeyValue)
-                        If isFilteredIn Then FilteredInValues.AddReference(value, e.RowKeyValue)
+                        InScopeValues.AddReference(value, e.RowKey.Value)
+                        If isFilteredIn Then FilteredInValues.AddReference(value, e.RowKey.Value)
                     Else
-                        InScopeItems.Add(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInItems.Add(e.RowKeyValue)
+                        InScopeItems.Add(e.RowKey.Value)
+                        If isFilteredIn Then FilteredInItems.Add(e.RowKey.Value)
                     End If
 
                     ' A cell change neither adds nor removes rows, so the row counts stay valid

@@ -545,7 +545,7 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' A sub index ignores updates to rows outside its own row set.
         If IsSubIndex Then
-            If Not SubIndexRows.Contains(e.RowKeyValue) Then
+            If Not SubIndexRows.Contains(e.RowKey.Value) Then
                 Return
             End If
         End If
@@ -560,7 +560,7 @@ Public NotInheritable Class ColumnViewStringIndex
         ' Filtered-in membership must be read before the old value is removed below. Once the old
         ' value is removed, the row is in neither filtered structure and would be treated as not
         ' filtered in.
-        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKeyValue) OrElse FilteredInItems.Contains(e.RowKeyValue)
+        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKey.Value) OrElse FilteredInItems.Contains(e.RowKey.Value)
 
         Dim statusBeforeUpdate As ValueStatus = InScopeStatus
 
@@ -570,28 +570,28 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' Remove the old value of the row.
         If oldStat Then
-            InScopeValueRowLookup.RemoveRowKey(e.RowKeyValue)
+            InScopeValueRowLookup.RemoveRowKey(e.RowKey.Value)
             If filteredIn Then
-                FilteredInValuesRowLookup.RemoveRowKey(e.RowKeyValue)
+                FilteredInValuesRowLookup.RemoveRowKey(e.RowKey.Value)
             End If
         Else
-            InScopeItems.Remove(e.RowKeyValue)
+            InScopeItems.Remove(e.RowKey.Value)
             If filteredIn Then
-                FilteredInItems.Remove(e.RowKeyValue)
+                FilteredInItems.Remove(e.RowKey.Value)
             End If
         End If
 
         ' Add the new value of the row.
         If newStat Then
             inScopeValueIndex = CType(e.NewValue, StringValue).Index
-            InScopeValueRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKeyValue)
+            InScopeValueRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKey.Value)
             If filteredIn Then
-                FilteredInValuesRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKeyValue)
+                FilteredInValuesRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKey.Value)
             End If
         Else
-            InScopeItems.Add(e.RowKeyValue)
+            InScopeItems.Add(e.RowKey.Value)
             If filteredIn Then
-                FilteredInItems.Add(e.RowKeyValue)
+                FilteredInItems.Add(e.RowKey.Value)
             End If
         End If
 

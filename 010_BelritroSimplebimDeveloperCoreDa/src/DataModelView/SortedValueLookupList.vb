@@ -43,6 +43,19 @@ Namespace DataModelView
         End Property
 
         ''' <summary>
+        ''' How the values are spread over the rows: no value, one value for all, every row its own
+        ''' value, or values shared by some rows.
+        ''' </summary>
+        Friend ReadOnly Property ValueStatus As ColumnViewIndexBase.ValueStatus
+            Get
+                If _rowsOfValue.Count = 0 Then Return ColumnViewIndexBase.ValueStatus.NoValues
+                If _rowsOfValue.Count = 1 Then Return ColumnViewIndexBase.ValueStatus.SingleValue
+                If _rowsOfValue.Count = _valueOfRow.Count Then Return ColumnViewIndexBase.ValueStatus.UniqueValues
+                Return ColumnViewIndexBase.ValueStatus.MultipleValues
+            End Get
+        End Property
+
+        ''' <summary>
         ''' The smallest value held, or Nothing when no row holds one.
         ''' </summary>
         Friend ReadOnly Property Value As Nullable(Of T)

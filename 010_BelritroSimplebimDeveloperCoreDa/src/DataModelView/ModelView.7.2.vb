@@ -11,7 +11,7 @@ Namespace DataModelView
         Private _configurationChanged As Boolean
 
         ''' <summary>
-        ''' Non-null whenever _configurationChanged is True: both are set together on suspend and
+        ''' Non-null whenever _suspendedEventsCollected is True: both are set together on suspend and
         ''' cleared together when the collected notice is raised. The Raise* methods add to it only
         ''' under that flag.
         ''' </summary>
@@ -32,28 +32,28 @@ Namespace DataModelView
         ''' dropped rather than queued.
         ''' </summary>
         Friend Sub SuspendEventsInternal(ByVal collectEvents As Boolean)
-            Me._suspendEvents = True
+            Me._eventsSuspended = True
             If collectEvents Then
-                Me._modelViewChangedEventHandlings = New ModelViewChangeEventArgs()
-                Me._configurationChanged = True
+                Me._modelViewChangeEvents = New ModelViewChangeEventArgs()
+                Me._suspendedEventsCollected = True
             Else
-                Me._configurationChanged = False
-                Me._modelViewChangedEventHandlings = Nothing
+                Me._suspendedEventsCollected = False
+                Me._modelViewChangeEvents = Nothing
             End If
         End Sub
 
         Friend Sub RaisePendingEvents()
-            Me._suspendEvents = False
+            Me._eventsSuspended = False
 
             ' Clearing the flag and nulling the collection returns the Raise* methods to direct
             ' raising or dropping.
-            If Me._configurationChanged Then
-                Me._configurationChanged = False
+            If Me._suspendedEventsCollected Then
+                Me._suspendedEventsCollected = False
                 ' An empty batch raises nothing.
-                If Me._modelViewChangedEventHandlings.ModelViewChangeEvents.Count > 0 Then
-                    RaiseEvent ModelViewChanged(Me, Me._modelViewChangedEventHandlings)
+                If Me._modelViewChangeEvents.ModelViewChangeEvents.Count > 0 Then
+                    RaiseEvent ModelViewChanged(Me, Me._modelViewChangeEvents)
                 End If
-                Me._modelViewChangedEventHandlings = Nothing
+                Me._modelViewChangeEvents = Nothing
             End If
         End Sub
 
@@ -65,11 +65,11 @@ Namespace DataModelView
 
             ' Event args are built only when they will be raised or collected, which skips the
             ' IncludesCoreProperties lookup when the notice would be dropped.
-            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
                 eventArgs = New TableViewAddedEventArgs(table, Me.IncludesCoreProperties(table))
 
-                If Me.IsConfigurationModeOn Then
-                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                If Me.IsSuspendedEvents Then
+                    Call Me._modelViewChangeEvents.Add(eventArgs)
                 Else
                     RaiseEvent TableViewAdded(Me, eventArgs)
                 End If
@@ -83,12 +83,12 @@ Namespace DataModelView
             Dim tableKey As Identification.TableKey
             Dim eventArgs As TableViewRemovedEventArgs = Nothing
 
-            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
                 tableKey = New Identification.TableKey(tableIndex)
                 eventArgs = New TableViewRemovedEventArgs(tableKey, includesCoreProperties)
 
-                If Me.IsConfigurationModeOn Then
-                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                If Me.IsSuspendedEvents Then
+                    Call Me._modelViewChangeEvents.Add(eventArgs)
                 Else
                     RaiseEvent TableViewRemoved(Me, eventArgs)
                 End If
@@ -102,15 +102,15 @@ Namespace DataModelView
 
             Dim eventArgs As ColumnViewAddedEventArgs
 
-            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
                 ' DirectCast throws InvalidCastException if ParentTable is not a TableView.
                 eventArgs = New ColumnViewAddedEventArgs(
                 DirectCast(column.ParentTable, TableView).GetModelViewInternalRef(),
                 column.GetModelViewInternalRef(),
                 DirectCast(column.ParentTable, TableView).IncludesCoreProperties(column))
 
-                If Me.IsConfigurationModeOn Then
-                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                If Me.IsSuspendedEvents Then
+                    Call Me._modelViewChangeEvents.Add(eventArgs)
                 Else
                     RaiseEvent ColumnViewAdded(Me, eventArgs)
                 End If
@@ -124,15 +124,15 @@ Namespace DataModelView
             Dim tableKey As Identification.TableKey
             Dim eventArgs As ColumnViewRemovedEventArgs
 
-            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
                 tableKey = New Identification.TableKey(tableIndex)
                 eventArgs = New ColumnViewRemovedEventArgs(
                 tableKey,
                 New Identification.ColumnKey(columnIndex),
                 includesCoreProperties)
 
-                If Me.IsConfigurationModeOn Then
-                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                If Me.IsSuspendedEvents Then
+                    Call Me._modelViewChangeEvents.Add(eventArgs)
                 Else
                     RaiseEvent ColumnViewRemoved(Me, eventArgs)
                 End If
@@ -142,10 +142,10 @@ Namespace DataModelView
 
         Friend Sub RaiseColumnClassificationAdded(ByVal classification As Identification.ClassificationBase,
                                                   ByVal columns As ColumnViewCollection)
-            If Not Me.IsConfigurationModeOn Then
+            If Not Me.IsSuspendedEvents Then
                 RaiseEvent ColumnClassificationAdded(Me, New ColumnViewClassificationEventArgs(classification, columns, True))
-            ElseIf Me._configurationChanged Then
-                Call Me._modelViewChangedEventHandlings.Add(New ColumnViewClassificationEventArgs(classification, columns, True))
+            ElseIf Me._suspendedEventsCollected Then
+                Call Me._modelViewChangeEvents.Add(New ColumnViewClassificationEventArgs(classification, columns, True))
             End If
         End Sub
 
@@ -163,10 +163,10 @@ Namespace DataModelView
 
         Friend Sub RaiseColumnClassificationRemoved(ByVal classification As Identification.ClassificationBase,
                                                     ByVal columns As ColumnViewCollection)
-            If Not Me.IsConfigurationModeOn Then
+            If Not Me.IsSuspendedEvents Then
                 RaiseEvent ColumnClassificationRemoved(Me, New ColumnViewClassificationEventArgs(classification, columns, False))
-            ElseIf Me._configurationChanged Then
-                Call Me._modelViewChangedEventHandlings.Add(New ColumnViewClassificationEventArgs(classification, columns, False))
+            ElseIf Me._suspendedEventsCollected Then
+                Call Me._modelViewChangeEvents.Add(New ColumnViewClassificationEventArgs(classification, columns, False))
             End If
 
         End Sub
@@ -175,12 +175,12 @@ Namespace DataModelView
 
             Dim eventArgs As RowViewAddedEventArgs
 
-            If Not Me.IsConfigurationModeOn OrElse Me._configurationChanged Then
+            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
                 ' DirectCast throws InvalidCastException if ParentTable is not a TableView.
                 eventArgs = New RowViewAddedEventArgs(row, DirectCast(row.ParentTable, TableView).IncludesCoreProperties(row))
 
-                If Me.IsConfigurationModeOn Then
-                    Call Me._modelViewChangedEventHandlings.Add(eventArgs)
+                If Me.IsSuspendedEvents Then
+                    Call Me._modelViewChangeEvents.Add(eventArgs)
                 Else
                     RaiseEvent RowViewAdded(Me, eventArgs)
                 End If

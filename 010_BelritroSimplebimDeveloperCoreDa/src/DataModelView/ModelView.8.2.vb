@@ -39,12 +39,12 @@ Namespace DataModelView
         Friend Sub RaiseRowViewRemoved(ByVal reference As ReferenceValue, ByVal isDeleted As Boolean)
             Dim args As RowViewRemovedEventArgs
             ' During an update with collection off, the notice is dropped and never raised later.
-            ' With collection on, it is queued in _pendingChanges. Outside an update it is raised
+            ' With collection on, it is queued in _modelViewChangeEvents. Outside an update it is raised
             ' at once. The other Raise methods here follow the same three-way rule.
-            If Me.IsUpdating AndAlso Not _collectChanges Then Return
+            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             args = New RowViewRemovedEventArgs(reference.TableKey, reference.RowKey, isDeleted)
-            If Me.IsUpdating Then
-                _pendingChanges.Add(args)
+            If Me.IsSuspendedEvents Then
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewRemoved(Me, args)
             End If
@@ -54,11 +54,11 @@ Namespace DataModelView
         ''' Raise the event that a classification was added to the given rows.
         ''' </summary>
         Friend Sub RaiseRowClassificationAdded(ByVal classification As ClassificationBase, ByVal rows As RowViewCollection)
-            If Me.IsUpdating Then
-                If _collectChanges Then
+            If Me.IsSuspendedEvents Then
+                If _suspendedEventsCollected Then
                     ' Each branch builds its own args object, so nothing is allocated when the
                     ' notice is dropped.
-                    _pendingChanges.Add(New RowViewClassificationEventArgs(classification, rows, True))
+                    _modelViewChangeEvents.Add(New RowViewClassificationEventArgs(classification, rows, True))
                 End If
             Else
                 RaiseEvent RowClassificationAdded(Me, New RowViewClassificationEventArgs(classification, rows, True))
@@ -69,9 +69,9 @@ Namespace DataModelView
         ''' Raise the event that a classification was removed from the given rows.
         ''' </summary>
         Friend Sub RaiseRowClassificationRemoved(ByVal classification As ClassificationBase, ByVal rows As RowViewCollection)
-            If Me.IsUpdating Then
-                If _collectChanges Then
-                    _pendingChanges.Add(New RowViewClassificationEventArgs(classification, rows, False))
+            If Me.IsSuspendedEvents Then
+                If _suspendedEventsCollected Then
+                    _modelViewChangeEvents.Add(New RowViewClassificationEventArgs(classification, rows, False))
                 End If
             Else
                 RaiseEvent RowClassificationRemoved(Me, New RowViewClassificationEventArgs(classification, rows, False))
@@ -82,10 +82,9 @@ Namespace DataModelView
         ''' Raise the event that the appearance override of the given rows changed.
         ''' </summary>
         Friend Sub RaiseRowViewAppearance3DOverrideChanged(ByVal appearance As Appearance3D, ByVal rows As RowViewCollection)
-            ' Reads the field, whereas the sibling methods read the IsUpdating property.
-            If _isUpdating Then
-                If _collectChanges Then
-                    _pendingChanges.Add(New RowViewAppearance3DOverrideEventArgs(appearance, rows))
+            If IsSuspendedEvents Then
+                If _suspendedEventsCollected Then
+                    _modelViewChangeEvents.Add(New RowViewAppearance3DOverrideEventArgs(appearance, rows))
                 End If
             Else
                 RaiseEvent RowViewAppearance3DOverrideChanged(Me, New RowViewAppearance3DOverrideEventArgs(appearance, rows))
@@ -97,10 +96,10 @@ Namespace DataModelView
         ''' </summary>
         Friend Sub RaiseRowViewGroupAdded(ByVal group As RowViewGroup)
             Dim args As RowViewGroupAddedEventArgs = Nothing
-            If Me.IsUpdating AndAlso Not _collectChanges Then Return
+            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             args = New RowViewGroupAddedEventArgs(group)
-            If Me.IsUpdating Then
-                _pendingChanges.Add(args)
+            If Me.IsSuspendedEvents Then
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupAdded(Me, args)
             End If
@@ -116,12 +115,12 @@ Namespace DataModelView
             If wasFilteredIn Then
                 Me.FilteredInRowViewGroups.Remove(groupKey.Value)
             End If
-            If Me.IsUpdating AndAlso Not _collectChanges Then Return
+            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             ' The args keep wasFilteredIn, so listeners can still tell whether the group had been
             ' filtered in after it has already left FilteredInRowViewGroups.
             args = New RowViewGroupRemovedEventArgs(groupKey, wasFilteredIn)
-            If Me.IsUpdating Then
-                _pendingChanges.Add(args)
+            If Me.IsSuspendedEvents Then
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupRemoved(Me, args)
             End If
@@ -135,10 +134,10 @@ Namespace DataModelView
             ' As with a single group removal, the filtered-in set is cleared even when no notice
             ' will be raised or queued.
             Me.FilteredInRowViewGroups.Clear()
-            If Me.IsUpdating AndAlso Not _collectChanges Then Return
+            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             args = New RowViewGroupsClearedEventArgs()
-            If Me.IsUpdating Then
-                _pendingChanges.Add(args)
+            If Me.IsSuspendedEvents Then
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupsCleared(Me, args)
             End If
@@ -149,10 +148,10 @@ Namespace DataModelView
         ''' </summary>
         Friend Sub RaiseRowViewGroupFilteredInStatusChanged(ByVal group As RowViewGroup, ByVal filteredIn As Boolean)
             Dim args As RowViewGroupFilteredInStatusChangedEventArgs = Nothing
-            If Me.IsUpdating AndAlso Not _collectChanges Then Return
+            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             args = New RowViewGroupFilteredInStatusChangedEventArgs(group, filteredIn)
-            If Me.IsUpdating Then
-                _pendingChanges.Add(args)
+            If Me.IsSuspendedEvents Then
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupFilteredInStatusChanged(Me, args)
             End If
@@ -163,10 +162,10 @@ Namespace DataModelView
         ''' </summary>
         Friend Sub RaiseRowViewGroupFilteredInCleared()
             Dim args As RowViewGroupFilteredInClearedEventArgs = Nothing
-            If Me.IsUpdating AndAlso Not _collectChanges Then Return
+            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             args = New RowViewGroupFilteredInClearedEventArgs()
-            If Me.IsUpdating Then
-                _pendingChanges.Add(args)
+            If Me.IsSuspendedEvents Then
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupFilteredInCleared(Me, args)
             End If

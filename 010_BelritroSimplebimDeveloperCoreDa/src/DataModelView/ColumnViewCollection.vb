@@ -43,7 +43,7 @@ Namespace DataModelView
         ''' Adding an item whose KeyValue is already present throws ArgumentException.
         ''' </summary>
         Public Sub New(items As IEnumerable(Of ColumnView))
-            For Each item In items
+            For Each item As ColumnView In items
                 Me.Add(item)
             Next
         End Sub
@@ -72,7 +72,7 @@ Namespace DataModelView
         ''' </summary>
         ''' <param name="other">Kolekce přidávaných prvků</param>
         Public Sub Merge(other As ColumnViewCollection)
-            For Each item In other
+            For Each item As ColumnView In other
                 ' On a shared key the existing item is kept and the one from other is skipped.
                 If Not Contains(item.KeyValue) Then
                     Me.Add(item)
@@ -85,7 +85,7 @@ Namespace DataModelView
         ''' </summary>
         ''' <param name="other"></param>
         Public Sub Subtract(other As ColumnViewCollection)
-            For Each item In other
+            For Each item As ColumnView In other
                 If Contains(item.KeyValue) Then
                     Remove(item.KeyValue)
                 End If
@@ -100,7 +100,7 @@ Namespace DataModelView
             ' Holds the items to remove, not the result. Removing them while enumerating Me would
             ' invalidate the enumerator.
             Dim target As New ColumnViewCollection
-            For Each item In Me
+            For Each item As ColumnView In Me
                 ' Items that stay keep the instances from this collection, not the ones from
                 ' other.
                 If Not other.Contains(item.KeyValue) Then
@@ -108,7 +108,7 @@ Namespace DataModelView
                 End If
             Next
 
-            For Each item In target
+            For Each item As ColumnView In target
                 Me.Remove(item.KeyValue)
             Next
         End Sub
@@ -120,7 +120,7 @@ Namespace DataModelView
         Public Function Clone() As ColumnViewCollection
             ' Only the collection is new. Items are added as they are, in the same order.
             Dim target As New ColumnViewCollection
-            For Each item In Me
+            For Each item As ColumnView In Me
                 target.Add(item)
             Next
             Return target

@@ -26,7 +26,7 @@ Namespace DataModelView
         Public Sub New(items As IEnumerable(Of RowView))
 
             _items = New Dictionary(Of Integer, RowView)
-            For Each item In items
+            For Each item As RowView In items
                 Add(item)
             Next
 
@@ -48,7 +48,7 @@ Namespace DataModelView
             _items = New Dictionary(Of Integer, RowView)
 
             ' References with no in-scope row are skipped, and duplicate keys keep the first row.
-            For Each item In items
+            For Each item As ReferenceValue In items
                 If mv.TryGetInScopeRow(item.TableKeyValue, item.RowKeyValue, view) Then Add(view)
             Next
 
@@ -90,7 +90,7 @@ Namespace DataModelView
         End Function
 
         Public Function Add(items As IEnumerable(Of RowView)) As Boolean
-            For Each item In items
+            For Each item As RowView In items
                 Add(item)
             Next
         End Function
@@ -174,7 +174,7 @@ Namespace DataModelView
         ''' On a key clash the row already held here is kept, not the one from other.
         ''' </summary>
         Public Sub Merge(other As RowViewCollection)
-            For Each item In other
+            For Each item As RowView In other
                 If _items.ContainsKey(item.KeyValue) Then
                     Continue For
                 End If
@@ -183,7 +183,7 @@ Namespace DataModelView
         End Sub
 
         Public Sub Merge(other As IEnumerable(Of RowView))
-            For Each item In other
+            For Each item As RowView In other
                 If Not _items.ContainsKey(item.KeyValue) Then
                     _items.Add(item.KeyValue, item)
                 End If
@@ -195,7 +195,7 @@ Namespace DataModelView
 #Region "Other set operations"
 
         Public Sub Subtract(other As IEnumerable(Of RowView))
-            For Each item In other
+            For Each item As RowView In other
                 _items.Remove(item.KeyValue)
             Next
         End Sub
@@ -207,12 +207,12 @@ Namespace DataModelView
             ' surviving entries are this collection's own RowView instances, not other's.
             Dim result As New RowViewCollection
 
-            For Each item In Me
+            For Each item As RowView In Me
                 If other.Contains(item) Then Continue For
                 result.Add(item)
             Next
 
-            For Each item In result
+            For Each item As RowView In result
                 _items.Remove(item.KeyValue)
             Next
 
@@ -226,7 +226,7 @@ Namespace DataModelView
         Function Clone() As RowViewCollection
 
             Dim result As New RowViewCollection
-            For Each item In Me
+            For Each item As RowView In Me
                 result.Add(item)
             Next
 

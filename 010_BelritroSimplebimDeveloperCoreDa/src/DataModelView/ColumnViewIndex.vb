@@ -190,7 +190,7 @@ Namespace DataModelView
                 ' during the For Each would change the collection being enumerated.
                 Dim removes = New List(Of Integer)
                 For Each rowKeyValue In SubIndexRows
-                    Dim row = inScopeRows.GetRow(rowKeyValue)
+                    Dim row = inScopeRows.Item(rowKeyValue)
                     If row IsNot Nothing Then
                         Dim cell = row(ParentColumnView.Key)
                         UpdateInScopeCell(cell)

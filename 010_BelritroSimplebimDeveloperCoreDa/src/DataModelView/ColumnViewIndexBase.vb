@@ -1014,7 +1014,7 @@ Namespace DataModelView
                     For Each rowKeyValue As Integer In Me.FilteredInItems.GetIndex
                         ' Filtered-in keys are looked up among the table's InScopeRows, on the
                         ' basis that every filtered-in row is also in scope.
-                        row = _parentColumnView.Table.InScopeRows.GetRowByKeyValue(
+                        row = _parentColumnView.Table.InScopeRows.Item(
                             rowKeyValue)
                         rowCollection.Add(row)
                     Next
@@ -1038,7 +1038,7 @@ Namespace DataModelView
                         For Each rowKeyValue As Integer In Me.FilteredInItems.GetIndex
                             ' The lookup uses InScopeRows here too, so every FilteredIn key must
                             ' also be an in-scope row key.
-                            r = _parentColumnView.Table.InScopeRows.GetRowByKeyValue(
+                            r = _parentColumnView.Table.InScopeRows.Item(
                                 rowKeyValue)
                             c.Add(r)
                         Next

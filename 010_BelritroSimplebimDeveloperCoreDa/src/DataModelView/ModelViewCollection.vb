@@ -345,7 +345,7 @@ Namespace DataModelView
                             ' ColumnCount is read before the table lookup so that both branches
                             ' know how many column pairs follow.
                             ColumnCount = sr.ReadInt32
-                            FilteredInTable = CType(ModelViewBufferInstance.FilteredInTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            FilteredInTable = CType(ModelViewBufferInstance.FilteredInTables.Item(TargetTableKeyValue), TableView)
                             ' This skip branch must consume exactly what the other branch reads:
                             ' one column key and one identity key per column. If it read less,
                             ' every later value in the stream would be misread. A record with
@@ -417,7 +417,7 @@ Namespace DataModelView
                                 Else
                                     TargetTableKeyValue = ModelViewBufferTableKeyValue
                                 End If
-                                ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                                ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                                 If ModelViewBufferTable IsNot Nothing Then
                                     ModelViewBufferInstance.TableClassifications.Add(ModelViewBufferClassification, ModelViewBufferTable)
                                 End If
@@ -433,7 +433,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             ' For a table that is out of scope, consume a key, a column count and
                             ' that many column keys for each classification. For example, 2
                             ' classifications with 3 and 1 columns take (1 + 1 + 3) + (1 + 1 + 1)
@@ -455,7 +455,7 @@ Namespace DataModelView
                                     For GrandChildIndex = 1 To ColumnCount
                                         ModelViewBufferColumnKeyValue = sr.ReadInt32
                                         If isNewerVersion Then ModelViewBufferColumnKeyValue = TargetCube.MapColumnKeyValue(ModelViewBufferColumnKeyValue)
-                                        ModelViewBufferColumn = CType(ModelViewBufferTable.InScopeColumns.GetItemByKeyValue(ModelViewBufferColumnKeyValue), ColumnView)
+                                        ModelViewBufferColumn = CType(ModelViewBufferTable.InScopeColumns.Item(ModelViewBufferColumnKeyValue), ColumnView)
                                         If ModelViewBufferColumn IsNot Nothing Then
                                             ModelViewBufferTable.ColumnClassifications.Add(ModelViewBufferClassification, ModelViewBufferColumn)
                                         End If
@@ -473,7 +473,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             If ModelViewBufferTable Is Nothing Then
                                 ' Rows are skipped the same way: a classification key, then a row
                                 ' count read once by the For bound, then that many row keys.
@@ -498,7 +498,7 @@ Namespace DataModelView
                                             If Not TargetCube.TryGetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue, ModelViewBufferRowKey) Then Continue For
                                             ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                         Else
-                                            ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                            ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                         End If
                                         If ModelViewBufferRow IsNot Nothing Then
                                             ModelViewBufferTable.RowClassifications.Add(ModelViewBufferClassification, ModelViewBufferRow)
@@ -517,7 +517,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             ' For a table that is out of scope, consume its appearance value, then
                             ' the row count, then each row key with its appearance. This matches
                             ' the layout the other branch reads.
@@ -541,7 +541,7 @@ Namespace DataModelView
                                         ModelViewBufferRowKey = CType(TargetCube.GetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue), Row)
                                         ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                     Else
-                                        ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                        ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                     End If
                                     ' The row's appearance is read before the null check. This
                                     ' means it is consumed even when the row is not in scope.
@@ -574,14 +574,14 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             For ChildIndex = 1 To sr.ReadInt32
                                 ModelViewBufferRowKeyValue = sr.ReadInt32
                                 If isNewerVersion Then
                                     ModelViewBufferRowKey = CType(TargetCube.GetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue), Row)
                                     ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                 Else
-                                    ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                    ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                 End If
                                 ' The node override reads its own data from sr. This loop only
                                 ' reads the row key that precedes it.
@@ -598,7 +598,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             ' Same skip layout as for 3D overrides: the table appearance, then the
                             ' row count, then a row key and an appearance per row.
                             If ModelViewBufferTable Is Nothing Then
@@ -618,7 +618,7 @@ Namespace DataModelView
                                         ModelViewBufferRowKey = CType(TargetCube.GetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue), Row)
                                         ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                     Else
-                                        ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                        ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                     End If
                                     ModelViewBufferAppearance = CStr(sr.ReadValue())
                                     If ModelViewBufferRow IsNot Nothing Then
@@ -637,14 +637,14 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             For ChildIndex = 1 To sr.ReadInt32
                                 ModelViewBufferRowKeyValue = sr.ReadInt32
                                 If isNewerVersion Then
                                     ModelViewBufferRowKey = CType(TargetCube.GetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue), Row)
                                     ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                 Else
-                                    ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                    ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                 End If
                                 ' As with 3D node overrides, each row's data after its key is read
                                 ' by the override itself.
@@ -748,7 +748,7 @@ Namespace DataModelView
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
                             ColumnCount = sr.ReadInt32
-                            FilteredInTable = CType(ModelViewBufferInstance.FilteredInTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            FilteredInTable = CType(ModelViewBufferInstance.FilteredInTables.Item(TargetTableKeyValue), TableView)
                             ' The skip branch still reads both values per column, to stay aligned
                             ' with the filled branch.
                             If FilteredInTable Is Nothing Then
@@ -808,7 +808,7 @@ Namespace DataModelView
                                 Else
                                     TargetTableKeyValue = ModelViewBufferTableKeyValue
                                 End If
-                                ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                                ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                                 If ModelViewBufferTable IsNot Nothing Then
                                     ModelViewBufferInstance.TableClassifications.Add(ModelViewBufferClassification, ModelViewBufferTable)
                                 End If
@@ -824,7 +824,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             ' For a table that is out of scope, each classification's key, column
                             ' count and column keys are still consumed.
                             If ModelViewBufferTable Is Nothing Then
@@ -844,7 +844,7 @@ Namespace DataModelView
                                     For GrandChildIndex = 1 To ColumnCount
                                         ModelViewBufferColumnKeyValue = sr.ReadInt32
                                         If isNewerVersion Then ModelViewBufferColumnKeyValue = TargetCube.MapColumnKeyValue(ModelViewBufferColumnKeyValue)
-                                        ModelViewBufferColumn = CType(ModelViewBufferTable.InScopeColumns.GetItemByKeyValue(ModelViewBufferColumnKeyValue), ColumnView)
+                                        ModelViewBufferColumn = CType(ModelViewBufferTable.InScopeColumns.Item(ModelViewBufferColumnKeyValue), ColumnView)
                                         If ModelViewBufferColumn IsNot Nothing Then
                                             ModelViewBufferTable.ColumnClassifications.Add(ModelViewBufferClassification, ModelViewBufferColumn)
                                         End If
@@ -862,7 +862,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             If ModelViewBufferTable Is Nothing Then
                                 For ChildIndex = 1 To RowClassificationCount
                                     ModelViewBufferClassificationKeyValue = sr.ReadInt32
@@ -883,7 +883,7 @@ Namespace DataModelView
                                             If Not TargetCube.TryGetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue, ModelViewBufferRowKey) Then Continue For
                                             ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                         Else
-                                            ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                            ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                         End If
                                         If ModelViewBufferRow IsNot Nothing Then
                                             ModelViewBufferTable.RowClassifications.Add(ModelViewBufferClassification, ModelViewBufferRow)
@@ -902,7 +902,7 @@ Namespace DataModelView
                             Else
                                 TargetTableKeyValue = ModelViewBufferTableKeyValue
                             End If
-                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.GetItemByKeyValue(TargetTableKeyValue), TableView)
+                            ModelViewBufferTable = CType(ModelViewBufferInstance.InScopeTables.Item(TargetTableKeyValue), TableView)
                             ' Skipping must consume the table appearance and every row key and
                             ' appearance pair.
                             If ModelViewBufferTable Is Nothing Then
@@ -922,7 +922,7 @@ Namespace DataModelView
                                         ModelViewBufferRowKey = CType(TargetCube.GetRow(ModelViewBufferTableKeyValue, ModelViewBufferRowKeyValue), Row)
                                         ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows(ModelViewBufferRowKey), RowView)
                                     Else
-                                        ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.GetItemByKeyValue(ModelViewBufferRowKeyValue), RowView)
+                                        ModelViewBufferRow = CType(ModelViewBufferTable.InScopeRows.Item(ModelViewBufferRowKeyValue), RowView)
                                     End If
                                     ' Read before the null check, so the value is consumed even
                                     ' for a row that is not in scope.

@@ -38,7 +38,7 @@ Namespace DataModelView
             _items = New Dictionary(Of Integer, RowView)
 
             ' A reference with no in-scope row in mv is skipped, leaving the collection empty.
-            If mv.TryGetInScopeRow(item.TableKeyValue, item.RowKeyValue, view) Then Add(view)
+            If mv.TryGetInScopeRowCore(item.TableKeyValue, item.RowKeyValue, view) Then Add(view)
 
         End Sub
 
@@ -49,7 +49,7 @@ Namespace DataModelView
 
             ' References with no in-scope row are skipped, and duplicate keys keep the first row.
             For Each item As ReferenceValue In items
-                If mv.TryGetInScopeRow(item.TableKeyValue, item.RowKeyValue, view) Then Add(view)
+                If mv.TryGetInScopeRowCore(item.TableKeyValue, item.RowKeyValue, view) Then Add(view)
             Next
 
         End Sub

@@ -351,7 +351,7 @@ Namespace DataModelView
             Dim isRowFilteredIn As Boolean
             Dim returnValue As Boolean
 
-            rowItem = InScopeRows.GetByKeyValue(rowKeyValue)
+            rowItem = InScopeRows.Item(rowKeyValue)
             If (rowItem IsNot Nothing) Then
 
                 ' remove the row from the model view
@@ -836,7 +836,7 @@ Namespace DataModelView
                 If (_inScopeColumns.ContainsKey(modelColumn.KeyValue)) Then
 
                     ' replace the current column view
-                    oldColumnView = _inScopeColumns.GetByKeyValue(modelColumn.KeyValue)
+                    oldColumnView = _inScopeColumns.Item(modelColumn.KeyValue)
                     _inScopeColumns.Remove(oldColumnView.KeyValue)
                     _inScopeColumns.Add(newColumnView)
                     _inScopeColumns.SetItem(modelColumn.KeyValue, newColumnView)
@@ -853,7 +853,7 @@ Namespace DataModelView
             ElseIf (_inScopeColumns.ContainsKey(modelColumn.KeyValue)) Then
 
                 ' remove the current column view
-                oldColumnView = _inScopeColumns.GetByKeyValue(modelColumn.KeyValue)
+                oldColumnView = _inScopeColumns.Item(modelColumn.KeyValue)
                 _inScopeColumns.Remove(oldColumnView.KeyValue)
 
                 ' clear the default column if it was removed

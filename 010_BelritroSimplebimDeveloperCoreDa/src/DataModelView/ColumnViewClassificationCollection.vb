@@ -92,7 +92,7 @@ Namespace DataModelView
                 Dim classification As ClassificationBase = _parent.ModelView.Cube.Classifications.Item(kvp.Key)
                 For Each columnKeyVal In kvp.Value
                     If _parent.InScopeColumns.Contains(columnKeyVal) Then
-                        AddClassificationToColumn(classification.KeyValue, columnKeyVal)
+                        AddClassificationToColumn(classification.Key.Value, columnKeyVal)
                     End If
                 Next
             Next
@@ -112,7 +112,7 @@ Namespace DataModelView
             ' DirectCast needs InScopeColumns to actually be a TableViewInscopeColumnCollection,
             ' otherwise it throws InvalidCastException.
             For Each column As ColumnView In DirectCast(_parent.InScopeColumns, TableViewInscopeColumnCollection)
-                If AddClassificationToColumn(classification.KeyValue, column.KeyValue) Then
+                If AddClassificationToColumn(classification.Key.Value, column.KeyValue) Then
                     If Collection Is Nothing Then Collection = New ColumnViewCollection
                     Collection.Add(column)
                 End If
@@ -140,7 +140,7 @@ Namespace DataModelView
             ' enters the map.
             If Not _parent.InScopeColumns.Contains(column.KeyValue) Then
                 returnValue = False
-            ElseIf Not AddClassificationToColumn(classification.KeyValue, column.KeyValue) Then
+            ElseIf Not AddClassificationToColumn(classification.Key.Value, column.KeyValue) Then
                 returnValue = False
             Else
                 _parent.ModelView.AddColumnViewsToClassification(classification, column)
@@ -160,7 +160,7 @@ Namespace DataModelView
 
             For Each column In columns
                 ' AndAlso short-circuits, so the map is untouched for columns out of scope.
-                If _parent.InScopeColumns.Contains(column.KeyValue) AndAlso AddClassificationToColumn(classification.KeyValue, column.KeyValue) Then
+                If _parent.InScopeColumns.Contains(column.KeyValue) AndAlso AddClassificationToColumn(classification.Key.Value, column.KeyValue) Then
                     If Collection Is Nothing Then Collection = New ColumnViewCollection
                     Collection.Add(column)
                 End If
@@ -187,7 +187,7 @@ Namespace DataModelView
             Collection = New ColumnViewCollection
 
             For Each column As ColumnView In columns
-                If _parent.InScopeColumns.Contains(column.KeyValue) AndAlso AddClassificationToColumn(classification.KeyValue, column.KeyValue) Then
+                If _parent.InScopeColumns.Contains(column.KeyValue) AndAlso AddClassificationToColumn(classification.Key.Value, column.KeyValue) Then
                     Collection.Add(column)
                 End If
             Next
@@ -302,11 +302,11 @@ Namespace DataModelView
             klasificiraniStolpci = Nothing
             removed = False
 
-            If _columnClassifications.TryGetValue(classification.KeyValue, klasificiraniStolpci) Then
+            If _columnClassifications.TryGetValue(classification.Key.Value, klasificiraniStolpci) Then
                 If klasificiraniStolpci.Remove(column.KeyValue) Then
-                    _parent.ModelView.OnColumnClassificationRemoved(classification.KeyValue)
+                    _parent.ModelView.OnColumnClassificationRemoved(classification.Key.Value)
                     If klasificiraniStolpci.Count = 0 Then
-                        _columnClassifications.Remove(classification.KeyValue)
+                        _columnClassifications.Remove(classification.Key.Value)
                     End If
                     removed = True
                 Else
@@ -340,7 +340,7 @@ Namespace DataModelView
 
             relatedColumns = Nothing
             Me.ThrowIfDisposed()
-            If _columnClassifications.TryGetValue(classification.KeyValue, relatedColumns) Then
+            If _columnClassifications.TryGetValue(classification.Key.Value, relatedColumns) Then
                 Return relatedColumns.Contains(column.KeyValue)
             Else
                 Return False
@@ -358,7 +358,7 @@ Namespace DataModelView
 
             columnKeyValues = Nothing
             Me.ThrowIfDisposed()
-            If _columnClassifications.TryGetValue(classification.KeyValue, columnKeyValues) Then
+            If _columnClassifications.TryGetValue(classification.Key.Value, columnKeyValues) Then
                 For Each columnKeyVal As Integer In columnKeyValues
 
                     tmpColumnView = CType(_parent.FilteredInColumns.Item(columnKeyVal), ColumnView)
@@ -402,7 +402,7 @@ Namespace DataModelView
             ' Same filtering as HasClassifiedColumns, so the result can hold fewer columns than
             ' are stored for the classification.
             If _columnClassifications.TryGetValue(
-                    classification.KeyValue, columnKeyValues) Then
+                    classification.Key.Value, columnKeyValues) Then
                 For Each columnKeyValue In columnKeyValues
                     column = CType(
                         _parent.FilteredInColumns.Item(columnKeyValue),

@@ -108,9 +108,9 @@ Namespace DataModelView
             Dim tables As HashSet(Of Integer)
             ' A set is created only when the classification has none yet. The next lines always
             ' add a table to it, so no empty set is ever stored.
-            If (_classTables.TryGetValue(classification.KeyValue, tables) = False) Then
+            If (_classTables.TryGetValue(classification.Key.Value, tables) = False) Then
                 tables = New HashSet(Of Integer)
-                _classTables.Add(classification.KeyValue, tables)
+                _classTables.Add(classification.Key.Value, tables)
             ElseIf (tables.Contains(table.KeyValue)) Then
                 ' A duplicate leaves the set unchanged, which lets Add skip the notification.
                 Return False
@@ -157,12 +157,12 @@ Namespace DataModelView
 
         Private Function UnbindClassificationFrom(ByVal classification As ClassificationBase, ByVal table As TableView) As Boolean
             Dim tables As HashSet(Of Integer)
-            If _classTables.TryGetValue(classification.KeyValue, tables) Then
+            If _classTables.TryGetValue(classification.Key.Value, tables) Then
                 If (tables.Contains(table.KeyValue)) Then
                     tables.Remove(table.KeyValue)
                     ' Dropping the emptied set keeps the rule that every key in _classTables has
                     ' at least one table. HasClassifiedTables and WriteStream rely on this rule.
-                    If (tables.Count = 0) Then _classTables.Remove(classification.KeyValue)
+                    If (tables.Count = 0) Then _classTables.Remove(classification.Key.Value)
                     Return True
                 Else
                     Return False
@@ -183,7 +183,7 @@ Namespace DataModelView
         Public Function HasClassification(ByVal classification As ClassificationBase, ByVal table As TableView) As Boolean
             Dim tables As HashSet(Of Integer)
             ' A classification with no key here has no linked tables.
-            If _classTables.TryGetValue(classification.KeyValue, tables) Then
+            If _classTables.TryGetValue(classification.Key.Value, tables) Then
                 Return tables.Contains(table.KeyValue)
             Else
                 Return False
@@ -204,21 +204,21 @@ Namespace DataModelView
                 ' Because no empty set is stored, ContainsKey alone proves at least one linked
                 ' table. Checking the classification first avoids walking its descendants when it
                 ' is linked itself.
-                If _classTables.ContainsKey(classification.KeyValue) Then
+                If _classTables.ContainsKey(classification.Key.Value) Then
                     Return True
                 End If
                 cls = New List(Of ClassificationBase)
                 CollateChildren(classification, cls)
                 ' Now cls contains all the descendants of the given classification
                 For Each ch As ClassificationBase In cls
-                    If _classTables.ContainsKey(ch.KeyValue) Then
+                    If _classTables.ContainsKey(ch.Key.Value) Then
                         Return True
                     End If
                 Next ch
                 Return False
             Else
                 ' Without descendants, this is the same key test as above.
-                Return _classTables.ContainsKey(classification.KeyValue)
+                Return _classTables.ContainsKey(classification.Key.Value)
             End If
         End Function
 
@@ -266,7 +266,7 @@ Namespace DataModelView
             End If
 
             For Each cls As ClassificationBase In childClasses
-                If _classTables.TryGetValue(cls.KeyValue, tbls) Then
+                If _classTables.TryGetValue(cls.Key.Value, tbls) Then
                     For Each tid In tbls
                         ' Tables not in the model's FilteredInTables are left out of the result.
                         ' CopyFrom uses InScopeTables instead.

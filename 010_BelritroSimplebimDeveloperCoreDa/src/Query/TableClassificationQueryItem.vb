@@ -10,7 +10,7 @@ Namespace Query
         Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
             Dim classificationSection As New StreamSectionWriter(44, section)
             ' Only the classification's nID is written, not the object itself.
-            classificationSection.WriteInt32(Classification.nID)
+            classificationSection.WriteInt32(Classification.Key.Value)
             classificationSection.Close()
         End Sub
 

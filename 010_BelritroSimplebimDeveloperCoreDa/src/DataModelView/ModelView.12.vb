@@ -86,7 +86,7 @@ Namespace DataModelView
 			' An invalid row yields an empty collection rather than Nothing, so callers can merge
 			' or iterate the result without a null check.
 			result = New ActorKeyValueCollection
-			If row.IsValid Then
+			If (Not row.IsDisposed) Then
 				' The 3D and 2D keys are gathered in separate typed collections, because each Add
 				' method accepts only its own key type. Each is then merged into the combined
 				' result.
@@ -112,7 +112,7 @@ Namespace DataModelView
 			CheckDisposed()
 			' An invalid row yields an empty collection rather than Nothing.
 			result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection
-			If row.IsValid Then
+			If (Not row.IsDisposed) Then
 				AddActors3DReferencedByRow(row, result)
 			End If
 			Return result
@@ -129,7 +129,7 @@ Namespace DataModelView
 			Dim result As Actor2DKeyCollection
 			CheckDisposed()
 			result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
-			If row.IsValid Then
+			If (Not row.IsDisposed) Then
 				AddActors2DReferencedByRow(row, result)
 			End If
 			Return result
@@ -148,7 +148,7 @@ Namespace DataModelView
 			' Invalid rows are skipped silently. An empty input, or one holding only invalid rows,
 			' returns an empty collection.
 			For Each row As RowView In rows
-				If row.IsValid Then
+				If (Not row.IsDisposed) Then
 					' Fresh typed collections are created for every row, and each one is merged
 					' into the result before moving on.
 					actors3D = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection
@@ -173,7 +173,7 @@ Namespace DataModelView
 			' each Add call.
 			result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection
 			For Each row As RowView In rows
-				If row.IsValid Then
+				If (Not row.IsDisposed) Then
 					AddActors3DReferencedByRow(row, result)
 				End If
 			Next
@@ -189,7 +189,7 @@ Namespace DataModelView
 			CheckDisposed()
 			result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
 			For Each row As RowView In rows
-				If row.IsValid Then
+				If (Not row.IsDisposed) Then
 					AddActors2DReferencedByRow(row, result)
 				End If
 			Next
@@ -202,8 +202,8 @@ Namespace DataModelView
 		Protected Overridable Sub AddActors3DReferencedByRow(ByVal item As RowView, ByVal actors As Actor3DKeyCollection)
 			' A row that does not reference 3D geometry adds nothing. Overrides decide for
 			' themselves what a row contributes.
-			If item.Row.IsReferencing3D Then
-				actors.Add(item.Row.Reference3DValue)
+			If item.ModelRow.IsReferencing3D Then
+				actors.Add(item.ModelRow.Reference3DValue)
 			End If
 		End Sub
 
@@ -213,8 +213,8 @@ Namespace DataModelView
 		Protected Overridable Sub AddActors2DReferencedByRow(ByVal item As RowView, ByVal actors As Actor2DKeyCollection)
 			' A row that does not reference 2D geometry adds nothing. Overrides decide for
 			' themselves what a row contributes.
-			If item.Row.IsReferencing2D Then
-				actors.Add(item.Row.Reference2DValue)
+			If item.ModelRow.IsReferencing2D Then
+				actors.Add(item.ModelRow.Reference2DValue)
 			End If
 		End Sub
 
@@ -235,7 +235,7 @@ Namespace DataModelView
 			CheckDisposed()
 			' An invalid row yields an empty collection rather than Nothing.
 			result = New RowViewCollection
-			If row.IsValid Then
+			If (Not row.IsDisposed) Then
 				AddRowsOfActors3DReferencedByRow(row, result)
 			End If
 			Return result
@@ -257,7 +257,7 @@ Namespace DataModelView
 			Dim result As RowViewCollection
 			CheckDisposed()
 			result = New RowViewCollection
-			If row.IsValid Then
+			If (Not row.IsDisposed) Then
 				AddRowsOfActors2DReferencedByRow(row, result)
 			End If
 			Return result
@@ -282,7 +282,7 @@ Namespace DataModelView
 			' each Add call.
 			result = New RowViewCollection
 			For Each row As RowView In rows
-				If row.IsValid Then
+				If (Not row.IsDisposed) Then
 					AddRowsOfActors3DReferencedByRow(row, result)
 				End If
 			Next
@@ -306,7 +306,7 @@ Namespace DataModelView
 			CheckDisposed()
 			result = New RowViewCollection
 			For Each row As RowView In rows
-				If row.IsValid Then
+				If (Not row.IsDisposed) Then
 					AddRowsOfActors2DReferencedByRow(row, result)
 				End If
 			Next
@@ -326,7 +326,7 @@ Namespace DataModelView
 		Protected Overridable Sub AddRowsOfActors3DReferencedByRow(ByVal item As RowView, ByVal rows As RowViewCollection)
 			' In this base implementation, the given row itself is added when it references 3D
 			' geometry. Overrides may add other rows instead.
-			If item.Row.IsReferencing3D Then
+			If item.ModelRow.IsReferencing3D Then
 				rows.Add(item)
 			End If
 		End Sub
@@ -344,7 +344,7 @@ Namespace DataModelView
 		Protected Overridable Sub AddRowsOfActors2DReferencedByRow(ByVal item As RowView, ByVal rows As RowViewCollection)
 			' In this base implementation, the given row itself is added when it references 2D
 			' geometry. Overrides may add other rows instead.
-			If item.Row.IsReferencing2D Then
+			If item.ModelRow.IsReferencing2D Then
 				rows.Add(item)
 			End If
 		End Sub

@@ -68,7 +68,7 @@ Namespace DataModelView
 			For Each pair In _actorColorHash
 				' Matches on the underlying Row rather than the RowView instance, so every actor
 				' shown through that row is dropped.
-				If Object.Equals(pair.Value.Row, row.Row) Then
+				If Object.Equals(pair.Value.ModelRow, row.ModelRow) Then
 					removedActors.Add(pair.Key)
 				End If
 			Next

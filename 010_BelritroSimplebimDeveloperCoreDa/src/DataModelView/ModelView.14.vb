@@ -222,11 +222,11 @@ Namespace DataModelView
                 Dim rowView As RowView = r.Value
                 Dim motherTable As TableView = DirectCast(rowView.Table, TableView)
 
-                If Not FilteredInTables.Contains(motherTable.Table) Then Continue For
+                If Not FilteredInTables.Contains(motherTable.ModelTable) Then Continue For
 
                 If Not motherTable.FilteredInRows.Contains(rowView) Then Continue For
 
-                If rowViews.Contains(rowView.Id) Then Continue For
+                If rowViews.Contains(rowView.KeyValue) Then Continue For
 
                 rowViews.Add(rowView)
             Next
@@ -323,7 +323,7 @@ Namespace DataModelView
                     Dim rowView As RowView = r.Value
                     Dim tableView As TableView = DirectCast(rowView.Table, TableView)
 
-                    If tableView.TableKey <> exclude.TableKey Then Continue For
+                    If tableView.Key <> exclude.TableKey Then Continue For
                     ' Only rows from the table named by exclude.TableKey pass this check. Within
                     ' that table, rows the graph reports as excluded for the classification are
                     ' dropped.

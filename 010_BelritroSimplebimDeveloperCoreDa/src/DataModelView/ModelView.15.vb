@@ -31,10 +31,10 @@ Partial Public MustInherit Class ModelView
                     For Each item As KeyValuePair(Of Integer, RowView) In Me.IHwQU9dSBP
                         Dim key As Integer = item.Key
                         Dim row As RowView = item.Value
-                        Dim view As DataModelView.TableView = CType(row.View, DataModelView.TableView)
+                        Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
                         ' Rows in the excluded classification's own table are always dropped,
                         ' whatever their classification.
-                        If Object.Equals(view.Table, exclude.Table) Then Continue For
+                        If Object.Equals(view.ModelTable, exclude.Table) Then Continue For
                         ' This drops rows the exclusion classification covers even in part, not
                         ' only rows it covers fully.
                         If view.Classifications.IsIncludedInPart(exclude, row) Then Continue For
@@ -82,7 +82,7 @@ Partial Public MustInherit Class ModelView
                 For Each pair As KeyValuePair(Of Integer, RowView) In Me.aR8QRF1YCa
                     Dim actor As Actor3D = Nothing
                     Dim row As RowView = pair.Value
-                    Dim view As DataModelView.TableView = CType(row.View, DataModelView.TableView)
+                    Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
                     ' The checks run cheapest first: table view, then row, then the hook, then the
                     ' model lookup. IsActor3DFilteredIn must apply the same checks in the same
                     ' order, or the set and the single-key test disagree.
@@ -120,7 +120,7 @@ Partial Public MustInherit Class ModelView
                 For Each pair As KeyValuePair(Of Integer, RowView) In Me.IHwQU9dSBP
                     Dim actor As Actor2D = Nothing
                     Dim row As RowView = pair.Value
-                    Dim view As DataModelView.TableView = CType(row.View, DataModelView.TableView)
+                    Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
                     If Not Me.IsTableViewFilteredIn(view) Then
                         Continue For
                     ElseIf Not view.IsRowFilteredIn(row) Then
@@ -181,9 +181,9 @@ Partial Public MustInherit Class ModelView
             ' model.
             If Me.Model IsNot Nothing AndAlso Me.aR8QRF1YCa.TryGetValue(key.Value, row) Then
                 actors = CType(CType(Me.Model, Model).Actors3D, ReferenceGeometry.Actor3DCollection)
-                If Not Me.IsTableViewFilteredIn(row.View) Then
+                If Not Me.IsTableViewFilteredIn(row.Table) Then
                     result = False
-                ElseIf Not row.View.IsRowFilteredIn(row) Then
+                ElseIf Not row.Table.IsRowFilteredIn(row) Then
                     result = False
                 ElseIf Not Me.Actor3DFilter(key, row) Then
                     result = False
@@ -215,9 +215,9 @@ Partial Public MustInherit Class ModelView
             Me.CheckDisposed()
             If Me.Model IsNot Nothing AndAlso Me.IHwQU9dSBP.TryGetValue(key.Value, row) Then
                 actors = CType(CType(Me.Model, Model).Actors2D, ReferenceGeometry.Actor2DCollection)
-                If Not Me.IsTableViewFilteredIn(row.View) Then
+                If Not Me.IsTableViewFilteredIn(row.Table) Then
                     result = False
-                ElseIf Not row.View.IsRowFilteredIn(row) Then
+                ElseIf Not row.Table.IsRowFilteredIn(row) Then
                     result = False
                 ElseIf Not Me.Actor2DFilter(key, row) Then
                     result = False
@@ -247,7 +247,7 @@ Partial Public MustInherit Class ModelView
             If Me.LHDQVgqWAw = 100 Then
                 Trace.WriteLine("Code" & 100.ToString())
             ElseIf Me.LHDQVgqWAw < 100 Then
-                Trace.WriteLine(String.Format(CultureInfo.InvariantCulture, "Code {0} {1}", existing.View.Name, row.View.Name))
+                Trace.WriteLine(String.Format(CultureInfo.InvariantCulture, "Code {0} {1}", existing.Table.Name, row.Table.Name))
             End If
             Return False
         End If

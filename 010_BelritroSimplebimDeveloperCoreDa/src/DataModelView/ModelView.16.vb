@@ -39,7 +39,7 @@ Namespace DataModelView
         If rv IsNot Nothing Then
           ' Several actors may belong to one row. A row is added once, keyed by Id, in the order
           ' of its first actor. Actors with no mother row are skipped.
-          If Not GetActor3DMotherRows.Contains(rv.Id) Then
+          If Not GetActor3DMotherRows.Contains(rv.KeyValue) Then
             GetActor3DMotherRows.Add(rv)
           End If
         End If
@@ -55,7 +55,7 @@ Namespace DataModelView
         If rv IsNot Nothing Then
           ' Same rule as for 3D actors: one entry per row Id, and actors without a mother row are
           ' skipped.
-          If Not GetActor2DMotherRows.Contains(rv.Id) Then
+          If Not GetActor2DMotherRows.Contains(rv.KeyValue) Then
             GetActor2DMotherRows.Add(rv)
           End If
         End If

@@ -86,7 +86,7 @@ Namespace DataModelView
                 ' overrides, so its own key is still written. Add throws if two tables share an
                 ' InstanceID.
                 If tv.HasAppearance3DOverride Then
-                    overrideRows.Add(tv.InstanceID, New List(Of Integer))
+                    overrideRows.Add(tv.KeyValue, New List(Of Integer))
                 End If
 
                 For Each row In tv.InScopeRows
@@ -94,17 +94,17 @@ Namespace DataModelView
                     If row.HasAppearance3DOverride Then
                         ' Rows can create the table entry here when the table itself has no
                         ' override; the check avoids a duplicate-key exception.
-                        If Not overrideRows.ContainsKey(tv.InstanceID) Then
-                            overrideRows.Add(tv.InstanceID, New List(Of Integer))
+                        If Not overrideRows.ContainsKey(tv.KeyValue) Then
+                            overrideRows.Add(tv.KeyValue, New List(Of Integer))
                         End If
-                        overrideRows(tv.InstanceID).Add(row.Index)
+                        overrideRows(tv.KeyValue).Add(row.Index)
                     End If
 
                     If row.HasAppearance3D Then
-                        If Not appearanceRows.ContainsKey(tv.InstanceID) Then
-                            appearanceRows.Add(tv.InstanceID, New List(Of Integer))
+                        If Not appearanceRows.ContainsKey(tv.KeyValue) Then
+                            appearanceRows.Add(tv.KeyValue, New List(Of Integer))
                         End If
-                        appearanceRows(tv.InstanceID).Add(row.Index)
+                        appearanceRows(tv.KeyValue).Add(row.Index)
                     End If
 
                 Next
@@ -124,7 +124,7 @@ Namespace DataModelView
                     ' by that key, and rows are looked up in InScopeRows by row Index.
                     tv = Me.InScopeTables(entry.Key)
                     'Write tableid
-                    writer.WriteInt32(tv.InstanceID)
+                    writer.WriteInt32(tv.KeyValue)
 
                     ' Tables that are here only because of row overrides have no table key, so -1
                     ' is written as an Int32 in place of the string.
@@ -157,7 +157,7 @@ Namespace DataModelView
 
                     tv = Me.InScopeTables(entry.Key)
                     'Write tableid
-                    writer.WriteInt32(tv.InstanceID)
+                    writer.WriteInt32(tv.KeyValue)
                     'Write number of items
                     writer.WriteInt32(entry.Value.Count)
 
@@ -180,23 +180,23 @@ Namespace DataModelView
             For Each tv In fTables
 
                 If tv.HasAppearance2DOverride Then
-                    overrideRows.Add(tv.InstanceID, New List(Of Integer))
+                    overrideRows.Add(tv.KeyValue, New List(Of Integer))
                 End If
 
                 For Each row In tv.InScopeRows
 
                     If row.HasAppearance2DOverride Then
-                        If Not overrideRows.ContainsKey(tv.InstanceID) Then
-                            overrideRows.Add(tv.InstanceID, New List(Of Integer))
+                        If Not overrideRows.ContainsKey(tv.KeyValue) Then
+                            overrideRows.Add(tv.KeyValue, New List(Of Integer))
                         End If
-                        overrideRows(tv.InstanceID).Add(row.Index)
+                        overrideRows(tv.KeyValue).Add(row.Index)
                     End If
 
                     If row.HasAppearance2D Then
-                        If Not appearanceRows.ContainsKey(tv.InstanceID) Then
-                            appearanceRows.Add(tv.InstanceID, New List(Of Integer))
+                        If Not appearanceRows.ContainsKey(tv.KeyValue) Then
+                            appearanceRows.Add(tv.KeyValue, New List(Of Integer))
                         End If
-                        appearanceRows(tv.InstanceID).Add(row.Index)
+                        appearanceRows(tv.KeyValue).Add(row.Index)
                     End If
 
                 Next
@@ -212,7 +212,7 @@ Namespace DataModelView
 
                     tv = Me.InScopeTables(entry.Key)
                     'Write tableid
-                    writer.WriteInt32(tv.InstanceID)
+                    writer.WriteInt32(tv.KeyValue)
 
                     If tv.HasAppearance2DOverride Then
                         writer.WriteString(tv.Appearance2DOverride.Key)
@@ -243,7 +243,7 @@ Namespace DataModelView
 
                     tv = Me.InScopeTables(entry.Key)
                     'Write tableid
-                    writer.WriteInt32(tv.InstanceID)
+                    writer.WriteInt32(tv.KeyValue)
                     'Write number of items
                     writer.WriteInt32(entry.Value.Count)
 

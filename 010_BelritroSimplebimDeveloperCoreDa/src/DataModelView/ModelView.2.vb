@@ -45,9 +45,9 @@ Partial Public MustInherit Class ModelView
         If collectChangeInfo Then
             For Each tV In _tableViews
                 Dim rowIds As New HashSet(Of Integer)
-                remainingIDs.Add(tV.Id, rowIds)
+                remainingIDs.Add(tV.KeyValue, rowIds)
                 For Each rowV In tV.InScopeRows
-                    rowIds.Add(rowV.Id)
+                    rowIds.Add(rowV.KeyValue)
                 Next
             Next
         End If
@@ -59,7 +59,7 @@ Partial Public MustInherit Class ModelView
         Dim classifStates As New Dictionary(Of TableKey, TableViewClassificationState)
         For Each tV In _tableViews
             Dim classifState As New TableViewClassificationState(tV.ColumnClassifications.GetState(), tV.RowClassifications.GetState())
-            classifStates.Add(tV.TableKey, classifState)
+            classifStates.Add(tV.Key, classifState)
         Next
 
         Dim rowOverrides As New Dictionary(Of Integer, RowViewAppearanceOverride)
@@ -69,7 +69,7 @@ Partial Public MustInherit Class ModelView
                 ' them loses it on reload.
                 If rowV.HasAppearance3DOverride AndAlso rowV.HasAppearance2DOverride Then
                     rowOverride = New RowViewAppearanceOverride(CStr(rowV.Appearance3DOverride.Key), rowV.Appearance2DOverrideKey)
-                    rowOverrides.Add(rowV.Id, rowOverride)
+                    rowOverrides.Add(rowV.KeyValue, rowOverride)
                 End If
             Next
         Next
@@ -78,13 +78,13 @@ Partial Public MustInherit Class ModelView
         Dim treeItemIdentities As New Dictionary(Of Integer, IdentityBase)
 
         For Each tV In _tableViews
-            Dim identityState As New TableViewIdentityState(tV.Table.Key)
+            Dim identityState As New TableViewIdentityState(tV.ModelTable.Key)
             For Each colV In tV.InScopeColumns
                 identityState.ColumnKeys.Add(colV.ColumnKey, colV.Identity.Key)
             Next
             identityStates.Add(identityState)
             If tV.TreeItemColumn IsNot Nothing Then
-                treeItemIdentities.Add(tV.Id, CType(tV.TreeItemColumn.Identity, IdentityBase))
+                treeItemIdentities.Add(tV.KeyValue, CType(tV.TreeItemColumn.Identity, IdentityBase))
             End If
         Next
 
@@ -147,7 +147,7 @@ Partial Public MustInherit Class ModelView
         If rowOverrides.Count > 0 Then
             For Each tV In _tableViews
                 For Each rowV In tV.InScopeRows
-                    If rowOverrides.TryGetValue(rowV.Id, rowOverride) Then
+                    If rowOverrides.TryGetValue(rowV.KeyValue, rowOverride) Then
                         rowV.SetAppearance3DOverride(rowOverride.Appearance3DKey)
                         rowV.SetAppearance2DOverride(rowOverride.Appearance2DKey)
                     End If
@@ -160,7 +160,7 @@ Partial Public MustInherit Class ModelView
             ' Table and column identities are fetched again by the keys saved before the reload,
             ' so the views hold identities from the current cube.
             If _tableViews.TryGetTable(identityState.TableKey, tV) Then
-                tV.Table = Cube.Identities.GetIdentity(identityState.TableKey)
+                tV.ModelTable = Cube.Identities.GetIdentity(identityState.TableKey)
 
                 For Each columnEntry In identityState.ColumnKeys
                     If tV.InScopeColumns.TryGetColumn(columnEntry.Key, colV) Then
@@ -170,7 +170,7 @@ Partial Public MustInherit Class ModelView
 
                 ' The tree item column is restored only if a column with the same identity is
                 ' still in scope.
-                If treeItemIdentities.TryGetValue(tV.Id, treeItemIdentity) AndAlso tV.InScopeColumns.TryGetColumn(treeItemIdentity, treeItemColV) Then
+                If treeItemIdentities.TryGetValue(tV.KeyValue, treeItemIdentity) AndAlso tV.InScopeColumns.TryGetColumn(treeItemIdentity, treeItemColV) Then
                     tV.TreeItemColumn = treeItemColV
                 End If
             End If
@@ -205,19 +205,19 @@ Partial Public MustInherit Class ModelView
         ' omitted 1.
         If collectChangeInfo Then
             For Each tV In _tableViews
-                If remainingIDs.ContainsKey(tV.Id) Then
-                    added = New TableViewsSubscriberInfo(tV.TableKey)
+                If remainingIDs.ContainsKey(tV.KeyValue) Then
+                    added = New TableViewsSubscriberInfo(tV.Key)
                     newTvInfo.Add(added)
 
                     For Each rowV In tV.InScopeRows
-                        If Not remainingIDs(tV.Id).Contains(rowV.Id) Then
-                            added.AddedRows.Add(rowV.RowKey)
+                        If Not remainingIDs(tV.KeyValue).Contains(rowV.KeyValue) Then
+                            added.AddedRows.Add(rowV.Key)
                         Else
-                            added.RemainingRows.Add(rowV.RowKey)
+                            added.RemainingRows.Add(rowV.Key)
                         End If
                     Next
 
-                    For Each oldRowId In remainingIDs(tV.Id)
+                    For Each oldRowId In remainingIDs(tV.KeyValue)
                         If Not tV.InScopeRows.Contains(oldRowId) Then
                             ' An omitted row has no row view anymore, so it is reported by its id
                             ' alone.
@@ -225,7 +225,7 @@ Partial Public MustInherit Class ModelView
                         End If
                     Next
                 Else
-                    selectedTableKeys.Add(tV.TableKey)
+                    selectedTableKeys.Add(tV.Key)
                 End If
             Next
 

@@ -112,9 +112,9 @@ Namespace DataModelView
                     ' Reset for each view here, but only once for all views when there is no
                     ' classification filter.
                     Z47jy48xnY = 0
-                    For Each row In view.Rows
+                    For Each row In view.InScopeRows
                         If row.IsReferenced AndAlso view.Classifier.Contains(classification, row) Then
-                            For Each key In row.DataRow.ReferenceGeometry.ActorKeys
+                            For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
                                 AddInscopeActor(key, row)
                             Next
                         End If
@@ -122,9 +122,9 @@ Namespace DataModelView
                 Next
 
                 For Each view In apx
-                    For Each row In view.Rows
+                    For Each row In view.InScopeRows
                         If row.IsReferenced Then
-                            For Each key In row.DataRow.ReferenceGeometry.ActorKeys
+                            For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
                                 If Not apy.ContainsKey(key) Then
                                     AddInscopeActor(key, row)
                                 End If
@@ -138,9 +138,9 @@ Namespace DataModelView
                 ' Views are visited in sorted order, so the first referenced row holding a key
                 ' keeps it.
                 For Each view In apx
-                    For Each row In view.Rows
+                    For Each row In view.InScopeRows
                         If row.IsReferenced Then
-                            For Each key In row.DataRow.ReferenceGeometry.ActorKeys
+                            For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
                                 If Not apy.ContainsKey(key) Then
                                     AddInscopeActor(key, row)
                                 End If
@@ -253,8 +253,8 @@ Namespace DataModelView
             If InscopeTables.TryGetTable(tblKey.Value, tv) Then
                 ' Columns must be a TableViewInscopeColumnCollection for this lookup. The column
                 ' is removed only when this view shows it.
-                If TryCast(tv.Columns, TableViewInscopeColumnCollection).TryGetColumn(colKey.Value, cv) Then
-                    tv.Columns.RemoveColumn(colKey.Value)
+                If TryCast(tv.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(colKey.Value, cv) Then
+                    tv.InScopeColumns.RemoveColumn(colKey.Value)
                 End If
             End If
         End Sub
@@ -283,7 +283,7 @@ Namespace DataModelView
             ' conversion before the column view.
             If apx.TryGetTable(e.OldColumn.ParentTable.UniqueID, tlView) Then
                 tlView.OnColumnConverted(e.OldColumn)
-                If TryCast(tlView.Columns, TableViewInscopeColumnCollection).TryGetColumn(e.OldColumn, colview) Then
+                If TryCast(tlView.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(e.OldColumn, colview) Then
                     colview.OnColumnConverted()
                 End If
             End If
@@ -296,14 +296,14 @@ Namespace DataModelView
 
             If InscopeTables.TryGetTable(column.ParentTable, view) Then
                 shouldShow = view.IncludesColumn(column)
-                isShown = view.Columns.Contains(column)
+                isShown = view.InScopeColumns.Contains(column)
 
                 ' The column is added or removed only when shown and wanted differ, so a column
                 ' already in the right state is never added twice or removed again.
                 If shouldShow AndAlso Not isShown Then
                     view.AddColumn(column)
                 ElseIf Not shouldShow AndAlso isShown Then
-                    view.Columns.RemoveColumn(column.UniqueID)
+                    view.InScopeColumns.RemoveColumn(column.UniqueID)
                 End If
             End If
         End Sub

@@ -113,7 +113,7 @@ Partial Public MustInherit Class ModelView
                 For Each key As IdentityBase In CType(expander, IEnumerable(Of IdentityBase))
                     ' This overload only requires each key to exist as a column of the sample's
                     ' table.
-                    Dim column = CType(sample.Table.Columns(key), ColumnView)
+                    Dim column = CType(sample.Table.InScopeColumns(key), ColumnView)
                     If column Is Nothing Then
                         Return False
                     End If
@@ -155,7 +155,7 @@ Partial Public MustInherit Class ModelView
         ' Only this expansion type limits the query to the sample's table; AnyTablesFilteredRows
         ' adds no table item.
         If expander.SampleExpansionType = SampleExpansionType.SampleTablesFilteredRows Then
-            Dim tableItem As New TableInstanceQueryItem(table.Table)
+            Dim tableItem As New TableInstanceQueryItem(table.ModelTable)
             query.Add(tableItem)
         End If
 
@@ -171,7 +171,7 @@ Partial Public MustInherit Class ModelView
             ' Every key must name a string column of the sample's table; the first key that is
             ' missing or not a string ends the loop and the whole result is empty, never a partial
             ' query.
-            If table.Columns.TryGetByKey(key, column) AndAlso column.ColumnType = DataModel.Columns.ColumnType.String Then
+            If table.InScopeColumns.TryGetByKey(key, column) AndAlso column.ColumnType = DataModel.Columns.ColumnType.String Then
                 value = sample.Cells(column)
                 v = CType(value.StringValue, String)
                 ' Each key adds one equality item on the sample's own value to the same query;
@@ -209,7 +209,7 @@ Partial Public MustInherit Class ModelView
             ' left out, so the result can be shorter than query.AllRows.
             table = Me.TableViewByTableRef(row.Table.LocalRef)
             If table IsNot Nothing Then
-                item = table.Rows(row)
+                item = table.InScopeRows(row)
                 If item IsNot Nothing Then
                     result.Add(item)
                 End If

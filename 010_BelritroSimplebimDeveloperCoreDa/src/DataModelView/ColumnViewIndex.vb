@@ -192,7 +192,7 @@ Namespace DataModelView
                 For Each rowKeyValue In SubIndexRows
                     Dim row = inScopeRows.Item(rowKeyValue)
                     If row IsNot Nothing Then
-                        Dim cell = row(ParentColumnView.Key)
+                        Dim cell = row.Cells(ParentColumnView.Key)
                         UpdateInScopeCell(cell)
                     Else
                         removes.Add(rowKeyValue)

@@ -409,7 +409,7 @@ Public NotInheritable Class ColumnViewStringIndex
             For Each rowKey As Integer In Me.SubIndexRows
                 Dim row As RowView = inScopeRows.GetRowView(rowKey)
                 If row IsNot Nothing Then
-                    cell = row(ParentColumnView.Key)
+                    cell = row.Cells(ParentColumnView.Key)
                     InScopeRowCheck(cell)
                 Else
                     superRemoveRows.Add(rowKey)

@@ -43,7 +43,7 @@ Partial Public MustInherit Class ModelView
         ' Row ids are saved per table view id only when change info is wanted. Without them every
         ' list in the reload event args stays empty.
         If collectChangeInfo Then
-            For Each tV In _tableViews
+            For Each tV In InScopeTables
                 Dim rowIds As New HashSet(Of Integer)
                 remainingIDs.Add(tV.KeyValue, rowIds)
                 For Each rowV In tV.InScopeRows
@@ -57,13 +57,13 @@ Partial Public MustInherit Class ModelView
         Dim oldClassifications As TableViewClassificationCollection = _tableClassifications
 
         Dim classifStates As New Dictionary(Of TableKey, TableViewClassificationState)
-        For Each tV In _tableViews
+        For Each tV In InScopeTables
             Dim classifState As New TableViewClassificationState(tV.ColumnClassifications.GetState(), tV.RowClassifications.GetState())
             classifStates.Add(tV.Key, classifState)
         Next
 
         Dim rowOverrides As New Dictionary(Of Integer, RowViewAppearanceOverride)
-        For Each tV In _tableViews
+        For Each tV In InScopeTables
             For Each rowV In tV.InScopeRows
                 ' Only rows with both a 3D and a 2D override are saved. A row with just one of
                 ' them loses it on reload.
@@ -77,7 +77,7 @@ Partial Public MustInherit Class ModelView
         Dim identityStates As New List(Of TableViewIdentityState)
         Dim treeItemIdentities As New Dictionary(Of Integer, IdentityBase)
 
-        For Each tV In _tableViews
+        For Each tV In InScopeTables
             Dim identityState As New TableViewIdentityState(tV.ModelTable.Key)
             For Each colV In tV.InScopeColumns
                 identityState.ColumnKeys.Add(colV.ColumnKey, colV.Identity.Key)
@@ -103,8 +103,8 @@ Partial Public MustInherit Class ModelView
         Next
 
         ' Disposal runs over a copy, so the loop is not affected if disposing a view changes
-        ' _tableViews.
-        Dim tableViewsCopy As New List(Of TableView)(_tableViews)
+        ' InScopeTables.
+        Dim tableViewsCopy As New List(Of TableView)(InScopeTables)
         For Each tV In tableViewsCopy
             tV.Dispose()
         Next
@@ -145,7 +145,7 @@ Partial Public MustInherit Class ModelView
         Next
 
         If rowOverrides.Count > 0 Then
-            For Each tV In _tableViews
+            For Each tV In InScopeTables
                 For Each rowV In tV.InScopeRows
                     If rowOverrides.TryGetValue(rowV.KeyValue, rowOverride) Then
                         rowV.SetAppearance3DOverride(rowOverride.Appearance3DKey)
@@ -159,7 +159,7 @@ Partial Public MustInherit Class ModelView
         For Each identityState In identityStates
             ' Table and column identities are fetched again by the keys saved before the reload,
             ' so the views hold identities from the current cube.
-            If _tableViews.TryGetTable(identityState.TableKey, tV) Then
+            If InScopeTables.TryGetTable(identityState.TableKey, tV) Then
                 tV.ModelTable = Cube.Identities.GetIdentity(identityState.TableKey)
 
                 For Each columnEntry In identityState.ColumnKeys
@@ -204,7 +204,7 @@ Partial Public MustInherit Class ModelView
         ' omittedTableKeys. Example: old rows {1,2} and new rows {2,3} give added 3, remaining 2,
         ' omitted 1.
         If collectChangeInfo Then
-            For Each tV In _tableViews
+            For Each tV In InScopeTables
                 If remainingIDs.ContainsKey(tV.KeyValue) Then
                     added = New TableViewsSubscriberInfo(tV.Key)
                     newTvInfo.Add(added)
@@ -230,7 +230,7 @@ Partial Public MustInherit Class ModelView
             Next
 
             For Each oldTable In remainingIDs
-                If Not _tableViews.Contains(oldTable.Key) Then
+                If Not InScopeTables.Contains(oldTable.Key) Then
                     omittedTableKeys.Add(New TableKey(oldTable.Key))
                 End If
             Next

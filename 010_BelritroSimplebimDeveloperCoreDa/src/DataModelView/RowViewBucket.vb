@@ -180,7 +180,7 @@ Namespace DataModelView
 
                 If column IsNot Nothing Then
                     parent = CType(column.ModelColumn, ColumnBase)
-                    cell = row(parent.Key)
+                    cell = row.Cells(parent.Key)
 
                     ' Only available cells count, and other value types are skipped. For cells
                     ' 2.5, 3 and one unavailable, the sum is 5.5.
@@ -225,7 +225,7 @@ Namespace DataModelView
                     ' are, so the total is shown in that first unit.
                     If _sumUnit Is Nothing AndAlso parent.ColumnType = ColumnType.MeasureValue Then _sumUnit = DirectCast(parent, MeasureValueColumnBase).Unit
 
-                    cell = row(parent.Key)
+                    cell = row.Cells(parent.Key)
 
                     If cell.Status = CellStatus.Available Then
                         value = cell.Value

@@ -136,22 +136,6 @@ Namespace DataModelView
             End Get
         End Property
 
-        Public ReadOnly Property InScopeActors As ActorKeyCollection
-            Get
-
-                Me.CheckDisposed()
-
-                Dim actorKeys As New ActorKeyCollection
-
-                ' Every recorded actor, ignoring all filters.
-                For Each item In Me.Rows
-                    actorKeys.Add(item.Key)
-                Next
-
-                Return actorKeys
-
-            End Get
-        End Property
 
         Public ReadOnly Property InScopeActors(ByVal exclude As ClassificationBase) As ActorKeyCollection
             Get
@@ -194,28 +178,6 @@ Namespace DataModelView
 
         End Function
 
-        Public ReadOnly Property FilteredInActors As ActorKeyCollection
-            Get
-
-                Me.CheckDisposed()
-
-                Dim returnValue As New ActorKeyCollection
-
-                For Each item In Me.Rows
-                    Dim row As RowView = item.Value
-                    Dim table As TableView = DirectCast(row.Table, TableView)
-                    ' AndAlso stops at the first failing test, so ActorFilter runs only for rows
-                    ' that pass the table filter.
-                    If Me.AnyActorFilter(table) AndAlso table.IsRowFilteredIn(row) AndAlso Me.ActorFilter(item.Key, row) Then
-                        returnValue.Add(item.Key)
-                    End If
-
-                Next
-
-                Return returnValue
-
-            End Get
-        End Property
 
         ''' <summary>
         ''' Applies the same three tests as FilteredInActors, so the two agree for any key.

@@ -340,5 +340,16 @@ Namespace DataModelView
 
 #End Region
 
+
+        ''' <summary>
+        ''' Actors in scope of this model view.
+        ''' </summary>
+        Public ReadOnly Property InScopeActors As Identification.ActorKeyValueCollection
+            Get
+                ' The disposed check happens inside the InScopeActors3D and InScopeActors2D
+                ' getters.
+                Return New Identification.ActorKeyValueCollection(InScopeActors3D, InScopeActors2D)
+            End Get
+        End Property
     End Class
 End Namespace

@@ -297,5 +297,23 @@ Partial Public MustInherit Class ModelView
         Return result
     End Function
 
+
+    ''' <summary>
+    ''' This collection combines the FilteredInActors3D collection together
+    ''' with the FilteredInActors2D collection. Therefore, the collection
+    ''' can contain both 3D actors and 2D actors. This is the collection that
+    ''' can be used by MVC applications when applying filters, in most cases,
+    ''' application does not care about the result storage type, it only cares
+    ''' about the result. In case application cares about storage, application
+    ''' can cast the returned 3D actor to a 3D actor and the 2D actor to a 2D
+    ''' actor. This terminology also applies for the other filtering collections.
+    ''' </summary>
+    Public ReadOnly Property FilteredInActors() As ActorKeyValueCollection
+        Get
+            ' This builds a new combined collection on each call, which re-runs both the 3D and
+            ' the 2D filter loops.
+            Return New ActorKeyValueCollection(Me.FilteredInActors3D, Me.FilteredInActors2D)
+        End Get
+    End Property
 End Class
 End Namespace

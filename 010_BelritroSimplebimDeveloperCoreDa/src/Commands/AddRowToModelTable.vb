@@ -26,9 +26,18 @@ Namespace Commands
 
 #End Region
 
+    ''' <summary>
+    ''' columnItemKeyValue is the key value of the row the new row stands for (the row an undone
+    ''' removal took away); the new row's key is recorded against it.
+    ''' </summary>
+    Public Sub New(table As Table, columnItemKeyValue As Integer)
+      Me.Table = table
+      Me.ColumnItemKeyValue = columnItemKeyValue
+    End Sub
+
 #Region " Methods "
 
-    Friend Function PerformCommand(cube As CubeData) As Boolean
+    Friend Function Execute(rowTracker As RowTracker) As Boolean
       Dim row As DataModel.Row
 
       row = Table.Rows.Add()
@@ -37,7 +46,7 @@ Namespace Commands
       undoCommand = New RemoveRowFromModelTable(row)
 
       ' Add row key to column item
-      cube.AddRowToColumnItem(ColumnItemKeyValue, row.KeyValue)
+      rowTracker.AddReplacedKey(ColumnItemKeyValue, row.KeyValue)
 
       ' There is no error handling here. Exceptions from Rows.Add or the cube propagate to the
       ' caller.

@@ -32,9 +32,18 @@ Namespace Commands
     Public ReadOnly Property ParentGroup As RowGroupBase
 #End Region
 
+    ''' <summary>
+    ''' Re-adds the ungrouped group of parentGroup that stood under columnItemKeyValue.
+    ''' </summary>
+    Friend Sub New(columnItemKeyValue As Integer, groupName As String, parentGroup As RowGroupBase)
+      Me.columnItemKeyValue = columnItemKeyValue
+      Me.groupName = groupName
+      Me.ParentGroup = parentGroup
+    End Sub
+
 #Region " Methods "
 
-    Friend Function PerformCommand(cube As CubeData) As Boolean
+    Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
       Try
         Dim ungrouped As UngroupedRowGroup = Nothing
 
@@ -50,14 +59,14 @@ Namespace Commands
         ' Undo removes the whole ungrouped group, not just the added row.
         undoCommand = New RemoveRowGroup(ungrouped, Model)
 
-        cube.AddRowToColumnItem(columnItemKeyValue, ungrouped.KeyValue)
+        rowGroupTracker.AddReplacedKey(columnItemKeyValue, ungrouped.KeyValue)
 
         Return True
 
       Catch ex As Exception
         ' Errors are reported and turned into False. If the cube call throws, undoCommand is
         ' already set.
-        Application.ReportError(Resources.TraceMessage_CouldNotAddRowToModel, ex)
+        Application.ReportError(My.Resources.TraceMessage_CouldNotAddRowToModel, ex)
 
         Return False
       End Try

@@ -230,7 +230,7 @@ Namespace Commands
         ''' <see cref="Belritro.Simplebim.Developer.Core.DataCube.Cube"/>.
         ''' </param>
         Public Sub DoCubeCommandWithUndo(ByVal cube As Cube, ByVal command As CubeCommandBase)
-            DoCubeCommandInternal(cube, command, False, False)
+            DoCubeCommandInternal(cube, command, True, False)
         End Sub
 
         ''' <summary>
@@ -448,7 +448,7 @@ Namespace Commands
                 End If
             Next
             For Each command As ModelCommandBase In commands
-                If TypeOf command Is ModelDataCommand.ModelDataCommandBase Then
+                If TypeOf command Is ModelDataCommandBase Then
                     DoModelCommandInternal(model, command, createUndo, False)
                 End If
             Next
@@ -538,7 +538,7 @@ Namespace Commands
                     If Not .Table.Columns.Contains(.ColumnIdentity.Key) Then
                         ' The owning table is swapped for the live instance before the column is
                         ' added to it.
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
 
                         If .ColumnType = ColumnType.MeasureValue Then
                             Dim column As MeasureValueColumnBase = DirectCast(.Table.Columns.Add(.ColumnIdentity,
@@ -561,7 +561,7 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is ConvertColumn Then
                 With DirectCast(command, ConvertColumn)
-                    .UpdateTable(ResolveTable(.Table, model))
+                    .Table = ResolveTable(.Table, model)
                     commandDone = .Execute()
                 End With
             ElseIf TypeOf command Is AddColumnClassification Then
@@ -574,13 +574,13 @@ Namespace Commands
                     ' valid and swappable. Otherwise commandDone stays False and no event is
                     ' raised.
                     If .IsValid AndAlso .CanSwap Then
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
             ElseIf TypeOf command Is SetCellValuesBase Then
                 With DirectCast(command, SetCellValuesBase)
-                    .UpdateTable(ResolveTable(.Table, model))
+                    .SetTable(ResolveTable(.Table, model))
                     commandDone = .Execute(_rowTracker)
                 End With
             ElseIf TypeOf command Is ReplaceCellValuesBase Then
@@ -591,7 +591,7 @@ Namespace Commands
                     Dim rows As RowCollection
                     Dim command1 As ReplaceCellValuesString
                     command1 = DirectCast(replaceCommand, ReplaceCellValuesString)
-                    replaceCommand.UpdateTable(ResolveTable(replaceCommand.Table, model))
+                    replaceCommand.SetTable(ResolveTable(replaceCommand.Table, model))
                     rows = New RowCollection
 
                     ' Regular-expression modes pick rows by matching the query column in each of
@@ -718,14 +718,14 @@ Namespace Commands
                 With DirectCast(command, CopyCellValues)
                     ' An invalid copy is skipped without touching the table and raises no event.
                     If .IsValid Then
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
             ElseIf TypeOf command Is CopyGroupValues Then
                 With DirectCast(command, CopyGroupValues)
                     If .IsValid Then
-                        .UpdateTable(ResolveTable(.Table, model))
+                        .SetTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
@@ -1015,7 +1015,7 @@ Namespace Commands
         Private Function ResolveTable(ByVal table As DataModel.Table,
                                       ByVal model As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model) As DataModel.Table
             If table.IsDisposed Then
-                table = model.Tables.GetByKeyValue(table.KeyValue)
+                model.Tables.TryGetTable(table.KeyValue, table)
             End If
             Return table
         End Function

@@ -15,6 +15,20 @@ Namespace Commands
         Private _ConvertFromUnit As UnitDefinitionBase
         Private _UndoCommand As ModelCommandGroup
 
+        Public Sub New(table As Table, columnIdentity As IdentityBase, convertTo As ColumnType)
+            _Table = table
+            _ColumnIdentity = columnIdentity
+            _ConvertTo = convertTo
+        End Sub
+
+        ''' <summary>
+        ''' Converts a measure column to another unit.
+        ''' </summary>
+        Public Sub New(table As Table, columnIdentity As IdentityBase, convertToUnit As UnitDefinitionBase)
+            Me.New(table, columnIdentity, ColumnType.MeasureValue)
+            _ConvertToUnit = convertToUnit
+        End Sub
+
         Public Property Table As Table
             Get
                 Return _Table
@@ -29,7 +43,7 @@ Namespace Commands
                 Dim mCol As ColumnBase
                 mCol = Nothing
                 ' Returns Nothing when the table has no column with this key.
-                If Me.Table.Columns.TryGetColumn(Me._ColumnIdentity.Key, mCol) Then
+                If Me.Table.Columns.TryGetItem(Me._ColumnIdentity.Key, mCol) Then
                     Return mCol
                 Else
                     Return Nothing
@@ -67,7 +81,7 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Function ApplyCommand() As Boolean
+        Friend Function Execute() As Boolean
             Dim mPrepareResult As PrepareConvertColumnResult
 
             'Convert column

@@ -209,9 +209,9 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Sub GetReducedRows(ByVal geometryDecimator As Decimator.IGeometryDecimator)
+        Friend Sub PrepareExecute(ByVal rowTracker As RowTracker)
             ' Only an explicit row list is reduced. In all-rows mode nothing changes here.
-            If HasRows Then _Rows = geometryDecimator.GetReduced(_Rows, Me.Model)
+            If HasRows Then _Rows = rowTracker.GetCurrentRows(_Rows, Me.Model)
         End Sub
 
         Public ReadOnly Property ActualRows As RowCollection
@@ -236,7 +236,7 @@ Namespace Commands
                 ' every call and is not cached. If no column matches, the result is Nothing.
                 If _ColumnTo Is Nothing Then
                     Dim column As ColumnBase = Nothing
-                    If Table.Columns.ColumnOrNothing(_ColumnIdentityTo.Key, column) Then
+                    If Table.Columns.TryGetItem(_ColumnIdentityTo.Key, column) Then
                         Return column
                     End If
                     Return _ColumnTo

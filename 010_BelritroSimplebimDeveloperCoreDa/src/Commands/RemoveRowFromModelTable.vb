@@ -23,17 +23,21 @@ Public Class RemoveRowFromModelTable
             Return _row
         End Get
     End Property
+    Public Sub New(ByVal row As Row)
+        _row = row
+        _Model = row.Model
+    End Sub
     Public Overrides ReadOnly Property IsUndoable() As Boolean
         Get
             Return True
         End Get
     End Property
-    Friend Function UpdateModel(ByVal ds As Data) As Boolean
+    Friend Function Execute(ByVal rowTracker As RowTracker) As Boolean
         Dim refs As List(Of Cell) = Nothing
         Dim rowview As RowView = Nothing
         ' From here on, Row is the model's own row found by key in ds, not the instance the
         ' command was created with.
-        _row = ds.GetModelRowByModelRowKey(Row, Model)
+        _row = rowTracker.GetCurrentRow(Row, Model)
 
         _undo = New ModelCommandGroup(Me)
         ' The row is re-added first in the group; the commands after it restore state onto that

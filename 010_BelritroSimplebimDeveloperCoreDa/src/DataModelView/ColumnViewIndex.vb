@@ -24,6 +24,13 @@ Namespace DataModelView
             MyBase.New(parent, rows)
         End Sub
 
+        ''' <summary>
+        ''' The main index of a column view.
+        ''' </summary>
+        Friend Sub New(parent As ColumnView)
+            MyBase.New(parent)
+        End Sub
+
 #Region "InScope"
 
         ''' <summary>
@@ -164,14 +171,14 @@ Namespace DataModelView
         ''' <summary>
         ''' Resolves the in scope values
         ''' </summary>
-        Friend Overrides Sub M0ZHTPCcHh()
+        Friend Overrides Sub LazyLoad()
 
             ' The filtered count is cleared as well, but the filtered lists are not rebuilt here.
             ' They are marked dirty below and rebuilt on next use.
             InScopeRowCount = 0
             FilteredInRowCount = 0
             m_inScopeValues = New SortedValueLookupList(Of T)
-            InScopeNullRows = New NullRowList
+            InScopeItems = New RowKeyValueList
 
             If Not IsSubIndex Then
                 For Each cell In ParentColumnView.InScopeCells()
@@ -183,9 +190,9 @@ Namespace DataModelView
                 ' during the For Each would change the collection being enumerated.
                 Dim removes = New List(Of Integer)
                 For Each rowKeyValue In SubIndexRows
-                    Dim row = inScopeRows.GetRow(rowKeyValue)
+                    Dim row = inScopeRows.Item(rowKeyValue)
                     If row IsNot Nothing Then
-                        Dim cell = row(ParentColumnView.Key)
+                        Dim cell = row.Cells(ParentColumnView.Key)
                         UpdateInScopeCell(cell)
                     Else
                         removes.Add(rowKeyValue)
@@ -218,7 +225,7 @@ Namespace DataModelView
                 Dim value = DirectCast(cell.Value.ValueInternal, T)
                 InScopeValues.AddReference(value, cell.Row.KeyValue)
             Else
-                InScopeNullRows.Add(cell.Row.KeyValue)
+                InScopeItems.Add(cell.Row.KeyValue)
             End If
         End Sub
 
@@ -234,9 +241,9 @@ Namespace DataModelView
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.NoRows)
                 ElseIf Not .HasValue Then
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.NoValues)
-                ElseIf Not InScopeNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
+                ElseIf Not (InScopeItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.SingleValue)
-                ElseIf Not InScopeNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
+                ElseIf Not (InScopeItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.UniqueValues)
                 Else
                     SetInScopeStatus(ColumnViewIndexBase.ValueStatus.MultipleValues)
@@ -251,15 +258,15 @@ Namespace DataModelView
 
             FilteredInRowCount = 0
             m_filteredIn = New SortedValueLookupList(Of T)
-            FilteredInNullRows = New NullRowList
+            FilteredInItems = New RowKeyValueList
 
             ' The filtered set is built only from the in-scope lists, so it is always a subset of
             ' them. The in-scope lists must be current before this runs.
             Dim filteredInRows = ParentColumnView.Table.FilteredInRows
 
-            For Each rowKeyValue As Integer In InScopeNullRows.Rows
+            For Each rowKeyValue As Integer In InScopeItems.GetIndex
                 If filteredInRows.Contains(rowKeyValue) Then
-                    FilteredInNullRows.Add(rowKeyValue)
+                    FilteredInItems.Add(rowKeyValue)
                     FilteredInRowCount += 1
                 End If
             Next
@@ -285,9 +292,9 @@ Namespace DataModelView
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.NoRows)
                 ElseIf Not .HasValue Then
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.NoValues)
-                ElseIf Not FilteredInNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
+                ElseIf Not (FilteredInItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.SingleValue Then
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.SingleValue)
-                ElseIf Not FilteredInNullRows.HasRows AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
+                ElseIf Not (FilteredInItems.Count > 0) AndAlso .ValueStatus = ColumnViewIndexBase.ValueStatus.UniqueValues Then
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.UniqueValues)
                 Else
                     SetFilteredInStatus(ColumnViewIndexBase.ValueStatus.MultipleValues)
@@ -299,7 +306,7 @@ Namespace DataModelView
 
 #Region "Update on events"
 
-        Friend Overrides Sub q3nHVnf4Ai(ByVal e As CellValueChangeEventArgs)
+        Friend Overrides Sub HandleRowCellValueChange(ByVal e As CellValueChangeEventArgs)
 
             Dim value As T
             Dim oldOK As Boolean
@@ -307,18 +314,18 @@ Namespace DataModelView
 
             ' A sub-index reacts only to rows in its own row set. A full index reacts to every
             ' row.
-            If Not IsSubIndex OrElse SubIndexRows.Contains(e.RowKeyValue) Then
+            If Not IsSubIndex OrElse SubIndexRows.Contains(e.RowKey.Value) Then
 
                 ' If the index is not loaded yet, it is rebuilt in full instead of updated. The
                 ' rebuild marks the filtered state dirty, so no filtered update is needed here.
                 If NeedsToBeLoaded Then
-                    M0ZHTPCcHh()
+                    LazyLoad()
                 Else
 
                     ' Taken before any list changes, because the removals below would erase the
                     ' membership this test reads. Only rows already filtered in have their
                     ' filtered lists updated.
-                    isFilteredIn = FilteredInValues.Contains(e.RowKeyValue) OrElse FilteredInNullRows.Contains(e.RowKeyValue)
+                    isFilteredIn = FilteredInValues.Contains(e.RowKey.Value) OrElse FilteredInItems.Contains(e.RowKey.Value)
                     Dim oldInScopeStatus = InScopeStatus
 
                     oldOK = e.OldStatus = CellStatus.Available
@@ -328,21 +335,21 @@ Namespace DataModelView
                     ' is in either the value list or the null list, never both.
                     If oldOK Then
                         'change from a valid value
-                        InScopeValues.RemoveReference(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInValues.RemoveReference(e.RowKeyValue)
+                        InScopeValues.RemoveReference(e.RowKey.Value)
+                        If isFilteredIn Then FilteredInValues.RemoveReference(e.RowKey.Value)
                     Else
                         'change from a null value
-                        InScopeNullRows.Remove(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInNullRows.Remove(e.RowKeyValue)
+                        InScopeItems.Remove(e.RowKey.Value)
+                        If isFilteredIn Then FilteredInItems.Remove(e.RowKey.Value)
                     End If
 
                     If newOK Then
                         value = DirectCast(e.NewValue.ValueInternal, T)
-                        InScopeValues.AddReference(value, e.RowKeyValue)
-                        If isFilteredIn Then FilteredInValues.AddReference(value, e.RowKeyValue)
+                        InScopeValues.AddReference(value, e.RowKey.Value)
+                        If isFilteredIn Then FilteredInValues.AddReference(value, e.RowKey.Value)
                     Else
-                        InScopeNullRows.Add(e.RowKeyValue)
-                        If isFilteredIn Then FilteredInNullRows.Add(e.RowKeyValue)
+                        InScopeItems.Add(e.RowKey.Value)
+                        If isFilteredIn Then FilteredInItems.Add(e.RowKey.Value)
                     End If
 
                     ' A cell change neither adds nor removes rows, so the row counts stay valid
@@ -363,7 +370,7 @@ Namespace DataModelView
 
 #Region "Update on rows events or cells events"
 
-        Friend Overrides Sub BqqH3OGLmS(ByVal rowKeyValue As Integer)
+        Friend Overrides Sub CellValueInScopeStatusChanged(ByVal rowKeyValue As Integer)
 
             ' Removal is by row key, so the row's value need not be known.
             InScopeValues.RemoveReference(rowKeyValue)

@@ -218,20 +218,6 @@ Partial Public MustInherit Class ModelView
 
 #Region " =================== Classification mapping ======================"
     ' =========================================================================================================================
-    ''' <summary>
-    ''' Adds the specified classification for any element of the rows collection that is inside the model view. The nested and linked
-    ''' models will be evaluated separately 
-    ''' </summary>
-    ''' <param name="classification"></param>
-    ''' <param name="rows"></param>
-    Public Function AddRowClassifications(classification As ClassificationBase, rows As RowViewCollection) As Boolean
-        CheckDisposed()
-        Dim added As RowViewCollection = BulkAddRowClassifications(classification, rows)
-
-        ' True only when at least one row gained the classification. An empty or fully skipped
-        ' input gives False.
-        Return added.Count > 0
-    End Function
 
 #End Region
 

@@ -68,7 +68,7 @@ Namespace DataModelView
 			For Each pair In _actorColorHash
 				' Matches on the underlying Row rather than the RowView instance, so every actor
 				' shown through that row is dropped.
-				If Object.Equals(pair.Value.Row, row.Row) Then
+				If Object.Equals(pair.Value.ModelRow, row.ModelRow) Then
 					removedActors.Add(pair.Key)
 				End If
 			Next
@@ -81,26 +81,9 @@ Namespace DataModelView
 		End Sub
 
 
-		''' <summary>
-		''' Provides detection of sameness. Comparable is using <see cref="InstanceGuid" />'s <see cref="Guid.CompareTo" />.
-		''' </summary>
-		''' <param name="other">The second modelview to be compared to.</param>
-		''' <returns>Returns 1,0,-1 depends if this instance is greater than, equal to, or less than <paramref name="other"></paramref></returns>
-		Public Function CompareTo(other As ModelView) As Integer Implements IComparable(Of ModelView).CompareTo
-			' other must not be Nothing, since its guid is read directly.
-			Return _instanceGuid.CompareTo(other._instanceGuid)
-		End Function
 #End Region
 
-		Protected Overridable Sub BeforeDispose()
-			'for internal use
-		End Sub
 
 
-		Protected Sub CheckDisposed()
-			' Public members call this first, so any use after Dispose throws instead of reaching
-			' the cleared collections.
-			If IsDisposed Then Throw New ObjectDisposedException(Me.GetType.FullName)
-		End Sub
 	End Class
 End Namespace

@@ -69,13 +69,6 @@ Namespace DataModelView
             End If
         End Function
 
-        Public ReadOnly Property RowIsFilteredIn(item As Row) As Boolean
-            Get
-                CheckDisposed()
-                Dim row As RowView = Nothing
-                Return TryGetFilteredInRow(item, row)
-            End Get
-        End Property
 
 
 #End Region
@@ -107,19 +100,7 @@ Namespace DataModelView
 
 #Region "Groups"
 
-        Public ReadOnly Property InScopeGroups As ModelViewInScopeGroupCollection
-            Get
-                CheckDisposed()
-                Return _InScopeGroups
-            End Get
-        End Property
 
-        Public ReadOnly Property FilteredInGroups As ModelViewFilteredInGroupCollection
-            Get
-                CheckDisposed()
-                Return _FilteredInGroups
-            End Get
-        End Property
 
 
 #End Region
@@ -127,12 +108,6 @@ Namespace DataModelView
 
 
 
-        Public ReadOnly Property Appearance3DOverride As Appearance3D
-            Get
-                CheckDisposed()
-                Return _Appearance3DOverride
-            End Get
-        End Property
 
 
 

@@ -222,11 +222,11 @@ Namespace DataModelView
                 Dim rowView As RowView = r.Value
                 Dim motherTable As TableView = DirectCast(rowView.Table, TableView)
 
-                If Not FilteredInTables.Contains(motherTable.Table) Then Continue For
+                If Not FilteredInTables.Contains(motherTable.ModelTable) Then Continue For
 
                 If Not motherTable.FilteredInRows.Contains(rowView) Then Continue For
 
-                If rowViews.Contains(rowView.Id) Then Continue For
+                If rowViews.Contains(rowView.KeyValue) Then Continue For
 
                 rowViews.Add(rowView)
             Next
@@ -234,16 +234,6 @@ Namespace DataModelView
         End Function
 
 #End Region
-        ''' <summary>
-        ''' Actors in scope of this model view.
-        ''' </summary>
-        Public ReadOnly Property InScopeActors As Identification.ActorKeyValueCollection
-            Get
-                ' The disposed check happens inside the InScopeActors3D and InScopeActors2D
-                ' getters.
-                Return New Identification.ActorKeyValueCollection(InScopeActors3D, InScopeActors2D)
-            End Get
-        End Property
 
         Public ReadOnly Property InScopeActors3D As Query.Actor3DKeyCollection
             Get
@@ -333,7 +323,7 @@ Namespace DataModelView
                     Dim rowView As RowView = r.Value
                     Dim tableView As TableView = DirectCast(rowView.Table, TableView)
 
-                    If tableView.TableKey <> exclude.TableKey Then Continue For
+                    If tableView.Key <> exclude.TableKey Then Continue For
                     ' Only rows from the table named by exclude.TableKey pass this check. Within
                     ' that table, rows the graph reports as excluded for the classification are
                     ' dropped.
@@ -350,5 +340,16 @@ Namespace DataModelView
 
 #End Region
 
+
+        ''' <summary>
+        ''' Actors in scope of this model view.
+        ''' </summary>
+        Public ReadOnly Property InScopeActors As Identification.ActorKeyValueCollection
+            Get
+                ' The disposed check happens inside the InScopeActors3D and InScopeActors2D
+                ' getters.
+                Return New Identification.ActorKeyValueCollection(InScopeActors3D, InScopeActors2D)
+            End Get
+        End Property
     End Class
 End Namespace

@@ -46,13 +46,6 @@ Namespace DataModelView
 
 #Region "Methods"
 #Region "Constructors"
-        ''' <summary>
-        ''' The constructor is protected because the class is MustInherit. All field setup goes
-        ''' through Initialize.
-        ''' </summary>
-        Protected Sub New()
-            Initialize()
-        End Sub
 #End Region
 
 #Region "Serialization"
@@ -97,18 +90,7 @@ Namespace DataModelView
             Next
         End Sub
 
-        Friend Sub SetTypeGuid(typeGuid As Guid)
-            ' Only the first non-empty type guid is kept. Later calls are ignored once a value is
-            ' set.
-            If _typeGuid.Equals(Guid.Empty) Then
-                _typeGuid = typeGuid
-            End If
-        End Sub
 
-        Friend Sub SetInstanceGuid(instanceGuid As Guid)
-            ' Unlike the type guid, the instance guid is overwritten on every call.
-            _instanceGuid = instanceGuid
-        End Sub
 #End Region
 
 #End Region
@@ -117,29 +99,7 @@ Namespace DataModelView
 
 
 
-        Public ReadOnly Property ModelKey As ModelKey
-            Get
-                ' A new key is built on every read from the configuration version number, so
-                ' callers get a separate instance each time.
-                Dim key As New ModelKey(_metaModelViewConfigurationVersionNumber)
-                Return key
-            End Get
-        End Property
 
-        Public ReadOnly Property Cube As Cube
-            Get
-                ' The disposed check runs first. After it, a missing model or a disposed model
-                ' yields Nothing rather than an exception.
-                CheckDisposed()
-                If _model Is Nothing Then
-                    Return Nothing
-                End If
-                If _model.IsDisposed Then
-                    Return Nothing
-                End If
-                Return _model.Cube
-            End Get
-        End Property
 #End Region
 
 #Region "simplebim.Developer"

@@ -4,17 +4,6 @@ Namespace DataModelView
 
     Partial Public MustInherit Class ModelView
 
-#Region "Model & link(s) to Cube"
-
-
-
-#End Region
-
-#Region "Settings"
-
-
-#End Region
-
 #Region "Event delegates"
 
         ''' <summary>

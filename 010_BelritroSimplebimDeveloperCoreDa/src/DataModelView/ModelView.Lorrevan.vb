@@ -154,14 +154,6 @@ Namespace DataModelView
 
 
         ''' <summary>
-        ''' A reaction for the model view before the tables are created or updated (<see cref="UpdateTables"/>).
-        ''' </summary>
-        ''' <remarks>The purpose is to enable to add or remove potential classifications as they filter the tables as well.</remarks>
-        Protected Overridable Sub BeforeCreateTables()
-
-        End Sub
-
-        ''' <summary>
         ''' A reaction for the model view after the tables are created or updated (<see cref="UpdateTables"/>).
         ''' </summary>
         Protected Overridable Sub AfterCreateTables(ByVal inScopeTables As ModelViewInscopeTableCollection)

@@ -10,11 +10,15 @@ Namespace Query
         Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
             Dim classificationSection As New StreamSectionWriter(44, section)
             ' Only the classification's nID is written, not the object itself.
-            classificationSection.WriteInt32(Classification.nID)
-            classificationSection.CloseSection()
+            classificationSection.WriteInt32(Classification.Key.Value)
+            classificationSection.Close()
         End Sub
 
         Public ReadOnly Property Classification As ClassificationBase
+
+        Public Sub New(classification As ClassificationBase)
+            Me.Classification = classification
+        End Sub
 
         Public Overrides Function Tables(model As Model) As TableReadOnlyCollection
             ' Tables are looked up in the model passed on each call, so one item can be evaluated

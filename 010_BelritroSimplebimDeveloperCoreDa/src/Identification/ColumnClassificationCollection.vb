@@ -19,7 +19,7 @@ Namespace Identification
         Friend Sub New(parent As DataModel.ColumnBase)
             Me.m_Parent = parent
             ' Direct entries are keyed by the classification's integer key value, as given by
-            ' kVEWnIvZpl.
+            ' GetKey.
             Me.m_Dictionary = New Dictionary(Of Integer, ClassificationBase)
         End Sub
 
@@ -182,10 +182,10 @@ Namespace Identification
             ThrowIfDisposed()
             ' The duplicate check also covers classifications reached through an entry. One
             ' already present that way returns False and is not stored as a direct entry.
-            If Not ContainsByKeyValue(classification.kVEWnIvZpl()) Then
+            If Not ContainsByKeyValue(classification.GetKey) Then
                 ' The local dictionary is updated before the model-wide register is told. Both
                 ' steps run together here and in RemoveByKeyValue so the two stay in step.
-                m_Dictionary.Add(classification.kVEWnIvZpl(), classification)
+                m_Dictionary.Add(classification.GetKey, classification)
                 Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
                 Call modelClhs.tPfZj4VE8o(classification, CType(m_Parent, DataModel.ColumnBase))
                 Return True
@@ -226,7 +226,7 @@ Namespace Identification
         ''' <returns><c>True</c>, indien gevonden; anders, <c>False</c></returns>
         ''' <remarks>Een indirect gekoppelde classificatie wordt ook gevonden.</remarks>
         Public Function Contains(item As ClassificationBase) As Boolean
-            Return ContainsByKeyValue(item.kVEWnIvZpl())
+            Return ContainsByKeyValue(item.GetKey)
         End Function
 
         ''' <summary>
@@ -285,7 +285,7 @@ Namespace Identification
         ''' <returns><c>True</c>, indien gevonden; anders, <c>False</c></returns>
         ''' <remarks>Een indirect gekoppelde classificatie wordt NIET gevonden.</remarks>
         Public Function ContainsDirectly(item As ClassificationBase) As Boolean
-            Return ContainsDirectlyByKeyValue(item.kVEWnIvZpl())
+            Return ContainsDirectlyByKeyValue(item.GetKey)
         End Function
 
         ''' <summary>
@@ -324,7 +324,7 @@ Namespace Identification
             Dim clh As ClassificationBase
             ' Only a direct entry can be removed. A classification the column carries only through
             ' another entry gives False and stays reachable.
-            Return (If(DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetValue(key, clh), RemoveByKeyValue(clh.kVEWnIvZpl()), False))
+            Return (If(DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetValue(key, clh), RemoveByKeyValue(clh.GetKey), False))
 
         End Function
 
@@ -333,7 +333,7 @@ Namespace Identification
         ''' </summary>
         ''' <param name="item">De te verwijderen classificatie</param>
         Public Function Remove(item As ClassificationBase) As Boolean
-            Return RemoveByKeyValue(item.kVEWnIvZpl())
+            Return RemoveByKeyValue(item.GetKey)
         End Function
 
         ''' <summary>
@@ -399,7 +399,7 @@ Namespace Identification
                     ' A failure for one entry is swallowed, so the remaining entries are still
                     ' withdrawn and Release still runs.
                     Try
-                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.PqWZoZX67X(item.kVEWnIvZpl(), DirectCast(m_Parent, DataModel.ColumnBase))
+                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.PqWZoZX67X(item.GetKey, DirectCast(m_Parent, DataModel.ColumnBase))
                     Catch ex As Exception
                     End Try
                 Next

@@ -119,7 +119,7 @@ Namespace Identification
 
             classificationKeys = New Dictionary(Of Integer, Integer)
 
-            Dim numberOfClassifications = sr.j9Kt91ElU9() ' For Each classification
+            Dim numberOfClassifications = sr.ReadInt32() ' For Each classification
 
             Dim classificationParentKeyValue As Integer
             Dim classificationSchemaKeyValue As Integer
@@ -139,7 +139,7 @@ Namespace Identification
                 Dim isNewComposite = False
                 Dim selectedClassification As ClassificationBase = Nothing
 
-                clSectionId = sr.v0YtnmCrGN()
+                clSectionId = sr.ReadByte()
 
                 ' A fresh dictionary per record keeps one record's metadata from being applied to
                 ' the next.
@@ -149,16 +149,16 @@ Namespace Identification
 
                     Case 16
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, classificationSchemaKeyValue, mdTempDictionary)
 
                         ' convert sourceID to sourceKey
-                        Dim sourceKeyReaded = sr.j9Kt91ElU9()
+                        Dim sourceKeyReaded = sr.ReadInt32()
                         ' Both fields are read whether or not the source is known, matching what
                         ' Write always puts into a 16 or 18 section.
-                        Dim definitionReference As String = sr.mVgtuF9FgC()
+                        Dim definitionReference As String = sr.ReadString()
 
                         ' When the source key is not in sourceKeys the record adds nothing.
                         ' selectedClassification stays Nothing, the warning below is reported, and
@@ -167,7 +167,7 @@ Namespace Identification
 
                             Dim sourceKeyValue = sourceKeys.Item(sourceKeyReaded)
 
-                            Dim source As IdentificationSource = Me._cube.IdentificationSources.qQeUno7pkn(sourceKeyValue)
+                            Dim source As IdentificationSource = Me._cube.IdentificationSources.Item(sourceKeyValue)
 
                             ' Keys match without regard to case. An existing classification is
                             ' reused as it stands: the name, description, parent, schema and
@@ -195,7 +195,7 @@ Namespace Identification
                                     ' schemas maps the stored schema key value to a schema index.
                                     ' A value missing from it throws KeyNotFoundException.
                                     Dim schemaIndex As Integer = schemas.Item(classificationSchemaKeyValue)
-                                    selectedClassification.JxWWVhhN4C(schemaIndex)
+                                    selectedClassification.SetSchemaKey(schemaIndex)
                                 End If
 
                                 isNewComposite = True
@@ -203,14 +203,14 @@ Namespace Identification
                             End If
 
                             ' add to classifications readed collection
-                            classificationKeys.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                            classificationKeys.Add(classificationKeyValue, selectedClassification.GetKey)
                         End If
 
                     ' A 17 record carries no source or definition reference, so unlike 16 it is
                     ' always added or reused.
                     Case 17
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, classificationSchemaKeyValue, mdTempDictionary)
@@ -232,7 +232,7 @@ Namespace Identification
                             ' assign the schema
                             If classificationSchemaKeyValue <> -1 Then
                                 Dim schemaIndex As Integer = schemas.Item(classificationSchemaKeyValue)
-                                selectedClassification.JxWWVhhN4C(schemaIndex)
+                                selectedClassification.SetSchemaKey(schemaIndex)
                             End If
 
                             isNewComposite = True
@@ -240,26 +240,26 @@ Namespace Identification
                         End If
 
                         ' add to classifications readed collection
-                        classificationKeys.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                        classificationKeys.Add(classificationKeyValue, selectedClassification.GetKey)
 
                     ' System records never get a parent. The parent value read with the properties
                     ' is ignored here and in 19.
                     Case 18
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, classificationSchemaKeyValue, mdTempDictionary)
 
                         ' convert sourceID to sourceKey
-                        Dim sourceKeyReaded = sr.j9Kt91ElU9()
-                        Dim definitionReference As String = sr.mVgtuF9FgC()
+                        Dim sourceKeyReaded = sr.ReadInt32()
+                        Dim definitionReference As String = sr.ReadString()
 
                         If sourceKeys.ContainsKey(sourceKeyReaded) Then
 
                             Dim sourceKeyValue = sourceKeys.Item(sourceKeyReaded)
 
-                            Dim source As IdentificationSource = Me._cube.IdentificationSources.qQeUno7pkn(sourceKeyValue)
+                            Dim source As IdentificationSource = Me._cube.IdentificationSources.Item(sourceKeyValue)
 
                             If Me.Contains(classificationKey) Then
 
@@ -274,7 +274,7 @@ Namespace Identification
                                 ' assign the schema
                                 If classificationSchemaKeyValue <> -1 Then
                                     Dim schemaIndex As Integer = schemas.Item(classificationSchemaKeyValue)
-                                    selectedClassification.JxWWVhhN4C(schemaIndex)
+                                    selectedClassification.SetSchemaKey(schemaIndex)
                                 End If
 
                                 isNewComposite = True
@@ -282,12 +282,12 @@ Namespace Identification
                             End If
 
                             ' add to classifications readed collection
-                            classificationKeys.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                            classificationKeys.Add(classificationKeyValue, selectedClassification.GetKey)
                         End If
 
                     Case 19
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, classificationSchemaKeyValue, mdTempDictionary)
@@ -305,7 +305,7 @@ Namespace Identification
                             ' assign the schema
                             If classificationSchemaKeyValue <> -1 Then
                                 Dim schemaIndex As Integer = schemas.Item(classificationSchemaKeyValue)
-                                selectedClassification.JxWWVhhN4C(schemaIndex)
+                                selectedClassification.SetSchemaKey(schemaIndex)
                             End If
 
                             isNewComposite = True
@@ -313,11 +313,11 @@ Namespace Identification
                         End If
 
                         ' add to classifications readed collection
-                        classificationKeys.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                        classificationKeys.Add(classificationKeyValue, selectedClassification.GetKey)
 
                     Case Else
 
-                        sr.nuctaGT5gi("CubeClassificationCollection::ReadClassifications: Found unexpected section id: " & clSectionId.ToString)
+                        sr.SkipMisinterpretedStreamId("CubeClassificationCollection::ReadClassifications: Found unexpected section id: " & clSectionId.ToString)
 
                 End Select
 
@@ -353,7 +353,7 @@ Namespace Identification
                     parentCl = Me.Item(classificationKeys.Item(parentKeyValue))
                 End If
 
-                cl.qQRWW3hHS2(parentCl)
+                cl.SetParent(parentCl)
             Next
 
             ' return classification Index relations
@@ -367,36 +367,36 @@ Namespace Identification
         ''' </summary>
         Private Sub ReadClassificationProperties(ByVal sr As StreamSectionReader, ByRef classificationKeyValue As Integer, ByRef classificationKey As String, ByRef classificationName As String, ByRef classificationDescription As String, ByRef parentKeyValue As Integer, ByRef schemaKeyValue As Integer, tempDictionary As Dictionary(Of String, String))
 
-            classificationKeyValue = sr.j9Kt91ElU9()
-            classificationKey = sr.idGtYqtVtJ()
-            classificationName = sr.mVgtuF9FgC()
-            classificationDescription = sr.mVgtuF9FgC()
+            classificationKeyValue = sr.ReadInt32()
+            classificationKey = sr.ReadString()
+            classificationName = sr.ReadString()
+            classificationDescription = sr.ReadString()
 
-            parentKeyValue = sr.j9Kt91ElU9()
-            schemaKeyValue = sr.j9Kt91ElU9()
+            parentKeyValue = sr.ReadInt32()
+            schemaKeyValue = sr.ReadInt32()
 
             ' metadata
-            Dim sectionId As Byte = sr.v0YtnmCrGN()
+            Dim sectionId As Byte = sr.ReadByte()
 
             Select Case sectionId
 
                 Case 3
                     ' ok. Continue reading
-                    sr.VKBt2gWXpe()
-                    Dim metadataCount = sr.j9Kt91ElU9()
+                    sr.SkipCommentBlock()
+                    Dim metadataCount = sr.ReadInt32()
                     ' A count of zero or less reads no pairs.
                     For i As Integer = 1 To metadataCount
                         ' Visual Basic evaluates arguments left to right, so the first string read
                         ' is the metadata key and the second is its value. A key repeated within
                         ' one record throws ArgumentException.
-                        tempDictionary.Add(sr.mVgtuF9FgC(), sr.mVgtuF9FgC())
+                        tempDictionary.Add(sr.ReadString(), sr.ReadString())
                     Next
 
                 Case Else
 
                     ' With any other section id no metadata is read, and tempDictionary stays
                     ' empty.
-                    sr.nuctaGT5gi("ClassificationBase::ReadProperties: Unrecognized section id: " + sectionId.ToString())
+                    sr.SkipMisinterpretedStreamId("ClassificationBase::ReadProperties: Unrecognized section id: " + sectionId.ToString())
 
             End Select
 
@@ -421,7 +421,7 @@ Namespace Identification
 
             schemaClassification = New Dictionary(Of Integer, Integer)
 
-            Dim numberOfClassifications = sr.j9Kt91ElU9() ' For Each classification
+            Dim numberOfClassifications = sr.ReadInt32() ' For Each classification
 
             Dim classificationParentKeyValue As Integer
 
@@ -440,7 +440,7 @@ Namespace Identification
                 Dim isNewComposite = False
                 Dim selectedClassification As ClassificationBase = Nothing
 
-                clSectionId = sr.v0YtnmCrGN()
+                clSectionId = sr.ReadByte()
 
                 mdDictionary = New Dictionary(Of String, String)
 
@@ -448,20 +448,20 @@ Namespace Identification
 
                     Case 16
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, mdDictionary)
 
                         ' convert sourceID to sourceKey
-                        Dim sourceKeyReaded = sr.j9Kt91ElU9()
-                        Dim definitionReference As String = sr.mVgtuF9FgC()
+                        Dim sourceKeyReaded = sr.ReadInt32()
+                        Dim definitionReference As String = sr.ReadString()
 
                         If sourceKeys.ContainsKey(sourceKeyReaded) Then
 
                             Dim sourceKeyValue = sourceKeys.Item(sourceKeyReaded)
 
-                            Dim source As IdentificationSource = Me._cube.IdentificationSources.qQeUno7pkn(sourceKeyValue)
+                            Dim source As IdentificationSource = Me._cube.IdentificationSources.Item(sourceKeyValue)
 
                             If Me.Contains(classificationKey) Then
 
@@ -482,12 +482,12 @@ Namespace Identification
                             End If
 
                             ' add to classifications readed collection
-                            schemaClassification.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                            schemaClassification.Add(classificationKeyValue, selectedClassification.GetKey)
                         End If
 
                     Case 17
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, mdDictionary)
@@ -511,24 +511,24 @@ Namespace Identification
                         End If
 
                         ' add to classifications readed collection
-                        schemaClassification.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                        schemaClassification.Add(classificationKeyValue, selectedClassification.GetKey)
 
                     Case 18
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, mdDictionary)
 
                         ' convert sourceID to sourceKey
-                        Dim sourceKeyReaded = sr.j9Kt91ElU9()
-                        Dim definitionReference As String = sr.mVgtuF9FgC()
+                        Dim sourceKeyReaded = sr.ReadInt32()
+                        Dim definitionReference As String = sr.ReadString()
 
                         If sourceKeys.ContainsKey(sourceKeyReaded) Then
 
                             Dim sourceKeyValue = sourceKeys.Item(sourceKeyReaded)
 
-                            Dim source As IdentificationSource = Me._cube.IdentificationSources.qQeUno7pkn(sourceKeyValue)
+                            Dim source As IdentificationSource = Me._cube.IdentificationSources.Item(sourceKeyValue)
 
                             If Me.Contains(classificationKey) Then
 
@@ -545,12 +545,12 @@ Namespace Identification
                             End If
 
                             ' add to classifications readed collection
-                            schemaClassification.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                            schemaClassification.Add(classificationKeyValue, selectedClassification.GetKey)
                         End If
 
                     Case 19
 
-                        sr.VKBt2gWXpe()
+                        sr.SkipCommentBlock()
 
                         ' Read Classification properties
                         ReadClassificationProperties(sr, classificationKeyValue, classificationKey, classificationName, classificationDescription, classificationParentKeyValue, mdDictionary)
@@ -570,11 +570,11 @@ Namespace Identification
                         End If
 
                         ' add to classifications readed collection
-                        schemaClassification.Add(classificationKeyValue, selectedClassification.kVEWnIvZpl())
+                        schemaClassification.Add(classificationKeyValue, selectedClassification.GetKey)
 
                     Case Else
 
-                        sr.nuctaGT5gi("CubeClassificationCollection::ReadClassifications: Found unexpected section id: " & clSectionId.ToString)
+                        sr.SkipMisinterpretedStreamId("CubeClassificationCollection::ReadClassifications: Found unexpected section id: " & clSectionId.ToString)
 
                 End Select
 
@@ -602,7 +602,7 @@ Namespace Identification
                     parentCl = Me.Item(schemaClassification.Item(parentKeyValue))
                 End If
 
-                cl.qQRWW3hHS2(parentCl)
+                cl.SetParent(parentCl)
             Next
 
             ' return classification Index relations
@@ -614,29 +614,29 @@ Namespace Identification
         ''' </summary>
         Private Sub ReadClassificationProperties(ByVal sr As StreamSectionReader, ByRef classificationKeyValue As Integer, ByRef classificationKey As String, ByRef classificationName As String, ByRef classificationDescription As String, ByRef parentKeyValue As Integer, tempDictionary As Dictionary(Of String, String))
 
-            classificationKeyValue = sr.j9Kt91ElU9()
-            classificationKey = sr.idGtYqtVtJ()
-            classificationName = sr.mVgtuF9FgC()
-            classificationDescription = sr.mVgtuF9FgC()
+            classificationKeyValue = sr.ReadInt32()
+            classificationKey = sr.ReadString()
+            classificationName = sr.ReadString()
+            classificationDescription = sr.ReadString()
 
-            parentKeyValue = sr.j9Kt91ElU9()
+            parentKeyValue = sr.ReadInt32()
 
             ' metadata
-            Dim sectionId As Byte = sr.v0YtnmCrGN()
+            Dim sectionId As Byte = sr.ReadByte()
 
             Select Case sectionId
 
                 Case 3
                     ' ok. Continue reading
-                    sr.VKBt2gWXpe()
-                    Dim metadataCount = sr.j9Kt91ElU9()
+                    sr.SkipCommentBlock()
+                    Dim metadataCount = sr.ReadInt32()
                     For i As Integer = 1 To metadataCount
-                        tempDictionary.Add(sr.mVgtuF9FgC(), sr.mVgtuF9FgC())
+                        tempDictionary.Add(sr.ReadString(), sr.ReadString())
                     Next
 
                 Case Else
 
-                    sr.nuctaGT5gi("ClassificationBase::ReadProperties: Unrecognized section id: " + sectionId.ToString())
+                    sr.SkipMisinterpretedStreamId("ClassificationBase::ReadProperties: Unrecognized section id: " + sectionId.ToString())
 
             End Select
 
@@ -658,16 +658,16 @@ Namespace Identification
             ' build a key-value dictionary out of an enumeration
             If model IsNot Nothing Then
                 For Each item As ClassificationBase In Me._items
-                    classificationsDictionary.Add(item.kVEWnIvZpl(), item)
+                    classificationsDictionary.Add(item.GetKey, item)
                 Next
             Else
                 For Each item As ClassificationBase In Me._items
-                    classificationsDictionary.Add(item.kVEWnIvZpl(), item)
+                    classificationsDictionary.Add(item.GetKey, item)
                 Next
             End If
 
             ' serialize
-            sw.TsOLwFcTt0(classificationsDictionary.Count)
+            sw.WriteInt32(classificationsDictionary.Count)
 
             ' The section ids written here are the ones ReadClassifications switches on: 16
             ' semantic, 17 named, 18 semantic system and 19 named system. The count written above
@@ -690,15 +690,15 @@ Namespace Identification
                     Me.WriteClassification(cl, clsw)
                     ' In 16 and 18 sections the source key value and the definition reference
                     ' follow the shared properties, in the order the reader takes them.
-                    clsw.TsOLwFcTt0(compositeCl.Source.Key.Value)
-                    clsw.yjPLAxtNjp(compositeCl.HROIerpun5())
-                    clsw.RK0LduQrmi()
+                    clsw.WriteInt32(compositeCl.Source.Key.Value)
+                    clsw.WriteString(compositeCl.MachineInterpretableReference)
+                    clsw.Close()
 
                 ElseIf TypeOf cl Is NamedClassificationSystem Then
 
                     clsw = New StreamSectionWriter(19, sw)
                     Me.WriteClassification(cl, clsw)
-                    clsw.RK0LduQrmi()
+                    clsw.Close()
 
                 ElseIf TypeOf cl Is SemanticClassification Then
 
@@ -706,15 +706,15 @@ Namespace Identification
 
                     clsw = New StreamSectionWriter(16, sw)
                     Me.WriteClassification(cl, clsw)
-                    clsw.TsOLwFcTt0(compositeCl.Source.Key.Value)
-                    clsw.yjPLAxtNjp(compositeCl.HROIerpun5())
-                    clsw.RK0LduQrmi()
+                    clsw.WriteInt32(compositeCl.Source.Key.Value)
+                    clsw.WriteString(compositeCl.MachineInterpretableReference)
+                    clsw.Close()
 
                 ElseIf TypeOf cl Is NamedClassification Then
 
                     clsw = New StreamSectionWriter(17, sw)
                     Me.WriteClassification(cl, clsw)
-                    clsw.RK0LduQrmi()
+                    clsw.Close()
 
                 End If
 
@@ -727,26 +727,26 @@ Namespace Identification
             Dim clsw As StreamSectionWriter
 
             ' ReadClassificationProperties reads these fields in this order; change both together.
-            sw.TsOLwFcTt0(classification.Key.Value)
-            sw.rIrLpq2vBX(classification.SourceKey)
-            sw.yjPLAxtNjp(classification.Name)
-            sw.yjPLAxtNjp(classification.Description)
+            sw.WriteInt32(classification.Key.Value)
+            sw.WriteString(classification.SourceKey)
+            sw.WriteString(classification.Name)
+            sw.WriteString(classification.Description)
 
             ' -1 stands for "no parent" and is the value the reader tests for. The parent is
             ' written by its key value at write time, and the reader maps that value through the
             ' dictionary it returns.
             If classification.HasParent Then
-                sw.TsOLwFcTt0(classification.Parent.Key.Value)
+                sw.WriteInt32(classification.Parent.Key.Value)
             Else
-                sw.TsOLwFcTt0(-1)
+                sw.WriteInt32(-1)
             End If
 
-            sw.TsOLwFcTt0(classification.SchemaKey.Value)
+            sw.WriteInt32(classification.SchemaKey.Value)
 
             ' metadata
             clsw = New StreamSectionWriter(3, sw)
-            classification.Metadata.E9PZyXWtXt(clsw, True)
-            clsw.RK0LduQrmi()
+            classification.Metadata.Serialize(clsw, True)
+            clsw.Close()
         End Sub
 
 #End Region
@@ -810,7 +810,7 @@ Namespace Identification
 
                 Me.CreateComposite(newClassification, classificationInsertionIndex)
 
-                newClassification.qQRWW3hHS2(parent)
+                newClassification.SetParent(parent)
 
                 newComposite = DirectCast(newClassification, SemanticClassification)
             End If
@@ -839,7 +839,7 @@ Namespace Identification
                 ' System classifications are also recorded by key value in _nullKeyArray, and
                 ' Remove takes them out again.
                 If system Then
-                    Me._nullKeyArray.Add(newNamedClassification.kVEWnIvZpl(), newNamedClassification)
+                    Me._nullKeyArray.Add(newNamedClassification.GetKey, newNamedClassification)
                 End If
 
                 newSemiClassification = newNamedClassification
@@ -860,7 +860,7 @@ Namespace Identification
 
                 Me.CreateComposite(newNamedClassification, classificationInsertionIndex)
 
-                newNamedClassification.qQRWW3hHS2(parent)
+                newNamedClassification.SetParent(parent)
 
                 newSemiClassification = newNamedClassification
 
@@ -886,7 +886,7 @@ Namespace Identification
                 Me.CreateComposite(newClassification, classificationInsertionIndex)
 
                 If system Then
-                    Me._nullKeyArray.Add(newClassification.kVEWnIvZpl(), newClassification)
+                    Me._nullKeyArray.Add(newClassification.GetKey, newClassification)
                 End If
 
                 newComposite = newClassification
@@ -929,7 +929,7 @@ Namespace Identification
                 ' The text index holds only the value for the item store, and text lookups go
                 ' through it to the store. Both must therefore change together, as they do in
                 ' Remove.
-                Me._keyArray.Add(classification.SourceKey, classification.kVEWnIvZpl())
+                Me._keyArray.Add(classification.SourceKey, classification.GetKey)
 
                 result = classification.Key
 

@@ -20,6 +20,21 @@ Namespace Identification
 			_metadata = New Dictionary(Of String, MetadataItem)()
 		End Sub
 
+		''' <summary>
+		''' Reads what Serialize wrote, with the same All flag.
+		''' </summary>
+		Friend Sub New(ByVal sectionReader As StreamSectionReader, ByVal All As Boolean)
+			Me.New()
+			Dim count As Integer = sectionReader.ReadInt32()
+			For i As Integer = 0 To count - 1
+				If All Then
+					Me.SetItem(sectionReader.ReadCachedString(), sectionReader.ReadCachedString())
+				Else
+					Me.SetItem(sectionReader.ReadString(), sectionReader.ReadString())
+				End If
+			Next
+		End Sub
+
 #End Region
 
 
@@ -206,18 +221,18 @@ Namespace Identification
 		''' <summary>
 		''' The count goes first so a reader knows how many pairs follow. Each pair is written as
 		''' key then value, in dictionary enumeration order. All only selects which writer call is
-		''' used for both strings.
+		''' used for both strings: the cube's string numbers, or the text itself.
 		''' </summary>
-		Friend Sub WriteItems(ByVal sectionWriter As StreamSectionWriter, ByVal All As Boolean)
-			sectionWriter.mPKP9gSqm(_metadata.Count)
+		Friend Sub Serialize(ByVal sectionWriter As StreamSectionWriter, ByVal All As Boolean)
+			sectionWriter.WriteInt32(_metadata.Count)
 
 			For Each item As MetadataItem In _metadata.Values
 				If All Then
-					sectionWriter.RqTF9GWlD(item.Key)
-					sectionWriter.RqTF9GWlD(item.Value)
+					sectionWriter.WriteCoupledString(item.Key)
+					sectionWriter.WriteCoupledString(item.Value)
 				Else
-					sectionWriter.TQZ8TEcGv(item.Key)
-					sectionWriter.TQZ8TEcGv(item.Value)
+					sectionWriter.WriteString(item.Key)
+					sectionWriter.WriteString(item.Value)
 				End If
 			Next
 		End Sub

@@ -47,12 +47,12 @@ Namespace ReferenceGeometry
         ''' </summary>
         Friend Sub New(ByVal reader As StreamSectionReader)
             MyBase.New()
-            Dim count As Integer = reader.j9Kt91ElU9()
+            Dim count As Integer = reader.ReadInt32()
             _segments = New List(Of Line2DPatternSegment)(count)
             For i As Integer = 0 To count - 1
                 ' Visual Basic evaluates arguments left to right, so the first value read becomes
                 ' Visible and the second Hidden, matching the order Serialize writes them.
-                _segments.Add(New Line2DPatternSegment(reader.gEKth0YV3I(), reader.gEKth0YV3I()))
+                _segments.Add(New Line2DPatternSegment(reader.ReadDouble(), reader.ReadDouble()))
             Next
         End Sub
 
@@ -91,10 +91,10 @@ Namespace ReferenceGeometry
 
         Friend Sub Serialize(ByVal writer As StreamSectionWriter)
             ' The count goes first so the reader can size its list before reading the pairs.
-            writer.TsOLwFcTt0(_segments.Count)
+            writer.WriteInt32(_segments.Count)
             For Each segment As Line2DPatternSegment In _segments
-                writer.uJ1LkxW3GP(segment.Visible)
-                writer.uJ1LkxW3GP(segment.Hidden)
+                writer.WriteDouble(segment.Visible)
+                writer.WriteDouble(segment.Hidden)
             Next
         End Sub
 

@@ -87,6 +87,19 @@ Public Class StreamSectionReader
         Return m_reader.ReadBytes(count)
     End Function
 
+    Friend Function ReadString() As String
+        Return m_reader.ReadString()
+    End Function
+
+    ''' <summary>
+    ''' An Int32 length, then that many bytes (as ContiguousByteArray.Write puts them).
+    ''' </summary>
+    Friend Function ReadByteArray() As Byte()
+        Dim length As Integer = m_reader.ReadInt32()
+        Me.EnsureAvailable(length)
+        Return m_reader.ReadBytes(length)
+    End Function
+
     Friend Function ReadInt32() As Integer
         Return m_reader.ReadInt32()
     End Function

@@ -6,7 +6,14 @@ Namespace Serialization
 
 #Region "  FRIEND METHODS  "
 
-        Friend Sub Finish()
+        ''' <summary>
+        ''' Opens a section inside the parent's section, in the same stream; Close ends it.
+        ''' </summary>
+        Friend Sub New(ByVal type As Byte, ByVal parent As StreamSectionWriter)
+            Me.New(type, parent.m_Cube, parent.m_Writer)
+        End Sub
+
+        Friend Sub Close()
 
             Dim dataEnd As Long
             Dim sectionLength As Long
@@ -24,7 +31,7 @@ Namespace Serialization
             ' Returns to the end so the next section follows this one.
             m_Writer.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
 
-            ' Any write after Finish fails on the cleared writer.
+            ' Any write after Close fails on the cleared writer.
             m_Writer = Nothing
             m_Cube = Nothing
 

@@ -37,7 +37,7 @@ Namespace Identification
             Dim parentKey As Integer
 
             ' Deserialize identities
-            Dim identityCount As Integer = input.ReadInteger
+            Dim identityCount As Integer = input.ReadInt32
             For i As Integer = 1 To identityCount
 
                 Dim newIdentity As IdentityBase = Nothing
@@ -60,7 +60,7 @@ Namespace Identification
                     Case StreamSectionTypes.SemanticIdentity
 
                         ' Skip the section header
-                        input.SkipSectionHeader()
+                        input.SkipCommentBlock()
 
                         DeserializeIdenityProperties(input, identityKey, sourceKey, name, description, parentKey, oldKeys, oldNames, metadata)
 
@@ -68,7 +68,7 @@ Namespace Identification
                         ' source key and definition reference after WriteIdentityProperties. The
                         ' value must be present in sourceMapping, or the lookup throws
                         ' KeyNotFoundException, so identification sources have to be loaded first.
-                        identificationSoureKey = input.ReadInteger
+                        identificationSoureKey = input.ReadInt32
                         Dim finalSourceKey = sourceMapping(identificationSoureKey)
 
                         Dim identificationSource As IdentificationSource =
@@ -122,7 +122,7 @@ Namespace Identification
                     Case StreamSectionTypes.NamedIdentity
 
                         ' Skip the section header
-                        input.SkipSectionHeader()
+                        input.SkipCommentBlock()
 
                         DeserializeIdenityProperties(input, identityKey, sourceKey, name, description, parentKey, oldKeys, oldNames, metadata)
 
@@ -155,7 +155,7 @@ Namespace Identification
                         keyDictionary.Add(identityKey, newIdentity.KeyValue)
 
                     Case Else
-                        input.ReportFormatError(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28536) & sectionType.ToString)
+                        input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28536) & sectionType.ToString)
 
                 End Select
 
@@ -203,7 +203,7 @@ Namespace Identification
             End If
 
             ' Write identity descriptors
-            output.WriteInteger(identityList.Count)
+            output.WriteInt32(identityList.Count)
 
             ' The count is already written, so each entry must be a SemanticIdentity or a
             ' NamedIdentity. An identity of another type would be counted but get no section.
@@ -218,8 +218,8 @@ Namespace Identification
                         WriteIdentityProperties(i, output2)
 
                         ' Write the identification source and the definition reference
-                        output2.WriteInteger(i2.Source.Key.Value)
-                        output2.WriteString(i2.GetDefinitionReference())
+                        output2.WriteInt32(i2.Source.Key.Value)
+                        output2.WriteString(i2.MachineInterpretableReference)
 
                         ' Close the section
                         output2.Close()
@@ -242,19 +242,19 @@ Namespace Identification
 
             ' On load this value serves only as a lookup key in the returned mapping, because the
             ' loaded identity gets a newly allocated key value.
-            output.WriteInteger(identity.Key.Value)
-            output.WriteKeyString(identity.SourceKey)
+            output.WriteInt32(identity.Key.Value)
+            output.WriteString(identity.SourceKey)
             output.WriteString(identity.Name)
             output.WriteString(identity.Description)
-            output.WriteInteger(identity.SchemaKey.Value)
+            output.WriteInt32(identity.SchemaKey.Value)
 
             ' Write the old keys
             If identity.HasOldKeys Then
                 Dim oldKeys = identity.OldKeys
                 output.WriteBoolean(True)
-                output.WriteInteger(oldKeys.Count)
+                output.WriteInt32(oldKeys.Count)
                 For Each key As String In oldKeys
-                    output.WriteKeyString(key)
+                    output.WriteString(key)
                 Next
             Else
                 output.WriteBoolean(False)
@@ -264,9 +264,9 @@ Namespace Identification
             If identity.HasOldNames Then
                 Dim oldNames = identity.OldNames
                 output.WriteBoolean(True)
-                output.WriteInteger(oldNames.Count)
+                output.WriteInt32(oldNames.Count)
                 For Each key As String In oldNames
-                    output.WriteKeyString(key)
+                    output.WriteString(key)
                 Next
             Else
                 output.WriteBoolean(False)
@@ -289,19 +289,19 @@ Namespace Identification
                                                  ByRef oldNames As List(Of String),
                                                  ByVal metadata As Dictionary(Of String, String))
 
-            identityKey = input.ReadInteger
-            sourceKey = input.ReadKeyString
+            identityKey = input.ReadInt32
+            sourceKey = input.ReadString
             name = input.ReadString
             description = input.ReadString
             ' This fifth integer is the one Serialize writes from SchemaKey. Here it is taken as
             ' the parent key, and -1 means no parent.
-            parentKey = input.ReadInteger
+            parentKey = input.ReadInt32
 
             If input.ReadBoolean Then
                 oldKeys = New List(Of String)
-                Dim oldKeyCount As Integer = input.ReadInteger
+                Dim oldKeyCount As Integer = input.ReadInt32
                 For i As Integer = 1 To oldKeyCount
-                    Dim oldKey As String = input.ReadKeyString
+                    Dim oldKey As String = input.ReadString
                     oldKeys.Add(oldKey)
                 Next
 
@@ -309,9 +309,9 @@ Namespace Identification
 
             If input.ReadBoolean Then
                 oldNames = New List(Of String)
-                Dim oldNamesCount As Integer = input.ReadInteger
+                Dim oldNamesCount As Integer = input.ReadInt32
                 For i As Integer = 1 To oldNamesCount
-                    Dim oldName As String = input.ReadKeyString
+                    Dim oldName As String = input.ReadString
                     oldNames.Add(oldName)
                 Next
 
@@ -323,10 +323,10 @@ Namespace Identification
             If sectionType = StreamSectionTypes.MetadataProperties Then
 
                 ' Skip the metadata property header.
-                input.SkipSectionHeader()
+                input.SkipCommentBlock()
 
                 ' Read the metadata.
-                Dim metadataCount As Integer = input.ReadInteger
+                Dim metadataCount As Integer = input.ReadInt32
                 For j = 1 To metadataCount
                     ' Visual Basic evaluates arguments left to right, so the first string read is
                     ' the key and the second is the value. A key repeated within one identity
@@ -335,7 +335,7 @@ Namespace Identification
                 Next
 
             Else
-                input.ReportFormatError(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28642) & sectionType.ToString)
+                input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28642) & sectionType.ToString)
 
             End If
 
@@ -358,7 +358,7 @@ Namespace Identification
             Dim description As String = Nothing
 
             ' Deserialize identities
-            Dim identityCount As Integer = input.ReadInteger
+            Dim identityCount As Integer = input.ReadInt32
             For i As Integer = 1 To identityCount
 
                 Dim newIdentity As IdentityBase = Nothing
@@ -373,12 +373,12 @@ Namespace Identification
                     Case StreamSectionTypes.SemanticIdentity
 
                         ' Skip the section header
-                        input.SkipSectionHeader()
+                        input.SkipCommentBlock()
 
                         Dim identityKey As Integer
                         DeserializeIdenityProperties(input, identityKey, sourceKey, name, description, metadata)
 
-                        identificationSoureKey = input.ReadInteger
+                        identificationSoureKey = input.ReadInt32
                         Dim finalSourceKey = sourceMapping(identificationSoureKey)
 
                         Dim identificationSource As IdentificationSource =
@@ -399,7 +399,7 @@ Namespace Identification
                     Case StreamSectionTypes.NamedIdentity
 
                         ' Skip the section header
-                        input.SkipSectionHeader()
+                        input.SkipCommentBlock()
 
                         Dim identityKey As Integer
                         DeserializeIdenityProperties(input, identityKey, sourceKey, name, description, metadata)
@@ -414,7 +414,7 @@ Namespace Identification
                         keyDictionary.Add(identityKey, newIdentity.KeyValue)
 
                     Case Else
-                        input.ReportFormatError(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28536) & sectionType.ToString)
+                        input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28536) & sectionType.ToString)
 
                 End Select
 
@@ -442,8 +442,8 @@ Namespace Identification
                                                  ByRef description As String,
                                                  ByVal metadata As Dictionary(Of String, String))
 
-            identityKey = input.ReadInteger
-            sourceKey = input.ReadKeyString
+            identityKey = input.ReadInt32
+            sourceKey = input.ReadString
             name = input.ReadString
             description = input.ReadString
 
@@ -451,16 +451,16 @@ Namespace Identification
             If sectionType = StreamSectionTypes.MetadataProperties Then
 
                 ' Skip the metadata property header.
-                input.SkipSectionHeader()
+                input.SkipCommentBlock()
 
                 ' Read the metadata.
-                Dim metadataCount As Integer = input.ReadInteger
+                Dim metadataCount As Integer = input.ReadInt32
                 For j = 1 To metadataCount
                     metadata.Add(input.ReadString, input.ReadString)
                 Next
 
             Else
-                input.ReportFormatError(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28642) & sectionType.ToString)
+                input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28642) & sectionType.ToString)
 
             End If
 

@@ -9,6 +9,20 @@ Namespace Collections
 
         Private _leftChainingHashSet As ChainedHashSet(Of T)
 
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        ''' <summary>
+        ''' Each set in the chain holds at most maxItemsPerHashSet items; the sets it chains on
+        ''' get the same limit.
+        ''' </summary>
+        Public Sub New(ByVal maxItemsPerHashSet As Integer)
+            MyBase.New()
+            _maxItemsPerHashSet = maxItemsPerHashSet
+            setProperties = True
+        End Sub
+
         Public Sub New(ByVal items As IEnumerable(Of T))
             MyBase.New()
 

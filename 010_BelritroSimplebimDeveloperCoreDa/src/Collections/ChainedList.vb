@@ -18,6 +18,19 @@ Namespace Collections
 
 #Region "Constructor"
 
+        Public Sub New()
+            MyBase.New()
+            myInternalList = New List(Of T)()
+        End Sub
+
+        ''' <summary>
+        ''' Reserves room for capacity items in the first block.
+        ''' </summary>
+        Public Sub New(capacity As Integer)
+            MyBase.New()
+            myInternalList = New List(Of T)(capacity)
+        End Sub
+
         ''' <summary>
         ''' Performs a bulk addition of items to the list.
         ''' </summary>

@@ -103,8 +103,8 @@ Namespace Collections
             chunksize = stream.ChunkSize
 
             ' array
-            byteArray = New List(Of Byte())(stream.ChunkCount)
-            For i As Integer = 0 To stream.ChunkCount - 1
+            byteArray = New List(Of Byte())(stream.GetChunkCount())
+            For i As Integer = 0 To stream.GetChunkCount() - 1
                 byteArray.Add(stream.GetChunk(i))
             Next
         End Sub
@@ -114,10 +114,10 @@ Namespace Collections
         '''</summary>
         Public Sub New(ByVal reader As StreamSectionReader)
             ' the total byte count
-            Dim totalByteCount As Integer = reader.ReadInt()
+            Dim totalByteCount As Integer = reader.ReadInt32()
 
             ' the size of a chunk
-            Dim bytesPerChunk As Integer = ChunkedMemoryStream.GetChunkSize(totalByteCount)
+            Dim bytesPerChunk As Integer = ChunkedMemoryStream.CalculateChunkSize(totalByteCount)
 
             ' the number of chunks
             Dim chunkCount As Integer = CInt(System.Math.Ceiling(totalByteCount / bytesPerChunk))
@@ -128,11 +128,11 @@ Namespace Collections
             ' after the length.
             For i As Integer = 0 To chunkCount - 1
                 If i <> chunkCount - 1 Then
-                    byteArray.Add(reader.ReadByteArray(bytesPerChunk))
+                    byteArray.Add(reader.ReadBytes(bytesPerChunk))
                 Else
                     ' The final chunk takes only the remainder. For 10 bytes in chunks of 4 there
                     ' are 3 chunks, and the last holds 10 - 2 * 4 = 2 bytes.
-                    byteArray.Add(reader.ReadByteArray(totalByteCount - i * bytesPerChunk))
+                    byteArray.Add(reader.ReadBytes(totalByteCount - i * bytesPerChunk))
                 End If
             Next
         End Sub

@@ -116,7 +116,7 @@ Namespace Identification
 
             If source IsNot Nothing Then
                 If TypeOf Me Is SemanticClassification Then
-                    DirectCast(Me, SemanticClassification).UpdateFromSource(source)
+                    DirectCast(Me, SemanticClassification).SetSource(source)
                 End If
             End If
 
@@ -743,7 +743,7 @@ Namespace Identification
                 ' Any formatting failure is caught so that ToString and the debugger display never
                 ' throw. The exception message is shown instead.
                 Try
-                    Return String.Format(CultureInfo.CurrentCulture, MultilingualStrings.Classification_Tostring, Me.Name, Me.SourceKey)
+                    Return String.Format(CultureInfo.CurrentCulture, My.Resources.Classification_Tostring, Me.Name, Me.SourceKey)
                 Catch ex As Exception
                     Return ex.Message
                 End Try

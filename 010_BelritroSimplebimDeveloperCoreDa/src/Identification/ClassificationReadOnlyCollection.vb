@@ -8,6 +8,13 @@ Namespace Identification
     Public Class ClassificationReadOnlyCollection
         Inherits ChainedReadOnlyCollection(Of ClassificationBase)
 
+        ''' <summary>
+        ''' Wraps the collection that AsReadOnly is called on; Count and First are taken now.
+        ''' </summary>
+        Friend Sub New(ByVal source As IEnumerable(Of ClassificationBase))
+            MyBase.New(source, source.Count(), source.FirstOrDefault())
+        End Sub
+
     End Class
 
 End Namespace

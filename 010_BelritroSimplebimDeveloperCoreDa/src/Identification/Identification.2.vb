@@ -604,6 +604,10 @@ Namespace Identification
     Public NotInheritable Class SemanticClassificationSystem
         Inherits SemanticClassification
 
+        Friend Sub New(ByVal key As String, ByVal name As String, ByVal description As String, ByVal source As IdentificationSource, ByVal definitionReference As String, ByVal cube As Cube)
+            MyBase.New(key, name, description, source, definitionReference, cube)
+        End Sub
+
     End Class
 
 

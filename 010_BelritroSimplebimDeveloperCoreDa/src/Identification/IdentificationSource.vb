@@ -2,7 +2,7 @@ Imports System.Diagnostics
 
 Namespace Identification
     ''' <summary>
-    ''' Identity and ordering come only from the base KeyValue. Name and the references do not take
+    ''' Identity and ordering come only from the base key value. Name and the references do not take
     ''' part.
     ''' </summary>
     <DebuggerDisplay("{SourceKey} = {Name}")>
@@ -20,8 +20,8 @@ Namespace Identification
 
         Public ReadOnly Property Key As IdentificationSourceKey
             Get
-                ' A new key is built from KeyValue on every read.
-                Return New IdentificationSourceKey(MyBase.KeyValue)
+                ' A new key is built from the base key value on every read.
+                Return New IdentificationSourceKey(MyBase.Key)
             End Get
         End Property
 
@@ -40,7 +40,7 @@ Namespace Identification
 
         Public Overrides Function Equals(obj As Object) As Boolean
             ' Nothing or any other type gives False.
-            Return If(TypeOf obj Is IdentificationSource, MyBase.KeyValue.Equals(CType(obj, IdentificationSource).KeyValue), False)
+            Return If(TypeOf obj Is IdentificationSource, MyBase.Key.Equals(CType(obj, IdentificationSource).Key.Value), False)
         End Function
 
         Public Overloads Function Equals(obj As IdentificationSource) As Boolean
@@ -49,8 +49,8 @@ Namespace Identification
         End Function
 
         Public Function CompareTo(other As IdentificationSource) As Integer Implements IComparable(Of IdentificationSource).CompareTo
-            ' other must not be Nothing, because its KeyValue is read directly.
-            Return MyBase.KeyValue.CompareTo(other.KeyValue)
+            ' other must not be Nothing, because its key is read directly.
+            Return MyBase.Key.CompareTo(other.Key.Value)
         End Function
     End Class
 End Namespace

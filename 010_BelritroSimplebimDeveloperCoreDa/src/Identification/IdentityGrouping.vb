@@ -34,7 +34,7 @@ Namespace Identification
         Friend Sub Add(identity As IdentityBase)
             Dim groupKey As Integer
 
-            groupKey = identity.GroupKey
+            groupKey = identity.KeyValue
 
             ' A group number equal to or below the last one throws, leaving the list unchanged, so
             ' duplicates and out-of-order adds are rejected.

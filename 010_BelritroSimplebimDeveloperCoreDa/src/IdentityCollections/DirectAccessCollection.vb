@@ -46,7 +46,7 @@ Namespace Global.IdentityCollections
             If rowKeyValue > _lastKeyValue Then
                 _rows.Add(item)
             Else
-                Throw New ArgumentException(My.Resources.DirectAccessCollection_NotIncrement)
+                Throw New ArgumentException(Global.Belritro.Simplebim.Developer.Core.DataCube.My.Resources.DirectAccessCollection_NotIncrement)
             End If
 
             ' Only reached after a successful add, so a rejected item never changes the threshold.

@@ -22,7 +22,7 @@ Namespace Global.IntegerSets
             ' The default indexer is the membership test, the same one Contains uses.
             If _rows(e) Then
                 ReportDebug(String.Format(
-                    My.Resources.Debug_WriteOnce_ObjectWrittenMoreThanOnce, e))
+                    Global.Belritro.Simplebim.Developer.Core.DataCube.My.Resources.Debug_WriteOnce_ObjectWrittenMoreThanOnce, e))
             Else
                 _rows.Add(e)
             End If

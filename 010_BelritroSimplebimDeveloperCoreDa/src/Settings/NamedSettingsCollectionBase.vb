@@ -49,7 +49,7 @@ Namespace Settings
         Friend Sub Save(writer As StreamSectionWriter)
             writer.Write(Me.Count)
             For Each item As NamedSettings In Me
-                writer.Write(item.Name)
+                writer.WriteString(item.Name)
                 Dim bytes As Byte() = item.Settings.AsByteArray()
                 writer.Write(bytes.Length)
                 writer.Write(bytes)
@@ -68,7 +68,7 @@ Namespace Settings
                 If (settingsByName.TryGetValue(name, value)) Then
                     Return value
                 End If
-                Throw New ArgumentException(String.Format(Resources.NoItemWithKey, NameOf(name), name), NameOf(name))
+                Throw New ArgumentException(String.Format(My.Resources.NoItemWithKey, NameOf(name), name), NameOf(name))
             End Get
         End Property
 

@@ -171,6 +171,18 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property Classification_Tostring() As String
+            Get
+                Return ResourceManager.GetString("Classification_Tostring", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property NoItemWithKey() As String
+            Get
+                Return ResourceManager.GetString("NoItemWithKey", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property ParamType() As String
             Get
                 Return ResourceManager.GetString("ParamType", resourceCulture)

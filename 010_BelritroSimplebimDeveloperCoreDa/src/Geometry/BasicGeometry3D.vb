@@ -39,7 +39,6 @@ Public Structure FaceBound3D
 
 
     Sub New(ByVal reader As BinaryReader)
-        Me = New FaceBound3D
         ' Read order must match AppendToBinaryStream exactly: type, orientation, point count, then
         ' the points.
         Me._BoundaryType = reader.ReadByte
@@ -112,7 +111,6 @@ Public Structure Feature3D
     End Property
 
     Sub New(ByVal reader As BinaryReader)
-        Me = New Feature3D
         Dim ct, i As Integer
 
         ' Read order must match AppendToBinaryStream: type, shell count, then the shells.
@@ -148,37 +146,6 @@ Public Structure Feature3D
 
 End Structure
 
-Partial Public Class Plane3D
-
-
-    Sub New(planeVector As Vector3, planePoint As Vector3)
-        ' Runs before the assignments, so the vector and point passed here are the values held
-        ' when construction ends.
-        InitializePlane(Me)
-        Me._PlaneVector = planeVector
-        Me._PlanePoint = planePoint
-    End Sub
-
-    Public Property PlaneVector As Vector3
-        Get
-            Return Me._PlaneVector
-        End Get
-
-        Set(value As Vector3)
-            Me._PlaneVector = value
-        End Set
-    End Property
-    Public Property PlanePoint As Vector3
-        Get
-            Return Me._PlanePoint
-        End Get
-
-        Set(value As Vector3)
-            Me._PlanePoint = value
-        End Set
-    End Property
-
-End Class
 
 
 ''' <summary>
@@ -221,7 +188,6 @@ Public Structure Point3D
 
 
     Sub New(ByVal x As Single, ByVal y As Single, ByVal z As Single)
-        Me = New Point3D
         Me._X = x
         Me._Y = y
         Me._Z = z
@@ -281,7 +247,6 @@ Public Structure Point3D
     ''' Reads X, Y, Z as the 12 bytes written by AppendToBinaryStream.
     ''' </summary>
     Sub New(ByVal reader As BinaryReader)
-        Me = New Point3D
         Me._X = reader.ReadSingle
         Me._Y = reader.ReadSingle
         Me._Z = reader.ReadSingle

@@ -196,9 +196,6 @@ Namespace Geometry
         ''' <param name="faces">Collection of boundaries defining shell.</param>
         ''' <param name="shellType"><see cref="GeometryType">Geometry type</see> of this shell.</param>
         Public Sub New(faces As List(Of Face3D), shellType As GeometryType)
-            ' Resets every field to its default before the assignments below.
-            Me = New Shell3D()
-
             Me._faces = faces
 
             Me._shellType = shellType
@@ -210,8 +207,6 @@ Namespace Geometry
         Public Sub New(reader As BinaryReader)
             Dim count As Int32
             Dim i As Int32
-
-            Me = New Shell3D()
 
             ' loading a geometry type index
             Me._shellType = CType(reader.ReadByte(), GeometryType)

@@ -54,7 +54,7 @@ Namespace ReferenceGeometry
             Dim colorChanged As Boolean = False
             Dim lineWeightChanged As Boolean = False
             Dim linePatternChanged As Boolean = False
-            If Not Me.info(a.Color) Then
+            If Not Me.info.ColorEquals(a.Color) Then
                 Me.info.Color = a.Color
                 colorChanged = True
             End If
@@ -162,7 +162,7 @@ Namespace ReferenceGeometry
             End If
             If Me.DefinesLineWeight Then
                 a.WriteBoolean(True)
-                a.WriteInteger(Me.LineWeight)
+                a.WriteInt32(Me.LineWeight)
             Else
                 a.WriteBoolean(False)
             End If

@@ -30,9 +30,9 @@ Namespace ReferenceGeometry
             ' The stream stores one flag per value, then the value, in the order colour, line
             ' weight, line pattern. Reads must keep this order. Colour is three bytes in R, G, B
             ' order, and alpha is always 255.
-            _color = If(reader.HasTypeExtension(), Color.FromArgb(reader.ReadByte(), reader.ReadByte(), reader.ReadByte()), New Color?)
-            _lineWeight = If(reader.HasTypeExtension(), reader.ReadInt32(), New Integer?)
-            _linePattern = If(reader.HasTypeExtension(), New Line2DPattern(reader), Nothing)
+            _color = If(reader.ReadBoolean(), Color.FromArgb(reader.ReadByte(), reader.ReadByte(), reader.ReadByte()), New Color?)
+            _lineWeight = If(reader.ReadBoolean(), reader.ReadInt32(), New Integer?)
+            _linePattern = If(reader.ReadBoolean(), New Line2DPattern(reader), Nothing)
         End Sub
 
         Public ReadOnly Property DefinesAll As Boolean

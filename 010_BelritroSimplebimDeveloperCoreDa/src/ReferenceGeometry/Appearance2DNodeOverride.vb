@@ -46,9 +46,9 @@ Namespace ReferenceGeometry
         ''' ReadContent reads them back in this order.
         ''' </summary>
         Friend Sub WriteContent(ByVal writer As StreamSectionWriter)
-            writer.WriteInteger([overrides].Count)
+            writer.WriteInt32([overrides].Count)
             For Each override As KeyValuePair(Of Geometry2DNodeKey, Appearance2D) In [overrides]
-                writer.WriteInteger(override.Key.Value)
+                writer.WriteInt32(override.Key.Value)
                 writer.WriteString(override.Value.Key)
             Next
         End Sub
@@ -59,10 +59,10 @@ Namespace ReferenceGeometry
         ''' </summary>
         Friend Sub ReadContent(ByVal reader As StreamSectionReader, ByVal includeStyleData As Boolean, ByVal cube As Cube)
 
-            Dim count As Integer = reader.GetInteger()
+            Dim count As Integer = reader.ReadInt32()
             For index As Integer = 1 To count
-                Dim nodeKey As Integer = reader.GetInteger()
-                Dim appearanceKey As String = reader.GetString()
+                Dim nodeKey As Integer = reader.ReadInt32()
+                Dim appearanceKey As String = reader.ReadString()
 
                 If includeStyleData Then
                     ' With style data, the stored node key is passed through

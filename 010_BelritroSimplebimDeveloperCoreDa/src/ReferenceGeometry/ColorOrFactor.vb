@@ -46,13 +46,13 @@ Namespace ReferenceGeometry
         End Sub
 
         Friend Sub New(reader As StreamSectionReader)
-            If reader.ReadBooleanValue() Then
+            If reader.ReadBoolean() Then
                 ' Arguments are evaluated left to right, so the bytes are read as R, G, B,
                 ' matching Write. FromArgb with three channels always makes the color fully
                 ' opaque.
-                _color = System.Drawing.Color.FromArgb(reader.ReadByteValue(), reader.ReadByteValue(), reader.ReadByteValue())
+                _color = System.Drawing.Color.FromArgb(reader.ReadByte(), reader.ReadByte(), reader.ReadByte())
             Else
-                _factor = reader.ReadDoubleValue()
+                _factor = reader.ReadDouble()
             End If
             _isValid = True
         End Sub
@@ -255,14 +255,14 @@ Namespace ReferenceGeometry
             ' Alpha is not stored. The reading constructor must use the same order.
             If IsColor Then
 
-                writer.WriteBooleanValue(True)
-                writer.WriteByteValue(Me._color.R)
-                writer.WriteByteValue(Me._color.G)
-                writer.WriteByteValue(Me._color.B)
+                writer.WriteBoolean(True)
+                writer.WriteByte(Me._color.R)
+                writer.WriteByte(Me._color.G)
+                writer.WriteByte(Me._color.B)
             Else
 
-                writer.WriteBooleanValue(False)
-                writer.WriteDoubleValue(_factor.Value)
+                writer.WriteBoolean(False)
+                writer.WriteDouble(_factor.Value)
             End If
         End Sub
 

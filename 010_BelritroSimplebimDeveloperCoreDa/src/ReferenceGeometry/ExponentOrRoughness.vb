@@ -19,11 +19,11 @@ Namespace ReferenceGeometry
             ' Fields are read in the same order the writer emits them: exponent first, then
             ' roughness. Each value is preceded by a presence flag, so changing the order on one
             ' side breaks the other. A field whose flag is false stays Nothing.
-            If reader.ReadStreamItemBefore Then
-                _Exponent = reader.ValueDouble
+            If reader.ReadBoolean Then
+                _Exponent = reader.ReadDouble
             End If
-            If reader.ReadStreamItemBefore Then
-                _Roughness = reader.ValueDouble
+            If reader.ReadBoolean Then
+                _Roughness = reader.ReadDouble
             End If
 
         End Sub
@@ -140,16 +140,16 @@ Namespace ReferenceGeometry
             ' An absent value writes only a False flag and no value, which matches what the
             ' reading constructor expects.
             If _Exponent.HasValue Then
-                writer.WriteStreamItemBefore(True)
-                writer.WriteStreamItemValue(_Exponent.Value)
+                writer.WriteBoolean(True)
+                writer.WriteDouble(_Exponent.Value)
             Else
-                writer.WriteStreamItemBefore(False)
+                writer.WriteBoolean(False)
             End If
             If _Roughness.HasValue Then
-                writer.WriteStreamItemBefore(True)
-                writer.WriteStreamItemValue(_Roughness.Value)
+                writer.WriteBoolean(True)
+                writer.WriteDouble(_Roughness.Value)
             Else
-                writer.WriteStreamItemBefore(False)
+                writer.WriteBoolean(False)
             End If
         End Sub
     End Structure

@@ -62,7 +62,7 @@ Public Class StreamSectionReader
 
     Friend Function ReadCachedString() As String
         Dim cacheKey As Integer = m_reader.ReadInt32()
-        Return CType(m_cube.StringCache(cacheKey), String)
+        Return m_cube.GetStringValue(cacheKey)
     End Function
 
     ''' <summary>

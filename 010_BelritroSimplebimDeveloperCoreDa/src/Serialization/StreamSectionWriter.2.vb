@@ -46,7 +46,7 @@ Namespace Serialization
         Friend Sub WriteStringList(ByVal a_Value As String)
 
             '// Convert to a string ID
-            Dim stringId As Integer = m_Cube.GetString(a_Value)
+            Dim stringId As Integer = m_Cube.GetStringKey(a_Value)
             m_Writer.Write(stringId)
 
         End Sub

@@ -73,7 +73,7 @@ Namespace Serialization
     ''' Writes the cube's Int32 number for the text, not the text itself.
     ''' </summary>
     Friend Sub WriteCoupledString(ByVal value As String)
-      Dim num As Integer = Me.m_Cube.GetStringLocationNo(value)
+      Dim num As Integer = Me.m_Cube.GetStringKey(value)
 
       Me.OutputWriter.Write(num)
     End Sub

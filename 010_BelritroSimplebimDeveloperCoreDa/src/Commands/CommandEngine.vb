@@ -230,7 +230,7 @@ Namespace Commands
         ''' <see cref="Belritro.Simplebim.Developer.Core.DataCube.Cube"/>.
         ''' </param>
         Public Sub DoCubeCommandWithUndo(ByVal cube As Cube, ByVal command As CubeCommandBase)
-            DoCubeCommandInternal(cube, command, True, False)
+            DoCubeCommandInternal(cube, command, False, False)
         End Sub
 
         ''' <summary>
@@ -448,7 +448,7 @@ Namespace Commands
                 End If
             Next
             For Each command As ModelCommandBase In commands
-                If TypeOf command Is ModelDataCommandBase Then
+                If TypeOf command Is ModelDataCommand.ModelDataCommandBase Then
                     DoModelCommandInternal(model, command, createUndo, False)
                 End If
             Next
@@ -538,7 +538,7 @@ Namespace Commands
                     If Not .Table.Columns.Contains(.ColumnIdentity.Key) Then
                         ' The owning table is swapped for the live instance before the column is
                         ' added to it.
-                        .SetTable(ResolveTable(.Table, model))
+                        .UpdateTable(ResolveTable(.Table, model))
 
                         If .ColumnType = ColumnType.MeasureValue Then
                             Dim column As MeasureValueColumnBase = DirectCast(.Table.Columns.Add(.ColumnIdentity,
@@ -561,7 +561,7 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is ConvertColumn Then
                 With DirectCast(command, ConvertColumn)
-                    .SetTable(ResolveTable(.Table, model))
+                    .UpdateTable(ResolveTable(.Table, model))
                     commandDone = .Execute()
                 End With
             ElseIf TypeOf command Is AddColumnClassification Then
@@ -574,13 +574,13 @@ Namespace Commands
                     ' valid and swappable. Otherwise commandDone stays False and no event is
                     ' raised.
                     If .IsValid AndAlso .CanSwap Then
-                        .SetTable(ResolveTable(.Table, model))
+                        .UpdateTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
             ElseIf TypeOf command Is SetCellValuesBase Then
                 With DirectCast(command, SetCellValuesBase)
-                    .SetTable(ResolveTable(.Table, model))
+                    .UpdateTable(ResolveTable(.Table, model))
                     commandDone = .Execute(_rowTracker)
                 End With
             ElseIf TypeOf command Is ReplaceCellValuesBase Then
@@ -591,7 +591,7 @@ Namespace Commands
                     Dim rows As RowCollection
                     Dim command1 As ReplaceCellValuesString
                     command1 = DirectCast(replaceCommand, ReplaceCellValuesString)
-                    replaceCommand.SetTable(ResolveTable(replaceCommand.Table, model))
+                    replaceCommand.UpdateTable(ResolveTable(replaceCommand.Table, model))
                     rows = New RowCollection
 
                     ' Regular-expression modes pick rows by matching the query column in each of
@@ -718,14 +718,14 @@ Namespace Commands
                 With DirectCast(command, CopyCellValues)
                     ' An invalid copy is skipped without touching the table and raises no event.
                     If .IsValid Then
-                        .SetTable(ResolveTable(.Table, model))
+                        .UpdateTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With
             ElseIf TypeOf command Is CopyGroupValues Then
                 With DirectCast(command, CopyGroupValues)
                     If .IsValid Then
-                        .SetTable(ResolveTable(.Table, model))
+                        .UpdateTable(ResolveTable(.Table, model))
                         commandDone = .Execute(_rowTracker)
                     End If
                 End With

@@ -418,21 +418,6 @@ Namespace DataModelView
 			Return result
 		End Function
 
-		''' <summary>
-		''' Adds the given classification to the supplied collection of rows of this model.
-		''' </summary>
-		''' <returns>
-		''' True, if at least on row was classified, false otherwise.
-		''' </returns>
-		''' <remarks>
-		''' Does not reload the respective tables. 
-		''' </remarks>
-		Public Function AddRowClassifications(ByVal classification As Identification.ClassificationBase, ByVal rows As RowViewCollection) As Boolean
-			CheckDisposed()
-			' This returns True only when at least one row actually received the classification.
-			' Rows for which AddClassification returns False do not count.
-			Return (AddRowClassifications_Internal(classification, rows).Count > 0)
-		End Function
 
 		Friend Function AddRowClassifications_Internal(ByVal classification As Identification.ClassificationBase, ByVal rows As IEnumerable(Of RowView)) As RowViewCollection
 			Dim result As RowViewCollection

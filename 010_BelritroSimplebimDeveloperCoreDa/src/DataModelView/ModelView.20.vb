@@ -4,6 +4,17 @@ Namespace DataModelView
 
     Partial Public MustInherit Class ModelView
 
+#Region "Model & link(s) to Cube"
+
+
+
+#End Region
+
+#Region "Settings"
+
+
+#End Region
+
 #Region "Event delegates"
 
         ''' <summary>

@@ -3,36 +3,49 @@ Imports System.IO
 Namespace Serialization
 
     Partial Public Class StreamSectionWriter
+        Implements IDisposable
+
+
+#Region "  MEMBER VARIABLES  "
+
+        Private m_Cube As Cube
+        Private m_Init As Long
+        Private m_BinaryWriter As BinaryWriter
+        Private m_Disposed As Boolean
+
+#End Region
+
+
+#Region "  CONSTRUCTORS  "
+
+
+
+
+#End Region
+
 
 #Region "  FRIEND METHODS  "
 
-        ''' <summary>
-        ''' Opens a section inside the parent's section, in the same stream; Close ends it.
-        ''' </summary>
-        Friend Sub New(ByVal type As Byte, ByVal parent As StreamSectionWriter)
-            Me.New(type, parent.m_Cube, parent.m_Writer)
-        End Sub
-
-        Friend Sub Close()
+        Friend Sub Finish()
 
             Dim dataEnd As Long
             Dim sectionLength As Long
 
-            With m_Writer.BaseStream
+            With m_BinaryWriter.BaseStream
                 dataEnd = .Position
-                .Seek(headerLocation, IO.SeekOrigin.Begin)
+                .Seek(m_Init, IO.SeekOrigin.Begin)
             End With
 
-            ' Excludes the 8-byte length field itself; the type byte lies before headerLocation. Example:
-            ' headerLocation 100, dataEnd 150 gives 42.
-            sectionLength = dataEnd - headerLocation - 8
+            ' Excludes the 8-byte length field itself; the type byte lies before m_Init. Example:
+            ' m_Init 100, dataEnd 150 gives 42.
+            sectionLength = dataEnd - m_Init - 8
 
-            m_Writer.Write(sectionLength)
+            m_BinaryWriter.Write(sectionLength)
             ' Returns to the end so the next section follows this one.
-            m_Writer.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
+            m_BinaryWriter.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
 
-            ' Any write after Close fails on the cleared writer.
-            m_Writer = Nothing
+            ' Any write after Finish fails on the cleared writer.
+            m_BinaryWriter = Nothing
             m_Cube = Nothing
 
         End Sub
@@ -42,31 +55,46 @@ Namespace Serialization
 
 #Region "  INTERNAL METHODS  "
 
+        Friend Sub WriteString(ByVal a_Value As String)
+
+            ' BinaryWriter cannot write Nothing, so Nothing is stored as empty and reads back as
+            ' empty.
+            If a_Value Is Nothing Then
+
+                m_BinaryWriter.Write(String.Empty)
+
+            Else
+
+                m_BinaryWriter.Write(a_Value)
+
+            End If
+
+        End Sub
 
         Friend Sub WriteStringList(ByVal a_Value As String)
 
             '// Convert to a string ID
-            Dim stringId As Integer = m_Cube.GetStringKey(a_Value)
-            m_Writer.Write(stringId)
+            Dim stringId As Integer = m_Cube.GetString(a_Value)
+            m_BinaryWriter.Write(stringId)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Integer)
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Long)
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Double)
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
@@ -75,27 +103,27 @@ Namespace Serialization
         ''' </summary>
         Friend Sub Write(ByVal a_Value As Byte())
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Byte)
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Boolean)
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Single)
 
-            m_Writer.Write(a_Value)
+            m_BinaryWriter.Write(a_Value)
 
         End Sub
 
@@ -159,12 +187,35 @@ Namespace Serialization
 
         Friend ReadOnly Property BinaryWriter As System.IO.BinaryWriter
             Get
-                Return m_Writer
+                Return m_BinaryWriter
             End Get
         End Property
 
 
 #End Region
+
+
+#Region "  IDisposable Support  "
+
+        Protected Overridable Sub Dispose(disposing As Boolean)
+
+            If Not Me.m_Disposed Then
+
+            End If
+
+            Me.m_Disposed = True
+
+        End Sub
+
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+
+            Dispose(True)
+
+        End Sub
+
+#End Region
+
 
     End Class
 

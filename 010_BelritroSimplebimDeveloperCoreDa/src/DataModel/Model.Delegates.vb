@@ -25,6 +25,10 @@ Namespace DataModel
 ''' Defines the Model class.
 ''' </content>
 Partial Public NotInheritable Class Model
+    Implements IDisposable
+    Implements IWithAppearance3D
+    Implements IWithAppearance2D
+    Implements IComparable(Of Model)
 
 #Region " Delegates "
 
@@ -44,5 +48,8 @@ Partial Public NotInheritable Class Model
 
 End Class 'Model
 
+''' <summary>
+''' Contains the arguments for a model event.
+''' </summary>
 
 End Namespace 'DataModel

@@ -8,12 +8,6 @@ Namespace Collections
     ''' </summary>
     Partial Public Class ContiguousByteArray
 
-#Region "Fields"
-
-        Private byteArray() As Byte
-
-#End Region
-
 #Region "Constructors"
 
 
@@ -35,7 +29,7 @@ Namespace Collections
             End If
 
             For i As Integer = 0 To Me.Length - 1
-                If Not Me.byteArray(i) = other.byteArray(i) Then
+                If Not Me._Bytes(i) = other._Bytes(i) Then
                     Return False
                 End If
             Next
@@ -50,7 +44,7 @@ Namespace Collections
             writer.Write(Me.Length)
 
             ' array
-            writer.Write(byteArray)
+            writer.Write(_Bytes)
         End Sub
 
         Friend Sub Write(ByVal stream As Stream)
@@ -58,7 +52,7 @@ Namespace Collections
             stream.Write(BitConverter.GetBytes(Me.Length), 0, 4)
 
             ' array
-            stream.Write(byteArray, 0, byteArray.Count())
+            stream.Write(_Bytes, 0, _Bytes.Count())
         End Sub
 
 #End Region

@@ -15,7 +15,7 @@ Namespace Collections
         End Sub
 
         Public Sub New(reader As StreamSectionReader)
-            _Bytes = reader.W4ptGIRsX4
+            _Bytes = reader.ReadByteArray()
         End Sub
 
         Public ReadOnly Property Length As Integer
@@ -32,8 +32,8 @@ Namespace Collections
         End Function
 
         Friend Sub WriteTo(writer As StreamSectionWriter)
-            writer.TsOLwFcTt0(Length)
-            writer.UP7LyoKljt(_Bytes)
+            writer.WriteInt32(Length)
+            writer.Write(_Bytes)
         End Sub
 
         Friend Sub WriteToStream(streamer As Stream)

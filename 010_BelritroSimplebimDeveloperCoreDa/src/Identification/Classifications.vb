@@ -13,7 +13,11 @@ Namespace Identification
         Private _source As IdentificationSource
         Private _machineInterpretableReference As String
 
-
+        Friend Sub New(ByVal key As String, ByVal name As String, ByVal description As String, ByVal source As IdentificationSource, ByVal definitionReference As String, ByVal cube As Cube)
+            MyBase.New(key, name, description, cube)
+            Me._source = source
+            Me._machineInterpretableReference = definitionReference
+        End Sub
 
         Friend ReadOnly Property MachineInterpretableReference As String
             Get
@@ -65,6 +69,12 @@ Namespace Identification
 
         Private _source As IdentificationSource
         Private _machineInterpretableReference As String
+
+        Friend Sub New(ByVal sourceKey As String, ByVal name As String, ByVal description As String, ByVal source As IdentificationSource, ByVal definitionReference As String)
+            MyBase.New(sourceKey, name, description)
+            Me._source = source
+            Me._machineInterpretableReference = definitionReference
+        End Sub
 
         ''' <summary>
         ''' The <see cref="IdentificationSource"></see> containing the original classification definition or group.

@@ -315,7 +315,7 @@ Namespace Identification
         ''' <summary> Base-Object hash code </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             ' Hash equals the value, consistent with Equals.
             Return Me._Value
         End Function
@@ -426,7 +426,7 @@ Namespace Identification
         ''' <summary> Base-Object hash code </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             Return Me._Value
         End Function
 
@@ -609,11 +609,6 @@ Namespace Identification
     Partial Public Class SemanticClassification
         Inherits ClassificationBase
 
-        ' Private Variables -------------------------------------------------
-
-
-        Private _Definition As String
-
         ' Properties ----------------------------------------------------------
 
         ''' <summary> Zdrojový systém </summary>
@@ -639,7 +634,7 @@ Namespace Identification
             Get
                 ' Friend, so outside the assembly the definition is reached only through
                 ' DefinitionReference.
-                Return _Definition
+                Return Me.MachineInterpretableReference
             End Get
         End Property
 
@@ -687,6 +682,10 @@ Namespace Identification
     <DebuggerDisplay("{DebuggerDisplayValue}")>
     Public NotInheritable Class SemanticClassificationSystem
         Inherits SemanticClassification
+
+        Friend Sub New(ByVal key As String, ByVal name As String, ByVal description As String, ByVal source As IdentificationSource, ByVal definitionReference As String, ByVal cube As Cube)
+            MyBase.New(key, name, description, source, definitionReference, cube)
+        End Sub
 
     End Class
 

@@ -3,49 +3,49 @@ Imports System.IO
 Namespace Serialization
 
     Partial Public Class StreamSectionWriter
-        Implements IDisposable
 
 
 #Region "  MEMBER VARIABLES  "
 
         Private m_Cube As Cube
-        Private m_Init As Long
-        Private m_BinaryWriter As BinaryWriter
-        Private m_Disposed As Boolean
 
 #End Region
 
 
 #Region "  CONSTRUCTORS  "
 
-
-
+        ''' <summary>
+        ''' Opens a section inside the parent's section, in the same stream; Close ends it.
+        ''' </summary>
+        Friend Sub New(ByVal type As Byte, ByVal parent As StreamSectionWriter)
+            Me.New(type, parent.m_Cube, parent.m_Writer)
+        End Sub
 
 #End Region
 
 
 #Region "  FRIEND METHODS  "
 
-        Friend Sub Finish()
+        Friend Sub Close()
 
             Dim dataEnd As Long
             Dim sectionLength As Long
 
-            With m_BinaryWriter.BaseStream
+            With m_Writer.BaseStream
                 dataEnd = .Position
-                .Seek(m_Init, IO.SeekOrigin.Begin)
+                .Seek(headerLocation, IO.SeekOrigin.Begin)
             End With
 
-            ' Excludes the 8-byte length field itself; the type byte lies before m_Init. Example:
-            ' m_Init 100, dataEnd 150 gives 42.
-            sectionLength = dataEnd - m_Init - 8
+            ' Excludes the 8-byte length field itself; the type byte lies before headerLocation. Example:
+            ' headerLocation 100, dataEnd 150 gives 42.
+            sectionLength = dataEnd - headerLocation - 8
 
-            m_BinaryWriter.Write(sectionLength)
+            m_Writer.Write(sectionLength)
             ' Returns to the end so the next section follows this one.
-            m_BinaryWriter.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
+            m_Writer.BaseStream.Seek(dataEnd, IO.SeekOrigin.Begin)
 
-            ' Any write after Finish fails on the cleared writer.
-            m_BinaryWriter = Nothing
+            ' Any write after Close fails on the cleared writer.
+            m_Writer = Nothing
             m_Cube = Nothing
 
         End Sub
@@ -61,11 +61,11 @@ Namespace Serialization
             ' empty.
             If a_Value Is Nothing Then
 
-                m_BinaryWriter.Write(String.Empty)
+                m_Writer.Write(String.Empty)
 
             Else
 
-                m_BinaryWriter.Write(a_Value)
+                m_Writer.Write(a_Value)
 
             End If
 
@@ -74,27 +74,27 @@ Namespace Serialization
         Friend Sub WriteStringList(ByVal a_Value As String)
 
             '// Convert to a string ID
-            Dim stringId As Integer = m_Cube.GetString(a_Value)
-            m_BinaryWriter.Write(stringId)
+            Dim stringId As Integer = m_Cube.GetStringKey(a_Value)
+            m_Writer.Write(stringId)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Integer)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Long)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Double)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
@@ -103,27 +103,27 @@ Namespace Serialization
         ''' </summary>
         Friend Sub Write(ByVal a_Value As Byte())
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Byte)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
         Friend Sub Write(ByVal a_Value As Boolean)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
 
         Friend Sub Write(ByVal a_Value As Single)
 
-            m_BinaryWriter.Write(a_Value)
+            m_Writer.Write(a_Value)
 
         End Sub
 
@@ -187,7 +187,7 @@ Namespace Serialization
 
         Friend ReadOnly Property BinaryWriter As System.IO.BinaryWriter
             Get
-                Return m_BinaryWriter
+                Return m_Writer
             End Get
         End Property
 
@@ -199,11 +199,11 @@ Namespace Serialization
 
         Protected Overridable Sub Dispose(disposing As Boolean)
 
-            If Not Me.m_Disposed Then
+            If Not Me.disposedValue Then
 
             End If
 
-            Me.m_Disposed = True
+            Me.disposedValue = True
 
         End Sub
 

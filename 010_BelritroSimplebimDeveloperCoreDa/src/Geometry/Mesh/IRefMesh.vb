@@ -1,11 +1,11 @@
+' The interface of the reference meshes, which RefMesh implements: written from its Implements clauses.
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Geometry.Mesh
-    ''' <summary>
-    ''' A reference-counted triangle mesh, written from the members RefMesh implements (the
-    ''' interface was defined nowhere).
-    ''' </summary>
+
     Friend Interface IRefMesh
+
         Property Id As Int32
         ReadOnly Property ReferenceCount As Int32
         Sub AddReference()
@@ -33,5 +33,7 @@ Namespace Geometry.Mesh
         ReadOnly Property IsSuitableForOptimize As Boolean
         ReadOnly Property Optimizeability As Double
         Function Optimize() As Int64
+
     End Interface
+
 End Namespace

@@ -14,8 +14,6 @@ Namespace DataModelView
                    System.IDisposable,
                    IComparable(Of ModelView)
 
-        Private UaBQirSmqm As ModelViewInscopeTableCollection
-        Private hXsQEqQedb As ModelViewFilteredInTableCollection
         Private pILQevhiXH As Dictionary(Of Integer, Integer)
         Private YoNQcvDVcg As Dictionary(Of Integer, Integer)
         Private UdHQ3UsWJ4 As Boolean
@@ -37,23 +35,6 @@ Namespace DataModelView
             End If
 
         End Sub
-
-        ''' <summary>
-        ''' Filtered in tables in Model view..
-        ''' </summary>
-        Public ReadOnly Property FilteredInTables As ModelViewFilteredInTableCollection
-            Get
-                Me.CheckDisposed()
-                Return Me.hXsQEqQedb
-            End Get
-        End Property
-
-        Public ReadOnly Property InScopeTables As ModelViewInscopeTableCollection
-            Get
-                Me.CheckDisposed()
-                Return Me.UaBQirSmqm
-            End Get
-        End Property
 
 
         Private ReadOnly Property TablesByKey As Dictionary(Of TableKey, TableView)
@@ -80,13 +61,6 @@ Namespace DataModelView
                 inScopeTable.AddModelTable(modelTable)
             End If
         End Sub
-
-        Public ReadOnly Property TableClassifications As TableViewClassificationCollection
-            Get
-                Me.CheckDisposed()
-                Return Me.Cy9QPp46CN
-            End Get
-        End Property
 
         ''' <summary>
         ''' An event that allows additional rows to be added manually to a particular <see cref="TableView"/>.
@@ -153,118 +127,11 @@ Namespace DataModelView
         End Sub
 
 
-        ''' <summary>
-        ''' A reaction for the model view after the tables are created or updated (<see cref="UpdateTables"/>).
-        ''' </summary>
-        Protected Overridable Sub AfterCreateTables(ByVal inScopeTables As ModelViewInscopeTableCollection)
-
-        End Sub
-
-        Protected Overridable Function GetNewTable(ByVal modelTable As DataModel.Table) As TableView
-            Return New TableView(Me, modelTable)
-        End Function
-
-        ''' <summary>
-        ''' A provider of the (additional) filter that is applied on the table to be in the scope of the model view.
-        ''' </summary>
-        Protected Overridable Function TableFilter(item As TableView) As Boolean
-            ' By default every table passes. Overrides narrow which tables are in scope.
-            Return True
-        End Function
-
         Friend Function TableFilteringAllows(ByVal item As TableView) As Boolean
             Return ModelView.IsTableAllowed(Me, item)
         End Function
 
 
-
-        Public Function RunQuery(ByVal sample As RowView, ByVal expander As SampleExpander) As RowViewCollection
-            Dim result As RowViewCollection
-            Dim query As ModelRowQuery
-            Dim filter As StringValueQueryItem
-            Dim filterTable As TableInstanceQueryItem
-            Dim sampleTable As TableView
-            Dim column As ColumnView
-            Dim identity As IdentityBase
-            Dim currentModel As Model
-            Dim cellValue As String
-            Dim sampleCell As Cell
-            Dim isFilterNull As Boolean
-            Dim expansionType As SampleExpansionType
-
-            Me.CheckDisposed()
-
-            currentModel = Me.Model
-            ' Unlike QueryIsValid, this overload reads expander without a Nothing check, so a
-            ' caller must always pass one.
-            expansionType = expander.ExpansionType
-
-            If expansionType = SampleExpansionType.None Then
-                ' None ignores the expander's identities and returns only the sample itself.
-                Return New RowViewCollection(sample)
-            ElseIf expansionType = SampleExpansionType.SampleTablesFilteredRows OrElse expansionType = SampleExpansionType.AnyTablesFilteredRows Then
-                query = New ModelRowQuery(currentModel)
-            ElseIf expansionType = SampleExpansionType.SampleTablesAllRows Then
-                ' SampleTablesAllRows also ignores the identities and returns every row of the
-                ' sample's table.
-                Return New RowViewCollection(sample.Table.GetRows())
-            Else
-                ' Any other expansion type is rejected, so a new enum value must be handled above
-                ' before it can be used.
-                Throw New ArgumentException("", "" & expander.ExpansionType.ToString())
-            End If
-
-            sampleTable = sample.Table
-
-            ' Only this expansion type restricts the query to the sample's model table.
-            ' AnyTablesFilteredRows searches every table of the model.
-            If expander.ExpansionType = SampleExpansionType.SampleTablesFilteredRows Then
-                filterTable = New TableInstanceQueryItem(sampleTable.ModelTable)
-                query.Add(filterTable)
-            End If
-
-            ' An empty expander gives an empty result rather than every row, so a query with no
-            ' criteria never runs.
-            If expander.Count = 0 Then
-                isFilterNull = True
-            Else
-                isFilterNull = False
-
-                For Each identity In expander
-                    column = sampleTable.Columns(identity)
-
-                    ' If any identity lacks a column in the sample table, or maps to a non-string
-                    ' column, the whole query is abandoned and an empty collection is returned.
-                    ' Filters already added for earlier identities are discarded with it.
-                    If column Is Nothing OrElse column.DataType <> ColumnType.String Then
-                        isFilterNull = True
-                        Exit For
-                    End If
-
-                    sampleCell = sample.Item(column)
-
-                    ' A null sample cell is matched as an empty string, so it is not skipped.
-                    If Not sampleCell.ValueIsNull Then
-                        cellValue = DirectCast(sampleCell.Value, StringValue).Value
-                    Else
-                        cellValue = String.Empty
-                    End If
-
-                    filter = New StringValueQueryItem(identity,
-                                                      StringOperator.Equal,
-                                                      True,
-                                                      cellValue)
-                    query.Add(filter)
-                Next
-            End If
-
-            If Not isFilterNull Then
-                result = Me.RunQuery(query)
-            Else
-                Return New RowViewCollection
-            End If
-            Return result
-        End Function
 
         Public Function RunQuery(ByVal query As ModelRowQueryBase) As RowViewCollection
             Return RunQuery(query, True)

@@ -15,7 +15,7 @@ Namespace DataModel
 
         Private _isDisposed As Boolean
 
-        <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal modelSectionType As Cube.lY6uNZxyah1F68NLSvC, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal invalidActors As HashSet(Of Integer))
+        <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal modelSectionType As Cube.SectionType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal invalidActors As HashSet(Of Integer))
             MyClass.New(parent)
 
             Dim i As Integer
@@ -33,7 +33,7 @@ Namespace DataModel
             Next
         End Sub
 
-        <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader As StreamSectionReader, ByVal modelSectionType As Cube.lY6uNZxyah1F68NLSvC, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal invalidactors As HashSet(Of Integer))
+        <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader As StreamSectionReader, ByVal modelSectionType As Cube.SectionType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal invalidactors As HashSet(Of Integer))
             Dim i As Integer
 
             Dim modelsCount As Integer = reader.j9Kt91ElU9()

@@ -66,7 +66,7 @@ Partial Public NotInheritable Class Model
   ''' </remarks>
   Friend Sub ReadRowGroupsFromStream(ByVal a_Reader_ As StreamSectionReader, ByVal b_Merge_ As Boolean)
 
-    Dim w_Section_ As Cube.StreamSection
+    Dim w_Section_ As Cube.SectionType
     Dim w_ParentIndices_ As Dictionary(Of RowGroupBase, Int32) = Nothing
 
     'these variables hold the current element index and the elementcount
@@ -75,11 +75,11 @@ Partial Public NotInheritable Class Model
     '-----------------------
     '--- READ MODEL GroupCategories  ------
     '-----------------------
-    w_Section_ = CType(a_Reader_.ReadByte(), Cube.StreamSection)
+    w_Section_ = CType(a_Reader_.ReadByte(), Cube.SectionType)
     ' The section byte must match before a count is read. If it does not match, nothing more of
     ' this section is consumed.
-    If w_Section_ = Cube.StreamSection.GroupCategories Then
-      a_Reader_.LogSection(Cube.StreamSection.GroupCategories.ToString())
+    If w_Section_ = Cube.SectionType.GroupCategories Then
+      a_Reader_.LogSection(Cube.SectionType.GroupCategories.ToString())
 
       'reading the number of group categories
       w_ElementCount_ = a_Reader_.ReadInt32()
@@ -93,9 +93,9 @@ Partial Public NotInheritable Class Model
     '-----------------------
     '--- READ MODEL GROUPS  ------
     '-----------------------
-    w_Section_ = CType(a_Reader_.ReadByte(), Cube.StreamSection)
-    If w_Section_ = Cube.StreamSection.Groups Then
-      a_Reader_.LogSection(Cube.StreamSection.Groups.ToString())
+    w_Section_ = CType(a_Reader_.ReadByte(), Cube.SectionType)
+    If w_Section_ = Cube.SectionType.Groups Then
+      a_Reader_.LogSection(Cube.SectionType.Groups.ToString())
       w_ParentIndices_ = New Dictionary(Of RowGroupBase, Int32)
 
       'reading the number of groups

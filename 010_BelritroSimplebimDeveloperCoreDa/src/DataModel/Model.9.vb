@@ -38,11 +38,11 @@ Namespace DataModel
         ''' Each of these holds a handler that the matching Raise method invokes before the suspend
         ''' check, so it runs even while events are suspended or being collected.
         ''' </summary>
-        Private WXCmmFGZGv As voa6UmxhHECll5g64VL
-        Private OkOmqxZP1j As Le0le1xePfuDD70FynU
-        Private QK1m4SLnut As n9M8LvxxZ1AH7XAs2Wk
-        Private zfGmR8Ao5s As b8WuTVx05eICuLGIS38
-        Private vmQmUnn352 As zQVG75xNXOlNWeN7dlZ
+        Private WXCmmFGZGv As TableAddedInternalEventHandler
+        Private OkOmqxZP1j As TableRemovedInternalEventHandler
+        Private QK1m4SLnut As TableIdentityAddedInternalEventHandler
+        Private zfGmR8Ao5s As TableIdentityRemovedInternalEventHandler
+        Private vmQmUnn352 As TableClassificationAddedInternalEventHandler
 
 #End Region
 
@@ -124,7 +124,7 @@ Namespace DataModel
 
             ' Copying to a local keeps the handler from turning Nothing between the check and the
             ' call.
-            Dim handler As voa6UmxhHECll5g64VL = WXCmmFGZGv
+            Dim handler As TableAddedInternalEventHandler = WXCmmFGZGv
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -151,7 +151,7 @@ Namespace DataModel
 
             Dim e As New TableRemovedEventArgs(key)
 
-            Dim handler As Le0le1xePfuDD70FynU = OkOmqxZP1j
+            Dim handler As TableRemovedInternalEventHandler = OkOmqxZP1j
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -175,7 +175,7 @@ Namespace DataModel
 
             Dim e As New TableIdentityAddedEventArgs(table, identity)
 
-            Dim handler As n9M8LvxxZ1AH7XAs2Wk = QK1m4SLnut
+            Dim handler As TableIdentityAddedInternalEventHandler = QK1m4SLnut
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -203,7 +203,7 @@ Namespace DataModel
 
             Dim e As New TableIdentityRemovedEventArgs(table, identity)
 
-            Dim handler As b8WuTVx05eICuLGIS38 = zfGmR8Ao5s
+            Dim handler As TableIdentityRemovedInternalEventHandler = zfGmR8Ao5s
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -227,7 +227,7 @@ Namespace DataModel
 
             Dim e As New TableClassificationAddedEventArgs(table, classification)
 
-            Dim handler As zQVG75xNXOlNWeN7dlZ = vmQmUnn352
+            Dim handler As TableClassificationAddedInternalEventHandler = vmQmUnn352
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If

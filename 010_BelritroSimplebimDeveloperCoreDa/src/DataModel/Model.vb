@@ -56,7 +56,7 @@ Partial Public NotInheritable Class Model
 
 #Region "Internal constructors"
     <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Friend Sub New(parent As Cube, reader As Serialization.StreamSectionReader, modelSectionType As Cube.lY6uNZxyah1F68NLSvC, mergeToExistingCube As Boolean, validateReferencesInStream As Boolean, dropInvalidReferencesInStream As Boolean, cubeModelLayer As Layers.ICubeModelLayer, invalidActors As HashSet(Of Integer))
+    Friend Sub New(parent As Cube, reader As Serialization.StreamSectionReader, modelSectionType As Cube.SectionType, mergeToExistingCube As Boolean, validateReferencesInStream As Boolean, dropInvalidReferencesInStream As Boolean, cubeModelLayer As Layers.ICubeModelLayer, invalidActors As HashSet(Of Integer))
         ' Row references are not checked while the stream is read. The flag is switched back off
         ' once every section has been read.
         UseUnsafeRowReferences = True
@@ -161,7 +161,7 @@ Partial Public NotInheritable Class Model
 
         ' Only this section type stores a default 2D appearance key. For other types the field
         ' keeps -1.
-        If modelSectionType = Cube.lY6uNZxyah1F68NLSvC.rxhA8QQLxGCmbXEedlg Then
+        If modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
             Dim appearance2DDefaultKeyValue As Int32 = reader.ReadInt32()
             If mergeToExistingCube AndAlso appearance2DDefaultKeyValue <> -1 Then
                 appearance2DDefaultKeyValue = _cube.Y0lj1tlX4C(appearance2DDefaultKeyValue)
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class Model
             SetAppearance3DOverride(reader.ReadAppearance3D())
         End If
 
-        If modelSectionType = Cube.lY6uNZxyah1F68NLSvC.moZ07FQiQswbcCCwBCv Or modelSectionType = Cube.lY6uNZxyah1F68NLSvC.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.lY6uNZxyah1F68NLSvC.rxhA8QQLxGCmbXEedlg Then
+        If modelSectionType = Cube.SectionType.moZ07FQiQswbcCCwBCv Or modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
             If reader.HasAppearance3D Then
                 SetAppearance2DOverride(reader.ReadAppearance3D())
             End If
@@ -224,8 +224,8 @@ Partial Public NotInheritable Class Model
         ReadGroupCategoryDefinitions(reader, mergeToExistingCube)
 
         'Reference geometry
-        If modelSectionType = Cube.lY6uNZxyah1F68NLSvC.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.lY6uNZxyah1F68NLSvC.rxhA8QQLxGCmbXEedlg Then
-            Dim geometryMapType = CType(reader.ReadByte(), Cube.lY6uNZxyah1F68NLSvC)
+        If modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
+            Dim geometryMapType = CType(reader.ReadByte(), Cube.SectionType)
             reader.Validate(geometryMapType.ToString())
             _geometryMap = New Dictionary(Of Integer, GeometryNodeToRowMap)()
 

@@ -10,7 +10,7 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 
 		<System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)> _
 		Friend Sub WAouwCb7iH(ByVal sectionReader As StreamSectionReader, _
-															 ByVal sectionTag As lY6uNZxyah1F68NLSvC)
+															 ByVal sectionTag As SectionType)
 			Dim sizeOfVertices%
 			Dim numberOfVertices%
 			Dim sizeOfNormals%
@@ -24,9 +24,9 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 			Dim numberOfIndexEntries%
 			Dim indexOffset%
 
-			If sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT OrElse _
-			   sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT_COMPACT OrElse _
-			   sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT_INDEXED Then
+			If sectionTag = SectionType.GEOMETRY_CUBE_FLOAT OrElse _
+			   sectionTag = SectionType.GEOMETRY_CUBE_FLOAT_COMPACT OrElse _
+			   sectionTag = SectionType.GEOMETRY_CUBE_FLOAT_INDEXED Then
 				singlePrecision = True
 				vertexStride = 12
 			Else
@@ -56,10 +56,10 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 				sizeOfNormalIndices = xxp4aHujJDN1LkhAHVBK(sectionReader)
 				qROuiLE5k5 = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfNormalIndices)
 
-				If sectionTag <> lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT AndAlso _
-				   sectionTag <> lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT_COMPACT Then
+				If sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso _
+				   sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
 
-					If sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_VERTEX_INDEX Then
+					If sectionTag = SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then
 						numberOfIndexEntries = xxp4aHujJDN1LkhAHVBK(sectionReader)
 						indexOffset = xxp4aHujJDN1LkhAHVBK(sectionReader)
 					End If
@@ -76,7 +76,7 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 						sCouEQjyUh = Nothing
 						cM6uPSwJbM = Nothing
 					Else
-						If sectionTag <> lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / h92ueLExpX
+						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / h92ueLExpX
 						F42YvovLyP(numberOfIndexEntries)
 						oNQu4w4VTf = indexOffset
 						sCouEQjyUh = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfIndexData)
@@ -84,7 +84,7 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 						sizeOfIndexTree = xxp4aHujJDN1LkhAHVBK(sectionReader)
 						cM6uPSwJbM = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfIndexTree)
 
-						If sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
+						If sectionTag = SectionType.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
 					End If
 				End If
 
@@ -103,10 +103,10 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 				sizeOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
 				OEbuNZ64M2 = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfElements)
 
-				If sectionTag <> lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT AndAlso _
-				   sectionTag <> lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_FLOAT_COMPACT Then
+				If sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso _
+				   sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
 
-					If sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_VERTEX_INDEX Then
+					If sectionTag = SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then
 						numberOfIndexEntries = xxp4aHujJDN1LkhAHVBK(sectionReader)
 						indexOffset = xxp4aHujJDN1LkhAHVBK(sectionReader)
 					End If
@@ -114,12 +114,12 @@ Namespace Global.r83kN3e7PDIJC9NGXLq
 					sizeOfIndexData = xxp4aHujJDN1LkhAHVBK(sectionReader)
 
 					If sizeOfIndexData >= 1 Then
-						If sectionTag <> lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / h92ueLExpX
+						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / h92ueLExpX
 						F42YvovLyP(numberOfIndexEntries)
 						oNQu4w4VTf = indexOffset
 						sCouEQjyUh = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfIndexData)
 
-						If sectionTag = lY6uNZxyah1F68NLSvC.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
+						If sectionTag = SectionType.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
 					Else
 						sCouEQjyUh = Nothing
 					End If

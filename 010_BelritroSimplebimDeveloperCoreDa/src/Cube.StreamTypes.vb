@@ -1,0 +1,70 @@
+' The section tags of the cube stream, which the files use and nothing defines: the kind of an object
+' section (CubeStreamObjectType, read in Cube.vb) and the tag of a model, model view, reference geometry,
+' geometry node or geometry buffer section (Cube.SectionType, the fullest of the names the files give it). Written from
+' their callers; 0 stays free, as it marks the end of a section array.
+
+''' <summary>Kinds of the object sections of a cube stream.</summary>
+Friend Enum CubeStreamObjectType As Byte
+    Version = 1
+    CubeSettings
+    MetadataCollection
+    CubeIdentificationSourceCollection
+    CubeIdentificationSchemaCollection
+    CubeIdentityCollection
+    CubeClassificationCollection
+    Apperance3DCollection
+    Apperance2DCollection
+    ReferenceGeometryCollection
+    CubeModels
+    CubeModel
+    DelayingCubeModels
+    NewModelView
+    NewSubModelGroupView
+    Reference
+    State
+End Enum
+
+Partial Public NotInheritable Class Cube
+
+    ''' <summary>
+    ''' Tags of the sections a cube stream holds for models, model views, reference geometry and geometry
+    ''' nodes and buffers. The node classes give theirs through StreamSectionType; 65 is the transformation
+    ''' node's (Geometry3DTransformationNode).
+    ''' </summary>
+    Friend Enum SectionType As Byte
+        rxhA8QQLxGCmbXEedlg = 1
+        moZ07FQiQswbcCCwBCv
+        significantlyImprovedFurtherRevisedVersion
+        ModelView
+        Metadata
+        Settings
+        ViewState
+        FilteredInDefaults
+        Classifications
+        Appearance3DOverrides
+        Appearance3DNodeOverrides
+        Appearance2DOverrides
+        Appearance2DNodeOverrides
+        ReferenceGeometry2D
+        ReferenceGeometry3DVersion1
+        ReferenceGeometry3DVersion2
+        ReferenceGeometry3DVersion3
+        ReferenceGeometry3DVersion4
+        ReferenceGeometry3DVersion5
+        ReferenceGeometry3DVersion6
+        Geometry2DBranchNode
+        Geometry2DLeafNode
+        Geometry2DLineStrip
+        Geometry2DGridLine
+        Geometry3DBranchNode
+        Geometry3DLeafNode
+        GroupCategories
+        Groups
+        GEOMETRY_CUBE_FLOAT
+        GEOMETRY_CUBE_FLOAT_COMPACT
+        GEOMETRY_CUBE_FLOAT_INDEXED
+        GEOMETRY_CUBE_VERTEX_INDEX
+        GEOMETRY_CUBE_NORMAL_INDEX
+    End Enum
+
+End Class

@@ -40,7 +40,7 @@ Namespace Identification
         ''' Returns the hash code of <see cref="Value"/>.
         ''' </summary>
         ''' <returns></returns>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             ' The key itself is the hash, so keys that compare equal always hash alike.
             Return _key
         End Function

@@ -48,7 +48,7 @@ Namespace Identification
         ''' <summary>
         ''' Vrací hashkód objektu.
         ''' </summary>
-        Overrides Function GetHashCode() As Integer
+        Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             ' Equal keys give equal hashes, and a key hashes the same as the plain Integer it is
             ' equal to.
             Return _value

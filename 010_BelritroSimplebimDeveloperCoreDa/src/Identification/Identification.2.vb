@@ -315,7 +315,7 @@ Namespace Identification
         ''' <summary> Base-Object hash code </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             ' Hash equals the value, consistent with Equals.
             Return Me._Value
         End Function
@@ -426,7 +426,7 @@ Namespace Identification
         ''' <summary> Base-Object hash code </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overrides Function GetHashCode() As Integer
+        Public Overrides Function GetHashCode() As Integer Implements IIdentificationKey.GetHashCode
             Return Me._Value
         End Function
 

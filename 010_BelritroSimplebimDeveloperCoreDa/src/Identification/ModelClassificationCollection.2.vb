@@ -484,7 +484,7 @@ Namespace Identification
     ''' of whole the classification to query</param>
     ''' <returns>Returns a ColumnCollection of linked Column-objecs associated
     ''' by the specified classification ID, or an empty ColumnCollection if the key is not a valid Classification ID</returns>
-    Public Function GetUsedInColumns(ByVal key As String) As ColumnCollection
+    Public Function GetUsedInColumns(ByVal key As String) As Query.ColumnCollection
 
       Dim classificationItem As ClassificationBase = Nothing
 
@@ -494,7 +494,7 @@ Namespace Identification
       classificationItem = Me.oHost.Cube.Classifications(key)
 
       If classificationItem Is Nothing Then
-        Return New ColumnCollection
+        Return New Query.ColumnCollection
       End If
 
       Return Me.GetUsedInColumns(classificationItem)
@@ -512,7 +512,7 @@ Namespace Identification
     ''' <remarks>
     ''' This overload ensures type safety.
     ''' </remarks>
-    Public Function GetUsedInColumns(ByVal classification As ClassificationBase) As ColumnCollection
+    Public Function GetUsedInColumns(ByVal classification As ClassificationBase) As Query.ColumnCollection
       Me.ThrowIfDisposed()
 
       Return Me.GetUsedInColumns(classification.Key)
@@ -530,14 +530,14 @@ Namespace Identification
     ''' <remarks>
     ''' This overload ensures type safety.
     ''' </remarks>
-    Public Function GetUsedInColumns(ByVal key As ClassificationKey) As ColumnCollection
+    Public Function GetUsedInColumns(ByVal key As ClassificationKey) As Query.ColumnCollection
       Me.ThrowIfDisposed()
 
       Dim currentIndex As ModelTableCollection
 
       currentIndex = Me.oHost.Tables
 
-      Dim result As ColumnCollection
+      Dim result As Query.ColumnCollection
       Dim currentColumn As ColumnBase
       Dim columnID As Integer
 
@@ -548,7 +548,7 @@ Namespace Identification
       ' An unknown classification gives an empty collection, not Nothing.
       If Me.oUsedColumns.TryGetValue(key.Value, columnIDs) Then
 
-        result = New ColumnCollection
+        result = New Query.ColumnCollection
 
         For Each columnID In columnIDs
 
@@ -563,7 +563,7 @@ Namespace Identification
 
       End If
 
-      Return New ColumnCollection
+      Return New Query.ColumnCollection
 
     End Function
 
@@ -581,23 +581,23 @@ Namespace Identification
     ''' <remarks>If the classification item 
     ''' represents a Classification Folder (<see cref="ClassificationFolder"/>), then this function will return reference to all columns
     ''' used in child-items recursive</remarks>
-    Public Function GetClassifiedColumns(ByVal item As ClassificationBase) As ColumnCollection
+    Public Function GetClassifiedColumns(ByVal item As ClassificationBase) As Query.ColumnCollection
 
-      Dim result As ColumnCollection
+      Dim result As Query.ColumnCollection
 
       ' A classification without children gives only its own direct columns.
       If Not item.HasChildren Then
         Return Me.GetUsedInColumns(item)
       End If
 
-      result = New ColumnCollection
+      result = New Query.ColumnCollection
 
       Me.CollectClassifiedColumns(item, result)
       Return result
 
     End Function
 
-    Private Sub CollectClassifiedColumns(ByVal item As ClassificationBase, ByVal result As ColumnCollection)
+    Private Sub CollectClassifiedColumns(ByVal item As ClassificationBase, ByVal result As Query.ColumnCollection)
 
       ' Same walk as CollectClassifiedTables: the item itself first, then each child recursively,
       ' all merged into one result.

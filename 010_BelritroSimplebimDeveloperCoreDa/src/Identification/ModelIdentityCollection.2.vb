@@ -371,7 +371,7 @@ Namespace Identification
             Return True
         End Function
 
-        Public Function GetUsedInColumns(key As String) As ColumnCollection
+        Public Function GetUsedInColumns(key As String) As Query.ColumnCollection
 
             Me.CheckDisposed
 
@@ -384,16 +384,16 @@ Namespace Identification
             Return Me.GetUsedInColumnsByKeyValue(referenceKey)
         End Function
 
-        Public Function GetUsedInColumns(identity As IdentityBase) As ColumnCollection
+        Public Function GetUsedInColumns(identity As IdentityBase) As Query.ColumnCollection
             Return Me.GetUsedInColumnsByKeyValue(identity.KeyValue)
         End Function
 
-        Public Function GetUsedInColumns(key As IdentityKey) As ColumnCollection
+        Public Function GetUsedInColumns(key As IdentityKey) As Query.ColumnCollection
             Return Me.GetUsedInColumnsByKeyValue(key.Value)
         End Function
 
 
-        Friend Function GetUsedInColumnsByKeyValue(identityKeyValue As Int32) As ColumnCollection
+        Friend Function GetUsedInColumnsByKeyValue(identityKeyValue As Int32) As Query.ColumnCollection
 
             Me.CheckDisposed
 
@@ -403,7 +403,7 @@ Namespace Identification
                 ' A new collection is built on each call, with one column from each table, looked
                 ' up by the identity key. For example, an identity used in tables 3 and 7 gives
                 ' two columns.
-                Dim columns As New ColumnCollection
+                Dim columns As New Query.ColumnCollection
                 Dim column As ColumnBase
 
                 For Each tableKeyValue In _usedInColumns(identityKeyValue)
@@ -418,7 +418,7 @@ Namespace Identification
 
                 Return columns
             Else
-                Return New ColumnCollection
+                Return New Query.ColumnCollection
             End If
 
         End Function

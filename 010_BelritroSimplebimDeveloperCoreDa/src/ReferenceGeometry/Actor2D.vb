@@ -239,7 +239,7 @@ Namespace ReferenceGeometry
             End Get
         End Property
 
-        Public Overrides Function GetAABBTransformed(transformMatrix As Matrix4) As AxisAlignedBoundingBox
+        Public Overrides Function GetAABBTransformed(transformMatrix As Math.[Double].Matrix4) As AxisAlignedBoundingBox
             Return actor2dTopNode.GetAABBTransformed(transformMatrix)
         End Function
 

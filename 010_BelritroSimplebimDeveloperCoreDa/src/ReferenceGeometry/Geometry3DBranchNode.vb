@@ -358,17 +358,17 @@ Namespace ReferenceGeometry
             Else
                 ' The negated offset components go into elements 12–14 of a fresh Matrix4, so
                 ' vertices are moved by -offset.
-                Dim offsetTransformation As New Matrix4
+                Dim offsetTransformation As New Math.[Double].Matrix4
                 offsetTransformation.Get()(12) = -offset.mX
                 offsetTransformation.Get()(13) = -offset.mY
                 offsetTransformation.Get()(14) = -offset.mZ
                 If Me.Transformation Is Nothing Then
                     MyBase.TransformVerticesWithNormals(vertices, normals, Nothing, offsetTransformation.Get())
                 Else
-                    Dim branchTransformation As New Matrix4(Me.Transformation)
+                    Dim branchTransformation As New Math.[Double].Matrix4(Me.Transformation)
                     ' Operand order matters: swapping it changes whether the offset is applied
                     ' before or after this branch's transformation.
-                    Dim combinedTransformation As Matrix4 = offsetTransformation * branchTransformation
+                    Dim combinedTransformation As Math.[Double].Matrix4 = offsetTransformation * branchTransformation
                     MyBase.TransformVerticesWithNormals(vertices, normals, Nothing, combinedTransformation.Get())
                 End If
             End If
@@ -471,17 +471,17 @@ Namespace ReferenceGeometry
         ''' <summary>
         ''' The combined transformation for this level is computed once and shared by all children.
         ''' </summary>
-        Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Matrix4, items As List(Of Geometry3DLeafNode), leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
+        Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Math.[Double].Matrix4, items As List(Of Geometry3DLeafNode), leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
             'Geometry3DLeafnodes are expanded to a list of copies of the leafNodes with combined Transformation
-            Dim combinedTransformation As Matrix4 = Nothing
+            Dim combinedTransformation As Math.[Double].Matrix4 = Nothing
 
             ' When neither a parent nor an own transformation exists, an identity Matrix4 is
             ' passed down so children always receive a matrix.
             If parentTransformation Is Nothing Then
                 If Me.Transformation Is Nothing Then
-                    combinedTransformation = New Matrix4
+                    combinedTransformation = New Math.[Double].Matrix4
                 Else
-                    combinedTransformation = New Matrix4(Me.Transformation)
+                    combinedTransformation = New Math.[Double].Matrix4(Me.Transformation)
                 End If
             Else
                 combinedTransformation = Me.GetCombinedTransformationMatrix(parentTransformation)

@@ -187,7 +187,7 @@ Namespace DataModel.Helpers
         ''' <param name="transformation"></param>
         ''' <param name="scaleTransformation"></param>
         Public Shared Function TryGetScaleTransformation(ByVal transformation() As Double,
-                                                         ByRef scaleTransformation As Matrix4) As Boolean
+                                                         ByRef scaleTransformation As Math.[Double].Matrix4) As Boolean
 
 
             Dim returnValue As Boolean
@@ -241,7 +241,7 @@ Namespace DataModel.Helpers
                 ' rotation, translation and a mirrored axis such as (-1,0,0) are not carried over.
                 ' scaleTransformation is assigned only on this path; on False the caller's value
                 ' is left as it was.
-                scaleTransformation = New Matrix4
+                scaleTransformation = New Math.[Double].Matrix4
 
                 'vars
                 scaleTransformation.Values(0) = xAxisLength

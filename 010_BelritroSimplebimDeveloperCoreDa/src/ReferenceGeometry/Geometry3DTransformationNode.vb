@@ -83,16 +83,16 @@ Public Class Geometry3DTransformationNode
 		' Collects nothing
 	End Sub
 
-	Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Matrix4, items As List(Of Geometry3DLeafNode), ByVal leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
+	Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Math.[Double].Matrix4, items As List(Of Geometry3DLeafNode), ByVal leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
 		' Collects nothing
 	End Sub
 
 	Protected Overrides Sub ResolveNodeUsageInternal(item As Dictionary(Of Geometry3DNodeBase, Boolean))
 	End Sub
 
-	Friend Overrides ReadOnly Property StreamSectionType() As Cube.GeometryStreamSectionType
+	Friend Overrides ReadOnly Property StreamSectionType() As Cube.SectionType
 		Get
-			Return CType(65, Cube.GeometryStreamSectionType)
+			Return CType(65, Cube.SectionType)
 		End Get
 	End Property
 

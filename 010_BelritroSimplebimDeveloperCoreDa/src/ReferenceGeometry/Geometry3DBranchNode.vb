@@ -471,7 +471,7 @@ Namespace ReferenceGeometry
         ''' <summary>
         ''' The combined transformation for this level is computed once and shared by all children.
         ''' </summary>
-        Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Matrix4, items As List(Of Geometry3DLeafNode), leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
+        Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Global.Belritro.Simplebim.Developer.Core.Math.Double.Matrix4, items As List(Of Geometry3DLeafNode), leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
             'Geometry3DLeafnodes are expanded to a list of copies of the leafNodes with combined Transformation
             Dim combinedTransformation As Matrix4 = Nothing
 

@@ -83,7 +83,7 @@ Public Class Geometry3DTransformationNode
 		' Collects nothing
 	End Sub
 
-	Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Matrix4, items As List(Of Geometry3DLeafNode), ByVal leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
+	Friend Overrides Sub CollectTransformedLeafNodeCopies(parentTransformation As Global.Belritro.Simplebim.Developer.Core.Math.Double.Matrix4, items As List(Of Geometry3DLeafNode), ByVal leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
 		' Collects nothing
 	End Sub
 

@@ -20,11 +20,11 @@ Namespace ReferenceGeometry
         ''' <summary>
         ''' Gets this object's type for serialization to the <see cref="Cube"/> file format.
         ''' </summary>
-        Friend Overrides ReadOnly Property StreamSectionType As Cube.StreamSectionType
+        Friend Overrides ReadOnly Property StreamSectionType As Cube.SectionType
             Get
                 ' The section type written for this item must match the one a reader expects for
                 ' grid lines, or the label cannot be read back.
-                Return DataCube.Cube.StreamSectionType.ReferenceGeometryGridLine
+                Return DataCube.Cube.SectionType.Geometry2DGridLine
             End Get
         End Property
 

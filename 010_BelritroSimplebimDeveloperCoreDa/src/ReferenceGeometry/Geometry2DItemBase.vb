@@ -13,7 +13,7 @@ Namespace ReferenceGeometry
         Private _longHashcode As Long
         Private _cacheflag As Integer
 
-        Friend MustOverride ReadOnly Property StreamSectionType As StreamSectionKind
+        Friend MustOverride ReadOnly Property StreamSectionType As Cube.SectionType
 
         Protected MustOverride Sub AppendToStreamSectionInternal(section As StreamSectionWriter)
 

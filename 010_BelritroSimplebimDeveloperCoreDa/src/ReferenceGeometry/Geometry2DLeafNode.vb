@@ -202,9 +202,9 @@ Public Class Geometry2DLeafNode
 #End Region
 
 #Region "Serialization"
-    Friend Overrides ReadOnly Property StreamSectionType() As Cube.StreamSectionTypes
+    Friend Overrides ReadOnly Property StreamSectionType() As Cube.SectionType
         Get
-            Return Cube.StreamSectionTypes.Geometry2DLeafNode
+            Return Cube.SectionType.Geometry2DLeafNode
         End Get
     End Property
 

@@ -24,9 +24,9 @@ Public Class Geometry2DLineStrip
     ''' <summary>
     ''' Section tag that marks this shape in the stream.
     ''' </summary>
-    Friend Overrides ReadOnly Property StreamSectionType As Cube.lY6uNZxyah1F68NLSvC
+    Friend Overrides ReadOnly Property StreamSectionType As Cube.SectionType
         Get
-            Return Cube.lY6uNZxyah1F68NLSvC.Line2D
+            Return Cube.SectionType.Geometry2DLineStrip
         End Get
     End Property
 

@@ -498,9 +498,9 @@ Namespace ReferenceGeometry
             Next
         End Sub
 
-        Friend Overrides ReadOnly Property StreamSectionType As Cube.lY6uNZxyah1F68NLSvC
+        Friend Overrides ReadOnly Property StreamSectionType As Cube.SectionType
             Get
-                Return Cube.lY6uNZxyah1F68NLSvC.BranchNode
+                Return Cube.SectionType.Geometry3DBranchNode
             End Get
         End Property
 

@@ -444,9 +444,9 @@ Public Class Geometry3DLeafNode
     Protected Overrides Sub ResolveNodeUsageInternal(item As Dictionary(Of Geometry3DNodeBase, Boolean))
     End Sub
 
-    Friend Overrides ReadOnly Property [StreamSectionType]() As Cube.StreamSection
+    Friend Overrides ReadOnly Property [StreamSectionType]() As Cube.SectionType
         Get
-            Return Cube.StreamSection.Geometry3DLeafNode
+            Return Cube.SectionType.Geometry3DLeafNode
         End Get
     End Property
 

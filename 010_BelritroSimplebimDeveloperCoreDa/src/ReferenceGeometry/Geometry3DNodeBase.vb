@@ -862,7 +862,7 @@ Namespace ReferenceGeometry
     Friend MustOverride Sub CollectTransformedLeafNodeCopies(parentTransformation As Matrix4, items As List(Of Geometry3DLeafNode), leafNodeKeyMap As Dictionary(Of Geometry3DNodeKey, Geometry3DNodeKey))
     Protected MustOverride Sub ResolveNodeUsageInternal(item As Dictionary(Of Geometry3DNodeBase, Boolean))
 
-    Friend MustOverride ReadOnly Property StreamSectionType() As MeshStorageSections
+    Friend MustOverride ReadOnly Property StreamSectionType() As Cube.SectionType
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Friend Sub ResolveNodeUsage(ByVal statistics As Dictionary(Of Geometry3DNodeBase, Boolean))

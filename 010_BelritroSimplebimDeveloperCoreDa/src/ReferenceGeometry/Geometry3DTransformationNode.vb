@@ -90,9 +90,9 @@ Public Class Geometry3DTransformationNode
 	Protected Overrides Sub ResolveNodeUsageInternal(item As Dictionary(Of Geometry3DNodeBase, Boolean))
 	End Sub
 
-	Friend Overrides ReadOnly Property StreamSectionType() As Cube.GeometryStreamSectionType
+	Friend Overrides ReadOnly Property StreamSectionType() As Cube.SectionType
 		Get
-			Return CType(65, Cube.GeometryStreamSectionType)
+			Return CType(65, Cube.SectionType)
 		End Get
 	End Property
 

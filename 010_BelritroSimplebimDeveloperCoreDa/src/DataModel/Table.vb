@@ -14,7 +14,7 @@ Namespace DataModel
         Inherits ModelItemBase
         Implements IDisposable
         Implements IWithAppearance3D
-        Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib
+        Implements IIdentityRegistry
 
 #Region "Native identity and name/description (protected members)"
 
@@ -623,7 +623,7 @@ Namespace DataModel
 
 #Region "Identity registration"
 
-        Friend Function CheckAddIdentity(ByVal item As IdentityBase) As Boolean Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib.CheckAddIdentity
+        Friend Function CheckAddIdentity(ByVal item As IdentityBase) As Boolean Implements IIdentityRegistry.CheckAddIdentity
             ' Both checks use the identity's CZtFAl1hf() value. An identity already known to this
             ' table or to the model is refused.
             If (m_RegisteredIdentityKeys.ContainsKey(item.CZtFAl1hf())) Then
@@ -637,7 +637,7 @@ Namespace DataModel
             Return True
         End Function
 
-        Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements HNDoDcjIqpBbZe8JKpP.OH2ALojmSIyPqXKLDib.RegisterIdentity
+        Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentityRegistry.RegisterIdentity
             Me.Model.Identities.B5A8BKKgu(item, Me)
 
             ' Model-level registration always happens. TUW2hixaB is called only once the table has

@@ -1069,7 +1069,7 @@ Namespace DataModel
 
         Private _duplicateIdentitiesPerModel As Dictionary(Of Integer, Integer)
 
-        Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements IIdentificationBase.UnregisterIdentity
+        Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements IIdentificationBase.UnregisterIdentity, IIdentityRegistry.UnregisterIdentity
             Me.Model.Identities.RemoveItemKeyValue(keyValue, Me.KeyValue)
             Me.Model.UnRegisterTableIdentity(Me, keyValue)
         End Sub

@@ -13,7 +13,7 @@ Namespace Identification
 		''' <summary>
 		''' The identity cube.
 		''' </summary>
-		Private _identityCube As AtomicCube
+		Private _identityCube As IIdentifiable
 
 		''' <summary>
 		''' The inner dictionary.
@@ -38,7 +38,7 @@ Namespace Identification
 		''' Initializes a new instance of the <see cref="ItemIdentityCollection" /> class.
 		''' </summary>
 		''' <param name="parentCube">The parent.</param>
-		Friend Sub New(parentCube As AtomicCube)
+		Friend Sub New(parentCube As IIdentifiable)
 
 			'---- check arguments
 			Debug.Assert(Not (parentCube Is Nothing))
@@ -80,7 +80,7 @@ Namespace Identification
 		''' Sets the parent identity cube.
 		''' </summary>
 		''' <param name="parentCube">The parent.</param>
-		Friend Sub SetParent(parentCube As AtomicCube)
+		Friend Sub SetParent(parentCube As IIdentifiable)
 
 			'---- set members
 			_identityCube = parentCube
@@ -240,7 +240,7 @@ Namespace Identification
 			Then
 
 				'---- check parent identity cubes
-				If (CType(_identityCube, AtomicCube).CheckAddIdentity(item)) Then
+				If (CType(_identityCube, IIdentifiable).CheckAddIdentity(item)) Then
 
 					'---- add the item to the inner dictionary
 					_innerDictionary.Add(item.KeyValue, item)
@@ -256,7 +256,7 @@ Namespace Identification
 					End If
 
 					'---- register identity in the parent identity cube
-					CType(_identityCube, AtomicCube).RegisterIdentity(item)
+					CType(_identityCube, IIdentifiable).RegisterIdentity(item)
 
 					'---- return true
 					Return True
@@ -447,7 +447,7 @@ Namespace Identification
 			Else
 
 				'---- unregister the identity key
-				CType(_identityCube, AtomicCube).UnregisterIdentity(identityKeyValue)
+				CType(_identityCube, IIdentifiable).UnregisterIdentity(identityKeyValue)
 
 				'---- unregister identity in the inner dictionary
 				_innerDictionary.Remove(identityKeyValue)
@@ -537,7 +537,7 @@ Namespace Identification
 					Try
 
 						'---- unregister identities
-						CType(_identityCube, AtomicCube).UnregisterIdentity(tempInnerItem.Key)
+						CType(_identityCube, IIdentifiable).UnregisterIdentity(tempInnerItem.Key)
 
 					Catch ex As Exception
 						'---- do nothing

@@ -7,7 +7,7 @@ Namespace Identification
 
 #Region "Fields"
 
-		Private mySeed As Belritro.Simplebim.Developer.Core.DataCube.MetadataCollection
+		Private mySeed As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataCollection
 
 #End Region
 
@@ -16,7 +16,7 @@ Namespace Identification
 		''' <summary>
 		''' Only this assembly can create a view. Lookups and Count read the seed on every call.
 		''' </summary>
-		Friend Sub New(ByVal seed As Belritro.Simplebim.Developer.Core.DataCube.MetadataCollection)
+		Friend Sub New(ByVal seed As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataCollection)
 			mySeed = seed
 		End Sub
 
@@ -29,7 +29,7 @@ Namespace Identification
 				' Built fresh on each call, so a returned list does not change when seed items are
 				' later added or removed.
 				Dim mdlist = New List(Of MetadataReadonlyItem)
-				For Each Metadata As Belritro.Simplebim.Developer.Core.DataCube.MetadataItem In mySeed.Items
+				For Each Metadata As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataItem In mySeed.Items
 					Dim ro As New MetadataReadonlyItem(Metadata)
 					mdlist.Add(ro)
 				Next
@@ -40,7 +40,7 @@ Namespace Identification
 		Default Public ReadOnly Property Item(ByVal Key As String) As MetadataReadonlyItem
 			Get
 				' The first matching key wins, and Nothing is returned when no key matches.
-				For Each Metadata As Belritro.Simplebim.Developer.Core.DataCube.MetadataItem In mySeed.Items
+				For Each Metadata As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataItem In mySeed.Items
 					If Metadata.Key = Key Then
 						Return New MetadataReadonlyItem(Metadata)
 					End If
@@ -57,7 +57,7 @@ Namespace Identification
 
 		Public Function TryGetValue(ByVal key As String, ByRef value As String) As Boolean
 			Dim rv As Boolean = False
-			Dim mdi As Belritro.Simplebim.Developer.Core.DataCube.MetadataItem = Nothing
+			Dim mdi As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataItem = Nothing
 
 			' Set first so that a missing key leaves value empty rather than Nothing.
 			value = String.Empty

@@ -7,7 +7,7 @@ Namespace Identification
 
 #Region "Fields"
 
-		Private mySeed As Belritro.Simplebim.Developer.Core.DataCube.MetadataItem
+		Private mySeed As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataItem
 
 #End Region
 
@@ -17,7 +17,7 @@ Namespace Identification
 		''' Wraps the seed without copying it. Key, Value and ToString read it on each access, so a
 		''' Nothing seed fails only when one of them is read.
 		''' </summary>
-		Public Sub New(ByVal seed As Belritro.Simplebim.Developer.Core.DataCube.MetadataItem)
+		Public Sub New(ByVal seed As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataItem)
 			mySeed = seed
 		End Sub
 

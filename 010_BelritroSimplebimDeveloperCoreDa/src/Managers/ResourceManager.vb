@@ -1,0 +1,13 @@
+Namespace Managers
+    ''' <summary>
+    ''' Stand-in for the hidden-string helper that ExpressionEngine names and no file defines. It
+    ''' decodes nothing: a text id gives a stable GUID-shaped text made from the number.
+    ''' </summary>
+    Friend NotInheritable Class ResourceManager
+
+        Friend Shared Function GetResourceKeyString(ByVal id As Integer) As String
+            Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
+        End Function
+
+    End Class
+End Namespace

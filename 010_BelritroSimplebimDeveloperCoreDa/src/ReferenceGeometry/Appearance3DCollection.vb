@@ -28,7 +28,7 @@ Namespace ReferenceGeometry
 		''' </summary>
 		''' <param name="reader">The input.</param>
 		''' <param name="context">The context.</param>
-		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.DeserializationContext)
+		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.SectionType)
 			Dim instanceCount As Integer = reader.ReadInteger()
 
 			For i As Integer = 1 To instanceCount

@@ -97,7 +97,7 @@ Namespace ReferenceGeometry
 			UpdateHashCode()
 		End Sub
 
-		Friend Sub New(reader As Serialization.StreamSectionReader, section As Cube.FormatVersion)
+		Friend Sub New(reader As Serialization.StreamSectionReader, section As Cube.SectionType)
 			' Each optional field is preceded by a presence flag. When the flag is False nothing
 			' more is read for it, and the field stays at its default, which is the same empty
 			' state the parameterless constructor sets.

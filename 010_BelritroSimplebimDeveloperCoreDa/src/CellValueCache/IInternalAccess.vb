@@ -41,7 +41,7 @@ Namespace Global.CellValueCache
 
         Friend MustOverride Function GetCells(dataModel As Model) As List(Of Cell)
 
-        Friend MustOverride Function GetCellKeys(dataModel As Model) As List(Of CellKey2)
+        Friend MustOverride Function GetCellKeys(dataModel As Model) As List(Of CellKey)
 
     End Class
 

@@ -229,7 +229,7 @@ Namespace DataModel
         ''' Gets the cells.
         ''' </summary>
         ''' <value>The <see cref="RowCellCollection"/>.</value>
-        Friend ReadOnly Property Cells() As RowCellCollection
+        Public Overridable ReadOnly Property Cells() As RowCellCollection
             Get
                 ' The cell collection belongs to the table and is looked up by this row's key on
                 ' every access.

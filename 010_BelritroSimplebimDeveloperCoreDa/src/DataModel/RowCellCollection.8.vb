@@ -18,7 +18,7 @@ Namespace DataModel
     ''' <summary>
     ''' Non-generic enumeration forwards to the generic enumerator, so both yield the same cells.
     ''' </summary>
-    Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+    Public Overridable Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
       Return GetEnumerator()
     End Function
 #End Region

@@ -27,7 +27,7 @@ Namespace DataModel
     ''' <summary>
     ''' Adds a new <see cref="Row" />.
     ''' </summary>
-    Public Function Add() As Row
+    Public Overloads Function Add() As Row
       ' Each Add overload first creates the row through AddInternal, then passes it to the model's
       ' BaLcPJwkvf, so no row is returned unregistered.
       Dim row = AddInternal()
@@ -39,7 +39,7 @@ Namespace DataModel
     ''' Adds a new <see cref="Row" />.
     ''' </summary>
     ''' <param name="actorKey">The actor key.</param>
-    Public Function Add(ByRef actorKey As Actor3DKey) As Row
+    Public Overloads Function Add(ByRef actorKey As Actor3DKey) As Row
       Dim row = AddInternal(actorKey)
       m_table.Model.BaLcPJwkvf(row)
       Return row
@@ -49,7 +49,7 @@ Namespace DataModel
     ''' Adds a new <see cref="Row" /> from source.
     ''' </summary>
     ''' <param name="sourceRow">The source row.</param>
-    Public Function Add(sourceRow As Row) As Row
+    Public Overloads Function Add(sourceRow As Row) As Row
       Dim row = AddInternal(sourceRow)
       m_table.Model.BaLcPJwkvf(row)
       Return row
@@ -60,7 +60,7 @@ Namespace DataModel
     ''' Removes the <see cref="DataModel.Row" /> identified by the given <see cref="Key" />.
     ''' </summary>
     ''' <param name="key">The key.</param>
-    Public Function Remove(key As RowKey) As Boolean
+    Public Overridable Function Remove(key As RowKey) As Boolean
       Dim removedRow As Row = Nothing
       ' An unknown key returns False without reading the indexer or notifying the model.
       If Not Contains(key) Then Return False

@@ -11,7 +11,6 @@ Namespace DataModel
         Public Property StringValue As StringValue
         Public Property IntegerValue As IntegerValue
         Public Property DoubleValue As DoubleValue
-        Public Property Status As CellStatus
     End Class
 
 End Namespace

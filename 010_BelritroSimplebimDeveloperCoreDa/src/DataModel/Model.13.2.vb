@@ -164,56 +164,6 @@ Namespace DataModel
     End Sub
 
 
-    Private Sub ValidateRowReference(table As Table, rowManagedIndex As Int32, sourceTableName As String, sourceColumnName As String)
-
-      Dim row As Row,
-          message As String
-
-      ' The message gets more specific as more source information is given. Each later check adds
-      ' its own cause to it.
-      If String.IsNullOrEmpty(sourceTableName) Then
-        message = "Ungueltige Zeilenreferenz."
-      ElseIf String.IsNullOrEmpty(sourceColumnName) Then
-        message = String.Format("Ungueltige Zeilenreferenz in der Tabelle '{0}'.",
-                                sourceTableName)
-      Else
-        message = String.Format("Ungueltige Zeilenreferenz in der Tabelle '{0}', Spalte '{1}'.",
-                                sourceTableName,
-                                sourceColumnName)
-      End If
-
-      ' The checks run in order and each one returns early, so a reference produces at most one
-      ' report.
-      If table Is Nothing Then
-        OnInvalidRowReference(String.Format("{0} Ueberpruefen Sie den Importgeber der Tabelle.",
-                                            message))
-        Return
-      End If
-
-      If table.IsDeleted Then
-        OnInvalidRowReference(String.Format("{0} Die referenzierte Tabelle ist geloescht.",
-                                            message))
-        Return
-      End If
-
-      ' A row that is not found yields Nothing rather than an error, which is reported as a
-      ' missing row.
-      row = table.Rows(rowManagedIndex)
-
-      If row Is Nothing Then
-        OnInvalidRowReference(String.Format("{0} Die referenzierte Zeile wurde in der Tabelle '{1}' nicht gefunden.",
-                                            message,
-                                            table.Name))
-        Return
-      End If
-
-      If row.HasDeleteMark Then
-        OnInvalidRowReference(String.Format("{0} Die referenzierte Zeile in der Tabelle '{1}' ist geloescht.",
-                                            message,
-                                            table.Name))
-      End If
-
-    End Sub
 
 
     Public Sub ValidateAllRowReferences(throwExceptions As Boolean)

@@ -163,19 +163,6 @@ Namespace DataModel
 
 
 
-    Public ReadOnly Property ReferencedByCells() As ChainedReadOnlyCollection(Of Cell)
-      Get
-        Dim l As List(Of Cell)
-
-        If Not Me.HasReferencedByData Then
-          l = New List(Of Cell)
-        Else
-          l = Me.ReferencedByData.ReferencedByCells(Me.Model)
-        End If
-        ' When nothing refers to this row, the collection is empty and its first item is Nothing.
-        Return New ChainedReadOnlyCollection(Of Cell)(l, l.Count, l.FirstOrDefault)
-      End Get
-    End Property
 
 #End Region
 

@@ -117,7 +117,7 @@ Partial Public MustInherit Class RowGroupBase
 	End Sub
 
 	''' <summary>Disposes and releases this component</summary>
-	Public Sub Dispose() Implements IDisposable.Dispose
+	Public Overloads Sub Dispose() Implements IDisposable.Dispose
 
 		Me.Dispose(True)
 

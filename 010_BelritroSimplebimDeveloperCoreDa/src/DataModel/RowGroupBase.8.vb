@@ -230,11 +230,6 @@ Namespace DataModel
         End Property
 
 
-        Public ReadOnly Property Guid As Guid
-            Get
-                Return Me._guid
-            End Get
-        End Property
 
         Public Property Name As String
             Get
@@ -469,32 +464,6 @@ Namespace DataModel
 
         End Sub
 
-        ''' <summary>
-        ''' Starts from the parent, so this group's own classification is never matched.
-        ''' </summary>
-        Public Function TryGetAncestorGroup(ByVal classification As ClassificationBase, ByVal item As RowGroupBase) As Boolean
-
-            Dim g As RowGroupBase
-
-            g = Me
-
-            Do While g.HasParentGroup
-
-                g = g.ParentGroup
-
-                If g.HasClassification AndAlso g.Classification = classification Then
-
-                    item = g
-
-                    Return True
-
-                End If
-
-            Loop
-
-            Return False
-
-        End Function
 
 
 

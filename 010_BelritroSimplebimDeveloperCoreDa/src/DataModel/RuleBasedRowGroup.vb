@@ -322,7 +322,7 @@ Namespace DataModel
 
 #Region "Event Handlers"
 
-        Private Sub HandleRowAdded(ByVal sender As Model, ByVal rowAddedEventArgs As RowAddedEventArgs) Handles _model.RowAdded
+        Private Overloads Sub HandleRowAdded(ByVal sender As Model, ByVal rowAddedEventArgs As RowAddedEventArgs) Handles _model.RowAdded
             ' The model raises this for every added row, so the table filter keeps unrelated
             ' tables from invalidating the group.
             If RowAddedRelevant(rowAddedEventArgs) Then

@@ -479,19 +479,6 @@ Namespace ReferenceGeometry
 
 #End Region
 
-        ''' <summary>
-        ''' Gets the key for this actor.
-        ''' </summary>
-        ''' <value></value>
-        ''' <returns>Returns the actor key instance.</returns>
-        ''' <remarks></remarks>
-        Public ReadOnly Property Key() As ActorKey
-            Get
-                Dim retValue As ActorKey
-                retValue = New ActorKey(_key)
-                Return retValue
-            End Get
-        End Property
         Friend Property KeyValue() As Integer
             Get
                 Return _key

@@ -124,26 +124,6 @@ Namespace ReferenceGeometry
     Private _actors As Actor3DCollection
 
 
-    ''' <summary>
-    ''' The seed matches itself when it is linked here. If no linked actor shares its geometry item
-    ''' key, First throws on the empty list. The chain starts at the first match in collection
-    ''' order.
-    ''' </summary>
-    Default Public ReadOnly Property ActorsWithSharedGeometry(ByVal seed As Actor3D) As ChainedReadOnlyCollection(Of Actor3D)
-      Get
-
-        Dim l As New List(Of Actor3D)
-
-        For Each a As Actor3D In Me._actors
-          If a.GeometryItemkey = seed.GeometryItemkey Then
-            l.Add(a)
-          End If
-        Next
-
-        Return New ChainedReadOnlyCollection(Of Actor3D)(l, l.Count, l.First)
-
-      End Get
-    End Property
 
     ''' <summary>
     ''' Uses the same matching rule as the indexer but returns 0 instead of throwing when nothing

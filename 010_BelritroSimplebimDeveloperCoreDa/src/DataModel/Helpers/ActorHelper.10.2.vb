@@ -12,7 +12,7 @@ Namespace DataModel.Helpers
         ''' is zero, when the kernel yields no geometry, or when no faces are built. On success
         ''' faces is replaced, not appended to.
         ''' </summary>
-        Public Shared Function TryCreateShadow(owlModel As Long, instances As Long(), geometryName As String, useFaces As Boolean, includeNormalsToFaces As Boolean, plane As Plane, getGeometry As Boolean, frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
+        Public Shared Overloads Function TryCreateShadow(owlModel As Long, instances As Long(), geometryName As String, useFaces As Boolean, includeNormalsToFaces As Boolean, plane As Plane, getGeometry As Boolean, frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
             If owlModel = 0 Then Return False
 
             Dim index As Integer = 0

@@ -80,7 +80,7 @@ Namespace DataModel.Helpers
         ''' <param name="geometryItemInstances">A dictionary containing every LeafNode object and the instance bound to it. </param>
         ''' <returns>True if the boundary representation instance is created.</returns>
         <CLSCompliant(False)>
-        Public Shared Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, parentTransformation As Matrix4, ByRef collectionInstance As Long, ByRef geometryItemInstances As Dictionary(Of ReferenceGeometry.Geometry3DLeafNode, Long)) As Boolean
+        Public Shared Overloads Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, parentTransformation As Matrix4, ByRef collectionInstance As Long, ByRef geometryItemInstances As Dictionary(Of ReferenceGeometry.Geometry3DLeafNode, Long)) As Boolean
             ' Returning False here leaves both ByRef outputs exactly as the caller passed them. A
             ' Nothing actor throws on HasGeometry rather than returning False.
             If owlModel = 0 OrElse Not actor.HasGeometry OrElse actor.FaceCount = 0 Then
@@ -107,7 +107,7 @@ Namespace DataModel.Helpers
         ''' <param name="geometryItemInstances">A dictionary containing every LeafNode object and the instance bound to it. </param>
         ''' <returns>True if the boundary representation instance is created.</returns>
         <CLSCompliant(False)>
-        Public Shared Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, leafNodes As List(Of ReferenceGeometry.Geometry3DLeafNode), parentTransformation As Matrix4, ByRef collectionInstance As Long, ByRef geometryItemInstances As Dictionary(Of ReferenceGeometry.Geometry3DLeafNode, Long)) As Boolean
+        Public Shared Overloads Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, leafNodes As List(Of ReferenceGeometry.Geometry3DLeafNode), parentTransformation As Matrix4, ByRef collectionInstance As Long, ByRef geometryItemInstances As Dictionary(Of ReferenceGeometry.Geometry3DLeafNode, Long)) As Boolean
             ' These checks repeat the ones in the overload above, because callers can also reach
             ' this overload directly with their own selection of leaf nodes.
             If owlModel = 0 OrElse Not actor.HasGeometry OrElse actor.FaceCount = 0 Then
@@ -230,7 +230,7 @@ Namespace DataModel.Helpers
         ''' nested geometry of a porduct or similar.</para>
         ''' </param>
         ''' <returns>True if the boundary representation instance is created.</returns>
-        Public Shared Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, applyBranchTransformation As Boolean, ByRef instance As Long) As Boolean
+        Public Shared Overloads Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, applyBranchTransformation As Boolean, ByRef instance As Long) As Boolean
             ' This overload always passes Nothing as the matrix, so it never produces a matrix
             ' wrapper. Only the vertex choice differs.
             If owlModel = 0 Then Return False
@@ -241,7 +241,7 @@ Namespace DataModel.Helpers
             End If
         End Function
 
-        Private Shared Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, transformation As Double(), applyBranchTransformation As Boolean, ByRef instance As Long) As Boolean
+        Private Shared Overloads Function TryCreateBoundaryRepresentationInstance(owlModel As Long, actor As ReferenceGeometry.Actor3D, transformation As Double(), applyBranchTransformation As Boolean, ByRef instance As Long) As Boolean
             ' owlModel is not checked in this overload; the public overload checks it before
             ' calling. A Nothing actor throws here.
             If Not actor.HasGeometry OrElse actor.FaceCount = 0 Then Return False

@@ -22,7 +22,7 @@ Partial Public NotInheritable Class ActorHelper
     ''' <param name="faceIndicesResult">Returns face indices.</param>
     ''' <param name="conceptualFaceIndicesResult">Returns conceptual face indices.</param>
     ''' <returns>True is all ok, otherwise false.</returns>
-    Public Shared Function TryGetGeometryArraysForOwlInstance(owlInstance As Long, includeNormals As Boolean, ByRef numberOfVerticesResult As Integer, ByRef numberOfTriangleIndicesResult As Integer, ByRef numberOfFaceIndicesResult As Integer, ByRef numberOfConceptualFaceIndicesResult As Integer, ByRef verticesResult As Double(), ByRef triangleIndicesResult As Integer(), ByRef faceIndicesResult As Integer(), ByRef conceptualFaceIndicesResult As Integer()) As Boolean
+    Public Shared Overloads Function TryGetGeometryArraysForOwlInstance(owlInstance As Long, includeNormals As Boolean, ByRef numberOfVerticesResult As Integer, ByRef numberOfTriangleIndicesResult As Integer, ByRef numberOfFaceIndicesResult As Integer, ByRef numberOfConceptualFaceIndicesResult As Integer, ByRef verticesResult As Double(), ByRef triangleIndicesResult As Integer(), ByRef faceIndicesResult As Integer(), ByRef conceptualFaceIndicesResult As Integer()) As Boolean
 
         'Input temporary values
         Dim verticesLenght As Long

@@ -325,7 +325,7 @@ Namespace DataModel.Helpers
         ''' <summary>
         ''' Tries to create an instance of the actor. (Instances can be intersected, unified or subtracted.)
         ''' </summary>
-        Public Shared Function TryCreateBoundaryRepresentationInstance(owlModel As Int64, actor As Actor3D, useFaces As Boolean, geometryName As String, ByRef instance As Int64) As Boolean
+        Public Shared Overloads Function TryCreateBoundaryRepresentationInstance(owlModel As Int64, actor As Actor3D, useFaces As Boolean, geometryName As String, ByRef instance As Int64) As Boolean
             ' A zero model handle fails at once, without calling the kernel.
             If owlModel = 0 Then Return False
 

@@ -295,7 +295,7 @@ Namespace DataModel.Helpers
 #Region "Stín"
 
 		' Vytváří stín instance promítnutý na rovinu a vrací jeho stěny
-		Public Shared Function TryCreateShadow(ByVal owlModel As Int64, ByVal firstItem As Int64, ByVal geometryName As String, ByVal includeNormalsToFaces As Boolean, ByVal useFaces As Boolean, ByVal plane As Plane, ByVal getGeometry As Boolean, ByVal frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
+		Public Shared Overloads Function TryCreateShadow(ByVal owlModel As Int64, ByVal firstItem As Int64, ByVal geometryName As String, ByVal includeNormalsToFaces As Boolean, ByVal useFaces As Boolean, ByVal plane As Plane, ByVal getGeometry As Boolean, ByVal frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
 			Dim planeClass As Int64
 			Dim shadowClass As Int64
 			Dim directionClass As Int64
@@ -413,7 +413,7 @@ Namespace DataModel.Helpers
 			Return True
 		End Function
 
-		Public Shared Function TryCreateShadow(ByVal owlModel As Int64, ByVal instances() As Int64, ByVal geometryName As String, ByVal useFaces As Boolean, ByVal plane As Plane, ByVal getGeometry As Boolean, ByVal frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
+		Public Shared Overloads Function TryCreateShadow(ByVal owlModel As Int64, ByVal instances() As Int64, ByVal geometryName As String, ByVal useFaces As Boolean, ByVal plane As Plane, ByVal getGeometry As Boolean, ByVal frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
 			Return TryCreateShadow(owlModel, instances, geometryName, useFaces, False, plane, getGeometry, frontSide, faces)
 		End Function
 

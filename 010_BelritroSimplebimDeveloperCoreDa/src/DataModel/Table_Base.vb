@@ -1013,7 +1013,9 @@ Namespace DataModel
 
         Public MustOverride ReadOnly Property TableType As TableType
 
-        Friend MustOverride Function GetColumnCellIterator(ByVal column As ColumnBase) As IEnumerator(Of Cell)
+        ''' <summary>The table's rows; each table kind keeps them in its own row collection.</summary>
+        Public MustOverride ReadOnly Property Rows As TableRowCollection
+
 
         Friend MustOverride Function TryGetRow(ByVal rowKeyValue As Integer, ByRef item As Row) As Boolean
 

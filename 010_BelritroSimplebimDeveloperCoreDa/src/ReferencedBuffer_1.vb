@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ReferencedBuffer
     Private vertexIndexBuffer As Object
     Private normalIndexBuffer As Object
     Private edgeIndexBuffer As Object
-    Private vertexIndexFormat As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
-    Private normalIndexFormat As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
+    Private vertexIndexFormat As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
+    Private normalIndexFormat As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
     Private Const IndexTripletSize As Integer = 12
 
     ''' <summary>

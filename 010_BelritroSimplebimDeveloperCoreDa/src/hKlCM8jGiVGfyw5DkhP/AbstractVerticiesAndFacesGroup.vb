@@ -561,9 +561,9 @@ Namespace Global.hKlCM8jGiVGfyw5DkhP
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Function DetermineNumberType(ByVal vertexArraySize As Integer) As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
+        Protected Function DetermineNumberType(ByVal vertexArraySize As Integer) As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
             ' The size is not looked at here: the four-byte type is always returned.
-            Return ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.zkV66vOIO
+            Return Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt32
         End Function
 
         ''' <summary>
@@ -572,17 +572,17 @@ Namespace Global.hKlCM8jGiVGfyw5DkhP
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Function DetermineNumberTypeBySize(ByVal vertexArraySize As Integer) As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
+        Protected Function DetermineNumberTypeBySize(ByVal vertexArraySize As Integer) As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
 
             ' The Integer is widened to Double, so sizes up to 16383 get the type that WriteCount
             ' stores as Int16, and 16384 and above get the four-byte type.
             If vertexArraySize < 16383.5 Then
 
-                Return ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.fGLUcADFk
+                Return Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt16
 
             Else
 
-                Return ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.zkV66vOIO
+                Return Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt32
 
             End If
         End Function
@@ -593,24 +593,24 @@ Namespace Global.hKlCM8jGiVGfyw5DkhP
         ''' <param name="numberType"></param>
         ''' <param name="arrayMember"></param>
         ''' <remarks></remarks>
-        Protected Sub WriteCount(ByVal memoryStream As ContiguousMemoryStream, ByVal numberType As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH, ByVal arrayMember As Integer)
+        Protected Sub WriteCount(ByVal memoryStream As ContiguousMemoryStream, ByVal numberType As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch, ByVal arrayMember As Integer)
 
             ' No type marker is written, so ReadCount must be called with the same numberType used
             ' here. Any other numberType writes nothing at all.
             Select Case numberType
 
-                Case ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.r67UWsBse
+                Case Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt8
 
                     ' Convert.ToByte throws OverflowException outside 0 to 255. Convert.ToInt16
                     ' below throws outside -32768 to 32767, so an oversized count fails here
                     ' instead of being cut short.
                     memoryStream.WriteByte(Convert.ToByte(arrayMember))
 
-                Case ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.fGLUcADFk
+                Case Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt16
 
                     memoryStream.WriteInt16(Convert.ToInt16(arrayMember))
 
-                Case ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.zkV66vOIO
+                Case Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt32
 
                     memoryStream.WriteInt32(arrayMember)
             End Select
@@ -626,22 +626,22 @@ Namespace Global.hKlCM8jGiVGfyw5DkhP
         ''' <param name="numberType"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Function ReadCount(ByVal memoryStream As ContiguousMemoryStream, ByVal numberType As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH) As Integer
+        Protected Function ReadCount(ByVal memoryStream As ContiguousMemoryStream, ByVal numberType As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch) As Integer
 
             ' Any numberType not listed falls through and returns 0 without reading from the
             ' stream.
             Select Case numberType
 
-                Case ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.r67UWsBse
+                Case Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt8
 
                     Return memoryStream.ReadByte()
 
-                Case ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.fGLUcADFk
+                Case Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt16
 
                     ' Int16 is sign-extended to Integer. Values written through WriteCount never
                     ' exceed 32767, so a stored count reads back unchanged.
                     Return CInt(memoryStream.ReadInt16())
-                Case ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH.zkV66vOIO
+                Case Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch.SwitchToInt32
 
                     Return memoryStream.ReadInt32()
 

@@ -180,8 +180,8 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
         hasNormals = bjl(reader)
 
         If hasNormals Then
-            biy = CType(bjm(reader), ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH)
-            QnBYktWUC = CType(bjm(reader), ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH)
+            biy = CType(bjm(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
+            QnBYktWUC = CType(bjm(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
 
             vertexBytes = TYCCELjvRkFQRXqV3t4l(reader)
             xD29ODrWm = jQZPbJjvOApQmOLJ0uBH(reader, vertexBytes)
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
                 End If
             End If
         Else
-            biy = CType(bjm(reader), ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH)
+            biy = CType(bjm(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
 
             vertexBytes = TYCCELjvRkFQRXqV3t4l(reader)
             xD29ODrWm = jQZPbJjvOApQmOLJ0uBH(reader, vertexBytes)

@@ -216,7 +216,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub B31Za5jvjdto9qPCujF4(ByVal instance As Object, ByVal stream As Object, ByVal options As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH, ByVal value As Integer)
+    Friend Shared Sub B31Za5jvjdto9qPCujF4(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch, ByVal value As Integer)
         CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).biq(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options, value)
     End Sub
     
@@ -295,7 +295,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function xvpa6ojvyyebLKweXo2K(ByVal instance As Object, ByVal stream As Object, ByVal options As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH) As Integer
+    Friend Shared Function xvpa6ojvyyebLKweXo2K(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch) As Integer
         Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).bir(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options)
     End Function
     
@@ -339,7 +339,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function oGeMpsjvQEc23nEuDf28(ByVal instance As Object, ByVal value As Integer) As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
+    Friend Shared Function oGeMpsjvQEc23nEuDf28(ByVal instance As Object, ByVal value As Integer) As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
         Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).hA6vfsanL(value)
     End Function
     

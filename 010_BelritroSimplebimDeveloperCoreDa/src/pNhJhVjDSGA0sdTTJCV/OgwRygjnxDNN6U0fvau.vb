@@ -14,8 +14,8 @@ Namespace Global.pNhJhVjDSGA0sdTTJCV
         Private UNTTqM0dF As Object
         Private dWcksMrek As Object
         Private prrDrPGC4 As Object
-        Private biy As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
-        Private QnBYktWUC As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
+        Private biy As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
+        Private QnBYktWUC As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
         Private Const T3rUSmsGy As Integer = 12
 
         Friend Overrides Sub gaUPh8PjXV(ByVal vertexArray As Double(), ByVal indexArray As Integer(), ByVal faceIndexArray As Integer(), ByVal extraVertexArray As Double(), ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceIndexCount As Integer, ByVal extraVertexCount As Integer)

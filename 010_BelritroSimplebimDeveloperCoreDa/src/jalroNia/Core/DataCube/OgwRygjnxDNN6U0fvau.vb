@@ -12,8 +12,8 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Private qsPhsKdad As Object
     Private YS8xEyCmS As Object
     Private UNTTqM0dF As Object
-    Private biy As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
-    Private QnBYktWUC As ix6rt2jvYBvyDueoGPE.dxCr9sju1BiJ9k037sH
+    Private biy As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
+    Private QnBYktWUC As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
     Private Const T3rUSmsGy As Integer = 12
 
     ''' <summary>

@@ -11,7 +11,7 @@ Partial Public NotInheritable Class Cube
     Private _transparentAppearance As ReferenceGeometry.Appearance3D
     Private _opaqueAppearance As ReferenceGeometry.Appearance3D
     Private _appearances As ReferenceGeometry.Appearance3DCollection
-    Private _licensing As Licensing
+    Private _licensing As Licensing.License
     Private _metadatas As MetadataCollection
     Private _purged As Boolean
     Private _checkForPurge As Boolean

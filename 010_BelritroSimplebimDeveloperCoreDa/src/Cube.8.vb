@@ -132,11 +132,11 @@ Partial Public NotInheritable Class Cube
     ''' Reads the identifier of the next section of the cube stream.
     ''' </summary>
     ''' <returns>False if there is no further section</returns>
-    Friend Shared Function ReadCubeStreamPartition(ByVal reader As StreamSectionReader, ByRef partition As CubeStreamPartitions) As Boolean
+    Friend Shared Function ReadCubeStreamPartition(ByVal reader As StreamSectionReader, ByRef partition As SectionType) As Boolean
         ' The section id read here must be converted to a partition before it is tested,
         ' because an id of 0 marks the end of the current section array. Each While loop over
         ' ReadCubeStreamPartition therefore stops at that end marker and never at end of file.
-        partition = CType(reader.readSectionId(), CubeStreamPartitions)
+        partition = CType(reader.readSectionId(), SectionType)
         If partition = 0 Then
             Return False
         End If

@@ -67,4 +67,11 @@ Partial Public NotInheritable Class Cube
         GEOMETRY_CUBE_NORMAL_INDEX
     End Enum
 
+    ''' <summary>Format versions of a saved cube (ModelTableCollection.LoadTable/LoadRows); the numbers are read off the names.</summary>
+    Friend Enum SaveFormat
+        Version67 = 67
+        Version79 = 79
+        Version80 = 80
+    End Enum
+
 End Class

@@ -41,7 +41,8 @@ Partial Public MustInherit Class RowGroupBase
 
 	Protected MustOverride Sub UpdateRowsIfNeeded()
 
-	Friend MustOverride Sub UpdateCore()
+	Friend Overridable Sub UpdateCore()
+	End Sub
 
 	' Subclasses can implement this method for being notified through addition of a group to the children collection
 	Protected MustOverride Sub HandleChildGroupAdded(item As RowGroupBase)
@@ -49,7 +50,11 @@ Partial Public MustInherit Class RowGroupBase
 	' Subclasses can implement this method for being notified through removal of a group from the children collection
 	Protected MustOverride Sub HandleChildGroupRemoved(item As RowGroupBase)
 
-	Public MustOverride ReadOnly Property DebuggerDisplayValue As String
+	Public Overridable ReadOnly Property DebuggerDisplayValue As String
+		Get
+			Return Me.DebuggerDisplayValueBase(Me.GroupType.ToString())
+		End Get
+	End Property
 
 	' subclasses can implement to run code differently under a RowGroupReader or a Modeler
 	Protected MustOverride Sub HandleBaseDisposing()

@@ -278,27 +278,6 @@ Namespace DataModel
 #Region "Overrides"
 
 
-    ''' <summary>
-    ''' Updates the group properties that depends on the ChildGroups
-    ''' </summary>    
-    Friend Overrides Sub Vf7HMfBwEi()
-
-      '   The purpose of this method is to set another set of
-      '   rowes for the group that filters the column (in the parent group)
-      '   This cannot happen in case the parent group is the model itself.
-      If Me.ParentGroup IsNot Nothing AndAlso _
-        Me.ParentGroup.GroupType = RowGroupType.RuleBased Then
-
-        '   In case layers are nested deeper then two, the changes should be propagated
-        For Each GroupBase As RowGroupBase In Me.ChildGroups
-          ' Each child's parent is this rule-based group, so once the call starts it runs down the
-          ' whole subtree.
-          GroupBase.Vf7HMfBwEi()
-        Next
-
-      End If
-
-    End Sub
 
 
     ''' <summary>

@@ -5,4 +5,7 @@ Public Enum LogicalType
     [False] = 0
     [True] = 1
     [Unknown] = 2
+    ' Names other parts give the member above
+    Undefined = [Unknown]
+    Unset = [Unknown]
 End Enum

@@ -10,5 +10,19 @@ Public Enum CellStatus
     Notimplemented = -3
     Failed = -4
     InvalidColumn = -5
+    ' Names other parts give the members above
+    HasValue = Available
+    Valid = Available
+    Value = Available
+    Ok = Available
+    NonEmpty = Available
+    Normal = Available
+    Empty = Unavailable
+    Null = Unavailable
+    ConversionFailure = Failed
+    Invalid = Failed
+    OutOfRange = Failed
+    ' A cell whose value comes from its row group's source (005 TableWrapper)
+    Source = 2
 End Enum
 End Namespace

@@ -5,5 +5,16 @@ Namespace DataModel
 Public Enum TableType As Byte
     FullAccess = 1
     MemoryStream = 5
+    ' Names the importers give the table kinds: the default kind, and the kind of tables they mark apart
+    Master = FullAccess
+    Main = FullAccess
+    PropertiesTables = FullAccess
+    Triangles = FullAccess
+    [Object] = MemoryStream
+    TypeTables = MemoryStream
+    _Time = MemoryStream
+    Hidden = MemoryStream
+    FieldTable = MemoryStream
+    TemplateTable = MemoryStream
 End Enum
 End Namespace

@@ -10,5 +10,11 @@ Public Enum SemanticLevel
     User = 5
     AdHoc = 6
     Other = 7
+    ' Names other parts use: Regional is Region; the others are levels of their own
+    Regional = Region
+    Invalid = 0
+    DesignDomain = 8
+    Strict = 9
+    Weak = 10
 End Enum
 End Namespace

@@ -21,5 +21,10 @@ Public Enum StringOperator
     NotLike = 11
     Match = 10
     NotMatch = 12
+    ' Names other parts give the members above
+    StartWith = StartsWith
+    EndWith = EndsWith
+    Wildcard = [Like]
+    RegEx = Match
 End Enum
 End Namespace

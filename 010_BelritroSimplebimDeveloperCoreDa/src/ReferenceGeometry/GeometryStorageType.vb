@@ -7,5 +7,8 @@ Public Enum GeometryStorageType As Integer
     Native = 1
     Compressed = 2
     Array = 4
+    None = [Default]
+    ' Reference geometry kept in a file beside the cube (023 DesktopApplication)
+    File = 8
 End Enum
 End Namespace

@@ -17,5 +17,30 @@ Public Enum ColumnType
     [Date] = 13
     DateTime = 14
     TimeOfDay = 15
+    ' Names other parts give the members above
+    Measure = MeasureValue
+    Text = [String]
+    Label = [String]
+    StringValue = [String]
+    StringColumn = [String]
+    TypeString = [String]
+    IdentifiedValue = [String]
+    Service = [String]
+    Number = [Double]
+    Real = [Double]
+    [Decimal] = [Double]
+    Numeric = [Double]
+    DoubleValue = [Double]
+    TypeDouble = [Double]
+    [Long] = [Integer]
+    Int = [Integer]
+    IntegerValue = [Integer]
+    TypeInteger = [Integer]
+    BooleanValue = [Boolean]
+    Bool = [Boolean]
+    TypeDate = [Date]
+    Entity = Reference
+    None = Unknown
+    Undefined = Unknown
 End Enum
 End Namespace

@@ -164,7 +164,7 @@ Namespace DataModelView
         ''' <summary>
         ''' Resolves the in scope values
         ''' </summary>
-        Friend Overrides Sub M0ZHTPCcHh()
+        Friend Overrides Sub LazyLoad()
 
             ' The filtered count is cleared as well, but the filtered lists are not rebuilt here.
             ' They are marked dirty below and rebuilt on next use.
@@ -299,7 +299,7 @@ Namespace DataModelView
 
 #Region "Update on events"
 
-        Friend Overrides Sub q3nHVnf4Ai(ByVal e As CellValueChangeEventArgs)
+        Friend Overrides Sub HandleRowCellValueChange(ByVal e As CellValueChangeEventArgs)
 
             Dim value As T
             Dim oldOK As Boolean
@@ -312,7 +312,7 @@ Namespace DataModelView
                 ' If the index is not loaded yet, it is rebuilt in full instead of updated. The
                 ' rebuild marks the filtered state dirty, so no filtered update is needed here.
                 If NeedsToBeLoaded Then
-                    M0ZHTPCcHh()
+                    LazyLoad()
                 Else
 
                     ' Taken before any list changes, because the removals below would erase the
@@ -363,7 +363,7 @@ Namespace DataModelView
 
 #Region "Update on rows events or cells events"
 
-        Friend Overrides Sub BqqH3OGLmS(ByVal rowKeyValue As Integer)
+        Friend Overrides Sub CellValueInScopeStatusChanged(ByVal rowKeyValue As Integer)
 
             ' Removal is by row key, so the row's value need not be known.
             InScopeValues.RemoveReference(rowKeyValue)

@@ -390,7 +390,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <summary>
     ''' Recreates the index containing only in scope values added.
     ''' </summary>
-    Friend Overrides Sub RebuildIndexInScope()
+    Friend Overrides Sub LazyLoad()
         Dim inScopeRows As TableViewInScopeRowCollection
 
         ' FilteredInRowCount is reset as well because the filtered-in lookup depends on the
@@ -537,7 +537,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' Updates the index lists of in scope values and filtered in values because of a change caused by an updated cell value. It doesn't take into account this value is modified in other columns of the same row.
     ''' </summary>
     ''' <param name="e">The cell value update event arguments.</param>
-    Friend Overrides Sub ApplyUpdatedCellValue(e As CellValueChangeEventArgs)
+    Friend Overrides Sub HandleRowCellValueChange(e As CellValueChangeEventArgs)
 
         Dim inScopeValueIndex As Integer
         Dim oldStat As Boolean
@@ -553,7 +553,7 @@ Public NotInheritable Class ColumnViewStringIndex
         ' An index that still needs loading is rebuilt in full, which already includes this
         ' change, so no incremental update follows.
         If NeedsToBeLoaded Then
-            RebuildIndexInScope()
+            LazyLoad()
             Return
         End If
 
@@ -608,7 +608,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' Only the two value lookups are changed here; the null-row sets, row counts and statuses are
     ''' left as they are.
     ''' </summary>
-    Friend Overrides Sub RemoveRowKeyCellValue(ByVal rowKeyValue As Integer)
+    Friend Overrides Sub CellValueInScopeStatusChanged(ByVal rowKeyValue As Integer)
         InScopeValueRowLookup.RemoveRowKey(rowKeyValue)
         FilteredInValuesRowLookup.RemoveRowKey(rowKeyValue)
     End Sub

@@ -26,7 +26,6 @@ Namespace ReferenceGeometry
     Private _geoColl As Geometry3DNodeCollection
     Private _internalKey As Integer
     Private _geomNode As Geometry3DNodeBase
-    Private _surfaces As List(Of Surface)
     ''' <summary>
     ''' Records which transformed flag the cached _surfaces were built with.
     ''' </summary>
@@ -35,7 +34,6 @@ Namespace ReferenceGeometry
     ''' Shared by all actors, so keys generated from -1 come from one counter for every collection.
     ''' </summary>
     Private Shared lastKnownKey As Integer
-    Private _disposed As Boolean ' To detect redundant calls
 
 #End Region
 

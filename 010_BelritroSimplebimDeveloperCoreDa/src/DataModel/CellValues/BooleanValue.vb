@@ -11,6 +11,10 @@ Namespace DataModel.CellValues
 
         Private _value As Boolean
 
+        Public Sub New(value As Boolean)
+            _value = value
+        End Sub
+
         Public ReadOnly Property Value As Boolean
             Get
                 Return _value

@@ -20,6 +20,14 @@ Namespace DataModel.CellValues
 
 		Private values As List(Of Boolean)
 
+		Public Sub New()
+			values = New List(Of Boolean)()
+		End Sub
+
+		Public Sub New(capacity As Integer)
+			values = New List(Of Boolean)(capacity)
+		End Sub
+
 #End Region
 
 #Region "Public Methods"

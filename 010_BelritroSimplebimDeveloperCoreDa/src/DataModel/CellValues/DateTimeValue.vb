@@ -16,6 +16,10 @@ Namespace DataModel.CellValues
         Implements IComparable(Of DateTimeValue)
 
         Private m_value As Date
+
+        Public Sub New(value As Date)
+            m_value = value
+        End Sub
         Private m_isValid As Boolean
 
         Public Overrides ReadOnly Property DataType As ColumnType

@@ -16,6 +16,11 @@ Namespace DataModel.CellValues
         Private m_value As Date
         Private m_isValid As Boolean
 
+        Public Sub New(value As Date)
+            m_value = value
+            m_isValid = True
+        End Sub
+
         Public Overrides ReadOnly Property DataType As ColumnType
             Get
                 Return ColumnType.Date

@@ -14,6 +14,10 @@ Namespace DataModel.CellValues
 
         Public ReadOnly Property Value As Double
 
+        Public Sub New(value As Double)
+            _Value = value
+        End Sub
+
     Public Overrides Function ToString() As String
         ' The text depends on the machine's culture. For example, 1.5 shows as "1,5" under a
         ' culture that uses a comma decimal separator.

@@ -12,6 +12,14 @@ Namespace DataModel.CellValues
 
         Private ReadOnly _values As New List(Of Double)
 
+        Public Sub New()
+            _values = New List(Of Double)()
+        End Sub
+
+        Public Sub New(capacity As Integer)
+            _values = New List(Of Double)(capacity)
+        End Sub
+
         Public Sub TrimExcess()
             _values.TrimExcess()
         End Sub

@@ -10,6 +10,14 @@ Namespace DataModel.CellValues
 
         Private _value As List(Of Integer)
 
+        Public Sub New()
+            _value = New List(Of Integer)()
+        End Sub
+
+        Public Sub New(capacity As Integer)
+            _value = New List(Of Integer)(capacity)
+        End Sub
+
         ''' <summary>
         ''' Trim the excess space used by the list.
         ''' </summary>

@@ -13,6 +13,14 @@ Namespace DataModel.CellValues
 
     Private ReadOnly _items As New List(Of LogicalValue)
 
+    Public Sub New()
+        _items = New List(Of LogicalValue)()
+    End Sub
+
+    Public Sub New(capacity As Integer)
+        _items = New List(Of LogicalValue)(capacity)
+    End Sub
+
     Public Overloads Sub TrimExcess()
       _items.TrimExcess()
     End Sub

@@ -20,6 +20,10 @@ Namespace DataModel.CellValues
 
         Public ReadOnly Property Value As Double
 
+        Public Sub New(value As Double)
+            _Value = value
+        End Sub
+
 #Region "Public"
 
         Public Overrides Function ToString() As String

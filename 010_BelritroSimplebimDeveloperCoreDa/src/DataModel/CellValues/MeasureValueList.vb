@@ -13,6 +13,14 @@ Namespace DataModel.CellValues
 
         Private _measureValues As New List(Of MeasureValue)
 
+        Public Sub New()
+            _measureValues = New List(Of MeasureValue)()
+        End Sub
+
+        Public Sub New(capacity As Integer)
+            _measureValues = New List(Of MeasureValue)(capacity)
+        End Sub
+
         Public Sub TrimExcess()
             _measureValues.TrimExcess()
         End Sub

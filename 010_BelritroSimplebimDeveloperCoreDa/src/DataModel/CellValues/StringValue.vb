@@ -12,6 +12,10 @@ Namespace DataModel.CellValues
 
         Public ReadOnly Property Value As String
 
+        Public Sub New(value As String)
+            _Value = value
+        End Sub
+
         ''' <summary>
         ''' The contiguous stream stores this number instead of the text, so it must be set before
         ''' AppendToStream is called.

@@ -16,6 +16,14 @@ Namespace DataModel.CellValues
 
         Private ReadOnly _items As List(Of String)
 
+        Public Sub New()
+            _items = New List(Of String)()
+        End Sub
+
+        Public Sub New(capacity As Integer)
+            _items = New List(Of String)(capacity)
+        End Sub
+
         Public Sub New(ByVal items As IEnumerable(Of String))
             ' Copies the input, so later changes to the caller's sequence do not reach this cell.
             ' Nothing gives an empty list.

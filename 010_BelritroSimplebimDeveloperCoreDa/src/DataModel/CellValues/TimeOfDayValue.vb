@@ -17,6 +17,10 @@ Public Class TimeOfDayValue
     ''' </summary>
     Private _value As TimeOfDay
 
+    Public Sub New(value As TimeOfDay)
+        _value = value
+    End Sub
+
     '
     ' CellValueSingle members
     '

@@ -16,5 +16,8 @@ Public Enum DateOperator
     SameCalendarMonth
     SameCalendarQuarter
     SameCalendarYear
+    ' Names other parts give the members above
+    IsEmpty = NotExist
+    IsNotEmpty = Exist
 End Enum
 End Namespace

@@ -7,5 +7,9 @@ Public Enum LogicalOperator
     NoExist = 2
     Equal = 3
     NotEqual = 4
+    ' Names other parts give the members above
+    EqualsOperator = Equal
+    NotEqualsOperator = NotEqual
+    IsEmpty = NoExist
 End Enum
 End Namespace

@@ -12,5 +12,14 @@ Public Enum NumericOperator
     GreaterThanOrEqualTo
     LessThan
     LessThanOrEqualTo
+    ' Names other parts give the members above
+    [Equals] = Equal
+    NotEquals = NotEqual
+    Undefined = Unknown
+    NotSpecified = Unknown
+    GreaterThanEqualsTo = GreaterThanOrEqualTo
+    LessThanEqualsTo = LessThanOrEqualTo
+    IsEmpty = NotExist
+    IsNotEmpty = Exist
 End Enum
 End Namespace

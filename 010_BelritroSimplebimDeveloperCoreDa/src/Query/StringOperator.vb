@@ -26,5 +26,14 @@ Public Enum StringOperator
     EndWith = EndsWith
     Wildcard = [Like]
     RegEx = Match
+    [Equals] = Equal
+    EqualTo = Equal
+    NotEquals = NotEqual
+    NotEqualTo = NotEqual
+    Undefined = Unknown
+    Unresolved = Unknown
+    Matches = Match
+    NotWildcard = NotLike
+    NotRegex = NotMatch
 End Enum
 End Namespace

@@ -21,5 +21,19 @@ Public Enum StringOperator
     NotLike = 11
     Match = 10
     NotMatch = 12
+    ' Names other parts give the members above
+    StartWith = StartsWith
+    EndWith = EndsWith
+    Wildcard = [Like]
+    RegEx = Match
+    [Equals] = Equal
+    EqualTo = Equal
+    NotEquals = NotEqual
+    NotEqualTo = NotEqual
+    Undefined = Unknown
+    Unresolved = Unknown
+    Matches = Match
+    NotWildcard = NotLike
+    NotRegex = NotMatch
 End Enum
 End Namespace

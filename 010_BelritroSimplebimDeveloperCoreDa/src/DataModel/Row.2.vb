@@ -80,13 +80,13 @@ Namespace DataModel
 
     Friend ReadOnly Property ReferencedByData As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
       Get
-        Return DirectCast(parent.v6J3WSxbh(Me.KeyValue), bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0)
+        Return DirectCast(parent.ReferencedBy(Me.KeyValue), bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0)
       End Get
     End Property
 
     Friend ReadOnly Property HasReferencedByData As Boolean
       Get
-        Return parent.v811oD9x9(Me.KeyValue)
+        Return parent.HasReferencedBy(Me.KeyValue)
       End Get
     End Property
 
@@ -151,7 +151,7 @@ Namespace DataModel
 
     Friend Sub RemoveReferencedBy(ByVal sourceTableKey As Integer, ByVal sourceColumnKey As Integer, ByVal sourceRowKey As Integer)
       CheckDisposed()
-      DirectCast(parent.TjvDXixpC, nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa).feYWiSIt7(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
+      DirectCast(parent.RowsReferencedBy, nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa).feYWiSIt7(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
       Me.ReferencedByRemoved()
     End Sub
 
@@ -174,18 +174,18 @@ Namespace DataModel
     ''' </summary>
     Public ReadOnly Property ReferenceGeometry As RowReferenceGeometry
       Get
-        Return parent.WybBlo3kP(Me.KeyValue)
+        Return parent.ReferenceGeometryOf(Me.KeyValue)
       End Get
     End Property
 
     Private ReadOnly Property CurrentAppearance3DOverride() As ReferenceGeometry.Appearance3D
       Get
-        Return parent.ajt(Me.Key)
+        Return parent.RowAppearance3DOverride(Me.Key)
       End Get
     End Property
 
     Protected Sub SetAppearance3DOverride(ByVal other As Row)
-      parent.HKh76ik3y(Me.Key, other.CurrentAppearance3DOverride)
+      parent.AddRowAppearance3DOverride(Me.Key, other.CurrentAppearance3DOverride)
     End Sub
 
 

@@ -28,7 +28,7 @@ Partial Public NotInheritable Class Cube
     ''' The collection holding the strings in the current cube. It holds all strings ever used.
     ''' If a string is not used anymore or is duplicate, it can be purged by calling <see cref="PurgeStrings"/>!
     ''' </summary>
-    Private _strings As StringStore
+    Private _strings As Dictionary(Of String, Integer)
 
     ''' <summary>
     ''' Indicates that the cube is being disposed. No events are raised then.
@@ -317,27 +317,11 @@ Partial Public NotInheritable Class Cube
         Me.Appearance2DOverride.ResolveInfo(info)
     End Sub
 
-    ''' <summary>
-    ''' Returns the string store of the current cube.
-    ''' </summary>
-    Friend ReadOnly Property Strings As StringStore
-        Get
-            Return Me._strings
-        End Get
-    End Property
 
 #End Region
 
 #Region "METHODS"
 
-    ''' <summary>
-    ''' Purges the string store and removes duplicates and unreferenced items.
-    ''' </summary>
-    Public Sub PurgeStrings()
-        TestDisposed()
-        ' Purges the store's item collection in place through the shared StringStore routine.
-        StringStore.PurgeStrings(Me.Strings.Items)
-    End Sub
 
 #End Region
 

@@ -78,9 +78,9 @@ Namespace DataModel
 
 
 
-    Friend ReadOnly Property ReferencedByData As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+    Friend ReadOnly Property ReferencedByData As Global.ReferencedByIndexes.ReferencedByIndexBase
       Get
-        Return DirectCast(parent.ReferencedBy(Me.KeyValue), bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0)
+        Return DirectCast(parent.ReferencedBy(Me.KeyValue), Global.ReferencedByIndexes.ReferencedByIndexBase)
       End Get
     End Property
 
@@ -97,7 +97,7 @@ Namespace DataModel
         If Not HasReferencedByData Then
           Return New CellValues.ReferenceValueList
         Else
-          Return ReferencedByData.ReferencedByRows
+          Return ReferencedByData.AllReferencedByRows
         End If
       End Get
     End Property

@@ -589,21 +589,6 @@ Namespace DataModel
         End Property
 
 
-        ''' <summary>
-        ''' Gets the model item actors that reference this row.
-        ''' </summary>
-        ''' <value>
-        ''' The model item actor collection.
-        ''' </value>
-        Friend ReadOnly Property ReferencedByModelItemActors() As ReadOnlyCollection(Of ReferenceGeometry.ModelItemActors.IModelItemActor)
-            Get
-                ' A row without cells returns an empty read-only collection rather than Nothing.
-                If Me.HasCells = False Then
-                    Return New List(Of ReferenceGeometry.ModelItemActors.IModelItemActor).AsReadOnly
-                End If
-                Return Me.Cells.GetModelItemActorsThatReference(Me.Model).AsReadOnly
-            End Get
-        End Property
 
 #End Region
 

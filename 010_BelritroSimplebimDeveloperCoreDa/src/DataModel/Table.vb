@@ -52,7 +52,7 @@ Namespace DataModel
 
 #Region "ReferencedBy for this table"
 
-        Private m_RowsReferencedBy As nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa
+        Private m_RowsReferencedBy As nNhhuKj62wVVLHmH4kE.FragmentDictionary
 
 #End Region
 
@@ -296,7 +296,7 @@ Namespace DataModel
                 If (Not Me.AllowReferencedBy) Then
                     Return 0
                 Else
-                    Return Me.RowsReferencedBy.OGevMAlOQ()
+                    Return Me.RowsReferencedBy.FragmentCount
                 End If
             End Get
         End Property
@@ -305,11 +305,11 @@ Namespace DataModel
             ' Does nothing while AllowReferencedBy is off. ReferenceDimensionsBy and
             ' HasReferencedBy follow the same rule.
             If (m_AllowReferencedBy) Then
-                m_RowsReferencedBy.Z6w2ZiSCj()
+                m_RowsReferencedBy.DeflateAll()
             End If
         End Sub
 
-        Friend ReadOnly Property RowsReferencedBy() As nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa
+        Friend ReadOnly Property RowsReferencedBy() As nNhhuKj62wVVLHmH4kE.FragmentDictionary
             Get
                 Return m_RowsReferencedBy
             End Get
@@ -317,7 +317,7 @@ Namespace DataModel
 
         Friend Sub ReferenceDimensionsBy(ByVal relatorRow As Row)
             If (m_AllowReferencedBy) Then
-                m_RowsReferencedBy.vEkj7JpQb(relatorRow.KeyValue)
+                m_RowsReferencedBy.GetChild(relatorRow.KeyValue)
             End If
         End Sub
 
@@ -336,9 +336,9 @@ Namespace DataModel
         ''' </summary>
         ''' <param name="rowKeyValue">Represents the row <see cref="RowKey.Value">key value</see>.</param>
         ''' <returns>The collection of referencing <see cref="Row"/>s in this table or <c>null</c>.</returns>
-        Friend ReadOnly Property ReferencedBy(ByVal rowKeyValue As Integer) As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+        Friend ReadOnly Property ReferencedBy(ByVal rowKeyValue As Integer) As Global.ReferencedByIndexes.ReferencedByIndexBase
             Get
-                Dim lookup As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = Nothing
+                Dim lookup As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
                 If (Not Me.m_AllowReferencedBy) Then
                     Return Nothing
@@ -347,7 +347,7 @@ Namespace DataModel
                 ' When AllowReferencedBy is on and no entry exists, the value comes from vEkj7JpQb
                 ' instead of Nothing. Nothing is returned directly only when the flag is off.
                 If (Not Me.m_RowsReferencedBy.TryGetValue(rowKeyValue, lookup)) Then
-                    lookup = Me.m_RowsReferencedBy.vEkj7JpQb(rowKeyValue)
+                    lookup = Me.m_RowsReferencedBy.GetChild(rowKeyValue)
                 End If
                 Return lookup
             End Get
@@ -359,7 +359,7 @@ Namespace DataModel
         ''' <param name="rowKeyValue"></param>
         ''' <remarks></remarks>
         Friend Sub RemoveReferencedBy(ByVal rowKeyValue As Integer)
-            Me.m_RowsReferencedBy.j3H8k8lZd(rowKeyValue)
+            Me.m_RowsReferencedBy.RemoveChild(rowKeyValue)
         End Sub
 
         ''' <summary>
@@ -367,7 +367,7 @@ Namespace DataModel
         ''' </summary>
         Friend Sub AllocateRowsReferencedBy()
             ' This replaces any existing collection, so all entries recorded before are dropped.
-            Me.m_RowsReferencedBy = New nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa()
+            Me.m_RowsReferencedBy = New nNhhuKj62wVVLHmH4kE.FragmentDictionary()
         End Sub
 
 #End Region

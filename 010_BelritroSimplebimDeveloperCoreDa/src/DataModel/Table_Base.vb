@@ -257,7 +257,7 @@ Namespace DataModel
 
 #Region " Handle ReferenceBy "
 
-        Friend ReadOnly Property ReferencedBy As ReferencedBySet
+        Friend ReadOnly Property ReferencedBy As Global.nNhhuKj62wVVLHmH4kE.FragmentDictionary
             Get
                 Return Me._referencedBy
             End Get
@@ -265,7 +265,7 @@ Namespace DataModel
 
         Friend Sub RegisterRowToReferencedByIndex(row As Row)
             If Me._allowReferencedBy Then
-                Me._referencedBy.AddRow(row.KeyValue)
+                Me._referencedBy.GetChild(row.KeyValue)
             End If
         End Sub
 
@@ -277,12 +277,12 @@ Namespace DataModel
         ''' A lookup that misses creates an entry, so calling this grows the index. It returns
         ''' Nothing when ReferencedBy is not allowed.
         ''' </summary>
-        Friend Function TryGetRowFromReferencedByIndex(ByVal rowKeyValue As Integer) As RowReferenceByReference
-            Dim ret As RowReferenceByReference = Nothing
+        Friend Function TryGetRowFromReferencedByIndex(ByVal rowKeyValue As Integer) As Global.ReferencedByIndexes.ReferencedByIndexBase
+            Dim ret As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
             If Me._allowReferencedBy Then
                 If Not Me._referencedBy.TryGetValue(rowKeyValue, ret) Then
-                    ret = Me._referencedBy.AddRow(rowKeyValue)
+                    ret = Me._referencedBy.GetChild(rowKeyValue)
                 End If
                 Return ret
             End If
@@ -294,18 +294,18 @@ Namespace DataModel
         ''' called.
         ''' </summary>
         Friend Sub RemoveRowFromReferencedByIndex(ByVal rowKeyValue As Integer)
-            Me._referencedBy.RemoveRow(rowKeyValue)
+            Me._referencedBy.RemoveChild(rowKeyValue)
         End Sub
 
         Friend Sub CreateReferencedBy()
-            Me._referencedBy = New ReferencedBySet()
+            Me._referencedBy = New Global.nNhhuKj62wVVLHmH4kE.FragmentDictionary()
         End Sub
 
         ''' <summary>
         ''' Holds the reverse reference information (the index) that specifies whether a row is referenced by geometry from another table
         ''' </summary>
         ''' <remarks>This index is needed to speed up the row selection by geometry based on a search from the "other side"</remarks>
-        Private _referencedBy As ReferencedBySet
+        Private _referencedBy As Global.nNhhuKj62wVVLHmH4kE.FragmentDictionary
 #End Region
 
         Friend ReadOnly Property RegisteredReferencedBy As Dictionary(Of Integer, HashSet(Of Integer))

@@ -22,7 +22,7 @@ Namespace Global.ReferencedByIndexes
 
         Friend MustOverride Sub Deflate()
 
-        Friend MustOverride ReadOnly Property ReferencedByRows As ReferenceValueList
+        Friend MustOverride ReadOnly Property AllReferencedByRows As ReferenceValueList
 
         Default Friend MustOverride ReadOnly Property ReferencedByRows(first As Integer) As ReferenceValueList
 

@@ -10,7 +10,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
     'row reference list
     '****************************************
     Friend Class ReferenceRowList
-        Inherits bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+        Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
         'reference ranges, one per column
         Private MyRanges As New List(Of ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2)
@@ -56,7 +56,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         ''' <summary>
         ''' all referencing rows
         ''' </summary>
-        Friend Overrides ReadOnly Property ReferencedByRows As ReferenceValueList
+        Friend Overrides ReadOnly Property AllReferencedByRows As ReferenceValueList
             Get
 
                 'init

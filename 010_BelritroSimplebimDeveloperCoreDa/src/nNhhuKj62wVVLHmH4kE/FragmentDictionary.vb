@@ -5,7 +5,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
     ''' 辞書のエクステンションです。
     ''' </summary>
     Friend Class FragmentDictionary
-        Inherits Dictionary(Of Integer, bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0)
+        Inherits Dictionary(Of Integer, Global.ReferencedByIndexes.ReferencedByIndexBase)
 
 #Region "メソッド"
 
@@ -21,10 +21,10 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' </summary>
         ''' <param name="Key">Key</param>
         ''' <returns></returns>
-        Friend Function GetChild(ByVal Key As Integer) As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+        Friend Function GetChild(ByVal Key As Integer) As Global.ReferencedByIndexes.ReferencedByIndexBase
 
             ' A missing key gets a new empty record, so every lookup leaves an entry behind.
-            Dim Item_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = Nothing
+            Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
             If Not Me.TryGetValue(Key, Item_s) Then
 
@@ -44,7 +44,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' <param name="Key">Key</param>
         Friend Sub RemoveChild(ByVal Key As Integer)
 
-            Dim Item_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = Nothing
+            Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
             If Me.TryGetValue(Key, Item_s) Then
 
@@ -67,7 +67,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' <param name="CD">深度カウンタ</param>
         Friend Sub InsertRange(ByVal Key As Integer, ByVal R0 As Integer, ByVal R1 As Integer, ByVal CD As Integer)
 
-            Dim Item_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = Nothing
+            Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
             If Not Me.TryGetValue(Key, Item_s) Then
                 ' GetChild adds an empty record for a missing key, so the first branch below then
@@ -148,7 +148,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' <returns>正否</returns>
         Friend Function RemoveRange(ByVal Key As Integer, ByVal R0 As Integer, ByVal R1 As Integer, ByVal CD As Integer) As Boolean
 
-            Dim Item_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = Nothing
+            Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
             If Not Me.TryGetValue(Key, Item_s) Then
                 Return False
@@ -167,7 +167,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                     Return False
                 End If
 
-                Dim Empty_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = New k.LkIeqrj1lRRFeWW4DGQ(Single_s)
+                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Single_s)
 
                 Me(Empty_s.afh()) = Empty_s
 
@@ -185,7 +185,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 ' dictionary.
                 If Block_s.Count = 0 Then
 
-                    Dim Empty_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = New k.LkIeqrj1lRRFeWW4DGQ(Block_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Block_s)
 
                     Me(Empty_s.afh()) = Empty_s
 
@@ -203,7 +203,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 If Range_s.Count = 0 Then
 
-                    Dim Empty_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0 = New k.LkIeqrj1lRRFeWW4DGQ(Range_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Range_s)
 
                     Me(Empty_s.afh()) = Empty_s
 
@@ -224,7 +224,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' </summary>
         Friend Sub DeflateAll()
 
-            Dim Item_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+            Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase
 
             For Each Item_s In Me.Values
 
@@ -244,7 +244,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
             Get
 
                 Dim CC As Integer = 0
-                Dim Item_s As bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+                Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase
 
                 For Each Item_s In Me.Values
 

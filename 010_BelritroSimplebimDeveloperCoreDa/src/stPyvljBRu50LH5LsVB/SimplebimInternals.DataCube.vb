@@ -4,7 +4,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 	''' A list with 1 value attached to some single DataSegment.
 	''' </summary>
 	Friend Class SingleValueReferenceList
-		Inherits bFQ9I4Tuh8QsyUMfNK.l6kcInvPLAySQNc8l0
+		Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
 		Friend Overrides ReadOnly Property Count As Int32
 			Get
@@ -78,7 +78,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 		''' <summary>
 		''' The actual list of row values, which are referenced by some single value.
 		''' </summary>
-		Friend Overrides ReadOnly Property ReferencedByRows As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
+		Friend Overrides ReadOnly Property AllReferencedByRows As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
 			Get
 				' Each call builds a new list, so a caller that changes the result does not change
 				' this reference.

@@ -215,14 +215,14 @@ Namespace DataModel
         End Function
 
         ' gets an enumerator to enumerate the values of a column
-        Friend Overrides Function UAFHiZcJYb(ByVal column As ColumnBase) As IEnumerator(Of Cell)
+        Friend Overrides Function GetColumnCellEnumerator(ByVal column As ColumnBase) As IEnumerator(Of Cell)
 
             Return New MemoryStreamColumnCellEnumerator(column)
 
         End Function
 
         ' sets the value item of the cell
-        Friend Overrides Sub VrrHj4qNvb(ByVal item As Cell, ByVal value As ReferenceValueList)
+        Friend Overrides Sub CommitReferenceValueList(ByVal item As Cell, ByVal value As ReferenceValueList)
             ' for reference column only
             item.Row.Cells.Add(item.Column.Key, value)
         End Sub
@@ -721,8 +721,8 @@ Namespace DataModel
 
         End Sub
 
-        Friend Overrides Sub TrvHBdv7UX()
-            MyBase.TrvHBdv7UX()
+        Friend Overrides Sub DisposeCopy()
+            MyBase.DisposeCopy()
         End Sub
 
     End Class

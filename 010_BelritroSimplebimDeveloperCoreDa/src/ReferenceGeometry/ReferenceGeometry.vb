@@ -192,7 +192,7 @@ Namespace ReferenceGeometry
 
 #Region "Fields"
 
-        Private parent As ReferenceGeometryCollection
+        Private _parent As ReferenceGeometryCollection
         Private _key As Integer
         ''' <summary>
         ''' Shared across every instance of every subclass in the process. It holds the highest key
@@ -214,7 +214,7 @@ Namespace ReferenceGeometry
 
 
         Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As LengthUnit, ByVal keyValue As Integer)
-            Me.parent = parent
+            Me._parent = parent
 
             ' An explicit key above _lastKey raises it, so later automatic keys never reuse that
             ' key. For example, with _lastKey 5, key 9 sets _lastKey to 9 and the next automatic
@@ -281,7 +281,7 @@ Namespace ReferenceGeometry
         ''' Get parent.
         ''' </summary>
         Friend Function GetParent() As ReferenceGeometryCollection
-            Return parent
+            Return _parent
         End Function
 
         ''' <summary>
@@ -381,7 +381,7 @@ Namespace ReferenceGeometry
                 End If
                 _models = Nothing
                 _lengthUnit = Nothing
-                parent = Nothing
+                _parent = Nothing
                 _IsDisposed = True
             End If
         End Sub

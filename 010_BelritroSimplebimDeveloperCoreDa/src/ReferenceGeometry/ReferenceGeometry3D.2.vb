@@ -224,7 +224,7 @@ Namespace ReferenceGeometry
 
     Public ReadOnly Property Key() As ReferenceGeometryKey
       Get
-        Dim result As New ReferenceGeometryKey(_keyValue)
+        Dim result As New ReferenceGeometryKey(_key)
         Return result
       End Get
     End Property
@@ -236,19 +236,15 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    Private _parent As ReferenceGeometryCollection
-
     Friend ReadOnly Property Parent() As ReferenceGeometryCollection
       Get
         Return _parent
       End Get
     End Property
 
-    Private _keyValue As Integer
-
     Friend ReadOnly Property KeyValue() As Integer
       Get
-        Return _keyValue
+        Return _key
       End Get
     End Property
 
@@ -262,7 +258,7 @@ Namespace ReferenceGeometry
     End Property
 
     Public Overrides Function GetHashCode() As Integer
-      Return _keyValue.GetHashCode
+      Return _key.GetHashCode
     End Function
 
     ''' <summary>
@@ -274,7 +270,7 @@ Namespace ReferenceGeometry
       If TypeOf obj IsNot ReferenceGeometryBase Then
         Return False
       Else
-        Return _keyValue.Equals(DirectCast(obj, ReferenceGeometryBase)._keyValue)
+        Return _key.Equals(DirectCast(obj, ReferenceGeometryBase)._key)
       End If
 
     End Function

@@ -12,5 +12,13 @@ Public Enum ReplaceCellValueStringOperator
     Anywhere = 4
     RegularExpression = 5
     RegularExpressionInverse = 6
+    ' Names other parts give the members above
+    ReplaceWhole = Everything
+    StartsWith = Start
+    ReplaceStartWithin = Start
+    EndsWith = [End]
+    ReplaceEndWithin = [End]
+    Contains = Anywhere
+    ReplaceWithin = Anywhere
 End Enum
 End Namespace

@@ -22,6 +22,8 @@ Public Enum CellStatus
     ConversionFailure = Failed
     Invalid = Failed
     OutOfRange = Failed
+    NormalValue = Available
+    Occupied = Available
     ' A cell whose value comes from its row group's source (005 TableWrapper)
     Source = 2
 End Enum

@@ -7,5 +7,10 @@ Public Enum RowGroupType
     RuleBased = 2
     Container = 3
     Ungrouped = 4
+    ' Names other parts give the member above
+    ManualRowGroup = Manual
+    ManualGroup = Manual
+    ManuallyAssigned = Manual
+    Flat = Manual
 End Enum
 End Namespace

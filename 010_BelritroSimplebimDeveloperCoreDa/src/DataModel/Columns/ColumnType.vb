@@ -42,5 +42,19 @@ Public Enum ColumnType
     Entity = Reference
     None = Unknown
     Undefined = Unknown
+    StringType = [String]
+    TextColumn = [String]
+    NumericValue = [Double]
+    DoubleColumn = [Double]
+    IntColumn = [Integer]
+    TypeBoolean = [Boolean]
+    BooleanColumn = [Boolean]
+    BoolColumn = [Boolean]
+    TypeLogical = Logical
+    LogicalValue = Logical
+    Quantity = MeasureValue
+    Time = TimeOfDay
+    DateTimeColumn = DateTime
+    ReferencedByColumn = ReferencedBy
 End Enum
 End Namespace

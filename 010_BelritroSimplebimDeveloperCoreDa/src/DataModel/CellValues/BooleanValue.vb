@@ -64,7 +64,7 @@ Namespace DataModel.CellValues
             If (prefixWithFieldCode) Then
                 ' The prefix byte goes before the value, so a reader must know whether it was
                 ' written before reading the value byte.
-                writer.WriteUInt8(1)
+                writer.WriteByte(1)
             End If
             writer.WriteBoolean(_value)
         End Sub

@@ -52,9 +52,9 @@ Namespace DataModel.CellValues
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If (prefixWithFieldCode) Then
-                writer.oYKLJ0DdEO(CByte(20))
+                writer.WriteByte(CByte(20))
             End If
-            writer.viLLKxbweb(m_value.Ticks)
+            writer.WriteInt64(m_value.Ticks)
         End Sub
 
         ''' <summary>

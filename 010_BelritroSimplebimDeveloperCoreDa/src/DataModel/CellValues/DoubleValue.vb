@@ -55,7 +55,7 @@ Namespace DataModel.CellValues
 
     Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
         If prefixWithFieldCode Then
-            writer.Write_StreamFieldTypeCode(StreamFieldTypeCode.Double)
+            writer.WriteByte(StreamFieldTypeCode.Double)
         End If
         writer.Write(_value)
     End Sub

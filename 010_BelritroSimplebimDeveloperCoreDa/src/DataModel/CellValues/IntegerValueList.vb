@@ -257,15 +257,15 @@ Namespace DataModel.CellValues
 
                 ' Field code 6 is followed by the item count and then each item, the same layout
                 ' that AppendToStream writes.
-                writer.WriteSmallInteger(6)
+                writer.WriteByte(6)
 
             End If
 
-            writer.WriteInteger(Count)
+            writer.WriteInt32(Count)
 
             For Each item As Integer In _value
 
-                writer.WriteInteger(item)
+                writer.WriteInt32(item)
 
             Next
 

@@ -89,7 +89,7 @@ Namespace DataModel.CellValues
                 writer.WriteByte(7)
             End If
 
-            writer.WriteDoubleOrZero(_Value)
+            writer.WriteDouble(_Value)
         End Sub
 
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)

@@ -171,14 +171,14 @@ Namespace DataModel.CellValues
             If prefixWithFieldCode Then
                 ' 8 is the field code for this type. Both stream writers must produce the same
                 ' layout: an optional code byte, an Int32 count, then one double per item.
-                writer.AppendInt8(8)
+                writer.WriteByte(8)
             End If
 
-            writer.AppendInt32(Count)
+            writer.WriteInt32(Count)
 
             For Each item As MeasureValue In _measureValues
                 ' Only each item's Value is written.
-                writer.AppendDouble(item.Value)
+                writer.WriteDouble(item.Value)
             Next
 
         End Sub

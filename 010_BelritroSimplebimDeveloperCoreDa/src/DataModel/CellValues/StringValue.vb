@@ -62,12 +62,12 @@ Namespace DataModel.CellValues
 
         Friend Overrides Sub AppendToStreamSection(ByVal writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If Not prefixWithFieldCode Then
-                writer.Write(Value)
+                writer.WriteCoupledString(Value)
             Else
                 ' The field code 11 is written only when prefixWithFieldCode is True.
                 ' AppendToStream uses the same code, so keep the two writers in step.
                 writer.Write(CByte(11))
-                writer.Write(Value)
+                writer.WriteCoupledString(Value)
             End If
         End Sub
 

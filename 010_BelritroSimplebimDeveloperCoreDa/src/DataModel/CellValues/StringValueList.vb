@@ -114,13 +114,13 @@ Namespace DataModel.CellValues
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If prefixWithFieldCode Then
-                writer.Write_StreamFieldTypeCode(StreamFieldTypeCode.StringList)
+                writer.WriteByte(StreamFieldTypeCode.StringList)
             End If
             ' The count goes before the items so a reader knows how many strings follow.
-            writer.Write(Me.Count)
+            writer.WriteInt32(Me.Count)
 
             For Each item In _items
-                writer.Write(item)
+                writer.OutputWriter.Write(item)
             Next
         End Sub
 

@@ -21,11 +21,15 @@ Namespace DataModel.CellValues
         Friend Sub New(id As Long)
             _tableID = GetTableId(id)
             _rowId = GetTableRowId(id)
+            _referencedTableKeyValue = _tableID
+            _referencedRowKeyValue = _rowId
         End Sub
 
-        Friend Sub New(tableIdValue As Integer, rowIdValue As Integer)
+        Public Sub New(tableIdValue As Integer, rowIdValue As Integer)
             _tableID = tableIdValue
             _rowId = rowIdValue
+            _referencedTableKeyValue = tableIdValue
+            _referencedRowKeyValue = rowIdValue
         End Sub
 
         Friend ReadOnly Property TableId As Integer

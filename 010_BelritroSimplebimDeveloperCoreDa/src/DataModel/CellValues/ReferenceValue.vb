@@ -16,15 +16,6 @@ Namespace DataModel.CellValues
         Private _referencedTableKeyValue As Integer
         Private _referencedRowKeyValue As Integer
 
-        Public Sub New(tableKeyValue As Integer, rowKeyValue As Integer)
-            _referencedTableKeyValue = tableKeyValue
-            _referencedRowKeyValue = rowKeyValue
-        End Sub
-
-        Friend Sub New(fullKeyValue As Long)
-            Me.New(GetTableKey(fullKeyValue), GetRowKey(fullKeyValue))
-        End Sub
-
         ''' <summary>
         ''' Indicates whether we are talking about a reference that does not point to
         ''' anything.

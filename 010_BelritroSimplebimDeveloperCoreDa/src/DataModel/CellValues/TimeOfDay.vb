@@ -81,7 +81,7 @@ Public Structure TimeOfDay
     ''' <summary>
     ''' Retrieves the hours value, or zero when not available.
     ''' </summary>
-    Public ReadOnly Property Hours As Int32
+    Public Property Hours As Int32
         Get
 
             If _hours = -1 Then
@@ -97,6 +97,9 @@ Public Structure TimeOfDay
             End If
 
         End Get
+        Friend Set(value As Int32)
+            _hours = value
+        End Set
     End Property
 
     ''' <summary>
@@ -113,7 +116,7 @@ Public Structure TimeOfDay
     ''' <summary>
     ''' Retrieves the minutes value, or zero when not available.
     ''' </summary>
-    Public ReadOnly Property Minutes As Int32
+    Public Property Minutes As Int32
         Get
 
             If _minutes = -1 Then
@@ -129,6 +132,9 @@ Public Structure TimeOfDay
             End If
 
         End Get
+        Friend Set(value As Int32)
+            _minutes = value
+        End Set
     End Property
 
     ''' <summary>
@@ -145,7 +151,7 @@ Public Structure TimeOfDay
     ''' <summary>
     ''' Retrieves the seconds value, or zero when not available.
     ''' </summary>
-    Public ReadOnly Property Seconds As Int32
+    Public Property Seconds As Int32
         Get
 
             If _seconds = -1 Then
@@ -161,6 +167,9 @@ Public Structure TimeOfDay
             End If
 
         End Get
+        Friend Set(value As Int32)
+            _seconds = value
+        End Set
     End Property
 
     ''' <summary>
@@ -178,7 +187,7 @@ Public Structure TimeOfDay
     ''' <summary>
     ''' Retrieves the seconds fractions value wheter available or not, it can be a decimal string representing some significant-digits fractions of the seconds, otherwise it's empty string.
     ''' </summary>
-    Public ReadOnly Property SecondFractions As String
+    Public Property SecondFractions As String
         Get
 
             If HasSecondFractions Then
@@ -192,6 +201,9 @@ Public Structure TimeOfDay
             End If
 
         End Get
+        Friend Set(value As String)
+            _secondFractions = value
+        End Set
     End Property
 
     ''' <summary>
@@ -232,7 +244,7 @@ Public Structure TimeOfDay
     ''' <summary>
     ''' Retrieves the time zone for the current value it's available or if had defined.
     ''' </summary>
-    Public ReadOnly Property TimeZone As String
+    Public Property TimeZone As String
         Get
 
             If HasTimeZone Then
@@ -246,6 +258,9 @@ Public Structure TimeOfDay
             End If
 
         End Get
+        Friend Set(value As String)
+            _timeZone = value
+        End Set
     End Property
 
     ''' <summary>

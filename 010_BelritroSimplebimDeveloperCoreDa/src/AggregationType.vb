@@ -19,6 +19,9 @@ Public Enum AggregationType
     Avg = [Single]
     Average = [Single]
     DistinctCount = [Single]
+    Common = [Single]
+    Max = [Single]
+    Min = [Single]
     Distinct = List
     UniqueDistinct = List
     Concatenate = List

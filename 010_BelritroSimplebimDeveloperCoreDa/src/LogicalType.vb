@@ -8,4 +8,10 @@ Public Enum LogicalType
     ' Names other parts give the member above
     Undefined = [Unknown]
     Unset = [Unknown]
+    Positive = [True]
+    TrueType = [True]
+    [On] = [True]
+    Negative = [False]
+    FalseType = [False]
+    [Off] = [False]
 End Enum

@@ -24,6 +24,7 @@ Public Enum CellStatus
     OutOfRange = Failed
     NormalValue = Available
     Occupied = Available
+    Active = Available
     ' A cell whose value comes from its row group's source (005 TableWrapper)
     Source = 2
 End Enum

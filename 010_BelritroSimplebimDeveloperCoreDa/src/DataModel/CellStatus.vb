@@ -22,6 +22,9 @@ Public Enum CellStatus
     ConversionFailure = Failed
     Invalid = Failed
     OutOfRange = Failed
+    NormalValue = Available
+    Occupied = Available
+    Active = Available
     ' A cell whose value comes from its row group's source (005 TableWrapper)
     Source = 2
 End Enum

@@ -18,6 +18,19 @@ Namespace Collections
 
 #Region "Constructor"
 
+        Public Sub New()
+            MyBase.New()
+            myInternalList = New List(Of T)()
+        End Sub
+
+        ''' <summary>
+        ''' Reserves room for capacity items in the first block.
+        ''' </summary>
+        Public Sub New(capacity As Integer)
+            MyBase.New()
+            myInternalList = New List(Of T)(capacity)
+        End Sub
+
         ''' <summary>
         ''' Performs a bulk addition of items to the list.
         ''' </summary>
@@ -60,10 +73,10 @@ Namespace Collections
             ' index. Example: 50000 gives 25000 at divisor 2 and 16667 at divisor 3, so 16667. An
             ' index under 21000 comes back unchanged, and 21000 gives 10500.
             Dim chainSize = 1
-            While Math.Ceiling(CType(index, Double) / chainSize) >= 21000
+            While System.Math.Ceiling(CType(index, Double) / chainSize) >= 21000
                 chainSize += 1
             End While
-            Return Math.Ceiling(CType(index, Double) / chainSize)
+            Return System.Math.Ceiling(CType(index, Double) / chainSize)
         End Function
         ''' <summary>
         ''' Copies the elements of the chained list into an array.

@@ -8,40 +8,14 @@ Namespace Collections
     ''' </summary>
     Partial Public Class ContiguousByteArray
 
-#Region "Fields"
-
-        Private byteArray() As Byte
-
-#End Region
-
 #Region "Constructors"
 
-        '''<summary>
-        ''' Converts the ContiguousMemoryStream to a ContiguousByteArray
-        '''</summary>
-        Public Sub New(ByVal stream As ContiguousMemoryStream)
-            byteArray = stream.ToArray()
-        End Sub
 
-        '''<summary>
-        ''' Constructs a ContiguousByteArray from a StreamSectionReader
-        '''</summary>
-        Public Sub New(ByVal reader As StreamSectionReader)
-            byteArray = reader.ReadByteArray()
-        End Sub
 
 #End Region
 
 #Region "Properties"
 
-        '''<summary>
-        ''' Returns the length of the byte array
-        '''</summary>
-        Public ReadOnly Property Length As Integer
-            Get
-                Return byteArray.Count()
-            End Get
-        End Property
 
 #End Region
 
@@ -55,7 +29,7 @@ Namespace Collections
             End If
 
             For i As Integer = 0 To Me.Length - 1
-                If Not Me.byteArray(i) = other.byteArray(i) Then
+                If Not Me._Bytes(i) = other._Bytes(i) Then
                     Return False
                 End If
             Next
@@ -63,11 +37,6 @@ Namespace Collections
             Return True
         End Function
 
-        Public Function GetStream() As MemoryStream
-            ' The stream wraps this array and is writable, so writing through it changes this
-            ' instance's bytes. It cannot grow beyond Length.
-            Return New MemoryStream(byteArray, True)
-        End Function
 
         Friend Sub Write(ByVal writer As StreamSectionWriter)
 
@@ -75,7 +44,7 @@ Namespace Collections
             writer.Write(Me.Length)
 
             ' array
-            writer.Write(byteArray)
+            writer.Write(_Bytes)
         End Sub
 
         Friend Sub Write(ByVal stream As Stream)
@@ -83,7 +52,7 @@ Namespace Collections
             stream.Write(BitConverter.GetBytes(Me.Length), 0, 4)
 
             ' array
-            stream.Write(byteArray, 0, byteArray.Count())
+            stream.Write(_Bytes, 0, _Bytes.Count())
         End Sub
 
 #End Region
@@ -103,8 +72,8 @@ Namespace Collections
             chunksize = stream.ChunkSize
 
             ' array
-            byteArray = New List(Of Byte())(stream.ChunkCount)
-            For i As Integer = 0 To stream.ChunkCount - 1
+            byteArray = New List(Of Byte())(stream.GetChunkCount())
+            For i As Integer = 0 To stream.GetChunkCount() - 1
                 byteArray.Add(stream.GetChunk(i))
             Next
         End Sub
@@ -114,13 +83,13 @@ Namespace Collections
         '''</summary>
         Public Sub New(ByVal reader As StreamSectionReader)
             ' the total byte count
-            Dim totalByteCount As Integer = reader.ReadInt()
+            Dim totalByteCount As Integer = reader.ReadInt32()
 
             ' the size of a chunk
-            Dim bytesPerChunk As Integer = ChunkedMemoryStream.GetChunkSize(totalByteCount)
+            Dim bytesPerChunk As Integer = ChunkedMemoryStream.CalculateChunkSize(totalByteCount)
 
             ' the number of chunks
-            Dim chunkCount As Integer = CInt(Math.Ceiling(totalByteCount / bytesPerChunk))
+            Dim chunkCount As Integer = CInt(System.Math.Ceiling(totalByteCount / bytesPerChunk))
 
             ' bytearray
             byteArray = New List(Of Byte())(chunkCount)
@@ -128,11 +97,11 @@ Namespace Collections
             ' after the length.
             For i As Integer = 0 To chunkCount - 1
                 If i <> chunkCount - 1 Then
-                    byteArray.Add(reader.ReadByteArray(bytesPerChunk))
+                    byteArray.Add(reader.ReadBytes(bytesPerChunk))
                 Else
                     ' The final chunk takes only the remainder. For 10 bytes in chunks of 4 there
                     ' are 3 chunks, and the last holds 10 - 2 * 4 = 2 bytes.
-                    byteArray.Add(reader.ReadByteArray(totalByteCount - i * bytesPerChunk))
+                    byteArray.Add(reader.ReadBytes(totalByteCount - i * bytesPerChunk))
                 End If
             Next
         End Sub

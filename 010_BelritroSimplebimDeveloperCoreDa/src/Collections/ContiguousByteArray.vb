@@ -15,7 +15,7 @@ Namespace Collections
         End Sub
 
         Public Sub New(reader As StreamSectionReader)
-            _Bytes = reader.W4ptGIRsX4
+            _Bytes = reader.ReadByteArray()
         End Sub
 
         Public ReadOnly Property Length As Integer
@@ -24,17 +24,6 @@ Namespace Collections
             End Get
         End Property
 
-        Public Overloads Function Equals(other As ContiguousByteArray) As Boolean
-            ' Arrays of different length are unequal without comparing any bytes.
-            If Length = other.Length Then
-                For i As Integer = 0 To Length - 1
-                    If _Bytes(i) <> other._Bytes(i) Then Return False
-                Next
-                Return True
-            Else
-                Return False
-            End If
-        End Function
 
         Public Function GetStream() As MemoryStream
             ' The stream wraps this same array and is writable, so writes through it change this
@@ -43,8 +32,8 @@ Namespace Collections
         End Function
 
         Friend Sub WriteTo(writer As StreamSectionWriter)
-            writer.TsOLwFcTt0(Length)
-            writer.UP7LyoKljt(_Bytes)
+            writer.WriteInt32(Length)
+            writer.Write(_Bytes)
         End Sub
 
         Friend Sub WriteToStream(streamer As Stream)

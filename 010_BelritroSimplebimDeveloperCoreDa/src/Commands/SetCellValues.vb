@@ -12,25 +12,51 @@ Namespace Commands
             MyBase.New(setcolumn, rows, findColumnIdentity, findOperator, findCaseSensitive, findValue)
             mSetData = New CellData(setValue)
         End Sub
+        Public Sub New(ByVal column As ColumnBase, ByVal rows As IEnumerable(Of Row), ByVal setValue As CellValueBase)
+            MyBase.New(column, rows)
+            mSetData = New CellData(setValue)
+        End Sub
+
+        Public Sub New(ByVal column As ColumnBase, ByVal row As Row, ByVal setValue As CellValueBase)
+            MyBase.New(column, row)
+            mSetData = New CellData(setValue)
+        End Sub
+
+        ''' <summary>
+        ''' Restores a column's cell data (value or status) on the rows that held it.
+        ''' </summary>
+        Public Sub New(ByVal table As Table, ByVal columnIdentity As IdentityBase, ByVal rows As IEnumerable(Of Row), ByVal setData As CellData)
+            MyBase.New(table, columnIdentity, rows)
+            mSetData = setData
+        End Sub
+
+        ''' <summary>
+        ''' Sets the cell's row back to what the cell holds now (an empty cell clears it).
+        ''' </summary>
+        Public Sub New(ByVal cell As Cell)
+            MyBase.New(cell.Column, cell.Row)
+            mSetData = New CellData(cell)
+        End Sub
+
         Public ReadOnly Property SetValue As CellValueBase
             Get
                 Return mSetData.Value
             End Get
         End Property
 
-        Friend Overrides Function CheckAndUpdateColumn(ByVal rowMap As RowMap) As Boolean
+        Friend Overrides Function Execute(ByVal rowTracker As RowTracker) As Boolean
             Dim sourceColumn As ColumnBase = Table.Columns(SetColumnIdentity.Key)
             Dim destColumnKey As ColumnKey = sourceColumn.Key
 
-            SaveModelInfo(rowMap, Model)
+            UpdateItemReferences(rowTracker, Model)
 
             If mSetData IsNot Nothing AndAlso mSetData.Status = CellStatus.Available Then
                 If TypeOf mSetData.Value Is CellValues.ReferenceValue Then
-                    ' Rewrites the reference for the target model through rowMap before it is
+                    ' Rewrites the reference for the target model through the tracker before it is
                     ' written. mSetData is replaced, so later runs use the rewritten value.
-                    mSetData = New CellData(rowMap.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValue)), mSetData.TypeName)
+                    mSetData = New CellData(rowTracker.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValue)), mSetData.TypeName)
                 ElseIf TypeOf mSetData.Value Is CellValues.ReferenceValueList Then
-                    mSetData = New CellData(rowMap.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValueList)), mSetData.TypeName)
+                    mSetData = New CellData(rowTracker.CopyReferenceValueFrom(DirectCast(mSetData.Value, CellValues.ReferenceValueList)), mSetData.TypeName)
                 End If
             End If
 

@@ -35,7 +35,7 @@ Namespace Commands
 
         Private _undoGroup As ModelCommandGroup
 
-        Friend MustOverride Function PerformActionForRow(rowMap As RowMaps.RowMap) As Boolean
+        Friend MustOverride Function Execute(rowTracker As RowTracker) As Boolean
 
         Public Sub New(ByVal column As DataModel.ColumnBase, ByVal rows As IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row))
             MyBase.New()
@@ -81,6 +81,27 @@ Namespace Commands
             _ignoreFindRowOptions = True
         End Sub
 
+        Public Sub New(ByVal column As DataModel.ColumnBase, ByVal row As DataModel.Row)
+            Me.New(column, {row})
+        End Sub
+
+        Public Sub New(ByVal table As DataModel.Table, columnIdentity As IdentityBase, ByVal row As DataModel.Row)
+            Me.New(table, columnIdentity, {row})
+        End Sub
+
+        ''' <summary>
+        ''' Without given rows the find searches the whole table on every read of Rows.
+        ''' </summary>
+        Public Sub New(ByVal table As DataModel.Table, setColumnIdentity As IdentityBase, ByVal findColumnIdentity As IdentityBase, ByVal findOperator As Belritro.Simplebim.Developer.Core.DataCube.Query.StringOperator, findCaseSensitive As Boolean, ByVal findValue As String)
+            MyBase.New()
+            _table = table
+            _setColumnIdentity = setColumnIdentity
+            _findColumnIdentity = findColumnIdentity
+            _findOperator = findOperator
+            _findCaseSensitive = findCaseSensitive
+            _findValue = findValue
+        End Sub
+
         Private Sub AddRows(rows As IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row))
             For Each row In rows
                 AddRow(row)
@@ -114,7 +135,7 @@ Namespace Commands
                 ' A rebuild disposes the table object. The live table is looked up by the same key
                 ' value and cached in place of the old reference.
                 If _table.IsDisposed Then
-                    _table = Model.Tables.GetTableByKeyValue(_table.KeyValue)
+                    Model.Tables.TryGetTable(_table.KeyValue, _table)
                 End If
                 Return _table
             End Get
@@ -146,10 +167,10 @@ Namespace Commands
         ''' </summary>
         ''' <param name="rowSelectorMap"></param>
         ''' <param name="sourceModel"></param>
-        Friend Sub UpdateItemReferences(ByVal rowSelectorMap As RowMaps.RowMap, sourceModel As DataModel.Model)
+        Friend Sub UpdateItemReferences(ByVal rowTracker As RowTracker, sourceModel As DataModel.Model)
             If (Not _rows Is Nothing) Then
                 ' The remapped collection replaces the old one; rows are not mapped in place.
-                _rows = _rows.UpdateRowReferences(rowSelectorMap, sourceModel)
+                _rows = rowTracker.GetCurrentRows(_rows, sourceModel)
             End If
         End Sub
 

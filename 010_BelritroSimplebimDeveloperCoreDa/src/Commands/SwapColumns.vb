@@ -36,6 +36,13 @@ Partial Public NotInheritable Class SwapColumns
         mColumn2 = column2
     End Sub
 
+    ''' <summary>
+    ''' Swaps the two columns on every row of the table.
+    ''' </summary>
+    Public Sub New(column1 As ColumnBase, column2 As ColumnBase)
+        Me.New(column1, column2, New Row() {})
+    End Sub
+
     Public ReadOnly Property IsValid As Boolean
         Get
             Return CanSwap
@@ -56,7 +63,7 @@ Partial Public NotInheritable Class SwapColumns
             ' The column is looked up by identity key on first access. It stays Nothing if the key
             ' is not found, and the lookup is retried on the next access.
             If mColumn1 Is Nothing Then
-                Table.Columns.TryGetColumn(mColumn1Identity.Key, mColumn1)
+                Table.Columns.TryGetItem(mColumn1Identity.Key, mColumn1)
             End If
             Return mColumn1
         End Get
@@ -65,7 +72,7 @@ Partial Public NotInheritable Class SwapColumns
     Public ReadOnly Property Column2 As ColumnBase
         Get
             If mColumn2 Is Nothing Then
-                Table.Columns.TryGetColumn(mColumn2Identity.Key, mColumn2)
+                Table.Columns.TryGetItem(mColumn2Identity.Key, mColumn2)
             End If
             Return mColumn2
         End Get
@@ -119,7 +126,7 @@ Partial Public NotInheritable Class SwapColumns
         End Get
     End Property
 
-    Friend Function Execute(commands As CommandsEx) As Boolean
+    Friend Function Execute(rowTracker As RowTracker) As Boolean
         Dim firstColumn As ColumnBase = Column1
         Dim secondColumn As ColumnBase = Column2
         If firstColumn Is Nothing Then Throw New NullReferenceException("Column lost.")
@@ -136,7 +143,7 @@ Partial Public NotInheritable Class SwapColumns
         End If
         ' Stored rows are remapped against the model before use. The undo command is built from
         ' these remapped rows.
-        If HasRows Then mRows = commands.UpdateRows(mRows, Model)
+        If HasRows Then mRows = rowTracker.GetCurrentRows(mRows, Model)
         For Each r As Row In ActualRows
             ' Both cells are read before either column is written, so the first write does not
             ' feed the second.

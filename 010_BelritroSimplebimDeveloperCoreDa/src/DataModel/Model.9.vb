@@ -38,11 +38,11 @@ Namespace DataModel
         ''' Each of these holds a handler that the matching Raise method invokes before the suspend
         ''' check, so it runs even while events are suspended or being collected.
         ''' </summary>
-        Private WXCmmFGZGv As voa6UmxhHECll5g64VL
-        Private OkOmqxZP1j As Le0le1xePfuDD70FynU
-        Private QK1m4SLnut As n9M8LvxxZ1AH7XAs2Wk
-        Private zfGmR8Ao5s As b8WuTVx05eICuLGIS38
-        Private vmQmUnn352 As zQVG75xNXOlNWeN7dlZ
+        Private WXCmmFGZGv As TableAddedInternalEventHandler
+        Private OkOmqxZP1j As TableRemovedInternalEventHandler
+        Private QK1m4SLnut As TableIdentityAddedInternalEventHandler
+        Private zfGmR8Ao5s As TableIdentityRemovedInternalEventHandler
+        Private vmQmUnn352 As TableClassificationAddedInternalEventHandler
 
 #End Region
 
@@ -93,54 +93,6 @@ Namespace DataModel
             End If
         End Sub
 
-        ''' <summary>
-        ''' Resume all events. 
-        ''' </summary>
-        ''' <remarks>Method have to be called after SuspendEvents</remarks>
-        Public Sub ResumeEvents()
-            CheckDisposed()
-
-            ' If events are collected, send it first then we release it. 
-            If JNLmcltWgp Then
-                ' The batch goes to the views while the model still reports itself suspended, and
-                ' only when it holds at least one notice.
-                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
-                    For i As Integer = 0 To MrMmDHDEed.Count - 1
-                        Dim mvct As ModelViewCollection = MrMmDHDEed(i)
-                        mvct.OnModelChanged(xUBm8qwxnq)
-                    Next
-                End If
-
-                ' Cleared before ModelChanged is raised so its handlers see IsSuspendedEvents as
-                ' False.
-                mCOmeXm17j = False
-
-                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
-                    ' Raising collected events
-                    RaiseEvent ModelChanged(Me, xUBm8qwxnq)
-                End If
-
-                ' Collecting ends with the batch; since the suspend flag is already cleared, new
-                ' notices are raised directly rather than added to it.
-                JNLmcltWgp = False
-                xUBm8qwxnq = Nothing
-
-                ' Views resume last, after both the batch and ModelChanged have been delivered.
-                For i As Integer = 0 To MrMmDHDEed.Count - 1
-                    Dim mvct As ModelViewCollection = MrMmDHDEed(i)
-                    mvct.ResumeEvents()
-                Next
-
-            Else
-                ' Events are not collected
-                mCOmeXm17j = False
-
-                For i As Integer = 0 To MrMmDHDEed.Count - 1
-                    Dim mvct As ModelViewCollection = MrMmDHDEed(i)
-                    mvct.ResumeEvents()
-                Next
-            End If
-        End Sub
 
         Public ReadOnly Property IsSuspendedEvents As Boolean
             Get
@@ -172,7 +124,7 @@ Namespace DataModel
 
             ' Copying to a local keeps the handler from turning Nothing between the check and the
             ' call.
-            Dim handler As voa6UmxhHECll5g64VL = WXCmmFGZGv
+            Dim handler As TableAddedInternalEventHandler = WXCmmFGZGv
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -199,7 +151,7 @@ Namespace DataModel
 
             Dim e As New TableRemovedEventArgs(key)
 
-            Dim handler As Le0le1xePfuDD70FynU = OkOmqxZP1j
+            Dim handler As TableRemovedInternalEventHandler = OkOmqxZP1j
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -223,7 +175,7 @@ Namespace DataModel
 
             Dim e As New TableIdentityAddedEventArgs(table, identity)
 
-            Dim handler As n9M8LvxxZ1AH7XAs2Wk = QK1m4SLnut
+            Dim handler As TableIdentityAddedInternalEventHandler = QK1m4SLnut
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -251,7 +203,7 @@ Namespace DataModel
 
             Dim e As New TableIdentityRemovedEventArgs(table, identity)
 
-            Dim handler As b8WuTVx05eICuLGIS38 = zfGmR8Ao5s
+            Dim handler As TableIdentityRemovedInternalEventHandler = zfGmR8Ao5s
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
@@ -275,7 +227,7 @@ Namespace DataModel
 
             Dim e As New TableClassificationAddedEventArgs(table, classification)
 
-            Dim handler As zQVG75xNXOlNWeN7dlZ = vmQmUnn352
+            Dim handler As TableClassificationAddedInternalEventHandler = vmQmUnn352
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If

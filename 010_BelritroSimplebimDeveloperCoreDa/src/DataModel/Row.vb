@@ -118,15 +118,6 @@ Namespace DataModel
 
 #Region "Properties"
 
-        ''' <summary>
-        ''' Gets the <see cref="Identification.RowKey"/>.
-        ''' </summary>
-        ''' <value>The <see cref="Identification.RowKey"/>.</value>
-        Public ReadOnly Property Key() As RowKey
-            Get
-                Return New RowKey(Me._rowKeyValue)
-            End Get
-        End Property
 
 
         ''' <summary>
@@ -188,19 +179,6 @@ Namespace DataModel
         End Property
 
 
-        ''' <summary>
-        ''' Gets the <see cref="Helpers.RowHelper"/> that has the functionality to
-        ''' order the cells of a row by their index.
-        ''' </summary>
-        ''' <value>
-        ''' Gets the <see cref="Helpers.RowHelper"/>.
-        ''' </value>
-        Public ReadOnly Property Helper() As RowHelper
-            Get
-                Me.CheckDisposed()
-                Return New RowHelper(Me)
-            End Get
-        End Property
 
 #End Region
 
@@ -251,7 +229,7 @@ Namespace DataModel
         ''' Gets the cells.
         ''' </summary>
         ''' <value>The <see cref="RowCellCollection"/>.</value>
-        Friend ReadOnly Property Cells() As RowCellCollection
+        Public Overridable ReadOnly Property Cells() As RowCellCollection
             Get
                 ' The cell collection belongs to the table and is looked up by this row's key on
                 ' every access.
@@ -611,21 +589,6 @@ Namespace DataModel
         End Property
 
 
-        ''' <summary>
-        ''' Gets the model item actors that reference this row.
-        ''' </summary>
-        ''' <value>
-        ''' The model item actor collection.
-        ''' </value>
-        Friend ReadOnly Property ReferencedByModelItemActors() As ReadOnlyCollection(Of ReferenceGeometry.ModelItemActors.IModelItemActor)
-            Get
-                ' A row without cells returns an empty read-only collection rather than Nothing.
-                If Me.HasCells = False Then
-                    Return New List(Of ReferenceGeometry.ModelItemActors.IModelItemActor).AsReadOnly
-                End If
-                Return Me.Cells.GetModelItemActorsThatReference(Me.Model).AsReadOnly
-            End Get
-        End Property
 
 #End Region
 
@@ -1362,26 +1325,8 @@ Namespace DataModel
         End Function
 
 
-        ''' <summary>
-        ''' Equals support using the row key.
-        ''' </summary>
-        ''' <param name="obj">The object.</param>
-        ''' <returns>The boolean value.</returns>
-        Public Overrides Function Equals(obj As Object) As Boolean
-            ' Objects of any other type are never equal to a row.
-            If TypeOf obj Is Row Then Return _rowKeyValue.Equals((CType(obj, Row))._rowKeyValue)
-            Return False
-        End Function
 
 
-        ''' <summary>
-        ''' Equals support using the row key.
-        ''' </summary>
-        ''' <param name="item">The item</param>
-        ''' <returns>The boolean value.</returns>
-        Public Overloads Function Equals(item As Row) As Boolean
-            Return If(item Is Nothing, False, _rowKeyValue.Equals(item._rowKeyValue))
-        End Function
 
 
         ''' <summary>

@@ -27,7 +27,7 @@ Namespace DataModel
     ''' <summary>
     ''' Adds a new <see cref="Row" />.
     ''' </summary>
-    Public Function Add() As Row
+    Public Overloads Function Add() As Row
       ' Each Add overload first creates the row through AddInternal, then passes it to the model's
       ' BaLcPJwkvf, so no row is returned unregistered.
       Dim row = AddInternal()
@@ -39,7 +39,7 @@ Namespace DataModel
     ''' Adds a new <see cref="Row" />.
     ''' </summary>
     ''' <param name="actorKey">The actor key.</param>
-    Public Function Add(ByRef actorKey As Actor3DKey) As Row
+    Public Overloads Function Add(ByRef actorKey As Actor3DKey) As Row
       Dim row = AddInternal(actorKey)
       m_table.Model.BaLcPJwkvf(row)
       Return row
@@ -49,27 +49,18 @@ Namespace DataModel
     ''' Adds a new <see cref="Row" /> from source.
     ''' </summary>
     ''' <param name="sourceRow">The source row.</param>
-    Public Function Add(sourceRow As Row) As Row
+    Public Overloads Function Add(sourceRow As Row) As Row
       Dim row = AddInternal(sourceRow)
       m_table.Model.BaLcPJwkvf(row)
       Return row
     End Function
 
-    ''' <summary>
-    ''' Adds a new <see cref="Row" /> with the specified key. This method can be used for loading cubes.
-    ''' </summary>
-    ''' <param name="keyValue">The key.</param>
-    Public Function AddUnsafe(keyValue As Integer) As Row
-      Dim row = AddInternal(keyValue)
-      m_table.Model.BaLcPJwkvf(row)
-      Return row
-    End Function
 
     ''' <summary>
     ''' Removes the <see cref="DataModel.Row" /> identified by the given <see cref="Key" />.
     ''' </summary>
     ''' <param name="key">The key.</param>
-    Public Function Remove(key As RowKey) As Boolean
+    Public Overridable Function Remove(key As RowKey) As Boolean
       Dim removedRow As Row = Nothing
       ' An unknown key returns False without reading the indexer or notifying the model.
       If Not Contains(key) Then Return False
@@ -130,13 +121,6 @@ Namespace DataModel
 
 #Region "Operations"
 
-    ''' <summary>
-    ''' Checks whether the object is disposed.
-    ''' </summary>
-    Protected Sub CheckDisposed()
-      ' The runtime type name makes derived collections report their own type.
-      If IsDisposed Then Throw New ObjectDisposedException(Me.GetType().FullName)
-    End Sub
 #End Region
 
 #Region "Data"

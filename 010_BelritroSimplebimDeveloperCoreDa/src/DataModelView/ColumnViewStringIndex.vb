@@ -390,7 +390,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <summary>
     ''' Recreates the index containing only in scope values added.
     ''' </summary>
-    Friend Overrides Sub RebuildIndexInScope()
+    Friend Overrides Sub LazyLoad()
         Dim inScopeRows As TableViewInScopeRowCollection
 
         ' FilteredInRowCount is reset as well because the filtered-in lookup depends on the
@@ -398,7 +398,7 @@ Public NotInheritable Class ColumnViewStringIndex
         InScopeRowCount = 0
         FilteredInRowCount = 0
         _inScopeValueRowLookup = New LookupTable(Of Integer)()
-        InScopeRowsWithNullValue = New RowKeySet()
+        InScopeItems = New RowKeyValueList()
 
         If IsSubIndex Then
             inScopeRows = ParentColumnView.Table.InScopeRows
@@ -409,7 +409,7 @@ Public NotInheritable Class ColumnViewStringIndex
             For Each rowKey As Integer In Me.SubIndexRows
                 Dim row As RowView = inScopeRows.GetRowView(rowKey)
                 If row IsNot Nothing Then
-                    cell = row(ParentColumnView.Key)
+                    cell = row.Cells(ParentColumnView.Key)
                     InScopeRowCheck(cell)
                 Else
                     superRemoveRows.Add(rowKey)
@@ -448,10 +448,10 @@ Public NotInheritable Class ColumnViewStringIndex
             If rowIndex <> ValueTable.NullIndex Then
                 InScopeValueRowLookup.AddRowKeyToValue(rowIndex, cell.Row.KeyValue)
             Else
-                InScopeRowsWithNullValue.Add(cell.Row.KeyValue)
+                InScopeItems.Add(cell.Row.KeyValue)
             End If
         Else
-            InScopeRowsWithNullValue.Add(cell.Row.KeyValue)
+            InScopeItems.Add(cell.Row.KeyValue)
         End If
     End Sub
     ''' <summary>
@@ -464,9 +464,9 @@ Public NotInheritable Class ColumnViewStringIndex
         If InScopeRowCount = 0 Then
             SetInScopeStatus(ValueStatus.NoRows)
         ElseIf InScopeValueRowLookup.HasValues Then
-            If Not InScopeRowsWithNullValue.HasRowKeys AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.SingleValue Then
+            If Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.SingleValue Then
                 SetInScopeStatus(ValueStatus.SingleValue)
-            ElseIf Not InScopeRowsWithNullValue.HasRowKeys AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
+            ElseIf Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
                 SetInScopeStatus(ValueStatus.UniqueValues)
             Else
                 SetInScopeStatus(ValueStatus.MultipleValues)
@@ -486,14 +486,14 @@ Public NotInheritable Class ColumnViewStringIndex
         ' example, 4 in-scope rows of which 1 null and 2 valued rows pass the filter gives 3.
         FilteredInRowCount = 0
         _filteredInValuesRowLookup = New LookupTable(Of Integer)()
-        FilteredInRowsWithNullValue = New RowKeySet()
+        FilteredInItems = New RowKeyValueList()
 
         rows = ParentColumnView.Table.FilteredInRows
 
         ' Add the in scope rows without a value that are filtered in.
-        For Each nullValueRow As Integer In InScopeRowsWithNullValue.GetRowKeys()
+        For Each nullValueRow As Integer In InScopeItems.GetIndex()
             If rows.ContainsRowKey(nullValueRow) Then
-                FilteredInRowsWithNullValue.Add(nullValueRow)
+                FilteredInItems.Add(nullValueRow)
                 FilteredInRowCount += 1
             End If
         Next
@@ -521,9 +521,9 @@ Public NotInheritable Class ColumnViewStringIndex
             SetFilteredInStatus(ValueStatus.NoRows)
             Return
         ElseIf FilteredInValuesRowLookup.HasValues Then
-            If Not FilteredInRowsWithNullValue.HasRowKeys AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.SingleValue Then
+            If Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.SingleValue Then
                 SetFilteredInStatus(ValueStatus.SingleValue)
-            ElseIf Not FilteredInRowsWithNullValue.HasRowKeys AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
+            ElseIf Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
                 SetFilteredInStatus(ValueStatus.UniqueValues)
             Else
                 SetFilteredInStatus(ValueStatus.MultipleValues)
@@ -537,7 +537,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' Updates the index lists of in scope values and filtered in values because of a change caused by an updated cell value. It doesn't take into account this value is modified in other columns of the same row.
     ''' </summary>
     ''' <param name="e">The cell value update event arguments.</param>
-    Friend Overrides Sub ApplyUpdatedCellValue(e As CellValueChangeEventArgs)
+    Friend Overrides Sub HandleRowCellValueChange(e As CellValueChangeEventArgs)
 
         Dim inScopeValueIndex As Integer
         Dim oldStat As Boolean
@@ -545,7 +545,7 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' A sub index ignores updates to rows outside its own row set.
         If IsSubIndex Then
-            If Not SubIndexRows.Contains(e.RowKeyValue) Then
+            If Not SubIndexRows.Contains(e.RowKey.Value) Then
                 Return
             End If
         End If
@@ -553,14 +553,14 @@ Public NotInheritable Class ColumnViewStringIndex
         ' An index that still needs loading is rebuilt in full, which already includes this
         ' change, so no incremental update follows.
         If NeedsToBeLoaded Then
-            RebuildIndexInScope()
+            LazyLoad()
             Return
         End If
 
         ' Filtered-in membership must be read before the old value is removed below. Once the old
         ' value is removed, the row is in neither filtered structure and would be treated as not
         ' filtered in.
-        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKeyValue) OrElse FilteredInRowsWithNullValue.Contains(e.RowKeyValue)
+        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKey.Value) OrElse FilteredInItems.Contains(e.RowKey.Value)
 
         Dim statusBeforeUpdate As ValueStatus = InScopeStatus
 
@@ -570,28 +570,28 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' Remove the old value of the row.
         If oldStat Then
-            InScopeValueRowLookup.RemoveRowKey(e.RowKeyValue)
+            InScopeValueRowLookup.RemoveRowKey(e.RowKey.Value)
             If filteredIn Then
-                FilteredInValuesRowLookup.RemoveRowKey(e.RowKeyValue)
+                FilteredInValuesRowLookup.RemoveRowKey(e.RowKey.Value)
             End If
         Else
-            InScopeRowsWithNullValue.Remove(e.RowKeyValue)
+            InScopeItems.Remove(e.RowKey.Value)
             If filteredIn Then
-                FilteredInRowsWithNullValue.Remove(e.RowKeyValue)
+                FilteredInItems.Remove(e.RowKey.Value)
             End If
         End If
 
         ' Add the new value of the row.
         If newStat Then
             inScopeValueIndex = CType(e.NewValue, StringValue).Index
-            InScopeValueRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKeyValue)
+            InScopeValueRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKey.Value)
             If filteredIn Then
-                FilteredInValuesRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKeyValue)
+                FilteredInValuesRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKey.Value)
             End If
         Else
-            InScopeRowsWithNullValue.Add(e.RowKeyValue)
+            InScopeItems.Add(e.RowKey.Value)
             If filteredIn Then
-                FilteredInRowsWithNullValue.Add(e.RowKeyValue)
+                FilteredInItems.Add(e.RowKey.Value)
             End If
         End If
 
@@ -608,7 +608,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' Only the two value lookups are changed here; the null-row sets, row counts and statuses are
     ''' left as they are.
     ''' </summary>
-    Friend Overrides Sub RemoveRowKeyCellValue(ByVal rowKeyValue As Integer)
+    Friend Overrides Sub CellValueInScopeStatusChanged(ByVal rowKeyValue As Integer)
         InScopeValueRowLookup.RemoveRowKey(rowKeyValue)
         FilteredInValuesRowLookup.RemoveRowKey(rowKeyValue)
     End Sub

@@ -34,7 +34,7 @@ Namespace Identification
         Friend Sub Add(identity As IdentityBase)
             Dim groupKey As Integer
 
-            groupKey = identity.GroupKey
+            groupKey = identity.KeyValue
 
             ' A group number equal to or below the last one throws, leaving the list unchanged, so
             ' duplicates and out-of-order adds are rejected.
@@ -158,7 +158,7 @@ Namespace Identification
             Do While first <= last
 
                 ' Floor of half the sum, the midpoint for these non-negative positions.
-                middle = CInt(Math.Floor((last + first) / 2.0))
+                middle = CInt(System.Math.Floor((last + first) / 2.0))
 
                 current = _identities(middle)
 

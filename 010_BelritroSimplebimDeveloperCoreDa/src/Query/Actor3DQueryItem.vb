@@ -13,10 +13,14 @@ Namespace Query
 
             actorSection.WriteInt32(Item.Value)
 
-            actorSection.CloseSection()
+            actorSection.Close()
         End Sub
 
         Public ReadOnly Property Item As Actor3DKey
+
+        Friend Sub New(item As Actor3DKey)
+            Me.Item = item
+        End Sub
 
         Friend Overrides Function EqualsInternal(other As QueryItemBase) As Boolean
             If TypeOf other IsNot Actor3DQueryItem Then

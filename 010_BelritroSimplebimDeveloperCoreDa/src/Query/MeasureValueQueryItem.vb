@@ -102,11 +102,11 @@ Namespace Query
 
             Else
 
-                ' Math.Round throws ArgumentOutOfRangeException unless decimals lies between 0 and
+                ' System.Math.Round throws ArgumentOutOfRangeException unless decimals lies between 0 and
                 ' 15, so construction fails outside that range.
-                _roundedValue = Math.Round(_value, _decimals.Value, MidpointRounding.ToEven)
-                _roundedCeilingValue = Math.Round(_ceilingValue, _decimals.Value, MidpointRounding.ToEven)
-                _roundedFloorValue = Math.Round(_floorValue, _decimals.Value, MidpointRounding.ToEven)
+                _roundedValue = System.Math.Round(_value, _decimals.Value, MidpointRounding.ToEven)
+                _roundedCeilingValue = System.Math.Round(_ceilingValue, _decimals.Value, MidpointRounding.ToEven)
+                _roundedFloorValue = System.Math.Round(_floorValue, _decimals.Value, MidpointRounding.ToEven)
 
             End If
 
@@ -261,6 +261,19 @@ Namespace Query
 #End Region
 
 #Region " Methods "
+
+        ''' <summary>
+        ''' Writes the item in the layout of the numeric item (section 39).
+        ''' </summary>
+        Friend Overrides Sub AppendToStreamAsSubSection(section As Serialization.StreamSectionWriter)
+            Dim writer As New Serialization.StreamSectionWriter(CByte(39), section)
+            Me.AppendColumnIdentitiesToStream(writer)
+            writer.WriteByte(CByte(_operator))
+            writer.WriteDouble(_value)
+            writer.WriteInt32(If(_decimals.HasValue, _decimals.Value, -1))
+            writer.WriteDouble(_tolerance)
+            writer.Close()
+        End Sub
 
         ''' <summary>
         ''' Checks equality with another query item.

@@ -42,17 +42,6 @@ Namespace ReferenceGeometry
 
     Private _verticesHaveNormals As Boolean
 
-    ''' <summary>
-    ''' Gets a value indicating whether the vertices have normals encoded.
-    ''' </summary>
-    ''' <value>
-    ''' <c>true</c> if the vertices have normals encoded; otherwise, <c>false</c>.
-    ''' </value>
-    Public ReadOnly Property VerticesHaveNormals() As Boolean
-      Get
-        Return _verticesHaveNormals
-      End Get
-    End Property
 
     ''' <summary>
     ''' Summed over all linked actors on every read, not cached.
@@ -123,15 +112,6 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    ''' <summary>
-    ''' Gets the largest count of vertices in one actor.
-    ''' </summary>
-    ''' <value>The largest count of vertices in one actor.</value>
-    Public ReadOnly Property LargestVertexCount() As Integer
-      Get
-        Return Me.Storage.LargestVertexCount
-      End Get
-    End Property
 
     Private _storage As ReferenceGeometryStorage.Geometry3DStore
 
@@ -143,32 +123,7 @@ Namespace ReferenceGeometry
 
     Private _actors As Actor3DCollection
 
-    Public ReadOnly Property Actors() As Actor3DCollection
-      Get
-        Return _actors
-      End Get
-    End Property
 
-    ''' <summary>
-    ''' The seed matches itself when it is linked here. If no linked actor shares its geometry item
-    ''' key, First throws on the empty list. The chain starts at the first match in collection
-    ''' order.
-    ''' </summary>
-    Default Public ReadOnly Property ActorsWithSharedGeometry(ByVal seed As Actor3D) As ChainedReadOnlyCollection(Of Actor3D)
-      Get
-
-        Dim l As New List(Of Actor3D)
-
-        For Each a As Actor3D In Me._actors
-          If a.GeometryItemkey = seed.GeometryItemkey Then
-            l.Add(a)
-          End If
-        Next
-
-        Return New ChainedReadOnlyCollection(Of Actor3D)(l, l.Count, l.First)
-
-      End Get
-    End Property
 
     ''' <summary>
     ''' Uses the same matching rule as the indexer but returns 0 instead of throwing when nothing
@@ -262,31 +217,6 @@ Namespace ReferenceGeometry
       Me.New(parent, lengthUnit, -1)
     End Sub
 
-    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As Units.LengthUnit, ByVal keyValue As Integer)
-
-      _parent = parent
-
-      If keyValue <> -1 Then
-        _keyValue = keyValue
-      Else
-        ' A key of -1 means "assign one": the counter is Shared, so automatic keys are drawn from
-        ' one sequence for every instance in every collection, not per collection.
-        _nextCounterValue += 1S
-        _keyValue = _nextCounterValue
-      End If
-
-      ' An explicit key above the counter moves it up so later automatic keys cannot repeat it.
-      ' For example, with the counter at 5, an explicit key of 9 sets it to 9 and the next
-      ' automatic key is 10; an explicit key of 3 leaves it at 5.
-      If keyValue > _nextCounterValue Then
-        _nextCounterValue = keyValue
-      End If
-
-      _lengthUnit = lengthUnit
-
-      _datamodelReferences = New List(Of DataModel.Model)
-
-    End Sub
 
 #End Region ' Constructors
 
@@ -294,12 +224,11 @@ Namespace ReferenceGeometry
 
     Public ReadOnly Property Key() As ReferenceGeometryKey
       Get
-        Dim result As New ReferenceGeometryKey(_keyValue)
+        Dim result As New ReferenceGeometryKey(_key)
         Return result
       End Get
     End Property
 
-    Private _lengthUnit As Units.LengthUnit
 
     Public ReadOnly Property LengthUnit As Units.LengthUnit
       Get
@@ -307,19 +236,15 @@ Namespace ReferenceGeometry
       End Get
     End Property
 
-    Private _parent As ReferenceGeometryCollection
-
     Friend ReadOnly Property Parent() As ReferenceGeometryCollection
       Get
         Return _parent
       End Get
     End Property
 
-    Private _keyValue As Integer
-
     Friend ReadOnly Property KeyValue() As Integer
       Get
-        Return _keyValue
+        Return _key
       End Get
     End Property
 
@@ -333,7 +258,7 @@ Namespace ReferenceGeometry
     End Property
 
     Public Overrides Function GetHashCode() As Integer
-      Return _keyValue.GetHashCode
+      Return _key.GetHashCode
     End Function
 
     ''' <summary>
@@ -345,16 +270,12 @@ Namespace ReferenceGeometry
       If TypeOf obj IsNot ReferenceGeometryBase Then
         Return False
       Else
-        Return _keyValue.Equals(DirectCast(obj, ReferenceGeometryBase)._keyValue)
+        Return _key.Equals(DirectCast(obj, ReferenceGeometryBase)._key)
       End If
 
     End Function
 
-    Public Function CompareTo(ByVal other As ReferenceGeometryBase) As Integer Implements IComparable(Of ReferenceGeometryBase).CompareTo
-      Return _keyValue.CompareTo(other._keyValue)
-    End Function
 
-    Private _isDisposed As Boolean
 
     Public ReadOnly Property IsDisposed() As Boolean
       Get
@@ -371,25 +292,7 @@ Namespace ReferenceGeometry
 
 #Region "Cleanup (Dispose, Finalize)"
 
-    Friend Sub Dispose()
 
-      If Me.IsDisposed = False Then
-
-        ' The subclass cleanup runs first, while the parent, unit and references are still set.
-        Me.DisposeChild()
-        _datamodelReferences = Nothing
-        _lengthUnit = Nothing
-        _parent = Nothing
-
-        _isDisposed = True
-
-      End If
-
-    End Sub
-
-    Private Sub CheckDisposed()
-      If Me.IsDisposed Then Throw New ObjectDisposedException(Me.GetType.FullName)
-    End Sub
 
     Protected MustOverride Sub DisposeChild()
 

@@ -62,7 +62,7 @@ Public Class StreamSectionReader
 
     Friend Function ReadCachedString() As String
         Dim cacheKey As Integer = m_reader.ReadInt32()
-        Return CType(m_cube.StringCache(cacheKey), String)
+        Return m_cube.GetStringValue(cacheKey)
     End Function
 
     ''' <summary>
@@ -85,6 +85,19 @@ Public Class StreamSectionReader
 
     Friend Function ReadBytes(ByVal count As Integer) As Byte()
         Return m_reader.ReadBytes(count)
+    End Function
+
+    Friend Function ReadString() As String
+        Return m_reader.ReadString()
+    End Function
+
+    ''' <summary>
+    ''' An Int32 length, then that many bytes (as ContiguousByteArray.Write puts them).
+    ''' </summary>
+    Friend Function ReadByteArray() As Byte()
+        Dim length As Integer = m_reader.ReadInt32()
+        Me.EnsureAvailable(length)
+        Return m_reader.ReadBytes(length)
     End Function
 
     Friend Function ReadInt32() As Integer

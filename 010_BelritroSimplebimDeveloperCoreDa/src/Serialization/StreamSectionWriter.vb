@@ -6,7 +6,6 @@ Namespace Serialization
 
 #Region " Private declarations "
 
-    Private m_Cube As Belritro.Simplebim.Developer.Core.DataCube.Cube
 
     Private headerLocation As Int64
     Private m_Writer As System.IO.BinaryWriter
@@ -60,20 +59,12 @@ Namespace Serialization
 
 #Region " Methods for writing intrinsic values "
 
-    Friend Sub WriteString(ByVal value As String)
-      If value Is Nothing Then
-        ' Nothing and empty text are written the same way.
-        Me.OutputWriter.Write(String.Empty)
-      Else
-        Me.OutputWriter.Write(value)
-      End If
-    End Sub
 
     ''' <summary>
     ''' Writes the cube's Int32 number for the text, not the text itself.
     ''' </summary>
     Friend Sub WriteCoupledString(ByVal value As String)
-      Dim num As Integer = Me.m_Cube.GetStringLocationNo(value)
+      Dim num As Integer = Me.m_Cube.GetStringKey(value)
 
       Me.OutputWriter.Write(num)
     End Sub
@@ -149,16 +140,7 @@ Namespace Serialization
 
 #Region " IDisposable "
 
-    ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Sub Dispose() Implements IDisposable.Dispose
-      Dispose(True)
-    End Sub
 
-    ' IDisposable
-    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-      ' Only sets the flag; the size is filled in only by EndSection.
-      Me.disposedValue = True
-    End Sub
 #End Region
 
   End Class

@@ -16,6 +16,10 @@ Namespace DataModel.CellValues
         Implements IComparable(Of DateTimeValue)
 
         Private m_value As Date
+
+        Public Sub New(value As Date)
+            m_value = value
+        End Sub
         Private m_isValid As Boolean
 
         Public Overrides ReadOnly Property DataType As ColumnType
@@ -49,9 +53,9 @@ Namespace DataModel.CellValues
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If prefixWithFieldCode Then
-                writer.oYKLJ0DdEO(CByte(22))
+                writer.WriteByte(CByte(22))
             End If
-            writer.viLLKxbweb(m_value.Ticks)
+            writer.WriteInt64(m_value.Ticks)
         End Sub
 
         ''' <summary>

@@ -16,6 +16,11 @@ Namespace DataModel.CellValues
         Private m_value As Date
         Private m_isValid As Boolean
 
+        Public Sub New(value As Date)
+            m_value = value
+            m_isValid = True
+        End Sub
+
         Public Overrides ReadOnly Property DataType As ColumnType
             Get
                 Return ColumnType.Date
@@ -47,9 +52,9 @@ Namespace DataModel.CellValues
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If (prefixWithFieldCode) Then
-                writer.oYKLJ0DdEO(CByte(20))
+                writer.WriteByte(CByte(20))
             End If
-            writer.viLLKxbweb(m_value.Ticks)
+            writer.WriteInt64(m_value.Ticks)
         End Sub
 
         ''' <summary>

@@ -10,6 +10,14 @@ Namespace DataModel.CellValues
 
         Private _value As List(Of Integer)
 
+        Public Sub New()
+            _value = New List(Of Integer)()
+        End Sub
+
+        Public Sub New(capacity As Integer)
+            _value = New List(Of Integer)(capacity)
+        End Sub
+
         ''' <summary>
         ''' Trim the excess space used by the list.
         ''' </summary>
@@ -249,15 +257,15 @@ Namespace DataModel.CellValues
 
                 ' Field code 6 is followed by the item count and then each item, the same layout
                 ' that AppendToStream writes.
-                writer.WriteSmallInteger(6)
+                writer.WriteByte(6)
 
             End If
 
-            writer.WriteInteger(Count)
+            writer.WriteInt32(Count)
 
             For Each item As Integer In _value
 
-                writer.WriteInteger(item)
+                writer.WriteInt32(item)
 
             Next
 

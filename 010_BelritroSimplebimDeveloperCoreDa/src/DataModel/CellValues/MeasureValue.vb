@@ -20,6 +20,10 @@ Namespace DataModel.CellValues
 
         Public ReadOnly Property Value As Double
 
+        Public Sub New(value As Double)
+            _Value = value
+        End Sub
+
 #Region "Public"
 
         Public Overrides Function ToString() As String
@@ -85,7 +89,7 @@ Namespace DataModel.CellValues
                 writer.WriteByte(7)
             End If
 
-            writer.WriteDoubleOrZero(_Value)
+            writer.WriteDouble(_Value)
         End Sub
 
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)

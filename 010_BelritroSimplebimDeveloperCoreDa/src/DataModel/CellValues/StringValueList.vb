@@ -16,6 +16,14 @@ Namespace DataModel.CellValues
 
         Private ReadOnly _items As List(Of String)
 
+        Public Sub New()
+            _items = New List(Of String)()
+        End Sub
+
+        Public Sub New(capacity As Integer)
+            _items = New List(Of String)(capacity)
+        End Sub
+
         Public Sub New(ByVal items As IEnumerable(Of String))
             ' Copies the input, so later changes to the caller's sequence do not reach this cell.
             ' Nothing gives an empty list.
@@ -106,13 +114,13 @@ Namespace DataModel.CellValues
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If prefixWithFieldCode Then
-                writer.Write_StreamFieldTypeCode(StreamFieldTypeCode.StringList)
+                writer.WriteByte(StreamFieldTypeCode.StringList)
             End If
             ' The count goes before the items so a reader knows how many strings follow.
-            writer.Write(Me.Count)
+            writer.WriteInt32(Me.Count)
 
             For Each item In _items
-                writer.Write(item)
+                writer.OutputWriter.Write(item)
             Next
         End Sub
 

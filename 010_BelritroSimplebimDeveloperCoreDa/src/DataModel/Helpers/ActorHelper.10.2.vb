@@ -12,7 +12,7 @@ Namespace DataModel.Helpers
         ''' is zero, when the kernel yields no geometry, or when no faces are built. On success
         ''' faces is replaced, not appended to.
         ''' </summary>
-        Public Shared Function TryCreateShadow(owlModel As Long, instances As Long(), geometryName As String, useFaces As Boolean, includeNormalsToFaces As Boolean, plane As Plane, getGeometry As Boolean, frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
+        Public Shared Overloads Function TryCreateShadow(owlModel As Long, instances As Long(), geometryName As String, useFaces As Boolean, includeNormalsToFaces As Boolean, plane As Plane, getGeometry As Boolean, frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean
             If owlModel = 0 Then Return False
 
             Dim index As Integer = 0
@@ -190,83 +190,6 @@ Namespace DataModel.Helpers
             Return True
         End Function
 
-        ''' <summary>
-        ''' Coordinates are rounded before both the bounds and the hash are computed. As a result,
-        ''' vertices that differ only beyond the given number of decimals give the same box and the
-        ''' same hash. decimals must be 0 to 15, or Math.Round throws. AABB is written only when the
-        ''' model accepts the box.
-        ''' </summary>
-        Public Shared Function getAABBAndHashcode(model As Model, decimals As Integer, ByRef verticies As Double(), numberOfVertices As Long, ByRef AABB As Double(), ByRef hashcode As Long, _loadNormals As Boolean) As Boolean
-            Dim counter As Integer = 0
-            Dim maxX As Double = 0
-            Dim maxY As Double = 0
-            Dim maxZ As Double = 0
-            Dim minX As Double = 0
-            Dim minY As Double = 0
-            Dim minZ As Double = 0
-
-            Dim currentX As Double = 0
-            Dim currentY As Double = 0
-            Dim currentZ As Double = 0
-
-            Dim limit As Long = 0
-            ' With normals loaded each vertex takes six doubles, position then normal. Only the
-            ' first three of each group are read.
-            If _loadNormals Then
-                limit = numberOfVertices * 6
-            Else
-                limit = numberOfVertices * 3
-            End If
-
-            While counter < limit
-                ' Math.Round defaults to banker's rounding. For example, 0.125 rounded to 2
-                ' decimals gives 0.12, not 0.13.
-                currentX = System.Math.Round(verticies(counter), decimals)
-                currentY = System.Math.Round(verticies(counter + 1), decimals)
-                currentZ = System.Math.Round(verticies(counter + 2), decimals)
-
-                ' When there are zero vertices this branch never runs. The bounds then stay all
-                ' zero and hashcode keeps the value passed in.
-                If counter = 0 Then
-                    minX = currentX
-                    minY = currentY
-                    minZ = currentZ
-                    maxX = currentX
-                    maxY = currentY
-                    maxZ = currentZ
-
-                    hashcode = currentX.GetHashCode Xor currentY.GetHashCode Xor currentZ.GetHashCode
-                Else
-                    If minX > currentX Then minX = currentX
-                    If minY > currentY Then minY = currentY
-                    If minZ > currentZ Then minZ = currentZ
-                    If maxX < currentX Then maxX = currentX
-                    If maxY < currentY Then maxY = currentY
-                    If maxZ < currentZ Then maxZ = currentZ
-
-                    ' The running hash is added to before the XOR, so the result depends on vertex
-                    ' order. The same points in a different order generally hash differently.
-                    hashcode = (hashcode + currentX.GetHashCode) Xor currentY.GetHashCode Xor currentZ.GetHashCode
-                End If
-
-                If _loadNormals Then
-                    counter += 6
-                Else
-                    counter += 3
-                End If
-            End While
-
-            If Not model.IsBoundingBoxValid(minX, maxX, minY, maxY, minZ, maxZ) Then Return False
-
-            AABB(0) = minX
-            AABB(1) = minY
-            AABB(2) = minZ
-            AABB(3) = maxX
-            AABB(4) = maxY
-            AABB(5) = maxZ
-
-            Return True
-        End Function
 
     End Class
 

@@ -1,8 +1,8 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Drawing
-Imports Acme.Simplebim.Developer.Core.DataCube.Serialization
+Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
-Namespace Global.Acme.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Namespace ReferenceGeometry
 
     Public Class Appearance2D
         Implements IComparable(Of Appearance2D)
@@ -54,7 +54,7 @@ Namespace Global.Acme.Simplebim.Developer.Core.DataCube.ReferenceGeometry
             Dim colorChanged As Boolean = False
             Dim lineWeightChanged As Boolean = False
             Dim linePatternChanged As Boolean = False
-            If Not Me.info(a.Color) Then
+            If Not Me.info.ColorEquals(a.Color) Then
                 Me.info.Color = a.Color
                 colorChanged = True
             End If
@@ -162,7 +162,7 @@ Namespace Global.Acme.Simplebim.Developer.Core.DataCube.ReferenceGeometry
             End If
             If Me.DefinesLineWeight Then
                 a.WriteBoolean(True)
-                a.WriteInteger(Me.LineWeight)
+                a.WriteInt32(Me.LineWeight)
             Else
                 a.WriteBoolean(False)
             End If

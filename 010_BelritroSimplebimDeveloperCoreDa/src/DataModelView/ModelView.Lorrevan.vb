@@ -1,0 +1,142 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+
+Namespace DataModelView
+
+    Partial Public MustInherit Class ModelView
+        Implements IWithAppearance3D,
+                   IWithAppearance2D,
+                   System.IDisposable,
+                   IComparable(Of ModelView)
+
+        Private pILQevhiXH As Dictionary(Of Integer, Integer)
+        Private YoNQcvDVcg As Dictionary(Of Integer, Integer)
+        Private UdHQ3UsWJ4 As Boolean
+        Private jFqQbub1t0 As ModelViewChangeEventArgs
+
+        Friend Sub OnEventRowViewGroupFilteredInCleared()
+            Dim args As RowViewGroupFilteredInClearedEventArgs
+
+            ' While events are suspended, this event is dropped unless UdHQ3UsWJ4 is set. In that
+            ' case it is stored in jFqQbub1t0 instead of being raised.
+            If IsSuspendedEvents AndAlso Not UdHQ3UsWJ4 Then Return
+
+            args = New RowViewGroupFilteredInClearedEventArgs
+
+            If Not IsSuspendedEvents Then
+                RaiseEvent RowViewGroupFilteredInCleared(Me, args)
+            Else
+                jFqQbub1t0.Add(args)
+            End If
+
+        End Sub
+
+
+        Private ReadOnly Property TablesByKey As Dictionary(Of TableKey, TableView)
+            Get
+                ' A new dictionary is built on every access. Add throws if two filtered-in tables
+                ' share a key.
+                Dim result As New Dictionary(Of TableKey, TableView)
+
+                Dim item As TableView
+
+                For Each item In Me.FilteredInTables
+                    result.Add(item.Key, item)
+                Next
+
+                Return result
+            End Get
+        End Property
+
+        Friend Sub AddTableForModelTable(ByVal modelTable As Table)
+            Dim inScopeTable As TableView = Me.InScopeTables(modelTable.Key)
+
+            ' A model table whose key is not in scope is ignored.
+            If inScopeTable IsNot Nothing Then
+                inScopeTable.AddModelTable(modelTable)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' An event that allows additional rows to be added manually to a particular <see cref="TableView"/>.
+        ''' </summary>
+        ''' <param name="classification">The classification indicating the rows should be added (should match with the <see cref="TableView.ClassificationColumn"/>.</param>
+        ''' <param name="rows">The Collection of rows to add. Manipulate the collection to add only the rows preferred. Not thread-safe (create a new collection instead).</param>
+        Protected Friend Overridable Sub AddRowViewClassificationRequested(ByVal classification As ClassificationBase,
+                                                                           ByRef rows As IEnumerable(Of RowView))
+        End Sub
+
+        ''' <summary>
+        ''' An event that allows to remove rows from a specific <see cref="TableView"/>.
+        ''' </summary>
+        ''' <param name="classification">The classification by which the cached links to rows should be removed.
+        ''' Should match with the <see cref="TableView.ClassificationColumn"/> (as the classification behind).</param>
+        ''' <param name="rows">The collection of rows to remove. Not thread-safe (create a new collection instead).</param>
+        Protected Friend Overridable Sub RemoveRowViewClassificationRequested(ByVal classification As ClassificationBase,
+                                                                              ByRef rows As IEnumerable(Of RowView))
+        End Sub
+
+        Friend Sub IncrementClassificationColumnCount(ByVal classificationId As Integer)
+            ' This keeps a count per classification id of the columns carrying it. For example,
+            ' two increments give 2, and two decrements then remove the entry.
+            If Me.YoNQcvDVcg.ContainsKey(classificationId) Then
+                Me.YoNQcvDVcg(classificationId) += 1
+            Else
+                Me.YoNQcvDVcg.Add(classificationId, 1)
+            End If
+        End Sub
+
+        Friend Sub DecrementClassificationColumnCount(ByVal classificationId As Integer)
+            ' Decrementing an id that was never counted is ignored, so the count cannot go below
+            ' zero.
+            If Not Me.YoNQcvDVcg.ContainsKey(classificationId) Then Return
+
+            ' The entry is removed when its count would reach zero. Presence of a key therefore
+            ' always means a count of at least one.
+            If Me.YoNQcvDVcg(classificationId) = 1 Then
+                Me.YoNQcvDVcg.Remove(classificationId)
+            Else
+                Me.YoNQcvDVcg(classificationId) -= 1
+            End If
+        End Sub
+
+
+        Friend Sub IncrementClassifiedRowView(ByVal classificationId As Integer)
+            ' This mirrors the column counts but tracks row views per classification id.
+            If Me.pILQevhiXH.ContainsKey(classificationId) Then
+                Me.pILQevhiXH(classificationId) += 1
+            Else
+                Me.pILQevhiXH.Add(classificationId, 1)
+            End If
+        End Sub
+
+        Friend Sub DecrementClassifiedRowView(ByVal classificationId As Integer)
+            ' Unknown ids are ignored, and an entry is removed at its last decrement.
+            If Not Me.pILQevhiXH.ContainsKey(classificationId) Then Return
+
+            If Me.pILQevhiXH(classificationId) = 1 Then
+                Me.pILQevhiXH.Remove(classificationId)
+            Else
+                Me.pILQevhiXH(classificationId) -= 1
+            End If
+        End Sub
+
+
+        Friend Function TableFilteringAllows(ByVal item As TableView) As Boolean
+            Return ModelView.IsTableAllowed(Me, item)
+        End Function
+
+
+
+        Public Function RunQuery(ByVal query As ModelRowQueryBase) As RowViewCollection
+            Return RunQuery(query, True)
+        End Function
+
+    End Class
+
+End Namespace

@@ -749,7 +749,7 @@ Namespace ReferenceGeometry
 
 
 
-        Public ReadOnly Property AABBTransformed() As AxisAlignedBoundingBox
+        Public Overrides ReadOnly Property AABBTransformed() As AxisAlignedBoundingBox
             Get
                 Dim trafoMatrix As Matrix4
                 ' Requires a transformation matrix; check HasTransformation first. Array elements
@@ -761,7 +761,7 @@ Namespace ReferenceGeometry
             End Get
         End Property
 
-        Public ReadOnly Property AABBArrayTransformed() As Double()
+        Public Overrides ReadOnly Property AABBArrayTransformed() As Double()
             Get
                 Dim aabb As AxisAlignedBoundingBox
                 Dim trafoMatrix As Matrix4

@@ -301,28 +301,7 @@ Namespace DataModel
 
 #Region "Event Handlers"
 
-        Private Overloads Sub HandleRowAdded(ByVal sender As Model, ByVal rowAddedEventArgs As RowAddedEventArgs) Handles _model.RowAdded
-            ' The model raises this for every added row, so the table filter keeps unrelated
-            ' tables from invalidating the group.
-            If RowAddedRelevant(rowAddedEventArgs) Then
-                _rowsDirty = True
-                ' The rows are only marked stale here. They are recomputed on the next
-                ' UpdateRowsIfNeeded call.
-                RaiseRowsSet(Me)
-            End If
-        End Sub
 
-        Private Sub HandleValueChanged(ByVal sender As Model, ByVal cellValueChangeEventArgs As CellValueChangeEventArgs) Handles _model.ValueChanged
-
-            '   A cell change does not invalidate the view. However 
-            '   The two layer rule might have a dependency on the other rule. For example
-            '   in column one if value changed in column 2 that causes a new set of values
-            '   in column 2 by rule 2, then the rule 1 result must be changed as well.
-            If CellChangeRelevant(cellValueChangeEventArgs) Then
-                _rowsDirty = True
-                RaiseRowsSet(Me)
-            End If
-        End Sub
 
         Private Sub RaiseRowsSet(ByVal group As RowGroupBase)
             Me.Model.OnGroupRowsSet(New RowGroupRowsSetEventArgs(group))

@@ -13,8 +13,6 @@ Namespace DataModelView
         Private _classificationLookupCache As Dictionary(Of Integer, Integer)
         Private _groups As ModelViewInScopeGroupCollection
         Private _filteredInGroups As ModelViewFilteredInGroupCollection
-        Private _actorAppearance3D As ActorAppearance
-        Private _actorAppearance2D As ActorAppearance
         Private _maxUnit As Integer
 
 #Region " Reload logic "

@@ -106,16 +106,6 @@ Namespace DataModelView
         Private _appearance2D As Appearance2D
 
         ''' <summary>
-        ''' Table rows top position
-        ''' </summary>
-        Private myTop As ViewCoordinate
-
-        ''' <summary>
-        ''' Table columns left position
-        ''' </summary>
-        Private myLeft As ViewCoordinate
-
-        ''' <summary>
         ''' Represents <see cref="ModelView">Model view</see> metadata collection
         ''' </summary>
         Private myMetadata As MetadataCollection

@@ -1,4 +1,4 @@
-Namespace DataModelView
+﻿Namespace DataModelView
 
   Partial Public MustInherit Class ModelView
     Implements IDisposable
@@ -20,8 +20,6 @@ Namespace DataModelView
 #End Region
 
     Private _Appearance3DDefault As ReferenceGeometry.Appearance3D
-    Private _Actors3DMap As ActorRowViewMap
-    Private _Actors2DMap As ActorRowViewMap
     Private _Metadata As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataCollection
 
     Private _Settings As Belritro.Simplebim.Developer.Core.DataCube.Settings.ModelViewSettings
@@ -70,7 +68,7 @@ Namespace DataModelView
       CheckDisposed()
       Dim rv As RowView = Nothing
       ' False when the actor is not mapped in this view or when its row has no color of its own.
-      If _Actors3DMap.TryGetValue(actorKey.Value, rv) Then
+      If aR8QRF1YCa.TryGetValue(actorKey.Value, rv) Then
         TryGetActor3DColor = rv.TryGetAppearance3DColor(color)
       Else
         TryGetActor3DColor = False
@@ -83,7 +81,7 @@ Namespace DataModelView
       Dim rv As RowView = Nothing
       ' False when the actor is not mapped in this view or when its row has no transparency of its
       ' own.
-      If _Actors3DMap.TryGetValue(actorKey.Value, rv) Then
+      If aR8QRF1YCa.TryGetValue(actorKey.Value, rv) Then
         TryGetActor3DTransparency = rv.TryGetAppearance3DTransparency(transparency)
       Else
         TryGetActor3DTransparency = False
@@ -93,7 +91,7 @@ Namespace DataModelView
     Public Overridable Function TryGetActor2DAppearance(actorKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.Actor2DKey, ByRef info As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Appearance2DInfo) As Boolean
       CheckDisposed()
       Dim rv As RowView = Nothing
-      If _Actors2DMap.TryGetValue(actorKey.Value, rv) Then
+      If IHwQU9dSBP.TryGetValue(actorKey.Value, rv) Then
         ' True whenever the actor is mapped, whatever Appearance2DInfo holds. When the actor is
         ' not mapped, info is left unchanged.
         TryGetActor2DAppearance = True
@@ -108,7 +106,7 @@ Namespace DataModelView
       FilterActors3D = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection()
       For Each actorKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.Actor3DKey In actors
         ' Keeps the input order and any duplicates. Only actors mapped in this view pass.
-        If _Actors3DMap.Contains(actorKey.Value) Then
+        If aR8QRF1YCa.ContainsKey(actorKey.Value) Then
           FilterActors3D.Add(actorKey)
         End If
       Next actorKey
@@ -118,7 +116,7 @@ Namespace DataModelView
       CheckDisposed()
       FilterActors2D = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection()
       For Each actorKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.Actor2DKey In actors
-        If _Actors2DMap.Contains(actorKey.Value) Then
+        If IHwQU9dSBP.ContainsKey(actorKey.Value) Then
           FilterActors2D.Add(actorKey)
         End If
       Next actorKey
@@ -126,11 +124,11 @@ Namespace DataModelView
 
     Friend Sub AddToActor3DMap(row As RowView)
       ' The map is keyed by the row's Key. Lookups above use the actor key's Value.
-      _Actors3DMap.Add(row.Key)
+      TryRegisterActorRow(row.KeyValue, row, aR8QRF1YCa)
     End Sub
 
     Friend Sub AddToActor2DMap(row As RowView)
-      _Actors2DMap.Add(row.Key)
+      TryRegisterActorRow(row.KeyValue, row, IHwQU9dSBP)
     End Sub
 
 
@@ -232,13 +230,13 @@ Namespace DataModelView
         Model.ModelViews.Remove(Me)
         Model = Nothing
       End If
-      If _Actors3DMap IsNot Nothing Then
-        _Actors3DMap.Clear()
-        _Actors3DMap = Nothing
+      If aR8QRF1YCa IsNot Nothing Then
+        aR8QRF1YCa.Clear()
+        aR8QRF1YCa = Nothing
       End If
-      If _Actors2DMap IsNot Nothing Then
-        _Actors2DMap.Clear()
-        _Actors2DMap = Nothing
+      If IHwQU9dSBP IsNot Nothing Then
+        IHwQU9dSBP.Clear()
+        IHwQU9dSBP = Nothing
       End If
       If _Metadata IsNot Nothing Then
         _Metadata.Clear()

@@ -186,7 +186,7 @@ Namespace DataModel
 			Dim CubeLink As Cube = _Model.Cube
 
 			'(completed) row group: cube reference
-			Dim cubeRowGroupIndex As Integer = sr.ReadInteger
+			Dim cubeRowGroupIndex As Integer = sr.ReadInt32()
 
 			'row group: guid
 			Dim serializedGuid As String = sr.ReadGuid
@@ -198,7 +198,7 @@ Namespace DataModel
 			Dim cubeClassification As ClassificationBase = CubeLink.DeserializeClassification(sr, preserveGuids)
 
 			'(completed) row group:  stream index for row
-			Dim deserialized_index As Integer = sr.ReadInteger
+			Dim deserialized_index As Integer = sr.ReadInt32()
 
 			'is external
 			Dim is_external As Boolean = sr.ReadBoolean
@@ -208,7 +208,7 @@ Namespace DataModel
 			' The metadata block is present only when this flag is true. The count that follows is
 			' how many identities to read, and a count of 0 reads none.
 			If sr.ReadBoolean Then
-				Dim metadataCount As Integer = sr.ReadInteger()
+				Dim metadataCount As Integer = sr.ReadInt32()
 				For i As Integer = 1 To metadataCount
 					Dim mii As IdentityBase = CubeLink.DeserializeIdentity(sr, preserveGuids)
 					metadata.Add(mii)
@@ -368,7 +368,7 @@ Namespace DataModel
 
 			'row group propertydefinitions
 			If sr.ReadBoolean Then
-				Dim objectCount As Integer = sr.ReadInteger()
+				Dim objectCount As Integer = sr.ReadInt32()
 				' Definitions are read even when no group was created, so the stream position
 				' stays correct. They are then discarded.
 				For i As Integer = 1 To objectCount
@@ -381,7 +381,7 @@ Namespace DataModel
 
 			'GroupPropertyCollection
 			If sr.ReadBoolean Then
-				Dim objectCount As Integer = sr.ReadInteger()
+				Dim objectCount As Integer = sr.ReadInt32()
 				For i As Integer = 1 To objectCount
 					Dim gpekey As IdentityBase = CubeLink.DeserializeIdentity(sr, preserveGuids)
 					Dim existingProperty As RowGroupProperty = newGroup.GroupProperties(gpekey)

@@ -847,8 +847,8 @@ ExitFunction:
             ' then for the listed formats a flag with a 2D appearance string, and finally a flag
             ' with a 3D appearance string. Each field must be read even if unused, because the
             ' next record starts right after it.
-            tableKeyValue = reader.Read_Integer()
-            identityKeyValue = reader.Read_Integer()
+            tableKeyValue = reader.ReadInt32()
+            identityKeyValue = reader.ReadInt32()
             If isExportMode Then
                 identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
             End If
@@ -882,16 +882,16 @@ ExitFunction:
 
             table.AllowReferencedBy = reader.Read_Boolean()
 
-            For i = 1 To reader.Read_Integer()
-                memberIdentityKeyValue = reader.Read_Integer()
+            For i = 1 To reader.ReadInt32()
+                memberIdentityKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                 End If
                 table.Identities.AddByKeyValue(memberIdentityKeyValue)
             Next
 
-            For i = 1 To reader.Read_Integer()
-                classificationKeyValue = reader.Read_Integer()
+            For i = 1 To reader.ReadInt32()
+                classificationKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                 End If
@@ -922,7 +922,7 @@ ExitFunction:
             Dim i As Integer
             Dim modelCube As Cube = m_myModel.Cube
 
-            tableKeyValue = reader.Read_Integer()
+            tableKeyValue = reader.ReadInt32()
             ' This layout has no type byte and no 2D appearance field. The type comes from
             ' tableTypes, keyed by the saved table key, and a table with no entry loads as
             ' FullAccess.
@@ -930,7 +930,7 @@ ExitFunction:
                 tableType = TableType.FullAccess
             End If
 
-            identityKeyValue = reader.Read_Integer()
+            identityKeyValue = reader.ReadInt32()
             If isExportMode Then
                 identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
             End If
@@ -956,16 +956,16 @@ ExitFunction:
 
             table.AllowReferencedBy = reader.Read_Boolean()
 
-            For i = 1 To reader.Read_Integer()
-                memberIdentityKeyValue = reader.Read_Integer()
+            For i = 1 To reader.ReadInt32()
+                memberIdentityKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                 End If
                 table.Identities.AddByKeyValue(memberIdentityKeyValue)
             Next
 
-            For i = 1 To reader.Read_Integer()
-                classificationKeyValue = reader.Read_Integer()
+            For i = 1 To reader.ReadInt32()
+                classificationKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                 End If
@@ -1014,7 +1014,7 @@ ExitFunction:
             tableSettings = Nothing
             integerValue = Nothing
             modelCube = m_myModel.Cube
-            tableKeyValue = reader.Read_Integer()
+            tableKeyValue = reader.ReadInt32()
             listTypes = New Dictionary(Of Integer, ListType)
 
             ' List types are kept in the model settings as a node named after the saved table key,
@@ -1040,13 +1040,13 @@ ExitFunction:
                 tableKeyValue = modelCube.TranslateTableKey(tableKeyValue)
             End If
             table = Me.Item(tableKeyValue)
-            columnCount = reader.Read_Integer()
+            columnCount = reader.ReadInt32()
             ' The column count from the stream presizes the table before the columns are added one
             ' by one.
             table.SetInitialColumnCapacity(columnCount)
 
             For i = 1 To columnCount
-                columnKeyValue = reader.Read_Integer()
+                columnKeyValue = reader.ReadInt32()
 
                 If listTypes IsNot Nothing AndAlso listTypes.ContainsKey(columnKeyValue) Then
                     columnListType = listTypes(columnKeyValue)
@@ -1054,7 +1054,7 @@ ExitFunction:
                     columnListType = ListType.Unknown
                 End If
 
-                identityKeyValue = reader.Read_Integer()
+                identityKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
                 End If
@@ -1067,8 +1067,8 @@ ExitFunction:
                 Select Case columnKind
                     Case 22
                         reader.Read_SectionStart()
-                        columnAggregation = CType(reader.Read_Integer(), AggregationType)
-                        columnUnitType = CType(reader.Read_Integer(), UnitType)
+                        columnAggregation = CType(reader.ReadInt32(), AggregationType)
+                        columnUnitType = CType(reader.ReadInt32(), UnitType)
                         If isExportMode Then
                             column = table.Columns.Add(identity, columnUnitType, columnAggregation)
                             ' In export mode the column gets a new key, and the saved key is
@@ -1109,8 +1109,8 @@ ExitFunction:
 
                     Case 21
                         reader.Read_SectionStart()
-                        valueColumnType = CType(reader.Read_Integer(), ColumnType)
-                        columnAggregation = CType(reader.Read_Integer(), AggregationType)
+                        valueColumnType = CType(reader.ReadInt32(), ColumnType)
+                        columnAggregation = CType(reader.ReadInt32(), AggregationType)
                         If isExportMode Then
                             column = table.Columns.Add(identity, valueColumnType, columnAggregation)
                             modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
@@ -1120,13 +1120,13 @@ ExitFunction:
 
                     Case 23
                         reader.Read_SectionStart()
-                        referenceKind = CType(reader.Read_Integer(), ReferencedByColumnType)
+                        referenceKind = CType(reader.ReadInt32(), ReferencedByColumnType)
                         Select Case referenceKind
                             ' Each reference layout translates every key it reads in export mode
                             ' before resolving it in the cube. Only the keys that belong to the
                             ' reference kind are read.
                             Case ReferencedByColumnType.TableIdentityAnyColumn
-                                referencedIdentityKeyValue = reader.Read_Integer()
+                                referencedIdentityKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
                                 End If
@@ -1139,8 +1139,8 @@ ExitFunction:
                                 End If
 
                             Case ReferencedByColumnType.TableIdentityColumnIdentity
-                                referencedIdentityKeyValue = reader.Read_Integer()
-                                referencedColumnIdentityKeyValue = reader.Read_Integer()
+                                referencedIdentityKeyValue = reader.ReadInt32()
+                                referencedColumnIdentityKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
                                     referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
@@ -1155,8 +1155,8 @@ ExitFunction:
                                 End If
 
                             Case ReferencedByColumnType.TableClassificationColumnIdentity
-                                classificationKeyValue = reader.Read_Integer()
-                                referencedColumnIdentityKeyValue = reader.Read_Integer()
+                                classificationKeyValue = reader.ReadInt32()
+                                referencedColumnIdentityKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                                     referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
@@ -1184,16 +1184,16 @@ ExitFunction:
 
                     ' Counted member identity keys and counted classification keys follow each
                     ' column record. They are read only when a column was built.
-                    For j = 1 To reader.Read_Integer()
-                        memberIdentityKeyValue = reader.Read_Integer()
+                    For j = 1 To reader.ReadInt32()
+                        memberIdentityKeyValue = reader.ReadInt32()
                         If isExportMode Then
                             memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                         End If
                         column.Identities.AddByKeyValue(memberIdentityKeyValue)
                     Next
 
-                    For j = 1 To reader.Read_Integer()
-                        columnClassificationKeyValue = reader.Read_Integer()
+                    For j = 1 To reader.ReadInt32()
+                        columnClassificationKeyValue = reader.ReadInt32()
                         If isExportMode Then
                             columnClassificationKeyValue = modelCube.TranslateClassificationKey(columnClassificationKeyValue)
                         End If
@@ -1236,18 +1236,18 @@ ExitFunction:
 
             column = Nothing
             modelCube = m_myModel.Cube
-            tableKeyValue = reader.Read_Integer()
+            tableKeyValue = reader.ReadInt32()
             If isExportMode Then
                 tableKeyValue = modelCube.TranslateTableKey(tableKeyValue)
             End If
             table = Me.Item(tableKeyValue)
-            columnCount = reader.Read_Integer()
+            columnCount = reader.ReadInt32()
             table.SetInitialColumnCapacity(columnCount)
 
             For i = 1 To columnCount
-                columnKeyValue = reader.Read_Integer()
+                columnKeyValue = reader.ReadInt32()
 
-                identityKeyValue = reader.Read_Integer()
+                identityKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
                 End If
@@ -1257,8 +1257,8 @@ ExitFunction:
                 Select Case columnKind
                     Case 22
                         reader.Read_SectionStart()
-                        columnAggregation = CType(reader.Read_Integer(), AggregationType)
-                        columnUnitType = CType(reader.Read_Integer(), UnitType)
+                        columnAggregation = CType(reader.ReadInt32(), AggregationType)
+                        columnUnitType = CType(reader.ReadInt32(), UnitType)
                         If isExportMode Then
                             column = table.Columns.Add(identity, columnUnitType, columnAggregation)
                             modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
@@ -1289,8 +1289,8 @@ ExitFunction:
 
                     Case 21
                         reader.Read_SectionStart()
-                        valueColumnType = CType(reader.Read_Integer(), ColumnType)
-                        columnAggregation = CType(reader.Read_Integer(), AggregationType)
+                        valueColumnType = CType(reader.ReadInt32(), ColumnType)
+                        columnAggregation = CType(reader.ReadInt32(), AggregationType)
                         If isExportMode Then
                             column = table.Columns.Add(identity, valueColumnType, columnAggregation)
                             modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
@@ -1300,10 +1300,10 @@ ExitFunction:
 
                     Case 23
                         reader.Read_SectionStart()
-                        referenceKind = CType(reader.Read_Integer(), ReferencedByColumnType)
+                        referenceKind = CType(reader.ReadInt32(), ReferencedByColumnType)
                         Select Case referenceKind
                             Case ReferencedByColumnType.TableIdentityAnyColumn
-                                referencedIdentityKeyValue = reader.Read_Integer()
+                                referencedIdentityKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
                                 End If
@@ -1316,8 +1316,8 @@ ExitFunction:
                                 End If
 
                             Case ReferencedByColumnType.TableIdentityColumnIdentity
-                                referencedIdentityKeyValue = reader.Read_Integer()
-                                referencedColumnIdentityKeyValue = reader.Read_Integer()
+                                referencedIdentityKeyValue = reader.ReadInt32()
+                                referencedColumnIdentityKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
                                     referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
@@ -1332,8 +1332,8 @@ ExitFunction:
                                 End If
 
                             Case ReferencedByColumnType.TableClassificationColumnIdentity
-                                classificationKeyValue = reader.Read_Integer()
-                                referencedColumnIdentityKeyValue = reader.Read_Integer()
+                                classificationKeyValue = reader.ReadInt32()
+                                referencedColumnIdentityKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                                     referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
@@ -1353,16 +1353,16 @@ ExitFunction:
                 End Select
 
                 If column IsNot Nothing Then
-                    For j = 1 To reader.Read_Integer()
-                        memberIdentityKeyValue = reader.Read_Integer()
+                    For j = 1 To reader.ReadInt32()
+                        memberIdentityKeyValue = reader.ReadInt32()
                         If isExportMode Then
                             memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                         End If
                         column.Identities.AddByKeyValue(memberIdentityKeyValue)
                     Next
 
-                    For j = 1 To reader.Read_Integer()
-                        columnClassificationKeyValue = reader.Read_Integer()
+                    For j = 1 To reader.ReadInt32()
+                        columnClassificationKeyValue = reader.ReadInt32()
                         If isExportMode Then
                             columnClassificationKeyValue = modelCube.TranslateClassificationKey(columnClassificationKeyValue)
                         End If
@@ -1387,14 +1387,14 @@ ExitFunction:
             Dim geometryKeyValue As Integer
             Dim modelCube As Cube = m_myModel.Cube
 
-            rowCount = reader.Read_Integer()
+            rowCount = reader.ReadInt32()
             ' Only a FullAccessTable is presized with the row count.
             If TypeOf table Is FullAccessTable Then
                 CType(table, FullAccessTable).SetInitialRowCapacity(rowCount)
             End If
 
             For i = 1 To rowCount
-                rowKeyValue = reader.Read_Integer()
+                rowKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     row = table.Rows.Add()
                     ' In export mode each row gets a new key and is mapped under tableKeyValue and
@@ -1428,8 +1428,8 @@ ExitFunction:
                 End Select
 
                 If reader.Read_Boolean() Then
-                    For j = 1 To reader.Read_Integer()
-                        geometryKeyValue = reader.Read_Integer()
+                    For j = 1 To reader.ReadInt32()
+                        geometryKeyValue = reader.ReadInt32()
                         If isExportMode Then
                             geometryKeyValue = modelCube.TranslateGeometry3DKey(geometryKeyValue)
                         End If
@@ -1445,8 +1445,8 @@ ExitFunction:
                 Select Case saveMode
                     Case Cube.SaveFormat.Version67, Cube.SaveFormat.Version79, Cube.SaveFormat.Version80
                         If reader.Read_Boolean() Then
-                            For j = 1 To reader.Read_Integer()
-                                geometryKeyValue = reader.Read_Integer()
+                            For j = 1 To reader.ReadInt32()
+                                geometryKeyValue = reader.ReadInt32()
                                 If isExportMode Then
                                     geometryKeyValue = modelCube.TranslateGeometry2DKey(geometryKeyValue)
                                 End If
@@ -1471,13 +1471,13 @@ ExitFunction:
             Dim modelCube As Cube
 
             modelCube = m_myModel.Cube
-            rowCount = reader.Read_Integer()
+            rowCount = reader.ReadInt32()
             If TypeOf table Is FullAccessTable Then
                 CType(table, FullAccessTable).SetInitialRowCapacity(rowCount)
             End If
 
             For i = 1 To rowCount
-                rowKeyValue = reader.Read_Integer()
+                rowKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     row = table.Rows.Add()
                     modelCube.MapRow(tableKeyValue, rowKeyValue, row)
@@ -1490,8 +1490,8 @@ ExitFunction:
                 End If
 
                 If reader.Read_Boolean() Then
-                    For j = 1 To reader.Read_Integer()
-                        geometryKeyValue = reader.Read_Integer()
+                    For j = 1 To reader.ReadInt32()
+                        geometryKeyValue = reader.ReadInt32()
                         If isExportMode Then
                             geometryKeyValue = modelCube.TranslateGeometry3DKey(geometryKeyValue)
                         End If
@@ -1515,19 +1515,19 @@ ExitFunction:
             row = Nothing
             modelCube = m_myModel.Cube
 
-            For i = 1 To reader.Read_Integer()
-                rowKeyValue = reader.Read_Integer()
+            For i = 1 To reader.ReadInt32()
+                rowKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     ' In export mode a row is found only through the mapping that LoadRows
                     ' recorded under the same tableKeyValue and saved row key. A row with no
                     ' mapping still has its cells read and discarded, three fields each, so the
                     ' reader ends up at the start of the next row record.
                     If Not modelCube.TryGetMappedRow(tableKeyValue, rowKeyValue, row) Then
-                        cellCount = reader.Read_Integer()
+                        cellCount = reader.ReadInt32()
                         For j = 1 To cellCount
-                            reader.Read_Integer()
+                            reader.ReadInt32()
                             reader.Read_String()
-                            reader.Read_Integer()
+                            reader.ReadInt32()
                         Next
                         Continue For
                     End If
@@ -1535,9 +1535,9 @@ ExitFunction:
                     row = table.Rows(rowKeyValue)
                 End If
 
-                cellCount = reader.Read_Integer()
+                cellCount = reader.ReadInt32()
                 For j = 1 To cellCount
-                    columnKeyValue = reader.Read_Integer()
+                    columnKeyValue = reader.ReadInt32()
                     If isExportMode Then
                         ' Column keys were remapped by MapColumnKey while the columns loaded. In
                         ' export mode, columns must therefore be loaded before cells, or the
@@ -1545,7 +1545,7 @@ ExitFunction:
                         columnKeyValue = modelCube.TranslateColumnKey(columnKeyValue)
                     End If
                     value = reader.Read_String()
-                    status = CType(reader.Read_Integer(), CellStatus)
+                    status = CType(reader.ReadInt32(), CellStatus)
                     ' Only an available cell passes the reader on to LoadValue. Any other status
                     ' is stored as it is, together with the raw text read above.
                     If status = CellStatus.Available Then
@@ -1575,17 +1575,17 @@ ExitFunction:
             row = Nothing
             modelCube = m_myModel.Cube
 
-            For i = 1 To reader.Read_Integer()
-                rowKeyValue = reader.Read_Integer()
+            For i = 1 To reader.ReadInt32()
+                rowKeyValue = reader.ReadInt32()
                 If isExportMode Then
                     ' This reads the same layout as LoadCells. Rows with no mapping have their
                     ' cells read and thrown away so the stream stays aligned with the next row.
                     If Not modelCube.TryGetMappedRow(tableKeyValue, rowKeyValue, row) Then
-                        cellCount = reader.Read_Integer()
+                        cellCount = reader.ReadInt32()
                         For j = 1 To cellCount
-                            reader.Read_Integer()
+                            reader.ReadInt32()
                             reader.Read_String()
-                            reader.Read_Integer()
+                            reader.ReadInt32()
                         Next
                         Continue For
                     End If
@@ -1593,14 +1593,14 @@ ExitFunction:
                     row = table.Rows(rowKeyValue)
                 End If
 
-                cellCount = reader.Read_Integer()
+                cellCount = reader.ReadInt32()
                 For j = 1 To cellCount
-                    columnKeyValue = reader.Read_Integer()
+                    columnKeyValue = reader.ReadInt32()
                     If isExportMode Then
                         columnKeyValue = modelCube.TranslateColumnKey(columnKeyValue)
                     End If
                     value = reader.Read_String()
-                    status = CType(reader.Read_Integer(), CellStatus)
+                    status = CType(reader.ReadInt32(), CellStatus)
                     If status = CellStatus.Available Then
                         row.Cells.LoadValue(reader, columnKeyValue, isExportMode, keepValues, keepUnits, value)
                     Else

@@ -85,7 +85,7 @@ Namespace DataModel
                 Case ColumnBase.DataTypeCode.SingleBoolean
                     c = Me.AddUnsafe(col, reader.ReadBoolean(), layerName)
                 Case ColumnBase.DataTypeCode.ListOfBooleans
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     listOfBooleans = New CellValues.BooleanValueList()
                     ' A count of zero or less runs no iterations and yields an empty list, which
                     ' is still added as a cell.
@@ -96,26 +96,26 @@ Namespace DataModel
                 Case ColumnBase.DataTypeCode.SingleDouble
                     c = Me.AddUnsafe(col, reader.ReadDouble(), layerName)
                 Case ColumnBase.DataTypeCode.ListOfDoubles
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     listOfDoubles = New CellValues.DoubleValueList()
                     For x = 1 To valCount
                         listOfDoubles.Add(reader.ReadDouble())
                     Next
                     c = Me.AddUnsafe(col, listOfDoubles, layerName)
                 Case ColumnBase.DataTypeCode.SingleInteger
-                    c = Me.AddUnsafe(col, reader.ReadInteger(), layerName)
+                    c = Me.AddUnsafe(col, reader.ReadInt32(), layerName)
                 Case ColumnBase.DataTypeCode.ListOfIntegers
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     listOfIntegers = New CellValues.IntegerValueList()
                     For x = 1 To valCount
-                        listOfIntegers.Add(reader.ReadInteger())
+                        listOfIntegers.Add(reader.ReadInt32())
                     Next
                     c = Me.AddUnsafe(col, listOfIntegers, layerName)
                 Case ColumnBase.DataTypeCode.SingleMeasure
                     singleMeasure = New CellValues.MeasureValue(reader.ReadDouble())
                     c = Me.AddUnsafe(col, singleMeasure, layerName)
                 Case ColumnBase.DataTypeCode.ListOfMeasures
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     listOfMeasures = New CellValues.MeasureValueList()
                     For x = 1 To valCount
                         singleMeasure = New CellValues.MeasureValue(reader.ReadDouble())
@@ -123,8 +123,8 @@ Namespace DataModel
                     Next
                     c = Me.AddUnsafe(col, listOfMeasures, layerName)
                 Case ColumnBase.DataTypeCode.SingleReference
-                    refIndex1 = reader.ReadInteger()
-                    refIndex2 = reader.ReadInteger()
+                    refIndex1 = reader.ReadInt32()
+                    refIndex2 = reader.ReadInt32()
                     singleReference = Nothing
                     ' Both indices are read before the lookup, so an unresolved reference still
                     ' consumes its eight bytes and the stream stays aligned for the next cell.
@@ -135,13 +135,13 @@ Namespace DataModel
                         c = Nothing
                     End If
                 Case ColumnBase.DataTypeCode.ListOfReferences
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     ' The list is built with the target column, so the column must be a
                     ' ReferenceColumn or the cast throws.
                     listOfReferences = New CellValues.ReferenceValueList(0, CType(col, ReferenceColumn))
                     For x = 1 To valCount
-                        refIndex1 = reader.ReadInteger()
-                        refIndex2 = reader.ReadInteger()
+                        refIndex1 = reader.ReadInt32()
+                        refIndex2 = reader.ReadInt32()
                         singleReference = Nothing
                         ' Unresolved entries are left out, so the list can end up shorter than the
                         ' count that was read. Its pairs are still consumed.
@@ -153,19 +153,19 @@ Namespace DataModel
                 Case ColumnBase.DataTypeCode.SingleString
                     c = Me.AddUnsafe(col, CStr(reader.ReadString()), layerName)
                 Case ColumnBase.DataTypeCode.ListOfStrings
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     listOfStrings = New CellValues.StringValueList()
                     For x = 1 To valCount
                         listOfStrings.Add(reader.ReadString())
                     Next
                     c = Me.AddUnsafe(col, listOfStrings, layerName)
                 Case ColumnBase.DataTypeCode.SingleLogical
-                    c = Me.AddUnsafe(col, CType(reader.ReadInteger(), LogicalType), layerName)
+                    c = Me.AddUnsafe(col, CType(reader.ReadInt32(), LogicalType), layerName)
                 Case ColumnBase.DataTypeCode.ListOfLogicals
-                    valCount = reader.ReadInteger()
+                    valCount = reader.ReadInt32()
                     listOfLogicals = New CellValues.LogicalValueList()
                     For x = 1 To valCount
-                        singleLogical = New CellValues.LogicalValue(CType(reader.ReadInteger(), LogicalType))
+                        singleLogical = New CellValues.LogicalValue(CType(reader.ReadInt32(), LogicalType))
                         listOfLogicals.Add(singleLogical)
                     Next
                     c = Me.AddUnsafe(col, listOfLogicals, layerName)

@@ -29,7 +29,7 @@ Namespace ReferenceGeometry
 		''' <param name="reader">The input.</param>
 		''' <param name="context">The context.</param>
 		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.SectionType)
-			Dim instanceCount As Integer = reader.ReadInteger()
+			Dim instanceCount As Integer = reader.ReadInt32()
 
 			For i As Integer = 1 To instanceCount
 
@@ -59,7 +59,7 @@ Namespace ReferenceGeometry
 		''' </summary>
 		''' <param name="reader">The input.</param>
 		Friend Sub DeserializeLegacy(ByVal reader As StreamSectionReader)
-			Dim instanceCount As Integer = reader.ReadInteger()
+			Dim instanceCount As Integer = reader.ReadInt32()
 
 			For i As Integer = 1 To instanceCount
 

@@ -153,7 +153,7 @@ Namespace ReferenceGeometry
         End Sub
 
         Friend Sub DeserializeFromCubeStream(ByVal stream As Serialization.StreamSectionReader, ByVal headerLoaded As Boolean, ByVal cube As Cube)
-            Dim totalCount As Integer = stream.ReadInteger
+            Dim totalCount As Integer = stream.ReadInt32()
             Dim nodeKey As Integer
             Dim appearanceKey As String
             Dim nodeAppearance As Appearance3D
@@ -162,7 +162,7 @@ Namespace ReferenceGeometry
             ' count of zero or less adds nothing.
             For index As Integer = 1 To totalCount
                 ' node key
-                nodeKey = stream.ReadInteger()
+                nodeKey = stream.ReadInt32()
                 ' appearance key
                 appearanceKey = stream.ReadString()
                 ' Translation happens after both values are read and before the key is built, so

@@ -852,7 +852,7 @@ ExitFunction:
             If isExportMode Then
                 identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
             End If
-            tableType = CType(reader.Read_Byte(), TableType)
+            tableType = CType(reader.ReadByte(), TableType)
 
             If isExportMode Then
                 table = Nothing
@@ -880,7 +880,7 @@ ExitFunction:
                 modelCube.MapTableKey(tableKeyValue, table.KeyValue)
             End If
 
-            table.AllowReferencedBy = reader.Read_Boolean()
+            table.AllowReferencedBy = reader.ReadBoolean()
 
             For i = 1 To reader.ReadInt32()
                 memberIdentityKeyValue = reader.ReadInt32()
@@ -902,13 +902,13 @@ ExitFunction:
             ' nothing is read at this point.
             Select Case saveMode
                 Case Cube.SaveFormat.Version67, Cube.SaveFormat.Version79, Cube.SaveFormat.Version80
-                    If reader.Read_Boolean() Then
-                        table.SetAppearance2DOverride(reader.Read_String())
+                    If reader.ReadBoolean() Then
+                        table.SetAppearance2DOverride(reader.ReadString())
                     End If
             End Select
 
-            If reader.Read_Boolean() Then
-                table.SetAppearance3DOverride(reader.Read_String())
+            If reader.ReadBoolean() Then
+                table.SetAppearance3DOverride(reader.ReadString())
             End If
         End Sub
 
@@ -954,7 +954,7 @@ ExitFunction:
                 modelCube.MapTableKey(tableKeyValue, table.KeyValue)
             End If
 
-            table.AllowReferencedBy = reader.Read_Boolean()
+            table.AllowReferencedBy = reader.ReadBoolean()
 
             For i = 1 To reader.ReadInt32()
                 memberIdentityKeyValue = reader.ReadInt32()
@@ -972,8 +972,8 @@ ExitFunction:
                 table.Classifications.AddByKeyValue(classificationKeyValue)
             Next
 
-            If reader.Read_Boolean() Then
-                table.SetAppearance3DOverride(reader.Read_String())
+            If reader.ReadBoolean() Then
+                table.SetAppearance3DOverride(reader.ReadString())
             End If
         End Sub
 
@@ -1060,7 +1060,7 @@ ExitFunction:
                 End If
                 identity = modelCube.Identities(identityKeyValue)
 
-                columnKind = reader.Read_Byte()
+                columnKind = reader.ReadByte()
                 ' The kind byte selects the layout that follows its section start. One branch
                 ' reads aggregation and unit type plus a unit name, one reads column type and
                 ' aggregation, and one reads a reference kind with the keys it needs.
@@ -1079,7 +1079,7 @@ ExitFunction:
                             column = table.Columns.AddWithKey(identity, columnUnitType, columnAggregation, columnKeyValue)
                         End If
 
-                        unitName = reader.Read_String()
+                        unitName = reader.ReadString()
                         ' An empty unit name leaves the unit as the column was created with it.
                         ' For UnitType.Other the stored name is wrapped in OtherUnit. Other unit
                         ' types are looked up by name, and if no definition results, the unit is
@@ -1253,7 +1253,7 @@ ExitFunction:
                 End If
                 identity = modelCube.Identities(identityKeyValue)
 
-                columnKind = reader.Read_Byte()
+                columnKind = reader.ReadByte()
                 Select Case columnKind
                     Case 22
                         reader.Read_SectionStart()
@@ -1266,7 +1266,7 @@ ExitFunction:
                             column = table.Columns.AddWithKey(identity, columnUnitType, columnAggregation, columnKeyValue)
                         End If
 
-                        unitName = reader.Read_String()
+                        unitName = reader.ReadString()
                         If Not String.IsNullOrEmpty(unitName) Then
                             unitDefinition = Nothing
                             If columnUnitType = UnitType.Other Then
@@ -1406,28 +1406,28 @@ ExitFunction:
                     row = table.Rows.AddUnsafe(rowKeyValue)
                 End If
 
-                If reader.Read_Boolean() Then
-                    row.SetAppearance3DOverride(reader.Read_String())
+                If reader.ReadBoolean() Then
+                    row.SetAppearance3DOverride(reader.ReadString())
                 End If
 
                 Select Case saveMode
                     Case Cube.SaveFormat.Version67, Cube.SaveFormat.Version79, Cube.SaveFormat.Version80
-                        If reader.Read_Boolean() Then
+                        If reader.ReadBoolean() Then
                             row.Appearance3DNodeOverride.Load(reader, isExportMode, Me.Cube)
                         End If
                 End Select
 
                 Select Case saveMode
                     Case Cube.SaveFormat.Version67, Cube.SaveFormat.Version79, Cube.SaveFormat.Version80
-                        If reader.Read_Boolean() Then
-                            row.SetAppearance2DOverride(reader.Read_String())
+                        If reader.ReadBoolean() Then
+                            row.SetAppearance2DOverride(reader.ReadString())
                         End If
-                        If reader.Read_Boolean() Then
+                        If reader.ReadBoolean() Then
                             row.Appearance2DNodeOverride.Load(reader, isExportMode, Me.Cube)
                         End If
                 End Select
 
-                If reader.Read_Boolean() Then
+                If reader.ReadBoolean() Then
                     For j = 1 To reader.ReadInt32()
                         geometryKeyValue = reader.ReadInt32()
                         If isExportMode Then
@@ -1444,7 +1444,7 @@ ExitFunction:
 
                 Select Case saveMode
                     Case Cube.SaveFormat.Version67, Cube.SaveFormat.Version79, Cube.SaveFormat.Version80
-                        If reader.Read_Boolean() Then
+                        If reader.ReadBoolean() Then
                             For j = 1 To reader.ReadInt32()
                                 geometryKeyValue = reader.ReadInt32()
                                 If isExportMode Then
@@ -1485,11 +1485,11 @@ ExitFunction:
                     row = table.Rows.AddUnsafe(rowKeyValue)
                 End If
 
-                If reader.Read_Boolean() Then
-                    row.SetAppearance3DOverride(reader.Read_String())
+                If reader.ReadBoolean() Then
+                    row.SetAppearance3DOverride(reader.ReadString())
                 End If
 
-                If reader.Read_Boolean() Then
+                If reader.ReadBoolean() Then
                     For j = 1 To reader.ReadInt32()
                         geometryKeyValue = reader.ReadInt32()
                         If isExportMode Then
@@ -1526,7 +1526,7 @@ ExitFunction:
                         cellCount = reader.ReadInt32()
                         For j = 1 To cellCount
                             reader.ReadInt32()
-                            reader.Read_String()
+                            reader.ReadString()
                             reader.ReadInt32()
                         Next
                         Continue For
@@ -1544,7 +1544,7 @@ ExitFunction:
                         ' translation finds no target column.
                         columnKeyValue = modelCube.TranslateColumnKey(columnKeyValue)
                     End If
-                    value = reader.Read_String()
+                    value = reader.ReadString()
                     status = CType(reader.ReadInt32(), CellStatus)
                     ' Only an available cell passes the reader on to LoadValue. Any other status
                     ' is stored as it is, together with the raw text read above.
@@ -1584,7 +1584,7 @@ ExitFunction:
                         cellCount = reader.ReadInt32()
                         For j = 1 To cellCount
                             reader.ReadInt32()
-                            reader.Read_String()
+                            reader.ReadString()
                             reader.ReadInt32()
                         Next
                         Continue For
@@ -1599,7 +1599,7 @@ ExitFunction:
                     If isExportMode Then
                         columnKeyValue = modelCube.TranslateColumnKey(columnKeyValue)
                     End If
-                    value = reader.Read_String()
+                    value = reader.ReadString()
                     status = CType(reader.ReadInt32(), CellStatus)
                     If status = CellStatus.Available Then
                         row.Cells.LoadValue(reader, columnKeyValue, isExportMode, keepValues, keepUnits, value)

@@ -173,18 +173,18 @@ Namespace DataModel
                     bytes = New ContiguousByteArray(reader)
                     c = Me.AddUnsafe(col, bytes, layerName)
                 Case ColumnBase.DataTypeCode.SingleDate
-                    d1 = New Date(reader.ReadLong())
+                    d1 = New Date(reader.ReadInt64())
                     singleDate = New CellValues.DateValue(d1)
                     c = Me.AddUnsafe(col, singleDate, layerName)
                 Case ColumnBase.DataTypeCode.SingleDateTime
-                    d2 = New Date(reader.ReadLong())
+                    d2 = New Date(reader.ReadInt64())
                     singleDateTime = New CellValues.DateTimeValue(d2)
                     c = Me.AddUnsafe(col, singleDateTime, layerName)
                 Case ColumnBase.DataTypeCode.SingleTimeOfDay
                     ' The long is a tick count (100-nanosecond units from 0001-01-01). For
                     ' example, 864000000000 ticks is 0001-01-02 00:00. The text follows the ticks
                     ' and must be read second.
-                    d3 = New Date(reader.ReadLong())
+                    d3 = New Date(reader.ReadInt64())
                     t1 = CStr(reader.ReadText())
                     singleTimeOfDay = New CellValues.TimeOfDayValue(d3)
                     singleTimeOfDay.SetText(t1)

@@ -163,7 +163,7 @@ Partial Public NotInheritable Class Model
     Call Me.Initialize(parent)
     Me.IsModified = False
 
-    Dim storedInstanceId As Integer = reader.ReadAsInteger
+    Dim storedInstanceId As Integer = reader.ReadInt32()
     ' When merging, the model gets a fresh instance id and the cube records the stored-to-new
     ' mapping. Otherwise the stored id is kept and the shared counter is raised to at least that
     ' id, so models created later do not reuse it.
@@ -178,7 +178,7 @@ Partial Public NotInheritable Class Model
       End If
     End If
 
-    Dim metadataVersion As Byte = reader.ReadAsByte
+    Dim metadataVersion As Byte = reader.ReadByte()
     ' Only metadata version 3 is read. For any other version the problem goes to the reader, and
     ' if that call returns, the model keeps the empty metadata collection from Initialize.
     If metadataVersion = 3 Then
@@ -187,7 +187,7 @@ Partial Public NotInheritable Class Model
       reader.ReportInvalidData("Unsupported metadata version: " & metadataVersion.ToString())
     End If
 
-    Dim lastRefValId As Integer = reader.ReadAsInteger
+    Dim lastRefValId As Integer = reader.ReadInt32()
     If merge Then
       ' -1 means no reference value list and is kept as is. Other ids are mapped to the cube's
       ' merged ids.
@@ -197,20 +197,20 @@ Partial Public NotInheritable Class Model
     End If
     m_lastRefValId = lastRefValId
 
-    If reader.ReadAsBoolean Then
-      Me.SetAppearance3DOverride(reader.ReadAsString)
+    If reader.ReadBoolean() Then
+      Me.SetAppearance3DOverride(reader.ReadString())
     End If
 
     Dim tableTypes As Dictionary(Of Integer, TableType) = CreateTableTypeDictionary()
 
-    Dim tableCount As Integer = reader.ReadAsInteger
+    Dim tableCount As Integer = reader.ReadInt32()
     ' All table headers are loaded before the later passes. Those passes look tables up by id
     ' through LoadTable, so they need the headers in place. Each pass reads its own table count.
     For tableIndex = 1 To tableCount
       Me.Tables.LoadTableHeader(reader, merge, tableTypes)
     Next
 
-    tableCount = reader.ReadAsInteger
+    tableCount = reader.ReadInt32()
     For tableIndex = 1 To tableCount
       Me.Tables.LoadIdentityLinks(reader, merge)
     Next
@@ -218,7 +218,7 @@ Partial Public NotInheritable Class Model
     Dim t As Table
     Dim cubeTableIndex As Integer
 
-    tableCount = reader.ReadAsInteger
+    tableCount = reader.ReadInt32()
     For tableIndex = 1 To tableCount
       t = LoadTable(reader, merge)
       ' The cube-wide index of the table is looked up and passed on to column loading.
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class Model
       Me.Tables.LoadColumns(reader, merge, t, cubeTableIndex)
     Next
 
-    tableCount = reader.ReadAsInteger
+    tableCount = reader.ReadInt32()
     For tableIndex = 1 To tableCount
       t = LoadTable(reader, merge)
       cubeTableIndex = parent.GetTableIndex(t.Id)
@@ -243,7 +243,7 @@ Partial Public NotInheritable Class Model
       End Try
     End If
 
-    Dim rowGroupCount As Integer = reader.ReadAsInteger
+    Dim rowGroupCount As Integer = reader.ReadInt32()
     For rowGroupIndex = 1 To rowGroupCount
       Me.RowGroups.LoadRowGroup(reader, merge)
     Next
@@ -256,7 +256,7 @@ Partial Public NotInheritable Class Model
   ''' from the header pass.
   ''' </summary>
   Private Function LoadTable(reader As StreamSectionReader, merge As Boolean) As Table
-    Dim tableId As Integer = reader.ReadAsInteger
+    Dim tableId As Integer = reader.ReadInt32()
     If merge Then
       tableId = Me.Cube.GetMergedTableId(tableId)
     End If

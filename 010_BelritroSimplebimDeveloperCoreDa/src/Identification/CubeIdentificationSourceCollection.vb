@@ -30,12 +30,12 @@ Public NotInheritable Class CubeIdentificationSourceCollection
         Dim translation As New Dictionary(Of Integer, Integer)
         ' Fields are read in the order the writer emits them: index, key, name, level, source URI,
         ' definition base.
-        Dim count As Integer = reader.ReadInt()
+        Dim count As Integer = reader.ReadInt32()
         For i As Integer = 1 To count
-            Dim sourceKeyIndex As Integer = reader.ReadInt
+            Dim sourceKeyIndex As Integer = reader.ReadInt32()
             Dim sourceKey As String = reader.ReadString
             Dim name As String = reader.ReadString
-            Dim semanticLevel As Integer = reader.ReadInt
+            Dim semanticLevel As Integer = reader.ReadInt32()
             Dim sourceRef As Uri = reader.ReadUri
             Dim defbase As Uri = reader.ReadUri
             Dim wasFound As Boolean = False
@@ -89,12 +89,12 @@ Public NotInheritable Class CubeIdentificationSourceCollection
 
     Friend Function ReadIdentificationSources2(reader As StreamSectionReader) As Dictionary(Of Integer, Integer)
         Dim translation As New Dictionary(Of Integer, Integer)
-        Dim count As Integer = reader.ReadInt
+        Dim count As Integer = reader.ReadInt32()
         For i As Integer = 1 To count
-            Dim sourceKeyIndex As Integer = reader.ReadInt
+            Dim sourceKeyIndex As Integer = reader.ReadInt32()
             Dim sourceKey As String = reader.ReadString
             Dim name As String = reader.ReadString
-            Dim semanticLevel As Integer = reader.ReadInt
+            Dim semanticLevel As Integer = reader.ReadInt32()
             Dim sourceRef As Uri = reader.ReadUri
             Dim defbase As Uri = reader.ReadUri
 

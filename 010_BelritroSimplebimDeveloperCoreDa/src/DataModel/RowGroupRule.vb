@@ -30,7 +30,7 @@ Public Class RowGroupRule
         writer.WriteBoolean(_useAndLogic)
         If _query Is Nothing Then
             ' A missing query is written as a single integer 0 where the query data would go.
-            writer.WriteInteger(0)
+            writer.WriteInt32(0)
         Else
             _query.Serialize(writer)
         End If

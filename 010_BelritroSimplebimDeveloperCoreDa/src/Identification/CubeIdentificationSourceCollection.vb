@@ -76,12 +76,12 @@ Public NotInheritable Class CubeIdentificationSourceCollection
             Next
         End If
         ' The count comes first so the reader knows how many records follow.
-        writer.WriteInt(names.Count)
+        writer.WriteInt32(names.Count)
         For Each n As IdentificationSource In names
-            writer.WriteInt(n.Key.Value)
+            writer.WriteInt32(n.Key.Value)
             writer.WriteString(n.SourceKey)
             writer.WriteString(n.Name)
-            writer.WriteInt(n.SemanticLevel)
+            writer.WriteInt32(n.SemanticLevel)
             writer.WriteUri(n.SourceReference)
             writer.WriteUri(n.DefinitionReferenceBase)
         Next

@@ -246,8 +246,8 @@ Namespace ReferenceGeometry
         Friend Sub WriteDataToStream(ByVal sectionWriter As StreamSectionWriter)
             ' Writes two integers, the actor key then the top node key. Changing this order
             ' changes the stream layout. It needs a live top node, so it fails after FreeActor2D.
-            sectionWriter.WriteInt(actor2dKeyValue)
-            sectionWriter.WriteInt(actor2dTopNode.KeyValue)
+            sectionWriter.WriteInt32(actor2dKeyValue)
+            sectionWriter.WriteInt32(actor2dTopNode.KeyValue)
         End Sub
 
         Public ReadOnly Property IsDisposed() As Boolean

@@ -138,7 +138,7 @@ Namespace ReferenceGeometry
 			End If
 
 			' Write count
-			writer.WriteInteger(items.Count)
+			writer.WriteInt32(items.Count)
 
 			For Each item As Appearance3D In items
 				item.Serialize(writer)

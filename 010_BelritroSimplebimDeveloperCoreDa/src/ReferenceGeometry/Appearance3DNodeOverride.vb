@@ -143,10 +143,10 @@ Namespace ReferenceGeometry
         Friend Sub SerializeToCubeStream(ByVal stream As Serialization.StreamSectionWriter)
             ' Stream layout is the count, then for each entry the integer node key and the string
             ' appearance key. DeserializeFromCubeStream reads this same order.
-            stream.WriteInteger(Me.nodeOverrides.Count)
+            stream.WriteInt32(Me.nodeOverrides.Count)
             For Each nodesAppearance In Me.nodeOverrides
                 ' node key
-                stream.WriteInteger(nodesAppearance.Key.Value)
+                stream.WriteInt32(nodesAppearance.Key.Value)
                 ' 3D appearance key
                 stream.WriteString(nodesAppearance.Value.Key)
             Next

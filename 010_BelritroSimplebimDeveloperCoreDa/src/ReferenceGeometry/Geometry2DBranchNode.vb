@@ -359,11 +359,11 @@ Namespace ReferenceGeometry
 
             ' Layout is the child count, then one KeyValue per child, read back later through
             ' mStreamSectionReaderIdList.
-            writer.WriteInteger(Me.mChildNodes.Count)
+            writer.WriteInt32(Me.mChildNodes.Count)
 
             For Each child In mChildNodes
 
-                writer.WriteInteger(child.KeyValue)
+                writer.WriteInt32(child.KeyValue)
 
             Next
 

@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports System.Security
 
-<BestFitMapping(False, ThrowOnUnmappableChar:=True)> Partial Public Module GeometryKernel
+Partial Public Module GeometryKernel
 
 #Region "IFCEngine API Declaration"
 

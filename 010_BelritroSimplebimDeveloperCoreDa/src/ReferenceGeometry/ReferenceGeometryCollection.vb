@@ -423,12 +423,12 @@ Public NotInheritable Class ReferenceGeometryCollection
                     ' their start positions are recorded here and both blocks are skipped, so the
                     ' actor records can be read next. Triangles are later fetched from the blocks
                     ' by seeking back.
-                    vertexStart = reader.Position
-                    reader.Seek(vertexStart + vertexCount * 4)
+                    vertexStart = reader.CurrentReadPosition
+                    reader.SetCurrentReadPosition(vertexStart + vertexCount * 4)
 
                     indexCount = reader.ReadInt32()
-                    indexStart = reader.Position
-                    reader.Seek(indexStart + indexCount * 4)
+                    indexStart = reader.CurrentReadPosition
+                    reader.SetCurrentReadPosition(indexStart + indexCount * 4)
 
                     actorCount = reader.ReadInt32()
                     For j = 1 To actorCount
@@ -442,25 +442,25 @@ Public NotInheritable Class ReferenceGeometryCollection
                         ' The seeks into the index and vertex blocks move the reader, so the
                         ' position of the next actor record is saved here and restored once this
                         ' actor's triangles are built.
-                        nextActorPosition = reader.Position
+                        nextActorPosition = reader.CurrentReadPosition
 
                         If verticesHaveNormals Then
                             triangleWithNormalsList = New List(Of Triangle3DWithNormals)(triangleCount)
                             For k = 0 To triangleCount - 1
                                 ' Each triangle is three Int32 indices, which is 12 bytes. For
                                 ' example, firstIndex 6 and k = 2 read from indexStart + 24 + 24.
-                                reader.Seek(actorIndexStart + k * 3 * 4)
+                                reader.SetCurrentReadPosition(actorIndexStart + k * 3 * 4)
                                 index1 = reader.ReadInt32()
                                 index2 = reader.ReadInt32()
                                 index3 = reader.ReadInt32()
 
                                 ' A vertex with a normal is six singles, all read in a row from
                                 ' the computed offset.
-                                reader.Seek(vertexStart + GetVertexOffset(index1, 6, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index1, 6, vertexCount))
                                 normalVertexA = New Vertex3DWithNormal(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index2, 6, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index2, 6, vertexCount))
                                 normalVertexB = New Vertex3DWithNormal(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index3, 6, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index3, 6, vertexCount))
                                 normalVertexC = New Vertex3DWithNormal(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
 
                                 triangleWithNormals = New Triangle3DWithNormals(normalVertexA, normalVertexB, normalVertexC)
@@ -478,17 +478,17 @@ Public NotInheritable Class ReferenceGeometryCollection
                         Else
                             triangleList = New List(Of Triangle3D)(triangleCount)
                             For k = 0 To triangleCount - 1
-                                reader.Seek(actorIndexStart + k * 3 * 4)
+                                reader.SetCurrentReadPosition(actorIndexStart + k * 3 * 4)
                                 index1 = reader.ReadInt32()
                                 index2 = reader.ReadInt32()
                                 index3 = reader.ReadInt32()
 
                                 ' Without normals a vertex is three singles.
-                                reader.Seek(vertexStart + GetVertexOffset(index1, 3, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index1, 3, vertexCount))
                                 vertexA = New Vertex3D(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index2, 3, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index2, 3, vertexCount))
                                 vertexB = New Vertex3D(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index3, 3, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index3, 3, vertexCount))
                                 vertexC = New Vertex3D(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
 
                                 triangle = New Triangle3D(vertexA, vertexB, vertexC)
@@ -505,7 +505,7 @@ Public NotInheritable Class ReferenceGeometryCollection
 
                         ' This must run before the next actor's key is read. Otherwise the next
                         ' read would continue inside the vertex block.
-                        reader.Seek(nextActorPosition)
+                        reader.SetCurrentReadPosition(nextActorPosition)
                     Next
 
                     ' The optional name table is read only to move past it. Neither the names nor
@@ -906,12 +906,12 @@ Public NotInheritable Class ReferenceGeometryCollection
                     Me._collection.Add(geometry3D.KeyValue, geometry3D)
 
                     vertexCount = reader.ReadInt32()
-                    vertexStart = reader.Position
-                    reader.Seek(vertexStart + vertexCount * 4)
+                    vertexStart = reader.CurrentReadPosition
+                    reader.SetCurrentReadPosition(vertexStart + vertexCount * 4)
 
                     indexCount = reader.ReadInt32()
-                    indexStart = reader.Position
-                    reader.Seek(indexStart + indexCount * 4)
+                    indexStart = reader.CurrentReadPosition
+                    reader.SetCurrentReadPosition(indexStart + indexCount * 4)
 
                     actorCount = reader.ReadInt32()
                     For j = 1 To actorCount
@@ -920,21 +920,21 @@ Public NotInheritable Class ReferenceGeometryCollection
                         triangleCount = reader.ReadInt32()
                         VerifyTriangleRange(firstIndex, triangleCount, indexCount)
                         actorIndexStart = indexStart + firstIndex * 4
-                        nextActorPosition = reader.Position
+                        nextActorPosition = reader.CurrentReadPosition
 
                         If verticesHaveNormals Then
                             triangleWithNormalsList = New List(Of Triangle3DWithNormals)(triangleCount)
                             For k = 0 To triangleCount - 1
-                                reader.Seek(actorIndexStart + k * 3 * 4)
+                                reader.SetCurrentReadPosition(actorIndexStart + k * 3 * 4)
                                 index1 = reader.ReadInt32()
                                 index2 = reader.ReadInt32()
                                 index3 = reader.ReadInt32()
 
-                                reader.Seek(vertexStart + GetVertexOffset(index1, 6, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index1, 6, vertexCount))
                                 normalVertexA = New Vertex3DWithNormal(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index2, 6, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index2, 6, vertexCount))
                                 normalVertexB = New Vertex3DWithNormal(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index3, 6, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index3, 6, vertexCount))
                                 normalVertexC = New Vertex3DWithNormal(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
 
                                 triangleWithNormals = New Triangle3DWithNormals(normalVertexA, normalVertexB, normalVertexC)
@@ -950,16 +950,16 @@ Public NotInheritable Class ReferenceGeometryCollection
                         Else
                             triangleList = New List(Of Triangle3D)(triangleCount)
                             For k = 0 To triangleCount - 1
-                                reader.Seek(actorIndexStart + k * 3 * 4)
+                                reader.SetCurrentReadPosition(actorIndexStart + k * 3 * 4)
                                 index1 = reader.ReadInt32()
                                 index2 = reader.ReadInt32()
                                 index3 = reader.ReadInt32()
 
-                                reader.Seek(vertexStart + GetVertexOffset(index1, 3, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index1, 3, vertexCount))
                                 vertexA = New Vertex3D(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index2, 3, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index2, 3, vertexCount))
                                 vertexB = New Vertex3D(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
-                                reader.Seek(vertexStart + GetVertexOffset(index3, 3, vertexCount))
+                                reader.SetCurrentReadPosition(vertexStart + GetVertexOffset(index3, 3, vertexCount))
                                 vertexC = New Vertex3D(reader.ReadSingle(), reader.ReadSingle(), reader.ReadSingle())
 
                                 triangle = New Triangle3D(vertexA, vertexB, vertexC)
@@ -974,7 +974,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             End If
                         End If
 
-                        reader.Seek(nextActorPosition)
+                        reader.SetCurrentReadPosition(nextActorPosition)
                     Next
 
                     If reader.ReadBoolean() Then

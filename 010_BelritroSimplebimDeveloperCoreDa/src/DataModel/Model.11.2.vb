@@ -139,7 +139,7 @@ Partial Public NotInheritable Class Model
         Me.resolveUnits()
         If UserUnits.HasLengthUnit Then Return UserUnits.LengthUnit
         If Me.HasLengthUnit Then Return Me.LengthUnit
-        Return New LengthUnit(DimensionalUnitName.Meter)
+        Return New LengthUnit(DimensionalUnitName.Metre)
       End Get
     End Property
 
@@ -158,7 +158,7 @@ Partial Public NotInheritable Class Model
         If UserUnits.HasAreaUnit Then Return UserUnits.AreaUnit
         If Me.HasAreaUnit Then Return Me.AreaUnit
         ' The area default is built from the same dimensional unit name as length and volume.
-        Return New AreaUnit(DimensionalUnitName.Meter)
+        Return New AreaUnit(DimensionalUnitName.Metre)
       End Get
     End Property
 
@@ -176,7 +176,7 @@ Partial Public NotInheritable Class Model
         Me.resolveUnits()
         If UserUnits.HasVolumeUnit Then Return UserUnits.VolumeUnit
         If Me.HasVolumeUnit Then Return Me.VolumeUnit
-        Return New VolumeUnit(DimensionalUnitName.Meter)
+        Return New VolumeUnit(DimensionalUnitName.Metre)
       End Get
     End Property
 

@@ -482,25 +482,25 @@ Public Class Face
 
         ' An axis whose unit cannot be converted to metres is not checked, so it cannot make the
         ' result False.
-        If Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
-            Dim convertedXMin As Double = Application.UnitUtility.ConvertMeasureValue(xMin, modelUnit, New LengthUnit(DimensionalUnitName.Meter))
-            convertedMax = Application.UnitUtility.ConvertMeasureValue(xMax, modelUnit, New LengthUnit(DimensionalUnitName.Meter))
+        If Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+            Dim convertedXMin As Double = Application.UnitUtility.ConvertMeasureValue(xMin, modelUnit, New LengthUnit(DimensionalUnitName.Metre))
+            convertedMax = Application.UnitUtility.ConvertMeasureValue(xMax, modelUnit, New LengthUnit(DimensionalUnitName.Metre))
             If Abs(convertedXMin - convertedMax) > 10000000.0 Then
                 isWithinLimits = False
             End If
         End If
 
-        If Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
-            Dim convertedYMin As Double = Application.UnitUtility.ConvertMeasureValue(yMin, modelUnit, New LengthUnit(DimensionalUnitName.Meter))
-            convertedMax = Application.UnitUtility.ConvertMeasureValue(yMax, modelUnit, New LengthUnit(DimensionalUnitName.Meter))
+        If Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+            Dim convertedYMin As Double = Application.UnitUtility.ConvertMeasureValue(yMin, modelUnit, New LengthUnit(DimensionalUnitName.Metre))
+            convertedMax = Application.UnitUtility.ConvertMeasureValue(yMax, modelUnit, New LengthUnit(DimensionalUnitName.Metre))
             If Abs(convertedYMin - convertedMax) > 10000000.0 Then
                 isWithinLimits = False
             End If
         End If
 
-        If Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
-            Dim convertedZMin As Double = Application.UnitUtility.ConvertMeasureValue(zMin, modelUnit, New LengthUnit(DimensionalUnitName.Meter))
-            convertedMax = Application.UnitUtility.ConvertMeasureValue(zMax, modelUnit, New LengthUnit(DimensionalUnitName.Meter))
+        If Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+            Dim convertedZMin As Double = Application.UnitUtility.ConvertMeasureValue(zMin, modelUnit, New LengthUnit(DimensionalUnitName.Metre))
+            convertedMax = Application.UnitUtility.ConvertMeasureValue(zMax, modelUnit, New LengthUnit(DimensionalUnitName.Metre))
             If Abs(convertedZMin - convertedMax) > 10000000.0 Then
                 isWithinLimits = False
             End If

@@ -43,9 +43,9 @@ Namespace DataModel.Helpers
                     sourceUnit = CType(GetLengthUnit(GetUnits(model)), LengthUnit)
                     ' If the unit cannot convert to meters, that axis is not checked and the
                     ' result stays True.
-                    If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
-                        firstValue = ConvertValue(GetUnitConverter(), minX, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
-                        secondValue = ConvertValue(GetUnitConverter(), maxX, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+                    If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+                        firstValue = ConvertValue(GetUnitConverter(), minX, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
+                        secondValue = ConvertValue(GetUnitConverter(), maxX, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
                         If System.Math.Abs(firstValue - secondValue) > 10000000 Then
                             result = False
                         End If
@@ -55,17 +55,17 @@ Namespace DataModel.Helpers
                 End If
             End If
 
-            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
-                firstValue = ConvertValue(GetUnitConverter(), minY, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
-                secondValue = ConvertValue(GetUnitConverter(), maxY, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+                firstValue = ConvertValue(GetUnitConverter(), minY, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
+                secondValue = ConvertValue(GetUnitConverter(), maxY, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
                 If System.Math.Abs(firstValue - secondValue) > 10000000 Then
                     result = False
                 End If
             End If
 
-            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Meter)) Then
-                firstValue = ConvertValue(GetUnitConverter(), minZ, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
-                secondValue = ConvertValue(GetUnitConverter(), maxZ, sourceUnit, New LengthUnit(DimensionalUnitName.Meter))
+            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+                firstValue = ConvertValue(GetUnitConverter(), minZ, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
+                secondValue = ConvertValue(GetUnitConverter(), maxZ, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
                 If System.Math.Abs(firstValue - secondValue) > 10000000 Then
                     result = False
                 End If

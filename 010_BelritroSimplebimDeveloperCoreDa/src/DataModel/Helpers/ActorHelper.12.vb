@@ -52,14 +52,14 @@ Namespace DataModel.Helpers
             modelLengthUnit = model.Units.LengthUnit
 
             'current units - X
-            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.METER)) Then
+            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
 
                 ' Extents are compared in meters. An axis whose unit cannot be converted is not
                 ' checked and counts as in bounds. Only the span is tested, not the position. For
                 ' example, in millimeters xMin = 0 and xMax = 2E10 give a 20,000,000 m span, which
                 ' is over 10,000,000 and fails; a span of exactly 10,000,000 m passes.
-                xMinBound = UnitConverter.Instance.Convert(xMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.METER))
-                maxBound = UnitConverter.Instance.Convert(xMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.METER))
+                xMinBound = UnitConverter.Instance.Convert(xMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                maxBound = UnitConverter.Instance.Convert(xMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
 
                 'check if it is out of the measuring units bounds
                 If (System.Math.Abs(xMinBound - maxBound) > 10000000) Then
@@ -72,10 +72,10 @@ Namespace DataModel.Helpers
             End If
 
             'current units - Y
-            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.METER)) Then
+            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
 
-                yMinBound = UnitConverter.Instance.Convert(yMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.METER))
-                maxBound = UnitConverter.Instance.Convert(yMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.METER))
+                yMinBound = UnitConverter.Instance.Convert(yMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                maxBound = UnitConverter.Instance.Convert(yMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
 
                 'check if it is out of the measuring units bounds
                 If (System.Math.Abs(yMinBound - maxBound) > 10000000) Then
@@ -88,10 +88,10 @@ Namespace DataModel.Helpers
             End If
 
             'current units - Z
-            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.METER)) Then
+            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
 
-                zMinBound = UnitConverter.Instance.Convert(zMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.METER))
-                maxBound = UnitConverter.Instance.Convert(zMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.METER))
+                zMinBound = UnitConverter.Instance.Convert(zMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                maxBound = UnitConverter.Instance.Convert(zMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
 
                 'check if it is out of the measuring units bounds
                 If (System.Math.Abs(zMinBound - maxBound) > 10000000) Then

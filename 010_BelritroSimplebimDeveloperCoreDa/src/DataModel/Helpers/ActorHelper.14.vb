@@ -22,9 +22,9 @@ Namespace DataModel.Helpers
             Dim unit As DimensionalUnitName
             unit = GetLengthUnit(model)
             Select Case unit
-                Case DimensionalUnitName.Meter
+                Case DimensionalUnitName.Metre
                     decimals = 3
-                Case DimensionalUnitName.Millimeter
+                Case DimensionalUnitName.Millimetre
                     decimals = 1
                 Case DimensionalUnitName.Micrometer
                     ' Micrometers are already finer than any other listed unit, so rounding goes
@@ -34,7 +34,7 @@ Namespace DataModel.Helpers
                     decimals = 3
                 Case DimensionalUnitName.Foot
                     decimals = 2
-                Case DimensionalUnitName.Centimeter
+                Case DimensionalUnitName.Centimetre
                     decimals = 1
                 Case Else
                     ' Any unit not listed above gets the same 3 decimals as meters.

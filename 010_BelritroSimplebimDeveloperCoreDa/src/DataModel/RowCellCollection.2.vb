@@ -206,8 +206,8 @@ Namespace DataModel
 
             column = Me.GetColumnStrict(key.Value)
 
-            If column.Type <> ColumnType.Binary Then
-                Throw New ArgumentException("Column must be binary type, type is " & column.Type.ToString)
+            If column.ColumnType <> ColumnType.Binary Then
+                Throw New ArgumentException("Column must be binary type, type is " & column.ColumnType.ToString)
             End If
 
             ' A BinaryValue holds one byte array, so columns with any aggregation other than

@@ -27,8 +27,8 @@ Namespace DataModel
             Select Case True
                 ' A Mixed column takes a Boolean just as a Boolean column does. Every other column
                 ' type is rejected.
-                Case Not (column.Type = ColumnType.Boolean Or column.Type = ColumnType.Mixed)
-                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.Type.ToString())
+                Case Not (column.ColumnType = ColumnType.Boolean Or column.ColumnType = ColumnType.Mixed)
+                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.ColumnType.ToString())
                 ' A single value needs Single aggregation. List columns must go through the
                 ' BooleanValueList overload.
                 Case (column.AggregationType <> AggregationType.Single)
@@ -95,8 +95,8 @@ Namespace DataModel
             Select Case True
                 ' Same rule as the single-value overload, written with And: only Boolean or Mixed
                 ' columns pass.
-                Case (column.Type <> ColumnType.Boolean And column.Type <> ColumnType.Mixed)
-                    Throw New System.ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.Type.ToString())
+                Case (column.ColumnType <> ColumnType.Boolean And column.ColumnType <> ColumnType.Mixed)
+                    Throw New System.ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.ColumnType.ToString())
                 ' Lists need List aggregation, so a Single column rejects them.
                 Case (column.AggregationType <> AggregationType.List)
                     Throw New System.ArgumentException(My.Resources.information.StringBooleanValueCannotBeAddedToColumn + column.AggregationType.ToString())
@@ -151,8 +151,8 @@ Namespace DataModel
 
 
             Select Case True
-                Case Not (column.Type = ColumnType.Double Or column.Type = ColumnType.Mixed)
-                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.Type.ToString())
+                Case Not (column.ColumnType = ColumnType.Double Or column.ColumnType = ColumnType.Mixed)
+                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.ColumnType.ToString())
                 Case (column.AggregationType <> AggregationType.Single)
                     Throw New ArgumentException(My.Resources.information.StringDoubleCollectionCannotBeAddedToColumn + column.AggregationType.ToString())
             End Select
@@ -210,8 +210,8 @@ Namespace DataModel
             End If
 
             Select Case True
-                Case (column.Type <> ColumnType.Double And column.Type <> ColumnType.Mixed)
-                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.Type.ToString())
+                Case (column.ColumnType <> ColumnType.Double And column.ColumnType <> ColumnType.Mixed)
+                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.ColumnType.ToString())
                 Case (column.AggregationType <> AggregationType.List)
                     Throw New ArgumentException(My.Resources.information.StringDoubleValueCannotBeAddedToColumn + column.AggregationType.ToString())
             End Select
@@ -262,8 +262,8 @@ Namespace DataModel
             column = Me.Item(key.Value)
 
             Select Case True
-                Case Not (column.Type = ColumnType.Integer Or column.Type = ColumnType.Mixed)
-                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.Type.ToString())
+                Case Not (column.ColumnType = ColumnType.Integer Or column.ColumnType = ColumnType.Mixed)
+                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.ColumnType.ToString())
                 Case (column.AggregationType <> AggregationType.Single)
                     Throw New ArgumentException(My.Resources.information.StringIntegerCollectionCannotBeAddedToColumn + column.AggregationType.ToString())
             End Select
@@ -318,8 +318,8 @@ Namespace DataModel
             End If
 
             Select Case True
-                Case (column.Type <> ColumnType.Integer And column.Type <> ColumnType.Mixed)
-                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.Type.ToString())
+                Case (column.ColumnType <> ColumnType.Integer And column.ColumnType <> ColumnType.Mixed)
+                    Throw New ArgumentException(My.Resources.information.StringIncorrectColumnType + " " + column.ColumnType.ToString())
                 Case (column.AggregationType <> AggregationType.List)
                     Throw New ArgumentException(My.Resources.information.StringIntegerValueCannotBeAddedToColumn + column.AggregationType.ToString())
             End Select

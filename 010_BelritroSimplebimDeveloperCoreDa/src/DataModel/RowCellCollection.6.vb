@@ -20,7 +20,7 @@ Namespace DataModel
             col = Me.Parent.Columns(key.Value)
 
             ' A Mixed column takes a time-of-day value as well as a TimeOfDay column.
-            If col.Type = ColumnType.TimeOfDay Or col.Type = ColumnType.Mixed Then
+            If col.ColumnType = ColumnType.TimeOfDay Or col.ColumnType = ColumnType.Mixed Then
                 ' Only single-value aggregation is allowed. A time-of-day cell holds one value,
                 ' not a list.
                 If col.AggregationType = AggregationType.Single Then
@@ -29,7 +29,7 @@ Namespace DataModel
                     Throw New ArgumentException(String.Format("Cannot add TimeOfDayValue to column '{0}'.", col.AggregationType.ToString()))
                 End If
             Else
-                Throw New ArgumentException(String.Format("Cannot add TimeOfDayValue to column of type '{0}'.", col.Type))
+                Throw New ArgumentException(String.Format("Cannot add TimeOfDayValue to column of type '{0}'.", col.ColumnType))
             End If
 
             'set the type name

@@ -148,6 +148,16 @@ Namespace ReferenceGeometry
         End Property
 
         ''' <summary>
+        ''' Resolves the values defined by this Appearance2D and puts them to the passed info object
+        ''' where the info does not define them yet (as Appearance3D.ResolveInfo does for 3D).
+        ''' </summary>
+        Public Sub ResolveInfo(ByRef info As Appearance2DInfo)
+            If Not info.DefinesColor AndAlso Me.DefinesColor Then info.Color = Me.Color
+            If Not info.DefinesLineWeight AndAlso Me.DefinesLineWeight Then info.LineWeight = Me.LineWeight
+            If Not info.DefinesLinePattern AndAlso Me.DefinesLinePattern Then info.LinePattern = Me.LinePattern
+        End Sub
+
+        ''' <summary>
         ''' The layout is the key, then for colour, line weight and line pattern a Boolean flag
         ''' followed by the value only when the flag is True. A reader must take these fields back
         ''' in the same order.

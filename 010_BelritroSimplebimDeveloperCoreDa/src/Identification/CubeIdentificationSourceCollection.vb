@@ -30,12 +30,12 @@ Public NotInheritable Class CubeIdentificationSourceCollection
         Dim translation As New Dictionary(Of Integer, Integer)
         ' Fields are read in the order the writer emits them: index, key, name, level, source URI,
         ' definition base.
-        Dim count As Integer = reader.ReadInt()
+        Dim count As Integer = reader.ReadInt32()
         For i As Integer = 1 To count
-            Dim sourceKeyIndex As Integer = reader.ReadInt
+            Dim sourceKeyIndex As Integer = reader.ReadInt32()
             Dim sourceKey As String = reader.ReadString
             Dim name As String = reader.ReadString
-            Dim semanticLevel As Integer = reader.ReadInt
+            Dim semanticLevel As Integer = reader.ReadInt32()
             Dim sourceRef As Uri = reader.ReadUri
             Dim defbase As Uri = reader.ReadUri
             Dim wasFound As Boolean = False
@@ -76,12 +76,12 @@ Public NotInheritable Class CubeIdentificationSourceCollection
             Next
         End If
         ' The count comes first so the reader knows how many records follow.
-        writer.WriteInt(names.Count)
+        writer.WriteInt32(names.Count)
         For Each n As IdentificationSource In names
-            writer.WriteInt(n.Key.Value)
+            writer.WriteInt32(n.Key.Value)
             writer.WriteString(n.SourceKey)
             writer.WriteString(n.Name)
-            writer.WriteInt(n.SemanticLevel)
+            writer.WriteInt32(n.SemanticLevel)
             writer.WriteUri(n.SourceReference)
             writer.WriteUri(n.DefinitionReferenceBase)
         Next
@@ -89,12 +89,12 @@ Public NotInheritable Class CubeIdentificationSourceCollection
 
     Friend Function ReadIdentificationSources2(reader As StreamSectionReader) As Dictionary(Of Integer, Integer)
         Dim translation As New Dictionary(Of Integer, Integer)
-        Dim count As Integer = reader.ReadInt
+        Dim count As Integer = reader.ReadInt32()
         For i As Integer = 1 To count
-            Dim sourceKeyIndex As Integer = reader.ReadInt
+            Dim sourceKeyIndex As Integer = reader.ReadInt32()
             Dim sourceKey As String = reader.ReadString
             Dim name As String = reader.ReadString
-            Dim semanticLevel As Integer = reader.ReadInt
+            Dim semanticLevel As Integer = reader.ReadInt32()
             Dim sourceRef As Uri = reader.ReadUri
             Dim defbase As Uri = reader.ReadUri
 

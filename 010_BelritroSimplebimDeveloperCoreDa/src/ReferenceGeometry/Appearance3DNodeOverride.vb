@@ -143,17 +143,17 @@ Namespace ReferenceGeometry
         Friend Sub SerializeToCubeStream(ByVal stream As Serialization.StreamSectionWriter)
             ' Stream layout is the count, then for each entry the integer node key and the string
             ' appearance key. DeserializeFromCubeStream reads this same order.
-            stream.WriteInteger(Me.nodeOverrides.Count)
+            stream.WriteInt32(Me.nodeOverrides.Count)
             For Each nodesAppearance In Me.nodeOverrides
                 ' node key
-                stream.WriteInteger(nodesAppearance.Key.Value)
+                stream.WriteInt32(nodesAppearance.Key.Value)
                 ' 3D appearance key
                 stream.WriteString(nodesAppearance.Value.Key)
             Next
         End Sub
 
         Friend Sub DeserializeFromCubeStream(ByVal stream As Serialization.StreamSectionReader, ByVal headerLoaded As Boolean, ByVal cube As Cube)
-            Dim totalCount As Integer = stream.ReadInteger
+            Dim totalCount As Integer = stream.ReadInt32()
             Dim nodeKey As Integer
             Dim appearanceKey As String
             Dim nodeAppearance As Appearance3D
@@ -162,7 +162,7 @@ Namespace ReferenceGeometry
             ' count of zero or less adds nothing.
             For index As Integer = 1 To totalCount
                 ' node key
-                nodeKey = stream.ReadInteger()
+                nodeKey = stream.ReadInt32()
                 ' appearance key
                 appearanceKey = stream.ReadString()
                 ' Translation happens after both values are read and before the key is built, so

@@ -27,23 +27,23 @@ Namespace DataModel
             _Base = parent
 
             _AllUnits = New Dictionary(Of UnitType, UnitDefinitionBase)
-            _AllUnits.Add(UnitType.CountUnit, New CountUnit())
-            _AllUnits.Add(UnitType.LengthUnit, New LengthUnit())
-            _AllUnits.Add(UnitType.AreaUnit, New AreaUnit())
-            _AllUnits.Add(UnitType.VolumeUnit, New VolumeUnit())
-            _AllUnits.Add(UnitType.MassUnit, New MassUnit())
-            _AllUnits.Add(UnitType.AngleUnit, New AngleUnit())
-            _AllUnits.Add(UnitType.TemperatureUnit, New TemperatureUnit())
-            _AllUnits.Add(UnitType.TimeUnit, New TimeUnit())
-            _AllUnits.Add(UnitType.PowerUnit, New PowerUnit())
-            _AllUnits.Add(UnitType.ThermalTransmittanceUnit, New ThermalTransmittanceUnit())
-            _AllUnits.Add(UnitType.VolumetricFlowrateUnit, New VolumetricFlowrateUnit())
-            _AllUnits.Add(UnitType.PressureUnit, New PressureUnit())
-            _AllUnits.Add(UnitType.LinearVelocityUnit, New LinearVelocityUnit())
-            _AllUnits.Add(UnitType.SoundPressureUnit, New SoundPressureUnit())
-            _AllUnits.Add(UnitType.ElectricCurrentUnit, New ElectricCurrentUnit())
-            _AllUnits.Add(UnitType.ForceUnit, New ForceUnit())
-            _AllUnits.Add(UnitType.MonetaryUnit, New MonetaryUnit())
+            _AllUnits.Add(UnitType.Count, New CountUnit())
+            _AllUnits.Add(UnitType.Length, New LengthUnit())
+            _AllUnits.Add(UnitType.Area, New AreaUnit())
+            _AllUnits.Add(UnitType.Volume, New VolumeUnit())
+            _AllUnits.Add(UnitType.Mass, New MassUnit())
+            _AllUnits.Add(UnitType.Angle, New AngleUnit())
+            _AllUnits.Add(UnitType.Temperature, New TemperatureUnit())
+            _AllUnits.Add(UnitType.Time, New TimeUnit())
+            _AllUnits.Add(UnitType.Power, New PowerUnit())
+            _AllUnits.Add(UnitType.ThermalTransmittance, New ThermalTransmittanceUnit())
+            _AllUnits.Add(UnitType.VolumetricFlowrate, New VolumetricFlowrateUnit())
+            _AllUnits.Add(UnitType.Pressure, New PressureUnit())
+            _AllUnits.Add(UnitType.LinearVelocity, New LinearVelocityUnit())
+            _AllUnits.Add(UnitType.SoundPressure, New SoundPressureUnit())
+            _AllUnits.Add(UnitType.ElectricCurrent, New ElectricCurrentUnit())
+            _AllUnits.Add(UnitType.Force, New ForceUnit())
+            _AllUnits.Add(UnitType.Monetary, New MonetaryUnit())
         End Sub
 
         ''' <summary>
@@ -91,43 +91,43 @@ Namespace DataModel
             ' Each case casts to the class that matches the reported UnitType. If the object's
             ' runtime type differs, CType throws InvalidCastException and nothing is stored.
             Select Case unitType
-                Case UnitType.LinearVelocityUnit
+                Case UnitType.LinearVelocity
                     Me.LinearVelocityUnit = CType(unit, LinearVelocityUnit)
-                Case UnitType.MonetaryUnit
+                Case UnitType.Monetary
                     Me.MonetaryUnit = CType(unit, MonetaryUnit)
-                Case UnitType.ElectricCurrentUnit
+                Case UnitType.ElectricCurrent
                     Me.ElectricCurrentUnit = CType(unit, ElectricCurrentUnit)
-                Case UnitType.ThermalTransmittanceUnit
+                Case UnitType.ThermalTransmittance
                     Me.ThermalTransmittanceUnit = CType(unit, ThermalTransmittanceUnit)
-                Case UnitType.AreaUnit
+                Case UnitType.Area
                     Me.AreaUnit = CType(unit, AreaUnit)
-                Case UnitType.TimeUnit
+                Case UnitType.Time
                     Me.TimeUnit = CType(unit, TimeUnit)
-                Case UnitType.VolumeUnit
+                Case UnitType.Volume
                     Me.VolumeUnit = CType(unit, VolumeUnit)
-                Case UnitType.VolumetricFlowrateUnit
+                Case UnitType.VolumetricFlowrate
                     Me.VolumetricFlowrateUnit = CType(unit, VolumetricFlowrateUnit)
-                Case UnitType.TemperatureUnit
+                Case UnitType.Temperature
                     Me.TemperatureUnit = CType(unit, TemperatureUnit)
-                Case UnitType.AngleUnit
+                Case UnitType.Angle
                     Me.AngleUnit = CType(unit, AngleUnit)
-                Case UnitType.PressureUnit
+                Case UnitType.Pressure
                     Me.PressureUnit = CType(unit, PressureUnit)
-                Case UnitType.ForceUnit
+                Case UnitType.Force
                     Me.ForceUnit = CType(unit, ForceUnit)
-                Case UnitType.MassUnit
+                Case UnitType.Mass
                     Me.MassUnit = CType(unit, MassUnit)
                 ' Accepted even though the constructor seeds no entry for this type; the setter
                 ' adds the key.
-                Case UnitType.ElectricVoltageUnit
+                Case UnitType.ElectricVoltage
                     Me.ElectricVoltageUnit = CType(unit, ElectricVoltageUnit)
-                Case UnitType.SoundPressureUnit
+                Case UnitType.SoundPressure
                     Me.SoundPressureUnit = CType(unit, SoundPressureUnit)
-                Case UnitType.LengthUnit
+                Case UnitType.Length
                     Me.LengthUnit = CType(unit, LengthUnit)
-                Case UnitType.CountUnit
+                Case UnitType.Count
                     Me.CountUnit = CType(unit, CountUnit)
-                Case UnitType.PowerUnit
+                Case UnitType.Power
                     Me.PowerUnit = CType(unit, PowerUnit)
                 Case Else
                     Return False
@@ -267,7 +267,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.CountUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Count, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -296,7 +296,7 @@ Namespace DataModel
                 ' Indexer assignment adds or overwrites. On .NET Framework, overwriting an
                 ' existing key also invalidates any open enumerator, so changing a unit while
                 ' iterating this collection makes the next MoveNext throw.
-                _AllUnits(UnitType.CountUnit) = value
+                _AllUnits(UnitType.Count) = value
             End Set
         End Property
 
@@ -308,7 +308,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.LengthUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Length, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -328,7 +328,7 @@ Namespace DataModel
                         _Base.SetUnit(LengthUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.LengthUnit) = value
+                _AllUnits(UnitType.Length) = value
             End Set
         End Property
 
@@ -336,7 +336,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.AreaUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Area, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -354,7 +354,7 @@ Namespace DataModel
                         _Base.SetUnit(AreaUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.AreaUnit) = value
+                _AllUnits(UnitType.Area) = value
             End Set
         End Property
 
@@ -362,7 +362,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.VolumeUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Volume, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -380,7 +380,7 @@ Namespace DataModel
                         _Base.SetUnit(VolumeUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.VolumeUnit) = value
+                _AllUnits(UnitType.Volume) = value
             End Set
         End Property
 
@@ -388,7 +388,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.MassUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Mass, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -406,7 +406,7 @@ Namespace DataModel
                         _Base.SetUnit(MassUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.MassUnit) = value
+                _AllUnits(UnitType.Mass) = value
             End Set
         End Property
 
@@ -414,7 +414,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.AngleUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Angle, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -432,7 +432,7 @@ Namespace DataModel
                         _Base.SetUnit(AngleUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.AngleUnit) = value
+                _AllUnits(UnitType.Angle) = value
             End Set
         End Property
 
@@ -440,7 +440,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.TemperatureUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Temperature, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -458,14 +458,14 @@ Namespace DataModel
                         _Base.SetUnit(TemperatureUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.TemperatureUnit) = value
+                _AllUnits(UnitType.Temperature) = value
             End Set
         End Property
         Public Property TimeUnit As TimeUnit
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.TimeUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Time, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -483,7 +483,7 @@ Namespace DataModel
                         _Base.SetUnit(TimeUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.TimeUnit) = value
+                _AllUnits(UnitType.Time) = value
             End Set
         End Property
 
@@ -491,7 +491,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.PowerUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Power, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -509,7 +509,7 @@ Namespace DataModel
                         _Base.SetUnit(PowerUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.PowerUnit) = value
+                _AllUnits(UnitType.Power) = value
             End Set
         End Property
 
@@ -517,7 +517,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.PressureUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Pressure, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -535,14 +535,14 @@ Namespace DataModel
                         _Base.SetUnit(PressureUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.PressureUnit) = value
+                _AllUnits(UnitType.Pressure) = value
             End Set
         End Property
         Public Property SoundPressureUnit As SoundPressureUnit
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.SoundPressureUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.SoundPressure, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -560,14 +560,14 @@ Namespace DataModel
                         _Base.SetUnit(SoundPressureUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.SoundPressureUnit) = value
+                _AllUnits(UnitType.SoundPressure) = value
             End Set
         End Property
         Public Property ForceUnit As ForceUnit
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.ForceUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Force, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -585,7 +585,7 @@ Namespace DataModel
                         _Base.SetUnit(ForceUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.ForceUnit) = value
+                _AllUnits(UnitType.Force) = value
             End Set
         End Property
 
@@ -594,7 +594,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.ElectricCurrentUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.ElectricCurrent, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -612,7 +612,7 @@ Namespace DataModel
                         _Base.SetUnit(ElectricCurrentUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.ElectricCurrentUnit) = value
+                _AllUnits(UnitType.ElectricCurrent) = value
             End Set
         End Property
         ''' <summary>
@@ -623,7 +623,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.ElectricVoltageUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.ElectricVoltage, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -641,7 +641,7 @@ Namespace DataModel
                         _Base.SetUnit(ElectricVoltageUnit, value)
                     End If
                 End If
-                _AllUnits(UnitType.ElectricVoltageUnit) = value
+                _AllUnits(UnitType.ElectricVoltage) = value
             End Set
         End Property
         ''' <summary>
@@ -653,7 +653,7 @@ Namespace DataModel
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.MonetaryUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.Monetary, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -669,14 +669,14 @@ Namespace DataModel
                 If value Is Nothing Then
                     value = New MonetaryUnit
                 End If
-                _AllUnits(UnitType.MonetaryUnit) = value
+                _AllUnits(UnitType.Monetary) = value
             End Set
         End Property
         Public Property ThermalTransmittanceUnit As ThermalTransmittanceUnit
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.ThermalTransmittanceUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.ThermalTransmittance, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -690,14 +690,14 @@ Namespace DataModel
                 If value Is Nothing Then
                     value = New ThermalTransmittanceUnit
                 End If
-                _AllUnits(UnitType.ThermalTransmittanceUnit) = value
+                _AllUnits(UnitType.ThermalTransmittance) = value
             End Set
         End Property
         Public Property LinearVelocityUnit As LinearVelocityUnit
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.LinearVelocityUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.LinearVelocity, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -711,14 +711,14 @@ Namespace DataModel
                 If value Is Nothing Then
                     value = New LinearVelocityUnit
                 End If
-                _AllUnits(UnitType.LinearVelocityUnit) = value
+                _AllUnits(UnitType.LinearVelocity) = value
             End Set
         End Property
         Public Property VolumetricFlowrateUnit As VolumetricFlowrateUnit
             Get
                 _VerifyNotDisposed()
                 Dim unit As UnitDefinitionBase = Nothing
-                If _AllUnits.TryGetValue(UnitType.VolumetricFlowrateUnit, unit) Then
+                If _AllUnits.TryGetValue(UnitType.VolumetricFlowrate, unit) Then
                     If unit.IsUnitNameUnknown Then
                         unit = Nothing
                     Else
@@ -732,7 +732,7 @@ Namespace DataModel
                 If value Is Nothing Then
                     value = New VolumetricFlowrateUnit
                 End If
-                _AllUnits(UnitType.VolumetricFlowrateUnit) = value
+                _AllUnits(UnitType.VolumetricFlowrate) = value
             End Set
         End Property
 

@@ -35,45 +35,45 @@ Namespace DataModel
             ' type throws instead of returning Nothing.
             Me.ThrowIfDisposed()
             Select Case unitType
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserLength
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Length
                     Return Me.UserLengthUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserAngle
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Angle
                     Return Me.UserAngleUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserMass
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Mass
                     Return Me.UserMassUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserLinearVelocity
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.LinearVelocity
                     Return Me.UserLinearVelocityUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserTemperature
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Temperature
                     Return Me.UserTemperatureUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserMonetary
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Monetary
                     Return Me.UserMonetaryUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserTime
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Time
                     Return Me.UserTimeUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserElectricCurrent
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.ElectricCurrent
                     Return Me.UserElectricCurrentUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserElectricVoltage
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.ElectricVoltage
                     Return Me.UserElectricVoltageUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserVolumetricFlowRate
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.VolumetricFlowrate
                     Return Me.UserVolumetricFlowrateUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserVolume
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Volume
                     Return Me.UserVolumeUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserPower
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Power
                     Return Me.UserPowerUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserPressure
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Pressure
                     Return Me.UserPressureUnitResolved
                 ' Sound pressure and force return Nothing here, even though
                 ' UserSoundPressureUnitResolved and UserForceUnitResolved exist below and never
                 ' return Nothing. Callers that need those two units must read the properties
                 ' directly.
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserSoundPressure, Belritro.Simplebim.Developer.Core.Units.UnitType.UserForce
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.SoundPressure, Belritro.Simplebim.Developer.Core.Units.UnitType.Force
                     Return Nothing
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserArea
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Area
                     Return Me.UserAreaUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserThermalTransmittance
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.ThermalTransmittance
                     Return Me.UserThermalTransmittanceUnitResolved
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.UserCount
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Count
                     Return Me.UserCountUnitResolved
-                ' Any other unit type, including the non-user ones, also yields Nothing, so
+                ' Any other unit type yields Nothing, so
                 ' callers of this method must handle a Nothing result.
                 Case Else
                     Return Nothing

@@ -10,7 +10,6 @@ Partial Public NotInheritable Class Cube
     Implements Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.IWithAppearance3D, IDisposable
 
 #Region "Private Variables"
-    Private _models As Belritro.simplebim.Developer.Core.DataCube.DataModel.CubeModelCollection
 
 #Region "Conversion"
     Private modelKeys As Dictionary(Of String, Integer)

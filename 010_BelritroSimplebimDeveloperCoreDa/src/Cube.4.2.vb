@@ -13,15 +13,7 @@ Partial Public NotInheritable Class Cube
                ReferenceGeometry.IWithAppearance3D
 
 #Region "Fields"
-    Private _identificationSources As CubeIdentificationSourceCollection
-    Private _identities As CubeIdentityCollection
-    Private _classifications As CubeClassificationCollection
-    Private _appearance3DOverride As ReferenceGeometry.Appearance3D
-    Private _referenceGeometries As ReferenceGeometryCollection
-    Private _appearances3D As Appearance3DCollection
     Private _cubeGeometryMemory As CubeGeometryMemory
-    Private _geometryStorageType As GeometryStorageType
-    Private _eventsSuspended As Boolean
     Private _isLoading As Boolean
 #End Region
 
@@ -37,7 +29,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Friend Sub OnBeforeModelClose(ByVal key As ModelKey)
 
-        If Me._eventsSuspended Then
+        If Me.dBI9RuEFbs Then
             Return
         End If
         If Me._isLoading Then
@@ -50,7 +42,7 @@ Partial Public NotInheritable Class Cube
 
     Friend Sub OnModelClosed(ByVal key As ModelKey)
 
-        If Me._eventsSuspended Then
+        If Me.dBI9RuEFbs Then
             Return
         End If
         If Me._isLoading Then
@@ -67,7 +59,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Friend Sub OnAppearance3DChanged(a As Appearance3DChangedEventArgs)
 
-        If Me._eventsSuspended Then
+        If Me.dBI9RuEFbs Then
             Return
         End If
         If Me._isLoading Then

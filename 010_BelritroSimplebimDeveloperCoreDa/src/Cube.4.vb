@@ -102,7 +102,7 @@ Partial Public NotInheritable Class Cube
 
         ' t0pjjfbjZB runs before any collection is touched. Every accessor in this class calls it
         ' first as well, so new members should keep the same order.
-        t0pjjfbjZB()
+        ThrowIfDisposed()
         ' The timer starts after t0pjjfbjZB, so that call is not included in the logged elapsed
         ' time.
         timer.Start()
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class Cube
             ' The getter returns an empty string when the key is absent, never Nothing. An unset
             ' address therefore reads the same as one set to Nothing or to an empty string.
             Dim res As String = String.Empty
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Dim value As String = String.Empty
             If Me.Metadata.TryGetValue(CubeMetadataStandard.CreatedByAddress, value) Then
                 res = value
@@ -165,7 +165,7 @@ Partial Public NotInheritable Class Cube
         End Get
 
         Set(value As String)
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             ' Nothing is stored as an empty string, so the address entry written here never holds
             ' a null value.
             Me.Metadata(CubeMetadataStandard.CreatedByAddress) = If(value, "")
@@ -228,7 +228,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Models() As CubeModelCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return uKX9QiM170
         End Get
     End Property
@@ -238,7 +238,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property IdentificationSources() As CubeIdentificationSourceCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return oS390FrXp9
         End Get
     End Property
@@ -248,7 +248,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property IdentificationSchemas() As CubeIdentificationSchemaCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return Bsf9S49mCZ
         End Get
     End Property
@@ -258,7 +258,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Identities() As CubeIdentityCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return GtJ961X3PW
         End Get
     End Property
@@ -268,7 +268,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Classifications() As CubeClassificationCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return UM391LiOfV
         End Get
     End Property
@@ -278,7 +278,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Metadata() As MetadataCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return tXA9PUwSwq
         End Get
     End Property
@@ -288,7 +288,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Settings() As CubeSettings
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return khQ9exEbFE
         End Get
     End Property
@@ -298,7 +298,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Appearances2D() As Appearance2DCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return OFh9Nr1nOQ
         End Get
     End Property
@@ -308,7 +308,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Appearances3D() As Appearance3DCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return I2e9idxTBR
         End Get
     End Property
@@ -318,7 +318,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property ReferenceGeometries() As ReferenceGeometryCollection
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return kJO9gBNUem
         End Get
     End Property
@@ -328,11 +328,11 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public Property ReferenceGeometryStorageType() As GeometryStorageType
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return Kjv9mLgjH1
         End Get
         Set(value As GeometryStorageType)
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             ' The raw value is stored as given, including Default. Resolution happens only when
             ' ReferenceGeometryStorageTypeResolved is read, so this getter can still return
             ' Default.
@@ -346,7 +346,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property ReferenceGeometryStorageTypeResolved() As GeometryStorageType
         Get
             Dim res As GeometryStorageType
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             ' Default is never returned from here; it resolves to Compressed. For example, a
             ' stored Default gives Compressed, and a stored non-Default value is returned
             ' unchanged, so callers always get a concrete storage location.
@@ -364,11 +364,11 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public Property NullAppearance3D() As Appearance3D
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return z6H9vU0eii
         End Get
         Set(value As Appearance3D)
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             ' Nothing is rejected before assignment, so the previous appearance stays in place
             ' when the setter throws.
             If value Is Nothing Then
@@ -384,11 +384,11 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public Property NullAppearance2D() As Appearance2D
         Get
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             Return rAa9M4rGLp
         End Get
         Set(value As Appearance2D)
-            t0pjjfbjZB()
+            ThrowIfDisposed()
             ' Nothing is rejected before assignment, so the previous appearance stays in place
             ' when the setter throws.
             If value Is Nothing Then

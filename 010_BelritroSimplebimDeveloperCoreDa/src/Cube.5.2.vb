@@ -7,15 +7,11 @@ Partial Public NotInheritable Class Cube
     Implements ReferenceGeometry.IWithAppearance3D
     Implements IDisposable
 
-    Private _sources As CubeIdentificationSourceCollection
     Private _transparentAppearance As ReferenceGeometry.Appearance3D
     Private _opaqueAppearance As ReferenceGeometry.Appearance3D
-    Private _appearances As ReferenceGeometry.Appearance3DCollection
     Private _licensing As Licensing.License
-    Private _metadatas As MetadataCollection
     Private _purged As Boolean
     Private _checkForPurge As Boolean
-    Private _disposed As Boolean
 
 
 

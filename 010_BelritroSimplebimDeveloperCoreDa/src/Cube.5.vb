@@ -83,7 +83,7 @@ Partial Public NotInheritable Class Cube
         Get
             ' The cube is the top of the appearance hierarchy, so it never has a parent;
             ' TestDisposed still runs so a disposed cube throws here.
-            TestDisposed()
+            ThrowIfDisposed()
             Return False
         End Get
     End Property
@@ -93,7 +93,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Appearance3DParent As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
         Get
-            TestDisposed()
+            ThrowIfDisposed()
             Return Nothing
         End Get
     End Property
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property HasAppearance3DOverride As Boolean
         Get
-            TestDisposed()
+            ThrowIfDisposed()
             Return Me._appearance3D IsNot Nothing
         End Get
     End Property
@@ -114,7 +114,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Appearance3DOverride As Appearance3D
         Get
-            TestDisposed()
+            ThrowIfDisposed()
             Return Me._appearance3D
         End Get
     End Property
@@ -124,7 +124,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     ''' <param name="key">The unique key of the appearance.</param>
     Public Sub SetAppearance3DOverride(ByVal key As String) Implements IWithAppearance3D.SetAppearance3DOverride
-        TestDisposed()
+        ThrowIfDisposed()
         ' Because VB compares strings so that Nothing equals an empty string, an empty key is
         ' rejected here as well as a missing one.
         If key = Nothing Then Throw New ArgumentNullException("The key must be specified.", NameOf(key))
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
 
-        TestDisposed()
+        ThrowIfDisposed()
 
         ' Returns early when there is nothing to clear, so calling this repeatedly is harmless.
         If Me._appearance3D Is Nothing Then Return
@@ -158,7 +158,7 @@ Partial Public NotInheritable Class Cube
     ''' <returns>True if the color is strictly defined in the appearance3D, false otherwise.</returns>
     Public Function TryGetAppearance3DColor(ByRef color As Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
 
-        TestDisposed()
+        ThrowIfDisposed()
 
         ' When False is returned, the caller's color is left untouched, so callers must use the
         ' result before reading it.
@@ -184,7 +184,7 @@ Partial Public NotInheritable Class Cube
     Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean _
         Implements IWithAppearance3D.TryGetAppearance3DTransparency
 
-        TestDisposed()
+        ThrowIfDisposed()
 
         ' When False is returned, transparency keeps whatever value the caller passed in.
         If Me._appearance3D IsNot Nothing Then
@@ -231,7 +231,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property HasAppearance2DParent As Boolean Implements IWithAppearance2D.HasAppearance2DParent
         Get
             ' The cube is the top of the 2D hierarchy as well, so there is never a parent.
-            TestDisposed()
+            ThrowIfDisposed()
             Return False
         End Get
     End Property
@@ -241,7 +241,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Appearance2DParent As IWithAppearance2D Implements IWithAppearance2D.Appearance2DParent
         Get
-            TestDisposed()
+            ThrowIfDisposed()
             Return Nothing
         End Get
     End Property
@@ -252,7 +252,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property HasAppearance2DOverride As Boolean
         Get
-            TestDisposed()
+            ThrowIfDisposed()
             Return Me._appearance2D IsNot Nothing
         End Get
     End Property
@@ -262,7 +262,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public ReadOnly Property Appearance2DOverride As Appearance2D
         Get
-            TestDisposed()
+            ThrowIfDisposed()
             Return Me._appearance2D
         End Get
     End Property
@@ -272,7 +272,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     ''' <param name="key">The unique key of the appearance.</param>
     Public Sub SetAppearance2DOverride(ByVal key As String) Implements IWithAppearance2D.SetAppearance2DOverride
-        TestDisposed()
+        ThrowIfDisposed()
         ' As in the 3D setter, an empty string counts as Nothing and is rejected.
         If key = Nothing Then Throw New ArgumentNullException("The key must be specified.", NameOf(key))
         ' Validation comes before removal, so a failing key keeps the current 2D override.
@@ -287,7 +287,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Public Sub RemoveAppearance2DOverride() Implements IWithAppearance2D.RemoveAppearance2DOverride
 
-        TestDisposed()
+        ThrowIfDisposed()
 
         If Me._appearance2D Is Nothing Then Return
         Me._appearance2D = Nothing

@@ -121,7 +121,7 @@ Partial Public NotInheritable Class Cube
   ''' </summary>
   Public Sub SuspendEvents()
 
-    Me.t0pjjfbjZB()
+    Me.ThrowIfDisposed()
 
     ' This is a plain flag, not a counter, so one ResumeEvents call undoes any number of
     ' SuspendEvents calls.
@@ -134,7 +134,7 @@ Partial Public NotInheritable Class Cube
   ''' </summary>
   Public Sub ResumeEvents()
 
-    Me.t0pjjfbjZB()
+    Me.ThrowIfDisposed()
 
     Me.dBI9RuEFbs = False
 
@@ -147,7 +147,7 @@ Partial Public NotInheritable Class Cube
   Public ReadOnly Property IsSuspendedEvents As Boolean
     Get
 
-      Me.t0pjjfbjZB()
+      Me.ThrowIfDisposed()
 
       Return Me.dBI9RuEFbs
 
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class Cube
     Dim usedIdentities As HashSet(Of IdentityBase)
     Dim idsToDelete As HashSet(Of Integer)
 
-    Me.t0pjjfbjZB()
+    Me.ThrowIfDisposed()
 
     'Pass 0: Collect all Identities.
 
@@ -280,7 +280,7 @@ Partial Public NotInheritable Class Cube
     Dim usedClassifications As HashSet(Of ClassificationBase)
     Dim idsToDelete As HashSet(Of Integer)
 
-    Me.t0pjjfbjZB()
+    Me.ThrowIfDisposed()
 
     'Pass 0: Identify all used Classifications.
 

@@ -17,21 +17,10 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Private m_is_hidden As Boolean
 
-    ''' <summary>
-    ''' The model collection the Cube consists of.
-    ''' </summary>
-    Private m_models As DataModel.CubeModelCollection
 
-    ''' <summary>
-    ''' The list of external source data repositories.
-    ''' </summary>
-    Private m_sources As CubeIdentificationSourceCollection
 
-    Private m_schemas As Identification.CubeIdentificationSchemaCollection
 
-    Private m_identities As Identification.CubeIdentityCollection
 
-    Private m_classifications As Identification.CubeClassificationCollection
 
 #Region "Shared appearance"
 
@@ -47,29 +36,18 @@ Partial Public NotInheritable Class Cube
     Private m_shared_selection_appearance_2d As DataCube.ReferenceGeometry.Appearance2D
 
 
-    Private m_ref_geom As DataCube.ReferenceGeometry.ReferenceGeometryCollection
 
-    Private m_appearances_3d As DataCube.ReferenceGeometry.Appearance3DCollection
 
 #End Region
 
     Private m_storage As CubeStorage
 
-    ''' <summary>
-    ''' The metadata collection. Key-value pairs belonging to the Cube.
-    ''' </summary>
-    Private m_metadata As Identification.MetadataCollection
 
-    ''' <summary>
-    ''' The project-level settings.
-    ''' </summary>
-    Private m_settings As DataCube.Settings.CubeSettings
 
     ''' <summary>
     ''' Dispose sets the finalized flag on both paths, for a hidden Cube and for a full release.
     ''' </summary>
     Private m_is_disposed As Boolean
-    Private m_is_finalized As Boolean
 
 
 #End Region
@@ -93,43 +71,43 @@ Partial Public NotInheritable Class Cube
         ' A hidden Cube releases none of its members and only sets the finalized flag before
         ' returning.
         If m_is_hidden Then
-            m_is_finalized = True
+            IMO93FKKld = True
             Exit Sub
         End If
 
         ' - Models 
 
-        If m_models IsNot Nothing Then
-            m_models.Dispose()
+        If uKX9QiM170 IsNot Nothing Then
+            uKX9QiM170.Dispose()
             ' Clearing the field after release means the Nothing check skips this member if the
             ' routine reaches it again.
-            m_models = Nothing
+            uKX9QiM170 = Nothing
         End If
 
         ' - Sources 
 
-        If m_sources IsNot Nothing Then
-            m_sources.Dispose()
-            m_sources = Nothing
+        If oS390FrXp9 IsNot Nothing Then
+            oS390FrXp9.Dispose()
+            oS390FrXp9 = Nothing
         End If
 
         ' Each member is checked for Nothing, so a Cube whose collections were never created can
         ' still be disposed.
-        If m_schemas IsNot Nothing Then
-            m_schemas.Dispose()
-            m_schemas = Nothing
+        If Bsf9S49mCZ IsNot Nothing Then
+            Bsf9S49mCZ.Dispose()
+            Bsf9S49mCZ = Nothing
         End If
 
-        If m_identities IsNot Nothing Then
-            m_identities.Dispose()
-            m_identities = Nothing
+        If GtJ961X3PW IsNot Nothing Then
+            GtJ961X3PW.Dispose()
+            GtJ961X3PW = Nothing
         End If
 
         ' - Classifications 
 
-        If m_classifications IsNot Nothing Then
-            m_classifications.Dispose()
-            m_classifications = Nothing
+        If UM391LiOfV IsNot Nothing Then
+            UM391LiOfV.Dispose()
+            UM391LiOfV = Nothing
         End If
 
         ' - Shared appearances 
@@ -154,14 +132,14 @@ Partial Public NotInheritable Class Cube
             m_shared_selection_appearance_2d = Nothing
         End If
 
-        If m_appearances_3d IsNot Nothing Then
-            m_appearances_3d.Dispose()
-            m_appearances_3d = Nothing
+        If I2e9idxTBR IsNot Nothing Then
+            I2e9idxTBR.Dispose()
+            I2e9idxTBR = Nothing
         End If
 
-        If m_ref_geom IsNot Nothing Then
-            m_ref_geom.Dispose()
-            m_ref_geom = Nothing
+        If kJO9gBNUem IsNot Nothing Then
+            kJO9gBNUem.Dispose()
+            kJO9gBNUem = Nothing
         End If
 
         If m_storage IsNot Nothing Then
@@ -171,22 +149,22 @@ Partial Public NotInheritable Class Cube
 
         ' - Metadata 
 
-        If m_metadata IsNot Nothing Then
-            m_metadata.Dispose()
-            m_metadata = Nothing
+        If tXA9PUwSwq IsNot Nothing Then
+            tXA9PUwSwq.Dispose()
+            tXA9PUwSwq = Nothing
         End If
 
         ' - Settings 
 
-        If m_settings IsNot Nothing Then
-            m_settings.Dispose()
-            m_settings = Nothing
+        If khQ9exEbFE IsNot Nothing Then
+            khQ9exEbFE.Dispose()
+            khQ9exEbFE = Nothing
         End If
 
         ' On the full path this flag is set only after every member has been released.
-        m_is_finalized = True
+        IMO93FKKld = True
 
-        If Not m_is_disposed AndAlso Not m_is_finalized Then
+        If Not m_is_disposed Then
             RaiseEvent Disposed(Me, New System.EventArgs)
         End If
     End Sub

@@ -18,19 +18,12 @@ Partial Public NotInheritable Class Cube
 
 #Region "CubeCollections"
 
-    Private _modelCollection As DataModel.CubeModelCollection
-    Private _cubeIdentificationSources As Identification.CubeIdentificationSourceCollection
-    Private _cubeIdentities As Identification.CubeIdentityCollection
-    Private _cubeClassifications As Identification.CubeClassificationCollection
 
 #End Region
 
 #Region "Appearance3D"
 
-    Private _appearance3DUnknown As Appearance3D
     Private _appearance3DDefault As Appearance3D
-    Private _referenceGeometry As ReferenceGeometryCollection
-    Private _appearance3Ds As Appearance3DCollection
 
 #End Region
 
@@ -74,14 +67,12 @@ Partial Public NotInheritable Class Cube
 
     Private _loadFromStream As Boolean
     Private _dontRecomputeModelCheckSum As Boolean
-    Private _refGeomStorageType As GeometryStorageType
     Private _isMergingStream As Boolean
 
 #End Region
 
 #Region "Events"
 
-    Private disposedValue As Boolean
 
 #End Region
 
@@ -91,15 +82,15 @@ Partial Public NotInheritable Class Cube
     ''' Creates a new Geometry Cube.
     ''' </summary>
     Public Sub New()
-        _modelCollection = New DataModel.CubeModelCollection(Me)
+        uKX9QiM170 = New DataModel.CubeModelCollection(Me)
 
-        _cubeIdentificationSources = New Identification.CubeIdentificationSourceCollection(Me)
-        _cubeIdentities = New Identification.CubeIdentityCollection(Me)
-        _cubeClassifications = New Identification.CubeClassificationCollection(Me)
+        oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me)
+        GtJ961X3PW = New Identification.CubeIdentityCollection(Me)
+        UM391LiOfV = New Identification.CubeClassificationCollection(Me)
 
-        _referenceGeometry = New ReferenceGeometry.ReferenceGeometryCollection(Me)
+        kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me)
 
-        _appearance3Ds = New Appearance3DCollection(Me)
+        I2e9idxTBR = New Appearance3DCollection(Me)
         ' DEFAULT is created first and made the override. NULL becomes the unknown appearance.
         ' HIDDEN uses the invisible transparency type. The stream constructor replaces all
         ' three with whatever the file holds.
@@ -110,7 +101,7 @@ Partial Public NotInheritable Class Cube
 
         _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
 
-        _metadata = New Identification.MetadataCollection
+        tXA9PUwSwq = New Identification.MetadataCollection
     End Sub
 
 

@@ -16,7 +16,7 @@ Partial Public NotInheritable Class Cube
     ''' Purges the string store and removes duplicates and unreferenced items.
     ''' </summary>
     Public Sub PurgeStrings()
-        TestDisposed()
+        ThrowIfDisposed()
         ' Purges the store's item collection in place through the shared StringStore routine.
         StringStore.PurgeStrings(Me.Strings.Items)
     End Sub

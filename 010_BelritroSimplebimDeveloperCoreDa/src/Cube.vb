@@ -73,34 +73,19 @@ Public Const APPEARANCE3D_HIDDEN As String = "HIDDEN"
 Public Const APPEARANCE2D_NULL As String = "NULL"
 Public Const APPEARANCE2D_DEFAULT As String = "DEFAULT"
 
-Private _CubeModels As CubeModelCollection
-Private _IdentitySourceCollection As Identification.CubeIdentificationSourceCollection
-Private _IdentitySchemaCollection As Identification.CubeIdentificationSchemaCollection
-Private _IdentityCollection As Identification.CubeIdentityCollection
-Private _ClassificationCollection As Identification.CubeClassificationCollection
 
 #End Region
 
 #Region "ReferenceGeometry Overrideable Appearances"
 
 ' Custom Appearances
-Private _Appearances3DOverride As Appearance3D
-Private _NullAppearance3D As Appearance3D
 
-Private _Appearances2DOverride As Appearance2D
-Private _NullAppearance2D As Appearance2D
 
 #End Region
 
-Private _ReferenceGeometryCollection As ReferenceGeometry.ReferenceGeometryCollection
-Private _Appearance2DCollection As Appearance2DCollection
-Private _Appearance3DCollection As ReferenceGeometry.Appearance3DCollection
 Private _StreamVerificationState As CubeStreamVerification.VerificationState
-Private _Metadata As Identification.MetadataCollection
-Private _Settings As CubeSettings
 Private _LayerTypeToNumberDictionary As Dictionary(Of String, Integer)
 Private _NumberToLayerTypeDictionary As Dictionary(Of Integer, String)
-Private _ReferenceGeometryStorageType As ReferenceGeometry.GeometryStorageType
 
 #Region "Cube Version Handling"
 
@@ -116,7 +101,6 @@ Public Event ModelClosed As ModelClosedEventHandler
 Public Event Appearance3DChanged As Appearance3DChangedEventHandler
 Public Event Appearance2DChanged As Appearance2DChangedEventHandler
 
-Private _IsDisposed As Boolean
 
 Public Event Disposed As DisposedEventHandler
 
@@ -289,7 +273,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
     ' the stream.
     If GetCubeEnvironment() Is Nothing Then
 
-        Me._IsDisposed = True
+        Me.IMO93FKKld = True
         Return
 
     End If
@@ -301,7 +285,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
     End If
 
-    Me._ReferenceGeometryStorageType = refGeomStorageType
+    Me.Kjv9mLgjH1 = refGeomStorageType
 
     Me._IsFromStream = True
     Me._IsConstructing = True
@@ -357,7 +341,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                 Case CubeStreamObjectType.MetadataCollection
 
-                    Me._Metadata = New Identification.MetadataCollection(streamSecReader, False)
+                    Me.tXA9PUwSwq = New Identification.MetadataCollection(streamSecReader, False)
 
                 Case Else
 
@@ -392,10 +376,10 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
         ' CubeModelCollection. The current layout does not use it.
         Dim readReferences As HashSet(Of Integer) = New HashSet(Of Integer)
 
-        ' _Metadata is read here and in HasCubeStreamVersion, so the version-header pass that
+        ' tXA9PUwSwq is read here and in HasCubeStreamVersion, so the version-header pass that
         ' assigns it must run first. A malformed sub-version makes New Version throw, which
         ' ends the load with CubeStreamParseException.
-        If Me._Metadata.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
+        If Me.tXA9PUwSwq.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
 
             Call MergedCUBESUBVERSION(New Version(eFullVersion), enCubeVersion)
 
@@ -408,7 +392,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
         ' The stored sub-version picks the layout. True reads the current layout, whose
         ' collection constructors receive the sub-version string. False reads the legacy
         ' layout, which passes readReferences or the layer type instead.
-        If Me.HasCubeStreamVersion(Me._Metadata, cubeStreamVersion) Then
+        If Me.HasCubeStreamVersion(Me.tXA9PUwSwq, cubeStreamVersion) Then
 
             While QueryToNextLayer(streamSecReader, lTyp)
 
@@ -420,25 +404,25 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentificationSourceCollection.ToString)
 
-                        Me._IdentitySourceCollection = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeIdentityCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentityCollection.ToString)
 
-                        Me._IdentityCollection = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.GtJ961X3PW = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeClassificationCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeClassificationCollection.ToString)
 
-                        Me._ClassificationCollection = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.UM391LiOfV = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.Apperance3DCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance3DCollection.ToString)
 
-                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
 
                         ' The collection section is followed by two strings, read in this
                         ' order: the override key, then the key of the null appearance.
@@ -453,7 +437,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance2DCollection.ToString)
 
-                        Me._Appearance2DCollection = New Appearance2DCollection(Me, streamSecReader)
+                        Me.OFh9Nr1nOQ = New Appearance2DCollection(Me, streamSecReader)
 
                         Me.SetAppearance2DOverride(streamSecReader.ReadString())
 
@@ -463,13 +447,13 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.ReferenceGeometryCollection.ToString)
 
-                        Me._ReferenceGeometryCollection = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeModels
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeModels.ToString)
 
-                        Me._CubeModels = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
+                        Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
 
                     Case CubeStreamObjectType.DelayingCubeModels
 
@@ -512,37 +496,37 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._Settings = New CubeSettings(streamSecReader)
+                        Me.khQ9exEbFE = New CubeSettings(streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentificationSourceCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._IdentitySourceCollection = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
+                        Me.oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentificationSchemaCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._IdentitySchemaCollection = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
+                        Me.Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentityCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._IdentityCollection = New Identification.CubeIdentityCollection(Me, streamSecReader)
+                        Me.GtJ961X3PW = New Identification.CubeIdentityCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeClassificationCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._ClassificationCollection = New Identification.CubeClassificationCollection(Me, streamSecReader)
+                        Me.UM391LiOfV = New Identification.CubeClassificationCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.Apperance3DCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
 
                         Me.SetAppearance3DOverride(streamSecReader.ReadString())
 
@@ -556,7 +540,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
                         ' collection, and lTyp tells the collection which section it came
                         ' from. If both sections are present, the later one replaces the
                         ' earlier.
-                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
 
                         Me.SetAppearance3DOverride(streamSecReader.ReadString())
 
@@ -566,7 +550,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._Appearance2DCollection = New Appearance2DCollection(Me, streamSecReader)
+                        Me.OFh9Nr1nOQ = New Appearance2DCollection(Me, streamSecReader)
 
                         Me.SetAppearance2DOverride(streamSecReader.ReadString())
 
@@ -576,7 +560,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._ReferenceGeometryCollection = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
+                        Me.kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
 
                     ' These four legacy section types all build the model collection. A later
                     ' one replaces the collection built before it.
@@ -584,7 +568,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._CubeModels = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
+                        Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
 
                     Case Else
 

@@ -1,20 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Namespace Global.jalroNia.Core.DataCube
+Namespace Global.pNhJhVjDSGA0sdTTJCV
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
-
-    ''' <summary>
-    ''' YS8xEyCmS and UNTTqM0dF are read for record indices in lockstep, one of each per triangle
-    ''' corner; xD29ODrWm and qsPhsKdad are then seeked to those records and read. Every reader
-    ''' rewinds all four to 0 first.
-    ''' </summary>
-    Private xD29ODrWm As Object
-    Private qsPhsKdad As Object
-    Private YS8xEyCmS As Object
-    Private UNTTqM0dF As Object
-    Private biy As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
-    Private QnBYktWUC As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
-    Private Const T3rUSmsGy As Integer = 12
 
     ''' <summary>
     ''' Builds one triangle per stored triangle, with each corner taking its position and normal

@@ -10,15 +10,10 @@ Partial Public NotInheritable Class Model
 	Implements IWithAppearance2D
 	Implements IComparable(Of Model)
 
-	''' <summary>
-	''' Every notification method reads Count without a null check, so this must be assigned before
-	''' any change is reported.
-	''' </summary>
-	Private _views As ModelViewCollection
 	Private _isDisposing As Boolean
 	''' <summary>
 	''' Receives held-back public notifications, and must be non-null whenever _isDisposing and
-	''' _isDisposed are both True.
+	''' OxGqrjlUv8 are both True.
 	''' </summary>
 	Private _args As ModelChangeEventArgs
 
@@ -45,8 +40,8 @@ Partial Public NotInheritable Class Model
 
 		' Views are updated before any event fires, so listeners that query a view already see the
 		' change.
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnTableClassificationRemoved(table, classification)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnTableClassificationRemoved(table, classification)
 		Next
 
 		' Internal listeners are raised on every call, whatever the two flags hold.
@@ -56,7 +51,7 @@ Partial Public NotInheritable Class Model
 		' args are stored in _args instead. With only _isDisposing True the public notification is
 		' neither raised nor stored. The other notification methods follow this same rule.
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else
@@ -72,14 +67,14 @@ Partial Public NotInheritable Class Model
 
 		Dim e As New ColumnAddedEventArgs(column)
 
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnAdded(column)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnColumnAdded(column)
 		Next
 
 		RaiseEvent InternalColumnAdded(Me, e)
 
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else
@@ -95,14 +90,14 @@ Partial Public NotInheritable Class Model
 
 		Dim e As New ColumnRemovedEventArgs(tableKey, columnKey)
 
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnRemoved(tableKey, columnKey)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnColumnRemoved(tableKey, columnKey)
 		Next
 
 		RaiseEvent InternalColumnRemoved(Me, e)
 
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else
@@ -118,14 +113,14 @@ Partial Public NotInheritable Class Model
 
 		Dim e As New ColumnIdentityAddedEventArgs(column, identity)
 
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnIdentityAdded(column, identity)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnColumnIdentityAdded(column, identity)
 		Next
 
 		RaiseEvent InternalColumnIdentityAdded(Me, e)
 
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else
@@ -141,14 +136,14 @@ Partial Public NotInheritable Class Model
 
 		Dim e As New ColumnIdentityRemovedEventArgs(column, identity)
 
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnIdentityRemoved(column, identity)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnColumnIdentityRemoved(column, identity)
 		Next
 
 		RaiseEvent InternalColumnIdentityRemoved(Me, e)
 
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else
@@ -164,14 +159,14 @@ Partial Public NotInheritable Class Model
 
 		Dim e As New ColumnClassificationAddedEventArgs(column, classification)
 
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnClassificationAdded(column, classification)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnColumnClassificationAdded(column, classification)
 		Next
 
 		RaiseEvent InternalColumnClassificationAdded(Me, e)
 
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else
@@ -187,14 +182,14 @@ Partial Public NotInheritable Class Model
 
 		Dim e As New ColumnClassificationRemovedEventArgs(column, classification)
 
-		For i As Integer = 0 To _views.Count - 1
-			_views(i).OnColumnClassificationRemoved(column, classification)
+		For i As Integer = 0 To _modelViews.Count - 1
+			_modelViews(i).OnColumnClassificationRemoved(column, classification)
 		Next
 
 		RaiseEvent InternalColumnClassificationRemoved(Me, e)
 
 		If _isDisposing Then
-			If _isDisposed Then
+			If OxGqrjlUv8 Then
 				_args.Add(e)
 			End If
 		Else

@@ -10,9 +10,7 @@ Namespace DataModel
     Partial Public NotInheritable Class Model
         Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of Model)
         Private ReadOnly RvdmHpN7W1 As Integer
-        Private krOmlt9OHn As MetadataCollection
         Private yXLmXwiV7U As ModelSettings
-        Private adEm1hGHUf As ModelHelper
         Private uJEmNCANPZ As ModelUnits
         Private puXmiHawiQ As ModelUserUnits
 
@@ -31,8 +29,8 @@ Namespace DataModel
             ' Views receive the change before the model's own event, so handlers run only after
             ' every view has been given it. The upper bound is read once, so views added during
             ' the loop are not visited.
-            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me.MrMmDHDEed) - 1
-                eeP7sijtMls3XdX9R7TZ(hIuXtSjvIm6AIf2WOhCt(Me.MrMmDHDEed, i), e)
+            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me._modelViews) - 1
+                eeP7sijtMls3XdX9R7TZ(hIuXtSjvIm6AIf2WOhCt(Me._modelViews, i), e)
             Next
 
             ' While mCOmeXm17j is set, no event is raised. The change is kept only if JNLmcltWgp
@@ -55,8 +53,8 @@ Namespace DataModel
                 Return
             End If
 
-            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me.MrMmDHDEed) - 1
-                F0vFunjtRabjy8GgUQi2(hIuXtSjvIm6AIf2WOhCt(Me.MrMmDHDEed, i), e)
+            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me._modelViews) - 1
+                F0vFunjtRabjy8GgUQi2(hIuXtSjvIm6AIf2WOhCt(Me._modelViews, i), e)
             Next
 
             If Me.mCOmeXm17j Then
@@ -119,7 +117,7 @@ Namespace DataModel
 
         Public ReadOnly Property KeyValue As Integer
             Get
-                Me.SKU8dXDsdC()
+                Me.ThrowIfDisposed()
                 Return Me.RvdmHpN7W1
             End Get
         End Property
@@ -128,7 +126,7 @@ Namespace DataModel
         Public Property Name As String
             Get
                 Dim value As String
-                Me.SKU8dXDsdC()
+                Me.ThrowIfDisposed()
 
                 ' A missing entry reads as an empty string.
                 If Not Me.Metadata.TryGetValue(MetadataKey.ModelName, value) Then
@@ -139,7 +137,7 @@ Namespace DataModel
             End Get
 
             Set(ByVal v As String)
-                Me.SKU8dXDsdC()
+                Me.ThrowIfDisposed()
                 ' Nothing is stored as an empty string, so assigning Nothing still leaves a
                 ' ModelName entry in Metadata.
                 Me.Metadata(MetadataKey.ModelName) = If(v, "")
@@ -149,7 +147,7 @@ Namespace DataModel
         Public Property Address As String
             Get
                 Dim value As String
-                Me.SKU8dXDsdC()
+                Me.ThrowIfDisposed()
 
                 If Not Me.Metadata.TryGetValue(MetadataKey.ModelAddress, value) Then
                     value = String.Empty
@@ -159,7 +157,7 @@ Namespace DataModel
             End Get
 
             Set(ByVal v As String)
-                Me.SKU8dXDsdC()
+                Me.ThrowIfDisposed()
                 ' Nothing is stored as an empty string, so assigning Nothing still leaves a
                 ' ModelAddress entry in Metadata.
                 Me.Metadata(MetadataKey.ModelAddress) = If(v, "")
@@ -169,7 +167,7 @@ Namespace DataModel
 
         Public ReadOnly Property Settings() As ModelSettings
             Get
-                Me.SKU8dXDsdC()
+                Me.ThrowIfDisposed()
                 Return Me.yXLmXwiV7U
             End Get
         End Property

@@ -16,32 +16,13 @@ Namespace DataModel
     Private _enableUnsafeRowReferences As Boolean
 
 
-#Region "volumetric flow rates"
-
-    Public ReadOnly Property HasResolvedUserVolumetricFlowrateUnit As Boolean
-      Get
-        REF.ThrowIfDisposed(Me)
-
-        ' A resolved user preference takes precedence. Otherwise the model's own resolved unit
-        ' decides.
-        If REF.Preferences.HasResolvedUserVolumetricFlowrateUnit Then
-          Return True
-        End If
-
-        Return HasResolvedVolumetricFlowrateUnit
-
-      End Get
-    End Property
-
-
-#End Region
 
 #Region "Cube"
 
 
     Public ReadOnly Property Cube As Cube
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _cube
       End Get
@@ -52,7 +33,7 @@ Namespace DataModel
 
     Public ReadOnly Property Identities As ModelIdentityCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _identities
       End Get
@@ -61,7 +42,7 @@ Namespace DataModel
 
     Public ReadOnly Property Classifications As ModelClassificationCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _classifications
       End Get
@@ -70,7 +51,7 @@ Namespace DataModel
 
     Public ReadOnly Property Tables As ModelTableCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _tables
       End Get
@@ -81,7 +62,7 @@ Namespace DataModel
 
     Public Sub ClearAllRowsFromAllTables()
 
-      REF.ThrowIfDisposed(Me)
+      Me.ThrowIfDisposed()
 
       ' Validation is off while rows are removed, so GetTableByCache does not report references to
       ' rows that are being cleared. It is switched back on only after the classification columns
@@ -114,12 +95,12 @@ Namespace DataModel
 
     Public Property UseUnsafeRowReferences As Boolean
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _useUnsafeRowReferences
       End Get
       Set(value As Boolean)
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         _useUnsafeRowReferences = value
       End Set
@@ -127,12 +108,12 @@ Namespace DataModel
 
     Public Property TrowInvalidRowReferenceExceptions As Boolean
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _throwInvalidRowReferenceExceptions
       End Get
       Set(value As Boolean)
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         _throwInvalidRowReferenceExceptions = value
       End Set
@@ -170,7 +151,7 @@ Namespace DataModel
 
       Dim save As Boolean
 
-      REF.ThrowIfDisposed(Me)
+      Me.ThrowIfDisposed()
 
       ' The caller's throw setting is saved and put back at the end, so validating does not change
       ' it permanently.
@@ -355,7 +336,7 @@ Namespace DataModel
 
     Public ReadOnly Property MinRowKey As RowKey
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return New RowKey(_minRowIndex)
       End Get
@@ -364,7 +345,7 @@ Namespace DataModel
 
     Public ReadOnly Property MaxRowKey As RowKey
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return New RowKey(_maxRowIndex)
       End Get
@@ -376,7 +357,7 @@ Namespace DataModel
 
     Public ReadOnly Property GroupCategories As ModelRowGroupCategoryCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _groupCategories
       End Get
@@ -384,7 +365,7 @@ Namespace DataModel
 
     Public ReadOnly Property Groups As ModelRowGroupCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _groups
       End Get

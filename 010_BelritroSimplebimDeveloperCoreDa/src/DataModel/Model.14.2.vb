@@ -17,12 +17,6 @@ Partial Public NotInheritable Class Model
 
 #Region "Fields"
 
-    Private _Package As Cube
-    Private _KeyInt As Integer
-    Private _ModelIdentityCollection As ModelIdentityCollection
-    Private _ModelClassificationCollection As ModelClassificationCollection
-    Private _RowGroups As ModelRowGroupCollection
-    Private _RowGroupCategories As ModelRowGroupCategoryCollection
     Private _ReferenceGeometryForcedKey As Integer
     Private _IsMarkedForDispose As Boolean
     Private _IsUpdating As Boolean
@@ -48,7 +42,7 @@ Partial Public NotInheritable Class Model
         Me.EnsureUnMarkedForDispose()
         ' AddNew is cast to ReferenceGeometry3D. A result of any other type throws
         ' InvalidCastException.
-        Dim _referenceGeometry As ReferenceGeometry3D = DirectCast(Me._Package.ReferenceGeometry3Ds.AddNew(ReferenceGeometryType.Geometry3D, lengthUnit, verticesHaveNormals), ReferenceGeometry3D)
+        Dim _referenceGeometry As ReferenceGeometry3D = DirectCast(Me._cube.ReferenceGeometry3Ds.AddNew(ReferenceGeometryType.Geometry3D, lengthUnit, verticesHaveNormals), ReferenceGeometry3D)
         ' The key is kept so HasReferenceGeometry and ReferenceGeometry can resolve the geometry
         ' later. Each call replaces the previous key.
         Me._ReferenceGeometryForcedKey = _referenceGeometry.Key
@@ -83,7 +77,7 @@ Partial Public NotInheritable Class Model
             Me.EnsureUnMarkedForDispose()
             ' With no geometry this returns Nothing without touching the package collection.
             If Not Me.HasReferenceGeometry Then Return Nothing
-            Return DirectCast(Me._Package.ReferenceGeometry3Ds(Me._ReferenceGeometryForcedKey), ReferenceGeometry3D)
+            Return DirectCast(Me._cube.ReferenceGeometry3Ds(Me._ReferenceGeometryForcedKey), ReferenceGeometry3D)
         End Get
     End Property
 
@@ -169,15 +163,15 @@ Partial Public NotInheritable Class Model
     Public Function TryGetAppearance3DColor(ByRef color As Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
         Me.EnsureUnMarkedForDispose()
         ' Lookup order is the override's own value first, then the package. An override without a
-        ' colour falls through to the package, because Appearance3DParent is _Package.
-        If Me._Appearance3D IsNot Nothing Then
-            If Me._Appearance3D.Color IsNot Nothing Then
-                color = Me._Appearance3D.Color.Value
+        ' colour falls through to the package, because Appearance3DParent is _cube.
+        If Me.yx3mJ3Lkhk IsNot Nothing Then
+            If Me.yx3mJ3Lkhk.Color IsNot Nothing Then
+                color = Me.yx3mJ3Lkhk.Color.Value
                 Return True
             End If
             Return Me.Appearance3DParent.TryGetAppearance3DColor(color)
         End If
-        Return Me._Package.TryGetAppearance3DColor(color)
+        Return Me._cube.TryGetAppearance3DColor(color)
     End Function
     ''' <summary>
     ''' Gets the top-most transparency that is defined for this model.
@@ -186,14 +180,14 @@ Partial Public NotInheritable Class Model
     ''' <returns>Returns True if a transparency is defined.</returns>
     Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
         Me.EnsureUnMarkedForDispose()
-        If Me._Appearance3D IsNot Nothing Then
-            If Me._Appearance3D.Transparency IsNot Nothing Then
-                transparency = Me._Appearance3D.Transparency
+        If Me.yx3mJ3Lkhk IsNot Nothing Then
+            If Me.yx3mJ3Lkhk.Transparency IsNot Nothing Then
+                transparency = Me.yx3mJ3Lkhk.Transparency
                 Return True
             End If
             Return Me.Appearance3DParent.TryGetAppearance3DTransparency(transparency)
         End If
-        Return Me._Package.TryGetAppearance3DTransparency(transparency)
+        Return Me._cube.TryGetAppearance3DTransparency(transparency)
     End Function
 
 #End Region
@@ -207,7 +201,6 @@ Partial Public NotInheritable Class Model
 #Region "IDisposable Support"
 
 
-    Private _Disposed As Boolean
 
 
 #End Region

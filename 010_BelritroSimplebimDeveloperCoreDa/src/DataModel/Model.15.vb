@@ -34,10 +34,6 @@ Namespace DataModel
         ''' </summary>
         Private _actors2DHaveRefs As Dictionary(Of Integer, ReferenceValueList)
 
-        ''' <summary>
-        ''' An all-zero vector means the model has no 3D geometry offset.
-        ''' </summary>
-        Private _geometry3DOffset As Vector3
 
         ''' <summary>
         ''' Adds New ReferenceGeometry 2D to the Repository
@@ -46,7 +42,7 @@ Namespace DataModel
         ''' <returns></returns>
         Public Function AddNewReferenceGeometry2D(ByVal lengthUnit As LengthUnit) As ReferenceGeometry2D
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             Dim Geometry2D As ReferenceGeometry2D
 
@@ -65,7 +61,7 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasReferenceGeometry2D As Boolean
             Get
-                ProtectedMode()
+                Me.ThrowIfDisposed()
                 Dim key As ReferenceGeometryKey = Me.ReferenceGeometry2DKey
                 ' Both conditions must hold: the key built from the stored ID must be valid, and
                 ' the repository must still contain an object under that ID.
@@ -82,14 +78,14 @@ Namespace DataModel
 
         Public ReadOnly Property ReferenceGeometry2DKey As ReferenceGeometryKey
             Get
-                ProtectedMode()
+                Me.ThrowIfDisposed()
                 Return New ReferenceGeometryKey(Me._reference2DID)
             End Get
         End Property
 
         Public Property ReferenceGeometry2D As ReferenceGeometry2D
             Get
-                ProtectedMode()
+                Me.ThrowIfDisposed()
 
                 ' Reading this property has a side effect: when no 2D geometry is present, one is
                 ' created in the model's length unit, attached, and becomes the current one.
@@ -144,7 +140,7 @@ Namespace DataModel
         ''' </summary>
         Friend Function _Contains(ByVal item As Actor3D) As Boolean
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
             Return _actors3DHaveRefs.ContainsKey(item.ModelID)
 
         End Function
@@ -158,7 +154,7 @@ Namespace DataModel
 
             Dim referenceValue As ReferenceValueList
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             ' The 3D lookup runs first. A key value that is neither a 3D nor a 2D actor key yields
             ' an empty list.
@@ -183,7 +179,7 @@ Namespace DataModel
 
             Dim referenceValue As ReferenceValueList
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             If Me._actors3DHaveRefs.ContainsKey(key.Value) Then
                 referenceValue = DirectCast(Me._actors3DHaveRefs(key.Value), ReferenceValueList)
@@ -205,7 +201,7 @@ Namespace DataModel
 
             Dim referenceValue As CellValues.ReferenceValueList = Nothing
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             Dim mergedReferenceValues As New CellValues.ReferenceValueList()
 
@@ -233,7 +229,7 @@ Namespace DataModel
 
             Dim referenceValue As CellValues.ReferenceValueList = Nothing
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             Dim mergedReferenceValues As New CellValues.ReferenceValueList()
 
@@ -278,7 +274,7 @@ Namespace DataModel
         ''' </summary>
         Friend Function _Contains(ByVal item As Actor2D) As Boolean
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
             Return _actors2DHaveRefs.ContainsKey(item.ModelID)
 
         End Function
@@ -292,7 +288,7 @@ Namespace DataModel
 
             Dim referenceValue As ReferenceValueList
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             If Me._actors2DHaveRefs.ContainsKey(key.Value) Then
                 referenceValue = DirectCast(Me._actors2DHaveRefs(key.Value), ReferenceValueList)
@@ -314,7 +310,7 @@ Namespace DataModel
 
             Dim referenceValue As CellValues.ReferenceValueList = Nothing
 
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
             Dim mergedReferenceValues As New CellValues.ReferenceValueList()
 
@@ -343,13 +339,13 @@ Namespace DataModel
 
         Public ReadOnly Property HasGeometry3DOffset As Boolean
             Get
-                ProtectedMode()
+                Me.ThrowIfDisposed()
 
                 ' Exact comparison with zero, so a component of 1E-12 already counts as an offset,
                 ' while -0.0 equals 0.0 and does not.
-                If Me._geometry3DOffset.X <> 0.0 OrElse _
-                   Me._geometry3DOffset.Y <> 0.0 OrElse _
-                   Me._geometry3DOffset.Z <> 0.0 Then
+                If Me.UAWmELLYmt.X <> 0.0 OrElse _
+                   Me.UAWmELLYmt.Y <> 0.0 OrElse _
+                   Me.UAWmELLYmt.Z <> 0.0 Then
 
                     Return True
                 End If
@@ -360,13 +356,13 @@ Namespace DataModel
         End Property
 
         Public Function TryGetGeometry3DOffset(ByRef offset As Vector3) As Boolean
-            ProtectedMode()
+            Me.ThrowIfDisposed()
 
-            If Me._geometry3DOffset.X <> 0.0 OrElse _
-               Me._geometry3DOffset.Y <> 0.0 OrElse _
-               Me._geometry3DOffset.Z <> 0.0 Then
+            If Me.UAWmELLYmt.X <> 0.0 OrElse _
+               Me.UAWmELLYmt.Y <> 0.0 OrElse _
+               Me.UAWmELLYmt.Z <> 0.0 Then
                 ' When this returns False, the ByRef argument is left as the caller passed it.
-                offset = Me._geometry3DOffset
+                offset = Me.UAWmELLYmt
                 Return True
             Else
                 Return False

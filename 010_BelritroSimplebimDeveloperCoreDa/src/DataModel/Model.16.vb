@@ -16,11 +16,11 @@ Partial Public NotInheritable Class Model
 
     Public Property Geometry3DOffset As Vector3
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return UAWmELLYmt
         End Get
         Set(value As Vector3)
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             UAWmELLYmt = value
         End Set
     End Property
@@ -129,7 +129,7 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property HasAppearance3DParent As Boolean Implements IWithAppearance3D.HasAppearance3DParent
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             ' Always True, because the container is the parent.
             Return True
         End Get
@@ -138,7 +138,7 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property Appearance3DParent As IWithAppearance3D Implements IWithAppearance3D.Appearance3DParent
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return Cube
         End Get
     End Property
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property HasAppearance3DOverride As Boolean
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return yx3mJ3Lkhk IsNot Nothing
         End Get
     End Property
@@ -154,14 +154,14 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property Appearance3DOverride As Appearance3D
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return yx3mJ3Lkhk
         End Get
     End Property
 
     ''' <inheritdoc/>
     Public Sub SetAppearance3DOverride(key As String) Implements IWithAppearance3D.SetAppearance3DOverride
-        CheckDisposed()
+        Me.ThrowIfDisposed()
         If String.IsNullOrEmpty(key) Then
             Throw New ArgumentException("The key must not be empty", "key")
         End If
@@ -176,7 +176,7 @@ Partial Public NotInheritable Class Model
 
     ''' <inheritdoc/>
     Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
-        CheckDisposed()
+        Me.ThrowIfDisposed()
         If yx3mJ3Lkhk IsNot Nothing Then yx3mJ3Lkhk = Nothing
     End Sub
 
@@ -208,7 +208,7 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property HasAppearance2DParent As Boolean Implements IWithAppearance2D.HasAppearance2DParent
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return True
         End Get
     End Property
@@ -216,7 +216,7 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property Appearance2DParent As IWithAppearance2D Implements IWithAppearance2D.Appearance2DParent
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return Cube
         End Get
     End Property
@@ -224,7 +224,7 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property HasAppearance2DOverride As Boolean
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return uYHmSfUIbL IsNot Nothing
         End Get
     End Property
@@ -232,14 +232,14 @@ Partial Public NotInheritable Class Model
     ''' <inheritdoc/>
     Public ReadOnly Property Appearance2DOverride As Appearance2D
         Get
-            CheckDisposed()
+            Me.ThrowIfDisposed()
             Return uYHmSfUIbL
         End Get
     End Property
 
     ''' <inheritdoc/>
     Public Sub SetAppearance2DOverride(key As String) Implements IWithAppearance2D.SetAppearance2DOverride
-        CheckDisposed()
+        Me.ThrowIfDisposed()
         If String.IsNullOrEmpty(key) Then
             Throw New ArgumentException("The key must not be empty", "key")
         End If
@@ -253,7 +253,7 @@ Partial Public NotInheritable Class Model
 
     ''' <inheritdoc/>
     Public Sub RemoveAppearance2DOverride() Implements IWithAppearance2D.RemoveAppearance2DOverride
-        CheckDisposed()
+        Me.ThrowIfDisposed()
         If uYHmSfUIbL IsNot Nothing Then uYHmSfUIbL = Nothing
     End Sub
 

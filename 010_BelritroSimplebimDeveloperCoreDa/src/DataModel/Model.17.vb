@@ -24,10 +24,10 @@ Partial Public NotInheritable Class Model
             Exit Sub
         End If
 
-        If mCube IsNot Nothing AndAlso Not mCube.IsDisposed Then
+        If _cube IsNot Nothing AndAlso Not _cube.IsDisposed Then
             ' The cube is told before any child is freed, so handlers still see the model with its
             ' key and collections intact.
-            mCube.OnModelDisposing(Me.Key)
+            _cube.OnModelDisposing(Me.Key)
         End If
 
         '***** remove (disposing) all children ************************************************
@@ -35,29 +35,29 @@ Partial Public NotInheritable Class Model
         ' removed/disposed automatically by the GC)
 
         ' free manage children
-        If mSettings IsNot Nothing Then
-            mSettings.Dispose()
-            mSettings = Nothing
+        If yXLmXwiV7U IsNot Nothing Then
+            yXLmXwiV7U.Dispose()
+            yXLmXwiV7U = Nothing
         End If
         If mTags IsNot Nothing Then
             mTags.Dispose()
             mTags = Nothing
         End If
-        If mTableCollection IsNot Nothing Then
-            mTableCollection.Dispose()
-            mTableCollection = Nothing
+        If _tables IsNot Nothing Then
+            _tables.Dispose()
+            _tables = Nothing
         End If
-        If mMetadata IsNot Nothing Then
-            mMetadata.Dispose()
-            mMetadata = Nothing
+        If _metadata IsNot Nothing Then
+            _metadata.Dispose()
+            _metadata = Nothing
         End If
 
-        If mCube IsNot Nothing Then
-            If mCube.IsDisposed Then
+        If _cube IsNot Nothing Then
+            If _cube.IsDisposed Then
                 Trace.WriteLine("")
             Else
-                If mCube.ModelSelection IsNot Nothing AndAlso Not mCube.ModelSelection.IsDisposed Then
-                    mCube.ModelSelection.Remove(Me)
+                If _cube.ModelSelection IsNot Nothing AndAlso Not _cube.ModelSelection.IsDisposed Then
+                    _cube.ModelSelection.Remove(Me)
                 End If
 
                 ' A failure while detaching from the reference geometry is only traced, so the
@@ -67,8 +67,8 @@ Partial Public NotInheritable Class Model
                         Me.ReferenceGeometry3D.GetModels().Remove(Me)
                         ' The geometry is dropped from the cube only once no model uses it any
                         ' more.
-                        If Me.ReferenceGeometry3D.GetModels().Count = 0 AndAlso mCube.ReferenceGeometries3D IsNot Nothing AndAlso Not mCube.ReferenceGeometries3D.IsDisposed Then
-                            mCube.ReferenceGeometries3D.Remove(mKey)
+                        If Me.ReferenceGeometry3D.GetModels().Count = 0 AndAlso _cube.ReferenceGeometries3D IsNot Nothing AndAlso Not _cube.ReferenceGeometries3D.IsDisposed Then
+                            _cube.ReferenceGeometries3D.Remove(mKey)
                         End If
                     End If
                 Catch ex As Exception
@@ -77,7 +77,7 @@ Partial Public NotInheritable Class Model
 
                 ' Done last in this branch, after the selection and geometry no longer point to
                 ' this model.
-                mCube.Models.Remove(Me)
+                _cube.Models.Remove(Me)
             End If
         End If
 
@@ -96,8 +96,8 @@ Partial Public NotInheritable Class Model
 
         ' -1 marks the model as having no key.
         mKey = -1
-        mAppearance3D = Nothing
-        mAppearance2D = Nothing
+        yx3mJ3Lkhk = Nothing
+        uYHmSfUIbL = Nothing
         mAppearance3DOverrideKey = Nothing
         mAppearance2DOverrideKey = Nothing
 
@@ -114,9 +114,9 @@ Partial Public NotInheritable Class Model
             mClassifications = Nothing
         End If
 
-        If mCube IsNot Nothing AndAlso Not mCube.IsDisposed Then
-            mCube.OnModelDisposed(Me.Key)
-            mCube = Nothing
+        If _cube IsNot Nothing AndAlso Not _cube.IsDisposed Then
+            _cube.OnModelDisposed(Me.Key)
+            _cube = Nothing
         End If
 
         If mCalculationManager IsNot Nothing Then
@@ -134,7 +134,7 @@ Partial Public NotInheritable Class Model
         mReferenceGeometryPath = Nothing
 
         '***** finalize removing ***********************************************************
-        mIsDisposed = True
+        OxGqrjlUv8 = True
 
         ' inform dependant objects about being disposed
         RaiseEvent Disposed(Me, New System.EventArgs)

@@ -7,19 +7,11 @@ Partial Public NotInheritable Class Model
 
 #Region "Fields"
 
-  Private m_Parent As Cube
-  Private ReadOnly m_Index As Int32
   ''' <summary>
   ''' This counter is shared by all models and holds the highest model index assigned or read so
   ''' far.
   ''' </summary>
   Private Shared s_IndexCounter As Int32
-  Private m_Metadata As Identification.MetadataCollection
-  Private m_Tables As ModelTableCollection
-  Private m_Identities As Identification.ModelIdentityCollection
-  Private m_Classifications As Identification.ModelClassificationCollection
-  Private m_Groups As ModelRowGroupCollection
-  Private m_GroupCategories As ModelRowGroupCategoryCollection
   ''' <summary>
   ''' -1 means no colour has been assigned.
   ''' </summary>
@@ -27,8 +19,6 @@ Partial Public NotInheritable Class Model
   Private m_ReferenceLists As Dictionary(Of Int32, CellValues.ReferenceValueList)
   Private m_SelectedGroupIndex As Int32 = -1
   Private m_TargetReferenceLists As Dictionary(Of Int32, CellValues.ReferenceValueList)
-  Private m_Helper As Helpers.ModelHelper
-  Private m_ModelViews As DataModelView.ModelViewCollection
   Private m_IsVisible As Boolean = True
   Private m_SelectedTableIndex As Int32 = -1
   Private m_SelectedRowIndex As Int32 = -1
@@ -164,21 +154,21 @@ Partial Public NotInheritable Class Model
     Dim w_Table As Table
     Dim w_TableIndex_ As Int32
 
-    Me.m_Parent = parent
+    Me._cube = parent
     Me.InitializeModel()
 
-    Me.m_ModelViews = New DataModelView.ModelViewCollection(Me)
-    Me.m_Tables = New ModelTableCollection(Me)
-    Me.m_GroupCategories = New ModelRowGroupCategoryCollection(Me)
-    Me.m_Groups = New ModelRowGroupCollection(Me)
-    Me.m_Identities = New Identification.ModelIdentityCollection(Me)
-    Me.m_Classifications = New Identification.ModelClassificationCollection(Me)
+    Me._modelViews = New DataModelView.ModelViewCollection(Me)
+    Me._tables = New ModelTableCollection(Me)
+    Me._groupCategories = New ModelRowGroupCategoryCollection(Me)
+    Me._groups = New ModelRowGroupCollection(Me)
+    Me._identities = New Identification.ModelIdentityCollection(Me)
+    Me._classifications = New Identification.ModelClassificationCollection(Me)
 
     'setting dictionaries
     Me.m_ReferenceLists = New Dictionary(Of Int32, CellValues.ReferenceValueList)
     Me.m_TargetReferenceLists = New Dictionary(Of Int32, CellValues.ReferenceValueList)
 
-    Me.m_Helper = New Helpers.ModelHelper(Me)
+    Me._modelHelper = New Helpers.ModelHelper(Me)
 
     'LOAD INITIAL REFERENCES FROM STREAM AND AUTO REMOVE ROWS WITH INVALID REFERENCES
     Me.TrowInvalidRowReferenceExceptions = Not dropInvalidReferencesInStream
@@ -196,10 +186,10 @@ Partial Public NotInheritable Class Model
     ' index 7, the counter becomes 7 and the next merged model gets 8.
     If merge Then
       s_IndexCounter += 1
-      Me.m_Index = s_IndexCounter
-      parent.AddModelIndexMapping(w_Index_, Me.m_Index)
+      Me.RvdmHpN7W1 = s_IndexCounter
+      parent.AddModelIndexMapping(w_Index_, Me.RvdmHpN7W1)
     Else
-      Me.m_Index = w_Index_
+      Me.RvdmHpN7W1 = w_Index_
       If w_Index_ > s_IndexCounter Then
         s_IndexCounter = w_Index_
       End If
@@ -213,7 +203,7 @@ Partial Public NotInheritable Class Model
     Dim w_VersionNumber_ As Byte = reader.ReadByte()
     ' Only metadata format 3 is read. Any other value is reported as unsupported.
     If w_VersionNumber_ = 3 Then
-      Me.m_Metadata = New Identification.MetadataCollection(reader, True, version)
+      Me._metadata = New Identification.MetadataCollection(reader, True, version)
       Me.CheckMetadataKey("")
       Me.CheckMetadataKey("")
       Me.CheckMetadataKey("")
@@ -265,7 +255,7 @@ Partial Public NotInheritable Class Model
     ' -1 means no colour and is kept as is. Other indices are mapped to the cube's colours when
     ' merging.
     If merge AndAlso w_ColorIndex_ <> -1 Then
-      w_ColorIndex_ = Me.m_Parent.ResolveColorIndex(w_ColorIndex_)
+      w_ColorIndex_ = Me._cube.ResolveColorIndex(w_ColorIndex_)
     End If
     Me.m_ColorIndex = w_ColorIndex_
 

@@ -13,7 +13,6 @@ Partial Public NotInheritable Class Model
     '### REPEATED FIELDS ###
 
     ' Indicates the layer
-    Private _layer As Integer
     ' Model helper instance
     Private _modelHelper As DataModel.Helpers.ModelHelper
 
@@ -27,8 +26,8 @@ Partial Public NotInheritable Class Model
     ''' <value>The key expression.</value>
     Public ReadOnly Property Key As ModelKey
         Get
-            Call _isDisposedCheck()
-            Return New ModelKey(_layer)
+            Call Me.ThrowIfDisposed()
+            Return New ModelKey(RvdmHpN7W1)
         End Get
     End Property
 
@@ -37,7 +36,7 @@ Partial Public NotInheritable Class Model
     ''' </summary>
     Public ReadOnly Property Helper As ModelHelper
         Get
-            Call _isDisposedCheck()
+            Call Me.ThrowIfDisposed()
             Return _modelHelper
         End Get
     End Property
@@ -62,7 +61,7 @@ Partial Public NotInheritable Class Model
         ' Start model section ---------------------------------------------------------------------------------
 
         ' Model layer
-        Call outerstream.Write(_layer)
+        Call outerstream.Write(RvdmHpN7W1)
 
 #Region "Groups and ModelViews"
 

@@ -14,10 +14,6 @@ Namespace DataModel
         ' Data collections
         '===================================================================
 
-        ''' <summary>
-        ''' Holds data about ModelView records
-        ''' </summary>
-        Private MrMmDHDEed As ModelViewCollection
 
         ''' <summary>
         ''' TRUE if events are suspended
@@ -71,12 +67,12 @@ Namespace DataModel
         Public Sub SuspendEvents(ByVal collectEvents As Boolean)
             ' The flag is set before the views are suspended; from here on the Raise methods stop
             ' raising public events.
-            CheckDisposed()
+            Me.ThrowIfDisposed()
 
             mCOmeXm17j = True
 
-            For i As Integer = 0 To MrMmDHDEed.Count - 1
-                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+            For i As Integer = 0 To _modelViews.Count - 1
+                Dim mvct As ModelViewCollection = _modelViews(i)
                 mvct.SuspendEvents(collectEvents)
             Next
 
@@ -96,14 +92,14 @@ Namespace DataModel
 
         Public ReadOnly Property IsSuspendedEvents As Boolean
             Get
-                CheckDisposed()
+                Me.ThrowIfDisposed()
                 Return mCOmeXm17j
             End Get
         End Property
 
         Public ReadOnly Property IsCollectingEvents As Boolean
             Get
-                CheckDisposed()
+                Me.ThrowIfDisposed()
                 Return JNLmcltWgp
             End Get
         End Property
@@ -115,8 +111,8 @@ Namespace DataModel
         ''' depends on it.
         ''' </summary>
         Friend Sub RaiseTableAdded(ByVal table As Table)
-            For i As Integer = 0 To MrMmDHDEed.Count - 1
-                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+            For i As Integer = 0 To _modelViews.Count - 1
+                Dim mvct As ModelViewCollection = _modelViews(i)
                 mvct.OnTableAdded(table)
             Next
 
@@ -144,8 +140,8 @@ Namespace DataModel
 
 #Region " (0.1 - 0.1) TableRemoved event sender function "
         Friend Sub RaiseTableRemoved(ByVal key As TableKey)
-            For i As Integer = 0 To MrMmDHDEed.Count - 1
-                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+            For i As Integer = 0 To _modelViews.Count - 1
+                Dim mvct As ModelViewCollection = _modelViews(i)
                 mvct.OnTableRemoved(key)
             Next
 
@@ -168,8 +164,8 @@ Namespace DataModel
 
 #Region " (1.1 - 1.1) TableIdentityAdded event sender function "
         Friend Sub RaiseTableIdentityAdded(ByVal table As Table, ByVal identity As IdentityBase)
-            For i As Integer = 0 To MrMmDHDEed.Count - 1
-                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+            For i As Integer = 0 To _modelViews.Count - 1
+                Dim mvct As ModelViewCollection = _modelViews(i)
                 mvct.OnTableIdentityAdded(table, identity)
             Next
 
@@ -196,8 +192,8 @@ Namespace DataModel
             ' not the id.
             Dim identity As IdentityBase = CType(Cube.Identities(identityId), IdentityBase)
 
-            For i As Integer = 0 To MrMmDHDEed.Count - 1
-                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+            For i As Integer = 0 To _modelViews.Count - 1
+                Dim mvct As ModelViewCollection = _modelViews(i)
                 mvct.OnTableIdentityRemoved(table, identity)
             Next
 
@@ -220,8 +216,8 @@ Namespace DataModel
 
 #Region " (1.1 - 1.1) TableClassificationAdded event sender function "
         Friend Sub RaiseTableClassificationAdded(ByVal table As Table, ByVal classification As ClassificationBase)
-            For i As Integer = 0 To MrMmDHDEed.Count - 1
-                Dim mvct As ModelViewCollection = MrMmDHDEed(i)
+            For i As Integer = 0 To _modelViews.Count - 1
+                Dim mvct As ModelViewCollection = _modelViews(i)
                 mvct.OnTableClassificationAdded(table, classification)
             Next
 

@@ -18,40 +18,27 @@ Partial Public NotInheritable Class Model
     Private _cube As Cube
 
 
-    Private ReadOnly _keyValue As Integer
     Private Shared NextKeyValue As Int32
     Private _metadata As MetadataCollection
-    Private _settings As ModelSettings
     Private _tables As ModelTableCollection
-    Private _modelIdentities As ModelIdentityCollection
-    Private _modelClassifications As ModelClassificationCollection
     Private _groups As ModelRowGroupCollection
-    Private _categories As ModelRowGroupCategoryCollection
 
     Private _defaultCategoryKeyValue As Integer = -1
     Private _projectionReferenceValues As Dictionary(Of Int32, ReferenceValueList)
-    Private _appearance3D As Appearance3D
     Private _appearance2DDefaultKeyValue As Int32 = -1
     Private _appearance2DReferenceValues As Dictionary(Of Int32, ReferenceValueList)
-    Private _appearance2D As Appearance2D
-    Private _geometryMap As Dictionary(Of Integer, GeometryNodeToRowMap)
 
-    Private _helper As ModelHelper
     Private _modelViews As ModelViewCollection
     Private _readOnlyMode As Boolean
     Private _hasChanges As Boolean = True
     Private _timestamp As Integer = -1
     Private _modelUnitsTimestamp As Integer = -1
-    Private _modelUnits As ModelUnits
-    Private _modelUserUnits As ModelUserUnits
 
-    Private _worldOffset As Vector3
     Private _filtersEnabled As Boolean
     Private _sortingEnabled As Boolean
     Private _isSoftLocked As Boolean
 
     Private _changeEventArgs As ModelChangeEventArgs
-    Private _isDisposed As Boolean
 #End Region
 
 #Region "Internal constructors"
@@ -67,13 +54,13 @@ Partial Public NotInheritable Class Model
 
         _modelViews = New Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelViewCollection(Me)
         _tables = New ModelTableCollection(Me)
-        _categories = New ModelRowGroupCategoryCollection(Me)
+        _groupCategories = New ModelRowGroupCategoryCollection(Me)
         _groups = New ModelRowGroupCollection(Me)
-        _modelIdentities = New ModelIdentityCollection(Me)
-        _modelClassifications = New ModelClassificationCollection(Me)
+        _identities = New ModelIdentityCollection(Me)
+        _classifications = New ModelClassificationCollection(Me)
         _projectionReferenceValues = New Dictionary(Of Integer, ReferenceValueList)()
         _appearance2DReferenceValues = New Dictionary(Of Integer, ReferenceValueList)()
-        _helper = New ModelHelper(Me)
+        _modelHelper = New ModelHelper(Me)
 
         ' Events stay suspended during the load so no listener sees a half-built model.
         ' ResumeEvents is the last step of the constructor.
@@ -86,10 +73,10 @@ Partial Public NotInheritable Class Model
         ' parent cube.
         If mergeToExistingCube Then
             NextKeyValue += 1
-            _keyValue = NextKeyValue
-            parent.iB3jfrGiaj(modelKeyValue, _keyValue)
+            RvdmHpN7W1 = NextKeyValue
+            parent.iB3jfrGiaj(modelKeyValue, RvdmHpN7W1)
         Else
-            _keyValue = modelKeyValue
+            RvdmHpN7W1 = modelKeyValue
             ' Without merging, the stored key is kept and the shared counter is raised to it. For
             ' example, after loading keys 3 and 7, the next merged model gets key 8.
             If modelKeyValue > NextKeyValue Then
@@ -112,7 +99,7 @@ Partial Public NotInheritable Class Model
         Dim settingsSectionVersion = reader.ReadByte()
         If (settingsSectionVersion = 49) Then
             reader.Validate("Adding settings")
-            _settings = New ModelSettings(reader)
+            yXLmXwiV7U = New ModelSettings(reader)
         Else
             reader.ThrowUnsupportedVersion(String.Format("Unsupported metadata section version '{0}'.", settingsSectionVersion))
         End If
@@ -185,7 +172,7 @@ Partial Public NotInheritable Class Model
 
 
         'World offset
-        _worldOffset = New Vector3(reader.ReadDouble(), reader.ReadDouble(), reader.ReadDouble())
+        UAWmELLYmt = New Vector3(reader.ReadDouble(), reader.ReadDouble(), reader.ReadDouble())
 
         'Identity definitions
         Dim identitiesCount = reader.ReadInt32()
@@ -227,7 +214,7 @@ Partial Public NotInheritable Class Model
         If modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
             Dim geometryMapType = CType(reader.ReadByte(), Cube.SectionType)
             reader.Validate(geometryMapType.ToString())
-            _geometryMap = New Dictionary(Of Integer, GeometryNodeToRowMap)()
+            Kimm6vhmkL = New Dictionary(Of Integer, GeometryNodeToRowMap)()
 
             ' The upper bound is read once before the loop starts, so the stream holds one map
             ' count followed by that many maps.
@@ -238,7 +225,7 @@ Partial Public NotInheritable Class Model
                 Dim rowKeyValue As Integer
                 ' Add throws if a map key is repeated. Inside a map, AddOrReplace keeps the last
                 ' row given for a repeated node.
-                _geometryMap.Add(mapKeyValue, geometryNodeMap)
+                Kimm6vhmkL.Add(mapKeyValue, geometryNodeMap)
 
                 For nodeIndex = 1 To reader.ReadInt32()
                     nodeKeyValue = _cube.VFEjWgfBPZ(reader, mergeToExistingCube)

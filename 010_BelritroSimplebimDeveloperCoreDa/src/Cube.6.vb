@@ -192,7 +192,7 @@ Partial Public NotInheritable Class Cube
 
       For Each mod1 In Me.Models
 
-        For Each model2DGC In mod1.RowGroupCategories
+        For Each model2DGC In mod1.GroupCategories
 
           If model2DGC.Identification.Id = app.Id Then
 
@@ -232,7 +232,7 @@ Partial Public NotInheritable Class Cube
 
       For Each mod1 In Me.Models
 
-        For Each group In mod1.RowGroups
+        For Each group In mod1.Groups
 
           If group.Primary.Id = m.Id Then
 
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class Cube
 
       Next class1
 
-      For Each group In mod1.RowGroupCategories
+      For Each group In mod1.GroupCategories
 
         If usedClassifications.Contains(group.Classification) = False Then
 
@@ -311,7 +311,7 @@ Partial Public NotInheritable Class Cube
 
       Next group
 
-      For Each group In mod1.RowGroups
+      For Each group In mod1.Groups
 
         ' Row groups without a classification add nothing.
         If group.HasClassification _

@@ -137,7 +137,7 @@ Namespace DataModel
       ' Row groups go into their own nested section (id 3). It is disposed before the parent
       ' writer is used again, so the section ends before the reference geometry key.
       Dim sw As New StreamSectionWriter(3, serializationWriter)
-      Me.RowGroups.Serialize(sw, True)
+      Me.Groups.Serialize(sw, True)
       sw.Dispose()
 
       'ReferenceGeometryKey serialisieren

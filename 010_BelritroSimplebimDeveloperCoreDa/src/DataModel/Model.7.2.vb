@@ -69,10 +69,10 @@ Partial Public NotInheritable Class Model
         _stream = New StreamSectionWriter(Cube.StreamSectionByte.Model_RowGroupCategoryCollection, outerstream)
 
         ' Write category count
-        Call _stream.Write(RowGroupCategories.Count)
+        Call _stream.Write(GroupCategories.Count)
 
         ' Write row group categories
-        For Each _category As RowGroupCategory In RowGroupCategories
+        For Each _category As RowGroupCategory In GroupCategories
 
             ' Write categories
             Call _category._save(_stream)
@@ -86,12 +86,12 @@ Partial Public NotInheritable Class Model
         _stream = New StreamSectionWriter(Cube.StreamSectionByte.Model_RowGroupCollection, outerstream)
 
         ' Write row group count
-        Call _stream.Write(RowGroups.Count)
+        Call _stream.Write(Groups.Count)
 
         ' Write row groups ---------------------------------------------------------------------------------
 
         ' Write row groups
-        For Each _rowGroup As RowGroupBase In RowGroups.RootGroups
+        For Each _rowGroup As RowGroupBase In Groups.RootGroups
             ' Groups are written depth-first with each parent before its subgroups. The loader
             ' reads exactly RowGroups.Count records, so every group must be reachable from
             ' RootGroups.
@@ -206,7 +206,7 @@ Partial Public NotInheritable Class Model
                     _categoryCount = reader.ReadInt32()
                     ' A count of zero or less reads no records.
                     For _categoryIndex As Integer = 1 To _categoryCount
-                        Call RowGroupCategories._load(reader, merge)
+                        Call GroupCategories._load(reader, merge)
                     Next
 
                 Case Cube.StreamSectionByte.Model_RowGroupCollection
@@ -216,7 +216,7 @@ Partial Public NotInheritable Class Model
                     Call reader.BeginSection(Cube.StreamSectionByte.Model_RowGroupCollection.ToString)
                     _groupCount = reader.ReadInt32()
                     For _groupIndex As Integer = 1 To _groupCount
-                        Call RowGroups._load(reader, merge, _parentMapping)
+                        Call Groups._load(reader, merge, _parentMapping)
                     Next
 
                     ' Set parent groups
@@ -224,7 +224,7 @@ Partial Public NotInheritable Class Model
                         ' The stored parent index is translated through _mapGroupIndex, which
                         ' depends on merge, before lookup.
                         _parentIndex = Cube._mapGroupIndex(_pair.Value, merge)
-                        _parentGroup = RowGroups.Find(New GroupKey(_parentIndex))
+                        _parentGroup = Groups.Find(New GroupKey(_parentIndex))
                         ' If the parent is not found, the group is left without a parent and no
                         ' error is raised.
                         If _parentGroup Is Nothing Then

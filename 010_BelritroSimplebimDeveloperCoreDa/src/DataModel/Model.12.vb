@@ -173,6 +173,28 @@ Namespace DataModel
         End Property
 
 
+        ''' <summary>
+        ''' A new, empty model (CubeModelCollection.Add): the collections the stream constructor
+        ''' creates, nothing read; the key comes from the shared counter.
+        ''' </summary>
+        Friend Sub New(parent As Cube)
+            Me._cube = parent
+            NextKeyValue += 1
+            Me.RvdmHpN7W1 = NextKeyValue
+            Me._metadata = New MetadataCollection()
+            Me.yXLmXwiV7U = New ModelSettings()
+            Me.InitializeModelUnits()
+            Me._modelViews = New ModelViewCollection(Me)
+            Me._tables = New ModelTableCollection(Me)
+            Me._groupCategories = New ModelRowGroupCategoryCollection(Me)
+            Me._groups = New ModelRowGroupCollection(Me)
+            Me._identities = New ModelIdentityCollection(Me)
+            Me._classifications = New ModelClassificationCollection(Me)
+            Me._projectionReferenceValues = New Dictionary(Of Integer, CellValues.ReferenceValueList)()
+            Me._appearance2DReferenceValues = New Dictionary(Of Integer, CellValues.ReferenceValueList)()
+            Me._modelHelper = New ModelHelper(Me)
+        End Sub
+
         Private Sub InitializeModelUnits()
             Me.uJEmNCANPZ = New ModelUnits(Me)
             Me.puXmiHawiQ = New ModelUserUnits(Me)

@@ -61,6 +61,7 @@ Partial Public NotInheritable Class Model
         _projectionReferenceValues = New Dictionary(Of Integer, ReferenceValueList)()
         _appearance2DReferenceValues = New Dictionary(Of Integer, ReferenceValueList)()
         _modelHelper = New ModelHelper(Me)
+        InitializeModelUnits()
 
         ' Events stay suspended during the load so no listener sees a half-built model.
         ' ResumeEvents is the last step of the constructor.

@@ -10,12 +10,6 @@ Partial Public NotInheritable Class Model
 	Implements IWithAppearance2D
 	Implements IComparable(Of Model)
 
-	Private _isDisposing As Boolean
-	''' <summary>
-	''' Receives held-back public notifications, and must be non-null whenever _isDisposing and
-	''' OxGqrjlUv8 are both True.
-	''' </summary>
-	Private _args As ModelChangeEventArgs
 
 	Friend Event InternalTableClassificationRemoved As TableClassificationRemovedInternalEventHandler
 	Friend Event InternalColumnAdded As ColumnAddedInternalEventHandler
@@ -47,12 +41,12 @@ Partial Public NotInheritable Class Model
 		' Internal listeners are raised on every call, whatever the two flags hold.
 		RaiseEvent InternalTableClassificationRemoved(Me, e)
 
-		' Public listeners are raised only while _isDisposing is False. With both flags True the
-		' args are stored in _args instead. With only _isDisposing True the public notification is
+		' Public listeners are raised only while mCOmeXm17j is False. With both flags True the
+		' args are stored in xUBm8qwxnq instead. With only mCOmeXm17j True the public notification is
 		' neither raised nor stored. The other notification methods follow this same rule.
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent TableClassificationRemoved(Me, e)
@@ -73,9 +67,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnAdded(Me, e)
 
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnAdded(Me, e)
@@ -96,9 +90,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnRemoved(Me, e)
 
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnRemoved(Me, e)
@@ -119,9 +113,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnIdentityAdded(Me, e)
 
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnIdentityAdded(Me, e)
@@ -142,9 +136,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnIdentityRemoved(Me, e)
 
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnIdentityRemoved(Me, e)
@@ -165,9 +159,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnClassificationAdded(Me, e)
 
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnClassificationAdded(Me, e)
@@ -188,9 +182,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnClassificationRemoved(Me, e)
 
-		If _isDisposing Then
-			If OxGqrjlUv8 Then
-				_args.Add(e)
+		If mCOmeXm17j Then
+			If JNLmcltWgp Then
+				xUBm8qwxnq.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnClassificationRemoved(Me, e)

@@ -18,21 +18,6 @@ Namespace DataModel
     ''' </summary>
     Private Views As ModelViewCollection
     ''' <summary>
-    ''' This holds back only the public events. Views and the internal events are still notified
-    ''' while it is True.
-    ''' </summary>
-    Private SuppressEvents As Boolean
-    ''' <summary>
-    ''' This is read only while SuppressEvents is True. When it is False, suppressed changes are
-    ''' dropped and can never be reported later.
-    ''' </summary>
-    Private CollectSuppressedChanges As Boolean
-    ''' <summary>
-    ''' Add is called here without a null check, so this must exist whenever both flags are True.
-    ''' Cell changes, row removals and row group changes all land here, in the order they happen.
-    ''' </summary>
-    Private SuppressedChanges As ModelChangeEventArgs
-    ''' <summary>
     ''' These internal events fire even while events are suppressed, so their handlers see every
     ''' change at once.
     ''' </summary>
@@ -79,9 +64,9 @@ Namespace DataModel
       If args.RowGroup.IsTemporary Then
         Return
       End If
-      If Me.SuppressEvents Then
-        If Me.CollectSuppressedChanges Then
-          Me.SuppressedChanges.Add(args)
+      If Me.mCOmeXm17j Then
+        If Me.JNLmcltWgp Then
+          Me.xUBm8qwxnq.Add(args)
         End If
       Else
         RaiseEvent RowGroupClassificationChanged(Me, args)
@@ -100,9 +85,9 @@ Namespace DataModel
           ' view. The view tells them apart by the args type.
           Me.Views(i).OnRowGroupRowsChanged(e)
         Next
-        If Me.SuppressEvents Then
-          If Me.CollectSuppressedChanges Then
-            Me.SuppressedChanges.Add(e)
+        If Me.mCOmeXm17j Then
+          If Me.JNLmcltWgp Then
+            Me.xUBm8qwxnq.Add(e)
           End If
         Else
           RaiseEvent RowGroupRowsAdded(Me, e)
@@ -116,9 +101,9 @@ Namespace DataModel
         For i As Integer = 0 To Me.Views.Count - 1
           Me.Views(i).OnRowGroupRowsChanged(e)
         Next
-        If Me.SuppressEvents Then
-          If Me.CollectSuppressedChanges Then
-            Me.SuppressedChanges.Add(e)
+        If Me.mCOmeXm17j Then
+          If Me.JNLmcltWgp Then
+            Me.xUBm8qwxnq.Add(e)
           End If
         Else
           RaiseEvent RowGroupRowsSet(Me, e)

@@ -20,7 +20,6 @@ Partial Public NotInheritable Class Model
     Private _ReferenceGeometryForcedKey As Integer
     Private _IsMarkedForDispose As Boolean
     Private _IsUpdating As Boolean
-    Private _PendingChangeEventArgs As ModelChangeEventArgs
 
 #End Region
 

@@ -20,16 +20,16 @@ Namespace DataModel
         Public Sub ResumeEvents()
 
             'end of event collection
-            If _isCollectingEvents Then
+            If JNLmcltWgp Then
 
                 ' Views receive the collected batch while the model is still marked as suspended,
                 ' and only if something was collected.
-                If _modelChangeEventData.ModelChangeEvents.Count > 0 Then
+                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
 
                     'ModelView processing
                     For Each modelViewAux As ModelView In Views
 
-                        modelViewAux._ProcessModelChangeEvents(_modelChangeEventData)
+                        modelViewAux._ProcessModelChangeEvents(xUBm8qwxnq)
 
                     Next
 
@@ -37,20 +37,20 @@ Namespace DataModel
 
                 ' This is cleared before ModelChanged is raised, so its handlers see
                 ' IsSuspendedEvents as False.
-                _isEventSuspended = False
+                mCOmeXm17j = False
 
                 ' ModelChanged is not raised for an empty collection.
-                If _modelChangeEventData.ModelChangeEvents.Count > 0 Then
-                    RaiseEvent ModelChanged(Me, _modelChangeEventData)
+                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
+                    RaiseEvent ModelChanged(Me, xUBm8qwxnq)
                 End If
 
-                _isCollectingEvents = False
-                _modelChangeEventData = Nothing
+                JNLmcltWgp = False
+                xUBm8qwxnq = Nothing
 
             Else
                 ' Without collection, events raised during suspension are gone, and nothing is
                 ' replayed here.
-                _isEventSuspended = False
+                mCOmeXm17j = False
             End If
 
             'ModelView event control
@@ -63,9 +63,6 @@ Namespace DataModel
             Next
 
         End Sub
-        Private _isEventSuspended As Boolean
-        Private _isCollectingEvents As Boolean
-        Private _modelChangeEventData As ModelChangeEventArgs
 
 #End Region
 
@@ -93,9 +90,9 @@ Namespace DataModel
 
             ' While suspended, the public event is either queued for ResumeEvents or lost,
             ' depending on collection.
-            If _isEventSuspended Then
-                If _isCollectingEvents Then
-                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -123,9 +120,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableRemoved(Me, ea)
 
-            If _isEventSuspended Then
-                If _isCollectingEvents Then
-                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -152,9 +149,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableIdentityAdded(Me, ea)
 
-            If _isEventSuspended Then
-                If _isCollectingEvents Then
-                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -186,9 +183,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableIdentityRemoved(Me, ea)
 
-            If _isEventSuspended Then
-                If _isCollectingEvents Then
-                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -216,9 +213,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableClassificationAdded(Me, ea)
 
-            If _isEventSuspended Then
-                If _isCollectingEvents Then
-                    _modelChangeEventData.ModelChangeEvents.Add(ea)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If

@@ -12,20 +12,8 @@ Namespace DataModel
         Implements IWithAppearance3D
         Implements IComparable(Of Model)
 
-        ''' <summary>
-        ''' busy flag. While set, the public change events are not raised.
-        ''' </summary>
-        Private _isBusy As Boolean
 
-        ''' <summary>
-        ''' record flag. While busy, changes are recorded when this is set.
-        ''' </summary>
-        Private _recordChanges As Boolean
 
-        ''' <summary>
-        ''' changes recorded while busy
-        ''' </summary>
-        Private _modelChangeEventArgs As ModelChangeEventArgs
 
         ''' <summary>
         ''' Internal Table Classification Removed event
@@ -92,13 +80,13 @@ Namespace DataModel
             ' Internal listeners have already been told by this point, even while busy. Only the
             ' public event depends on the busy state. While busy without recording, the public
             ' side of this change is dropped and cannot be replayed later.
-            If _isBusy Then
-                If _recordChanges Then
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
                     ' The same args instance is stored that internal listeners received. Recorded
-                    ' changes keep their call order. _modelChangeEventArgs must be set whenever
+                    ' changes keep their call order. xUBm8qwxnq must be set whenever
                     ' the model is busy with recording on, because it is used here without a
                     ' check.
-                    _modelChangeEventArgs.Add(args)
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent TableClassificationRemoved(Me, args)
@@ -124,9 +112,9 @@ Namespace DataModel
             ' publicly.
             RaiseEvent _ColumnAdded(Me, args)
 
-            If _isBusy Then
-                If _recordChanges Then
-                    _modelChangeEventArgs.Add(args)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent ColumnAdded(Me, args)
@@ -153,9 +141,9 @@ Namespace DataModel
             ' raised only when not busy.
             RaiseEvent _ColumnRemoved(Me, args)
 
-            If _isBusy Then
-                If _recordChanges Then
-                    _modelChangeEventArgs.Add(args)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent ColumnRemoved(Me, args)
@@ -180,9 +168,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnIdentityAdded(Me, args)
 
-            If _isBusy Then
-                If _recordChanges Then
-                    _modelChangeEventArgs.Add(args)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent ColumnIdentityAdded(Me, args)
@@ -207,9 +195,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnIdentityRemoved(Me, args)
 
-            If _isBusy Then
-                If _recordChanges Then
-                    _modelChangeEventArgs.Add(args)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent ColumnIdentityRemoved(Me, args)
@@ -234,9 +222,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnClassificationAdded(Me, args)
 
-            If _isBusy Then
-                If _recordChanges Then
-                    _modelChangeEventArgs.Add(args)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent ColumnClassificationAdded(Me, args)
@@ -260,9 +248,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnClassificationRemoved(Me, args)
 
-            If _isBusy Then
-                If _recordChanges Then
-                    _modelChangeEventArgs.Add(args)
+            If mCOmeXm17j Then
+                If JNLmcltWgp Then
+                    xUBm8qwxnq.Add(args)
                 End If
             Else
                 RaiseEvent ColumnClassificationRemoved(Me, args)

@@ -87,21 +87,6 @@ Namespace DataModel
 
 #Region "General"
 
-        ''' <summary>
-        ''' While True, the non-internal change events are not raised. The views and the internal
-        ''' events are still notified at once.
-        ''' </summary>
-        Private _eventsSuspended As Boolean
-        ''' <summary>
-        ''' Only read while _eventsSuspended is True. When False, changes made during suspension are
-        ''' discarded instead of recorded.
-        ''' </summary>
-        Private _collectSuspendedChanges As Boolean
-        ''' <summary>
-        ''' Receives every change raised while events are suspended and collected, so it must be set
-        ''' whenever _collectSuspendedChanges is True.
-        ''' </summary>
-        Private _suspendedChanges As ModelChangeEventArgs
 
 #End Region 'General
 
@@ -125,9 +110,9 @@ Namespace DataModel
             ' Only the ColumnConverted event is held back while suspended; the views and the
             ' internal event above have already run. When events are suspended but not collected,
             ' the change is dropped and is never raised later.
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(eventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(eventArgs)
                 End If
             Else
                 RaiseEvent ColumnConverted(Me, eventArgs)
@@ -150,9 +135,9 @@ Namespace DataModel
 
             RaiseEvent RowAddedInternal(Me, eventArgs)
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(eventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(eventArgs)
                 End If
             Else
                 RaiseEvent RowAdded(Me, eventArgs)
@@ -170,9 +155,9 @@ Namespace DataModel
 
             RaiseEvent RowRemovedInternal(Me, eventArgs)
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(eventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(eventArgs)
                 End If
             Else
                 RaiseEvent RowRemoved(Me, eventArgs)
@@ -190,9 +175,9 @@ Namespace DataModel
 
             RaiseEvent CellValueChangedInternal(Me, cellValueChangeEventArgs)
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(cellValueChangeEventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(cellValueChangeEventArgs)
                 End If
             Else
                 RaiseEvent CellValueChanged(Me, cellValueChangeEventArgs)
@@ -208,9 +193,9 @@ Namespace DataModel
         Friend Sub OnRowGroupAdded(ByVal modelRowGroupAddedEventArgs As RowGroupAddedEventArgs)
             ' Views are not told of added groups, and there is no internal event. This event,
             ' raised now or recorded for later, is the only delivery.
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupAddedEventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(modelRowGroupAddedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupAdded(Me, modelRowGroupAddedEventArgs)
@@ -230,9 +215,9 @@ Namespace DataModel
                 view.OnRowGroupReplaced(modelRowGroupReplacedEventArgs)
             Next
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupReplacedEventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(modelRowGroupReplacedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupReplaced(Me, modelRowGroupReplacedEventArgs)
@@ -250,9 +235,9 @@ Namespace DataModel
                 view.OnRowGroupRemoved(modelRowGroupRemovedEventArgs)
             Next
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupRemovedEventArgs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(modelRowGroupRemovedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupRemoved(Me, modelRowGroupRemovedEventArgs)
@@ -273,9 +258,9 @@ Namespace DataModel
                 Return
             End If
 
-            If Me._eventsSuspended Then
-                If Me._collectSuspendedChanges Then
-                    Me._suspendedChanges.AddChange(modelRowGroupNameChangedEventargs)
+            If Me.mCOmeXm17j Then
+                If Me.JNLmcltWgp Then
+                    Me.xUBm8qwxnq.AddChange(modelRowGroupNameChangedEventargs)
                 End If
             Else
                 RaiseEvent RowGroupNameChanged(Me, modelRowGroupNameChangedEventargs)

@@ -13,17 +13,6 @@ Namespace DataModel
 
   Partial Public NotInheritable Class Model
 #Region "Fields"
-    ''' <summary>
-    ''' While this is True, the On... methods never raise their events; a change is either queued in
-    ''' _collectedChanges or dropped.
-    ''' </summary>
-    Private _isSuppressEvents As Boolean
-    ''' <summary>
-    ''' Only takes effect while _isSuppressEvents is True; it must not be True unless
-    ''' _collectedChanges has been set.
-    ''' </summary>
-    Private _isCollectingChanges As Boolean
-    Private _collectedChanges As ModelChangeEventArgs
 #End Region
 
 #Region "Events"
@@ -45,13 +34,13 @@ Namespace DataModel
       End If
 
       ' Three outcomes: raise now, queue for later, or drop when suppressed without collecting.
-      If Not _isSuppressEvents Then
+      If Not mCOmeXm17j Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupRowsRemoved(Me, newArgs)
-      ElseIf _isCollectingChanges Then
-        _collectedChanges.Add(newArgs)
+      ElseIf JNLmcltWgp Then
+        xUBm8qwxnq.Add(newArgs)
       End If
     End Sub
 
@@ -64,13 +53,13 @@ Namespace DataModel
         Return
       End If
 
-      If Not _isSuppressEvents Then
+      If Not mCOmeXm17j Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupRowsCleared(Me, newArgs)
-      ElseIf _isCollectingChanges Then
-        _collectedChanges.Add(newArgs)
+      ElseIf JNLmcltWgp Then
+        xUBm8qwxnq.Add(newArgs)
       End If
     End Sub
 
@@ -83,13 +72,13 @@ Namespace DataModel
         Return
       End If
 
-      If Not _isSuppressEvents Then
+      If Not mCOmeXm17j Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupCollectRowsFromChildGroupsChanged(Me, newArgs)
-      ElseIf _isCollectingChanges Then
-        _collectedChanges.Add(newArgs)
+      ElseIf JNLmcltWgp Then
+        xUBm8qwxnq.Add(newArgs)
       End If
 
     End Sub
@@ -99,13 +88,13 @@ Namespace DataModel
     ''' </summary>
     ''' <param name="newArgs"></param>
     Friend Sub OnRowGroupCategoryAdded(ByVal newArgs As RowGroupCategoryAddedEventArgs)
-      If Not _isSuppressEvents Then
+      If Not mCOmeXm17j Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupCategoryAdded(Me, newArgs)
-      ElseIf _isCollectingChanges Then
-        _collectedChanges.Add(newArgs)
+      ElseIf JNLmcltWgp Then
+        xUBm8qwxnq.Add(newArgs)
       End If
     End Sub
 
@@ -114,13 +103,13 @@ Namespace DataModel
     ''' </summary>
     ''' <param name="newArgs"></param>
     Friend Sub OnRowGroupCategoryRemoved(ByVal newArgs As RowGroupCategoryRemovedEventArgs)
-      If Not _isSuppressEvents Then
+      If Not mCOmeXm17j Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupCategoryRemoved(Me, newArgs)
-      ElseIf _isCollectingChanges Then
-        _collectedChanges.Add(newArgs)
+      ElseIf JNLmcltWgp Then
+        xUBm8qwxnq.Add(newArgs)
       End If
     End Sub
 

@@ -72,7 +72,7 @@ Namespace DataModel
             mCOmeXm17j = True
 
             For i As Integer = 0 To _modelViews.Count - 1
-                Dim mvct As ModelViewCollection = _modelViews(i)
+                Dim mvct As ModelView = _modelViews(i)
                 mvct.SuspendEvents(collectEvents)
             Next
 
@@ -112,7 +112,7 @@ Namespace DataModel
         ''' </summary>
         Friend Sub RaiseTableAdded(ByVal table As Table)
             For i As Integer = 0 To _modelViews.Count - 1
-                Dim mvct As ModelViewCollection = _modelViews(i)
+                Dim mvct As ModelView = _modelViews(i)
                 mvct.OnTableAdded(table)
             Next
 
@@ -141,7 +141,7 @@ Namespace DataModel
 #Region " (0.1 - 0.1) TableRemoved event sender function "
         Friend Sub RaiseTableRemoved(ByVal key As TableKey)
             For i As Integer = 0 To _modelViews.Count - 1
-                Dim mvct As ModelViewCollection = _modelViews(i)
+                Dim mvct As ModelView = _modelViews(i)
                 mvct.OnTableRemoved(key)
             Next
 
@@ -165,7 +165,7 @@ Namespace DataModel
 #Region " (1.1 - 1.1) TableIdentityAdded event sender function "
         Friend Sub RaiseTableIdentityAdded(ByVal table As Table, ByVal identity As IdentityBase)
             For i As Integer = 0 To _modelViews.Count - 1
-                Dim mvct As ModelViewCollection = _modelViews(i)
+                Dim mvct As ModelView = _modelViews(i)
                 mvct.OnTableIdentityAdded(table, identity)
             Next
 
@@ -193,7 +193,7 @@ Namespace DataModel
             Dim identity As IdentityBase = CType(Cube.Identities(identityId), IdentityBase)
 
             For i As Integer = 0 To _modelViews.Count - 1
-                Dim mvct As ModelViewCollection = _modelViews(i)
+                Dim mvct As ModelView = _modelViews(i)
                 mvct.OnTableIdentityRemoved(table, identity)
             Next
 
@@ -217,7 +217,7 @@ Namespace DataModel
 #Region " (1.1 - 1.1) TableClassificationAdded event sender function "
         Friend Sub RaiseTableClassificationAdded(ByVal table As Table, ByVal classification As ClassificationBase)
             For i As Integer = 0 To _modelViews.Count - 1
-                Dim mvct As ModelViewCollection = _modelViews(i)
+                Dim mvct As ModelView = _modelViews(i)
                 mvct.OnTableClassificationAdded(table, classification)
             Next
 

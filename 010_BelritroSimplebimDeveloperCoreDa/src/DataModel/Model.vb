@@ -38,7 +38,6 @@ Partial Public NotInheritable Class Model
     Private _sortingEnabled As Boolean
     Private _isSoftLocked As Boolean
 
-    Private _changeEventArgs As ModelChangeEventArgs
 #End Region
 
 #Region "Internal constructors"

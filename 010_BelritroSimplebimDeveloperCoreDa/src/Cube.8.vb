@@ -135,35 +135,4 @@ Partial Public NotInheritable Class Cube
     End Function
 #End Region
 
-#Region "Methods"
-
-    ''' <summary>
-    ''' Creates a new cube stream file based on this geometry cube.
-    ''' </summary>
-    ''' <returns>FileStream</returns>
-    ''' <remarks></remarks>
-    Public Function GetStream() As FileStream
-        Return getCubeStream(String.Empty, Nothing)
-    End Function
-
-    ''' <summary>
-    ''' Creates a new cube stream file based on this geometry cube.
-    ''' </summary>
-    ''' <returns>FileStream</returns>
-    ''' <remarks></remarks>
-    Public Function GetStream(ByVal fileName As String) As FileStream
-        Return getCubeStream(fileName, Nothing)
-    End Function
-
-    ''' <summary>
-    ''' Creates a new cube stream file based on this geometry cube.
-    ''' </summary>
-    ''' <returns>FileStream</returns>
-    ''' <remarks></remarks>
-    Public Function GetStream(ByVal models As DataModel.ModelCollection) As FileStream
-        Return getCubeStream(String.Empty, models)
-    End Function
-
-#End Region
-
 End Class

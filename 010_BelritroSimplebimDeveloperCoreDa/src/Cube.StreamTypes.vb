@@ -3,20 +3,21 @@
 ' geometry node or geometry buffer section (Cube.SectionType, the fullest of the names the files give it). Written from
 ' their callers; 0 stays free, as it marks the end of a section array.
 
-''' <summary>Kinds of the object sections of a cube stream.</summary>
+''' <summary>Kinds of the object sections of a cube stream, numbered as GetStream (Cube.2.vb) writes them;
+''' the kinds no writer of the program writes take free numbers.</summary>
 Friend Enum CubeStreamObjectType As Byte
     Version = 1
-    CubeSettings
-    MetadataCollection
-    CubeIdentificationSourceCollection
-    CubeIdentificationSchemaCollection
-    CubeIdentityCollection
-    CubeClassificationCollection
-    Apperance3DCollection
-    Apperance2DCollection
-    ReferenceGeometryCollection
-    CubeModels
-    CubeModel
+    MetadataCollection = 2
+    CubeIdentificationSourceCollection = 5
+    CubeIdentityCollection = 6
+    CubeClassificationCollection = 7
+    ReferenceGeometryCollection = 11
+    CubeSettings = 49
+    CubeIdentificationSchemaCollection = 50
+    Apperance3DCollection = 61
+    Apperance2DCollection = 68
+    CubeModels = 80
+    CubeModel = 81
     DelayingCubeModels
     NewModelView
     NewSubModelGroupView

@@ -650,4 +650,101 @@ Private Function HasCubeStreamVersion(metadata As Identification.MetadataCollect
 End Function
 
 
+
+#Region "Section walk"
+
+' The helpers the stream constructor and the two TryGet functions walk the cube stream with. A section
+' is a type byte, an Int64 body length and the body (StreamSectionWriter); a type byte of 0 ends the
+' sections of one level (GetStream writes one after the nested sections of Version and one at the end).
+
+''' <summary>Starts a new pass over the stream: goes back to its first section.</summary>
+Private Shared Sub ReadHead(ByVal reader As StreamSectionReader)
+    reader.ResetStreamPositionToZeroBase()
+End Sub
+
+''' <summary>Reads the header (body length) of the section whose type byte QueryToNextLayer just read.</summary>
+Private Shared Sub ReadHead(ByVal reader As StreamSectionReader, ByVal sectionName As String)
+    If reader.ReadInt64() < 0 Then
+        Throw New InvalidDataException(sectionName)
+    End If
+End Sub
+
+''' <summary>Reads the type byte of the next section; False at the end marker (0) or at the end of the stream.</summary>
+Private Shared Function QueryToNextLayer(ByVal reader As StreamSectionReader, ByRef type As CubeStreamObjectType) As Boolean
+    Try
+        type = CType(reader.ReadByte(), CubeStreamObjectType)
+    Catch ex As EndOfStreamException
+        Return False
+    End Try
+    Return type <> 0
+End Function
+
+''' <summary>Skips the section whose type byte QueryToNextLayer just read (header and body).</summary>
+Private Shared Sub GoToIndependentEndTAG(ByVal reader As StreamSectionReader)
+    reader.SkipValue()
+End Sub
+
+''' <summary>A Reference section: no writer of the program writes one, so its body is skipped.</summary>
+Private Sub ReadReference(ByVal reader As StreamSectionReader)
+    GoToIndependentEndTAG(reader)
+End Sub
+
+''' <summary>True when the stored sub-version is older than the given one.</summary>
+Private Shared Function MergedCUBESUBVERSION(ByVal storedVersion As Version, ByVal version As Version) As Boolean
+    Return storedVersion < version
+End Function
+
+''' <summary>Creates the empty collections; the stream constructor replaces those the stream holds.</summary>
+Private Sub Initialize()
+    uKX9QiM170 = New DataModel.CubeModelCollection(Me)
+    oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me)
+    Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me)
+    GtJ961X3PW = New Identification.CubeIdentityCollection(Me)
+    UM391LiOfV = New Identification.CubeClassificationCollection(Me)
+    kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me)
+    I2e9idxTBR = New Appearance3DCollection(Me)
+    OFh9Nr1nOQ = New Appearance2DCollection(Me)
+    tXA9PUwSwq = New Identification.MetadataCollection
+    khQ9exEbFE = New CubeSettings()
+    _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
+End Sub
+
+''' <summary>The folder the cube keeps its temp files in; Nothing when it cannot be had.</summary>
+Private Shared Function GetCubeEnvironment() As String
+    Dim folder As String = GetTempFolder(True)
+    If Directory.Exists(folder) Then Return folder
+    Return Nothing
+End Function
+
+''' <summary>Starts numbering the sections of one pass (kept for the debug trace).</summary>
+Private Sub OrderDataStreamToLayerTypeNumber(ByVal passName As String)
+    _LayerTypeToNumberDictionary = New Dictionary(Of String, Integer)
+    _NumberToLayerTypeDictionary = New Dictionary(Of Integer, String)
+    DebugCubeActionInfomation(String.Empty, passName)
+End Sub
+
+Private Sub RegistLayerToNumber(ByVal layerName As String)
+    If _LayerTypeToNumberDictionary Is Nothing Then OrderDataStreamToLayerTypeNumber(String.Empty)
+    If Not _LayerTypeToNumberDictionary.ContainsKey(layerName) Then
+        _NumberToLayerTypeDictionary.Add(_LayerTypeToNumberDictionary.Count, layerName)
+        _LayerTypeToNumberDictionary.Add(layerName, _LayerTypeToNumberDictionary.Count)
+    End If
+End Sub
+
+Private Sub FinishLayerToNumber()
+    _LayerTypeToNumberDictionary = Nothing
+    _NumberToLayerTypeDictionary = Nothing
+End Sub
+
+Private Shared Sub DebugCubeActionInfomation(ByVal indent As String, ByVal text As String)
+    If _DebugStreamEnabled Then Debug.WriteLine(indent & text)
+End Sub
+
+''' <summary>Marks the cube ready once loading ended (also after a failed load).</summary>
+Private Sub CheckIfCubeIsReadyAction()
+    _IsReady = True
+End Sub
+
+#End Region
+
 End Class

@@ -71,14 +71,11 @@ Partial Public NotInheritable Class Cube
         Dim name As String
 
         ' A disposed cube fails here, before any file is created.
-        CheckDisposed()
+        ThrowIfDisposed()
 
         ' The temp folder must exist before a temp file name is used below. CreateDirectory does
         ' nothing if the folder is already there.
-        Directory.CreateDirectory(Path.GetFullPath(GetTempFolder()))
-
-        ' Pending changes are written out first so that every section below includes them.
-        FlushPendingChanges()
+        Directory.CreateDirectory(Path.GetFullPath(GetTempFolder(True)))
 
         If Not String.IsNullOrEmpty(fileName) Then
             name = fileName
@@ -96,22 +93,22 @@ Partial Public NotInheritable Class Cube
         ' header
         mainSection = New StreamSectionWriter(1, Me, writer)
 
-        mainSection.Write("")
+        mainSection.WriteString(CUBE_VERSION)
 
         ' metadata
         metadataSection = New StreamSectionWriter(2, mainSection)
 
-        Metadata.SetValue("", "")
+        Metadata.SetItem("", "")
 
         ' The user name and this assembly's identity and runtime version are stored again on every
         ' save.
-        Metadata.SetValue("", Environment.UserName)
+        Metadata.SetItem("", Environment.UserName)
 
-        Metadata.SetValue("", Assembly.GetExecutingAssembly().FullName)
+        Metadata.SetItem("", Assembly.GetExecutingAssembly().FullName)
 
-        Metadata.SetValue("", Assembly.GetExecutingAssembly().ImageRuntimeVersion)
+        Metadata.SetItem("", Assembly.GetExecutingAssembly().ImageRuntimeVersion)
 
-        Metadata.WriteToStream(metadataSection, False)
+        Metadata.Serialize(metadataSection, False)
 
         metadataSection.Dispose()
 
@@ -124,14 +121,14 @@ Partial Public NotInheritable Class Cube
 
         ' Settings are written without the models argument, so this section is the same whether or
         ' not models are chosen.
-        Settings.WriteToStream(mainSection)
+        Settings.Save(mainSection)
 
         mainSection.Dispose()
 
         ' identificationSources
         mainSection = New StreamSectionWriter(5, Me, writer)
 
-        IdentificationSources.WriteToStream(mainSection, models)
+        IdentificationSources.WriteIdentificationSource(mainSection, models)
 
         mainSection.Dispose()
 
@@ -145,52 +142,46 @@ Partial Public NotInheritable Class Cube
         ' identities
         mainSection = New StreamSectionWriter(6, Me, writer)
 
-        Identities.WriteToStream(mainSection, models)
+        Identities.Serialize(mainSection, models)
 
         mainSection.Dispose()
 
         ' classifications
         mainSection = New StreamSectionWriter(7, Me, writer)
 
-        Classifications.WriteToStream(mainSection, models)
+        Classifications.Write(mainSection, models)
 
         mainSection.Dispose()
 
         ' appearances
         mainSection = New StreamSectionWriter(61, Me, writer)
 
-        Appearances3D.WriteToStream(mainSection, models)
+        Appearances3D.Serialize(mainSection, models)
 
         mainSection.Dispose()
 
         mainSection = New StreamSectionWriter(68, Me, writer)
 
-        Appearances2D.WriteToStream(mainSection, models)
+        Appearances2D.Write(mainSection, models)
 
         mainSection.Dispose()
 
         ' referenceGeometries
         mainSection = New StreamSectionWriter(11, Me, writer)
 
-        ReferenceGeometries.WriteToStream(mainSection, models)
+        ReferenceGeometries.SerializeBinary(mainSection, models)
 
         mainSection.Dispose()
 
         ' models
         mainSection = New StreamSectionWriter(80, Me, writer)
 
-        Models.WriteToStream(mainSection, models)
+        Me.Models.Save(mainSection, models)
 
         mainSection.Dispose()
 
-        WriteCustomSections(writer)
-
         ' end of stream
         writer.Write(CByte(0))
-
-        ' This is reached only when every section was written, so if a write throws, the pending
-        ' changes are not cleared.
-        ClearPendingChanges()
 
         ' The writer is left undisposed because disposing a BinaryWriter also closes the stream.
         ' The stream is returned open and positioned after the final zero byte, and the caller

@@ -94,10 +94,10 @@ Partial Public NotInheritable Class Cube
         ' DEFAULT is created first and made the override. NULL becomes the unknown appearance.
         ' HIDDEN uses the invisible transparency type. The stream constructor replaces all
         ' three with whatever the file holds.
-        Me.Appearance3Ds.Add(APPEARANCE3D_DEFAULT, Color.Gray, TransparencyType.Opaque)
+        Me.Appearances3D.Add(APPEARANCE3D_DEFAULT, Color.Gray, TransparencyType.Opaque)
         Me.SetAppearance3DOverride(APPEARANCE3D_DEFAULT)
-        Me.Appearance3DUnknown = Me.Appearance3Ds.Add(APPEARANCE3D_NULL, Color.DarkGray, TransparencyType.Opaque)
-        Me.Appearance3Ds.Add(APPEARANCE3D_HIDDEN, Color.White, TransparencyType.Invisible)
+        Me.NullAppearance3D = Me.Appearances3D.Add(APPEARANCE3D_NULL, Color.DarkGray, TransparencyType.Opaque)
+        Me.Appearances3D.Add(APPEARANCE3D_HIDDEN, Color.White, TransparencyType.Invisible)
 
         _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
 
@@ -127,7 +127,7 @@ Partial Public NotInheritable Class Cube
         ' The section id read here must be converted to a partition before it is tested,
         ' because an id of 0 marks the end of the current section array. Each While loop over
         ' ReadCubeStreamPartition therefore stops at that end marker and never at end of file.
-        partition = CType(reader.readSectionId(), SectionType)
+        partition = CType(reader.ReadByte(), SectionType)
         If partition = 0 Then
             Return False
         End If

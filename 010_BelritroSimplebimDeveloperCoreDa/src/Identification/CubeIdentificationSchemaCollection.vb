@@ -169,7 +169,7 @@ Namespace Identification
             If _identificationSchemas IsNot Nothing Then
                 ' The schemas are disposed before the dictionary is dropped, so each one gets
                 ' released.
-                For Each item In _identificationSchemas.Values
+                For Each item As IdentificationSchema In _identificationSchemas.Values
                     item.Dispose()
                 Next
                 _identificationSchemas = Nothing
@@ -196,14 +196,14 @@ Namespace Identification
         ''' </summary>
         Friend Function LoadFromStream(ByVal streamReader As StreamSectionReader) As Dictionary(Of Integer, Integer)
             Dim id2IdMap = New Dictionary(Of Integer, Integer)()
-            Dim count As Integer = streamReader.Int32
+            Dim count As Integer = streamReader.ReadInt32()
             For i = 1 To count
-                Dim oldId As Integer = streamReader.Int32
-                Dim sourceKey As String = streamReader.AsciiString
-                Dim name As String = streamReader.AsciiString
-                Dim semanticLevelValue As Integer = streamReader.Int32
-                Dim sourceReference As Uri = streamReader.Uri
-                Dim definitionReferenceBase As Uri = streamReader.Uri
+                Dim oldId As Integer = streamReader.ReadInt32()
+                Dim sourceKey As String = streamReader.ReadString()
+                Dim name As String = streamReader.ReadString()
+                Dim semanticLevelValue As Integer = streamReader.ReadInt32()
+                Dim sourceReference As Uri = streamReader.ReadUri()
+                Dim definitionReferenceBase As Uri = streamReader.ReadUri()
 
                 Dim alreadyExists As Boolean = False
                 ' If the source key is already present, the existing schema wins. The name, level
@@ -247,14 +247,14 @@ Namespace Identification
             End If
             ' The count is written first and the fields in the same order LoadFromStream reads
             ' them. The stored id is what comes back as oldId.
-            streamWriter.Int32(entries.Count)
+            streamWriter.WriteInt32(entries.Count)
             For Each identificationSchema In entries
-                streamWriter.Int32(identificationSchema.Key.Value)
-                streamWriter.AsciiString(identificationSchema.SourceKey)
-                streamWriter.AsciiString(identificationSchema.Name)
-                streamWriter.Int32(CInt(identificationSchema.SemanticLevel))
-                streamWriter.Uri(identificationSchema.SourceReference)
-                streamWriter.Uri(identificationSchema.DefinitionReferenceBase)
+                streamWriter.WriteInt32(identificationSchema.Key.Value)
+                streamWriter.WriteString(identificationSchema.SourceKey)
+                streamWriter.WriteString(identificationSchema.Name)
+                streamWriter.WriteInt32(CInt(identificationSchema.SemanticLevel))
+                streamWriter.WriteUri(identificationSchema.SourceReference)
+                streamWriter.WriteUri(identificationSchema.DefinitionReferenceBase)
             Next
         End Sub
 
@@ -263,14 +263,14 @@ Namespace Identification
         ''' </summary>
         Friend Function LoadFromStreamOld(ByVal streamReader As StreamSectionReader) As Dictionary(Of Integer, Integer)
             Dim id2IdMap = New Dictionary(Of Integer, Integer)()
-            Dim count As Integer = streamReader.Int32
+            Dim count As Integer = streamReader.ReadInt32()
             For i = 1 To count
-                Dim oldId As Integer = streamReader.Int32
-                Dim sourceKey As String = streamReader.AsciiString
-                Dim name As String = streamReader.AsciiString
-                Dim semanticLevelValue As Integer = streamReader.Int32
-                Dim sourceReference As Uri = streamReader.Uri
-                Dim definitionReferenceBase As Uri = streamReader.Uri
+                Dim oldId As Integer = streamReader.ReadInt32()
+                Dim sourceKey As String = streamReader.ReadString()
+                Dim name As String = streamReader.ReadString()
+                Dim semanticLevelValue As Integer = streamReader.ReadInt32()
+                Dim sourceReference As Uri = streamReader.ReadUri()
+                Dim definitionReferenceBase As Uri = streamReader.ReadUri()
 
                 Dim alreadyExists As Boolean = False
                 For Each entry In _identificationSchemas.Values

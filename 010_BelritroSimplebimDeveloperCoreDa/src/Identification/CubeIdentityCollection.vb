@@ -5,6 +5,13 @@ Namespace Identification
 
         Private _Identities As Global.IdentityCollections.DirectAccessCollection
 
+        ''' <summary>Tags of the identity sections (the numbers the other copy of this class, Cube.Identity.vb, writes).</summary>
+        Private Enum StreamSectionTypes As Byte
+            MetadataProperties = 3
+            SemanticIdentity = 13
+            NamedIdentity = 15
+        End Enum
+
         Private _KeyIndex As Dictionary(Of String, Integer)
         Private _Parent As Cube
 
@@ -92,7 +99,7 @@ Namespace Identification
                                 ' Every parent key other than -1 must be present in
                                 ' identifierMappings, or the lookup throws KeyNotFoundException.
                                 Dim finalParentKey As Integer = identifierMappings(parentKey)
-                                newIdentity.SetParentKey(finalParentKey)
+                                newIdentity.SchemaKey = New IdentificationSchemaKey(finalParentKey)
                             End If
 
                             If oldKeys IsNot Nothing Then
@@ -132,7 +139,7 @@ Namespace Identification
                             newIdentity = Add(sourceKey, name, description, IdentityType.Named)
                             If parentKey <> -1 Then
                                 Dim finalParentKey As Integer = identifierMappings(parentKey)
-                                newIdentity.SetParentKey(finalParentKey)
+                                newIdentity.SchemaKey = New IdentificationSchemaKey(finalParentKey)
                             End If
 
                             If oldKeys IsNot Nothing Then
@@ -189,7 +196,7 @@ Namespace Identification
             If models IsNot Nothing Then
                 ' Keep only the identities that the models use
                 For Each i In Me._Identities
-                    For Each item In models
+                    For Each item As DataModel.Model In models
                         If item.Identities.Contains(i.KeyValue) Then
                             identityList.Add(i)
                             Exit For
@@ -488,7 +495,7 @@ Namespace Identification
             ' key 12 sets it to 12 and the next new identity gets 13. An explicit value at or
             ' below the counter is used as given.
             If keyValue <> -1 Then
-                identity.SetKeyValue(keyValue)
+                identity.Update_Key(keyValue)
                 If keyValue > _KeyCounter Then
                     ' The provided key value is higher, increase the counter.
                     ' This may happen when we are loading entries from a permanent database.
@@ -497,7 +504,7 @@ Namespace Identification
             Else
                 ' Get the next available number.
                 _KeyCounter += 1
-                identity.SetKeyValue(_KeyCounter)
+                identity.Update_Key(_KeyCounter)
 
             End If
 

@@ -52,6 +52,18 @@ Namespace Identification
             End Get
         End Property
 
+        ''' <summary>The key value, as the schema collection registers the schema under it.</summary>
+        Friend ReadOnly Property IdentificationSchemaId As Integer
+            Get
+                Return MyBase.Key
+            End Get
+        End Property
+
+        ''' <summary>Sets the key value the schema collection gives the schema.</summary>
+        Friend Sub SetIds(ByVal keyValue As Integer)
+            MyBase.Key = keyValue
+        End Sub
+
         Public Shared Operator =(left As IdentificationSchema, right As IdentificationSchema) As Boolean
 
             ' Is Nothing is used here instead of =, which would call this operator again. Two

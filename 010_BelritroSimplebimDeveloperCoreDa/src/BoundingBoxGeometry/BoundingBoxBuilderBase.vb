@@ -216,24 +216,24 @@ Namespace Global.BoundingBoxGeometry
         End Sub
 
         ''' <summary>
-        ''' The enumerable is walked three times: bounds, hash, then lJRFFmhJNF. It must yield the
+        ''' The enumerable is walked three times: bounds, hash, then WriteTriangles. It must yield the
         ''' same sequence on every pass. A one-shot sequence would leave the later passes empty.
         ''' </summary>
         Friend Sub BuildFromTriangles(ByVal triangles As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D), ByVal triangleCount As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.IxUFvxUxE3
             ComputeBounds(triangles)
             ' Bounds come first because ComputeBounds also sets the triangle count.
             Me.a72fmxPLcR = ComputeTriangleHash(triangles)
-            lJRFFmhJNF(triangles, triangleCount)
+            WriteTriangles(triangles, triangleCount)
         End Sub
 
         Friend Sub BuildFromTrianglesWithNormals(ByVal trianglesWithNormals As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals), ByVal deduplicatedTriangleCount As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.n7yFBbEyyp
             ComputeBoundsWithNormals(trianglesWithNormals)
             Me.a72fmxPLcR = ComputeTriangleHashWithNormals(trianglesWithNormals)
-            QJoFuKRpev(trianglesWithNormals, deduplicatedTriangleCount)
+            WriteTrianglesWithNormals(trianglesWithNormals, deduplicatedTriangleCount)
         End Sub
 
         ''' <summary>
-        ''' Recomputes bounds, count and hash from the stored collection. kKkFoCtVic chooses which
+        ''' Recomputes bounds, count and hash from the stored collection. HasNormals chooses which
         ''' accessor is read. The CType throws InvalidCastException if the object returned is not
         ''' that collection type.
         ''' </summary>
@@ -241,12 +241,12 @@ Namespace Global.BoundingBoxGeometry
             Dim triangles As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection
             Dim trianglesWithNormals As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection
 
-            If Me.kKkFoCtVic() Then
-                trianglesWithNormals = CType(Me.SqXurAN5I2(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection)
+            If Me.HasNormals() Then
+                trianglesWithNormals = CType(Me.ReadTrianglesWithNormals(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection)
                 ComputeBoundsWithNormals(trianglesWithNormals)
                 Me.a72fmxPLcR = ComputeTriangleHashWithNormals(trianglesWithNormals)
             Else
-                triangles = CType(Me.OLFFzNQkTa(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection)
+                triangles = CType(Me.ReadTriangles(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection)
                 ComputeBounds(triangles)
                 Me.a72fmxPLcR = ComputeTriangleHash(triangles)
             End If
@@ -255,13 +255,13 @@ Namespace Global.BoundingBoxGeometry
         Friend Sub BuildFromIndexed(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.Pg5FSdKE5J
             ComputeBoundsFromIndexed(vertConnectivityArray, indexArray, numTriangles)
             Me.a72fmxPLcR = ComputeIndexedHash(vertConnectivityArray, indexArray, numTriangles)
-            lJRFFmhJNF(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
+            WriteIndexedTriangles(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
 
         Friend Sub BuildFromIndexedStride6(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.QFpFlE19oM
             ComputeBoundsFromIndexedStride6(vertConnectivityArray, indexArray, numTriangles)
             Me.a72fmxPLcR = ComputeIndexedHashStride6(vertConnectivityArray, indexArray, numTriangles)
-            QJoFuKRpev(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
+            WriteIndexedTrianglesWithNormals(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
 
         ''' <summary>
@@ -272,7 +272,7 @@ Namespace Global.BoundingBoxGeometry
             Me.ao9fJilpnK = boundingBoxIn
             Me.a72fmxPLcR = referenceHashValue
 
-            lJRFFmhJNF(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
+            WriteIndexedTriangles(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
 
         ''' <summary>
@@ -283,7 +283,7 @@ Namespace Global.BoundingBoxGeometry
             Me.ao9fJilpnK = boundingBoxIn
             Me.a72fmxPLcR = referenceHashValue
 
-            QJoFuKRpev(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
+            WriteIndexedTrianglesWithNormals(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
 
         ''' <summary>
@@ -293,14 +293,14 @@ Namespace Global.BoundingBoxGeometry
             Me.ao9fJilpnK = boundingBox
             Me.a72fmxPLcR = referenceHashValue
 
-            lJRFFmhJNF(vertices, indices, normalIndices, meshOffset, numVertsPerFcn, numTriangles)
+            WriteIndexedSubmesh(vertices, indices, normalIndices, meshOffset, numVertsPerFcn, numTriangles)
         End Sub
 
         Friend Sub BuildFromIndexedPairsStride6(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.QFpFlE19oM
             Me.ao9fJilpnK = boundingBox
             Me.a72fmxPLcR = referenceHashValue
 
-            QJoFuKRpev(vertices, indices, normalIndices, meshOffset, numVertsPerFcn, numTriangles)
+            WriteIndexedSubmeshWithNormals(vertices, indices, normalIndices, meshOffset, numVertsPerFcn, numTriangles)
         End Sub
 
         ''' <summary>
@@ -311,14 +311,14 @@ Namespace Global.BoundingBoxGeometry
             Me.ao9fJilpnK = boundingBox
             Me.a72fmxPLcR = referenceHashValue
 
-            lJRFFmhJNF(vertices, indices, normalIndices, textureCoordinates, meshOffset, numVertsPerFcn, numTexCoordsPerFcn, numTriangles)
+            WriteIndexedMixed(vertices, indices, normalIndices, textureCoordinates, meshOffset, numVertsPerFcn, numTexCoordsPerFcn, numTriangles)
         End Sub
 
         Public Sub BuildFromIndexedWithNormalsStride6(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal textureCoordinates As Double(), ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTexCoordsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long)
             Me.ao9fJilpnK = boundingBox
             Me.a72fmxPLcR = referenceHashValue
 
-            QJoFuKRpev(vertices, indices, normalIndices, textureCoordinates, meshOffset, numVertsPerFcn, numTexCoordsPerFcn, numTriangles)
+            WriteIndexedMixedWithNormals(vertices, indices, normalIndices, textureCoordinates, meshOffset, numVertsPerFcn, numTexCoordsPerFcn, numTriangles)
         End Sub
 
         ''' <summary>
@@ -329,7 +329,7 @@ Namespace Global.BoundingBoxGeometry
             Me.ao9fJilpnK = boundingBox
             Me.a72fmxPLcR = referenceHashValue
 
-            QJoFuKRpev(vertices, indices, normalIndices, textureCoordinateIndices, normals, meshOffset, numVertsPerFcn, numNormalsPerFcn, numTexCoordsPerFcn, numTriangles)
+            WriteMeshData(vertices, indices, normalIndices, textureCoordinateIndices, normals, meshOffset, numVertsPerFcn, numNormalsPerFcn, numTexCoordsPerFcn, numTriangles)
         End Sub
 
         Friend Sub BuildFromTriangleList(ByVal triangles As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D), ByVal triangleCount As Integer)
@@ -400,22 +400,22 @@ Namespace Global.BoundingBoxGeometry
         End Function
 
         ''' <summary>
-        ''' Returns False whenever kKkFoCtVic is False, whatever the counts are.
+        ''' Returns False whenever HasNormals is False, whatever the counts are.
         ''' </summary>
         Public Function HasValidTriangles() As Boolean
-            If Me.kKkFoCtVic() Then
+            If Me.HasNormals() Then
                 Return GetTriangleCount() * 3 > GetUniqueVertexCount()
             End If
             Return False
         End Function
 
         ''' <summary>
-        ''' Returns 0 whenever kKkFoCtVic is False. Otherwise it is the same ratio as
+        ''' Returns 0 whenever HasNormals is False. Otherwise it is the same ratio as
         ''' GetVertexReductionRatio, using the unique vertex count, with the same NaN or Infinity
         ''' result at zero triangles.
         ''' </summary>
         Public Function GetUniqueVertexReductionRatio() As Double
-            If Me.kKkFoCtVic() Then
+            If Me.HasNormals() Then
                 Return 1 - GetUniqueVertexCount() / (GetTriangleCount() * 3)
             End If
             Return 0
@@ -522,6 +522,25 @@ Namespace Global.BoundingBoxGeometry
         Public Function GetGeometryHash() As Long
             Return Me.a72fmxPLcR
         End Function
+
+        ' The storage-specific members the builders above hand on to: declared from the subclasses' Overrides
+        ' (GeometryExport.IndexedMeshSerializer, MeshExport.MeshWriter).
+        Friend MustOverride Function HasNormals() As Boolean
+        Friend MustOverride Sub WriteTriangles(ByVal triangles As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D), ByVal count As Integer)
+        Friend MustOverride Sub WriteTrianglesWithNormals(ByVal triangles As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals), ByVal count As Integer)
+        Friend MustOverride Sub WriteIndexedTriangles(ByVal vertices() As Double, ByVal vertexIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
+        Friend MustOverride Sub WriteIndexedTrianglesWithNormals(ByVal vertices() As Double, ByVal vertexIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
+        Friend MustOverride Sub WriteIndexedSubmesh(ByVal vertices() As Double, ByVal vertexIndices() As Integer, ByVal submeshIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal submeshIndexCount As Integer)
+        Friend MustOverride Sub WriteIndexedSubmeshWithNormals(ByVal vertices() As Double, ByVal vertexIndices() As Integer, ByVal submeshIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal submeshIndexCount As Integer)
+        Friend MustOverride Sub WriteIndexedMixed(ByVal triangleVertices() As Double, ByVal vertexIndices() As Integer, ByVal submeshIndices() As Integer, ByVal lineVertices() As Double, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal submeshIndexCount As Integer, ByVal lineVertexCount As Integer)
+        Friend MustOverride Sub WriteIndexedMixedWithNormals(ByVal triangleVertices() As Double, ByVal vertexIndices() As Integer, ByVal submeshIndices() As Integer, ByVal lineVertices() As Double, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal submeshIndexCount As Integer, ByVal lineVertexCount As Integer)
+        ' Only MeshWriter stores separate normal indices; IndexedMeshSerializer has no such form.
+        Friend Overridable Sub WriteMeshData(ByVal vertexData As Double(), ByVal triangleIndices As Integer(), ByVal faceIndices As Integer(), ByVal edgeIndices As Integer(), ByVal extraVertexData As Double(), ByVal sourceVertexCount As Integer, ByVal triangleCount As Integer, ByVal skippedCount As Integer, ByVal edges As Integer, ByVal extraVertexCount As Integer)
+            Throw New System.NotSupportedException()
+        End Sub
+        Friend MustOverride Function ReadTriangles() As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection
+        Friend MustOverride Function ReadTrianglesWithNormals() As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection
+        Friend MustOverride Sub Close()
 
         Friend Overridable Function Optimize() As Long Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.Optimize
             ' By default we do NOT optimize, so this is left virtual.

@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class MeshWriter
     ''' </summary>
     Friend Sub WriteSections(writer As StreamSectionWriter)
         WriteInt32(writer, GetPhase())
-        If HasNormalStream() Then
+        If HasNormals() Then
             WriteBoolean(writer, True)
             WriteByte(writer, CByte(indexEncoding))
             WriteByte(writer, CByte(normalEncoding))

@@ -1,12 +1,12 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Imports Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 Namespace Global.MeshExport
 Partial Friend NotInheritable Class MeshWriter
     Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
     <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)> _
-    Friend Overrides Sub DecodeMesh(vertexData() As Double, _
+    Friend Overrides Sub WriteIndexedMixedWithNormals(vertexData() As Double, _
                   triangleIndices() As Integer, _
                   faceIndices() As Integer, extraVertexData() As Double, _
                   vertexRecordCount As Integer, triangleCount As Integer, skippedCount As Integer, extraVertexCount As Integer)
@@ -33,7 +33,7 @@ Partial Friend NotInheritable Class MeshWriter
 
         SetTriangleCount(triangleCount)
         SetSkippedCount(skippedCount)
-        vertexCount = vertexRecordCount
+        m_VertexCount = vertexRecordCount
 
         vertexLookup = New Dictionary(Of Vertex3D, Integer)
         vertexIndexMap = New Dictionary(Of Integer, Integer)
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class MeshWriter
 
         ' The stream sizes come from the deduplicated lists, so this must follow both dedupe
         ' loops.
-        CreateTriangleStreams(triangleCount, CountVertices(vertexList), CountNormals(normalList))
+        CreateIndexStreams(triangleCount, CountVertices(vertexList), CountNormals(normalList))
         SetVertexCount(CountVertices(vertexList))
         SetUniqueVertexCount(CountNormals(normalList))
         CreateFaceStreams(GetSkippedCount(), CountVertices(vertexList), CountNormals(normalList))

@@ -37,8 +37,8 @@ Partial Friend NotInheritable Class MeshWriter
 
         SetTriangleCount(triangleCount)
         SetSkippedCount(skippedCount)
-        vertexCount = sourceVertexCount
-        edgeCount = edges
+        m_VertexCount = sourceVertexCount
+        m_NormalCount = edges
 
         Dim vertexIndexMap As New Dictionary(Of Vertex3D, Integer)()
         Dim vertexIndices As New Dictionary(Of Integer, Integer)()
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class MeshWriter
         End If
 
         ' Counts are taken only after both passes, so they include extra vertices.
-        AllocateBuffers(triangleCount, CountVertices(uniqueVertices), CountNormals(uniqueNormals))
+        CreateIndexStreams(triangleCount, CountVertices(uniqueVertices), CountNormals(uniqueNormals))
         SetVertexCount(CountVertices(uniqueVertices))
         SetUniqueVertexCount(CountNormals(uniqueNormals))
         CreateFaceStreams(GetSkippedCount(), CountVertices(uniqueVertices), CountNormals(uniqueNormals))

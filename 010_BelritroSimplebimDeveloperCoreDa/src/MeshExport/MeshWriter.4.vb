@@ -10,9 +10,9 @@ Partial Friend NotInheritable Class MeshWriter
     ''' Each triangle gets its own three vertices here. Shared corners are read again, not merged.
     ''' </summary>
     Friend Overrides Function ReadTriangles() As ReferenceGeometry.Triangle3DCollection
-        Dim res As Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection
-        Dim tmp As Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3D
-        res = New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection(GetTriangleCount())
+        Dim res As ReferenceGeometry.Triangle3DCollection
+        Dim tmp As ReferenceGeometry.Triangle3D
+        res = New ReferenceGeometry.Triangle3DCollection(GetTriangleCount())
         ' Both positions are rewound so the method gives the same result when it is called more
         ' than once.
         SetStreamPosition(indexStream, 0L)
@@ -29,14 +29,14 @@ Partial Friend NotInheritable Class MeshWriter
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             ' The three arguments are evaluated left to right, which keeps the reads in X, Y, Z
             ' order. Reordering the arguments would swap the axes.
-            Dim v1 As New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
+            Dim v1 As New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
             mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
-            Dim v2 As New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
+            Dim v2 As New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
             mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
-            Dim v3 As New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
-            tmp = New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3D(v1, v2, v3)
+            Dim v3 As New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
+            tmp = New ReferenceGeometry.Triangle3D(v1, v2, v3)
             AddTriangle(res, tmp)
         Next
 
@@ -49,10 +49,10 @@ Partial Friend NotInheritable Class MeshWriter
     ''' Triangles with normals are read without welding the vertices.
     ''' </summary>
     Friend Overrides Function ReadTrianglesWithNormals() As ReferenceGeometry.Triangle3DWithNormalsCollection
-        Dim res As Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection
-        Dim tmp As Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals
+        Dim res As ReferenceGeometry.Triangle3DWithNormalsCollection
+        Dim tmp As ReferenceGeometry.Triangle3DWithNormals
         ' The collection is created with the triangle count that the loop below also uses.
-        res = New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection(GetTriangleCount())
+        res = New ReferenceGeometry.Triangle3DWithNormalsCollection(GetTriangleCount())
         SetStreamPosition(indexStream, 0L)
         SetStreamPosition(normalIndexStream, 0L)
         SetStreamPosition(vertexStream, 0L)
@@ -70,18 +70,18 @@ Partial Friend NotInheritable Class MeshWriter
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
             ' Position values come from vertexStream and normal values from normalStream. Both are
             ' read left to right, so each stream must already be at its record.
-            Dim v1 As New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
+            Dim v1 As New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
-            Dim v2 As New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
+            Dim v2 As New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
-            Dim v3 As New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
-            tmp = New Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals(v1, v2, v3)
+            Dim v3 As New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
+            tmp = New ReferenceGeometry.Triangle3DWithNormals(v1, v2, v3)
             AddTriangleWithNormals(res, tmp)
         Next
 

@@ -68,7 +68,7 @@ Namespace Global.MeshExport
                 End If
             Next
 
-            Dim kind = ParseEnumValueFallback(GetSkippedCount() + NormalCount(), elementKind)
+            Dim kind = ParseEnumValueFallback(GetSkippedCount() + NormalCount(), faceEncoding)
             faceIndexStream.Position = GetSkippedCount() * CByte(kind)
 
             For i = 0 To NormalCount() - 1

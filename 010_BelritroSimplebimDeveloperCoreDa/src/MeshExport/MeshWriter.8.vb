@@ -10,7 +10,7 @@ Namespace Global.MeshExport
 Partial Friend NotInheritable Class MeshWriter
     Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
-    Friend Sub ReadSection(ByVal reader As StreamSectionReader, ByVal kind As CubeRecordKind)
+    Friend Sub ReadSection(ByVal reader As StreamSectionReader, ByVal kind As SectionType)
         Dim vertexBytes As Integer
         Dim vertices As Integer
         Dim normalBytes As Integer
@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class MeshWriter
         Dim isSinglePrecision As Boolean
         Dim vertexStride As Integer
 
-        If kind = CubeRecordKind.FaceVertexBuffer OrElse kind = CubeRecordKind.BadgeVertexBuffer OrElse kind = CubeRecordKind.CompactVertexBuffer Then
+        If kind = SectionType.GEOMETRY_CUBE_FLOAT OrElse kind = SectionType.GEOMETRY_CUBE_FLOAT_COMPACT OrElse kind = SectionType.GEOMETRY_CUBE_FLOAT_INDEXED Then
             isSinglePrecision = True
             vertexStride = 12
         Else
@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class MeshWriter
             normalIndexBytes = ReadInt32Value(reader)
             normalIndexStream = ReadStreamBlock(reader, normalIndexBytes)
 
-            If kind <> CubeRecordKind.FaceVertexBuffer AndAlso kind <> CubeRecordKind.BadgeVertexBuffer Then
+            If kind <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso kind <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
                 faceIndexBytes = ReadInt32Value(reader)
                 If faceIndexBytes = -1 Then
                     faceIndexStream = Nothing
@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class MeshWriter
             indexBytes = ReadInt32Value(reader)
             indexStream = ReadStreamBlock(reader, indexBytes)
 
-            If kind <> CubeRecordKind.FaceVertexBuffer AndAlso kind <> CubeRecordKind.BadgeVertexBuffer Then
+            If kind <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso kind <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
                 faceIndexBytes = ReadInt32Value(reader)
                 If faceIndexBytes >= 1 Then
                     SetSkippedCount(CInt(RoundToNearest(faceIndexBytes / CByte(indexEncoding))))

@@ -49,11 +49,9 @@ Partial Friend NotInheritable Class MeshWriter
 
 #Region "Indexing"
 
-    Friend Overrides ReadOnly Property HasNormalStream As Boolean
-        Get
-            Return normalStream IsNot Nothing
-        End Get
-    End Property
+    Friend Overrides Function HasNormals() As Boolean
+        Return normalStream IsNot Nothing
+    End Function
 
     Friend ReadOnly Property VertexCount As Integer
         Get
@@ -113,7 +111,7 @@ Partial Friend NotInheritable Class MeshWriter
         End Using
 
         ' The triangle count comes from the enumeration in the first pass.
-        SetCounts(GetTriangleCount(), vertcache1.Count, 0)
+        CreateIndexStreams(GetTriangleCount(), vertcache1.Count, 0)
         ' The streams are set up only after the first pass, once the unique vertex count is known.
         InitializeStreams(vertcache1.Count, 0)
 
@@ -208,7 +206,7 @@ Partial Friend NotInheritable Class MeshWriter
 
         ' The triangleCount argument is stored here, so it should match the number of triangles
         ' enumerated.
-        SetCounts(triangleCount, vertcache1.Count, vertNormalcache1.Count)
+        CreateIndexStreams(triangleCount, vertcache1.Count, vertNormalcache1.Count)
         SetVertexCount(vertcache2.Count)
         SetUniqueVertexCount(vertNormalcache3.Count)
         InitializeStreams(GetVertexCount(), GetUniqueVertexCount())
@@ -254,7 +252,7 @@ Partial Friend NotInheritable Class MeshWriter
 
     End Sub
 
-    Friend Overrides Sub WriteTriangleArrays(vertices() As Double, indices() As Integer, vertexCount1 As Integer, triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedTriangles(vertices() As Double, indices() As Integer, vertexCount1 As Integer, triangleCount As Integer)
 
         Dim vertex As Vertex3D = Nothing
         Dim vertexCache1 As Dictionary(Of Vertex3D, Integer) = Nothing
@@ -299,7 +297,7 @@ Partial Friend NotInheritable Class MeshWriter
 
         Next
 
-        SetCounts(triangleCount, vertexCache1.Count, 0)
+        CreateIndexStreams(triangleCount, vertexCache1.Count, 0)
         SetVertexCount(vertexCache2.Count)
         InitializeStreams(GetVertexCount(), 0)
 

@@ -6,7 +6,7 @@ Namespace Global.MeshExport
 	Partial Friend NotInheritable Class MeshWriter
 		Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
-		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteMesh(vertexData() As Double, indices() As Integer, vertexTotal As Integer, triangleTotal As Integer)
+		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteIndexedTrianglesWithNormals(vertexData() As Double, indices() As Integer, vertexTotal As Integer, triangleTotal As Integer)
 			Dim vertexIndex, normalIndex As Integer
 			Dim vertex As Vertex3D
 			Dim normal As VertexNormal3D
@@ -60,7 +60,7 @@ Namespace Global.MeshExport
 				End If
 			Next
 
-			WriteHeader(triangleTotal, CountVertexIndexMap(vertexMap), CountNormalVertexMap(normalMap))
+			CreateIndexStreams(triangleTotal, CountVertexIndexMap(vertexMap), CountNormalVertexMap(normalMap))
 			SetVertexCount(CountVertices(uniqueVertices))
 			SetUniqueVertexCount(CountNormals(uniqueNormals))
 			InitializeStreams(GetVertexCount(), GetUniqueVertexCount())
@@ -104,17 +104,17 @@ Namespace Global.MeshExport
 			uniqueNormals = Nothing
 		End Sub
 
-		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteMeshWithNormals(vertexData() As Double, indices() As Integer, faceIndices() As Integer, vertexTotal As Integer, triangleTotal As Integer, skippedTotal As Integer)
+		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteIndexedSubmesh(vertexData() As Double, indices() As Integer, faceIndices() As Integer, vertexTotal As Integer, triangleTotal As Integer, skippedTotal As Integer)
 			' Passing Nothing with a count of zero skips the extra-vertex block, so the missing
 			' array is never read.
-			WriteMeshWithNormals(vertexData, indices, faceIndices, Nothing, vertexTotal, triangleTotal, skippedTotal, 0)
+			WriteIndexedMixed(vertexData, indices, faceIndices, Nothing, vertexTotal, triangleTotal, skippedTotal, 0)
 		End Sub
 
-		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteMesh(vertexData() As Double, indices() As Integer, faceIndices() As Integer, vertexTotal As Integer, triangleTotal As Integer, skippedTotal As Integer)
-			DecodeMesh(vertexData, indices, faceIndices, Nothing, vertexTotal, triangleTotal, skippedTotal, 0)
+		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteIndexedSubmeshWithNormals(vertexData() As Double, indices() As Integer, faceIndices() As Integer, vertexTotal As Integer, triangleTotal As Integer, skippedTotal As Integer)
+			WriteIndexedMixedWithNormals(vertexData, indices, faceIndices, Nothing, vertexTotal, triangleTotal, skippedTotal, 0)
 		End Sub
 
-		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteMeshWithNormals(vertexData() As Double, indices() As Integer, faceIndices() As Integer, extraVertexData() As Double, vertexTotal As Integer, triangleTotal As Integer, skippedTotal As Integer, extraVertexTotal As Integer)
+		<MethodImpl(MethodImplOptions.NoInlining)> Friend Overrides Sub WriteIndexedMixed(vertexData() As Double, indices() As Integer, faceIndices() As Integer, extraVertexData() As Double, vertexTotal As Integer, triangleTotal As Integer, skippedTotal As Integer, extraVertexTotal As Integer)
 			Dim vertexIndex As Integer
 			Dim vertex As Vertex3D
 			Dim vertexMap As Dictionary(Of Vertex3D, Integer)
@@ -167,7 +167,7 @@ Namespace Global.MeshExport
 			End If
 
 			' This path writes no normals, so the normal count is zero.
-			WriteHeader(triangleTotal, CountVertices(uniqueVertices), 0)
+			CreateIndexStreams(triangleTotal, CountVertices(uniqueVertices), 0)
 			SetVertexCount(CountVertices(uniqueVertices))
 			SetUniqueVertexCount(0)
 			CreateFaceStreams(GetSkippedCount(), CountVertices(uniqueVertices), 0)
@@ -192,12 +192,12 @@ Namespace Global.MeshExport
 				faceIndex = faceIndices(i)
 				If faceIndex >= 0 Then
 					If extraVertexTotal <> 0 Then
-						WriteValue(faceIndexStream, faceIndexEncoding, extraIndexMap(faceIndices(i)))
+						WriteValue(faceIndexStream, faceEncoding, extraIndexMap(faceIndices(i)))
 					Else
-						WriteValue(faceIndexStream, faceIndexEncoding, vertexIndexMap(faceIndices(i)))
+						WriteValue(faceIndexStream, faceEncoding, vertexIndexMap(faceIndices(i)))
 					End If
 				Else
-					WriteValue(faceIndexStream, faceIndexEncoding, faceIndex)
+					WriteValue(faceIndexStream, faceEncoding, faceIndex)
 				End If
 			Next
 

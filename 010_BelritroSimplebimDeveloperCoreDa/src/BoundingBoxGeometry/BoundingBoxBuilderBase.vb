@@ -3,6 +3,22 @@ Namespace Global.BoundingBoxGeometry
     Partial Friend MustInherit Class BoundingBoxBuilderBase
         Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder
 
+        ' The state the members below read and set, declared in no piece (written from their uses): phase, reference count,
+        ' bounds, geometry hash and the counts the Set*/Get* pairs below give access to.
+        Private TStfQTMr4E As Integer
+        Private ep4fRjWPQL As Integer
+        Private ao9fJilpnK As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox
+        Private a72fmxPLcR As Long
+        Private KAQf6qrY5N As Integer
+        Private MZ4fhhjHHE As Integer
+        Private eeifgFv6ha As Integer
+        Private oK9fqKIyTX As Integer
+        Private oVufZuPWPP As Integer
+
+        ' The obfuscator's per-instance constructor hook, defined nowhere; nothing in the part says what it does, so it does nothing.
+        Private Shared Sub lW66cGHwcZF186E34xVP(ByVal instance As Object)
+        End Sub
+
         Protected Sub New()
             lW66cGHwcZF186E34xVP(Me)
             ' The hash value of the triangle data; it is calculated when the data is passed in from a triangle collection or array.

@@ -9,12 +9,10 @@ Friend NotInheritable Class MeshTriangleSource
         InitializeRuntime()
     End Sub
 
-    Friend Overrides ReadOnly Property HasNormalTriangles As Boolean
-        Get
-            Return storedNormalTriangles IsNot Nothing
-        End Get
-    End Property
-    Friend Overrides Sub LoadTriangles(ByVal source As System.Collections.Generic.IEnumerable(Of Triangle3D), ByVal capacity As Integer)
+    Friend Overrides Function HasNormals() As Boolean
+        Return storedNormalTriangles IsNot Nothing
+    End Function
+    Friend Overrides Sub WriteTriangles(ByVal source As System.Collections.Generic.IEnumerable(Of Triangle3D), ByVal capacity As Integer)
         ' Clear the other store so that HasNormalTriangles and GetTriangles follow the most recent
         ' load.
         storedNormalTriangles = Nothing
@@ -30,7 +28,7 @@ Friend NotInheritable Class MeshTriangleSource
         ' Triangles do not share vertices, so 10 triangles count as 30 vertices.
         SetVertexCount(GetTriangleCount() * 3)
     End Sub
-    Friend Overrides Sub LoadTrianglesWithNormals(ByVal source As System.Collections.Generic.IEnumerable(Of Triangle3DWithNormals), ByVal capacity As Integer)
+    Friend Overrides Sub WriteTrianglesWithNormals(ByVal source As System.Collections.Generic.IEnumerable(Of Triangle3DWithNormals), ByVal capacity As Integer)
         storedTriangles = Nothing
         storedNormalTriangles = New Triangle3DWithNormalsCollection()
         Dim triangle As Triangle3DWithNormals
@@ -43,7 +41,7 @@ Friend NotInheritable Class MeshTriangleSource
         ' Without shared vertices every vertex is unique, so this equals the vertex count.
         SetUniqueVertexCount(GetTriangleCount() * 3)
     End Sub
-    Friend Overrides Sub BuildTriangles(ByVal coordinates() As Double, ByVal indices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedTriangles(ByVal coordinates() As Double, ByVal indices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
         Dim index As Integer
         Dim triangle As Triangle3D
         Dim vertex1, vertex2, vertex3 As Vertex3D
@@ -66,7 +64,7 @@ Friend NotInheritable Class MeshTriangleSource
         SetTriangleCount(CType(storedTriangles, Triangle3DCollection).Count)
         SetVertexCount(GetTriangleCount() * 3)
     End Sub
-    Friend Overrides Sub BuildTrianglesWithNormals(ByVal coordinates() As Double, ByVal indices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedTrianglesWithNormals(ByVal coordinates() As Double, ByVal indices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
         Dim index As Integer
         Dim triangle As Triangle3DWithNormals
         Dim vertex1, vertex2, vertex3 As Vertex3DWithNormal
@@ -89,21 +87,21 @@ Friend NotInheritable Class MeshTriangleSource
         SetUniqueVertexCount(GetTriangleCount() * 3)
     End Sub
 
-    Friend Overrides Sub LoadIndexedTriangles(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedSubmesh(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
         ' The indexed forms are not supported by this source and always throw.
         Throw New InvalidOperationException(CStr(GetMessage(33370)))
     End Sub
-    Friend Overrides Sub BuildIndexedTrianglesWithNormals(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedSubmeshWithNormals(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
         Throw New InvalidOperationException(CStr(GetMessage(33370)))
     End Sub
-    Friend Overrides Sub LoadIndexedTrianglesExtended(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal normals() As Double, ByVal vertexCount As Integer, ByVal normalCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedMixed(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal normals() As Double, ByVal vertexCount As Integer, ByVal normalCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
         Throw New InvalidOperationException(CStr(GetMessage(33370)))
     End Sub
-    Friend Overrides Sub BuildIndexedTrianglesWithNormalsExtended(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal normals() As Double, ByVal vertexCount As Integer, ByVal normalCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
+    Friend Overrides Sub WriteIndexedMixedWithNormals(ByVal coordinates() As Double, ByVal vertexIndices() As Integer, ByVal normalIndices() As Integer, ByVal normals() As Double, ByVal vertexCount As Integer, ByVal normalCount As Integer, ByVal indexCount As Integer, ByVal triangleCount As Integer)
         Throw New InvalidOperationException(CStr(GetMessage(33370)))
     End Sub
 
-    Friend Overrides Function GetTriangles() As Triangle3DCollection
+    Friend Overrides Function ReadTriangles() As Triangle3DCollection
         Dim result, converted As Triangle3DCollection
         Dim triangle As Triangle3DWithNormals
         Dim enumerator As System.Collections.Generic.IEnumerator(Of Triangle3DWithNormals) = Nothing
@@ -132,7 +130,7 @@ Friend NotInheritable Class MeshTriangleSource
         End If
         Return result
     End Function
-    Friend Overrides Function GetNormalTriangles() As Triangle3DWithNormalsCollection
+    Friend Overrides Function ReadTrianglesWithNormals() As Triangle3DWithNormalsCollection
         Return CType(storedNormalTriangles, Triangle3DWithNormalsCollection)
     End Function
     ''' <summary>

@@ -100,9 +100,9 @@ Partial Public NotInheritable Class Cube
 
 #End Region 'Strings
 
-    Private _streamIdentificationSources As Dictionary(Of Integer, Integer)
-    Private _streamIdentities As Dictionary(Of Integer, Integer)
-    Private _streamClassifications As Dictionary(Of Integer, Integer)
+    Friend _streamIdentificationSources As Dictionary(Of Integer, Integer)
+    Friend _streamIdentities As Dictionary(Of Integer, Integer)
+    Friend _streamClassifications As Dictionary(Of Integer, Integer)
     Private _streamReferenceGeometries As Dictionary(Of Integer, Integer)
     Private _elementRefs As Dictionary(Of Integer, Integer)
     Private _blockDefRefs As Dictionary(Of Integer, Integer)

@@ -747,4 +747,51 @@ End Sub
 
 #End Region
 
+
+#Region "Stream key maps"
+
+' While a stream is read, its items get keys of this cube; these maps (stream key -> cube key) translate
+' the keys the later sections refer to. The source, identity and classification maps are Cube.2.2's fields.
+
+Friend _streamIdentificationSchemas As Dictionary(Of Integer, Integer)
+Private _streamTables As Dictionary(Of Integer, Integer)
+Private _streamColumns As Dictionary(Of Integer, Integer)
+
+Private Shared Function TranslateStreamKey(ByVal map As Dictionary(Of Integer, Integer), ByVal streamKey As Integer) As Integer
+    Dim key As Integer
+    If map IsNot Nothing AndAlso map.TryGetValue(streamKey, key) Then Return key
+    Return streamKey
+End Function
+
+Private Shared Sub MapStreamKey(ByRef map As Dictionary(Of Integer, Integer), ByVal streamKey As Integer, ByVal key As Integer)
+    If map Is Nothing Then map = New Dictionary(Of Integer, Integer)
+    map(streamKey) = key
+End Sub
+
+Friend Function TranslateIdentityKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamIdentities, streamKey)
+End Function
+
+Friend Function TranslateClassificationKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamClassifications, streamKey)
+End Function
+
+Friend Sub MapTableKey(ByVal streamKey As Integer, ByVal key As Integer)
+    MapStreamKey(_streamTables, streamKey, key)
+End Sub
+
+Friend Function MapTableKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamTables, streamKey)
+End Function
+
+Friend Sub MapColumnKey(ByVal streamKey As Integer, ByVal key As Integer)
+    MapStreamKey(_streamColumns, streamKey, key)
+End Sub
+
+Friend Function MapColumnKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamColumns, streamKey)
+End Function
+
+#End Region
+
 End Class

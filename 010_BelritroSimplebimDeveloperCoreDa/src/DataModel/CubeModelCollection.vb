@@ -87,6 +87,12 @@ Namespace DataModel
             _modelsDict = New Dictionary(Of Integer, Model)
         End Sub
 
+        ''' <summary>Reads the models of a cube stream of the current layout (Cube's stream constructor).</summary>
+        Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal streamVersion As String)
+            Me.New(parent)
+            LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, streamVersion)
+        End Sub
+
         Public ReadOnly Property Count() As Integer
             <MethodImpl(MethodImplOptions.NoInlining)> Get
                 Return _modelsDict.Count

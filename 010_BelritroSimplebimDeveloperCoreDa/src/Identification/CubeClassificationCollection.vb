@@ -49,6 +49,17 @@ Namespace Identification
 
         End Sub
 
+        ''' <summary>Reads the classifications of a cube stream (Cube's stream constructor); the cube keeps the map of their stream keys.</summary>
+        Friend Sub New(cube As Cube, reader As StreamSectionReader)
+            Me.New(cube)
+            cube._streamClassifications = ReadClassifications(reader, cube._streamIdentificationSources,
+                                                              If(cube._streamIdentificationSchemas, New Dictionary(Of Integer, Integer)))
+        End Sub
+
+        Friend Sub New(cube As Cube, reader As StreamSectionReader, streamVersion As String)
+            Me.New(cube, reader)
+        End Sub
+
 #End Region
 
 #Region " Properties "

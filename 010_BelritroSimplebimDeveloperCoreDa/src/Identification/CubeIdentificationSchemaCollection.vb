@@ -27,6 +27,12 @@ Namespace Identification
             _keyMap = New Dictionary(Of String, Integer)
         End Sub
 
+        ''' <summary>Reads the schemas of a cube stream (Cube's stream constructor); the cube keeps the map of their stream keys.</summary>
+        Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader)
+            Me.New(parent)
+            parent._streamIdentificationSchemas = LoadFromStream(reader)
+        End Sub
+
         Default Public ReadOnly Property Key(ByVal sourceKey As String) As IdentificationSchemaKey
             Get
                 EnsureNotDisposed()

@@ -126,6 +126,16 @@ Public NotInheritable Class CubeIdentificationSourceCollection
         mParent = parent
     End Sub
 
+    ''' <summary>Reads the sources of a cube stream (Cube's stream constructor); the cube keeps the map of their stream keys.</summary>
+    Friend Sub New(parent As Cube, reader As StreamSectionReader)
+        Me.New(parent)
+        parent._streamIdentificationSources = ReadIdentificationSources(reader)
+    End Sub
+
+    Friend Sub New(parent As Cube, reader As StreamSectionReader, streamVersion As String)
+        Me.New(parent, reader)
+    End Sub
+
 #End Region
 
 #Region "Properties"

@@ -483,6 +483,17 @@ Namespace Identification
             _KeyIndex = New Dictionary(Of String, Integer)(System.StringComparer.OrdinalIgnoreCase)
         End Sub
 
+        ''' <summary>Reads the identities of a cube stream (Cube's stream constructor); the cube keeps the map of their stream keys.</summary>
+        Friend Sub New(parent As Cube, reader As Serialization.StreamSectionReader)
+            Me.New(parent)
+            parent._streamIdentities = Deserialize(reader, parent._streamIdentificationSources,
+                                                   If(parent._streamIdentificationSchemas, New Dictionary(Of Integer, Integer)))
+        End Sub
+
+        Friend Sub New(parent As Cube, reader As Serialization.StreamSectionReader, streamVersion As String)
+            Me.New(parent, reader)
+        End Sub
+
         Private Function AddToIndex(ByVal identity As IdentityBase, ByVal keyValue As Integer) As IdentityKey
             ' Source keys are unique per collection. A second identity with the same source key,
             ' in any letter case, throws here before any key value is assigned.

@@ -35,6 +35,12 @@ Namespace ReferenceGeometry
             m_items = New Dictionary(Of String, Appearance2D)(5)
         End Sub
 
+        ''' <summary>Reads the appearances of a cube stream (Cube's stream constructor).</summary>
+        Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader)
+            Me.New(parent)
+            Read(reader)
+        End Sub
+
 #End Region
 
 #Region "public properties"

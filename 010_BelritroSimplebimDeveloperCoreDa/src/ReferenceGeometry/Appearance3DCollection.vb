@@ -23,6 +23,21 @@ Namespace ReferenceGeometry
 			dic = New Dictionary(Of String, Appearance3D)()
 		End Sub
 
+		''' <summary>Reads the appearances of a cube stream of the current layout (section 61, Cube's stream constructor).</summary>
+		Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal streamVersion As String)
+			Me.New(parent, reader, CubeStreamObjectType.Apperance3DCollection)
+		End Sub
+
+		''' <summary>Reads the appearances of a cube stream section of the given type; a State section holds the older format.</summary>
+		Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal section As CubeStreamObjectType)
+			Me.New(parent)
+			If section = CubeStreamObjectType.State Then
+				DeserializeLegacy(reader)
+			Else
+				Deserialize(reader, CType(section, Cube.SectionType))
+			End If
+		End Sub
+
 		''' <summary>
 		''' Deserialization of the <see cref="Appearance3D"/> objects.
 		''' </summary>

@@ -35,6 +35,11 @@ Public NotInheritable Class ReferenceGeometryCollection
         Me.ReadBinary(reader, Nothing, Nothing, invalidActors)
 
     End Sub
+
+    ''' <summary>Reads the reference geometry of a cube stream of the current layout (no invalid actors to drop).</summary>
+    Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal streamVersion As String)
+        Me.New(parent, reader, New HashSet(Of Integer))
+    End Sub
 #End Region
 
 #Region "Properties"

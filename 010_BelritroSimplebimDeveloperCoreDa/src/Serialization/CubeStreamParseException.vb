@@ -9,5 +9,9 @@ Public Class CubeStreamParseException
         MyBase.New(My.Resources.StreamParseException)
     End Sub
 
+    Public Sub New(ByVal innerException As Exception)
+        MyBase.New(My.Resources.StreamParseException, innerException)
+    End Sub
+
 End Class
 End Namespace

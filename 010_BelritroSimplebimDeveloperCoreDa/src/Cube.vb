@@ -794,4 +794,111 @@ End Function
 
 #End Region
 
+
+#Region "Merge"
+
+''' <summary>
+''' Merges another cube stream (as GetStream writes it) into this cube: its sources, schemas, identities and
+''' classifications join the existing ones (an item whose key is present is reused), its appearances are
+''' added where their keys are new, its reference geometry and models are added with new keys. The keys the
+''' stream refers to are translated through the stream-key maps.
+''' </summary>
+Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IModelViewLoader,
+                       ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean,
+                       ByVal cubeModelLayer As ICubeModelLayer)
+
+    Dim lTyp As CubeStreamObjectType
+    Dim reader As StreamSectionReader
+    Dim noSchemas As New Dictionary(Of Integer, Integer)
+
+    ThrowIfDisposed()
+
+    RaiseEvent BeforeMergeStream(Me, New EventArgs)
+
+    _streamIdentificationSources = Nothing
+    _streamIdentificationSchemas = Nothing
+    _streamIdentities = Nothing
+    _streamClassifications = Nothing
+    _streamTables = Nothing
+    _streamColumns = Nothing
+
+    Try
+        ' The BinaryReader is not disposed: that would close the caller's stream.
+        reader = New StreamSectionReader(New BinaryReader(stream), Me, modelViewLoader)
+
+        Call ReadHead(reader)
+
+        While QueryToNextLayer(reader, lTyp)
+
+            Select Case lTyp
+
+                Case CubeStreamObjectType.Version
+                    Call ReadHead(reader, lTyp.ToString)
+                    Dim version As String = reader.ReadString()
+                    If String.Compare(version, CUBE_VERSION, False) <> 0 Then
+                        Throw New CubeStreamVersionException(version, CUBE_VERSION)
+                    End If
+                    ' The merged stream's metadata is not taken over.
+                    Dim nested As CubeStreamObjectType
+                    While QueryToNextLayer(reader, nested)
+                        Call GoToIndependentEndTAG(reader)
+                    End While
+
+                Case CubeStreamObjectType.CubeIdentificationSourceCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamIdentificationSources = Me.IdentificationSources.ReadIdentificationSources(reader)
+
+                Case CubeStreamObjectType.CubeIdentificationSchemaCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamIdentificationSchemas = Me.IdentificationSchemas.LoadFromStream(reader)
+
+                Case CubeStreamObjectType.CubeIdentityCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamIdentities = Me.Identities.Deserialize(reader, _streamIdentificationSources, If(_streamIdentificationSchemas, noSchemas))
+
+                Case CubeStreamObjectType.CubeClassificationCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamClassifications = Me.Classifications.ReadClassifications(reader, _streamIdentificationSources, If(_streamIdentificationSchemas, noSchemas))
+
+                Case CubeStreamObjectType.Apperance3DCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.Appearances3D.Deserialize(reader, CType(lTyp, SectionType))
+
+                Case CubeStreamObjectType.Apperance2DCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.Appearances2D.Read(reader)
+
+                Case CubeStreamObjectType.ReferenceGeometryCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
+
+                Case CubeStreamObjectType.CubeModels
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.Models.LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, Nothing)
+
+                Case Else
+                    Call GoToIndependentEndTAG(reader)
+
+            End Select
+
+        End While
+
+        Call Optimize()
+
+        RaiseEvent StreamMerged(Me, New OperationResultEventArgs(New OperationResultInfo(OperationResult.OK)))
+
+    Catch versionEx As CubeStreamVersionException
+        RaiseEvent StreamMerged(Me, New OperationResultEventArgs(New OperationResultInfo(versionEx)))
+        Throw
+
+    Catch ex As Exception
+        RaiseEvent StreamMerged(Me, New OperationResultEventArgs(New OperationResultInfo(ex)))
+        Throw New CubeStreamParseException(ex)
+
+    End Try
+
+End Sub
+
+#End Region
+
 End Class

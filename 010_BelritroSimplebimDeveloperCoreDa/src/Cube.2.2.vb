@@ -35,16 +35,29 @@ Partial Public NotInheritable Class Cube
         Dim value As String
 
         _stringKeys = New Dictionary(Of Integer, String)
-        a.BeginReadSubsection(StreamSection.Strings.ToString)
+        ReadHead(a, CubeStreamObjectType.Strings.ToString)
 
         'načíst řetězce
         For i = 1 To a.ReadInt32
             ' A count of zero read by the loop gives an empty table.
             key = a.ReadInt32
-            value = CStr(a.ReadObject)
+            value = a.ReadString
             ' A duplicate key in the stream throws ArgumentException.
             _stringKeys.Add(key, value)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Writes the string table (the keys GetStringKey gave out) as a section of its own; ReadStrings reads it.
+    ''' </summary>
+    Private Sub WriteStrings(writer As BinaryWriter)
+        Dim section As New StreamSectionWriter(CByte(CubeStreamObjectType.Strings), Me, writer)
+        section.WriteInt32(_strings.Count)
+        For Each item As KeyValuePair(Of String, Integer) In _strings
+            section.WriteInt32(item.Value)
+            section.WriteString(item.Key)
+        Next
+        section.Close()
     End Sub
 
     ''' <summary>

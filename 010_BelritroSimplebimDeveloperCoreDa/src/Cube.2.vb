@@ -73,6 +73,9 @@ Partial Public NotInheritable Class Cube
         ' A disposed cube fails here, before any file is created.
         ThrowIfDisposed()
 
+        ' Keys of the coupled strings (identity metadata, URIs, GUIDs) are given out from a new table.
+        InitStrings()
+
         ' The temp folder must exist before a temp file name is used below. CreateDirectory does
         ' nothing if the folder is already there.
         Directory.CreateDirectory(Path.GetFullPath(GetTempFolder(True)))
@@ -179,6 +182,9 @@ Partial Public NotInheritable Class Cube
         Me.Models.Save(mainSection, models)
 
         mainSection.Dispose()
+
+        WriteStrings(writer)
+        ReleaseStrings()
 
         ' end of stream
         writer.Write(CByte(0))

@@ -23,6 +23,8 @@ Friend Enum CubeStreamObjectType As Byte
     NewSubModelGroupView
     Reference
     State
+    ''' <summary>The cube's string table (Cube.2.2's strings), written after the other sections and read first.</summary>
+    Strings
 End Enum
 
 Partial Public NotInheritable Class Cube

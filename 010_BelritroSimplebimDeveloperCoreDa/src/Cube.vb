@@ -309,7 +309,12 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
             Call RegistLayerToNumber(String.Concat("Layer: ", lTyp))
 
-            Call GoToIndependentEndTAG(streamSecReader)
+            ' The string table is written last and read first: later sections refer to its keys.
+            If lTyp = CubeStreamObjectType.Strings Then
+                Call ReadStrings(streamSecReader)
+            Else
+                Call GoToIndependentEndTAG(streamSecReader)
+            End If
 
         End While
 
@@ -825,6 +830,16 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
     Try
         ' The BinaryReader is not disposed: that would close the caller's stream.
         reader = New StreamSectionReader(New BinaryReader(stream), Me, modelViewLoader)
+
+        ' The string table first (it is written last).
+        Call ReadHead(reader)
+        While QueryToNextLayer(reader, lTyp)
+            If lTyp = CubeStreamObjectType.Strings Then
+                Call ReadStrings(reader)
+            Else
+                Call GoToIndependentEndTAG(reader)
+            End If
+        End While
 
         Call ReadHead(reader)
 

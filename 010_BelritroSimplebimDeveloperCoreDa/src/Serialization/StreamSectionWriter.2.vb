@@ -200,7 +200,8 @@ Namespace Serialization
         Protected Overridable Sub Dispose(disposing As Boolean)
 
             If Not Me.disposedValue Then
-
+                ' A section still open ends here (Cube.GetStream ends its sections by disposing them).
+                If m_Writer IsNot Nothing Then Close()
             End If
 
             Me.disposedValue = True

@@ -31,7 +31,7 @@ Namespace DataModel
             _AllUnits.Add(UnitType.Length, New LengthUnit())
             _AllUnits.Add(UnitType.Area, New AreaUnit())
             _AllUnits.Add(UnitType.Volume, New VolumeUnit())
-            _AllUnits.Add(UnitType.Mass, New MassUnit())
+            _AllUnits.Add(UnitType.Mass, New MassUnit(MassUnitName.Unknown))
             _AllUnits.Add(UnitType.Angle, New AngleUnit())
             _AllUnits.Add(UnitType.Temperature, New TemperatureUnit())
             _AllUnits.Add(UnitType.Time, New TimeUnit())
@@ -290,7 +290,7 @@ Namespace DataModel
                         ' The CountUnit argument is read before the assignment below runs, so the
                         ' model receives the old unit and the new one. If this call throws, the
                         ' dictionary still holds the old unit.
-                        _Base.SetUnit(CountUnit, value)
+                        _Base.ApplyUnitChange(CountUnit, value)
                     End If
                 End If
                 ' Indexer assignment adds or overwrites. On .NET Framework, overwriting an
@@ -325,7 +325,7 @@ Namespace DataModel
                     If Not value.IsUnitNameUnknown AndAlso Me.LengthUnit IsNot Nothing Then
                         ' The old unit is read before the dictionary is overwritten, so the model
                         ' sees the previous length unit.
-                        _Base.SetUnit(LengthUnit, value)
+                        _Base.ApplyUnitChange(LengthUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Length) = value
@@ -351,7 +351,7 @@ Namespace DataModel
                     value = New AreaUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.AreaUnit IsNot Nothing Then
-                        _Base.SetUnit(AreaUnit, value)
+                        _Base.ApplyUnitChange(AreaUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Area) = value
@@ -377,7 +377,7 @@ Namespace DataModel
                     value = New VolumeUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.VolumeUnit IsNot Nothing Then
-                        _Base.SetUnit(VolumeUnit, value)
+                        _Base.ApplyUnitChange(VolumeUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Volume) = value
@@ -400,10 +400,10 @@ Namespace DataModel
             Set(value As MassUnit)
                 _VerifyNotDisposed()
                 If value Is Nothing Then
-                    value = New MassUnit
+                    value = New MassUnit(MassUnitName.Unknown)
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.MassUnit IsNot Nothing Then
-                        _Base.SetUnit(MassUnit, value)
+                        _Base.ApplyUnitChange(MassUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Mass) = value
@@ -429,7 +429,7 @@ Namespace DataModel
                     value = New AngleUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.AngleUnit IsNot Nothing Then
-                        _Base.SetUnit(AngleUnit, value)
+                        _Base.ApplyUnitChange(AngleUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Angle) = value
@@ -455,7 +455,7 @@ Namespace DataModel
                     value = New TemperatureUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.TemperatureUnit IsNot Nothing Then
-                        _Base.SetUnit(TemperatureUnit, value)
+                        _Base.ApplyUnitChange(TemperatureUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Temperature) = value
@@ -480,7 +480,7 @@ Namespace DataModel
                     value = New TimeUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.TimeUnit IsNot Nothing Then
-                        _Base.SetUnit(TimeUnit, value)
+                        _Base.ApplyUnitChange(TimeUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Time) = value
@@ -506,7 +506,7 @@ Namespace DataModel
                     value = New PowerUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.PowerUnit IsNot Nothing Then
-                        _Base.SetUnit(PowerUnit, value)
+                        _Base.ApplyUnitChange(PowerUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Power) = value
@@ -532,7 +532,7 @@ Namespace DataModel
                     value = New PressureUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.PressureUnit IsNot Nothing Then
-                        _Base.SetUnit(PressureUnit, value)
+                        _Base.ApplyUnitChange(PressureUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Pressure) = value
@@ -557,7 +557,7 @@ Namespace DataModel
                     value = New SoundPressureUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.SoundPressureUnit IsNot Nothing Then
-                        _Base.SetUnit(SoundPressureUnit, value)
+                        _Base.ApplyUnitChange(SoundPressureUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.SoundPressure) = value
@@ -582,7 +582,7 @@ Namespace DataModel
                     value = New ForceUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.ForceUnit IsNot Nothing Then
-                        _Base.SetUnit(ForceUnit, value)
+                        _Base.ApplyUnitChange(ForceUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.Force) = value
@@ -609,7 +609,7 @@ Namespace DataModel
                     value = New ElectricCurrentUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.ElectricCurrentUnit IsNot Nothing Then
-                        _Base.SetUnit(ElectricCurrentUnit, value)
+                        _Base.ApplyUnitChange(ElectricCurrentUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.ElectricCurrent) = value
@@ -638,7 +638,7 @@ Namespace DataModel
                     value = New ElectricVoltageUnit
                 Else
                     If Not value.IsUnitNameUnknown AndAlso Me.ElectricVoltageUnit IsNot Nothing Then
-                        _Base.SetUnit(ElectricVoltageUnit, value)
+                        _Base.ApplyUnitChange(ElectricVoltageUnit, value)
                     End If
                 End If
                 _AllUnits(UnitType.ElectricVoltage) = value

@@ -204,7 +204,7 @@ Namespace DataModel
                 ElseIf Me._parentProject.Units.HasMassUnit Then
                     Return Me._parentProject.Units.MassUnit
                 End If
-                Return New MassUnit
+                Return New MassUnit(MassUnitName.Unknown)
             End Get
         End Property
 

@@ -27,7 +27,7 @@ Partial Public NotInheritable Class Model
         If _cube IsNot Nothing AndAlso Not _cube.IsDisposed Then
             ' The cube is told before any child is freed, so handlers still see the model with its
             ' key and collections intact.
-            _cube.OnModelDisposing(Me.Key)
+            _cube.OnBeforeModelClose(Me.Key)
         End If
 
         '***** remove (disposing) all children ************************************************
@@ -35,31 +35,17 @@ Partial Public NotInheritable Class Model
         ' removed/disposed automatically by the GC)
 
         ' free manage children
-        If yXLmXwiV7U IsNot Nothing Then
-            yXLmXwiV7U.Dispose()
-            yXLmXwiV7U = Nothing
-        End If
-        If mTags IsNot Nothing Then
-            mTags.Dispose()
-            mTags = Nothing
-        End If
+        yXLmXwiV7U = Nothing
         If _tables IsNot Nothing Then
             _tables.Dispose()
             _tables = Nothing
         End If
-        If _metadata IsNot Nothing Then
-            _metadata.Dispose()
-            _metadata = Nothing
-        End If
+        _metadata = Nothing
 
         If _cube IsNot Nothing Then
             If _cube.IsDisposed Then
                 Trace.WriteLine("")
             Else
-                If _cube.ModelSelection IsNot Nothing AndAlso Not _cube.ModelSelection.IsDisposed Then
-                    _cube.ModelSelection.Remove(Me)
-                End If
-
                 ' A failure while detaching from the reference geometry is only traced, so the
                 ' model is still removed from the cube's model list below.
                 Try
@@ -67,8 +53,8 @@ Partial Public NotInheritable Class Model
                         Me.ReferenceGeometry3D.GetModels().Remove(Me)
                         ' The geometry is dropped from the cube only once no model uses it any
                         ' more.
-                        If Me.ReferenceGeometry3D.GetModels().Count = 0 AndAlso _cube.ReferenceGeometries3D IsNot Nothing AndAlso Not _cube.ReferenceGeometries3D.IsDisposed Then
-                            _cube.ReferenceGeometries3D.Remove(mKey)
+                        If Me.ReferenceGeometry3D.GetModels().Count = 0 AndAlso _cube.ReferenceGeometries IsNot Nothing Then
+                            _cube.ReferenceGeometries.Remove(Me.ReferenceGeometry3DKey.Value)
                         End If
                     End If
                 Catch ex As Exception
@@ -77,61 +63,22 @@ Partial Public NotInheritable Class Model
 
                 ' Done last in this branch, after the selection and geometry no longer point to
                 ' this model.
-                _cube.Models.Remove(Me)
+                _cube.Models.RemoveInner(Me)
             End If
         End If
 
-        If mRelations IsNot Nothing Then
-            mRelations.Dispose()
-            mRelations = Nothing
-        End If
-        If mDerivedTables IsNot Nothing Then
-            mDerivedTables.Dispose()
-            mDerivedTables = Nothing
-        End If
-
-        If Me.HasReferenceGeometry3D Then
-            Me.ReferenceGeometry3D.UnregisterModel(Me)
-        End If
-
-        ' -1 marks the model as having no key.
-        mKey = -1
         yx3mJ3Lkhk = Nothing
         uYHmSfUIbL = Nothing
-        mAppearance3DOverrideKey = Nothing
-        mAppearance2DOverrideKey = Nothing
 
-        If mSpatialIndex IsNot Nothing Then
-            mSpatialIndex.Dispose()
-            mSpatialIndex = Nothing
-        End If
-        If mQuantities IsNot Nothing Then
-            mQuantities.Dispose()
-            mQuantities = Nothing
-        End If
-        If mClassifications IsNot Nothing Then
-            mClassifications.Dispose()
-            mClassifications = Nothing
+        If _classifications IsNot Nothing Then
+            _classifications.Dispose()
+            _classifications = Nothing
         End If
 
         If _cube IsNot Nothing AndAlso Not _cube.IsDisposed Then
-            _cube.OnModelDisposed(Me.Key)
+            _cube.OnModelClosed(Me.Key)
             _cube = Nothing
         End If
-
-        If mCalculationManager IsNot Nothing Then
-            mCalculationManager.Dispose()
-            mCalculationManager = Nothing
-        End If
-        If mDecimator IsNot Nothing Then
-            mDecimator.Dispose()
-            mDecimator = Nothing
-        End If
-
-        ' Leaves the model closed and unloaded, so its state flags match a freed model.
-        mIsClosed = True
-        mIsLoaded = False
-        mReferenceGeometryPath = Nothing
 
         '***** finalize removing ***********************************************************
         OxGqrjlUv8 = True

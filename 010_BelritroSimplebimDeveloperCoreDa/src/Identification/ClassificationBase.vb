@@ -147,7 +147,7 @@ Namespace Identification
             Get
                 'if we have a schema specified, then get it
                 If HasSchema AndAlso _classificationSchemaKeyValue <> -1 Then
-                    Return _cube.IdentificationSchemas(New IdentificationSchemaKey(_classificationSchemaKeyValue))
+                    Return _cube.IdentificationSchemas.Item(New IdentificationSchemaKey(_classificationSchemaKeyValue))
                 Else
                     Return Nothing
                 End If
@@ -436,7 +436,7 @@ Namespace Identification
 
             ' A key string the cube cannot resolve gives False rather than an exception. The same
             ' applies to the other string overloads.
-            If (_cube.Classifications.Find(key, keyValue)) Then
+            If (_cube.Classifications.TryGetKeyValue(key, keyValue)) Then
                 Return IsParentOfByKeyValue(keyValue)
             End If
 
@@ -465,7 +465,7 @@ Namespace Identification
         Public Overloads Function IsDescendantOf(key As String) As Boolean
             Dim keyValue As Integer
 
-            If (_cube.Classifications.Find(key, keyValue)) Then
+            If (_cube.Classifications.TryGetKeyValue(key, keyValue)) Then
                 Return IsDescendantOfByKeyValue(keyValue)
             End If
 
@@ -525,7 +525,7 @@ Namespace Identification
         Public Overloads Function IsChildOf(key As String) As Boolean
             Dim keyValue As Integer
 
-            If _cube.Classifications.Find(key, keyValue) Then
+            If _cube.Classifications.TryGetKeyValue(key, keyValue) Then
                 Return IsChildOfByKeyValue(keyValue)
             End If
 
@@ -567,7 +567,7 @@ Namespace Identification
 
             Dim keyValue As Integer
 
-            If _cube.Classifications.Find(key, keyValue) Then
+            If _cube.Classifications.TryGetKeyValue(key, keyValue) Then
                 Return IsAncestorOfByKeyValue(keyValue)
             End If
 
@@ -613,7 +613,7 @@ Namespace Identification
 
             Dim keyValue As Integer
 
-            If _cube.Classifications.Find(key, keyValue) Then
+            If _cube.Classifications.TryGetKeyValue(key, keyValue) Then
                 Return IsSiblingOfByKeyValue(keyValue)
             End If
 
@@ -654,7 +654,7 @@ Namespace Identification
 
                 Dim keyValue As Integer
 
-                If _cube.Classifications.Find(key, keyValue) Then
+                If _cube.Classifications.TryGetKeyValue(key, keyValue) Then
                     Return IsClassifiedAsByKeyValue(keyValue)
                 End If
 

@@ -74,7 +74,7 @@ Namespace Identification
                 ' The text key is first turned into a key value through the cube-wide register. A
                 ' text unknown there gives Nothing instead of an exception, so a caller cannot
                 ' tell an unknown key from one this column does not carry.
-                If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.rRvUmH88Ox(key, val) Then
+                If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetKeyValue(key, val) Then
                     Return Item(val)
                 Else
                     Return Nothing
@@ -114,7 +114,7 @@ Namespace Identification
                     ' one's result is returned is not fixed.
                     For Each entry In Me
                         Dim colClh As ClassificationBase
-                        If entry.jdQWbZgVZo(classificationKeyValue, colClh) Then
+                        If entry.FindParentByKey(classificationKeyValue, colClh) Then
                             Return colClh
                         End If
                     Next
@@ -165,7 +165,7 @@ Namespace Identification
             Dim clh As ClassificationBase
             ' Resolving through the cube register means only a classification known to the cube
             ' can be added by key value.
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.Y6yU8GDNEL(classificationKeyValue, clh) Then
+            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetValue(classificationKeyValue, clh) Then
                 Return Add(clh)
             Else
                 Return False
@@ -187,7 +187,7 @@ Namespace Identification
                 ' steps run together here and in RemoveByKeyValue so the two stay in step.
                 m_Dictionary.Add(classification.GetKey, classification)
                 Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
-                Call modelClhs.tPfZj4VE8o(classification, CType(m_Parent, DataModel.ColumnBase))
+                Call modelClhs.AddToElementaryColumns(classification, CType(m_Parent, DataModel.ColumnBase))
                 Return True
             Else
                 Return False
@@ -209,7 +209,7 @@ Namespace Identification
 
             ThrowIfDisposed()
             Dim result As Integer
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.rRvUmH88Ox(key, result) Then
+            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetKeyValue(key, result) Then
                 ' Like the other Contains overloads, this answers True for a classification
                 ' reached only through another entry.
                 Return ContainsByKeyValue(result)
@@ -252,7 +252,7 @@ Namespace Identification
             Else
                 For Each entry In Me
                     Dim clh As ClassificationBase
-                    If entry.jdQWbZgVZo(classificationKeyValue, clh) Then
+                    If entry.FindParentByKey(classificationKeyValue, clh) Then
                         Return True
                     End If
                 Next
@@ -270,7 +270,7 @@ Namespace Identification
 
             ThrowIfDisposed()
             Dim val As Integer
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.rRvUmH88Ox(key, val) Then
+            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetKeyValue(key, val) Then
                 Return ContainsDirectlyByKeyValue(val)
             Else
                 Return False
@@ -355,7 +355,7 @@ Namespace Identification
             ' absent key leaves the register untouched.
             If m_Dictionary.Remove(classificationKeyValue) Then
                 Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
-                Call modelClhs.PqWZoZX67X(classificationKeyValue, CType(m_Parent, DataModel.ColumnBase))
+                Call modelClhs.RemoveFromElementaryColumns(classificationKeyValue, CType(m_Parent, DataModel.ColumnBase))
                 result = True
             Else
                 result = False
@@ -395,11 +395,11 @@ Namespace Identification
                 ' Every direct entry is withdrawn from the model-wide register before the
                 ' dictionary is dropped. Release on its own would leave those register entries in
                 ' place.
-                For Each item In Me
+                For Each item As ClassificationBase In Me
                     ' A failure for one entry is swallowed, so the remaining entries are still
                     ' withdrawn and Release still runs.
                     Try
-                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.PqWZoZX67X(item.GetKey, DirectCast(m_Parent, DataModel.ColumnBase))
+                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.RemoveFromElementaryColumns(item.GetKey, DirectCast(m_Parent, DataModel.ColumnBase))
                     Catch ex As Exception
                     End Try
                 Next

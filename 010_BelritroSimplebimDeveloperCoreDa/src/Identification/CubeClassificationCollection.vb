@@ -922,10 +922,10 @@ Namespace Identification
                 If classificationInsertionIndex = -1 Then
                     ' add to the end
                     s_classificationKeyValue = s_classificationKeyValue + 1
-                    classification.TlKWIJZUuO(s_classificationKeyValue)
+                    classification.SetKey(s_classificationKeyValue)
                 Else
                     ' put it where it should be
-                    classification.TlKWIJZUuO(classificationInsertionIndex)
+                    classification.SetKey(classificationInsertionIndex)
 
                     ' Keeps the counter at or above any explicitly placed value, so later appends
                     ' never reuse it. Example: with the counter at 5, inserting at 12 gives the

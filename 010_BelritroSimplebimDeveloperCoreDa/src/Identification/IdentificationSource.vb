@@ -25,6 +25,16 @@ Namespace Identification
             End Get
         End Property
 
+        ''' <summary>The key value the source collection registers the source under.</summary>
+        Friend Property SourceKeyIndex As Integer
+            Get
+                Return MyBase.Key
+            End Get
+            Set(value As Integer)
+                MyBase.Key = value
+            End Set
+        End Property
+
         Public Overloads Shared Operator =(left As IdentificationSource, right As IdentificationSource) As Boolean
             ' Nothing equals only Nothing, and the check runs before any member is called.
             If left Is Nothing Then

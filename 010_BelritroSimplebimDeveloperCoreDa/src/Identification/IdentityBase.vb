@@ -101,7 +101,7 @@ Namespace Identification
                 End If
 
                 Dim collection = cube.IdentificationSchemas
-                Return collection(New IdentificationSchemaKey(_schema))
+                Return collection.Item(New IdentificationSchemaKey(_schema))
 
             End Get
         End Property

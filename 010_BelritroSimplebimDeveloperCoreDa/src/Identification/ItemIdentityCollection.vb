@@ -115,7 +115,7 @@ Namespace Identification
 
 				'---- search in the parent identity collection with
 				'---- the same key string
-				If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(key,
+				If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key,
 																									identityKeyValue)) Then
 
 					'---- return the corresponding identity item
@@ -172,7 +172,7 @@ Namespace Identification
 
 			'---- search in the parent identity collection with
 			'---- the same key string
-			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(key, identityItem)) Then
+			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key, identityItem)) Then
 
 				'---- add the corresponding identity item
 				Return Add(identityItem)
@@ -290,7 +290,7 @@ Namespace Identification
 
 				'---- get the identity key corresponding to key in
 				'---- the model
-				If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(key, identityKeyValue) AndAlso
+				If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key, identityKeyValue) AndAlso
 					Contains(identityKeyValue)) _
 				Then
 
@@ -381,7 +381,7 @@ Namespace Identification
 
 			'---- get the identity key corresponding to key in
 			'---- the model
-			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(key, identityKeyvalue)) Then
+			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key, identityKeyvalue)) Then
 
 				'---- remove the identity with the corresponding key
 				Return Remove(identityKeyvalue)

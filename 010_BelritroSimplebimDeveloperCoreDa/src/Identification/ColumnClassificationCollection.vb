@@ -187,7 +187,7 @@ Namespace Identification
                 ' steps run together here and in RemoveByKeyValue so the two stay in step.
                 m_Dictionary.Add(classification.GetKey, classification)
                 Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
-                Call modelClhs.AddToElementaryColumns(classification, CType(m_Parent, DataModel.ColumnBase))
+                Call modelClhs.ColumnIsClassifiedBy(classification, CType(m_Parent, DataModel.ColumnBase))
                 Return True
             Else
                 Return False
@@ -355,7 +355,7 @@ Namespace Identification
             ' absent key leaves the register untouched.
             If m_Dictionary.Remove(classificationKeyValue) Then
                 Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
-                Call modelClhs.RemoveFromElementaryColumns(classificationKeyValue, CType(m_Parent, DataModel.ColumnBase))
+                Call modelClhs.ColumnIsNotClassifiedBy(classificationKeyValue, CType(m_Parent, DataModel.ColumnBase))
                 result = True
             Else
                 result = False
@@ -399,7 +399,7 @@ Namespace Identification
                     ' A failure for one entry is swallowed, so the remaining entries are still
                     ' withdrawn and Release still runs.
                     Try
-                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.RemoveFromElementaryColumns(item.GetKey, DirectCast(m_Parent, DataModel.ColumnBase))
+                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.ColumnIsNotClassifiedBy(item.GetKey, DirectCast(m_Parent, DataModel.ColumnBase))
                     Catch ex As Exception
                     End Try
                 Next

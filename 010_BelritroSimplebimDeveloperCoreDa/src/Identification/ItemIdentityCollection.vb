@@ -172,7 +172,7 @@ Namespace Identification
 
 			'---- search in the parent identity collection with
 			'---- the same key string
-			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key, identityItem)) Then
+			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(key, identityItem)) Then
 
 				'---- add the corresponding identity item
 				Return Add(identityItem)

@@ -72,7 +72,7 @@ Namespace Identification
       Dim classId As Integer
 
       ' A key that does not resolve to a classification gives False instead of an exception.
-      If Not Me.oHost.Cube.Classifications.TryGetClassificationKey(key, classId) Then
+      If Not Me.oHost.Cube.Classifications.TryGetKeyValue(key, classId) Then
         Return False
       End If
 
@@ -85,7 +85,7 @@ Namespace Identification
     ''' </summary>
     Public Function Contains(ByVal item As ClassificationBase) As Boolean
 
-      Return Me.Contains(item.ClassificationID)
+      Return Me.Contains(item.GetKey)
 
     End Function
 
@@ -132,13 +132,13 @@ Namespace Identification
     ''' so a shared chain of parents is added only once.
     ''' </summary>
     Private Sub AddClassification(ByVal item As ClassificationBase)
-      If Me.oClassifications.ContainsKey(item.ClassificationID) Then
+      If Me.oClassifications.ContainsKey(item.GetKey) Then
         Return
       End If
 
       ' The item is added before recursing, so a parent chain that leads back to an already added
       ' item ends here instead of looping.
-      Me.oClassifications.Add(item.ClassificationID, item)
+      Me.oClassifications.Add(item.GetKey, item)
 
       If item.HasParent Then
         Me.AddClassification(item.Parent)
@@ -172,17 +172,17 @@ Namespace Identification
 
       ' The set is created before the duplicate check, but it is filled right after, so no empty
       ' set is left behind.
-      If Not Me.oUsedTables.TryGetValue(item.ClassificationID, classificationTableIndex) Then
+      If Not Me.oUsedTables.TryGetValue(item.GetKey, classificationTableIndex) Then
         classificationTableIndex = New HashSet(Of Integer)
-        Me.oUsedTables.Add(item.ClassificationID, classificationTableIndex)
+        Me.oUsedTables.Add(item.GetKey, classificationTableIndex)
       End If
 
-      If classificationTableIndex.Contains(row.Key) Then
+      If classificationTableIndex.Contains(row.KeyValue) Then
         Return False
       End If
 
       Me.AddClassification(item)
-      classificationTableIndex.Add(row.Key)
+      classificationTableIndex.Add(row.KeyValue)
       Return True
 
     End Function
@@ -297,7 +297,7 @@ Namespace Identification
 
           ' Row keys that no longer resolve in the host's tables are skipped without error, so the
           ' result can be smaller than the index set.
-          If currentIndex.TryGetValue(iTableRowKey, currentTable) Then
+          If currentIndex.TryGetTable(iTableRowKey, currentTable) Then
             result.Add(currentTable)
           End If
 
@@ -375,63 +375,25 @@ Namespace Identification
 
       ' # test if the classification-ID is already used by the list
       ' # if not, create a new one
-      If Not Me.oUsedColumns.TryGetValue(item.ClassificationID, classificationColumnId) Then
+      If Not Me.oUsedColumns.TryGetValue(item.GetKey, classificationColumnId) Then
         classificationColumnId = New HashSet(Of Integer)
-        Me.oUsedColumns.Add(item.ClassificationID, classificationColumnId)
+        Me.oUsedColumns.Add(item.GetKey, classificationColumnId)
       End If
 
       ' # if the current classificationcolumnId already contains the requested id, 
       ' #   then return false
-      If classificationColumnId.Contains(column.Key) Then
+      If classificationColumnId.Contains(column.KeyValue) Then
         Return False
       End If
 
       Me.AddClassification(item)
 
       ' # add the column to the list of columns using the classification-item
-      classificationColumnId.Add(column.Key)
+      classificationColumnId.Add(column.KeyValue)
       Return True
 
     End Function
 
-    ''' <summary>
-    ''' Removes the classifications used by targetColumn and sourceColumn from the index and registers
-    ''' the classifications of sourceColumn for targetColumn and the classifications of targetColumn for sourceColumn.
-    ''' </summary>
-    ''' <param name="targetColumn">the column, that get, after executing this procedure, all classifications used by the sourceColumn.</param>
-    ''' <param name="sourceColumn">must not be nothing</param>
-    Friend Sub ExchangeColumnClassifications(ByVal targetColumn As ColumnBase, ByVal sourceColumn As ColumnBase)
-
-      ' Below this build level the exchange does nothing, and both columns keep their current
-      ' index entries.
-      If CurrentTrixBuild.Actual < [Identity].IdentificationVersion.Trix_V01_00_00_CompleteImplementation Then
-        Return
-      End If
-
-      ' All removals run before any registration. If target and source share a classification,
-      ' registering it for the target first would let the later removal pass drop it again. These
-      ' calls touch only this model's indexes, so each loop reads the column's own classification
-      ' collection.
-      For Each classificationItem As ClassificationBase In DirectCast(targetColumn.Classifications, ColumnClassificationCollection)
-        Me.ColumnIsNotClassifiedBy(classificationItem.ClassificationID, targetColumn)
-      Next
-
-      For Each classificationItem As ClassificationBase In DirectCast(sourceColumn.Classifications, ColumnClassificationCollection)
-        Me.ColumnIsNotClassifiedBy(classificationItem.ClassificationID, sourceColumn)
-      Next
-
-      ' Registration cannot collide, because both columns were cleared from the index above. A
-      ' classification dropped from oClassifications during removal is added back here by
-      ' AddClassification.
-      For Each classificationItem As ClassificationBase In DirectCast(sourceColumn.Classifications, ColumnClassificationCollection)
-        Me.ColumnIsClassifiedBy(classificationItem, targetColumn)
-      Next
-
-      For Each classificationItem As ClassificationBase In DirectCast(targetColumn.Classifications, ColumnClassificationCollection)
-        Me.ColumnIsClassifiedBy(classificationItem, sourceColumn)
-      Next
-
-    End Sub
 
     ''' <summary>
     ''' Mirrors TableIsNotClassifiedBy. An unknown classification or column returns False and leaves
@@ -450,7 +412,7 @@ Namespace Identification
 
       ' # if the list of children has been found by trygetvalue(), 
       ' # but doesn't has the current column as child, then return false
-      If Not classificationColumnId.Contains(column.Key) Then
+      If Not classificationColumnId.Contains(column.KeyValue) Then
         Return False
       End If
 
@@ -458,7 +420,7 @@ Namespace Identification
       ' # list contains the requested column
 
       ' # remove the column from the list of columnIDs
-      classificationColumnId.Remove(column.Key)
+      classificationColumnId.Remove(column.KeyValue)
 
       ' # if the classificationColumnId no longer has any children, then remove the classificationColumnId 
       ' #   from the list of classificationColumnIds
@@ -553,7 +515,7 @@ Namespace Identification
         For Each columnID In columnIDs
 
           ' Column IDs that no longer resolve through the host's table collection are skipped.
-          If currentIndex.TryGetValue(columnID, currentColumn) Then
+          If currentIndex.TryGetColumn(columnID, currentColumn) Then
             result.Add(currentColumn)
           End If
 

@@ -408,7 +408,7 @@ Namespace Identification
 
                 For Each tableKeyValue In _usedInColumns(identityKeyValue)
 
-                    Dim table As Table = _model.Tables.ItemByKeyValue(tableKeyValue)
+                    Dim table As Table = _model.Tables.Item(tableKeyValue)
 
                     column = table.Columns(New IdentityKey(identityKeyValue))
 

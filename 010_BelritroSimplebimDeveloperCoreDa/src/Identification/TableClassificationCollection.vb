@@ -56,7 +56,7 @@ Namespace Identification
 				ensureUnconsumed()
 				Dim classificationKeyValue As Int32
 				' A name unknown to the cube gives Nothing rather than an exception.
-				If Me.ownerTable.Cube.Classifications.TryGetValue(key, classificationKeyValue) Then
+				If Me.ownerTable.Cube.Classifications.TryGetKeyValue(key, classificationKeyValue) Then
 					Return Me.Item(classificationKeyValue)
 				End If
 				Return Nothing
@@ -79,7 +79,7 @@ Namespace Identification
 				' If no direct entry matches, each direct classification's nested set is searched.
 				' The first match in dictionary enumeration order wins.
 				For Each child In Me
-					If child.TryGetValueInternal(classificationKeyValue, classification) Then
+					If child.FindParentByKey(classificationKeyValue, classification) Then
 						Return classification
 					End If
 				Next
@@ -117,26 +117,26 @@ Namespace Identification
 			ensureUnconsumed()
 			' This check also searches nested classifications, so a classification already
 			' reachable under a direct one cannot be added directly and returns False.
-			If Me.Contains(item.KeyValue) Then Return False
+			If Me.Contains(item.GetKey) Then Return False
 			' The order is: local dictionary, then the model register, then Classify. The
 			' duplicate check above keeps Dictionary.Add from throwing here.
-			Me.directClassifications.Add(item.KeyValue, item)
-			Me.ownerTable.Model.Classifications.Add(item, Me.ownerTable)
-			Me.ownerTable.Model.Classify(Me.ownerTable, item)
+			Me.directClassifications.Add(item.GetKey, item)
+			Me.ownerTable.Model.Classifications.TableIsClassifiedBy(item, Me.ownerTable)
+			Me.ownerTable.Model.RaiseTableClassificationAdded(Me.ownerTable, item)
 			Return True
 		End Function
 
 		Public Function Contains(key As String) As Boolean
 			ensureUnconsumed()
 			Dim classificationKeyValue As Int32
-			If Me.ownerTable.Cube.Classifications.TryGetValue(key, classificationKeyValue) Then
+			If Me.ownerTable.Cube.Classifications.TryGetKeyValue(key, classificationKeyValue) Then
 				Return Me.Contains(classificationKeyValue)
 			End If
 			Return False
 		End Function
 
 		Public Function Contains(item As ClassificationBase) As Boolean
-			Return Me.Contains(item.KeyValue)
+			Return Me.Contains(item.GetKey)
 		End Function
 
 		Public Function Contains(key As ClassificationKey) As Boolean
@@ -148,7 +148,7 @@ Namespace Identification
 			ensureUnconsumed()
 			If Me.directClassifications.ContainsKey(classificationKeyValue) Then Return True
 			For Each child In Me
-				If child.TryGetValueInternal(classificationKeyValue, classification) Then Return True
+				If child.FindParentByKey(classificationKeyValue, classification) Then Return True
 			Next
 			Return False
 		End Function
@@ -156,14 +156,14 @@ Namespace Identification
 		Public Function ContainsDirectly(key As String) As Boolean
 			ensureUnconsumed()
 			Dim classificationKeyValue As Int32
-			If Me.ownerTable.Cube.Classifications.TryGetValue(key, classificationKeyValue) Then
+			If Me.ownerTable.Cube.Classifications.TryGetKeyValue(key, classificationKeyValue) Then
 				Return Me.containsDirectly(classificationKeyValue)
 			End If
 			Return False
 		End Function
 
 		Public Function ContainsDirectly(item As ClassificationBase) As Boolean
-			Return Me.containsDirectly(item.KeyValue)
+			Return Me.containsDirectly(item.GetKey)
 		End Function
 
 		Public Function ContainsDirectly(key As ClassificationKey) As Boolean
@@ -180,13 +180,13 @@ Namespace Identification
 			Dim classification As ClassificationBase = Nothing
 			ensureUnconsumed()
 			If Me.ownerTable.Cube.Classifications.TryGetValue(key, classification) Then
-				Return Me.removeInternal(classification.KeyValue)
+				Return Me.removeInternal(classification.GetKey)
 			End If
 			Return False
 		End Function
 
 		Public Function Remove(item As ClassificationBase) As Boolean
-			Return Me.removeInternal(item.KeyValue)
+			Return Me.removeInternal(item.GetKey)
 		End Function
 
 		Public Function Remove(key As ClassificationKey) As Boolean
@@ -198,8 +198,8 @@ Namespace Identification
 			' Only direct entries can be removed. A classification that is only nested returns
 			' False and leaves the model untouched.
 			If Me.directClassifications.Remove(key) Then
-				Me.ownerTable.Model.Classifications.Remove(key, Me.ownerTable.KeyValue)
-				Me.ownerTable.Model.Declassify(Me.ownerTable, key)
+				Me.ownerTable.Model.Classifications.TableIsNotClassifiedBy(key, Me.ownerTable.KeyValue)
+				Me.ownerTable.Model.OnTableClassificationRemoved(Me.ownerTable, key)
 				Return True
 			End If
 			Return False
@@ -230,7 +230,7 @@ Namespace Identification
 				' Failures are swallowed so that one failed unregistration does not stop the rest.
 				' Declassify is not called here.
 				Try
-					Me.ownerTable.Model.Classifications.Remove(child.KeyValue, Me.ownerTable.KeyValue)
+					Me.ownerTable.Model.Classifications.TableIsNotClassifiedBy(child.GetKey, Me.ownerTable.KeyValue)
 				Catch ex As Exception
 				End Try
 			Next

@@ -18,49 +18,14 @@ Namespace Identification
         ''' </summary>
         Private used_table_in_column As Dictionary(Of Integer, Integer)
 
+        ''' <summary>The identities of a table; owner is the identity registry the base collection registers them with.</summary>
+        Friend Sub New(ByVal owner As IIdentifiable, ByVal table As Table)
+            MyBase.New(owner)
+            mTable = table
+            used_table_in_column = New Dictionary(Of Integer, Integer)
+        End Sub
 
-        ''' <summary>
-        ''' Returns False for an identity already mapped and leaves the model untouched; otherwise
-        ''' both the map and the model register it.
-        ''' </summary>
-        Friend Function addColumnIdentity(ByVal cIdentity As IdentityBase, ByVal table_in_column_key As Integer, ByVal column_key As Integer) As Boolean
 
-            CheckDisposed()
-
-            If (used_table_in_column.ContainsKey(cIdentity.KeyValue) = False) Then
-
-                used_table_in_column.Add(cIdentity.KeyValue, table_in_column_key)
-
-                ' The model receives column_key, while the map keeps table_in_column_key for later
-                ' lookups against mTable.
-                getModel().Identities.addIdentity(cIdentity, column_key)
-
-                Return True
-
-            Else
-
-                Return False
-
-            End If
-
-        End Function
-        Friend Function removeColumnIdentity(ByVal column_identity_key As Integer, ByVal table_in_column_key As Integer) As Boolean
-
-            CheckDisposed()
-
-            ' The model is only asked to remove what this map held, so an unknown key returns
-            ' False without reaching it.
-            If (used_table_in_column.Remove(column_identity_key) = True) Then
-
-                Return getModel().Identities.removeIdentity(column_identity_key, table_in_column_key)
-
-            Else
-
-                Return False
-
-            End If
-
-        End Function
 
         ''' <summary>
         ''' Gets the identities retrieved from referenced Cube (used in <see cref="Table.Columns"/> of the corresponding Table in the Model.
@@ -71,7 +36,7 @@ Namespace Identification
 
                 CheckDisposed()
 
-                Dim localCubeIdentities As CubeIdentityCollection = getCube().Identities
+                Dim localCubeIdentities As CubeIdentityCollection = Me.Parent.Identities
 
                 ' der Column Identifier holen und speichern =========================================================
 
@@ -86,7 +51,7 @@ Namespace Identification
                     Dim column_identity_key = keyValuePair.Key
 
                     ' append the cube identity (item) in the table
-                    Dim cube_identity_item As IdentityBase = localCubeIdentities.getIdentity(column_identity_key)
+                    Dim cube_identity_item As IdentityBase = localCubeIdentities.Item(column_identity_key)
                     newIdentities.Add(cube_identity_item)
 
                 Next
@@ -109,7 +74,7 @@ Namespace Identification
             Dim column_identity As IdentityBase = Nothing
             CheckDisposed()
 
-            If (getCube().Identities.TryGetValue(key, column_identity) = True) Then
+            If (Me.Parent.Identities.TryGetValue(key, column_identity) = True) Then
 
                 Return lookupColumn(column_identity.KeyValue)
 
@@ -158,7 +123,7 @@ Namespace Identification
             ' the identity is absent.
             If (column_key <> 0) Then
 
-                Return mTable.Columns.getColumn(column_key)
+                Return mTable.Columns.ItemByKeyValue(column_key)
 
             End If
 
@@ -174,7 +139,7 @@ Namespace Identification
             Dim column_identity As IdentityBase = Nothing
             CheckDisposed()
 
-            If (getCube().Identities.TryGetValue(key, column_identity) = True) Then
+            If (Me.Parent.Identities.TryGetValue(key, column_identity) = True) Then
 
                 Return New ColumnKey(lookupColumnKey(column_identity.KeyValue))
 
@@ -228,7 +193,7 @@ Namespace Identification
                 mTable = Nothing
                 used_table_in_column = Nothing
 
-                clearItems()
+                FinalDispose()
 
             End If
 
@@ -241,7 +206,7 @@ Namespace Identification
             mTable = Nothing
             used_table_in_column = Nothing
 
-            disposeItems()
+            DisposeManaged()
 
         End Sub
 

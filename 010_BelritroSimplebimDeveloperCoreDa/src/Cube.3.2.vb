@@ -121,39 +121,6 @@ Partial Public NotInheritable Class Cube
             Return propertyID
         End If
     End Function
-    Friend Sub CreateCellReference(ByVal modelID As Integer, ByVal tableID As Integer, ByVal row As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row)
-        Dim r As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(modelID, tableID)
-        ' Dictionary.Add throws ArgumentException if the same model and table pair is registered
-        ' twice, so each pair maps to exactly one row.
-        Me.rowsByReference.Add(r.LongValue, row)
-    End Sub
-    Friend Function ReadCellReference(ByVal reader As Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal hasGuids As Boolean, ByVal model As Belritro.simplebim.Developer.Core.DataCube.DataModel.Model) As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row
-        Dim tableID As Integer
-        Dim identityID As Integer
-
-        ' The identity value is still read so the reader stays positioned on the table id that
-        ' follows.
-        If hasGuids Then
-            identityID = Me.instanceIDsConvert(reader.ReadInt32)
-        Else
-            identityID = reader.ReadInt32
-        End If
-
-        tableID = reader.ReadInt32
-
-        ' The key uses the current model's ID rather than a stored one. Item throws
-        ' KeyNotFoundException unless CreateCellReference ran for this pair before.
-        Dim r As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(model.ID, tableID)
-        Return rowsByReference.Item(r.LongValue)
-    End Function
-    Friend Function GetCellReference(ByVal modelID As Integer, ByVal tableID As Integer) As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row
-        Dim r As New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(modelID, tableID)
-        Return Me.rowsByReference.Item(r.LongValue)
-    End Function
-    Friend Function TryGetCellReference(ByVal modelID As Integer, ByVal tableID As Integer, ByRef row As Belritro.simplebim.Developer.Core.DataCube.DataModel.Row) As Boolean
-        Dim r As New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue(modelID, tableID)
-        Return Me.rowsByReference.TryGetValue(r.LongValue, row)
-    End Function
     ''' <summary>
     ''' These Create methods fill the maps while a file loads. Add throws on a repeated record id,
     ''' and each one must run before the matching Get or Read call.
@@ -169,18 +136,6 @@ Partial Public NotInheritable Class Cube
     End Sub
     Friend Sub CreateAssayReference(ByVal recordID As Integer, ByVal propertyKey As Integer)
         Me.assaysConvert.Add(recordID, propertyKey)
-    End Sub
-    Friend Sub WriteModelKeys(ByVal writer As System.IO.BinaryWriter)
-        Using sectionWriter As New Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter(4, Me, writer)
-            ' Layout is the count, then each entry's value before its key. Any reader of this
-            ' section must follow the same order.
-            sectionWriter.Write(Me.modelKeys.Count)
-            For Each pair As KeyValuePair(Of String, Integer) In Me.modelKeys
-                sectionWriter.Write(pair.Value)
-                sectionWriter.Write(pair.Key)
-            Next
-            sectionWriter.Close()
-        End Using
     End Sub
     ''' <summary>
     ''' Once these are Nothing, the Get and Read conversion methods that use them throw
@@ -208,9 +163,9 @@ Partial Public NotInheritable Class Cube
 
     Public ReadOnly Property IsEmpty As Boolean
         Get
-            Me.CheckDisposed()
+            Me.ThrowIfDisposed()
             ' And, unlike AndAlso, evaluates every count even after one is already non-zero.
-            Return (Me.Models.Count = 0 And Me.Disciplines.Count = 0 And Me.Identities.Count = 0 And Me.Classifications.Count = 0 And Me.ReferenceGeometry.Count = 0)
+            Return (Me.Models.Count = 0 And Me.Identities.Count = 0 And Me.Classifications.Count = 0 And Me.ReferenceGeometries.Count = 0)
         End Get
     End Property
 
@@ -228,17 +183,6 @@ Partial Public NotInheritable Class Cube
 
 #Region "Private Methods"
 
-    ''' <param name="modelKey">Key of the model involved in this event (new model, changed model or closed model)</param>
-    Friend Sub OnModelAdded(ByVal modelKey As Identification.ModelKey)
-        ' Do ... Loop Until True runs the body exactly once, which lets Exit Sub skip raising the
-        ' event after dispose or while change events are suppressed.
-        Do
-            If Me.disposed Then Exit Sub
-            If Me.suppressChangedEvents Then Exit Sub
-
-            RaiseEvent ModelAdded(Me, New Belritro.simplebim.Developer.Core.DataCube.DataModel.ModelEventArgs(modelKey))
-        Loop Until True
-    End Sub
 #End Region
 
 

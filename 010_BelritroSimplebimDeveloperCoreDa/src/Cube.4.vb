@@ -109,26 +109,14 @@ Partial Public NotInheritable Class Cube
 
         For Each model As Model In Models
             For Each table As Table In model.Tables
-                ' Each table's length is added before table.Optimize runs, so the logged size is
-                ' the total measured before optimizing rather than after.
-                size += table.Length
                 table.Optimize()
             Next
         Next
-        ' This loop only adds to the size. Reference geometries are not optimized, and only the
-        ' sources of ReferenceGeometry3D items are counted; other geometry kinds add nothing.
-        For Each geometry As ReferenceGeometryBase In ReferenceGeometries
-            If TypeOf geometry Is ReferenceGeometry3D Then
-                For Each source In DirectCast(geometry, ReferenceGeometry3D).Sources
-                    size += source.Length
-                Next
-            End If
-        Next
 
         timer.Stop()
-        ' Elapsed time is passed first and total size second; the placeholders in message 34930
-        ' must match this order.
-        Logger.Trace(String.Format(Msg.GetMessage(34930), timer.Elapsed.ToString(), size.ToString()))
+        ' Elapsed time is passed first and total size second (no table or geometry here reports a
+        ' size, so it stays 0); the placeholders in message 34930 must match this order.
+        Trace.WriteLine(String.Format(Msg.GetMessage(34930), timer.Elapsed.ToString(), size.ToString()))
         timer = Nothing
     End Sub
 
@@ -168,7 +156,7 @@ Partial Public NotInheritable Class Cube
             ThrowIfDisposed()
             ' Nothing is stored as an empty string, so the address entry written here never holds
             ' a null value.
-            Me.Metadata(CubeMetadataStandard.CreatedByAddress) = If(value, "")
+            Me.Metadata.SetItem(CubeMetadataStandard.CreatedByAddress, If(value, ""))
         End Set
     End Property
 

@@ -163,7 +163,7 @@ Partial Public NotInheritable Class Cube
         ' When False is returned, the caller's color is left untouched, so callers must use the
         ' result before reading it.
         If Me._appearance3D IsNot Nothing Then
-            If Me.Appearance3DOverride.HasColor Then
+            If Me.Appearance3DOverride.DefinesColor Then
                 color = Me.Appearance3DOverride.Color
                 Return True
             Else
@@ -188,7 +188,7 @@ Partial Public NotInheritable Class Cube
 
         ' When False is returned, transparency keeps whatever value the caller passed in.
         If Me._appearance3D IsNot Nothing Then
-            If Me.Appearance3DOverride.HasTransparency Then
+            If Me.Appearance3DOverride.DefinesTransparency Then
                 transparency = Me.Appearance3DOverride.Transparency
                 Return True
             Else

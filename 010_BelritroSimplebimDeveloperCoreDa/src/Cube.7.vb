@@ -138,7 +138,7 @@ Partial Public NotInheritable Class Cube
         End If
 
         If kJO9gBNUem IsNot Nothing Then
-            kJO9gBNUem.Dispose()
+            kJO9gBNUem.Destruct()
             kJO9gBNUem = Nothing
         End If
 
@@ -149,17 +149,11 @@ Partial Public NotInheritable Class Cube
 
         ' - Metadata 
 
-        If tXA9PUwSwq IsNot Nothing Then
-            tXA9PUwSwq.Dispose()
-            tXA9PUwSwq = Nothing
-        End If
+        tXA9PUwSwq = Nothing
 
         ' - Settings 
 
-        If khQ9exEbFE IsNot Nothing Then
-            khQ9exEbFE.Dispose()
-            khQ9exEbFE = Nothing
-        End If
+        khQ9exEbFE = Nothing
 
         ' On the full path this flag is set only after every member has been released.
         IMO93FKKld = True

@@ -11,6 +11,24 @@ Namespace DataModel
 Partial Public NotInheritable Class FullAccessTable
     Inherits Table
 
+    Private fRows As FullAccessTableRowCollection
+
+    Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As Model, ByVal keyValue As Integer, ByVal initialColumnCapacity As Integer)
+        MyBase.New(identity, parent, keyValue, initialColumnCapacity)
+        fRows = New FullAccessTableRowCollection(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Converts another table: the rows are moved over with their keys and cells.
+    ''' </summary>
+    Friend Sub New(ByVal source As Table)
+        MyBase.New(source)
+        fRows = New FullAccessTableRowCollection(Me, source.Rows.Count)
+        For Each sourceRow As Row In source.Rows
+            fRows.AddOrMoveRow(sourceRow)
+        Next
+    End Sub
+
     ''' <summary>
     ''' A table whose rows exist but whose columns all lack values still counts as empty.
     ''' </summary>

@@ -46,6 +46,23 @@ Namespace DataModel
         Private _typeNames As Dictionary(Of CellKey, String)
 
 
+        Friend Sub New(ByVal identity As IdentityBase, ByVal parent As Model, ByVal keyValue As Integer, ByVal initialColumnCapacity As Integer)
+            MyBase.New(identity, parent, keyValue, initialColumnCapacity)
+            init()
+        End Sub
+
+        ' converts another table: each row is written again with its key and cell values
+        Friend Sub New(ByVal source As Table)
+            MyBase.New(source)
+            init()
+            For Each sourceRow As Row In source.Rows
+                Dim newRow As Row = CreateRow(sourceRow.KeyValue)
+                For Each sourceCell As Cell In sourceRow.Cells
+                    newRow.Cells(sourceCell.Column.Key).SetValue(sourceCell.Value)
+                Next
+            Next
+        End Sub
+
         ' initializes the table
         Private Sub init()
             ' _isFirstRow is set to True so that the columns are registered when the first row is

@@ -14,45 +14,37 @@ Namespace DataModel
         Inherits ModelItemBase
         Implements IDisposable
         Implements IWithAppearance3D
-        Implements IIdentityRegistry
+        Implements IIdentifiable
 
 #Region "Native identity and name/description (protected members)"
 
         ''' <summary>
-        ''' m_TableKey is the only value used for equality and hashing. s_LastTableKey is shared by
+        ''' _key is the only value used for equality and hashing. s_LastTableKey is shared by
         ''' all tables and holds the highest key issued or adopted by NextTableKey.
         ''' </summary>
-        Private m_TableKey As Integer
         Private Shared s_LastTableKey As Integer = 0
         Private Shared s_TableKeyLock As New Object()
 
 #End Region
 
 #Region "Identity and classifcation (internal members)"
-        Private m_Identities As TableIdentityCollection
-        Private m_Classifications As TableClassificationCollection
 #End Region
 
 #Region "Appearance 3D"
-        Private m_Appearance3DOverride As Appearance3D
 #End Region
 
 #Region "Column (shortcut) collection"
 
-        Private m_Columns As TableColumnCollection
 
 #End Region
 
 #Region "Lazy loading support"
 
-        Private m_AllowReferencedBy As Boolean
-        Private m_Helper As Helpers.TableHelper
 
 #End Region
 
 #Region "ReferencedBy for this table"
 
-        Private m_RowsReferencedBy As nNhhuKj62wVVLHmH4kE.FragmentDictionary
 
 #End Region
 
@@ -86,19 +78,18 @@ Namespace DataModel
 
 #Region "ReferenceGeometry"
         ''' <summary>
-        ''' Keyed by row key value. m_RowAppearance3DOverrides is keyed the same way.
+        ''' Keyed by row key value. _appearance3Ds is keyed the same way.
         ''' </summary>
         Private m_RowReferenceGeometries As Dictionary(Of Integer, RowReferenceGeometry)
 #End Region
 
 #Region "Ragtime"
-        Private m_RowAppearance3DOverrides As Dictionary(Of Integer, Appearance3D)
 #End Region
 
 #Region "PRIVATE MEMBERS FOR THE INTERNAL IDENTITIES AND CLASSIFICATION SUPPORT"
 
         ''' <summary>
-        ''' Keyed by the identity's CZtFAl1hf() value, as CheckAddIdentity looks it up.
+        ''' Keyed by the identity's KeyValue, as CheckAddIdentity looks it up.
         ''' </summary>
         Private m_RegisteredIdentityKeys As Dictionary(Of Integer, Integer)
 
@@ -106,7 +97,6 @@ Namespace DataModel
         ''' It indicates if the instance was disposed or not. In that case, it only
         ''' allows to see its content. Any modification of the content is denied.
         ''' </summary>
-        Private m_Disposed As Boolean
 
 #End Region
 
@@ -162,7 +152,7 @@ Namespace DataModel
             Get
                 ' A new TableKey is built on every call. Unlike most members, it still works after
                 ' Dispose.
-                Return New Identification.TableKey(m_TableKey)
+                Return New Identification.TableKey(_key)
             End Get
         End Property
 
@@ -178,11 +168,11 @@ Namespace DataModel
         Public ReadOnly Property Helper() As Helpers.TableHelper
             Get
                 ' Created on first access and reused afterwards.
-                If (Me.m_Helper Is Nothing) Then
-                    Me.m_Helper = New Helpers.TableHelper(Me)
+                If (Me._helper Is Nothing) Then
+                    Me._helper = New Helpers.TableHelper(Me)
                 End If
 
-                Return Me.m_Helper
+                Return Me._helper
             End Get
         End Property
 
@@ -201,7 +191,7 @@ Namespace DataModel
         ''' </remarks>
         Friend ReadOnly Property TableKey() As Integer
             Get
-                Return m_TableKey
+                Return _key
             End Get
         End Property
 
@@ -216,7 +206,7 @@ Namespace DataModel
         ''' <param name="column">Output variable.</param>
         ''' <returns>True if the ColumnBase exists and cause was success to retrieve it.</returns>
         Friend Function TryGetColumnByKeyValue(ByVal keyValue As Integer, ByRef column As ColumnBase) As Boolean
-            Return m_Columns.Z6w2ZiSCj(keyValue, column)
+            Return _columns.TryGetItem(keyValue, column)
         End Function
 
 
@@ -304,30 +294,30 @@ Namespace DataModel
         Public Sub DeflateReferencedBy()
             ' Does nothing while AllowReferencedBy is off. ReferenceDimensionsBy and
             ' HasReferencedBy follow the same rule.
-            If (m_AllowReferencedBy) Then
-                m_RowsReferencedBy.DeflateAll()
+            If (_allowReferencedBy) Then
+                _referencedBy.DeflateAll()
             End If
         End Sub
 
         Friend ReadOnly Property RowsReferencedBy() As nNhhuKj62wVVLHmH4kE.FragmentDictionary
             Get
-                Return m_RowsReferencedBy
+                Return _referencedBy
             End Get
         End Property
 
         Friend Sub ReferenceDimensionsBy(ByVal relatorRow As Row)
-            If (m_AllowReferencedBy) Then
-                m_RowsReferencedBy.GetChild(relatorRow.KeyValue)
+            If (_allowReferencedBy) Then
+                _referencedBy.GetChild(relatorRow.KeyValue)
             End If
         End Sub
 
         Friend ReadOnly Property HasReferencedBy(ByVal rowKeyValue As Integer) As Boolean
             Get
-                If (Not m_AllowReferencedBy) Then
+                If (Not _allowReferencedBy) Then
                     Return False
                 End If
 
-                Return m_RowsReferencedBy.ContainsKey(rowKeyValue)
+                Return _referencedBy.ContainsKey(rowKeyValue)
             End Get
         End Property
 
@@ -340,14 +330,14 @@ Namespace DataModel
             Get
                 Dim lookup As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
-                If (Not Me.m_AllowReferencedBy) Then
+                If (Not Me._allowReferencedBy) Then
                     Return Nothing
                 End If
 
                 ' When AllowReferencedBy is on and no entry exists, the value comes from vEkj7JpQb
                 ' instead of Nothing. Nothing is returned directly only when the flag is off.
-                If (Not Me.m_RowsReferencedBy.TryGetValue(rowKeyValue, lookup)) Then
-                    lookup = Me.m_RowsReferencedBy.GetChild(rowKeyValue)
+                If (Not Me._referencedBy.TryGetValue(rowKeyValue, lookup)) Then
+                    lookup = Me._referencedBy.GetChild(rowKeyValue)
                 End If
                 Return lookup
             End Get
@@ -359,7 +349,7 @@ Namespace DataModel
         ''' <param name="rowKeyValue"></param>
         ''' <remarks></remarks>
         Friend Sub RemoveReferencedBy(ByVal rowKeyValue As Integer)
-            Me.m_RowsReferencedBy.RemoveChild(rowKeyValue)
+            Me._referencedBy.RemoveChild(rowKeyValue)
         End Sub
 
         ''' <summary>
@@ -367,7 +357,7 @@ Namespace DataModel
         ''' </summary>
         Friend Sub AllocateRowsReferencedBy()
             ' This replaces any existing collection, so all entries recorded before are dropped.
-            Me.m_RowsReferencedBy = New nNhhuKj62wVVLHmH4kE.FragmentDictionary()
+            Me._referencedBy = New nNhhuKj62wVVLHmH4kE.FragmentDictionary()
         End Sub
 
 #End Region
@@ -417,7 +407,7 @@ Namespace DataModel
             Dim referentes As HashSet(Of Integer) = Nothing
 
             ' Column referentes can only be recorded while AllowReferencedBy is False.
-            If (Me.m_AllowReferencedBy) Then
+            If (Me._allowReferencedBy) Then
                 Throw New InvalidOperationException
             End If
 
@@ -455,7 +445,7 @@ Namespace DataModel
             For Each pair As KeyValuePair(Of Integer, HashSet(Of Integer)) In Me.m_CellReferentes
 
                 'Get the target TableBase of CellReferente
-                t = Me.Model.Tables.QOCGxhv3g(pair.Key)
+                t = Me.Model.Tables(pair.Key)
 
                 'Just simple null and disposed check.
                 If (t Is Nothing OrElse t.IsDisposed) Then
@@ -466,7 +456,7 @@ Namespace DataModel
                 'simple list of just one item.
                 For Each columnKey As Integer In pair.Value
                     'simple null and disposed check.
-                    c = t.Columns.Y4DwoblW5(columnKey)
+                    c = t.Columns.ItemByKeyValue(columnKey)
                     If (c Is Nothing OrElse c.IsDisposed) Then
                         Continue For
                     End If
@@ -571,8 +561,8 @@ Namespace DataModel
             Dim rg As RowReferenceGeometry = Nothing
 
             If (Me.m_RowReferenceGeometries.TryGetValue(rowKey.Value, rg)) Then
-                ' Z6w2ZiSCj runs before the entry is removed. A row with no entry is a no-op.
-                rg.Z6w2ZiSCj()
+                ' Dispose runs before the entry is removed. A row with no entry is a no-op.
+                rg.Dispose()
 
                 Me.m_RowReferenceGeometries.Remove(rowKey.Value)
             End If
@@ -584,12 +574,12 @@ Namespace DataModel
         Friend Sub AddRowAppearance3DOverride(ByVal rowKey As RowKey, ByVal appearance3D As Appearance3D)
             ' This replaces any earlier override for the row. The getter below returns Nothing
             ' when the row has none, and Remove on a missing row does nothing.
-            Me.m_RowAppearance3DOverrides(rowKey.Value) = appearance3D
+            Me._appearance3Ds(rowKey.Value) = appearance3D
         End Sub
 
         Friend ReadOnly Property ContainsRowAppearance3DOverride(ByVal rowKey As RowKey) As Boolean
             Get
-                Return Me.m_RowAppearance3DOverrides.ContainsKey(rowKey.Value)
+                Return Me._appearance3Ds.ContainsKey(rowKey.Value)
             End Get
         End Property
 
@@ -597,7 +587,7 @@ Namespace DataModel
             Get
                 Dim app As Appearance3D = Nothing
 
-                If (Not Me.m_RowAppearance3DOverrides.TryGetValue(rowKey.Value, app)) Then
+                If (Not Me._appearance3Ds.TryGetValue(rowKey.Value, app)) Then
                     Return Nothing
                 End If
                 Return app
@@ -605,7 +595,7 @@ Namespace DataModel
         End Property
 
         Friend Sub RemoveRowAppearance3DOverride(ByVal rowKey As RowKey)
-            Me.m_RowAppearance3DOverrides.Remove(rowKey.Value)
+            Me._appearance3Ds.Remove(rowKey.Value)
         End Sub
 
 #End Region
@@ -624,13 +614,13 @@ Namespace DataModel
 #Region "Identity registration"
 
         Friend Function CheckAddIdentity(ByVal item As IdentityBase) As Boolean Implements IIdentityRegistry.CheckAddIdentity
-            ' Both checks use the identity's CZtFAl1hf() value. An identity already known to this
+            ' Both checks use the identity's KeyValue. An identity already known to this
             ' table or to the model is refused.
-            If (m_RegisteredIdentityKeys.ContainsKey(item.CZtFAl1hf())) Then
+            If (m_RegisteredIdentityKeys.ContainsKey(item.KeyValue)) Then
                 Return False
             End If
 
-            If (Me.Model.Identities.CWQS9BTeJ(item.CZtFAl1hf()) IsNot Nothing) Then
+            If (Me.Model.Identities.GetUsedInTableByKeyValue(item.KeyValue) IsNot Nothing) Then
                 Return False
             End If
 
@@ -638,12 +628,12 @@ Namespace DataModel
         End Function
 
         Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentityRegistry.RegisterIdentity
-            Me.Model.Identities.B5A8BKKgu(item, Me)
+            Me.Model.Identities.AddUsedInTable(item, Me)
 
-            ' Model-level registration always happens. TUW2hixaB is called only once the table has
+            ' Model-level registration always happens. _OnTableIdentityAdded is called only once the table has
             ' more than one identity.
             If (Me.Identities.Count > 1) Then
-                Me.Model.TUW2hixaB(Me, item)
+                Me.Model._OnTableIdentityAdded(Me, item)
             End If
         End Sub
 
@@ -687,13 +677,13 @@ Namespace DataModel
 
             ' Both checks run before the current override is removed, so an empty or unknown key
             ' throws and leaves the existing override in place.
-            If (Not Me.Model.Cube.Appearances3D.Contains(key)) Then
+            If (Not Me.Model.Cube.Appearances3D.ContainsKey(key)) Then
                 Throw New ArgumentException("The appearance '" & key & "' is not defined.", "key")
             End If
 
             Me.RemoveAppearance3DOverride()
 
-            m_Appearance3DOverride = Me.Model.Cube.Appearances3D(key)
+            _appearance3DOverride = Me.Model.Cube.Appearances3D(key)
         End Sub
 
 
@@ -707,43 +697,43 @@ Namespace DataModel
             ' The order is: table key, source identity, AllowReferencedBy flag, the other
             ' identities, classifications, then an appearance flag followed by a key only when an
             ' override exists.
-            writer.mPKP9gSqm(Me.TableKey)
+            writer.WriteInt32(Me.TableKey)
 
             'Write the source identity of the table.
-            writer.mPKP9gSqm(Me.SourceIdentity.CZtFAl1hf())
-            writer.bmk(Me.AllowReferencedBy)
+            writer.WriteInt32(Me.SourceIdentity.KeyValue)
+            writer.WriteBoolean(Me.AllowReferencedBy)
 
             ' The source identity is written on its own above, so the count excludes it and the
             ' loop skips it by key. This holds only while the source identity is in Identities
             ' exactly once. Example: with 3 identities, it writes 2 followed by the two non-source
             ' identity values.
-            writer.mPKP9gSqm(Me.Identities.Count - 1)
+            writer.WriteInt32(Me.Identities.Count - 1)
             For Each item As IdentityBase In Me.Identities
                 If (Not (item.Key = Me.SourceIdentity.Key)) Then
-                    writer.mPKP9gSqm(item.CZtFAl1hf())
+                    writer.WriteInt32(item.KeyValue)
                 End If
             Next
 
-            writer.mPKP9gSqm(Me.Classifications.Count)
+            writer.WriteInt32(Me.Classifications.Count)
             For Each classification As ClassificationBase In Me.Classifications
-                writer.mPKP9gSqm(classification.n0VkMJn0D())
+                writer.WriteInt32(classification.GetKey)
             Next
 
             If (Me.HasAppearance3DOverride) Then
-                writer.bmk(True)
-                writer.RqTF9GWlD(Me.Appearance3DOverride.Key)
+                writer.WriteBoolean(True)
+                writer.WriteString(Me.Appearance3DOverride.Key)
             Else
-                writer.bmk(False)
+                writer.WriteBoolean(False)
             End If
         End Sub
 
         Friend Sub SerializeColumns(ByVal writer As StreamSectionWriter)
-            writer.mPKP9gSqm(Me.TableKey)
-            writer.mPKP9gSqm(Me.Columns.Count)
+            writer.WriteInt32(Me.TableKey)
+            writer.WriteInt32(Me.Columns.Count)
             For Each column As ColumnBase In Me.Columns
-                writer.mPKP9gSqm(column.HkBSkLbCd())
+                writer.WriteInt32(column.KeyValue)
                 'Write the source identity of the column.
-                writer.mPKP9gSqm(column.SourceIdentity.CZtFAl1hf())
+                writer.WriteInt32(column.SourceIdentity.KeyValue)
 
                 ' Each column writes a nested section with its own tag byte: 22 for measure
                 ' columns, 23 for ReferencedBy columns and 21 for all others. The payload inside
@@ -752,17 +742,17 @@ Namespace DataModel
                     Dim measureColumn As MeasureValueColumnBase = CType(column, MeasureValueColumnBase)
 
                     With New StreamSectionWriter(CByte(22), writer)
-                        .mPKP9gSqm(column.AggregationType)
-                        .mPKP9gSqm(measureColumn.UnitType)
+                        .WriteInt32(column.AggregationType)
+                        .WriteInt32(measureColumn.UnitType)
                         ' An empty string is written when there is no unit override, so the unit
                         ' field is present in every measure section.
                         If (measureColumn.HasUnitOverride) Then
-                            .RqTF9GWlD(measureColumn.Unit.UnitSymbol)
+                            .WriteString(measureColumn.Unit.UnitSymbol)
                         Else
-                            .RqTF9GWlD(String.Empty)
+                            .WriteString(String.Empty)
                         End If
 
-                        .R15jTH0H4()
+                        .Dispose()
                     End With
 
                 ElseIf (column.ColumnType = ColumnType.ReferencedBy) Then
@@ -770,7 +760,7 @@ Namespace DataModel
                     Dim referencedByColumn As ReferencedByColumn = CType(column, ReferencedByColumn)
 
                     With New StreamSectionWriter(CByte(23), writer)
-                        .mPKP9gSqm(referencedByColumn.ReferencedByType)
+                        .WriteInt32(referencedByColumn.ReferencedByType)
                         ' How much follows the type depends on ReferencedByType. AnyTableAnyColumn
                         ' writes the type only, and the other cases write one or two identity or
                         ' classification values.
@@ -781,47 +771,47 @@ Namespace DataModel
 
                             Case ReferencedByColumnType.TableIdentityAnyColumn
                                 'write just right side
-                                .mPKP9gSqm(referencedByColumn.ReferencedByTableIdentity.CZtFAl1hf())
+                                .WriteInt32(referencedByColumn.ReferencedByTableIdentity.KeyValue)
 
                             Case ReferencedByColumnType.TableIdentityColumnIdentity
                                 'write both side
-                                .mPKP9gSqm(referencedByColumn.ReferencedByTableIdentity.CZtFAl1hf())
-                                .mPKP9gSqm(referencedByColumn.ReferencedByColumnIdentity.CZtFAl1hf())
+                                .WriteInt32(referencedByColumn.ReferencedByTableIdentity.KeyValue)
+                                .WriteInt32(referencedByColumn.ReferencedByColumnIdentity.KeyValue)
 
                             Case ReferencedByColumnType.TableClassificationColumnIdentity
                                 'write left and right side
-                                .mPKP9gSqm(referencedByColumn.ReferencedByTableClassification.n0VkMJn0D())
-                                .mPKP9gSqm(referencedByColumn.ReferencedByColumnIdentity.CZtFAl1hf())
+                                .WriteInt32(referencedByColumn.ReferencedByTableClassification.GetKey)
+                                .WriteInt32(referencedByColumn.ReferencedByColumnIdentity.KeyValue)
 
                         End Select
 
-                        .R15jTH0H4()
+                        .Dispose()
                     End With
 
                 Else
 
                     With New StreamSectionWriter(CByte(21), writer)
-                        .mPKP9gSqm(column.ColumnType)
-                        .mPKP9gSqm(column.AggregationType)
-                        .R15jTH0H4()
+                        .WriteInt32(column.ColumnType)
+                        .WriteInt32(column.AggregationType)
+                        .Dispose()
                     End With
 
                 End If
 
                 'Serialize the identities
-                writer.mPKP9gSqm(column.Identities.Count - 1)
+                writer.WriteInt32(column.Identities.Count - 1)
                 ' As for the table, the count excludes the source identity that was already
                 ' written for this column.
                 For Each item As IdentityBase In column.Identities
                     If (Not (item.Key = column.SourceIdentity.Key)) Then
-                        writer.mPKP9gSqm(item.CZtFAl1hf())
+                        writer.WriteInt32(item.KeyValue)
                     End If
                 Next
 
                 'Serialize the classifications
-                writer.mPKP9gSqm(column.Classifications.Count)
+                writer.WriteInt32(column.Classifications.Count)
                 For Each item As ClassificationBase In column.Classifications
-                    writer.mPKP9gSqm(item.n0VkMJn0D())
+                    writer.WriteInt32(item.GetKey)
                 Next
             Next
         End Sub
@@ -829,9 +819,9 @@ Namespace DataModel
         Friend Sub SerializeRows(ByVal writer As StreamSectionWriter)
 
             Dim currentRowKey As ActorKey
-            writer.mPKP9gSqm(Me.TableKey)
+            writer.WriteInt32(Me.TableKey)
             Dim counter As Integer = -1
-            writer.mPKP9gSqm(Me.Rows.Count)
+            writer.WriteInt32(Me.Rows.Count)
 
             For Each item As Row In Me.Rows
                 'Row key must be an increasing value.
@@ -846,27 +836,27 @@ Namespace DataModel
                     counter = cmp
                 End If
 
-                writer.mPKP9gSqm(cmp)
+                writer.WriteInt32(cmp)
 
                 ' A presence flag comes first, and the key or actor list follows only when the
                 ' flag is True.
                 If (item.HasAppearance3DOverride) Then
-                    writer.bmk(True)
-                    writer.RqTF9GWlD(item.Appearance3DOverride.Key)
+                    writer.WriteBoolean(True)
+                    writer.WriteString(item.Appearance3DOverride.Key)
                 Else
-                    writer.bmk(False)
+                    writer.WriteBoolean(False)
                 End If
 
                 If (item.HasReferenceGeometry) Then
-                    writer.bmk(True)
+                    writer.WriteBoolean(True)
                     ' ActorCount is written before the ActorKeys are enumerated, so the number of
                     ' keys written must equal that count.
-                    writer.mPKP9gSqm(item.ReferenceGeometry.ActorCount)
+                    writer.WriteInt32(item.ReferenceGeometry.ActorCount)
                     For Each currentRowKey In item.ReferenceGeometry.ActorKeys
-                        writer.mPKP9gSqm(currentRowKey.Value)
+                        writer.WriteInt32(currentRowKey.Value)
                     Next
                 Else
-                    writer.bmk(False)
+                    writer.WriteBoolean(False)
                 End If
             Next
         End Sub
@@ -879,8 +869,8 @@ Namespace DataModel
         ''' <remarks></remarks>
         Friend Sub SerializeCells(ByVal writer As StreamSectionWriter)
 
-            writer.mPKP9gSqm(Me.TableKey)
-            writer.mPKP9gSqm(Me.Rows.Count)
+            writer.WriteInt32(Me.TableKey)
+            writer.WriteInt32(Me.Rows.Count)
 
             Dim theCell As Cell
             Dim columnCellsMarked As List(Of Cell)
@@ -889,7 +879,7 @@ Namespace DataModel
 
                 ' The list is sized to the row's cell count, which is an upper bound on how many
                 ' cells get marked.
-                writer.mPKP9gSqm(theRow.KeyValue)
+                writer.WriteInt32(theRow.KeyValue)
                 'Me should not do, but it is easier to store superset than go through all rows and find number.
                 columnCellsMarked = New List(Of Cell)(theRow.Cells.Count)
 
@@ -919,15 +909,15 @@ Namespace DataModel
                     End If
                 Next
                 'Column and the number of cells.
-                writer.mPKP9gSqm(columnCellsMarked.Count)
+                writer.WriteInt32(columnCellsMarked.Count)
                 ' For each marked cell the order is: column value, type name, status, then the
                 ' value only when the status is Available. This order must match the order the
                 ' cells are read back.
                 For Each markedCell As Cell In columnCellsMarked
                     With writer
-                        .mPKP9gSqm(markedCell.Column.HkBSkLbCd())
-                        .RqTF9GWlD(markedCell.TypeName)
-                        .mPKP9gSqm(markedCell.Status)
+                        .WriteInt32(markedCell.Column.KeyValue)
+                        .WriteString(markedCell.TypeName)
+                        .WriteInt32(markedCell.Status)
                         If (markedCell.Status = CellStatus.Available) Then
                             markedCell.Value.AppendToStreamSection(writer, True)
                         End If
@@ -956,21 +946,21 @@ Namespace DataModel
             End If
 
             'Free up all columns.
-            Me.m_Columns.SXca8vI8c()
-            Me.m_Columns = Nothing
+            Me._columns.Dispose()
+            Me._columns = Nothing
 
-            Me.m_Identities.uil2FYcqp()
-            Me.m_Identities = Nothing
+            Me._identities.DisposeManaged()
+            Me._identities = Nothing
 
-            Me.m_Classifications.oUgpNOdhO()
-            Me.m_Classifications = Nothing
+            Me._classifications.Dispose()
+            Me._classifications = Nothing
 
-            Me.m_Appearance3DOverride = Nothing
+            Me._appearance3DOverride = Nothing
 
             ' Unlike DisposeAll and DisposeCopy, only this path removes the table from
-            ' Model.Tables and calls j0w1uFb6n with its key.
-            Me.Model.Tables.ael(Me)
-            Me.Model.j0w1uFb6n(Me.Key)
+            ' Model.Tables and calls _OnTableRemoved with its key.
+            Me.Model.Tables.Remove(Me)
+            Me.Model._OnTableRemoved(Me.Key)
 
             'Call the base dispose to release memory consumption of module predecesor.
             'Set the object as disposed object. Next dispose calls are now useless and
@@ -979,7 +969,7 @@ Namespace DataModel
 
             ' The flag is set last, so everything above, including removal from the model's table
             ' collection, still runs while members that call CheckDisposed work.
-            Me.m_Disposed = True
+            Me._isDisposed = True
         End Sub
 
         ''' <summary>
@@ -987,36 +977,36 @@ Namespace DataModel
         ''' ObjectDisposedException.
         ''' </summary>
         Friend Overridable Sub DisposeAll()
-            Me.Columns.akt()
-            Me.m_Columns = Nothing
+            Me.Columns.Release()
+            Me._columns = Nothing
 
-            Me.m_Identities.oUgpNOdhO()
-            Me.m_Identities = Nothing
+            Me._identities.DisposeManaged()
+            Me._identities = Nothing
 
-            Me.m_Classifications.FxkoEfSia()
-            Me.m_Classifications = Nothing
+            Me._classifications.TheDispose()
+            Me._classifications = Nothing
 
-            Me.m_Appearance3DOverride = Nothing
+            Me._appearance3DOverride = Nothing
 
             Me.DisposeBase()
 
-            Me.m_Disposed = True
+            Me._isDisposed = True
         End Sub
 
         Friend Overridable Sub DisposeCopy()
             ' This only drops references. The collections themselves get no clearing call, so any
             ' other holder of them keeps their content.
-            Me.m_Columns = Nothing
+            Me._columns = Nothing
 
-            Me.m_Identities = Nothing
+            Me._identities = Nothing
 
-            Me.m_Classifications = Nothing
+            Me._classifications = Nothing
 
-            Me.m_Appearance3DOverride = Nothing
+            Me._appearance3DOverride = Nothing
 
             Me.DisposeBase()
 
-            Me.m_Disposed = True
+            Me._isDisposed = True
         End Sub
 
         Protected Sub CheckDisposed()

@@ -45,6 +45,61 @@ Namespace DataModel
             Return ret
         End Function
 
+        ''' <summary>
+        ''' A new, empty table of the model whose source identity is the given identity. A keyValue
+        ''' of -1 allocates a new key (ModelTableCollection passes -1, the loaders the saved key).
+        ''' </summary>
+        Friend Sub New(ByVal identity As IdentityBase, ByVal parent As Model, ByVal keyValue As Integer, ByVal initialColumnCapacity As Integer)
+            MyBase.New(parent)
+            Me._key = GetNewTableKey(keyValue)
+            Me.m_CellReferentes = New Dictionary(Of Integer, HashSet(Of Integer))
+            Me.m_RowReferenceGeometries = New Dictionary(Of Integer, RowReferenceGeometry)
+            Me.m_RegisteredIdentityKeys = New Dictionary(Of Integer, Integer)
+            Me._registeredReferencedBy = New Dictionary(Of Integer, HashSet(Of Integer))
+            Me._duplicateIdentitiesPerModel = New Dictionary(Of Integer, Integer)
+            Me._referenceGeometry3D = New Dictionary(Of Integer, RowReferenceGeometry3D)
+            Me._referenceGeometry2D = New Dictionary(Of Integer, RowReferenceGeometry2D)
+            Me._appearance3Ds = New Dictionary(Of Integer, Appearance3D)
+            Me._appearance3DNodeOverrides = New Dictionary(Of Integer, Appearance3DNodeOverride)
+            Me._appearance2Ds = New Dictionary(Of Integer, Appearance2D)
+            Me._appearance2DNodeOverrides = New Dictionary(Of Integer, Appearance2DNodeOverride)
+            Me._classifications = New TableClassificationCollection(Me)
+            Me._columns = New TableColumnCollection(Me, initialColumnCapacity)
+            Me._identities = New TableIdentityCollection(Me)
+            Me._identities.Add(identity)
+        End Sub
+
+        ''' <summary>
+        ''' The same table as another table type (ModelTableCollection.ConvertTo...): it takes over the
+        ''' source's key, identities, classifications, columns and per-row data; the source then only
+        ''' drops its references (DisposeCopy).
+        ''' </summary>
+        Friend Sub New(ByVal source As Table)
+            MyBase.New(source.Model)
+            Me._key = source._key
+            Me._allowReferencedBy = source._allowReferencedBy
+            Me._referencedBy = source._referencedBy
+            Me.m_CellReferentes = source.m_CellReferentes
+            Me.m_RowReferenceGeometries = source.m_RowReferenceGeometries
+            Me.m_RegisteredIdentityKeys = source.m_RegisteredIdentityKeys
+            Me._registeredReferencedBy = source._registeredReferencedBy
+            Me._duplicateIdentitiesPerModel = source._duplicateIdentitiesPerModel
+            Me._referenceGeometry3D = source._referenceGeometry3D
+            Me._referenceGeometry2D = source._referenceGeometry2D
+            Me._appearance3Ds = source._appearance3Ds
+            Me._appearance3DNodeOverrides = source._appearance3DNodeOverrides
+            Me._appearance2Ds = source._appearance2Ds
+            Me._appearance2DNodeOverrides = source._appearance2DNodeOverrides
+            Me._appearance3DOverride = source._appearance3DOverride
+            Me._appearance2DOverride = source._appearance2DOverride
+            Me._classifications = source._classifications
+            Me._classifications.SetTable(Me)
+            Me._columns = source._columns
+            Me._columns.SetParent(Me)
+            Me._identities = source._identities
+            Me._identities.SetParent(Me)
+        End Sub
+
 #End Region
 
 #Region " Key "
@@ -122,17 +177,17 @@ Namespace DataModel
         End Property
 
         Public Function SetInitialColumnCapacity(ByVal capacity As Integer) As Boolean
-            Return Me._columns.SetInitialCapacity(capacity)
+            Return Me._columns.AdjustCapacity(capacity)
         End Function
 
         Friend Function TryGetColumnInternal(ByVal key As Integer, ByRef column As ColumnBase) As Boolean
-            Return Me._columns.TryGetColumn(key, column)
+            Return Me._columns.TryGetItem(key, column)
         End Function
         Public Function TryGetColumn(ByVal key As ColumnKey, ByRef column As ColumnBase) As Boolean
-            Return Me._columns.TryGetColumn(key.Value, column)
+            Return Me._columns.TryGetItem(key.Value, column)
         End Function
         Public Function TryGetColumn(ByVal key As IdentityKey, ByRef column As ColumnBase) As Boolean
-            Return Me._columns.TryGetColumn(key, column)
+            Return Me._columns.TryGetItem(key, column)
         End Function
         Public Function TryGetColumn(ByVal key As String, ByRef column As ColumnBase) As Boolean
             ' On a miss, column is left unchanged rather than set to Nothing.
@@ -194,7 +249,7 @@ Namespace DataModel
                     ' Served rows are never used as seeds again, so each seed starts a new bucket
                     ' that contains the seed itself. The scan is quadratic in the row count.
                     identicalRows = Me.IdenticalRows(seed, True, filter)
-                    bucket = New RowBucket()
+                    bucket = New RowBucket(Me.Name)
 
                     For Each rw In identicalRows
                         bucket.Add(rw)
@@ -345,10 +400,10 @@ Namespace DataModel
             Dim ret As List(Of Cell) = New List(Of Cell)
 
             For Each rbitem In Me._registeredReferencedBy
-                Dim t As Table = Me.Model.Tables.TryGetTable(rbitem.Key)
+                Dim t As Table = Me.Model.Tables(rbitem.Key)
                 If t IsNot Nothing AndAlso Not t.IsDisposed Then
                     For Each r In rbitem.Value
-                        Dim c As ColumnBase = t.Columns.TryGetItem(r)
+                        Dim c As ColumnBase = t.Columns.ItemByKeyValue(r)
                         If c IsNot Nothing AndAlso Not c.IsDisposed AndAlso c.ColumnType = ColumnType.Reference Then
                             For Each rw In t.Rows
                                 Dim curCell = rw.Cells(c.Key)
@@ -599,7 +654,7 @@ Namespace DataModel
             ' References are cleared before the entry leaves the dictionary, while it is still
             ' reachable by key.
             If Me._referenceGeometry3D.TryGetValue(rowKeyValue, rowGeom3D) Then
-                rowGeom3D.ClearReferences()
+                rowGeom3D.Dispose()
                 Me._referenceGeometry3D.Remove(rowKeyValue)
             End If
         End Sub
@@ -608,7 +663,7 @@ Namespace DataModel
             Dim rowGeom2D As RowReferenceGeometry2D = Nothing
 
             If Me._referenceGeometry2D.TryGetValue(rowKeyValue, rowGeom2D) Then
-                rowGeom2D.RemoveRowReferences()
+                rowGeom2D._Dispose()
                 Me._referenceGeometry2D.Remove(rowKeyValue)
             End If
 
@@ -784,7 +839,7 @@ Namespace DataModel
             writer.WriteInt32(Me.Classifications.Count)
 
             For Each cat In Me.Classifications
-                writer.WriteInt32(cat.KeyValue)
+                writer.WriteInt32(cat.GetKey)
             Next
 
             ' The header writes 2D before 3D, while the per-row section writes 3D first; a reader
@@ -865,7 +920,7 @@ Namespace DataModel
                 Next
                 writer.WriteInt32(cln.Classifications.Count)
                 For Each cat In cln.Classifications
-                    writer.WriteInt32(cat.KeyValue)
+                    writer.WriteInt32(cat.GetKey)
                 Next
 
             Next
@@ -940,8 +995,8 @@ Namespace DataModel
                     ' keys enumerated below.
                     writer.WriteInt32(rw.ReferenceGeometry3D.ActorCount)
 
-                    For Each key In rw.ReferenceGeometry3D.ActorKeys
-                        writer.WriteInt32(key.Value)
+                    For Each actorKey In rw.ReferenceGeometry3D.ActorKeys
+                        writer.WriteInt32(actorKey.Value)
                     Next
                 End If
 
@@ -953,8 +1008,8 @@ Namespace DataModel
 
                     writer.WriteInt32(rw.ReferenceGeometry2D.ActorCount)
 
-                    For Each key In rw.ReferenceGeometry2D.ActorKeys
-                        writer.WriteInt32(key.Value)
+                    For Each actorKey In rw.ReferenceGeometry2D.ActorKeys
+                        writer.WriteInt32(actorKey.Value)
                     Next
                 End If
             Next
@@ -1058,12 +1113,12 @@ Namespace DataModel
             End Get
         End Property
 
-        Friend ReadOnly Property IdentityCube As Cube Implements IIdentificationBase.Cube
+        Friend ReadOnly Property IdentityCube As Cube Implements IIdentificationBase.Cube, IIdentifiable.IdentityCube
             Get
                 Return Me.Cube
             End Get
         End Property
-        Friend ReadOnly Property IdentityModel As Model Implements IIdentificationBase.Model
+        Friend ReadOnly Property IdentityModel As Model Implements IIdentificationBase.Model, IIdentifiable.IdentityModel
             Get
                 Return Me.Model
             End Get
@@ -1072,8 +1127,8 @@ Namespace DataModel
         Private _duplicateIdentitiesPerModel As Dictionary(Of Integer, Integer)
 
         Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements IIdentificationBase.UnregisterIdentity, IIdentityRegistry.UnregisterIdentity
-            Me.Model.Identities.RemoveItemKeyValue(keyValue, Me.KeyValue)
-            Me.Model.UnRegisterTableIdentity(Me, keyValue)
+            Me.Model.Identities.RemoveUsedInTable(keyValue, Me.KeyValue)
+            Me.Model._OnTableIdentityRemoved(Me, keyValue)
         End Sub
 
 #Region " Object equality "

@@ -18,6 +18,12 @@ Namespace Identification
         ''' </summary>
         Private used_table_in_column As Dictionary(Of Integer, Integer)
 
+        Friend Sub New(ByVal parent As Table)
+            MyBase.New(parent)
+            mTable = parent
+            used_table_in_column = New Dictionary(Of Integer, Integer)
+        End Sub
+
 
         ''' <summary>
         ''' Returns False for an identity already mapped and leaves the model untouched; otherwise

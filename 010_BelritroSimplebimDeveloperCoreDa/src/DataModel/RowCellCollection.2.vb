@@ -182,9 +182,9 @@ Namespace DataModel
             Dim cell As New Cell(status, Me.Parent, column)
             ' A null or empty type name leaves TypeName as the constructor set it.
             If typeName.IsNotNullOrEmpty Then
-                cell.TypeName = typeName
+                cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
             Return cell
         End Function
 #End Region
@@ -219,9 +219,9 @@ Namespace DataModel
             customCellvalue = New BinaryValue(value)
             cell = New Cell(customCellvalue, Me.Parent, column)
             If typeName.IsNotNullOrEmpty Then
-                cell.TypeName = typeName
+                cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
             Return cell
         End Function
 
@@ -239,9 +239,9 @@ Namespace DataModel
             customCellvalue = New BinaryValue(value)
             cell = New Cell(customCellvalue, Me.Parent, column)
             If typeName.IsNotNullOrEmpty Then
-                cell.TypeName = typeName
+                cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
             Return cell
         End Function
 

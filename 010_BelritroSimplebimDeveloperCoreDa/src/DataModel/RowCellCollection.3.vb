@@ -19,7 +19,7 @@ Namespace DataModel
             Dim value2 As CellValueBase
             Dim column As ColumnBase = Nothing
 
-            column = Me.Item(key.Value)
+            column = Me.PreCheckAddCell(key.Value)
 
             ' Select Case True runs only the first true case, so a wrong column type is reported
             ' before a wrong aggregation kind. Swapping the cases changes which message a caller
@@ -45,7 +45,7 @@ Namespace DataModel
             End If
             ' Checked overloads always pass True here and every AddUnsafe overload passes False.
             ' Keep that pairing when adding overloads.
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
 
             Return cell
         End Function
@@ -68,7 +68,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
 
             Return cell
         End Function
@@ -87,7 +87,7 @@ Namespace DataModel
             ' The Nothing test comes before the column lookup, so a missing list is reported
             ' whatever the key is.
             If Not value Is Nothing Then
-                column = Me.Item(key.Value)
+                column = Me.PreCheckAddCell(key.Value)
             Else
                 Throw New ArgumentException(My.Resources.information.StringColumnCannotBeSetToNothing)
             End If
@@ -108,7 +108,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
             Return cell
 
         End Function
@@ -128,7 +128,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
             Return cell
 
         End Function
@@ -147,7 +147,7 @@ Namespace DataModel
             Dim value2 As CellValueBase
             Dim column As ColumnBase = Nothing
 
-            column = Me.Item(key.Value)
+            column = Me.PreCheckAddCell(key.Value)
 
 
             Select Case True
@@ -163,7 +163,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
 
             Return cell
         End Function
@@ -184,7 +184,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
 
             Return cell
 
@@ -204,7 +204,7 @@ Namespace DataModel
             Dim column As ColumnBase = Nothing
 
             If Not value Is Nothing Then
-                column = Me.Item(key.Value)
+                column = Me.PreCheckAddCell(key.Value)
             Else
                 Throw New ArgumentException(My.Resources.information.StringColumnCannotBeSetToNothing)
             End If
@@ -220,7 +220,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
             Return cell
 
         End Function
@@ -240,7 +240,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
             Return cell
 
         End Function
@@ -259,7 +259,7 @@ Namespace DataModel
             Dim value2 As CellValueBase
             Dim column As ColumnBase = Nothing
 
-            column = Me.Item(key.Value)
+            column = Me.PreCheckAddCell(key.Value)
 
             Select Case True
                 Case Not (column.ColumnType = ColumnType.Integer Or column.ColumnType = ColumnType.Mixed)
@@ -273,7 +273,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
 
             Return cell
         End Function
@@ -294,7 +294,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
 
             Return cell
         End Function
@@ -312,7 +312,7 @@ Namespace DataModel
             Dim column As ColumnBase = Nothing
 
             If Not value Is Nothing Then
-                column = Me.Item(key.Value)
+                column = Me.PreCheckAddCell(key.Value)
             Else
                 Throw New ArgumentException(My.Resources.information.StringColumnCannotBeSetToNothing)
             End If
@@ -328,7 +328,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, True)
+            Me.SetCell(cell, True)
             Return cell
 
         End Function
@@ -348,7 +348,7 @@ Namespace DataModel
             If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
-            Me.AddCell(cell, False)
+            Me.SetCell(cell, False)
             Return cell
 
         End Function

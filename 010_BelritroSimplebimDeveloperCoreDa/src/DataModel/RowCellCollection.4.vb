@@ -24,15 +24,15 @@ Namespace DataModel
 
 			' The column is resolved from the key's Value. Every later check and the new cell use
 			' this column.
-			column = GetColumn(key.Value)
+			column = Me.PreCheckAddCell(key.Value)
 			' Select Case True stops at the first true case. A column with both the wrong type and
 			' the wrong aggregation therefore reports only the type error. Single-value adds
 			' require AggregationType.Single, so a list column is rejected.
 			Select Case True
 				Case Not column.ColumnType = ColumnType.Logical And Not column.ColumnType = ColumnType.Mixed
 					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R22006, column.ColumnType))
-				Case Not column.Aggregation = AggregationType.Single
-					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R20348, column.Aggregation.ToString()))
+				Case Not column.AggregationType = AggregationType.Single
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R20348, column.AggregationType.ToString()))
 			End Select
 
 			' The raw LogicalType is wrapped in a new LogicalValue before the cell is built. The
@@ -115,14 +115,14 @@ Namespace DataModel
 				Throw New ArgumentException(CryptedStrings.R20700)
 			End If
 
-			column = GetColumn(key.Value)
+			column = Me.PreCheckAddCell(key.Value)
 			Select Case True
 				Case Not column.ColumnType = ColumnType.Logical And Not column.ColumnType = ColumnType.Mixed
 					Throw New ArgumentException(String.Format(CryptedStrings.R22188, column.ColumnType))
 				' List adds require AggregationType.List. The message reports the column's actual
 				' aggregation so the caller can see which kind the column holds.
-				Case Not column.Aggregation = AggregationType.List
-					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.Aggregation.ToString()))
+				Case Not column.AggregationType = AggregationType.List
+					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.AggregationType.ToString()))
 			End Select
 			result = New Cell(value, Parent, column)
 			If Parent.TypeSafeMode Then
@@ -179,14 +179,14 @@ Namespace DataModel
         Throw New ArgumentException(CryptedStrings.R20700)
       End If
 
-      column = GetColumn(key.Value)
+      column = Me.PreCheckAddCell(key.Value)
       Select Case True
         ' Both MeasureValue and Mixed columns accept a measure. Any other type fails before the
         ' aggregation is checked.
         Case Not column.ColumnType = ColumnType.MeasureValue And Not column.ColumnType = ColumnType.Mixed
           Throw New ArgumentException(String.Format(CryptedStrings.R22400, column.ColumnType))
-        Case Not column.Aggregation = AggregationType.Single
-          Throw New ArgumentException(String.Format(CryptedStrings.R20348, column.Aggregation.ToString()))
+        Case Not column.AggregationType = AggregationType.Single
+          Throw New ArgumentException(String.Format(CryptedStrings.R20348, column.AggregationType.ToString()))
       End Select
 
       result = New Cell(value, Parent, column)
@@ -248,14 +248,14 @@ Namespace DataModel
 				Throw New ArgumentException(CryptedStrings.R20700)
 			End If
 
-			column = GetColumn(key.Value)
+			column = Me.PreCheckAddCell(key.Value)
 			Select Case True
 				' Same type rule as the single measure add, but the aggregation must be List
 				' rather than Single.
 				Case Not column.ColumnType = ColumnType.MeasureValue And Not column.ColumnType = ColumnType.Mixed
 					Throw New ArgumentException(String.Format(CryptedStrings.R22594, column.ColumnType))
-				Case Not column.Aggregation = AggregationType.List
-					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.Aggregation.ToString()))
+				Case Not column.AggregationType = AggregationType.List
+					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.AggregationType.ToString()))
 			End Select
 
 			result = New Cell(value, Parent, column)
@@ -312,14 +312,14 @@ Namespace DataModel
 				Throw New ArgumentException(CryptedStrings.R20700)
 			End If
 
-			column = GetColumn(key.Value)
+			column = Me.PreCheckAddCell(key.Value)
 			Select Case True
 				' Reference columns must be exactly Reference. Unlike the logical and measure
 				' adds, a Mixed column is rejected here.
 				Case Not column.ColumnType = ColumnType.Reference
 					Throw New ArgumentException(String.Format(CryptedStrings.R22830, column.ColumnType))
-				Case Not column.Aggregation = AggregationType.Single
-					Throw New ArgumentException(String.Format(CryptedStrings.R20348, column.Aggregation.ToString()))
+				Case Not column.AggregationType = AggregationType.Single
+					Throw New ArgumentException(String.Format(CryptedStrings.R20348, column.AggregationType.ToString()))
 			End Select
 
 			result = New Cell(value, Parent, column)
@@ -375,14 +375,14 @@ Namespace DataModel
 				Throw New ArgumentException(CryptedStrings.R20700)
 			End If
 
-			column = GetColumn(key.Value)
+			column = Me.PreCheckAddCell(key.Value)
 			Select Case True
 				' The type rule matches the single reference add. Mixed columns are not accepted
 				' for reference lists either.
 				Case Not column.ColumnType = ColumnType.Reference
 					Throw New ArgumentException(String.Format(CryptedStrings.R23012, column.ColumnType))
-				Case Not column.Aggregation = AggregationType.List
-					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.Aggregation.ToString()))
+				Case Not column.AggregationType = AggregationType.List
+					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.AggregationType.ToString()))
 			End Select
 
 			' A list bound for a column with a declared reference type is converted to that type.

@@ -29,12 +29,12 @@ Partial Public MustInherit Class RowCellCollection
         If Not String.IsNullOrEmpty(typeName) Then
 
             ' mark the cell as one of the type
-            cell.SetType(typeName)
+            cell.SetTypeName(typeName)
 
         End If
 
         ' update the references of the cell
-        UpdateReferences(cell, False)
+        SetCell(cell, False)
 
         ' Unlike Add, no column type or aggregation check is made, so the caller must supply a
         ' matching column.
@@ -88,12 +88,12 @@ Partial Public MustInherit Class RowCellCollection
         If Not String.IsNullOrEmpty(typeName) Then
 
             ' mark the cell as one of the type
-            cell.SetType(typeName)
+            cell.SetTypeName(typeName)
 
         End If
 
         ' update the references of the cell
-        UpdateReferences(cell, False)
+        SetCell(cell, False)
 
         Return cell
 
@@ -111,11 +111,11 @@ Partial Public MustInherit Class RowCellCollection
     ''' <param name="typeName"></param>
     ''' <remarks></remarks>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Function ReadCell(reader As StreamSectionReader, columnIndex As Integer, firstFlag As Boolean, secondFlag As Boolean, thirdFlag As Boolean, typeName As String) As Cell
+    Friend Function LoadValue(reader As StreamSectionReader, columnIndex As Integer, firstFlag As Boolean, secondFlag As Boolean, thirdFlag As Boolean, typeName As String) As Cell
 
         ' declare values available in most cases
         Dim cell As Cell = Nothing
-        Dim typeCode As CellTypeCodes.CellTypeCode
+        Dim typeCode As StreamFieldTypeCode
         Dim count As Integer
         Dim index As Integer
 
@@ -143,71 +143,71 @@ Partial Public MustInherit Class RowCellCollection
         Dim timeText As String
 
         ' determine the column that we are using as context
-        column = CType(parentRow.Table.Columns(columnIndex), ColumnBase)
+        column = Me.Parent.Table.Columns.ItemByKeyValue(columnIndex)
 
         ' read the type of the value
-        typeCode = CType(reader.ReadByte(), CellTypeCodes.CellTypeCode)
+        typeCode = CType(reader.ReadByte(), StreamFieldTypeCode)
 
         ' handle each type of cell
         Select Case typeCode
 
-            Case CellTypeCodes.CellTypeCode.Boolean
+            Case StreamFieldTypeCode.Boolean
                 cell = AddUnsafe(column, reader.ReadBoolean(), typeName)
 
-            Case CellTypeCodes.CellTypeCode.BooleanList
+            Case StreamFieldTypeCode.BooleanList
 
                 ' read the values of the list
                 count = reader.ReadInt32()
                 booleanList = New BooleanValueList
                 For index = 1 To count
-                    booleanList.Add(reader.ReadBoolean())
+                    booleanList.AddItem(reader.ReadBoolean())
                 Next
                 cell = AddUnsafe(column, booleanList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.Double
+            Case StreamFieldTypeCode.Double
                 cell = AddUnsafe(column, reader.ReadDouble(), typeName)
 
-            Case CellTypeCodes.CellTypeCode.DoubleList
+            Case StreamFieldTypeCode.DoubleList
 
                 ' read the values of the list
                 count = reader.ReadInt32()
                 doubleList = New DoubleValueList
                 For index = 1 To count
-                    doubleList.Add(reader.ReadDouble())
+                    doubleList.AddItem(reader.ReadDouble())
                 Next
                 cell = AddUnsafe(column, doubleList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.Integer
+            Case StreamFieldTypeCode.Integer
                 cell = AddUnsafe(column, reader.ReadInt32(), typeName)
 
-            Case CellTypeCodes.CellTypeCode.IntegerList
+            Case StreamFieldTypeCode.IntegerList
 
                 ' read the values of the list
                 count = reader.ReadInt32()
                 integerList = New IntegerValueList
                 For index = 1 To count
-                    integerList.Add(reader.ReadInt32())
+                    integerList.AddItem(reader.ReadInt32())
                 Next
                 cell = AddUnsafe(column, integerList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.Measure
+            Case StreamFieldTypeCode.Measure
 
                 ' get the measure
                 measureValue = New MeasureValue(reader.ReadDouble())
                 cell = AddUnsafe(column, measureValue, typeName)
 
-            Case CellTypeCodes.CellTypeCode.MeasureList
+            Case StreamFieldTypeCode.MeasureList
 
                 ' read the measure of each element
                 count = reader.ReadInt32()
                 measureList = New MeasureValueList
                 For index = 1 To count
                     measureValue = New MeasureValue(reader.ReadDouble())
-                    measureList.Add(measureValue)
+                    measureList.AddItem(measureValue)
                 Next
                 cell = AddUnsafe(column, measureList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.Reference
+            Case StreamFieldTypeCode.Reference
 
                 ' resolve the referenced element
                 referenceSet = reader.ReadInt32()
@@ -222,11 +222,11 @@ Partial Public MustInherit Class RowCellCollection
                     cell = Nothing
                 End If
 
-            Case CellTypeCodes.CellTypeCode.ReferenceList
+            Case StreamFieldTypeCode.ReferenceList
 
                 ' resolve the referenced elements, skipping those not found
                 count = reader.ReadInt32()
-                referenceList = New ReferenceValueList(0, column.ReferencedCollection)
+                referenceList = New ReferenceValueList()
                 ' Every set/id pair is read, but unresolved ones are dropped, so the list can hold
                 ' fewer than count entries. With count 3 and one miss, the cell holds 2
                 ' references.
@@ -240,42 +240,42 @@ Partial Public MustInherit Class RowCellCollection
                 Next
                 cell = AddUnsafe(column, referenceList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.String
+            Case StreamFieldTypeCode.String
                 cell = AddUnsafe(column, reader.ReadString(), typeName)
 
-            Case CellTypeCodes.CellTypeCode.StringList
+            Case StreamFieldTypeCode.StringList
 
                 ' read the values of the list
                 count = reader.ReadInt32()
                 stringList = New StringValueList
                 For index = 1 To count
-                    stringList.Add(reader.ReadString())
+                    stringList.AddItem(reader.ReadString())
                 Next
                 cell = AddUnsafe(column, stringList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.Logical
+            Case StreamFieldTypeCode.Logical
                 ' The Int32 is cast straight to LogicalType, the same way as the list elements
                 ' below.
                 cell = AddUnsafe(column, CType(reader.ReadInt32(), LogicalType), typeName)
 
-            Case CellTypeCodes.CellTypeCode.LogicalList
+            Case StreamFieldTypeCode.LogicalList
 
                 ' read the values of the list
                 count = reader.ReadInt32()
                 logicalList = New LogicalValueList
                 For index = 1 To count
                     logicalValue = New LogicalValue(CType(reader.ReadInt32(), LogicalType))
-                    logicalList.Add(logicalValue)
+                    logicalList.AddItem(logicalValue)
                 Next
                 cell = AddUnsafe(column, logicalList, typeName)
 
-            Case CellTypeCodes.CellTypeCode.ByteArray
+            Case StreamFieldTypeCode.ByteArray
                 ' The byte array reads its own layout from the reader, so the stream position
                 ' after this depends on that constructor.
                 bytes = New ContiguousByteArray(reader)
                 cell = AddUnsafe(column, bytes, typeName)
 
-            Case CellTypeCodes.CellTypeCode.Date
+            Case StreamFieldTypeCode.Date
                 ' The Int64 is a tick count, and New Date throws when it is outside the Date
                 ' range. For example, 0 gives midnight on 1 January 0001 and 864000000000 gives
                 ' one day later.
@@ -283,18 +283,17 @@ Partial Public MustInherit Class RowCellCollection
                 dateValue = New DateValue(dateData)
                 cell = AddUnsafe(column, dateValue, typeName)
 
-            Case CellTypeCodes.CellTypeCode.DateTime
+            Case StreamFieldTypeCode.DateTime
                 dateTimeData = New Date(reader.ReadInt64())
                 dateTimeValue = New DateTimeValue(dateTimeData)
                 cell = AddUnsafe(column, dateTimeValue, typeName)
 
-            Case CellTypeCodes.CellTypeCode.TimeOfDay
-                ' The ticks come first and are followed by an optional text. The text is applied
-                ' after construction, so both reads must stay in this order.
+            Case StreamFieldTypeCode.TimeOfDay
+                ' The ticks come first and are followed by the time zone text, as
+                ' TimeOfDayValue.AppendToStreamSection writes them.
                 timeData = New Date(reader.ReadInt64())
-                timeText = CStr(reader.ReadOptionalString())
-                timeOfDayValue = New TimeOfDayValue(timeData)
-                timeOfDayValue.SetText(timeText)
+                timeText = reader.ReadString()
+                timeOfDayValue = New TimeOfDayValue(New TimeOfDay(timeData.Hour, timeData.Minute, timeData.Second, timeData.Millisecond.ToString("000"), timeText))
                 cell = AddUnsafe(column, timeOfDayValue, typeName)
 
             ' An unknown code reads nothing past the type byte and adds no cell.

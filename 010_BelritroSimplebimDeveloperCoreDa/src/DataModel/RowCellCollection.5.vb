@@ -39,12 +39,12 @@ Namespace DataModel
             ' The typeName is applied only when it is non-empty. Nothing or an empty string keeps
             ' the cell's default TypeName.
             If Not String.IsNullOrEmpty(typeName) Then
-                result.TypeName = typeName
+                result.SetTypeName(typeName)
             End If
 
             ' The checked Add methods pass True to AddCellInternal and the AddUnsafe methods pass
             ' False. Keep that pairing when adding overloads.
-            AddCellInternal(result, False)
+            SetCell(result, False)
 
             Return result
         End Function
@@ -80,11 +80,11 @@ Namespace DataModel
             ' any other text.
             If value Is Nothing Then Throw New ArgumentException("[AddCell exception]: value is Nothing")
 
-            Column = Me.GetColumn(key.Value)
+            Column = Me.PreCheckAddCell(key.Value)
 
             ' Mixed columns accept strings as well as String columns. The index-based overload
             ' accepts String columns only.
-            If Not (Column.DataType = ColumnType.String Or Column.DataType = ColumnType.Mixed) Then Throw New ArgumentException($"[CellSetExeptionWrongColumnCtype]: Column type is : {Column.DataType}")
+            If Not (Column.ColumnType = ColumnType.String Or Column.ColumnType = ColumnType.Mixed) Then Throw New ArgumentException($"[CellSetExeptionWrongColumnCtype]: Column type is : {Column.ColumnType}")
 
             ' Only single-value columns take a plain string. List columns need the StringValueList
             ' overload.
@@ -100,9 +100,9 @@ Namespace DataModel
             ' Reuse needs three things: the existing single cell is Available, it holds a
             ' StringValue, and that value equals the new text. If any of these fails, a new cell
             ' is built and added instead.
-            If collection.CellStatus = CellStatus.Available AndAlso TypeOf collection.GetCellValue Is StringValue Then ' reuse the existing cell with the same value
+            If collection.Status = CellStatus.Available AndAlso TypeOf collection.Value Is StringValue Then ' reuse the existing cell with the same value
 
-                Dim strValueOriginal = CType(collection.GetCellValue, StringValue)
+                Dim strValueOriginal = CType(collection.Value, StringValue)
 
                 If strValueOriginal.Value = value Then
 
@@ -110,9 +110,9 @@ Namespace DataModel
                     ' typeName clears it to String.Empty. A new cell keeps its default TypeName
                     ' when typeName is empty, so the two paths differ for an empty typeName.
                     If String.IsNullOrEmpty(typeName) Then
-                        collection.TypeName = String.Empty
+                        collection.SetTypeName(String.Empty)
                     Else
-                        collection.TypeName = typeName
+                        collection.SetTypeName(typeName)
                     End If
 
                     Return collection
@@ -130,13 +130,13 @@ Namespace DataModel
             ' exist before the lookup.
             Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValue(collection, value)
 
-            collection.ProgrammaticallyChange(CType(strValue, CellValueBase))
+            collection.SetValue(CType(strValue, CellValueBase))
 
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
 
-            AddCellInternal(collection, True)
+            SetCell(collection, True)
 
             Return collection
 
@@ -167,13 +167,13 @@ Namespace DataModel
             collection = New [Cell](Me.Parent, column)
             Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValue(collection, value)
 
-            collection.ProgrammaticallyChange(CType(strValue, CellValueBase))
+            collection.SetValue(CType(strValue, CellValueBase))
 
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
 
-            AddCellInternal(collection, False)
+            SetCell(collection, False)
 
             Return collection
         End Function
@@ -186,10 +186,10 @@ Namespace DataModel
         ''' <returns>The altered <see cref="Cell"/>, or Nothing if no string value has the index.</returns>
         <MethodImpl(MethodImplOptions.NoInlining)> Public Function AddStringCellWithIndex(ByVal key As ColumnKey, ByVal index As Integer) As Cell
             Dim collection As [Cell]
-            Dim Column = Me.GetColumn(key.Value)
+            Dim Column = Me.PreCheckAddCell(key.Value)
 
             ' Index-based adds are stricter than Add: a Mixed column is rejected here.
-            If Column.DataType <> ColumnType.String Then Throw New ArgumentException($"[AddCell exception]: Column type is not String: {Column.DataType}")
+            If Column.ColumnType <> ColumnType.String Then Throw New ArgumentException($"[AddCell exception]: Column type is not String: {Column.ColumnType}")
 
             Select Case Column.AggregationType
 
@@ -202,7 +202,7 @@ Namespace DataModel
 
             ' Reuse here compares only the string-table index, not the text. This overload takes
             ' no typeName, so a reused cell keeps its TypeName.
-            If collection.CellStatus = CellStatus.Available AndAlso CType(collection.GetCellValue, StringValue).Index = index Then
+            If collection.Status = CellStatus.Available AndAlso CType(collection.Value, StringValue).Index = index Then
                 Return collection
             End If
 
@@ -218,9 +218,9 @@ Namespace DataModel
                 Return Nothing
             End If
 
-            collection.ProgrammaticallyChange(CType(strValue, CellValueBase))
+            collection.SetValue(CType(strValue, CellValueBase))
 
-            AddCellInternal(collection, True)
+            SetCell(collection, True)
 
             Return collection
         End Function
@@ -239,9 +239,9 @@ Namespace DataModel
             ' to the cell.
             Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValueAt(collection, index)
 
-            collection.ProgrammaticallyChange(CType(strValue, CellValueBase))
+            collection.SetValue(CType(strValue, CellValueBase))
 
-            AddCellInternal(collection, False)
+            SetCell(collection, False)
 
             Return collection
         End Function
@@ -271,9 +271,9 @@ Namespace DataModel
 
             If value Is Nothing Then Throw New ArgumentException("[AddCell exception]: value is Nothing")
 
-            Column = Me.GetColumn(key.Value)
+            Column = Me.PreCheckAddCell(key.Value)
 
-            If Not (Column.DataType = ColumnType.String Or Column.DataType = ColumnType.Mixed) Then Throw New ArgumentException("Changing a cell property of a column that is not of typeserror.")
+            If Not (Column.ColumnType = ColumnType.String Or Column.ColumnType = ColumnType.Mixed) Then Throw New ArgumentException("Changing a cell property of a column that is not of typeserror.")
 
             Select Case Column.AggregationType
                 ' A StringValueList is accepted only for List aggregation. There is no reuse
@@ -289,10 +289,10 @@ Namespace DataModel
 
 
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
 
-            AddCellInternal(collection, True)
+            SetCell(collection, True)
 
             Return collection
 
@@ -322,9 +322,9 @@ Namespace DataModel
             ' as given.
             collection = New Cell(value, Me.Parent, column)
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
-            AddCellInternal(collection, False)
+            SetCell(collection, False)
             Return collection
         End Function
 
@@ -355,11 +355,11 @@ Namespace DataModel
 
             If value Is Nothing Then Throw New ArgumentException("[AddCell exception]: value is Nothing")
 
-            associatedColumn = Me.GetColumn(key.Value)
+            associatedColumn = Me.PreCheckAddCell(key.Value)
 
             ' Date and Mixed columns are accepted. There is no reuse of an existing cell, so each
             ' call adds a new one.
-            If Not (associatedColumn.DataType = ColumnType.Date Or associatedColumn.DataType = ColumnType.Mixed) Then Throw New ArgumentException($"Range configuration error; Column type is : {associatedColumn.DataType}")
+            If Not (associatedColumn.ColumnType = ColumnType.Date Or associatedColumn.ColumnType = ColumnType.Mixed) Then Throw New ArgumentException($"Range configuration error; Column type is : {associatedColumn.ColumnType}")
 
             Select Case associatedColumn.AggregationType
                 Case AggregationType.Single
@@ -370,10 +370,10 @@ Namespace DataModel
             End Select
 
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
 
-            AddCellInternal(collection, True)
+            SetCell(collection, True)
 
             Return collection
 
@@ -404,10 +404,10 @@ Namespace DataModel
             collection = New Cell(value, Me.Parent, column)
 
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
 
-            AddCellInternal(collection, False)
+            SetCell(collection, False)
 
             Return collection
 
@@ -441,11 +441,11 @@ Namespace DataModel
 
             If value Is Nothing Then Throw New ArgumentException("[AddCell exception]: value is Nothing")
 
-            Column = Me.GetColumn(key.Value)
+            Column = Me.PreCheckAddCell(key.Value)
 
             ' DateTime and Mixed columns are accepted. A Date column is rejected here, so dates
             ' and timestamps are not interchangeable.
-            If Not (Column.DataType = ColumnType.DateTime Or Column.DataType = ColumnType.Mixed) Then Throw New ArgumentException($"Range configuration error; Column type is:  {Column.DataType}")
+            If Not (Column.ColumnType = ColumnType.DateTime Or Column.ColumnType = ColumnType.Mixed) Then Throw New ArgumentException($"Range configuration error; Column type is:  {Column.ColumnType}")
 
             Select Case Column.AggregationType
                 ' Only single-value columns hold a timestamp. Any other aggregation throws before
@@ -458,10 +458,10 @@ Namespace DataModel
             End Select
 
             If Not String.IsNullOrEmpty(typeName) Then
-                collection.TypeName = typeName
+                collection.SetTypeName(typeName)
             End If
 
-            AddCellInternal(collection, True)
+            SetCell(collection, True)
 
             Return collection
 

@@ -60,25 +60,24 @@ Namespace DataModel
             If cell.Status = CellStatus.Unavailable Then
                 Throw New ArgumentNullException("e", My.Resources.ResourceManager.GetString("MissingPropertyOldValue"))
             End If
-            Dim rowKey As Integer = Me.Parent.Key
-            Dim tableKey As Integer = Me.Parent.TableKey
+            Dim rowKey As Integer = Me.Parent.KeyValue
+            Dim tableKey As Integer = Me.Parent.Table.KeyValue
             Dim columnKeyValue As Integer = cell.Column.KeyValue
             Dim removedReferences As Table = Nothing
             If replaceExisting Then
                 existingCell = Me.Item(columnKeyValue)
             End If
-            ' An existing cell with no value is not removed or recycled, but it is still passed to
-            ' InsertCell as the cell being replaced.
+            ' An existing cell with no value is not removed here; AddCell replaces it.
             If existingCell IsNot Nothing AndAlso existingCell.HasValue AndAlso Me.RemoveCell(existingCell) Then
                 If existingCell.HasValue Then
-                    existingCell.Column.UnregisterValue()
+                    existingCell.Column.DecreaseValueCount()
                 End If
-                DirectCast(Me.Parent.Table.Storage.Cells.Recycler, CellRecycler).Recycle(existingCell)
             End If
-            ' The column's value count only goes up when the insert succeeds and the new cell
-            ' holds a value, matching the decrement above.
-            If cell.Status <> CellStatus.Unavailable AndAlso Me.InsertCell(cell, existingCell) AndAlso cell.HasValue Then
-                cell.Column.RegisterValue()
+            ' The column's value count only goes up when the new cell holds a value, matching the
+            ' decrement above.
+            If cell.Status <> CellStatus.Unavailable Then
+                Me.AddCell(cell)
+                If cell.HasValue Then cell.Column.IncreaseValueCount()
             End If
             ' For a single reference, the old link is removed before the new one is added, and
             ' both calls share removedReferences.
@@ -118,11 +117,7 @@ Namespace DataModel
                     Next
                 End If
             End If
-            ' During a batch update the references above are still changed; only the event is
-            ' skipped unless NotifyDuringBatchUpdate is set.
-            If Me._model.IsBatchUpdating AndAlso Not Me._model.NotifyDuringBatchUpdate Then
-                Return
-            End If
+            ' While the model's events are suspended, OnCellValueChanged records the change instead.
             ' existingCell is Nothing when replaceExisting is False.
             Me._model.OnCellValueChanged(New CellValueChangeEventArgs(existingCell, cell))
         End Sub

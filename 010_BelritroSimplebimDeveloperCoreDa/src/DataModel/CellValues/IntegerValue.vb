@@ -40,7 +40,7 @@ Partial Public NotInheritable Class IntegerValue
         ' Writers that know the column type already pass False, so the type byte is written only
         ' when the reader must detect it.
         If prefixWithFieldCode Then
-            writer.WriteByte(ColumnType.Integer)
+            writer.WriteByte(StreamFieldTypeCode.Integer)
         End If
         writer.WriteInt32(_value)
 
@@ -48,7 +48,7 @@ Partial Public NotInheritable Class IntegerValue
 
     Friend Overrides Sub AppendToStream(ByVal stream As ContiguousMemoryStream, ByVal prefixWithFieldCode As Boolean)
         If prefixWithFieldCode Then
-            stream.WriteByte(ColumnType.Integer)
+            stream.WriteByte(StreamFieldTypeCode.Integer)
         End If
         stream.WriteInt32(Me._value)
     End Sub

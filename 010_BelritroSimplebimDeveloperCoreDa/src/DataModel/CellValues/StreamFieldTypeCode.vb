@@ -1,11 +1,29 @@
-' Written for the build: the field codes the cell values put before their value in a cube stream,
-' for the two values that write it by name (the others write the number; each single value's code is
-' followed by its list's, e.g. Date 20 / DateTime 22, MeasureValue 7 / MeasureValueList 8).
+' Written for the build: the field codes the cell values put before their value in a cube stream
+' (AppendToStreamSection), and that the cell reader (RowCellCollection.LoadValue) switches on. The
+' numbers are the ones the value classes write; each single value's code is followed by its list's,
+' e.g. Date 20 / DateTime 22, Measure 7 / MeasureList 8.
 Namespace DataModel.CellValues
 
     Friend Enum StreamFieldTypeCode As Byte
+        [Boolean] = 1
+        BooleanList = 2
         [Double] = 3
+        DoubleList = 4
+        [Integer] = 5
+        IntegerList = 6
+        Measure = 7
+        MeasureList = 8
+        Reference = 9
+        ReferenceList = 10
+        [String] = 11
         StringList = 12
+        Logical = 13
+        LogicalList = 14
+        ByteArray = 19
+        [Date] = 20
+        DateTime = 22
+        TimeOfDay = 24
+        TimeOfDayList = 25
     End Enum
 
 End Namespace

@@ -6,6 +6,31 @@ Namespace DataModel
 	Public NotInheritable Class FullAccessRow
 		Inherits Row
 
+		Private mCells As FullAccessRowCellCollection
+
+		Friend Sub New(ByVal table As Table, ByVal keyValue As Integer)
+			MyBase.New(table, keyValue)
+			mCells = New FullAccessRowCellCollection(Me)
+		End Sub
+
+		''' <summary>
+		''' A new row whose 3D reference geometry holds the given actor.
+		''' </summary>
+		Friend Sub New(ByVal table As Table, ByRef actorKey As Identification.Actor3DKey)
+			Me.New(table, -1)
+			table.CreateReferenceGeometry3DInternal(Me.KeyValue).AddActor(actorKey)
+		End Sub
+
+		''' <summary>
+		''' The row under the source row's key, with copies of its cells.
+		''' </summary>
+		Friend Sub New(ByVal table As Table, ByVal sourceRow As Row)
+			Me.New(table, sourceRow.KeyValue)
+			For Each sourceCell As Cell In sourceRow.Cells
+				mCells.Add(sourceCell.Column.Key, sourceCell.Value, sourceCell.TypeName)
+			Next
+		End Sub
+
 		Public Overrides ReadOnly Property Cells As RowCellCollection
 			Get
 				CheckDisposed()

@@ -58,7 +58,7 @@ Namespace DataModel
             For Each sourceRow As Row In source.Rows
                 Dim newRow As Row = CreateRow(sourceRow.KeyValue)
                 For Each sourceCell As Cell In sourceRow.Cells
-                    newRow.Cells(sourceCell.Column.Key).SetValue(sourceCell.Value)
+                    newRow.Cells.Add(sourceCell.Column.Key, sourceCell.Value, sourceCell.TypeName)
                 Next
             Next
         End Sub

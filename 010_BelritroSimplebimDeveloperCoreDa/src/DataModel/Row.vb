@@ -609,7 +609,7 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasActors3D() As Boolean
             Get
-                Return Me._table.HasRowActors3D(Me.KeyValue)
+                Return Me._table.HasReferenceGeometry3DActorsInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -619,7 +619,7 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasActors2D() As Boolean
             Get
-                Return Me._table.HasRowActors2D(Me.KeyValue)
+                Return Me._table.HasReferenceGeometry2DActorInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -631,7 +631,7 @@ Namespace DataModel
             Get
                 ' A reference transformation alone is enough for this to be true, even without any
                 ' reference geometry.
-                Return Me._table.HasRowReferenceGeometry3D(Me.KeyValue) OrElse Me._table.HasRowReferenceTransformation3D(Me.KeyValue)
+                Return Me._table.HasReferenceGeometry3DInternal(Me.KeyValue) OrElse Me._table.HasReferenceGeometry3DTransformationInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -640,7 +640,7 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasReferenceGeometry3D() As Boolean
             Get
-                Return Me._table.HasRowReferenceGeometry3D(Me.KeyValue)
+                Return Me._table.HasReferenceGeometry3DInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -659,27 +659,27 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasTransformation3D() As Boolean
             Get
-                Return Me._table.HasRowTransformation3D(Me.KeyValue)
+                Return Me._table.HasReferenceGeometry3DTransformationInternal(Me.KeyValue)
             End Get
         End Property
 
         ''' <summary>
-        ''' Returns the rows 3D reference geometry data if available, otherwise NULL
+        ''' Returns the rows 3D reference geometry data, created when the row has none yet
         ''' </summary>
         Public ReadOnly Property ReferenceGeometry3D() As RowReferenceGeometry3D
             Get
-                ' Returns Nothing when the row has no 3D reference geometry.
-                Return Me._table.GetRowReferenceGeometry3D(Me.KeyValue)
+                ' Created on first access, so callers can add actors to it.
+                Return Me._table.CreateReferenceGeometry3DInternal(Me.KeyValue)
             End Get
         End Property
 
         ''' <summary>
-        ''' Returns the rows 2D reference geometry data if available, otherwise NULL
+        ''' Returns the rows 2D reference geometry data, created when the row has none yet
         ''' </summary>
         Public ReadOnly Property ReferenceGeometry2D() As RowReferenceGeometry2D
             Get
-                ' Returns Nothing when the row has no 2D reference geometry.
-                Return Me._table.GetRowReferenceGeometry2D(Me.KeyValue)
+                ' Created on first access, so callers can add actors to it.
+                Return Me._table.CreateReferenceGeometry2DInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -688,7 +688,7 @@ Namespace DataModel
         ''' </summary>
         ''' <returns>True if the 3D reference geometry could be retrieved</returns>
         Friend Function TryGetGeometryObjects3D(ByRef value As RowReferenceGeometry3D) As Boolean
-            Return Me._table.TryGetGeometry3D(Me.KeyValue, value)
+            Return Me._table.TryGetRowReferenceGeometry3DInternal(Me.KeyValue, value)
         End Function
 
         ''' <summary>
@@ -696,7 +696,7 @@ Namespace DataModel
         ''' </summary>
         ''' <returns>True if the 2D reference geometry could be retrieved</returns>
         Friend Function TryGetGeometryObjects2D(ByRef value As RowReferenceGeometry2D) As Boolean
-            Return Me._table.TryGetGeometry2D(Me.KeyValue, value)
+            Return Me._table.TryGetRowReferenceGeometry2DInternal(Me.KeyValue, value)
         End Function
 
         ''' <summary>
@@ -844,7 +844,7 @@ Namespace DataModel
         Public ReadOnly Property HasAppearance3DOverride As Boolean
             Get
                 Me.CheckDisposed()
-                Return Me._table.HasRowAppearance3DOverride(Me.KeyValue)
+                Return Me._table.HasAppearance3DInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -860,7 +860,7 @@ Namespace DataModel
                 Me.CheckDisposed()
                 ' The stored value must be an Appearance3D or Nothing, or the cast throws
                 ' InvalidCastException.
-                Return DirectCast(Me._table.GetRowAppearance3DOverride(Me.KeyValue), ReferenceGeometry.Appearance3D)
+                Return DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
             End Get
         End Property
 
@@ -870,7 +870,7 @@ Namespace DataModel
         ''' </summary>
         ''' <returns>The appearance 3D override.</returns>
         Private Function GetRowAppearance3D() As ReferenceGeometry.Appearance3D
-            Return DirectCast(Me._table.GetRowAppearance3DOverride(Me.KeyValue), ReferenceGeometry.Appearance3D)
+            Return DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
         End Function
 
 
@@ -896,7 +896,7 @@ Namespace DataModel
             ' The old override is removed only after the new key has passed both checks.
             Me.RemoveAppearance3DOverride()
 
-            Me._table.SetRowAppearance3DOverride(Me.KeyValue, Me.Table.Model.Cube.Appearances3D(key))
+            Me._table.RegisterRowAppearance3D(Me.KeyValue, Me.Table.Model.Cube.Appearances3D(key))
         End Sub
 
 
@@ -906,7 +906,7 @@ Namespace DataModel
         Public Sub RemoveAppearance3DOverride() Implements ReferenceGeometry.IWithAppearance3D.RemoveAppearance3DOverride
             Me.CheckDisposed()
 
-            Me._table.RemoveRowAppearance3DOverride(Me.KeyValue)
+            Me._table.RemoveRowAppearance3DInternal(Me.KeyValue)
         End Sub
 
 
@@ -921,7 +921,7 @@ Namespace DataModel
             Me.CheckDisposed()
 
             ' Nothing means the row has no override, and the lookup falls through to the parent.
-            appearance = DirectCast(Me._table.GetRowAppearance3DOverride(Me.KeyValue), ReferenceGeometry.Appearance3D)
+            appearance = DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
 
             If appearance IsNot Nothing Then
                 ' An override that exists but defines no color does not end the search; the table
@@ -946,7 +946,7 @@ Namespace DataModel
 
             Me.CheckDisposed()
 
-            appearance = DirectCast(Me._table.GetRowAppearance3DOverride(Me.KeyValue), ReferenceGeometry.Appearance3D)
+            appearance = DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
 
             If appearance IsNot Nothing Then
                 If appearance.DefinesTransparency() = True Then
@@ -997,7 +997,7 @@ Namespace DataModel
         ''' <value>The boolean value.</value>
         Public ReadOnly Property HasAppearance3DNodeOverride As Boolean Implements ReferenceGeometry.IWithAppearance3DNodes.HasAppearance3DNodeOverride
             Get
-                Return Me._table.HasRowAppearance3DNodeOverride(Me.KeyValue)
+                Return Me._table.HasAppearance3DNodeOverrideInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -1008,7 +1008,7 @@ Namespace DataModel
         ''' <value>The <see cref="ReferenceGeometry.Appearance3DNodeOverride"/> instance.</value>
         Public ReadOnly Property Appearance3DNodeOverride As ReferenceGeometry.Appearance3DNodeOverride Implements ReferenceGeometry.IWithAppearance3DNodes.Appearance3DNodeOverride
             Get
-                Return Me._table.GetRowAppearance3DNodeOverride(Me.KeyValue)
+                Return Me._table.GetRowAppearance3DNodeOverrideInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -1117,7 +1117,7 @@ Namespace DataModel
             Get
                 Me.CheckDisposed()
 
-                Return Me._table.HasRowAppearance2DOverride(Me.KeyValue)
+                Return Me._table.HasAppearance2DInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -1132,7 +1132,7 @@ Namespace DataModel
                 Me.CheckDisposed()
                 ' The stored value must be an Appearance2D or Nothing, or the cast throws
                 ' InvalidCastException.
-                Return DirectCast(Me._table.GetRowAppearance2DOverride(Me.KeyValue), ReferenceGeometry.Appearance2D)
+                Return DirectCast(Me._table.GetRowAppearance2DInternal(Me.KeyValue), ReferenceGeometry.Appearance2D)
             End Get
         End Property
 
@@ -1158,7 +1158,7 @@ Namespace DataModel
 
             Me.RemoveAppearance2DOverride()
 
-            Me._table.SetRowAppearance2DOverride(Me.KeyValue, Me.Table.Model.Cube.Appearances2D(key))
+            Me._table.RegisterRowAppearance2D(Me.KeyValue, Me.Table.Model.Cube.Appearances2D(key))
         End Sub
 
 
@@ -1168,7 +1168,7 @@ Namespace DataModel
         Public Sub RemoveAppearance2DOverride() Implements ReferenceGeometry.IWithAppearance2D.RemoveAppearance2DOverride
             Me.CheckDisposed()
 
-            Me._table.RemoveRowAppearance2DOverride(Me.KeyValue)
+            Me._table.RemoveRowAppearance2DInternal(Me.KeyValue)
         End Sub
 
 
@@ -1206,7 +1206,7 @@ Namespace DataModel
         ''' <value>The boolean value.</value>
         Public ReadOnly Property HasAppearance2DNodeOverride As Boolean Implements ReferenceGeometry.IWithAppearance2DNodes.HasAppearance2DNodeOverride
             Get
-                Return Me._table.HasRowAppearance2DNodeOverride(Me.KeyValue)
+                Return Me._table.HasAppearance2DNodeOverrideInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -1217,7 +1217,7 @@ Namespace DataModel
         ''' <value>The <see cref="ReferenceGeometry.Appearance2DNodeOverride"/> instance.</value>
         Public ReadOnly Property Appearance2DNodeOverride As ReferenceGeometry.Appearance2DNodeOverride Implements ReferenceGeometry.IWithAppearance2DNodes.Appearance2DNodeOverride
             Get
-                Return Me._table.GetRowAppearance2DNodeOverride(Me.KeyValue)
+                Return Me._table.GetRowAppearance2DNodeOverrideInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -1516,14 +1516,14 @@ Namespace DataModel
             End If
 
             ' remove the appearances and the reference geometry of the row
-            Me._table.RemoveRowAppearance2DOverride(Me.KeyValue)
+            Me._table.RemoveRowAppearance2DInternal(Me.KeyValue)
             ' The row's overrides and geometry live in tables of the parent table keyed by the row
             ' key. They are removed here because nothing else on the row releases them.
-            Me._table.RemoveRowAppearance2DNodeOverride(Me.KeyValue)
-            Me._table.RemoveRowAppearance3DOverride(Me.KeyValue)
-            Me._table.RemoveRowAppearance3DNodeOverride(Me.KeyValue)
-            Me._table.RemoveRowReferenceGeometry3D(Me.KeyValue)
-            Me._table.RemoveRowReferenceGeometry2D(Me.KeyValue)
+            Me._table.RemoveAppearance2DNodeOverrideInternal(Me.KeyValue)
+            Me._table.RemoveRowAppearance3DInternal(Me.KeyValue)
+            Me._table.RemoveAppearance3DNodeOverrideInternal(Me.KeyValue)
+            Me._table.RemoveRowReferenceGeometry3DInternal(Me.KeyValue)
+            Me._table.RemoveRowReferenceGeometry2DInternal(Me.KeyValue)
 
             ' dispose all cells
             Me.Cells.SetDisposed()

@@ -40,16 +40,12 @@ Namespace DataModel
 			CellValue = New LogicalValue(value)
 			result = New Cell(CellValue, Parent, column)
 
-			' Type names are only handled when the parent is in type-safe mode. A non-empty
-			' typeName is set directly. Nothing and an empty string both fall through to
-			' MakeTypeSafe, which receives True on this checked path.
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, True)
-				End If
+			' A non-empty typeName is set on the cell; the cell is then added with SetCell, which
+			' receives True on this checked path.
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, True)
 
 			Return result
 		End Function
@@ -62,14 +58,13 @@ Namespace DataModel
 		''' <returns></returns>
 		''' <remarks></remarks>
 		Public Function AddUnsafe(ByVal column As ColumnBase, ByVal value As LogicalType) As Cell
-			' An empty typeName means no explicit name, so in type-safe mode the cell falls back
-			' to MakeTypeSafe.
+			' An empty typeName means no explicit name.
 			Return AddUnsafe(column, value, String.Empty)
 		End Function
 
 		''' <summary>
 		''' Neither the column's type nor its aggregation is tested, so any column is accepted,
-		''' including a list column for a single value. In type-safe mode MakeTypeSafe receives
+		''' including a list column for a single value. SetCell receives
 		''' False here, where the checked Add passes True.
 		''' </summary>
 		Public Function AddUnsafe(ByVal column As ColumnBase, ByVal value As LogicalType, ByVal typeName As String) As Cell
@@ -79,15 +74,10 @@ Namespace DataModel
 			CellValue = New LogicalValue(value)
 			result = New Cell(CellValue, Parent, column)
 
-			' The branches are written in the opposite order to the checked Add, but the outcome
-			' matches: only an empty or Nothing typeName reaches MakeTypeSafe.
-			If Parent.TypeSafeMode Then
-				If String.IsNullOrEmpty(typeName) Then
-					MakeTypeSafe(result, False)
-				Else
-					SetTypeName(result, typeName)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, False)
 
 			Return result
 		End Function
@@ -112,26 +102,23 @@ Namespace DataModel
 			' A Nothing list is rejected before the column is looked up, so the column checks
 			' never see it.
 			If value Is Nothing Then
-				Throw New ArgumentException(CryptedStrings.R20700)
+				Throw New ArgumentException(My.Resources.CryptedStrings.R20700)
 			End If
 
 			column = Me.PreCheckAddCell(key.Value)
 			Select Case True
 				Case Not column.ColumnType = ColumnType.Logical And Not column.ColumnType = ColumnType.Mixed
-					Throw New ArgumentException(String.Format(CryptedStrings.R22188, column.ColumnType))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R22188, column.ColumnType))
 				' List adds require AggregationType.List. The message reports the column's actual
 				' aggregation so the caller can see which kind the column holds.
 				Case Not column.AggregationType = AggregationType.List
-					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.AggregationType.ToString()))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R21064, column.AggregationType.ToString()))
 			End Select
 			result = New Cell(value, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, True)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, True)
 
 			Return result
 		End Function
@@ -142,13 +129,10 @@ Namespace DataModel
 			Dim result As Cell
 
 			result = New Cell(value, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, False)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, False)
 
 			Return result
 		End Function
@@ -176,7 +160,7 @@ Namespace DataModel
       ' A Nothing measure is rejected before the column lookup, unlike the unchecked overload,
       ' which hands the value straight to the Cell constructor.
       If value Is Nothing Then
-        Throw New ArgumentException(CryptedStrings.R20700)
+        Throw New ArgumentException(My.Resources.CryptedStrings.R20700)
       End If
 
       column = Me.PreCheckAddCell(key.Value)
@@ -184,20 +168,17 @@ Namespace DataModel
         ' Both MeasureValue and Mixed columns accept a measure. Any other type fails before the
         ' aggregation is checked.
         Case Not column.ColumnType = ColumnType.MeasureValue And Not column.ColumnType = ColumnType.Mixed
-          Throw New ArgumentException(String.Format(CryptedStrings.R22400, column.ColumnType))
+          Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R22400, column.ColumnType))
         Case Not column.AggregationType = AggregationType.Single
-          Throw New ArgumentException(String.Format(CryptedStrings.R20348, column.AggregationType.ToString()))
+          Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R20348, column.AggregationType.ToString()))
       End Select
 
       result = New Cell(value, Parent, column)
 
-      If Parent.TypeSafeMode Then
-        If Not String.IsNullOrEmpty(typeName) Then
-          SetTypeName(result, typeName)
-        Else
-          MakeTypeSafe(result, True)
-        End If
+      If Not String.IsNullOrEmpty(typeName) Then
+      	result.SetTypeName(typeName)
       End If
+      SetCell(result, True)
 
       Return result
     End Function
@@ -218,13 +199,10 @@ Namespace DataModel
 
       result = New Cell(value, Parent, column)
 
-      If Parent.TypeSafeMode Then
-        If String.IsNullOrEmpty(typeName) Then
-          MakeTypeSafe(result, False)
-        Else
-          SetTypeName(result, typeName)
-        End If
+      If Not String.IsNullOrEmpty(typeName) Then
+      	result.SetTypeName(typeName)
       End If
+      SetCell(result, False)
 
       Return result
     End Function
@@ -245,7 +223,7 @@ Namespace DataModel
 			Dim result As Cell
 
 			If value Is Nothing Then
-				Throw New ArgumentException(CryptedStrings.R20700)
+				Throw New ArgumentException(My.Resources.CryptedStrings.R20700)
 			End If
 
 			column = Me.PreCheckAddCell(key.Value)
@@ -253,19 +231,16 @@ Namespace DataModel
 				' Same type rule as the single measure add, but the aggregation must be List
 				' rather than Single.
 				Case Not column.ColumnType = ColumnType.MeasureValue And Not column.ColumnType = ColumnType.Mixed
-					Throw New ArgumentException(String.Format(CryptedStrings.R22594, column.ColumnType))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R22594, column.ColumnType))
 				Case Not column.AggregationType = AggregationType.List
-					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.AggregationType.ToString()))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R21064, column.AggregationType.ToString()))
 			End Select
 
 			result = New Cell(value, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, True)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, True)
 
 			Return result
 		End Function
@@ -276,13 +251,10 @@ Namespace DataModel
 			Dim result As Cell
 
 			result = New Cell(value, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, False)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, False)
 
 			Return result
 		End Function
@@ -309,7 +281,7 @@ Namespace DataModel
 			Dim column As ColumnBase
 
 			If value Is Nothing Then
-				Throw New ArgumentException(CryptedStrings.R20700)
+				Throw New ArgumentException(My.Resources.CryptedStrings.R20700)
 			End If
 
 			column = Me.PreCheckAddCell(key.Value)
@@ -317,20 +289,17 @@ Namespace DataModel
 				' Reference columns must be exactly Reference. Unlike the logical and measure
 				' adds, a Mixed column is rejected here.
 				Case Not column.ColumnType = ColumnType.Reference
-					Throw New ArgumentException(String.Format(CryptedStrings.R22830, column.ColumnType))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R22830, column.ColumnType))
 				Case Not column.AggregationType = AggregationType.Single
-					Throw New ArgumentException(String.Format(CryptedStrings.R20348, column.AggregationType.ToString()))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R20348, column.AggregationType.ToString()))
 			End Select
 
 			result = New Cell(value, Parent, column)
 
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, True)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, True)
 
 			Return result
 		End Function
@@ -341,13 +310,10 @@ Namespace DataModel
 			Dim result As Cell
 
 			result = New Cell(value, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, False)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, False)
 
 			Return result
 		End Function
@@ -372,7 +338,7 @@ Namespace DataModel
 			Dim valueList As ReferenceValueList
 
 			If value Is Nothing Then
-				Throw New ArgumentException(CryptedStrings.R20700)
+				Throw New ArgumentException(My.Resources.CryptedStrings.R20700)
 			End If
 
 			column = Me.PreCheckAddCell(key.Value)
@@ -380,9 +346,9 @@ Namespace DataModel
 				' The type rule matches the single reference add. Mixed columns are not accepted
 				' for reference lists either.
 				Case Not column.ColumnType = ColumnType.Reference
-					Throw New ArgumentException(String.Format(CryptedStrings.R23012, column.ColumnType))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R23012, column.ColumnType))
 				Case Not column.AggregationType = AggregationType.List
-					Throw New ArgumentException(String.Format(CryptedStrings.R21064, column.AggregationType.ToString()))
+					Throw New ArgumentException(String.Format(My.Resources.CryptedStrings.R21064, column.AggregationType.ToString()))
 			End Select
 
 			' A list bound for a column with a declared reference type is converted to that type.
@@ -398,13 +364,10 @@ Namespace DataModel
 			' below skips both conversion and resolution and stores the list exactly as passed.
 			valueList.Resolve(Parent, column)
 			result = New Cell(valueList, Parent, column)
-			If Parent.TypeSafeMode Then
-				If Not String.IsNullOrEmpty(typeName) Then
-					SetTypeName(result, typeName)
-				Else
-					MakeTypeSafe(result, True)
-				End If
+			If Not String.IsNullOrEmpty(typeName) Then
+				result.SetTypeName(typeName)
 			End If
+			SetCell(result, True)
 
 			Return result
 		End Function

@@ -15,6 +15,29 @@ Public MustInherit Class ColumnBase
     Private Shared _instanceCounter As Integer
     Private Shared _syncRoot As Object = New Object()
 
+    ''' <summary>
+    ''' A column of the table whose source identity is the given identity. A keyValue of -1 takes
+    ''' the next key from the shared counter; any other key is used as given and raises the counter.
+    ''' </summary>
+    Friend Sub New(ByVal identity As IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+        MyBase.New(parent.Table.Model)
+        SyncLock _syncRoot
+            If keyValue = -1 Then
+                _instanceCounter += 1
+                keyValue = _instanceCounter
+            ElseIf keyValue > _instanceCounter Then
+                _instanceCounter = keyValue
+            End If
+        End SyncLock
+        Me._keyValue = keyValue
+        Me._parent = parent
+        Me._tableKeyValue = parent.Table.KeyValue
+        Me._cells = New ColumnCellCollection(Me)
+        Me._classifications = New ColumnClassificationCollection(Me)
+        Me._identities = New ColumnIdentityCollection(Me)
+        Me._identities.Add(identity)
+    End Sub
+
 #End Region
 
 #Region "Column type"

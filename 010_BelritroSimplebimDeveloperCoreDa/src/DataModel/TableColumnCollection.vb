@@ -533,14 +533,14 @@ Public NotInheritable Class TableColumnCollection
             'Add column based on column type
             Select Case colType
                 ' Date, DateTime and TimeOfDay have no column class of their own here. They are
-                ' held in string columns, and SetContentType records the requested type on the
+                ' held in string columns, and SetColumnType/SetAggregateType record the requested type on the
                 ' column.
                 Case Columns.ColumnType.Date
                     colBase = New Columns.StringListColumn(identity, Me, columnKeyValue)
-                    DirectCast(colBase, Columns.StringListColumn).SetContentType(colType)
+                    DirectCast(colBase, Columns.StringListColumn).SetAggregateType(colType)
                 Case Columns.ColumnType.DateTime
                     colBase = New Columns.StringListColumn(identity, Me, columnKeyValue)
-                    DirectCast(colBase, Columns.StringListColumn).SetContentType(colType)
+                    DirectCast(colBase, Columns.StringListColumn).SetAggregateType(colType)
                 Case Columns.ColumnType.Double
                     colBase = New Columns.DoubleListColumn(identity, Me, columnKeyValue)
                 Case Columns.ColumnType.Integer
@@ -553,7 +553,7 @@ Public NotInheritable Class TableColumnCollection
                     colBase = New Columns.StringListColumn(identity, Me, columnKeyValue)
                 Case Columns.ColumnType.TimeOfDay
                     colBase = New Columns.StringListColumn(identity, Me, columnKeyValue)
-                    DirectCast(colBase, Columns.StringListColumn).SetContentType(colType)
+                    DirectCast(colBase, Columns.StringListColumn).SetAggregateType(colType)
                 Case Columns.ColumnType.Reference
                     colBase = New Columns.ReferenceListColumn(identity, Me, columnKeyValue)
                 Case Columns.ColumnType.Mixed
@@ -569,10 +569,10 @@ Public NotInheritable Class TableColumnCollection
             Select Case colType
                 Case Columns.ColumnType.Date
                     colBase = New Columns.StringColumn(identity, Me, columnKeyValue)
-                    DirectCast(colBase, Columns.StringColumn).SetContentType(colType)
+                    DirectCast(colBase, Columns.StringColumn).SetColumnType(colType)
                 Case Columns.ColumnType.DateTime
                     colBase = New Columns.StringColumn(identity, Me, columnKeyValue)
-                    DirectCast(colBase, Columns.StringColumn).SetContentType(colType)
+                    DirectCast(colBase, Columns.StringColumn).SetColumnType(colType)
                 Case Columns.ColumnType.Double
                     colBase = New Columns.DoubleColumn(identity, Me, columnKeyValue)
                 Case Columns.ColumnType.Integer
@@ -585,7 +585,7 @@ Public NotInheritable Class TableColumnCollection
                     colBase = New Columns.StringColumn(identity, Me, columnKeyValue)
                 Case Columns.ColumnType.TimeOfDay
                     colBase = New Columns.StringColumn(identity, Me, columnKeyValue)
-                    DirectCast(colBase, Columns.StringColumn).SetContentType(colType)
+                    DirectCast(colBase, Columns.StringColumn).SetColumnType(colType)
                 Case Columns.ColumnType.Reference
                     colBase = New Columns.ReferenceColumn(identity, Me, columnKeyValue)
                 ' Binary is accepted only as a single-value column.

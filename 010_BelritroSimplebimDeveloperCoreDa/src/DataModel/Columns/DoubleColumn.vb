@@ -7,6 +7,10 @@ Namespace DataModel.Columns
     Public NotInheritable Class DoubleColumn
         Inherits ColumnBase
 
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+        End Sub
+
         ''' <summary>
         ''' Shares the text name "Double" with DoubleListColumn, so the text name alone cannot tell
         ''' the two apart.

@@ -6,6 +6,10 @@ Namespace DataModel.Columns
     Public NotInheritable Class DoubleListColumn
         Inherits ColumnBase
 
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+        End Sub
+
         ''' <summary>
         ''' Shares the text name "Double" with DoubleColumn. Among these properties, only
         ''' AggregationType tells the list form apart from the single-value form.

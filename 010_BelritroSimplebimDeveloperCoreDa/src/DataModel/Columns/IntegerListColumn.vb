@@ -7,6 +7,10 @@ Namespace DataModel.Columns
    Public NotInheritable Class IntegerListColumn
       Inherits ColumnBase
 
+      Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+          MyBase.New(identity, parent, keyValue)
+      End Sub
+
       Friend Overrides ReadOnly Property ColumnTypeAsString As String
          Get
             Return SR.SR_IntegerList

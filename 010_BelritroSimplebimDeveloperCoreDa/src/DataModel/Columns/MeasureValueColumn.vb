@@ -5,6 +5,10 @@ Namespace DataModel.Columns
 Public NotInheritable Class MeasureValueColumn
    Inherits MeasureValueColumnBase
 
+   Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal unitType As Core.Units.UnitType, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+       MyBase.New(identity, unitType, parent, keyValue)
+   End Sub
+
    ''' <summary>Gets the aggregation type of this column instance. To define the way aggregation is done.</summary>
    ''' <value>The aggregation type. Not aggregationable column types return Single as aggregation type.</value>
    Public Overrides ReadOnly Property AggregationType As AggregationType

@@ -16,6 +16,11 @@ Namespace DataModel.Columns
       Private _unitType As UnitType
       Private _unit As UnitDefinitionBase
 
+      Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal unitType As UnitType, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+         MyBase.New(identity, parent, keyValue)
+         _unitType = unitType
+      End Sub
+
 #Region " Unit Handling "
 
       ''' <summary> Returns the effective unit type for this column. The unit type is either the unit type of the specific unit assigned to this column or the (default) unit type of the model. </summary>

@@ -14,6 +14,10 @@ Namespace DataModel.Columns
    Public NotInheritable Class MeasureValueListColumn
       Inherits MeasureValueColumnBase
 
+      Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal unitType As Core.Units.UnitType, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+          MyBase.New(identity, unitType, parent, keyValue)
+      End Sub
+
 #Region " Read-Only Properties "
 
       Public Overrides ReadOnly Property AggregationType() As AggregationType

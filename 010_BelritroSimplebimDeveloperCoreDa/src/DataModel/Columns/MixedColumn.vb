@@ -7,6 +7,10 @@ Namespace DataModel.Columns
 	Public NotInheritable Class MixedColumn
 		Inherits ColumnBase
 
+		Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+		    MyBase.New(identity, parent, keyValue)
+		End Sub
+
 		Public Overrides ReadOnly Property AggregationType() As AggregationType
 			Get
 				Return AggregationType.Single

@@ -10,6 +10,10 @@ Namespace DataModel.Columns
     Public NotInheritable Class MixedListColumn
         Inherits ColumnBase
 
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+        End Sub
+
         ''' <summary>
         ''' List aggregation means each row holds a list of values rather than a single value.
         ''' </summary>

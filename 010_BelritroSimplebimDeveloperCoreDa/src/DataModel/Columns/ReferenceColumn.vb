@@ -5,6 +5,10 @@ Namespace DataModel.Columns
 Public NotInheritable Class ReferenceColumn
    Inherits ColumnBase
 
+   Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+       MyBase.New(identity, parent, keyValue)
+   End Sub
+
    ''' <summary>Gets the type of the column as string.</summary>
    Friend Overrides ReadOnly Property ColumnTypeAsString() As String
       Get

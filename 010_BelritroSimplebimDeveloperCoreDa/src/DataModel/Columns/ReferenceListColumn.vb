@@ -9,6 +9,10 @@ Namespace DataModel.Columns
     Public NotInheritable Class ReferenceListColumn
         Inherits ColumnBase
 
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+        End Sub
+
         ''' <summary>
         ''' The text name is ReferenceList while ColumnType reports Reference, so code matching on
         ''' the text name must use the full name.

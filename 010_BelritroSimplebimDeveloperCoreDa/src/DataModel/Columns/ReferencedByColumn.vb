@@ -30,6 +30,26 @@ Namespace DataModel.Columns
 
         Private _referenceColumnType As ReferencedByColumnType
 
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal tableClassification As ClassificationBase, ByVal columnIdentity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+            _referenceColumnType = ReferencedByColumnType.TableClassificationColumnIdentity
+            _referencedByTableClsVal = tableClassification
+            _referencedByColumnIdVal = columnIdentity
+        End Sub
+
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal tableIdentity As IdentityBase, ByVal columnIdentity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+            _referenceColumnType = ReferencedByColumnType.TableIdentityColumnIdentity
+            _referencedByTableIdVal = tableIdentity
+            _referencedByColumnIdVal = columnIdentity
+        End Sub
+
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal tableIdentity As IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+            _referenceColumnType = ReferencedByColumnType.TableIdentityAnyColumn
+            _referencedByTableIdVal = tableIdentity
+        End Sub
+
         ''' <summary>
         ''' The kind of incoming reference this column represents.
         ''' </summary>

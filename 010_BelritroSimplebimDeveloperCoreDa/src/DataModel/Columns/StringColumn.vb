@@ -5,6 +5,11 @@ Namespace DataModel.Columns
 Public NotInheritable Class StringColumn
    Inherits ColumnBase
 
+   Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+       MyBase.New(identity, parent, keyValue)
+       Me.SetColumnType(ColumnType.String)
+   End Sub
+
    ''' <summary>
    ''' Holds whatever SetColumnType last stored; until that is called it keeps the enum's default
    ''' value.

@@ -10,6 +10,11 @@ Namespace DataModel.Columns
     Public NotInheritable Class StringListColumn
         Inherits ColumnBase
 
+        Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+            MyBase.New(identity, parent, keyValue)
+            Me.SetAggregateType(ColumnType.String)
+        End Sub
+
         Public Overrides ReadOnly Property AggregationType As AggregationType
             Get
                 Return Belritro.Simplebim.Developer.Core.DataCube.AggregationType.List

@@ -96,9 +96,9 @@ Public MustInherit Class ColumnBase
         ByVal columnClassifications As ColumnClassificationCollection)
         Me._keyValue = columnKey.Value
         Me._identities = columnIdentities
-        Me._identities.OnOwnerChanged(Me)
+        Me._identities.SetParent(Me)
         Me._classifications = columnClassifications
-        Me._classifications.OnOwnerChanged(Me)
+        Me._classifications.Attach(Me)
     End Sub
 
     ''' <summary>
@@ -242,7 +242,7 @@ Public MustInherit Class ColumnBase
     ''' value for it, so a duplicate key yields False.
     ''' </summary>
     Friend Function CheckAddIdentity(ByVal item As IdentityBase) As Boolean Implements IIdentifiable.CheckAddIdentity
-        If Me.Table.Identities.ContainsKey(item.KeyValue) Then
+        If Me.Table.Identities.Contains(item.KeyValue) Then
             Return False
         Else
             If Me.Table.Identities.TryGet(item.KeyValue) Is Nothing Then
@@ -255,12 +255,12 @@ Public MustInherit Class ColumnBase
 
     Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentifiable.RegisterIdentity
         ' Registered in the table's identities under this column's key and its table key.
-        Me._parent.Table.Identities.AddNewValue(item, Me.KeyValue, Me.TableKeyValue)
+        Me._parent.Table.Identities.addColumnIdentity(item, Me.KeyValue, Me.TableKeyValue)
     End Sub
 
     Friend Sub UnregisterIdentity(ByVal identityKeyValue As Integer) Implements IIdentifiable.UnregisterIdentity
         ' Removed from the model-wide identities by the table key value.
-        Me._parent.Table.Model.Identities.Remove(identityKeyValue, Me.TableKeyValue)
+        Me._parent.Table.Model.Identities.RemoveUsedInColumn(identityKeyValue, Me.TableKeyValue)
     End Sub
 
 #End Region
@@ -412,7 +412,7 @@ Public MustInherit Class ColumnBase
     Public Sub Dispose() Implements IDisposable.Dispose
         If Me.IsDisposed Then Exit Sub
 
-        Me._cells.DisposeCells()
+        Me._cells.Dispose()
         Me._cells = Nothing
 
         ' Rows may be Nothing, in which case no row cells are visited.
@@ -426,11 +426,11 @@ Public MustInherit Class ColumnBase
             Next
         End If
 
-        Me._parent.Remove(Me)
-        Me._parent.Table.Model.Tables.OnColumnRemoved(Me)
-        Me._identities.Dispose()
+        Me._parent.DoRemove(Me)
+        Me._parent.Table.Model.Tables.DeregisterNotLockedColumn(Me)
+        Me._identities.DisposeManaged()
         Me._identities = Nothing
-        Me._classifications.Dispose()
+        Me._classifications.Detach()
         Me._classifications = Nothing
         Me._parent = Nothing
 
@@ -442,8 +442,8 @@ Public MustInherit Class ColumnBase
     ''' Disposes the identity
     ''' </summary>
     Friend Sub DisposeIdentity()
-        Me._identities.DisposeIdentities()
-        Me._classifications.DisposeClassifications()
+        Me._identities.DisposeManaged()
+        Me._classifications.Detach()
         Me.DisposeBase()
         Me._disposed = True
     End Sub

@@ -251,9 +251,9 @@ Public NotInheritable Class TableColumnCollection
         ' Both columns must therefore share that key, or later lookups by the new column's key
         ' will not find it.
         _Columns(currentColumn.KeyValue) = newColumn
-        ' Data is linked through LinkColumnDataNotified instead of DoAdd, so the table's
-        ' OnColumnAdded and the model's NotifyColumnAdded are not raised for a replacement.
-        _Parent.Model.Tables.LinkColumnDataNotified(newColumn)
+        ' Data is linked through RegisterForUseColumn instead of DoAdd, so the table's
+        ' OnColumnAdded and the model's OnColumnAdded are not raised for a replacement.
+        _Parent.Model.Tables.RegisterForUseColumn(newColumn)
     End Sub
 
     ''' <summary>
@@ -449,9 +449,9 @@ Public NotInheritable Class TableColumnCollection
         ' value already in use before any data linking or notification happens, and the handlers
         ' that follow see the column already in the collection.
         _Columns.Add(col.Key.Value, col)
-        _Parent.Model.Tables.LinkColumnData(col)
+        _Parent.Model.Tables.RegisterForUseColumn(col)
         _Parent.OnColumnAdded(col)
-        _Parent.Model.NotifyColumnAdded(col)
+        _Parent.Model.OnColumnAdded(col)
     End Sub
 
     ''' <summary>
@@ -755,7 +755,7 @@ Public NotInheritable Class TableColumnCollection
                 Throw New ArgumentException("identity", "ReferencedByColumnDoesNotMatchTargetColumnFromExistingColumn")
             End If
             'Check the table classification
-            If DirectCast(colBase, ReferencedByColumn).ReferencedByTableClassification.GetKeyValue() <> tableClassification.GetKeyValue() Then
+            If DirectCast(colBase, ReferencedByColumn).ReferencedByTableClassification.GetKey <> tableClassification.GetKey Then
                 ' Table classifications are compared by their key values.
                 Throw New ArgumentException("identity", "ReferencedByColumnDoesNotMatchTargetColumnFromExistingColumn")
             End If
@@ -953,7 +953,7 @@ Public NotInheritable Class TableColumnCollection
             Call col.Dispose()
             ' The model is told after the column has been disposed. The notification carries the
             ' table key and the column key.
-            _Parent.Model.NotifyColumnRemoved(_Parent.Key, key)
+            _Parent.Model.OnColumnRemoved(_Parent.Key, key)
             Return True
         End If
         Return False
@@ -1113,7 +1113,7 @@ Public NotInheritable Class TableColumnCollection
         End If
 
         'Take over the key, identities and classifications of the current column
-        convertedColumn.InitializeIdentification(convertedColumn.Key, currentColumn.Identities, currentColumn.Classifications)
+        convertedColumn.SetKeyInformation(convertedColumn.Key, currentColumn.Identities, currentColumn.Classifications)
 
         'Call internal replace method
         ReplaceColumn(currentColumn, convertedColumn)
@@ -1148,7 +1148,7 @@ Public NotInheritable Class TableColumnCollection
         End If
 
         'Release the old column and report the conversion
-        currentColumn.ReleaseValues()
+        currentColumn.DisposeExceptIdentity()
         ' The notification comes after the rows hold the new values and the old column has
         ' released its values. It carries both the old and the new column type.
         _Parent.Model.NotifyColumnConverted(convertedColumn, currentColumn.ColumnType, convertedColumn.ColumnType)
@@ -1239,7 +1239,7 @@ Public NotInheritable Class TableColumnCollection
         ' path does not call Clear. So it runs on a read-only collection, the columns are released
         ' rather than disposed, and the model gets no removal notification.
         For Each col As ColumnBase In Me
-            Call col.Release()
+            Call col.DisposeExceptIdentity()
         Next
         _Columns = Nothing
         _Parent = Nothing

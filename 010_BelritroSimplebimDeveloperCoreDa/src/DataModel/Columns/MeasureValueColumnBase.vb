@@ -44,12 +44,12 @@ Namespace DataModel.Columns
             Dim currentUnit As Units.UnitDefinitionBase
 
             ' Switches on the stored model type, not the UnitType property. Unknown gives No_Unit
-            ' even when an override is set. Custom has no model default, so only an override can
+            ' even when an override is set. Other (a custom unit) has no model default, so only an override can
             ' supply a symbol.
             Select Case _unitType
                Case UnitType.Unknown
                   Return Simplebim.Developer.Texts.No_Unit
-               Case UnitType.Custom
+               Case UnitType.Other
                   If Not HasUnitOverride Then Return Simplebim.Developer.Texts.No_Unit
                   Return _unit.UnitSymbol
                Case Else

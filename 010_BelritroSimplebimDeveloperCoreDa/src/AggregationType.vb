@@ -27,4 +27,7 @@ Public Enum AggregationType
     Concatenate = List
     ConcatenatedList = List
     Multiple = List
+    Aggregation = List
+    AllValues = List
+    FirstValue = [Single]
 End Enum

@@ -56,5 +56,10 @@ Public Enum ColumnType
     Time = TimeOfDay
     DateTimeColumn = DateTime
     ReferencedByColumn = ReferencedBy
+    StringField = [String]
+    ReferringGroupKeyValue = Reference
+    ' 012 adds a jump column as 'DOTTED Or JUMP' and fills it with reference lists: both are Reference
+    DOTTED = Reference
+    JUMP = Reference
 End Enum
 End Namespace

@@ -62,11 +62,11 @@ Public Class RowGroupRule
     Private _changedItems As HashSet(Of Integer)
 
     Friend Function TriggersChangesReevaluation(e As CellValueChangeEventArgs) As Boolean
-        Return _changedItems.Contains(e.ColumnIndex)
+        Return _changedItems.Contains(e.ColumnKey.Value)
     End Function
 
     Friend Function TriggersRowReevaluation(e As RowAddedEventArgs) As Boolean
-        Return _addedItems.Contains(e.Row.TableIndex)
+        Return _addedItems.Contains(e.Row.TableKeyValue)
     End Function
 
     ''' <summary>
@@ -82,7 +82,7 @@ Public Class RowGroupRule
             Dim tableQuery As TableReadOnlyCollection = _query.AllowedTables
 
             For Each tab As Table In tableQuery
-                _addedItems.Add(tab.TableIndex)
+                _addedItems.Add(tab.KeyValue)
             Next
 
             For Each q In _query.QueryItems
@@ -93,10 +93,10 @@ Public Class RowGroupRule
                         ' model counts, and its table is added so rows added there trigger too.
                         If tableQuery.Count = 0 Then
                             For Each col In targetModel.Identities.GetUsedInColumns(identity)
-                                If Not _changedItems.Contains(col.ColumnIndex) Then
-                                    _changedItems.Add(col.ColumnIndex)
-                                    If Not _addedItems.Contains(col.Table.TableIndex) Then
-                                        _addedItems.Add(col.Table.TableIndex)
+                                If Not _changedItems.Contains(col.KeyValue) Then
+                                    _changedItems.Add(col.KeyValue)
+                                    If Not _addedItems.Contains(col.Table.KeyValue) Then
+                                        _addedItems.Add(col.Table.KeyValue)
                                     End If
                                 End If
                             Next
@@ -107,7 +107,7 @@ Public Class RowGroupRule
                         ' themselves were all added above.
                         For Each tab As Table In tableQuery
                             If tab.TryGetColumn(identity, col) Then
-                                _changedItems.Add(col.ColumnIndex)
+                                _changedItems.Add(col.KeyValue)
                             End If
                         Next
                     Next

@@ -14,6 +14,16 @@ Namespace DataModel
         Private _rules As RowGroupRuleCollection
         Private _doUpdateRowsOnModelChange As Boolean
 
+        Public Sub New(ByVal name As String, ByVal classification As Identification.ClassificationBase, ByVal model As Model)
+            MyBase.New(name, classification, model)
+            _rules = New RowGroupRuleCollection(Me)
+        End Sub
+
+        Friend Sub New(ByVal parent As ModelRowGroupCollection, ByVal name As String, ByVal classification As Identification.ClassificationBase, ByVal model As Model)
+            MyBase.New(parent, name, classification, model)
+            _rules = New RowGroupRuleCollection(Me)
+        End Sub
+
 
 #Region "Overrides"
 
@@ -28,7 +38,7 @@ Namespace DataModel
                     ' listed once.
                     Dim tableKeys As New HashSet(Of Int32)
                     For Each r As RowGroupRule In _rules
-                        For Each k As Int32 In r.GetUsedTables
+                        For Each k As Int32 In r.TableIndex
                             If Not tableKeys.Contains(k) Then
                                 tableKeys.Add(k)
                             End If
@@ -37,7 +47,7 @@ Namespace DataModel
 
                     result = New TableCollection
                     For Each k As Int32 In tableKeys
-                        result.Add(Me.Model.Tables.GetTableByKey(k))
+                        result.Add(Me.Model.Tables(k))
                     Next
 
                 Else
@@ -148,7 +158,7 @@ Namespace DataModel
         Protected Overrides Sub HandleCellValueChanged(e As CellValueChangeEventArgs)
             For Each r As RowGroupRule In _rules
                 ' One affected rule is enough, so the event fires at most once per change.
-                If r.IsAffectedByCellChange(e) Then
+                If r.TriggersChangesReevaluation(e) Then
                     Me._doUpdateRowsOnModelChange = True
                     Me.FireModelChangedOnRuleBasedRowGroup(Me)
                     Exit For
@@ -158,7 +168,7 @@ Namespace DataModel
 
         Protected Overrides Sub HandleRowAdded(e As RowAddedEventArgs)
             For Each r As RowGroupRule In _rules
-                If r.IsAffectedByRowAdded(e) Then
+                If r.TriggersRowReevaluation(e) Then
                     Me._doUpdateRowsOnModelChange = True
                     Me.FireModelChangedOnRuleBasedRowGroup(Me)
                     Exit For

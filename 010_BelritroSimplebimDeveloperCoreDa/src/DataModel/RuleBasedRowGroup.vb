@@ -67,7 +67,7 @@ Namespace DataModel
                 result = New TableCollection
                 If HasRule Then
                     For Each TableKeyValue In AllowedTableKeys
-                        result.Add(Me.Model.Tables.GetTable(TableKeyValue))
+                        result.Add(Me.Model.Tables(TableKeyValue))
                     Next
                 End If
                 Return result.AsReadOnly
@@ -118,7 +118,7 @@ Namespace DataModel
                 '   Raise event
                 If Me.IsConnected Then
                     '   Raise changed event on model
-                    Me.Model.OnGroupRuleChanged(New RowGroupRuleChangedEventArgs(Me))
+                    Me.Model.OnRowGroupRuleChanged(New RowGroupRuleChangedEventArgs(Me))
                 End If
 
             End Set
@@ -188,7 +188,7 @@ Namespace DataModel
     Friend Function CellChangeRelevant(ByVal e As CellValueChangeEventArgs) As Boolean
       ' Both relevance checks need the key sets built by the Rule setter. Until a rule is
       ' assigned, they are Nothing.
-      Return _usedColumnKeys.Contains(e.ColumnKeyValue)
+      Return _usedColumnKeys.Contains(e.ColumnKey.Value)
     End Function
 
     Friend Function RowAddedRelevant(ByVal e As RowAddedEventArgs) As Boolean
@@ -304,7 +304,7 @@ Namespace DataModel
 
 
         Private Sub RaiseRowsSet(ByVal group As RowGroupBase)
-            Me.Model.OnGroupRowsSet(New RowGroupRowsSetEventArgs(group))
+            Me.Model.OnRowGroupRowsSet(New RowGroupRowsSetEventArgs(group))
             ' The event is raised once per level, from this group up to the last ancestor that has
             ' no parent group.
             If group.HasParentGroup Then
@@ -325,7 +325,7 @@ Namespace DataModel
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
         Public Overrides ReadOnly Property DebuggerDisplayValue As String
             Get
-                Return Me("")
+                Return Me.DebuggerDisplayValueBase("")
             End Get
         End Property
 

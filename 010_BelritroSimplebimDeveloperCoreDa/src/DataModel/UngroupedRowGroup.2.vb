@@ -15,6 +15,17 @@ Namespace DataModel
         Inherits RowGroupBase
         Private mUpdateNeeded As Boolean
 
+        ''' <summary>
+        ''' The ungrouped child a group creates for itself (RowGroupBase.TryGetUngrouped).
+        ''' </summary>
+        Friend Sub New(ByVal parentGroup As RowGroupBase, ByVal name As String)
+            MyBase.New(name, Nothing, parentGroup.Model)
+        End Sub
+
+        Friend Sub New(ByVal parent As ModelRowGroupCollection, ByVal name As String, ByVal classification As ClassificationBase)
+            MyBase.New(parent, name, classification, parent.Model)
+        End Sub
+
         Protected Overrides Sub AppendChildToStream(section As StreamSectionWriter)
 
             ' Only an empty section is written.

@@ -35,12 +35,12 @@ Namespace DataModel
 
         Public Sub Add(item As RowGroupRule) Implements ICollection(Of RowGroupRule).Add
             rules.Add(item)
-            parent.ResetMatchCount()
+            parent.SetNeedsUpdate()
         End Sub
 
         Public Sub Clear() Implements ICollection(Of RowGroupRule).Clear
             rules.Clear()
-            parent.ResetMatchCount()
+            parent.SetNeedsUpdate()
         End Sub
 
         Public Function Contains(item As RowGroupRule) As Boolean Implements ICollection(Of RowGroupRule).Contains
@@ -66,7 +66,7 @@ Namespace DataModel
         Public Function Remove(item As RowGroupRule) As Boolean Implements ICollection(Of RowGroupRule).Remove
             ' Removing a rule that is not in the list leaves the cached count untouched.
             If rules.Remove(item) Then
-                parent.ResetMatchCount()
+                parent.SetNeedsUpdate()
                 Return True
             End If
             Return False
@@ -80,7 +80,7 @@ Namespace DataModel
             ' A bad index throws before the reset, so the count is reset only when the list really
             ' changed.
             rules.Insert(index, item)
-            parent.ResetMatchCount()
+            parent.SetNeedsUpdate()
         End Sub
 
         Default Public Property Item(index As Integer) As RowGroupRule Implements IList(Of RowGroupRule).Item
@@ -90,13 +90,13 @@ Namespace DataModel
             Set(value As RowGroupRule)
                 ' Resets even when the same rule is assigned again.
                 rules.Item(index) = value
-                parent.ResetMatchCount()
+                parent.SetNeedsUpdate()
             End Set
         End Property
 
         Public Sub RemoveAt(index As Integer) Implements IList(Of RowGroupRule).RemoveAt
             rules.RemoveAt(index)
-            parent.ResetMatchCount()
+            parent.SetNeedsUpdate()
         End Sub
 
         Public Function GetEnumerator() As System.Collections.Generic.IEnumerator(Of RowGroupRule) Implements System.Collections.Generic.IEnumerable(Of RowGroupRule).GetEnumerator

@@ -44,13 +44,13 @@ Namespace DataModel
         Public ReadOnly Property RowCount As Integer
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 ' With the flag clear, aggregate data is refreshed first and then the local count
                 ' is used. Otherwise the count is gathered recursively.
                 If _invalidFlag = False Then
 
-                    Me.UpdateAggregateData()
+                    Me.UpdateRowsIfNeeded()
 
                     Return _rows.Count
 
@@ -83,7 +83,7 @@ Namespace DataModel
             Get
 
                 ' Refresh aggregate data before wrapping _rows, so callers see current rows.
-                Me.UpdateAggregateData()
+                Me.UpdateRowsIfNeeded()
 
                 Return New RowReadOnlyCollection(_rows)
 
@@ -114,7 +114,7 @@ Namespace DataModel
         Public ReadOnly Property HasClassification As Boolean
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 Return Not _classification Is Nothing
 
@@ -126,7 +126,7 @@ Namespace DataModel
         Public ReadOnly Property Metadata As MetadataCollection
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 Return _metadata
             End Get
@@ -142,7 +142,7 @@ Namespace DataModel
         Public ReadOnly Property HasParentGroup As Boolean
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 Return Not _parent Is Nothing
 
@@ -156,13 +156,13 @@ Namespace DataModel
         Public Property ParentGroup As RowGroupBase
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 Return _parent
             End Get
             Set(value As RowGroupBase)
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 ' Assigning the current parent again is a no-op and leaves the child sets
                 ' untouched.
@@ -259,7 +259,7 @@ Namespace DataModel
         Public ReadOnly Property HasChildGroups As Boolean
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 Return _children.Count > 0
 
@@ -273,7 +273,7 @@ Namespace DataModel
         Public ReadOnly Property ChildGroups As RowGroupReadOnlyCollection
             Get
 
-                Me.ValidateDisposal()
+                Me.CheckDisposed()
 
                 If _children.Count = 0 Then
 

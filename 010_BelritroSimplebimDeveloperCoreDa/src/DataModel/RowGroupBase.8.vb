@@ -259,7 +259,7 @@ Namespace DataModel
 
                 If Not Me._collection Is Nothing Then
 
-                    Me._collection.Model.HandleRowGroupNameChanged(e)
+                    Me._collection.Model.OnRowGroupNameChanged(e)
 
                 End If
 
@@ -290,7 +290,7 @@ Namespace DataModel
 
                 If Not Me._collection Is Nothing Then
 
-                    Me._collection.Model.HandleRowGroupCollectRowsFromChildGroupsChanged(New RowGroupCollectRowsFromChildGroupsChangedEventArgs(Me))
+                    Me._collection.Model.OnRowGroupCollectRowsFromChildGroupsChanged(New RowGroupCollectRowsFromChildGroupsChangedEventArgs(Me))
 
                 End If
 
@@ -419,7 +419,7 @@ Namespace DataModel
 
                 If Not Me._collection Is Nothing Then
 
-                    Me._collection.Model.HandleRowGroupClassificationChanged(e)
+                    Me._collection.Model.OnRowGroupClassificationChanged(e)
 
                 End If
 
@@ -978,7 +978,7 @@ Namespace DataModel
 
                 If Not Me._collection Is Nothing Then
 
-                    Me._collection.Model.HandleRowGroupRowsAdded(args)
+                    Me._collection.Model.OnRowGroupRowsAdded(args)
 
                 End If
 
@@ -1006,7 +1006,7 @@ Namespace DataModel
                 ' notify the ungrouped set that rows were added
                 If Not Me._ungrouped Is Nothing Then
 
-                    Me._ungrouped.HandleContainerRowsChanged()
+                    Me._ungrouped.HandleParentGroupChanged()
 
                 End If
 
@@ -1023,13 +1023,13 @@ Namespace DataModel
 
             If Not Me._collection Is Nothing Then
 
-                Me._collection.Model.HandleRowGroupRowsSet(args)
+                Me._collection.Model.OnRowGroupRowsSet(args)
 
             End If
 
             If Not Me._ungrouped Is Nothing Then
 
-                Me._ungrouped.HandleContainerRowsChanged()
+                Me._ungrouped.HandleParentGroupChanged()
 
             End If
 
@@ -1082,7 +1082,7 @@ Namespace DataModel
 
                 If Not Me._collection Is Nothing Then
 
-                    Me._collection.Model.HandleRowGroupRowsRemoved(args)
+                    Me._collection.Model.OnRowGroupRowsRemoved(args)
 
                 End If
 
@@ -1100,7 +1100,7 @@ Namespace DataModel
                 End If
 
                 If Not Me._ungrouped Is Nothing Then
-                    Me._ungrouped.HandleContainerRowsChanged()
+                    Me._ungrouped.HandleParentGroupChanged()
                 End If
 
             End If
@@ -1123,7 +1123,7 @@ Namespace DataModel
 
             If Not Me._collection Is Nothing Then
 
-                Me._collection.Model.HandleRowGroupRowsCleared(args)
+                Me._collection.Model.OnRowGroupRowsCleared(args)
 
             End If
 
@@ -1136,7 +1136,7 @@ Namespace DataModel
 
             If Not Me._ungrouped Is Nothing Then
 
-                Me._ungrouped.HandleContainerRowsChanged()
+                Me._ungrouped.HandleParentGroupChanged()
 
             End If
 
@@ -1212,7 +1212,7 @@ Namespace DataModel
                     ' create event args
                     a = New RowGroupRowsAddedEventArgs(Me, r)
 
-                    Me._collection.Model.HandleRowGroupRowsAdded(a)
+                    Me._collection.Model.OnRowGroupRowsAdded(a)
 
                     If Me.HasParentGroup Then
 
@@ -1233,7 +1233,7 @@ Namespace DataModel
 
             If Not Me._ungrouped Is Nothing Then
 
-                Me._ungrouped.HandleContainerRowsChanged()
+                Me._ungrouped.HandleParentGroupChanged()
 
             End If
 
@@ -1283,7 +1283,7 @@ Namespace DataModel
                     ' create event args
                     a = New RowGroupRowsRemovedEventArgs(Me, r2)
 
-                    Me._collection.Model.HandleRowGroupRowsRemoved(a)
+                    Me._collection.Model.OnRowGroupRowsRemoved(a)
 
                     If Me.HasParentGroup Then
 
@@ -1307,7 +1307,7 @@ Namespace DataModel
             If Not Me._ungrouped Is Nothing AndAlso
                 Not Me._ungrouped.IsDisposed Then
 
-                Me._ungrouped.HandleContainerRowsChanged()
+                Me._ungrouped.HandleParentGroupChanged()
 
             End If
 
@@ -1618,7 +1618,7 @@ Namespace DataModel
 
             If Not args Is Nothing Then
 
-                Me._collection.Model.HandleRowGroupRemoved(args)
+                Me._collection.Model.OnRowGroupRemoved(args)
 
             End If
 

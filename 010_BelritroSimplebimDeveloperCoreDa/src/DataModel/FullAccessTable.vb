@@ -49,7 +49,7 @@ Partial Public NotInheritable Class FullAccessTable
 
 #Region "Public methods"
     Public Function SetInitialRowCapacity(capacity As Integer) As Boolean
-        Return fRows.SetInitialRowCapacity(capacity)
+        Return fRows.ResetIfEmpty(capacity)
     End Function
 
 #End Region

@@ -40,7 +40,7 @@ Namespace DataModel
             ' The dictionary is replaced only when it is empty, so no rows are lost. The return
             ' value tells whether the capacity was applied.
             If _dictRow.Count <= 0 Then
-                _dictRow = New TableRowDictionary(Me.Owner.KeyValue, capacity)
+                _dictRow = New TableRowDictionary(Me.ParentTable.KeyValue, capacity)
                 Return True
             End If
 
@@ -137,11 +137,11 @@ Namespace DataModel
 
             ' Checking first means a disposed collection creates no row.
             CheckDisposed()
-            Dim _row = New FullAccessRow(Me.Owner, keyValue)
+            Dim _row = New FullAccessRow(Me.ParentTable, keyValue)
             ' The row is stored before the owner is notified, so it can already be found by key
             ' during OnRowAdded.
             _dictRow.Add(_row)
-            Me.Owner.OnRowAdded(_row)
+            Me.ParentTable.RegisterRowToReferencedByIndex(_row)
             Return _row
 
         End Function
@@ -150,9 +150,9 @@ Namespace DataModel
 
             Dim _row As Row
             CheckDisposed()
-            _row = New FullAccessRow(Me.Owner, actorKey)
+            _row = New FullAccessRow(Me.ParentTable, actorKey)
             _dictRow.Add(_row)
-            Me.Owner.OnRowAdded(_row)
+            Me.ParentTable.RegisterRowToReferencedByIndex(_row)
             Return _row
 
         End Function
@@ -161,9 +161,9 @@ Namespace DataModel
 
             Dim _row As Row
             CheckDisposed()
-            _row = New FullAccessRow(Me.Owner, sourceRow)
+            _row = New FullAccessRow(Me.ParentTable, sourceRow)
             _dictRow.Add(_row)
-            Me.Owner.OnRowAdded(_row)
+            Me.ParentTable.RegisterRowToReferencedByIndex(_row)
             Return _row
 
         End Function
@@ -174,7 +174,7 @@ Namespace DataModel
             ' This needs the owner to be a FullAccessTable, or the cast fails. Unlike AddInternal,
             ' it never calls OnRowAdded, so the owner is not told about this row.
             Dim _hisRow As New FullAccessRow( _
-                CType(Me.Owner, FullAccessTable), sourceRow)
+                CType(Me.ParentTable, FullAccessTable), sourceRow)
             _dictRow.Add(_hisRow)
 
         End Sub
@@ -252,4 +252,68 @@ Namespace DataModel
 
 
     End Class
+
+    ' Written for the build: TableRowDictionary, the store of a full-access table's rows keyed by row
+    ' key value, with the members FullAccessTableRowCollection calls.
+    Friend NotInheritable Class TableRowDictionary
+        Implements IEnumerable(Of Row)
+
+        Private ReadOnly _tableKeyValue As Integer
+        Private ReadOnly _rows As Dictionary(Of Integer, Row)
+
+        Friend Sub New(ByVal tableKeyValue As Integer, ByVal capacity As Integer)
+            _tableKeyValue = tableKeyValue
+            _rows = New Dictionary(Of Integer, Row)(capacity)
+        End Sub
+
+        Friend ReadOnly Property Count As Integer
+            Get
+                Return _rows.Count
+            End Get
+        End Property
+
+        Friend Function ContainsKey(ByVal rowKeyValue As Integer) As Boolean
+            Return _rows.ContainsKey(rowKeyValue)
+        End Function
+
+        Friend Function TryGetValue(ByVal rowKeyValue As Integer, ByRef row As Row) As Boolean
+            Return _rows.TryGetValue(rowKeyValue, row)
+        End Function
+
+        ''' <summary>
+        ''' A row of another table, or a second row under a key already held, is refused.
+        ''' </summary>
+        Friend Sub Add(ByVal row As Row)
+            If row.TableKeyValue <> _tableKeyValue Then
+                Throw New ArgumentException("The row belongs to another table.", "row")
+            End If
+            _rows.Add(row.KeyValue, row)
+        End Sub
+
+        Friend Function Remove(ByVal rowKeyValue As Integer) As Boolean
+            Return _rows.Remove(rowKeyValue)
+        End Function
+
+        Friend Sub Clear()
+            _rows.Clear()
+        End Sub
+
+        Friend Function First() As Row
+            Return _rows.Values.First()
+        End Function
+
+        Friend Function AsReadOnly() As System.Collections.ObjectModel.ReadOnlyCollection(Of Row)
+            Return New List(Of Row)(_rows.Values).AsReadOnly()
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator(Of Row) Implements IEnumerable(Of Row).GetEnumerator
+            Return _rows.Values.GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+
+    End Class
+
 End Namespace

@@ -14,7 +14,7 @@ Namespace DataModel
         ''' <returns>Die erzeugte neue Zeile</returns>
         Public Overloads Function Add(ByRef actorKey As ActorKey) As Row
             Dim row = AddInternal(actorKey)
-            _table.Model.RegisterRow(row)
+            m_table.Model.OnRowAdded(row)
             Return row
         End Function
 
@@ -30,23 +30,21 @@ Namespace DataModel
             ' No check is made here for an existing row with this keyValue, so a repeated number
             ' is not rejected.
             Dim row = AddInternal(keyValue)
-            _table.Model.RegisterRow(row)
+            m_table.Model.OnRowAdded(row)
             Return row
         End Function
 
 
-        Friend _table As Table
         ''' <summary>
         ''' Returns Nothing once the collection has been disposed.
         ''' </summary>
         Friend ReadOnly Property Table() As Table
             Get
-                Return _table
+                Return m_table
             End Get
         End Property
 
 
-        Private _isDisposed As Boolean
 
 
 

@@ -29,9 +29,9 @@ Namespace DataModel
     ''' </summary>
     Public Overloads Function Add() As Row
       ' Each Add overload first creates the row through AddInternal, then passes it to the model's
-      ' BaLcPJwkvf, so no row is returned unregistered.
+      ' OnRowAdded, so no row is returned unregistered.
       Dim row = AddInternal()
-      m_table.Model.BaLcPJwkvf(row)
+      m_table.Model.OnRowAdded(row)
       Return row
     End Function
 
@@ -41,7 +41,7 @@ Namespace DataModel
     ''' <param name="actorKey">The actor key.</param>
     Public Overloads Function Add(ByRef actorKey As Actor3DKey) As Row
       Dim row = AddInternal(actorKey)
-      m_table.Model.BaLcPJwkvf(row)
+      m_table.Model.OnRowAdded(row)
       Return row
     End Function
 
@@ -51,7 +51,7 @@ Namespace DataModel
     ''' <param name="sourceRow">The source row.</param>
     Public Overloads Function Add(sourceRow As Row) As Row
       Dim row = AddInternal(sourceRow)
-      m_table.Model.BaLcPJwkvf(row)
+      m_table.Model.OnRowAdded(row)
       Return row
     End Function
 
@@ -67,11 +67,11 @@ Namespace DataModel
 
       removedRow = Me(key)
       If RemoveInternal(key) Then
-        ' The reference is taken before XmGRlwJTVM runs, and the model is told only when
+        ' The reference is taken before DisposeInternal runs, and the model is told only when
         ' RemoveInternal succeeded.
         Dim removedRowReference = removedRow.Reference
-        removedRow.XmGRlwJTVM()
-        m_table.Model.KBacefrGhk(removedRowReference)
+        removedRow.DisposeInternal()
+        m_table.Model.OnRowRemoved(removedRowReference)
         Return True
       End If
       Return False

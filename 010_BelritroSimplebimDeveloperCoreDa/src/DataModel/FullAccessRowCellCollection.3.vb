@@ -104,13 +104,13 @@ Namespace DataModel
                 If refColumn IsNot Nothing Then
                     'Yes, we have a referenced by column. Get the cell values of source column, which is
                     'referenced by referencedByColumn. Then create "cell" object based on its values.
-                    Dim refValues As ReferenceValueList = DirectCast(Me.Parent(DirectCast(refColumn, ReferencedByColumn)), ReferenceValueList)
+                    Dim refValues As ReferenceValueList = Me.Parent.ReferencedBy(DirectCast(refColumn, ReferencedByColumn))
                     ' This cell is built on each lookup and is never added to the collection.
                     Return New Cell(refValues, Me.Parent, refColumn)
                 End If
 
                 'No cell and no referenced by column. Look up the column in the table.
-                refColumn = Me.Parent.Table.Columns.Y4DwoblW5(columnKeyValue)
+                refColumn = Me.Parent.Table.Columns.ItemByKeyValue(columnKeyValue)
                 ' This getter never returns Nothing. An unknown column key still yields a cell
                 ' attached to the row.
                 If refColumn Is Nothing Then
@@ -193,7 +193,7 @@ Namespace DataModel
                 Case CollectionMode.CellDictionary
                     ' The dictionary is keyed by the column key value of each cell, so removal is
                     ' a keyed lookup.
-                    removeSuccess = Me.mCellsDictionary.Remove(item.Key.CvYj7OMwM())
+                    removeSuccess = Me.mCellsDictionary.Remove(item.Key.ColumnKeyValue)
                 Case CollectionMode.CellList
                     removeSuccess = Me.mCellsList.Remove(item)
             End Select
@@ -275,7 +275,7 @@ Namespace DataModel
                         ' ten cells.
                         For i = 0 To limit
                             cell = Me.mCellsList.Item(i)
-                            If cell.Key.CvYj7OMwM() = columnKeyValue Then
+                            If cell.Key.ColumnKeyValue = columnKeyValue Then
                                 Return cell
                             End If
                         Next
@@ -300,7 +300,7 @@ Namespace DataModel
             Dim i, limit As Integer
 
             'Replace an existing cell of the same column
-            otherCell = Me.CellByColumnKeyValue(item.Key.CvYj7OMwM())
+            otherCell = Me.CellByColumnKeyValue(item.Key.ColumnKeyValue)
             ' A cell for the same column is removed before the new one is added. Without this, the
             ' list would hold two cells for one column and Dictionary.Add would throw on the
             ' duplicate key. The count stays the same, so a replacement never triggers the switch
@@ -311,12 +311,12 @@ Namespace DataModel
                     Case CollectionMode.CellList
                         Me.mCellsList.Add(item)
                     Case CollectionMode.CellDictionary
-                        Me.mCellsDictionary.Add(item.Key.CvYj7OMwM(), item)
+                        Me.mCellsDictionary.Add(item.Key.ColumnKeyValue, item)
                 End Select
             Else
                 Select Case Me.mMode
                     Case CollectionMode.CellDictionary
-                        Me.mCellsDictionary.Add(item.Key.CvYj7OMwM(), item)
+                        Me.mCellsDictionary.Add(item.Key.ColumnKeyValue, item)
                     Case CollectionMode.Uninitialized
                         'Create the list
                         Me.mCellsList = New List(Of Cell)
@@ -334,12 +334,12 @@ Namespace DataModel
                             limit = Me.mCellsList.Count - 1
                             For i = 0 To limit
                                 otherCell = Me.mCellsList(i)
-                                Me.mCellsDictionary.Add(otherCell.Key.CvYj7OMwM(), otherCell)
+                                Me.mCellsDictionary.Add(otherCell.Key.ColumnKeyValue, otherCell)
                             Next
                             ' Dictionary mode must not leave a stale list behind that other
                             ' members could read.
                             Me.mCellsList = Nothing
-                            Me.mCellsDictionary.Add(item.Key.CvYj7OMwM(), item)
+                            Me.mCellsDictionary.Add(item.Key.ColumnKeyValue, item)
                         Else
                             Me.mCellsList.Add(item)
                         End If

@@ -561,7 +561,7 @@ Namespace DataModel
             If index = -1 Then
 
                 ' the column is not stored in the rows -> referenced by column
-                references = item(DirectCast(column, ReferencedByColumn))
+                references = item.ReferencedBy(DirectCast(column, ReferencedByColumn))
                 result = New Cell(references, item, column)
 
             Else

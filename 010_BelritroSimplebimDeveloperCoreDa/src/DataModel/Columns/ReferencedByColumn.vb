@@ -108,7 +108,7 @@ Namespace DataModel.Columns
         ''' </summary>
         Protected Overrides Function HasValuesOverride() As Boolean
             For Each row As Row In Table.Rows
-                If row(Me).Count > 0 Then Return True
+                If row.ReferencedBy(Me).Count > 0 Then Return True
             Next
             Return False
         End Function
@@ -120,7 +120,7 @@ Namespace DataModel.Columns
         Protected Overrides Function ValueCountOverride() As Integer
             Dim count As Integer
             For Each row As Row In Table.Rows
-                If row(Me).Count > 0 Then count += 1
+                If row.ReferencedBy(Me).Count > 0 Then count += 1
             Next
             Return count
         End Function

@@ -26,20 +26,17 @@ Partial Public NotInheritable Class Cell
     ''' A cell created without a column starts as InvalidColumn, and its key uses column key 0.
     ''' </summary>
     Friend Sub New(ByVal row As Row)
-        MyClass.Initialize()
         _Status = CellStatus.InvalidColumn
         _Row = row
     End Sub
 
     Friend Sub New(ByVal row As Row, ByVal column As ColumnBase)
-        MyClass.Initialize()
         _Status = CellStatus.Unavailable
         _Row = row
         _Column = column
     End Sub
 
     Friend Sub New(ByVal status As CellStatus, ByVal row As Row, ByVal column As ColumnBase)
-        MyClass.Initialize()
         _Status = status
         _Value = Nothing
         _Row = row
@@ -47,7 +44,6 @@ Partial Public NotInheritable Class Cell
     End Sub
 
     Friend Sub New(ByVal value As CellValueBase, ByVal row As Row, ByVal column As ColumnBase)
-        MyClass.Initialize()
         _Value = value
         _Status = CellStatus.Available
         _Row = row
@@ -76,11 +72,10 @@ Partial Public NotInheritable Class Cell
                 Return Nothing
             Else
                 ' For a ReferencedBy column the stored _Value is ignored. The list comes from the
-                ' row's item for that column and is marked as transposed on each read.
+                ' row's referenced-by list for that column on each read.
                 If Me.Column.ColumnType = ColumnType.ReferencedBy Then
                     Dim referencedByColumn = CType(Me.Column, ReferencedByColumn)
-                    Dim referenceValueList = CType(Me.Row.Item(referencedByColumn), ReferenceValueList)
-                    referenceValueList.SetIsTransposed(True)
+                    Dim referenceValueList = Me.Row.ReferencedBy(referencedByColumn)
                     Return referenceValueList
                 Else
                     Return _Value
@@ -319,7 +314,7 @@ Partial Public NotInheritable Class Cell
         ' Key can only return this saved value.
         _Key = Me.Key
         If _Value IsNot Nothing AndAlso TypeOf _Value Is ReferenceValueList Then
-            CType(_Value, ReferenceValueList).DisposeList()
+            CType(_Value, ReferenceValueList).Clear()
         End If
         _Value = Nothing
         _Status = CellStatus.Unknown

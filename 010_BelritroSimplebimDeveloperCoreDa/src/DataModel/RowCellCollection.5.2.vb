@@ -216,7 +216,7 @@ Partial Public MustInherit Class RowCellCollection
                 ' Both Int32 fields are read before resolution is tried, so the stream stays
                 ' aligned even when the reference cannot be resolved. In that case no cell is
                 ' added and Nothing is returned.
-                If TryResolveReference(referenceSet, referenceId, firstFlag, secondFlag, thirdFlag, referenceValue) Then
+                If TryGetReferenceValue(referenceSet, referenceId, firstFlag, secondFlag, thirdFlag, referenceValue) Then
                     cell = AddUnsafe(column, referenceValue, typeName)
                 Else
                     cell = Nothing
@@ -234,7 +234,7 @@ Partial Public MustInherit Class RowCellCollection
                     referenceSet = reader.ReadInt32()
                     referenceId = reader.ReadInt32()
                     referenceValue = Nothing
-                    If TryResolveReference(referenceSet, referenceId, firstFlag, secondFlag, thirdFlag, referenceValue) Then
+                    If TryGetReferenceValue(referenceSet, referenceId, firstFlag, secondFlag, thirdFlag, referenceValue) Then
                         referenceList.Add(referenceValue)
                     End If
                 Next

@@ -84,7 +84,7 @@ Namespace DataModel
 
         Public Function Remove(ByVal key As CellKey) As Boolean
             ' A key for another row is rejected without touching storage.
-            If key.GetRowKeyValue() = Me.Parent.KeyValue Then
+            If key.RowKeyValue = Me.Parent.KeyValue Then
                 Return Remove(key.ColumnKey)
             End If
             Return False
@@ -101,10 +101,10 @@ Namespace DataModel
             ' Reference cleanup runs for the single value or for every entry in the list.
             If TypeOf removedCell.Value Is ReferenceValue Then
                 value = DirectCast(removedCell.Value, ReferenceValue)
-                pCube.ModifyReferences(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
+                _model.RemoveReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
             ElseIf TypeOf removedCell.Value Is ReferenceValueList Then
                 For Each value In DirectCast(removedCell.Value, ReferenceValueList)
-                    pCube.ModifyReferences(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
+                    _model.RemoveReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
                 Next
             End If
             ' The column's cached cell errors may have counted this cell.
@@ -114,8 +114,8 @@ Namespace DataModel
                 Me.Parent.Table.Cube.GetInternalStorage().GetStringStorage().ReleaseItem(removedCell)
             End If
             ' Suspended events are skipped unless they are being collected.
-            If Not pCube.IsSuspendedEvents OrElse pCube.IsCollectingEvents Then
-                pCube.RaiseCellValueChangeEvent(New CellValueChangeEventArgs(Me.Parent.TableKeyValue, Me.Parent.KeyValue, key.Value, removedCell.Column.ColumnType, removedCell.Column.KeyValue, removedCell.Value))
+            If Not _model.IsSuspendedEvents OrElse _model.IsCollectingEvents Then
+                _model.OnCellValueChanged(New CellValueChangeEventArgs(Me.Parent.TableKeyValue, Me.Parent.KeyValue, key.Value, removedCell.Column.ColumnType, removedCell.Column.KeyValue, removedCell.Value))
             End If
             Return True
         End Function
@@ -130,11 +130,11 @@ Namespace DataModel
                 value.Dispose()
             Next
 
-            Me.pTable = Nothing
+            Me._parent = Nothing
 
-            Me.pCube = Nothing
+            Me._model = Nothing
 
-            Me.pIsDisposed = True
+            Me._disposed = True
         End Sub
 
 

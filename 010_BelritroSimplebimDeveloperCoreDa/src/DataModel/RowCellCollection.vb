@@ -8,6 +8,7 @@ Namespace DataModel
 
         Private _parent As Row
         Private _model As Model
+        Private _disposed As Boolean
 
         Friend Sub New(parent As Row)
             Me._parent = parent
@@ -68,10 +69,9 @@ Namespace DataModel
                 existingCell = Me.Item(columnKeyValue)
             End If
             ' An existing cell with no value is not removed here; AddCell replaces it.
-            If existingCell IsNot Nothing AndAlso existingCell.HasValue AndAlso Me.RemoveCell(existingCell) Then
-                If existingCell.HasValue Then
-                    existingCell.Column.DecreaseValueCount()
-                End If
+            If existingCell IsNot Nothing AndAlso existingCell.HasValue Then
+                Me.RemoveCell(existingCell)
+                existingCell.Column.DecreaseValueCount()
             End If
             ' The column's value count only goes up when the new cell holds a value, matching the
             ' decrement above.
@@ -157,8 +157,8 @@ Namespace DataModel
                 Dim result As Cell
                 CheckDisposed()
                 ' A key for another row yields a new empty cell instead of a lookup.
-                If Me.Parent.Key = key.GetRowKeyValue() Then
-                    result = Me.Item(key.GetColumnKeyValue())
+                If Me.Parent.KeyValue = key.RowKeyValue Then
+                    result = Me.Item(key.ColumnKeyValue)
                 Else
                     result = New Cell(Me.Parent)
                 End If
@@ -170,7 +170,7 @@ Namespace DataModel
             Get
                 Dim result As Boolean
                 CheckDisposed()
-                If Me.Parent.Key = key.GetRowKeyValue() Then
+                If Me.Parent.KeyValue = key.RowKeyValue Then
                     result = Me.Contains(key.ColumnKey)
                 Else
                     result = False

@@ -18,10 +18,10 @@ Namespace Identification
         ''' </summary>
         Private used_table_in_column As Dictionary(Of Integer, Integer)
 
-        ''' <summary>The identities of a table; owner is the identity registry the base collection registers them with.</summary>
-        Friend Sub New(ByVal owner As IIdentifiable, ByVal table As Table)
-            MyBase.New(owner)
-            mTable = table
+        ''' <summary>The identities of a table, registered with the table itself.</summary>
+        Friend Sub New(ByVal parent As Table)
+            MyBase.New(parent)
+            mTable = parent
             used_table_in_column = New Dictionary(Of Integer, Integer)
         End Sub
 

@@ -261,7 +261,7 @@ Partial Public NotInheritable Class Model
         'Model views
         Dim modelViewCount = reader.ReadInt32()
         For viewIndex = 1 To modelViewCount
-            ModelViews.t9a0ikBcxx(reader, mergeToExistingCube)
+            ModelViews.Load(reader, mergeToExistingCube)
         Next
         InitProjected3DProperties()
         ' Checked row references are restored only after all sections have been read.

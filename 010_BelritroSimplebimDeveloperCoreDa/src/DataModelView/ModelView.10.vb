@@ -11,8 +11,8 @@ Partial Public MustInherit Class ModelView
                                              Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.IWithAppearance2D,
                                              IComparable(Of ModelView)
 
-    Private mActor3DReferences As ActorReferenceSet
-    Private mActor2DReferences As ActorReferenceSet
+    Private mActor3DReferences As New ActorReferenceSet
+    Private mActor2DReferences As New ActorReferenceSet
     Private mEventsSuspended As Boolean
     ''' <summary>
     ''' When notifications are suspended, False drops each change and True queues its event args
@@ -59,23 +59,23 @@ Partial Public MustInherit Class ModelView
     ''' listeners get both flags with the row view.
     ''' </summary>
     Friend Sub OnRowViewAdded(ByVal rowView As RowView)
-        Dim lIsTemporary As Boolean
+        Dim lIsFilteredIn As Boolean
         Dim lIsIn3D As Boolean
         Dim lIsIn2D As Boolean
         Dim lRowViewArgs As RowViewAddedEventArgs
-        Dim lRow As Row = rowView.Value
+        Dim lRow As Row = rowView.ModelRow
 
         ' The actor checks run before the suspension test, so they happen even when the
         ' notification is then dropped.
-        If lRow.HasActor2DIdentity Then
-            For Each lActor2DKey As Actor2DKey In lRow.Actor2DIdentity.Keys
+        If lRow.HasActors2D Then
+            For Each lActor2DKey As Actor2DKey In lRow.ReferenceGeometry2D.ActorKeys
                 ' The loop does not stop early. One referenced key is enough, so keys A and B with
                 ' only B referenced still set the flag to True.
                 If IsActorReferenced(lActor2DKey.Value, rowView, mActor2DReferences) Then lIsIn2D = True
             Next
         End If
-        If lRow.HasActor3DIdentity Then
-            For Each lActor3DKey As Actor3DKey In lRow.Actor3DIdentity.Keys
+        If lRow.HasActors3D Then
+            For Each lActor3DKey As Actor3DKey In lRow.ReferenceGeometry3D.ActorKeys
                 If IsActorReferenced(lActor3DKey.Value, rowView, mActor3DReferences) Then lIsIn3D = True
             Next
         End If
@@ -84,10 +84,10 @@ Partial Public MustInherit Class ModelView
         ' Return here, before the args are built, when the change would only be discarded.
         If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
 
-        lIsTemporary = rowView.IsTemporary
+        lIsFilteredIn = rowView.IsFilteredIn
         ' One args object is built and is either queued or raised, so a queued entry holds the
         ' same flags a live listener would get.
-        lRowViewArgs = New RowViewAddedEventArgs(rowView, lIsTemporary, lIsIn3D, lIsIn2D)
+        lRowViewArgs = New RowViewAddedEventArgs(rowView, lIsFilteredIn, lIsIn3D, lIsIn2D)
 
         If IsSuspendedEvents Then
             mSuspendedChanges.Add(lRowViewArgs)
@@ -99,15 +99,23 @@ Partial Public MustInherit Class ModelView
     End Sub
 
     ''' <summary>
-    ''' The event carries the reference's Id and IsTemporary, not a RowView.
+    ''' True when the row view is the one that references the actor in the given set (the first
+    ''' row view added for that actor is recorded as its mother row).
+    ''' </summary>
+    Private Function IsActorReferenced(ByVal actorKeyValue As Integer, ByVal rowView As RowView, ByVal references As ActorReferenceSet) As Boolean
+        Return references.Add(actorKeyValue, rowView.KeyValue)
+    End Function
+
+    ''' <summary>
+    ''' The event carries the reference's table and row keys, not a RowView.
     ''' </summary>
     Friend Sub OnRowViewRemoved(ByVal reference As ReferenceValue, ByVal permanently As Boolean)
         ' Membership in the reference sets is read before the suspension test, just as in
         ' OnRowViewAdded.
-        Dim lWasIn2D As Boolean = mActor2DReferences.Contains(reference.Value)
-        Dim lWasIn3D As Boolean = mActor3DReferences.Contains(reference.Value)
+        Dim lWasIn2D As Boolean = mActor2DReferences.Contains(reference.RowKeyValue)
+        Dim lWasIn3D As Boolean = mActor3DReferences.Contains(reference.RowKeyValue)
         If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
-        Dim lEventArgs As New RowViewRemovedEventArgs(reference.Id, reference.IsTemporary, permanently, lWasIn3D, lWasIn2D)
+        Dim lEventArgs As New RowViewRemovedEventArgs(reference.TableKey, reference.RowKey, permanently, lWasIn3D, lWasIn2D)
         If IsSuspendedEvents Then
             mSuspendedChanges.Add(lEventArgs)
             Return

@@ -171,21 +171,6 @@ Namespace DataModelView
 
         End Sub
 
-        Friend Sub RaiseRowAdded(ByVal row As RowView)
-
-            Dim eventArgs As RowViewAddedEventArgs
-
-            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
-                ' DirectCast throws InvalidCastException if ParentTable is not a TableView.
-                eventArgs = New RowViewAddedEventArgs(row, DirectCast(row.ParentTable, TableView).IncludesCoreProperties(row))
-
-                If Me.IsSuspendedEvents Then
-                    Call Me._modelViewChangeEvents.Add(eventArgs)
-                Else
-                    RaiseEvent RowViewAdded(Me, eventArgs)
-                End If
-            End If
-        End Sub
 
 #End Region
 

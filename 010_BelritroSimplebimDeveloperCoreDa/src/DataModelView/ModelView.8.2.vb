@@ -33,22 +33,6 @@ Namespace DataModelView
 
 #Region "events"
 
-        ''' <summary>
-        ''' Raise the event that a row view was removed.
-        ''' </summary>
-        Friend Sub RaiseRowViewRemoved(ByVal reference As ReferenceValue, ByVal isDeleted As Boolean)
-            Dim args As RowViewRemovedEventArgs
-            ' During an update with collection off, the notice is dropped and never raised later.
-            ' With collection on, it is queued in _modelViewChangeEvents. Outside an update it is raised
-            ' at once. The other Raise methods here follow the same three-way rule.
-            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
-            args = New RowViewRemovedEventArgs(reference.TableKey, reference.RowKey, isDeleted)
-            If Me.IsSuspendedEvents Then
-                _modelViewChangeEvents.Add(args)
-            Else
-                RaiseEvent RowViewRemoved(Me, args)
-            End If
-        End Sub
 
         ''' <summary>
         ''' Raise the event that a classification was added to the given rows.

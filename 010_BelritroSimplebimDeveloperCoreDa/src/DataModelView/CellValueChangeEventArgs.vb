@@ -8,6 +8,11 @@ Namespace DataModelView
     Public Class CellValueChangeEventArgs
         Inherits DataModel.CellValueChangeEventArgs
 
+        Friend Sub New(other As DataModel.CellValueChangeEventArgs, isRowFilteredIn As Boolean)
+            MyBase.New(other)
+            Me.IsRowFilteredIn = isRowFilteredIn
+        End Sub
+
         ''' <summary>
         '''     Gets whether the <see cref="Cell.Row">Cell.Row</see> is filtered
         '''     in.

@@ -361,7 +361,7 @@ Namespace DataModelView
             If _columnClassifications.TryGetValue(classification.Key.Value, columnKeyValues) Then
                 For Each columnKeyVal As Integer In columnKeyValues
 
-                    tmpColumnView = CType(_parent.FilteredInColumns.Item(columnKeyVal), ColumnView)
+                    tmpColumnView = CType(_parent.FilteredInColumns.GetColumn(columnKeyVal), ColumnView)
 
                     If tmpColumnView IsNot Nothing Then
                         Return True
@@ -405,7 +405,7 @@ Namespace DataModelView
                     classification.Key.Value, columnKeyValues) Then
                 For Each columnKeyValue In columnKeyValues
                     column = CType(
-                        _parent.FilteredInColumns.Item(columnKeyValue),
+                        _parent.FilteredInColumns.GetColumn(columnKeyValue),
                         ColumnView)
                     If column IsNot Nothing Then
                         returnValue.Add(column)

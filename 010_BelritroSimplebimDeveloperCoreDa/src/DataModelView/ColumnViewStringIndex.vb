@@ -492,7 +492,7 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' Add the in scope rows without a value that are filtered in.
         For Each nullValueRow As Integer In InScopeItems.GetIndex()
-            If rows.ContainsRowKey(nullValueRow) Then
+            If rows.Contains(nullValueRow) Then
                 FilteredInItems.Add(nullValueRow)
                 FilteredInRowCount += 1
             End If
@@ -500,7 +500,7 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' Add the in scope rows with a value that are filtered in.
         For Each value As KeyValuePair(Of Integer, Integer) In InScopeValueRowLookup.GetRowKeyValuePairs()
-            If rows.ContainsRowKey(value.Key) Then
+            If rows.Contains(value.Key) Then
                 FilteredInValuesRowLookup.AddRowKeyToValue(value.Value, value.Key)
                 FilteredInRowCount += 1
             End If

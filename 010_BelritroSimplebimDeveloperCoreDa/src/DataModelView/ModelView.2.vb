@@ -160,11 +160,11 @@ Partial Public MustInherit Class ModelView
             ' Table and column identities are fetched again by the keys saved before the reload,
             ' so the views hold identities from the current cube.
             If InScopeTables.TryGetTable(identityState.TableKey, tV) Then
-                tV.ModelTable = Cube.Identities.GetIdentity(identityState.TableKey)
+                tV.ModelTable = Cube.Identities.Item(identityState.TableKey)
 
                 For Each columnEntry In identityState.ColumnKeys
                     If tV.InScopeColumns.TryGetColumn(columnEntry.Key, colV) Then
-                        colV.Identity = Cube.Identities.GetIdentity(columnEntry.Value)
+                        colV.Identity = Cube.Identities.Item(columnEntry.Value)
                     End If
                 Next
 

@@ -119,8 +119,8 @@ Namespace DataModelView
             Dim cv As ColumnView = Nothing
             ' Both lookups must succeed; removing a column of an out-of-scope table, or a column
             ' not in scope, does nothing.
-            If Me.InScopeTables.tryGetValue(tK.Value, tv) Then
-                If DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).tryGetValue(e.Value, cv) Then
+            If Me.InScopeTables.TryGetTable(tK.Value, tv) Then
+                If DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(e.Value, cv) Then
                     DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).Remove(e.Value)
                 End If
             End If

@@ -27,7 +27,7 @@ Namespace DataModelView
             ' Retrieve the table view
             Dim _tv As TableView = Nothing
             Dim _cv As ColumnView = Nothing
-            If Not _inScopeTables.TryGetTableView(e.NewColumn.Table, _tv) Then Return
+            If Not _inScopeTables.TryGetTable(e.NewColumn.Table, _tv) Then Return
             ' A False result from the update stops here, so no column view is refreshed and no
             ' event is raised.
             If Not _tv.UpdateConvertedColumn(e.NewColumn) Then Return
@@ -76,13 +76,13 @@ Namespace DataModelView
 
         Friend Sub ModelView_RowChanged(row As DataModel.Row)
             ' Find the table view that contains the row
-            Dim _tv As TableView = InScopeTables.GetTableView(row.Table.Id)
+            Dim _tv As TableView = InScopeTables.Item(row.Table.Id)
             ' Rows of tables that are not in scope are ignored.
             If _tv IsNot Nothing Then _tv.RefreshRow(row)
         End Sub
 
         Friend Sub ModelView_CellValueChanged2(val As DataModel.CellValues.ReferenceValue)
-            Dim _tv As TableView = InScopeTables.GetTableView(val.Table)
+            Dim _tv As TableView = InScopeTables.Item(val.Table)
 
             If _tv IsNot Nothing Then _tv.RefreshColumn(val.Column)
         End Sub
@@ -98,13 +98,13 @@ Namespace DataModelView
             Dim args As CellValueChangeEventArgs = Nothing
 
             ' Retrieve the table view that contains the cell value.
-            If Not InScopeTables.TryGetTableView(e.Table, _tv) Then Return
+            If Not InScopeTables.TryGetTable(e.Table, _tv) Then Return
 
             ' Retrieve the scoped column view 
-            If Not _tv.InScopeColumns.TryGetColumnView(e.Column, cv) Then Return
+            If Not _tv.InScopeColumns.TryGetColumn(e.Column, cv) Then Return
 
             ' Retrieve the scoped row view
-            If Not _tv.InScopeRows.TryGetRowView(e.Row, rv) Then Return
+            If Not _tv.InScopeRows.TryGetRow(e.Row, rv) Then Return
 
             ' The column view is told about the change before the suspension check, so its state
             ' follows the model even when no event goes out. The call is reached only when the
@@ -191,7 +191,7 @@ Namespace DataModelView
             Dim gv As RowViewGroup = Nothing
             ' The group view is matched by Id and bound to the new group object. A replacement
             ' raises no view event.
-            If Not InScopeGroups.TryGetGroupById(e.Group.Id, gv) Then Return
+            If Not InScopeGroups.TryGetGroup(e.Group.Id, gv) Then Return
             gv.Group = e.Group
 
         End Sub

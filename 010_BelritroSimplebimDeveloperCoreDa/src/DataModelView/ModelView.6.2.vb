@@ -37,7 +37,7 @@ Namespace DataModelView
                 ' The column view is notified only if its column is the same object (Is, not
                 ' equality) as the first column in the table's current columns with the same
                 ' TransientRefId.
-                If tview.InscopeColumns.TryGet(cve.Column, cview) AndAlso cview.PartOfColumn Is (From cl In tview.PartOfTable.ColumnCollection Where cl.TransientRefId.Equals(cve.Column.TransientRefId)).FirstOrDefault Then
+                If tview.InscopeColumns.TryGetColumn(cve.Column, cview) AndAlso cview.PartOfColumn Is (From cl In tview.PartOfTable.ColumnCollection Where cl.TransientRefId.Equals(cve.Column.TransientRefId)).FirstOrDefault Then
                     cview.ProcCellValueChanged(cve)
                 End If
             End If

@@ -171,7 +171,7 @@ Partial Public MustInherit Class ModelView
             ' Every key must name a string column of the sample's table; the first key that is
             ' missing or not a string ends the loop and the whole result is empty, never a partial
             ' query.
-            If table.InScopeColumns.TryGetByKey(key, column) AndAlso column.ColumnType = DataModel.Columns.ColumnType.String Then
+            If table.InScopeColumns.TryGetColumn(key, column) AndAlso column.ColumnType = DataModel.Columns.ColumnType.String Then
                 value = sample.Cells(column)
                 v = CType(value.StringValue, String)
                 ' Each key adds one equality item on the sample's own value to the same query;

@@ -101,7 +101,7 @@ Namespace DataModelView
             sectionType = CType(sr.ReadByte(), Cube.SectionType)
 
             'create the model view instance by type Guid
-            loadedModelView = CType(sr.GetModelViewLoader(), IModelViewLoader).GetModelViewInstance(typeGuid, instanceGuid, Me._Model)
+            loadedModelView = CType(sr.ModelViewLoader(), IModelViewLoader).GetModelViewInstance(typeGuid, instanceGuid, Me._Model)
 
             If loadedModelView Is Nothing Then
                 sr.ReportError("" & typeGuid.ToString())
@@ -160,7 +160,7 @@ Namespace DataModelView
 
                             columnCount = sr.ReadInt32()
 
-                            filteredInTable = loadedModelView.FilteredInTables.ItemByTableKey(mappedTableKeyValue)
+                            filteredInTable = loadedModelView.FilteredInTables.Item(mappedTableKeyValue)
 
                             If filteredInTable IsNot Nothing Then
 
@@ -183,7 +183,7 @@ Namespace DataModelView
                                     If mapKeys Then
                                         defaultColumnKeyValue = currentCube.MapColumnKey(defaultColumnKeyValue)
                                     End If
-                                    filteredInColumn = filteredInTable.FilteredInColumns.ItemByColumnKey(defaultColumnKeyValue)
+                                    filteredInColumn = filteredInTable.FilteredInColumns.GetColumn(defaultColumnKeyValue)
                                     If filteredInColumn IsNot Nothing Then
                                         filteredInTable.DefaultColumn = filteredInColumn
                                     End If
@@ -199,7 +199,7 @@ Namespace DataModelView
                                         columnKeyValue = currentCube.MapColumnKey(columnKeyValue)
                                     End If
 
-                                    filteredInColumn = filteredInTable.FilteredInColumns.ItemByColumnKey(columnKeyValue)
+                                    filteredInColumn = filteredInTable.FilteredInColumns.GetColumn(columnKeyValue)
 
                                     If filteredInColumn IsNot Nothing Then
                                         If columnIdentityValue = -1 Then
@@ -245,7 +245,7 @@ Namespace DataModelView
                                 classificationKeyValue = currentCube.MapClassificationKey(classificationKeyValue)
                             End If
 
-                            classificationInstance = currentCube.Classifications.ItemByKey(classificationKeyValue)
+                            classificationInstance = currentCube.Classifications.Item(classificationKeyValue)
 
                             ' Each entry here is one table key, so a table that is not in scope
                             ' needs no extra skipping.
@@ -261,7 +261,7 @@ Namespace DataModelView
                                     mappedTableKeyValue = tableKeyValue
                                 End If
 
-                                inScopeTable = loadedModelView.InScopeTables.ItemByTableKey(mappedTableKeyValue)
+                                inScopeTable = loadedModelView.InScopeTables.Item(mappedTableKeyValue)
 
                                 If inScopeTable IsNot Nothing Then
                                     loadedModelView.TableClassifications.Add(classificationInstance, inScopeTable)
@@ -287,7 +287,7 @@ Namespace DataModelView
                                 mappedTableKeyValue = tableKeyValue
                             End If
 
-                            inScopeTable = loadedModelView.InScopeTables.ItemByTableKey(mappedTableKeyValue)
+                            inScopeTable = loadedModelView.InScopeTables.Item(mappedTableKeyValue)
 
                             If inScopeTable IsNot Nothing Then
 
@@ -299,7 +299,7 @@ Namespace DataModelView
                                         classificationKeyValue = currentCube.MapClassificationKey(classificationKeyValue)
                                     End If
 
-                                    classificationInstance = currentCube.Classifications.ItemByKey(classificationKeyValue)
+                                    classificationInstance = currentCube.Classifications.Item(classificationKeyValue)
 
                                     columnCount = sr.ReadInt32()
 
@@ -311,7 +311,7 @@ Namespace DataModelView
                                             columnKeyValue = currentCube.MapColumnKey(columnKeyValue)
                                         End If
 
-                                        inScopeColumn = inScopeTable.InScopeColumns.ItemByColumnKey(columnKeyValue)
+                                        inScopeColumn = inScopeTable.InScopeColumns.Item(columnKeyValue)
 
                                         If inScopeColumn IsNot Nothing Then
                                             inScopeTable.ColumnClassifications.Add(classificationInstance, inScopeColumn)
@@ -355,7 +355,7 @@ Namespace DataModelView
                                 mappedTableKeyValue = tableKeyValue
                             End If
 
-                            inScopeTable = loadedModelView.InScopeTables.ItemByTableKey(mappedTableKeyValue)
+                            inScopeTable = loadedModelView.InScopeTables.Item(mappedTableKeyValue)
 
                             If inScopeTable IsNot Nothing Then
 
@@ -367,7 +367,7 @@ Namespace DataModelView
                                         classificationKeyValue = currentCube.MapClassificationKey(classificationKeyValue)
                                     End If
 
-                                    classificationInstance = currentCube.Classifications.ItemByKey(classificationKeyValue)
+                                    classificationInstance = currentCube.Classifications.Item(classificationKeyValue)
 
                                     rowCount = sr.ReadInt32()
 
@@ -434,7 +434,7 @@ Namespace DataModelView
                                 mappedTableKeyValue = tableKeyValue
                             End If
 
-                            inScopeTable = loadedModelView.InScopeTables.ItemByTableKey(mappedTableKeyValue)
+                            inScopeTable = loadedModelView.InScopeTables.Item(mappedTableKeyValue)
 
                             If inScopeTable IsNot Nothing Then
 

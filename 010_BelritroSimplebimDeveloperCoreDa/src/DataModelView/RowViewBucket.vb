@@ -119,7 +119,7 @@ Namespace DataModelView
             If Count > 0 Then
                 ' The column is looked up only in the first row's table. If it is not found there,
                 ' nothing is recalculated.
-                Dim column As ColumnView = CType(First.Table.FilteredInColumns.Item(key), ColumnView)
+                Dim column As ColumnView = CType(First.Table.FilteredInColumns.GetColumn(key), ColumnView)
                 If column IsNot Nothing Then
                     CalculateSum(column)
                 End If

@@ -4,6 +4,11 @@ Namespace DataModelView
     Public Class RowViewGroupClassificationChangedEventArgs
         Inherits RowViewGroupEventArgsBase
 
+        Friend Sub New(oldClassification As ClassificationBase, group As RowViewGroup)
+            MyBase.New(group)
+            Me.OldClassification = oldClassification
+        End Sub
+
         ''' <summary>
         ''' Holds the classification the group had before the change.
         ''' </summary>

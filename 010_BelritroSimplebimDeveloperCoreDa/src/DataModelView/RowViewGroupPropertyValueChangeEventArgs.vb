@@ -4,6 +4,12 @@ Namespace DataModelView
     Public Class RowViewGroupPropertyValueChangeEventArgs
         Inherits RowViewGroupEventArgsBase
 
+        Friend Sub New(group As RowViewGroup, [property] As RowGroupProperty, oldValue As CellValueBase)
+            MyBase.New(group)
+            Me.[Property] = [property]
+            Me.OldValue = oldValue
+        End Sub
+
         Public ReadOnly Property [Property] As RowGroupProperty
 
         ''' <summary>

@@ -4,6 +4,12 @@ Namespace DataModelView
 
         Private _rows As RowViewCollection
 
+        Friend Sub New(group As RowViewGroup, changeType As RowViewGroupChangeType, rows As RowViewCollection)
+            MyBase.New(group)
+            Me.ChangeType = changeType
+            _rows = rows
+        End Sub
+
         Public ReadOnly Property ChangeType As RowViewGroupChangeType
 
         Public ReadOnly Property Rows As RowViewReadOnlyCollection

@@ -318,7 +318,7 @@ Namespace DataModelView
                 CheckDisposed()
 
                 ' is the table filtered in
-                Return _modelView.FilteredInTables.ContainsKey(KeyValue)
+                Return _modelView.FilteredInTables.Contains(KeyValue)
             End Get
         End Property
 
@@ -734,7 +734,7 @@ Namespace DataModelView
 
             CheckDisposed()
 
-            If (CType(_table.Identities, ItemIdentityCollection).ContainsKey(identityKeyValue)) Then
+            If (CType(_table.Identities, ItemIdentityCollection).Contains(identityKeyValue)) Then
 
                 Return SetDefaultIdentity(CType(_table.Identities, ItemIdentityCollection) _
                     .GetByKeyValue(identityKeyValue))
@@ -833,7 +833,7 @@ Namespace DataModelView
 
                 ' Replace branch: the old view leaves the collection before the new one is added
                 ' under the same model column key.
-                If (_inScopeColumns.ContainsKey(modelColumn.KeyValue)) Then
+                If (_inScopeColumns.Contains(modelColumn.KeyValue)) Then
 
                     ' replace the current column view
                     oldColumnView = _inScopeColumns.Item(modelColumn.KeyValue)
@@ -850,7 +850,7 @@ Namespace DataModelView
 
                 returnValue = True
 
-            ElseIf (_inScopeColumns.ContainsKey(modelColumn.KeyValue)) Then
+            ElseIf (_inScopeColumns.Contains(modelColumn.KeyValue)) Then
 
                 ' remove the current column view
                 oldColumnView = _inScopeColumns.Item(modelColumn.KeyValue)

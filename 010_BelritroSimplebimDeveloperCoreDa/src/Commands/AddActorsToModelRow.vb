@@ -79,10 +79,10 @@ Public Class AddActorsToModelRow : Inherits ModelDataCommandBase
 #End Region
 
 #Region "Methods"
-    Friend Function Execute(cmd As ModelDataCommands.CubeCommand) As Boolean
+    Friend Function Execute(rowTracker As RowTracker) As Boolean
         ' Model comes from the table captured in the constructor, so the row is looked up again
         ' against that model before actors are added.
-        mRow = cmd.GetRow(mRow, Model)
+        mRow = rowTracker.GetCurrentRow(mRow, Model)
         ' Check if all actors do not already exist
         Dim absentActorKeys As List(Of Actor3DKey)
         absentActorKeys = New List(Of Actor3DKey)(mActorKeys.Count)

@@ -81,14 +81,14 @@ Partial Public Class AddRowViewClassification
 
         ' The returned rows are the ones reported as changed. An empty result leaves nothing to
         ' undo.
-        Dim addedRows As RowViewCollection = Me.ModelView.AddRowClassifications(Me.Classification, targetRows)
+        Dim addedRows As RowViewCollection = Me.ModelView.AddRowClassifications_Internal(Me.Classification, targetRows)
         If addedRows.Count = 0 Then
             Me._undo = Nothing
             Return False
         End If
 
         Me._undo = New ModelViewCommandGroup(Me)
-        Me._undo.Commands.Add(New RemoveRowViewClassification(targetRows, Me.Classification))
+        Me._undo.Commands.Add(New RemoveRowViewClassification(targetRows.First.Table, Me.Classification, targetRows))
 
         ' Exclusivity takes other classifications of the same system off the rows that just gained
         ' this one. A classification without a system is never made exclusive.

@@ -37,7 +37,7 @@ Namespace Commands
 			' Get removed rows collection
 			Dim removeRows As New RowGroupsRemovedRows()
 			' removeRows is filled, per group, with rows this call moved out of other groups.
-			Dim addedRows As RowReadOnlyCollection = m_Group.AddRowsAndGetRemoved(m_Rows, removeRows)
+			Dim addedRows As RowReadOnlyCollection = m_Group.AddRows(m_Rows, removeRows)
 			' When no rows were added, Execute returns False and Undo is left unset.
 			If (addedRows.Count = 0) Then
 				Return False

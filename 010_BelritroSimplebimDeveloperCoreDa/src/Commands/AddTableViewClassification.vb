@@ -19,6 +19,12 @@ Public NotInheritable Class AddTableViewClassification
 
 #Region "Constructors"
 
+    Public Sub New(ByVal table As TableView, ByVal classification As ClassificationBase)
+        MyBase.New()
+        Me._table = table
+        Me._classification = classification
+    End Sub
+
 #End Region
 
 #Region "Methods"

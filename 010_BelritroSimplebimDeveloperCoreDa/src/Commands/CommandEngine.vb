@@ -1076,7 +1076,7 @@ Namespace Commands
                 Dim rowQuery As New ModelRowQuery(table.Model)
                 Dim stringItem As StringValueQueryItem
                 Dim tableItem As New TableInstanceQueryItem(table)
-                stringItem = New StringValueQueryItem(columnIdentity, [operator], caseSensitive, value)
+                stringItem = New StringValueQueryItem(columnIdentity, [operator], caseSensitive, {value})
                 rowQuery.AddQueryItem(tableItem)
                 rowQuery.AddQueryItem(stringItem)
                 result = CType(Query.Engine.Run(rowQuery), RowCollection)

@@ -70,7 +70,7 @@ Namespace Commands
                          ByVal toTable As Table,
                          ByVal toRows As IEnumerable(Of Row),
                          ByVal toColumnIdentity As IdentityBase)
-            Me.New(toTable, toColumnIdentity)
+            Me.New(toTable, toColumnIdentity, True, True, New List(Of String))
             AddRows(toRows)
         End Sub
 
@@ -123,7 +123,7 @@ Namespace Commands
                          ByVal toRows As IEnumerable(Of Row),
                          ByVal toColumnIdentity As IdentityBase, ByVal copyEmptyValues As Boolean, ByVal overwriteNonEmptyValues As Boolean
                          )
-            Me.New(toTable, toColumnIdentity, copyEmptyValues, overwriteNonEmptyValues)
+            Me.New(toTable, toColumnIdentity, copyEmptyValues, overwriteNonEmptyValues, New List(Of String))
             AddRows(toRows)
         End Sub
 
@@ -132,7 +132,7 @@ Namespace Commands
                          ByVal toRows As IEnumerable(Of Row),
                          ByVal toColumnIdentity As IdentityBase, ByVal copyEmptyValues As Boolean, ByVal overwriteNonEmptyValues As Boolean, ByVal regularExpression As String
                          )
-            Me.New(toTable, toColumnIdentity, copyEmptyValues, overwriteNonEmptyValues, regularExpression)
+            Me.New(toTable, toColumnIdentity, copyEmptyValues, overwriteNonEmptyValues, New List(Of String) From {regularExpression})
             AddRows(toRows)
 
         End Sub

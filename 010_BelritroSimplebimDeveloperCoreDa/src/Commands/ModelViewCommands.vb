@@ -34,6 +34,22 @@ Namespace Commands
                 Return CType(Columns.First.Table.ModelView, ModelView)
             End Get
         End Property
+        Public Sub New(ByVal table As TableView, ByVal classification As ClassificationBase)
+            _tv = table
+            _allColumns = True
+            _classification = classification
+        End Sub
+
+        Public Sub New(ByVal columns As ColumnViewCollection, ByVal classification As ClassificationBase)
+            _cvs = columns
+            _classification = classification
+        End Sub
+
+        Public Sub New(ByVal column As ColumnView, ByVal classification As ClassificationBase)
+            _cv = column
+            _classification = classification
+        End Sub
+
         Public ReadOnly Property Table() As TableView
             Get
                 Return _tv

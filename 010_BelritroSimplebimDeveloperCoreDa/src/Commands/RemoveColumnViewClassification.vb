@@ -39,15 +39,23 @@ Namespace Commands
         End Property
 
 #Region " Constructor "
-        Public Sub New(ByVal table As DataModelView.TableView)
+        Public Sub New(ByVal table As DataModelView.TableView, ByVal classification As ClassificationBase)
             MyBase.New()
             Me.Table = table
             Me.AllColumns = True
+            Me.Classification = classification
         End Sub
 
-        Public Sub New(ByVal column As DataModelView.ColumnView)
+        Public Sub New(ByVal columns As DataModelView.ColumnViewCollection, ByVal classification As ClassificationBase)
+            MyBase.New()
+            Me.Columns = columns
+            Me.Classification = classification
+        End Sub
+
+        Public Sub New(ByVal column As DataModelView.ColumnView, ByVal classification As ClassificationBase)
             MyBase.New()
             Me.Column = column
+            Me.Classification = classification
         End Sub
 #End Region
 

@@ -51,7 +51,7 @@ Public Class RemoveRowViewClassification
         m_all = True
         ' Rows reports the in-scope rows at construction, but apply reads InScopeRows again, so
         ' the two can differ if the scope changes in between.
-        m_rows = table.InScopeRows
+        m_rows = New RowViewCollection(table.InScopeRows)
         m_Table = table
         m_Classification = classification
     End Sub ' New
@@ -178,7 +178,7 @@ Public Class RemoveRowViewClassification
 
         ' The undo is built from the returned rows, so it adds the classification back only where
         ' this call removed it.
-        changed = ModelView.RemoveRowClassification(Classification, targets)
+        changed = ModelView.RemoveRowClassifications_Internal(Classification, targets)
 
         If changed.Count <> 0 Then
             m_Undo = New AddRowViewClassification(changed, Classification)

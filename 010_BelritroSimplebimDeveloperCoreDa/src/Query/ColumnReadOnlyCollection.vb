@@ -30,7 +30,7 @@ Public Class ColumnReadOnlyCollection
     Default Public ReadOnly Property Item(key As ColumnKey) As ColumnBase
         Get
 
-            Return Me._seed.Item(key.Value)
+            Return Me._seed.Item(key)
 
         End Get
     End Property
@@ -62,7 +62,7 @@ Public Class ColumnReadOnlyCollection
     End Property
 
     Public Function Contains(key As ColumnKey) As Boolean
-        Return Me._seed.Contains(key.Value)
+        Return Me._seed.Contains(key)
     End Function
 
 #End Region

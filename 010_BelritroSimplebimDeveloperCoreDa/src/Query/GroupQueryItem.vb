@@ -19,8 +19,8 @@ Partial Public Class GroupQueryItem
         _groups = New HashSet(Of Integer)()
 
         For Each p As RowGroupBase In items
-            If Not _groups.Contains(p.Index()) Then
-                _groups.Add(p.Index())
+            If Not _groups.Contains(p.KeyValue) Then
+                _groups.Add(p.KeyValue)
             End If
         Next
     End Sub
@@ -36,7 +36,7 @@ Partial Public Class GroupQueryItem
         ' Indexes with no group in the given model are skipped. Result order follows the set's
         ' enumeration, not the order given to the constructor.
         For Each i As Integer In _groups
-            If model.Groups.TryGetValue(i, pBase) Then
+            If model.Groups.TryGetGroup(New Identification.GroupKey(i), pBase) Then
                 result.Add(pBase)
             End If
         Next
@@ -84,7 +84,7 @@ Partial Public Class GroupQueryItem
     Public Overrides Function Clone() As QueryItemBase
         Dim result As GroupQueryItem
 
-        result = New GroupQueryItem
+        result = New GroupQueryItem(Enumerable.Empty(Of RowGroupBase)())
 
         For Each p As Integer In _groups
             result._groups.Add(p)

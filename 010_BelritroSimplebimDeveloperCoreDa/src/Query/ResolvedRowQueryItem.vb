@@ -87,7 +87,7 @@ Namespace Query
 
     ''' <inheritdoc />
     Public Overrides Function Clone() As QueryItemBase
-      Dim result As New ResolvedRowQueryItem()
+      Dim result As New ResolvedRowQueryItem(Enumerable.Empty(Of DataModel.Row)())
 
       ' The clone gets its own set holding the same references.
       For Each reference In _referencedValues

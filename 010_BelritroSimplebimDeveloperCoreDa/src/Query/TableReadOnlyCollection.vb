@@ -31,7 +31,9 @@ Public Class TableReadOnlyCollection
         Get
             ' Looks up by the key's raw Value, so any TableKey carrying the same Value reaches the
             ' same table.
-            Return mSeed(key.Value)
+            Dim table As Table = Nothing
+            mSeed.TryGetItem(key, table)
+            Return table
         End Get
     End Property
 

@@ -42,7 +42,7 @@ Namespace Query
       ' The time of day is written as the tick count of its date form, then the time zone; a
       ' reader must take the fields in this order.
       writer.Write(_value.AsDate.Ticks)
-      writer.Write(_value.TimeZone)
+      writer.WriteString(_value.TimeZone)
       writer.Dispose()
     End Sub
 

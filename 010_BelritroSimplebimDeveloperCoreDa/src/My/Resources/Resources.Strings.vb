@@ -27,6 +27,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property TraceMessage_CouldNotAddRowToModel() As String
+            Get
+                Return ResourceManager.GetString("TraceMessage_CouldNotAddRowToModel", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property DataTypeDate() As String
             Get
                 Return ResourceManager.GetString("DataTypeDate", resourceCulture)

@@ -55,13 +55,8 @@ Public Class RemoveRowFromModelTable
             End If
         Next
 
-        ' refs stays Nothing when the table allows ReferencedBy but the row has no references, so
-        ' no referencing cell is restored.
-        If (Not Row.Table.AllowReferencedBy) Then
-            refs = CType(Row.Table, Table).GetReferencingCells(Row.Reference)
-        ElseIf (Row.HasReferences()) Then
-            refs = CType(Row.AsGeneralObject(), GeneralObject).CascadeDelete(Model)
-        End If
+        ' The cells that reference the row are restored by the undo.
+        refs = New List(Of Cell)(Row.ReferencedByCells)
 
         If (refs IsNot Nothing) Then
             For Each celref In refs
@@ -83,7 +78,7 @@ Public Class RemoveRowFromModelTable
 
         If (Row.HasReferenceGeometry3D) Then
             ' Keys are captured now so undo can reattach the same geometry.
-            _undo.Commands.Add(New AddActorsToModelRow(Row, Row.ReferenceGeometry3D.GetBelritroKeys()))
+            _undo.Commands.Add(New AddActorsToModelRow(Row, Row.ReferenceGeometry3D.ActorKeys))
         End If
 
         For Each view In Model.ModelViews

@@ -82,10 +82,10 @@ Public Class RemoveRowGroup
 
         For Each vg_i In Model.ModelViews
             If vg_i.InScopeGroups.TryGetGroup(group, vg) Then
-                _undo.Commands.Add(New AddInScopeRowViewGroups(group, vg_i))
+                _undo.Commands.Add(New AddInScopeRowViewGroups({group}, vg_i))
             End If
             If vg_i.FilteredInGroups.TryGetGroup(group, vg) Then
-                _undo.Commands.Add(New AddFilteredInRowViewGroups(vg, vg_i))
+                _undo.Commands.Add(New AddFilteredInRowViewGroups({vg}, vg_i))
             End If
         Next
 

@@ -81,7 +81,7 @@ Namespace DataModelView
         ''' <summary>
         ''' Rebuilds the map from stored data. It keeps only columns that are in scope, so a
         ''' classification with no in-scope columns gets no entry. Each kept pair raises
-        ''' OnColumnClassificationAdded, but AddColumnViewsToClassification is not called here.
+        ''' IncrementClassificationColumnCount, but the batch OnColumnClassificationAdded is not called here.
         ''' Every key must resolve through Cube.Classifications.Item.
         ''' </summary>
         Friend Sub setColumnClassificationsDictionary(valuesDictionary As Dictionary(Of Integer, HashSet(Of Integer)))
@@ -122,7 +122,7 @@ Namespace DataModelView
             ' Nothing, which If treats as False, so the model view is not notified for an empty
             ' change.
             If Collection?.Count > 0 Then
-                _parent.ModelView.AddColumnViewsToClassification(classification, Collection)
+                _parent.ModelView.OnColumnClassificationAdded(classification, Collection)
                 added = True
             Else
                 added = False
@@ -143,7 +143,7 @@ Namespace DataModelView
             ElseIf Not AddClassificationToColumn(classification.Key.Value, column.KeyValue) Then
                 returnValue = False
             Else
-                _parent.ModelView.AddColumnViewsToClassification(classification, column)
+                _parent.ModelView.OnColumnClassificationAdded(classification, column)
                 returnValue = True
             End If
             Return returnValue
@@ -167,7 +167,7 @@ Namespace DataModelView
             Next
 
             If Collection?.Count > 0 Then
-                _parent.ModelView.AddColumnViewsToClassification(classification, Collection)
+                _parent.ModelView.OnColumnClassificationAdded(classification, Collection)
                 added = True
             Else
                 added = False
@@ -193,7 +193,7 @@ Namespace DataModelView
             Next
 
             If Collection.Count > 0 Then
-                _parent.ModelView.AddColumnViewsToClassification(classification, Collection)
+                _parent.ModelView.OnColumnClassificationAdded(classification, Collection)
             End If
 
             Return Collection
@@ -202,7 +202,7 @@ Namespace DataModelView
 
         ''' <summary>
         ''' Creates the column set only when the classification is first used, so a stored set is
-        ''' never empty. Each new pair raises OnColumnClassificationAdded once per column. The
+        ''' never empty. Each new pair counts once per column (IncrementClassificationColumnCount). The
         ''' public Add methods then also send one batch notification. A duplicate pair returns False
         ''' and raises nothing.
         ''' </summary>
@@ -217,7 +217,7 @@ Namespace DataModelView
                 _columnClassifications.Add(classificationValue, relatedColumns)
             End If
             If relatedColumns.Add(columnKeyVal) Then
-                _parent.ModelView.OnColumnClassificationAdded(classificationValue)
+                _parent.ModelView.IncrementClassificationColumnCount(classificationValue)
                 added = True
             End If
 
@@ -245,7 +245,7 @@ Namespace DataModelView
             Next
 
             If Collection?.Count > 0 Then
-                _parent.ModelView.RemoveColumnViewsFromClassification(classification, Collection)
+                _parent.ModelView.OnColumnClassificationRemoved(classification, Collection)
                 removed = True
             Else
                 removed = False
@@ -260,7 +260,7 @@ Namespace DataModelView
             Me.ThrowIfDisposed()
 
             If RemoveClassificationFromColumn(classification, column) Then
-                _parent.ModelView.RemoveColumnViewsFromClassification(classification, column)
+                _parent.ModelView.OnColumnClassificationRemoved(classification, New ColumnViewCollection(column))
                 returnValue = True
             Else
                 returnValue = False
@@ -283,7 +283,7 @@ Namespace DataModelView
             Next
 
             If Collection.Count > 0 Then
-                _parent.ModelView.RemoveColumnViewsFromClassification(classification, Collection)
+                _parent.ModelView.OnColumnClassificationRemoved(classification, Collection)
             End If
             Return Collection
 
@@ -304,7 +304,7 @@ Namespace DataModelView
 
             If _columnClassifications.TryGetValue(classification.Key.Value, klasificiraniStolpci) Then
                 If klasificiraniStolpci.Remove(column.KeyValue) Then
-                    _parent.ModelView.OnColumnClassificationRemoved(classification.Key.Value)
+                    _parent.ModelView.DecrementClassificationColumnCount(classification.Key.Value)
                     If klasificiraniStolpci.Count = 0 Then
                         _columnClassifications.Remove(classification.Key.Value)
                     End If

@@ -43,7 +43,7 @@ Partial Public MustInherit Class ModelView
         Dim lColumns As ColumnViewCollection
         lColumns = New ColumnViewCollection
         lColumns.Add(column)
-        OnColumnClassificationRemoved(c, lColumns)
+        OnColumnClassificationAdded(c, lColumns)
     End Sub
 
     Friend Sub OnColumnClassificationRemoved(ByVal c As ClassificationBase, ByVal columns As ColumnViewCollection)

@@ -163,7 +163,7 @@ Namespace DataModelView
             If tModifiedRows.Count > 0 Then
                 ' Fires only when at least one pair was new, and only with those rows. Repeating
                 ' an Add on rows that are already classified returns False and raises no event.
-                pTable.ModelView.RowViewClassificationsAdded(classification, tModifiedRows)
+                pTable.ModelView.OnRowClassificationAdded(classification, tModifiedRows)
                 Return True
             End If
             Return False
@@ -176,18 +176,18 @@ Namespace DataModelView
         Friend Function addRow(ByVal classification As Identification.ClassificationBase, ByVal row As RowView) As Boolean
             Dim tItemClassificationDictionary As HashSet(Of Integer) = Nothing
 
-            If pClassificationDictionary.TryGetValue(classification.Key, tItemClassificationDictionary) = False Then
+            If pClassificationDictionary.TryGetValue(classification.Key.Value, tItemClassificationDictionary) = False Then
                 ' A set is created only when a row is about to be added to it, so addRow never
                 ' leaves an empty set behind.
                 tItemClassificationDictionary = New HashSet(Of Integer)
-                pClassificationDictionary.Add(classification.Key, tItemClassificationDictionary)
+                pClassificationDictionary.Add(classification.Key.Value, tItemClassificationDictionary)
             End If
 
             If tItemClassificationDictionary.Add(row.KeyValue) Then
-                ' One addClassification call is made per newly stored row-classification pair.
-                ' removeClassificationFromRow makes the matching removeClassification call for
+                ' One IncrementClassifiedRowView call is made per newly stored row-classification pair.
+                ' removeClassificationFromRow makes the matching DecrementClassifiedRowView call for
                 ' each pair it actually removes.
-                pTable.ModelView.addClassification(classification.Key)
+                pTable.ModelView.IncrementClassifiedRowView(classification.Key.Value)
                 Return True
             End If
 
@@ -253,7 +253,7 @@ Namespace DataModelView
             ' Without children, a single request covers the one classification.
             If removeChildClassifications = False Then
                 'remove the classification from all the rows
-                tModifiedRows = pTable.ModelView.RemoveRowViewClassificicationRequested(classification, rows)
+                tModifiedRows = pTable.ModelView.RemoveRowClassifications_Internal(classification, rows)
                 Return tModifiedRows.Count > 0
             Else
                 tClassificationsToRemove = New List(Of ClassificationBase)
@@ -267,7 +267,7 @@ Namespace DataModelView
                 For Each tClassificationToRemove As ClassificationBase In tClassificationsToRemove
                     ' Each classification is removed in its own request. The method reports True
                     ' if any of them changed a row.
-                    tModifiedRows = pTable.ModelView.RemoveRowViewClassificicationRequested(tClassificationToRemove, rows)
+                    tModifiedRows = pTable.ModelView.RemoveRowClassifications_Internal(tClassificationToRemove, rows)
                     If tModifiedRows.Count > 0 Then
                         hasBeenModified = True
                     End If
@@ -306,16 +306,16 @@ Namespace DataModelView
                 Then Throw New ArgumentException(String.Format(My.Resources.str_RowsNotDefinedOnTheSameTableAsClassificationCollection_3args, pTable.Name, row.Table.Name))
 
             ' Returns False without touching ModelView counts when the pair was never stored.
-            If Not pClassificationDictionary.TryGetValue(classification.Key, tItemClassificationDictionary) Then Return False
+            If Not pClassificationDictionary.TryGetValue(classification.Key.Value, tItemClassificationDictionary) Then Return False
             If tItemClassificationDictionary.Remove(row.KeyValue) = False Then Return False
 
-            pTable.ModelView.removeClassification(classification.Key)
+            pTable.ModelView.DecrementClassifiedRowView(classification.Key.Value)
 
             'if rowviews are no longer classified with the classificationitem, remove set from dictionary
             If tItemClassificationDictionary.Count = 0 Then
                 ' Dropping the emptied set matters because IsEmpty and HasClassifiedInScopeRows
                 ' treat any present key as classified.
-                pClassificationDictionary.Remove(classification.Key)
+                pClassificationDictionary.Remove(classification.Key.Value)
             End If
 
             Return True
@@ -417,7 +417,7 @@ Namespace DataModelView
 
             SelfTest()
 
-            If Not pClassificationDictionary.TryGetValue(classification.Key, tHashItemItemList) _
+            If Not pClassificationDictionary.TryGetValue(classification.Key.Value, tHashItemItemList) _
                 Then Return False
 
             Dim tHashItemItem As Integer
@@ -484,7 +484,7 @@ Namespace DataModelView
 
             Dim tHashItemItemList As HashSet(Of Integer) = Nothing
 
-            If pClassificationDictionary.TryGetValue(classification.Key, tHashItemItemList) = False Then Return tRowCollection
+            If pClassificationDictionary.TryGetValue(classification.Key.Value, tHashItemItemList) = False Then Return tRowCollection
 
             For Each tRowViewKeyValue As Integer In tHashItemItemList
                 ' Rows outside FilteredInRows are left out of the result, although their
@@ -522,7 +522,7 @@ Namespace DataModelView
             SelfTest()
             ' Only checks that the key is present. No row lookup is made, so rows outside the
             ' current filter count as well.
-            Return pClassificationDictionary.ContainsKey(classification.Key)
+            Return pClassificationDictionary.ContainsKey(classification.Key.Value)
         End Function
 
         Public Function HasClassifiedInScopeRows(
@@ -560,7 +560,7 @@ Namespace DataModelView
 
             Dim tHashItemItemList As HashSet(Of Integer) = Nothing
 
-            If pClassificationDictionary.TryGetValue(classification.Key, tHashItemItemList) = False Then Return tRowCollection
+            If pClassificationDictionary.TryGetValue(classification.Key.Value, tHashItemItemList) = False Then Return tRowCollection
 
             For Each tRowViewKeyValue As Integer In tHashItemItemList
                 tRowView = pTable.InScopeRows.Item(tRowViewKeyValue)
@@ -603,7 +603,7 @@ Namespace DataModelView
 
         Private Sub RecursiveSearch(rowViewKey As Integer, classification As ClassificationBase, results As ClassificationCollection)
             Dim lookup As HashSet(Of Integer) = Nothing
-            If pClassificationDictionary.TryGetValue(classification.Key, lookup) Then
+            If pClassificationDictionary.TryGetValue(classification.Key.Value, lookup) Then
                 If lookup.Contains(rowViewKey) Then
                     results.Add(classification)
                 End If

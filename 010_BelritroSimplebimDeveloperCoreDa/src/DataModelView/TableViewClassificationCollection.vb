@@ -81,7 +81,7 @@ Namespace DataModelView
             ' The model is told only about a new link. A duplicate returns False without any
             ' notification.
             If BindClassificationTo(classification, table) Then
-                _model.OnClassificationAdded(classification, table)
+                _model.RaiseTableClassificationAdded(classification, table)
                 Return True
             Else
                 Return False
@@ -132,7 +132,7 @@ Namespace DataModelView
         Public Function Remove(ByVal classification As ClassificationBase, ByVal table As TableView) As Boolean
             ' The model is told only when a link really existed and was removed.
             If UnbindClassificationFrom(classification, table) Then
-                _model.OnClassificationRemoved(classification, table)
+                _model.RaiseTableClassificationRemoved(classification, table)
                 Return True
             Else
                 Return False

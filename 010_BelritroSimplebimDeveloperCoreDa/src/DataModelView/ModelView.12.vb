@@ -202,8 +202,10 @@ Namespace DataModelView
 		Protected Overridable Sub AddActors3DReferencedByRow(ByVal item As RowView, ByVal actors As Actor3DKeyCollection)
 			' A row that does not reference 3D geometry adds nothing. Overrides decide for
 			' themselves what a row contributes.
-			If item.ModelRow.IsReferencing3D Then
-				actors.Add(item.ModelRow.Reference3DValue)
+			If item.ModelRow.HasActors3D Then
+				For Each key As Actor3DKey In item.ModelRow.ReferenceGeometry3D.ActorKeys
+					actors.Add(key)
+				Next
 			End If
 		End Sub
 
@@ -213,8 +215,10 @@ Namespace DataModelView
 		Protected Overridable Sub AddActors2DReferencedByRow(ByVal item As RowView, ByVal actors As Actor2DKeyCollection)
 			' A row that does not reference 2D geometry adds nothing. Overrides decide for
 			' themselves what a row contributes.
-			If item.ModelRow.IsReferencing2D Then
-				actors.Add(item.ModelRow.Reference2DValue)
+			If item.ModelRow.HasActors2D Then
+				For Each key As Actor2DKey In item.ModelRow.ReferenceGeometry2D.ActorKeys
+					actors.Add(key)
+				Next
 			End If
 		End Sub
 
@@ -326,7 +330,7 @@ Namespace DataModelView
 		Protected Overridable Sub AddRowsOfActors3DReferencedByRow(ByVal item As RowView, ByVal rows As RowViewCollection)
 			' In this base implementation, the given row itself is added when it references 3D
 			' geometry. Overrides may add other rows instead.
-			If item.ModelRow.IsReferencing3D Then
+			If item.ModelRow.HasActors3D Then
 				rows.Add(item)
 			End If
 		End Sub
@@ -344,7 +348,7 @@ Namespace DataModelView
 		Protected Overridable Sub AddRowsOfActors2DReferencedByRow(ByVal item As RowView, ByVal rows As RowViewCollection)
 			' In this base implementation, the given row itself is added when it references 2D
 			' geometry. Overrides may add other rows instead.
-			If item.ModelRow.IsReferencing2D Then
+			If item.ModelRow.HasActors2D Then
 				rows.Add(item)
 			End If
 		End Sub
@@ -365,17 +369,17 @@ Namespace DataModelView
 			table = Nothing
 			CheckDisposed()
 			result = New RowViewBucketCollection
-			tables = Me.Tables
+			tables = Me.TablesByKey
 			For Each itm As Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValue In item
 				' References to a table that is not part of this view are skipped without creating
 				' a bucket.
 				If tables.TryGetValue(itm.TableKey, table) Then
 					' The bucket is created before the row lookup. A table whose referenced rows
 					' are all filtered out therefore still appears, with an empty bucket.
-					If Not result.ContainsKey(itm.TableKey) Then
+					If Not result.Contains(itm.TableKey) Then
 						result.Add(table.Key, New RowViewBucket(table.Name))
 					End If
-					bucket = result(itm.TableKey)
+					bucket = result.Item(itm.TableKey)
 					' Only rows currently filtered in are looked up here. A Nothing result leaves
 					' the reference out.
 					row = table.FilteredInRows(itm.RowKeyValue)
@@ -406,10 +410,10 @@ Namespace DataModelView
 				' check against the view's tables. Every row given is placed in the bucket of its
 				' own table.
 				tableKey = row.Table.Key
-				If Not result.ContainsKey(tableKey) Then
+				If Not result.Contains(tableKey) Then
 					result.Add(tableKey, New RowViewBucket(row.Table.Name))
 				End If
-				bucket = result(tableKey)
+				bucket = result.Item(tableKey)
 				' A row given more than once is added to its bucket only once.
 				If Not bucket.Contains(row.Key) Then
 					bucket.Add(row)
@@ -445,14 +449,14 @@ Namespace DataModelView
 			For Each row As RowView In rows
 				' Only rows whose table reports a change are collected. These are the rows passed
 				' to the notification and returned to the caller.
-				If row.Table.RowClassifications.AddClassification(classification, row) Then
+				If row.Table.RowClassifications.addRow(classification, row) Then
 					result.Add(row)
 				End If
 			Next
 			' The notification is raised only when something changed, and it carries only the
 			' changed rows.
 			If result.Count > 0 Then
-				OnRowClassificationsAdded(classification, result)
+				OnRowClassificationAdded(classification, result)
 			End If
 			Return result
 		End Function
@@ -467,14 +471,14 @@ Namespace DataModelView
 			RemoveRowViewClassificationRequested(classification, rows)
 			For Each row As RowView In rows
 				' Only rows whose table reports a removal are collected and reported.
-				If row.Table.RowClassifications.RemoveClassification(classification, row) Then
+				If row.Table.RowClassifications.removeClassificationFromRow(classification, row) Then
 					result.Add(row)
 				End If
 			Next
 			' The notification is raised only when something changed, and it carries only the
 			' changed rows.
 			If result.Count > 0 Then
-				OnRowClassificationsRemoved(classification, result)
+				OnRowClassificationRemoved(classification, result)
 			End If
 			Return result
 		End Function

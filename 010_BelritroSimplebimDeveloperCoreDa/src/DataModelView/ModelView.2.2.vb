@@ -85,7 +85,7 @@ Namespace DataModelView
             ' The collection is replaced before the tables re-initialize, so the tables work
             ' against the new collection.
             _classification = New TableViewClassificationCollection(Me)
-            For Each tableView As TableView In Me.Tables
+            For Each tableView As TableView In Me.TablesByKey
                 tableView.InitializeClassification()
             Next
         End Sub

@@ -18,6 +18,10 @@ Namespace DataModelView
         Private _sumIdentity As IdentityBase
         Private _sumUnit As UnitDefinitionBase
 
+        Friend Sub New(ByVal name As String)
+            _name = name
+        End Sub
+
         <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)>
         Public ReadOnly Property DebuggerDisplayValue As String
             Get
@@ -119,7 +123,7 @@ Namespace DataModelView
             If Count > 0 Then
                 ' The column is looked up only in the first row's table. If it is not found there,
                 ' nothing is recalculated.
-                Dim column As ColumnView = CType(First.Table.FilteredInColumns.GetColumn(key), ColumnView)
+                Dim column As ColumnView = CType(First.Table.FilteredInColumns.GetColumn(key.Value), ColumnView)
                 If column IsNot Nothing Then
                     CalculateSum(column)
                 End If

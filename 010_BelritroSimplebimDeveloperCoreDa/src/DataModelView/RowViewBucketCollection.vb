@@ -17,7 +17,7 @@ Namespace DataModelView
         ' On a hit, TryGetValue sets bucket to the existing one. On a miss, a new bucket is made
         ' from this first row's table view.
         If Not _list.TryGetValue(row.TableKey, bucket) Then
-          bucket = New RowViewBucket(row.TableView)
+          bucket = New RowViewBucket(row.Table.Name)
           _list.Add(row.TableKey, bucket)
         End If
         bucket.Add(row)

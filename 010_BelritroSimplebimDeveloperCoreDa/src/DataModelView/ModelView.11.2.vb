@@ -34,41 +34,7 @@ Namespace DataModelView
 #Region "    SUBROUTINES"
 
 
-        ''' <summary>
-        ''' Unlike ApplyRowClassifications, this does not call CheckDisposed. The result holds only
-        ''' the rows for which asc returned True, in input order.
-        ''' </summary>
-        Friend Function ApplyRowClassificationChanges(classification As ClassificationBase, rows As RowViewCollection) As RowViewCollection
-            Dim result As New RowViewCollection
-            Call OUqWXajJXH5DjIBEpsb6(Me, classification, rows)
-            For Each candidate As RowView In rows
-                If asc(aqq(candidate.Table), classification, candidate) Then Call result.Add(candidate)
-            Next candidate
-            ' The closing call runs only when at least one row was accepted. Empty input, or a set
-            ' where every row was rejected, skips it and returns an empty collection.
-            If result.Count > 0 Then
-                Call U8G2gZjJkInP7HNjnEF5(Me, classification, result)
-            End If
-            Return result
-        End Function
 
-        ''' <summary>
-        ''' OUqWXajJXH5DjIBEpsb6 and asa run on the whole input before any row is tested. The
-        ''' per-row test and the closing call then see the state those calls leave behind.
-        ''' </summary>
-        Friend Function ApplyRowClassifications(classification As ClassificationBase, rows As RowViewCollection) As RowViewCollection
-            Call CheckDisposed()
-            Call asa(Me, classification, rows)
-            Dim result As New RowViewCollection
-            For Each candidate As RowView In rows
-                If HRuo5OjJffS6WUMjmEcT(aqq(candidate.Table), classification, candidate) Then Call result.Add(candidate)
-            Next candidate
-            ' As with the change variant, asb is not called when no row was accepted.
-            If result.Count > 0 Then
-                Call asb(Me, classification, result)
-            End If
-            Return result
-        End Function
         ''' <summary>
         ''' Removes a classification of a ClassificationBase from a collection of rows. 
         ''' </summary>
@@ -80,7 +46,7 @@ Namespace DataModelView
 
             ' Returns True only if at least one row was removed. An empty rows collection always
             ' gives False.
-            Dim removedRows As RowViewCollection = PZry0JjJePn6wK80mqUh(Me, classification, rows)
+            Dim removedRows As RowViewCollection = RemoveRowClassifications_Internal(classification, rows)
             Return removedRows.Count > 0
 
         End Function
@@ -197,7 +163,7 @@ Namespace DataModelView
             ' These are already views, so only the table's own filter test is applied. The scope
             ' lookup used by the Row and reference overloads is not repeated here.
             For Each view As RowView In rowViews
-                If view.Table.YNrUNuAru(view) Then
+                If view.Table.IsRowFilteredIn(view) Then
                     Call result.Add(view)
                 End If
             Next
@@ -252,7 +218,8 @@ Namespace DataModelView
             Call CheckDisposed()
 
             ' Nothing here means the reference has no row in the model.
-            modelRow = KOOKGojJDCdnTc5tHEwk(rWkm9HjJmaVqrJufPtNr(GZYVdijsAgNsP67e2vIY(Me)), reference)
+            modelRow = Nothing
+            reference.TryGetRow(Me.Model, modelRow)
 
             If modelRow Is Nothing Then
                 row = Nothing
@@ -260,8 +227,8 @@ Namespace DataModelView
             Else
                 ' A row counts as in scope only when its table is found in _inScopeTables. A model
                 ' row whose table is absent returns False, even though the row itself exists.
-                If _inScopeTables.qDfYZm23J(AUdWfHjCETKFA73wyeui(GHotpBjCMExsLO3rFtKF(modelRow)), inScopeTable) Then
-                    row = asf(aqs(inScopeTable), ase(modelRow))
+                If _inScopeTables.TryGetTable(modelRow.Table, inScopeTable) Then
+                    inScopeTable.InScopeRows.TryGetRow(modelRow, row)
                     ' Even with the table in scope, the table's view may not hold this row. In
                     ' that case row is Nothing and the result is False, so True always comes with
                     ' a non-Nothing row.
@@ -290,7 +257,7 @@ Namespace DataModelView
             ' never filtered in. When False is returned, row is always Nothing, so callers never
             ' get a row that failed the filter.
             If TryGetInScopeRow(reference, row) Then
-                result = row.Table.YNrUNuAru(row)
+                result = row.Table.IsRowFilteredIn(row)
                 If Not result Then row = Nothing
             Else
                 row = Nothing
@@ -324,7 +291,7 @@ Namespace DataModelView
                 Call CheckDisposed()
                 ' Unlike the Row overload, this skips the scope lookup and asks the row's table
                 ' directly.
-                Return item.Table.YNrUNuAru(item)
+                Return item.Table.IsRowFilteredIn(item)
             End Get
         End Property
 
@@ -341,9 +308,9 @@ Namespace DataModelView
             ' A column is in scope only if it exists in the model, its table is in _inScopeTables,
             ' and that table's column views also contain the key. A failure at any of these steps
             ' leaves column as Nothing.
-            If vVuSjijClLQeFAHbviWJ(JLPbc0js3iMsM6cA6FNZ(Me)).TryGetColumn(key, modelColumn) Then
-                If _inScopeTables.qDfYZm23J(AUdWfHjCETKFA73wyeui(ZhFLBFjCeufJnCCs4Epu(modelColumn)), inScopeTable) Then
-                    Return gGj40Wjs1Xa6VbrEpp6p(inScopeTable).TryGetColumn(key, column)
+            If Me.Model.Tables.TryGetColumn(key, modelColumn) Then
+                If _inScopeTables.TryGetTable(modelColumn.Table, inScopeTable) Then
+                    Return inScopeTable.InScopeColumns.TryGetColumn(key, column)
                 Else
                     column = Nothing
                     Return False
@@ -367,7 +334,7 @@ Namespace DataModelView
 
             If TryGetInScopeColumn(key, column) Then
                 ' The filter test is applied only to columns that already passed the scope test.
-                If WIQE5Tj3lcuqunLiya3E(arq(column), column) Then
+                If column.Table.IsColumnFilteredIn(column) Then
                     Return True
                 Else
                     column = Nothing
@@ -380,33 +347,11 @@ Namespace DataModelView
 
         End Function
 
-        ''' <summary>
-        ''' Does nothing when iXUv3wjJGhlndK3yxfYc is True for this view. Otherwise
-        ''' ulcdUBjJvTD2JVgWNxIF is called only on columns for which XcAS2BjJuaXSfExQh2ov is False,
-        ''' in tables for which BklTyejJS3IDsXYWS5Hy is False.
-        ''' </summary>
-        Private Sub FilterInInScopeColumns()
-
-            If Not iXUv3wjJGhlndK3yxfYc(Me) Then
-                Dim table As TableView
-                Dim column As ColumnView
-                For Each table In aqt(Me)
-                    If Not BklTyejJS3IDsXYWS5Hy(table) Then
-                        For Each column In gGj40Wjs1Xa6VbrEpp6p(table)
-                            If Not XcAS2BjJuaXSfExQh2ov(column) Then
-                                Call ulcdUBjJvTD2JVgWNxIF(column)
-                            End If
-                        Next column
-                    End If
-                Next table
-            End If
-
-        End Sub
 
         Public Function GroupIsFilteredIn(key As GroupKey) As Boolean
 
             Call CheckDisposed()
-            Return sYaPSCjJNHGkQAZtTOjn(ClFgfxjsQQwgq11dDacA(Me), key)
+            Return FilteredInGroups.Contains(key)
 
         End Function
 
@@ -427,7 +372,7 @@ Namespace DataModelView
             Get
                 Call CheckDisposed()
                 ' This is the same object whose column lookup TryGetInScopeColumn uses.
-                Return JLPbc0js3iMsM6cA6FNZ(Me)
+                Return Me.Model
             End Get
         End Property
 

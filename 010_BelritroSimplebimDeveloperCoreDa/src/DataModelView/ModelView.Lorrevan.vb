@@ -58,7 +58,7 @@ Namespace DataModelView
 
             ' A model table whose key is not in scope is ignored.
             If inScopeTable IsNot Nothing Then
-                inScopeTable.AddModelTable(modelTable)
+                inScopeTable.SetModelTable(modelTable)
             End If
         End Sub
 
@@ -128,13 +128,13 @@ Namespace DataModelView
 
 
         Friend Function TableFilteringAllows(ByVal item As TableView) As Boolean
-            Return ModelView.IsTableAllowed(Me, item)
+            Return TableFilter(item)
         End Function
 
 
 
         Public Function RunQuery(ByVal query As ModelRowQueryBase) As RowViewCollection
-            Return RunQuery(query, True)
+            Return RunQueryInScopeOrFilteredIn(query, True)
         End Function
 
     End Class

@@ -111,7 +111,7 @@ Partial Public MustInherit Class ModelView
 
         SuspendEvents(False)
 
-        _rowViewIndex.Clear()
+        Rows.Clear()
 
         ResumeEvents(False)
 
@@ -119,11 +119,8 @@ Partial Public MustInherit Class ModelView
 
         SuspendEvents(False)
 
-        ClearScope()
-
-        LoadModel(CType(SourceModel, DataModel.Model))
-
-        CreateTableViews()
+        ' LoadModel rebuilds the scope collections and creates the table views anew.
+        LoadModel(Model)
 
         SuspendEvents(False)
 

@@ -13,37 +13,10 @@ Namespace DataModelView
         Implements IComparable(Of ModelView)
 
 #Region "Fields"
-        ''' <summary>
-        ''' the cached model key.
-        ''' </summary>
-        Private yAgjVXDuTJ As Integer
 
-        Private apx As ModelViewInscopeTableCollection
+        Private _tablePositions As Dictionary(Of Integer, Integer)
 
-        Private kOLjwJTFO3 As ModelViewFilteredInTableCollection
-
-        Private ebvjIyJq56 As TableViewClassificationCollection
-
-        Private Ky1jeSq02t As Dictionary(Of Integer, Integer)
-
-        Private pq4jAPkeR3 As Dictionary(Of Integer, Integer)
-
-        ''' <summary>
-        ''' The InscopeGroups.
-        ''' </summary>
-        ''' <remarks></remarks>
-        Private orRjk3Z2u9 As ModelViewInScopeGroupCollection
-
-        ''' <summary>
-        ''' The FilteredInGroups.
-        ''' </summary>
-        ''' <remarks></remarks>
-        Private e42jCnGyC3 As ModelViewFilteredInGroupCollection
-
-        'InscopeActors
-        Private apy As Dictionary(Of ActorKey, RowView)
-
-        Private Z47jy48xnY As Integer
+        Private _rowPositions As Dictionary(Of Integer, Integer)
 
 #End Region
 
@@ -58,7 +31,7 @@ Namespace DataModelView
 
         End Sub
 
-        Private Sub ReloadModel(ByVal newModel As DataModel.Model)
+        Private Sub LoadModel(ByVal newModel As DataModel.Model)
             Dim key As ActorKey = Nothing
             Dim modelTable As DataModel.Table = Nothing
             Dim classification As ClassificationBase = Nothing
@@ -71,86 +44,44 @@ Namespace DataModelView
                 Return
             End If
 
-            OnReloadingModel(False)
-            SetModel(newModel)
-            ' Read after SetModel, so the cached key belongs to the new model.
-            yAgjVXDuTJ = Model.ModelKey.Value
-            ' Every lookup is rebuilt from scratch before ReloadColumns, so no table, group or
+            BeforeReloadModel()
+            ConnectToModel(newModel)
+            ' Read after ConnectToModel, so the cached key belongs to the new model.
+            myModelKey = Model.Key.Value
+            ' Every lookup is rebuilt from scratch before the table views are created, so no table, group or
             ' actor from the old model survives the reload.
-            apx = New ModelViewInscopeTableCollection(Me, newModel.Tables)
-            kOLjwJTFO3 = New ModelViewFilteredInTableCollection(Me)
-            ebvjIyJq56 = New TableViewClassificationCollection(Me)
+            _inScopeTables = New ModelViewInscopeTableCollection(Me, newModel.Tables.Count)
+            _filteredInTables = New ModelViewFilteredInTableCollection(Me)
+            _tableClassifications = New TableViewClassificationCollection(Me)
 
-            Ky1jeSq02t = New Dictionary(Of Integer, Integer)
-            pq4jAPkeR3 = New Dictionary(Of Integer, Integer)
+            _tablePositions = New Dictionary(Of Integer, Integer)
+            _rowPositions = New Dictionary(Of Integer, Integer)
 
-            orRjk3Z2u9 = New ModelViewInScopeGroupCollection(Me)
-            e42jCnGyC3 = New ModelViewFilteredInGroupCollection(Me)
-            apy = New Dictionary(Of ActorKey, RowView)
+            _inScopeGroups = New ModelViewInScopeGroupCollection(Me)
+            _filteredInGroups = New ModelViewFilteredInGroupCollection(Me)
+            Rows = New Dictionary(Of ActorKey, RowView)
 
-            ReloadColumns()
+            ' The table views are created from the model's tables (GetNewTable), as TableView creates its
+            ' column and row views.
+            CreateTableViews()
 
-            ' Tables that already have a view are taken out of the in-scope collection before it
-            ' is sorted and registered.
-            For Each modelTable In Model.Tables
-                view = GetView(modelTable)
-                If view IsNot Nothing Then
-                    apx.Remove(view)
-                End If
+            RowCounter = 0
+
+            ' Views are visited in table order, so the first referenced row holding a key
+            ' keeps it.
+            For Each view In _inScopeTables
+                For Each row In view.InScopeRows
+                    If row.ModelRow.HasActors Then
+                        For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
+                            If Not Rows.ContainsKey(key) Then
+                                InsertRow(key, row)
+                            End If
+                        Next
+                    End If
+                Next
             Next
 
-            apx.Sort()
-            RegisterInscopeTables(apx)
-
-            ' With a classification scope filter the actor lookup is filled in two passes. Rows
-            ' matching the classification go first, then any other referenced row fills only keys
-            ' still missing, so a matching row always wins a shared actor key.
-            If ScopeFilter IsNot Nothing AndAlso ScopeFilter.Classification IsNot Nothing Then
-                classification = ScopeFilter.Classification.Identity
-
-                For Each view In apx
-                    ' Reset for each view here, but only once for all views when there is no
-                    ' classification filter.
-                    Z47jy48xnY = 0
-                    For Each row In view.InScopeRows
-                        If row.IsReferenced AndAlso view.Classifier.Contains(classification, row) Then
-                            For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
-                                AddInscopeActor(key, row)
-                            Next
-                        End If
-                    Next
-                Next
-
-                For Each view In apx
-                    For Each row In view.InScopeRows
-                        If row.IsReferenced Then
-                            For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
-                                If Not apy.ContainsKey(key) Then
-                                    AddInscopeActor(key, row)
-                                End If
-                            Next
-                        End If
-                    Next
-                Next
-            Else
-                Z47jy48xnY = 0
-
-                ' Views are visited in sorted order, so the first referenced row holding a key
-                ' keeps it.
-                For Each view In apx
-                    For Each row In view.InScopeRows
-                        If row.IsReferenced Then
-                            For Each key In row.ModelRow.ReferenceGeometry.ActorKeys
-                                If Not apy.ContainsKey(key) Then
-                                    AddInscopeActor(key, row)
-                                End If
-                            Next
-                        End If
-                    Next
-                Next
-            End If
-
-            OnModelReloaded(False)
+            AfterReloadModel()
         End Sub
 
         ''' <summary>
@@ -172,12 +103,12 @@ Namespace DataModelView
             Dim view As TableView = Nothing
             view = GetView(modelTable)
             If view IsNot Nothing Then
-                InscopeTables.Remove(view)
+                InScopeTables.Remove(view)
             End If
         End Sub
 
         Friend Sub OnRemovingTable(ByVal key As TableKey)
-            InscopeTables.RemoveViewByTable(key.Value)
+            InScopeTables.RemoveViewByTable(key.Value)
         End Sub
 
         Friend Sub OnAddingObject(ByVal modelTable As DataModel.Table, ByVal actor As IdentityBase)
@@ -205,9 +136,9 @@ Namespace DataModelView
             If ActivationManager.Instance.IsActivated(692) Then
                 view = GetView(modelTable)
 
-                If InscopeTables.ContainsKey(modelTable.UniqueID) Then
+                If InScopeTables.ContainsKey(modelTable.UniqueID) Then
                     If view IsNot Nothing Then
-                        view = InscopeTables(modelTable.UniqueID)
+                        view = InScopeTables(modelTable.UniqueID)
                         ' Rows are refreshed only when a view's materialized state no longer
                         ' matches whether it is in scope. A materialized view that dropped out is
                         ' refreshed with False, and an unmaterialized view that came into scope is
@@ -224,12 +155,12 @@ Namespace DataModelView
                     Else
                         ' Listed as in scope but no view exists for the table, so its entry is
                         ' removed by table ID.
-                        InscopeTables.RemoveViewByTable(modelTable.UniqueID)
+                        InScopeTables.RemoveViewByTable(modelTable.UniqueID)
                     End If
                 Else
                     ' A view for a table that is not listed as in scope is removed.
                     If view IsNot Nothing Then
-                        InscopeTables.Remove(view)
+                        InScopeTables.Remove(view)
                     End If
                 End If
             End If
@@ -241,7 +172,7 @@ Namespace DataModelView
 
         Friend Sub OnAddingColumn(ByVal column As DataModel.ColumnBase)
             Dim view As TableView = Nothing
-            view = InscopeTables(column.ParentTable.UniqueID)
+            view = InScopeTables(column.ParentTable.UniqueID)
             If view IsNot Nothing Then
                 view.AddColumn(column)
             End If
@@ -250,7 +181,7 @@ Namespace DataModelView
         Friend Sub OnChangingColumn(ByVal tblKey As TableKey, ByVal colKey As ColumnKey)
             Dim cv As ColumnView = Nothing
             Dim tv As TableView = Nothing
-            If InscopeTables.TryGetTable(tblKey.Value, tv) Then
+            If InScopeTables.TryGetTable(tblKey.Value, tv) Then
                 ' Columns must be a TableViewInscopeColumnCollection for this lookup. The column
                 ' is removed only when this view shows it.
                 If TryCast(tv.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(colKey.Value, cv) Then
@@ -281,7 +212,7 @@ Namespace DataModelView
 
             ' Looks in the in-scope collection field directly. The table view is told about the
             ' conversion before the column view.
-            If apx.TryGetTable(e.OldColumn.ParentTable.UniqueID, tlView) Then
+            If _inScopeTables.TryGetTable(e.OldColumn.ParentTable.UniqueID, tlView) Then
                 tlView.OnColumnConverted(e.OldColumn)
                 If TryCast(tlView.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(e.OldColumn, colview) Then
                     colview.OnColumnConverted()
@@ -294,7 +225,7 @@ Namespace DataModelView
             Dim view As TableView = Nothing
             Dim isShown As Boolean
 
-            If InscopeTables.TryGetTable(column.ParentTable, view) Then
+            If InScopeTables.TryGetTable(column.ParentTable, view) Then
                 shouldShow = view.IncludesColumn(column)
                 isShown = view.InScopeColumns.Contains(column)
 

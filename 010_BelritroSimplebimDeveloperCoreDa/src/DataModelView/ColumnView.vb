@@ -349,7 +349,7 @@ Namespace DataModelView
             ' With no index there is nothing to update and no listeners are told. When there is an
             ' index, it is updated before the event, so handlers see the new value.
             If columnIndexField IsNot Nothing Then
-                columnIndexField.OnCellValueChange(e)
+                columnIndexField.HandleRowCellValueChange(e)
                 RaiseEvent CellValueChange(e)
             End If
         End Sub

@@ -23,17 +23,17 @@ Namespace DataModelView
         ''' Event code propagation
         ''' </summary>
         ''' <param name="e"></param>
-        Friend Sub ModelView_ColumnConverted(e As DataModel.ColumnConvertedEventArgs)
+        Friend Sub OnColumnConverted(e As DataModel.ColumnConvertedEventArgs)
             ' Retrieve the table view
             Dim _tv As TableView = Nothing
             Dim _cv As ColumnView = Nothing
-            If Not _inScopeTables.TryGetTable(e.NewColumn.Table, _tv) Then Return
+            If Not _inScopeTables.TryGetTable(e.Column.Table, _tv) Then Return
             ' A False result from the update stops here, so no column view is refreshed and no
             ' event is raised.
-            If Not _tv.UpdateConvertedColumn(e.NewColumn) Then Return
+            If Not _tv.RefreshColumnView(e.Column) Then Return
 
-            ' Retrieve the column view
-            If _tv.InScopeColumns.TryGetColumn(e.NewColumn, _cv) Then _cv.Refresh()
+            ' Retrieve the column view, which RefreshColumnView has just replaced.
+            _tv.InScopeColumns.TryGetColumn(e.Column, _cv)
 
             ' The column view was already refreshed above, so the view stays current even when
             ' this check drops the event. When the property reports suspension but this instance's
@@ -41,7 +41,7 @@ Namespace DataModelView
             If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
 
             ' Notify that conversion is done.
-            Dim _convertArgs As New ColumnViewConvertedEventArgs(_cv, e.OldColumn, e.OldPosition)
+            Dim _convertArgs As New ColumnViewConvertedEventArgs(_cv, e.ConvertedFrom, e.ConvertedTo)
             ' While suspended, the arguments are queued in the change event for later; otherwise
             ' they are raised at once.
             If IsSuspendedEvents Then
@@ -61,60 +61,60 @@ Namespace DataModelView
             ' Columns of tables outside the scope are ignored.
             If Not InScopeTables.TryGetTable(column.Table, _tv) Then Return
 
-            Dim isInScope As Boolean = _tv.IsInScope(column)
+            Dim isInScope As Boolean = _tv.CanCreateColumnView(column)
             Dim isContained As Boolean = _tv.InScopeColumns.Contains(column)
 
             ' This keeps InScopeColumns in step with IsInScope: a column is added when it is in
             ' scope and missing, and removed by Id when it is out of scope but still held.
             ' Otherwise nothing changes.
             If isInScope Then
-                If Not isContained Then _tv.AddColumn(column)
+                If Not isContained Then _tv.AddColumnView(column)
             ElseIf isContained Then
-                _tv.InScopeColumns.Remove(column.Id)
+                _tv.InScopeColumns.Remove(column.KeyValue)
             End If
         End Sub
 
-        Friend Sub ModelView_RowChanged(row As DataModel.Row)
+        Friend Sub OnRowAdded(row As DataModel.Row)
             ' Find the table view that contains the row
-            Dim _tv As TableView = InScopeTables.Item(row.Table.Id)
+            Dim _tv As TableView = InScopeTables.Item(row.Table.KeyValue)
             ' Rows of tables that are not in scope are ignored.
-            If _tv IsNot Nothing Then _tv.RefreshRow(row)
+            If _tv IsNot Nothing Then _tv.AddRowView(row)
         End Sub
 
-        Friend Sub ModelView_CellValueChanged2(val As DataModel.CellValues.ReferenceValue)
-            Dim _tv As TableView = InScopeTables.Item(val.Table)
+        Friend Sub OnRowRemoved(val As DataModel.CellValues.ReferenceValue)
+            Dim _tv As TableView = InScopeTables.Item(val.TableKeyValue)
 
-            If _tv IsNot Nothing Then _tv.RefreshColumn(val.Column)
+            If _tv IsNot Nothing Then _tv.RemoveRowView(val.RowKeyValue)
         End Sub
 
         ''' <summary>
         ''' Retrieve the modelview and append to the collection.
         ''' </summary>
         ''' <param name="e"></param>
-        Friend Sub ModelView_CellValueChanged(e As DataModel.CellValueChangeEventArgs)
+        Friend Sub OnCellValueChanged(e As DataModel.CellValueChangeEventArgs)
             Dim _tv As TableView = Nothing
             Dim cv As ColumnView = Nothing
             Dim rv As RowView = Nothing
             Dim args As CellValueChangeEventArgs = Nothing
 
             ' Retrieve the table view that contains the cell value.
-            If Not InScopeTables.TryGetTable(e.Table, _tv) Then Return
+            If Not InScopeTables.TryGetTable(e.TableKey, _tv) Then Return
 
             ' Retrieve the scoped column view 
-            If Not _tv.InScopeColumns.TryGetColumn(e.Column, cv) Then Return
+            If Not _tv.InScopeColumns.TryGetColumn(e.ColumnKey, cv) Then Return
 
             ' Retrieve the scoped row view
-            If Not _tv.InScopeRows.TryGetRow(e.Row, rv) Then Return
+            If Not _tv.InScopeRows.TryGetRow(e.RowKey, rv) Then Return
 
             ' The column view is told about the change before the suspension check, so its state
             ' follows the model even when no event goes out. The call is reached only when the
             ' table, the column and the row are all in scope.
-            cv.OnCellValueChanged(e)
+            cv.OnCellValueChange(e)
 
             If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
 
-            ' The arguments carry the row view's model value next to the model change.
-            args = New CellValueChangeEventArgs(e, rv.ModelValue)
+            ' The arguments carry whether the row view is filtered in next to the model change.
+            args = New CellValueChangeEventArgs(e, rv.IsFilteredIn)
 
             If IsSuspendedEvents Then
                 _changeEvent.Add(args)
@@ -186,22 +186,22 @@ Namespace DataModelView
             End If
         End Sub
 
-        Friend Sub ModelView_RowGroupReplaced(e As DataModel.RowGroupReplacedEventArgs)
+        Friend Sub OnRowGroupReplaced(e As DataModel.RowGroupReplacedEventArgs)
             ' Retrieve the group view and attach the new group.
             Dim gv As RowViewGroup = Nothing
-            ' The group view is matched by Id and bound to the new group object. A replacement
+            ' The group view is matched by key and bound to the new group object. A replacement
             ' raises no view event.
-            If Not InScopeGroups.TryGetGroup(e.Group.Id, gv) Then Return
-            gv.Group = e.Group
+            If Not InScopeGroups.TryGetGroup(e.Group.Key, gv) Then Return
+            gv.SetModelGroup(e.Group)
 
         End Sub
 
         ''' <summary>
         ''' Removing a group raises no view event.
         ''' </summary>
-        Friend Sub ModelView_RowGroupRemoved(e As DataModel.RowGroupRemovedEventArgs)
+        Friend Sub OnRowGroupRemoved(e As DataModel.RowGroupRemovedEventArgs)
             ' Remove the row group.
-            InScopeGroups.RemoveGroup(e.OldGroup)
+            InScopeGroups.Remove(e.Key)
         End Sub
 
         Friend Sub ModelView_RowGroupRowsChanged(e As DataModel.RowGroupRowsChangedEventArgsBase)

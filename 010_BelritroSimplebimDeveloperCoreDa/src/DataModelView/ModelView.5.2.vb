@@ -206,19 +206,6 @@ Namespace DataModelView
             RefreshInscopeColumn(column)
         End Sub
 
-        Friend Sub OnColumnConverted(ByVal e As DataModel.ColumnConvertedEventArgs)
-            Dim colview As ColumnView = Nothing
-            Dim tlView As TableView = Nothing
-
-            ' Looks in the in-scope collection field directly. The table view is told about the
-            ' conversion before the column view.
-            If _inScopeTables.TryGetTable(e.OldColumn.ParentTable.UniqueID, tlView) Then
-                tlView.OnColumnConverted(e.OldColumn)
-                If TryCast(tlView.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(e.OldColumn, colview) Then
-                    colview.OnColumnConverted()
-                End If
-            End If
-        End Sub
 
         Private Sub RefreshInscopeColumn(ByVal column As DataModel.ColumnBase)
             Dim shouldShow As Boolean

@@ -58,7 +58,7 @@ Partial Public MustInherit Class ModelView
 
         Dim classifStates As New Dictionary(Of TableKey, TableViewClassificationState)
         For Each tV In InScopeTables
-            Dim classifState As New TableViewClassificationState(tV.ColumnClassifications.GetState(), tV.RowClassifications.GetState())
+            Dim classifState As New TableViewClassificationState(tV.ColumnClassifications.getColumnClassificationsDictionary(), tV.RowClassifications.ClassificationDictionary())
             classifStates.Add(tV.Key, classifState)
         Next
 
@@ -68,7 +68,7 @@ Partial Public MustInherit Class ModelView
                 ' Only rows with both a 3D and a 2D override are saved. A row with just one of
                 ' them loses it on reload.
                 If rowV.HasAppearance3DOverride AndAlso rowV.HasAppearance2DOverride Then
-                    rowOverride = New RowViewAppearanceOverride(CStr(rowV.Appearance3DOverride.Key), rowV.Appearance2DOverrideKey)
+                    rowOverride = New RowViewAppearanceOverride(CStr(rowV.Appearance3DOverride.Key), CStr(rowV.Appearance2DOverride.Key))
                     rowOverrides.Add(rowV.KeyValue, rowOverride)
                 End If
             Next
@@ -80,11 +80,11 @@ Partial Public MustInherit Class ModelView
         For Each tV In InScopeTables
             Dim identityState As New TableViewIdentityState(tV.ModelTable.Key)
             For Each colV In tV.InScopeColumns
-                identityState.ColumnKeys.Add(colV.ColumnKey, colV.Identity.Key)
+                identityState.ColumnKeys.Add(colV.Key, colV.DefaultIdentity.Key)
             Next
             identityStates.Add(identityState)
-            If tV.TreeItemColumn IsNot Nothing Then
-                treeItemIdentities.Add(tV.KeyValue, CType(tV.TreeItemColumn.Identity, IdentityBase))
+            If tV.NameColumn IsNot Nothing Then
+                treeItemIdentities.Add(tV.KeyValue, tV.NameColumn.DefaultIdentity)
             End If
         Next
 
@@ -92,14 +92,14 @@ Partial Public MustInherit Class ModelView
         Dim filteredInGroupKeys As New List(Of GroupKey)(FilteredInGroups.Count)
 
         For Each inscopeGroup As RowViewGroup In InScopeGroups
-            addedGroupKeys.Add(inscopeGroup.GroupKey)
+            addedGroupKeys.Add(inscopeGroup.Key)
             ' Only the group keys survive the reload. Groups are looked up again in the reloaded
             ' model, and those that no longer exist are dropped.
-            inscopeGroup.Clear()
+            inscopeGroup.DisposeInternal()
         Next
 
         For Each filteredInGroup As RowViewGroup In FilteredInGroups
-            filteredInGroupKeys.Add(filteredInGroup.GroupKey)
+            filteredInGroupKeys.Add(filteredInGroup.Key)
         Next
 
         ' Disposal runs over a copy, so the loop is not affected if disposing a view changes
@@ -135,8 +135,8 @@ Partial Public MustInherit Class ModelView
             ' Tables that are not in scope after the reload keep no classification state.
             tV = CType(InScopeTables(classifEntry.Key), TableView)
             If tV IsNot Nothing Then
-                tV.ColumnClassifications.SetState(classifEntry.Value.ColumnState)
-                tV.RowClassifications.SetState(classifEntry.Value.RowState)
+                tV.ColumnClassifications.setColumnClassificationsDictionary(classifEntry.Value.ColumnState)
+                tV.RowClassifications.Initialize(classifEntry.Value.RowState)
                 classifEntry.Value.Dispose()
             End If
         Next
@@ -157,18 +157,16 @@ Partial Public MustInherit Class ModelView
             ' Table and column identities are fetched again by the keys saved before the reload,
             ' so the views hold identities from the current cube.
             If InScopeTables.TryGetTable(identityState.TableKey, tV) Then
-                tV.ModelTable = Cube.Identities.Item(identityState.TableKey)
-
                 For Each columnEntry In identityState.ColumnKeys
                     If tV.InScopeColumns.TryGetColumn(columnEntry.Key, colV) Then
-                        colV.Identity = Cube.Identities.Item(columnEntry.Value)
+                        colV.SetDefaultIdentity(Cube.Identities.Item(columnEntry.Value))
                     End If
                 Next
 
                 ' The tree item column is restored only if a column with the same identity is
                 ' still in scope.
                 If treeItemIdentities.TryGetValue(tV.KeyValue, treeItemIdentity) AndAlso tV.InScopeColumns.TryGetColumn(treeItemIdentity, treeItemColV) Then
-                    tV.TreeItemColumn = treeItemColV
+                    tV.NameColumn = treeItemColV
                 End If
             End If
         Next

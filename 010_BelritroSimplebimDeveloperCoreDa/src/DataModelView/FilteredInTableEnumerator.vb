@@ -48,7 +48,7 @@ Namespace DataModelView
             While Me.Enumerable.MoveNext
                 ' The scope test runs per step, so filter changes during a walk affect the tables
                 ' still to come.
-                If Me.ModelView.IsInScopeTable(Me.Enumerable.Current) Then Return True
+                If Me.ModelView.TableFilteringAllows(Me.Enumerable.Current) Then Return True
             End While
             Return False
         End Function

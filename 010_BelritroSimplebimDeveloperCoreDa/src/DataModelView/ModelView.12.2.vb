@@ -143,7 +143,7 @@ Namespace DataModelView
                 Me.CheckDisposed()
 
                 If exclude Is Nothing Then
-                    Return Me.InScopeActors
+                    Return New ActorKeyCollection(Me.Rows.Keys)
                 End If
 
                 Dim actorKeys As New ActorKeyCollection
@@ -156,7 +156,7 @@ Namespace DataModelView
                     ' An actor is left out if its table carries the excluded classification or the
                     ' classifier matches its row.
                     If Not table.Classifications.Contains(exclude.Key) Then
-                        If Not table.Classifier.Matches(exclude, row) Then
+                        If Not table.RowClassifications.HasClassification(exclude, row) Then
                             actorKeys.Add(item.Key)
                         End If
                     End If

@@ -27,17 +27,17 @@ Partial Public MustInherit Class ModelView
             If exclude IsNot Nothing Then
                 result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
                 If Me.Model IsNot Nothing Then
-                    Dim actors As ReferenceGeometry.Actor2DCollection = CType(CType(Me.Model, Model).Actors2D, ReferenceGeometry.Actor2DCollection)
+                    Dim actors As ReferenceGeometry.Actor2DCollection = CType(Me.Model, Model).ReferenceGeometry2D.Actors
                     For Each item As KeyValuePair(Of Integer, RowView) In Me.IHwQU9dSBP
                         Dim key As Integer = item.Key
                         Dim row As RowView = item.Value
                         Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
-                        ' Rows in the excluded classification's own table are always dropped,
-                        ' whatever their classification.
-                        If Object.Equals(view.ModelTable, exclude.Table) Then Continue For
+                        ' Rows of a table classified with the excluded classification are always
+                        ' dropped, whatever their own classification.
+                        If view.Classifications.Contains(exclude.Key) Then Continue For
                         ' This drops rows the exclusion classification covers even in part, not
                         ' only rows it covers fully.
-                        If view.Classifications.IsIncludedInPart(exclude, row) Then Continue For
+                        If view.RowClassifications.HasClassification(exclude, True, row) Then Continue For
                         Dim actor As ReferenceGeometry.Actor2D = Nothing
                         ' A key whose actor is no longer in the model is left out, so every
                         ' returned key resolves to an actor.
@@ -77,7 +77,7 @@ Partial Public MustInherit Class ModelView
             Me.CheckDisposed()
             Dim result As New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection
             If Me.Model IsNot Nothing Then
-                Dim actors As ReferenceGeometry.Actor3DCollection = CType(CType(Me.Model, Model).Actors3D, ReferenceGeometry.Actor3DCollection)
+                Dim actors As ReferenceGeometry.Actor3DCollection = CType(Me.Model, Model).ReferenceGeometry3D.Actors
                 ' aR8QRF1YCa holds one row per 3D actor key, so each key is added at most once.
                 For Each pair As KeyValuePair(Of Integer, RowView) In Me.aR8QRF1YCa
                     Dim actor As Actor3D = Nothing
@@ -86,7 +86,7 @@ Partial Public MustInherit Class ModelView
                     ' The checks run cheapest first: table view, then row, then the hook, then the
                     ' model lookup. IsActor3DFilteredIn must apply the same checks in the same
                     ' order, or the set and the single-key test disagree.
-                    If Not Me.IsTableViewFilteredIn(view) Then
+                    If Not Me.TableFilteringAllows(view) Then
                         Continue For
                     ElseIf Not view.IsRowFilteredIn(row) Then
                         Continue For
@@ -116,12 +116,12 @@ Partial Public MustInherit Class ModelView
             Me.CheckDisposed()
             Dim result As New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
             If Me.Model IsNot Nothing Then
-                Dim actors As ReferenceGeometry.Actor2DCollection = CType(CType(Me.Model, Model).Actors2D, ReferenceGeometry.Actor2DCollection)
+                Dim actors As ReferenceGeometry.Actor2DCollection = CType(Me.Model, Model).ReferenceGeometry2D.Actors
                 For Each pair As KeyValuePair(Of Integer, RowView) In Me.IHwQU9dSBP
                     Dim actor As Actor2D = Nothing
                     Dim row As RowView = pair.Value
                     Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
-                    If Not Me.IsTableViewFilteredIn(view) Then
+                    If Not Me.TableFilteringAllows(view) Then
                         Continue For
                     ElseIf Not view.IsRowFilteredIn(row) Then
                         Continue For
@@ -152,9 +152,9 @@ Partial Public MustInherit Class ModelView
             Dim result As Boolean
             ' The 3D key test comes first, so a key that passes both tests is treated as 3D. A key
             ' that is neither returns False.
-            If CType(Me.Model, Model).IsActor3DKey(actorKeyValue) Then
+            If CType(Me.Model, Model).IsActor3DKeyValue(actorKeyValue) Then
                 result = Me.IsActor3DFilteredIn(New Actor3DKey(actorKeyValue))
-            ElseIf CType(Me.Model, Model).IsActor2DKey(actorKeyValue) Then
+            ElseIf CType(Me.Model, Model).IsActor2DKeyValue(actorKeyValue) Then
                 result = Me.IsActor2DFilteredIn(New Actor2DKey(actorKeyValue))
             Else
                 result = False
@@ -180,8 +180,8 @@ Partial Public MustInherit Class ModelView
             ' A key with no registered row is never filtered in, even if its actor exists in the
             ' model.
             If Me.Model IsNot Nothing AndAlso Me.aR8QRF1YCa.TryGetValue(key.Value, row) Then
-                actors = CType(CType(Me.Model, Model).Actors3D, ReferenceGeometry.Actor3DCollection)
-                If Not Me.IsTableViewFilteredIn(row.Table) Then
+                actors = CType(Me.Model, Model).ReferenceGeometry3D.Actors
+                If Not Me.TableFilteringAllows(row.Table) Then
                     result = False
                 ElseIf Not row.Table.IsRowFilteredIn(row) Then
                     result = False
@@ -214,8 +214,8 @@ Partial Public MustInherit Class ModelView
             Dim actor As ReferenceGeometry.Actor2D = Nothing
             Me.CheckDisposed()
             If Me.Model IsNot Nothing AndAlso Me.IHwQU9dSBP.TryGetValue(key.Value, row) Then
-                actors = CType(CType(Me.Model, Model).Actors2D, ReferenceGeometry.Actor2DCollection)
-                If Not Me.IsTableViewFilteredIn(row.Table) Then
+                actors = CType(Me.Model, Model).ReferenceGeometry2D.Actors
+                If Not Me.TableFilteringAllows(row.Table) Then
                     result = False
                 ElseIf Not row.Table.IsRowFilteredIn(row) Then
                     result = False
@@ -259,9 +259,9 @@ Partial Public MustInherit Class ModelView
         Me.CheckDisposed()
         ' The model decides whether the integer is a 3D or a 2D key. A key that is neither returns
         ' Nothing rather than throwing.
-        If CType(Me.Model, Model).IsActor3DKey(keyValue) Then
+        If CType(Me.Model, Model).IsActor3DKeyValue(keyValue) Then
             Return Me.FindMotherRow(keyValue, Me.aR8QRF1YCa)
-        ElseIf CType(Me.Model, Model).IsActor2DKey(keyValue) Then
+        ElseIf CType(Me.Model, Model).IsActor2DKeyValue(keyValue) Then
             Return Me.FindMotherRow(keyValue, Me.IHwQU9dSBP)
         Else
             Return Nothing
@@ -282,9 +282,7 @@ Partial Public MustInherit Class ModelView
         Dim row As RowView = Nothing
         ' A key with no registered row yields Nothing.
         If rows.TryGetValue(keyValue, row) Then
-            If Model2DUtilities.IsDummyRowView2D(row) Then
-                Return row
-            End If
+            Return row
         End If
         Return Nothing
     End Function
@@ -293,7 +291,7 @@ Partial Public MustInherit Class ModelView
         Me.CheckDisposed()
         ' The 3D rows form the result. The 2D rows are then merged into it through Update.
         Dim result As RowViewCollection = Me.GetActor3DMotherRows(CType(actors.GetActor3DKeys(Me.Model), Actor3DKeyCollection))
-        result.Update(Me.GetActor2DMotherRows(CType(actors.GetActor2DKeys(Me.Model), Actor2DKeyCollection)))
+        result.Merge(Me.GetActor2DMotherRows(CType(actors.GetActor2DKeys(Me.Model), Actor2DKeyCollection)))
         Return result
     End Function
 

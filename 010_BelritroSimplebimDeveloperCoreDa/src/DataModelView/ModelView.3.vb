@@ -26,7 +26,7 @@ Namespace DataModelView
 
         Friend Sub forwardModelChangeEvent(ByVal e As ModelChangeEventArgs)
             ' Passes on a new args object built from the model's, not the model's own instance.
-            Me.OnModelChanged(New ModelChangeEventArgs(e))
+            Me.ResolveModelChangeDependencies(New ModelChangeEventArgs(e))
         End Sub
 
 
@@ -35,7 +35,7 @@ Namespace DataModelView
 #Region " ModelTableCollection Change Events "
 
         Friend Sub HandleTableAdded(ByVal e As Table)
-            Dim v As TableView = Me.getTableView(e)
+            Dim v As TableView = Me.GetNewTable(e)
             ' Tables that getTableView rejects are ignored.
             If v IsNot Nothing Then Me.InScopeTables.Add(v)
         End Sub
@@ -73,25 +73,13 @@ Namespace DataModelView
         ''' </summary>
         Private Sub handleTableTypeChanged(ByVal t As Table)
             Dim tv As TableView = Nothing
-            tv = Me.getTableView(t)
+            tv = Me.GetNewTable(t)
             If Me.InScopeTables.Contains(t.Key) Then
                 If tv IsNot Nothing Then
-                    ' Uses the existing in-scope view instead of the fresh one, so its current
-                    ' filter state is kept.
-                    tv = Me.InScopeTables(t.Key)
-                    ' SetTableFilteredIn is called only when the filter result differs from the
-                    ' current state.
-                    If tv.IsFilteredIn Then
-                        If Not Me.PassesTableFilter(tv) Then
-                            SetTableFilteredIn(tv, False)
-                        End If
-                    Else
-                        If Me.PassesTableFilter(tv) Then
-                            SetTableFilteredIn(tv, True)
-                        End If
-                    End If
+                    ' The existing in-scope view is kept; whether it is filtered in follows
+                    ' TableFilteringAllows (FilteredInTables filters the in-scope tables with it).
                 Else
-                    Me.InScopeTables.Remove(t.Key)
+                    Me.InScopeTables.Remove(t.KeyValue)
                 End If
             Else
                 ' A table that was out of scope and now qualifies is added.
@@ -106,11 +94,11 @@ Namespace DataModelView
 
         Friend Sub HandleColumnBaseAdded(ByVal e As ColumnBase)
             Dim tv As TableView = Nothing
-            tv = Me.InScopeTables(e.TableKey)
+            tv = Me.InScopeTables(e.Table.KeyValue)
 
             ' Nothing means the column's table is not in scope, so the column is ignored.
             If tv IsNot Nothing Then
-                tv.AddColumn(e)
+                tv.AddColumnView(e)
             End If
         End Sub
 

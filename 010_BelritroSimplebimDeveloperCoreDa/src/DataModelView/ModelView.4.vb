@@ -55,7 +55,7 @@ Namespace DataModelView
         ''' The event association to the modelviews.
         ''' </summary>
         ''' <param name="column"></param>
-        Private Sub ModelView_ColumnChanged(column As DataModel.ColumnBase)
+        Private Sub handleColumnTypeChanged(column As DataModel.ColumnBase)
             ' Find the table view that contains the column view
             Dim _tv As TableView = Nothing
             ' Columns of tables outside the scope are ignored.

@@ -194,7 +194,7 @@ Public Class ModelViewFilteredInTableCollection
       ' Two checks are needed. A table present in the in-scope collection still counts as missing
       ' unless the view reports it in scope under the current filters.
       If _inscopeTables.TryGetTable(tableKeyValue, tableItem) Then
-        If _modelView.InScope(tableItem) Then
+        If _modelView.TableFilteringAllows(tableItem) Then
           res = tableItem
         Else
           res = Nothing
@@ -408,7 +408,7 @@ Public Class ModelViewFilteredInTableCollection
     ' On a miss, or when the table is filtered out, the ByRef table argument is left as the caller
     ' passed it. Callers should test the return value, not the argument.
     If _inscopeTables.TryGetTable(tableKeyValue, tableItem) Then
-      If _modelView.InScope(tableItem) Then
+      If _modelView.TableFilteringAllows(tableItem) Then
         table = tableItem
         res = True
       Else

@@ -12,7 +12,6 @@ Namespace DataModelView
         Implements Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.IWithAppearance3D
         Implements System.IComparable(Of ModelView)
 
-        Private InternalAppearance3D As Appearance3D
         ''' <summary>
         ''' Maps each actor to its single mother row. The first insert for a key wins.
         ''' </summary>
@@ -30,19 +29,18 @@ Namespace DataModelView
                 Throw New ArgumentException("Key must not be empty, unable to set an override.", "key")
             End If
 
-            ' The cast gives keyed Contains and Item lookups. It fails if Appearance3Ds is not a
-            ' ChainedKeyedCollectionBase.
-            With DirectCast(Me.Model.Owner.Appearance3Ds, ChainedKeyedCollectionBase(Of String, Appearance3D))
+            ' The override is looked up by key among the cube's 3D appearances.
+            With Me.Model.Cube.Appearances3D
 
-                If Not .Contains(key) Then
+                If Not .ContainsKey(key) Then
                     Throw New ArgumentException("Appearance3D with '" & key & "' coul not be found in model.Appearance3Ds, unable to set an override.", "key")
                 End If
 
                 ' Raised only after the key is validated and before the field changes, so handlers
                 ' still see the old override. An unknown key throws without raising it.
-                Me.OnAppearance3DOverrideChanging()
+                Me.RaiseBeforeModelViewConfigurationChanged()
 
-                Me.InternalAppearance3D = .Item(key)
+                Me._Appearance3DOverride = .Item(key)
 
             End With
 
@@ -52,8 +50,8 @@ Namespace DataModelView
 
             Me.CheckDisposed()
 
-            If Me.InternalAppearance3D IsNot Nothing Then
-                Me.InternalAppearance3D = Nothing
+            If Me._Appearance3DOverride IsNot Nothing Then
+                Me._Appearance3DOverride = Nothing
             End If
 
         End Sub
@@ -76,8 +74,8 @@ Namespace DataModelView
 
             Me.CheckDisposed()
 
-            If Me.HasAppearanceOverride AndAlso Me.AppearanceOverride.HasColor Then
-                color = Me.AppearanceOverride.Color
+            If Me.HasAppearance3DOverride AndAlso Me.Appearance3DOverride.DefinesColor Then
+                color = Me.Appearance3DOverride.Color
                 Return True
             Else
                 Return False
@@ -100,8 +98,8 @@ Namespace DataModelView
 
         Friend Function TryGetOwnAppearance3DTransparency(ByRef transparency As Transparency) As Boolean
 
-            If Me.HasAppearanceOverride AndAlso Me.AppearanceOverride.HasTransparency Then
-                transparency = Me.AppearanceOverride.Transparency
+            If Me.HasAppearance3DOverride AndAlso Me.Appearance3DOverride.DefinesTransparency Then
+                transparency = Me.Appearance3DOverride.Transparency
                 Return True
             Else
                 Return False
@@ -126,7 +124,7 @@ Namespace DataModelView
                     ' A row must belong to a table in the mother view and pass that table's
                     ' filter. The key check stops a row shared by several actors from being added
                     ' twice.
-                    If Me.MotherView.ContainsKey(table.Key) AndAlso table.FilteredInRows.Contains(row) AndAlso Not returnValue.Contains(row.Key) Then
+                    If Me.TablesByKey.ContainsKey(table.Key) AndAlso table.FilteredInRows.Contains(row) AndAlso Not returnValue.Contains(row.Key) Then
                         returnValue.Add(row)
                     End If
                 Next
@@ -196,7 +194,7 @@ Namespace DataModelView
 
                 Dim table As TableView = DirectCast(row.Table, TableView)
 
-                If Not Me.AnyActorFilter(table) Then
+                If Not Me.TableFilteringAllows(table) Then
                     Return False
                 End If
 
@@ -258,7 +256,7 @@ Namespace DataModelView
             Me.Rows.TryGetValue(actor, motherRow)
 
             If motherRow IsNot Nothing Then
-                If Not DirectCast(motherRow.Table, TableView).ContainsRow(motherRow) Then
+                If Not DirectCast(motherRow.Table, TableView).InScopeRows.Contains(motherRow.Key) Then
                     motherRow = Nothing
                 End If
             End If

@@ -115,7 +115,7 @@ Namespace DataModelView
         Friend Function TryGetOverrideColor(ByRef color As System.Drawing.Color) As Boolean
             CheckDisposed()
             If HasAppearance3DOverride Then
-                If Appearance3DOverride.HasColor Then
+                If Appearance3DOverride.DefinesColor Then
                     color = Appearance3DOverride.Color
                     Return True
                 Else

@@ -28,7 +28,7 @@ Namespace DataModelView
         Friend Function TryGetTransparencyOverride(ByRef transparency As ReferenceGeometry.Transparency) As Boolean
             ' When this returns False, the ByRef transparency argument is left unchanged.
             If HasAppearance3DOverride Then
-                If Appearance3DOverride.HasTransparency Then
+                If Appearance3DOverride.DefinesTransparency Then
                     transparency = Appearance3DOverride.Transparency
                     Return True
                 End If
@@ -59,7 +59,7 @@ Namespace DataModelView
             ' The nearest appearance resolves first and fills the info. The parent model is asked
             ' only for what is still missing, so values from this view's override win over the
             ' model's.
-            If info.IsComplete Then
+            If info.DefinesAll Then
                 Exit Sub
             End If
 
@@ -126,14 +126,14 @@ Namespace DataModelView
 
             ' This check runs before the current override is cleared, so an unknown key throws and
             ' the existing override stays in place.
-            If Not Model.Project.Appearances.ContainsKey(key) Then
+            If Not Model.Cube.Appearances2D.ContainsKey(key) Then
                 Throw New ArgumentException($"Appearance with key [{key}] not in this poject.", "key")
             End If
 
-            ' The old override is cleared before the cast. If the project entry is not an
-            ' Appearance2D, DirectCast throws and the view is left with no override.
+            ' The old override is cleared before the new one is taken from the cube's 2D
+            ' appearances.
             RemoveAppearance2DOverride()
-            m_appearance2DOverride = DirectCast(Model.Project.Appearances(key), ReferenceGeometry.Appearance2D)
+            m_appearance2DOverride = Model.Cube.Appearances2D.Item(key)
         End Sub
 
         ''' <summary>Removes the default appearance of this object.</summary>
@@ -168,7 +168,7 @@ Namespace DataModelView
 
             ' Same order as the 3D case. The override fills first, and the model fills only the
             ' gaps left, so the override keeps precedence.
-            If info.IsComplete Then
+            If info.DefinesAll Then
                 Exit Sub
             End If
 
@@ -244,13 +244,12 @@ Namespace DataModelView
                 Dim inScope As New Query.Actor3DKeyCollection()
 
                 ' Without 3D geometry the result is an empty collection, never Nothing.
-                If Not Model.HasGeometry3D Then
+                If Not Model.HasReferenceGeometry3D Then
                     Return inScope
                 End If
 
                 Dim actor3DCollection As ReferenceGeometry.Actor3DCollection
-                ' DirectCast throws if the model's actors are not an Actor3DCollection.
-                actor3DCollection = DirectCast(Model.Geometry3D.Actors, ReferenceGeometry.Actor3DCollection)
+                actor3DCollection = Model.ReferenceGeometry3D.Actors
 
                 For Each r As KeyValuePair(Of Integer, RowView) In m_filteredInMotherRows3D
                     ' A row counts only if a 3D actor exists under its key and that actor has
@@ -277,12 +276,12 @@ Namespace DataModelView
 
                 Dim inScope As New Query.Actor2DKeyCollection()
 
-                If Not Model.HasGeometry2D Then
+                If Not Model.HasReferenceGeometry2D Then
                     Return inScope
                 End If
 
                 Dim actor2DCollection As ReferenceGeometry.Actor2DCollection
-                actor2DCollection = DirectCast(Model.Geometry2D.Actors, ReferenceGeometry.Actor2DCollection)
+                actor2DCollection = Model.ReferenceGeometry2D.Actors
 
                 For Each r As KeyValuePair(Of Integer, RowView) In m_filteredInMotherRows2D
                     ' A 2D actor counts as soon as it is found under the row key. No geometry
@@ -311,23 +310,22 @@ Namespace DataModelView
 
                 Dim inScopeObjects3D As New Query.Actor3DKeyCollection()
 
-                If Not Model.HasGeometry3D Then
+                If Not Model.HasReferenceGeometry3D Then
                     Return inScopeObjects3D
                 End If
 
                 Dim actor3DCollection As ReferenceGeometry.Actor3DCollection
-                actor3DCollection = DirectCast(Model.Geometry3D.Actors, ReferenceGeometry.Actor3DCollection)
+                actor3DCollection = Model.ReferenceGeometry3D.Actors
 
                 For Each r As KeyValuePair(Of Integer, RowView) In m_filteredInMotherRows3D
                     Dim key As Integer = r.Key
                     Dim rowView As RowView = r.Value
                     Dim tableView As TableView = DirectCast(rowView.Table, TableView)
 
-                    If tableView.Key <> exclude.TableKey Then Continue For
-                    ' Only rows from the table named by exclude.TableKey pass this check. Within
-                    ' that table, rows the graph reports as excluded for the classification are
-                    ' dropped.
-                    If tableView.Graph.IsExcluded(exclude, rowView) Then Continue For
+                    ' As InScopeActors2D(exclude): rows of a table classified with the excluded
+                    ' classification, and rows the classification covers even in part, are dropped.
+                    If tableView.Classifications.Contains(exclude.Key) Then Continue For
+                    If tableView.RowClassifications.HasClassification(exclude, True, rowView) Then Continue For
                     If Not actor3DCollection.TryGetActor(key, a) Then Continue For
                     If Not a.HasGeometry Then Continue For
 

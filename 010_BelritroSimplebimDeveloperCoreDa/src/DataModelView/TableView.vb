@@ -1385,7 +1385,7 @@ Namespace DataModelView
                 RemoveAppearance2DOverride()
 
                 ' The override is the cube's own Appearance2D instance, looked up by key.
-                _appearance2DOverride = ModelView.Model.Cube.Appearances2D(key)
+                _appearance2DOverride = ModelView.Model.Cube.Appearances2D.Item(key)
             End If
 
         End Sub

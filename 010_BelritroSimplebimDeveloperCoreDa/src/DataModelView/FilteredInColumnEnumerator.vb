@@ -48,7 +48,7 @@ Namespace DataModelView
             While Me.Enumerable.MoveNext
                 ' The scope test runs per step, so filter changes during a walk affect the columns
                 ' still to come.
-                If Me.Table.IsInScopeColumn(Me.Enumerable.Current) Then Return True
+                If Me.Table.IsColumnFilteredIn(Me.Enumerable.Current) Then Return True
             End While
             ' Reached once the underlying columns run out; Current is meaningful only after a True
             ' result.

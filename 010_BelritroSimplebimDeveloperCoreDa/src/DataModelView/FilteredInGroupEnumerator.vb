@@ -33,7 +33,7 @@ Namespace DataModelView
             ' Skips in-scope groups whose keys are not filtered in, and returns False once the
             ' in-scope groups are exhausted.
             Do While Me.mEnumerator.MoveNext
-                If Me.mFilteredInGroups.Contains(Me.mEnumerator.Current.GroupKeyValue) = True Then
+                If Me.mFilteredInGroups.Contains(Me.mEnumerator.Current.KeyValue) = True Then
                     Return True
                 End If
             Loop

@@ -10,8 +10,6 @@
     Private _Guid As Guid ' cannot be read only because of deserialization from xml
 
 #Region "INSCOPE TABLES"
-    Private _ViewInscopeTables As ModelViewInscopeTableCollection ' cannot be read only because it is cleared on dispose
-    Private _ViewInScopeClassifications As TableViewClassificationCollection ' cannot be read only because they are cleared on dispose
     Private _MapTableIdToRowViewIndex As Dictionary(Of Integer, Integer) ' Index of a loaded RowView in _Rows. Does not necessarily mean that the object is loaded!
     Private _MapNameToTableId As Dictionary(Of Integer, Integer) ' Translation between _Rows index and table ID. The table might be loaded or not.
 #End Region
@@ -20,9 +18,6 @@
 #End Region
 
     Private _Appearance3DDefault As ReferenceGeometry.Appearance3D
-    Private _Metadata As Belritro.Simplebim.Developer.Core.DataCube.Identification.MetadataCollection
-
-    Private _Settings As Belritro.Simplebim.Developer.Core.DataCube.Settings.ModelViewSettings
 
 #End Region
 
@@ -220,15 +215,15 @@
         _InScopeGroups.Clear()
         _InScopeGroups = Nothing
       End If
-      If _ViewInscopeTables IsNot Nothing Then
-        _ViewInscopeTables.Clear()
-        _ViewInscopeTables = Nothing
+      If _inScopeTables IsNot Nothing Then
+        _inScopeTables.Dispose()
+        _inScopeTables = Nothing
       End If
       If Model IsNot Nothing Then
         ' The view is removed from the model's list before the reference is dropped, so the model
         ' keeps no handle to a disposed view.
         Model.ModelViews.Remove(Me)
-        Model = Nothing
+        _model = Nothing
       End If
       If aR8QRF1YCa IsNot Nothing Then
         aR8QRF1YCa.Clear()
@@ -238,16 +233,13 @@
         IHwQU9dSBP.Clear()
         IHwQU9dSBP = Nothing
       End If
-      If _Metadata IsNot Nothing Then
-        _Metadata.Clear()
-        _Metadata = Nothing
+      If myMetadata IsNot Nothing Then
+        myMetadata.ClearItems()
+        myMetadata = Nothing
       End If
-      If _Settings IsNot Nothing Then
-        _Settings.Dispose()
-        _Settings = Nothing
-      End If
+      mySettings = Nothing
       _Appearance3DDefault = Nothing
-      _ViewInScopeClassifications = Nothing
+      _tableClassifications = Nothing
       _MapTableIdToRowViewIndex = Nothing
       _MapNameToTableId = Nothing
       ' Leaves change events suspended and drops any queued change, so nothing is raised for this

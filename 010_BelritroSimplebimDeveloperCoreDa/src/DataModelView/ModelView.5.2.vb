@@ -45,8 +45,8 @@ Namespace DataModelView
             End If
 
             BeforeReloadModel()
-            ConnectToModel(newModel)
-            ' Read after ConnectToModel, so the cached key belongs to the new model.
+            _model = newModel
+            ' Read after the model is set, so the cached key belongs to the new model.
             myModelKey = Model.Key.Value
             ' Every lookup is rebuilt from scratch before the table views are created, so no table, group or
             ' actor from the old model survives the reload.

@@ -524,7 +524,7 @@ Namespace DataModelView
             If Me._model IsNot Nothing Then
                 ' Models are compared by ModelKey, not by instance. A different Model object with
                 ' the same key counts as the same connection, and no connection events are raised.
-                connectionChanged = Not Me._model.ModelKey = model.ModelKey
+                connectionChanged = Not Me._model.Key.Value = model.Key.Value
             Else
                 ' When no model was connected before, this counts as no change. No connection
                 ' events are raised and the view is not added to the model's ModelViews here.
@@ -546,9 +546,9 @@ Namespace DataModelView
 
             ' Runs on every call, whether or not the model key changed. Calling with the already
             ' connected model still re-imports its data.
-            Me.ImportFromModel(model)
+            Me.LoadModel(model)
 
-            ' Raised only after ImportFromModel has finished, so listeners see the imported state.
+            ' Raised only after LoadModel has finished, so listeners see the imported state.
             ' If the import throws, this event is not raised, although
             ' BeforeConnectToDifferentModel already was and the ModelViews lists were already
             ' changed.

@@ -42,7 +42,7 @@ Public Class ModelViewFilteredInGroupCollection
             ' The key goes into the set before the parent is told, so Contains already reports
             ' true while SetRowGroupFilteredInReference runs. A duplicate returns false here and
             ' the parent is not called again.
-            _parent.SetRowGroupFilteredInReference(item, True)
+            _parent.OnRowViewGroupFilteredInStatusChanged(item, True)
             added = True
         End If
 
@@ -61,7 +61,7 @@ Public Class ModelViewFilteredInGroupCollection
         If _groupKeyValues.Remove(item.KeyValue) = True Then
             ' The parent is told only when a key was actually in the set. Removing a group that is
             ' not filtered-in returns false and has no side effect.
-            _parent.SetRowGroupFilteredInReference(item, False)
+            _parent.OnRowViewGroupFilteredInStatusChanged(item, False)
             removed = True
         End If
 
@@ -79,7 +79,7 @@ Public Class ModelViewFilteredInGroupCollection
             ' InScopeGroups rather than through Item, which would return Nothing. This overload
             ' has no disposed-group check.
             Dim removedMV As RowViewGroup = _parent.InScopeGroups(key)
-            _parent.SetRowGroupFilteredInReference(removedMV, False)
+            _parent.OnRowViewGroupFilteredInStatusChanged(removedMV, False)
             Return True
         End If
 
@@ -94,7 +94,7 @@ Public Class ModelViewFilteredInGroupCollection
             _groupKeyValues.Clear()
             ' The parent is told only when there was something to clear, so clearing an empty
             ' collection does nothing.
-            _parent.ClearFilteredInGroupsFromModel()
+            _parent.RaiseRowViewGroupFilteredInCleared()
         End If
     End Sub
 

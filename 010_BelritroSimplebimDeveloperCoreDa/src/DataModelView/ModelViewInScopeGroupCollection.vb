@@ -131,7 +131,7 @@ Namespace DataModelView
                     m_GroupMap.Add(newView.Key.Value, newView)
                     ' The model view is told about the new view only after both the list and the
                     ' map hold it.
-                    m_ModelView.TrackGroupRow(newView)
+                    m_ModelView.OnRowViewGroupAdded(newView)
                 End If
                 Return newView
             End If
@@ -197,7 +197,7 @@ Namespace DataModelView
             ' or remove from this list. List(Of T) enumeration throws InvalidOperationException if
             ' the list changes mid-loop.
             For Each vGroup As RowViewGroup In m_ViewGroups
-                vGroup.DisposeThis()
+                vGroup.DisposeInternal()
             Next
             'Cleanup and restore collection
             m_ViewGroups.Clear()
@@ -206,7 +206,7 @@ Namespace DataModelView
             m_GroupMap.Clear()
             ' This runs last, after every view has been disposed and dropped from both
             ' collections.
-            m_ModelView.UncheckAllFilteredInGroups()
+            m_ModelView.OnRowViewGroupsCleared()
         End Sub 'Clear
 
 
@@ -648,7 +648,7 @@ Namespace DataModelView
             m_GroupMap.Remove(groupView.Key.Value)
 
             'Remove the group view from the modelview lists
-            m_ModelView.RemoveGroupView(groupView, isFilteredIn)
+            m_ModelView.OnRowViewGroupRemoved(groupView, True)
 
         End Sub 'RemoveGroup
 
@@ -695,7 +695,7 @@ Namespace DataModelView
                 ' The views are disposed while m_ViewGroups is being enumerated, so a view's
                 ' DisposeThis must not change this list here either.
                 For Each vGroup As RowViewGroup In m_ViewGroups
-                    vGroup.DisposeThis()
+                    vGroup.DisposeInternal()
                 Next
                 m_ViewGroups.Clear()
                 m_ViewGroups = Nothing

@@ -113,7 +113,7 @@ Namespace DataModelView
         Public Function Add(ByVal classification As ClassificationBase, ByVal row As RowView) As Boolean
             ' Only this single-row overload rejects rows of another table. The collection overload
             ' routes them to their own table instead.
-            If row.Table.pKey <> pTable.pKey _
+            If row.Table.KeyValue <> pTable.KeyValue _
                 Then Throw New ArgumentException(String.Format(My.Resources.str_RowsNotDefinedOnTheSameTableAsClassificationCollection_3args, pTable.Name, row.Table.Name))
 
             Dim tRows As New RowViewCollection(row)

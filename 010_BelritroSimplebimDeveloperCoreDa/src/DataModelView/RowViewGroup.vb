@@ -139,7 +139,7 @@ Namespace DataModelView
             If (Not Me.m_disposed) Then
                 If (disposing) Then
                     If (Me.m_parent IsNot Nothing) Then
-                        m_parent.CloseGroup(Me)
+                        m_parent.RemoveGroup(Me)
                     End If
 
                     m_filteredInColumns = Nothing

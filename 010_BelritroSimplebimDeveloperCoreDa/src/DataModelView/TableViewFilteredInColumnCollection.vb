@@ -98,7 +98,7 @@ Public Class TableViewFilteredInColumnCollection
         With _inscopeColumnCollection
             Dim column As ColumnView = Nothing
             If .TryGetColumn(columnKeyValue, column) Then
-                If _parent.ContainsColumn(column) Then
+                If _parent.IsColumnFilteredIn(column) Then
                     Return column
                 End If
             End If
@@ -206,7 +206,7 @@ Public Class TableViewFilteredInColumnCollection
         Dim inscopeColumn As ColumnView = Nothing
         CheckUndisposed()
         If _inscopeColumnCollection.TryGetColumn(columnKeyValue, inscopeColumn) Then
-            If _parent.ContainsColumn(inscopeColumn) Then
+            If _parent.IsColumnFilteredIn(inscopeColumn) Then
                 column = inscopeColumn
                 Return True
             End If

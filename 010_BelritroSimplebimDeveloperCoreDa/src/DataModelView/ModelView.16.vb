@@ -90,7 +90,7 @@
         ' True whenever the actor is mapped, whatever Appearance2DInfo holds. When the actor is
         ' not mapped, info is left unchanged.
         TryGetActor2DAppearance = True
-        info = rv.Appearance2DInfo
+        info = rv.GetAppearance2DInfo()
       Else
         TryGetActor2DAppearance = False
       End If
@@ -144,7 +144,7 @@
         ' counted, so the return value is the number of rows that changed.
         If appearance Is Nothing Then ' Reset appearance
           If row.HasAppearance3DOverride Then
-            row.ResetAppearance3DOverride()
+            row.RemoveAppearance3DOverride()
             changedRows.Add(row)
           End If
         Else ' Set appearance
@@ -163,8 +163,7 @@
       Next row
       ' The event is raised even when no row changed, with an empty collection. A Nothing
       ' appearance here means the overrides were cleared.
-      RaiseEvent _
-      Appearance3DConfigChanged(Me, New ModelViewAppearance3DObjectConfigChangedEventArgs(appearance, changedRows))
+      OnRowViewAppearance3DOverrideChanged(appearance, changedRows)
       Return changedRows.Count
     End Function
 

@@ -121,7 +121,7 @@ Namespace DataModelView
         Protected Sub RaiseBeforeModelViewConfigurationChanged()
             ' This is never collected into the batch. While suspended, it is simply dropped.
             If Not IsSuspendedEvents Then
-                RaiseEvent BeforeModelViewConfigurationChanged(Me, New EventArgs)
+                RaiseEvent BeforeConfigurationChange(Me, New EventArgs)
             End If
         End Sub
 
@@ -135,7 +135,7 @@ Namespace DataModelView
         Protected Sub RaiseModelViewConfigurationChanged()
             ' The configuration state is updated even while events are suspended; only the
             ' notification is withheld.
-            UpdateConfigurationState()
+            _configurationChanged = True
             If Not IsSuspendedEvents Then
                 RaiseEvent ConfigurationChanged(Me, New EventArgs)
             End If
@@ -163,9 +163,7 @@ Namespace DataModelView
                 End If
             End If
 
-            Dim ctamcc As Boolean = IsTableSameAsSimpleClassification(tv)
-
-            e = New TableViewAddedEventArgs(tv, ctamcc)
+            e = New TableViewAddedEventArgs(tv, tv.IsFilteredIn)
 
             ' While suspended, the change is queued and later sent inside one ModelViewChanged
             ' batch instead of its own event.
@@ -254,8 +252,7 @@ Namespace DataModelView
             End If
 
             ' The column must already belong to a table view.
-            Dim ctcc As Boolean = column.TableView.IsColumnSameAsSimpleClassification(column)
-            e = New ColumnViewAddedEventArgs(column.TableView.GetTable(), column.GetColumn(), ctcc)
+            e = New ColumnViewAddedEventArgs(column.Table.Key, column.Key, column.Table.IsColumnFilteredIn(column))
 
             If IsSuspendedEvents Then
                 Me._modelViewChangeEvents.Add(e)
@@ -283,13 +280,9 @@ Namespace DataModelView
         End Sub
 
         Friend Sub RaiseColumnClassificationAdded(c As ClassificationBase, col As ColumnView)
-            ' This raises no event and ignores suspension. It only registers the classification
-            ' with a one-column collection.
-            Dim cvc As New ColumnViewCollection
-
-            cvc.Add(col)
-
-            AddClassificationToDictionary(c, cvc)
+            ' The classification is registered with the column through its table's column
+            ' classifications, which notify the model view.
+            col.Table.ColumnClassifications.Add(c, col)
 
         End Sub
 

@@ -100,6 +100,9 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
 		// Another name callers use for Get().
 		public double[] ToArray() { return Get(); }
 
+		// The 16 entries (column-major) by index, as part 010's geometry helpers read and set them.
+		public double[] Values { get { return _m; } }
+
 		//! Get a column of the matrix.
 		public Vector3 Col(int ncol)
 		{

@@ -863,7 +863,7 @@ Namespace ReferenceGeometry
                 ' The transformed paths need a transformation matrix. Without one, building the
                 ' Matrix4 from _trafoMatrix fails.
                 If (transformed) Then
-                    geomRef = New ReferencePnTNGeometry(_ParentActor.Parent.GeometryItems)
+                    geomRef = New ReferencePnTNGeometry(ParentReferenceGeometry.GeometryItems)
                     triangleWithNormals = GetTrianglesWithNormalsTransformed()
                     geomRef.AddTriangleWithNormalsList(triangleWithNormals, triangleWithNormals.Count)
                     SharedGeometryArrays.SetInstanceVerticesSize(geomRef.VertexCount * 6)
@@ -875,7 +875,7 @@ Namespace ReferenceGeometry
                     If (GeometryStorageTypeResolved = GeometryStorageType.Array) Then
                         DirectCast(geomItem, ReferencePnTNGeometry).FillInterleavedTrianglesWithNormals(instVertexCount, SharedGeometryArrays.InstanceVertices(), SharedGeometryArrays.InstanceIndicesInteger())
                     Else
-                        geomRef = New ReferencePnTNGeometry(_ParentActor.Parent.GeometryItems)
+                        geomRef = New ReferencePnTNGeometry(ParentReferenceGeometry.GeometryItems)
                         triangleWithNormals = GetTrianglesWithNormals()
                         geomRef.AddTriangleWithNormalsList(triangleWithNormals, triangleWithNormals.Count)
                         SharedGeometryArrays.SetInstanceVerticesSize(geomRef.VertexCount * 6)
@@ -887,7 +887,7 @@ Namespace ReferenceGeometry
 
             Else
                 If (transformed) Then
-                    geomRef = New ReferencePnTNGeometry(_ParentActor.Parent.GeometryItems)
+                    geomRef = New ReferencePnTNGeometry(ParentReferenceGeometry.GeometryItems)
                     allTriangles = GetTrianglesTransformed()
                     geomRef.AddTriangleList(allTriangles, allTriangles.Count)
                     SharedGeometryArrays.SetInstanceVerticesSize(VertexCount * 3)
@@ -898,7 +898,7 @@ Namespace ReferenceGeometry
                     If (GeometryStorageTypeResolved = GeometryStorageType.Array) Then
                         DirectCast(geomItem, ReferencePnTNGeometry).FillTriangles(instVertexCount, SharedGeometryArrays.InstanceVertices(), SharedGeometryArrays.InstanceIndicesInteger())
                     Else
-                        geomRef = New ReferencePnTNGeometry(_ParentActor.Parent.GeometryItems)
+                        geomRef = New ReferencePnTNGeometry(ParentReferenceGeometry.GeometryItems)
                         allTriangles = GetTriangles()
                         geomRef.AddTriangleList(allTriangles, allTriangles.Count)
                         SharedGeometryArrays.SetInstanceVerticesSize(VertexCount * 3)

@@ -137,7 +137,7 @@ Public Class Geometry3DNodeCollection
             End If
         Next
         ' The engine collection receives the same map, including the entries marked as retained.
-        Me.ReferenceGeometry.EngineCollection.DoPurge(candidates)
+        Me.ReferenceGeometry.GeometryItems.DoPurge(candidates)
         ' Only nodes removed from this collection are counted, not whatever DoPurge removes.
         Return removedCount 
     End Function
@@ -707,13 +707,13 @@ Public Class Geometry3DNodeCollection
             Case GeometryStorageType.Native
                 tri = New Geometry.TriangleCollectionNativeStorage()
             Case GeometryStorageType.Array
-                tri = New Geometry.TriangleCollectionArrayStorage(Me.ReferenceGeometry.EngineCollection)
+                tri = New Geometry.TriangleCollectionArrayStorage(Me.ReferenceGeometry.GeometryItems)
 			Case Else
 				'No Mapping
 		End Select
         ' Every new storage is registered with the engine collection here, before the caller fills
         ' it with triangles.
-        Me.ReferenceGeometry.EngineCollection.DoAddTriangleStorage(tri, -1)
+        Me.ReferenceGeometry.GeometryItems.add(CType(tri, Geometry3DItemBase), -1)
         Return tri
     End Function
 

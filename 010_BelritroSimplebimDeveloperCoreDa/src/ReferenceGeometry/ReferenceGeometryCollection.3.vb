@@ -9,11 +9,11 @@ Imports Belritro.simplebim.Developer.Core.Extension
 
 Namespace ReferenceGeometry
 
-    Friend Class ReferenceGeometryCollection
-        Implements IEnumerable(Of ReferenceGeometryGeometry)
+    Friend Partial Class ReferenceGeometryItemCollection
+        Implements IEnumerable(Of Geometry3DItemBase)
         Private source As Object
 
-        Private l As Dictionary(Of Integer, ReferenceGeometryGeometry)
+        Private l As Dictionary(Of Integer, Geometry3DItemBase)
 
         ''' <summary>
         ''' Shared, so auto-assigned ids come from one counter for every collection in the
@@ -24,7 +24,7 @@ Namespace ReferenceGeometry
 
         Friend Sub New(source As ReferenceGeometry3D)
             Me.source = source
-            l = New Dictionary(Of Integer, ReferenceGeometryGeometry)
+            l = New Dictionary(Of Integer, Geometry3DItemBase)
 
         End Sub
 
@@ -51,7 +51,7 @@ Namespace ReferenceGeometry
         ''' adding with sv 9 sets it to 9, and the next auto id is 10. A duplicate sv makes
         ''' l.Add throw ArgumentException.
         ''' </summary>
-        Friend Function add(a As ReferenceGeometryGeometry, sv As Integer) As ReferenceGeometryItemKey
+        Friend Function add(a As Geometry3DItemBase, sv As Integer) As ReferenceGeometryItemKey
 
             Dim q As Integer
             If sv = -1 Then
@@ -77,17 +77,17 @@ Namespace ReferenceGeometry
 
 
         Friend Sub Remove(key As ReferenceGeometryItemKey)
-            Dim e As ReferenceGeometryGeometry = Nothing
+            Dim e As Geometry3DItemBase = Nothing
             If Not l.TryGetValue(key.Value, e) Then
                 Throw New System.ArgumentOutOfRangeException("target_not_found")
             End If
-            e.Register()
+            Me.Unregister(key)
 
         End Sub
 
-        Friend Default ReadOnly Property Item(key As ReferenceGeometryItemKey) As ReferenceGeometryGeometry
+        Friend Default ReadOnly Property Item(key As ReferenceGeometryItemKey) As Geometry3DItemBase
             Get
-                Dim target As ReferenceGeometryGeometry = Nothing
+                Dim target As Geometry3DItemBase = Nothing
                 ' Lookups by a key not in the collection throw instead of returning Nothing.
                 If Not l.TryGetValue(key.Value, target) Then
                     Throw New System.ArgumentOutOfRangeException("target_not_found")
@@ -103,7 +103,7 @@ Namespace ReferenceGeometry
         ''' uses it, so shared geometry stays loaded.
         ''' </summary>
         Friend Sub Unregister(key As ReferenceGeometryItemKey)
-            Dim target As ReferenceGeometryGeometry = Nothing
+            Dim target As Geometry3DItemBase = Nothing
             If Not l.TryGetValue(key.Value, target) Then
                 Throw New System.ArgumentOutOfRangeException("target_not_found")
 
@@ -128,7 +128,7 @@ Namespace ReferenceGeometry
         Friend Function TriangleCount() As Integer
             Dim acc As Integer = 0
             For Each e In l
-                Dim n As Integer = CType(e.Value, IFigure3D).TriangleCount
+                Dim n As Integer = CType(e.Value, ISerializable3DItem).TriangleCount
                 If n > acc Then
                     acc = n
                 End If
@@ -140,7 +140,7 @@ Namespace ReferenceGeometry
         Friend Function VertexCount() As Integer
             Dim acc As Integer = 0
             For Each e In l
-                Dim n As Integer = CType(e.Value, IFigure3D).VertexCount
+                Dim n As Integer = CType(e.Value, ISerializable3DItem).VertexCount
                 If n > acc Then
                     acc = n
                 End If
@@ -167,7 +167,7 @@ Namespace ReferenceGeometry
 
 
 
-        Public Function GetEnumerator() As IEnumerator(Of ReferenceGeometryGeometry) Implements IEnumerable(Of ReferenceGeometryGeometry).GetEnumerator
+        Public Function GetEnumerator() As IEnumerator(Of Geometry3DItemBase) Implements IEnumerable(Of Geometry3DItemBase).GetEnumerator
             Return l.Values.GetEnumerator
         End Function
 

@@ -269,7 +269,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 storageItem = New NativeGeometry3DItem()
                                 convertItem = True
                             Case GeometryStorageType.Array
-                                storageItem = New ArrayGeometry3DItem(geometry3D.Items)
+                                storageItem = New ArrayGeometry3DItem(geometry3D.GeometryItems)
                                 convertItem = True
                         End Select
 
@@ -277,24 +277,24 @@ Public NotInheritable Class ReferenceGeometryCollection
                             ' Passing -1 instead of the stored key takes a new key, which is read
                             ' back from the result and recorded for the node and actor lookups
                             ' that follow.
-                            geometryItemKey = geometry3D.Items.Add(storageItem, -1)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, -1).Value)
                             itemKeyMap.Add(itemKey, geometryItemKey.Value)
                         Else
-                            geometryItemKey = geometry3D.Items.Add(storageItem, itemKey)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, itemKey).Value)
                         End If
 
                         If convertItem Then
                             If verticesHaveNormals Then
                                 trianglesWithNormals = compressedItem.GetDecompressedTrianglesWithNormals()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
                             Else
                                 triangles = compressedItem.GetDecompressedTriangles()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(triangles, triangles.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(triangles, triangles.Count)
                             End If
                         Else
                             ' A compressed item kept as-is gets no SetTriangles call, only
                             ' Complete.
-                            DirectCast(storageItem, ITriangleStorage).Complete()
+                            DirectCast(storageItem, Geometry.ITriangleStorage).Complete()
                         End If
                     Next
 
@@ -650,8 +650,8 @@ Public NotInheritable Class ReferenceGeometryCollection
                 sectionWriter.WriteInt32(CInt(referenceGeometry.LengthUnit.UnitName))
                 sectionWriter.WriteBoolean(geometry3D.VerticesHaveNormals)
 
-                sectionWriter.WriteInt32(geometry3D.Items.Count)
-                For Each item In geometry3D.Items
+                sectionWriter.WriteInt32(geometry3D.GeometryItems.Count)
+                For Each item In geometry3D.GeometryItems
                     ' Every item is written in compressed form. An item held in another storage
                     ' type is converted on the fly.
                     If TypeOf item Is CompressedGeometry3DItem Then
@@ -820,27 +820,27 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 storageItem = New NativeGeometry3DItem()
                                 convertItem = True
                             Case GeometryStorageType.Array
-                                storageItem = New ArrayGeometry3DItem(geometry3D.Items)
+                                storageItem = New ArrayGeometry3DItem(geometry3D.GeometryItems)
                                 convertItem = True
                         End Select
 
                         If actorKeyMap Is Nothing Then
-                            geometryItemKey = geometry3D.Items.Add(storageItem, itemKey)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, itemKey).Value)
                         Else
-                            geometryItemKey = geometry3D.Items.Add(storageItem, -1)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, -1).Value)
                             itemKeyMap.Add(itemKey, geometryItemKey.Value)
                         End If
 
                         If convertItem Then
                             If verticesHaveNormals Then
                                 trianglesWithNormals = compressedItem.GetDecompressedTrianglesWithNormals()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
                             Else
                                 triangles = compressedItem.GetDecompressedTriangles()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(triangles, triangles.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(triangles, triangles.Count)
                             End If
                         Else
-                            DirectCast(storageItem, ITriangleStorage).Complete()
+                            DirectCast(storageItem, Geometry.ITriangleStorage).Complete()
                         End If
                     Next
 

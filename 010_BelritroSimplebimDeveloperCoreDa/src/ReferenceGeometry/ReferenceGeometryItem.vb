@@ -1,24 +1,55 @@
 ' Written for part 010 from Actor3D.2's calls: one stored geometry item of a 3D reference geometry
-' (the primary or a named geometry of an actor). The first commit declares no such base; its kinds
-' (ReferencePnTNGeometry, ...) implement these members.
+' (the primary or a named geometry of an actor). Its storage kinds (ReferencePnTNGeometry and the
+' compressed and native ones) keep the arrays of Geometry3DItemBase; the first commit holds none of
+' their code.
 Namespace ReferenceGeometry
     Friend MustInherit Class ReferenceGeometryItem
+        Inherits Geometry3DItem
+    End Class
 
-        Friend MustOverride ReadOnly Property KeyValue As Integer
-        Friend MustOverride ReadOnly Property VerticiesHaveNormals As Boolean
+    ''' <summary>
+    ''' An item that keeps the hash code its geometry was set with (Actor3D reads it back).
+    ''' </summary>
+    Friend MustInherit Class HashedReferenceGeometry
+        Inherits ReferenceGeometryItem
+    End Class
 
-        Friend MustOverride Sub SetGeometry(vertices() As Double, triangles() As Integer, vertexCount As Integer, triangleCount As Integer)
-        Friend MustOverride Sub SetGeometry(vertices() As Double, triangles() As Integer, vertexCount As Integer, triangleCount As Integer, aabb As AxisAlignedBoundingBox, hashcode As Long)
-        Friend MustOverride Sub SetGeometry(vertices() As Double, triangles() As Integer, faces() As Integer, vertexCount As Integer, triangleCount As Integer, faceCount As Integer, aabb As AxisAlignedBoundingBox, hashcode As Long)
-        Friend MustOverride Sub SetGeometry(vertices() As Double, triangles() As Integer, faces() As Integer, faceVertices() As Double, vertexCount As Integer, triangleCount As Integer, faceCount As Integer, faceVerticesCount As Integer, aabb As AxisAlignedBoundingBox, hashcode As Long)
-        Friend MustOverride Sub SetGeometryWithNormals(vertices() As Double, triangles() As Integer, vertexCount As Integer, triangleCount As Integer)
-        Friend MustOverride Sub SetGeometryWithNormals(vertices() As Double, triangles() As Integer, vertexCount As Integer, triangleCount As Integer, aabb As AxisAlignedBoundingBox, hashcode As Long)
-        Friend MustOverride Sub SetGeometryWithNormals(vertices() As Double, triangles() As Integer, faces() As Integer, vertexCount As Integer, triangleCount As Integer, faceCount As Integer, aabb As AxisAlignedBoundingBox, hashcode As Long)
-        Friend MustOverride Sub SetGeometryWithNormals(vertices() As Double, triangles() As Integer, faces() As Integer, faceVertices() As Double, vertexCount As Integer, triangleCount As Integer, faceCount As Integer, faceVerticesCount As Integer, aabb As AxisAlignedBoundingBox, hashcode As Long)
+    ''' <summary>
+    ''' The array storage kind; the other kinds below hold the same arrays.
+    ''' </summary>
+    Friend Class ReferencePnTNGeometry
+        Inherits HashedReferenceGeometry
 
-        Friend MustOverride Sub AddTriangleList(triangles As IEnumerable(Of Triangle3D), count As Integer)
-        Friend MustOverride Sub AddTriangleWithNormalsList(triangles As IEnumerable(Of Triangle3DWithNormals), triangleCount As Integer)
-        Friend MustOverride Function GetTriangles() As Triangle3DCollection
-        Friend MustOverride Function GetTrianglesWithNormals() As Triangle3DWithNormalsCollection
+        Friend Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' items: the collection the item is meant for; Actor3D adds it there itself.
+        ''' </summary>
+        Friend Sub New(items As ReferenceGeometryItemCollection)
+        End Sub
+    End Class
+
+    Friend Class PnTNCompressedReferenceGeometry
+        Inherits ReferencePnTNGeometry
+    End Class
+
+    Friend Class PnTNNativeReferenceGeometry
+        Inherits ReferencePnTNGeometry
+    End Class
+
+    Friend Class CompressedGeometry3DItem
+        Inherits ReferencePnTNGeometry
+    End Class
+
+    Friend Class NativeGeometry3DItem
+        Inherits ReferencePnTNGeometry
+    End Class
+
+    Friend Class ArrayGeometry3DItem
+        Inherits ReferencePnTNGeometry
+
+        Friend Sub New(items As ReferenceGeometryItemCollection)
+        End Sub
     End Class
 End Namespace

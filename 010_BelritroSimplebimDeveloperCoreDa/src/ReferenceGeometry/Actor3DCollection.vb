@@ -72,8 +72,8 @@ Public NotInheritable Class Actor3DCollection
     Public Sub Add(ByVal item As Actor3D)
         ' TryAdd fails on a key value that is already present. The item is then neither stored nor
         ' announced, and no error is raised.
-        If m_Actor3DDictionary.TryAdd(item.GetKeyValue(), item) Then
-            Me.m_3DReferenceGeometry.NotifyActorChanged(item, ActorChangeType.Added)
+        If m_Actor3DDictionary.TryAdd(item.KeyValue, item) Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(item, ActorChangeType.Added)
         End If
     End Sub
 
@@ -93,8 +93,8 @@ Public NotInheritable Class Actor3DCollection
 
         ' If the key value is already taken, the new actor is still returned even though the
         ' collection does not hold it.
-        If m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor) Then
-            Me.m_3DReferenceGeometry.NotifyActorChanged(actor, ActorChangeType.Added)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor
     End Function
@@ -110,8 +110,8 @@ Public NotInheritable Class Actor3DCollection
         Else
             Dim actor = New Actor3D(Me, geometryItemKey)
 
-            If m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor) Then
-                Me.m_3DReferenceGeometry.NotifyActorChanged(actor, ActorChangeType.Added)
+            If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
+                Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
             End If
             Return actor
         End If
@@ -143,8 +143,8 @@ Public NotInheritable Class Actor3DCollection
     Public Function Add(ByVal vertices() As Double, ByVal triangles() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal verticesHaveNormals As Boolean) As Actor3D
         Dim actor As Actor3D
         actor = New Actor3D(Me, vertices, triangles, vertexCount, triangleCount, verticesHaveNormals)
-        If m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor) Then
-            Me.m_3DReferenceGeometry.NotifyActorChanged(actor, ActorChangeType.Added)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor
     End Function
@@ -157,8 +157,8 @@ Public NotInheritable Class Actor3DCollection
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal vertices() As Double, ByVal triangles() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal verticesHaveNormals As Boolean, ByVal aabb As AxisAlignedBoundingBox, ByVal hashcode As Long) As Actor3D
         Dim actor = New Actor3D(Me, vertices, triangles, vertexCount, triangleCount, verticesHaveNormals, aabb, hashcode)
-        If m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor) Then
-            Me.m_3DReferenceGeometry.NotifyActorChanged(actor, ActorChangeType.Added)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor
     End Function
@@ -171,8 +171,8 @@ Public NotInheritable Class Actor3DCollection
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal vertices() As Double, ByVal triangles() As Integer, ByVal faces() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceCount As Integer, ByVal verticesHaveNormals As Boolean, ByVal aabb As AxisAlignedBoundingBox, ByVal hashcode As Long) As Actor3D
         Dim actor = New Actor3D(Me, vertices, triangles, faces, vertexCount, triangleCount, faceCount, verticesHaveNormals, aabb, hashcode)
-        If m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor) Then
-            Me.m_3DReferenceGeometry.NotifyActorChanged(actor, ActorChangeType.Added)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor
     End Function
@@ -185,8 +185,8 @@ Public NotInheritable Class Actor3DCollection
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal vertices() As Double, ByVal triangles() As Integer, ByVal faces() As Integer, ByVal faceVertices() As Double, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceCount As Integer, ByVal faceVerticesCount As Integer, ByVal verticesHaveNormals As Boolean, ByVal aabb As AxisAlignedBoundingBox, ByVal hashcode As Long) As Actor3D
         Dim actor = New Actor3D(Me, vertices, triangles, faces, faceVertices, vertexCount, triangleCount, faceCount, faceVerticesCount, verticesHaveNormals, aabb, hashcode)
-        If m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor) Then
-            Me.m_3DReferenceGeometry.NotifyActorChanged(actor, ActorChangeType.Added)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor
     End Function
@@ -222,7 +222,7 @@ Public NotInheritable Class Actor3DCollection
         Dim collectionItem As New Actor3D(Me, transformation)
         ' The TryAdd result is ignored and no notification is sent. On a duplicate key value the
         ' returned actor is not stored.
-        m_Actor3DDictionary.TryAdd(collectionItem.GetKeyValue(), collectionItem)
+        m_Actor3DDictionary.TryAdd(collectionItem.KeyValue, collectionItem)
         Return collectionItem
     End Function
 
@@ -231,7 +231,7 @@ Public NotInheritable Class Actor3DCollection
         ' The key is set before TryAdd, so the actor is stored under the supplied value. If that
         ' value is taken, the existing actor stays.
         actor.SetKeyValue(keyValue)
-        m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor)
+        m_Actor3DDictionary.TryAdd(actor.KeyValue, actor)
         Return actor
     End Function
 
@@ -241,26 +241,26 @@ Public NotInheritable Class Actor3DCollection
         Else
             Dim actor = New Actor3D(Me, geometryItemKey)
             actor.SetKeyValue(keyValue)
-            m_Actor3DDictionary.TryAdd(actor.GetKeyValue(), actor)
+            m_Actor3DDictionary.TryAdd(actor.KeyValue, actor)
             Return actor
         End If
     End Function
 
     Friend Function CreateActorFromTriangles(ByVal keyValue As Integer, ByVal triangles As IEnumerable(Of Triangle3D), ByVal triangleCount As Integer) As Actor3D
         Dim actorLoc = New Actor3D(keyValue, Me, triangles, triangleCount)
-        m_Actor3DDictionary.TryAdd(actorLoc.GetKeyValue(), actorLoc)
+        m_Actor3DDictionary.TryAdd(actorLoc.KeyValue, actorLoc)
         Return actorLoc
     End Function
 
     Friend Function CreateActorFromTrianglesWithNormals(ByVal keyValue As Integer, ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triangleCount As Integer) As Actor3D
         Dim actorLoc = New Actor3D(keyValue, Me, triangles, triangleCount)
-        m_Actor3DDictionary.TryAdd(actorLoc.GetKeyValue(), actorLoc)
+        m_Actor3DDictionary.TryAdd(actorLoc.KeyValue, actorLoc)
         Return actorLoc
     End Function
 
     Friend Function CreateActorFromStream(ByVal keyValue As Integer, ByVal streamSectionReader As StreamSectionReader, ByVal readFromLegacyStream As Boolean, ByVal cube As Cube) As Actor3D
         Dim actorLoc = New Actor3D(Me, keyValue, streamSectionReader, readFromLegacyStream, cube)
-        m_Actor3DDictionary.TryAdd(actorLoc.GetKeyValue(), actorLoc)
+        m_Actor3DDictionary.TryAdd(actorLoc.KeyValue, actorLoc)
         Return actorLoc
     End Function
 
@@ -315,7 +315,7 @@ Public NotInheritable Class Actor3DCollection
         ' actor that is not stored returns False with no side effects.
         If m_Actor3DDictionary.TryRemove(item.Key.Value, removedActor) Then
             item.FreeGeometry()
-            Me.m_3DReferenceGeometry.NotifyActorChanged(item, ActorChangeType.Removed)
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(item, ActorChangeType.Removed)
             Return True
         Else
             Return False

@@ -26,11 +26,13 @@ Namespace ReferenceGeometry
 
 #Region "Constructors"
 
-    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal verticesHaveNormals As Boolean)
-      ' The length unit is copied from the cube's collection once, at construction.
-      MyBase.New(parent, parent.Cube.ReferenceGeometries.LengthUnit)
+    Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As Units.LengthUnit, ByVal verticesHaveNormals As Boolean, Optional ByVal keyValue As Integer = -1)
+      ' A key of -1 takes a new key; a stream reader passes the stored one. Both halves of the
+      ' class (ReferenceGeometry3D.vb's nodes and actors, this file's storage) share one actor set.
+      MyBase.New(parent, lengthUnit, keyValue)
+      Initialize(verticesHaveNormals)
       _verticesHaveNormals = verticesHaveNormals
-      _actors = New Actor3DCollection(Me)
+      _actors = Actors
       _storage = New ReferenceGeometryStorage.Geometry3DStore(Me)
       _geometryStorageType = GeometryStorageType.Default
     End Sub

@@ -83,8 +83,8 @@ Namespace ReferenceGeometry
         ''' </summary>
         Friend Sub NotifyGeometryChangeOccurred(
             actor As Actor3D)
-            For Each m As Model In Me.Models
-                m.NotifyGeometryChangeOccurred(actor)
+            For Each m As Model In Me.DatamodelReferences
+                m.OnActor3DGeometryChanged(actor, ActorChangeType.Modified)
             Next
         End Sub
 
@@ -94,8 +94,8 @@ Namespace ReferenceGeometry
         Friend Sub NotifyActorChangeOccurred(
             actor As Actor3D,
             reason As ActorChangeType)
-            For Each m As Model In Me.Models
-                m.NotifyActorChangeOccurred(actor, reason)
+            For Each m As Model In Me.DatamodelReferences
+                m.OnActor3DGeometryChanged(actor, reason)
             Next
         End Sub
 

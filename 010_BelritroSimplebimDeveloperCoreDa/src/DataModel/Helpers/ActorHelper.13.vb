@@ -350,8 +350,8 @@ Namespace DataModel.Helpers
             Dim handleModel As Int64
             Dim value As Int64
 
-            handleModel = GeometryKernel.ImportOnCoflexModelMemory(IntPtr.Zero)
-            GeometryKernel.InitializeModel(handleModel, True)
+            handleModel = GeometryKernel.OpenModel(IntPtr.Zero)
+            SetFormatForOwlModelWithConceptualFaces(handleModel, True)
 
             ' On failure, the model is closed, and volume and area keep the caller's values.
             If Not TryGetGeometry(handleModel, _actor, Nothing, True, value) Then
@@ -363,9 +363,9 @@ Namespace DataModel.Helpers
 
             ' Both measures are taken from value while handleModel is still open. The buffers are
             ' cleared and the model closed only afterwards.
-            volume = GeometryKernel.VolumeOfModel(value, IntPtr.Zero, IntPtr.Zero)
+            volume = GeometryKernel.GetVolume(value, IntPtr.Zero, IntPtr.Zero)
 
-            area = GeometryKernel.AreaOfModel(value, IntPtr.Zero, IntPtr.Zero)
+            area = GeometryKernel.GetArea(value, IntPtr.Zero, IntPtr.Zero)
 
             ' Operation successful: all handles to internal buffers are cleared and the model is closed
             GeometryKernel.ClearedExternalBuffers(handleModel)

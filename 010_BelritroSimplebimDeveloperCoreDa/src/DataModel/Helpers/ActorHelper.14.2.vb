@@ -109,9 +109,9 @@ Namespace DataModel.Helpers
             ' The model format decides whether the kernel writes normals into the vertex buffer.
             ' It must be set before CalculateInstance, which fixes the counts.
             If includeNormals Then
-                SetModelFormat(owlModel, True)
+                SetFormatForOwlModelWithConceptualFaces(owlModel, True)
             Else
-                SetModelFormat(owlModel, False)
+                SetFormatForOwlModelWithConceptualFaces(owlModel, False)
             End If
 
             GeometryKernel.CalculateInstance(instance, vertexCount, indexCount, transformationCount)

@@ -185,7 +185,7 @@ Partial Public NotInheritable Class ActorHelper
         normalIdx = 0
 
         ' Calculate the instance and get the triangles
-        SetFormat(owlModel, False)
+        SetFormatForOwlModelWithConceptualFaces(owlModel, False)
         ' The format is set without normals before calculating, so the buffer below is read with a
         ' stride of three doubles per vertex.
         GeometryKernel.CalculateInstance(instance, indexArraySize, meshcoords, normalIdx)
@@ -271,9 +271,9 @@ Partial Public NotInheritable Class ActorHelper
         ' The format is set here, before delegating, so the returned arrays hold normals exactly
         ' when includeNormals asks for them.
         If includeNormals Then
-            SetFormat(owlModel, True)
+            SetFormatForOwlModelWithConceptualFaces(owlModel, True)
         Else
-            SetFormat(owlModel, False)
+            SetFormatForOwlModelWithConceptualFaces(owlModel, False)
         End If
 
         Return TryGetGeometryArraysForOwlInstance(owlInstance, includeNormals, numberOfVerticesResult, numberOfTriangleIndicesResult, numberOfFaceIndicesResult, numberOfConceptualFaceIndicesResult, verticesResult, triangleIndicesResult, faceIndicesResult, conceptualFaceIndicesResult)

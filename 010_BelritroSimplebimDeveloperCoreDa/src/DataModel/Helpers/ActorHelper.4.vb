@@ -200,10 +200,10 @@ Namespace DataModel.Helpers
             If getArea = True Then
                 ' Area and volume are read from the instance before it is passed to
                 ' ilv4YNjcgEisp3QNepqx below.
-                area = GeometryKernel.pdhhW1t1Jv(instance, IntPtr.Zero, IntPtr.Zero)
+                area = GeometryKernel.GetArea(instance, IntPtr.Zero, IntPtr.Zero)
             End If
             If getVolume = True Then
-                volume = GeometryKernel.GHthZUlwCp(instance, IntPtr.Zero, IntPtr.Zero)
+                volume = GeometryKernel.GetVolume(instance, IntPtr.Zero, IntPtr.Zero)
             End If
 
             ' Only a non-zero instance is passed on.

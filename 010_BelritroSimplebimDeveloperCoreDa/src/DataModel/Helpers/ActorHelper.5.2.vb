@@ -61,8 +61,8 @@ Partial Public NotInheritable Class ActorHelper
         Dim faceCount As Integer = 0
 
         ' A new model per call keeps the instance isolated from any other model.
-        owlModel = GeometryKernel.CreateModel(IntPtr.Zero)
-        SetGeometryFormat(owlModel, loadNormals)
+        owlModel = GeometryKernel.OpenModel(IntPtr.Zero)
+        SetFormatForOwlModelWithConceptualFaces(owlModel, loadNormals)
 
         polygonClass = GeometryKernel.GetClassByName(owlModel, "EXTRUDED_POLYGON_CLASS")
         extrudeLengthProperty = GeometryKernel.GetPropertyByName(owlModel, "EXTRUSION_LENGTH_PROPERTY")
@@ -137,8 +137,8 @@ Partial Public NotInheritable Class ActorHelper
         Dim faceCount As Integer = 0
         Dim facesList As List(Of Face) = Nothing
 
-        owlModel = GeometryKernel.CreateModel(IntPtr.Zero)
-        SetGeometryFormat(owlModel, loadNormals)
+        owlModel = GeometryKernel.OpenModel(IntPtr.Zero)
+        SetFormatForOwlModelWithConceptualFaces(owlModel, loadNormals)
 
         polygonClass = GeometryKernel.GetClassByName(owlModel, "EXTRUDED_POLYGON_CLASS")
         extrudeLengthProperty = GeometryKernel.GetPropertyByName(owlModel, "EXTRUSION_LENGTH_PROPERTY")

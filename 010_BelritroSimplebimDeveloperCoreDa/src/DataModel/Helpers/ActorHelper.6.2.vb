@@ -137,8 +137,8 @@ Namespace DataModel.Helpers
             Try
                 ' A fresh model is opened on every call. The Finally block closes it on every
                 ' path, including Exit Function and exceptions.
-                owlModel = GeometryKernel.OpenOwlModel(IntPtr.Zero)
-                CreateNamedGraphs(owlModel, loadNormals)
+                owlModel = GeometryKernel.OpenModel(IntPtr.Zero)
+                SetFormatForOwlModelWithConceptualFaces(owlModel, loadNormals)
 
                 success = False
                 If useFaces Then
@@ -180,8 +180,8 @@ Namespace DataModel.Helpers
 
                 ' Both volumes are read back from the kernel and used only to decide which
                 ' instance is treated as the larger one.
-                myVolume = GeometryKernel.GetPropertyFloatValue(FirstInstance, IntPtr.Zero, IntPtr.Zero)
-                secondVolume = GeometryKernel.GetPropertyFloatValue(SecondInstance, IntPtr.Zero, IntPtr.Zero)
+                myVolume = GeometryKernel.GetVolume(FirstInstance, IntPtr.Zero, IntPtr.Zero)
+                secondVolume = GeometryKernel.GetVolume(SecondInstance, IntPtr.Zero, IntPtr.Zero)
 
                 ' The larger instance goes into the geometry property and the smaller into the
                 ' geometry-type property. On equal volumes the else branch runs and the second
@@ -191,7 +191,7 @@ Namespace DataModel.Helpers
                     GeometryKernel.SetObjectTypeProperty(overlapItemInstance, itemGeometryTypeProperty, classArraySecond, 1)
                     GeometryKernel.SetDataTypeProperty(overlapItemInstance, itemFullVolumeProperty, CreateArgument(1L), 1)
 
-                    overlapVolume = GeometryKernel.GetPropertyFloatValue(overlapItemInstance, IntPtr.Zero, IntPtr.Zero)
+                    overlapVolume = GeometryKernel.GetVolume(overlapItemInstance, IntPtr.Zero, IntPtr.Zero)
                     ' IsLarger is set only here. In the else branch it keeps whatever value the
                     ' caller passed in.
                     IsLarger = True
@@ -207,7 +207,7 @@ Namespace DataModel.Helpers
                     GeometryKernel.SetObjectTypeProperty(overlapItemInstance, itemGeometryTypeProperty, classArray, 1)
                     GeometryKernel.SetDataTypeProperty(overlapItemInstance, itemFullVolumeProperty, CreateArgument(1L), 1)
 
-                    overlapVolume = GeometryKernel.GetPropertyFloatValue(overlapItemInstance, IntPtr.Zero, IntPtr.Zero)
+                    overlapVolume = GeometryKernel.GetVolume(overlapItemInstance, IntPtr.Zero, IntPtr.Zero)
 
                     If overlapVolume = 0.0 OrElse overlapVolume < secondVolume Then
                         TryFindOverlap = True
@@ -260,7 +260,7 @@ Namespace DataModel.Helpers
                 ' propagating.
                 TryFindOverlap = False
             Finally
-                GeometryKernel.CloseOwlModel(owlModel)
+                GeometryKernel.CloseModel(owlModel)
             End Try
 
             If TryFindOverlap = True Then Return True
@@ -293,14 +293,14 @@ Namespace DataModel.Helpers
         ''' </summary>
         Public Shared Function TryCreateOwlModel(useFaces As Boolean, ByRef owlModel As Int64) As Boolean
             'Open model
-            owlModel = GeometryKernel.OpenOwlModel(IntPtr.Zero)
+            owlModel = GeometryKernel.OpenModel(IntPtr.Zero)
 
             ' The choice of named graphs must match how instances will later be created in this
             ' model, faces or instance data.
             If useFaces Then
-                CreateFacesNamedGraphs(owlModel, True)
+                SetFormatForOwlModelWithConceptualFaces(owlModel, True)
             Else
-                CreateNamedGraphs(owlModel, True)
+                SetFormatForOwlModelWithConceptualFaces(owlModel, True)
             End If
 
             ' A zero handle from the kernel means the model could not be opened.
@@ -319,7 +319,7 @@ Namespace DataModel.Helpers
             GeometryKernel.SaveOwlModelToMemoryBuffer(owlModel)
             ' The model is saved to the memory buffer before closing, because closing releases the
             ' handle.
-            GeometryKernel.CloseOwlModel(owlModel)
+            GeometryKernel.CloseModel(owlModel)
         End Sub
 
         ''' <summary>

@@ -248,7 +248,7 @@ Partial Public NotInheritable Class ActorHelper
     ''' <param name="instance">Instance which we want to remove from database</param>
     Public Shared Sub RemoveInstance(instance As Long)
 
-        GeometryKernel.DeleteInstance(instance)
+        GeometryKernel.RemoveInstance(instance)
 
     End Sub
 

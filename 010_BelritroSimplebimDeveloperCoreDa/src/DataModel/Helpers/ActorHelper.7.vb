@@ -26,7 +26,7 @@ Namespace DataModel.Helpers
 
         Public Shared Function TryCreateOwlModel(ByRef owlModel As Long) As Boolean
             owlModel = CreateModel(IntPtr.Zero)
-            SetRegisterFaceInfo(owlModel, True)
+            SetFormatForOwlModelWithConceptualFaces(owlModel, True)
             ' A zero handle from CreateModel means no model was created. The ByRef value is still
             ' set to that zero.
             If owlModel <> 0 Then
@@ -39,7 +39,7 @@ Namespace DataModel.Helpers
 
         Public Shared Function TryCreateOwlModelWithConceptualFaces(ByRef owlModel As Long) As Boolean
             owlModel = CreateModel(IntPtr.Zero)
-            SetRegisterFaceInfo(owlModel, True)
+            SetFormatForOwlModelWithConceptualFaces(owlModel, True)
             If owlModel <> 0 Then
                 Return True
             Else

@@ -78,7 +78,7 @@ Namespace DataModel.Helpers
                 ' The clipped result is calculated before its area is read from the last element
                 ' in the chain.
                 GeometryKernel.CalculateInstance(mainClippingInstance, lOutID, lBoundaryID, lAreaID)
-                ReturnValue = GeometryKernel.GetInstanceArea(mainClippingInstance, IntPtr.Zero, IntPtr.Zero)
+                ReturnValue = GeometryKernel.GetArea(mainClippingInstance, IntPtr.Zero, IntPtr.Zero)
             End If
             Return ReturnValue
         End Function

@@ -148,13 +148,13 @@ Partial Public NotInheritable Class ActorHelper
             ' Calculate area and volumes
             If calculateArea Then
                 ' If very complex one, calculation can be very slow.
-                area = GeometryKernel.GetGeometryArea(b3d, Nothing, Nothing)
+                area = GeometryKernel.GetArea(b3d, IntPtr.Zero, IntPtr.Zero)
             End If
             ' Area and volume are read from the result instance only when requested; otherwise the
             ' ByRef values keep what the caller passed.
             If calculateVolume Then
                 ' If very complex one, calculation can be very slow.
-                volume = GeometryKernel.GetGeometryVolume(b3d, Nothing, Nothing)
+                volume = GeometryKernel.GetVolume(b3d, IntPtr.Zero, IntPtr.Zero)
             End If
 
             ' The result instance is handed to the caller and is not deleted here.
@@ -227,11 +227,11 @@ Partial Public NotInheritable Class ActorHelper
 
         If calculateArea Then
             ' If very complex one, calculation can be very slow.
-            area = GeometryKernel.GetGeometryArea(last, Nothing, Nothing)
+            area = GeometryKernel.GetArea(last, IntPtr.Zero, IntPtr.Zero)
         End If
         If calculateVolume Then
             ' If very complex one, calculation can be very slow.
-            volume = GeometryKernel.GetGeometryVolume(last, Nothing, Nothing)
+            volume = GeometryKernel.GetVolume(last, IntPtr.Zero, IntPtr.Zero)
         End If
 
         booleanOperationInstance = last
@@ -355,8 +355,8 @@ Partial Public NotInheritable Class ActorHelper
                 Dim secondVolume As Double = 0
                 ' Both input volumes are computed on every call, in addition to the result volume.
                 ' For very complex geometry these calls can be slow.
-                firstVolume = GeometryKernel.GetGeometryVolume(firstOperand, Nothing, Nothing)
-                secondVolume = GeometryKernel.GetGeometryVolume(secondOperand, Nothing, Nothing)
+                firstVolume = GeometryKernel.GetVolume(firstOperand, IntPtr.Zero, IntPtr.Zero)
+                secondVolume = GeometryKernel.GetVolume(secondOperand, IntPtr.Zero, IntPtr.Zero)
                 ' Ties go to the else branch, so with equal volumes the second item is treated as
                 ' the larger one and becomes the first operand. isFirstItemLarger is only ever set
                 ' to True; in the else branch it keeps the value the caller passed in.
@@ -372,7 +372,7 @@ Partial Public NotInheritable Class ActorHelper
 
                     ' The result volume is written to the ByRef output before classification, so
                     ' the caller receives it even when the method returns False.
-                    differenceVolumeInRefGeomUnits = GeometryKernel.GetGeometryVolume(b3d, Nothing, Nothing)
+                    differenceVolumeInRefGeomUnits = GeometryKernel.GetVolume(b3d, IntPtr.Zero, IntPtr.Zero)
 
                     ' true when no need to run each size separately. If the volume of two objects are mostly the same, filtering with the half proportion
                     ' would not get the result in a reasonable amount of time.
@@ -399,7 +399,7 @@ Partial Public NotInheritable Class ActorHelper
                     GeometryKernel.SetObjectTypeProperty(b3d, secondOperandProperty, firstOperandId, 1)
                     GeometryKernel.SetDataTypeProperty(b3d, operationTypeProperty, 3L, 1)
 
-                    differenceVolumeInRefGeomUnits = GeometryKernel.GetGeometryVolume(b3d, Nothing, Nothing)
+                    differenceVolumeInRefGeomUnits = GeometryKernel.GetVolume(b3d, IntPtr.Zero, IntPtr.Zero)
 
                     ' true when no need to run each size separately. If the volume of two objects are mostly the same, filtering with the half proportion
                     ' would not get the result in a reasonable amount of time.
@@ -464,7 +464,7 @@ Partial Public NotInheritable Class ActorHelper
             Finally
 
                 ' Delete the temporary instance
-                GeometryKernel.DeleteInstance(b3d)
+                GeometryKernel.RemoveInstance(b3d)
 
             End Try
         End If

@@ -197,9 +197,9 @@ Namespace DataModel.Helpers
             Dim yAxisLength As Double
             Dim zAxisLength As Double
 
-            Dim xAxis As Vector3
-            Dim yAxis As Vector3
-            Dim zAxis As Vector3
+            Dim xAxis As Math.[Double].Vector3
+            Dim yAxis As Math.[Double].Vector3
+            Dim zAxis As Math.[Double].Vector3
 
             'validate transformation
             If transformation Is Nothing Then
@@ -218,17 +218,17 @@ Namespace DataModel.Helpers
             End If
 
             'xAxis
-            xAxis = New Vector3(traMatrix(0), traMatrix(1), traMatrix(2))
+            xAxis = New Math.[Double].Vector3(traMatrix(0), traMatrix(1), traMatrix(2))
             ' Axis lengths come from the three axis rows. The translation and the 4th column do
             ' not affect them.
             xAxisLength = xAxis.GetLength()
 
             'yAxis
-            yAxis = New Vector3(traMatrix(4), traMatrix(5), traMatrix(6))
+            yAxis = New Math.[Double].Vector3(traMatrix(4), traMatrix(5), traMatrix(6))
             yAxisLength = yAxis.GetLength()
 
             'zAxis
-            zAxis = New Vector3(traMatrix(8), traMatrix(9), traMatrix(10))
+            zAxis = New Math.[Double].Vector3(traMatrix(8), traMatrix(9), traMatrix(10))
             zAxisLength = zAxis.GetLength()
 
             'check if any of the axes is scaled

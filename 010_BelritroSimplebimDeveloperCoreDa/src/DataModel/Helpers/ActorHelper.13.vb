@@ -500,25 +500,25 @@ Namespace DataModel.Helpers
             prevy = points(1)
             ' Z is set to 0, so each segment length is measured in the XY plane only. The unit
             ' square gives 1 + 1 + 1 + 1 = 4.
-            Dim segmentStartPoint As New Vector3(prevx, prevy, 0)
-            Dim segmentEndPoint As Vector3
+            Dim segmentStartPoint As New Math.[Double].Vector3(prevx, prevy, 0)
+            Dim segmentEndPoint As Math.[Double].Vector3
 
             While nextIndex < points.Length
                 nextx = points(nextIndex)
                 nexty = points(nextIndex + 1)
-                segmentEndPoint = New Vector3(nextx, nexty, 0)
+                segmentEndPoint = New Math.[Double].Vector3(nextx, nexty, 0)
                 nextIndex += stepSize
                 perimeter += System.Math.Abs((segmentEndPoint - segmentStartPoint).GetLength())
                 prevx = nextx
                 prevy = nexty
-                segmentStartPoint = New Vector3(prevx, prevy, 0)
+                segmentStartPoint = New Math.[Double].Vector3(prevx, prevy, 0)
             End While
 
             ' Close the polygon if the last point is not the first one
             If points(0) <> prevx OrElse points(1) <> prevy Then
                 ' A list that already repeats the first point gets no extra segment, so open and
                 ' closed lists give the same perimeter.
-                Dim firstPoint As New Vector3(points(0), points(1), 0)
+                Dim firstPoint As New Math.[Double].Vector3(points(0), points(1), 0)
                 perimeter += System.Math.Abs((firstPoint - segmentStartPoint).GetLength())
             End If
 

@@ -161,7 +161,7 @@ Partial Public NotInheritable Class ActorHelper
         Dim transformedVerticesArray() As Double
         ' The output array has exactly the input's length, so each value is written back at the
         ' same index it was read from.
-        ReDim transformedVerticesArray(face.OuterBoundary.Length - 1)
+        ReDim transformedVerticesArray(face.OuterBoundaries.Length - 1)
         Dim vIndex, vDimensions As Integer
         Dim normalTransformationMatrix As Matrix4
         Dim transformedVerticesList As List(Of Double())
@@ -169,7 +169,7 @@ Partial Public NotInheritable Class ActorHelper
         ' otherwise 3. For example, 4 vertices with normals take 24 doubles, read at 0, 6, 12 and
         ' 18.
         vDimensions = 6
-        If face.HasNormalToFace Then
+        If face.HasNormals Then
             vDimensions = 6
         Else
             vDimensions = 3
@@ -185,11 +185,11 @@ Partial Public NotInheritable Class ActorHelper
         '4 is normal y
         '5 is normal z
 
-        For vIndex = 0 To face.OuterBoundary.Length - 1 Step vDimensions
+        For vIndex = 0 To face.OuterBoundaries.Length - 1 Step vDimensions
             point3d = New Vector3(
-                face.OuterBoundary(vIndex),
-                face.OuterBoundary(vIndex + 1),
-                face.OuterBoundary(vIndex + 2))
+                face.OuterBoundaries(vIndex),
+                face.OuterBoundaries(vIndex + 1),
+                face.OuterBoundaries(vIndex + 2))
             transformedPoint = point3d
 
             transformedPoint = transformedPoint.Transform(transformationMatrix)
@@ -206,11 +206,11 @@ Partial Public NotInheritable Class ActorHelper
             transformedVerticesArray(vIndex + 2) =
                 transformedPoint.Z
 
-            If face.HasNormalToFace Then
+            If face.HasNormals Then
                 normal = New Vector3(
-                    face.OuterBoundary(vIndex + 3),
-                    face.OuterBoundary(vIndex + 4),
-                    face.OuterBoundary(vIndex + 5))
+                    face.OuterBoundaries(vIndex + 3),
+                    face.OuterBoundaries(vIndex + 4),
+                    face.OuterBoundaries(vIndex + 5))
                 normal = normal.Transform(normalTransformationMatrix)
                 ' Rescaled to unit length after transforming, because a scaling matrix changes a
                 ' normal's length.
@@ -229,7 +229,7 @@ Partial Public NotInheritable Class ActorHelper
                     transformedVerticesArray,
                     True,
                     True,
-                    face.HasNormalToFace)
+                    face.HasNormals)
         End If
         transformedVerticesList = New List(Of Double())
         Dim bInnerList As Double()
@@ -259,7 +259,7 @@ Partial Public NotInheritable Class ActorHelper
                     bInnerList(vIndex) = inTransformedPoint.X
                     bInnerList(vIndex + 1) = inTransformedPoint.Y
                     bInnerList(vIndex + 2) = inTransformedPoint.Z
-                    If face.HasNormalToFace Then
+                    If face.HasNormals Then
                         inNormal = New Vector3(innerBoundary(vIndex + 3), innerBoundary(vIndex + 4), innerBoundary(vIndex + 5))
                         inNormal = inNormal.Transform(normalTransformationMatrix)
                         inNormal = inNormal.Normalize()
@@ -273,7 +273,7 @@ Partial Public NotInheritable Class ActorHelper
                 ' independently of the outer boundary.
                 If checkClockwise Then
                     bInnerList = Simplebim.Developer.Core.
-                        Application.ConvertHelper.InputArrayToFloatingArray(bInnerList, True, True, face.HasNormalToFace)
+                        Application.ConvertHelper.InputArrayToFloatingArray(bInnerList, True, True, face.HasNormals)
                 End If
                 transformedVerticesList.Add(bInnerList)
             Next
@@ -284,11 +284,11 @@ Partial Public NotInheritable Class ActorHelper
             transformedFace = New ReferenceGeometry.Face(
                 transformedVerticesArray,
                 transformedVerticesList,
-                face.HasNormalToFace)
+                face.HasNormals)
         Else
             transformedFace = New ReferenceGeometry.Face(
                 transformedVerticesArray,
-                face.HasNormalToFace)
+                face.HasNormals)
         End If
     End Sub
 

@@ -37,7 +37,7 @@ Namespace DataModel.Helpers
 
                 For Each surface In vSurfaces
 
-                    area += surface.GetSurfaceArea
+                    area += surface.GetArea
 
                 Next
 
@@ -286,10 +286,10 @@ Namespace DataModel.Helpers
                     result = surface
                     ' The first surface seeds maxArea even if its area is 0, so a zero-area first
                     ' surface can still be the result.
-                    maxArea = result.GetSurfaceArea()
+                    maxArea = result.GetArea()
                     first = False
                 Else
-                    area = surface.GetSurfaceArea()
+                    area = surface.GetArea()
                     If maxArea < area Then
                         result = surface
                         maxArea = area

@@ -208,7 +208,7 @@ Namespace DataModel.Helpers
 
             ' Only a non-zero instance is passed on.
             If instance <> 0 Then
-                ilv4YNjcgEisp3QNepqx(instance)
+                RemoveInstance(instance)
             End If
             Return True
         End Function
@@ -240,41 +240,6 @@ Namespace DataModel.Helpers
             Return True
         End Function
 
-        ''' <summary>
-        ''' faceObject must be a Face, or DirectCast throws.
-        ''' </summary>
-        Private Shared Function CreateFace(model As Long, faceObject As Object, flag As Boolean) As Long
-            Dim outerBoundary As Long = XFcOtKjc7hMcVJxM2E0D(model, PS5WnbjcS0WZButMvVXs(faceObject), True, flag)
-            Dim innerBoundaries As Long() = Nothing
-            ' innerBoundaries stays Nothing for a face without inner boundaries, and Nothing is
-            ' what LNqdE3jcEUDdgbJX3rGB then receives.
-            If F46vnGjcKxIgNbbK7cRX(DirectCast(faceObject, Face).InnerBoundaries) > 0 Then
-                innerBoundaries = CType(KsZ3FwjcorYcd7ZefVbM(model, faceObject, flag), Long())
-            End If
-            Return LNqdE3jcEUDdgbJX3rGB(model, outerBoundary, innerBoundaries)
-        End Function
-
-        Private Shared Function CreateFaceFromBoundaries(model As Long, faceObject As Object, transformCoordinates As Boolean, includeInnerBoundaries As Boolean, flag As Boolean) As Long
-            Dim coordinates As Double()
-            ' Only the transformed path passes the coordinates through VoOfPgjcBffEFx9WqYnI. The
-            ' other path casts them unchanged.
-            If transformCoordinates = True Then
-                coordinates = CType(VoOfPgjcBffEFx9WqYnI(PS5WnbjcS0WZButMvVXs(faceObject), False, True, NFTTC5jcTialUWFWsZUN(faceObject)), Double())
-            Else
-                coordinates = CType(PS5WnbjcS0WZButMvVXs(faceObject), Double())
-            End If
-
-            Dim outerBoundary As Long = XFcOtKjc7hMcVJxM2E0D(model, coordinates, flag, NFTTC5jcTialUWFWsZUN(faceObject))
-            Dim innerBoundaries As Long() = Nothing
-            ' When includeInnerBoundaries is False, the inner boundaries are skipped even if the
-            ' face has some.
-            If includeInnerBoundaries = True Then
-                If F46vnGjcKxIgNbbK7cRX(DirectCast(faceObject, Face).InnerBoundaries) > 0 Then
-                    innerBoundaries = CType(aEmIPojcerpA3goBcQJ7(model, faceObject, transformCoordinates, flag, NFTTC5jcTialUWFWsZUN(faceObject)), Long())
-                End If
-            End If
-            Return LNqdE3jcEUDdgbJX3rGB(model, outerBoundary, innerBoundaries)
-        End Function
 
     End Class
 

@@ -229,8 +229,8 @@ Namespace DataModel.Helpers
 					' Porovnávají se šířky objektu v osách X a Y s rozměry actoru
 					itemWidthX = box.XMax - box.XMin
 					itemWidthY = box.YMax - box.YMin
-					actorWidthX = _actor.BoundingBox.XMax - _actor.BoundingBox.XMin
-					actorWidthY = _actor.BoundingBox.YMax - _actor.BoundingBox.YMin
+					actorWidthX = _actor.AABB.XMax - _actor.AABB.XMin
+					actorWidthY = _actor.AABB.YMax - _actor.AABB.YMin
 					' Clip when the item is thinner than the tolerance or spans the actor to
 					' within it. Example: actor 10 wide, item 9.995, tolerance 0.01 gives a
 					' difference of 0.005, so clip. An item wider than the actor gives a negative
@@ -247,7 +247,7 @@ Namespace DataModel.Helpers
 				If checkType = ClippingPlanesCheckType.longestXY OrElse checkType = ClippingPlanesCheckType.XY Then
 					' Porovnává se výška objektu s výškou actoru
 					itemHeight = box.ZMax - box.ZMin
-					actorHeight = _actor.BoundingBox.ZMax - _actor.BoundingBox.ZMin
+					actorHeight = _actor.AABB.ZMax - _actor.AABB.ZMin
 					If itemHeight < tolerance OrElse actorHeight - itemHeight < tolerance Then
 						clipZ = True
 					End If
@@ -255,7 +255,7 @@ Namespace DataModel.Helpers
 					' Porovnává se délka objektu v hlavní ose směru s délkou actoru
 					direction = GetDirection(New Matrix4())
 					itemLength = GetSortAxisLength(box, direction)
-					actorLength = GetSortAxisLength(_actor.BoundingBox, direction)
+					actorLength = GetSortAxisLength(_actor.AABB, direction)
 					If itemLength < tolerance OrElse actorLength - itemLength < tolerance Then
 						' Ties go to Y, matching GetSortAxisLength, so the axis that was measured
 						' is the axis that gets clipped.

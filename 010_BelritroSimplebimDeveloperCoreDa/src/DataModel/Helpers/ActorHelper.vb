@@ -33,7 +33,7 @@ Partial Public NotInheritable Class ActorHelper
             surfaces = GetXPositiveSurfaces(transformed, geometryName, angle, equal)
 
             For Each surface As Surface In surfaces
-                totalArea += surface.Area
+                totalArea += surface.GetArea()
             Next
 
             GetAreaXPositive = totalArea
@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ActorHelper
             surfaces = GetXNegativeSurfaces(transformed, geometryName, angle, equal)
 
             For Each surface As Surface In surfaces
-                totalArea += surface.Area
+                totalArea += surface.GetArea()
             Next
 
             GetAreaXNegative = totalArea
@@ -84,7 +84,7 @@ Partial Public NotInheritable Class ActorHelper
             surfaces = GetYPositiveSurfaces(transformed, geometryName, angle, equal)
 
             For Each surface As Surface In surfaces
-                totalArea += surface.Area
+                totalArea += surface.GetArea()
             Next
 
             GetAreaYPositive = totalArea
@@ -112,7 +112,7 @@ Partial Public NotInheritable Class ActorHelper
             surfaces = GetYNegativeSurfaces(transformed, geometryName, angle, equal)
 
             For Each surface As Surface In surfaces
-                totalArea += surface.Area
+                totalArea += surface.GetArea()
             Next
 
             ' Hands back the same list that was summed, so the caller gets exactly the faces
@@ -139,7 +139,7 @@ Partial Public NotInheritable Class ActorHelper
             surfaces = GetZPositiveSurfaces(transformed, geometryName, angle, equal)
 
             For Each surface As Surface In surfaces
-                totalArea += surface.Area
+                totalArea += surface.GetArea()
             Next
 
             GetAreaZPositive = totalArea
@@ -163,7 +163,7 @@ Partial Public NotInheritable Class ActorHelper
             surfaces = GetZNegativeSurfaces(transformed, geometryName, angle, equal)
 
             For Each surface As Surface In surfaces
-                totalArea += surface.Area
+                totalArea += surface.GetArea()
             Next
 
             GetAreaZNegative = totalArea
@@ -202,10 +202,10 @@ Partial Public NotInheritable Class ActorHelper
                 ' The first face seeds the maximum, so an empty list keeps 0.0. For faces of 3.0,
                 ' 7.5 and 2.0 the result is 7.5.
                 If firstTime Then
-                    maximumArea = surface.Area
+                    maximumArea = surface.GetArea()
                     firstTime = False
                 Else
-                    totalArea = surface.Area
+                    totalArea = surface.GetArea()
                     If maximumArea < totalArea Then
                         maximumArea = totalArea
                     End If
@@ -245,7 +245,7 @@ Partial Public NotInheritable Class ActorHelper
             If surfaces.Count > 0 Then
 
                 For Each surface As Surface In surfaces
-                    totalArea += surface.Area
+                    totalArea += surface.GetArea()
                 Next
 
                 GetTopMostSurfacesArea = totalArea
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class ActorHelper
             If surfaces.Count > 0 Then
 
                 For Each surface As Surface In surfaces
-                    totalArea += surface.Area
+                    totalArea += surface.GetArea()
                 Next
 
                 GetBottomMostSurfacesArea = totalArea
@@ -320,7 +320,7 @@ Partial Public NotInheritable Class ActorHelper
         If Not surface Is Nothing Then
 
 
-            GetLeftMostSurfaceArea = surface.Area
+            GetLeftMostSurfaceArea = surface.GetArea()
 
         Else
             GetLeftMostSurfaceArea = 0.0
@@ -352,7 +352,7 @@ Partial Public NotInheritable Class ActorHelper
         If Not surface Is Nothing Then
 
 
-            GetRightMostSurfaceArea = surface.Area
+            GetRightMostSurfaceArea = surface.GetArea()
 
         Else
             GetRightMostSurfaceArea = 0.0

@@ -24,7 +24,7 @@ Namespace DataModel.Helpers
                 ' When no cell is found, the function ends without a Return, so VB gives back
                 ' False and value keeps whatever the caller passed in. Callers should test the
                 ' result before reading value.
-                Return Me.TryGetStringValue(cellValue, value)
+                Return Me.TryCastStringValue(cellValue, value)
             End If
 
         End Function
@@ -46,7 +46,7 @@ Namespace DataModel.Helpers
                 ' This has the same fall-through as the identity overload. A missing cell gives
                 ' False and leaves value as passed in, so a reused variable can still hold an
                 ' earlier value.
-                Return Me.TryGetStringValue(cellValue, value)
+                Return Me.TryCastStringValue(cellValue, value)
             End If
 
         End Function
@@ -67,7 +67,7 @@ Namespace DataModel.Helpers
             If Me.TryGetCellValue(columnIdentitySourceKey, cellValue) Then
                 ' If the lookup fails, this method writes nothing to value and returns False by
                 ' default. Only the cell-value overload below decides the result for a found cell.
-                Return Me.TryGetStringValue(cellValue, value)
+                Return Me.TryCastStringValue(cellValue, value)
             End If
 
         End Function

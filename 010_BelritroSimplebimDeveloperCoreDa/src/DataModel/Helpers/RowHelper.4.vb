@@ -25,7 +25,7 @@ Partial Public NotInheritable Class RowHelper
             Return Nothing
         End If
 
-        Return CastObjectOrThrowToDoubleValueList(cellValue)
+        Return ConvertCellValueToDoubleValueList(cellValue)
     End Function
 
     ''' <summary>

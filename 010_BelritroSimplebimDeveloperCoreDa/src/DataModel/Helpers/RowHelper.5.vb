@@ -18,7 +18,7 @@ Namespace DataModel.Helpers
                               ByRef value As BooleanValueList) As Boolean
             Dim cell As CellValueBase = Nothing
             If TryGetCellValue(columnIdentity, cell) Then
-                Return cast2BooleanList(cell, value)
+                Return CastCellValueOrFailToBooleanValueList(cell, value)
             End If
             Return False
         End Function
@@ -27,7 +27,7 @@ Namespace DataModel.Helpers
                              ByRef value As BooleanValueList) As Boolean
             Dim cell As CellValueBase = Nothing
             If TryGetCellValue(columnIdentityKey, cell) Then
-                Return cast2BooleanList(cell, value)
+                Return CastCellValueOrFailToBooleanValueList(cell, value)
             End If
             Return False
         End Function
@@ -36,7 +36,7 @@ Namespace DataModel.Helpers
                              ByRef value As BooleanValueList) As Boolean
             Dim cell As CellValueBase = Nothing
             If TryGetCellValue(columnIdentitySourceKey, cell) Then
-                Return cast2BooleanList(cell, value)
+                Return CastCellValueOrFailToBooleanValueList(cell, value)
             End If
             Return False
         End Function

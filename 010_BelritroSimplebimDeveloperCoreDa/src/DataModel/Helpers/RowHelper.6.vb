@@ -29,7 +29,7 @@ Namespace DataModel.Helpers
             If TryGetCellValue(column, cellValue) Then
                 ' The result covers both steps: True needs the cell to exist and the cast to an
                 ' integer value list to succeed.
-                Return TryCastCellValueToIntegerValueList(cellValue, value)
+                Return cast2integerValueList(cellValue, value)
             End If
 
             Return False
@@ -54,7 +54,7 @@ Namespace DataModel.Helpers
             ' Same two-step pattern as the column overload. Only the lookup key differs, so a
             ' change to the cast rule applies to every overload at once.
             If TryGetCellValue(columnKey, cellValue) Then
-                Return TryCastCellValueToIntegerValueList(cellValue, value)
+                Return cast2integerValueList(cellValue, value)
             End If
 
             Return False
@@ -80,7 +80,7 @@ Namespace DataModel.Helpers
             ' they pass to TryGetCellValue. The cast step and the meaning of the result are the
             ' same.
             If TryGetCellValue(columnIdentity, cellValue) Then
-                Return TryCastCellValueToIntegerValueList(cellValue, value)
+                Return cast2integerValueList(cellValue, value)
             End If
 
             Return False
@@ -99,7 +99,7 @@ Namespace DataModel.Helpers
             Dim cellValue As CellValueBase = Nothing
 
             If TryGetCellValue(columnIdentityKey, cellValue) Then
-                Return TryCastCellValueToIntegerValueList(cellValue, value)
+                Return cast2integerValueList(cellValue, value)
             End If
 
             Return False
@@ -120,7 +120,7 @@ Namespace DataModel.Helpers
             ' A String argument selects this overload, so the text is matched as a column identity
             ' source key.
             If TryGetCellValue(columnIdentitySourceKey, cellValue) Then
-                Return TryCastCellValueToIntegerValueList(cellValue, value)
+                Return cast2integerValueList(cellValue, value)
             End If
 
             Return False

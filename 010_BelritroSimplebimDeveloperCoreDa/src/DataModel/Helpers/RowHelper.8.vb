@@ -22,7 +22,7 @@ Namespace DataModel.Helpers
             Dim cellValue As CellValueBase = GetCellValue(columnIdentity)
             If cellValue Is Nothing Then Return Nothing
 
-            Return MyGetDateValue(cellValue)
+            Return GetDateValue(cellValue)
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -30,7 +30,7 @@ Namespace DataModel.Helpers
             Dim cellValue As CellValueBase = GetCellValue(columnIdentityKey)
             If cellValue Is Nothing Then Return Nothing
 
-            Return MyGetDateValue(cellValue)
+            Return GetDateValue(cellValue)
         End Function
 
         ''' <summary>
@@ -42,7 +42,7 @@ Namespace DataModel.Helpers
             Dim cellValue As CellValueBase = GetCellValue(columnIdentitySourceKey)
             If cellValue Is Nothing Then Return Nothing
 
-            Return MyGetDateValue(cellValue)
+            Return GetDateValue(cellValue)
         End Function
 #End Region
 

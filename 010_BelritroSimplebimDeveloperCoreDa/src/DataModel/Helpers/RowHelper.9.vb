@@ -26,7 +26,7 @@ Namespace DataModel.Helpers
       Dim cellValue As CellValueBase = GetCellValue(column)
 
       If cellValue IsNot Nothing Then
-        Return GetTimeOfDayValue(cellValue)
+        Return MyGetTimeOfDayValue(cellValue)
       Else
         Return Nothing
       End If
@@ -41,7 +41,7 @@ Namespace DataModel.Helpers
       Dim cellValue As CellValueBase = GetCellValue(columnKey)
 
       If cellValue IsNot Nothing Then
-        Return GetTimeOfDayValue(cellValue)
+        Return MyGetTimeOfDayValue(cellValue)
       Else
         Return Nothing
       End If
@@ -56,7 +56,7 @@ Namespace DataModel.Helpers
       Dim cellValue As CellValueBase = GetCellValue(columnIdentity)
 
       If cellValue IsNot Nothing Then
-        Return GetTimeOfDayValue(cellValue)
+        Return MyGetTimeOfDayValue(cellValue)
       Else
         Return Nothing
       End If
@@ -71,7 +71,7 @@ Namespace DataModel.Helpers
       Dim cellValue As CellValueBase = GetCellValue(columnIdentityKey)
 
       If cellValue IsNot Nothing Then
-        Return GetTimeOfDayValue(cellValue)
+        Return MyGetTimeOfDayValue(cellValue)
       Else
         Return Nothing
       End If
@@ -86,7 +86,7 @@ Namespace DataModel.Helpers
       Dim cellValue As CellValueBase = GetCellValue(columnIdentitySourceKey)
 
       If cellValue IsNot Nothing Then
-        Return GetTimeOfDayValue(cellValue)
+        Return MyGetTimeOfDayValue(cellValue)
       Else
         Return Nothing
       End If

@@ -20,6 +20,10 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
             this._y = v[1];
             this._z = v[2];
         }
+        // A copy, as part 010's geometry helpers construct one from another vector.
+        public Vector3(Vector3 v) : this(v.mX, v.mY, v.mZ)
+        {
+        }
         public Vector3()
         {
             _x = 0;
@@ -141,6 +145,16 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
         public static Vector3 operator *(Vector3 v, double f)
         {
             return new Vector3(f * v.mX, f * v.mY, f * v.mZ);
+        }
+        // The dot product, as part 010's geometry helpers multiply two vectors.
+        public static double operator *(Vector3 l, Vector3 r)
+        {
+            return l.Dot(r);
+        }
+        // The length, as part 010's geometry helpers convert a vector to a number (CDbl).
+        public static explicit operator double(Vector3 v)
+        {
+            return v.Length();
         }
         public static Vector3 operator +(Vector3 l, Vector3 r)
         {

@@ -10,8 +10,6 @@ Namespace ReferenceGeometry
 
     Partial Public NotInheritable Class Actor3D
         Implements IDisposable
-        Private _ParentActor As Actor3DCollection
-        Private _key As Integer
         Private _GeometryItemKey As ReferenceGeometryItemKey
         Private _additionalGeometries As Dictionary(Of String, ReferenceGeometryItemKey)
         Private _storageType As GeometryStorageType
@@ -23,11 +21,6 @@ Namespace ReferenceGeometry
         ''' <remarks></remarks>
         Private _trafoMatrix() As Double
 
-        ''' <summary>
-        ''' Key counter shared by every Actor3D in the process, not by one collection, so an
-        ''' automatic key never repeats an earlier automatic or explicit key in the process.
-        ''' </summary>
-        Private Shared _hashcode As Integer
         Private _disposed As Boolean
 
         Friend Sub New(parent As Actor3DCollection, vertices() As Double, triangles() As Integer, vertexCount As Integer, triangleCount As Integer, verticesHaveNormals As Boolean)
@@ -75,22 +68,10 @@ Namespace ReferenceGeometry
         ''' </summary>
         ''' <remarks>A key value of -1 creates a new key.</remarks>
         Private Sub createActor(parent As Actor3DCollection, keyValue As Integer)
-            _ParentActor = parent
-            If keyValue <> -1 Then
-                _key = keyValue
-                ' An explicit key moves the counter up to at least that value, so the next
-                ' automatic key cannot collide with it. For example, an explicit key of 5 followed
-                ' by an automatic one gives 6.
-                If _key > _hashcode Then
-                    _hashcode = _key
-                End If
-            Else
-                'Zero is reserved for "no actor" scenario
-                _hashcode += 1
-                ' The counter starts at 0 and is incremented before use, so the first automatic
-                ' key is 1 and 0 never becomes an automatic key.
-                _key = _hashcode
-            End If
+            ' One parent field and one key counter with Actor3D.vb's half (InitActor3D): a key of
+            ' -1 takes the next key of the shared counter, an explicit key raises the counter.
+            _parent = parent
+            _internalKey = GetLastSetKeyValue(keyValue)
             _storageType = GeometryStorageType.Default
         End Sub
         Public ReadOnly Property GeometryItemkey As ReferenceGeometryItemKey
@@ -102,7 +83,7 @@ Namespace ReferenceGeometry
             Get
                 ' The parent's owner must be a ReferenceGeometry3D, or DirectCast throws
                 ' InvalidCastException.
-                Return DirectCast(_ParentActor.Parent, ReferenceGeometry3D)
+                Return DirectCast(_parent.Parent, ReferenceGeometry3D)
             End Get
         End Property
         ''' <summary>
@@ -149,7 +130,7 @@ Namespace ReferenceGeometry
         Public Overrides Function GetHashCode() As Integer
             ' Identity is the key alone. Two actors with the same key count as equal even if their
             ' parents or geometry differ.
-            Return _key
+            Return _internalKey
         End Function
 
         Public Overrides Function Equals(obj As Object) As Boolean
@@ -228,7 +209,7 @@ Namespace ReferenceGeometry
             If is_Public Then
                 ' Only the public setters notify the parent. Constructors pass False, so no
                 ' notification is made for an actor that is still being built.
-                _ParentActor.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.ActorCollectionWithVerticesSet(Me)
             End If
         End Sub
 
@@ -243,7 +224,7 @@ Namespace ReferenceGeometry
                 geometry.SetGeometry(vertices, triangles, vertexCount, triangleCount, aabb, hashcode)
             End If
             If is_Public Then
-                _ParentActor.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.ActorCollectionWithVerticesSet(Me)
             End If
 
         End Sub
@@ -259,7 +240,7 @@ Namespace ReferenceGeometry
                 geometry.SetGeometry(vertices, triangles, faces, vertexCount, triangleCount, faceCount, aabb, hashcode)
             End If
             If is_Public Then
-                _ParentActor.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.ActorCollectionWithVerticesSet(Me)
             End If
 
         End Sub
@@ -275,7 +256,7 @@ Namespace ReferenceGeometry
                 geometry.SetGeometry(vertices, triangles, faces, faceVertices, vertexCount, triangleCount, faceCount, faceVerticesCount, aabb, hashcode)
             End If
             If is_Public Then
-                _ParentActor.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.ActorCollectionWithVerticesSet(Me)
             End If
 
         End Sub
@@ -300,7 +281,7 @@ Namespace ReferenceGeometry
             carrier = getBufferedCarrier(True)
             carrier.AddTriangleList(triangles, count)
             If is_public Then
-                _ParentActor.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.ActorCollectionWithVerticesSet(Me)
             End If
         End Sub
         ''' <summary>
@@ -325,7 +306,7 @@ Namespace ReferenceGeometry
             carrier = getBufferedCarrier(True)
             carrier.AddTriangleWithNormalsList(triangles, triangleCount)
             If (is_public) Then
-                _ParentActor.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.ActorCollectionWithVerticesSet(Me)
             End If
         End Sub
 
@@ -481,16 +462,13 @@ Namespace ReferenceGeometry
 
         Friend Property KeyValue() As Integer
             Get
-                Return _key
+                Return _internalKey
             End Get
             Set(value As Integer)
-                _key = value
                 ' Like createActor, this moves the shared counter up so later automatic keys stay
                 ' above this value. Because GetHashCode returns the key, changing it while the
                 ' actor sits in a hash-based collection makes that entry unreachable.
-                If _key > _hashcode Then
-                    _hashcode = _key
-                End If
+                SetKeyValue(value)
             End Set
         End Property
 
@@ -1246,7 +1224,7 @@ Namespace ReferenceGeometry
                 ' The actor is removed from the parent before it is marked disposed. If Remove
                 ' throws, the actor stays undisposed and Dispose can be retried. Repeated calls do
                 ' nothing.
-                _ParentActor.Remove(Me)
+                _parent.Remove(Me)
                 _disposed = True
             End If
         End Sub

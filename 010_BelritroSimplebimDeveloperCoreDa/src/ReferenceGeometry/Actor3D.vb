@@ -49,10 +49,55 @@ Namespace ReferenceGeometry
 
     Friend Sub New(ByVal keyValue As Integer, ByVal parent As Actor3DCollection, ByVal triangles As IEnumerable(Of Triangle3D), ByVal count As Integer)
       Me.InitActor3D(parent, keyValue)
-      Dim node As Geometry3DLeafNode = Me._geoColl.AddLeafNode(keyValue, triangles, count)
+      Dim node As Geometry3DLeafNode = Me._geoColl.CreateAddLeafGeometry3DNode(triangles, count)
       Me.SetGeometryNodeWithNewTopNode(node)
     End Sub
 
+
+    ' Constructors written for part 010 from Actor3DCollection's calls (the first commit holds none
+    ' of these forms); each starts as the triangle constructors do, through InitActor3D.
+
+    ''' <summary>
+    ''' An actor without geometry, bound to the collection but not stored in it.
+    ''' </summary>
+    Friend Sub New(ByVal parent As Actor3DCollection)
+      Me.InitActor3D(parent, -1)
+    End Sub
+
+    ''' <summary>
+    ''' An actor whose geometry is a transformation node holding the given matrix.
+    ''' </summary>
+    Friend Sub New(ByVal parent As Actor3DCollection, ByVal transformation As Double())
+      Me.InitActor3D(parent, -1)
+      Me._geomNode = Me._geoColl.CreateAddTransformationGeometry3DNode(transformation)
+    End Sub
+
+    ''' <summary>
+    ''' An actor whose top node is an existing node of the reference geometry.
+    ''' </summary>
+    Friend Sub New(ByVal parent As Actor3DCollection, ByVal geometryNodeKey As Geometry3DNodeKey)
+      Me.InitActor3D(parent, -1)
+      Me._geomNode = Me._geoColl.GetItem(geometryNodeKey)
+    End Sub
+
+    ''' <summary>
+    ''' An actor showing an existing geometry item, under a new top node.
+    ''' </summary>
+    Friend Sub New(ByVal parent As Actor3DCollection, ByVal geometryItemKey As Geometry3DItemKey)
+      Me.InitActor3D(parent, -1)
+      Me.SetGeometryNodeWithNewTopNode(Me._geoColl.CreateAddLeafGeometry3DNode(geometryItemKey))
+    End Sub
+
+    ''' <summary>
+    ''' Reads what WriteTo writes after the actor key: the top node key. When the nodes were read
+    ''' under new keys (nodesRenamed), the key is translated through the cube's node key pairs.
+    ''' </summary>
+    Friend Sub New(ByVal parent As Actor3DCollection, ByVal keyValue As Integer, ByVal reader As StreamSectionReader, ByVal nodesRenamed As Boolean, ByVal cube As Cube)
+      Me.InitActor3D(parent, keyValue)
+      Dim nodeKey As Integer = reader.ReadInt32()
+      If nodesRenamed Then nodeKey = cube.TranslateNodeKey(nodeKey)
+      Me._geomNode = Me._geoColl(nodeKey)
+    End Sub
 
 #Region "initialization"
 
@@ -119,7 +164,7 @@ Namespace ReferenceGeometry
     ''' under that, giving top branch, then branch, then geometry.
     ''' </summary>
     Private Sub SetGeometryNodeWithNewTopNode(ByVal geomNode As Geometry3DNodeBase)
-      Me._geomNode = Me._geoColl.AddTopNode()
+      Me._geomNode = Me._geoColl.CreateAddBranchNode()
       CType(Me._geomNode, Geometry3DBranchNode).AddChildBranchNode().AddChildNode(geomNode)
     End Sub
 
@@ -200,9 +245,8 @@ Namespace ReferenceGeometry
 
 
     Private Sub CreateTopNode(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triCount As Integer)
-      ' Here the leaf itself becomes the top node, with no branch above it. It is keyed with the
-      ' resolved internal key rather than the raw constructor argument.
-      Me._geomNode = Me._geoColl.AddLeafNodeWithNormals(Me.InternalKey, triangles, triCount)
+      ' Here the leaf itself becomes the top node, with no branch above it.
+      Me._geomNode = Me._geoColl.CreateAddLeafGeometry3DNode(triangles, triCount)
     End Sub
 
     ''' <summary>

@@ -105,7 +105,7 @@ Public NotInheritable Class Actor3DCollection
     ''' </summary>
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal geometryItemKey As Geometry3DItemKey) As Actor3D
-        If Me.m_3DReferenceGeometry.GeometryItems.Contains(geometryItemKey) = False Then
+        If Me.m_3DReferenceGeometry.GeometryItems.Contains(New ReferenceGeometryItemKey(geometryItemKey.Value)) = False Then
             Throw New ArgumentException("The associated geometry collection must contain the added geometry.", NameOf(geometryItemKey))
         Else
             Dim actor = New Actor3D(Me, geometryItemKey)
@@ -236,7 +236,7 @@ Public NotInheritable Class Actor3DCollection
     End Function
 
     Friend Function CreateActorFromGeometryItem(ByVal keyValue As Integer, ByVal geometryItemKey As Geometry3DItemKey) As Actor3D
-        If Me.m_3DReferenceGeometry.GeometryItems.Contains(geometryItemKey) = False Then
+        If Me.m_3DReferenceGeometry.GeometryItems.Contains(New ReferenceGeometryItemKey(geometryItemKey.Value)) = False Then
             Throw New ArgumentException("The associated geometry collection must contain the added geometry.", NameOf(geometryItemKey))
         Else
             Dim actor = New Actor3D(Me, geometryItemKey)

@@ -18,6 +18,39 @@ Namespace ReferenceGeometry
         ''' they are resolved, or if there is nothing to resolve.
         ''' </summary>
         Private m_paired3DContent As List(Of Integer)
+
+        ' Constructors written for part 010 from the calls of Geometry3DNodeCollection and of this
+        ' class (the first commit holds none); modelled on Geometry3DLeafNode's.
+
+        ''' <summary>
+        ''' An empty branch of the collection, connected.
+        ''' </summary>
+        Friend Sub New(ByVal keyValue As Integer, ByVal referenceGeometry As ReferenceGeometry3D)
+            MyBase.New(keyValue, True, referenceGeometry)
+            m_nodes = New HashSet(Of Geometry3DNodeBase)
+        End Sub
+
+        ''' <summary>
+        ''' An empty standalone branch with a new key, not connected to the collection.
+        ''' </summary>
+        Friend Sub New(ByVal referenceGeometry As ReferenceGeometry3D)
+            MyBase.New(Geometry3DNodeCollection.GetNewKey(), False, referenceGeometry)
+            m_nodes = New HashSet(Of Geometry3DNodeBase)
+        End Sub
+
+        ''' <summary>
+        ''' Reads what AppendToStreamSectionInternal writes: the child count and the child keys, kept
+        ''' until SetPaired3DContent resolves them.
+        ''' </summary>
+        Friend Sub New(ByVal keyValue As Integer, ByVal reader As Belritro.Simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader, ByVal referenceGeometry As ReferenceGeometry3D)
+            MyBase.New(keyValue, reader, referenceGeometry)
+            m_nodes = New HashSet(Of Geometry3DNodeBase)
+            Dim count As Integer = reader.ReadInt32()
+            m_paired3DContent = New List(Of Integer)(count)
+            For i As Integer = 1 To count
+                m_paired3DContent.Add(reader.ReadInt32())
+            Next
+        End Sub
         Public ReadOnly Property First As Geometry3DNodeBase
             Get
                 ' Throws InvalidOperationException if the branch has no children.
@@ -90,7 +123,7 @@ Namespace ReferenceGeometry
             ' A connected branch creates children through the shared Nodes collection. Otherwise
             ' the child is built standalone on the same ReferenceGeometry.
             If IsConnected Then
-                branchNode = CType(Me.ReferenceGeometry.Nodes.CreateBranchNode(), Geometry3DBranchNode)
+                branchNode = Me.ReferenceGeometry.Nodes.CreateAddBranchNode()
             Else
                 branchNode = New Geometry3DBranchNode(Me.ReferenceGeometry)
             End If
@@ -104,7 +137,7 @@ Namespace ReferenceGeometry
         Public Function AddChildLeafNode(ByVal itemKey As Geometry3DItemKey) As Geometry3DLeafNode
             Dim leafNode As Geometry3DLeafNode
             If IsConnected Then
-                leafNode = CType(Me.ReferenceGeometry.Nodes.CreateLeafNode(itemKey), Geometry3DLeafNode)
+                leafNode = Me.ReferenceGeometry.Nodes.CreateAddLeafGeometry3DNode(itemKey)
             Else
                 leafNode = New Geometry3DLeafNode(itemKey, Me.ReferenceGeometry)
             End If
@@ -509,9 +542,9 @@ Namespace ReferenceGeometry
         ''' set order. Any reader must consume the same layout.
         ''' </summary>
         Friend Overrides Sub AppendToStreamSectionInternal(ByVal writer As Belritro.Simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter)
-            writer.WriteCompressedInt32(m_nodes.Count)
+            writer.WriteInt32(m_nodes.Count)
             For Each node In m_nodes
-                writer.WriteCompressedInt32(node.KeyValue)
+                writer.WriteInt32(node.KeyValue)
             Next
         End Sub
 
@@ -524,7 +557,7 @@ Namespace ReferenceGeometry
             Dim nodeKeyValue As Integer
             For Each nodeKeyValue In m_paired3DContent
                 If paired Then
-                    nodeKeyValue = pairedCube.GetOtherKeyValue(nodeKeyValue)
+                    nodeKeyValue = pairedCube.TranslateNodeKey(nodeKeyValue)
                 End If
                 Dim node As Geometry3DNodeBase = Me.ReferenceGeometry.Nodes(nodeKeyValue)
                 If node IsNot Nothing Then

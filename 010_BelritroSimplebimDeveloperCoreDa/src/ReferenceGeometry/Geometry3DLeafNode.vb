@@ -21,6 +21,22 @@ Public Class Geometry3DLeafNode
     End Sub
 
     ''' <summary>
+    ''' A connected node referring to the item itemKeyValue (as Geometry3DNodeCollection creates them).
+    ''' </summary>
+    Friend Sub New(keyValue As Integer, itemKeyValue As Integer, referenceGeometry As ReferenceGeometry3D)
+        MyBase.New(keyValue, True, referenceGeometry)
+        m_geometry3DItemKeyValue = itemKeyValue
+    End Sub
+
+    ''' <summary>
+    ''' A standalone node with a new key referring to the item itemKey, not connected to the collection.
+    ''' </summary>
+    Friend Sub New(itemKey As Geometry3DItemKey, referenceGeometry As ReferenceGeometry3D)
+        MyBase.New(Geometry3DNodeCollection.GetNewKey(), False, referenceGeometry)
+        m_geometry3DItemKeyValue = itemKey.Value
+    End Sub
+
+    ''' <summary>
     ''' Lets copies take over the source node's connection state.
     ''' </summary>
     Private Sub New(keyValue As Integer, isConnected As Boolean, referenceGeometry As ReferenceGeometry3D)

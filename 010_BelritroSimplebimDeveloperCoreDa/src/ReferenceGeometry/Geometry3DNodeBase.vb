@@ -908,6 +908,7 @@ Namespace ReferenceGeometry
       End If
 
       childWriter.WriteInt32(_isIdenticalHash)
+      childWriter.Close()
 
       Me.AppendToStreamSectionInternal(writer)
 

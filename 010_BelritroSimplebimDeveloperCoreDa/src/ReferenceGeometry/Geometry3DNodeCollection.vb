@@ -114,7 +114,7 @@ Public Class Geometry3DNodeCollection
 
         Dim node As Geometry3DNodeBase
         Dim removedCount As Integer = 0
-        For Each item In Me.NodeDictionary
+        For Each item As KeyValuePair(Of Integer, Geometry3DNodeBase) In Me.NodeDictionary
             ' Same node as item.Value, fetched again by key.
             node = Me.NodeDictionary(item.Key)
             candidates.Add(node, False)
@@ -127,7 +127,7 @@ Public Class Geometry3DNodeCollection
 
         ' The loop runs over the separate candidates dictionary and not NodeDictionary, so
         ' removing from NodeDictionary inside it does not invalidate the enumeration.
-        For Each item In candidates
+        For Each item As KeyValuePair(Of Geometry3DNodeBase, Boolean) In candidates
             If item.Value = False Then
                 ' The node leaves the hash check groups as well as the node dictionary. Otherwise
                 ' TryGetIdenticalNode would still hold its key value.
@@ -498,13 +498,13 @@ Public Class Geometry3DNodeCollection
     Friend Function DoReadNodes(br As StreamSectionReader, hasTriggered As Boolean, targetCube As Cube, nodeKeyMapping As Dictionary(Of Integer, Integer)) As Geometry3DNodeBase
 		Dim ret As Geometry3DNodeBase = Nothing
 		Dim nodeKey As Integer = br.ReadInt32()
-		Dim tmpNodeType As Cube.Geometry3DNodeTypeEnum = CType(br.ReadByte(), Cube.Geometry3DNodeTypeEnum)
+		Dim tmpNodeType As Cube.SectionType = CType(br.ReadByte(), Cube.SectionType)
 		Select Case tmpNodeType
-			Case Cube.Geometry3DNodeTypeEnum.BranchNode
+			Case Cube.SectionType.Geometry3DBranchNode
 				' The stream holds the node key as an Int32, then the node type as one byte, then
-				' an Int32 that is skipped here. Each branch must consume exactly this layout
-				' before the node constructor reads its own data.
-				br.SkipInt32()
+				' the Int64 section length, skipped here. Each branch must consume exactly this
+				' layout before the node constructor reads its own data.
+				br.ReadInt64()
 				' Nodes of a triggered (nested) reference get a fresh key, because their saved
 				' keys may already be in use in the target cube. The saved-to-new key pair is
 				' recorded on the target cube so later references to the saved key can be
@@ -516,8 +516,8 @@ Public Class Geometry3DNodeCollection
 					Geometry3DNodeCollection.SetCounter(nodeKey)
 					ret = New Geometry3DBranchNode(nodeKey, br, ReferenceGeometry)
 				End If
-			Case Cube.Geometry3DNodeTypeEnum.LeafNode
-				br.SkipInt32()
+			Case Cube.SectionType.Geometry3DLeafNode
+				br.ReadInt64()
 				If hasTriggered = True Then
 					ret = New Geometry3DLeafNode(Geometry3DNodeCollection.GetNewKey(), br, ReferenceGeometry, hasTriggered, nodeKeyMapping)
 					targetCube.AddNodeKeyMapping(nodeKey, ret.KeyValue)
@@ -525,8 +525,8 @@ Public Class Geometry3DNodeCollection
 					Geometry3DNodeCollection.SetCounter(nodeKey)
 					ret = New Geometry3DLeafNode(nodeKey, br, ReferenceGeometry, hasTriggered, nodeKeyMapping)
 				End If
-			Case Cube.Geometry3DNodeTypeEnum.TransformationNode
-				br.SkipInt32()
+			Case CType(65, Cube.SectionType)
+				br.ReadInt64()
 				If hasTriggered = True Then
 					ret = New Geometry3DTransformationNode(Geometry3DNodeCollection.GetNewKey(), br, ReferenceGeometry)
 					targetCube.AddNodeKeyMapping(nodeKey, ret.KeyValue)

@@ -21,6 +21,15 @@ Public Class Geometry3DTransformationNode
 		MyBase.New(keyValue, reader, referenceGeometry)
 	End Sub
 
+	''' <summary>
+	''' A connected node holding the transformation values (written for part 010 from
+	''' Geometry3DNodeCollection.CreateAddTransformationGeometry3DNode).
+	''' </summary>
+	Friend Sub New(ByVal keyValue As Integer, ByVal values As Double(), ByVal referenceGeometry As ReferenceGeometry3D)
+		MyBase.New(keyValue, True, referenceGeometry)
+		Transformation = values
+	End Sub
+
 	Protected Overrides Sub ConnectInternal()
 	End Sub
 

@@ -236,7 +236,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     If createNewKeys Then
                         ' Item keys are mapped per geometry. A fresh map keeps a stored key from
                         ' matching an item of a previous section. Without remapping the map stays
-                        ' Nothing and is passed to ReadNode as such.
+                        ' Nothing and is passed to DoReadNodes as such.
                         itemKeyMap = New Dictionary(Of Integer, Integer)()
                     End If
 
@@ -302,14 +302,14 @@ Public NotInheritable Class ReferenceGeometryCollection
                     If sectionType = Cube.SectionType.ReferenceGeometry3DVersion5 OrElse sectionType = Cube.SectionType.ReferenceGeometry3DVersion6 Then
                         nodeCount = reader.ReadInt32()
                         For j = 1 To nodeCount
-                            node3D = geometry3D.Nodes.ReadNode(reader, createNewKeys, Me.Cube, itemKeyMap)
+                            node3D = geometry3D.Nodes.DoReadNodes(reader, createNewKeys, Me.Cube, itemKeyMap)
                         Next
 
                         ' Children are resolved in a second pass, after every node of the section
                         ' has been read. A branch can therefore refer to a node stored after it.
                         For Each node3D In geometry3D.Nodes
                             If TypeOf node3D Is Geometry3DBranchNode Then
-                                DirectCast(node3D, Geometry3DBranchNode).ResolveChildren(createNewKeys, Me.Cube)
+                                DirectCast(node3D, Geometry3DBranchNode).SetPaired3DContent(createNewKeys, Me.Cube)
                             End If
                         Next
                     End If
@@ -322,10 +322,10 @@ Public NotInheritable Class ReferenceGeometryCollection
                         ' and an optional matrix inline.
                         If sectionType = Cube.SectionType.ReferenceGeometry3DVersion5 OrElse sectionType = Cube.SectionType.ReferenceGeometry3DVersion6 Then
                             If createNewKeys Then
-                                actor3DInstance = geometry3D.Actors.ReadActor(-1, reader, createNewKeys, Me.Cube)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromStream(-1, reader, createNewKeys, Me.Cube)
                                 actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                             Else
-                                actor3DInstance = geometry3D.Actors.ReadActor(actorKey, reader, createNewKeys, Me.Cube)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromStream(actorKey, reader, createNewKeys, Me.Cube)
                             End If
                         Else
                             itemKey = reader.ReadInt32()
@@ -345,7 +345,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                         actor3DInstance = geometry3D.Actors.Add(matrix)
                                         actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                                     Else
-                                        actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, matrix)
+                                        actor3DInstance = geometry3D.Actors.CreateActorFromTransformation(actorKey, matrix)
                                     End If
                                 End If
                             Else
@@ -362,7 +362,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                     actor3DInstance = geometry3D.Actors.Add(geometryItemKey)
                                     actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                                 Else
-                                    actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, geometryItemKey)
+                                    actor3DInstance = geometry3D.Actors.CreateActorFromGeometryItem(actorKey, geometryItemKey)
                                 End If
 
                                 If reader.ReadBoolean() Then
@@ -473,7 +473,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             Else
                                 ' Without remapping, the created actor is not needed, so the
                                 ' result is not kept.
-                                geometry3D.Actors.AddWithKey(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
+                                geometry3D.Actors.CreateActorFromTrianglesWithNormals(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
                             End If
                         Else
                             triangleList = New List(Of Triangle3D)(triangleCount)
@@ -499,7 +499,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 actor3DInstance = geometry3D.Actors.Add(triangleList, triangleList.Count)
                                 actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                             Else
-                                geometry3D.Actors.AddWithKey(actorKey, triangleList, triangleList.Count)
+                                geometry3D.Actors.CreateActorFromTriangles(actorKey, triangleList, triangleList.Count)
                             End If
                         End If
 
@@ -676,12 +676,12 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' Items, then nodes, then actors: this order matches the read order in ReadBinary.
                 sectionWriter.WriteInt32(geometry3D.Nodes.Count)
                 For Each node As Geometry3DNodeBase In geometry3D.Nodes
-                    node.WriteBinary(sectionWriter)
+                    node.AppendToStreamSection(sectionWriter)
                 Next
 
                 sectionWriter.WriteInt32(geometry3D.Actors.Count)
                 For Each actor As Actor3D In geometry3D.Actors
-                    actor.WriteBinary(sectionWriter)
+                    actor.WriteTo(sectionWriter)
                 Next
 
                 sectionWriter.Close()
@@ -859,7 +859,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 ' Here the actor always keeps its stored key, even when keys are
                                 ' remapped. The pair recorded in actorKeyMap then maps that key to
                                 ' the actor's key.
-                                actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, matrix)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromTransformation(actorKey, matrix)
                                 If actorKeyMap IsNot Nothing Then
                                     actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                                 End If
@@ -874,7 +874,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             geometryItemKey = New Geometry3DItemKey(itemKey)
 
                             If actorKeyMap Is Nothing Then
-                                actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, geometryItemKey)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromGeometryItem(actorKey, geometryItemKey)
                             Else
                                 actor3DInstance = geometry3D.Actors.Add(geometryItemKey)
                                 actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)
@@ -942,7 +942,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             Next
 
                             If actorKeyMap Is Nothing Then
-                                geometry3D.Actors.AddWithKey(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
+                                geometry3D.Actors.CreateActorFromTrianglesWithNormals(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
                             Else
                                 actor3DInstance = geometry3D.Actors.Add(triangleWithNormalsList, triangleWithNormalsList.Count)
                                 actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)
@@ -967,7 +967,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             Next
 
                             If actorKeyMap Is Nothing Then
-                                geometry3D.Actors.AddWithKey(actorKey, triangleList, triangleList.Count)
+                                geometry3D.Actors.CreateActorFromTriangles(actorKey, triangleList, triangleList.Count)
                             Else
                                 actor3DInstance = geometry3D.Actors.Add(triangleList, triangleList.Count)
                                 actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)

@@ -33,9 +33,9 @@ Namespace DataModel.Helpers
             ' The lookup resolves the column first so that an unknown key returns False without
             ' touching the cells. The removal then uses the column's own Key rather than the
             ' argument as passed.
-            Dim column As ColumnBase = _row.Table.Columns(columnKey)
+            Dim column As ColumnBase = _parentRow.Table.Columns(columnKey)
             If column Is Nothing Then Return False
-            Return _row.Cells.Remove(column.Key)
+            Return _parentRow.Cells.Remove(column.Key)
         End Function
 
         ''' <summary>
@@ -52,15 +52,15 @@ Namespace DataModel.Helpers
 
             ' Without 3D reference geometry on the model there are no actors to look up, so this
             ' returns False before asking the row.
-            If Not _row.Model.HasReferenceGeometry3D Then Return False
+            If Not _parentRow.Model.HasReferenceGeometry3D Then Return False
 
-            If Not _row.TryGetReferenceGeometry3D(refGeometry) Then Return False
+            If Not _parentRow.TryGetGeometryObjects3D(refGeometry) Then Return False
 
             ' Only the first actor key is tried, because the loop returns on its first pass. If
             ' that lookup fails, the result is False and later keys are ignored. DirectCast throws
             ' if Actors is not an Actor3DCollection.
             For Each actorKey As Actor3DKey In refGeometry.ActorKeys
-                Return DirectCast(_row.Model.ReferenceGeometry3D.Actors, _
+                Return DirectCast(_parentRow.Model.ReferenceGeometry3D.Actors, _
                                   Actor3DCollection).TryGetActor(actorKey, actor)
             Next
 
@@ -111,7 +111,7 @@ Namespace DataModel.Helpers
         Public Function TryGetTransformationOfFirstActorInModelUnits( _
             ByRef transformation As Math.Double.Matrix4) As Boolean
             Dim actor As Actor3D = Nothing
-            Dim rowModel As Model = _row.Model
+            Dim rowModel As Model = _parentRow.Model
 
             ' AndAlso keeps actor from being read when no actor was found.
             If TryGetFirstActor(actor) AndAlso actor.HasTransformation Then
@@ -145,11 +145,11 @@ Namespace DataModel.Helpers
         ''' Clears <see cref="Row"/>.
         ''' </summary>
         Friend Sub Dispose()
-            ' Calling Dispose again has no effect. Afterwards _row is Nothing, so the other
+            ' Calling Dispose again has no effect. Afterwards _parentRow is Nothing, so the other
             ' methods throw NullReferenceException.
             If IsDisposed Then Exit Sub
 
-            _row = Nothing
+            _parentRow = Nothing
             _disposed = True
         End Sub
 #End Region

@@ -23,10 +23,8 @@ Namespace DataModel.Helpers
 
             Dim cellValue As CellValueBase
             cellValue = GetCellValue(columnIdentitySourceKey)
-            ' The cell is typed CellValueBase, so this call binds to the overload that takes a
-            ' cell value instead of recursing into this String overload. A missing cell returns
-            ' Nothing before that call is made.
-            Return If(cellValue Is Nothing, Nothing, GetMeasureValue(cellValue))
+            ' A missing cell returns Nothing before the cast is made.
+            Return If(cellValue Is Nothing, Nothing, CastCellValueToMeasureValue(cellValue))
         End Function
 
 #Region "Measure value list"

@@ -7,11 +7,6 @@ Namespace DataModel.Helpers
 
 #Region "Private members"
 
-    ''' <summary>
-    ''' Every getter reads from this row, and TryGetReferencedRow also dereferences its Table.Model.
-    ''' It must be set before any member is called.
-    ''' </summary>
-    Private _row As Row
 
 #End Region
 
@@ -158,7 +153,7 @@ Namespace DataModel.Helpers
         ' The lookup goes through the model that owns this row's table, so a reference can resolve
         ' to a row in any table of that model. The caller's row is assigned only when this
         ' succeeds.
-        If Me._row.Table.Model.TryGetTableRow(referenceValue, rowCandidate) Then
+        If Me._parentRow.Table.Model.Helper.TryGetTableRow(referenceValue, rowCandidate) Then
           row = rowCandidate
           Return True
         Else
@@ -184,7 +179,7 @@ Namespace DataModel.Helpers
 
       If TryGetReferenceValue(columnKey, referenceValue) Then
         Dim rowCandidate As Row = Nothing
-        If Me._row.Table.Model.TryGetTableRow(referenceValue, rowCandidate) Then
+        If Me._parentRow.Table.Model.Helper.TryGetTableRow(referenceValue, rowCandidate) Then
           row = rowCandidate
           Return True
         Else
@@ -208,7 +203,7 @@ Namespace DataModel.Helpers
 
       If TryGetReferenceValue(columnIdentity, referenceValue) Then
         Dim rowCandidate As Row = Nothing
-        If Me._row.Table.Model.TryGetTableRow(referenceValue, rowCandidate) Then
+        If Me._parentRow.Table.Model.Helper.TryGetTableRow(referenceValue, rowCandidate) Then
           row = rowCandidate
           Return True
         Else
@@ -232,7 +227,7 @@ Namespace DataModel.Helpers
 
       If TryGetReferenceValue(columnIdentityKey, referenceValue) Then
         Dim rowCandidate As Row = Nothing
-        If Me._row.Table.Model.TryGetTableRow(referenceValue, rowCandidate) Then
+        If Me._parentRow.Table.Model.Helper.TryGetTableRow(referenceValue, rowCandidate) Then
           row = rowCandidate
           Return True
         Else
@@ -257,7 +252,7 @@ Namespace DataModel.Helpers
 
       If TryGetReferenceValue(columnIdentitySourceKey, referenceValue) Then
         Dim rowCandidate As Row = Nothing
-        If Me._row.Table.Model.TryGetTableRow(referenceValue, rowCandidate) Then
+        If Me._parentRow.Table.Model.Helper.TryGetTableRow(referenceValue, rowCandidate) Then
           row = rowCandidate
           Return True
         Else

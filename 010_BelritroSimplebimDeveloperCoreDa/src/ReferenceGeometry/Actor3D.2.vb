@@ -209,7 +209,7 @@ Namespace ReferenceGeometry
             If is_Public Then
                 ' Only the public setters notify the parent. Constructors pass False, so no
                 ' notification is made for an actor that is still being built.
-                _parent.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.OnActorGeometryChanged(Me)
             End If
         End Sub
 
@@ -224,7 +224,7 @@ Namespace ReferenceGeometry
                 geometry.SetGeometry(vertices, triangles, vertexCount, triangleCount, aabb, hashcode)
             End If
             If is_Public Then
-                _parent.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.OnActorGeometryChanged(Me)
             End If
 
         End Sub
@@ -240,7 +240,7 @@ Namespace ReferenceGeometry
                 geometry.SetGeometry(vertices, triangles, faces, vertexCount, triangleCount, faceCount, aabb, hashcode)
             End If
             If is_Public Then
-                _parent.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.OnActorGeometryChanged(Me)
             End If
 
         End Sub
@@ -256,7 +256,7 @@ Namespace ReferenceGeometry
                 geometry.SetGeometry(vertices, triangles, faces, faceVertices, vertexCount, triangleCount, faceCount, faceVerticesCount, aabb, hashcode)
             End If
             If is_Public Then
-                _parent.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.OnActorGeometryChanged(Me)
             End If
 
         End Sub
@@ -281,7 +281,7 @@ Namespace ReferenceGeometry
             carrier = getBufferedCarrier(True)
             carrier.AddTriangleList(triangles, count)
             If is_public Then
-                _parent.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.OnActorGeometryChanged(Me)
             End If
         End Sub
         ''' <summary>
@@ -306,7 +306,7 @@ Namespace ReferenceGeometry
             carrier = getBufferedCarrier(True)
             carrier.AddTriangleWithNormalsList(triangles, triangleCount)
             If (is_public) Then
-                _parent.Parent.ActorCollectionWithVerticesSet(Me)
+                _parent.Parent.OnActorGeometryChanged(Me)
             End If
         End Sub
 
@@ -1014,10 +1014,10 @@ Namespace ReferenceGeometry
         Public ReadOnly Property IsReferencedByRows() As Boolean
             Get
                 checkDisposed()
-                For Each lModel As DataModel.Model In referenceGeometry.Models
+                For Each lModel As DataModel.Model In referenceGeometry.DatamodelReferences
                     ' Stops at the first model that has referencing rows, so it is cheaper than
                     ' RowReferenceCount.
-                    If (lModel.HasRowsReferencingActor(Me)) Then
+                    If (lModel.GetRowsReferencingActor3D(Key).Count > 0) Then
                         Return True
                     End If
                 Next
@@ -1036,11 +1036,11 @@ Namespace ReferenceGeometry
             Get
                 checkDisposed()
                 Dim lCount As Integer
-                For Each lModel As DataModel.Model In referenceGeometry.Models
+                For Each lModel As DataModel.Model In referenceGeometry.DatamodelReferences
                     ' Models without references are skipped before their rows are counted. The sum
                     ' covers all models of the parent geometry.
-                    If (lModel.HasRowsReferencingActor(Me)) Then
-                        lCount += lModel.GetRowsReferencingActor(Key).Count
+                    If (lModel.GetRowsReferencingActor3D(Key).Count > 0) Then
+                        lCount += lModel.GetRowsReferencingActor3D(Key).Count
                     End If
                 Next
                 Return lCount

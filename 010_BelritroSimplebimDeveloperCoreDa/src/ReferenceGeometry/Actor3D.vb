@@ -565,7 +565,7 @@ Namespace ReferenceGeometry
 
 
     Friend Sub CollectGeometryNodes(ByVal nodes As Dictionary(Of Geometry3DNodeBase, Boolean))
-      Me._geomNode.CollectGeometryNodes(nodes)
+      Me._geomNode.ResolveNodeUsage(nodes)
     End Sub
 
     ''' <summary>

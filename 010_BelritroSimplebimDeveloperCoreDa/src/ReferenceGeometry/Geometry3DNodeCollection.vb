@@ -122,7 +122,7 @@ Public Class Geometry3DNodeCollection
 
         ' With no actors nothing is marked, so every node of this collection is removed.
         For Each act In ReferenceGeometry.Actors
-            act.MarkRetainedGeometry(candidates)
+            act.CollectGeometryNodes(candidates)
         Next
 
         ' The loop runs over the separate candidates dictionary and not NodeDictionary, so

@@ -25,6 +25,16 @@ Namespace ReferenceGeometry
                 Return TryCast(GeometryItems(itemKey), Geometry3DItem)
             End Get
         End Property
+
+        ''' <summary>
+        ''' Tells every model using this geometry that the actor's transformation changed (Actor3D
+        ''' calls it after setting or clearing its matrix).
+        ''' </summary>
+        Friend Sub RefreshDependencies(actor As Actor3D)
+            For Each m As DataModel.Model In Me.DatamodelReferences
+                m.OnActor3DTransformationChanged(actor)
+            Next
+        End Sub
     End Class
 
     Partial Friend Class ReferenceGeometryItemCollection

@@ -24,56 +24,6 @@ Namespace DataModel.Helpers
     Partial Public NotInheritable Class ActorHelper
 #Region "BooleanOperation"
 
-        ''' <summary>
-        ''' Checks each axis span converted to meters and fails if any span exceeds 10,000,000 m.
-        ''' Because of Abs, min and max may come in either order. Example: a model in millimeters
-        ''' with minX 0 and maxX 2e10 gives 2e7 m, so the result is False.
-        ''' </summary>
-        Friend Shared Function IsWithinCoordinateLimits(ByVal model As Object, ByVal minX As Double, ByVal maxX As Double, ByVal minY As Double, ByVal maxY As Double, ByVal minZ As Double, ByVal maxZ As Double) As Boolean
-            Dim sourceUnit As LengthUnit
-            Dim secondValue, firstValue As Double
-            Dim result As Boolean
-            If Not deniedSubRoutines.Contains(968) Then
-                sourceUnit = Nothing
-                firstValue = 0
-                secondValue = 0
-                result = True
-                ' A model without units cannot be converted, so it passes the check.
-                If GetUnits(model) IsNot Nothing Then
-                    sourceUnit = CType(GetLengthUnit(GetUnits(model)), LengthUnit)
-                    ' If the unit cannot convert to meters, that axis is not checked and the
-                    ' result stays True.
-                    If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
-                        firstValue = ConvertValue(GetUnitConverter(), minX, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
-                        secondValue = ConvertValue(GetUnitConverter(), maxX, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
-                        If System.Math.Abs(firstValue - secondValue) > 10000000 Then
-                            result = False
-                        End If
-                    End If
-                Else
-                    Return True
-                End If
-            End If
-
-            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
-                firstValue = ConvertValue(GetUnitConverter(), minY, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
-                secondValue = ConvertValue(GetUnitConverter(), maxY, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
-                If System.Math.Abs(firstValue - secondValue) > 10000000 Then
-                    result = False
-                End If
-            End If
-
-            If CanConvert(GetUnitConverter(), sourceUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
-                firstValue = ConvertValue(GetUnitConverter(), minZ, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
-                secondValue = ConvertValue(GetUnitConverter(), maxZ, sourceUnit, New LengthUnit(DimensionalUnitName.Metre))
-                If System.Math.Abs(firstValue - secondValue) > 10000000 Then
-                    result = False
-                End If
-            End If
-            Return result
-
-        End Function
-
 
         Public Shared Function TryGetFacesForInstance(ByVal instance As Long, ByVal owlModel As Long, ByVal hasNormals As Boolean, ByVal includeNormalsToFaces As Boolean, ByRef faces As List(Of Face)) As Boolean
 

@@ -444,7 +444,7 @@ Namespace DataModel.Helpers
             ' The angle is given in degrees and is passed on as its cosine. For example, 0 degrees
             ' gives 1.0 and 60 degrees gives 0.5.
             cosAngle = System.Math.Cos(Matrix4.Deg2rad(angle))
-            result = GetSurfacesAlongAxis(Axis.XPositive, cosAngle, equal, transformed, geometryName)
+            result = GetSurfacesInDirection(Axis.XPositive, cosAngle, equal, transformed, geometryName)
 
             Return result
 
@@ -461,7 +461,7 @@ Namespace DataModel.Helpers
 
             ' Same as GetXPositiveSurfaces, but along the negative X axis.
             cosAngle = System.Math.Cos(Matrix4.Deg2rad(angle))
-            result = GetSurfacesAlongAxis(Axis.XNegative, cosAngle, equal, transformed, geometryName)
+            result = GetSurfacesInDirection(Axis.XNegative, cosAngle, equal, transformed, geometryName)
 
             Return result
 
@@ -479,7 +479,7 @@ Namespace DataModel.Helpers
             ' Same as GetXPositiveSurfaces, but along the positive Y axis. GetRightMostSurface
             ' uses this list as its candidates.
             cosAngle = System.Math.Cos(Matrix4.Deg2rad(angle))
-            result = GetSurfacesAlongAxis(Axis.YPositive, cosAngle, equal, transformed, geometryName)
+            result = GetSurfacesInDirection(Axis.YPositive, cosAngle, equal, transformed, geometryName)
 
             Return result
 

@@ -256,7 +256,7 @@ Namespace DataModel.Helpers
 				If actorInstance IsNot Nothing Then
 
 					Dim actorAABB As AxisAlignedBoundingBox = Nothing
-					actorAABB = actorInstance.AxisAlignedBoundingBox
+					actorAABB = actorInstance.AABB
 
 					' Actors without a box value are skipped, so they neither set nor widen the
 					' bounds.
@@ -297,7 +297,7 @@ Namespace DataModel.Helpers
 				If actorInstance IsNot Nothing Then
 
 					Dim actorAABB As AxisAlignedBoundingBox = Nothing
-					actorAABB = actorInstance.AxisAlignedBoundingBox
+					actorAABB = actorInstance.AABB
 
 					If actorAABB.HasValue Then
 

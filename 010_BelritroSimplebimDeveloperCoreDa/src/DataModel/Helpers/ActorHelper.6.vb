@@ -273,7 +273,7 @@ Namespace DataModel.Helpers
         Public Function IsAABBIntersectingPlane(plane As Vector3, d As Double, transformationMatrix As Matrix4) As Boolean
             'get 8 points from box and check if the plane is intersecting them
 
-            Dim aabb As AxisAlignedBoundingBox = GetAABBTransformed(m_actor, transformationMatrix)
+            Dim aabb As AxisAlignedBoundingBox = GetTransformedAABB(transformationMatrix, m_actor.AABB)
             ' p1 to p4 lie on XMin and p5 to p8 on XMax, covering each combination of Y and Z
             ' bounds once.
             Dim p1 As New Vector3(aabb.XMin, aabb.YMin, aabb.ZMin)
@@ -284,28 +284,28 @@ Namespace DataModel.Helpers
             Dim p6 As New Vector3(aabb.XMax, aabb.YMax, aabb.ZMin)
             Dim p7 As New Vector3(aabb.XMax, aabb.YMin, aabb.ZMax)
             Dim p8 As New Vector3(aabb.XMax, aabb.YMax, aabb.ZMax)
-            If IsPointOnPlane(plane, d, p1) Then
+            If IsPointIntersectingPlane(plane, d, p1) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p2) Then
+            If IsPointIntersectingPlane(plane, d, p2) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p3) Then
+            If IsPointIntersectingPlane(plane, d, p3) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p4) Then
+            If IsPointIntersectingPlane(plane, d, p4) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p5) Then
+            If IsPointIntersectingPlane(plane, d, p5) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p6) Then
+            If IsPointIntersectingPlane(plane, d, p6) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p7) Then
+            If IsPointIntersectingPlane(plane, d, p7) Then
                 Return True
             End If
-            If IsPointOnPlane(plane, d, p8) Then
+            If IsPointIntersectingPlane(plane, d, p8) Then
                 Return True
             End If
             Return False

@@ -241,7 +241,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     If createNewKeys Then
                         ' Item keys are mapped per geometry. A fresh map keeps a stored key from
                         ' matching an item of a previous section. Without remapping the map stays
-                        ' Nothing and is passed to ReadNode as such.
+                        ' Nothing and is passed to DoReadNodes as such.
                         itemKeyMap = New Dictionary(Of Integer, Integer)()
                     End If
 
@@ -274,7 +274,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 storageItem = New NativeGeometry3DItem()
                                 convertItem = True
                             Case GeometryStorageType.Array
-                                storageItem = New ArrayGeometry3DItem(geometry3D.Items)
+                                storageItem = New ArrayGeometry3DItem(geometry3D.GeometryItems)
                                 convertItem = True
                         End Select
 
@@ -282,24 +282,24 @@ Public NotInheritable Class ReferenceGeometryCollection
                             ' Passing -1 instead of the stored key takes a new key, which is read
                             ' back from the result and recorded for the node and actor lookups
                             ' that follow.
-                            geometryItemKey = geometry3D.Items.Add(storageItem, -1)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, -1).Value)
                             itemKeyMap.Add(itemKey, geometryItemKey.Value)
                         Else
-                            geometryItemKey = geometry3D.Items.Add(storageItem, itemKey)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, itemKey).Value)
                         End If
 
                         If convertItem Then
                             If verticesHaveNormals Then
                                 trianglesWithNormals = compressedItem.GetDecompressedTrianglesWithNormals()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
                             Else
                                 triangles = compressedItem.GetDecompressedTriangles()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(triangles, triangles.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(triangles, triangles.Count)
                             End If
                         Else
                             ' A compressed item kept as-is gets no SetTriangles call, only
                             ' Complete.
-                            DirectCast(storageItem, ITriangleStorage).Complete()
+                            DirectCast(storageItem, Geometry.ITriangleStorage).Complete()
                         End If
                     Next
 
@@ -307,14 +307,14 @@ Public NotInheritable Class ReferenceGeometryCollection
                     If sectionType = Cube.SectionType.ReferenceGeometry3DVersion5 OrElse sectionType = Cube.SectionType.ReferenceGeometry3DVersion6 Then
                         nodeCount = reader.ReadInt32()
                         For j = 1 To nodeCount
-                            node3D = geometry3D.Nodes.ReadNode(reader, createNewKeys, Me.Cube, itemKeyMap)
+                            node3D = geometry3D.Nodes.DoReadNodes(reader, createNewKeys, Me.Cube, itemKeyMap)
                         Next
 
                         ' Children are resolved in a second pass, after every node of the section
                         ' has been read. A branch can therefore refer to a node stored after it.
                         For Each node3D In geometry3D.Nodes
                             If TypeOf node3D Is Geometry3DBranchNode Then
-                                DirectCast(node3D, Geometry3DBranchNode).ResolveChildren(createNewKeys, Me.Cube)
+                                DirectCast(node3D, Geometry3DBranchNode).SetPaired3DContent(createNewKeys, Me.Cube)
                             End If
                         Next
                     End If
@@ -327,10 +327,10 @@ Public NotInheritable Class ReferenceGeometryCollection
                         ' and an optional matrix inline.
                         If sectionType = Cube.SectionType.ReferenceGeometry3DVersion5 OrElse sectionType = Cube.SectionType.ReferenceGeometry3DVersion6 Then
                             If createNewKeys Then
-                                actor3DInstance = geometry3D.Actors.ReadActor(-1, reader, createNewKeys, Me.Cube)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromStream(-1, reader, createNewKeys, Me.Cube)
                                 actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                             Else
-                                actor3DInstance = geometry3D.Actors.ReadActor(actorKey, reader, createNewKeys, Me.Cube)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromStream(actorKey, reader, createNewKeys, Me.Cube)
                             End If
                         Else
                             itemKey = reader.ReadInt32()
@@ -350,7 +350,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                         actor3DInstance = geometry3D.Actors.Add(matrix)
                                         actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                                     Else
-                                        actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, matrix)
+                                        actor3DInstance = geometry3D.Actors.CreateActorFromTransformation(actorKey, matrix)
                                     End If
                                 End If
                             Else
@@ -367,7 +367,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                     actor3DInstance = geometry3D.Actors.Add(geometryItemKey)
                                     actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                                 Else
-                                    actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, geometryItemKey)
+                                    actor3DInstance = geometry3D.Actors.CreateActorFromGeometryItem(actorKey, geometryItemKey)
                                 End If
 
                                 If reader.ReadBoolean() Then
@@ -478,7 +478,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             Else
                                 ' Without remapping, the created actor is not needed, so the
                                 ' result is not kept.
-                                geometry3D.Actors.AddWithKey(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
+                                geometry3D.Actors.CreateActorFromTrianglesWithNormals(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
                             End If
                         Else
                             triangleList = New List(Of Triangle3D)(triangleCount)
@@ -504,7 +504,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 actor3DInstance = geometry3D.Actors.Add(triangleList, triangleList.Count)
                                 actor3DKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                             Else
-                                geometry3D.Actors.AddWithKey(actorKey, triangleList, triangleList.Count)
+                                geometry3D.Actors.CreateActorFromTriangles(actorKey, triangleList, triangleList.Count)
                             End If
                         End If
 
@@ -655,8 +655,8 @@ Public NotInheritable Class ReferenceGeometryCollection
                 sectionWriter.WriteInt32(CInt(referenceGeometry.LengthUnit.UnitName))
                 sectionWriter.WriteBoolean(geometry3D.VerticesHaveNormals)
 
-                sectionWriter.WriteInt32(geometry3D.Items.Count)
-                For Each item In geometry3D.Items
+                sectionWriter.WriteInt32(geometry3D.GeometryItems.Count)
+                For Each item In geometry3D.GeometryItems
                     ' Every item is written in compressed form. An item held in another storage
                     ' type is converted on the fly.
                     If TypeOf item Is CompressedGeometry3DItem Then
@@ -681,12 +681,12 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' Items, then nodes, then actors: this order matches the read order in ReadBinary.
                 sectionWriter.WriteInt32(geometry3D.Nodes.Count)
                 For Each node As Geometry3DNodeBase In geometry3D.Nodes
-                    node.WriteBinary(sectionWriter)
+                    node.AppendToStreamSection(sectionWriter)
                 Next
 
                 sectionWriter.WriteInt32(geometry3D.Actors.Count)
                 For Each actor As Actor3D In geometry3D.Actors
-                    actor.WriteBinary(sectionWriter)
+                    actor.WriteTo(sectionWriter)
                 Next
 
                 sectionWriter.Close()
@@ -825,27 +825,27 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 storageItem = New NativeGeometry3DItem()
                                 convertItem = True
                             Case GeometryStorageType.Array
-                                storageItem = New ArrayGeometry3DItem(geometry3D.Items)
+                                storageItem = New ArrayGeometry3DItem(geometry3D.GeometryItems)
                                 convertItem = True
                         End Select
 
                         If actorKeyMap Is Nothing Then
-                            geometryItemKey = geometry3D.Items.Add(storageItem, itemKey)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, itemKey).Value)
                         Else
-                            geometryItemKey = geometry3D.Items.Add(storageItem, -1)
+                            geometryItemKey = New Geometry3DItemKey(geometry3D.GeometryItems.Add(storageItem, -1).Value)
                             itemKeyMap.Add(itemKey, geometryItemKey.Value)
                         End If
 
                         If convertItem Then
                             If verticesHaveNormals Then
                                 trianglesWithNormals = compressedItem.GetDecompressedTrianglesWithNormals()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(trianglesWithNormals, trianglesWithNormals.Count)
                             Else
                                 triangles = compressedItem.GetDecompressedTriangles()
-                                DirectCast(storageItem, ITriangleStorage).SetTriangles(triangles, triangles.Count)
+                                DirectCast(storageItem, Geometry.ITriangleStorage).SetTriangles(triangles, triangles.Count)
                             End If
                         Else
-                            DirectCast(storageItem, ITriangleStorage).Complete()
+                            DirectCast(storageItem, Geometry.ITriangleStorage).Complete()
                         End If
                     Next
 
@@ -864,7 +864,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                                 ' Here the actor always keeps its stored key, even when keys are
                                 ' remapped. The pair recorded in actorKeyMap then maps that key to
                                 ' the actor's key.
-                                actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, matrix)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromTransformation(actorKey, matrix)
                                 If actorKeyMap IsNot Nothing Then
                                     actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)
                                 End If
@@ -879,7 +879,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             geometryItemKey = New Geometry3DItemKey(itemKey)
 
                             If actorKeyMap Is Nothing Then
-                                actor3DInstance = geometry3D.Actors.AddWithKey(actorKey, geometryItemKey)
+                                actor3DInstance = geometry3D.Actors.CreateActorFromGeometryItem(actorKey, geometryItemKey)
                             Else
                                 actor3DInstance = geometry3D.Actors.Add(geometryItemKey)
                                 actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)
@@ -947,7 +947,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             Next
 
                             If actorKeyMap Is Nothing Then
-                                geometry3D.Actors.AddWithKey(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
+                                geometry3D.Actors.CreateActorFromTrianglesWithNormals(actorKey, triangleWithNormalsList, triangleWithNormalsList.Count)
                             Else
                                 actor3DInstance = geometry3D.Actors.Add(triangleWithNormalsList, triangleWithNormalsList.Count)
                                 actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)
@@ -972,7 +972,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                             Next
 
                             If actorKeyMap Is Nothing Then
-                                geometry3D.Actors.AddWithKey(actorKey, triangleList, triangleList.Count)
+                                geometry3D.Actors.CreateActorFromTriangles(actorKey, triangleList, triangleList.Count)
                             Else
                                 actor3DInstance = geometry3D.Actors.Add(triangleList, triangleList.Count)
                                 actorKeyMap.Add(actorKey, actor3DInstance.KeyValue)

@@ -1,6 +1,7 @@
 ' Part 011: Classifications.vb calls GetBelritroIdenitificationSource unqualified (78 calls), a member
 ' that stands in Identities.2.vb; these hand on to it. GetClassificationKey: called by part 017
-' (IFCFlatLayer.4.vb:61/200).
+' (IFCFlatLayer.4.vb:61/200). GetGroupCategoryClassification(cube): GetClassification's group category cases
+' hold only the cube (they passed cube.DataModel, which Cube lacks, and the model was read only for its cube).
 Imports Belritro.Simplebim.Developer.Core.DataCube
 
 Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
@@ -13,6 +14,10 @@ Partial Public Class Classifications
 
     Private Shared Function GetBelritroIdenitificationSource(cube As Cube) As Identification.IdentificationSource
         Return Identities.GetBelritroIdenitificationSource(cube)
+    End Function
+
+    Private Shared Function GetGroupCategoryClassification(cube As Cube) As Identification.SemanticClassification
+        Return cube.Classifications.Add(GetGroupCategoryRootKey, "Group Category", "Classification for group categories.", GetBelritroIdenitificationSource(cube), True)
     End Function
 
     ''' <summary>

@@ -371,21 +371,21 @@ Partial Public Class Classifications
             Case KEY_GROUP_CATEGORY_ERRORS
                 ' This path only adds the classification. The GroupCategories entry and its
                 ' property columns come only from the Add...CategoryClassification functions.
-                Return cube.Classifications.Add(key, "Errors", "Classification for errors.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube.DataModel))
+                Return cube.Classifications.Add(key, "Errors", "Classification for errors.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube))
             Case KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEMS
-                Return cube.Classifications.Add(key, "Classifications", "Classification for classifications.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube.DataModel))
+                Return cube.Classifications.Add(key, "Classifications", "Classification for classifications.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube))
             Case KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEM_ITEMS
-                Return cube.Classifications.Add(key, "Classification Items", "Classification for classification items.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube.DataModel))
+                Return cube.Classifications.Add(key, "Classification Items", "Classification for classification items.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube))
             ' Tasks is also created here without a parent, while AddTaskCategoryClassification
             ' puts it under the group category root.
             Case KEY_GROUP_CATEGORY_TASKS
                 Return cube.Classifications.Add(key, "Tasks", "Classification for tasks.", GetBelritroIdenitificationSource(cube))
             Case KEY_GROUP_CATEGORY_CONSTRUCTION_ASSEMBLIES
-                Return cube.Classifications.Add(key, "Construction Assemblies", "Classification for construction assemblies.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube.DataModel))
+                Return cube.Classifications.Add(key, "Construction Assemblies", "Classification for construction assemblies.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube))
             Case KEY_GROUP_CATEGORY_CONSTRUCTION_COMPONENTS
-                Return cube.Classifications.Add(key, "Construction Components", "Classification for construction components.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube.DataModel))
+                Return cube.Classifications.Add(key, "Construction Components", "Classification for construction components.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube))
             Case KEY_GROUP_CATEGORY_CONSTRUCTION_CHILD_COMPONENTS
-                Return cube.Classifications.Add(key, "Construction Child Components", "Classification for construction child components.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube.DataModel))
+                Return cube.Classifications.Add(key, "Construction Child Components", "Classification for construction child components.", GetBelritroIdenitificationSource(cube), GetGroupCategoryClassification(cube))
 
             Case Else
                 ' An unknown key is not added; Nothing signals that no definition exists for it.
@@ -413,7 +413,7 @@ Partial Public Class Classifications
     ''' calls therefore rely on how Classifications.Add treats a key that is already present.
     ''' </summary>
     Private Shared Function GetGroupCategoryClassification(model As DataCube.DataModel.Model) As SemanticClassification
-        Return model.Cube.Classifications.Add(GetGroupCategoryRootKey, "Group Category", "Classification for group categories.", GetBelritroIdenitificationSource(model), True)
+        Return GetGroupCategoryClassification(model.Cube)
     End Function
 
     ''' <summary>

@@ -38,7 +38,7 @@ Inherits Ifc2x3Base
             Dim res As New List(Of IfcClassificationNotationFacet)
             Dim rowList = GetReferencedRowList(13)
             If rowList IsNot Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As DataCube.DataModel.Row In rowList
                     Dim obj As Ifc2x3Base = Factory.GetWrapper(row)
                     ' Rows that do not wrap as a facet are skipped, so the result can be shorter
                     ' than what is stored. It is empty, never Nothing, when no rows are linked.

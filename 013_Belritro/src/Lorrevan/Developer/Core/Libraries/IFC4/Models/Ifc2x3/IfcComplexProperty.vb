@@ -55,7 +55,7 @@ Inherits IfcProperty
             Dim res As New List(Of IfcProperty)
             Dim rowList = GetReferencedRowList(278)
             If rowList IsNot Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim obj As Ifc2x3Base = Factory.GetWrapper(row)
                     ' Rows that do not wrap as an IfcProperty are dropped rather than raising an
                     ' error, so the count can differ from the stored one.

@@ -43,7 +43,7 @@ Inherits IfcBoundedCurve
             Dim res As New List(Of IfcCompositeCurveSegment)
             Dim rowList = GetReferencedRowList(13)
             If rowList IsNot Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As DataCube.DataModel.Row In rowList
                     Dim obj As Ifc2x3Base = Factory.GetWrapper(row)
                     If obj IsNot Nothing AndAlso TypeOf obj Is IfcCompositeCurveSegment Then res.Add(DirectCast(obj, IfcCompositeCurveSegment))
                 Next

@@ -39,7 +39,7 @@ Inherits IfcProfileDef
             Dim res As New List(Of IfcProfileDef)
             Dim rowList = GetReferencedRowList(13)
             If rowList IsNot Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim obj As Ifc2x3Base = Factory.GetWrapper(row)
                     ' Rows that do not wrap as an IfcProfileDef are skipped, so the result may be
                     ' shorter than what is stored.

@@ -141,7 +141,7 @@ Public Class IfcCurveBoundedPlane
             Dim rows As List(Of Row) = MyBase.GetReferencedRowList("InnerBoundaries")
             ' A Nothing or empty row list gives an empty list, never Nothing.
             If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                For Each row In rows
+                For Each row As Row In rows
                     Dim RelatingWrapper As Ifc4Base = Ifc4.Factory.GetWrapper(row)
                     ' Rows that do not wrap to an IfcCurve are skipped silently. For example, 3
                     ' stored rows with one of another type give a list of 2, in stored order.

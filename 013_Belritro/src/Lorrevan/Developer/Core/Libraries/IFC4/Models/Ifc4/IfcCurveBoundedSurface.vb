@@ -76,7 +76,7 @@ Public Class IfcCurveBoundedSurface
             Dim result As New List(Of IfcBoundaryCurve)
             Dim rows As List(Of Row) = MyBase.GetReferencedRowList("Boundaries")
             If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                For Each row In rows
+                For Each row As Row In rows
                     Dim RelatingWrapper As Ifc4Base = Ifc4.Factory.GetWrapper(row)
                     ' Rows that are not IfcBoundaryCurve are dropped, so the count can be lower
                     ' than the stored row count. For example, 4 rows with one of another type give

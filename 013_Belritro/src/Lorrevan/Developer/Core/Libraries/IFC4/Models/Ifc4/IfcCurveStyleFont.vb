@@ -95,7 +95,7 @@ Public Class IfcCurveStyleFont
             Dim rows As List(Of Row) = MyBase.GetReferencedRowList("PatternList")
             ' When there are no rows, the result is an empty list, never Nothing.
             If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                For Each row In rows
+                For Each row As Row In rows
                     Dim RelatingWrapper As Ifc4Base = Ifc4.Factory.GetWrapper(row)
                     ' Rows that do not wrap to an IfcCurveStyleFontPattern are dropped. With 5
                     ' stored rows and one of another type, the list holds 4, in stored order.

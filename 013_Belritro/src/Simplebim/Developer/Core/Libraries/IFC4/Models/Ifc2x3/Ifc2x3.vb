@@ -38,7 +38,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 ' A Nothing or empty reference list gives an empty list, never Nothing, so callers
                 ' can iterate without a check.
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                    For Each row In rows
+                    For Each row As DataCube.DataModel.Row In rows
                         Dim wrapper = Factory.GetWrapper(row)
                         If wrapper IsNot Nothing AndAlso TypeOf wrapper Is IfcProperty Then
                             Ret.Add(DirectCast(wrapper, IfcProperty))
@@ -265,7 +265,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 ' vanish from the result.
                 Dim rows = Me.GetReferencedRowList(IfcArbitraryProfileDefWithVoidsInnerCurvesFieldId)
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                    For Each row In rows
+                    For Each row As DataCube.DataModel.Row In rows
                         Dim wrapper = Factory.GetWrapper(row)
                         If wrapper IsNot Nothing AndAlso TypeOf wrapper Is IfcCurve Then
                             Ret.Add(DirectCast(wrapper, IfcCurve))

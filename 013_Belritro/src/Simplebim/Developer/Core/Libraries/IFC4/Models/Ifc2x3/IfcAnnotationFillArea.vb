@@ -40,7 +40,7 @@ Public Class IfcAnnotationFillArea
             Dim rows As List(Of DataModel.Row) = GetReferencedRowList(Ifc2x3PrivateConstants.CColumnInnerBoundaries)
             ' A missing or empty column gives an empty list, never Nothing.
             If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                For Each row In rows
+                For Each row As DataCube.DataModel.Row In rows
                     Dim wrapper = Factory.GetWrapper(row)
                     ' Rows that do not wrap as IfcCurve are skipped. For example, 3 stored rows
                     ' with one non-curve give a list of 2.

@@ -32,7 +32,7 @@ Public Class IfcClassificationItemRelationship
             Dim items = New List(Of IfcClassificationItem)
             Dim refs As List(Of DataModel.Row) = Me.GetReferencedRowList("RelatedItems")
             If refs IsNot Nothing AndAlso refs.Count > 0 Then
-                For Each row In refs
+                For Each row As DataCube.DataModel.Row In refs
                     Dim wrapper = Factory.GetWrapper(row)
                     ' Rows whose wrapper is missing or of another type are skipped, so Count can
                     ' be below the stored reference count.

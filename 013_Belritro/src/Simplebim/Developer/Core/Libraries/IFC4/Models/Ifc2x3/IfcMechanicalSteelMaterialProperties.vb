@@ -80,7 +80,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Dim rows = GetReferencedRowList(ProtectedStrings.Get(1282690))
                 ' A missing or empty reference list yields an empty list, never Nothing.
                 If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                    For Each row In rows
+                    For Each row As Row In rows
                         Dim value = Factory.GetWrapper(row)
                         ' Rows that do not wrap to IfcRelaxation are skipped, so Count can be
                         ' lower than the number of stored references.

@@ -81,7 +81,7 @@ Public Class IfcOrganization
             Dim result As New List(Of IfcActorRole)
             Dim rowList As List(Of Row) = GetReferencedRowList("roles")
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim item As Ifc2x3Base = Factory.GetWrapper(row)
                     ' Rows that yield no wrapper, or a wrapper of another type, are skipped, so
                     ' the result can be shorter than the stored list. The TypeOf check also keeps
@@ -111,7 +111,7 @@ Public Class IfcOrganization
             Dim result As New List(Of IfcAddress)
             Dim rowList As List(Of Row) = GetReferencedRowList("addresses")
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim item As Ifc2x3Base = Factory.GetWrapper(row)
                     ' Same filtering as Roles: rows that do not wrap as an IfcAddress are silently
                     ' left out.

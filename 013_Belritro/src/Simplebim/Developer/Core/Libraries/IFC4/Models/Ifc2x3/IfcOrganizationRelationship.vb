@@ -89,7 +89,7 @@ Public Class IfcOrganizationRelationship
             Dim result As New List(Of IfcOrganization)
             Dim rowList As List(Of Row) = GetReferencedRowList("relatedorganizations")
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim item As Ifc2x3Base = Factory.GetWrapper(row)
                     If Not item Is Nothing AndAlso TypeOf item Is IfcOrganization Then
                         result.Add(item)

@@ -44,7 +44,7 @@ Public Class IfcPath
             Dim result As New List(Of IfcOrientedEdge)
             Dim rowList As List(Of Row) = GetReferencedRowList("edgelist")
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim item As Ifc2x3Base = Factory.GetWrapper(row)
                     If Not item Is Nothing AndAlso TypeOf item Is IfcOrientedEdge Then
                         result.Add(item)

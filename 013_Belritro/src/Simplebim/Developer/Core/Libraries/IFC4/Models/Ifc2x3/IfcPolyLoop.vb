@@ -25,7 +25,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 If (list IsNot Nothing AndAlso list.Count > 0) Then
                     ' Rows whose wrapper is not an IfcCartesianPoint are dropped; 5 stored rows
                     ' with 2 of another type give 3 points.
-                    For Each row In list
+                    For Each row As Row In list
                         Dim w = Factory.GetWrapper(row)
                         If w IsNot Nothing AndAlso TypeOf w Is IfcCartesianPoint Then
                             result.Add(CType(w, IfcCartesianPoint))

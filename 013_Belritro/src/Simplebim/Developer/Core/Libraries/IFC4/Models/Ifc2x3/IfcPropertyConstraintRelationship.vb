@@ -59,7 +59,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
                 ' An absent or empty row list yields an empty list, never Nothing.
                 If rowList IsNot Nothing AndAlso rowList.Count > 0 Then
-                    For Each row In rowList
+                    For Each row As Row In rowList
                         Dim x = Me.Factory.GetWrapper(row)
                         ' Rows that wrap to Nothing or to a non-IfcProperty are skipped, so the
                         ' result can be shorter than the stored list.

@@ -29,7 +29,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
                 ' An absent or empty row list gives an empty list, never Nothing.
                 If rowList IsNot Nothing AndAlso rowList.Count > 0 Then
-                    For Each row In rowList
+                    For Each row As Row In rowList
                         Dim x = Me.Factory.GetWrapper(row)
                         ' Rows that wrap to Nothing or to a non-IfcProperty are dropped, so the
                         ' count can be lower than what is stored.

@@ -44,7 +44,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 				Dim result As New List(Of IfcSpatialStructureElement)
 				Dim rows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = Me.GetReferencedRowList(339)
 				If Not rows Is Nothing AndAlso rows.Count > 0 Then
-					For Each row In rows
+					For Each row As Row In rows
 						Dim wrapper As Ifc2x3Base = Me.Factory.GetWrapper(row)
 						' References that do not wrap an IfcSpatialStructureElement are skipped,
 						' so Count can be lower than the number of stored references.

@@ -52,7 +52,7 @@ Public Class IfcRelAssociates
             Dim rows As List(Of DataModel.Row)
             rows = GetReferencedRowList(Dic._IfcRelAssociates.RelatedObjects)
             If Not rows Is Nothing AndAlso rows.Count > 0 Then
-                For Each row In rows
+                For Each row As Row In rows
                     ' Rows for which the factory yields no wrapper, or a wrapper that is not an
                     ' IfcRoot, are dropped silently. The result can therefore hold fewer items
                     ' than the stored references.

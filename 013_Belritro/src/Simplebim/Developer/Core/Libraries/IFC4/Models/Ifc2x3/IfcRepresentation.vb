@@ -73,7 +73,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 				Dim result As New List(Of IfcRepresentationItem)
 				Dim rows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = Me.GetReferencedRowList(684)
 				If Not rows Is Nothing AndAlso rows.Count > 0 Then
-					For Each row In rows
+					For Each row As Row In rows
 						Dim wrapper As Ifc2x3Base = Me.Factory.GetWrapper(row)
 						If Not wrapper Is Nothing AndAlso TypeOf(wrapper) Is IfcRepresentationItem Then
 							result.Add(CType(wrapper, IfcRepresentationItem))

@@ -39,7 +39,7 @@ Public Class IfcStructuralPlanarActionVarying
 			Dim lst As New List(Of IfcStructuralLoad)
 			Dim lr As List(Of DataCube.DataModel.Row) = GetReferencedRowList(Constants.SUBSEQUENTAPPLIEDLOADS)
 			If lr IsNot Nothing AndAlso lr.Count > 0 Then
-				For Each row In lr
+				For Each row As DataCube.DataModel.Row In lr
 					Dim wr As Ifc2x3Base = Factory.GetWrapper(row)
 					' Rows whose wrapper is not an IfcStructuralLoad are skipped, so Count can be
 					' lower than the number of stored references.

@@ -139,7 +139,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Dim referencedRows = GetReferencedRowList(1967356148)
                 ' An absent or empty reference list gives an empty list, never Nothing.
                 If referencedRows IsNot Nothing AndAlso referencedRows.Count > 0 Then
-                    For Each row In referencedRows
+                    For Each row As Row In referencedRows
                         Dim wrapper = Factory.GetWrapper(row)
                         ' Rows whose wrapper is Nothing or is not an IfcAppliedValue are skipped
                         ' without notice, so the result can hold fewer items than the stored
@@ -205,7 +205,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Dim rowResult As New List(Of IfcTimeSeriesValue)()
                 Dim referencedRows = GetReferencedRowList(1972537357)
                 If referencedRows IsNot Nothing AndAlso referencedRows.Count > 0 Then
-                    For Each row In referencedRows
+                    For Each row As Row In referencedRows
                         Dim wrapper = Factory.GetWrapper(row)
                         If wrapper IsNot Nothing AndAlso TypeOf (wrapper) Is IfcTimeSeriesValue Then
                             rowResult.Add(TryCast(wrapper, IfcTimeSeriesValue))
@@ -293,7 +293,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Dim rowResult As New List(Of IfcSectionReinforcementProperties)()
                 Dim referencedRows = GetReferencedRowList(1980702277)
                 If referencedRows IsNot Nothing AndAlso referencedRows.Count > 0 Then
-                    For Each row In referencedRows
+                    For Each row As Row In referencedRows
                         Dim wrapper = Factory.GetWrapper(row)
                         If wrapper IsNot Nothing AndAlso TypeOf (wrapper) Is IfcSectionReinforcementProperties Then
                             rowResult.Add(TryCast(wrapper, IfcSectionReinforcementProperties))
@@ -438,7 +438,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Dim rowResult As New List(Of IfcObjectDefinition)()
                 Dim referencedRows = GetReferencedRowList(1980704136)
                 If referencedRows IsNot Nothing AndAlso referencedRows.Count > 0 Then
-                    For Each row In referencedRows
+                    For Each row As Row In referencedRows
                         Dim wrapper = Factory.GetWrapper(row)
                         If wrapper IsNot Nothing AndAlso TypeOf (wrapper) Is IfcObjectDefinition Then
                             rowResult.Add(TryCast(wrapper, IfcObjectDefinition))

@@ -54,7 +54,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                 Dim referencedRows = GetReferencedRowList("Creators")
                 ' A missing or empty reference list gives an empty list, never Nothing.
                 If referencedRows IsNot Nothing AndAlso referencedRows.Count > 0 Then
-                    For Each row In referencedRows
+                    For Each row As Row In referencedRows
                         Dim wrapper = Factory.GetWrapper(row)
                         ' Referenced rows whose wrapper is Nothing or is not an IfcPerson are
                         ' skipped without error, so the result can be shorter than the stored

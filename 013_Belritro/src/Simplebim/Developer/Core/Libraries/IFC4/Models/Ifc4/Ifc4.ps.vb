@@ -531,7 +531,7 @@ Public Class IfcRelConnectsWithRealizingElements
             ' than the stored list. For example, three referenced rows with one non-element give
             ' two items. If there are no rows, the result is an empty list, never Nothing.
             If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                For Each row In rows
+                For Each row As Row In rows
                     wrapper = Factory.GetWrapper(row)
                     If wrapper IsNot Nothing AndAlso TypeOf wrapper Is IfcElement Then
                         result.Add(wrapper)

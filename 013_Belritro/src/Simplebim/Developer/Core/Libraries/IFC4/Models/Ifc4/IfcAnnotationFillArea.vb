@@ -75,7 +75,7 @@ Public Class IfcAnnotationFillArea
             Dim ifcCoreRows = Me.GetReferencedRowList("InnerBoundaries")
             If ifcCoreRows IsNot Nothing AndAlso ifcCoreRows.Count > 0 Then
                 Dim ifcCore As Ifc4Base
-                For Each row In ifcCoreRows
+                For Each row As DataCube.DataModel.Row In ifcCoreRows
                     ifcCore = Me.Factory.GetWrapper(row)
                     ' Rows that are not curves are dropped, so Count can be lower than the stored
                     ' row count. Otherwise order follows the stored rows.

@@ -180,7 +180,7 @@ Public Class IfcAppliedValue
             Dim ifcCoreRows = Me.GetReferencedRowList("Components")
             If ifcCoreRows IsNot Nothing AndAlso ifcCoreRows.Count > 0 Then
                 Dim ifcCore As Ifc4Base
-                For Each row In ifcCoreRows
+                For Each row As DataCube.DataModel.Row In ifcCoreRows
                     ifcCore = Me.Factory.GetWrapper(row)
                     ' The TypeOf test also accepts subtypes of IfcAppliedValue. Rows of any other
                     ' type are dropped, so Count can be lower than the stored row count.

@@ -77,7 +77,7 @@ Public Class IfcApprovalRelationship
             Dim ifcCoreRows = Me.GetReferencedRowList("RelatedApprovals")
             If ifcCoreRows IsNot Nothing AndAlso ifcCoreRows.Count > 0 Then
                 Dim ifcCore As Ifc4Base
-                For Each row In ifcCoreRows
+                For Each row As DataCube.DataModel.Row In ifcCoreRows
                     ifcCore = Me.Factory.GetWrapper(row)
                     ' Rows of other types are dropped, so Count can be lower than the stored row
                     ' count.

@@ -191,7 +191,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
                     ' A missing or empty reference list gives an empty result, never Nothing.
                     If rows IsNot Nothing AndAlso rows.Count > 0 Then
-                        For Each row In rows
+                        For Each row As Row In rows
                             Dim w As Ifc4Base = Factory.GetWrapper(row)
                             ' Rows that wrap to Nothing or to another type are skipped. The result
                             ' can therefore be shorter than the stored list: with 3 references,

@@ -42,7 +42,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                 Dim ret As New List(Of IfcCostValue)
                 Dim rowList = GetReferencedRowList("CostValues")
                 If (Not rowList Is Nothing AndAlso rowList.Count > 0) Then
-                    For Each row In rowList
+                    For Each row As Row In rowList
                         Dim wrapper As Ifc4Base = Me.Factory.GetWrapper(row)
                         ' Rows not wrapped as IfcCostValue are skipped, so the count can fall
                         ' below the number of stored references.
@@ -71,7 +71,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                 Dim ret As New List(Of IfcPhysicalQuantity)
                 Dim rowList = GetReferencedRowList("CostQuantities")
                 If (Not rowList Is Nothing AndAlso rowList.Count > 0) Then
-                    For Each row In rowList
+                    For Each row As Row In rowList
                         Dim wrapper As Ifc4Base = Me.Factory.GetWrapper(row)
                         If (Not wrapper Is Nothing AndAlso TypeOf wrapper Is IfcPhysicalQuantity) Then
                             ret.Add(wrapper)

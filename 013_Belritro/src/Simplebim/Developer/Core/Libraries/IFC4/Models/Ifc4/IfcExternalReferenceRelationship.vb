@@ -44,7 +44,7 @@ Public Class IfcExternalReferenceRelationship
             Dim objList As New List(Of Ifc4Base)()
             Dim rowList = GetReferencedRowList(__CTE6)
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim obj = Factory.GetWrapper(row)
                     If Not obj Is Nothing AndAlso TypeOf obj Is Ifc4Base Then
                         objList.Add(obj)

@@ -33,7 +33,7 @@ Public Class IfcFace
             Dim objList As New List(Of IfcFaceBound)()
             Dim rowList = GetReferencedRowList(__CTE74)
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim obj = Factory.GetWrapper(row)
                     ' Rows that give no IfcFaceBound wrapper are dropped, so the count may be
                     ' below the stored rows.

@@ -33,7 +33,7 @@ Public Class IfcFaceBasedSurfaceModel
             Dim rowList As List(Of Row) = GetReferencedRowList(__CTE18)
 
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim obj As Object = Factory.GetWrapper(row)
 
                     ' Rows with no IfcConnectedFaceSet wrapper are skipped.

@@ -30,7 +30,7 @@ Public Class IfcFacetedBrepWithVoids
             Dim objList As New List(Of IfcClosedShell)()
             Dim rowList = GetReferencedRowList(__CTE79)
             If Not rowList Is Nothing AndAlso rowList.Count > 0 Then
-                For Each row In rowList
+                For Each row As Row In rowList
                     Dim obj = Factory.GetWrapper(row)
                     If Not obj Is Nothing AndAlso TypeOf obj Is IfcClosedShell Then
                         objList.Add(obj)

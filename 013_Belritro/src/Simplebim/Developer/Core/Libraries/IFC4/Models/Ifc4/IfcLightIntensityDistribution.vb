@@ -51,7 +51,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
                 If (rowLst IsNot Nothing AndAlso rowLst.Count > 0) Then
                     Dim wrp As Ifc4Base
-                    For Each row In rowLst
+                    For Each row As Row In rowLst
                         wrp = Factory.GetWrapper(row)
                         If (wrp IsNot Nothing AndAlso TypeOf wrp Is IfcLightDistributionData) Then
                             lst.Add(TryCast(wrp, IfcLightDistributionData))

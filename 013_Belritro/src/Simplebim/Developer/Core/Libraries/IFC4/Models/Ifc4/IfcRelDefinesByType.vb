@@ -32,7 +32,7 @@ Public Class IfcRelDefinesByType
             Dim list As List(Of Row) = GetReferencedRowList(IFCRELDEFINESBYTYPE.RELATEDOBJECTS)
             If Not list Is Nothing AndAlso list.Count > 0 Then
                 Dim wrapper As Ifc4Base
-                For Each row In list
+                For Each row As Row In list
                     wrapper = Factory.GetWrapper(row)
                     If Not wrapper Is Nothing Then
                         ' Rows without a wrapper or of another type are skipped, so the result may

@@ -32,7 +32,7 @@ Public Class IfcRelFlowControlElements
             Dim list As List(Of Row) = GetReferencedRowList(IFCRELFLOWCONTROLELEMENTS.RELATEDCONTROLELEMENTS)
             If Not list Is Nothing AndAlso list.Count > 0 Then
                 Dim wrapper As Ifc4Base
-                For Each row In list
+                For Each row As Row In list
                     wrapper = Factory.GetWrapper(row)
                     If Not wrapper Is Nothing Then
                         ' Linked rows that do not wrap to IfcDistributionControlElement are

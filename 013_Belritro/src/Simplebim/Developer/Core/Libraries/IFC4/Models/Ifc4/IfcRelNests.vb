@@ -49,7 +49,7 @@ Public Class IfcRelNests
             Dim list As List(Of Row) = GetReferencedRowList(IFCRELNESTS.RELATEDOBJECTS)
             If Not list Is Nothing AndAlso list.Count > 0 Then
                 Dim wrapper As Ifc4Base
-                For Each row In list
+                For Each row As Row In list
                     wrapper = Factory.GetWrapper(row)
                     If Not wrapper Is Nothing Then
                         ' Rows of other types are skipped, so the list can be shorter than what is

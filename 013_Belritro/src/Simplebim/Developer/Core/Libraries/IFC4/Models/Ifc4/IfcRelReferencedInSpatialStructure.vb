@@ -32,7 +32,7 @@ Public Class IfcRelReferencedInSpatialStructure
             Dim list As List(Of Row) = GetReferencedRowList(IFCRELREFERENCEDINSPATIALSTRUCTURE.RELATEDELEMENTS)
             If Not list Is Nothing AndAlso list.Count > 0 Then
                 Dim wrapper As Ifc4Base
-                For Each row In list
+                For Each row As Row In list
                     wrapper = Factory.GetWrapper(row)
                     If Not wrapper Is Nothing Then
                         ' Rows without a wrapper, or that are not an IfcProduct, are skipped

@@ -626,7 +626,7 @@ Public Class IfcResourceConstraintRelationship
             ' Nothing.
             If refList IsNot Nothing AndAlso refList.Count > 0 Then
 
-                For Each row In refList
+                For Each row As DataCube.DataModel.Row In refList
 
                     Dim wrapped = Factory.GetWrapper(row)
 
@@ -706,7 +706,7 @@ Public Class IfcResourceApprovalRelationship
 
             If refList IsNot Nothing AndAlso refList.Count > 0 Then
 
-                For Each row In refList
+                For Each row As DataCube.DataModel.Row In refList
 
                     Dim wrapped = Factory.GetWrapper(row)
 

@@ -47,7 +47,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       End If
     End Sub
 
-    Protected Sub SetTable(table As Table, singleton As Boolean)
+    Protected Sub SetTable(table As Table, Optional singleton As Boolean = False)
       ' An existing row is reused only when the table holds exactly one row. With zero rows, or
       ' with two or more, a new row is appended, so a table with two rows ends up with three.
       If (singleton AndAlso table.Rows.Count = 1) Then

@@ -578,8 +578,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         ''' variants behave the same way.
         ''' </summary>
         Private Function TryConvertLengthValue(ByVal model As Model, ByVal unit As LengthUnit, ByVal value As Double, ByRef newValue As Double) As Boolean
-            If UnitUtility.CanConvertMeasureValue(unit, model.Units.LengthUnit) Then
-                newValue = UnitUtility.ConvertMeasureValue(value, unit, model.Units.LengthUnit)
+            If Application.UnitUtility.CanConvertMeasureValue(unit, model.Units.LengthUnit) Then
+                newValue = Application.UnitUtility.ConvertMeasureValue(value, unit, model.Units.LengthUnit)
                 Return True
             End If
 
@@ -590,8 +590,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         Private Function TryConvertAreaValue(ByVal model As Model, ByVal value As Double, ByRef newValue As Double) As Boolean
             Dim areaUnit1 As UnitDefinitionBase = GetAreaUnit(model)
 
-            If UnitUtility.CanConvertMeasureValue(areaUnit1, model.Units.AreaUnit) Then
-                newValue = UnitUtility.ConvertMeasureValue(value, areaUnit1, model.Units.AreaUnit)
+            If Application.UnitUtility.CanConvertMeasureValue(areaUnit1, model.Units.AreaUnit) Then
+                newValue = Application.UnitUtility.ConvertMeasureValue(value, areaUnit1, model.Units.AreaUnit)
                 Return True
             End If
 
@@ -602,8 +602,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         Private Function TryConvertVolumeValue(ByVal model As Model, ByVal value As Double, ByRef newValue As Double) As Boolean
             Dim volumeUnit1 As UnitDefinitionBase = GetVolumeUnit(model)
 
-            If UnitUtility.CanConvertMeasureValue(volumeUnit1, model.Units.VolumeUnit) Then
-                newValue = UnitUtility.ConvertMeasureValue(value, volumeUnit1, model.Units.VolumeUnit)
+            If Application.UnitUtility.CanConvertMeasureValue(volumeUnit1, model.Units.VolumeUnit) Then
+                newValue = Application.UnitUtility.ConvertMeasureValue(value, volumeUnit1, model.Units.VolumeUnit)
                 Return True
             End If
 
@@ -617,10 +617,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
             Dim unitName As DimensionalUnitName = CType(CType(model.ReferenceGeometry3D, ReferenceGeometryBase).LengthUnit, DimensionalUnit).UnitName
 
             Select Case unitName
-                Case DimensionalUnitName.MilliMeter
-                    Return New AreaUnit(DimensionalUnitName.MilliMeter)
-                Case DimensionalUnitName.Centimeter
-                    Return New AreaUnit(DimensionalUnitName.Centimeter)
+                Case DimensionalUnitName.Millimetre
+                    Return New AreaUnit(DimensionalUnitName.Millimetre)
+                Case DimensionalUnitName.Centimetre
+                    Return New AreaUnit(DimensionalUnitName.Centimetre)
                 Case DimensionalUnitName.Decimeter
                     Return New AreaUnit(DimensionalUnitName.Decimeter)
                 Case DimensionalUnitName.Inch
@@ -629,10 +629,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                     Return New AreaUnit(DimensionalUnitName.Foot)
                 Case DimensionalUnitName.Yard
                     Return New AreaUnit(DimensionalUnitName.Yard)
-                Case DimensionalUnitName.Meter
-                    Return New AreaUnit(DimensionalUnitName.Meter)
+                Case DimensionalUnitName.Metre
+                    Return New AreaUnit(DimensionalUnitName.Metre)
                 Case Else
-                    Return New AreaUnit(DimensionalUnitName.Meter)
+                    Return New AreaUnit(DimensionalUnitName.Metre)
             End Select
         End Function
 
@@ -641,10 +641,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
             Dim unitName As DimensionalUnitName = CType(CType(model.ReferenceGeometry3D, ReferenceGeometryBase).LengthUnit, DimensionalUnit).UnitName
 
             Select Case unitName
-                Case DimensionalUnitName.MilliMeter
-                    Return New VolumeUnit(DimensionalUnitName.MilliMeter)
-                Case DimensionalUnitName.Centimeter
-                    Return New VolumeUnit(DimensionalUnitName.Centimeter)
+                Case DimensionalUnitName.Millimetre
+                    Return New VolumeUnit(DimensionalUnitName.Millimetre)
+                Case DimensionalUnitName.Centimetre
+                    Return New VolumeUnit(DimensionalUnitName.Centimetre)
                 Case DimensionalUnitName.Decimeter
                     Return New VolumeUnit(DimensionalUnitName.Decimeter)
                 Case DimensionalUnitName.Inch
@@ -653,10 +653,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                     Return New VolumeUnit(DimensionalUnitName.Foot)
                 Case DimensionalUnitName.Yard
                     Return New VolumeUnit(DimensionalUnitName.Yard)
-                Case DimensionalUnitName.Meter
-                    Return New VolumeUnit(DimensionalUnitName.Meter)
+                Case DimensionalUnitName.Metre
+                    Return New VolumeUnit(DimensionalUnitName.Metre)
                 Case Else
-                    Return New VolumeUnit(DimensionalUnitName.Meter)
+                    Return New VolumeUnit(DimensionalUnitName.Metre)
             End Select
         End Function
 

@@ -70,18 +70,18 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                     identity:=AttributeIdentities.GetIdentity(
                         attributeIfcName:=attributeInverseIfcName,
                         cube:=table.Cube),
-                    classification:=classification,
-                    originCase:=columnIdentity)
+                    tableClassification:=classification,
+                    columnIdentity:=columnIdentity)
 
                 ' Classification of the inverse column
 
                 column.Classifications.Add(
-                    DC.Classifications.GetExpressInverseClassification(ref:=table.Cube))
+                    DC.Classifications.GetExpressInverseClassification(cube:=table.Cube))
 
                 ' Both branches tag the column with the same two classifications, express inverse
                 ' and the IFC class, so keep them in step.
                 column.Classifications.Add(
-                    DC.Classifications.GetClassification(classificationName:=Globals.IfcClassId, cube:=table.Cube))
+                    DC.Classifications.GetClassification(key:=Globals.IfcClassId, cube:=table.Cube))
 
             Else
 
@@ -93,17 +93,17 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                     identity:=AttributeIdentities.GetIdentity(
                         attributeIfcName:=attributeInverseIfcName,
                         cube:=table.Cube),
-                    classification:=entityIdentity,
-                    originCase:=columnIdentity)
+                    tableIdentity:=entityIdentity,
+                    columnIdentity:=columnIdentity)
 
                 ' Classification of the inverse column
 
                 column.Classifications.Add(
-                    DC.Classifications.GetExpressInverseClassification(ref:=table.Cube))
+                    DC.Classifications.GetExpressInverseClassification(cube:=table.Cube))
 
                 column.Classifications.Add(
                     DC.Classifications.GetClassification(
-                        classificationName:=Globals.IfcClassId,
+                        key:=Globals.IfcClassId,
                         cube:=table.Cube))
 
             End If

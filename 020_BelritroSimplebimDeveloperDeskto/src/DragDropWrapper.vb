@@ -337,7 +337,7 @@ Public Class DragDropWrapper
                 ' If the table lookup yields Nothing, so does this property.
                 Dim myTableView As DataModelView.TableView = CType(Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key), DataModelView.TableView)
                 If myTableView IsNot Nothing Then
-                    Return CType(myTableView.FilteredInColumns.Item(Me.mCell.Column.Key), DataModelView.ColumnView)
+                    Return CType(myTableView.FilteredInColumns(Me.mCell.Column.Key), DataModelView.ColumnView)
                 End If
             End If
             Return Nothing

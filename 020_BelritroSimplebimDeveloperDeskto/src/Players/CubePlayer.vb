@@ -188,20 +188,20 @@ Implements IModelViewLoader
 
     End Sub
 
-    Public Function NewModel() As Model Implements IModelViewLoader.NewModel
+    Public Function NewModel() As Model
 
         ' Requires a cube; before NewCube or OpenCube, Cube is Nothing and this throws.
         Return Cube.Models.Add()
 
     End Function
 
-    Public Sub CloseModel(model As Model) Implements IModelViewLoader.CloseModel
+    Public Sub CloseModel(model As Model)
 
         RemoveModel(model)
 
     End Sub
 
-    Public Sub CloseActiveModel() Implements IModelViewLoader.CloseActiveModel
+    Public Sub CloseActiveModel()
 
         ' Requires SetSingleModelPlayer to have been called; without a player this line throws
         ' NullReferenceException.
@@ -235,7 +235,7 @@ Implements IModelViewLoader
     End Sub
 
     Public Sub ImportModelFromFile(fileName As String, dravaRexequenceGuid As Guid,
-                                   modelViewGuid As Guid, cubifierConfigrationOverride As ModuleConfiguration) Implements IModelViewLoader.ImportModelFromFile
+                                   modelViewGuid As Guid, cubifierConfigrationOverride As ModuleConfiguration)
 
         ' Every import overload ends here; this class does no importing itself, it only raises the
         ' request for subscribers to carry out.
@@ -244,32 +244,32 @@ Implements IModelViewLoader
 
     End Sub
 
-    Public Sub ImportModelFromFile(fileName As String, dravaRexequenceGuid As Guid, modelViewGuid As Guid) Implements IModelViewLoader.ImportModelFromFile
+    Public Sub ImportModelFromFile(fileName As String, dravaRexequenceGuid As Guid, modelViewGuid As Guid)
 
         ImportModelFromFile(fileName, dravaRexequenceGuid, modelViewGuid, Nothing)
 
     End Sub
 
-    Public Sub ImportModelFromFile(dravaRexequenceGuid As Guid, modelViewGuid As Guid) Implements IModelViewLoader.ImportModelFromFile
+    Public Sub ImportModelFromFile(dravaRexequenceGuid As Guid, modelViewGuid As Guid)
 
         ' Overloads fill omitted values with "" and Guid.Empty before forwarding.
         ImportModelFromFile("", dravaRexequenceGuid, modelViewGuid)
 
     End Sub
 
-    Public Sub ImportModelFromFile(fileName As String, modelViewGuid As Guid) Implements IModelViewLoader.ImportModelFromFile
+    Public Sub ImportModelFromFile(fileName As String, modelViewGuid As Guid)
 
         ImportModelFromFile(fileName, Guid.Empty, modelViewGuid)
 
     End Sub
 
-    Public Sub ImportModelFromFile(fileName As String, modelViewGuid As Guid, cubifierConfiguration As ModuleConfiguration) Implements IModelViewLoader.ImportModelFromFile
+    Public Sub ImportModelFromFile(fileName As String, modelViewGuid As Guid, cubifierConfiguration As ModuleConfiguration)
 
         ImportModelFromFile(fileName, Guid.Empty, modelViewGuid, cubifierConfiguration)
 
     End Sub
 
-    Public Sub ImportModelFromFile(modelViewGuid As Guid) Implements IModelViewLoader.ImportModelFromFile
+    Public Sub ImportModelFromFile(modelViewGuid As Guid)
 
         ImportModelFromFile("", Guid.Empty, modelViewGuid)
 
@@ -279,15 +279,15 @@ Implements IModelViewLoader
 
 #Region "ExportModel"
 
-    Public Sub ExportModelToFile(modelView As ModelView, fileName As String, dedravaRexequenceGuid As Guid) Implements IModelViewLoader.ExportModelToFile
+    Public Sub ExportModelToFile(modelView As ModelView, fileName As String, dedravaRexequenceGuid As Guid)
         RaiseEvent ExportModelToFileRequested(Me, New ExportModelToFileRequestEventArgs(modelView, fileName, dedravaRexequenceGuid))
     End Sub
 
-    Public Sub ExportModelToFile(modelView As ModelView, dedravaRexequenceGuid As Guid) Implements IModelViewLoader.ExportModelToFile
+    Public Sub ExportModelToFile(modelView As ModelView, dedravaRexequenceGuid As Guid)
         ExportModelToFile(modelView, "", dedravaRexequenceGuid)
     End Sub
 
-    Public Sub ExportModelToFile(modelView As ModelView) Implements IModelViewLoader.ExportModelToFile
+    Public Sub ExportModelToFile(modelView As ModelView)
         ExportModelToFile(modelView, "", Guid.Empty)
     End Sub
 
@@ -299,13 +299,13 @@ Implements IModelViewLoader
 
         ' Re-wraps the cube's key-only event into the player's ModelEventArgs by looking the model
         ' up in the current cube.
-        RaiseEvent NewModelCreated(Me, New ModelEventArgs(_cube.Models(e.ModelKey)))
+        RaiseEvent NewModelCreated(Me, New ModelEventArgs(_cube.Models.Item(e.ModelKey)))
 
     End Sub
 
     Private Sub Cube_BeforeModelClose(sender As Cube, e As DataModel.ModelEventArgs) Handles _cube.BeforeModelClose
 
-        RaiseEvent BeforeModelClose(Me, New ModelEventArgs(_cube.Models(e.ModelKey)))
+        RaiseEvent BeforeModelClose(Me, New ModelEventArgs(_cube.Models.Item(e.ModelKey)))
 
     End Sub
 
@@ -328,7 +328,7 @@ Implements IModelViewLoader
 
     End Sub
 
-    Public Function GetModelViewInfo(guid As Guid) As ModuleInfo Implements IModelViewLoader.GetModelViewInfo
+    Public Function GetModelViewInfo(guid As Guid) As ModuleInfo
 
         ' Checks existence first so an unknown Guid returns Nothing instead of reaching the
         ' loader's lookup.
@@ -342,7 +342,7 @@ Implements IModelViewLoader
 
     End Function
 
-    Public Function AddModelView(modelViewGuid As Guid, model As Model) As ModelView Implements IModelViewLoader.AddModelView
+    Public Function AddModelView(modelViewGuid As Guid, model As Model) As ModelView
 
         ' Passing Nothing for the ByRef Guid sends Guid.Empty through a temporary, so the host's
         ' InstanceGuid (or a new Guid on a clash) is used and the chosen key is not returned to
@@ -416,7 +416,7 @@ Implements IModelViewLoader
 
     End Function
 
-    Public Function GetModelViewInstanceGuids(model As Model, typeGuid As Guid) As List(Of Guid) Implements IModelViewLoader.GetModelViewInstanceGuids
+    Public Function GetModelViewInstanceGuids(model As Model, typeGuid As Guid) As List(Of Guid)
 
         GetModelViewInstanceGuids = New List(Of Guid)()
 
@@ -438,7 +438,7 @@ Implements IModelViewLoader
 
     End Function
 
-    Public Function GetModelFromModelView(instanceGuid As Guid) As Model Implements IModelViewLoader.GetModelFromModelView
+    Public Function GetModelFromModelView(instanceGuid As Guid) As Model
 
         If Not _models.ContainsKey(instanceGuid) Then
 
@@ -466,7 +466,7 @@ Implements IModelViewLoader
 
     End Function
 
-    Public Function GetModelViewModule(guid As Guid) As Core.Runtime.IModelViewModule Implements IModelViewLoader.GetModelViewModule
+    Public Function GetModelViewModule(guid As Guid) As Core.Runtime.IModelViewModule
 
         If _models.ContainsKey(guid) Then
 

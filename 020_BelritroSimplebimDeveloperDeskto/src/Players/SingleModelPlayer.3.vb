@@ -34,7 +34,7 @@ Partial Public Class SingleModelPlayer
         SetActiveModelViewModule(moduleView)
         SetActiveModelViewObject(modelView)
 
-        Cube.Log.Write("Active model view has been activated.", ActiveModelViewObject.InstanceGuid.ToString())
+        Core.Application.ReportDebug("Active model view has been activated: " & ActiveModelViewObject.InstanceGuid.ToString())
 
         RaiseEvent ModelViewActivated(Me, New ModelViewActivateEventArgs(different))
 
@@ -228,12 +228,12 @@ Partial Public Class SingleModelPlayer
             ' Only selected table views whose id belongs to the active model view are returned.
             ' This needs an active model view with a model view set. Returns an empty collection
             ' when nothing matches.
-            For Each tv In TableViews
-                If ActiveModelView.ModelView.TableViews.Contains(tv.Id) Then
+            For Each tv In _tableViewSelection
+                If ActiveModelView.ModelView.InScopeTables.Contains(tv.Key) Then
                     col.Add(tv)
                 End If
             Next
-            Return New Core.DataCube.DataModelView.TableViewReadOnlyCollection(col)
+            Return New Core.DataCube.DataModelView.TableViewReadOnlyCollection(col.ToList())
         End Get
     End Property
 

@@ -22,7 +22,7 @@ Namespace Players
       Get
         Dim collection As New ColumnViewCollection()
         For Each columnView As ColumnView In _columnViewSelection
-          If ActiveModelView.ModelView.Tables.Contains(columnView.PublicTable.Id) AndAlso ActiveModelView.ModelView.Tables(columnView.PublicTable.Id).Columns.Contains(columnView.Name) Then collection.Add(columnView)
+          If ActiveModelView.ModelView.InScopeTables.Contains(columnView.TableKey) AndAlso ActiveModelView.ModelView.InScopeTables(columnView.TableKey).InScopeColumns.Contains(columnView.Name) Then collection.Add(columnView)
         Next
         Return New ColumnViewReadOnlyCollection(collection)
       End Get
@@ -39,14 +39,14 @@ Namespace Players
     Public Sub SetTableViewSelection(items As TableViewCollection)
       Dim newTables As New List(Of TableView)
       For Each item As TableView In items
-        If ActiveModelView.ModelView.Tables.Contains(item.Id) Then
+        If ActiveModelView.ModelView.InScopeTables.Contains(item.Key) Then
           newTables.Add(item)
         End If
       Next
       'Create added and removed collections
       Dim addedTables As New TableViewCollection
       For Each newTable As TableView In newTables
-        If Not _tableViewSelection.Contains(newTable.Id) Then
+        If Not _tableViewSelection.Contains(newTable.Key) Then
           addedTables.Add(newTable)
         End If
       Next
@@ -54,7 +54,7 @@ Namespace Players
       For Each oldTable As TableView In _tableViewSelection
         ' Only old tables still in the active model view count as removed. Tables that have left
         ' the view are dropped without being reported.
-        If ActiveModelView.ModelView.Tables.Contains(oldTable.Id) AndAlso Not newTables.Contains(oldTable) Then
+        If ActiveModelView.ModelView.InScopeTables.Contains(oldTable.Key) AndAlso Not newTables.Contains(oldTable) Then
           removedTables.Add(oldTable)
         End If
       Next
@@ -91,21 +91,21 @@ Namespace Players
     Public Sub SetColumnViewSelection(items As ColumnViewCollection)
       Dim newColumns As New List(Of ColumnView)
       For Each item As ColumnView In items
-        If ActiveModelView.ModelView.Tables.Contains(item.PublicTable.Id) AndAlso ActiveModelView.ModelView.Tables(item.PublicTable.Id).Columns.Contains(item.Name) Then
+        If ActiveModelView.ModelView.InScopeTables.Contains(item.TableKey) AndAlso ActiveModelView.ModelView.InScopeTables(item.TableKey).InScopeColumns.Contains(item.Name) Then
           newColumns.Add(item)
         End If
       Next
       'Greate added and removed collections
       Dim addedColumns As New ColumnViewCollection
       For Each newColumn As ColumnView In newColumns
-        If Not _columnViewSelection.Contains(newColumn.Id) Then
+        If Not _columnViewSelection.Contains(newColumn.KeyValue) Then
           addedColumns.Add(newColumn)
         End If
       Next
       Dim removedColumns As New ColumnViewCollection
       For Each oldColumn As ColumnView In _columnViewSelection
         ' As with tables, columns no longer in the active model view are not reported as removed.
-        If ActiveModelView.ModelView.Tables.Contains(oldColumn.PublicTable.Id) AndAlso ActiveModelView.ModelView.Tables(oldColumn.PublicTable.Id).Columns.Contains(oldColumn.Name) AndAlso Not newColumns.Contains(oldColumn) Then
+        If ActiveModelView.ModelView.InScopeTables.Contains(oldColumn.TableKey) AndAlso ActiveModelView.ModelView.InScopeTables(oldColumn.TableKey).InScopeColumns.Contains(oldColumn.Name) AndAlso Not newColumns.Contains(oldColumn) Then
           removedColumns.Add(oldColumn)
         End If
       Next

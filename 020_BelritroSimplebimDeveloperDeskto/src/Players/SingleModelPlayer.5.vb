@@ -103,8 +103,8 @@ Partial Public Class SingleModelPlayer
         Dim _rowViewGroup As DataModelView.RowViewGroup = Nothing
         ' Only groups that have a counterpart in the active view are used. If none match, the
         ' selection is still replaced, with an empty one.
-        For Each _rowDataGroup In CType(item.Classify(True), DataModel.RowGroupReadOnlyCollection)
-            If ActiveModelView.ModelView.RowGroups.TryGetGroup(_rowDataGroup, _rowViewGroup) Then
+        For Each _rowDataGroup In CType(item.GetGroups(True), DataModel.RowGroupReadOnlyCollection)
+            If ActiveModelView.ModelView.InScopeGroups.TryGetGroup(_rowDataGroup, _rowViewGroup) Then
                 list.Add(_rowViewGroup)
             End If
         Next

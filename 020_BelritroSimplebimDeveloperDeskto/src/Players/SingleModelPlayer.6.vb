@@ -176,7 +176,7 @@ Partial Public Class SingleModelPlayer
     Public Sub SendMessage(messageGuid As Guid, key As String, value As String)
 
         Dim message = New MetadataCollection()
-        message.Add(key, value)
+        message.SetItem(key, value)
 
         SendMessage(messageGuid, message)
 
@@ -185,7 +185,7 @@ Partial Public Class SingleModelPlayer
     Public Sub SendMessage(key As String, value As String)
 
         Dim message = New MetadataCollection()
-        message.Add(key, value)
+        message.SetItem(key, value)
 
         SendMessage(message)
 
@@ -197,7 +197,7 @@ Partial Public Class SingleModelPlayer
     Public Sub SendMessage(messageGuid As Guid, key As String)
 
         Dim message = New MetadataCollection()
-        message.Add(key)
+        message.SetItem(key)
 
         SendMessage(messageGuid, message)
 
@@ -206,7 +206,7 @@ Partial Public Class SingleModelPlayer
     Public Sub SendMessage(key As String)
 
         Dim message = New MetadataCollection()
-        message.Add(key)
+        message.SetItem(key)
 
         SendMessage(message)
 

@@ -128,7 +128,7 @@ Namespace Players
             ' This flag also marks that a model is open, so BeforeModelClose reacts only from here
             ' until CloseModel clears it.
             _suppressActiveModelViewReset = True
-            Cube.Settings.SetValue("", model.Key.Value.ToString())
+            Cube.Settings.AddOrReplace("", New Core.Settings.StandaloneSettings(model.Key.Value.ToString()))
         End Sub
 
 #End Region

@@ -95,7 +95,7 @@ Namespace Players
       Public ReadOnly Property Selection() As TableViewReadOnlyCollection
          Get
             ' Each get builds a new wrapper, so compare contents, not references.
-            Return New TableViewReadOnlyCollection(Me._selection)
+            Return New TableViewReadOnlyCollection(Me._selection.ToList())
          End Get
       End Property
 
@@ -105,7 +105,7 @@ Namespace Players
       ''' </summary>
       Public ReadOnly Property Added() As TableViewReadOnlyCollection
          Get
-            Return New TableViewReadOnlyCollection(Me._added)
+            Return New TableViewReadOnlyCollection(Me._added.ToList())
          End Get
       End Property
 
@@ -114,7 +114,7 @@ Namespace Players
       ''' </summary>
       Public ReadOnly Property Removed() As TableViewReadOnlyCollection
          Get
-            Return New TableViewReadOnlyCollection(Me._removed)
+            Return New TableViewReadOnlyCollection(Me._removed.ToList())
          End Get
       End Property
 

@@ -72,5 +72,10 @@ Partial Public Class RibbonToggleButton
     End Property
 
     Public Event ToggleChanged(sender As RibbonToggleButton, e As EventArgs)
+
+    ''' <summary>
+    ''' A handler of a toggle change, in the form of ToggleChanged (the 3D palette keeps one).
+    ''' </summary>
+    Public Delegate Sub RibbonToggleButtonPressedEventHandler(sender As RibbonToggleButton, e As EventArgs)
 End Class
 End Namespace

@@ -76,11 +76,11 @@ Namespace Geometry3D
         End Sub
 
         Private Sub setTranslation(viewport As Integer, id As Integer, x As Double, y As Double, z As Double)
-            Iw3d.setTranslation(viewport, id, x, y, z)
+            Iw3d.setTransformation(viewport, id, x, y, z)
         End Sub
 
         Private Function getTranslation(viewport As Integer, id As Integer) As Double()
-            Return CType(Iw3d.getTranslation(viewport, id), Double())
+            Return CType(Iw3d.getTransformation(viewport, id), Double())
         End Function
 
 #End Region

@@ -555,5 +555,58 @@ Namespace Geometry3D
         'RaiseEvent when a measurement is added
         Event measurementAdded(ByVal id As String)
 
+        ' <summary>
+        ' Members the 3D palette base, its buckets and the bucket manager call on their engine
+        ' (written from those calls).
+        ' </summary>
+        ' Selection and highlighting of objects and buckets
+        Sub ClearSelection()
+        Sub SetObjectSelection(ByVal id As Integer)
+        Sub selectActors(ByVal ids As ActorKeyValueCollection)
+        Sub ResetHighlight(ByVal bucketId As Integer)
+        Sub SetDragging(ByVal value As Boolean)
+        ReadOnly Property ID As Integer
+        ReadOnly Property PointedSourceID As Integer
+        ReadOnly Property SelectedBucketId As Integer
+        ReadOnly Property getBucketIndex As Integer
+        ReadOnly Property CurrentLayerDef As Integer
+        WriteOnly Property IsDataLoadingEnabled As Boolean
+        ' Buckets, views and their set-up
+        Sub UpdateBucket(ByVal bucketId As Integer)
+        Sub RefreshBucket(ByVal bucketId As Integer)
+        Sub RefreshView(ByVal id As Integer)
+        Sub Zoom(ByVal bucketId As Integer)
+        Sub ResetView(ByVal viewport As Integer)
+        Sub clearViewPort(ByVal viewport As Integer)
+        Sub InvalidateModel(ByVal layerId As Integer)
+        Sub SetViewCenter(ByVal X As Double, ByVal Y As Double, ByVal Z As Double)
+        Sub RenderSetup(ByVal viewport As Integer, ByVal transformation As Double(), ByVal box As AxisAlignedBoundingBox, ByVal diagonal As Double)
+        Sub SetNextCameraInfo(ByVal viewport As Integer, ByVal modelviewMatrix As Double(), ByVal fovHorizontal As Double, ByVal boundingSphereRadius As Double, ByVal defaultCamera As Vector3)
+        Sub SetupClippingPlanesForBucket(ByVal viewport As Integer)
+        Sub SetBucketBoxSceneModificator(ByVal bucketId As Integer, ByVal value As String)
+        Sub SetBucketLineSegmentsSceneModificator(ByVal value As Boolean)
+        Sub Set2DProjectionType(ByVal mode As ProjectionType)
+        Sub SetViewerMode()
+        Sub Initialize()
+        Sub MakeCurrent()
+        Sub LoadVTBFiles()
+        Function GetParameter(ByVal index As Integer) As Object
+        ' Objects, their display and transformation
+        Sub AddObject(ByVal viewport As Integer, ByVal id As Integer)
+        Sub showObject(ByVal id As Integer, ByVal viewport As Integer, ByVal visible As Boolean)
+        Sub UnloadViewportActors(ByVal ids As ActorKeyValueCollection)
+        Sub ApplyPropertiesToRbc(ByVal visualStatus As ActorKeyValueCollection)
+        Sub ApplyColor(ByVal id As Integer, ByVal materials As ActorMaterials)
+        Sub ResetColor(ByVal id As Integer, ByVal material As Double(), ByVal override As Boolean)
+        Sub SetActorProperties(ByVal id As Integer, ByVal materials As ActorMaterials)
+        Sub SetActorDisplayMode(ByVal id As Integer, ByVal material As Double())
+        Sub SetActorDisplayMode(ByVal id As Integer, ByVal material As Double(), ByVal override As Boolean)
+        Sub SetActorDisplayMode(ByVal id As Integer, ByVal transparency As Double, ByVal override As Boolean)
+        Sub setIsolationMode(ByVal ids As Core.DataCube.Query.Actor3DKeyCollection)
+        Sub setPeeling(ByVal ids As Core.DataCube.Query.Actor3DKeyCollection)
+        Sub SetLocalTransformation(ByVal viewport As Integer, ByVal id As Integer)
+        Function NeedsToBePositioned() As Boolean
+        Sub ResetWorldTransformation(ByVal value As Double)
+
     End Interface
 End Namespace

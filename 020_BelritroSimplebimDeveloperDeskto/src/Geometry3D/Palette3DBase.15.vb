@@ -18,7 +18,7 @@ Partial Public MustInherit Class palette3DBase
             ' Buckets are shown before the row views are applied, and a single Render follows
             ' both.
             Me.showRowViews(e.RowViews)
-            Me.Engine3D.Render()
+            Me.Engine3D.refresh()
         End If
 
     End Sub
@@ -160,7 +160,7 @@ Partial Public MustInherit Class palette3DBase
                 End If
 
                 ' Only this viewport is rendered, not the whole engine.
-                Me._engine3D.renderViewPort(lvp)
+                Me._engine3D.refreshViewport(lvp)
 
             End If
 
@@ -214,7 +214,7 @@ Partial Public MustInherit Class palette3DBase
                     Me._labels(lvp).Text = _bucket.GetLabelPropertyValueString()
                 End If
 
-                Me._engine3D.renderViewPort(lvp)
+                Me._engine3D.refreshViewport(lvp)
 
             End If
 

@@ -47,12 +47,12 @@ Partial MustInherit Class palette3DBase
         Dim Appearance22 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Me.tgrdCells = New Infragistics.Win.UltraWinGrid.UltraCombo()
         Me.ds = New Infragistics.Win.UltraWinDataSource.UltraDataSource(Me.components)
-        Me.status = New Infragistics.Win.UltraWinStatusBar.UltraStatusBar()
+        Me._usb3DPalette = New Infragistics.Win.UltraWinStatusBar.UltraStatusBar()
         Me.UltraToolTipManager1 = New Infragistics.Win.UltraWinToolTip.UltraToolTipManager(Me.components)
         CType(Me.tgrdCells, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.ds, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.status, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.status.SuspendLayout()
+        CType(Me._usb3DPalette, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me._usb3DPalette.SuspendLayout()
         Me.SuspendLayout()
         '
         'tgrdCells
@@ -141,9 +141,9 @@ Partial MustInherit Class palette3DBase
         '
         'status
         '
-        Me.status.Controls.Add(Me.tgrdCells)
-        Me.status.Location = New System.Drawing.Point(0, 252)
-        Me.status.Name = "status"
+        Me._usb3DPalette.Controls.Add(Me.tgrdCells)
+        Me._usb3DPalette.Location = New System.Drawing.Point(0, 252)
+        Me._usb3DPalette.Name = "status"
         Appearance14.Image = My.Resources.StatusImage1
         Appearance14.ImageHAlign = Infragistics.Win.HAlign.Center
         Appearance14.ImageVAlign = Infragistics.Win.VAlign.Middle
@@ -218,12 +218,12 @@ Partial MustInherit Class palette3DBase
         UltraStatusPanel10.SizingMode = Infragistics.Win.UltraWinStatusBar.PanelSizingMode.Automatic
         UltraStatusPanel10.Text = ""
         UltraStatusPanel10.WrapText = Infragistics.Win.DefaultableBoolean.[False]
-        Me.status.Panels.AddRange(New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel() {UltraStatusPanel1, UltraStatusPanel2, UltraStatusPanel3, UltraStatusPanel4, UltraStatusPanel5, UltraStatusPanel6, UltraStatusPanel7, UltraStatusPanel8, UltraStatusPanel9, UltraStatusPanel10})
-        Me.status.Size = New System.Drawing.Size(547, 30)
-        Me.status.StyleSetName = ""
-        Me.status.TabIndex = 2
-        Me.status.Text = ""
-        Me.status.UseOsThemes = Infragistics.Win.DefaultableBoolean.[False]
+        Me._usb3DPalette.Panels.AddRange(New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel() {UltraStatusPanel1, UltraStatusPanel2, UltraStatusPanel3, UltraStatusPanel4, UltraStatusPanel5, UltraStatusPanel6, UltraStatusPanel7, UltraStatusPanel8, UltraStatusPanel9, UltraStatusPanel10})
+        Me._usb3DPalette.Size = New System.Drawing.Size(547, 30)
+        Me._usb3DPalette.StyleSetName = ""
+        Me._usb3DPalette.TabIndex = 2
+        Me._usb3DPalette.Text = ""
+        Me._usb3DPalette.UseOsThemes = Infragistics.Win.DefaultableBoolean.[False]
         '
         'UltraToolTipManager1
         '
@@ -246,19 +246,26 @@ Partial MustInherit Class palette3DBase
         Me.AllowDrop = True
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.Controls.Add(Me.status)
+        Me.Controls.Add(Me._usb3DPalette)
         Me.Name = "palette3DBase"
         Me.Size = New System.Drawing.Size(547, 282)
         CType(Me.tgrdCells, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.ds, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.status, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.status.ResumeLayout(False)
-        Me.status.PerformLayout()
+        CType(Me._usb3DPalette, System.ComponentModel.ISupportInitialize).EndInit()
+        Me._usb3DPalette.ResumeLayout(False)
+        Me._usb3DPalette.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub
 
 #End Region
+
+    ' The controls InitializeComponent creates (the status bar is _usb3DPalette, declared with the
+    ' class's other fields).
+    Friend WithEvents tgrdCells As Infragistics.Win.UltraWinGrid.UltraCombo
+    Friend WithEvents ds As Infragistics.Win.UltraWinDataSource.UltraDataSource
+    Friend WithEvents UltraToolTipManager1 As Infragistics.Win.UltraWinToolTip.UltraToolTipManager
+
 
 End Class
 

@@ -42,16 +42,16 @@ Namespace Geometry3D
         ''' </summary>
         Private Sub finishModelLoading()
             If Me.Document.Model.ReferenceGeometry IsNot Nothing Then
-                Engine3D.ZoomAll()
+                Engine3D.fitAll()
                 setModified(False)
                 ModelReady = True
                 initializeBuckets()
                 initializeLabels()
-                Me.Engine3D.BackgroundColor = ConfigurationObject.BackgroundColor
+                Me.Engine3D.setBackGroundColor(ConfigurationObject.BackgroundColor)
             End If
 
             Me.StatusBar.Visible = ConfigurationObject.ShowStatusBar
-            Me.Engine3D.updateRendererBounds(Me.Width, AvailableHeight)
+            Me.Engine3D.resize(Me.Width, AvailableHeight)
 
             ' Buckets are initialized against the engine only for the software renderer.
             If RendererType = Renderer.Software Then
@@ -159,8 +159,8 @@ Namespace Geometry3D
         Private Sub palette3DbaseResize(a As Object, e As EventArgs)
             ' The renderer is resized and redrawn only once the engine exists.
             If Me.Engine3D IsNot Nothing Then
-                Me.Engine3D.updateRendererBounds(Me.ClientSize.Width, AvailableHeight)
-                Me.Engine3D.Render()
+                Me.Engine3D.resize(Me.ClientSize.Width, AvailableHeight)
+                Me.Engine3D.refresh()
             End If
 
             ' Labels are rebuilt only when their display flag is on and their layout dictionary

@@ -74,35 +74,35 @@ Namespace Geometry3D
                             Select Case EarSelection
                                 Case SelectionMode.SELECTOBJECTS
                                     bucket.setVisibility(True, True)
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                                 Case SelectionMode.ISOLATEOBJECTS
                                 Case SelectionMode.REVEALOBJECTS
                                     bucket.setVisibility(True, True)
                                     bucket.hideAllObjects()
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                             End Select
 
                             If ConfigurationObject.AutoZoom Then
                                 fitView(i)
-                                Engine3D.Redraw(i)
+                                Engine3D.refreshViewport(i)
                             End If
                         ElseIf selectionChange = SelectionChangeType.Reset Then
                             Select Case EarSelection
                                 Case SelectionMode.SELECTOBJECTS
                                     bucket.setVisibility(True, True)
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                                 Case SelectionMode.ISOLATEOBJECTS
                                     bucket.showAllObjects()
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                                 Case SelectionMode.REVEALOBJECTS
                                     bucket.setVisibility(True, True)
                                     bucket.hideAllObjects()
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                             End Select
 
                             If ConfigurationObject.AutoZoom Then
                                 fitView(i)
-                                Engine3D.Redraw(i)
+                                Engine3D.refreshViewport(i)
                             End If
                         ElseIf selectionChange = SelectionChangeType.Empty Then
                             ' Unlike Reset, which shows every object, Empty in isolate mode only
@@ -110,19 +110,19 @@ Namespace Geometry3D
                             Select Case EarSelection
                                 Case SelectionMode.SELECTOBJECTS
                                     bucket.setVisibility(True, True)
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                                 Case SelectionMode.ISOLATEOBJECTS
                                     bucket.clearIsolation()
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                                 Case SelectionMode.REVEALOBJECTS
                                     bucket.setVisibility(True, True)
                                     bucket.hideAllObjects()
-                                    Engine3D.Redraw(i)
+                                    Engine3D.refreshViewport(i)
                             End Select
 
                             If ConfigurationObject.AutoZoom Then
                                 fitView(i)
-                                Engine3D.Redraw(i)
+                                Engine3D.refreshViewport(i)
                             End If
                         Else
                             'get the set of actors in the selection
@@ -132,15 +132,15 @@ Namespace Geometry3D
                                 Case SelectionMode.SELECTOBJECTS
                                     If vSelectionProperties.Count > 0 Then
                                         bucket.setSelection(vSelectionProperties)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     Else
                                         bucket.setVisibility(True, True)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     End If
                                 Case SelectionMode.ISOLATEOBJECTS
                                     If vSelectionProperties.Count > 0 Then
                                         bucket.isolateObjects(vSelectionProperties)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     End If
                                 Case SelectionMode.REVEALOBJECTS
                                     If vSelectionProperties.Count > 0 Then
@@ -151,11 +151,11 @@ Namespace Geometry3D
                                             bucket.hideAllObjects()
                                         End If
                                         bucket.setSelection(vSelectionProperties)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     Else
                                         bucket.setVisibility(True, True)
                                         bucket.hideAllObjects()
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     End If
                             End Select
 
@@ -165,16 +165,16 @@ Namespace Geometry3D
                                 Select Case EarSelection
                                     Case SelectionMode.SELECTOBJECTS
                                         zoomSelection(i)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     Case SelectionMode.REVEALOBJECTS
                                         zoomSelection(i)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     Case SelectionMode.ISOLATEOBJECTS
                                         fitView(i)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                     Case Else
                                         fitView(i)
-                                        Engine3D.Redraw(i)
+                                        Engine3D.refreshViewport(i)
                                 End Select
                             End If
                         End If
@@ -199,7 +199,7 @@ Namespace Geometry3D
             ' the steps can be replayed again and again without reopening the menu.
             leaveMenu = True
             bucket = Nothing
-            viewport = Engine3D.ActiveViewport
+            viewport = Engine3D.getCurrentViewport()
             Engine3D.SetActiveViewport(viewport)
             If Not _3dBuckets.TryGetBucket(viewport, bucket) Then
                 Exit Sub
@@ -209,28 +209,28 @@ Namespace Geometry3D
                 Case ContextMenuEventType.Expand
                 Case ContextMenuEventType.Forward
                     replayNext()
-                    Engine3D.Redraw(viewport)
+                    Engine3D.refreshViewport(viewport)
                     leaveMenu = False
                 Case ContextMenuEventType.Rewind
                     replayPrevious()
-                    Engine3D.Redraw(viewport)
+                    Engine3D.refreshViewport(viewport)
                     leaveMenu = False
                 Case ContextMenuEventType.ShowAll
                     bucket.showAllObjects()
-                    Engine3D.Redraw(viewport)
+                    Engine3D.refreshViewport(viewport)
                 Case ContextMenuEventType.HideSelected
                     bucket.hideSelected()
-                    Engine3D.Redraw(viewport)
+                    Engine3D.refreshViewport(viewport)
                 Case ContextMenuEventType.IsolateSelected
                     bucket.isolateSelected()
                     bucket.updateView()
-                    Engine3D.Redraw(viewport)
+                    Engine3D.refreshViewport(viewport)
                 Case ContextMenuEventType.SelectAll
                     bucket.selectAll()
                     ' The selection is published only after selectAll, so it already contains
                     ' every object.
                     publishSelection()
-                    Engine3D.Redraw(viewport)
+                    Engine3D.refreshViewport(viewport)
                     leaveMenu = True
                 Case ContextMenuEventType.ZoomSelected
                     zoomSelection(viewport)
@@ -268,7 +268,7 @@ Namespace Geometry3D
             Dim bucket As Bucket3D
 
             bucket = Nothing
-            viewport = Engine3D.ActiveViewport
+            viewport = Engine3D.getCurrentViewport()
             If _3dBuckets.TryGetBucket(viewport, bucket) Then
                 bucket.stepBack()
                 updateBucket(bucket)
@@ -291,7 +291,7 @@ Namespace Geometry3D
             Dim bucket As Bucket3D
 
             bucket = Nothing
-            viewport = Engine3D.ActiveViewport
+            viewport = Engine3D.getCurrentViewport()
             If _3dBuckets.TryGetBucket(viewport, bucket) Then
                 bucket.stepForward()
                 updateBucket(bucket)

@@ -375,7 +375,7 @@ Namespace Geometry3D
 
             bucket = Nothing
 
-            numberOf = Me.Engine3D.ActiveViewportIndex
+            numberOf = Me.Engine3D.getCurrentViewport()
 
             If Me.IsOneViewportVisible() Then
 
@@ -393,7 +393,7 @@ Namespace Geometry3D
 
                 _bucketManager.SetActiveGroup(bucket.GroupIndex)
 
-                Me.Engine3D.SetNumberOfViewports(numberOfViewports)
+                Me.Engine3D.ChangeViewportConfiguration(numberOfViewports)
 
                 If _showTitles Then
 

@@ -22,27 +22,27 @@ Partial Public MustInherit Class palette3DBase
         Select Case key
             Case "Central"
                 SetCentralView()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "IsoSW"
                 SetIsoSWView()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "IsoSE"
                 SetIsoSEView()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "Top"
                 SetTopView()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "Sides"
                 SetSidesView()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "Back"
                 SetBackView()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "Front"
                 ConfigurationObject.ShowAxes = Not ConfigurationObject.ShowAxes
@@ -86,7 +86,7 @@ Partial Public MustInherit Class palette3DBase
                 Ghosted = False
                 Engine3D.SetViewerMode()
                 UpdateViewTools()
-                Engine3D.Redraw()
+                Engine3D.refresh()
 
             Case "Simplebim"
                 ' Any mode other than Simplebim switches to Simplebim, and Simplebim switches back
@@ -300,7 +300,7 @@ Partial Public MustInherit Class palette3DBase
                 ActiveEngine.Redraw()
 
             Case "CopyImage"
-                Clipboard.SetImage(Engine3D.GetImage())
+                Clipboard.SetImage(Engine3D.takeSnapShot())
 
             Case "SetCuttingPlane"
                 StartTrigger(TriggerType.pickClippingPlaneStart, 0, Nothing, String.Empty)

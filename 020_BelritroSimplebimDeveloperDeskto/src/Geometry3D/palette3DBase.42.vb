@@ -174,7 +174,7 @@ Namespace Geometry3D
                 RefreshDragAndDropTitles()
             End If
 
-            Me.Engine3D.Render()
+            Me.Engine3D.refresh()
 
         End Sub
 
@@ -191,7 +191,7 @@ Namespace Geometry3D
             _bucketManager.Update(Me.Engine3D)
             refreshTitles()
             _bucketManager.Refresh(_bucketType, _showTitles, _showLabels, Me.Engine3D, _titlesByViewport, _labelsByViewport, _defaultBucketName, _moduleInstanceID, False)
-            Me.Engine3D.Render()
+            Me.Engine3D.refresh()
 
         End Sub
 
@@ -248,7 +248,7 @@ Namespace Geometry3D
         End Function
 
         Public Sub Set3DOptimizationFactor(ByVal factor As Single)
-            Me.Engine3D.Set3DOptimizationFactor(factor)
+            Me.Engine3D.SetOptimizationFactor(factor)
         End Sub
 
         Public Sub ReCalculateScene(ByVal render As Boolean)
@@ -259,7 +259,7 @@ Namespace Geometry3D
 
             If render Then
 
-                Me.Engine3D.Render()
+                Me.Engine3D.refresh()
             End If
 
         End Sub

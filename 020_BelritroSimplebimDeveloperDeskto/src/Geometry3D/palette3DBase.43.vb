@@ -69,7 +69,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Callers adding several planes can pass False and render once at the end.
         If refresh Then
-            Engine3D.Render()
+            Engine3D.refresh()
         End If
     End Sub
 
@@ -97,7 +97,7 @@ Partial Public MustInherit Class palette3DBase
         bucketManager.RemoveClippingPlanes(0)
 
         If refresh Then
-            Engine3D.Render()
+            Engine3D.refresh()
         End If
     End Sub
 
@@ -117,7 +117,7 @@ Partial Public MustInherit Class palette3DBase
             Next
         End If
 
-        Engine3D.Render()
+        Engine3D.refresh()
     End Sub
 
     ''' <summary>
@@ -203,7 +203,7 @@ Partial Public MustInherit Class palette3DBase
         SetAppearance(rows, appearance)
 
         If render Then
-            Engine3D.Render()
+            Engine3D.refresh()
         End If
     End Sub
 

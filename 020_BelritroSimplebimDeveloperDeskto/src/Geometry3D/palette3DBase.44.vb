@@ -22,7 +22,7 @@ Partial Public MustInherit Class palette3DBase
         Implements IWithModuleConfiguration.OpaqueAllObjects
 
         DmqK8cNuYr.OpaqueAll(Engine3D)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
@@ -30,7 +30,7 @@ Partial Public MustInherit Class palette3DBase
         Implements IWithModuleConfiguration.OpaqueObjects
 
         DmqK8cNuYr.OpaqueSpecific(Engine3D, rows)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
     End Sub
 
 
@@ -39,7 +39,7 @@ Partial Public MustInherit Class palette3DBase
         Implements IWithModuleConfiguration.AddToSelection
 
         DmqK8cNuYr.SelectSpecific(Engine3D, rows)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
 
     End Sub
 
@@ -48,7 +48,7 @@ Partial Public MustInherit Class palette3DBase
         Implements IWithModuleConfiguration.RemoveFromSelection
 
         DmqK8cNuYr.DeselectSpecific(Engine3D, rows)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
 
     End Sub
 
@@ -59,29 +59,29 @@ Partial Public MustInherit Class palette3DBase
         DmqK8cNuYr.SelectNone(Engine3D)
         ' The sort runs after deselecting and before any render.
         DmqK8cNuYr.Sort(Engine3D, True)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
 
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Public Sub Render3DWindow() Implements IWithModuleConfiguration.Render3DWindow
-        Engine3D.Render()
+        Engine3D.refresh()
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Public Sub RotateView(viewport As Integer, degrees As Double, render As Boolean) Implements IWithModuleConfiguration.RotateView
 
         ' The engine takes radians, so 90 degrees becomes about 1.5708.
-        Engine3D.RotateCamera(viewport, MathHelper.DegreesToRadians(degrees))
-        If render Then Engine3D.Render()
+        Engine3D.RotateView(viewport, degrees)
+        If render Then Engine3D.refresh()
 
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Public Sub RotateView(viewport As Integer, axis As Vector3, degrees As Double, render As Boolean) Implements IWithModuleConfiguration.RotateView
 
-        Engine3D.RotateCamera(viewport, axis, MathHelper.DegreesToRadians(degrees))
-        If render Then Engine3D.Render()
+        Engine3D.RotateView(viewport, axis, degrees)
+        If render Then Engine3D.refresh()
 
     End Sub
 
@@ -97,7 +97,7 @@ Partial Public MustInherit Class palette3DBase
     Public Sub SetModelViewMatrix(viewport As Integer, matrix As Matrix4, render As Boolean) Implements IWithModuleConfiguration.SetModelViewMatrix
 
         Engine3D.SetModelViewMatrix(viewport, matrix)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
 
     End Sub
 
@@ -105,7 +105,7 @@ Partial Public MustInherit Class palette3DBase
     Public Sub SetZoomLevel(viewport As Integer, zoomLevel As Double, render As Boolean) Implements IWithModuleConfiguration.SetZoomLevel
 
         Engine3D.SetZoomLevel(viewport, zoomLevel)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
 
     End Sub
 
@@ -121,7 +121,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' The view is re-rendered when requested, even if setting the camera failed.
         Dim toRet As Boolean = Me.TrySetCamera(viewport, cameraInfo)
-        If render Then Engine3D.Render()
+        If render Then Engine3D.refresh()
         Return toRet
     End Function
 

@@ -28,7 +28,7 @@ Partial Public MustInherit Class palette3DBase
         ' Example: a model box from (0,0,0) to (30,40,0) gives a diagonal of 50, so with a camera
         ' distance of 100 the eye sits 75 from the bucket centre. Below half the diagonal the
         ' value goes negative and the eye lands on the opposite side.
-        distance = Engine3D.CameraDistance - diagonal / 2
+        distance = Engine3D.GetCameraDistanceToModel() - diagonal / 2
         Dim rotation As New Matrix4(scale, 0, 0, 0, 0, 0, -scale, 0, 0, scale, 0, 0, 0, 0, 0, 1)
         Dim box As AxisAlignedBoundingBox = m_list_buckets.GetBoundingBox(index, Me.ObjectFilter)
         Dim center As New Vector3(box.XMin + (box.XMax - box.XMin) / 2, box.YMin + (box.YMax - box.YMin) / 2, box.ZMin + (box.ZMax - box.ZMin) / 2)
@@ -72,7 +72,7 @@ Partial Public MustInherit Class palette3DBase
         Dim origin As New Vector3(boxAll.XMin, boxAll.YMin, boxAll.ZMin)
         Dim diagonal As Double = (New Vector3(boxAll.XMax, boxAll.YMax, boxAll.ZMax) - origin).Length
         Dim distance As Double = 0
-        distance = Engine3D.CameraDistance - diagonal / 2
+        distance = Engine3D.GetCameraDistanceToModel() - diagonal / 2
         Dim scale As Double = 0.99999
         Dim rotation As New Matrix4(-scale, 0, 0, 0, 0, 0, scale, 0, 0, scale, 0, 0, 0, 0, 0, 1)
         Dim box As AxisAlignedBoundingBox = m_list_buckets.GetBoundingBox(index, Me.ObjectFilter)
@@ -110,7 +110,7 @@ Partial Public MustInherit Class palette3DBase
         Dim diagonal As Double = (New Vector3(boxAll.XMax, boxAll.YMax, boxAll.ZMax) - origin).Length
         Dim distance As Double = 0
         Dim scale As Double = 0.99999
-        distance = Engine3D.CameraDistance - diagonal / 2
+        distance = Engine3D.GetCameraDistanceToModel() - diagonal / 2
         Dim rotation As New Matrix4(0, -scale, 0, 0, scale, 0, 0, 0, 0, 0, scale, 0, 0, 0, 0, 1)
         Dim box As AxisAlignedBoundingBox = m_list_buckets.GetBoundingBox(index, Me.ObjectFilter)
         Dim center As New Vector3(box.XMin + (box.XMax - box.XMin) / 2, box.YMin + (box.YMax - box.YMin) / 2, box.ZMin + (box.ZMax - box.ZMin) / 2)
@@ -147,7 +147,7 @@ Partial Public MustInherit Class palette3DBase
         Dim diagonal As Double = (New Vector3(boxAll.XMax, boxAll.YMax, boxAll.ZMax) - origin).Length
         Dim distance As Double = 0
         Dim scale As Double = 0.99999
-        distance = Engine3D.CameraDistance - diagonal / 2
+        distance = Engine3D.GetCameraDistanceToModel() - diagonal / 2
         Dim rotation As New Matrix4(0, scale, 0, 0, -scale, 0, 0, 0, 0, 0, scale, 0, 0, 0, 0, 1)
         Dim box As AxisAlignedBoundingBox = m_list_buckets.GetBoundingBox(index, Me.ObjectFilter)
         Dim center As New Vector3(box.XMin + (box.XMax - box.XMin) / 2, box.YMin + (box.YMax - box.YMin) / 2, box.ZMin + (box.ZMax - box.ZMin) / 2)
@@ -184,7 +184,7 @@ Partial Public MustInherit Class palette3DBase
         Dim diagonal As Double = (New Vector3(boxAll.XMax, boxAll.YMax, boxAll.ZMax) - origin).Length
         Dim distance As Double = 0
         Dim scale As Double = 0.99999
-        distance = Engine3D.CameraDistance - diagonal / 2
+        distance = Engine3D.GetCameraDistanceToModel() - diagonal / 2
         Dim rotation As New Matrix4(scale, 0, 0, 0, 0, scale, 0, 0, 0, 0, scale, 0, 0, 0, 0, 1)
         Dim box As AxisAlignedBoundingBox = m_list_buckets.GetBoundingBox(index, Me.ObjectFilter)
         Dim center As New Vector3(box.XMin + (box.XMax - box.XMin) / 2, box.YMin + (box.YMax - box.YMin) / 2, box.ZMin + (box.ZMax - box.ZMin) / 2)

@@ -308,10 +308,10 @@ Partial Public MustInherit Class palette3DBase
                 UpdateSelection(True)
                 m_BucketManager.SyncSelection(Engine3D)
                 Engine3D.Refresh()
-                Engine3D.StartAreaSelection()
+                Engine3D.TurnAreaSelectionOn()
             Else
                 Status = StatusType.NotDefined
-                Engine3D.EndAreaSelection()
+                Engine3D.TurnAreaSelectionOff()
             End If
         End If
         ' The choice is stored even when there is no Engine3D yet.

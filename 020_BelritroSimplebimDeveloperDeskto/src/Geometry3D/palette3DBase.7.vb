@@ -237,7 +237,7 @@ Namespace Geometry3D
             TurnOffClippingPlaneButtonAndSaveClippingPlaneConfigurations(False)
             ModelReady = False
             ' Restores the viewport count kept in _numberOfViewports.
-            Me.Engine3D.NumberOfViewports = _numberOfViewports
+            Me.Engine3D.ChangeViewportConfiguration(_numberOfViewports)
         End Sub
 
 

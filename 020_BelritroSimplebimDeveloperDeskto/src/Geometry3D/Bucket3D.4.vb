@@ -10,7 +10,6 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Relations
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.ServiceData
 Imports Belritro.Simplebim.Developer.Core.Libraries.DC
-Imports Belritro.Simplebim.Developer.Core.Math
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.Runtime
 Imports WPF = System.Windows

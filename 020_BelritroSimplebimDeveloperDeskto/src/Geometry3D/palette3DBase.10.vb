@@ -57,7 +57,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Every Boolean setting here is switched on by the key's presence alone; its value is
         ' never read, so any value, even "false", enables it.
-        If Configuration.ContainsKey("showStatusBarButtons") Then
+        If Configuration.Contains("showStatusBarButtons") Then
             _showStatusBarButtons = True
         Else
             _showStatusBarButtons = False
@@ -68,32 +68,32 @@ Partial Public MustInherit Class palette3DBase
         ' the returned flag is ignored.
         loadNumOfbuckets(_numberOfViewports)
 
-        If Configuration.ContainsKey("titles") Then
+        If Configuration.Contains("titles") Then
             _showTitles = True
         Else
             _showTitles = False
         End If
 
-        If Configuration.ContainsKey("showLandingZone") Then
+        If Configuration.Contains("showLandingZone") Then
             _showLandingZone = True
         Else
             _showLandingZone = False
         End If
 
-        If Configuration.ContainsKey("showClassificationNameAsTitle") Then
+        If Configuration.Contains("showClassificationNameAsTitle") Then
             _showClassificationNameAsTitle = True
         Else
             _showClassificationNameAsTitle = False
         End If
 
-        If Configuration.ContainsKey("showDragAndDropBucketName") Then
+        If Configuration.Contains("showDragAndDropBucketName") Then
             _showDragAndDropTitles = True
         Else
             _showDragAndDropTitles = False
         End If
 
         ' An unrecognised value, like a missing key, leaves _bucketType as it was.
-        If Configuration.ContainsKey("defaultBucketType") Then
+        If Configuration.Contains("defaultBucketType") Then
             Select Case Configuration("defaultBucketType")
                 Case "CLASSIFICATIONCONTAINER"
                     _bucketType = BucketType.CLASSIFICATIONCONTAINER
@@ -104,49 +104,49 @@ Partial Public MustInherit Class palette3DBase
             End Select
         End If
 
-        If Configuration.ContainsKey("specialNumberOneBucket") Then
+        If Configuration.Contains("specialNumberOneBucket") Then
             _specialNumberOneBucket = True
         Else
             _specialNumberOneBucket = False
         End If
 
-        If Configuration.ContainsKey("keepSpecialBucketOnTheLeft") Then
+        If Configuration.Contains("keepSpecialBucketOnTheLeft") Then
             _keepSpecialBucketOntheLeft = True
         Else
             _keepSpecialBucketOntheLeft = False
         End If
 
-        If Configuration.ContainsKey("createClassificationsOntheFly") Then
+        If Configuration.Contains("createClassificationsOntheFly") Then
             _createClassificationsOntheFly = True
         Else
             _createClassificationsOntheFly = False
         End If
 
-        If Configuration.ContainsKey("showLabels") Then
+        If Configuration.Contains("showLabels") Then
             _showLabels = True
         Else
             _showLabels = False
         End If
 
         mappingName = String.Empty
-        If Configuration.ContainsKey("defaultMappingID") Then
+        If Configuration.Contains("defaultMappingID") Then
             mappingName = Configuration("defaultMappingID")
             _mappingID = ActiveDataCube.Schema.Identities.GetIdentity(mappingName)
         End If
 
-        If Configuration.ContainsKey("uniqueBuckets") Then
+        If Configuration.Contains("uniqueBuckets") Then
             _uniqueBuckets = True
         Else
             _uniqueBuckets = False
         End If
 
         ' The preview is only switched off here; having the key does not switch it on.
-        If Not Configuration.ContainsKey("landingZonePreview") Then
+        If Not Configuration.Contains("landingZonePreview") Then
             setLandingZonePreviewOFF()
         End If
 
         'Renderer
-        If Configuration.ContainsKey("renderertype") Then
+        If Configuration.Contains("renderertype") Then
             ' Any value other than CADFASTER selects VTK; without the key the current RendererType
             ' is kept.
             If Configuration("renderertype") = "CADFASTER" Then
@@ -156,12 +156,12 @@ Partial Public MustInherit Class palette3DBase
             End If
         End If
 
-        If Configuration.ContainsKey("viewportLayout") Then
+        If Configuration.Contains("viewportLayout") Then
         End If
 
         ' This flag is only ever set to True here and never cleared, so it stays on even if the
         ' key is later removed.
-        If Configuration.ContainsKey("showTitleButtons") Then
+        If Configuration.Contains("showTitleButtons") Then
             _showTitleButtons = True
         End If
 
@@ -185,7 +185,7 @@ Partial Public MustInherit Class palette3DBase
             _bucketManager.SetGhosted(Engine3D)
         End If
 
-        If Configuration.ContainsKey("mappingID") Then
+        If Configuration.Contains("mappingID") Then
             ' The mappingID value is a semicolon-separated list of table names. Split always
             ' returns at least one element, so the length check never skips the loop. Names with
             ' no matching table, including empty entries, are skipped.
@@ -228,7 +228,7 @@ Partial Public MustInherit Class palette3DBase
     ''' <returns>Number of buckets was from configuration.</returns>
     Private Function loadNumOfbuckets(ByRef numOfBuckets As Integer) As Boolean
         Dim result As Integer = 0
-        If Configuration.ContainsKey("numOfBuckets") Then
+        If Configuration.Contains("numOfBuckets") Then
             ' CInt throws when the setting is not numeric text, which aborts the whole
             ' configuration pass.
             numOfBuckets = CInt(Configuration("numOfBuckets"))

@@ -87,7 +87,7 @@ Partial Public MustInherit Class palette3DBase
             Dim config As ModuleConfiguration = DirectCast(GetModuleConfiguration(), ModuleConfiguration)
 
             ' The setter only updates a "PeelBy" entry that already exists; it never adds one.
-            If config.ContainsKey("PeelBy") Then
+            If config.Contains("PeelBy") Then
                 If value Then
                     config("PeelBy") = "Enabled"
                 Else

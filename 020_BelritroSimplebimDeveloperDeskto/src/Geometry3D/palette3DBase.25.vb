@@ -271,23 +271,23 @@ Namespace Geometry3D
                                         'and refresh ViewPort on screen(Reinitialize VP for current model)
                                         If value = 1 Then
                                             'Single VP
-                                            Configuration.RemoveNode("SplitLayout")
-                                            Configuration.SetConfigurationValue("ViewportLayout", "SingleWindow")
-                                            Configuration.SetConfigurationValue("activeWindowAt", value.ToString)
-                                            Configuration.RemoveNode("specificViewportLayout")
-                                            Configuration.SetConfigurationValue("window", "model")
-                                            Configuration.RemoveNode("MultiLayout")
+                                            Configuration.Remove("SplitLayout")
+                                            Configuration.Add("ViewportLayout", "SingleWindow")
+                                            Configuration.Add("activeWindowAt", value.ToString)
+                                            Configuration.Remove("specificViewportLayout")
+                                            Configuration.Add("window", "model")
+                                            Configuration.Remove("MultiLayout")
                                         Else
 
                                             'Multiple VP
-                                            If Configuration.NodeExists("MultiLayout") Then Configuration.RemoveNode("MultiLayout")
-                                            If Configuration.NodeExists("specificViewportLayout") Then Configuration.RemoveNode("specificViewportLayout")
+                                            If Configuration.Contains("MultiLayout") Then Configuration.Remove("MultiLayout")
+                                            If Configuration.Contains("specificViewportLayout") Then Configuration.Remove("specificViewportLayout")
 
-                                            Configuration.RemoveNode("SplitLayout")
-                                            Configuration.SetConfigurationValue("ViewportLayout", "WindowSplitType")
-                                            Configuration.SetConfigurationValue("activeWindowAt", value)
-                                            Configuration.RemoveNode("viewportLayouts")
-                                            Configuration.RemoveNode("activeWindow")
+                                            Configuration.Remove("SplitLayout")
+                                            Configuration.Add("ViewportLayout", "WindowSplitType")
+                                            Configuration.Add("activeWindowAt", value)
+                                            Configuration.Remove("viewportLayouts")
+                                            Configuration.Remove("activeWindow")
 
                                             'Set Layouts
                                             Dim layouts As String = Nothing
@@ -336,14 +336,14 @@ Namespace Geometry3D
                                             End If
                                             ' Every count that reaches here is at least 2, so the
                                             ' list is never empty.
-                                            If Not String.IsNullOrEmpty(layouts) Then Configuration.SetConfigurationValue("ViewportSplitLayout", layouts)
+                                            If Not String.IsNullOrEmpty(layouts) Then Configuration.Add("ViewportSplitLayout", layouts)
 
                                             ' The enabled-configuration list and the windows node
                                             ' are cleared only when switching to several
                                             ' viewports.
                                             ConfigurationObject.EnableConfigurationList.Clear()
-                                            Configuration.RemoveNode("windows")
-                                            Configuration.SetConfigurationValue("window", "model")
+                                            Configuration.Remove("windows")
+                                            Configuration.Add("window", "model")
                                         End If
 
                                         ' Runs after the configuration has been written, so the

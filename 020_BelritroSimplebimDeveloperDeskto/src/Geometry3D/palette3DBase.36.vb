@@ -21,8 +21,8 @@ Partial Public MustInherit Class palette3DBase
             moduleConfiguration = CType(Me, IWithModuleConfiguration).ModuleConfiguration
             ' Without a "Palette3D" entry, the module's settings are merged into the defaults from
             ' GetConfig and the merged set is used.
-            If Not moduleConfiguration.ContainsKey("Palette3D") Then
-                moduleConfigurationX.Merge(moduleConfiguration)
+            If Not moduleConfiguration.Contains("Palette3D") Then
+                moduleConfigurationX.Override(moduleConfiguration)
                 moduleConfiguration = moduleConfigurationX
             End If
             ' An invalid configuration returns an empty tab, before anything is merged into the
@@ -30,7 +30,7 @@ Partial Public MustInherit Class palette3DBase
             If Not IsConfigurationValid(moduleConfiguration) Then Return RibbonTabX
         End If
 
-        ConfigurationObject.Configuration.Merge(moduleConfiguration)
+        ConfigurationObject.Configuration.Override(moduleConfiguration)
         tabGroupName = String.Empty
         ' When no TabGroup is set, condition mode is left as it was.
         If ConfigurationObject.Configuration.TryGetValue("TabGroup", tabGroupName) Then

@@ -32,7 +32,7 @@ Partial Public MustInherit Class palette3DBase
         Dim hideToggle As Boolean = False
         Dim optionSet As RibbonOptionSet = Nothing
 
-        If moduleConfig.ContainsKey("") OrElse moduleConfig.ContainsKey("") Then
+        If moduleConfig.Contains("") OrElse moduleConfig.Contains("") Then
             ' When the lookup fails, the mode is not changed and the option set is suppressed, but
             ' the toggle can still appear.
             If moduleConfig.TryGetValue("", value) Then
@@ -66,7 +66,7 @@ Partial Public MustInherit Class palette3DBase
                 noOptionSet = True
             End If
 
-            If Not moduleConfig.ContainsKey("") Then
+            If Not moduleConfig.Contains("") Then
                 hideToggle = True
             End If
 
@@ -128,7 +128,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' ClippingPlanes keeps its current value when the key is missing or the lookup fails, and
         ' no clipping group is added in either case.
-        If moduleConfig.ContainsKey("") Then
+        If moduleConfig.Contains("") Then
             If moduleConfig.TryGetValue("", value) Then
                 ' The hidden variants still set ClippingPlanes, so clipping can be on or off with
                 ' no ribbon tools shown for it.

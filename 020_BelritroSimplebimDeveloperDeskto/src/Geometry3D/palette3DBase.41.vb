@@ -144,7 +144,7 @@ Namespace Geometry3D
             ' Nothing changes when the key is absent. The Else branch below runs only when the key
             ' is present but TryGetValue still fails. In that case ribbonHideGroup is set and no
             ' extra group is added.
-            If Not configuration.ContainsKey(ModuleStringProvider.ribbonConfigurationMapKeyHideGroups) Then Exit Sub
+            If Not configuration.Contains(ModuleStringProvider.ribbonConfigurationMapKeyHideGroups) Then Exit Sub
 
             If configuration.TryGetValue(ModuleStringProvider.ribbonConfigurationMapKeyHideGroups, groupNames) Then
 
@@ -206,7 +206,7 @@ Namespace Geometry3D
             ribbonstring = String.Empty
 
             ' Only the presence of this key matters. Its value is never read here.
-            If Not configuration.ContainsKey("01_scene3D_ribbonGroup_clippingPlanes") Then Exit Sub
+            If Not configuration.Contains("01_scene3D_ribbonGroup_clippingPlanes") Then Exit Sub
 
             newRibbonGroup = New RibbonGroup("01_scene3D_ribbonGroup_clippingPlanes",
                                              ModuleStringProvider.ribbonGroupTextClippingPlanes)

@@ -148,7 +148,7 @@ Partial Public MustInherit Class palette3DBase
             Me.Engine3D.SetNextCameraInfo(viewport, camera.ToArray(), fovHorizontal, boundingSphereRadius, defaultCamera)
             Dim config As ModuleConfiguration = CType(Configuration, ModuleConfiguration)
             ' The default is switched only when this setting exists in the configuration.
-            If config.HasSetting("Default camera configuration") Then
+            If config.Contains("Default camera configuration") Then
                 config.SetDefaultValue("Default camera configuration", "Default WSV settings")
             End If
             e7FLtNPvtA.Checked = True

@@ -1,6 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
-Imports Belritro.Simplebim.Developer.Core.Math
 Imports Belritro.Simplebim.Developer.Core.Math.[Double]
 
 Namespace Geometry3D

@@ -199,14 +199,14 @@ Partial Public MustInherit Class palette3DBase
             If Configuration.BooleanValueExists("") Then
                 If value Then
                     If EarSelection = SelectionMode.SELECTOBJECTS Then
-                        Configuration.SetValue("", "")
+                        Configuration.Add("", "")
                     ElseIf EarSelection = SelectionMode.ISOLATEOBJECTS Then
-                        Configuration.SetValue("", "")
+                        Configuration.Add("", "")
                     ElseIf EarSelection = SelectionMode.REVEALOBJECTS Then
-                        Configuration.SetValue("", "")
+                        Configuration.Add("", "")
                     End If
                 Else
-                    Configuration.SetValue("", "")
+                    Configuration.Add("", "")
                 End If
             End If
             m_ear = value
@@ -220,11 +220,11 @@ Partial Public MustInherit Class palette3DBase
         Set(ByVal value As SelectionMode)
             If Configuration.BooleanValueExists("") Then
                 If value = SelectionMode.SELECTOBJECTS Then
-                    Configuration.SetValue("", "")
+                    Configuration.Add("", "")
                 ElseIf value = SelectionMode.ISOLATEOBJECTS Then
-                    Configuration.SetValue("", "")
+                    Configuration.Add("", "")
                 ElseIf value = SelectionMode.REVEALOBJECTS Then
-                    Configuration.SetValue("", "")
+                    Configuration.Add("", "")
                 End If
             End If
             ' If the model is not ready, only the field changes. Buttons, isolation and reveal are
@@ -286,9 +286,9 @@ Partial Public MustInherit Class palette3DBase
             ' This only records the choice. The projection in the engine is not switched here.
             If Configuration.BooleanValueExists("") Then
                 If value Then
-                    Configuration.SetValue("", "")
+                    Configuration.Add("", "")
                 Else
-                    Configuration.SetValue("", "")
+                    Configuration.Add("", "")
                 End If
             End If
             m_ProjecttionPerspective = value

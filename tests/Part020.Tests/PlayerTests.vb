@@ -1,0 +1,53 @@
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Desktop.Players
+Imports Xunit
+
+Public Class PlayerTests
+
+    Private Shared Function NewPlayer() As CubePlayer
+        Return New CubePlayer(New Belritro.Simplebim.Developer.Desktop.Loader.ModuleLoader(), Nothing)
+    End Function
+
+    ' A cube that part 010 wrote to a file is opened by the player, which raises BeforeCubeOpen
+    ' with no cube yet and CubeOpened with the cube's models loaded.
+    <Fact>
+    Public Sub CubePlayerOpensASavedCubeAndRaisesItsOpenEvents()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        Dim saved As New Cube()
+        saved.Models.Add()
+        saved.GetStream(fileName).Dispose()
+
+        Dim player As CubePlayer = NewPlayer()
+        Dim raised As New List(Of String)
+        AddHandler player.BeforeCubeOpen, Sub(source, e) raised.Add("BeforeCubeOpen " & source.HasCube)
+        AddHandler player.CubeOpened, Sub(source, e) raised.Add("CubeOpened " & source.Cube.Models.Count)
+        Try
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                player.OpenCube(stream)
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+
+        Assert.Equal({"BeforeCubeOpen False", "CubeOpened 1"}, raised)
+    End Sub
+
+    ' An import asked of the player reaches the frame's handler as a request carrying the file
+    ' and the model view; the omitted cubifier is reported as not defined.
+    <Fact>
+    Public Sub ImportRequestReachesItsHandler()
+        Dim player As CubePlayer = NewPlayer()
+        Dim modelView As Guid = Guid.NewGuid()
+        Dim request As ImportModelFileRequestEventArgs = Nothing
+        AddHandler player.ImportModelFromFileRequested, Sub(source, e) request = e
+
+        player.ImportModelFromFile("house.ifc", modelView)
+
+        Assert.NotNull(request)
+        Assert.Equal("house.ifc", request.FileName)
+        Assert.Equal(modelView, request.ModelViewGuid)
+        Assert.False(request.DravaRexequenceGuidIsDefined)
+    End Sub
+
+End Class

@@ -149,4 +149,17 @@ Public Class ImageCustomizer
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' Gives every Infragistics button among the given controls (and the controls they hold) its
+    ''' customized image: the button's Tag is the image key and its appearance the one whose
+    ''' image is replaced, as Customizer_SetControlAppearance takes them.
+    ''' </summary>
+    Public Sub OverrideControlImages(controls As Windows.Forms.Control.ControlCollection)
+        For Each item As Windows.Forms.Control In controls
+            If TypeOf item Is Infragistics.Win.Misc.UltraButton Then
+                Customizer_SetControlAppearance(item.Tag, CType(item, Infragistics.Win.Misc.UltraButton).Appearance)
+            End If
+            OverrideControlImages(item.Controls)
+        Next
+    End Sub
 End Class

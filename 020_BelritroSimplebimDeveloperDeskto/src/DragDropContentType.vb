@@ -14,6 +14,10 @@ Public Enum DragDropContentType
     Group
     GroupList
     GroupCategory
+    ' Content kinds part 008's movie palette reports when actors or rows land on it
+    ActorKey
+    ActorKeyCollection
+    RowCollection
 
 End Enum
 
@@ -30,5 +34,7 @@ Public Enum ImageSize
     Size64
     Size128
     Size256
+    ' The small image size (16 pixels), as parts 020 and 022 name it
+    Small = Size16
 
 End Enum

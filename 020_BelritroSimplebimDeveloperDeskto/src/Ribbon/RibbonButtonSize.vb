@@ -12,6 +12,8 @@ Namespace Ribbon
 
         Large = 2
 
+        Standard = Small  ' the normal (not large) size, as parts 021 and 023 name it
+
     End Enum
 
 End Namespace

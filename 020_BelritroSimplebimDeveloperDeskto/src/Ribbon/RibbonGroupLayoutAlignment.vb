@@ -15,6 +15,11 @@ Namespace Ribbon
 
         Far = 3         ' typically right of the section
 
+        ' The same alignments for a vertically laid-out group, as part 021 names them
+        Top = Near
+        Middle = Center
+        Bottom = Far
+
     End Enum
 
 End Namespace

@@ -14,5 +14,15 @@ Namespace Workspace
 
     Horizontal = 6
     Vertical = 7
+
+    ' The docking areas of the frame (part 021) by the names its palette broker uses
+    LeftArea = Left
+    RightArea = Right
+    BottomArea = Bottom
+    OuterLeft = Left
+    OuterRight = Right
+    OuterTop = Top
+    ' The nested area inside the left one
+    LeftSubArea = 8
   End Enum
 End Namespace

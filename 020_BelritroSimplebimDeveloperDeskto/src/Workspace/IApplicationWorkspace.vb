@@ -48,6 +48,15 @@ Namespace Workspace
 
         ReadOnly Property WorkspaceConfiguration() As ReadOnlyModuleConfiguration
 
+        ' The reload and the active palette, as the frame's workspace (part 021) implements them
+        Sub ReloadCurrentWorkspace()
+
+        ReadOnly Property HasActivePalette() As Boolean
+
+        ReadOnly Property ActivePaletteGuid() As Guid
+
+        ReadOnly Property ActivePaletteInstanceGuid() As Guid
+
 
     End Interface
 

@@ -221,7 +221,7 @@ Namespace Geometry3D
             Me.m_rewinder = New Rewinder(10)
 
             For Each actorkey As Integer In Me.m_Located
-                If inScopeActors.ContainsKey(actorkey) Then
+                If inScopeActors.Contains(actorkey) Then
                     Me.m_Overridden.Remove(actorkey)
                 End If
             Next actorkey

@@ -125,7 +125,7 @@ Partial Public Class Bucket3D
 				' Direct rows carry 3D actor keys and Choice2D rows carry 2D keys; any other row
 				' adds nothing.
 				If row.IsDirectRow Then
-					For Each actorKey In CType(row.Row, RowReferenceGeometry3D).ActorKeys
+					For Each actorKey In CType(row.ModelRow, RowReferenceGeometry3D).ActorKeys
 						Dim tmpActor As Actor3D = Nothing
 						If Not ReferenceActor3DCollection.TryGetActor(actorKey, tmpActor) Then Continue For
 						If Not tmpActor.IsValid Then Continue For
@@ -139,7 +139,7 @@ Partial Public Class Bucket3D
 					Next actorKey
 				ElseIf row.IsChoice2DRow Then
 
-					For Each actorKey2D In CType(row.Row, RowReferenceGeometry2D).ActorKeys
+					For Each actorKey2D In CType(row.ModelRow, RowReferenceGeometry2D).ActorKeys
 
 						Dim tmpActor2D As Actor2D = Nothing
 						If Not ReferenceActor2DCollection.TryGetActor(actorKey2D, tmpActor2D) Then Continue For

@@ -73,7 +73,7 @@ ByRef Value As String) As Boolean
 
             If column IsNot Nothing Then
 
-                columnType = column.Type
+                columnType = column.ColumnType
 
                 ' Boolean, Double, Integer, Measure and String cells are read. Numbers are turned
                 ' into text with the current culture, so a double may read "1,5" or "1.5"
@@ -82,28 +82,28 @@ ByRef Value As String) As Boolean
 
                     Case DataModel.Columns.ColumnType.[Boolean]
 
-                        If CType(rowView.Row.Helper, DataModel.Helpers.RowHelper).TryGetBooleanValue(column, booleanValue) Then
+                        If CType(rowView.ModelRow.Helper, DataModel.Helpers.RowHelper).TryGetBooleanValue(column, booleanValue) Then
                             Value = booleanValue.Value.ToString
                             Return True
                         End If
 
                     Case DataModel.Columns.ColumnType.[Double]
 
-                        If CType(rowView.Row.Helper, DataModel.Helpers.RowHelper).TryGetDoubleValue(column, doubleValue) Then
+                        If CType(rowView.ModelRow.Helper, DataModel.Helpers.RowHelper).TryGetDoubleValue(column, doubleValue) Then
                             Value = doubleValue.Value.ToString
                             Return True
                         End If
 
                     Case DataModel.Columns.ColumnType.[Integer]
 
-                        If CType(rowView.Row.Helper, DataModel.Helpers.RowHelper).TryGetIntegerValue(column, integerValue) Then
+                        If CType(rowView.ModelRow.Helper, DataModel.Helpers.RowHelper).TryGetIntegerValue(column, integerValue) Then
                             Value = integerValue.Value.ToString
                             Return True
                         End If
 
                     Case DataModel.Columns.ColumnType.Measure
 
-                        If CType(rowView.Row.Helper, DataModel.Helpers.RowHelper).TryGetMeasureValue(column, measureValue) Then
+                        If CType(rowView.ModelRow.Helper, DataModel.Helpers.RowHelper).TryGetMeasureValue(column, measureValue) Then
                             ' A measure is reduced to its plain double, so its unit is not part of
                             ' the text.
                             Value = measureValue.ToDouble.ToString
@@ -113,7 +113,7 @@ ByRef Value As String) As Boolean
                     Case DataModel.Columns.ColumnType.[String]
 
                         stringValue = String.Empty
-                        If CType(rowView.Row.Helper, DataModel.Helpers.RowHelper).TryGetString(column, stringValue) Then
+                        If CType(rowView.ModelRow.Helper, DataModel.Helpers.RowHelper).TryGetString(column, stringValue) Then
                             Value = stringValue
                             Return True
                         End If

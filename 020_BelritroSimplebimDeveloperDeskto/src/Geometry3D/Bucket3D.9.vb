@@ -40,7 +40,7 @@ Namespace Geometry3D
             ' Only ids in _hiddenShapes are acted on, and each one is removed from it. Repeating
             ' the call with the same ids therefore changes nothing and records no step.
             For Each id As Integer In bucket
-                If _hiddenShapes.ContainsKey(id) Then
+                If _hiddenShapes.Contains(id) Then
                     setVisibility(id, False)
 
                     filter.Add(id)
@@ -71,7 +71,7 @@ Namespace Geometry3D
                     ' Ids that are not on the stage are dropped. If none remain, nothing is passed
                     ' on.
                     For Each id In actors
-                        If _vizShapes.ContainsKey(id) Then
+                        If _vizShapes.Contains(id) Then
                             actorsToCheck.Add(id)
                         End If
                     Next
@@ -106,7 +106,7 @@ Namespace Geometry3D
                 ' Ids that are not on the stage are dropped. Empty input, or input with no id on
                 ' the stage, leaves the isolation unchanged.
                 For Each id In actors
-                    If _vizShapes.ContainsKey(id) Then
+                    If _vizShapes.Contains(id) Then
                         filter.Add(id)
                     End If
                 Next
@@ -187,7 +187,7 @@ Namespace Geometry3D
                 ' Only ids on the stage are hidden. setRewinder decides whether the batch is
                 ' recorded as an undo step.
                 For Each id As Integer In actors
-                    If _vizShapes.ContainsKey(id) Then
+                    If _vizShapes.Contains(id) Then
                         filter.Add(id)
                     End If
                 Next
@@ -241,7 +241,7 @@ Namespace Geometry3D
                     If _actorMaterials.ContainsKey(id) Then
 
 
-                        If _vizShapes.ContainsKey(id) Then
+                        If _vizShapes.Contains(id) Then
 
                             opacity = 0.0
 
@@ -271,7 +271,7 @@ Namespace Geometry3D
             For Each id As Integer In _vizShapes
                 If _actorMaterials.ContainsKey(id) Then
                     ' Selected objects are skipped and keep their current transparency.
-                    If Not _selectedActors.ContainsKey(id) Then
+                    If Not _selectedActors.Contains(id) Then
                         ' 0.1 is the ghost opacity, and Ghost uses the same value.
                         setTransparency(id, 0.1, True)
                     End If
@@ -284,8 +284,8 @@ Namespace Geometry3D
             If actors IsNot Nothing AndAlso actors.Count > 0 Then
                 For Each id As Integer In actors
                     If _actorMaterials.ContainsKey(id) Then
-                        If Not _selectedActors.ContainsKey(id) Then
-                            If _vizShapes.ContainsKey(id) Then
+                        If Not _selectedActors.Contains(id) Then
+                            If _vizShapes.Contains(id) Then
                                 setTransparency(id, 0.1, True)
                             End If
                         End If

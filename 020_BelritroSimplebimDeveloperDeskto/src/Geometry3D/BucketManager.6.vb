@@ -212,7 +212,7 @@ Namespace Geometry3D
         Private Function IsExcludedTable(rowView As RowView) As Boolean
             Dim tableView As TableView = Nothing
 
-            tableView = rowView.TableView
+            tableView = rowView.Table
 
             If String.Equals(tableView.Name, "") OrElse String.Equals(tableView.Name, "") OrElse String.Equals(tableView.Name, "") OrElse String.Equals(tableView.Name, "") Then
                 Return True
@@ -346,18 +346,18 @@ Namespace Geometry3D
                 ' The column is looked up again only when the table or column name differs from
                 ' the cached column. The parsed culling value and verifyNonEmpty are recomputed at
                 ' the same point.
-                If column Is Nothing OrElse String.Compare(rowView.TableView.Name, column.TableName) <> 0 OrElse String.Compare(rowView.ColumnName, column.Name) <> 0 Then
-                    column = rowView.TableView.Columns(cullingIdentity)
+                If column Is Nothing OrElse String.Compare(rowView.Table.Name, column.TableName) <> 0 OrElse String.Compare(rowView.ColumnName, column.Name) <> 0 Then
+                    column = rowView.Table.Columns(cullingIdentity)
 
                     If column Is Nothing Then
                         ' A row whose table lacks the culling column is logged and skipped, so one
                         ' such table does not stop the rest. The next row repeats the lookup
                         ' because column stays Nothing.
-                        DirectCast(rowView.TableView.MotherTable.Parent, DataModel.DataModel).TypeMap.LogMessage("CullRows(" & cullingIdentity.Identifier & "," & cullingValue & "): Missing column", DataModel.TypeMapBase.LogSeverity.WARNING)
+                        DirectCast(rowView.Table.MotherTable.Parent, DataModel.DataModel).TypeMap.LogMessage("CullRows(" & cullingIdentity.Identifier & "," & cullingValue & "): Missing column", DataModel.TypeMapBase.LogSeverity.WARNING)
                         Continue For
                     End If
 
-                    columnType = column.Type
+                    columnType = column.ColumnType
 
                     'calculate the direct culling value
                     If Not String.IsNullOrEmpty(cullingValue) Then
@@ -490,8 +490,8 @@ Namespace Geometry3D
                     'may be empty valued culling
 
                     'verifyNonEmpty will prevent long empty sequences of data in the current row, but if the culling field is of LINK type, then the whole link path must be found not only the last object
-                    If Not verifyNonEmpty OrElse String.Compare(rowView.TableView.GetValue(rowView.RowIdentity, column.Identity), CellDisplay.EmptyLink) <> 0 Then
-                        rowView.TableView.ContentChanger.UpdateIdentifiedColumn(rowView.RowIdentity, column.Identity, directCullingValue)
+                    If Not verifyNonEmpty OrElse String.Compare(rowView.Table.GetValue(rowView.RowIdentity, column.Identity), CellDisplay.EmptyLink) <> 0 Then
+                        rowView.Table.ContentChanger.UpdateIdentifiedColumn(rowView.RowIdentity, column.Identity, directCullingValue)
                     End If
                 End If
             Next

@@ -41,7 +41,7 @@ Partial Public MustInherit Class palette3DBase
 				key = String.Empty
 
 				' Rows without a string value for the identity land in no bucket.
-				If Not rowView.Row.RowHelper.TryGetString(columnView.ColumnBase, key) Then
+				If Not rowView.ModelRow.RowHelper.TryGetString(columnView.ColumnBase, key) Then
 					Continue For
 				End If
 

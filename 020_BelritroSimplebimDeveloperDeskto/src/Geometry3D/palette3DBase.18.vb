@@ -56,9 +56,9 @@ Partial Public MustInherit Class palette3DBase
 							' whole row set from the solver is used.
 							If selSolver.SingleRow Then
 								If currentHiliteRow.Is3D Then
-									actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.Row.Geometry3DReference, DataModel.RowReferenceGeometry3D).ActorKeys)
+									actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.ModelRow.Geometry3DReference, DataModel.RowReferenceGeometry3D).ActorKeys)
 								Else
-									actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.Row.Geometry2DReference, DataModel.RowReferenceGeometry2D).ActorKeys)
+									actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.ModelRow.Geometry2DReference, DataModel.RowReferenceGeometry2D).ActorKeys)
 								End If
 							Else
 								currentColection = CType(PickRowProvider.GetRowSet(currentHiliteRow, solver), DataModelView.RowViewCollection)
@@ -70,9 +70,9 @@ Partial Public MustInherit Class palette3DBase
 					currentColection = CType(PickRowProvider.GetRowSet(currentHiliteRow, solver), DataModelView.RowViewCollection)
 					If solver.SingleRow Then
 						If currentHiliteRow.Is3D Then
-							actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.Row.Geometry3DReference, DataModel.RowReferenceGeometry3D).ActorKeys)
+							actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.ModelRow.Geometry3DReference, DataModel.RowReferenceGeometry3D).ActorKeys)
 						Else
-							actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.Row.Geometry2DReference, DataModel.RowReferenceGeometry2D).ActorKeys)
+							actKeys = New ActorKeyValueCollection(CType(currentHiliteRow.ModelRow.Geometry2DReference, DataModel.RowReferenceGeometry2D).ActorKeys)
 						End If
 					Else
 						actKeys = CType(PickRowProvider.GetActorKeys(currentColection), ActorKeyValueCollection)

@@ -35,7 +35,7 @@ Namespace Geometry3D
             ' to False first.
             HH9Lf6mnrl = True
             For Each metaItem In metaCollection.Items
-                If metaItem.Type = "ZoomSelection" Then
+                If metaItem.Key = "ZoomSelection" Then
                     If metaItem.Value = "Revert To Normal" Then
                         ' Only Ear is switched off; EarSelection keeps its last mode. Values not
                         ' listed here change nothing.
@@ -50,7 +50,7 @@ Namespace Geometry3D
                         Ear = True
                         EarSelection = SelectionMode.REVEALOBJECTS
                     End If
-                ElseIf metaItem.Type = "HideFTSelection" Then
+                ElseIf metaItem.Key = "HideFTSelection" Then
                     ' Only the exact, case-sensitive text "True" turns this on. "true" or an empty
                     ' value turns it off.
                     If metaItem.Value = "True" Then
@@ -58,7 +58,7 @@ Namespace Geometry3D
                     Else
                         ConfigurationObject.HideFTSelection = False
                     End If
-                ElseIf metaItem.Type = "SaveWorkingSet" Then
+                ElseIf metaItem.Key = "SaveWorkingSet" Then
                     If metaItem.Value = "True" Then
                         ' ToggleConfigurationValue flips the value, so it is called only when the
                         ' current state differs. Repeating the same message then has no effect.
@@ -70,7 +70,7 @@ Namespace Geometry3D
                             ModuleConfiguration.ToggleConfigurationValue("SaveWorkingSet")
                         End If
                     End If
-                ElseIf metaItem.Type = "SaveViews" Then
+                ElseIf metaItem.Key = "SaveViews" Then
                     If metaItem.Value = "True" Then
                         If ConfigurationObject.SaveViews = False Then
                             ModuleConfiguration.ToggleConfigurationValue("SaveViews")
@@ -80,69 +80,69 @@ Namespace Geometry3D
                             ModuleConfiguration.ToggleConfigurationValue("SaveViews")
                         End If
                     End If
-                ElseIf metaItem.Type = "ReuseBuckets" Then
+                ElseIf metaItem.Key = "ReuseBuckets" Then
                     DmqK8cNuYr.ReuseBuckets(Engine3D, True)
-                ElseIf metaItem.Type = "SetClearColor" Then
+                ElseIf metaItem.Key = "SetClearColor" Then
                     DmqK8cNuYr.ReuseBuckets(Engine3D)
-                ElseIf metaItem.Type = "ReUseBucketSequence" Then
+                ElseIf metaItem.Key = "ReUseBucketSequence" Then
                     DmqK8cNuYr.SetBucketSequence(Engine3D)
-                ElseIf metaItem.Type = "ReUseSelectedObjectsBuckets" Then
+                ElseIf metaItem.Key = "ReUseSelectedObjectsBuckets" Then
                     DmqK8cNuYr.ReuseSelectedObjectsBuckets(Engine3D)
-                ElseIf metaItem.Type = "DeleteBuckets" Then
+                ElseIf metaItem.Key = "DeleteBuckets" Then
                     ' Colours and transparencies are reloaded from the model view before the
                     ' refresh. DeleteSubsequentBuckets skips that reload.
                     GetColorsAndTransparencysFromModelView()
                     DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, PTPKRAOl8k, n2kKqYqR0M, _defaultBucketName, NB5KiDmcbF, False)
-                ElseIf metaItem.Type = "DeleteSubsequentBuckets" Then
+                ElseIf metaItem.Key = "DeleteSubsequentBuckets" Then
                     DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, PTPKRAOl8k, n2kKqYqR0M, _defaultBucketName, NB5KiDmcbF, False)
-                ElseIf metaItem.Type = "SetCamera" Then
+                ElseIf metaItem.Key = "SetCamera" Then
                     TrySetCamera(Engine3D.CurrentCamera)
-                ElseIf metaItem.Type = "SetViewer" Then
+                ElseIf metaItem.Key = "SetViewer" Then
                     SetViewer(DirectCast(SingleRower, SingleModelPlayer), New RowViewCollection(SingleRower.CheckedItems), SelectionChangeType.None)
-                ElseIf metaItem.Type = "RefreshFromMV" Then
+                ElseIf metaItem.Key = "RefreshFromMV" Then
                     ' Values other than these two are ignored.
                     If metaItem.Value = "Revert To Normal" Then
                         RefreshFromMV(False)
                     ElseIf metaItem.Value = "True" Then
                         RefreshFromMV(True)
                     End If
-                ElseIf metaItem.Type = "ViewerSetClearColor" Then
+                ElseIf metaItem.Key = "ViewerSetClearColor" Then
                     SetViewerClearColor()
-                ElseIf metaItem.Type = "redoReuseBuckets" Then
+                ElseIf metaItem.Key = "redoReuseBuckets" Then
                     SetColorAndTransparencyFromMVToSelectedObjectsBuckets()
-                ElseIf metaItem.Type = "redoProximityDetection" Then
+                ElseIf metaItem.Key = "redoProximityDetection" Then
                     ProximityDetection()
-                ElseIf metaItem.Type = "cloneModels" Then
+                ElseIf metaItem.Key = "cloneModels" Then
                     CloneModel()
-                ElseIf metaItem.Type = "pickPoints" Then
+                ElseIf metaItem.Key = "pickPoints" Then
                     PickPoints()
-                ElseIf metaItem.Type = "roamer" Then
+                ElseIf metaItem.Key = "roamer" Then
                     RoamerAction()
-                ElseIf metaItem.Type = "FitWorld" Then
+                ElseIf metaItem.Key = "FitWorld" Then
                     FitWorld(Engine3D)
                     ' The view is fitted before navigation is set up again.
                     SetUpNavigationEvent()
-                ElseIf metaItem.Type = "roamerRevert" Then
+                ElseIf metaItem.Key = "roamerRevert" Then
                     SetUpNavigationEvent()
-                ElseIf metaItem.Type = "roamerOrthoPerspective" Then
+                ElseIf metaItem.Key = "roamerOrthoPerspective" Then
                     RoamerOrthoPerspectiveAction()
-                ElseIf metaItem.Type = "SaveSelection" Then
+                ElseIf metaItem.Key = "SaveSelection" Then
                     ' This toggles with no check, so two SaveSelection messages in one batch
                     ' cancel out.
                     ModuleConfiguration.ToggleConfigurationValue("SaveSelection")
-                ElseIf metaItem.Type = "FitWorld nt" Then
-                ElseIf metaItem.Type = "ShowModel" Then
+                ElseIf metaItem.Key = "FitWorld nt" Then
+                ElseIf metaItem.Key = "ShowModel" Then
                     ' Any ShowModel or SetCamera2 message suppresses the final refresh for the
                     ' whole batch.
                     ShowModel = False
-                ElseIf metaItem.Type = "SetCamera2" Then
+                ElseIf metaItem.Key = "SetCamera2" Then
                     ShowModel = False
                     If Not String.IsNullOrEmpty(metaItem.Value) Then
                         tJpLBwvnmC = metaItem.Value
                     Else
                         tJpLBwvnmC = String.Empty
                     End If
-                ElseIf metaItem.Type = "SetCamera3" Then
+                ElseIf metaItem.Key = "SetCamera3" Then
                     Dim sValues() As String = Nothing
                     ' The animation is stopped and the buckets are cleared even when the value is
                     ' empty.
@@ -166,11 +166,11 @@ Namespace Geometry3D
                         Dim camera As New Camera3D(LookAt1, Position1, Up1, Radius1)
                         TrySetCamera(0, camera)
                     End If
-                ElseIf metaItem.Type = "pickPointsStart" Then
+                ElseIf metaItem.Key = "pickPointsStart" Then
                     DoNavigationEvent(TriggerType.pickPointsStart, 0, Nothing, String.Empty)
-                ElseIf metaItem.Type = "pickPointsEnd" Then
+                ElseIf metaItem.Key = "pickPointsEnd" Then
                     DoNavigationEvent(TriggerType.pickPointsEnd, 0, Nothing, String.Empty)
-                ElseIf metaItem.Type = "setSelectionTransform" Then
+                ElseIf metaItem.Key = "setSelectionTransform" Then
                     Dim MatrixValues() As String = Nothing
 
                     ' Exiting here skips every remaining message in the batch as well as the final
@@ -194,13 +194,13 @@ Namespace Geometry3D
                         Dim selectionColor = Color.FromArgb(R, G, B)
                         SetSelectionTransform(Engine3D, New Matrix4(mValues), selectionColor)
                     End If
-                ElseIf metaItem.Type = "hideSelected" Then
+                ElseIf metaItem.Key = "hideSelected" Then
                     If Engine3D Is Nothing Then
                         HH9Lf6mnrl = False
                         Exit Sub
                     End If
                     HideSelected(Engine3D)
-                ElseIf metaItem.Type = "isolateSelected" Then
+                ElseIf metaItem.Key = "isolateSelected" Then
                     If Engine3D Is Nothing Then
                         HH9Lf6mnrl = False
                         Exit Sub
@@ -220,19 +220,19 @@ Namespace Geometry3D
                         Dim selectionColor = Color.FromArgb(R, G, B)
                         SelectionIsolateSubModel(Engine3D, New Matrix4(mValues), selectionColor)
                     End If
-                ElseIf metaItem.Type = "clearSelection" Then
+                ElseIf metaItem.Key = "clearSelection" Then
                     If Engine3D Is Nothing Then
                         HH9Lf6mnrl = False
                         Exit Sub
                     End If
                     ClearSelectionTransformation(Engine3D)
-                ElseIf metaItem.Type = "toggleNavigator" Then
+                ElseIf metaItem.Key = "toggleNavigator" Then
                     If Engine3D Is Nothing Then
                         HH9Lf6mnrl = False
                         Exit Sub
                     End If
                     ToggleNavigatorControl(Engine3D)
-                ElseIf metaItem.Type = "setNumberOfViewPorts" Then
+                ElseIf metaItem.Key = "setNumberOfViewPorts" Then
                     Dim _newNumberOfViewports As String = String.Empty
                     Try
                         ' A non-numeric value throws here and is reported by the outer Catch. CInt

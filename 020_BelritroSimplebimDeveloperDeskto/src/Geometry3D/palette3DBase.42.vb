@@ -270,7 +270,7 @@ Namespace Geometry3D
 
             actors = New List(Of ActorBase)
 
-            If Not TryGetActors(motherRowView.Row, Me.ModelView.Model, actors) Then
+            If Not TryGetActors(motherRowView.ModelRow, Me.ModelView.Model, actors) Then
 
                 Return False
             End If

@@ -213,7 +213,7 @@ Partial Public MustInherit Class palette3DBase
             Dim keys As ActorKeyValueCollection = Nothing
             ' ReferenceGeometry must be a RowReferenceGeometry3D, or the cast throws
             ' InvalidCastException.
-            keys = New ActorKeyValueCollection(DirectCast(row.Row.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
+            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
 
             If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
                 ' The first key whose actor is rendered supplies the materials, which are then
@@ -260,7 +260,7 @@ Partial Public MustInherit Class palette3DBase
     Private Sub ResetAppearance(rows As RowViewCollection)
         For Each row As RowView In rows
             Dim keys As ActorKeyValueCollection = Nothing
-            keys = New ActorKeyValueCollection(DirectCast(row.Row.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
+            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
 
             If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
                 For Each actorID As Integer In keys

@@ -75,7 +75,7 @@ Public Class GroupColumnValidationResult
     Public Overrides Function GetValueValidationResult(item As DataModel.CellValueBase) As ValueValidationResult
         ' This check runs before the type check, so an item of the wrong type is not rejected
         ' while the group column is included but not validated.
-        If Me.Status = ItemValidationStatus.IncludedNotValidated Then
+        If Me.Status = ValidationStatus.NotValidated Then
             Return New ValueValidationResult(ValidationStatus.NotValidated,
                                              ValidationResultType.ValueIsNotValidated,
                                              My.Resources.ValueIsnonvalidatedMessage,

@@ -199,10 +199,10 @@ Partial Public Class IncludeExcludeEngine
             engine.BeginUndoScope()
         End If
 
-        Dim command As New RemoveRowViewClassification(rowViews, ExcludedClassification(cube))
+        Dim command As New RemoveRowViewClassification(rowViews.First.Table, ExcludedClassification(cube), rowViews)
         CommandEngine.Create().DoModelViewCommandWithUndo(items.First.Table.ModelView, command)
 
-        command = New RemoveRowViewClassification(rowViews, NotDecidedYetClassification(cube))
+        command = New RemoveRowViewClassification(rowViews.First.Table, NotDecidedYetClassification(cube), rowViews)
         CommandEngine.Create().DoModelViewCommandWithUndo(items.First.Table.ModelView, command)
 
         Dim cmd As New AddRowViewClassification(rowViews, IncludedClassification(cube))
@@ -281,10 +281,10 @@ Partial Public Class IncludeExcludeEngine
             undoScopeWasActive = False
             engine.BeginUndoScope()
         End If
-        Dim command As New RemoveRowViewClassification(rowViews, IncludedClassification(cube))
+        Dim command As New RemoveRowViewClassification(rowViews.First.Table, IncludedClassification(cube), rowViews)
         CommandEngine.Create().DoModelViewCommandWithUndo(items.First.Table.ModelView, command)
 
-        command = New RemoveRowViewClassification(rowViews, NotDecidedYetClassification(cube))
+        command = New RemoveRowViewClassification(rowViews.First.Table, NotDecidedYetClassification(cube), rowViews)
         CommandEngine.Create().DoModelViewCommandWithUndo(items.First.Table.ModelView, command)
 
         Dim cmd As New AddRowViewClassification(rowViews, ExcludedClassification(cube))

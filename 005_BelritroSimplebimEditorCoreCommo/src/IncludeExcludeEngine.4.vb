@@ -57,9 +57,9 @@ Partial Public Class IncludeExcludeEngine
 
     ' Included and Excluded are removed before NotDecidedYet is added, so each row ends with
     ' NotDecidedYet and neither of the other two classifications.
-    removeCmd = New RemoveRowViewClassification(itemCollection, CType(IncludedClassification(cube), ClassificationBase))
+    removeCmd = New RemoveRowViewClassification(itemCollection.First.Table, CType(IncludedClassification(cube), ClassificationBase), itemCollection)
     CommandEngine.Create.DoModelViewCommandWithUndo(items.First.Table.ModelView, removeCmd)
-    removeCmd = New RemoveRowViewClassification(itemCollection, CType(ExcludedClassification(cube), ClassificationBase))
+    removeCmd = New RemoveRowViewClassification(itemCollection.First.Table, CType(ExcludedClassification(cube), ClassificationBase), itemCollection)
     CommandEngine.Create.DoModelViewCommandWithUndo(items.First.Table.ModelView, removeCmd)
 
     Dim addCmd As AddRowViewClassification = New AddRowViewClassification(itemCollection, CType(NotDecidedYetClassification(cube), ClassificationBase))

@@ -12,4 +12,10 @@ Public Enum ValidationTarget
     ''' Target is Object group.
     ''' </summary>
     [Group] = 2
+
+    ' Names the template engine (006) gives the targets: a plain table name (value), a [bracketed] group name (column)
+    ' and the properties of a group.
+    Value = TableOrDefault
+    Column = [Group]
+    Properties = [Group]
 End Enum

@@ -18,4 +18,8 @@ Public Enum ValuesType
     ''' </summary>
     AllowedOrNotAllowed = 2
 
+    ' Names the template engine (006) and the group rows give the allowed/not allowed rows, which the validators look up.
+    StringOperators = AllowedOrNotAllowed
+    RequireAnyOf = AllowedOrNotAllowed
+
 End Enum

@@ -67,7 +67,7 @@ Partial Public Class TemplateEngine
 
                   ' A table without the target column is reported and skipped. The other tables
                   ' from the same group are still processed.
-                  If Not (GetColumnIdentity(copyItem.ToColumnKeyOrName, targetTable, columnIdentity)) Then
+                  If Not (TryGetColumnIdentityInternal(copyItem.ToColumnKeyOrName, targetTable, columnIdentity)) Then
                       ReportAppError(String.Format("Object Class {0} does not have a property with the key or name {1}", tableName, copyItem.ToColumnKeyOrName), copyItem)
                       Continue For
                   End If
@@ -190,7 +190,7 @@ Partial Public Class TemplateEngine
           End If
 
           ' The reference column is looked up in the target table, not in the source table.
-          If Not (GetColumnIdentity(copyItem.RefColumnKeyOrName, targetColumn.Table, refColumnIdentity)) Then
+          If Not (TryGetColumnIdentityInternal(copyItem.RefColumnKeyOrName, targetColumn.Table, refColumnIdentity)) Then
               Return False
           End If
 

@@ -80,7 +80,7 @@ Partial Public Class TemplateEngine
                 ' A column item whose identity cannot be resolved is skipped without changing
                 ' success.
                 If Not Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
-                Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
+                Me.DefineColumnType(columnIdent, c)
                 If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                     ' With a unit symbol, the resolved unit is used, and a symbol that cannot be
                     ' resolved skips the column. Without a symbol, the column falls back to the
@@ -106,7 +106,7 @@ Partial Public Class TemplateEngine
                 If Me.TryGetGroupInScope(c.TableKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     Dim columnIdent As IdentityBase = Nothing
                     If Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then
-                        Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
+                        Me.DefineColumnType(columnIdent, c)
                         If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                             ' With a unit symbol, the resolved unit is used, and a symbol that
                             ' cannot be resolved skips the column. Without a symbol, the column

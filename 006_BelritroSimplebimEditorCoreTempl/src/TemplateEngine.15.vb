@@ -74,7 +74,7 @@ Partial Public Class TemplateEngine
                 ' items without identity keys, add nothing.
                 If identities.Count > 0 AndAlso TypeOf queryItem Is TemplateItem.StringValueQueryItem Then
                     Dim stringValueItem As TemplateItem.StringValueQueryItem = CType(queryItem, TemplateItem.StringValueQueryItem)
-                    Dim stringQueryItem As New Query.StringValueQueryItem(identities, stringValueItem.[Operator], stringValueItem.CaseSensitiveResolved, stringValueItem.Values)
+                    Dim stringQueryItem As New Query.StringValueQueryItem(identities, stringValueItem.[Operator], stringValueItem.CaseSensitive, stringValueItem.Values)
                     branch.AddQueryItem().AddQueryItem(stringQueryItem)
                 End If
             ElseIf TypeOf queryItem Is ObjectIdentityQueryItem Then

@@ -22,7 +22,7 @@ Partial Public Class TemplateEngine
     ''' </summary>
     Private Sub ProcessSetRowViewClassification(ByVal value As LogicalType, ByVal trueClassification As Identification.ClassificationBase, ByVal falseClassification As Identification.ClassificationBase, ByVal unknownClassification As Identification.ClassificationBase, ByVal includeExclude As Common.IncludeExcludeEngine, ByVal tableView As DataModelView.TableView, ByVal applyColor As Boolean, ByVal classificationColor As Color, ByVal commands As List(Of Developer.Core.DataCube.Commands.ModelViewCommandBase))
         Dim rows As New DataModelView.RowViewCollection(tableView.InScopeRows)
-        ProcessSetRowViewClassification(value, trueClassification, falseClassification, unknownClassification, includeExclude, rows.AsReadOnly(), applyColor, classificationColor, commands)
+        IncludeExcludeRowViewsHelper(value, trueClassification, falseClassification, unknownClassification, includeExclude, rows.AsReadOnly(), applyColor, classificationColor, commands)
     End Sub
 
     ''' <summary>
@@ -44,9 +44,9 @@ Partial Public Class TemplateEngine
     ''' </summary>
     Private Sub ReplaceRowViewClassification(ByVal classificationToAdd As Identification.ClassificationBase, ByVal classificationToRemove As Identification.ClassificationBase, ByVal otherClassificationToRemove As Identification.ClassificationBase, ByVal rows As DataModelView.RowViewCollection, ByVal commands As List(Of Developer.Core.DataCube.Commands.ModelViewCommandBase))
         Dim addClassification As Developer.Core.DataCube.Commands.AddRowViewClassification
-        Dim removeClassification As New Developer.Core.DataCube.Commands.RemoveRowViewClassification(rows, classificationToRemove)
+        Dim removeClassification As New Developer.Core.DataCube.Commands.RemoveRowViewClassification(rows.First.Table, classificationToRemove, rows)
         commands.Add(removeClassification)
-        removeClassification = New Developer.Core.DataCube.Commands.RemoveRowViewClassification(rows, otherClassificationToRemove)
+        removeClassification = New Developer.Core.DataCube.Commands.RemoveRowViewClassification(rows.First.Table, otherClassificationToRemove, rows)
         commands.Add(removeClassification)
         addClassification = New Developer.Core.DataCube.Commands.AddRowViewClassification(rows, classificationToAdd)
         commands.Add(addClassification)

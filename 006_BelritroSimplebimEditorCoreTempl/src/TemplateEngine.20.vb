@@ -78,6 +78,23 @@ Partial Public Class TemplateEngine
         End If
     End Sub
 
+    ''' <summary>
+    ''' Reports a warning whatever the item's report action, with the item's source address as
+    ''' ReportAppError writes it.
+    ''' </summary>
+    Private Shared Sub ReportWarning(ByVal msg As String, ByVal item As TemplateItem.TemplateItemBase)
+        If item.HasSourceAddress Then msg = String.Format("{0} [{1}]", msg, item.SourceAddress)
+        Application.ReportWarning(msg)
+    End Sub
+
+    ''' <summary>
+    ''' Written from the callers: no template or comment shows a reference syntax for keys and
+    ''' names, so they are taken as written.
+    ''' </summary>
+    Private Shared Function ResolveReference(ByVal text As String) As String
+        Return text
+    End Function
+
 #End Region
 
     Friend Shared Function GetUnitTypeFromString(ByVal name As String) As UnitType

@@ -469,8 +469,9 @@ Partial Public Class TemplateEngine
 								Application.Progress.Info = "Reloading model after edits"
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Creating groups"
-								If engine.CreateDefinedGroupsBasedOnPropertyValues(modelView) Then createdGroups = True
-								If engine.AssignDefinedGroupsToGroupCategories(unitDefinitions, modelView) Then createdGroups = True
+								' Apply defines the groups and assigns them to their categories (then group columns,
+								' enrichment, metadata and cell values).
+								If engine.Apply(unitDefinitions, modelView) Then createdGroups = True
 								Application.Progress.Forward(1)
 								Application.Progress.Info = "Editing model view"
 								engine.ApplyToolsOfSequence(BuiltInTemplateSequence.BeforeModelViewChanges, modelView)

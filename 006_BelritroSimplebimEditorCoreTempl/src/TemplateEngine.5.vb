@@ -157,11 +157,11 @@ Partial Public Class TemplateEngine
 							Case TemplateSection.ModelLicense.Keys.AuthorizedUses _
 								: _copyrightInfo.SetItem("authorized uses", licenseItem.Value)
 							Case TemplateSection.ModelLicense.Keys.AuthorizedUseContext _
-								: _copyrightInfo.SetItem("authorized use context", DirectCast(licenseItem.ConvertToModelValue(), String))
+								: _copyrightInfo.SetItem("authorized use context", licenseItem.Value)
 							Case TemplateSection.ModelLicense.Keys.AuthorizedUsers _
-								: _copyrightInfo.SetItem("authorized users", DirectCast(licenseItem.ConvertToModelValue(), String))
+								: _copyrightInfo.SetItem("authorized users", licenseItem.Value)
 							Case TemplateSection.ModelLicense.Keys.Contract _
-								: _copyrightInfo.SetItem("contract", DirectCast(licenseItem.ConvertToModelValue(), String))
+								: _copyrightInfo.SetItem("contract", licenseItem.Value)
 							Case TemplateSection.ModelLicense.Keys.ValidityPeriod _
 								: _copyrightInfo.SetItem("validity period", licenseItem.Value)
 						End Select
@@ -223,7 +223,7 @@ Partial Public Class TemplateEngine
 							Case TemplateSection.IfcExportSettings.Keys.ExportOriginalProperties _
 								: Settings.SetIfcExportOption("6", settingItem.Value)
 							Case TemplateSection.IfcExportSettings.Keys.ExportColorsOf3dObjects _
-								: Settings.SetIfcExportOption("7", settingItem.ConvertToModelValue())
+								: Settings.SetIfcExportOption("7", settingItem.Value)
 							Case TemplateSection.IfcExportSettings.Keys.ExportLegacyColorsOf3dObjects _
 								: Settings.SetIfcExportOption("11", settingItem.Value)
 							Case TemplateSection.IfcExportSettings.Keys.Export3dObjectsWithNoOrInvalidGeometry _

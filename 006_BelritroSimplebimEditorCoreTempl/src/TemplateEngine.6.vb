@@ -419,7 +419,7 @@ Partial Public Class TemplateEngine
                         item.ExistingColumnKeyOrName = ResolveReference(item.ExistingColumnKeyOrName)
                         ' The existing column's identity is looked up in the table, not in the
                         ' whole schema model.
-                        If TryGetIdentity(item.ExistingColumnKeyOrName, item, modelTable, True, columnIdentity) Then
+                        If TryGetColumnIdentity(item.ExistingColumnKeyOrName, item, modelTable, True, columnIdentity) Then
 
                             ' The table can know the identity yet have no column for it, so
                             ' Nothing is reported and the item is skipped.

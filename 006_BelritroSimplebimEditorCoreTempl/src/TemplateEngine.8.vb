@@ -105,7 +105,7 @@ Partial Public Class TemplateEngine
                         'Check scope of tableviews and include/exclude rowviews accordingly
                         If filteredinTableViews.Count > 0 Then
                             For Each tView As TableView In filteredinTableViews
-                                IncludeExcludeRowViewsInOrOutOfScope(classFilter.IncludeResolved,
+                                ProcessSetRowViewClassification(classFilter.IncludeResolved,
                                                                      includedC,
                                                                      excludedC,
                                                                      notdecidedC, incEngine,

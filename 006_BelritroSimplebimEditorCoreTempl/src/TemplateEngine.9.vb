@@ -369,7 +369,7 @@ Partial Public Class TemplateEngine
             '*** Try to resolve classified tables ***
             If TryFindObjectClassIdentity(trimRule.TableKeyOrName, trimRule, targetModelView.Model, False, targetTable) Then
                 done = True
-                If TryGetIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
+                If TryGetColumnIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
                     ' Each trim value becomes its own command that replaces the match with
                     ' String.Empty. For example, two trim values on a group spanning three
                     ' applicable tables give six commands.
@@ -387,7 +387,7 @@ Partial Public Class TemplateEngine
                 ' error.
                 If rowGroup.Rows.Count > 0 Then
                     For Each targetTable In rowGroup.Rows.GetApplicableTables
-                        If TryGetIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
+                        If TryGetColumnIdentity(trimRule.ColumnKeyOrName, trimRule, targetTable, True, targetIdentity) Then
                             For Each trimValue As String In trimRule.TrimValues
                                 Dim command As New ReplaceCellValuesString(targetTable, rowGroup.Rows, targetIdentity, trimRule.StringOperatorResolved, trimRule.CaseSensitiveResolved, trimValue, trimRule.ReplaceOperatorResolved, String.Empty, True)
                                 modelCommands.Add(command)
@@ -435,7 +435,7 @@ Partial Public Class TemplateEngine
                 ' Unlike the trim rule, a resolved table with no rows gets no commands. It still
                 ' counts as resolved, so no error is reported.
                 If targetTable.Rows.Count > 0 Then
-                    If TryGetIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
+                    If TryGetColumnIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
                         For Each findValue As String In findReplaceRule.FindValues
                             Dim command As New ReplaceCellValuesString(targetTable, targetIdentity, findReplaceRule.FindStringOperatorResolved, findReplaceRule.FindCaseSensitiveResolved, findValue, findReplaceRule.ReplaceStringOperatorResolved, findReplaceRule.ReplaceValue, True)
                             modelCommands.Add(command)
@@ -449,7 +449,7 @@ Partial Public Class TemplateEngine
 
                 If rowGroup.Rows.Count > 0 Then
                     For Each targetTable In rowGroup.Rows.GetApplicableTables
-                        If TryGetIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
+                        If TryGetColumnIdentity(findReplaceRule.FindColumnKeyOrName, findReplaceRule, targetTable, True, targetIdentity) Then
                             For Each findValue As String In findReplaceRule.FindValues
                                 ' Here the command is limited to the group's rows within each
                                 ' applicable table, not the whole table.

@@ -564,7 +564,7 @@ Partial Public Class TemplateEngine
         For Each _item As TemplateItem.TemplateItemBase In Me.m_Items
             If TypeOf _item Is TemplateItem.AddClassificationSystem Then
                 Dim _classificationSystem As TemplateItem.AddClassificationSystem = CType(_item, TemplateItem.AddClassificationSystem)
-                If Not DirectCast(_classificationSystem, TemplateItem.ITemplateItemWithSequence).Ignored Then
+                If Not _classificationSystem.IsAlreadyHandled Then
 
                     '# apply classificationSystem to modelView
                     _applied = True

@@ -130,7 +130,7 @@ Partial Public Class ExcelEngine
                 ' control PrpFrom and find if includes [*].
 
                 If Not String.IsNullOrWhiteSpace(PrpFromItem) Then
-                    regExpSeparatedObjectMatch = Regex.Match(PrpFromItem, regExpSeparatedObject)
+                    regExpSeparatedObjectMatch = System.Text.RegularExpressions.Regex.Match(PrpFromItem, regExpSeparatedObject)
 
                     If regExpSeparatedObjectMatch.Success Then
                         ' extract regex, module, class e.t.c.

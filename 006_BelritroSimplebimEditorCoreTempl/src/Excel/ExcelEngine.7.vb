@@ -154,7 +154,7 @@ Partial Public Class ExcelEngine
             For Each lObjectName In lObjectNames
                 For Each lSourceName In lSourceNames
 
-                    Dim lTargetItem = New RequireColumnView(lObjectName, lSourceName, UseComma)
+                    Dim lTargetItem = New RequireColumnView(lObjectName, lSourceName, TemplateItemBase.ResolveBoolean(UseComma))
                     section.Items.Add(lTargetItem)
                 Next
             Next
@@ -520,6 +520,17 @@ Partial Public Class ExcelEngine
             IgnoreException(row.Index + 1, ex)
             Return False
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Written from the callers: no reader, template or comment shows a reference or interpretation
+    ''' syntax, so the text is taken as written (the callers keep the raw text when this gives nothing).
+    ''' </summary>
+    Private Shared Function InterpretText(text As String) As String
+        Return text
+    End Function
+    Private Shared Function ResolveReference(text As String, workbook As Workbook) As String
+        Return text
     End Function
 
 End Class

@@ -27,12 +27,12 @@ Public Class AddClassificationSystemItem
     End Get
   End Property
 
-  Public Sub New(identification As String, description As String, location As String, name As String, sort As String)
+  Public Sub New(identification As String, description As String, location As String, name As String, sort As Integer)
     _Identification = identification
     _Description = description
     _Location = location
     _Name = name
-    _Sort = sort
+    _Sort = sort.ToString()
   End Sub
 End Class
 End Namespace

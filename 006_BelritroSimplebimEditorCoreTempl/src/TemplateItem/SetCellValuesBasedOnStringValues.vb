@@ -27,6 +27,16 @@ Namespace TemplateItem
         End Sub
 
         ''' <summary>
+        ''' The engine calls these after it changes Target. The find operator, case and values resolve
+        ''' when read (the *Resolved properties) and the value is made in the constructor, so nothing
+        ''' depends on the target here.
+        ''' </summary>
+        Public Sub InitTargetDependent()
+        End Sub
+        Public Sub ResolveValues()
+        End Sub
+
+        ''' <summary>
         ''' Name or key of the column where the value will be set.
         ''' </summary>
         Public Property SetColumnKeyOrName As String

@@ -278,7 +278,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
 
                                 Dim mQuery As New ModelRowQuery(table.Model)
                                 mQuery.AddQueryItem(New TableInstanceQueryItem(table))
-                                mQuery.AddQueryItem(New StringValueQueryItem(matchingTableIdentity, MatchEnrichColumn.MatchOperatorResolved, MatchEnrichColumn.MatchCaseSensitiveResolved, calculationCode))
+                                mQuery.AddQueryItem(New StringValueQueryItem({matchingTableIdentity}, MatchEnrichColumn.MatchOperatorResolved, MatchEnrichColumn.MatchCaseSensitiveResolved, calculationCode))
 
                                 rCollection = Engine.Run(mQuery)
 
@@ -501,7 +501,7 @@ Private Sub RunMoveAndRotate(item As TemplateItem.MoveAndRotate, commands As Lis
                     Dim HasOpeningsIdentity As ColumnBase = Nothing
                     ' Tables without the HasOpenings jump column return Nothing here, and
                     ' their rows skip the opening step.
-                    HasOpeningsIdentity = cRow.Table.Columns(Identities.GetJumpAttributeIdentityKey("IfcElement", "HasOpenings"))
+                    HasOpeningsIdentity = cRow.Table.Columns(Belritro.Simplebim.Developer.Core.Libraries.IFC4.Identities.GetJumpAttributeIdentityKey("IfcElement", "HasOpenings"))
                     If HasOpeningsIdentity IsNot Nothing AndAlso cRow.Helper.TryGetReferencedRows(HasOpeningsIdentity.Key, openings_RC) Then
                         For Each openingRow In openings_RC
 

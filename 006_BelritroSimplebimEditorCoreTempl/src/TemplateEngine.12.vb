@@ -139,7 +139,7 @@ Partial Public Class TemplateEngine
                 If d.HasGroupCategory Then
                     ' Builds an assign item from the definition's own category, so the same
                     ' assignment path and success rule apply.
-                    Dim assignItem As New Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory(d.GroupName, d.GroupCategory)
+                    Dim assignItem As New Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory(New List(Of String) From {d.GroupName}, d.GroupCategory)
                     If Me.AssignGroupToGroupCategory(assignItem, unitDefinitions, modelView) Then success = True
                 End If
             End If

@@ -382,6 +382,25 @@ endVar:
     End Function
 
     ''' <summary>
+    ''' Table form, written from GetResultKeys: True when one of the table's identities is the
+    ''' object class, by key or by name (compared as the model form does).
+    ''' </summary>
+    Private Function TryFindObjectClassIdentity(ByVal objectClass As String, item As TemplateItem.TemplateItemBase, ByVal table As DataModel.Table, reportError As Boolean, ByRef identityOut As Belritro.Simplebim.Developer.Core.DataCube.Identification.IdentityBase) As Boolean
+        If objectClass IsNot Nothing Then
+            For Each identity In table.Identities
+                If identity.SourceKey = objectClass OrElse identity.Name.ToUpper.Trim = objectClass.ToUpper Then
+                    identityOut = identity
+                    Return True
+                End If
+            Next
+        End If
+        If reportError Then
+            ReportAppError(String.Format("Unknown Object Class: {0}", objectClass), item)
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
     ''' The view lookup tries three steps in order. First comes the cube identity, used only if
     ''' that table is in scope. Next comes a table view's own name. Last come its identity
     ''' names. A table that exists in the model but is out of scope falls through to the name

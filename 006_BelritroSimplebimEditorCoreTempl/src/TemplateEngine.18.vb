@@ -87,7 +87,7 @@ Partial Public Class TemplateEngine
 		Dim result As RowViewCollection
 		Dim modelQuery As ModelRowQuery = New ModelRowQuery(sourceTableView.ModelTable.Model)
 		Dim tableInstanceQueryItem As TableInstanceQueryItem = New TableInstanceQueryItem(sourceTableView.ModelTable)
-		Dim stringValueQueryItem As Query.StringValueQueryItem = New Query.StringValueQueryItem(filterColumnView.ModelColumn.SourceIdentity, filterOperator, matchCase, filterString)
+		Dim stringValueQueryItem As Query.StringValueQueryItem = New Query.StringValueQueryItem({filterColumnView.ModelColumn.SourceIdentity}, filterOperator, matchCase, filterString)
 		modelQuery.AddQueryItem(tableInstanceQueryItem)
 		modelQuery.AddQueryItem(stringValueQueryItem)
 		' An invalid query yields an empty collection and is never run.
@@ -143,7 +143,7 @@ Partial Public Class TemplateEngine
 			Dim mappedUnit As UnitDefinitionBase = unitTypeUnitMapping(targetUnit.UnitType)
 			If Not targetUnit = mappedUnit Then
 				' The mapped unit is passed first and the target unit second.
-				result = UnitUtility.ConvertMeasureValue(result.Value, mappedUnit, targetUnit)
+				result = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(result.Value, mappedUnit, targetUnit)
 			End If
 		End If
 		Return result
@@ -162,7 +162,7 @@ Partial Public Class TemplateEngine
 		If currentUnit.UnitType <> defaultUnit.UnitType Then
 			Return measureValue
 		End If
-		Return UnitUtility.ConvertMeasureValue(measureValue.Value, defaultUnit, currentUnit)
+		Return Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(measureValue.Value, defaultUnit, currentUnit)
 	End Function
 
 	Friend Function GetUnitConvertedValue(ByVal measureValue As Double?, ByVal columnDefinition As ColumnBase, ByVal unitTypeUnitMapping As Dictionary(Of UnitType, UnitDefinitionBase)) As Double?
@@ -179,7 +179,7 @@ Partial Public Class TemplateEngine
 		If result.HasValue AndAlso valueColumnType = ColumnType.MeasureValue AndAlso unitTypeUnitMapping.ContainsKey(columnUnit.UnitType) Then
 			Dim mappedUnit As UnitDefinitionBase = unitTypeUnitMapping(columnUnit.UnitType)
 			If Not columnUnit = mappedUnit Then
-				result = UnitUtility.ConvertMeasureValue(result.Value, mappedUnit, columnUnit)
+				result = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(result.Value, mappedUnit, columnUnit)
 			End If
 		End If
 		Return result

@@ -1146,7 +1146,7 @@ Namespace Xml
                     ElseIf measureItem.UnitType = MeasureValuesUnitType.MonetaryMeasure Then
                         enrichmentValueColumn1.ColumnUnit = New MonetaryUnit(measureItem.UnitSymbol)
                     Else
-                        enrichmentValueColumn1.ColumnUnit = UnitUtility.GetUnitDefinition(DirectCast(enrichmentValueColumn.Item, MeasureValues).UnitSymbol)
+                        enrichmentValueColumn1.ColumnUnit = Belritro.Simplebim.Developer.Core.Application.UnitUtility.GetUnitDefinition(DirectCast(enrichmentValueColumn.Item, MeasureValues).UnitSymbol)
                     End If
 
                     For Each measureNumberItem As Double In DirectCast(enrichmentValueColumn.Item, MeasureValues).Items

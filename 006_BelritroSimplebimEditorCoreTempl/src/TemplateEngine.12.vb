@@ -534,6 +534,14 @@ Partial Public Class TemplateEngine
     End Function
 
 
+    ''' <summary>
+    ''' Written from its two callers, which set the kept group's name, GUID and parent first. No
+    ''' template section, item or ConfigTemplate setting defines a rename or redefine action for
+    ''' groups, so there is none to apply yet.
+    ''' </summary>
+    Private Sub ApplyRenameAndRedefineActionsForGroupNameAndGuid(ByVal group As RowGroupBase, ByVal modelView As DataCubeDataModelView.ModelView)
+    End Sub
+
 #End Region
 
 

@@ -26,6 +26,39 @@ Public Class CopyCellValues
         If Not String.IsNullOrWhiteSpace(value) Then _RegularExpressions.Add(value)
     End Sub
 
+    ''' <summary>
+    ''' Written from the Excel reader (ExcelEngine.6): "[Space].Name" gives the reference column
+    ''' (DC:CONTAINEDBY) and the table to copy from (DC:SPACE), force (">" or the main assembly)
+    ''' copies from the last table of the chain, a group or classification reference gives the
+    ''' group classification, parent classification and parent name. The three plain cells after
+    ''' the target are read as the regular expression, whether non-empty target values are
+    ''' overwritten and whether empty values are copied.
+    ''' </summary>
+    Public Sub New(tableKeyOrName As String, fromColumnKeyOrName As String, toColumnKeyOrName As String,
+                   refColumnKeyOrName As String, fromTableKeyOrName As String, useLastFromTable As Boolean,
+                   refGroupClassificationKey As String, refParentGroupClassificationKey As String, refParentGroupName As String,
+                   regularExpression As String, overwriteNonEmptyValues As String, copyEmptyValues As String)
+        Me.TableKeyOrName = tableKeyOrName
+        Me.FromColumnKeyOrName = fromColumnKeyOrName
+        Me.ToColumnKeyOrName = toColumnKeyOrName
+        Me.RefColumnKeyOrName = refColumnKeyOrName
+        Me.FromTableKeyOrName = fromTableKeyOrName
+        Me.UseLastFromTable = useLastFromTable
+        Me.RefGroupClassificationKey = refGroupClassificationKey
+        Me.RefParentGroupClassificationKey = refParentGroupClassificationKey
+        Me.RefParentGroupName = refParentGroupName
+        Me.OverwriteNonEmptyValues = overwriteNonEmptyValues
+        Me.CopyEmptyValues = copyEmptyValues
+        AddRegularExpression(regularExpression)
+        Try
+            For Each pattern In _RegularExpressions
+                Call New Regex(pattern)
+            Next
+        Catch ex As ArgumentException
+            _RegularExpressionException = ex
+        End Try
+    End Sub
+
     ' Property set by flat file translation
     Public Property TableKeyOrName As String
         Get

@@ -80,7 +80,7 @@ Partial Public Class TemplateEngine
                 ' A column item whose identity cannot be resolved is skipped without changing
                 ' success.
                 If Not Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
-                Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
+                Me.DefineColumnType(columnIdent, c)
                 If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                     ' With a unit symbol, the resolved unit is used, and a symbol that cannot be
                     ' resolved skips the column. Without a symbol, the column falls back to the
@@ -106,7 +106,7 @@ Partial Public Class TemplateEngine
                 If Me.TryGetGroupInScope(c.TableKeyOrName, False, unitDefinitions, modelView, rowGroup, isTemporaryGroup) Then
                     Dim columnIdent As IdentityBase = Nothing
                     If Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then
-                        Me.ApplyColumnRenameAndRedefineAction(columnIdent, c)
+                        Me.DefineColumnType(columnIdent, c)
                         If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
                             ' With a unit symbol, the resolved unit is used, and a symbol that
                             ' cannot be resolved skips the column. Without a symbol, the column
@@ -139,7 +139,7 @@ Partial Public Class TemplateEngine
                 If d.HasGroupCategory Then
                     ' Builds an assign item from the definition's own category, so the same
                     ' assignment path and success rule apply.
-                    Dim assignItem As New Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory(d.GroupName, d.GroupCategory)
+                    Dim assignItem As New Editor.Core.Template.TemplateItem.AssignGroupToGroupCategory(New List(Of String) From {d.GroupName}, d.GroupCategory)
                     If Me.AssignGroupToGroupCategory(assignItem, unitDefinitions, modelView) Then success = True
                 End If
             End If
@@ -533,6 +533,14 @@ Partial Public Class TemplateEngine
 
     End Function
 
+
+    ''' <summary>
+    ''' Written from its two callers, which set the kept group's name, GUID and parent first. No
+    ''' template section, item or ConfigTemplate setting defines a rename or redefine action for
+    ''' groups, so there is none to apply yet.
+    ''' </summary>
+    Private Sub ApplyRenameAndRedefineActionsForGroupNameAndGuid(ByVal group As RowGroupBase, ByVal modelView As DataCubeDataModelView.ModelView)
+    End Sub
 
 #End Region
 

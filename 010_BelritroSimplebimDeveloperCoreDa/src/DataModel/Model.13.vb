@@ -50,8 +50,8 @@ Namespace DataModel
                         ' Columns with a fixed unit keep their unit. Only columns of the same
                         ' quantity as the old unit that are not already in the new unit are
                         ' switched.
-                        If Not measureColumn.HasFixedUnit AndAlso measureColumn.Quantity = oldUnit.Quantity AndAlso Not Object.Equals(measureColumn.Unit, newUnit) Then
-                            measureColumn.SetUnit(newUnit, False)
+                        If Not measureColumn.HasUnitOverride AndAlso measureColumn.UnitType = oldUnit.UnitType AndAlso Not Object.Equals(measureColumn.Unit, newUnit) Then
+                            measureColumn.ConvertToUnit(newUnit)
                         End If
                     End If
                 Next
@@ -59,18 +59,18 @@ Namespace DataModel
 
             For Each category As RowGroupCategory In Me.GroupCategories
                 For Each definition As RowGroupPropertyDefinition In category.Properties
-                    If definition.ColumnType = ColumnType.MeasureValue AndAlso definition.Quantity = newUnit.Quantity Then
-                        definition.ChangeUnit(newUnit, Me)
+                    If definition.DataType = ColumnType.MeasureValue AndAlso definition.UnitType = newUnit.UnitType Then
+                        definition.ApplyUnitDefinition(newUnit, Me)
                     End If
                 Next
             Next
 
             For Each rowGroup As RowGroupBase In Me.Groups
-                For Each groupProperty As RowGroupProperty In rowGroup.Properties
+                For Each groupProperty As RowGroupProperty In rowGroup.GroupProperties
                     ' Inherited properties are skipped, so each group changes only definitions of
                     ' properties it does not inherit.
-                    If Not rowGroup.Properties.IsInherited(groupProperty) AndAlso groupProperty.Definition.ColumnType = ColumnType.MeasureValue AndAlso groupProperty.Definition.Quantity = newUnit.Quantity Then
-                        groupProperty.Definition.ChangeUnit(newUnit, Me)
+                    If Not rowGroup.GroupProperties.IsInherited(groupProperty) AndAlso groupProperty.Definition.DataType = ColumnType.MeasureValue AndAlso groupProperty.Definition.UnitType = newUnit.UnitType Then
+                        groupProperty.Definition.ApplyUnitDefinition(newUnit, Me)
                     End If
                 Next
             Next
@@ -78,9 +78,9 @@ Namespace DataModel
             ' Values are converted only after every definition has been visited, and only for
             ' properties that hold a value and whose unit still differs from the new unit.
             For Each rowGroup As RowGroupBase In Me.Groups
-                For Each groupProperty As RowGroupProperty In rowGroup.Properties
-                    If groupProperty.Definition.ColumnType = ColumnType.MeasureValue AndAlso groupProperty.HasValue AndAlso groupProperty.Definition.Quantity = oldUnit.Quantity AndAlso Not Object.Equals(groupProperty.Definition.GetUnit(Me), newUnit) Then
-                        groupProperty.ConvertValue(newUnit, Me)
+                For Each groupProperty As RowGroupProperty In rowGroup.GroupProperties
+                    If groupProperty.Definition.DataType = ColumnType.MeasureValue AndAlso groupProperty.HasValue AndAlso groupProperty.Definition.UnitType = oldUnit.UnitType AndAlso Not Object.Equals(groupProperty.Definition.Unit(Me), newUnit) Then
+                        groupProperty.ConvertToUnit(newUnit, Me)
                     End If
                 Next
             Next
@@ -99,106 +99,12 @@ Namespace DataModel
             End Get
         End Property
 
-        Public Sub ProcessDeleteQueue()
-
-            Dim rowTablesToClear As New List(Of Table)
-            Dim rowsToRemove As New List(Of Row)
-
-            ' All tables are classified before any row is removed. Tables that need no row scan
-            ' lose all their rows, marked or not.
-            For Each modelTable As Table In Me.Tables
-                If modelTable.IsRowScanRequired = False Then
-                    rowTablesToClear.Add(modelTable)
-                Else
-                    ' Marked rows are only collected here and removed after the loop, so the Rows
-                    ' collection is not changed while it is enumerated.
-                    For Each queuedRow As Row In modelTable.Rows
-                        If queuedRow.IsMarkedForDelete Then
-                            rowsToRemove.Add(queuedRow)
-                        End If
-                    Next
-                End If
-            Next
-
-            For Each modelTable As Table In rowTablesToClear
-                modelTable.Rows.Clear()
-            Next
-
-            For Each queuedRow As Row In rowsToRemove
-                Row.PhysicallyRemoveRow(queuedRow)
-            Next
-
-        End Sub
 
 
 
-        Private Sub onInvalidDataException(ByVal message As String)
-            ' When exceptions are enabled the caller gets an ArgumentException. Otherwise the
-            ' message goes only to Trace and the check goes on to return False.
-            If TrowInvalidRowReferenceExceptions Then
-                Throw New ArgumentException(message)
-            End If
-            Trace.WriteLine(message)
-        End Sub
 
 
-        ''' <summary>
-        ''' Checks the row id of the reference against the table found by its table id.
-        ''' </summary>
-        Private Function TestForInvalidTableReference(ByVal refValue As ReferenceValue, ByVal columnName As String, ByVal tableName As String) As Boolean
-            Dim tbl As Table = CType(Me.Tables.GetTable(refValue.TableId), Table)
-            Return TestForInvalidKey(tbl, refValue.RowId, columnName, tableName)
-        End Function
 
-        ''' <summary>
-        ''' Returns True when the reference is valid and False at the first failed check. Order
-        ''' matters: each check uses the table, column or row found by the one before it.
-        ''' </summary>
-        Private Function TestForInvalidCellReference(ByVal reference As CellReference, ByVal sourceTable As Table, ByVal sourceRow As Row) As Boolean
-            Dim location As String
-            Dim referencedTable As Table = Nothing
-            Dim referencedColumn As ColumnBase = Nothing
-            Dim referencedRow As Row = Nothing
-
-            If Me.Tables.TryGetTable(reference.TableId, referencedTable) = False Then
-                location = String.Format("Value in table '{0}'", sourceTable.Name)
-                onInvalidDataException(String.Format("{0} refers to a table, but the reference is not valid. Missing table e.g.", location))
-                Return False
-            End If
-
-            If referencedTable.IsDeleted Then
-                location = String.Format("Value in table '{0}'", sourceTable.Name)
-                onInvalidDataException(String.Format("{0} refers to a deleted table.", location))
-                Return False
-            End If
-
-            If referencedTable.Columns.TryGetColumn(reference.ColumnId, referencedColumn) = False Then
-                location = String.Format("Value in table '{0}'", sourceTable.Name)
-                onInvalidDataException(String.Format("{0} refers to a column in table '{1}', but the reference is not valid. Missing column in table e.g.", location, referencedTable.Name))
-                Return False
-            End If
-
-            If referencedColumn.IsDeleted Then
-                location = String.Format("Value in table '{0}'", sourceTable.Name)
-                onInvalidDataException(String.Format("{0} refers to a deleted column in table '{1}'.", location, referencedTable.Name))
-                Return False
-            End If
-
-            If referencedTable.TryGetRow(reference.RowId, referencedRow) = False Then
-                location = String.Format("Value in table '{0}'", sourceTable.Name)
-                ' In the format string, {1} is the table name and {2} is the column name.
-                onInvalidDataException(String.Format("{0} refers to column '{2}' in table '{1}', but the row reference is not valid. Missing row e.g.", location, referencedTable.Name, referencedColumn.Name))
-                Return False
-            End If
-
-            If referencedRow.IsDeleted Then
-                location = String.Format("Value in table '{0}'", sourceTable.Name)
-                onInvalidDataException(String.Format("{0} refers to column '{2}' in table '{1}', but the row is deleted.", location, referencedTable.Name, referencedColumn.Name))
-                Return False
-            End If
-
-            Return True
-        End Function
 
 #End Region
 

@@ -29,15 +29,15 @@ Namespace DataModel
             ' Views receive the change before the model's own event, so handlers run only after
             ' every view has been given it. The upper bound is read once, so views added during
             ' the loop are not visited.
-            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me._modelViews) - 1
-                eeP7sijtMls3XdX9R7TZ(hIuXtSjvIm6AIf2WOhCt(Me._modelViews, i), e)
+            For i As Integer = 0 To Me._modelViews.Count - 1
+                Me._modelViews(i).modelview_rowgroupPropertyvaluechanged(e)
             Next
 
             ' While mCOmeXm17j is set, no event is raised. The change is kept only if JNLmcltWgp
             ' is also set, and is otherwise discarded.
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
+                    Me.xUBm8qwxnq.Add(e)
                 End If
             Else
                 RaiseEvent RowGroupPropertyValueChanged(Me, e)
@@ -53,13 +53,13 @@ Namespace DataModel
                 Return
             End If
 
-            For i As Integer = 0 To fGCVKwjvjhl3ArYwYBel(Me._modelViews) - 1
-                F0vFunjtRabjy8GgUQi2(hIuXtSjvIm6AIf2WOhCt(Me._modelViews, i), e)
+            For i As Integer = 0 To Me._modelViews.Count - 1
+                Me._modelViews(i).ModelView_RowGroupRuleChanged(e)
             Next
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, e)
+                    Me.xUBm8qwxnq.Add(e)
                 End If
             Else
                 RaiseEvent RowGroupRuleChanged(Me, e)
@@ -75,7 +75,7 @@ Namespace DataModel
         Friend Sub OnActor3DTransformationChanged(ByVal actor As Actor3D)
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor3DTransformationChangedEventArgs(actor))
+                    Me.xUBm8qwxnq.Add(New Actor3DTransformationChangedEventArgs(actor))
                 End If
             Else
                 RaiseEvent Actor3DTransformationChanged(Me, New Actor3DTransformationChangedEventArgs(actor))
@@ -85,7 +85,7 @@ Namespace DataModel
         Friend Sub OnActor3DGeometryChanged(ByVal actor As Actor3D, ByVal changeType As ActorChangeType)
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor3DGeometryChangedEventArgs(actor, changeType))
+                    Me.xUBm8qwxnq.Add(New Actor3DGeometryChangedEventArgs(actor, changeType))
                 End If
             Else
                 RaiseEvent Actor3DGeometryChanged(Me, New Actor3DGeometryChangedEventArgs(actor, changeType))
@@ -95,7 +95,7 @@ Namespace DataModel
         Friend Sub OnActor2DTransformationChanged(ByVal actor As Actor2D)
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor2DTransformationChangedEventArgs(actor))
+                    Me.xUBm8qwxnq.Add(New Actor2DTransformationChangedEventArgs(actor))
                 End If
             Else
                 RaiseEvent Actor2DTransformationChanged(Me, New Actor2DTransformationChangedEventArgs(actor))
@@ -105,7 +105,7 @@ Namespace DataModel
         Friend Sub OnActor2DGeometryChanged(ByVal actor As Actor2D, ByVal changeType As ActorChangeType)
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    FtduqOjvTqqOFDoQUZqd(Me.xUBm8qwxnq, New Actor2DGeometryChangedEventArgs(actor, changeType))
+                    Me.xUBm8qwxnq.Add(New Actor2DGeometryChangedEventArgs(actor, changeType))
                 End If
             Else
                 RaiseEvent Actor2DGeometryChanged(Me, New Actor2DGeometryChangedEventArgs(actor, changeType))
@@ -140,7 +140,7 @@ Namespace DataModel
                 Me.ThrowIfDisposed()
                 ' Nothing is stored as an empty string, so assigning Nothing still leaves a
                 ' ModelName entry in Metadata.
-                Me.Metadata(MetadataKey.ModelName) = If(v, "")
+                Me.Metadata.SetItem(MetadataKey.ModelName, If(v, ""))
             End Set
         End Property
 
@@ -160,7 +160,7 @@ Namespace DataModel
                 Me.ThrowIfDisposed()
                 ' Nothing is stored as an empty string, so assigning Nothing still leaves a
                 ' ModelAddress entry in Metadata.
-                Me.Metadata(MetadataKey.ModelAddress) = If(v, "")
+                Me.Metadata.SetItem(MetadataKey.ModelAddress, If(v, ""))
             End Set
         End Property
 

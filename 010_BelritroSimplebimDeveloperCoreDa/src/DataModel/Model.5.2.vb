@@ -112,7 +112,7 @@ Namespace DataModel
             ' the change is dropped and is never raised later.
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(eventArgs)
+                    Me.xUBm8qwxnq.Add(eventArgs)
                 End If
             Else
                 RaiseEvent ColumnConverted(Me, eventArgs)
@@ -137,7 +137,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(eventArgs)
+                    Me.xUBm8qwxnq.Add(eventArgs)
                 End If
             Else
                 RaiseEvent RowAdded(Me, eventArgs)
@@ -157,7 +157,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(eventArgs)
+                    Me.xUBm8qwxnq.Add(eventArgs)
                 End If
             Else
                 RaiseEvent RowRemoved(Me, eventArgs)
@@ -177,7 +177,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(cellValueChangeEventArgs)
+                    Me.xUBm8qwxnq.Add(cellValueChangeEventArgs)
                 End If
             Else
                 RaiseEvent CellValueChanged(Me, cellValueChangeEventArgs)
@@ -195,7 +195,7 @@ Namespace DataModel
             ' raised now or recorded for later, is the only delivery.
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupAddedEventArgs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupAddedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupAdded(Me, modelRowGroupAddedEventArgs)
@@ -217,7 +217,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupReplacedEventArgs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupReplacedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupReplaced(Me, modelRowGroupReplacedEventArgs)
@@ -237,7 +237,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupRemovedEventArgs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupRemovedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupRemoved(Me, modelRowGroupRemovedEventArgs)
@@ -260,7 +260,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupNameChangedEventargs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupNameChangedEventargs)
                 End If
             Else
                 RaiseEvent RowGroupNameChanged(Me, modelRowGroupNameChangedEventargs)

@@ -24,6 +24,16 @@ Namespace DataModelView
         '''</summary> 
         Private _isDisposed As Boolean
 
+        ''' <summary>
+        ''' The view at a position in enumeration order (the Model pieces loop over their views by index;
+        ''' the other copy, ModelViewCollection.vb, has this indexer over its list).
+        ''' </summary>
+        Default Friend Overloads ReadOnly Property Item(ByVal index As Integer) As ModelView
+            Get
+                Return Me.ElementAt(index)
+            End Get
+        End Property
+
 #Region "Component interface"
         ''' <summary>
         ''' Creates a new instance of <see cref="ModelViewCollection"/>.

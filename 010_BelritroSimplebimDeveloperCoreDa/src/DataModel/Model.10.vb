@@ -28,14 +28,14 @@ Partial Public NotInheritable Class Model
 	''' same object.
 	''' </summary>
 	Friend Sub OnTableClassificationRemoved(ByVal table As Table, ByVal index As Integer)
-		Dim classification As ClassificationBase = Cube.ClassificationByIndex(index)
+		Dim classification As ClassificationBase = Cube.Classifications.Item(index)
 
 		Dim e As New TableClassificationRemovedEventArgs(table, classification)
 
 		' Views are updated before any event fires, so listeners that query a view already see the
 		' change.
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnTableClassificationRemoved(table, classification)
+			_modelViews(i).HandleTableClassificationChanged(table, classification)
 		Next
 
 		' Internal listeners are raised on every call, whatever the two flags hold.
@@ -62,7 +62,7 @@ Partial Public NotInheritable Class Model
 		Dim e As New ColumnAddedEventArgs(column)
 
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnColumnAdded(column)
+			_modelViews(i).HandleColumnBaseAdded(column)
 		Next
 
 		RaiseEvent InternalColumnAdded(Me, e)
@@ -85,7 +85,7 @@ Partial Public NotInheritable Class Model
 		Dim e As New ColumnRemovedEventArgs(tableKey, columnKey)
 
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnColumnRemoved(tableKey, columnKey)
+			_modelViews(i).HandleColumnBaseKeyRemoved(tableKey, columnKey)
 		Next
 
 		RaiseEvent InternalColumnRemoved(Me, e)
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class Model
 		Dim e As New ColumnIdentityAddedEventArgs(column, identity)
 
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnColumnIdentityAdded(column, identity)
+			_modelViews(i).HandleColumnBaseTypeChanged(column, identity)
 		Next
 
 		RaiseEvent InternalColumnIdentityAdded(Me, e)
@@ -131,7 +131,7 @@ Partial Public NotInheritable Class Model
 		Dim e As New ColumnIdentityRemovedEventArgs(column, identity)
 
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnColumnIdentityRemoved(column, identity)
+			_modelViews(i).HandleColumnBaseTypeChanged(column, Nothing)
 		Next
 
 		RaiseEvent InternalColumnIdentityRemoved(Me, e)
@@ -154,7 +154,7 @@ Partial Public NotInheritable Class Model
 		Dim e As New ColumnClassificationAddedEventArgs(column, classification)
 
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnColumnClassificationAdded(column, classification)
+			_modelViews(i).HandleColumnBaseClassificationChanged(column, classification)
 		Next
 
 		RaiseEvent InternalColumnClassificationAdded(Me, e)
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class Model
 		Dim e As New ColumnClassificationRemovedEventArgs(column, classification)
 
 		For i As Integer = 0 To _modelViews.Count - 1
-			_modelViews(i).OnColumnClassificationRemoved(column, classification)
+			_modelViews(i).HandleColumnBaseClassificationChanged(column, classification)
 		Next
 
 		RaiseEvent InternalColumnClassificationRemoved(Me, e)

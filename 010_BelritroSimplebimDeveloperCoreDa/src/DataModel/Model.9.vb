@@ -113,7 +113,7 @@ Namespace DataModel
         Friend Sub RaiseTableAdded(ByVal table As Table)
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)
-                mvct.OnTableAdded(table)
+                mvct.HandleTableAdded(table)
             Next
 
             Dim e As New TableAddedEventArgs(table)
@@ -142,7 +142,7 @@ Namespace DataModel
         Friend Sub RaiseTableRemoved(ByVal key As TableKey)
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)
-                mvct.OnTableRemoved(key)
+                mvct.HandleTableKeyRemoved(key)
             Next
 
             Dim e As New TableRemovedEventArgs(key)
@@ -166,7 +166,7 @@ Namespace DataModel
         Friend Sub RaiseTableIdentityAdded(ByVal table As Table, ByVal identity As IdentityBase)
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)
-                mvct.OnTableIdentityAdded(table, identity)
+                mvct.HandleTableTypeChanged(table, identity)
             Next
 
             Dim e As New TableIdentityAddedEventArgs(table, identity)
@@ -194,7 +194,7 @@ Namespace DataModel
 
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)
-                mvct.OnTableIdentityRemoved(table, identity)
+                mvct.HandleTableTypeChanged(table, Nothing)
             Next
 
             Dim e As New TableIdentityRemovedEventArgs(table, identity)
@@ -218,7 +218,7 @@ Namespace DataModel
         Friend Sub RaiseTableClassificationAdded(ByVal table As Table, ByVal classification As ClassificationBase)
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)
-                mvct.OnTableClassificationAdded(table, classification)
+                mvct.HandleTableClassificationChanged(table, classification)
             Next
 
             Dim e As New TableClassificationAddedEventArgs(table, classification)

@@ -633,7 +633,7 @@ Namespace DataModel
             ' Model-level registration always happens. _OnTableIdentityAdded is called only once the table has
             ' more than one identity.
             If (Me.Identities.Count > 1) Then
-                Me.Model._OnTableIdentityAdded(Me, item)
+                Me.Model.RaiseTableIdentityAdded(Me, item)
             End If
         End Sub
 
@@ -960,7 +960,7 @@ Namespace DataModel
             ' Unlike DisposeAll and DisposeCopy, only this path removes the table from
             ' Model.Tables and calls _OnTableRemoved with its key.
             Me.Model.Tables.Remove(Me)
-            Me.Model._OnTableRemoved(Me.Key)
+            Me.Model.RaiseTableRemoved(Me.Key)
 
             'Call the base dispose to release memory consumption of module predecesor.
             'Set the object as disposed object. Next dispose calls are now useless and

@@ -1128,7 +1128,7 @@ Namespace DataModel
 
         Friend Sub UnregisterIdentity(ByVal keyValue As Integer) Implements IIdentificationBase.UnregisterIdentity, IIdentityRegistry.UnregisterIdentity
             Me.Model.Identities.RemoveUsedInTable(keyValue, Me.KeyValue)
-            Me.Model._OnTableIdentityRemoved(Me, keyValue)
+            Me.Model.RaiseTableIdentityRemoved(Me, keyValue)
         End Sub
 
 #Region " Object equality "

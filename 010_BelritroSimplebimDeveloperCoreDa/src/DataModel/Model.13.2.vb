@@ -60,27 +60,6 @@ Namespace DataModel
 
 #Region "refresh cache"
 
-    Public Sub ClearAllRowsFromAllTables()
-
-      Me.ThrowIfDisposed()
-
-      ' Validation is off while rows are removed, so GetTableByCache does not report references to
-      ' rows that are being cleared. It is switched back on only after the classification columns
-      ' are also removed.
-      _enableUnsafeRowReferences = True
-
-      For Each table As Table In Tables
-        table.Rows.Clear()
-      Next
-
-
-      For Each table As Table In Tables
-        table.RemoveClassificationColum()
-      Next
-
-      _enableUnsafeRowReferences = False
-
-    End Sub
 
 #End Region
 
@@ -119,104 +98,11 @@ Namespace DataModel
       End Set
     End Property
 
-    Private Sub OnInvalidRowReference(ByVal message As String)
-
-      ' When throwing is enabled the exception replaces the log entry, so the message is not
-      ' logged.
-      If TrowInvalidRowReferenceExceptions Then
-        Throw New ArgumentException(message)
-      End If
-
-      Log(message)
-
-    End Sub
-
-    Private Sub ValidateRowReference(cellValue As ReferenceValue, sourceTableName As String, sourceColumnName As String)
-
-      ' A table name that does not match any table gives Nothing, which is reported as an invalid
-      ' reference.
-      Dim itemTable As Table = Tables.ItemByName(cellValue.TableName)
-
-      ValidateRowReference(itemTable,
-                           cellValue.RowIndex,
-                           sourceTableName,
-                           sourceColumnName)
-
-    End Sub
 
 
 
 
-    Public Sub ValidateAllRowReferences(throwExceptions As Boolean)
 
-      Dim save As Boolean
-
-      Me.ThrowIfDisposed()
-
-      ' The caller's throw setting is saved and put back at the end, so validating does not change
-      ' it permanently.
-      save = TrowInvalidRowReferenceExceptions
-
-      TrowInvalidRowReferenceExceptions = throwExceptions
-
-      TraceOut(String.Format("'{0}': Validating rowkeys.", Name))
-
-      For Each table As Table In Tables
-
-        For Each row As Row In table.Rows
-
-          For Each column As ColumnBase In table.Columns
-
-            If column.ColumnType = ColumnType.Reference Then
-
-              Dim cell As Cell = row.Cells.ItemFromColumnId(column.Id)
-
-              ' Only cells with an available value are checked. A Single column holds one
-              ' ReferenceValue, and any other aggregation holds a ReferenceValueList.
-              If cell.Status = CellStatus.Available Then
-
-                If column.AggregationType = AggregationType.Single Then
-
-                  Dim refValue As ReferenceValue = DirectCast(cell.Value, ReferenceValue)
-                  ValidateRowReference(refValue, table.Name, column.Name)
-
-                Else
-
-                  For Each itemValue As ReferenceValue In DirectCast(cell.Value, ReferenceValueList)
-
-                    ValidateRowReference(itemValue, table.Name, column.Name)
-
-                  Next
-
-                End If
-
-              End If
-
-            End If
-
-          Next
-
-          If table.HasClassificationColumn Then
-
-            ' Classification values are always a list of references. The column name is left
-            ' empty, so messages name only the source table.
-            For Each itemValue As ReferenceValue In DirectCast(row.ClassificationItemValue, ReferenceValueList)
-
-              ValidateRowReference(itemValue, table.Name, vbNullString)
-
-            Next
-
-          End If
-
-        Next
-
-      Next
-
-      TraceOut(String.Format("'{0}': Rowkeys validated.", Name))
-
-      TrowInvalidRowReferenceExceptions = save
-
-    End Sub
 
 #End Region
 
@@ -284,9 +170,6 @@ Namespace DataModel
     End Property
 
 
-    Friend Sub AppendAppearanceGroup(group As Row)
-      Groups.Add(group)
-    End Sub
 
 
 #End Region

@@ -17,7 +17,6 @@ Partial Public NotInheritable Class Model
 
 #Region "Fields"
 
-    Private _ReferenceGeometryForcedKey As Integer
     Private _IsMarkedForDispose As Boolean
     Private _IsUpdating As Boolean
 
@@ -38,13 +37,13 @@ Partial Public NotInheritable Class Model
     ''' <param name="verticesHaveNormals">Indicates whether the vertices of the <see cref="ReferenceGeometry3D"/> that will be added have normal vectors or not.</param>
     ''' <returns></returns>
     Public Function AddNewReferenceGeometry3D(ByVal lengthUnit As LengthUnit, ByVal verticesHaveNormals As Boolean) As ReferenceGeometry3D
-        Me.EnsureUnMarkedForDispose()
+        Me.ThrowIfDisposed()
         ' AddNew is cast to ReferenceGeometry3D. A result of any other type throws
         ' InvalidCastException.
-        Dim _referenceGeometry As ReferenceGeometry3D = DirectCast(Me._cube.ReferenceGeometry3Ds.AddNew(ReferenceGeometryType.Geometry3D, lengthUnit, verticesHaveNormals), ReferenceGeometry3D)
+        Dim _referenceGeometry As ReferenceGeometry3D = DirectCast(Me._cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry3D, lengthUnit, verticesHaveNormals), ReferenceGeometry3D)
         ' The key is kept so HasReferenceGeometry and ReferenceGeometry can resolve the geometry
         ' later. Each call replaces the previous key.
-        Me._ReferenceGeometryForcedKey = _referenceGeometry.Key
+        Me._referenceGeometry3DIndex = _referenceGeometry.Key.Value
         Return _referenceGeometry
     End Function
 
@@ -53,7 +52,7 @@ Partial Public NotInheritable Class Model
     ''' </summary>
     Public ReadOnly Property HasReferenceGeometry As Boolean
         Get
-            Me.EnsureUnMarkedForDispose()
+            Me.ThrowIfDisposed()
             Return Me.ReferenceGeometryKey.IsValid
         End Get
     End Property
@@ -63,8 +62,8 @@ Partial Public NotInheritable Class Model
     ''' </summary>
     Public ReadOnly Property ReferenceGeometryKey As ReferenceGeometryKey
         Get
-            Me.EnsureUnMarkedForDispose()
-            Return New ReferenceGeometryKey(Me._ReferenceGeometryForcedKey)
+            Me.ThrowIfDisposed()
+            Return New ReferenceGeometryKey(Me._referenceGeometry3DIndex)
         End Get
     End Property
 
@@ -73,10 +72,10 @@ Partial Public NotInheritable Class Model
     ''' </summary>
     Public ReadOnly Property ReferenceGeometry As ReferenceGeometry3D
         Get
-            Me.EnsureUnMarkedForDispose()
+            Me.ThrowIfDisposed()
             ' With no geometry this returns Nothing without touching the package collection.
             If Not Me.HasReferenceGeometry Then Return Nothing
-            Return DirectCast(Me._cube.ReferenceGeometry3Ds(Me._ReferenceGeometryForcedKey), ReferenceGeometry3D)
+            Return DirectCast(Me._cube.ReferenceGeometries.Item(Me._referenceGeometry3DIndex), ReferenceGeometry3D)
         End Get
     End Property
 
@@ -117,14 +116,14 @@ Partial Public NotInheritable Class Model
     End Sub
 
     Friend Function Contains(ByVal item As Actor3D) As Boolean
-        Me.EnsureUnMarkedForDispose()
+        Me.ThrowIfDisposed()
         ' Only the key's presence is checked, not the list size. An actor whose references were
         ' all removed still returns True.
-        Return Me._ReferencingActors.ContainsKey(item.RowKey)
+        Return Me._ReferencingActors.ContainsKey(item.KeyValue)
     End Function
 
     Public Function GetRowsReferencingActor(ByVal key As Identification.ActorKey) As CellValues.ReferenceValueList
-        Me.EnsureUnMarkedForDispose()
+        Me.ThrowIfDisposed()
         ' An unknown actor gives a new empty list, never Nothing.
         If Me._ReferencingActors.ContainsKey(key.Value) Then
             Return Me._ReferencingActors(key.Value).Clone
@@ -133,7 +132,7 @@ Partial Public NotInheritable Class Model
     End Function
 
     Public Function GetRowsReferencingActors(ByVal keys As ActorKeyCollection) As CellValues.ReferenceValueList
-        Me.EnsureUnMarkedForDispose()
+        Me.ThrowIfDisposed()
         ' An empty key collection, or keys with no entries, give an empty list.
         Dim _result As New CellValues.ReferenceValueList
         Dim _rows As CellValues.ReferenceValueList
@@ -160,12 +159,12 @@ Partial Public NotInheritable Class Model
     ''' <param name="color">The color to be returned.</param>
     ''' <returns>Returns True if a color is defined.</returns>
     Public Function TryGetAppearance3DColor(ByRef color As Color) As Boolean Implements IWithAppearance3D.TryGetAppearance3DColor
-        Me.EnsureUnMarkedForDispose()
+        Me.ThrowIfDisposed()
         ' Lookup order is the override's own value first, then the package. An override without a
         ' colour falls through to the package, because Appearance3DParent is _cube.
         If Me.yx3mJ3Lkhk IsNot Nothing Then
-            If Me.yx3mJ3Lkhk.Color IsNot Nothing Then
-                color = Me.yx3mJ3Lkhk.Color.Value
+            If Me.yx3mJ3Lkhk.DefinesColor Then
+                color = Me.yx3mJ3Lkhk.Color
                 Return True
             End If
             Return Me.Appearance3DParent.TryGetAppearance3DColor(color)
@@ -178,9 +177,9 @@ Partial Public NotInheritable Class Model
     ''' <param name="transparency">The transparency to be returned.</param>
     ''' <returns>Returns True if a transparency is defined.</returns>
     Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
-        Me.EnsureUnMarkedForDispose()
+        Me.ThrowIfDisposed()
         If Me.yx3mJ3Lkhk IsNot Nothing Then
-            If Me.yx3mJ3Lkhk.Transparency IsNot Nothing Then
+            If Me.yx3mJ3Lkhk.DefinesTransparency Then
                 transparency = Me.yx3mJ3Lkhk.Transparency
                 Return True
             End If

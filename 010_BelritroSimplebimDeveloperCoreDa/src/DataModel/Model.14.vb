@@ -22,61 +22,8 @@ Namespace DataModel
 
 #Region "Methods (7)"
 
-        ''' <summary>
-        ''' Validates a row reference: the table must exist and not be deleted, the row must exist and not be deleted.
-        ''' </summary>
-        ''' <returns>true if the referenced row is valid</returns>
-        Private Function ValidateRowReference(table As Table, rowIndex As Integer, tableName As String, rowName As String) As Boolean
-            Dim description As String
 
-            ' The checks run in order: table missing, table deleted, row missing, row deleted.
-            ' Each one reports and returns False, so later checks never see a null table or row.
-            If table Is Nothing Then
-                description = FormatRowReference(tableName, rowName)
-                HandleInvalidRowReference("" & description)
-                Return False
-            End If
 
-            If table.IsDeleted Then
-                description = FormatRowReference(tableName, rowName)
-                HandleInvalidRowReference("" & description)
-                Return False
-            End If
-
-            Dim inputRow = table.Rows(rowIndex)
-            If inputRow Is Nothing Then
-                description = FormatRowReference(tableName, rowName)
-                HandleInvalidRowReference(String.Format("", description, table.Name))
-                Return False
-            End If
-
-            If inputRow.IsDeleted Then
-                description = FormatRowReference(tableName, rowName)
-                HandleInvalidRowReference(String.Format("", description, table.Name))
-                Return False
-            End If
-
-            Return True
-        End Function
-
-        Private Function FormatRowReference(tableName As String, rowName As String) As String
-            Dim result As String
-            ' A null or empty table name, as passed from the loaded-model path, gives a
-            ' description without table and row names.
-            If String.IsNullOrEmpty(tableName) Then
-                result = ""
-            Else
-                result = String.Format("", tableName, rowName)
-            End If
-            Return result
-        End Function
-
-        ''' <summary>
-        ''' Updates all row references in the model.
-        ''' </summary>
-        Public Sub ValidateAllRowReferences()
-            ValidateAllRowReferences(False)
-        End Sub
 
 
 
@@ -104,14 +51,11 @@ Namespace DataModel
 
 
 
-        Friend Sub AddRowToRowGroups(currentRow As Row)
-            Groups.AddRowToRowGroups(currentRow)
-        End Sub
 
 
         Public ReadOnly Property HasReferenceGeometry3D As Boolean
             Get
-                CheckValues()
+                ThrowIfDisposed()
                 Dim referenceGeometry3DKey = Me.ReferenceGeometry3DKey
                 ' The collection is only consulted when the stored key is valid.
                 If referenceGeometry3DKey.IsValid Then
@@ -126,7 +70,7 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property ReferenceGeometry3DKey() As ReferenceGeometryKey
             Get
-                CheckValues()
+                ThrowIfDisposed()
                 Return New ReferenceGeometryKey(_referenceGeometry3DIndex)
             End Get
         End Property
@@ -137,7 +81,7 @@ Namespace DataModel
         ''' </summary>
         Public Property ReferenceGeometry3D() As ReferenceGeometry3D
             Get
-                CheckValues()
+                ThrowIfDisposed()
                 If Not (HasReferenceGeometry3D) Then
                     Return AddNewReferenceGeometry3D(Me.Units.LengthUnit, True)
                 Else
@@ -149,13 +93,13 @@ Namespace DataModel
                 ' value. If it is not attached, the setter returns and value is not taken.
                 If HasReferenceGeometry3D Then
                     Dim existing = _cube.ReferenceGeometries.Item(_referenceGeometry3DIndex)
-                    If Not existing.IsAttached Then
+                    If Not existing.GetModels().Contains(Me) Then
                         Return
                     End If
-                    existing.Detach(Me)
+                    existing.DeleteModel(Me)
                 End If
-                _referenceGeometry3DIndex = value.Index
-                CType(_cube.ReferenceGeometries.Item(_referenceGeometry3DIndex), ReferenceGeometry3D).CubeModel = Me
+                _referenceGeometry3DIndex = value.Key.Value
+                CType(_cube.ReferenceGeometries.Item(_referenceGeometry3DIndex), ReferenceGeometry3D).AddModel(Me)
             End Set
         End Property
 

@@ -46,11 +46,11 @@ Namespace DataModel
 
             Dim Geometry2D As ReferenceGeometry2D
 
-            Geometry2D = CType(Me._cube.Repository.CreateNewObject(ReferenceGeometryType.Geometry2D, lengthUnit), ReferenceGeometry2D)
+            Geometry2D = CType(Me._cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry2D, lengthUnit), ReferenceGeometry2D)
             ' The ID is stored before attaching, so HasReferenceGeometry2D and
             ' ReferenceGeometry2DKey already point to the new geometry.
-            Me._reference2DID = Geometry2D.ModelID
-            Geometry2D.AttachModel(Me)
+            Me._reference2DID = Geometry2D.Key.Value
+            Geometry2D.AddModel(Me)
 
             Return Geometry2D
 
@@ -68,7 +68,7 @@ Namespace DataModel
                 If Not key.IsValid Then
                     Return False
                 End If
-                If Me._cube.Repository.ContainsKey(Me._reference2DID) = True Then
+                If Me._cube.ReferenceGeometries.Contains(Me._reference2DID) = True Then
                     Return True
                 End If
 
@@ -92,20 +92,20 @@ Namespace DataModel
                 If Not Me.HasReferenceGeometry2D Then
                     Return AddNewReferenceGeometry2D(Me.Units.LengthUnit)
                 End If
-                Return DirectCast(Me._cube.Repository(Me._reference2DID), ReferenceGeometry2D)
+                Return DirectCast(Me._cube.ReferenceGeometries.Item(Me._reference2DID), ReferenceGeometry2D)
             End Get
             Set(value As ReferenceGeometry2D)
                 ' The old geometry must be detached before the ID is replaced, because after the
                 ' assignment the repository lookup reaches only the new object.
                 If Me.HasReferenceGeometry2D Then
-                    If Me._cube.Repository(Me._reference2DID).IsAttached Then
-                        Me._cube.Repository(Me._reference2DID).DetachModel(Me)
-                        Me._reference2DID = value.ModelID
-                        Me._cube.Repository(Me._reference2DID).AttachModel(Me)
+                    If Me._cube.ReferenceGeometries.Item(Me._reference2DID).GetModels().Contains(Me) Then
+                        Me._cube.ReferenceGeometries.Item(Me._reference2DID).DeleteModel(Me)
+                        Me._reference2DID = value.Key.Value
+                        Me._cube.ReferenceGeometries.Item(Me._reference2DID).AddModel(Me)
                     End If
                 Else
-                    Me._reference2DID = value.ModelID
-                    Me._cube.Repository(Me._reference2DID).AttachModel(Me)
+                    Me._reference2DID = value.Key.Value
+                    Me._cube.ReferenceGeometries.Item(Me._reference2DID).AddModel(Me)
                 End If
             End Set
         End Property
@@ -141,7 +141,7 @@ Namespace DataModel
         Friend Function _Contains(ByVal item As Actor3D) As Boolean
 
             Me.ThrowIfDisposed()
-            Return _actors3DHaveRefs.ContainsKey(item.ModelID)
+            Return _actors3DHaveRefs.ContainsKey(item.KeyValue)
 
         End Function
 
@@ -275,7 +275,7 @@ Namespace DataModel
         Friend Function _Contains(ByVal item As Actor2D) As Boolean
 
             Me.ThrowIfDisposed()
-            Return _actors2DHaveRefs.ContainsKey(item.ModelID)
+            Return _actors2DHaveRefs.ContainsKey(item.Key.Value)
 
         End Function
 

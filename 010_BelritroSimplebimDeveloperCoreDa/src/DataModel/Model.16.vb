@@ -14,6 +14,11 @@ Partial Public NotInheritable Class Model
     Private uYHmSfUIbL As Appearance2D
     Private OxGqrjlUv8 As Boolean
 
+    ' The model's 3D geometry offset and its geometry-node-to-row maps (by row key value): the fields Model.15/16 read,
+    ' declared in no piece.
+    Private UAWmELLYmt As Vector3
+    Private Kimm6vhmkL As New Dictionary(Of Integer, GeometryNodeToRowMap)
+
     Public Property Geometry3DOffset As Vector3
         Get
             Me.ThrowIfDisposed()
@@ -31,7 +36,7 @@ Partial Public NotInheritable Class Model
     ''' </summary>
     Public Function IsActor3DKeyValue(keyValue As Integer) As Boolean
         If HasReferenceGeometry3D Then
-            Return ReferenceGeometry3D.Actors.IsKeyValue(keyValue)
+            Return ReferenceGeometry3D.Actors.ContainsKeyValue(keyValue)
         End If
         Return False
     End Function
@@ -45,7 +50,7 @@ Partial Public NotInheritable Class Model
 
     Public Function IsActor2DKeyValue(keyValue As Integer) As Boolean
         If HasReferenceGeometry2D Then
-            Return ReferenceGeometry2D.Actors.IsKeyValue(keyValue)
+            Return ReferenceGeometry2D.Actors.Contains(keyValue)
         End If
         Return False
     End Function
@@ -167,7 +172,7 @@ Partial Public NotInheritable Class Model
         End If
         ' Both checks run before the current override is touched, so a rejected key leaves the
         ' existing override unchanged.
-        If Not Cube.Appearances3D.IsKey(key) Then
+        If Not Cube.Appearances3D.ContainsKey(key) Then
             Throw New ArgumentException($"The key '{key}' has no corresponding 3D appearance", "key")
         End If
         RemoveAppearance3DOverride()
@@ -196,7 +201,7 @@ Partial Public NotInheritable Class Model
         End If
         ' The override is applied first, and the container is asked only for whatever it left
         ' incomplete.
-        If Not info.IsComplete Then
+        If Not info.DefinesAll Then
             Appearance3DParent.ResolveAppearance3DInfo(info)
         End If
     End Sub
@@ -244,7 +249,7 @@ Partial Public NotInheritable Class Model
             Throw New ArgumentException("The key must not be empty", "key")
         End If
         ' Validation happens before removal, so a bad key keeps the current 2D override.
-        If Not Cube.Appearances2D.IsKey(key) Then
+        If Not Cube.Appearances2D.ContainsKey(key) Then
             Throw New ArgumentException($"The key '{key}' has no corresponding 2D appearance", "key")
         End If
         RemoveAppearance2DOverride()
@@ -271,7 +276,7 @@ Partial Public NotInheritable Class Model
         If HasAppearance2DOverride Then
             Appearance2DOverride.ResolveInfo(info)
         End If
-        If Not info.IsComplete Then
+        If Not info.DefinesAll Then
             Appearance2DParent.ResolveAppearance2DInfo(info)
         End If
     End Sub

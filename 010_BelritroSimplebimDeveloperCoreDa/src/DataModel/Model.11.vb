@@ -51,27 +51,6 @@ Namespace DataModel
 
 #Region " RowGroupClassification "
 
-    Friend Sub OnRowGroupClassificationChanged(ByVal args As RowGroupClassificationChangedEventArgs)
-      ' Temporary groups return before the group collection or any view is touched.
-      If args.RowGroup.IsTemporary Then
-        Return
-      End If
-      ' The model's own group collection handles the classification change before any view does.
-      Me.Groups.OnGroupClassificationChanged(args)
-      For i As Integer = 0 To Me.Views.Count - 1
-        Me.Views(i).OnRowGroupClassificationChanged(args)
-      Next
-      If args.RowGroup.IsTemporary Then
-        Return
-      End If
-      If Me.mCOmeXm17j Then
-        If Me.JNLmcltWgp Then
-          Me.xUBm8qwxnq.Add(args)
-        End If
-      Else
-        RaiseEvent RowGroupClassificationChanged(Me, args)
-      End If
-    End Sub
 
 #End Region
 
@@ -79,11 +58,11 @@ Namespace DataModel
 
     Friend Sub OnRowGroupRowsAdded(ByVal e As RowGroupRowsAddedEventArgs)
       ' Temporary groups are skipped here and in the other row-change handlers below.
-      If Not e.RowGroup.IsTemporary Then
+      If Not e.Group.IsTemporary Then
         For i As Integer = 0 To Me.Views.Count - 1
           ' Added, removed, set and cleared rows all go to the same OnRowGroupRowsChanged on each
           ' view. The view tells them apart by the args type.
-          Me.Views(i).OnRowGroupRowsChanged(e)
+          Me.Views(i).ModelView_RowGroupRowsChanged(e)
         Next
         If Me.mCOmeXm17j Then
           If Me.JNLmcltWgp Then
@@ -97,9 +76,9 @@ Namespace DataModel
 
 
     Friend Sub OnRowGroupRowsSet(ByVal e As RowGroupRowsSetEventArgs)
-      If Not e.RowGroup.IsTemporary Then
+      If Not e.Group.IsTemporary Then
         For i As Integer = 0 To Me.Views.Count - 1
-          Me.Views(i).OnRowGroupRowsChanged(e)
+          Me.Views(i).ModelView_RowGroupRowsChanged(e)
         Next
         If Me.mCOmeXm17j Then
           If Me.JNLmcltWgp Then

@@ -22,7 +22,7 @@ Namespace DataModel
         Friend Sub OnRowGroupPropertyValueChanged(ByVal e As RowGroupPropertyValueChangeEventArgs)
             ' When this check holds, the change is dropped entirely, and neither the views nor
             ' event handlers see it.
-            If yQbANljtgBWOvc0S2di4(x6CZO2jtaJThg4MttRWO(e)) Then
+            If e.Group.IsTemporary Then
                 Return
             End If
 
@@ -49,7 +49,7 @@ Namespace DataModel
         ''' OnRowGroupPropertyValueChanged, here for rule changes.
         ''' </summary>
         Friend Sub OnRowGroupRuleChanged(ByVal e As RowGroupRuleChangedEventArgs)
-            If yQbANljtgBWOvc0S2di4(iTAkEZjtPPlZuJAXScpc(e)) Then
+            If e.Group.IsTemporary Then
                 Return
             End If
 

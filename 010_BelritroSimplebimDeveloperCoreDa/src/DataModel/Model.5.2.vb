@@ -123,10 +123,6 @@ Namespace DataModel
         ''' <summary>Called when a row was added.</summary>
         ''' <param name="simpleBimDataModelRow">The added row.</param>
         Friend Sub OnRowAdded(ByVal simpleBimDataModelRow As Row)
-            ' The reference value is registered before any view or listener is notified, so all of
-            ' them run after the registration.
-            Me.RegisterRow(simpleBimDataModelRow.ReferenceValue)
-
             For Each view As ModelView In Me.ModelViews
                 view.OnRowAdded(simpleBimDataModelRow)
             Next
@@ -254,7 +250,7 @@ Namespace DataModel
             ' Changes to temporary groups are dropped entirely: no event is raised and nothing is
             ' recorded, even while collecting. Classification changes, rows added and rows set
             ' follow the same rule, but added, replaced and removed groups do not.
-            If modelRowGroupNameChangedEventargs.RowGroup.IsTemporary Then
+            If modelRowGroupNameChangedEventargs.Group.IsTemporary Then
                 Return
             End If
 

@@ -29,7 +29,7 @@ Namespace DataModel
     Friend Sub OnRowGroupRowsRemoved(ByVal newArgs As RowGroupRowsRemovedEventArgs)
       ' Changes to temporary row groups are neither raised nor collected. The category events
       ' below have no such check.
-      If newArgs.RowGroup.IsTemporary Then
+      If newArgs.Group.IsTemporary Then
         Return
       End If
 
@@ -49,7 +49,7 @@ Namespace DataModel
     ''' </summary>
     ''' <param name="newArgs"></param>
     Friend Sub OnRowGroupRowsCleared(ByVal newArgs As RowGroupRowsClearedEventArgs)
-      If newArgs.RowGroup.IsTemporary Then
+      If newArgs.Group.IsTemporary Then
         Return
       End If
 
@@ -68,7 +68,7 @@ Namespace DataModel
     ''' </summary>
     ''' <param name="newArgs"></param>
     Friend Sub OnRowGroupCollectRowsFromChildGroupsChanged(ByVal newArgs As RowGroupCollectRowsFromChildGroupsChangedEventArgs)
-      If newArgs.RowGroup.IsTemporary Then
+      If newArgs.Group.IsTemporary Then
         Return
       End If
 

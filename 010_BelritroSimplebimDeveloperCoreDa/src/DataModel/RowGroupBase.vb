@@ -200,6 +200,16 @@ Partial Public MustInherit Class RowGroupBase
 		End Get
 	End Property
 
+	''' <summary>
+	''' True for a group its model's group collection does not hold, such as a template's temporary group
+	''' (kept outside model.Groups): the model neither raises nor collects its changes (Model.5.2/6.2/11 test it).
+	''' </summary>
+	Friend ReadOnly Property IsTemporary As Boolean
+		Get
+			Return Not Me.Model.Groups.Contains(Me.Key)
+		End Get
+	End Property
+
 
 
 

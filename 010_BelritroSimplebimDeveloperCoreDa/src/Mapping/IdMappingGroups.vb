@@ -35,7 +35,7 @@ Namespace Mapping
             ' Groups that are still live are returned unchanged. Only disposed ones are
             ' redirected.
             If Not projection.IsDisposed Then Return projection
-            destGroupId = projection.aJLsiNYmP()
+            destGroupId = projection.Key.Value
 
             ' Follow the chain to its last id. For example, 5→8 and 8→12 resolve 5 to 12. A cycle
             ' in the map would make this loop never end.
@@ -61,14 +61,14 @@ Namespace Mapping
 
             ' View groups that are still live are returned unchanged.
             If Not projection.IsDisposed Then Return projection
-            destGroupValue = projection.rPPoPePLH()
+            destGroupValue = projection.KeyValue
 
             ' Same chain rule as for groups: keep mapping until the id has no entry.
             While _idMap.ContainsKey(destGroupValue)
                 destGroupValue = _idMap(destGroupValue)
             End While
 
-            Return targetModelView.InScopeGroups.OKy2Z2fpW(destGroupValue)
+            Return targetModelView.InScopeGroups.Item(destGroupValue)
         End Function
 
         Friend Function GetNewProjections(items As IEnumerable(Of RowViewGroup), targetModelView As ModelView) As RowViewGroupCollection

@@ -46,7 +46,7 @@ Namespace Mapping
             End While
 
             ' The row is looked up in the same table as the disposed row, but in targetModel.
-            Return targetModel.Tables.QOCGxhv3g(projection.aZnyAY3BV()).Rows(destRowId)
+            Return targetModel.Tables.Item(projection.TableKeyValue).Rows(destRowId)
         End Function
 
         Friend Function GetNewProjections(items As IEnumerable(Of Row), targetModel As Model) As RowCollection
@@ -64,11 +64,11 @@ Namespace Mapping
         ''' whose row id has no entry come back unchanged.
         ''' </summary>
         Friend Function GetNewReferenceValue(referenceValue As ReferenceValue) As ReferenceValue
-            While _idMap.ContainsKey(referenceValue.HknAy3Veh())
-                Dim destRowId As Integer = _idMap(referenceValue.HknAy3Veh())
+            While _idMap.ContainsKey(referenceValue.RowKeyValue)
+                Dim destRowId As Integer = _idMap(referenceValue.RowKeyValue)
 
                 ' A new value is built with the same first component and the mapped row id.
-                referenceValue = New ReferenceValue(referenceValue.IG564ikfh(), destRowId)
+                referenceValue = New ReferenceValue(referenceValue.TableKeyValue, destRowId)
             End While
 
             Return referenceValue

@@ -109,13 +109,13 @@ Namespace DataModel
 			End If
 
 			' This must run before oldGroup.Remove, while the old group still holds its state.
-			newGroup.PopulateFromExistingGroup(oldGroup)
+			newGroup.PrepareReplace(oldGroup)
 
-			oldGroup.Remove(False)
+			oldGroup.Dispose(False)
 			Me.InternalRegisterRowGroup(newGroup)
 
 			'raising an event
-			_Model.RaiseEvent_RowGroupReplaced(New RowGroupReplacedEventArgs(newGroup))
+			_Model.OnRowGroupReplaced(New RowGroupReplacedEventArgs(newGroup))
 		End Function
 
 #End Region
@@ -151,7 +151,7 @@ Namespace DataModel
 			Me.InternalRegisterRowGroup(g)
 
 			'raising event
-			Me._Model.RaiseEvent_RowGroupAdded(New RowGroupAddedEventArgs(g))
+			Me._Model.OnRowGroupAdded(New RowGroupAddedEventArgs(g))
 
 			Return g
 		End Function
@@ -166,13 +166,13 @@ Namespace DataModel
 			End If
 
 			'linking to parent
-			item.Link(Me)
+			item.RegisterWithinModel(Me)
 
 			'registering group
 			Me.InternalRegisterRowGroup(item)
 
 			'raising event
-			Me._Model.RaiseEvent_RowGroupAdded(New RowGroupAddedEventArgs(item))
+			Me._Model.OnRowGroupAdded(New RowGroupAddedEventArgs(item))
 		End Function
 
 
@@ -183,7 +183,7 @@ Namespace DataModel
 		''' </summary>
 		Friend Sub InternalRegisterRowGroup(ByVal _rowGroup As RowGroupBase)
 			'registering to index lists
-			Me._InternalDictionary.Add(_rowGroup.RowGroupInstanceId, _rowGroup)
+			Me._InternalDictionary.Add(_rowGroup.Key.Value, _rowGroup)
 
 			'registering to classification lists
 			Dim _classificationKey As ClassificationKey
@@ -208,7 +208,7 @@ Namespace DataModel
 			If _rowGroup.HasParentGroup Then
 				' A group that has a parent is handed to that parent only after it has been
 				' indexed here.
-				_rowGroup.ParentGroup.AbsorbChildGroup(_rowGroup)
+				_rowGroup.ParentGroup.AddChildGroupInternal(_rowGroup)
 			End If
 		End Sub
 
@@ -244,7 +244,7 @@ Namespace DataModel
 			End If
 
 			'unlinking groupingproperty adjacency lists
-			Me._InternalDictionary.Remove(rowGroup.RowGroupInstanceId)
+			Me._InternalDictionary.Remove(rowGroup.Key.Value)
 		End Sub
 
 		''' <summary>
@@ -254,7 +254,7 @@ Namespace DataModel
 		Public Sub Clear()
 			'clearing groups
 			For Each group As KeyValuePair(Of Integer, RowGroupBase) In Me._InternalDictionary
-				group.Value.InternalDispose()
+				group.Value.DisposeWithoutNotification()
 			Next
 
 			'clearing map
@@ -500,18 +500,6 @@ Namespace DataModel
 			Return found
 		End Function
 
-		''' <summary>
-		''' Backfilling rows into grouppropertycollections
-		''' </summary>
-		''' <param name="addedRow"></param>
-		''' <remarks></remarks>
-		Friend Sub BackfillRowGroupMembership(ByVal addedRow As Row)
-			' Passes a newly added row to every group so their membership includes it.
-			For Each rg In Me
-				'This method is merely a backfiller for the serialization process
-				rg.InternalRowAdded(addedRow)
-			Next
-		End Sub
 
 		''' <summary>
 		''' Gets the root groups of this collection.

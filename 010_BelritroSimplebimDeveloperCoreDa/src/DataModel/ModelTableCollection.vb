@@ -96,7 +96,9 @@ Namespace DataModel
             _tables(table.KeyValue) = table
 
             For Each view As ModelView In m_myModel.ModelViews
-                view.ReplaceTable(table)
+                ' The view drops its table view of the key and makes one of the replacement.
+                view.HandleTableKeyRemoved(table.Key)
+                view.HandleTableAdded(table)
             Next
         End Sub
 
@@ -279,8 +281,8 @@ Namespace DataModel
             ' The order matters here. Dictionary.Add throws on a duplicate key, and that stops the
             ' method before the identity is marked as used or the model registers the table.
             _tables.Add(m_table.KeyValue, m_table)
-            m_myModel.Identities.SetUsedInTable(identity, m_table)
-            m_myModel.RegisterTable(m_table)
+            m_myModel.Identities.AddUsedInTable(identity, m_table)
+            m_myModel.RaiseTableAdded(m_table)
             result = m_table
             Return result
         End Function
@@ -595,7 +597,7 @@ Namespace DataModel
             ' disposed, so the key never goes missing from the collection.
             CheckDuplicityAndAdd(item, newTable)
 
-            item.DisposeAfterConversion()
+            item.DisposeCopy()
             result = newTable
 
 ExitFunction:
@@ -623,7 +625,7 @@ ExitFunction:
 
             CheckDuplicityAndAdd(item, newTable)
 
-            item.DisposeAfterConversion()
+            item.DisposeCopy()
             result = newTable
 
 ExitFunction:

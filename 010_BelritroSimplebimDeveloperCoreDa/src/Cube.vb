@@ -460,29 +460,6 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
 
-                    Case CubeStreamObjectType.DelayingCubeModels
-
-                        Call ReadHead(streamSecReader, CubeStreamObjectType.DelayingCubeModels.ToString)
-
-                        ' The count is read once. Zero or a negative count reads no models.
-                        For i As Integer = 1 To streamSecReader.ReadInt32()
-
-                            Dim cubeModelID As Integer = streamSecReader.ReadInt32()
-
-                            ' Each ID is looked up among models already loaded, so a
-                            ' CubeModels section must precede this one in the stream.
-                            Dim cubeModel As CubeModel = Me.Models.Item(cubeModelID)
-
-                            ' Set Version to make Serialization-Version as Default
-                            Call cubeModel.ExecuteReadHead(False)
-
-                            ' For each model the order is head, then data, then settings.
-                            Call cubeModel.ExecuteReadData(streamSecReader, False)
-
-                            Call cubeModel.ExecuteReadSettings()
-
-                        Next
-
                     Case Else
 
                         Call GoToIndependentEndTAG(streamSecReader)
@@ -589,13 +566,8 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
         Call CheckIfCubeIsReadyAction()
 
-        ' Split modelbound and Cubebounds references
-        Call Me.SplitModelAndCubeReferences()
-
         ' Perform Optimisation
         Call Optimize()
-
-        Call ClearDelayReferenceGeometry3DToData()
 
     Catch ex As CubeStreamVersionException
         Throw ex
@@ -604,9 +576,6 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
         ' Is needed because ReadHead () and Close () commands does not called 
         Call CheckIfCubeIsReadyAction()
-        ' Together with the call above, this repeats part of the success path's clean-up.
-        ' SplitModelAndCubeReferences and Optimize are skipped on failure.
-        Call ClearDelayReferenceGeometry3DToData()
 
         ' Retrow Stream Exception
         Throw New CubeStreamParseException(ex)

@@ -772,6 +772,11 @@ Namespace Identification
             Return AddClassification(key, name, description, source, String.Empty, system, -1)
         End Function
 
+        ''' <summary>A semantic classification of the source that is neither a system nor a child (011 Classifications calls this form).</summary>
+        Public Function Add(key As String, name As String, description As String, source As IdentificationSource) As SemanticClassification
+            Return Add(key, name, description, source, False)
+        End Function
+
         Public Function Add(key As String, name As String, description As String, source As IdentificationSource, definitionReference As String, system As Boolean) As SemanticClassification
             Return AddClassification(key, name, description, source, definitionReference, system, -1)
         End Function

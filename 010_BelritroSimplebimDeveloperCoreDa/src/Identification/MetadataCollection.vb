@@ -13,6 +13,12 @@ Namespace Identification
 		''' </summary>
 		Private _metadata As Dictionary(Of String, MetadataItem)
 
+		''' <summary>
+		''' Name of the item (set with SetItem(name), tested with Contains(name)) that marks an identity as carrying
+		''' the common-language element items (013 Identities); named after the member.
+		''' </summary>
+		Public Const ElementLanguageCommon As String = "ElementLanguageCommon"
+
 #Region "Constructors"
 
 		' Create empty metadata collection.

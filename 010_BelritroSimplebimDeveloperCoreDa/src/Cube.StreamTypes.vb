@@ -32,13 +32,15 @@ Partial Public NotInheritable Class Cube
     ''' <summary>
     ''' Tags of the sections a cube stream holds for models, model views, reference geometry and geometry
     ''' nodes and buffers. The node classes give theirs through StreamSectionType; 65 is the transformation
-    ''' node's (Geometry3DTransformationNode).
+    ''' node's (Geometry3DTransformationNode). The first three are the model section types Model's stream
+    ''' constructor tells apart: the tag of the cube's models section (80, as GetStream writes it, the newest
+    ''' layout) and two older ones, numbered like the table loaders' SaveFormat (67, 79).
     ''' </summary>
     Friend Enum SectionType As Byte
-        rxhA8QQLxGCmbXEedlg = 1
-        moZ07FQiQswbcCCwBCv
-        significantlyImprovedFurtherRevisedVersion
-        ModelView
+        rxhA8QQLxGCmbXEedlg = 80
+        moZ07FQiQswbcCCwBCv = 67
+        significantlyImprovedFurtherRevisedVersion = 79
+        ModelView = 4
         Metadata
         Settings
         ViewState

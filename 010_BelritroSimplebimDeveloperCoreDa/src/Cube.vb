@@ -858,7 +858,7 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
 
                 Case CubeStreamObjectType.CubeModels
                     Call ReadHead(reader, lTyp.ToString)
-                    Me.Models.LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, Nothing)
+                    Me.Models.LoadModels(reader, CType(lTyp, SectionType), validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, New HashSet(Of Integer))
 
                 Case Else
                     Call GoToIndependentEndTAG(reader)

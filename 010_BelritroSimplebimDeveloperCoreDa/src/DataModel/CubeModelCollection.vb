@@ -21,7 +21,7 @@ Namespace DataModel
             Dim i As Integer
 
             ' A count of zero or less makes the loop run no times.
-            Dim modelsCount As Integer = reader.j9Kt91ElU9()
+            Dim modelsCount As Integer = reader.ReadInt32()
 
             For i = 1 To modelsCount
                 ' The only difference from the matching LoadModels overload is the False passed
@@ -36,7 +36,7 @@ Namespace DataModel
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader As StreamSectionReader, ByVal modelSectionType As Cube.SectionType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal invalidactors As HashSet(Of Integer))
             Dim i As Integer
 
-            Dim modelsCount As Integer = reader.j9Kt91ElU9()
+            Dim modelsCount As Integer = reader.ReadInt32()
 
             For i = 1 To modelsCount
                 Dim model As New Model(_cube, reader, modelSectionType, True, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, invalidactors)
@@ -54,14 +54,14 @@ Namespace DataModel
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub Save(ByVal writer As StreamSectionWriter, ByVal modelCollection As ModelCollection)
             If modelCollection Is Nothing Then
 
-                writer.TsOLwFcTt0(Count)
+                writer.WriteInt32(Count)
 
                 For Each model As Model In Me
                     model.Wogclpl3wy(writer)
                 Next
             Else
 
-                writer.TsOLwFcTt0(modelCollection.Count)
+                writer.WriteInt32(modelCollection.Count)
 
                 For Each model As Model In modelCollection
                     model.Wogclpl3wy(writer)
@@ -69,18 +69,6 @@ Namespace DataModel
             End If
         End Sub
 
-        <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader1 As StreamSectionReader, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal virtualPropertyName As String)
-            Dim i As Integer
-
-            Dim modelsCount As Integer = reader1.j9Kt91ElU9()
-
-            For i = 1 To modelsCount
-                Dim model As New Model(_cube, reader1, True, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, virtualPropertyName)
-
-                AddInner(model)
-
-            Next
-        End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub New(ByVal parent As Cube)
             _cube = parent
@@ -89,8 +77,7 @@ Namespace DataModel
 
         ''' <summary>Reads the models of a cube stream of the current layout (Cube's stream constructor).</summary>
         Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal streamVersion As String)
-            Me.New(parent)
-            LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, streamVersion)
+            Me.New(parent, reader, CType(CubeStreamObjectType.CubeModels, Cube.SectionType), validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, New HashSet(Of Integer))
         End Sub
 
         Public ReadOnly Property Count() As Integer

@@ -134,7 +134,7 @@ Namespace DataModel
             AddInner(model)
 
             ' The cube is notified only after the model is in the dictionary.
-            _cube.Qp0j50pnwm(model.Key)
+            _cube.RaiseModelAdded(model.Key)
 
             Return model
         End Function

@@ -202,6 +202,8 @@ Public Shared Function TryGetCubeMetadataFromFileStream( _
 
                             Case CubeStreamObjectType.MetadataCollection
 
+                                Call ReadHead(streamSecReader, lTyp2.ToString)
+
                                 metadata = New Identification.MetadataCollection(streamSecReader, False)
                                 Success = True
 
@@ -345,6 +347,8 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
                     End If
 
                 Case CubeStreamObjectType.MetadataCollection
+
+                    Call ReadHead(streamSecReader, lTyp.ToString)
 
                     Me.tXA9PUwSwq = New Identification.MetadataCollection(streamSecReader, False)
 

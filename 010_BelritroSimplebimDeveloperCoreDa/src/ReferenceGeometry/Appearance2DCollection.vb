@@ -38,7 +38,7 @@ Namespace ReferenceGeometry
         ''' <summary>Reads the appearances of a cube stream (Cube's stream constructor).</summary>
         Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader)
             Me.New(parent)
-            Read(reader)
+            Read(reader, False)
         End Sub
 
 #End Region
@@ -124,7 +124,7 @@ Namespace ReferenceGeometry
 
 #Region "Read/Write"
 
-        Friend Sub Read(ByVal s As StreamSectionReader)
+        Friend Sub Read(ByVal s As StreamSectionReader, Optional ByVal skipKeys As Boolean = True)
 
             Dim appearancesCount As Integer
             appearancesCount = s.Int32
@@ -148,9 +148,12 @@ Namespace ReferenceGeometry
             Next
 
             ' The two strings that Write puts after the items are read and dropped here so the
-            ' reader ends at the end of this section.
-            s.ReadString()
-            s.ReadString()
+            ' reader ends at the end of this section, unless the caller reads them (the cube's
+            ' stream constructor applies them as the override and null appearance).
+            If skipKeys Then
+                s.ReadString()
+                s.ReadString()
+            End If
 
         End Sub
 

@@ -34,7 +34,7 @@ Namespace ReferenceGeometry
 			If section = CubeStreamObjectType.State Then
 				DeserializeLegacy(reader)
 			Else
-				Deserialize(reader, CType(section, Cube.SectionType))
+				Deserialize(reader, CType(section, Cube.SectionType), False)
 			End If
 		End Sub
 
@@ -43,7 +43,7 @@ Namespace ReferenceGeometry
 		''' </summary>
 		''' <param name="reader">The input.</param>
 		''' <param name="context">The context.</param>
-		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.SectionType)
+		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.SectionType, Optional ByVal skipKeys As Boolean = True)
 			Dim instanceCount As Integer = reader.ReadInt32()
 
 			For i As Integer = 1 To instanceCount
@@ -62,11 +62,13 @@ Namespace ReferenceGeometry
 			Next
 
 			' Keys of the override and null appearances
-			reader.ReadString()
 			' These two strings are read only to move past them, in the same order Serialize
 			' writes them. Leaving them unread would leave the reader short of the end of this
-			' section.
-			reader.ReadString()
+			' section, unless the caller reads them (the cube's stream constructor applies them).
+			If skipKeys Then
+				reader.ReadString()
+				reader.ReadString()
+			End If
 		End Sub
 
 		''' <summary>

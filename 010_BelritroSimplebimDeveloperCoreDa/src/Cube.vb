@@ -770,6 +770,26 @@ Friend Function MapColumnKey(ByVal streamKey As Integer) As Integer
     Return TranslateStreamKey(_streamColumns, streamKey)
 End Function
 
+''' <summary>A merged model's stream key and the key it got (Cube.2.2's model map).</summary>
+Friend Sub MapModelKey(ByVal streamKey As Integer, ByVal key As Integer)
+    MapStreamKey(_streamModels, streamKey, key)
+End Sub
+
+''' <summary>Reference geometry keys through the map the merge's DeserializeBinary returned (2D and 3D share the collection's keys).</summary>
+Friend Function TranslateGeometry3DKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+End Function
+
+Friend Function TranslateGeometry2DKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+End Function
+
+''' <summary>A row read under a table's stream key and its saved row key (the row map field of Cube.vb).</summary>
+Friend Sub MapRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, ByVal row As Row)
+    If _RowIDToRowDictionary Is Nothing Then _RowIDToRowDictionary = New Dictionary(Of Long, Row)
+    _RowIDToRowDictionary((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL)) = row
+End Sub
+
 #End Region
 
 
@@ -799,6 +819,9 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
     _streamClassifications = Nothing
     _streamTables = Nothing
     _streamColumns = Nothing
+    _streamModels = Nothing
+    _streamReferenceGeometries = Nothing
+    _RowIDToRowDictionary = Nothing
 
     Try
         ' The BinaryReader is not disposed: that would close the caller's stream.
@@ -858,7 +881,7 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
 
                 Case CubeStreamObjectType.ReferenceGeometryCollection
                     Call ReadHead(reader, lTyp.ToString)
-                    Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
+                    _streamReferenceGeometries = Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
 
                 Case CubeStreamObjectType.CubeModels
                     Call ReadHead(reader, lTyp.ToString)

@@ -74,7 +74,7 @@ Partial Public NotInheritable Class Model
         If mergeToExistingCube Then
             NextKeyValue += 1
             RvdmHpN7W1 = NextKeyValue
-            parent.iB3jfrGiaj(modelKeyValue, RvdmHpN7W1)
+            parent.MapModelKey(modelKeyValue, RvdmHpN7W1)
         Else
             RvdmHpN7W1 = modelKeyValue
             ' Without merging, the stored key is kept and the shared counter is raised to it. For
@@ -160,13 +160,13 @@ Partial Public NotInheritable Class Model
             ReferenceGeometry3D.AddModel(Me)
         End If
 
-        If reader.HasAppearance3D Then
-            SetAppearance3DOverride(reader.ReadAppearance3D())
+        If reader.ReadBoolean() Then
+            SetAppearance3DOverride(reader.ReadString())
         End If
 
         If modelSectionType = Cube.SectionType.moZ07FQiQswbcCCwBCv Or modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
-            If reader.HasAppearance3D Then
-                SetAppearance2DOverride(reader.ReadAppearance3D())
+            If reader.ReadBoolean() Then
+                SetAppearance2DOverride(reader.ReadString())
             End If
         End If
 
@@ -179,7 +179,7 @@ Partial Public NotInheritable Class Model
         ' The stream is read strictly in sequence, so these sections must be read in exactly this
         ' order. Skipping or reordering a read would misalign every read that follows.
         For i = 1 To identitiesCount
-            Tables.cNqqIUMgWb(reader, modelSectionType, mergeToExistingCube)
+            Tables.LoadTable(reader, modelSectionType, mergeToExistingCube)
         Next
 
         'Classification definitions
@@ -198,7 +198,7 @@ Partial Public NotInheritable Class Model
         For tableIndex = 1 To modelTableCount
             Dim table = ReadTable(reader, mergeToExistingCube)
             Dim referenceKeyValue = parent.WeIjNAdmW1(table.KeyValue)
-            Tables.BdYqbpmlJT(reader, modelSectionType, mergeToExistingCube, table, referenceKeyValue, invalidActors)
+            Tables.LoadRows(reader, modelSectionType, mergeToExistingCube, table, referenceKeyValue, invalidActors)
         Next
 
         'Table Contents
@@ -261,7 +261,7 @@ Partial Public NotInheritable Class Model
         ' collection.
         Dim tableKeyValue As Int32 = reader.ReadInt32()
         If mergeToExistingCube Then
-            tableKeyValue = r7frZajDXtn62qTfNjvw(Cube, tableKeyValue)
+            tableKeyValue = Cube.MapTableKey(tableKeyValue)
         End If
 
         Return Tables(tableKeyValue)

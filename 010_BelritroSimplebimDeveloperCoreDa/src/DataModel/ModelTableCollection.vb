@@ -1015,7 +1015,7 @@ ExitFunction:
             modelCube = m_myModel.Cube
             tableKeyValue = reader.ReadInt32()
             If isExportMode Then
-                tableKeyValue = modelCube.TranslateTableKey(tableKeyValue)
+                tableKeyValue = modelCube.MapTableKey(tableKeyValue)
             End If
             table = Me.Item(tableKeyValue)
             columnCount = reader.ReadInt32()

@@ -53,6 +53,18 @@ Public Class StreamSectionReader
             Application.ReportInformation(String.Format("Human readable text block header {0}: {1}", commentHeader, newPosition))
         End If
     End Sub
+    ''' <summary>Reads the header (body length) of a section whose type byte was just read; a negative length is invalid data.</summary>
+    Friend Sub Validate(ByVal sectionName As String)
+        If m_reader.ReadInt64() < 0 Then
+            Throw New InvalidDataException(sectionName)
+        End If
+    End Sub
+
+    ''' <summary>A section of a version this reader does not read: the load stops with the message.</summary>
+    Friend Sub ThrowUnsupportedVersion(ByVal message As String)
+        Throw New InvalidDataException(message)
+    End Sub
+
     Friend Sub ResetStreamPositionToZeroBase()
         m_reader.BaseStream.Seek(0, SeekOrigin.Begin)
     End Sub

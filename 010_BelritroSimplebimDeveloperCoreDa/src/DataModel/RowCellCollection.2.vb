@@ -148,7 +148,7 @@ Namespace DataModel
                 ' Available carries a real value, so it goes through the typed dispatcher. An item
                 ' of an unrecognized class yields Nothing.
                 Case item.Status = CellStatus.Available
-                    cell = Add(key, item.Item, item.TypeName)
+                    cell = Add(key, item.Value, item.TypeName)
                     statusCell = cell
                 ' Every other status becomes a cell with no value.
                 Case Else
@@ -173,7 +173,7 @@ Namespace DataModel
         ''' </summary>
         Friend Function InternalAdd(columnKey As Integer, status As CellStatus, typeName As String) As Cell
             Dim column As ColumnBase = Nothing
-            column = Me.GetColumnStrict(columnKey)
+            column = Me.PreCheckAddCell(columnKey)
             ' An Available cell needs a value. Add(key, CellData) sends Available items to the
             ' value overloads instead of here.
             If status = CellStatus.Available Then
@@ -181,7 +181,7 @@ Namespace DataModel
             End If
             Dim cell As New Cell(status, Me.Parent, column)
             ' A null or empty type name leaves TypeName as the constructor set it.
-            If typeName.IsNotNullOrEmpty Then
+            If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
             Me.SetCell(cell, True)
@@ -204,7 +204,7 @@ Namespace DataModel
             Dim column As ColumnBase                = Nothing
             Dim customCellvalue As BinaryValue      = Nothing
 
-            column = Me.GetColumnStrict(key.Value)
+            column = Me.PreCheckAddCell(key.Value)
 
             If column.ColumnType <> ColumnType.Binary Then
                 Throw New ArgumentException("Column must be binary type, type is " & column.ColumnType.ToString)
@@ -218,7 +218,7 @@ Namespace DataModel
 
             customCellvalue = New BinaryValue(value)
             cell = New Cell(customCellvalue, Me.Parent, column)
-            If typeName.IsNotNullOrEmpty Then
+            If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
             Me.SetCell(cell, True)
@@ -238,7 +238,7 @@ Namespace DataModel
             Dim customCellvalue As BinaryValue
             customCellvalue = New BinaryValue(value)
             cell = New Cell(customCellvalue, Me.Parent, column)
-            If typeName.IsNotNullOrEmpty Then
+            If Not String.IsNullOrEmpty(typeName) Then
                 cell.SetTypeName(typeName)
             End If
             Me.SetCell(cell, False)

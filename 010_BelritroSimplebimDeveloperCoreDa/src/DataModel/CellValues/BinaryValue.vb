@@ -11,6 +11,10 @@ Namespace DataModel.CellValues
         Implements IComparable(Of BinaryValue)
 
         Public ReadOnly Property Value As ContiguousByteArray
+
+        Public Sub New(ByVal value As ContiguousByteArray)
+            Me.Value = value
+        End Sub
         ''' <summary>
         ''' Returns only the type name, never the bytes.
         ''' </summary>
@@ -64,7 +68,7 @@ Namespace DataModel.CellValues
                 writer.WriteByte(19)
             End If
 
-            Me.Value.AppendToStreamSection(writer)
+            Me.Value.WriteTo(writer)
 
         End Sub
 
@@ -74,7 +78,7 @@ Namespace DataModel.CellValues
                 stream.WriteByte(19)
             End If
 
-            Me.Value.AppendToStream(stream)
+            Me.Value.WriteToStream(stream)
 
         End Sub
 

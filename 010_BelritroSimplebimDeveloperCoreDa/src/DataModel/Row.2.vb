@@ -124,7 +124,7 @@ Namespace DataModel
           Return New CellValues.ReferenceValueList
         End If
 
-        Return ReferencedByData()(rtable.SXca8vI8c)
+        Return ReferencedByData()(rtable.KeyValue)
       End Get
     End Property
 

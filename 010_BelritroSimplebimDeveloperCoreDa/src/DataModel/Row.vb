@@ -229,13 +229,8 @@ Namespace DataModel
         ''' Gets the cells.
         ''' </summary>
         ''' <value>The <see cref="RowCellCollection"/>.</value>
-        Public Overridable ReadOnly Property Cells() As RowCellCollection
-            Get
-                ' The cell collection belongs to the table and is looked up by this row's key on
-                ' every access.
-                Return Me._table.GetRowCellCollection(Me.KeyValue)
-            End Get
-        End Property
+        ''' <remarks>Each kind of row keeps its cells its own way (every concrete row overrides this).</remarks>
+        Public MustOverride ReadOnly Property Cells() As RowCellCollection
 
 
         ''' <summary>
@@ -246,7 +241,7 @@ Namespace DataModel
             Get
                 ' Callers check this first so that rows without a cell collection give empty
                 ' results.
-                Return Me._table.ContainsRowCellCollection(Me.KeyValue)
+                Return Me.Cells IsNot Nothing
             End Get
         End Property
 
@@ -264,7 +259,7 @@ Namespace DataModel
         Private Function GetReferencedByCollection() As ReferenceValueList
             ' A row without cells yields a new empty list, never Nothing.
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy()
+                Return Me.ReferencedByRows
             End If
 
             Return New ReferenceValueList()
@@ -281,7 +276,7 @@ Namespace DataModel
         ''' </returns>
         Private Function GetReferencedByCollection(tableKeyValue As Integer) As ReferenceValueList
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy(tableKeyValue)
+                Return Me.ReferencedByRowsOfTable(tableKeyValue)
             End If
 
             Return New ReferenceValueList()
@@ -303,7 +298,7 @@ Namespace DataModel
                 If Me.Model.Tables.TryGetTable(tableIdentity, foundTable) = False Then
                     Return New ReferenceValueList()
                 End If
-                Return Me.Cells.GetReferencedBy(foundTable.KeyValue)
+                Return Me.ReferencedByRowsOfTable(foundTable.KeyValue)
 
             End If
 
@@ -339,7 +334,7 @@ Namespace DataModel
         ''' </returns>
         Private Function GetReferencedByCollection(tableClassification As ClassificationBase, columnIdentity As IdentityBase) As ReferenceValueList
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy(tableClassification, columnIdentity, Me.Model)
+                Return Me.ReferencedByRowsOfClassification(tableClassification, columnIdentity)
             End If
 
             Return New ReferenceValueList()
@@ -357,7 +352,7 @@ Namespace DataModel
         ''' </returns>
         Private Function GetReferencedByCollection(tableKeyValue As Integer, columnKeyValue As Integer) As ReferenceValueList
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy(tableKeyValue, columnKeyValue)
+                Return Me.ReferencedByRowsOfColumn(tableKeyValue, columnKeyValue)
             End If
 
             Return New ReferenceValueList()
@@ -500,7 +495,7 @@ Namespace DataModel
         Public ReadOnly Property ReferencedBy(tableKey As TableKey, columnKey As ColumnKey) As ReferenceValueList
             Get
                 Me.CheckDisposed()
-                Return Me.Cells.GetReferencedBy(tableKey.Value, columnKey.Value)
+                Return Me.ReferencedByRowsOfColumn(tableKey.Value, columnKey.Value)
             End Get
         End Property
 
@@ -580,11 +575,11 @@ Namespace DataModel
         ''' </value>
         Public ReadOnly Property ReferencedByCells() As ReadOnlyCollection(Of Cell)
             Get
-                ' A row without cells returns an empty read-only collection rather than Nothing.
-                If Me.HasCells = False Then
-                    Return New List(Of Cell).AsReadOnly
+                ' A row nothing references returns an empty read-only collection rather than Nothing.
+                If Me.HasReferencedByData = False Then
+                    Return New List(Of Cell)().AsReadOnly
                 End If
-                Return Me.Cells.GetCellsThatReference(Me.Model).AsReadOnly
+                Return Me.ReferencedByData.ReferencedByCells(Me.Model).AsReadOnly
             End Get
         End Property
 
@@ -783,7 +778,7 @@ Namespace DataModel
                     ' A source with only a transformation is copied as well, matching
                     ' HasReferenceGeometry.
                     If sourceRow.HasReferenceGeometry3D = True OrElse sourceRow.HasTransformation3D = True Then
-                        Me.ReferenceGeometry3D.CopyFrom(sourceRow.ReferenceGeometry3D)
+                        Me.ReferenceGeometry3D.ReplaceActors(sourceRow.ReferenceGeometry3D)
                     End If
 
                     ' handle appearance3D
@@ -1452,13 +1447,13 @@ Namespace DataModel
             ' retrieve the cells that reference the current row
             If Me.Model.IsClearing() = False Then
                 ' A table without a referenced-by index is searched for cells holding this row's
-                ' reference. Otherwise the row's own cells give the referencing cells. A row
-                ' without cells in a table that keeps the index yields no list, and the cleanup
-                ' below is skipped.
+                ' reference. Otherwise the row's referenced-by index gives the referencing cells. A
+                ' row nothing references in a table that keeps the index yields no list, and the
+                ' cleanup below is skipped.
                 If Me.Table.AllowReferencedBy = False Then
-                    referencingCells = Me.Table.GetCellsThatReference(Me.Reference)
-                ElseIf Me.HasCells = True Then
-                    referencingCells = Me.Cells.GetCellsThatReference(Me.Model)
+                    referencingCells = Me.Table.GetCellReferentes(Me.Reference)
+                ElseIf Me.HasReferencedByData = True Then
+                    referencingCells = Me.ReferencedByData.ReferencedByCells(Me.Model)
                 End If
             End If
 

@@ -73,34 +73,19 @@ Public Const APPEARANCE3D_HIDDEN As String = "HIDDEN"
 Public Const APPEARANCE2D_NULL As String = "NULL"
 Public Const APPEARANCE2D_DEFAULT As String = "DEFAULT"
 
-Private _CubeModels As CubeModelCollection
-Private _IdentitySourceCollection As Identification.CubeIdentificationSourceCollection
-Private _IdentitySchemaCollection As Identification.CubeIdentificationSchemaCollection
-Private _IdentityCollection As Identification.CubeIdentityCollection
-Private _ClassificationCollection As Identification.CubeClassificationCollection
 
 #End Region
 
 #Region "ReferenceGeometry Overrideable Appearances"
 
 ' Custom Appearances
-Private _Appearances3DOverride As Appearance3D
-Private _NullAppearance3D As Appearance3D
 
-Private _Appearances2DOverride As Appearance2D
-Private _NullAppearance2D As Appearance2D
 
 #End Region
 
-Private _ReferenceGeometryCollection As ReferenceGeometry.ReferenceGeometryCollection
-Private _Appearance2DCollection As Appearance2DCollection
-Private _Appearance3DCollection As ReferenceGeometry.Appearance3DCollection
 Private _StreamVerificationState As CubeStreamVerification.VerificationState
-Private _Metadata As Identification.MetadataCollection
-Private _Settings As CubeSettings
 Private _LayerTypeToNumberDictionary As Dictionary(Of String, Integer)
 Private _NumberToLayerTypeDictionary As Dictionary(Of Integer, String)
-Private _ReferenceGeometryStorageType As ReferenceGeometry.GeometryStorageType
 
 #Region "Cube Version Handling"
 
@@ -116,7 +101,6 @@ Public Event ModelClosed As ModelClosedEventHandler
 Public Event Appearance3DChanged As Appearance3DChangedEventHandler
 Public Event Appearance2DChanged As Appearance2DChangedEventHandler
 
-Private _IsDisposed As Boolean
 
 Public Event Disposed As DisposedEventHandler
 
@@ -289,7 +273,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
     ' the stream.
     If GetCubeEnvironment() Is Nothing Then
 
-        Me._IsDisposed = True
+        Me.IMO93FKKld = True
         Return
 
     End If
@@ -301,7 +285,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
     End If
 
-    Me._ReferenceGeometryStorageType = refGeomStorageType
+    Me.Kjv9mLgjH1 = refGeomStorageType
 
     Me._IsFromStream = True
     Me._IsConstructing = True
@@ -325,7 +309,12 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
             Call RegistLayerToNumber(String.Concat("Layer: ", lTyp))
 
-            Call GoToIndependentEndTAG(streamSecReader)
+            ' The string table is written last and read first: later sections refer to its keys.
+            If lTyp = CubeStreamObjectType.Strings Then
+                Call ReadStrings(streamSecReader)
+            Else
+                Call GoToIndependentEndTAG(streamSecReader)
+            End If
 
         End While
 
@@ -357,7 +346,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                 Case CubeStreamObjectType.MetadataCollection
 
-                    Me._Metadata = New Identification.MetadataCollection(streamSecReader, False)
+                    Me.tXA9PUwSwq = New Identification.MetadataCollection(streamSecReader, False)
 
                 Case Else
 
@@ -392,10 +381,10 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
         ' CubeModelCollection. The current layout does not use it.
         Dim readReferences As HashSet(Of Integer) = New HashSet(Of Integer)
 
-        ' _Metadata is read here and in HasCubeStreamVersion, so the version-header pass that
+        ' tXA9PUwSwq is read here and in HasCubeStreamVersion, so the version-header pass that
         ' assigns it must run first. A malformed sub-version makes New Version throw, which
         ' ends the load with CubeStreamParseException.
-        If Me._Metadata.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
+        If Me.tXA9PUwSwq.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
 
             Call MergedCUBESUBVERSION(New Version(eFullVersion), enCubeVersion)
 
@@ -408,7 +397,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
         ' The stored sub-version picks the layout. True reads the current layout, whose
         ' collection constructors receive the sub-version string. False reads the legacy
         ' layout, which passes readReferences or the layer type instead.
-        If Me.HasCubeStreamVersion(Me._Metadata, cubeStreamVersion) Then
+        If Me.HasCubeStreamVersion(Me.tXA9PUwSwq, cubeStreamVersion) Then
 
             While QueryToNextLayer(streamSecReader, lTyp)
 
@@ -420,25 +409,25 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentificationSourceCollection.ToString)
 
-                        Me._IdentitySourceCollection = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeIdentityCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentityCollection.ToString)
 
-                        Me._IdentityCollection = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.GtJ961X3PW = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeClassificationCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeClassificationCollection.ToString)
 
-                        Me._ClassificationCollection = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.UM391LiOfV = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.Apperance3DCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance3DCollection.ToString)
 
-                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
 
                         ' The collection section is followed by two strings, read in this
                         ' order: the override key, then the key of the null appearance.
@@ -453,7 +442,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance2DCollection.ToString)
 
-                        Me._Appearance2DCollection = New Appearance2DCollection(Me, streamSecReader)
+                        Me.OFh9Nr1nOQ = New Appearance2DCollection(Me, streamSecReader)
 
                         Me.SetAppearance2DOverride(streamSecReader.ReadString())
 
@@ -463,13 +452,13 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.ReferenceGeometryCollection.ToString)
 
-                        Me._ReferenceGeometryCollection = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me.kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeModels
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeModels.ToString)
 
-                        Me._CubeModels = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
+                        Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
 
                     Case CubeStreamObjectType.DelayingCubeModels
 
@@ -512,37 +501,37 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._Settings = New CubeSettings(streamSecReader)
+                        Me.khQ9exEbFE = New CubeSettings(streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentificationSourceCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._IdentitySourceCollection = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
+                        Me.oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentificationSchemaCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._IdentitySchemaCollection = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
+                        Me.Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentityCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._IdentityCollection = New Identification.CubeIdentityCollection(Me, streamSecReader)
+                        Me.GtJ961X3PW = New Identification.CubeIdentityCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeClassificationCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._ClassificationCollection = New Identification.CubeClassificationCollection(Me, streamSecReader)
+                        Me.UM391LiOfV = New Identification.CubeClassificationCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.Apperance3DCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
 
                         Me.SetAppearance3DOverride(streamSecReader.ReadString())
 
@@ -556,7 +545,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
                         ' collection, and lTyp tells the collection which section it came
                         ' from. If both sections are present, the later one replaces the
                         ' earlier.
-                        Me._Appearance3DCollection = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
 
                         Me.SetAppearance3DOverride(streamSecReader.ReadString())
 
@@ -566,7 +555,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._Appearance2DCollection = New Appearance2DCollection(Me, streamSecReader)
+                        Me.OFh9Nr1nOQ = New Appearance2DCollection(Me, streamSecReader)
 
                         Me.SetAppearance2DOverride(streamSecReader.ReadString())
 
@@ -576,7 +565,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._ReferenceGeometryCollection = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
+                        Me.kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
 
                     ' These four legacy section types all build the model collection. A later
                     ' one replaces the collection built before it.
@@ -584,7 +573,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me._CubeModels = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
+                        Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
 
                     Case Else
 
@@ -665,5 +654,266 @@ Private Function HasCubeStreamVersion(metadata As Identification.MetadataCollect
 
 End Function
 
+
+
+#Region "Section walk"
+
+' The helpers the stream constructor and the two TryGet functions walk the cube stream with. A section
+' is a type byte, an Int64 body length and the body (StreamSectionWriter); a type byte of 0 ends the
+' sections of one level (GetStream writes one after the nested sections of Version and one at the end).
+
+''' <summary>Starts a new pass over the stream: goes back to its first section.</summary>
+Private Shared Sub ReadHead(ByVal reader As StreamSectionReader)
+    reader.ResetStreamPositionToZeroBase()
+End Sub
+
+''' <summary>Reads the header (body length) of the section whose type byte QueryToNextLayer just read.</summary>
+Private Shared Sub ReadHead(ByVal reader As StreamSectionReader, ByVal sectionName As String)
+    If reader.ReadInt64() < 0 Then
+        Throw New InvalidDataException(sectionName)
+    End If
+End Sub
+
+''' <summary>Reads the type byte of the next section; False at the end marker (0) or at the end of the stream.</summary>
+Private Shared Function QueryToNextLayer(ByVal reader As StreamSectionReader, ByRef type As CubeStreamObjectType) As Boolean
+    Try
+        type = CType(reader.ReadByte(), CubeStreamObjectType)
+    Catch ex As EndOfStreamException
+        Return False
+    End Try
+    Return type <> 0
+End Function
+
+''' <summary>Skips the section whose type byte QueryToNextLayer just read (header and body).</summary>
+Private Shared Sub GoToIndependentEndTAG(ByVal reader As StreamSectionReader)
+    reader.SkipValue()
+End Sub
+
+''' <summary>A Reference section: no writer of the program writes one, so its body is skipped.</summary>
+Private Sub ReadReference(ByVal reader As StreamSectionReader)
+    GoToIndependentEndTAG(reader)
+End Sub
+
+''' <summary>True when the stored sub-version is older than the given one.</summary>
+Private Shared Function MergedCUBESUBVERSION(ByVal storedVersion As Version, ByVal version As Version) As Boolean
+    Return storedVersion < version
+End Function
+
+''' <summary>Creates the empty collections; the stream constructor replaces those the stream holds.</summary>
+Private Sub Initialize()
+    uKX9QiM170 = New DataModel.CubeModelCollection(Me)
+    oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me)
+    Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me)
+    GtJ961X3PW = New Identification.CubeIdentityCollection(Me)
+    UM391LiOfV = New Identification.CubeClassificationCollection(Me)
+    kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me)
+    I2e9idxTBR = New Appearance3DCollection(Me)
+    OFh9Nr1nOQ = New Appearance2DCollection(Me)
+    tXA9PUwSwq = New Identification.MetadataCollection
+    khQ9exEbFE = New CubeSettings()
+    _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
+End Sub
+
+''' <summary>The folder the cube keeps its temp files in; Nothing when it cannot be had.</summary>
+Private Shared Function GetCubeEnvironment() As String
+    Dim folder As String = GetTempFolder(True)
+    If Directory.Exists(folder) Then Return folder
+    Return Nothing
+End Function
+
+''' <summary>Starts numbering the sections of one pass (kept for the debug trace).</summary>
+Private Sub OrderDataStreamToLayerTypeNumber(ByVal passName As String)
+    _LayerTypeToNumberDictionary = New Dictionary(Of String, Integer)
+    _NumberToLayerTypeDictionary = New Dictionary(Of Integer, String)
+    DebugCubeActionInfomation(String.Empty, passName)
+End Sub
+
+Private Sub RegistLayerToNumber(ByVal layerName As String)
+    If _LayerTypeToNumberDictionary Is Nothing Then OrderDataStreamToLayerTypeNumber(String.Empty)
+    If Not _LayerTypeToNumberDictionary.ContainsKey(layerName) Then
+        _NumberToLayerTypeDictionary.Add(_LayerTypeToNumberDictionary.Count, layerName)
+        _LayerTypeToNumberDictionary.Add(layerName, _LayerTypeToNumberDictionary.Count)
+    End If
+End Sub
+
+Private Sub FinishLayerToNumber()
+    _LayerTypeToNumberDictionary = Nothing
+    _NumberToLayerTypeDictionary = Nothing
+End Sub
+
+Private Shared Sub DebugCubeActionInfomation(ByVal indent As String, ByVal text As String)
+    If _DebugStreamEnabled Then Debug.WriteLine(indent & text)
+End Sub
+
+''' <summary>Marks the cube ready once loading ended (also after a failed load).</summary>
+Private Sub CheckIfCubeIsReadyAction()
+    _IsReady = True
+End Sub
+
+#End Region
+
+
+#Region "Stream key maps"
+
+' While a stream is read, its items get keys of this cube; these maps (stream key -> cube key) translate
+' the keys the later sections refer to. The source, identity and classification maps are Cube.2.2's fields.
+
+Friend _streamIdentificationSchemas As Dictionary(Of Integer, Integer)
+Private _streamTables As Dictionary(Of Integer, Integer)
+Private _streamColumns As Dictionary(Of Integer, Integer)
+
+Private Shared Function TranslateStreamKey(ByVal map As Dictionary(Of Integer, Integer), ByVal streamKey As Integer) As Integer
+    Dim key As Integer
+    If map IsNot Nothing AndAlso map.TryGetValue(streamKey, key) Then Return key
+    Return streamKey
+End Function
+
+Private Shared Sub MapStreamKey(ByRef map As Dictionary(Of Integer, Integer), ByVal streamKey As Integer, ByVal key As Integer)
+    If map Is Nothing Then map = New Dictionary(Of Integer, Integer)
+    map(streamKey) = key
+End Sub
+
+Friend Function TranslateIdentityKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamIdentities, streamKey)
+End Function
+
+Friend Function TranslateClassificationKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamClassifications, streamKey)
+End Function
+
+Friend Sub MapTableKey(ByVal streamKey As Integer, ByVal key As Integer)
+    MapStreamKey(_streamTables, streamKey, key)
+End Sub
+
+Friend Function MapTableKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamTables, streamKey)
+End Function
+
+Friend Sub MapColumnKey(ByVal streamKey As Integer, ByVal key As Integer)
+    MapStreamKey(_streamColumns, streamKey, key)
+End Sub
+
+Friend Function MapColumnKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamColumns, streamKey)
+End Function
+
+#End Region
+
+
+#Region "Merge"
+
+''' <summary>
+''' Merges another cube stream (as GetStream writes it) into this cube: its sources, schemas, identities and
+''' classifications join the existing ones (an item whose key is present is reused), its appearances are
+''' added where their keys are new, its reference geometry and models are added with new keys. The keys the
+''' stream refers to are translated through the stream-key maps.
+''' </summary>
+Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IModelViewLoader,
+                       ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean,
+                       ByVal cubeModelLayer As ICubeModelLayer)
+
+    Dim lTyp As CubeStreamObjectType
+    Dim reader As StreamSectionReader
+    Dim noSchemas As New Dictionary(Of Integer, Integer)
+
+    ThrowIfDisposed()
+
+    RaiseEvent BeforeMergeStream(Me, New EventArgs)
+
+    _streamIdentificationSources = Nothing
+    _streamIdentificationSchemas = Nothing
+    _streamIdentities = Nothing
+    _streamClassifications = Nothing
+    _streamTables = Nothing
+    _streamColumns = Nothing
+
+    Try
+        ' The BinaryReader is not disposed: that would close the caller's stream.
+        reader = New StreamSectionReader(New BinaryReader(stream), Me, modelViewLoader)
+
+        ' The string table first (it is written last).
+        Call ReadHead(reader)
+        While QueryToNextLayer(reader, lTyp)
+            If lTyp = CubeStreamObjectType.Strings Then
+                Call ReadStrings(reader)
+            Else
+                Call GoToIndependentEndTAG(reader)
+            End If
+        End While
+
+        Call ReadHead(reader)
+
+        While QueryToNextLayer(reader, lTyp)
+
+            Select Case lTyp
+
+                Case CubeStreamObjectType.Version
+                    Call ReadHead(reader, lTyp.ToString)
+                    Dim version As String = reader.ReadString()
+                    If String.Compare(version, CUBE_VERSION, False) <> 0 Then
+                        Throw New CubeStreamVersionException(version, CUBE_VERSION)
+                    End If
+                    ' The merged stream's metadata is not taken over.
+                    Dim nested As CubeStreamObjectType
+                    While QueryToNextLayer(reader, nested)
+                        Call GoToIndependentEndTAG(reader)
+                    End While
+
+                Case CubeStreamObjectType.CubeIdentificationSourceCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamIdentificationSources = Me.IdentificationSources.ReadIdentificationSources(reader)
+
+                Case CubeStreamObjectType.CubeIdentificationSchemaCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamIdentificationSchemas = Me.IdentificationSchemas.LoadFromStream(reader)
+
+                Case CubeStreamObjectType.CubeIdentityCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamIdentities = Me.Identities.Deserialize(reader, _streamIdentificationSources, If(_streamIdentificationSchemas, noSchemas))
+
+                Case CubeStreamObjectType.CubeClassificationCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    _streamClassifications = Me.Classifications.ReadClassifications(reader, _streamIdentificationSources, If(_streamIdentificationSchemas, noSchemas))
+
+                Case CubeStreamObjectType.Apperance3DCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.Appearances3D.Deserialize(reader, CType(lTyp, SectionType))
+
+                Case CubeStreamObjectType.Apperance2DCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.Appearances2D.Read(reader)
+
+                Case CubeStreamObjectType.ReferenceGeometryCollection
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
+
+                Case CubeStreamObjectType.CubeModels
+                    Call ReadHead(reader, lTyp.ToString)
+                    Me.Models.LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, Nothing)
+
+                Case Else
+                    Call GoToIndependentEndTAG(reader)
+
+            End Select
+
+        End While
+
+        Call Optimize()
+
+        RaiseEvent StreamMerged(Me, New OperationResultEventArgs(New OperationResultInfo(OperationResult.OK)))
+
+    Catch versionEx As CubeStreamVersionException
+        RaiseEvent StreamMerged(Me, New OperationResultEventArgs(New OperationResultInfo(versionEx)))
+        Throw
+
+    Catch ex As Exception
+        RaiseEvent StreamMerged(Me, New OperationResultEventArgs(New OperationResultInfo(ex)))
+        Throw New CubeStreamParseException(ex)
+
+    End Try
+
+End Sub
+
+#End Region
 
 End Class

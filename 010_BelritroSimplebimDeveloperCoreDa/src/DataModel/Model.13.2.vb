@@ -16,32 +16,13 @@ Namespace DataModel
     Private _enableUnsafeRowReferences As Boolean
 
 
-#Region "volumetric flow rates"
-
-    Public ReadOnly Property HasResolvedUserVolumetricFlowrateUnit As Boolean
-      Get
-        REF.ThrowIfDisposed(Me)
-
-        ' A resolved user preference takes precedence. Otherwise the model's own resolved unit
-        ' decides.
-        If REF.Preferences.HasResolvedUserVolumetricFlowrateUnit Then
-          Return True
-        End If
-
-        Return HasResolvedVolumetricFlowrateUnit
-
-      End Get
-    End Property
-
-
-#End Region
 
 #Region "Cube"
 
 
     Public ReadOnly Property Cube As Cube
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _cube
       End Get
@@ -52,7 +33,7 @@ Namespace DataModel
 
     Public ReadOnly Property Identities As ModelIdentityCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _identities
       End Get
@@ -61,7 +42,7 @@ Namespace DataModel
 
     Public ReadOnly Property Classifications As ModelClassificationCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _classifications
       End Get
@@ -70,7 +51,7 @@ Namespace DataModel
 
     Public ReadOnly Property Tables As ModelTableCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _tables
       End Get
@@ -81,7 +62,7 @@ Namespace DataModel
 
     Public Sub ClearAllRowsFromAllTables()
 
-      REF.ThrowIfDisposed(Me)
+      Me.ThrowIfDisposed()
 
       ' Validation is off while rows are removed, so GetTableByCache does not report references to
       ' rows that are being cleared. It is switched back on only after the classification columns
@@ -114,12 +95,12 @@ Namespace DataModel
 
     Public Property UseUnsafeRowReferences As Boolean
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _useUnsafeRowReferences
       End Get
       Set(value As Boolean)
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         _useUnsafeRowReferences = value
       End Set
@@ -127,12 +108,12 @@ Namespace DataModel
 
     Public Property TrowInvalidRowReferenceExceptions As Boolean
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _throwInvalidRowReferenceExceptions
       End Get
       Set(value As Boolean)
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         _throwInvalidRowReferenceExceptions = value
       End Set
@@ -170,7 +151,7 @@ Namespace DataModel
 
       Dim save As Boolean
 
-      REF.ThrowIfDisposed(Me)
+      Me.ThrowIfDisposed()
 
       ' The caller's throw setting is saved and put back at the end, so validating does not change
       ' it permanently.
@@ -241,95 +222,7 @@ Namespace DataModel
 
 #Region "Tables"
 
-    Friend Sub GetTableByCache(tableManagedIndex As Int32,
-                               rowManagedIndex As Int32,
-                               columnIndex As Int32,
-                               valueIndex As Int32,
-                               itemIndex As Int32,
-                               ByRef ioTable As Table)
 
-      Dim table As Table
-
-      ' The cached table is reused only if it still exists and has the requested managed index.
-      ' Otherwise it is looked up again, and the result, which may be Nothing, is written back to
-      ' ioTable.
-      If ioTable Is Nothing Then
-        table = Tables.ItemByManagedIndex(tableManagedIndex)
-      ElseIf ioTable.IsDeleted Then
-        table = Tables.ItemByManagedIndex(tableManagedIndex)
-      ElseIf ioTable.ManagedIndex <> tableManagedIndex Then
-        table = Tables.ItemByManagedIndex(tableManagedIndex)
-      Else
-        table = ioTable
-      End If
-
-      ' This validates even when the table was not found, so a missing table is still reported. No
-      ' source names are passed, so the message names neither table nor column.
-      If Not EnableUnsafeRowReferences Then
-        ValidateRowReference(table, rowManagedIndex, vbNullString, vbNullString)
-      End If
-
-      If table IsNot Nothing AndAlso Not table.IsDeleted Then
-
-        If table.HasClassificationColumn Then
-          table.ClassificationColumn.SetCachedIndexes(rowManagedIndex, columnIndex, valueIndex, itemIndex)
-        Else
-          table.SetCachedIndexes(columnIndex, valueIndex)
-        End If
-
-      End If
-
-      ioTable = table
-
-    End Sub
-
-    Friend Sub GetValueReferenceByCache(value As ReferenceValue,
-                                        columnIndex As Int32,
-                                        valueIndex As Int32,
-                                        itemIndex As Int32,
-                                        ByRef validatedOrMappedTable As Table)
-
-      Dim table As Table
-
-      If validatedOrMappedTable Is Nothing Then
-
-        table = Tables.ItemByName(value.TableName)
-
-      ElseIf validatedOrMappedTable.IsDeleted Then
-
-        table = Tables.ItemByName(value.TableName)
-
-      Else
-
-        ' Option Compare Text makes this name comparison case-insensitive, so a cached table is
-        ' reused even if the stored name differs in case.
-        If validatedOrMappedTable.Name = value.TableName Then
-          table = validatedOrMappedTable
-        Else
-          table = Tables.ItemByName(value.TableName)
-        End If
-
-      End If
-
-      If table IsNot Nothing AndAlso Not table.IsDeleted Then
-
-        ' Row indexes are cached only for tables with a classification column, and never on a
-        ' missing or delete-marked row. No validation is done here.
-        If table.HasClassificationColumn Then
-
-          Dim row As Row = table.Rows.ItemById(value.RowId)
-
-          If row IsNot Nothing AndAlso Not row.HasDeleteMark Then
-            row.SetCachedIndexes(columnIndex, valueIndex, itemIndex)
-          End If
-
-        End If
-
-      End If
-
-      validatedOrMappedTable = table
-
-    End Sub
 
 
 #End Region
@@ -355,7 +248,7 @@ Namespace DataModel
 
     Public ReadOnly Property MinRowKey As RowKey
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return New RowKey(_minRowIndex)
       End Get
@@ -364,7 +257,7 @@ Namespace DataModel
 
     Public ReadOnly Property MaxRowKey As RowKey
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return New RowKey(_maxRowIndex)
       End Get
@@ -376,7 +269,7 @@ Namespace DataModel
 
     Public ReadOnly Property GroupCategories As ModelRowGroupCategoryCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _groupCategories
       End Get
@@ -384,7 +277,7 @@ Namespace DataModel
 
     Public ReadOnly Property Groups As ModelRowGroupCollection
       Get
-        REF.ThrowIfDisposed(Me)
+        Me.ThrowIfDisposed()
 
         Return _groups
       End Get

@@ -354,15 +354,15 @@ Namespace DataModel
 			' A list bound for a column with a declared reference type is converted to that type.
 			' Otherwise it is converted to its own reference type, so ConvertTo is always applied
 			' before the list is stored.
-			If column.ReferenceType <> Nothing Then
-				valueList = CType(value.ConvertTo(column.ReferenceType), ReferenceValueList)
+			If column.ListType <> Nothing Then
+				valueList = CType(value.Clone(column.ListType), ReferenceValueList)
 			Else
-				valueList = CType(value.ConvertTo(value.ReferenceType), ReferenceValueList)
+				valueList = CType(value.Clone(value.ListType), ReferenceValueList)
 			End If
 			' Resolution runs against this row's parent and the target column before the cell is
 			' built, so the cell receives the converted, resolved list. The unchecked overload
 			' below skips both conversion and resolution and stores the list exactly as passed.
-			valueList.Resolve(Parent, column)
+			valueList.AssignBacklinks(Parent, column)
 			result = New Cell(valueList, Parent, column)
 			If Not String.IsNullOrEmpty(typeName) Then
 				result.SetTypeName(typeName)

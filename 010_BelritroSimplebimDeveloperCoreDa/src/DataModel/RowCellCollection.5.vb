@@ -22,18 +22,18 @@ Namespace DataModel
 
             Dim cellCollection As ReferenceValueList
 
-            ' A column whose ReferenceType is 0 takes the list as given. Otherwise a list with a
-            ' different reference type is converted to the column's type before it is bound, so
-            ' the cell always holds the column's reference type.
-            If column.ReferenceType <> 0 AndAlso value.ReferenceType <> column.ReferenceType Then
-                cellCollection = CType(value.ConvertTo(column.ReferenceType), ReferenceValueList)
+            ' A column whose ListType is 0 takes the list as given. Otherwise a list with a
+            ' different list type is converted to the column's type before it is bound, so
+            ' the cell always holds the column's list type.
+            If column.ListType <> 0 AndAlso value.ListType <> column.ListType Then
+                cellCollection = CType(value.Clone(column.ListType), ReferenceValueList)
             Else
                 cellCollection = value
             End If
 
             ' The list is bound to this row's parent and the column before the cell wraps it. If
             ' the list was converted, the converted copy is bound and the caller's list is not.
-            cellCollection.Bind(Me.Parent, column)
+            cellCollection.AssignBacklinks(Me.Parent, column)
             result = New Cell(cellCollection, Me.Parent, column)
 
             ' The typeName is applied only when it is non-empty. Nothing or an empty string keeps

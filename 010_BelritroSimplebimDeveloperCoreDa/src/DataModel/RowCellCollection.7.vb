@@ -101,10 +101,10 @@ Namespace DataModel
             ' Reference cleanup runs for the single value or for every entry in the list.
             If TypeOf removedCell.Value Is ReferenceValue Then
                 value = DirectCast(removedCell.Value, ReferenceValue)
-                _model.RemoveReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
+                _model.UnlinkReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
             ElseIf TypeOf removedCell.Value Is ReferenceValueList Then
                 For Each value In DirectCast(removedCell.Value, ReferenceValueList)
-                    _model.RemoveReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
+                    _model.UnlinkReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
                 Next
             End If
             ' The column's cached cell errors may have counted this cell.

@@ -85,19 +85,19 @@ Namespace DataModel
                 removedReferences = Nothing
                 If existingCell IsNot Nothing AndAlso existingCell.HasValue Then
                     Dim oldReference As ReferenceValue = DirectCast(existingCell.Value, ReferenceValue)
-                    Me._model.RemoveReference(oldReference, tableKey, columnKeyValue, rowKey, False, removedReferences)
+                    Me._model.UnlinkReference(oldReference, tableKey, columnKeyValue, rowKey, False, removedReferences)
                 End If
                 If cell.HasValue Then
                     Dim newReference As ReferenceValue = DirectCast(cell.Value, ReferenceValue)
-                    Me._model.AddReference(newReference, tableKey, columnKeyValue, rowKey, removedReferences)
+                    Me._model.LinkReference(newReference, tableKey, columnKeyValue, rowKey, removedReferences)
                 End If
             ElseIf TypeOf cell.Value Is ReferenceValueList Then
                 ' With no old value every reference in the new list is attached, and with no new
                 ' value every old one is detached.
                 If existingCell Is Nothing OrElse Not existingCell.HasValue Then
-                    DirectCast(cell.Value, ReferenceValueList).AttachReferences()
+                    DirectCast(cell.Value, ReferenceValueList).LinkListItemsWithModel()
                 ElseIf cell Is Nothing OrElse Not cell.HasValue Then
-                    DirectCast(existingCell.Value, ReferenceValueList).DetachReferences()
+                    DirectCast(existingCell.Value, ReferenceValueList).UnlinkListItemsWithModel()
                 Else
                     Dim oldList As ReferenceValueList = DirectCast(existingCell.Value, ReferenceValueList)
                     Dim newList As ReferenceValueList = DirectCast(cell.Value, ReferenceValueList)
@@ -107,12 +107,12 @@ Namespace DataModel
                     ' additions.
                     For Each oldReference As ReferenceValue In oldList
                         If Not newList.Contains(oldReference) Then
-                            Me._model.RemoveReference(oldReference, tableKey, columnKeyValue, rowKey, False, removedReferences)
+                            Me._model.UnlinkReference(oldReference, tableKey, columnKeyValue, rowKey, False, removedReferences)
                         End If
                     Next
                     For Each newReference As ReferenceValue In newList
                         If Not oldList.Contains(newReference) Then
-                            Me._model.AddReference(newReference, tableKey, columnKeyValue, rowKey, removedReferences)
+                            Me._model.LinkReference(newReference, tableKey, columnKeyValue, rowKey, removedReferences)
                         End If
                     Next
                 End If

@@ -82,6 +82,37 @@ Namespace DataModel
 
 
         ''' <summary>
+        ''' Records that the cell (tableKeyValue, columnKeyValue, rowKeyValue) references the row of
+        ''' reference. A table without a referenced-by index keeps the referencing column only
+        ''' (Table.RegisterReferencedBy); its cells are found by scanning those columns. refTable
+        ''' caches the referenced table across calls (cells and lists pass the same variable).
+        ''' </summary>
+        Friend Sub LinkReference(ByVal reference As ReferenceValue, ByVal tableKeyValue As Integer, ByVal columnKeyValue As Integer, ByVal rowKeyValue As Integer, ByRef refTable As Table)
+            If refTable Is Nothing OrElse refTable.IsDisposed OrElse refTable.KeyValue <> reference.TableKeyValue Then
+                refTable = Me.Tables(reference.TableKeyValue)
+            End If
+            If refTable IsNot Nothing AndAlso Not refTable.AllowReferencedBy Then
+                refTable.RegisterReferencedBy(tableKeyValue, columnKeyValue)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Drops the cell's reference to the row of reference from the referenced row's index. The
+        ''' column registration of an unindexed table stays: other cells of the column may still
+        ''' reference the table.
+        ''' </summary>
+        Friend Sub UnlinkReference(ByVal reference As ReferenceValue, ByVal tableKeyValue As Integer, ByVal columnKeyValue As Integer, ByVal rowKeyValue As Integer, ByVal allOccurrences As Boolean, ByRef refTable As Table)
+            Dim referencedRow As Row = Nothing
+            If refTable Is Nothing OrElse refTable.IsDisposed OrElse refTable.KeyValue <> reference.TableKeyValue Then
+                refTable = Me.Tables(reference.TableKeyValue)
+            End If
+            If refTable IsNot Nothing AndAlso refTable.AllowReferencedBy AndAlso refTable.TryGetRow(reference.RowKeyValue, referencedRow) Then
+                referencedRow.RemoveReferencedBy(tableKeyValue, columnKeyValue, rowKeyValue)
+            End If
+        End Sub
+
+
+        ''' <summary>
         ''' -1 marks that no row index has been recorded yet. The first call sets both bounds. For
         ''' example, indices 5, 2, 9 give min 2 and max 9.
         ''' </summary>

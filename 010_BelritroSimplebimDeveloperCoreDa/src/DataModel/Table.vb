@@ -55,7 +55,7 @@ Namespace DataModel
         ''' to STREAMS of other tables and assigned to the 
         ''' </summary>
         ''' <remarks>
-        ''' This variable is different from the m_CellReferentes because it does not 
+        ''' This variable is different from the _registeredReferencedBy because it does not 
         ''' inside the structure exact rows which are referenced, only columns
         ''' in other tables that reference this table. E.g. Table 12 REFERENCES Table 1
         ''' If we only store the info that Table 12 REFERENCES Table 1 (on the level of 
@@ -72,7 +72,7 @@ Namespace DataModel
         ''' go automatically without any need to delete 1.000.000 of cells and generate
         ''' them again with the same data, formated equal to the referenced table.
         ''' </remarks>
-        Private m_CellReferentes As Dictionary(Of Integer, HashSet(Of Integer))
+        Private _registeredReferencedBy As Dictionary(Of Integer, HashSet(Of Integer))
 
 #End Region
 
@@ -371,7 +371,7 @@ Namespace DataModel
         ''' to STREAMS of other tables and assigned to the 
         ''' </summary>
         ''' <remarks>
-        ''' This variable is different from the m_CellReferentes because it does not 
+        ''' This variable is different from the _registeredReferencedBy because it does not 
         ''' inside the structure exact rows which are referenced, only columns
         ''' in other tables that reference this table. E.g. Table 12 REFERENCES Table 1
         ''' If we only store the info that Table 12 REFERENCES Table 1 (on the level of 
@@ -390,7 +390,7 @@ Namespace DataModel
         ''' </remarks>
         Friend ReadOnly Property CellReferentes() As Dictionary(Of Integer, HashSet(Of Integer))
             Get
-                Return Me.m_CellReferentes
+                Return Me._registeredReferencedBy
             End Get
         End Property
 
@@ -411,9 +411,9 @@ Namespace DataModel
                 Throw New InvalidOperationException
             End If
 
-            If (Not Me.m_CellReferentes.TryGetValue(tableKey, referentes)) Then
+            If (Not Me._registeredReferencedBy.TryGetValue(tableKey, referentes)) Then
                 referentes = New HashSet(Of Integer)
-                Me.m_CellReferentes.Add(tableKey, referentes)
+                Me._registeredReferencedBy.Add(tableKey, referentes)
             End If
 
             ' The set ignores a column key that was already recorded for the same table.
@@ -442,7 +442,7 @@ Namespace DataModel
             ' Each entry maps a table key to the keys of columns in that table. A table or column
             ' that no longer resolves, or that is disposed, is skipped without an error. Every row
             ' of each listed table is scanned.
-            For Each pair As KeyValuePair(Of Integer, HashSet(Of Integer)) In Me.m_CellReferentes
+            For Each pair As KeyValuePair(Of Integer, HashSet(Of Integer)) In Me._registeredReferencedBy
 
                 'Get the target TableBase of CellReferente
                 t = Me.Model.Tables(pair.Key)

@@ -52,7 +52,6 @@ Namespace DataModel
         Friend Sub New(ByVal identity As IdentityBase, ByVal parent As Model, ByVal keyValue As Integer, ByVal initialColumnCapacity As Integer)
             MyBase.New(parent)
             Me._key = GetNewTableKey(keyValue)
-            Me.m_CellReferentes = New Dictionary(Of Integer, HashSet(Of Integer))
             Me.m_RowReferenceGeometries = New Dictionary(Of Integer, RowReferenceGeometry)
             Me.m_RegisteredIdentityKeys = New Dictionary(Of Integer, Integer)
             Me._registeredReferencedBy = New Dictionary(Of Integer, HashSet(Of Integer))
@@ -79,7 +78,6 @@ Namespace DataModel
             Me._key = source._key
             Me._allowReferencedBy = source._allowReferencedBy
             Me._referencedBy = source._referencedBy
-            Me.m_CellReferentes = source.m_CellReferentes
             Me.m_RowReferenceGeometries = source.m_RowReferenceGeometries
             Me.m_RegisteredIdentityKeys = source.m_RegisteredIdentityKeys
             Me._registeredReferencedBy = source._registeredReferencedBy
@@ -388,7 +386,6 @@ Namespace DataModel
             columnKeys.Add(columnKeyValue)
         End Sub
 
-        Private _registeredReferencedBy As Dictionary(Of Integer, HashSet(Of Integer))
 
 
         ''' <summary>

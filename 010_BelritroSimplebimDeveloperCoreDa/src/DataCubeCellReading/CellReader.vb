@@ -2,7 +2,6 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
-Imports CellTypeCodes
 Imports System.IO
 
 Namespace Global.DataCubeCellReading
@@ -27,7 +26,7 @@ Namespace Global.DataCubeCellReading
             Dim cell As Cell = Nothing
             Dim cellType As ColumnType
             Dim aggregation As AggregationType
-            Dim typeCode As CellTypeCode
+            Dim typeCode As StreamFieldTypeCode
             Dim referenceId As Integer
             Dim referenceIndex As Integer
             Dim time As DateTime
@@ -38,69 +37,69 @@ Namespace Global.DataCubeCellReading
             ' Only Mixed columns write a one-byte type code before each cell. Other columns take
             ' type and list/single from the column, and no type byte is read.
             If column.ColumnType = ColumnType.Mixed Then
-                typeCode = CType(asBinary.ReadByte(), CellTypeCode)
+                typeCode = CType(asBinary.ReadByte(), StreamFieldTypeCode)
                 Select Case typeCode
-                    Case CellTypeCode.BooleanValue
+                    Case StreamFieldTypeCode.BooleanValue
                         cellType = ColumnType.Boolean
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.BooleanList
+                    Case StreamFieldTypeCode.BooleanList
                         cellType = ColumnType.Boolean
                         aggregation = AggregationType.List
-                    Case CellTypeCode.DoubleValue
+                    Case StreamFieldTypeCode.DoubleValue
                         cellType = ColumnType.Double
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.DoubleList
+                    Case StreamFieldTypeCode.DoubleList
                         cellType = ColumnType.Double
                         aggregation = AggregationType.List
-                    Case CellTypeCode.IntegerValue
+                    Case StreamFieldTypeCode.IntegerValue
                         cellType = ColumnType.Integer
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.IntegerList
+                    Case StreamFieldTypeCode.IntegerList
                         cellType = ColumnType.Integer
                         aggregation = AggregationType.List
-                    Case CellTypeCode.MeasureValue
+                    Case StreamFieldTypeCode.MeasureValue
                         cellType = ColumnType.MeasureValue
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.MeasureList
+                    Case StreamFieldTypeCode.MeasureList
                         cellType = ColumnType.MeasureValue
                         aggregation = AggregationType.List
-                    Case CellTypeCode.ReferenceValue
+                    Case StreamFieldTypeCode.ReferenceValue
                         cellType = ColumnType.Reference
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.ReferenceList
+                    Case StreamFieldTypeCode.ReferenceList
                         cellType = ColumnType.Reference
                         aggregation = AggregationType.List
-                    Case CellTypeCode.StringValue
+                    Case StreamFieldTypeCode.StringValue
                         cellType = ColumnType.String
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.StringList
+                    Case StreamFieldTypeCode.StringList
                         cellType = ColumnType.String
                         aggregation = AggregationType.List
-                    Case CellTypeCode.LogicalValue
+                    Case StreamFieldTypeCode.LogicalValue
                         cellType = ColumnType.Logical
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.LogicalList
+                    Case StreamFieldTypeCode.LogicalList
                         cellType = ColumnType.Logical
                         aggregation = AggregationType.List
-                    Case CellTypeCode.BinaryValue
+                    Case StreamFieldTypeCode.BinaryValue
                         cellType = ColumnType.Binary
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.DateValue
+                    Case StreamFieldTypeCode.DateValue
                         cellType = ColumnType.Date
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.DateList
+                    Case StreamFieldTypeCode.DateList
                         cellType = ColumnType.Date
                         aggregation = AggregationType.List
-                    Case CellTypeCode.DateTimeValue
+                    Case StreamFieldTypeCode.DateTimeValue
                         cellType = ColumnType.DateTime
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.DateTimeList
+                    Case StreamFieldTypeCode.DateTimeList
                         cellType = ColumnType.DateTime
                         aggregation = AggregationType.List
-                    Case CellTypeCode.TimeOfDayValue
+                    Case StreamFieldTypeCode.TimeOfDayValue
                         cellType = ColumnType.TimeOfDay
                         aggregation = AggregationType.Single
-                    Case CellTypeCode.TimeOfDayList
+                    Case StreamFieldTypeCode.TimeOfDayList
                         cellType = ColumnType.TimeOfDay
                         aggregation = AggregationType.List
                     ' An unrecognised code matches neither branch below, so no further bytes are
@@ -142,9 +141,10 @@ Namespace Global.DataCubeCellReading
                         cell = New Cell(New ReferenceValue(referenceId, referenceIndex), row, column)
                     Case ColumnType.TimeOfDay
                         time = New DateTime(asBinary.ReadInt64())
-                        ' The time-of-day text follows its ticks as a length-prefixed string.
-                        timeText = asBinary.ReadString()
-                        cell = New Cell(New TimeOfDayValue(time, timeText), row, column)
+                        ' The time zone text follows its ticks as ContiguousMemoryStream.WriteString
+                        ' writes it: an Int32 length, then two bytes (UTF-16) per char.
+                        timeText = System.Text.Encoding.Unicode.GetString(asBinary.ReadBytes(asBinary.ReadInt32() * 2))
+                        cell = New Cell(New TimeOfDayValue(New TimeOfDay(time.Hour, time.Minute, time.Second, time.Millisecond.ToString("000"), timeText)), row, column)
                     Case ColumnType.Boolean
                         cell = New Cell(New BooleanValue(asBinary.ReadBoolean()), row, column)
                 End Select
@@ -187,14 +187,17 @@ Namespace Global.DataCubeCellReading
                         Next
                         cell = New Cell(booleanValues, row, column)
                     Case ColumnType.Reference
-                        ' The reference list reads its own count items from the reader, so no loop
-                        ' is needed here.
-                        Dim referenceValues As New ReferenceValueList(column.ListType, asBinary, count)
+                        ' Each reference is stored as one Int64 (table and row key), as
+                        ' ReferenceValueList.AppendToStream writes it.
+                        Dim referenceValues As New ReferenceValueList(count)
+                        For index = 1 To count
+                            referenceValues.AddInternal(asBinary.ReadInt64())
+                        Next
                         If referenceFlag Then
                             ' The flag is set before the list is registered with the row.
-                            referenceValues.SetReferenceFlag(True)
+                            referenceValues.SetReadOnlyBehaviour(True)
                         End If
-                        referenceValues.AddReferenceFromRow(row, column)
+                        referenceValues.AssignBacklinks(row, column)
                         cell = New Cell(referenceValues, row, column)
                     Case ColumnType.Logical
                         Dim logicalValues As New LogicalValueList(count)

@@ -20,7 +20,7 @@ Namespace DataModel
         End Property
 
         Protected Overrides Sub AddCell(ByVal item As Cell)
-            Me.Parent.Add(item)
+            Me.Parent.SetCell(item)
         End Sub
 
         Public Overrides Sub Clear()
@@ -67,7 +67,7 @@ Namespace DataModel
 
         Friend Overrides ReadOnly Property Item(ByVal columnKeyValue As Integer) As Cell
             Get
-                Return CType(Parent(columnKeyValue), Cell)
+                Return Me.Parent.GetCell(columnKeyValue)
             End Get
         End Property
 
@@ -84,12 +84,10 @@ Namespace DataModel
         End Function
 
         ''' <summary>
-        ''' A cell that the parent row does not contain is ignored rather than reported.
+        ''' A cell that the parent row does not hold is ignored rather than reported (DeleteCell answers False).
         ''' </summary>
         Friend Overrides Sub RemoveCell(ByVal item As Cell)
-            If Me.Parent.Contains(item) Then
-                MyBase.Remove(item)
-            End If
+            Me.Parent.DeleteCell(item)
         End Sub
     End Class
 End Namespace

@@ -200,7 +200,7 @@ Namespace DataModel
 
                     ' In VB, / gives a Double, so Floor turns it back into the lower midpoint. For
                     ' example, min 0 and max 5 give 2.
-                    mid = CInt(Math.Floor((max + min) / 2))
+                    mid = CInt(System.Math.Floor((max + min) / 2))
 
                     ' set the position of the stream to the key of the row
                     _stream.Seek(mid * _rowSize, SeekOrigin.Begin)
@@ -261,7 +261,7 @@ Namespace DataModel
 
             Next
 
-            Me.Columns.K5Q4D3lnHc()
+            Me.Columns.MakeReadOnly()
 
         End Sub
 
@@ -335,7 +335,7 @@ Namespace DataModel
         Friend Function CreateRowWithActor(ByRef actorKey As Actor3DKey) As Row
             Dim ret_val As Row = CreateNewRow()
 
-            JGDeNkFqI2(ret_val.KeyValue).AddActor(actorKey)
+            CreateReferenceGeometry3DInternal(ret_val.KeyValue).AddActor(actorKey)
 
             Return ret_val
         End Function
@@ -345,7 +345,7 @@ Namespace DataModel
             Dim ret_val As MemoryStreamRow
             ret_val = CType(AddRow(rowKeyValue), MemoryStreamRow)
 
-            sEjPb6M3dS(ret_val)
+            RegisterRowToReferencedByIndex(ret_val)
 
             Return ret_val
         End Function
@@ -357,7 +357,7 @@ Namespace DataModel
             Dim position As Integer
             Dim index As Integer
 
-            keyValue = Row.tBP4hhS0rx(rowKeyValue)
+            keyValue = Row.GetNextRowKey(rowKeyValue)
 
             ' Columns are registered only once, when the first row is added, and that row's key
             ' sets both fences.
@@ -551,7 +551,7 @@ Namespace DataModel
 
             index = GetColumnIndex(columnKeyValue)
 
-            column = Me.Columns.XH34fLyPlk(columnKeyValue)
+            column = Me.Columns.ItemByKeyValue(columnKeyValue)
 
             If column Is Nothing Then
                 Return Nothing
@@ -568,14 +568,14 @@ Namespace DataModel
 
                 ' This uses the same slot offset as TrySetCell: the row start, plus 4 for the key,
                 ' plus 4 per column index.
-                _stream.Seek(item.Gu1iORJAdG() + 4 + index * 4, SeekOrigin.Begin)
+                _stream.Seek(item.Position + 4 + index * 4, SeekOrigin.Begin)
                 valuePosition = _stream.ReadInt32()
 
                 If valuePosition <> -1 Then
                     ' The reader is bound to _valueStream, so seeking its base stream places it at
                     ' the stored value.
                     _reader.BaseStream.Seek(valuePosition, SeekOrigin.Begin)
-                    result = PT0QhYddSFNLHxv8vT.DAFZyvJr2e2pkK2uHw.DHE6sJ4jVP(_reader, item, column, False)
+                    result = Global.DataCubeCellReading.CellReader.ReadCell(_reader, item, column, False)
                 Else
                     ' no value
                     result = New Cell(item, column)
@@ -643,7 +643,7 @@ Namespace DataModel
             Dim typeName As String = Nothing
 
             If _typeNames.TryGetValue(item.Key, typeName) Then
-                item.OMH42mVt4E(typeName)
+                item.SetTypeName(typeName)
             End If
 
         End Sub
@@ -661,6 +661,11 @@ Namespace DataModel
                 Return _rowCount
             End Get
         End Property
+
+        ' the row stream (each row's key and value slots), which the row enumerator walks
+        Friend Function GetDataBuffer() As ContiguousMemoryStream
+            Return _stream
+        End Function
 
         ' the size of one row (in number of bytes)
         Friend ReadOnly Property RowSize As Integer

@@ -14,19 +14,19 @@ Public Class MemoryStreamTableRowCollection
 #Region "Overrides"
 
     Protected Overloads Overrides Function AddInternal() As Row
-        Return Table.AddNewRow()
+        Return Table.CreateNewRow()
     End Function
 
     Protected Overrides Function AddInternal(sourceRow As Row) As Row
-        Return Table.AddRow(sourceRow)
+        Return Table.CopyRow(sourceRow)
     End Function
 
     Protected Overrides Function AddInternal(ByRef actorKey As Actor3DKey) As Row
-        Return Table.AddRow(actorKey)
+        Return Table.CreateRowWithActor(actorKey)
     End Function
 
     Protected Overrides Function AddInternal(keyValue As Integer) As Row
-        Return Table.AddRow(keyValue)
+        Return Table.CreateRow(keyValue)
     End Function
 
     Public Overrides ReadOnly Property AsReadOnly() As ObjectModel.ReadOnlyCollection(Of Row)
@@ -42,7 +42,7 @@ Public Class MemoryStreamTableRowCollection
 
     Public Overrides ReadOnly Property Contains(key As RowKey) As Boolean
         Get
-            Return Table.Contains(key.Value)
+            Return Table.ContainsRow(key.Value)
         End Get
     End Property
 
@@ -74,7 +74,7 @@ Public Class MemoryStreamTableRowCollection
 
     Default Friend Overloads Overrides ReadOnly Property Item(rowKeyValue As Integer) As Row
         Get
-            Return Table.Item(rowKeyValue)
+            Return Table.GetRow(rowKeyValue)
         End Get
     End Property
 
@@ -84,7 +84,7 @@ Public Class MemoryStreamTableRowCollection
 
     Friend Overrides Sub RemoveRowFromInternalCollection(item As Row)
         ' The table drops the row by its integer key value, not by reference.
-        Table.InternalRowCollectionRemove(item.KeyValue)
+        Table.RemoveRow(item.KeyValue)
     End Sub
 
 #End Region
@@ -95,7 +95,7 @@ Public Class MemoryStreamTableRowCollection
         Get
             ' The constructor accepts any Table. A parent of another type fails here with
             ' InvalidCastException.
-            Return CType(Me.Parent, MemoryStreamTable)
+            Return CType(Me.ParentTable, MemoryStreamTable)
         End Get
     End Property
 

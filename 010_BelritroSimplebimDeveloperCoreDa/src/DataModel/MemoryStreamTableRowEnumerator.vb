@@ -55,8 +55,8 @@ Public Class MemoryStreamTableRowEnumerator
         m_currentRowIndex = -1
         ' The row count and row length are captured here and in Reset only, so rows added later
         ' stay unseen until Reset.
-        m_rowCount = m_table.GetRowCount
-        m_rowLength = m_table.GetRowLength
+        m_rowCount = m_table.RowCount
+        m_rowLength = m_table.RowSize
         ' DirectCast throws InvalidCastException if the buffer is not a ContiguousMemoryStream.
         m_dataBuffer = DirectCast(m_table.GetDataBuffer, ContiguousMemoryStream)
     End Sub
@@ -108,8 +108,8 @@ Public Class MemoryStreamTableRowEnumerator
 
     Public Sub Reset() Implements System.Collections.IEnumerator.Reset
         m_currentRowIndex = -1
-        m_rowCount = m_table.GetRowCount
-        m_rowLength = m_table.GetRowLength
+        m_rowCount = m_table.RowCount
+        m_rowLength = m_table.RowSize
         m_currentRow = Nothing
 
     End Sub

@@ -1,5 +1,6 @@
 ' Written for the build: the field codes the cell values put before their value in a cube stream
-' (AppendToStreamSection), and that the cell reader (RowCellCollection.LoadValue) switches on. The
+' (AppendToStreamSection/AppendToStream), and that the cell readers (RowCellCollection.LoadValue,
+' CellReader) switch on. The
 ' numbers are the ones the value classes write; each single value's code is followed by its list's,
 ' e.g. Date 20 / DateTime 22, Measure 7 / MeasureList 8.
 Namespace DataModel.CellValues
@@ -24,6 +25,20 @@ Namespace DataModel.CellValues
         DateTime = 22
         TimeOfDay = 24
         TimeOfDayList = 25
+        ' The names the memory-stream cell reader (DataCubeCellReading.CellReader) gives the codes
+        BooleanValue = [Boolean]
+        DoubleValue = [Double]
+        IntegerValue = [Integer]
+        MeasureValue = Measure
+        ReferenceValue = Reference
+        StringValue = [String]
+        LogicalValue = Logical
+        BinaryValue = ByteArray
+        DateValue = [Date]
+        DateList = 21
+        DateTimeValue = DateTime
+        DateTimeList = 23
+        TimeOfDayValue = TimeOfDay
     End Enum
 
 End Namespace

@@ -227,7 +227,7 @@ Namespace Global.DataCubeCellReading
             index = asBinary.ReadInt32()
             ' DirectCast throws if the pooled item is not a StringValue. A Nothing item passes
             ' through and yields a Failed cell below.
-            value = DirectCast(row.Table.Cube.GetRoot().GetDataSource().GetItemAt(index), StringValue)
+            value = New StringValue(row.Table.Cube.GetStringValue(index))
             If value IsNot Nothing Then
                 ' The index is recorded on the value so it still identifies its pool slot.
                 value.Index = index

@@ -91,7 +91,7 @@ Namespace DataModel
             Select Case Column.AggregationType
 
                 Case AggregationType.Single
-                    collection = [Get](Column.Key)
+                    collection = Me.Item(Column.Key)
 
                 Case Else
                     Throw New ArgumentException($"[AddCellLockProgrammatically exception]: Column with {Column.AggregationType.ToString()} list aggregation type")
@@ -125,10 +125,9 @@ Namespace DataModel
             ' old one being edited in place.
             collection = New [Cell](Me.Parent, Column)
 
-            ' The StringValue comes from the cube's shared string cache rather than being built
-            ' here, so equal texts are drawn from one pool. The cell is passed in, so it must
-            ' exist before the lookup.
-            Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValue(collection, value)
+            ' The StringValue carries the text's key in the cube's shared string table, which is
+            ' what the memory-stream tables store.
+            Dim strValue As StringValue = New StringValue(value) With {.Index = Me.Parent.Table.Cube.GetStringKey(value)}
 
             collection.SetValue(CType(strValue, CellValueBase))
 
@@ -165,7 +164,7 @@ Namespace DataModel
             ' No data type, aggregation or Nothing check is done here, unlike Add. The caller must
             ' pass a single-value column that accepts strings.
             collection = New [Cell](Me.Parent, column)
-            Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValue(collection, value)
+            Dim strValue As StringValue = New StringValue(value) With {.Index = Me.Parent.Table.Cube.GetStringKey(value)}
 
             collection.SetValue(CType(strValue, CellValueBase))
 
@@ -194,7 +193,7 @@ Namespace DataModel
             Select Case Column.AggregationType
 
                 Case AggregationType.Single
-                    collection = [Get](Column.Key)
+                    collection = Me.Item(Column.Key)
 
                 Case Else
                     Throw New ArgumentException($"[AddCellLockProgrammatically exception]: Column with {Column.AggregationType.ToString()} list aggregation type")
@@ -210,7 +209,7 @@ Namespace DataModel
             ' If the lookup fails, this cell is dropped without being added to the row.
             collection = New [Cell](Me.Parent, Column)
 
-            Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValueAt(collection, index)
+            Dim strValue As StringValue = New StringValue(Me.Parent.Table.Cube.GetStringValue(index)) With {.Index = index}
 
             ' An index with no string value returns Nothing and leaves the row unchanged, so
             ' callers must check the result.
@@ -237,7 +236,7 @@ Namespace DataModel
             collection = New [Cell](Me.Parent, column)
             ' Unlike AddStringCellWithIndex, the lookup result is not checked before it is applied
             ' to the cell.
-            Dim strValue As StringValue = CType(_cubeReference.Cube.Strings.Cache, StringTables.StringValueCache).GetValueAt(collection, index)
+            Dim strValue As StringValue = New StringValue(Me.Parent.Table.Cube.GetStringValue(index)) With {.Index = index}
 
             collection.SetValue(CType(strValue, CellValueBase))
 

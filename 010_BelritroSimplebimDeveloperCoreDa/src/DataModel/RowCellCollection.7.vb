@@ -107,12 +107,8 @@ Namespace DataModel
                     _model.UnlinkReference(value, Me.Parent.TableKeyValue, key.Value, Me.Parent.KeyValue, False, modifiedTable)
                 Next
             End If
-            ' The column's cached cell errors may have counted this cell.
-            removedCell.Column.InvalidateCellErrors()
-            If TypeOf removedCell.Value Is StringValue Then
-                ' Only string cells hold a slot in the shared text storage.
-                Me.Parent.Table.Cube.GetInternalStorage().GetStringStorage().ReleaseItem(removedCell)
-            End If
+            ' The column's value count counted this cell (the cube's string table keeps its texts).
+            If removedCell.HasValue Then removedCell.Column.DecreaseValueCount()
             ' Suspended events are skipped unless they are being collected.
             If Not _model.IsSuspendedEvents OrElse _model.IsCollectingEvents Then
                 _model.OnCellValueChanged(New CellValueChangeEventArgs(Me.Parent.TableKeyValue, Me.Parent.KeyValue, key.Value, removedCell.Column.ColumnType, removedCell.Column.KeyValue, removedCell.Value))

@@ -18,6 +18,18 @@ Namespace DataModel
         Protected Friend MustOverride Function RemoveInternal(key As ColumnKey) As Boolean
         Friend MustOverride Sub RemoveCell(item As Cell)
 
+        ''' <summary>
+        ''' Takes the column's cell out of the row's storage without disposing it (RemoveCell) and
+        ''' hands it out, for Remove to unlink its references and report the change; False when the
+        ''' row holds no cell for the column.
+        ''' </summary>
+        Private Function TryRemoveCellFromInternalStorage(ByVal key As ColumnKey, ByRef removedCell As Cell) As Boolean
+            If Not Me.Contains(key) Then Return False
+            removedCell = Me.Item(key)
+            Me.RemoveCell(removedCell)
+            Return True
+        End Function
+
     End Class
 
 End Namespace

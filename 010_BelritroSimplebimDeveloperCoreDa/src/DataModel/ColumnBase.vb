@@ -245,7 +245,7 @@ Public MustInherit Class ColumnBase
         If Me.Table.Identities.Contains(item.KeyValue) Then
             Return False
         Else
-            If Me.Table.Identities.TryGet(item.KeyValue) Is Nothing Then
+            If Me.Table.Identities.lookupColumn(item.KeyValue) Is Nothing Then
                 Return True
             Else
                 Return False
@@ -254,8 +254,8 @@ Public MustInherit Class ColumnBase
     End Function
 
     Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentifiable.RegisterIdentity
-        ' Registered in the table's identities under this column's key and its table key.
-        Me._parent.Table.Identities.addColumnIdentity(item, Me.KeyValue, Me.TableKeyValue)
+        ' Registered in the model-wide identities under its table key, as UnregisterIdentity removes it.
+        Me._parent.Table.Model.Identities.AddUsedInColumn(item, Me.TableKeyValue)
     End Sub
 
     Friend Sub UnregisterIdentity(ByVal identityKeyValue As Integer) Implements IIdentifiable.UnregisterIdentity

@@ -100,7 +100,7 @@ Partial Public MustInherit Class RowGroupBase
 		section.WriteAsciiString(Me._guid.ToString())
 		section.WriteString(Me._name)
 		If Me._classification IsNot Nothing Then
-			section.WriteInt32(Me._classification.KeyValue)
+			section.WriteInt32(Me._classification.GetKey)
 		Else
 			section.WriteInt32(-1)
 		End If

@@ -11,6 +11,11 @@ Namespace DataModel
         ''' </summary>
         Private _OldClassification As ClassificationBase
 
+        Friend Sub New(ByVal oldClassification As ClassificationBase, ByVal group As RowGroupBase)
+            MyBase.New(group)
+            _OldClassification = oldClassification
+        End Sub
+
         ''' <summary>
         ''' The old <see cref="ClassificationBase">classification</see>.
         ''' </summary>

@@ -13,6 +13,12 @@ Namespace DataModel
         Private _property As RowGroupProperty
         Private _oldValue As CellValueBase
 
+        Friend Sub New(ByVal group As RowGroupBase, ByVal [property] As RowGroupProperty, ByVal oldValue As CellValueBase)
+            MyBase.New(group)
+            Me._property = [property]
+            Me._oldValue = oldValue
+        End Sub
+
         ''' <summary>
         ''' Get the changed property
         ''' </summary>

@@ -76,7 +76,7 @@ Namespace DataModel
             ' stores are reset. Resetting first would leave nothing to enumerate and would leave
             ' stale reference records in the model.
             For Each key As Actor2dKey In ActorKeys
-                _model.RefRemove(rowReference, key.Value)
+                _model.RemoveActor2DReference(rowReference, key.Value)
             Next
             referenceMode = ReferenceModes.None
             actorSingleKey = -1
@@ -216,7 +216,7 @@ Namespace DataModel
             End Select
             ' The model is told only after the local store has changed, and never for a refused
             ' key.
-            _model.RefAdd(rowReference, key)
+            _model.AddActor2DReference(rowReference, key)
             Return True
         End Function
 
@@ -329,7 +329,7 @@ Namespace DataModel
             End Select
             ' The model record is removed only when this geometry actually held the key.
             If retVal Then
-                _model.RefRemove(rowReference, key)
+                _model.RemoveActor2DReference(rowReference, key)
             End If
             Return retVal
         End Function

@@ -75,7 +75,7 @@ Namespace DataModel
       ' ActorKeys builds a new list, so the model is updated from a snapshot before the fields are
       ' reset.
       For Each actorKey As Actor3DKey In ActorKeys
-        _model.RemoveGeometryReference(_rowReference, actorKey.Value)
+        _model.RemoveActor3DReference(_rowReference, actorKey.Value)
       Next
 
       _actorType = ActorType.None
@@ -229,7 +229,7 @@ Namespace DataModel
       End Select
 
       ' Add to model
-      _model.AddGeometryReference(_rowReference, actorID)
+      _model.AddActor3DReference(_rowReference, actorID)
 
       Return True
     End Function
@@ -353,7 +353,7 @@ Namespace DataModel
 
       ' Remove geometry reference
       If result Then
-        _model.RemoveGeometryReference(_rowReference, actorID)
+        _model.RemoveActor3DReference(_rowReference, actorID)
       End If
 
       Return result

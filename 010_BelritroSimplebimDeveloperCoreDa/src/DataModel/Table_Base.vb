@@ -883,7 +883,7 @@ Namespace DataModel
                                 clnData.WriteInt32(refByCln.ReferencedByTableIdentity.KeyValue)
                                 clnData.WriteInt32(refByCln.ReferencedByColumnIdentity.KeyValue)
                             Case ReferencedByColumnType.TableClassificationColumnIdentity
-                                clnData.WriteInt32(refByCln.ReferencedByTableClassification.KeyValue)
+                                clnData.WriteInt32(refByCln.ReferencedByTableClassification.GetKey)
                                 clnData.WriteInt32(refByCln.ReferencedByColumnIdentity.KeyValue)
                             ' This type writes only the type value and no key values.
                             Case ReferencedByColumnType.AnyTableAnyColumn

@@ -93,7 +93,7 @@ Namespace DataModel.CellValues
             For Each rowKey As Integer In rowKeyValues
 
                 ' vytvor novy ReferenceValue z rowKey
-                Me.AddInternal(ReferenceValue.CreateFromKeys(tableKeyValue, rowKey), tmp)
+                Me.AddInternal(ReferenceValue.ComputeFullKey(tableKeyValue, rowKey), tmp)
 
             Next
 
@@ -101,6 +101,20 @@ Namespace DataModel.CellValues
 
         End Sub
 
+
+        ''' <summary>
+        ''' An empty list of the given type and capacity.
+        ''' </summary>
+        Private Sub New(ByVal capacity As Integer, ByVal lstType As ListType)
+            Me.Initialize(capacity, lstType)
+        End Sub
+
+        ''' <summary>
+        ''' An empty list that rejects duplicates (UniqueList) or keeps them (List).
+        ''' </summary>
+        Private Sub New(ByVal capacity As Integer, ByVal uniqueEnforced As Boolean)
+            Me.New(capacity, If(uniqueEnforced, ListType.UniqueList, ListType.List))
+        End Sub
 
         ''' <summary>
         ''' Resets the type and read-only flag. A capacity of 0 or less leaves both stores Nothing
@@ -315,7 +329,7 @@ Namespace DataModel.CellValues
         ''' </summary>
         Public Sub Add(ByVal tableKey As TableKey, ByVal rowKey As RowKey)
 
-            Me.AddInternal(ReferenceValue.CreateFromKeys(tableKey.Value, rowKey.Value), Nothing)
+            Me.AddInternal(ReferenceValue.ComputeFullKey(tableKey.Value, rowKey.Value), Nothing)
 
         End Sub
 
@@ -332,7 +346,7 @@ Namespace DataModel.CellValues
             End If
 
             'add me!
-            Me.AddInternal(item.Raw, Nothing)
+            Me.AddInternal(item.FullValue, Nothing)
 
         End Sub
 
@@ -345,7 +359,7 @@ Namespace DataModel.CellValues
         Friend Sub AddInternal(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer)
 
             ' vytvor novy ReferenceValue z rowKey
-            Me.AddInternal(ReferenceValue.CreateFromKeys(tableKeyValue, rowKeyValue), Nothing)
+            Me.AddInternal(ReferenceValue.ComputeFullKey(tableKeyValue, rowKeyValue), Nothing)
 
         End Sub
 
@@ -436,7 +450,7 @@ Namespace DataModel.CellValues
 
             If Not (m.IsSuspendedEvents) OrElse (m.IsCollectingEvents) Then
 
-                m.RaiseCellValueChanged(New CellValueChangeEventArgs(Me.rowBack.TableKeyValue,
+                m.OnCellValueChanged(New CellValueChangeEventArgs(Me.rowBack.TableKeyValue,
                                                                      Me.rowBack.KeyValue,
                                                                      Me.colBack.KeyValue,
                                                                      cellStatusOfData,
@@ -558,7 +572,7 @@ Namespace DataModel.CellValues
 
             Get
                 ' item must not be Nothing; reading Raw on Nothing throws NullReferenceException.
-                Return Contains(item.Raw)
+                Return Contains(item.FullValue)
 
             End Get
 
@@ -922,13 +936,13 @@ Namespace DataModel.CellValues
                     ' same flag goes to UnlinkReference, so the model can drop all matching links.
                     If (onlyFirstOccurrence) Then
 
-                        flagRemoved = Me.lstRows.Remove(item.Raw)
+                        flagRemoved = Me.lstRows.Remove(item.FullValue)
 
                     Else
 
                         flagRemoved = False
 
-                        Do While Me.lstRows.Remove(item.Raw)
+                        Do While Me.lstRows.Remove(item.FullValue)
 
                             flagRemoved = True
 
@@ -953,7 +967,7 @@ Namespace DataModel.CellValues
 
                 Case ReferenceValueList.ListItemBehaviour.HashSet
 
-                    flagRemoved = Me.hsetRows.Remove(item.Raw)
+                    flagRemoved = Me.hsetRows.Remove(item.FullValue)
 
                     ' hash-set s malo prvkami presunieme spat do listu
                     If (flagRemoved) AndAlso (Me.hsetRows.Count = 20) Then
@@ -988,7 +1002,7 @@ Namespace DataModel.CellValues
 
                 If Not (objModel.IsSuspendedEvents) OrElse (objModel.IsCollectingEvents) Then
 
-                    objModel.RaiseCellValueChanged(New CellValueChangeEventArgs(Me.rowBack.TableKeyValue,
+                    objModel.OnCellValueChanged(New CellValueChangeEventArgs(Me.rowBack.TableKeyValue,
                                                                                 Me.rowBack.KeyValue,
                                                                                 Me.colBack.KeyValue,
                                                                                 CellStatus.Available,
@@ -1480,7 +1494,7 @@ Namespace DataModel.CellValues
                 For Each h As ReferenceValue In itml
 
                     itemCount += 1
-                    Me.lstRows.Add(h.Raw)
+                    Me.lstRows.Add(h.FullValue)
 
                 Next
 
@@ -1518,7 +1532,7 @@ Namespace DataModel.CellValues
                 ' Counts are stored as raw row values, so they are narrowed back to Integer here.
                 ' A raw value outside Integer range throws OverflowException and ends in the
                 ' catch.
-                Dim outerCount As Integer = CInt(listItems(pos).Raw)
+                Dim outerCount As Integer = CInt(listItems(pos).FullValue)
 
 
                 Dim retList As New List(Of List(Of ReferenceValue))(outerCount)
@@ -1528,7 +1542,7 @@ Namespace DataModel.CellValues
 
                     pos = pos + 1
 
-                    Dim internalCount As Integer = CInt(listItems(pos).Raw)
+                    Dim internalCount As Integer = CInt(listItems(pos).FullValue)
                     Dim lst As New List(Of ReferenceValue)(internalCount)
 
                     retList.Add(lst)

@@ -12,7 +12,7 @@ Namespace DataModel.CellValues
         Friend Sub New(parent As ReferenceValueList)
             _parent = parent
             _current = parent
-            _enumerator = _current.IdEnumerator
+            _enumerator = _current.GetRowKeyEnumerator()
         End Sub
 
         Public ReadOnly Property Current As ReferenceValue Implements IEnumerator(Of ReferenceValue).Current
@@ -36,7 +36,7 @@ Namespace DataModel.CellValues
         Public Sub Reset() Implements IEnumerator.Reset
             ' Takes a fresh id enumerator from the list instead of rewinding the old one.
             _current = _parent
-            _enumerator = _current.IdEnumerator
+            _enumerator = _current.GetRowKeyEnumerator()
         End Sub
 
 #Region "IDisposable Support"

@@ -15,7 +15,6 @@ Public Class ReferenceValueListRows
     Private Property Disposed As Boolean
 
     Friend Sub New(ByVal list As ReferenceValueList, ByVal model As Model)
-        Me.InitializeDisposeHandler()
         Me.List = list
         Me.Model = model
     End Sub

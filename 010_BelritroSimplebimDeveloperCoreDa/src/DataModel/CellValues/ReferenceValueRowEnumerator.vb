@@ -17,7 +17,6 @@ Public Class ReferenceValueRowEnumerator
     Private Property Disposed As Boolean
 
     Friend Sub New(ByVal list As ReferenceValueList, ByVal model As Model)
-        Me.InitializeDisposeHandler()
         Me.Enumerator = list.GetEnumerator
         Me.Model = model
     End Sub

@@ -21,7 +21,7 @@ Namespace DataModel
             Dim i As Integer
 
             ' A count of zero or less makes the loop run no times.
-            Dim modelsCount As Integer = reader.j9Kt91ElU9()
+            Dim modelsCount As Integer = reader.ReadInt32()
 
             For i = 1 To modelsCount
                 ' The only difference from the matching LoadModels overload is the False passed
@@ -36,7 +36,7 @@ Namespace DataModel
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader As StreamSectionReader, ByVal modelSectionType As Cube.SectionType, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal invalidactors As HashSet(Of Integer))
             Dim i As Integer
 
-            Dim modelsCount As Integer = reader.j9Kt91ElU9()
+            Dim modelsCount As Integer = reader.ReadInt32()
 
             For i = 1 To modelsCount
                 Dim model As New Model(_cube, reader, modelSectionType, True, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, invalidactors)
@@ -54,17 +54,17 @@ Namespace DataModel
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub Save(ByVal writer As StreamSectionWriter, ByVal modelCollection As ModelCollection)
             If modelCollection Is Nothing Then
 
-                writer.TsOLwFcTt0(Count)
+                writer.WriteInt32(Count)
 
                 For Each model As Model In Me
-                    model.Wogclpl3wy(writer)
+                    model.WriteContents(writer)
                 Next
             Else
 
-                writer.TsOLwFcTt0(modelCollection.Count)
+                writer.WriteInt32(modelCollection.Count)
 
                 For Each model As Model In modelCollection
-                    model.Wogclpl3wy(writer)
+                    model.WriteContents(writer)
                 Next
             End If
         End Sub
@@ -72,7 +72,7 @@ Namespace DataModel
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader1 As StreamSectionReader, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal virtualPropertyName As String)
             Dim i As Integer
 
-            Dim modelsCount As Integer = reader1.j9Kt91ElU9()
+            Dim modelsCount As Integer = reader1.ReadInt32()
 
             For i = 1 To modelsCount
                 Dim model As New Model(_cube, reader1, True, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, virtualPropertyName)
@@ -147,7 +147,7 @@ Namespace DataModel
             AddInner(model)
 
             ' The cube is notified only after the model is in the dictionary.
-            _cube.Qp0j50pnwm(model.Key)
+            _cube.RaiseModelAdded(model.Key)
 
             Return model
         End Function

@@ -157,7 +157,7 @@ Partial Public MustInherit Class RowGroupBase
         Dim getRowAllowed As Boolean
         Dim getCategory As RowGroupCategory = Nothing
 
-        If Me._collection.Model.Categories.TryGetCategory(getClassification, getCategory) AndAlso getCategory.IsRowAccepted(item) = False Then
+        If Me._collection.Model.GroupCategories.TryGetCategory(getClassification, getCategory) AndAlso getCategory.IsRowAllowed(item) = False Then
 
             getRowAllowed = False
 
@@ -186,7 +186,7 @@ Partial Public MustInherit Class RowGroupBase
 
             getRowAllowed = True
 
-        ElseIf Me._collection.Model.Categories.TryGetCategory(getClassification, foundCategory) AndAlso foundCategory.IsActive Then
+        ElseIf Me._collection.Model.GroupCategories.TryGetCategory(getClassification, foundCategory) AndAlso foundCategory.ContainsUniqueRows Then
 
             getCategory = foundCategory
             getRowAllowed = True
@@ -208,7 +208,7 @@ Partial Public MustInherit Class RowGroupBase
     Private Sub RemoveRowsFromChildren(ByVal objectReading As RowCollection, ByVal sourceGroup As RowGroupBase, ByVal getClassification As ClassificationBase, ByVal removeTracker As RowGroupsRemovedRows)
         ' Visits the groups under this classification and then recurses into each child
         ' classification.
-        For Each item As RowGroupBase In Me._collection.Model.RowGroups.GetChildren(getClassification)
+        For Each item As RowGroupBase In Me._collection.Model.Groups.GetGroupsByClassification(getClassification)
 
             Call Me.RemoveRowsFromChildren(objectReading, sourceGroup, item, removeTracker)
 
@@ -230,7 +230,7 @@ Partial Public MustInherit Class RowGroupBase
 
         ' Only manual groups other than the source lose rows. The source's children are still
         ' visited below.
-        If Not group.Equals(sourceGroup) AndAlso group.Type = RowGroupType.Manual Then
+        If Not group.Equals(sourceGroup) AndAlso group.GroupType = RowGroupType.Manual Then
 
             removedObj = CType(group, ManualRowGroup).RemoveRows(objectReading)
 
@@ -241,9 +241,9 @@ Partial Public MustInherit Class RowGroupBase
 
         End If
 
-        If group.HasChildren = True Then
+        If group.HasChildGroups = True Then
 
-            For Each item As RowGroupBase In group.Children
+            For Each item As RowGroupBase In group.ChildGroups
 
                 Call Me.RemoveRowsFromChildren(objectReading, sourceGroup, item, removeTracker)
 

@@ -83,7 +83,7 @@ Namespace DataModel
 
             Dim r As Row
             For Each r In RowsInternal
-                writer.Write(r.GetIndex())
+                writer.Write(r.TableKeyValue)
                 writer.Write(r.KeyValue)
             Next
             writer.Close()

@@ -946,24 +946,24 @@ Namespace DataModel
                     Continue For
                 End If
 
-                ' The allow or reject verdict is cached per row index, so IsRowAllowed runs at
-                ' most once per index in a call.
-                If rowsRejected.Contains(row.Index) Then
+                ' The allow or reject verdict is cached per row key, so IsRowAllowed runs at
+                ' most once per row in a call.
+                If rowsRejected.Contains(row.KeyValue) Then
                     Continue For
                 End If
 
-                If rowsAdded.Contains(row.Index) Then
+                If rowsAdded.Contains(row.KeyValue) Then
                     Me._rowsLocal.Add(row)
                     r.Add(row)
 
                 Else
                     If Me.IsRowAllowed(row) Then
-                        rowsAdded.Add(row.Index)
+                        rowsAdded.Add(row.KeyValue)
                         Me._rowsLocal.Add(row)
                         r.Add(row)
 
                     Else
-                        rowsRejected.Add(row.Index)
+                        rowsRejected.Add(row.KeyValue)
 
                     End If
 

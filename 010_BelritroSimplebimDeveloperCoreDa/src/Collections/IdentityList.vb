@@ -16,8 +16,8 @@ Namespace Collections
 
         Friend Function TryGetValue(keyValue As Integer, ByRef identity As IdentityBase) As Boolean
             If Me.Dictionary IsNot Nothing Then Return Me.Dictionary.TryGetValue(keyValue, identity)
-            For Each item In Me.Items
-                If item.KeyValue = keyValue Then identity = item : Return True
+            For Each listItem As IdentityBase In Me.Items
+                If listItem.KeyValue = keyValue Then identity = listItem : Return True
             Next
             identity = Nothing
             Return False

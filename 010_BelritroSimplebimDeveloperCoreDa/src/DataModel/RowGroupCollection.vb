@@ -90,7 +90,7 @@ Public NotInheritable Class RowGroupCollection
         Next
 
         'get most specific common root classification:
-        For Each item In rootClassificationList
+        For Each item As KeyValuePair(Of ClassificationBase, Integer) In rootClassificationList
             ' Only a classification counted once per group reaches Me.Count. Entries go in from
             ' the first group's own classification upward, so the first match is the most
             ' specific. With chains C→B→A and D→B→A below the root, the counts are C=1, B=2, A=2,

@@ -5,6 +5,14 @@ Namespace DataModel
 Public MustInherit Class StreamTable
 	Inherits Table
 
+	Protected Sub New(ByVal identity As IdentityBase, ByVal parent As Model, ByVal keyValue As Integer, ByVal initialColumnCapacity As Integer)
+		MyBase.New(identity, parent, keyValue, initialColumnCapacity)
+	End Sub
+
+	Protected Sub New(ByVal source As Table)
+		MyBase.New(source)
+	End Sub
+
 	Private mStream As BinaryReader
 
 	Friend ReadOnly Property Stream As BinaryReader

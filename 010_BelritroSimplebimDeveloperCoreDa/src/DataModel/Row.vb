@@ -430,9 +430,9 @@ Namespace DataModel
                     End Select
                 End If
 
-                ' IsConnected is set on every result, including the empty default. DisposeInternal
-                ' uses this flag to choose how a changed list is written back.
-                rvList.IsConnected = True
+                ' Every result, including the empty default, is connected to this row and column.
+                ' DisposeInternal uses IsConnected to choose how a changed list is written back.
+                rvList.AssignBacklinks(Me, column)
 
                 Return rvList
             End Get
@@ -699,16 +699,16 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasGeometryNodeToRowMap() As Boolean
             Get
-                Return Me.Model.HasRowGeometry3DLookup(Me.KeyValue)
+                Return Me.Model.HasGeometryNodeToRowMap(Me.KeyValue)
             End Get
         End Property
 
         ''' <summary>
-        ''' Gets the 3D geometry node to row map if available, otherwise NULL
+        ''' Gets the 3D geometry node to row map, created when the row has none yet (callers add to it)
         ''' </summary>
         Public ReadOnly Property GeometryNodeToRowMap() As ReferenceGeometry.GeometryNodeToRowMap
             Get
-                Return Me.Model.GetRowGeometry3DLookup(Me.KeyValue)
+                Return Me.Model.GetOrAddGeometryNodeToRowMap(Me.KeyValue)
             End Get
         End Property
 
@@ -718,7 +718,7 @@ Namespace DataModel
         ''' <param name="map">The map.</param>
         ''' <returns>True if the map could be retrieved.</returns>
         Public Function TryGetGeometryNodeToRowMap(ByRef map As ReferenceGeometry.GeometryNodeToRowMap) As Boolean
-            Return Me.Model.TryGetRowGeometry3DLookup(Me.KeyValue, map)
+            Return Me.Model.TryGetGeometryNodeToRowMap(Me.KeyValue, map)
         End Function
 
         ''' <summary>
@@ -1480,7 +1480,7 @@ Namespace DataModel
                                 If references.Count = 0 Then
                                     cellsToDispose.Add(referencingCell)
                                 ElseIf references.IsConnected = True Then
-                                    referencingCell.Table.UpdateCellValue(referencingCell, references)
+                                    referencingCell.Table.CommitReferenceValueList(referencingCell, references)
                                 Else
                                     referencingCell.Row.Cells.Add(referencingCell.Column.Key, references)
                                 End If
@@ -1529,7 +1529,7 @@ Namespace DataModel
 
             ' The node-to-row lookup is held by the model, not the table, so it is removed
             ' separately by row key.
-            Me.Model.RemoveRowGeometry3DLookup(Me._rowKeyValue)
+            Me.Model.RemoveGeometryNodeToRowMap(Me._rowKeyValue)
 
             ' remove row reference
             Me._table = Nothing

@@ -119,62 +119,6 @@ Namespace DataModel
 
 #Region " Serialization "
 
-        ''' <summary>
-        ''' The field order is the stream format, and a reader has to follow the same order. A
-        ''' missing classification or parent is written as -1, and the parent is written by its
-        ''' group ID.
-        ''' </summary>
-        Friend Sub SerializeTo(ByVal section As StreamSectionWriter)
-
-            Dim metaWriter As StreamSectionWriter
-
-            ' temp ID
-            section.Write(Me._groupId)
-
-            ' guid
-            section.Write(Me._guid.ToString)
-
-            ' name
-            section.WriteShaked(Me._name)
-
-            ' classification
-            section.Write(If(Me._classification Is Nothing, -1, Me._classification.GetId))
-
-            ' parent group
-            section.Write(If(Me._parentGroup Is Nothing, -1, Me._parentGroup.GroupId))
-
-            ' collect rows from child groups
-            section.Write(Me._collectRowsFromChildGroups)
-
-            ' identities
-            If Me._identities.Count <> 0 Then
-
-                ' A flag comes first, then the count and the IDs. An empty collection writes only
-                ' False.
-                section.Write(True)
-                section.Write(Me._identities.Count)
-
-                For Each id As IdentityBase In Me._identities
-                    section.Write(id.ID)
-                Next
-
-            Else
-                section.Write(False)
-
-            End If
-
-            ' metadata
-            metaWriter = New StreamSectionWriter(&H3, section)
-            Me._metadata.SerializeTo(metaWriter, False)
-            metaWriter.EndSection()
-
-            ' child class specific serialization
-            AppendChildToStream(section)
-
-            ' property collection
-            Me.GroupProperties.SerializeAll(section)
-
-        End Sub
 
         Friend Sub ResolveParents(ByVal model As ModelRowGroupCollection)
 

@@ -97,7 +97,7 @@ Partial Public MustInherit Class RowGroupBase
 		' name, classification key, parent key, collect flag, identities, metadata, subclass data
 		' and group properties in this same order.
 		section.WriteInt32(Me._keyValue)
-		section.WriteAsciiString(Me._guid.ToString())
+		section.WriteString(Me._guid.ToString())
 		section.WriteString(Me._name)
 		If Me._classification IsNot Nothing Then
 			section.WriteInt32(Me._classification.GetKey)
@@ -123,7 +123,7 @@ Partial Public MustInherit Class RowGroupBase
 		' Metadata goes into its own nested section. It is closed before the subclass data, so the
 		' writes that follow go to the outer section.
 		metadataSection = New StreamSectionWriter(3, section)
-		Me._metadata.Write(metadataSection, False)
+		Me._metadata.Serialize(metadataSection, False)
 		metadataSection.Close()
 		Me.AppendChildToStream(section)
 		Me.GroupProperties.Write(section)

@@ -23,8 +23,8 @@ Public Class RowGroupPropertyCollection
   End Sub
   
   ''' <summary>
-  ''' Writes two blocks in fixed order, definitions then values, each opened with BlockBegin(False)
-  ''' when empty or BlockBegin(True) followed by its count. A reader must expect both blocks.
+  ''' Writes two blocks in fixed order, definitions then values, each opened with WriteBoolean(False)
+  ''' when empty or WriteBoolean(True) followed by its count. A reader must expect both blocks.
   ''' </summary>
   Friend Sub Write(writer As StreamSectionWriter)
     
@@ -32,16 +32,16 @@ Public Class RowGroupPropertyCollection
     
     If Me._propertyDefinitions.Count = 0 Then
       
-      writer.BlockBegin(False)
+      writer.WriteBoolean(False)
       
     Else
       
-      writer.BlockBegin(True)
+      writer.WriteBoolean(True)
       writer.Write(Me._propertyDefinitions.Count)
       ' Only local definitions are written. Inherited ones come from the classification
       ' categories.
       For Each item As RowGroupPropertyDefinition In Me._propertyDefinitions.Values
-        item.Write(writer)
+        item.Serialize(writer)
       Next
     End If
     
@@ -57,11 +57,11 @@ Public Class RowGroupPropertyCollection
     
     If q.Count = 0 Then
       
-      writer.BlockBegin(False)
+      writer.WriteBoolean(False)
       
     Else
       
-      writer.BlockBegin(True)
+      writer.WriteBoolean(True)
       writer.Write(q.Count)
       For Each item As RowGroupProperty In q
         

@@ -68,7 +68,7 @@ Public Class RowGroupPropertyDefinition
     Get
       Select Case DataType
         ' Only these three types count as numeric.
-        Case Columns.ColumnType.RealValue, Columns.ColumnType.MeasureValue, Columns.ColumnType.IntegerValue
+        Case Columns.ColumnType.Double, Columns.ColumnType.MeasureValue, Columns.ColumnType.IntegerValue
           Return True
 
         Case Else
@@ -287,7 +287,7 @@ Public Class RowGroupPropertyDefinition
         If UnitType = UnitType.Other Then
           _unitOverride = New OtherUnit(unitSymbol)
 
-        ElseIf UnitType = UnitType.SoundPressureLevel Then
+        ElseIf UnitType = UnitType.SoundPressure Then
           If unitSymbol = "" Then
             _unitOverride = New SoundPressureUnit(SoundPressureUnitName.dBA)
           End If

@@ -8,7 +8,6 @@ Partial Public MustInherit Class RowGroupBase
     ''' Identifies this group in the visited sets of the tree walks, so a group reached by more than
     ''' one path is handled once.
     ''' </summary>
-    Private _rowsIndex As Integer
     Private _connected As HashSet(Of RowGroupBase)
     Private _ungrouped As UngroupedRowGroup
     Private _childCollectRows As Boolean
@@ -53,7 +52,7 @@ Partial Public MustInherit Class RowGroupBase
         End If
         ' Classifications without a category are skipped, so the list can be shorter than the
         ' classification chain.
-        If _modelRowGroups.DbModelRowGroupCollection.GroupCategories.TryGetCategory(classification, category) Then
+        If _modelRowGroups.Model.GroupCategories.TryGetCategory(classification, category) Then
             result.Add(category)
         End If
     End Sub
@@ -98,10 +97,10 @@ Partial Public MustInherit Class RowGroupBase
     Private Sub UpdateGroupRows(rows As RowCollection, indices As HashSet(Of Integer))
         UpdateRowsIfNeeded()
         rows.Merge(_rows)
-        indices.Add(_rowsIndex)
+        indices.Add(Me.KeyValue)
         If HasChildGroups Then
             For Each childGroup In ChildGroups
-                If Not indices.Contains(childGroup.GetRowsIndex()) Then
+                If Not indices.Contains(childGroup.KeyValue) Then
                     childGroup.UpdateGroupRows(rows, indices)
                 End If
             Next
@@ -112,12 +111,12 @@ Partial Public MustInherit Class RowGroupBase
     ''' </summary>
     Private Function HasRowsInTree(visited As HashSet(Of Integer)) As Boolean
         UpdateRowsIfNeeded()
-        visited.Add(_rowsIndex)
+        visited.Add(Me.KeyValue)
         If _rows.Count > 0 Then
             Return True
         ElseIf HasChildGroups Then
             For Each child In ChildGroups
-                If Not visited.Contains(child.GetRowsIndex()) Then
+                If Not visited.Contains(child.KeyValue) Then
                     If child.HasRowsInTree(visited) Then
                         Return True
                     End If
@@ -168,10 +167,10 @@ Partial Public MustInherit Class RowGroupBase
         Dim args As RowGroupRowsSetEventArgs
         args = New RowGroupRowsSetEventArgs(Me)
         If Me._modelRowGroups IsNot Nothing Then
-            Me._modelRowGroups.DbModelRowGroupCollection.ThrowEvent_RowGroupRowsSet(args)
+            Me._modelRowGroups.Model.OnRowGroupRowsSet(args)
         End If
         If Me._ungrouped IsNot Nothing Then
-            Me._ungrouped.AssignRows()
+            Me._ungrouped.UpdateRows()
         End If
         If Me._raiseRowEvents = True Then
             RaiseEvent RowGroupRowsSet(Me, args)

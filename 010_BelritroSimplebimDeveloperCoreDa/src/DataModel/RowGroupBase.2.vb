@@ -370,7 +370,7 @@ Namespace DataModel
                 ' through Metadata are not seen here.
                 If _containsUniqueRows.HasValue = False Then
 
-                    _containsUniqueRows = Me.Metadata.IsTrue("trueIfAllRowsAreUnique")
+                    _containsUniqueRows = Me.Metadata.Contains("trueIfAllRowsAreUnique")
 
                 End If
 
@@ -388,11 +388,11 @@ Namespace DataModel
                     ' False removes the metadata key instead of storing a false value.
                     If _containsUniqueRows = False Then
 
-                        Me.Metadata.Unset("trueIfAllRowsAreUnique")
+                        Me.Metadata.RemoveItem("trueIfAllRowsAreUnique")
 
                     Else
 
-                        Me.Metadata.SetTrue("trueIfAllRowsAreUnique")
+                        Me.Metadata.SetItem("trueIfAllRowsAreUnique")
 
                     End If
 

@@ -33,7 +33,7 @@ Partial Public MustInherit Class RowGroupBase
 	Private Sub Model_RowRemoved(sender As Model, e As RowRemovedEventArgs)
 		
 		' Keeps this group's rows in step with rows removed from the model.
-		_rowGroupRows.Remove(e.Row)
+		_rowGroupRows.Remove(e.RowReference.RowKeyValue)
 
 	End Sub
 

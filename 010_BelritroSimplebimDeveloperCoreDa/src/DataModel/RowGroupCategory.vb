@@ -69,10 +69,10 @@ Namespace DataModel
       If Me._parent.Contains(item) Then Return False
 
       ' The parent entry is removed while _classification still holds the old value. After the
-      ' assignment, AddCategory registers this object under the new classification.
+      ' assignment, AddVerbose registers this object under the new classification.
       Me._parent.Remove(Me.Classification)
       Me._classification = item
-      Me._parent.AddCategory(Me)
+      Me._parent.AddVerbose(Me)
 
       Return True
     End Function
@@ -280,7 +280,7 @@ Namespace DataModel
           ' translated in the same way.
           Dim props = New RowGroupPropertyDefinition(reader, merge, cube)
 
-          Me.Properties.AddDefinition(props)
+          Me.Properties.Add(props)
         Next
       End If
     End Sub
@@ -290,7 +290,7 @@ Namespace DataModel
     ''' <param name="writer">The <see cref="StreamSectionWriter">StreamSectionWriter</see> to write to.</param>
     ''' <remarks></remarks>
     Friend Sub Serialize(ByVal writer As StreamSectionWriter)
-      writer.WriteInt32(Me._classification.GetKeyValue())
+      writer.WriteInt32(Me._classification.GetKey)
       writer.WriteBoolean(Me._containsUniqueRows)
 
       ' An empty filter is written as a single False with no count, which the reader treats as no
@@ -380,7 +380,7 @@ Namespace DataModel
 
     Private Sub ReleaseReferences()
       Me._classification = Nothing
-      Me._properties.ReleaseItems()
+      Me._properties.DisposeAll()
       Me._parent = Nothing
     End Sub
 

@@ -229,13 +229,8 @@ Namespace DataModel
         ''' Gets the cells.
         ''' </summary>
         ''' <value>The <see cref="RowCellCollection"/>.</value>
-        Public Overridable ReadOnly Property Cells() As RowCellCollection
-            Get
-                ' The cell collection belongs to the table and is looked up by this row's key on
-                ' every access.
-                Return Me._table.GetRowCellCollection(Me.KeyValue)
-            End Get
-        End Property
+        ''' <remarks>Each kind of row keeps its cells its own way (every concrete row overrides this).</remarks>
+        Public MustOverride ReadOnly Property Cells() As RowCellCollection
 
 
         ''' <summary>
@@ -246,7 +241,7 @@ Namespace DataModel
             Get
                 ' Callers check this first so that rows without a cell collection give empty
                 ' results.
-                Return Me._table.ContainsRowCellCollection(Me.KeyValue)
+                Return Me.Cells IsNot Nothing
             End Get
         End Property
 
@@ -264,7 +259,7 @@ Namespace DataModel
         Private Function GetReferencedByCollection() As ReferenceValueList
             ' A row without cells yields a new empty list, never Nothing.
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy()
+                Return Me.ReferencedByRows
             End If
 
             Return New ReferenceValueList()
@@ -281,7 +276,7 @@ Namespace DataModel
         ''' </returns>
         Private Function GetReferencedByCollection(tableKeyValue As Integer) As ReferenceValueList
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy(tableKeyValue)
+                Return Me.ReferencedByRowsOfTable(tableKeyValue)
             End If
 
             Return New ReferenceValueList()
@@ -303,7 +298,7 @@ Namespace DataModel
                 If Me.Model.Tables.TryGetTable(tableIdentity, foundTable) = False Then
                     Return New ReferenceValueList()
                 End If
-                Return Me.Cells.GetReferencedBy(foundTable.KeyValue)
+                Return Me.ReferencedByRowsOfTable(foundTable.KeyValue)
 
             End If
 
@@ -339,7 +334,7 @@ Namespace DataModel
         ''' </returns>
         Private Function GetReferencedByCollection(tableClassification As ClassificationBase, columnIdentity As IdentityBase) As ReferenceValueList
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy(tableClassification, columnIdentity, Me.Model)
+                Return Me.ReferencedByRowsOfClassification(tableClassification, columnIdentity)
             End If
 
             Return New ReferenceValueList()
@@ -357,7 +352,7 @@ Namespace DataModel
         ''' </returns>
         Private Function GetReferencedByCollection(tableKeyValue As Integer, columnKeyValue As Integer) As ReferenceValueList
             If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedBy(tableKeyValue, columnKeyValue)
+                Return Me.ReferencedByRowsOfColumn(tableKeyValue, columnKeyValue)
             End If
 
             Return New ReferenceValueList()
@@ -435,9 +430,9 @@ Namespace DataModel
                     End Select
                 End If
 
-                ' IsConnected is set on every result, including the empty default. DisposeInternal
-                ' uses this flag to choose how a changed list is written back.
-                rvList.IsConnected = True
+                ' Every result, including the empty default, is connected to this row and column.
+                ' DisposeInternal uses IsConnected to choose how a changed list is written back.
+                rvList.AssignBacklinks(Me, column)
 
                 Return rvList
             End Get
@@ -500,7 +495,7 @@ Namespace DataModel
         Public ReadOnly Property ReferencedBy(tableKey As TableKey, columnKey As ColumnKey) As ReferenceValueList
             Get
                 Me.CheckDisposed()
-                Return Me.Cells.GetReferencedBy(tableKey.Value, columnKey.Value)
+                Return Me.ReferencedByRowsOfColumn(tableKey.Value, columnKey.Value)
             End Get
         End Property
 
@@ -580,11 +575,11 @@ Namespace DataModel
         ''' </value>
         Public ReadOnly Property ReferencedByCells() As ReadOnlyCollection(Of Cell)
             Get
-                ' A row without cells returns an empty read-only collection rather than Nothing.
-                If Me.HasCells = False Then
-                    Return New List(Of Cell).AsReadOnly
+                ' A row nothing references returns an empty read-only collection rather than Nothing.
+                If Me.HasReferencedByData = False Then
+                    Return New List(Of Cell)().AsReadOnly
                 End If
-                Return Me.Cells.GetCellsThatReference(Me.Model).AsReadOnly
+                Return Me.ReferencedByData.ReferencedByCells(Me.Model).AsReadOnly
             End Get
         End Property
 
@@ -704,16 +699,16 @@ Namespace DataModel
         ''' </summary>
         Public ReadOnly Property HasGeometryNodeToRowMap() As Boolean
             Get
-                Return Me.Model.HasRowGeometry3DLookup(Me.KeyValue)
+                Return Me.Model.HasGeometryNodeToRowMap(Me.KeyValue)
             End Get
         End Property
 
         ''' <summary>
-        ''' Gets the 3D geometry node to row map if available, otherwise NULL
+        ''' Gets the 3D geometry node to row map, created when the row has none yet (callers add to it)
         ''' </summary>
         Public ReadOnly Property GeometryNodeToRowMap() As ReferenceGeometry.GeometryNodeToRowMap
             Get
-                Return Me.Model.GetRowGeometry3DLookup(Me.KeyValue)
+                Return Me.Model.GetOrAddGeometryNodeToRowMap(Me.KeyValue)
             End Get
         End Property
 
@@ -723,7 +718,7 @@ Namespace DataModel
         ''' <param name="map">The map.</param>
         ''' <returns>True if the map could be retrieved.</returns>
         Public Function TryGetGeometryNodeToRowMap(ByRef map As ReferenceGeometry.GeometryNodeToRowMap) As Boolean
-            Return Me.Model.TryGetRowGeometry3DLookup(Me.KeyValue, map)
+            Return Me.Model.TryGetGeometryNodeToRowMap(Me.KeyValue, map)
         End Function
 
         ''' <summary>
@@ -783,7 +778,7 @@ Namespace DataModel
                     ' A source with only a transformation is copied as well, matching
                     ' HasReferenceGeometry.
                     If sourceRow.HasReferenceGeometry3D = True OrElse sourceRow.HasTransformation3D = True Then
-                        Me.ReferenceGeometry3D.CopyFrom(sourceRow.ReferenceGeometry3D)
+                        Me.ReferenceGeometry3D.ReplaceActors(sourceRow.ReferenceGeometry3D)
                     End If
 
                     ' handle appearance3D
@@ -1452,13 +1447,13 @@ Namespace DataModel
             ' retrieve the cells that reference the current row
             If Me.Model.IsClearing() = False Then
                 ' A table without a referenced-by index is searched for cells holding this row's
-                ' reference. Otherwise the row's own cells give the referencing cells. A row
-                ' without cells in a table that keeps the index yields no list, and the cleanup
-                ' below is skipped.
+                ' reference. Otherwise the row's referenced-by index gives the referencing cells. A
+                ' row nothing references in a table that keeps the index yields no list, and the
+                ' cleanup below is skipped.
                 If Me.Table.AllowReferencedBy = False Then
-                    referencingCells = Me.Table.GetCellsThatReference(Me.Reference)
-                ElseIf Me.HasCells = True Then
-                    referencingCells = Me.Cells.GetCellsThatReference(Me.Model)
+                    referencingCells = Me.Table.GetCellReferentes(Me.Reference)
+                ElseIf Me.HasReferencedByData = True Then
+                    referencingCells = Me.ReferencedByData.ReferencedByCells(Me.Model)
                 End If
             End If
 
@@ -1485,7 +1480,7 @@ Namespace DataModel
                                 If references.Count = 0 Then
                                     cellsToDispose.Add(referencingCell)
                                 ElseIf references.IsConnected = True Then
-                                    referencingCell.Table.UpdateCellValue(referencingCell, references)
+                                    referencingCell.Table.CommitReferenceValueList(referencingCell, references)
                                 Else
                                     referencingCell.Row.Cells.Add(referencingCell.Column.Key, references)
                                 End If
@@ -1534,7 +1529,7 @@ Namespace DataModel
 
             ' The node-to-row lookup is held by the model, not the table, so it is removed
             ' separately by row key.
-            Me.Model.RemoveRowGeometry3DLookup(Me._rowKeyValue)
+            Me.Model.RemoveGeometryNodeToRowMap(Me._rowKeyValue)
 
             ' remove row reference
             Me._table = Nothing

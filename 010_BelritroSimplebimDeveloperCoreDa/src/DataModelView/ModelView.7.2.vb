@@ -60,21 +60,6 @@ Namespace DataModelView
 
 
 
-        Friend Sub RaiseTableAdded(ByVal table As TableView)
-            Dim eventArgs As TableViewAddedEventArgs = Nothing
-
-            ' Event args are built only when they will be raised or collected, which skips the
-            ' IncludesCoreProperties lookup when the notice would be dropped.
-            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
-                eventArgs = New TableViewAddedEventArgs(table, Me.IncludesCoreProperties(table))
-
-                If Me.IsSuspendedEvents Then
-                    Call Me._modelViewChangeEvents.Add(eventArgs)
-                Else
-                    RaiseEvent TableViewAdded(Me, eventArgs)
-                End If
-            End If
-        End Sub
 
         ''' <summary>
         ''' Listeners receive only a key built from the index, not the table view.
@@ -98,25 +83,6 @@ Namespace DataModelView
 
 
 
-        Friend Sub RaiseColumnAdded(ByVal column As ColumnView)
-
-            Dim eventArgs As ColumnViewAddedEventArgs
-
-            If Not Me.IsSuspendedEvents OrElse Me._suspendedEventsCollected Then
-                ' DirectCast throws InvalidCastException if ParentTable is not a TableView.
-                eventArgs = New ColumnViewAddedEventArgs(
-                DirectCast(column.ParentTable, TableView).GetModelViewInternalRef(),
-                column.GetModelViewInternalRef(),
-                DirectCast(column.ParentTable, TableView).IncludesCoreProperties(column))
-
-                If Me.IsSuspendedEvents Then
-                    Call Me._modelViewChangeEvents.Add(eventArgs)
-                Else
-                    RaiseEvent ColumnViewAdded(Me, eventArgs)
-                End If
-            End If
-
-        End Sub
 
         Friend Sub RaiseColumnRemoved(ByVal tableIndex As Integer,
                                       ByVal columnIndex As Integer,

@@ -89,26 +89,6 @@ Namespace DataModelView
             End If
         End Sub
 
-        ''' <summary>
-        ''' Raise the event that a row view group was removed.
-        ''' </summary>
-        Friend Sub RaiseRowViewGroupRemoved(ByVal groupKey As GroupKey, ByVal wasFilteredIn As Boolean)
-            Dim args As RowViewGroupRemovedEventArgs = Nothing
-            ' The filtered-in group set is updated before the early return, so it stays in step
-            ' with the groups even when the notice itself is dropped during an update.
-            If wasFilteredIn Then
-                Me.FilteredInRowViewGroups.Remove(groupKey.Value)
-            End If
-            If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
-            ' The args keep wasFilteredIn, so listeners can still tell whether the group had been
-            ' filtered in after it has already left FilteredInRowViewGroups.
-            args = New RowViewGroupRemovedEventArgs(groupKey, wasFilteredIn)
-            If Me.IsSuspendedEvents Then
-                _modelViewChangeEvents.Add(args)
-            Else
-                RaiseEvent RowViewGroupRemoved(Me, args)
-            End If
-        End Sub
 
         ''' <summary>
         ''' Raise the event that all row view groups were cleared.
@@ -117,7 +97,7 @@ Namespace DataModelView
             Dim args As RowViewGroupsClearedEventArgs = Nothing
             ' As with a single group removal, the filtered-in set is cleared even when no notice
             ' will be raised or queued.
-            Me.FilteredInRowViewGroups.Clear()
+            Me.FilteredInGroups.Clear()
             If Me.IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
             args = New RowViewGroupsClearedEventArgs()
             If Me.IsSuspendedEvents Then
@@ -185,21 +165,6 @@ Namespace DataModelView
                 Return _inScopeTables
             End Get
         End Property
-        ''' <summary>
-        ''' Get the collection of model tables in scope in the model view.
-        ''' </summary>      
-        ''' <remarks>
-        ''' This is a thread safe property.
-        ''' The returned collection is a readonly snapshot and cannot be modified.
-        ''' </remarks>
-        Public ReadOnly Property ModelTables As DataModel.ModelTableCollection
-            Get
-                EnsureSnapshots()
-                ' CType throws InvalidCastException if the in-scope model tables cannot be
-                ' converted to ModelTableCollection.
-                Return CType(_inScopeTables.ModelTables, ModelTableCollection)
-            End Get
-        End Property
 
         ''' <summary>
         ''' Get the dictionary of filtered tables. 
@@ -216,17 +181,6 @@ Namespace DataModelView
                 Return output
             End Get
         End Property
-        ''' <summary>
-        ''' Assure the set of filtered tables is reloaded for the given model table .
-        ''' </summary>      
-        Friend Sub OnModelTableFiltered(ByVal table As Table)
-
-            Dim tableView = DirectCast(Me.FilteredInTableDictionary.TryGetValue(table.Key), TableView)
-            ' Tables that are not filtered in are skipped, and their views are not reloaded.
-            If tableView IsNot Nothing Then
-                tableView.OnModelTableFiltered(table)
-            End If
-        End Sub
 
 #End Region
 

@@ -1,4 +1,4 @@
-' Written for the build from the callers in ModelView.2/5.2 (ReloadModel, LoadModel) and
+' Written for the build from the callers in ModelView.2/5.2/8.2 (ReloadModel, LoadModel, the scope getters) and
 ' ModelViewInscopeTableCollection (Add, Remove): the model view's table views are created the way
 ' TableView creates its column and row views (Before/GetNew/After hooks), and the in-scope table
 ' collection reports additions and removals through the TableViewAdded/TableViewRemoved events.
@@ -34,6 +34,15 @@ Namespace DataModelView
                     rowPosition += 1
                 Next
             Next
+        End Sub
+
+        ''' <summary>
+        ''' Loads the connected model's scope (table views, groups, actors) when it has not been loaded yet.
+        ''' </summary>
+        Private Sub EnsureSnapshots()
+            If _inScopeTables Is Nothing AndAlso _model IsNot Nothing Then
+                LoadModel(_model)
+            End If
         End Sub
 
         Friend Sub NotifyScopeTableAdd(ByVal tableView As TableView)

@@ -37,15 +37,15 @@ Partial Public MustInherit Class ModelView
         Me.CheckDisposed()
         Dim result As New RowViewCollection
         'Get the top level rows
-        Dim allRows As RowCollection = Me.Model.RunQuery(query)
-        ' Result order follows the order of the model query. Rows whose table category has no
-        ' table in this view are skipped without error.
+        Dim allRows As RowCollection = Global.Belritro.Simplebim.Developer.Core.DataCube.Query.Engine.Run(query)
+        ' Result order follows the order of the model query. Rows whose table has no table view
+        ' here are skipped without error.
         For Each row As Row In allRows
             Dim tableView As TableView =
-                     Me.FilteredInTables(row.TableCategory.Name)
+                     Me.FilteredInTables.Item(row.Table.Key)
             Dim tableRowView As RowView = Nothing
             If tableView IsNot Nothing Then
-                tableRowView = tableView.Item(row)
+                tableView.FilteredInRows.TryGetRow(row, tableRowView)
             End If
             If tableRowView IsNot Nothing Then
                 result.Add(tableRowView)
@@ -54,11 +54,11 @@ Partial Public MustInherit Class ModelView
                 ' is in scope.
                 If Not runOnFilteredIn Then
                     'Row is not filtered in, do thest whether it is in scope
-                    tableView = Me.InScopeTables(row.TableCategory.Name)
+                    tableView = Me.InScopeTables(row.Table.KeyValue)
                     If tableView IsNot Nothing Then
                         ' The row view comes from InScopeRows, not Item. A table can be in scope
                         ' while the given row is not, and that row is skipped.
-                        tableRowView = tableView.InScopeRows(row)
+                        tableView.InScopeRows.TryGetRow(row, tableRowView)
                         If tableRowView IsNot Nothing Then
                             result.Add(tableRowView)
                         End If
@@ -107,9 +107,9 @@ Partial Public MustInherit Class ModelView
         Me.CheckDisposed()
         ' The 3D check runs first. A key value known as both a 3D and a 2D actor is always treated
         ' as 3D.
-        If Model.HasActor3DId(actorKeyValue) Then
+        If Model.IsActor3DKeyValue(actorKeyValue) Then
             Return GetPickCandidate3DRows(New Actor3DKey(actorKeyValue))
-        ElseIf Model.HasActor2DId(actorKeyValue) Then
+        ElseIf Model.IsActor2DKeyValue(actorKeyValue) Then
             Return GetPickCandidate2DRows(New Actor2DKey(actorKeyValue))
         Else
             ' A key value unknown to the model as either kind of actor gives an empty collection.
@@ -197,7 +197,7 @@ Partial Public MustInherit Class ModelView
         ' Any exception from the solver, including one from a Nothing solver, is logged at info
         ' level and turned into Nothing. Callers treat this as "nothing picked".
         Try
-            pickedRow = solver.Solve(candidates)
+            pickedRow = solver.GetPickedRow(candidates)
         Catch e As Exception
             JalroNia.Core.Common.Log.ReportInfo(JalroNia.Core.Localization.LocaleResourceHelper.GetMessage(3020), e)
             pickedRow = Nothing
@@ -221,7 +221,7 @@ Partial Public MustInherit Class ModelView
         ' A failing expansion is logged and yields an empty collection, so callers never see the
         ' solver's exception.
         Try
-            result = solver.Expand(sampleRow)
+            result = solver.ExpandPickedRow(sampleRow)
         Catch e As Exception
             JalroNia.Core.Common.Log.ReportInfo(JalroNia.Core.Localization.LocaleResourceHelper.GetMessage(3072), e)
             result = New RowViewCollection()
@@ -342,8 +342,8 @@ Partial Public MustInherit Class ModelView
     ''' <returns>Actor3DKeyCollection.</returns>
     Function GetPickedActor3DKeys(ByVal actorKeyValue As Integer, ByVal solver As IPickSolver) As Actor3DKeyCollection
         Me.CheckDisposed()
-        ' One key is added for each expanded row that has a 3D actor. Rows with only a 2D actor,
-        ' or no actor, add nothing.
+        ' The 3D actor keys of each expanded row are added. Rows with only 2D actors, or none,
+        ' add nothing.
         Dim result As New Actor3DKeyCollection
         Dim rows As RowViewCollection = Me.GetPickSolved(actorKeyValue, solver)
         ' When nothing was picked or the expansion was empty, the loop is skipped and an empty
@@ -353,8 +353,10 @@ Partial Public MustInherit Class ModelView
             Return New Actor3DKeyCollection
         End If
         For Each row As RowView In rows
-            If row.HasActor3D Then
-                result.Add(row.Reference.Actor3DKey)
+            If row.ModelRow.HasActors3D Then
+                For Each key As Actor3DKey In row.ModelRow.ReferenceGeometry3D.ActorKeys
+                    result.Add(key)
+                Next
             End If
         Next
 
@@ -393,8 +395,10 @@ Partial Public MustInherit Class ModelView
         For Each row As RowView In rows
             ' Rows without a 2D actor are skipped. The result can therefore be empty even when
             ' rows were picked.
-            If row.HasActor2D Then
-                result.Add(row.Reference.Actor2DKey)
+            If row.ModelRow.HasActors2D Then
+                For Each key As Actor2DKey In row.ModelRow.ReferenceGeometry2D.ActorKeys
+                    result.Add(key)
+                Next
             End If
         Next
 

@@ -109,13 +109,13 @@ Partial Public MustInherit Class ModelView
     ''' <summary>
     ''' The event carries the reference's table and row keys, not a RowView.
     ''' </summary>
-    Friend Sub OnRowViewRemoved(ByVal reference As ReferenceValue, ByVal permanently As Boolean)
+    Friend Sub OnRowViewRemoved(ByVal reference As ReferenceValue, ByVal wasFilteredIn As Boolean)
         ' Membership in the reference sets is read before the suspension test, just as in
         ' OnRowViewAdded.
         Dim lWasIn2D As Boolean = mActor2DReferences.Contains(reference.RowKeyValue)
         Dim lWasIn3D As Boolean = mActor3DReferences.Contains(reference.RowKeyValue)
         If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
-        Dim lEventArgs As New RowViewRemovedEventArgs(reference.TableKey, reference.RowKey, permanently, lWasIn3D, lWasIn2D)
+        Dim lEventArgs As New RowViewRemovedEventArgs(reference.TableKey, reference.RowKey, wasFilteredIn, lWasIn3D, lWasIn2D)
         If IsSuspendedEvents Then
             mSuspendedChanges.Add(lEventArgs)
             Return

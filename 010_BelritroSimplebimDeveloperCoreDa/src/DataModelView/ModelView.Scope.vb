@@ -1,7 +1,8 @@
-' Written for the build from the callers in ModelView.2/5.2/8.2 (ReloadModel, LoadModel, the scope getters) and
-' ModelViewInscopeTableCollection (Add, Remove): the model view's table views are created the way
+' Written for the build from the callers in ModelView.2/5.2/8.2 (ReloadModel, LoadModel, the scope getters),
+' TableView (AddRowView, RemoveRowView) and ModelViewInscopeTableCollection (Add, Remove): the model view's table views are created the way
 ' TableView creates its column and row views (Before/GetNew/After hooks), and the in-scope table
-' collection reports additions and removals through the TableViewAdded/TableViewRemoved events.
+' collection reports additions and removals through the TableViewAdded/TableViewRemoved events; row views
+' are registered as the mother rows of their actors in the actor maps ModelView.14/15 read.
 Namespace DataModelView
 
     Partial Public MustInherit Class ModelView
@@ -9,10 +10,18 @@ Namespace DataModelView
         Private Sub CreateTableViews()
             Dim view As TableView
             BeforeCreateTables()
+            aR8QRF1YCa = New ActorRowViewCollection
+            IHwQU9dSBP = New ActorRowViewCollection
+            m_filteredInMotherRows3D = New FilteredInRowCollection
+            m_filteredInMotherRows2D = New FilteredInRowCollection
             For Each modelTable As DataModel.Table In Model.Tables
                 view = GetNewTable(modelTable)
                 If view IsNot Nothing Then
                     _inScopeTables.Add(view)
+                    ' A table view creates its row views itself; the model view registers them.
+                    For Each row As RowView In view.InScopeRows
+                        AddInScopeRow(row)
+                    Next
                 End If
             Next
             _inScopeTables.TrimExcess()
@@ -43,6 +52,48 @@ Namespace DataModelView
             If _inScopeTables Is Nothing AndAlso _model IsNot Nothing Then
                 LoadModel(_model)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Registers an in-scope row view as the mother row of its 3D and 2D actors (the first row
+        ''' registered for an actor keeps it), and among the filtered-in mother rows when its table
+        ''' view filters it in.
+        ''' </summary>
+        Friend Sub AddInScopeRow(ByVal row As RowView)
+            Dim filteredIn As Boolean = row.Table.IsRowFilteredIn(row)
+            If row.ModelRow.HasActors3D Then
+                For Each key As Identification.Actor3DKey In row.ModelRow.ReferenceGeometry3D.ActorKeys
+                    If TryRegisterActorRow(key.Value, row, aR8QRF1YCa) AndAlso filteredIn Then
+                        m_filteredInMotherRows3D(key.Value) = row
+                    End If
+                Next
+            End If
+            If row.ModelRow.HasActors2D Then
+                For Each key As Identification.Actor2DKey In row.ModelRow.ReferenceGeometry2D.ActorKeys
+                    If TryRegisterActorRow(key.Value, row, IHwQU9dSBP) AndAlso filteredIn Then
+                        m_filteredInMotherRows2D(key.Value) = row
+                    End If
+                Next
+            End If
+        End Sub
+
+        ''' <summary>Drops the row view as the mother row of the actors it was registered for.</summary>
+        Friend Sub RemoveInScopeRow(ByVal row As RowView)
+            RemoveActorRow(row, aR8QRF1YCa)
+            RemoveActorRow(row, IHwQU9dSBP)
+        End Sub
+
+        ''' <summary>Drops the row view from the filtered-in mother rows.</summary>
+        Friend Sub RemoveFilteredInRow(ByVal row As RowView)
+            RemoveActorRow(row, m_filteredInMotherRows3D)
+            RemoveActorRow(row, m_filteredInMotherRows2D)
+        End Sub
+
+        Private Shared Sub RemoveActorRow(ByVal row As RowView, ByVal rows As Dictionary(Of Integer, RowView))
+            If rows Is Nothing Then Return
+            For Each keyValue As Integer In New List(Of Integer)(From entry In rows Where entry.Value Is row Select entry.Key)
+                rows.Remove(keyValue)
+            Next
         End Sub
 
         Friend Sub NotifyScopeTableAdd(ByVal tableView As TableView)

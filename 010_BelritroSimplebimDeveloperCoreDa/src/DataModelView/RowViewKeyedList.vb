@@ -2,7 +2,8 @@ Namespace DataModelView
 
     ''' <summary>
     ''' Written for the build from its one caller, TableViewInScopeRowCollection: the row views of
-    ''' one table view, in the order they were added, found by each row's key value.
+    ''' one table view, in the order they were added, found by each row's key value (Remove for
+    ''' TableView.RemoveRowView).
     ''' </summary>
     Friend NotInheritable Class RowViewKeyedList
         Implements IEnumerable(Of RowView)
@@ -31,6 +32,15 @@ Namespace DataModelView
             If _byKeyValue.ContainsKey(rowView.KeyValue) Then Return False
             _byKeyValue.Add(rowView.KeyValue, rowView)
             _list.Add(rowView)
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' Removes the row view held under its key and answers whether one was held.
+        ''' </summary>
+        Friend Function Remove(rowView As RowView) As Boolean
+            If Not _byKeyValue.Remove(rowView.KeyValue) Then Return False
+            _list.Remove(rowView)
             Return True
         End Function
 

@@ -192,7 +192,7 @@ Namespace DataModelView
 
                 writer.WriteInt32(view.Key.Value)
 
-                If (view.HasDefaultIdentity()) Then
+                If (view.IsDefaultIdentitySet) Then
                     writer.WriteInt32(view.DefaultIdentity.Key.Value)
                 Else
                     writer.WriteInt32(-1)
@@ -207,13 +207,13 @@ Namespace DataModelView
             ' Each section is prefixed with the table key so the classifications can be matched to
             ' their table on reading.
             writer.WriteInt32(KeyValue)
-            _columnClassifications.Write(writer)
+            _columnClassifications.ToStream(writer)
         End Sub
 
         Friend Sub WriteRowClassifications(writer As StreamSectionWriter)
 
             writer.WriteInt32(KeyValue)
-            _rowClassifications.Write(writer)
+            _rowClassifications.ToStream(writer)
         End Sub
 
         Friend Sub ResetClassifications()
@@ -359,7 +359,7 @@ Namespace DataModelView
                 _modelView.RemoveFilteredInRow(rowItem)
 
                 ' remove the row from the row classifications
-                _rowClassifications.Remove(rowItem)
+                _rowClassifications.RemoveRowAllClassifications(rowItem)
 
                 ' remove the row from the column indexes
                 For Each view As ColumnView In InScopeColumns
@@ -367,22 +367,22 @@ Namespace DataModelView
                     ' Only columns that already have an index are touched.
                     If (view.HasIndex) Then
 
-                        view.GetIndex(False).Remove(rowItem)
+                        view.GetIndex(False).RemoveRow(rowItem)
 
                     End If
                 Next
 
                 ' The filter result and the reference are taken while the row is still in scope
-                ' and before Release, so RemoveInScopeRelationship gets both without reading the
-                ' released row.
+                ' and before Dispose, so OnRowViewRemoved gets both without reading the disposed
+                ' row.
                 isRowFilteredIn = RowFilter(rowItem)
 
                 _inScopeRows.Remove(rowItem)
 
                 ' remove the relationship of the row's reference value
                 reference = rowItem.Reference
-                rowItem.Release()
-                _modelView.RemoveInScopeRelationship(reference, isRowFilteredIn)
+                rowItem.Dispose()
+                _modelView.OnRowViewRemoved(reference, isRowFilteredIn)
 
                 returnValue = True
             Else
@@ -491,7 +491,7 @@ Namespace DataModelView
                     ' clear the custom default column
                     _defaultColumn = Nothing
 
-                    ModelView.NotifyDefaultColumnChanged(previous, _defaultColumn)
+                    ModelView.RaiseTableDefaultColumnChanged(previous, _defaultColumn)
                     Return
 
                 ElseIf (value = previous) Then
@@ -510,7 +510,7 @@ Namespace DataModelView
 
                 _defaultColumn = value
 
-                ModelView.NotifyDefaultColumnChanged(previous, _defaultColumn)
+                ModelView.RaiseTableDefaultColumnChanged(previous, _defaultColumn)
 
             End Set
 
@@ -721,7 +721,7 @@ Namespace DataModelView
             If (CType(_table.Identities, ItemIdentityCollection).Contains(key)) Then
 
                 Return SetDefaultIdentity(CType(_table.Identities, ItemIdentityCollection) _
-                    .GetByKeyValue(key.Value))
+                    .Item(key.Value))
 
             Else
 
@@ -737,7 +737,7 @@ Namespace DataModelView
             If (CType(_table.Identities, ItemIdentityCollection).Contains(identityKeyValue)) Then
 
                 Return SetDefaultIdentity(CType(_table.Identities, ItemIdentityCollection) _
-                    .GetByKeyValue(identityKeyValue))
+                    .Item(identityKeyValue))
 
             Else
                 Return False
@@ -839,7 +839,7 @@ Namespace DataModelView
                     oldColumnView = _inScopeColumns.Item(modelColumn.KeyValue)
                     _inScopeColumns.Remove(oldColumnView.KeyValue)
                     _inScopeColumns.Add(newColumnView)
-                    _inScopeColumns.SetItem(modelColumn.KeyValue, newColumnView)
+                    _inScopeColumns.Update(modelColumn.KeyValue, newColumnView)
 
                 Else
 
@@ -872,7 +872,7 @@ Namespace DataModelView
 
             ' clean up the replaced or removed column view
             If (oldColumnView IsNot Nothing) Then
-                oldColumnView.Release()
+                oldColumnView.Dispose()
             End If
 
             Return returnValue
@@ -1128,7 +1128,7 @@ Namespace DataModelView
             ElseIf (colorResolved) Then
 
                 ' no color from self, is there one from the model view?
-                If (Not ModelView.TryGetAppearance3DOverrideColor(color)) Then
+                If (Not ModelView.TryGetOwnAppearance3DColor(color)) Then
 
                     ' no color from model view, use own model table
                     Return ModelTable.TryGetAppearance3DColor(color)
@@ -1195,7 +1195,7 @@ Namespace DataModelView
 
             ElseIf (transparencyResolved) Then
 
-                If (Not ModelView.TryGetAppearance3DOverrideTransparency(transparency)) Then
+                If (Not ModelView.TryGetOwnAppearance3DTransparency(transparency)) Then
 
                     ' no transparency from model view, use own model table
                     Return ModelTable.TryGetAppearance3DTransparency(transparency)
@@ -1544,19 +1544,19 @@ Namespace DataModelView
             End If
 
             ' dispose of collections
-            _inScopeRows.Clear()
+            _inScopeRows.Dispose()
             _inScopeRows = Nothing
 
-            _rowClassifications.Clear()
+            _rowClassifications.Dispose()
             _rowClassifications = Nothing
 
-            _columnClassifications.Clear()
+            _columnClassifications.Dispose()
             _columnClassifications = Nothing
 
-            _inScopeColumns.Clear()
+            _inScopeColumns.Dispose()
             _inScopeColumns = Nothing
 
-            _filteredInColumns.Clear()
+            _filteredInColumns.Dispose()
             _filteredInColumns = Nothing
 
             ' null references

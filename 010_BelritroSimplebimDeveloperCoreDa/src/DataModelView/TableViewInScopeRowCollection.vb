@@ -28,6 +28,10 @@ Namespace DataModelView
 			Return Me._Rows.QueryAdd(rowView)
 		End Function
 
+		Friend Function Remove(ByVal rowView As RowView) As Boolean
+			Return Me._Rows.Remove(rowView)
+		End Function
+
 #End Region
 
 #Region " metadata "
@@ -44,8 +48,8 @@ Namespace DataModelView
 		Public ReadOnly Property First() As RowView
 			Get
 				' The first row in enumeration order, or Nothing when the collection is empty.
-				For Each m In Me
-					Return m
+				For Each item In Me
+					Return item
 				Next
 				Return Nothing
 			End Get

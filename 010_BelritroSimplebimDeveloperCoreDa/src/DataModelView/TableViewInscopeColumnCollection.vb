@@ -32,7 +32,7 @@ Namespace DataModelView
             ' about the column.
             _dictionary.Add(item.KeyValue, item)
             ' The model view is told only after the column is in both the list and the dictionary.
-            _parent.ModelView.AddInscopeColumn(item)
+            _parent.ModelView.RaiseColumnViewAdded(item)
         End Sub
         Friend Sub Update(ByVal keyValue As Integer, ByVal item As ColumnView)
             ' The indexer adds the entry if the key is absent. Only the dictionary changes here;
@@ -43,15 +43,15 @@ Namespace DataModelView
             Dim wasRemoved As Boolean
             Dim column As ColumnView = Nothing
             If _dictionary.TryGetValue(keyValue, column) Then
-                ' The parent table drops the column first. Its result tells the model view whether
-                ' the column also left the table.
-                Dim removedFromTable As Boolean = _parent.RemoveColumn(column)
+                ' Whether the column was filtered in is read first; it tells the model view whether
+                ' the removal changed the table's filtered-in columns.
+                Dim removedFromTable As Boolean = _parent.IsColumnFilteredIn(column)
                 _list.Remove(column)
                 _dictionary.Remove(keyValue)
 
                 ' The model view is notified last, once the column is gone from both the list and
                 ' the dictionary.
-                _parent.ModelView.RemoveInscopeColumn(_parent.KeyValue, keyValue, removedFromTable)
+                _parent.ModelView.RaiseColumnViewRemoved(_parent.KeyValue, keyValue, removedFromTable)
                 wasRemoved = True
             Else
                 ' An unknown key changes nothing and notifies no one.

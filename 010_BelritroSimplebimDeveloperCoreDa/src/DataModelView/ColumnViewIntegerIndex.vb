@@ -31,7 +31,7 @@ Public NotInheritable Class ColumnViewIntegerIndex
         Dim values As List(Of DataModel.CellValueBase) = New List(Of DataModel.CellValueBase)
         ' Each distinct value gets a new IntegerValue wrapper, so callers never share cell value
         ' instances with the index.
-        For Each e As Integer In Me.ValueDistribution.GetDistinctValues()
+        For Each e As Integer In Me.InScopeValues.GetAvailableValues()
             Dim rm As New IntegerValue(e)
             values.Add(rm)
         Next
@@ -59,10 +59,10 @@ Public NotInheritable Class ColumnViewIntegerIndex
     ''' </summary>
     Public Overrides Function GetFilteredInCellValues() As System.Collections.ObjectModel.ReadOnlyCollection(Of DataModel.CellValueBase)
 
-        ' Filtering must be resolved before FilteredInValueDistribution is read.
+        ' Filtering must be resolved before FilteredInValues is read.
         ResolveFilteredInIfNeeded()
         Dim values As List(Of DataModel.CellValueBase) = New List(Of DataModel.CellValueBase)
-        For Each e As Integer In Me.FilteredInValueDistribution.GetDistinctValues()
+        For Each e As Integer In Me.FilteredInValues.GetAvailableValues()
             Dim rm As New IntegerValue(e)
             values.Add(rm)
         Next

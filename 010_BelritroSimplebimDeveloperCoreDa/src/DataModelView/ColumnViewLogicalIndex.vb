@@ -29,7 +29,7 @@ Public NotInheritable Class ColumnViewLogicalIndex
         Dim values As List(Of DataModel.CellValueBase) = New List(Of DataModel.CellValueBase)
         ' Every distinct LogicalType is wrapped in a new LogicalValue, so no instance is shared
         ' between calls.
-        For Each e As LogicalType In Me.ValueDistribution.GetDistinctValues()
+        For Each e As LogicalType In Me.InScopeValues.GetAvailableValues()
             Dim rm As New LogicalValue(e)
             values.Add(rm)
         Next
@@ -62,7 +62,7 @@ Public NotInheritable Class ColumnViewLogicalIndex
         ' Resolve the filter first, since the filtered-in distribution depends on it.
         ResolveFilteredInIfNeeded()
         Dim values As List(Of DataModel.CellValueBase) = New List(Of DataModel.CellValueBase)
-        For Each e As LogicalType In Me.FilteredInValueDistribution.GetDistinctValues()
+        For Each e As LogicalType In Me.FilteredInValues.GetAvailableValues()
             Dim rm As New LogicalValue(e)
             values.Add(rm)
         Next

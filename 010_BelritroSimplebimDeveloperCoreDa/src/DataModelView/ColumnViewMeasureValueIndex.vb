@@ -30,7 +30,7 @@ Public NotInheritable Class ColumnViewMeasureValueIndex
         LoadIfNeeded()
         Dim values As List(Of DataModel.CellValueBase) = New List(Of DataModel.CellValueBase)
         ' Each distinct Double becomes a new MeasureValue, giving callers their own instances.
-        For Each e As Double In Me.ValueDistribution.GetDistinctValues()
+        For Each e As Double In Me.InScopeValues.GetAvailableValues()
             Dim rm As New MeasureValue(e)
             values.Add(rm)
         Next
@@ -60,7 +60,7 @@ Public NotInheritable Class ColumnViewMeasureValueIndex
         ' The filter is resolved before the filtered-in distribution is read.
         ResolveFilteredInIfNeeded()
         Dim values As List(Of DataModel.CellValueBase) = New List(Of DataModel.CellValueBase)
-        For Each e As Double In Me.FilteredInValueDistribution.GetDistinctValues()
+        For Each e As Double In Me.FilteredInValues.GetAvailableValues()
             Dim rm As New MeasureValue(e)
             values.Add(rm)
         Next

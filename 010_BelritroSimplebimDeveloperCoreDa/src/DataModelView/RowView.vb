@@ -184,7 +184,7 @@ Namespace DataModelView
         ''' </value>
         Public ReadOnly Property IsFilteredIn() As Boolean
             Get
-                Return Me._tableView.ContainsFilteredInRow(Me)
+                Return Me._tableView.IsRowFilteredIn(Me)
             End Get
         End Property
 
@@ -254,13 +254,13 @@ Namespace DataModelView
             If Me.SetAppearance3DOverrideInternal(key) Then
                 ' The change is pushed to the model view only when the override actually changed,
                 ' so setting the same key twice does no work. The collection holds just this row.
-                Me.Table.ModelView.ApplyAppearance3DOverride(Me.Appearance3DOverride, New RowViewCollection(Me))
+                Me.Table.ModelView.OnRowViewAppearance3DOverrideChanged(Me.Appearance3DOverride, New RowViewCollection(Me))
             End If
         End Sub
 
         Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
             If Me.RemoveAppearance3DOverrideInternal Then
-                Me.Table.ModelView.ApplyAppearance3DOverride(Nothing, New RowViewCollection(Me))
+                Me.Table.ModelView.OnRowViewAppearance3DOverrideChanged(Nothing, New RowViewCollection(Me))
             End If
         End Sub
 
@@ -273,11 +273,11 @@ Namespace DataModelView
                 Return True
             ElseIf Not colorIsValid Then
                 Return False
-            ElseIf Me.Table.GetAppearance3DColorInternal(color, colorIsValid) Then
+            ElseIf Me.Table.TryGetOwnAppearance3DColor(color, colorIsValid) Then
                 Return True
             ElseIf Not colorIsValid Then
                 Return False
-            ElseIf Me.Table.ModelView.GetModelViewAppearance3DColor(color) Then
+            ElseIf Me.Table.ModelView.TryGetOwnAppearance3DColor(color) Then
                 Return True
             Else
                 Return Me.ModelRow.TryGetAppearance3DColor(color)
@@ -291,11 +291,11 @@ Namespace DataModelView
                 Return True
             ElseIf Not transparencyIsValid Then
                 Return False
-            ElseIf Me.Table.GetAppearance3DTransparencyInternal(transparency, transparencyIsValid) Then
+            ElseIf Me.Table.TryGetOwnAppearance3DTransparency(transparency, transparencyIsValid) Then
                 Return True
             ElseIf Not transparencyIsValid Then
                 Return False
-            ElseIf Me.Table.ModelView.GetModelViewAppearance3DTransparency(transparency) Then
+            ElseIf Me.Table.ModelView.TryGetOwnAppearance3DTransparency(transparency) Then
                 Return True
             Else
                 Return Me.ModelRow.TryGetAppearance3DTransparency(transparency)
@@ -516,13 +516,13 @@ Namespace DataModelView
             If Me.SetAppearance2DOverrideInternal(key) Then
                 ' The change is pushed to the model view only when the 2D override actually
                 ' changed.
-                Me.Table.ModelView.ApplyAppearance2DOverride(Me.Appearance2DOverride, New RowViewCollection(Me))
+                Me.Table.ModelView.OnRowViewAppearanceOverrideChanged(Me.Appearance2DOverride, New RowViewCollection(Me))
             End If
         End Sub
 
         Public Sub RemoveAppearance2DOverride() Implements IWithAppearance2D.RemoveAppearance2DOverride
             If Me.RemoveAppearance2DOverrideInternal Then
-                Me.Table.ModelView.ApplyAppearance2DOverride(Nothing, New RowViewCollection(Me))
+                Me.Table.ModelView.OnRowViewAppearanceOverrideChanged(Nothing, New RowViewCollection(Me))
             End If
         End Sub
 
@@ -680,7 +680,7 @@ Namespace DataModelView
                 ' Nodes overridden on this view are resolved through the full view chain: node,
                 ' row, table, model view, model row.
                 For Each k In Me.Appearance3DNodeOverride
-                    d.SetItem(k, Me.GetAppearance3DNodeInfo(k))
+                    d.SetNodeAppearance(k, Me.GetAppearance3DNodeInfo(k))
                 Next
             End If
             If Me.ModelRow.HasAppearance3DNodeOverride Then
@@ -689,7 +689,7 @@ Namespace DataModelView
                     ' from this view's node overrides are kept. These entries come from the model
                     ' row alone, without the view-level layers.
                     If Not d(k) Then
-                        d.SetItem(k, Me.ModelRow.GetAppearance3DNodeInfo(k))
+                        d.SetNodeAppearance(k, Me.ModelRow.GetAppearance3DNodeInfo(k))
                     End If
                 Next
             End If
@@ -756,7 +756,7 @@ Namespace DataModelView
             ' Nodes overridden on this view are resolved through the full view chain.
             If Me.HasAppearance2DNodeOverride Then
                 For Each k In Me.Appearance2DNodeOverride
-                    d.SetItem(k, Me.GetAppearance2DNodeInfo(k))
+                    d.addOrReplaceInfo(k, Me.GetAppearance2DNodeInfo(k))
                 Next
             End If
             If Me.ModelRow.HasAppearance2DNodeOverride Then
@@ -764,7 +764,7 @@ Namespace DataModelView
                     ' Model row node entries fill only keys for which d(k) is False, and they use
                     ' the model row alone.
                     If Not d(k) Then
-                        d.SetItem(k, Me.ModelRow.GetAppearance2DNodeInfo(k))
+                        d.addOrReplaceInfo(k, Me.ModelRow.GetAppearance2DNodeInfo(k))
                     End If
                 Next
             End If

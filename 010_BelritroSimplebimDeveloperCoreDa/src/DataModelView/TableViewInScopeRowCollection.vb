@@ -48,8 +48,8 @@ Namespace DataModelView
 		Public ReadOnly Property First() As RowView
 			Get
 				' The first row in enumeration order, or Nothing when the collection is empty.
-				For Each item In Me
-					Return item
+				For Each firstRow As RowView In Me
+					Return firstRow
 				Next
 				Return Nothing
 			End Get

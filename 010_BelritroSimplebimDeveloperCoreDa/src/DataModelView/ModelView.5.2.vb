@@ -103,12 +103,12 @@ Namespace DataModelView
             Dim view As TableView = Nothing
             view = GetView(modelTable)
             If view IsNot Nothing Then
-                InScopeTables.Remove(view)
+                InScopeTables.Remove(view.KeyValue)
             End If
         End Sub
 
         Friend Sub OnRemovingTable(ByVal key As TableKey)
-            InScopeTables.RemoveViewByTable(key.Value)
+            InScopeTables.Remove(key.Value)
         End Sub
 
         Friend Sub OnAddingObject(ByVal modelTable As DataModel.Table, ByVal actor As IdentityBase)
@@ -136,31 +136,31 @@ Namespace DataModelView
             If ActivationManager.Instance.IsActivated(692) Then
                 view = GetView(modelTable)
 
-                If InScopeTables.ContainsKey(modelTable.UniqueID) Then
+                If InScopeTables.Contains(modelTable.KeyValue) Then
                     If view IsNot Nothing Then
-                        view = InScopeTables(modelTable.UniqueID)
+                        view = InScopeTables(modelTable.KeyValue)
                         ' Rows are refreshed only when a view's materialized state no longer
-                        ' matches whether it is in scope. A materialized view that dropped out is
-                        ' refreshed with False, and an unmaterialized view that came into scope is
+                        ' matches whether it is in scope. A view with rows that dropped out is
+                        ' refreshed with False, and a view without rows that came into scope is
                         ' refreshed with True.
-                        If view.IsMaterialized Then
-                            If Not IsInscope(view) Then
+                        If view.HasRows Then
+                            If Not TableFilteringAllows(view) Then
                                 RefreshRowItems(view, False)
                             End If
                         Else
-                            If IsInscope(view) Then
+                            If TableFilteringAllows(view) Then
                                 RefreshRowItems(view, True)
                             End If
                         End If
                     Else
                         ' Listed as in scope but no view exists for the table, so its entry is
                         ' removed by table ID.
-                        InScopeTables.RemoveViewByTable(modelTable.UniqueID)
+                        InScopeTables.Remove(modelTable.KeyValue)
                     End If
                 Else
                     ' A view for a table that is not listed as in scope is removed.
                     If view IsNot Nothing Then
-                        InScopeTables.Remove(view)
+                        InScopeTables.Remove(view.KeyValue)
                     End If
                 End If
             End If
@@ -172,9 +172,9 @@ Namespace DataModelView
 
         Friend Sub OnAddingColumn(ByVal column As DataModel.ColumnBase)
             Dim view As TableView = Nothing
-            view = InScopeTables(column.ParentTable.UniqueID)
+            view = InScopeTables(column.Table.KeyValue)
             If view IsNot Nothing Then
-                view.AddColumn(column)
+                view.AddColumnView(column)
             End If
         End Sub
 
@@ -185,7 +185,7 @@ Namespace DataModelView
                 ' Columns must be a TableViewInscopeColumnCollection for this lookup. The column
                 ' is removed only when this view shows it.
                 If TryCast(tv.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(colKey.Value, cv) Then
-                    tv.InScopeColumns.RemoveColumn(colKey.Value)
+                    tv.InScopeColumns.Remove(colKey.Value)
                 End If
             End If
         End Sub
@@ -212,16 +212,16 @@ Namespace DataModelView
             Dim view As TableView = Nothing
             Dim isShown As Boolean
 
-            If InScopeTables.TryGetTable(column.ParentTable, view) Then
-                shouldShow = view.IncludesColumn(column)
+            If InScopeTables.TryGetTable(column.Table, view) Then
+                shouldShow = view.CanCreateColumnView(column)
                 isShown = view.InScopeColumns.Contains(column)
 
                 ' The column is added or removed only when shown and wanted differ, so a column
                 ' already in the right state is never added twice or removed again.
                 If shouldShow AndAlso Not isShown Then
-                    view.AddColumn(column)
+                    view.AddColumnView(column)
                 ElseIf Not shouldShow AndAlso isShown Then
-                    view.InScopeColumns.RemoveColumn(column.UniqueID)
+                    view.InScopeColumns.Remove(column.KeyValue)
                 End If
             End If
         End Sub

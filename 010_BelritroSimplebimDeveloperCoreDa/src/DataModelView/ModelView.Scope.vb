@@ -1,4 +1,5 @@
-' Written for the build from the callers in ModelView.2/5.2/8.2 (ReloadModel, LoadModel, the scope getters),
+' Written for the build from the callers in ModelView.2/5.2/8.2 (ReloadModel, LoadModel, the in-scope table
+' refresh, the scope getters),
 ' TableView (AddRowView, RemoveRowView) and ModelViewInscopeTableCollection (Add, Remove): the model view's table views are created the way
 ' TableView creates its column and row views (Before/GetNew/After hooks), and the in-scope table
 ' collection reports additions and removals through the TableViewAdded/TableViewRemoved events; row views
@@ -94,6 +95,29 @@ Namespace DataModelView
             For Each keyValue As Integer In New List(Of Integer)(From entry In rows Where entry.Value Is row Select entry.Key)
                 rows.Remove(keyValue)
             Next
+        End Sub
+
+        ''' <summary>The in-scope table view of the model table, or Nothing.</summary>
+        Private Function GetView(ByVal modelTable As DataModel.Table) As TableView
+            Dim view As TableView = Nothing
+            _inScopeTables.TryGetTable(modelTable, view)
+            Return view
+        End Function
+
+        ''' <summary>
+        ''' Gives the table view a row view for each row of its model table (include) or drops its row
+        ''' views (Not include).
+        ''' </summary>
+        Private Sub RefreshRowItems(ByVal view As TableView, ByVal include As Boolean)
+            If include Then
+                For Each modelRow As DataModel.Row In view.ModelTableRows
+                    If Not view.InScopeRows.Contains(modelRow) Then view.AddRowView(modelRow)
+                Next
+            Else
+                For Each row As RowView In New List(Of RowView)(view.InScopeRows)
+                    view.RemoveRowView(row.KeyValue)
+                Next
+            End If
         End Sub
 
         Friend Sub NotifyScopeTableAdd(ByVal tableView As TableView)

@@ -71,7 +71,6 @@ Namespace DataModelView
             Dim instanceGuid As Guid
             Dim j As Integer
             Dim k As Integer
-            Dim rowInstance As Row
             Dim mappedTableKeyValue As Integer
             Dim loadedModelView As ModelView
             Dim currentCube As Cube
@@ -86,9 +85,6 @@ Namespace DataModelView
             Dim inScopeTable As TableView
             Dim filteredInTable As TableView
             Dim typeGuid As Guid
-
-            ' Set before use because it is passed by reference to TryGetRow.
-            rowInstance = Nothing
 
             'every view has the Datamodel as parent 
             currentCube = Me._Model.Cube
@@ -129,9 +125,9 @@ Namespace DataModelView
             ' must also resume events on the view.
             loadedModelView.SuspendEvents(False)
 
-            ' Reads sections until TryReadSectionType returns False. Each known section checks its
-            ' own name before reading its content.
-            Do While Cube.TryReadSectionType(sr, sectionType)
+            ' Reads sections until ReadCubeStreamPartition returns False (the 0 end marker). Each known
+            ' section checks its own name before reading its content.
+            Do While Cube.ReadCubeStreamPartition(sr, sectionType)
 
                 Select Case sectionType
 
@@ -165,14 +161,14 @@ Namespace DataModelView
                             If filteredInTable IsNot Nothing Then
 
                                 ' -1 marks "no default" and is never passed through
-                                ' MapIdentityKey. Only real keys are mapped.
+                                ' TranslateIdentityKey. Only real keys are mapped.
                                 If defaultIdentityValue = -1 Then
                                     filteredInTable.ResetDefaultIdentity()
                                 Else
                                     If mapKeys Then
-                                        defaultIdentityValue = currentCube.MapIdentityKey(defaultIdentityValue)
+                                        defaultIdentityValue = currentCube.TranslateIdentityKey(defaultIdentityValue)
                                     End If
-                                    filteredInTable.SetDefaultIdentity(defaultIdentityValue)
+                                    filteredInTable.SetDefaultIdentityByKeyValue(defaultIdentityValue)
                                 End If
 
                                 ' -1 clears the default column. A mapped key that is not among the
@@ -206,7 +202,7 @@ Namespace DataModelView
                                             filteredInColumn.ResetDefaultIdentity()
                                         Else
                                             If mapKeys Then
-                                                columnIdentityValue = currentCube.MapIdentityKey(columnIdentityValue)
+                                                columnIdentityValue = currentCube.TranslateIdentityKey(columnIdentityValue)
                                             End If
                                             filteredInColumn.SetDefaultIdentity(columnIdentityValue)
                                         End If
@@ -242,7 +238,7 @@ Namespace DataModelView
                             classificationKeyValue = sr.ReadInt32()
 
                             If mapKeys Then
-                                classificationKeyValue = currentCube.MapClassificationKey(classificationKeyValue)
+                                classificationKeyValue = currentCube.TranslateClassificationKey(classificationKeyValue)
                             End If
 
                             classificationInstance = currentCube.Classifications.Item(classificationKeyValue)
@@ -296,7 +292,7 @@ Namespace DataModelView
                                     classificationKeyValue = sr.ReadInt32()
 
                                     If mapKeys Then
-                                        classificationKeyValue = currentCube.MapClassificationKey(classificationKeyValue)
+                                        classificationKeyValue = currentCube.TranslateClassificationKey(classificationKeyValue)
                                     End If
 
                                     classificationInstance = currentCube.Classifications.Item(classificationKeyValue)
@@ -364,7 +360,7 @@ Namespace DataModelView
                                     classificationKeyValue = sr.ReadInt32()
 
                                     If mapKeys Then
-                                        classificationKeyValue = currentCube.MapClassificationKey(classificationKeyValue)
+                                        classificationKeyValue = currentCube.TranslateClassificationKey(classificationKeyValue)
                                     End If
 
                                     classificationInstance = currentCube.Classifications.Item(classificationKeyValue)
@@ -375,19 +371,10 @@ Namespace DataModelView
 
                                         rowKeyValue = sr.ReadInt32()
 
-                                        If mapKeys Then
-                                            ' TryGetRow receives the table and row keys as stored
-                                            ' in the file, not mappedTableKeyValue. A row it
-                                            ' cannot resolve is skipped: Continue For moves to the
-                                            ' next row key of the innermost loop.
-                                            If currentCube.TryGetRow(tableKeyValue, rowKeyValue, rowInstance) Then
-                                                loadedRowView = inScopeTable.InScopeRows(rowInstance)
-                                            Else
-                                                Continue For
-                                            End If
-                                        Else
-                                            loadedRowView = inScopeTable.InScopeRows.ItemByRowKey(rowKeyValue)
-                                        End If
+                                        ' A row keeps its key within its table, also when merging
+                                        ' (only table keys are mapped); a row not in scope is skipped.
+                                        loadedRowView = Nothing
+                                        inScopeTable.InScopeRows.TryGetRow(rowKeyValue, loadedRowView)
 
                                         If loadedRowView IsNot Nothing Then
                                             inScopeTable.RowClassifications.Add(classificationInstance, loadedRowView)
@@ -453,15 +440,10 @@ Namespace DataModelView
 
                                     rowKeyValue = sr.ReadInt32()
 
-                                    If mapKeys Then
-                                        ' As with row classifications, the row is looked up with
-                                        ' the stored table and row keys rather than the mapped
-                                        ' table key.
-                                        rowInstance = currentCube.GetRow(tableKeyValue, rowKeyValue)
-                                        loadedRowView = inScopeTable.InScopeRows(rowInstance)
-                                    Else
-                                        loadedRowView = inScopeTable.InScopeRows.ItemByRowKey(rowKeyValue)
-                                    End If
+                                    ' As with row classifications, the row is looked up by its key
+                                    ' in the (mapped) table view.
+                                    loadedRowView = Nothing
+                                    inScopeTable.InScopeRows.TryGetRow(rowKeyValue, loadedRowView)
 
                                     ' The row override string is read whether or not the row view
                                     ' is found, so the next row entry starts at the right place in

@@ -147,6 +147,22 @@ Public Class StreamSectionReader
         Return memoryStream
     End Function
 
+    ''' <summary>
+    ''' Reads the name a section of a model view starts with (ModelView.Serialize writes it) and
+    ''' fails when it is not the expected one, as the stream is then out of step.
+    ''' </summary>
+    Friend Sub CheckSectionName(ByVal expectedName As String)
+        Dim name As String = m_reader.ReadString()
+        If Not String.Equals(name, expectedName, StringComparison.Ordinal) Then
+            Throw New CubeStreamParseException(New InvalidDataException(String.Format("Section '{0}' found where '{1}' was expected.", name, expectedName)))
+        End If
+    End Sub
+
+    ''' <summary>Reports a problem met while reading the stream.</summary>
+    Friend Sub ReportError(ByVal message As String)
+        Application.ReportError(message)
+    End Sub
+
     Friend ReadOnly Property ModelViewLoader() As IModelViewLoader
         Get
             Return m_modelViewLoader

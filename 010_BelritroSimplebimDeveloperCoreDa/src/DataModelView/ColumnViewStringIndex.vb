@@ -14,10 +14,29 @@ Public NotInheritable Class ColumnViewStringIndex
 
 #Region "Variable declarations"
     ' The rows (key) where a certain value (list of strings) is present.
-    Private _inScopeValueRowLookup As LookupTable(Of Integer)
-    Private _filteredInValuesRowLookup As LookupTable(Of Integer)
-    Private _valueTable As StringValueTable
+    Private _inScopeValueRowLookup As SortedValueLookupList(Of Integer)
+    Private _filteredInValuesRowLookup As SortedValueLookupList(Of Integer)
+    Private _valueTable As Global.m.StringValueTable
 #End Region ' Variable declarations
+
+#Region "Constructors"
+
+    ''' <summary>
+    ''' The main index of a string column view, with a value table of its own.
+    ''' </summary>
+    Friend Sub New(parent As ColumnView)
+        MyBase.New(parent)
+        _valueTable = New Global.m.StringValueTable()
+    End Sub
+
+    ''' <summary>
+    ''' A sub index over some rows of the main index; it resolves values through the main index's table.
+    ''' </summary>
+    Friend Sub New(parentIndex As ColumnViewStringIndex, rows As IEnumerable(Of RowView))
+        MyBase.New(parentIndex, rows)
+    End Sub
+
+#End Region
 
 #Region "Properties"
 
@@ -30,14 +49,14 @@ Public NotInheritable Class ColumnViewStringIndex
             ' Rows holding only null values leave the lookup empty, so this returns False even
             ' when there are in-scope rows.
             LoadIfNeeded()
-            Return InScopeValueRowLookup.HasValues
+            Return InScopeValueRowLookup.HasValue
         End Get
     End Property
 
     ''' <summary>
     ''' Gets the lookup of the in scope rows per value.
     ''' </summary>
-    Private ReadOnly Property InScopeValueRowLookup As LookupTable(Of Integer)
+    Private ReadOnly Property InScopeValueRowLookup As SortedValueLookupList(Of Integer)
         Get
             Return _inScopeValueRowLookup
         End Get
@@ -46,7 +65,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <summary>
     ''' Gets the lookup of the filtered in rows per value.
     ''' </summary>
-    Private ReadOnly Property FilteredInValuesRowLookup As LookupTable(Of Integer)
+    Private ReadOnly Property FilteredInValuesRowLookup As SortedValueLookupList(Of Integer)
         Get
             Return _filteredInValuesRowLookup
         End Get
@@ -55,9 +74,9 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <summary>
     ''' Gets the table of string values. A sub index uses the table of its parent index.
     ''' </summary>
-    Private ReadOnly Property ValueTable As StringValueTable
+    Private ReadOnly Property ValueTable As Global.m.StringValueTable
         Get
-            Dim result As StringValueTable
+            Dim result As Global.m.StringValueTable
 
             ' A sub index resolves values through its parent's table, so the value indexes held in
             ' both indexes point into the same table.
@@ -86,7 +105,7 @@ Public NotInheritable Class ColumnViewStringIndex
 
         LoadIfNeeded()
 
-        Dim index As Integer? = InScopeValueRowLookup.FirstValue
+        Dim index As Integer? = InScopeValueRowLookup.Value
         If index.HasValue Then
             result = ValueTable.GetValue(index.Value).Value
         Else
@@ -102,7 +121,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <returns>The list of all in scope values.</returns>
     Public Function GetInScopeValues() As ReadOnlyCollection(Of String)
         LoadIfNeeded()
-        Return GetStringValues(InScopeValueRowLookup.GetValues()).AsReadOnly()
+        Return GetStringValues(InScopeValueRowLookup.GetAvailableValues()).AsReadOnly()
     End Function
 
     ''' <summary>
@@ -118,10 +137,10 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' GetIndexForValue returns -1 for a string not in the value table; that case gives an
         ' empty list instead of a lookup call.
-        Dim valueIndex As Integer = ValueTable.GetIndexForValue(value)
+        Dim valueIndex As Integer = ValueTable.GetIndex(value)
 
         If valueIndex <> -1 Then
-            Dim rows As List(Of Integer) = InScopeValueRowLookup.GetRowKeys(valueIndex)
+            Dim rows As List(Of Integer) = InScopeValueRowLookup.GetReferences(valueIndex)
             ' The row list is passed with its own count as the number of references.
             result = New ReferenceValueList(ParentColumnView.TableKeyValue, rows, rows.Count)
         Else
@@ -148,7 +167,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <returns>True if the row contains an in scope value, otherwise false.</returns>
     Protected Friend Overrides Function IsInScopeValueRow(rowKeyValue As Integer) As Boolean
         ' Reads the field directly without LoadIfNeeded, so the answer reflects the last build.
-        Return _inScopeValueRowLookup.ContainsRowKey(rowKeyValue)
+        Return _inScopeValueRowLookup.Contains(rowKeyValue)
     End Function
 
     ''' <summary>
@@ -159,7 +178,7 @@ Public NotInheritable Class ColumnViewStringIndex
         Get
             ' Rebuilds the filtered-in lookup first if it was marked dirty.
             ResolveFilteredInIfNeeded()
-            Return FilteredInValuesRowLookup.HasValues
+            Return FilteredInValuesRowLookup.HasValue
         End Get
     End Property
 
@@ -174,7 +193,7 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ResolveFilteredInIfNeeded()
 
-        Dim index As Integer? = FilteredInValuesRowLookup.FirstValue
+        Dim index As Integer? = FilteredInValuesRowLookup.Value
         If index.HasValue Then
             result = ValueTable.GetValue(index.Value).Value
         Else
@@ -190,7 +209,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <returns>The list of all filtered in values.</returns>
     Public Function GetFilteredInValues() As ReadOnlyCollection(Of String)
         ResolveFilteredInIfNeeded()
-        Return GetStringValues(FilteredInValuesRowLookup.GetValues()).AsReadOnly()
+        Return GetStringValues(FilteredInValuesRowLookup.GetAvailableValues()).AsReadOnly()
     End Function
 
     ''' <summary>
@@ -205,10 +224,10 @@ Public NotInheritable Class ColumnViewStringIndex
         ResolveFilteredInIfNeeded()
 
         ' A string absent from the value table gives a count of 0 without touching the lookup.
-        Dim valueIndex As Integer = ValueTable.GetIndexForValue(value)
+        Dim valueIndex As Integer = ValueTable.GetIndex(value)
 
         If valueIndex <> -1 Then
-            result = FilteredInValuesRowLookup.GetRowCountByValue(valueIndex)
+            result = FilteredInValuesRowLookup.GetReferences(valueIndex).Count
         Else
             result = 0
         End If
@@ -228,10 +247,10 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ResolveFilteredInIfNeeded()
 
-        Dim valueIndex As Integer = ValueTable.GetIndexForValue(value)
+        Dim valueIndex As Integer = ValueTable.GetIndex(value)
 
         If valueIndex <> -1 Then
-            Dim rows As List(Of Integer) = FilteredInValuesRowLookup.GetRowKeys(valueIndex)
+            Dim rows As List(Of Integer) = FilteredInValuesRowLookup.GetReferences(valueIndex)
             result = New ReferenceValueList(ParentColumnView.TableKeyValue, rows, rows.Count)
         Else
             result = New ReferenceValueList()
@@ -355,10 +374,10 @@ Public NotInheritable Class ColumnViewStringIndex
             Dim tempString As String
             ' Every distinct stored spelling that equals the searched string ignoring case adds
             ' its rows. For example, searching "door" gathers the rows of both "Door" and "DOOR".
-            For Each index As Integer In _filteredInValuesRowLookup.GetValues()
+            For Each index As Integer In _filteredInValuesRowLookup.GetAvailableValues()
                 ' -1 is the not-found index and has no string to compare.
                 If index <> -1 Then
-                    tempString = ValueTable.GetString(index)
+                    tempString = ValueTable.GetText(index)
                     If stringToFind.Equals(tempString, StringComparison.CurrentCultureIgnoreCase) Then
                         rowCollection.Merge(GetFilteredInRowsForValue(tempString))
                     End If
@@ -397,7 +416,7 @@ Public NotInheritable Class ColumnViewStringIndex
         ' in-scope lookup rebuilt here.
         InScopeRowCount = 0
         FilteredInRowCount = 0
-        _inScopeValueRowLookup = New LookupTable(Of Integer)()
+        _inScopeValueRowLookup = New SortedValueLookupList(Of Integer)()
         InScopeItems = New RowKeyValueList()
 
         If IsSubIndex Then
@@ -407,8 +426,8 @@ Public NotInheritable Class ColumnViewStringIndex
             ' A sub index walks only its own row keys. Keys no longer in scope are collected and
             ' removed after the loop, because the loop enumerates SubIndexRows.
             For Each rowKey As Integer In Me.SubIndexRows
-                Dim row As RowView = inScopeRows.GetRowView(rowKey)
-                If row IsNot Nothing Then
+                Dim row As RowView = Nothing
+                If inScopeRows.TryGetRow(rowKey, row) Then
                     cell = row.Cells(ParentColumnView.Key)
                     InScopeRowCheck(cell)
                 Else
@@ -445,8 +464,8 @@ Public NotInheritable Class ColumnViewStringIndex
 
         If cell.Status = CellStatus.Available Then
             rowIndex = CType(cell.Value, StringValue).Index
-            If rowIndex <> ValueTable.NullIndex Then
-                InScopeValueRowLookup.AddRowKeyToValue(rowIndex, cell.Row.KeyValue)
+            If rowIndex <> ValueTable.EmptyValueIndex Then
+                InScopeValueRowLookup.AddReference(rowIndex, cell.Row.KeyValue)
             Else
                 InScopeItems.Add(cell.Row.KeyValue)
             End If
@@ -463,10 +482,10 @@ Public NotInheritable Class ColumnViewStringIndex
         ' no rows gives NoRows.
         If InScopeRowCount = 0 Then
             SetInScopeStatus(ValueStatus.NoRows)
-        ElseIf InScopeValueRowLookup.HasValues Then
-            If Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.SingleValue Then
+        ElseIf InScopeValueRowLookup.HasValue Then
+            If Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.ValueStatus = ValueStatus.SingleValue Then
                 SetInScopeStatus(ValueStatus.SingleValue)
-            ElseIf Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
+            ElseIf Not (InScopeItems.Count > 0) AndAlso InScopeValueRowLookup.ValueStatus = ValueStatus.UniqueValues Then
                 SetInScopeStatus(ValueStatus.UniqueValues)
             Else
                 SetInScopeStatus(ValueStatus.MultipleValues)
@@ -485,7 +504,7 @@ Public NotInheritable Class ColumnViewStringIndex
         ' FilteredInRowCount counts both null rows and valued rows that pass the filter. For
         ' example, 4 in-scope rows of which 1 null and 2 valued rows pass the filter gives 3.
         FilteredInRowCount = 0
-        _filteredInValuesRowLookup = New LookupTable(Of Integer)()
+        _filteredInValuesRowLookup = New SortedValueLookupList(Of Integer)()
         FilteredInItems = New RowKeyValueList()
 
         rows = ParentColumnView.Table.FilteredInRows
@@ -499,9 +518,9 @@ Public NotInheritable Class ColumnViewStringIndex
         Next
 
         ' Add the in scope rows with a value that are filtered in.
-        For Each value As KeyValuePair(Of Integer, Integer) In InScopeValueRowLookup.GetRowKeyValuePairs()
+        For Each value As KeyValuePair(Of Integer, Integer) In InScopeValueRowLookup.GetValues()
             If rows.Contains(value.Key) Then
-                FilteredInValuesRowLookup.AddRowKeyToValue(value.Value, value.Key)
+                FilteredInValuesRowLookup.AddReference(value.Value, value.Key)
                 FilteredInRowCount += 1
             End If
 
@@ -520,10 +539,10 @@ Public NotInheritable Class ColumnViewStringIndex
         If FilteredInRowCount = 0 Then
             SetFilteredInStatus(ValueStatus.NoRows)
             Return
-        ElseIf FilteredInValuesRowLookup.HasValues Then
-            If Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.SingleValue Then
+        ElseIf FilteredInValuesRowLookup.HasValue Then
+            If Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.ValueStatus = ValueStatus.SingleValue Then
                 SetFilteredInStatus(ValueStatus.SingleValue)
-            ElseIf Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.CheckedStatus = ValueStatus.UniqueValues Then
+            ElseIf Not (FilteredInItems.Count > 0) AndAlso FilteredInValuesRowLookup.ValueStatus = ValueStatus.UniqueValues Then
                 SetFilteredInStatus(ValueStatus.UniqueValues)
             Else
                 SetFilteredInStatus(ValueStatus.MultipleValues)
@@ -560,7 +579,7 @@ Public NotInheritable Class ColumnViewStringIndex
         ' Filtered-in membership must be read before the old value is removed below. Once the old
         ' value is removed, the row is in neither filtered structure and would be treated as not
         ' filtered in.
-        filteredIn = FilteredInValuesRowLookup.ContainsRowKey(e.RowKey.Value) OrElse FilteredInItems.Contains(e.RowKey.Value)
+        filteredIn = FilteredInValuesRowLookup.Contains(e.RowKey.Value) OrElse FilteredInItems.Contains(e.RowKey.Value)
 
         Dim statusBeforeUpdate As ValueStatus = InScopeStatus
 
@@ -570,9 +589,9 @@ Public NotInheritable Class ColumnViewStringIndex
 
         ' Remove the old value of the row.
         If oldStat Then
-            InScopeValueRowLookup.RemoveRowKey(e.RowKey.Value)
+            InScopeValueRowLookup.RemoveReference(e.RowKey.Value)
             If filteredIn Then
-                FilteredInValuesRowLookup.RemoveRowKey(e.RowKey.Value)
+                FilteredInValuesRowLookup.RemoveReference(e.RowKey.Value)
             End If
         Else
             InScopeItems.Remove(e.RowKey.Value)
@@ -584,9 +603,9 @@ Public NotInheritable Class ColumnViewStringIndex
         ' Add the new value of the row.
         If newStat Then
             inScopeValueIndex = CType(e.NewValue, StringValue).Index
-            InScopeValueRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKey.Value)
+            InScopeValueRowLookup.AddReference(inScopeValueIndex, e.RowKey.Value)
             If filteredIn Then
-                FilteredInValuesRowLookup.AddRowKeyToValue(inScopeValueIndex, e.RowKey.Value)
+                FilteredInValuesRowLookup.AddReference(inScopeValueIndex, e.RowKey.Value)
             End If
         Else
             InScopeItems.Add(e.RowKey.Value)
@@ -609,8 +628,8 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' left as they are.
     ''' </summary>
     Friend Overrides Sub CellValueInScopeStatusChanged(ByVal rowKeyValue As Integer)
-        InScopeValueRowLookup.RemoveRowKey(rowKeyValue)
-        FilteredInValuesRowLookup.RemoveRowKey(rowKeyValue)
+        InScopeValueRowLookup.RemoveReference(rowKeyValue)
+        FilteredInValuesRowLookup.RemoveReference(rowKeyValue)
     End Sub
 
     ''' <summary>

@@ -24,6 +24,21 @@ Public NotInheritable Class AddColumn
 
 #Region "Constructors"
 
+    ''' <summary>A column of the given type and aggregation.</summary>
+    Public Sub New(ByVal table As Table, ByVal columnIdentity As IdentityBase, ByVal columnType As ColumnType, ByVal aggregationType As AggregationType)
+        Me._table = table
+        Me._columnIdentity = columnIdentity
+        Me._columnType = columnType
+        Me._columnAggregationType = aggregationType
+    End Sub
+
+    ''' <summary>A measure value column of the given unit type, with the unit of the symbol when one is given.</summary>
+    Public Sub New(ByVal table As Table, ByVal columnIdentity As IdentityBase, ByVal unitType As Belritro.Simplebim.Developer.Core.Units.UnitType, ByVal aggregationType As AggregationType, ByVal unitSymbol As String)
+        Me.New(table, columnIdentity, ColumnType.MeasureValue, aggregationType)
+        Me._columnUnitType = unitType
+        Me._columnUnitSymbol = unitSymbol
+    End Sub
+
 #End Region
 
 #Region "Methods"

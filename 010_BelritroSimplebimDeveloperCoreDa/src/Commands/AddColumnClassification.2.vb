@@ -33,6 +33,13 @@ Namespace Commands
 
         Dim _Column_Identity As IdentityBase
 
+        ''' <summary>The column of the table with the given identity gets the classification.</summary>
+        Public Sub New(table As DataModel.Table, columnIdentity As IdentityBase, classification As ClassificationBase)
+            _Table = table
+            _Column_Identity = columnIdentity
+            _Classification = classification
+        End Sub
+
         Public Overrides ReadOnly Property IsUndoable As Boolean
             Get
                 Return False

@@ -28,6 +28,11 @@ Namespace Commands
         End Property
         Dim _Identity As IdentityBase
 
+        Public Sub New(column As DataModel.ColumnBase, identity As IdentityBase)
+            _Column = column
+            _Identity = identity
+        End Sub
+
         ''' <summary>
         ''' The command is not undoable and offers no Undo, so an assigned identity is not reversed
         ''' through this command.

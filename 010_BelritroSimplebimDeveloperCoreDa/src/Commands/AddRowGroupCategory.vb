@@ -10,6 +10,11 @@ Namespace Commands
 		Inherits ModelCommandBase
 		Public ReadOnly Property ClassificationKey As String
 
+		''' <summary>The category of the classification with this key.</summary>
+		Public Sub New(classificationKey As String)
+			Me.ClassificationKey = classificationKey
+		End Sub
+
 		Friend Function Execute(model As Model) As Boolean
 			Dim classification As ClassificationBase = Nothing
 			' An unknown key returns False and changes nothing.

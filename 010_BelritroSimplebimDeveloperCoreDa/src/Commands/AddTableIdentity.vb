@@ -17,6 +17,11 @@ Public NotInheritable Class AddTableIdentity
 
 #Region "Constructors"
 
+    Public Sub New(ByVal table As Table, ByVal identity As IdentityBase)
+        Me._table = table
+        Me._identity = identity
+    End Sub
+
 #End Region
 
 #Region "Methods"

@@ -16,6 +16,10 @@ Namespace Commands
     ''' </summary>
     Public ReadOnly Property Identity As IdentityBase
 
+    Public Sub New(ByVal identity As IdentityBase)
+        Me.Identity = identity
+    End Sub
+
 #End Region
 
 #Region " Methods "

@@ -13,6 +13,11 @@ Namespace Commands
         ''' Empty strings are rejected so that Nothing is the only way to say a text value is
         ''' absent. Source and DefinitionReference are not checked.
         ''' </summary>
+        ''' <summary>A plain (non-semantic) identity: no source, no definition reference.</summary>
+        Public Sub New(sourceKeyValue As String, name As String, description As String)
+            Me.New(sourceKeyValue, name, description, Nothing, Nothing)
+        End Sub
+
         Public Sub New(sourceKeyValue As String, name As String, description As String, source As IdentificationSource, definitionReference As String)
 
             If sourceKeyValue IsNot Nothing AndAlso sourceKeyValue.Length = 0 Then

@@ -43,6 +43,11 @@ Namespace Commands
         ''' <exception cref="System.ArgumentException">Table is disposed.</exception>
         ''' <exception cref="System.ArgumentException">Column identity is generated identity.</exception>
         ''' <exception cref="System.ArgumentException">Column identity belongs to a column in a different table than the target table.</exception>
+        ''' <summary>As the overload with rows, over all rows of the table.</summary>
+        Public Sub New(ByVal table As DataModel.Table, ByVal rowQueryColumnIdentity As IdentityBase, ByVal rowQueryOperator As StringOperator, ByVal rowQueryCaseSensitive As Boolean, ByVal rowQuerySearchValue As String, ByVal cellReplaceOperator As ReplaceCellValueStringOperator, ByVal cellReplaceValue As String, ByVal trimWhitespaceFromResult As Boolean)
+            Me.New(table, table.Rows, rowQueryColumnIdentity, rowQueryOperator, rowQueryCaseSensitive, rowQuerySearchValue, cellReplaceOperator, cellReplaceValue, trimWhitespaceFromResult)
+        End Sub
+
         Public Sub New(ByVal table As DataModel.Table, ByVal rows As IEnumerable(Of DataModel.Row), ByVal rowQueryColumnIdentity As IdentityBase, ByVal rowQueryOperator As StringOperator, ByVal rowQueryCaseSensitive As Boolean, ByVal rowQuerySearchValue As String, ByVal cellReplaceOperator As ReplaceCellValueStringOperator, ByVal cellReplaceValue As String, ByVal trimWhitespaceFromResult As Boolean)
             ' Only the query column is passed on, so this overload replaces values in the column
             ' the rows are filtered by.

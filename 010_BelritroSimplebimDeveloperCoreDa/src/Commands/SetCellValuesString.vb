@@ -37,6 +37,20 @@ Namespace Commands
             MyBase.New(setColumn, rows, findColumnIdentity, findOperator, findCaseSensitive, findValue)
             _setValue = setValue
         End Sub
+
+        ''' <summary>
+        ''' Set values of the column with setColumnIdentity in the table's rows that the find operation
+        ''' qualifies (as SetCellValuesDouble/Integer do).
+        ''' </summary>
+        Public Sub New(table As DataModel.Table, setColumnIdentity As IdentityBase,
+                       findColumnIdentity As IdentityBase,
+                       findOperator As StringOperator,
+                       findCaseSensitive As Boolean,
+                       findValue As String,
+                       setValue As String)
+            MyBase.New(table, setColumnIdentity, findColumnIdentity, findOperator, findCaseSensitive, findValue)
+            _setValue = setValue
+        End Sub
 #End Region
 
         ''' <summary>

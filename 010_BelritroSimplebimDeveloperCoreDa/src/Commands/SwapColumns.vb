@@ -26,6 +26,11 @@ Partial Public NotInheritable Class SwapColumns
         mColumn2Identity = columnIdentity2
     End Sub
 
+    ''' <summary>Swaps the two columns' values in all rows of the table.</summary>
+    Public Sub New(table As Table, columnIdentity1 As IdentityBase, columnIdentity2 As IdentityBase)
+        Me.New(table, table.Rows, columnIdentity1, columnIdentity2)
+    End Sub
+
     Public Sub New(column1 As ColumnBase, column2 As ColumnBase, rows As IEnumerable(Of Row))
         MyBase.New()
         ' The table comes from the first column. CanSwap then requires the second column to share

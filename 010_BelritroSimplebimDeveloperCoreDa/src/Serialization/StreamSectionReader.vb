@@ -158,6 +158,14 @@ Public Class StreamSectionReader
         End If
     End Sub
 
+    ''' <summary>
+    ''' Stops reading: the stream holds a section version this reader does not know (Model's stream
+    ''' constructor calls it for its metadata and settings sections).
+    ''' </summary>
+    Friend Sub ThrowUnsupportedVersion(ByVal message As String)
+        Throw New CubeStreamParseException(New InvalidDataException(message))
+    End Sub
+
     ''' <summary>Reports a problem met while reading the stream.</summary>
     Friend Sub ReportError(ByVal message As String)
         Application.ReportError(message)

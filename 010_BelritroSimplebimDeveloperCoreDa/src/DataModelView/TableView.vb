@@ -978,6 +978,8 @@ Namespace DataModelView
                 _inScopeRows.Add(newRowView)
                 ' add new rowView to in scope rows of the modelView
                 _modelView.AddInScopeRow(newRowView)
+                ' listeners of the model view are told about the new row view
+                _modelView.OnRowViewAdded(newRowView)
                 Return newRowView
             End If
 

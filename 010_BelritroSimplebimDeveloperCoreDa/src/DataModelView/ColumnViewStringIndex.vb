@@ -463,7 +463,8 @@ Public NotInheritable Class ColumnViewStringIndex
         InScopeRowCount += 1
 
         If cell.Status = CellStatus.Available Then
-            rowIndex = CType(cell.Value, StringValue).Index
+            ' The value table gives each distinct text its index (the empty text its null index).
+            rowIndex = ValueTable.Register(cell, CType(cell.Value, StringValue).Value).Index
             If rowIndex <> ValueTable.EmptyValueIndex Then
                 InScopeValueRowLookup.AddReference(rowIndex, cell.Row.KeyValue)
             Else
@@ -601,8 +602,9 @@ Public NotInheritable Class ColumnViewStringIndex
         End If
 
         ' Add the new value of the row.
-        If newStat Then
-            inScopeValueIndex = CType(e.NewValue, StringValue).Index
+        Dim changedRow As RowView = Nothing
+        If newStat AndAlso ParentColumnView.Table.InScopeRows.TryGetRow(e.RowKey.Value, changedRow) Then
+            inScopeValueIndex = ValueTable.Register(changedRow.Cells(ParentColumnView.Key), CType(e.NewValue, StringValue).Value).Index
             InScopeValueRowLookup.AddReference(inScopeValueIndex, e.RowKey.Value)
             If filteredIn Then
                 FilteredInValuesRowLookup.AddReference(inScopeValueIndex, e.RowKey.Value)

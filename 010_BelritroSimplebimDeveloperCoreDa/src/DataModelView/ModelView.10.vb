@@ -13,17 +13,9 @@ Partial Public MustInherit Class ModelView
 
     Private mActor3DReferences As New ActorReferenceSet
     Private mActor2DReferences As New ActorReferenceSet
-    Private mEventsSuspended As Boolean
-    ''' <summary>
-    ''' When notifications are suspended, False drops each change and True queues its event args
-    ''' here instead of raising it.
-    ''' </summary>
-    Private mRecordSuspendedChanges As Boolean
-    ''' <summary>
-    ''' Queue of changes held back while notifications are suspended. It must be non-null whenever
-    ''' mRecordSuspendedChanges is True, because the handlers call Add on it without checking.
-    ''' </summary>
-    Private mSuspendedChanges As ModelViewChangeEventArgs
+    ' The notices below follow ModelView.9's suspension: while events are suspended,
+    ' _suspendedEventsCollected False drops each change and True queues its event args in
+    ' _modelViewChangeEvents (SuspendEvents(True) creates it), which ResumeEvents raises.
 
 #Region "ModelView Collection change event arguments"
 
@@ -33,7 +25,7 @@ Partial Public MustInherit Class ModelView
     ''' </summary>
     Friend Sub OnColumnClassificationAdded(ByVal c As ClassificationBase, ByVal columns As ColumnViewCollection)
         If IsSuspendedEvents Then
-            If mRecordSuspendedChanges Then mSuspendedChanges.Add(New ColumnViewClassificationEventArgs(c, columns, True))
+            If _suspendedEventsCollected Then _modelViewChangeEvents.Add(New ColumnViewClassificationEventArgs(c, columns, True))
             Return
         End If
         RaiseEvent ColumnClassificationAdded(Me, New ColumnViewClassificationEventArgs(c, columns, True))
@@ -48,7 +40,7 @@ Partial Public MustInherit Class ModelView
 
     Friend Sub OnColumnClassificationRemoved(ByVal c As ClassificationBase, ByVal columns As ColumnViewCollection)
         If IsSuspendedEvents Then
-            If mRecordSuspendedChanges Then mSuspendedChanges.Add(New ColumnViewClassificationEventArgs(c, columns, False))
+            If _suspendedEventsCollected Then _modelViewChangeEvents.Add(New ColumnViewClassificationEventArgs(c, columns, False))
             Return
         End If
         RaiseEvent ColumnClassificationRemoved(Me, New ColumnViewClassificationEventArgs(c, columns, False))
@@ -82,7 +74,7 @@ Partial Public MustInherit Class ModelView
         lRow = Nothing
 
         ' Return here, before the args are built, when the change would only be discarded.
-        If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
+        If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
         lIsFilteredIn = rowView.IsFilteredIn
         ' One args object is built and is either queued or raised, so a queued entry holds the
@@ -90,7 +82,7 @@ Partial Public MustInherit Class ModelView
         lRowViewArgs = New RowViewAddedEventArgs(rowView, lIsFilteredIn, lIsIn3D, lIsIn2D)
 
         If IsSuspendedEvents Then
-            mSuspendedChanges.Add(lRowViewArgs)
+            _modelViewChangeEvents.Add(lRowViewArgs)
             Return
         End If
 
@@ -114,10 +106,10 @@ Partial Public MustInherit Class ModelView
         ' OnRowViewAdded.
         Dim lWasIn2D As Boolean = mActor2DReferences.Contains(reference.RowKeyValue)
         Dim lWasIn3D As Boolean = mActor3DReferences.Contains(reference.RowKeyValue)
-        If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
+        If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
         Dim lEventArgs As New RowViewRemovedEventArgs(reference.TableKey, reference.RowKey, wasFilteredIn, lWasIn3D, lWasIn2D)
         If IsSuspendedEvents Then
-            mSuspendedChanges.Add(lEventArgs)
+            _modelViewChangeEvents.Add(lEventArgs)
             Return
         End If
         RaiseEvent RowViewRemoved(Me, lEventArgs)
@@ -125,7 +117,7 @@ Partial Public MustInherit Class ModelView
 
     Friend Sub OnRowClassificationAdded(ByVal c As ClassificationBase, ByVal rows As RowViewCollection)
         If IsSuspendedEvents Then
-            If mRecordSuspendedChanges Then mSuspendedChanges.Add(New RowViewClassificationEventArgs(c, rows, True))
+            If _suspendedEventsCollected Then _modelViewChangeEvents.Add(New RowViewClassificationEventArgs(c, rows, True))
             Return
         End If
         RaiseEvent RowClassificationAdded(Me, New RowViewClassificationEventArgs(c, rows, True))
@@ -133,25 +125,25 @@ Partial Public MustInherit Class ModelView
 
     Friend Sub OnRowClassificationRemoved(ByVal c As ClassificationBase, ByVal rows As RowViewCollection)
         If IsSuspendedEvents Then
-            If mRecordSuspendedChanges Then mSuspendedChanges.Add(New RowViewClassificationEventArgs(c, rows, False))
+            If _suspendedEventsCollected Then _modelViewChangeEvents.Add(New RowViewClassificationEventArgs(c, rows, False))
             Return
         End If
         RaiseEvent RowClassificationRemoved(Me, New RowViewClassificationEventArgs(c, rows, False))
     End Sub
 
     Friend Sub OnRowViewAppearance3DOverrideChanged(ByVal app3D As Appearance3D, ByVal rows As RowViewCollection)
-        ' The two appearance handlers test mEventsSuspended directly, while the other handlers go
+        ' The two appearance handlers test _eventsSuspended directly, while the other handlers go
         ' through IsSuspendedEvents.
-        If mEventsSuspended Then
-            If mRecordSuspendedChanges Then mSuspendedChanges.Add(New RowViewAppearance3DOverrideEventArgs(app3D, rows))
+        If _eventsSuspended Then
+            If _suspendedEventsCollected Then _modelViewChangeEvents.Add(New RowViewAppearance3DOverrideEventArgs(app3D, rows))
             Return
         End If
         RaiseEvent RowViewAppearance3DOverrideChanged(Me, New RowViewAppearance3DOverrideEventArgs(app3D, rows))
     End Sub
 
     Friend Sub OnRowViewAppearanceOverrideChanged(ByVal app2D As Appearance2D, ByVal rows As RowViewCollection)
-        If mEventsSuspended Then
-            If mRecordSuspendedChanges Then mSuspendedChanges.Add(New RowViewAppearance2DOverrideEventArgs(app2D, rows))
+        If _eventsSuspended Then
+            If _suspendedEventsCollected Then _modelViewChangeEvents.Add(New RowViewAppearance2DOverrideEventArgs(app2D, rows))
             Return
         End If
         RaiseEvent RowViewAppearance2DOverrideChanged(Me, New RowViewAppearance2DOverrideEventArgs(app2D, rows))
@@ -163,11 +155,11 @@ Partial Public MustInherit Class ModelView
     ''' </summary>
     Friend Sub OnRowViewGroupAdded(ByVal group As RowViewGroup)
         Dim args As RowViewGroupAddedEventArgs = Nothing
-        If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
+        If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
         args = New RowViewGroupAddedEventArgs(group)
 
         If IsSuspendedEvents Then
-            mSuspendedChanges.Add(args)
+            _modelViewChangeEvents.Add(args)
             Return
         End If
         RaiseEvent RowViewGroupAdded(Me, args)
@@ -175,10 +167,10 @@ Partial Public MustInherit Class ModelView
 
     Friend Sub OnRowViewGroupRemoved(ByVal group As RowViewGroup, ByVal permanently As Boolean)
         Dim args As RowViewGroupRemovedEventArgs = Nothing
-        If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
+        If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
         args = New RowViewGroupRemovedEventArgs(group, permanently)
         If IsSuspendedEvents Then
-            mSuspendedChanges.Add(args)
+            _modelViewChangeEvents.Add(args)
             Return
         End If
         RaiseEvent RowViewGroupRemoved(Me, args)
@@ -189,10 +181,10 @@ Partial Public MustInherit Class ModelView
         ' FilteredInGroups is emptied before the suspension test, so the local state is cleared
         ' even when the notification is dropped.
         FilteredInGroups.Clear()
-        If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
+        If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
         eventArgs = New RowViewGroupsClearedEventArgs
         If IsSuspendedEvents Then
-            mSuspendedChanges.Add(eventArgs)
+            _modelViewChangeEvents.Add(eventArgs)
             Return
         End If
         RaiseEvent RowViewGroupsCleared(Me, eventArgs)
@@ -201,11 +193,11 @@ Partial Public MustInherit Class ModelView
     Friend Sub OnRowViewGroupFilteredInStatusChanged(ByVal group As RowViewGroup,
                                                        ByVal filteredIn As Boolean)
         Dim eventArgs As RowViewGroupFilteredInStatusChangedEventArgs = Nothing
-        If IsSuspendedEvents AndAlso Not mRecordSuspendedChanges Then Return
+        If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
         eventArgs = New RowViewGroupFilteredInStatusChangedEventArgs(group, filteredIn)
 
         If IsSuspendedEvents Then
-            mSuspendedChanges.Add(eventArgs)
+            _modelViewChangeEvents.Add(eventArgs)
             Return
         End If
         RaiseEvent RowViewGroupFilteredInStatusChanged(Me, eventArgs)

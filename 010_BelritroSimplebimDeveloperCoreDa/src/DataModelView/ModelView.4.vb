@@ -13,8 +13,7 @@ Namespace DataModelView
         Implements IComparable(Of ModelView)
 
 #Region "Privates"
-        Private _isSuspendedEvents As Boolean
-        Private _changeEvent As ModelViewChangeEventArgs
+        ' The handlers follow ModelView.9's suspension (_suspendedEventsCollected, _modelViewChangeEvents).
 #End Region
 
 #Region "Events"
@@ -38,14 +37,14 @@ Namespace DataModelView
             ' The column view was already refreshed above, so the view stays current even when
             ' this check drops the event. When the property reports suspension but this instance's
             ' flag is not set, the change is neither raised nor queued.
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' Notify that conversion is done.
             Dim _convertArgs As New ColumnViewConvertedEventArgs(_cv, e.ConvertedFrom, e.ConvertedTo)
             ' While suspended, the arguments are queued in the change event for later; otherwise
             ' they are raised at once.
             If IsSuspendedEvents Then
-                _changeEvent.Add(_convertArgs)
+                _modelViewChangeEvents.Add(_convertArgs)
             Else
                 RaiseEvent ColumnViewConverted(Me, _convertArgs)
             End If
@@ -111,13 +110,13 @@ Namespace DataModelView
             ' table, the column and the row are all in scope.
             cv.OnCellValueChange(e)
 
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' The arguments carry whether the row view is filtered in next to the model change.
             args = New CellValueChangeEventArgs(e, rv.IsFilteredIn)
 
             If IsSuspendedEvents Then
-                _changeEvent.Add(args)
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent CellValueChanged(Me, args)
             End If
@@ -127,7 +126,7 @@ Namespace DataModelView
         Friend Sub modelview_rowgroupnamechanged(e As DataModel.RowGroupNameChangedEventArgs)
             ' The suspension check comes before the group lookup, so a dropped event costs no
             ' lookup.
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' Retrieve the group view and create a new event argument.
             Dim gv As RowViewGroup = Nothing
@@ -135,14 +134,14 @@ Namespace DataModelView
             Dim args As New RowViewGroupNameChangedEventArgs(e.OldName, gv)
 
             If IsSuspendedEvents Then
-                _changeEvent.Add(args)
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupNameChanged(Me, args)
             End If
         End Sub
 
         Friend Sub modelview_rowgroupclassificationchanged(e As DataModel.RowGroupClassificationChangedEventArgs)
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' Retrieve the group view and create a new event argument.
             Dim gv As RowViewGroup = Nothing
@@ -150,14 +149,14 @@ Namespace DataModelView
             Dim args As New RowViewGroupClassificationChangedEventArgs(e.OldClassification, gv)
 
             If IsSuspendedEvents Then
-                _changeEvent.Add(args)
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupClassificationChanged(Me, args)
             End If
         End Sub
 
         Friend Sub modelview_rowgroupPropertyvaluechanged(e As DataModel.RowGroupPropertyValueChangeEventArgs)
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' Retrieve the group view and create a new event argument.
             Dim gv As RowViewGroup = Nothing
@@ -165,14 +164,14 @@ Namespace DataModelView
             Dim args As New RowViewGroupPropertyValueChangeEventArgs(gv, e.Property, e.OldValue)
 
             If IsSuspendedEvents Then
-                _changeEvent.Add(args)
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupPropertyValueChanged(Me, args)
             End If
         End Sub
 
         Friend Sub ModelView_RowGroupRuleChanged(e As DataModel.RowGroupRuleChangedEventArgs)
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' Retrieve the group view and create a new event argument.
             Dim gv As RowViewGroup = Nothing
@@ -180,7 +179,7 @@ Namespace DataModelView
             Dim args As New RowViewGroupRuleChangedEventArgs(gv)
 
             If IsSuspendedEvents Then
-                _changeEvent.Add(args)
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupRuleChanged(Me, args)
             End If
@@ -209,7 +208,7 @@ Namespace DataModelView
             Dim rows As RowViewCollection = Nothing
             Dim type As RowViewGroupChangeType = RowViewGroupChangeType.Unknown
 
-            If IsSuspendedEvents AndAlso Not _isSuspendedEvents Then Return
+            If IsSuspendedEvents AndAlso Not _suspendedEventsCollected Then Return
 
             ' Retrieve the rowview group 
             If Not InScopeGroups.TryGetGroup(e.Group, gv) Then Return
@@ -245,7 +244,7 @@ Namespace DataModelView
             ' Raise the event.
             Dim args As New RowViewGroupRowsChangedEventArgs(gv, type, rows)
             If IsSuspendedEvents Then
-                _changeEvent.Add(args)
+                _modelViewChangeEvents.Add(args)
             Else
                 RaiseEvent RowViewGroupRowsChanged(Me, args)
             End If

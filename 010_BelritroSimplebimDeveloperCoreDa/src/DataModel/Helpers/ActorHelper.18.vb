@@ -191,7 +191,7 @@ Partial Public NotInheritable Class ActorHelper
         Return inv
     End Function
 
-    Public Shared Function TryGetActors(row As Row, model As DataCube.Model, ByRef actors As List(Of Actor3D)) As Boolean
+    Public Shared Function TryGetActors(row As Row, model As DataModel.Model, ByRef actors As List(Of Actor3D)) As Boolean
         ' Passes False as the third argument of the four-argument overload.
         Return TryGetActors(row, model, False, actors)
     End Function

@@ -27,17 +27,16 @@ Partial Public NotInheritable Class ActorHelper
         Dim actorsList As New List(Of Actor3D)
         Dim actorKeys As IEnumerable(Of Actor3DKey) = Nothing
         Dim actor As Actor3D = Nothing
-        ' A default-valued row is still read when transformed actors are requested and the row has
-        ' a transformation.
-        If Not row.IsDefaultValue OrElse (returnTransformationActors AndAlso row.HasTransformation) Then
-            ' DirectCast throws InvalidCastException if the row is not a RowReferenceGeometry3D.
-            actorKeys = DirectCast(row, RowReferenceGeometry3D).ActorKeys
+        ' A row without 3D geometry is still read when transformed actors are requested and the
+        ' row has a transformation.
+        If row.HasReferenceGeometry3D OrElse (returnTransformationActors AndAlso row.HasTransformation3D) Then
+            actorKeys = row.ReferenceGeometry3D.ActorKeys
             For Each actorKey In actorKeys
                 ' Reset before each lookup so the ByRef argument never carries over an actor from
                 ' the previous key.
                 actor = Nothing
                 ' Keys that don't resolve in the model are skipped without error.
-                If model.Actor3DCollection().TryGetActor(actorKey, actor) Then
+                If model.ReferenceGeometry3D.Actors.TryGetActor(actorKey, actor) Then
                     actorsList.Add(actor)
                 End If
             Next
@@ -72,14 +71,13 @@ Partial Public NotInheritable Class ActorHelper
         Dim actorsList As New List(Of Actor2D)
         Dim actorKeys As IEnumerable(Of Actor2DKey) = Nothing
         Dim actor As Actor2D = Nothing
-        ' Same rule as the 3D overload: a default row is read only when transformed actors are
-        ' requested and the row has a transformation.
-        If Not row.IsDefaultValue OrElse (returnTransformationActors AndAlso row.HasTransformation) Then
-            ' DirectCast throws InvalidCastException if the row is not a RowReferenceGeometry2D.
-            actorKeys = DirectCast(row, RowReferenceGeometry2D).ActorKeys
+        ' Same rule as the 3D overload: a row without 2D geometry is read only when transformed
+        ' actors are requested and the row has a transformation.
+        If row.HasReferenceGeometry2D OrElse (returnTransformationActors AndAlso row.HasTransformation3D) Then
+            actorKeys = row.ReferenceGeometry2D.ActorKeys
             For Each actorKey In actorKeys
                 actor = Nothing
-                If model.Actor2DCollection().TryGetActor(actorKey, actor) Then
+                If model.ReferenceGeometry2D.Actors.TryGetActor(actorKey, actor) Then
                     actorsList.Add(actor)
                 End If
             Next
@@ -110,13 +108,13 @@ Partial Public NotInheritable Class ActorHelper
         Dim actorsList As New List(Of Actor2D)
         Dim actorKeys As IEnumerable(Of Actor2DKey) = Nothing
         Dim actor As Actor2D = Nothing
-        ' This overload has no transformation option, so rows with the default value are never
+        ' This overload has no transformation option, so rows without 2D geometry are never
         ' read.
-        If Not row.IsDefaultValue Then
-            actorKeys = DirectCast(row, RowReferenceGeometry2D).ActorKeys
+        If row.HasReferenceGeometry2D Then
+            actorKeys = row.ReferenceGeometry2D.ActorKeys
             For Each actorKey In actorKeys
                 actor = Nothing
-                If model.Actor2DCollection().TryGetActor(actorKey, actor) Then
+                If model.ReferenceGeometry2D.Actors.TryGetActor(actorKey, actor) Then
                     actorsList.Add(actor)
                 End If
             Next
@@ -176,7 +174,7 @@ Partial Public NotInheritable Class ActorHelper
         End If
         ' Normals are transformed with a matrix built from the same transformation, separately
         ' from the vertex positions.
-        normalTransformationMatrix = New Matrix4(transformationMatrix)
+        normalTransformationMatrix = New Matrix4(transformationMatrix.Get())
 
         '0 is x
         '1 is y

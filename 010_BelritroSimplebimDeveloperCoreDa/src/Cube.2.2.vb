@@ -35,16 +35,29 @@ Partial Public NotInheritable Class Cube
         Dim value As String
 
         _stringKeys = New Dictionary(Of Integer, String)
-        a.BeginReadSubsection(StreamSection.Strings.ToString)
+        ReadHead(a, CubeStreamObjectType.Strings.ToString)
 
         'načíst řetězce
         For i = 1 To a.ReadInt32
             ' A count of zero read by the loop gives an empty table.
             key = a.ReadInt32
-            value = CStr(a.ReadObject)
+            value = a.ReadString
             ' A duplicate key in the stream throws ArgumentException.
             _stringKeys.Add(key, value)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Writes the string table (the keys GetStringKey gave out) as a section of its own; ReadStrings reads it.
+    ''' </summary>
+    Private Sub WriteStrings(writer As BinaryWriter)
+        Dim section As New StreamSectionWriter(CByte(CubeStreamObjectType.Strings), Me, writer)
+        section.WriteInt32(_strings.Count)
+        For Each item As KeyValuePair(Of String, Integer) In _strings
+            section.WriteInt32(item.Value)
+            section.WriteString(item.Key)
+        Next
+        section.Close()
     End Sub
 
     ''' <summary>
@@ -100,9 +113,9 @@ Partial Public NotInheritable Class Cube
 
 #End Region 'Strings
 
-    Private _streamIdentificationSources As Dictionary(Of Integer, Integer)
-    Private _streamIdentities As Dictionary(Of Integer, Integer)
-    Private _streamClassifications As Dictionary(Of Integer, Integer)
+    Friend _streamIdentificationSources As Dictionary(Of Integer, Integer)
+    Friend _streamIdentities As Dictionary(Of Integer, Integer)
+    Friend _streamClassifications As Dictionary(Of Integer, Integer)
     Private _streamReferenceGeometries As Dictionary(Of Integer, Integer)
     Private _elementRefs As Dictionary(Of Integer, Integer)
     Private _blockDefRefs As Dictionary(Of Integer, Integer)
@@ -112,118 +125,6 @@ Partial Public NotInheritable Class Cube
     Private _streamCoordinateSystems As Dictionary(Of Integer, Integer)
     Private _mergedFlag As Boolean
     Private _mergeSkipped As Boolean
-
-    ''' <summary>
-    ''' Zapíše datacube do streamu.
-    ''' </summary>
-    ''' <param name="fileName">Soubor streamu nebo prázdný řetězec pro dočasný soubor.</param>
-    ''' <param name="models">Zapisované modely nebo <c>Nothing</c> pro všechny modely.</param>
-    ''' <returns>Stream s datacube.</returns>
-    Public Function GetStream(fileName As String, models As ModelCollection) As FileStream
-        Dim modelsWithSheets As List(Of Model)
-        Dim stream As FileStream
-        Dim writer, infoWriter As StreamSectionWriter
-        Dim path As String
-        Dim binaryWriter As BinaryWriter
-
-        Call CommitPendingChanges()
-        Call Me.Cache.Items.Clear()
-        ' A new table is created for each stream, so keys start at 0 every time.
-        Call InitStrings()
-
-        ' Nothing or an empty name selects a temporary file.
-        If String.IsNullOrEmpty(fileName) Then
-            path = GetTempFile(Nothing)
-        Else
-            path = fileName
-        End If
-
-        ' CreateNew throws IOException if the file already exists. The stream is returned open and
-        ' positioned after the last byte written, and the caller owns it.
-        stream = New FileStream(path, FileMode.CreateNew, FileAccess.ReadWrite)
-        binaryWriter = New BinaryWriter(stream)
-
-        'zapsat datacubeinfo
-        writer = New StreamSectionWriter(CByte(StreamSection.DataCubeInfo), Me, binaryWriter)
-        Call writer.WriteObject("")
-        infoWriter = New StreamSectionWriter(CByte(StreamSection.Properties), writer)
-        Call Me.Info.SetValue("", "")
-        Call Me.Info.SetValue("", Now)
-        Call Me.Info.SetValue("", Reflection.Assembly.GetExecutingAssembly().FullName)
-        Call Me.Info.SetValue("", Reflection.Assembly.GetExecutingAssembly().ImageRuntimeVersion)
-        Call Me.Info.Write(infoWriter, False)
-        Call infoWriter.Close()
-        Call writer.Close()
-
-        'zapsat objekty
-        writer = New StreamSectionWriter(CByte(StreamSection.IdentificationSources), Me, binaryWriter)
-        Call Me.IdentificationSources.Write(writer, models)
-        Call writer.Close()
-
-        writer = New StreamSectionWriter(CByte(StreamSection.Identities), Me, binaryWriter)
-        Call Me.Identities.Write(writer, models)
-        Call writer.Close()
-
-        writer = New StreamSectionWriter(CByte(StreamSection.Classifications), Me, binaryWriter)
-        Call Me.Classifications.Write(writer, models)
-        Call writer.Close()
-
-        writer = New StreamSectionWriter(CByte(StreamSection.Layers), Me, binaryWriter)
-        Call Me.Layers.Write(writer, models)
-        Call writer.Close()
-
-        writer = New StreamSectionWriter(CByte(StreamSection.ReferenceGeometries), Me, binaryWriter)
-        Call Me.ReferenceGeometries.Write(writer, models)
-        Call writer.Close()
-
-        writer = New StreamSectionWriter(CByte(StreamSection.Models), Me, binaryWriter)
-        Call Me.Models.Write(writer, models)
-        Call writer.Close()
-
-        'zapsat stránky
-        modelsWithSheets = New List(Of Model)
-        ' Nothing means all models. The section writers above receive Nothing directly, but the
-        ' sheet step needs a concrete collection to enumerate.
-        If models Is Nothing Then models = New ModelCollection(Me.Models)
-
-        For Each model In models
-            ' A model with views but no sheets is still included.
-            If model.Sheets.Count > 0 OrElse model.Views.Count > 0 Then
-                modelsWithSheets.Add(model)
-            End If
-        Next
-
-        ' When no model qualifies, the Sheets section is left out entirely and the merge simply
-        ' never meets it.
-        If modelsWithSheets.Count > 0 Then
-            writer = New StreamSectionWriter(CByte(StreamSection.Sheets), Me, binaryWriter)
-            Call writer.Write(modelsWithSheets.Count)
-            For Each model In modelsWithSheets
-                Call model.WriteSheets(writer)
-            Next
-            Call writer.Close()
-        End If
-
-        'zapsat řetězce
-        Call WriteStrings(binaryWriter)
-        Call binaryWriter.Write(0)
-        Call ReleaseStrings()
-
-        Return stream
-    End Function
-
-    ''' <summary>
-    ''' Importuje stream a sloučí s datacube.
-    ''' </summary>
-    ''' <param name="stream"></param>
-    ''' <param name="modelViewLoader">Loadér dohledaný pro Model a pro View.</param>
-    ''' <param name="validateReferencesInStream">Určuje, zda se mají napřed validovat reference objektů definované ve streamu.
-    ''' Opačná validace je vždy prováděna.</param>
-    ''' <param name="dropInvalidReferencesInStream">Určuje, zda se mají odstranit nevalidní reference objektů definované ve streamu, 
-    ''' aniž by byly vyvoleny chybové zprávy.</param>
-    Public Sub MergeStream(stream As FileStream, modelViewLoader As IModelViewLoader, validateReferencesInStream As Boolean, dropInvalidReferencesInStream As Boolean)
-        MergeStream(stream, modelViewLoader, validateReferencesInStream, dropInvalidReferencesInStream, Nothing)
-    End Sub
 
 
     ''' <summary>

@@ -67,7 +67,7 @@ Namespace ReferenceGeometry
                 linePatternChanged = True
             End If
             If colorChanged OrElse lineWeightChanged OrElse linePatternChanged Then
-                Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, colorChanged, lineWeightChanged, linePatternChanged))
+                Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, colorChanged, lineWeightChanged, linePatternChanged))
             End If
         End Sub
 
@@ -89,7 +89,7 @@ Namespace ReferenceGeometry
                 ' no event.
                 If Not Me.Color.Equals(value) Then
                     Me.info.Color = value
-                    Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, True, False, False))
+                    Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, True, False, False))
                 End If
             End Set
         End Property
@@ -120,7 +120,7 @@ Namespace ReferenceGeometry
                 Dim oldValue = Me.info.LineWeight
                 If Not oldValue.Equals(value) Then
                     Me.info.LineWeight = value
-                    Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, True, False))
+                    Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, True, False))
                 End If
             End Set
 
@@ -142,7 +142,7 @@ Namespace ReferenceGeometry
             Set(value As Line2DPattern)
                 If Not Me.info.LinePattern.Equals(value) Then
                     Me.info.LinePattern = value
-                    Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, False, True))
+                    Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, False, True))
                 End If
             End Set
         End Property

@@ -55,6 +55,42 @@ Namespace ReferenceGeometry
 
         End Sub
 
+        ' The constructors below were written for part 010 from the Add overloads of the appearance
+        ' collections: each starts empty and sets the parts it is given on the internal info
+        ' directly (no change event for an appearance that is still being built).
+
+        Friend Sub New(parent As Cube, key As String, info As Appearance3DInfo)
+            Me.New(parent, key)
+            Me._internalAppearance = info
+        End Sub
+
+        Friend Sub New(parent As Cube, key As String, color As Color)
+            Me.New(parent, key)
+            Me._internalAppearance.Color = color
+        End Sub
+
+        Friend Sub New(parent As Cube, key As String, red As Integer, green As Integer, blue As Integer)
+            Me.New(parent, key, System.Drawing.Color.FromArgb(red, green, blue))
+        End Sub
+
+        Friend Sub New(parent As Cube, key As String, transparency As Transparency)
+            Me.New(parent, key)
+            Me._internalAppearance.Transparency = transparency
+        End Sub
+
+        Friend Sub New(parent As Cube, key As String, color As Color, transparency As Transparency)
+            Me.New(parent, key, color)
+            Me._internalAppearance.Transparency = transparency
+        End Sub
+
+        Friend Sub New(parent As Cube, key As String, color As Color, transparencyType As TransparencyType)
+            Me.New(parent, key, color, New Transparency(transparencyType))
+        End Sub
+
+        Friend Sub New(parent As Cube, key As String, red As Integer, green As Integer, blue As Integer, transparency As Transparency)
+            Me.New(parent, key, System.Drawing.Color.FromArgb(red, green, blue), transparency)
+        End Sub
+
 #End Region
 
 #Region "METHODS"
@@ -66,7 +102,7 @@ Namespace ReferenceGeometry
             writer As StreamSectionWriter)
 
             'Key
-            writer.Write(Me.Key)
+            writer.WriteString(Me.Key)
 
             'Parts
             Dim factorOrColor As ColorOrFactor
@@ -98,7 +134,7 @@ Namespace ReferenceGeometry
                 ' Each ColorOrFactor part writes its own payload, so the bytes after the flag
                 ' depend on that type's layout.
                 factorOrColor = Me.DiffuseColor
-                factorOrColor.WriteUncertified(writer)
+                factorOrColor.Write(writer)
             Else
                 writer.Write(False)
             End If
@@ -107,7 +143,7 @@ Namespace ReferenceGeometry
             If Me.DefinesTransmissionColor Then
                 writer.Write(True)
                 factorOrColor = Me.TransmissionColor
-                factorOrColor.WriteUncertified(writer)
+                factorOrColor.Write(writer)
             Else
                 writer.Write(False)
             End If
@@ -116,7 +152,7 @@ Namespace ReferenceGeometry
             If Me.DefinesDiffuseTransmissionColor Then
                 writer.Write(True)
                 factorOrColor = Me.DiffuseTransmissionColor
-                factorOrColor.WriteUncertified(writer)
+                factorOrColor.Write(writer)
             Else
                 writer.Write(False)
             End If
@@ -125,7 +161,7 @@ Namespace ReferenceGeometry
             If Me.DefinesReflectionColor Then
                 writer.Write(True)
                 factorOrColor = Me.ReflectionColor
-                factorOrColor.WriteUncertified(writer)
+                factorOrColor.Write(writer)
             Else
                 writer.Write(False)
             End If
@@ -134,7 +170,7 @@ Namespace ReferenceGeometry
             If Me.DefinesSpecularColor Then
                 writer.Write(True)
                 factorOrColor = Me.SpecularColor
-                factorOrColor.WriteUncertified(writer)
+                factorOrColor.Write(writer)
             Else
                 writer.Write(False)
             End If
@@ -145,7 +181,7 @@ Namespace ReferenceGeometry
                 ' The ExponentOrRoughness part writes its own payload, like the ColorOrFactor
                 ' parts.
                 highlight = Me.SpecularHighlight
-                highlight.WriteUncertified(writer)
+                highlight.WriteStreamItemValue(writer)
             Else
                 writer.Write(False)
             End If
@@ -245,7 +281,7 @@ Namespace ReferenceGeometry
                 ' Transparency, DiffuseColor, TransmissionColor, DiffuseTransmissionColor,
                 ' ReflectionColor, SpecularColor, SpecularHighlight, ReflectanceMethod. Here only
                 ' the first is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         True, _
@@ -293,7 +329,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.Transparency.Equals(Value) Then Return
                 Me.InternalAppearance.Transparency = Value
                 ' Only the second flag (Transparency) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -327,7 +363,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.DiffuseColor.Equals(Value) Then Return
                 Me.InternalAppearance.DiffuseColor = Value
                 ' Only the third flag (DiffuseColor) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -362,7 +398,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.TransmissionColor.Equals(Value) Then Return
                 Me.InternalAppearance.TransmissionColor = Value
                 ' Only the fourth flag (TransmissionColor) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -397,7 +433,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.DiffuseTransmissionColor.Equals(Value) Then Return
                 Me.InternalAppearance.DiffuseTransmissionColor = Value
                 ' Only the fifth flag (DiffuseTransmissionColor) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -431,7 +467,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.ReflectionColor.Equals(Value) Then Return
                 Me.InternalAppearance.ReflectionColor = Value
                 ' Only the sixth flag (ReflectionColor) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -465,7 +501,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.SpecularColor.Equals(Value) Then Return
                 Me.InternalAppearance.SpecularColor = Value
                 ' Only the seventh flag (SpecularColor) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -499,7 +535,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.SpecularHighlight.Equals(Value) Then Return
                 Me.InternalAppearance.SpecularHighlight = Value
                 ' Only the eighth flag (SpecularHighlight) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -533,7 +569,7 @@ Namespace ReferenceGeometry
                 If Me.InternalAppearance.ReflectanceMethod.Equals(Value) Then Return
                 Me.InternalAppearance.ReflectanceMethod = Value
                 ' Only the ninth flag (ReflectanceMethod) is True.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         False, _
@@ -632,7 +668,7 @@ Namespace ReferenceGeometry
                 specularHighlightChanged OrElse reflectanceMethodChanged Then
 
                 ' The flags are passed in the same order the single-part setters use.
-                Me._parent.FireAppearance3DChanged( _
+                Me._parent.RaiseAppearance3DChanged( _
                     New Appearance3DChangedEventArgs( _
                         Me, _
                         colorChanged, _

@@ -156,7 +156,7 @@ Namespace ReferenceGeometry
 			writer.WriteInt32(items.Count)
 
 			For Each item As Appearance3D In items
-				item.Serialize(writer)
+				item.Write(writer)
 			Next
 
 			' Write keys of the override and null appearances
@@ -200,7 +200,7 @@ Namespace ReferenceGeometry
 			If Not dic.ContainsKey(key) Then
 				dic.Add(key, value)
 			Else
-				dic(key).ReinitializeRemainingProperties(value)
+				dic(key).AssignDataFrom(value)
 			End If
 			Return value
 		End Function
@@ -378,7 +378,7 @@ Namespace ReferenceGeometry
 			' This is a linear scan that returns the first match in enumeration order. When more
 			' than one item has equal info, which one is returned is not fixed.
 			For Each currentItem As Appearance3D In Me
-				If currentItem.GetInfo().Equals(info) Then
+				If currentItem.InternalAppearance.Equals(info) Then
 					value = currentItem
 					Return True
 				End If

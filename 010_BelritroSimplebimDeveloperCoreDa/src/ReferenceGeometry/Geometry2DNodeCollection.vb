@@ -179,7 +179,7 @@ Public Class Geometry2DNodeCollection
         geob = New Geometry2DLineStrip(xyz, edgesU)
         ' The geometry item is registered with the parent's items under its own key before a leaf
         ' node is created to reference it.
-        Me.mParentGeometry.GetItems().AddGeo(geob, geob.KeyValue)
+        Me.mParentGeometry.Items.Add(geob, geob.KeyValue)
         node = New Geometry2DLeafNode(Geometry2DNodeCollection.GetNewKeyValue, geob, Me.mParentGeometry)
         Me.mNodes.Add(node.KeyValue, node)
         Me.AddIdenticalNode(node)
@@ -198,7 +198,7 @@ Public Class Geometry2DNodeCollection
         Dim geob As Geometry2DLineStrip
 
         geob = New Geometry2DLineStrip(xyz, edgesU, aabba, ts)
-        Me.mParentGeometry.GetItems().AddGeo(geob, geob.KeyValue)
+        Me.mParentGeometry.Items.Add(geob, geob.KeyValue)
         node = New Geometry2DLeafNode(Geometry2DNodeCollection.GetNewKeyValue, geob, Me.mParentGeometry)
         Me.mNodes.Add(node.KeyValue, node)
         Me.AddIdenticalNode(node)
@@ -213,7 +213,7 @@ Public Class Geometry2DNodeCollection
         Dim geo2DGridLine As Geometry2DGridLine
 
         geo2DGridLine = New Geometry2DGridLine(gridTypeName, xyz, edges)
-        Me.mParentGeometry.GetItems().AddGeo(geo2DGridLine, geo2DGridLine.KeyValue)
+        Me.mParentGeometry.Items.Add(geo2DGridLine, geo2DGridLine.KeyValue)
 
         node = New Geometry2DLeafNode(Geometry2DNodeCollection.GetNewKeyValue, geo2DGridLine, Me.mParentGeometry)
         Me.mNodes.Add(node.KeyValue, node)
@@ -228,7 +228,7 @@ Public Class Geometry2DNodeCollection
         Dim geo2DGridLine As Geometry2DGridLine
 
         geo2DGridLine = New Geometry2DGridLine(gridTypeName, xyz, edges, aabba, ts)
-        Me.mParentGeometry.GetItems().AddGeo(geo2DGridLine, geo2DGridLine.KeyValue)
+        Me.mParentGeometry.Items.Add(geo2DGridLine, geo2DGridLine.KeyValue)
 
         node = New Geometry2DLeafNode(Geometry2DNodeCollection.GetNewKeyValue, geo2DGridLine, Me.mParentGeometry)
         Me.mNodes.Add(node.KeyValue, node)
@@ -302,7 +302,7 @@ Public Class Geometry2DNodeCollection
         Dim geo2DLineStrip As Geometry2DLineStrip
 
         geo2DLineStrip = New Geometry2DLineStrip(xyz, edges)
-        Me.mParentGeometry.GetItems().AddGeo(geo2DLineStrip, geo2DLineStrip.KeyValue)
+        Me.mParentGeometry.Items.Add(geo2DLineStrip, geo2DLineStrip.KeyValue)
 
         Return geo2DLineStrip
 
@@ -312,7 +312,7 @@ Public Class Geometry2DNodeCollection
         Dim geo2DLineStrip As Geometry2DLineStrip
 
         geo2DLineStrip = New Geometry2DLineStrip(xyz, edges, aabba, timeStamp)
-        Me.mParentGeometry.GetItems().AddGeo(geo2DLineStrip, geo2DLineStrip.KeyValue)
+        Me.mParentGeometry.Items.Add(geo2DLineStrip, geo2DLineStrip.KeyValue)
 
         Return geo2DLineStrip
 
@@ -325,7 +325,7 @@ Public Class Geometry2DNodeCollection
         Dim geo2DGridLine As Geometry2DGridLine
 
         geo2DGridLine = New Geometry2DGridLine(gridTypeName, xyz, edges)
-        Me.mParentGeometry.GetItems().AddGeo(geo2DGridLine, geo2DGridLine.KeyValue)
+        Me.mParentGeometry.Items.Add(geo2DGridLine, geo2DGridLine.KeyValue)
 
         Return geo2DGridLine
 
@@ -335,7 +335,7 @@ Public Class Geometry2DNodeCollection
         Dim geo2DGridLine As Geometry2DGridLine
 
         geo2DGridLine = New Geometry2DGridLine(gridTypeName, xyz, edges, aabba, ts)
-        Me.mParentGeometry.GetItems().AddGeo(geo2DGridLine, geo2DGridLine.KeyValue)
+        Me.mParentGeometry.Items.Add(geo2DGridLine, geo2DGridLine.KeyValue)
 
         Return geo2DGridLine
     End Function

@@ -12,6 +12,7 @@ Namespace ReferenceGeometry
         Private m_geometryNodes As Geometry2DNodeCollection
         Private m_triangulator As Geometry2DTriangulator
         Private m_disposing As Boolean
+        Private m_items As Geometry2DItemCollection
 #End Region
 
 #Region " Constructors / initializers / finalizers "
@@ -20,10 +21,29 @@ Namespace ReferenceGeometry
             m_actors = New Actor2DCollection(Me)
             m_geometryNodes = New Geometry2DNodeCollection(Me)
             m_triangulator = New Geometry2DTriangulator(Me)
+            m_items = New Geometry2DItemCollection(Me)
+        End Sub
+
+        ''' <summary>
+        ''' A key of -1 takes a new key; a stream reader passes the stored one (written for part 010
+        ''' from ReferenceGeometryCollection's calls, as ReferenceGeometry3D's).
+        ''' </summary>
+        Friend Sub New(ByVal parent As ReferenceGeometryCollection, ByVal lengthUnit As Units.LengthUnit, Optional ByVal keyValue As Integer = -1)
+            MyBase.New(parent, lengthUnit, keyValue)
+            Initialize()
         End Sub
 
 #End Region
 
+
+        ''' <summary>
+        ''' The 2D geometry items the nodes refer to.
+        ''' </summary>
+        Friend ReadOnly Property Items As Geometry2DItemCollection
+            Get
+                Return m_items
+            End Get
+        End Property
 
         Public ReadOnly Property Actors() As Actor2DCollection
             Get
@@ -37,7 +57,7 @@ Namespace ReferenceGeometry
         ''' happens.
         ''' </summary>
         Friend Sub HandleActorDelete(actor As Actor2D)
-            For Each model In Me.DataModels
+            For Each model In Me.DatamodelReferences
                 model.RemoveActor(actor)
             Next
         End Sub
@@ -46,7 +66,7 @@ Namespace ReferenceGeometry
         ''' Forwards the change to each linked model, in the order DataModels yields them.
         ''' </summary>
         Friend Sub HandleActorChange(actor As Actor2D, changeType As ActorChangeType)
-            For Each model In Me.DataModels
+            For Each model In Me.DatamodelReferences
                 model.RaiseActorChange(actor, changeType)
             Next
 

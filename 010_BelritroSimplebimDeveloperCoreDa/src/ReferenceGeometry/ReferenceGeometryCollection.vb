@@ -223,7 +223,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     ' This is reset for each geometry, so the empty-actor pruning below looks only
                     ' at items of this section.
                     hasInvalidItems = False
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -409,7 +409,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' Version 1 has no items. Each actor gets its triangles directly from the shared
                 ' vertex and index blocks.
                 Case Cube.SectionType.ReferenceGeometry3DVersion1
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -526,7 +526,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' In 2D sections nodes and actors are always present, and actors always read
                 ' themselves.
                 Case Cube.SectionType.ReferenceGeometry2D
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
 
@@ -781,7 +781,7 @@ Public NotInheritable Class ReferenceGeometryCollection
             Select Case sectionType
                 ' Versions 2 to 4 have no node table and do no invalid-item pruning here.
                 Case Cube.SectionType.ReferenceGeometry3DVersion2, Cube.SectionType.ReferenceGeometry3DVersion3, Cube.SectionType.ReferenceGeometry3DVersion4
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -896,7 +896,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     Next
 
                 Case Cube.SectionType.ReferenceGeometry3DVersion1
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()

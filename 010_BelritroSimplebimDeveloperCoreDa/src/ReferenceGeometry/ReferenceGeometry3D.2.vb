@@ -251,11 +251,11 @@ Namespace ReferenceGeometry
     End Property
 
     Private Shared _nextCounterValue As Integer
-    Private _datamodelReferences As List(Of DataModel.Model)
 
     Friend ReadOnly Property DatamodelReferences() As List(Of DataModel.Model)
       Get
-        Return _datamodelReferences
+        ' The models linked through AddModel (ReferenceGeometry.vb's half of this class).
+        Return _models
       End Get
     End Property
 

@@ -590,7 +590,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' Sections of any other type are skipped by their stored length, so one unknown
                 ' section does not stop the rest of the stream from being read.
                 Case Else
-                    reader.SkipSection(String.Format("", sectionType.ToString()))
+                    reader.SkipMisinterpretedStreamId(String.Format("", sectionType.ToString()))
 
             End Select
         Next
@@ -991,7 +991,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     End If
 
                 Case Else
-                    reader.SkipSection("" & sectionType.ToString())
+                    reader.SkipMisinterpretedStreamId("" & sectionType.ToString())
 
             End Select
         Next
@@ -1050,7 +1050,7 @@ Public NotInheritable Class ReferenceGeometryCollection
 
             For Each r In Me
 
-                r.Destruct()
+                r.Dispose()
 
             Next
 

@@ -179,7 +179,7 @@ Public Class Geometry3DLeafNode
 
     Protected Friend Overrides Sub FillGeometryStorageInfo(info As Geometry3DItemInfo)
         ' The info describes the item only and leaves out this node's transformation.
-        info.Set(Geometry3DInfo)
+        info.Add(Geometry3DInfo)
     End Sub
 
     Protected Friend Overrides Sub AdjustAABB(ByRef AABB As AxisAlignedBoundingBox, ByRef first As Boolean)

@@ -104,6 +104,28 @@ Public Class StreamSectionReader
         Return m_reader.ReadInt32()
     End Function
 
+    ''' <summary>
+    ''' An Int32 count, then that many values (as StreamSectionWriter.WriteInt32Array puts them).
+    ''' </summary>
+    Friend Function ReadInt32Array() As Integer()
+        Dim values(m_reader.ReadInt32() - 1) As Integer
+        For i As Integer = 0 To values.Length - 1
+            values(i) = m_reader.ReadInt32()
+        Next
+        Return values
+    End Function
+
+    ''' <summary>
+    ''' An Int32 count, then that many values (as StreamSectionWriter.WriteDoubleArray puts them).
+    ''' </summary>
+    Friend Function ReadDoubleArray() As Double()
+        Dim values(m_reader.ReadInt32() - 1) As Double
+        For i As Integer = 0 To values.Length - 1
+            values(i) = m_reader.ReadDouble()
+        Next
+        Return values
+    End Function
+
     Friend Function ReadInt64() As Long
         Return m_reader.ReadInt64()
     End Function

@@ -81,6 +81,30 @@ Namespace Serialization
       Me.OutputWriter.Write(value)
     End Sub
 
+    ''' <summary>
+    ''' An Int32 count, then the values (Nothing writes a count of 0); read back by ReadInt32Array.
+    ''' </summary>
+    Friend Sub WriteInt32Array(ByVal values() As Integer)
+      Me.OutputWriter.Write(If(values Is Nothing, 0, values.Length))
+      If values IsNot Nothing Then
+        For Each value As Integer In values
+          Me.OutputWriter.Write(value)
+        Next
+      End If
+    End Sub
+
+    ''' <summary>
+    ''' An Int32 count, then the values (Nothing writes a count of 0); read back by ReadDoubleArray.
+    ''' </summary>
+    Friend Sub WriteDoubleArray(ByVal values() As Double)
+      Me.OutputWriter.Write(If(values Is Nothing, 0, values.Length))
+      If values IsNot Nothing Then
+        For Each value As Double In values
+          Me.OutputWriter.Write(value)
+        Next
+      End If
+    End Sub
+
     Friend Sub WriteByteArray(ByVal arrayValue() As Byte)
       ' Bytes are written without a length prefix.
       Me.OutputWriter.Write(arrayValue)

@@ -278,6 +278,32 @@ Namespace ReferenceGeometry
 
 #End Region    ' Private Members
 
+#Region "Constructors"
+
+        ' Written for part 010 from Actor2DCollection's calls (the first commit holds none); as
+        ' Actor3D's, they start through InitActor2D.
+
+        ''' <summary>
+        ''' An actor without geometry, bound to the collection but not stored in it.
+        ''' </summary>
+        Friend Sub New(ByVal parent As Actor2DCollection)
+            Me.InitActor2D(parent, -1)
+        End Sub
+
+        ''' <summary>
+        ''' Reads what WriteDataToStream writes after the actor key: the top node key. When the nodes
+        ''' were read under new keys (nodesRenamed), the key is translated through the cube's node
+        ''' key pairs.
+        ''' </summary>
+        Friend Sub New(ByVal parent As Actor2DCollection, ByVal keyValue As Integer, ByVal reader As StreamSectionReader, ByVal nodesRenamed As Boolean, ByVal cube As Cube)
+            Me.InitActor2D(parent, keyValue)
+            Dim nodeKey As Integer = reader.ReadInt32()
+            If nodesRenamed Then nodeKey = cube.TranslateNodeKey(nodeKey)
+            actor2dTopNode = actor2dParentReferenceGeometry.Nodes(nodeKey)
+        End Sub
+
+#End Region
+
 #Region "Helper Methods"
 
         Private Overloads Sub InitActor2D(ByVal actors2D As Actor2DCollection, ByVal keyValue As Integer)
@@ -287,7 +313,7 @@ Namespace ReferenceGeometry
             ' parent is cached here so SetDirty does not go through the collection each time.
             actor2dParentReferenceGeometry = CType(actor2dParentCollection.Parent, ReferenceGeometry2D)
             ' Key
-            actor2dKeyValue = Actor3D.CheckKeyValue(keyValue)
+            actor2dKeyValue = Actor3D.GetLastSetKeyValue(keyValue)
         End Sub
 
 #End Region    ' Helper Methods

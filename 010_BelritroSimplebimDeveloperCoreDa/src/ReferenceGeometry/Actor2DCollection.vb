@@ -75,7 +75,7 @@ Namespace ReferenceGeometry
         Public Sub Add(item As Actor2D)
             ' A duplicate key value makes TryAdd fail without an error. The existing actor stays,
             ' and no change notification is sent.
-            If _actors.TryAdd(item.KeyValue, item) Then
+            If _actors.TryAdd(item.Key2Value, item) Then
                 Parent.OnActorChanged(item, ActorChangeType.Added)
             End If
         End Sub
@@ -97,7 +97,7 @@ Namespace ReferenceGeometry
             Dim actor As New Actor2D(Me, key, section, isInsert, cube)
             ' If the key value is already present, the existing actor is kept. The new actor is
             ' still returned, but it is not stored in the collection.
-            _actors.TryAdd(actor.KeyValue, actor)
+            _actors.TryAdd(actor.Key2Value, actor)
             Return actor
         End Function
 

@@ -27,6 +27,39 @@ Namespace ReferenceGeometry
         ''' </summary>
         Private mStreamSectionReaderIdList As List(Of Integer)
 
+        ' Constructors written for part 010 from the calls of Geometry2DNodeCollection and of this
+        ' class (the first commit holds none); as Geometry3DBranchNode's.
+
+        ''' <summary>
+        ''' An empty branch of the collection, connected.
+        ''' </summary>
+        Friend Sub New(ByVal keyValue As Integer, ByVal referenceGeometry As ReferenceGeometry2D)
+            MyBase.New(keyValue, True, referenceGeometry)
+            mChildNodes = New HashSet(Of Geometry2DNodeBase)
+        End Sub
+
+        ''' <summary>
+        ''' An empty standalone branch with a new key, not yet connected to the collection.
+        ''' </summary>
+        Friend Sub New(ByVal referenceGeometry As ReferenceGeometry2D)
+            MyBase.New(Geometry2DNodeCollection.GetNewKeyValue(), False, referenceGeometry)
+            mChildNodes = New HashSet(Of Geometry2DNodeBase)
+        End Sub
+
+        ''' <summary>
+        ''' Reads what AppendToStreamSectionInternal writes: the child count and the child keys, kept
+        ''' until ReadChildIdsFromStream resolves them.
+        ''' </summary>
+        Friend Sub New(ByVal keyValue As Integer, ByVal reader As StreamSectionReader, ByVal referenceGeometry As ReferenceGeometry2D)
+            MyBase.New(keyValue, reader, referenceGeometry)
+            mChildNodes = New HashSet(Of Geometry2DNodeBase)
+            Dim count As Integer = reader.ReadInt32()
+            mStreamSectionReaderIdList = New List(Of Integer)(count)
+            For i As Integer = 1 To count
+                mStreamSectionReaderIdList.Add(reader.ReadInt32())
+            Next
+        End Sub
+
         Public ReadOnly Property First As Geometry2DNodeBase
             Get
                 ' HashSet order is undefined, so this is any one child. On an empty branch it
@@ -128,7 +161,7 @@ Namespace ReferenceGeometry
             If Me.IsConnected Then
 
 
-                Me.ReferenceGeometry.Nodes.ChildNodeAdded(newNode)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(newNode)
 
                 ' Rebuilds the hash of every descendant, not only the new child.
                 Me.UpdateIsIdenticalHash()
@@ -139,7 +172,7 @@ Namespace ReferenceGeometry
 
 
         Public Function AddChildLeafNode(ByVal itemKey As Geometry2DItemKey) As Geometry2DLeafNode
-            Dim item As Geometry2DItemBase = Me.ReferenceGeometry.Items.GetItem(itemKey)
+            Dim item As Geometry2DItemBase = Me.ReferenceGeometry.Items(itemKey)
             Dim newNode As New Geometry2DLeafNode(item, Me.ReferenceGeometry)
 
             mChildNodes.Add(newNode)
@@ -147,7 +180,7 @@ Namespace ReferenceGeometry
             If Me.IsConnected Then
 
 
-                Me.ReferenceGeometry.Nodes.ChildNodeAdded(newNode, item)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(newNode)
 
                 Me.UpdateIsIdenticalHash()
 
@@ -167,7 +200,7 @@ Namespace ReferenceGeometry
             If Me.IsConnected Then
 
 
-                Me.ReferenceGeometry.Nodes.ChildNodeAdded(newNode, lineStrip)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(newNode)
 
                 Me.UpdateIsIdenticalHash()
 
@@ -187,7 +220,7 @@ Namespace ReferenceGeometry
             If Me.IsConnected Then
 
 
-                Me.ReferenceGeometry.Nodes.ChildNodeAdded(newNode, lineStrip)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(newNode)
 
                 Me.UpdateIsIdenticalHash()
 
@@ -198,7 +231,7 @@ Namespace ReferenceGeometry
         Public Function AddChildGridLineNode(label As String, vertexArray() As Double, featureArray() As Integer) As Geometry2DLeafNode
 
             ''add item to model
-            Dim gridLine As Geometry2DGridLine = Me.ReferenceGeometry.Nodes.AddGridLine(label, vertexArray, featureArray)
+            Dim gridLine As Geometry2DGridLine = Me.ReferenceGeometry.Nodes.AddSingleGridLine(label, vertexArray, featureArray)
 
             Dim newNode As New Geometry2DLeafNode(gridLine, Me.ReferenceGeometry)
 
@@ -207,7 +240,7 @@ Namespace ReferenceGeometry
             If Me.IsConnected Then
 
 
-                Me.ReferenceGeometry.Nodes.ChildNodeAdded(newNode, gridLine)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(newNode)
 
                 Me.UpdateIsIdenticalHash()
 
@@ -217,7 +250,7 @@ Namespace ReferenceGeometry
         Public Function AddChildGridLineNode(label As String, vertexArray() As Double, featureArray() As Integer, AABB As AxisAlignedBoundingBox, hashcode As Long) As Geometry2DLeafNode
 
             ''add item to model
-            Dim gridLine As Geometry2dGridLine = Me.ReferenceGeometry.Nodes.AddGridLine(label, vertexArray, featureArray, AABB, hashcode)
+            Dim gridLine As Geometry2dGridLine = Me.ReferenceGeometry.Nodes.AddSingleGridLine(label, vertexArray, featureArray, AABB, hashcode)
 
             Dim newNode As New Geometry2DLeafNode(gridLine, Me.ReferenceGeometry)
 
@@ -226,7 +259,7 @@ Namespace ReferenceGeometry
             If Me.IsConnected Then
 
 
-                Me.ReferenceGeometry.Nodes.ChildNodeAdded(newNode, gridLine)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(newNode)
 
                 Me.UpdateIsIdenticalHash()
 
@@ -375,7 +408,7 @@ Namespace ReferenceGeometry
 
                 ' Stored ids are remapped, because keys in the stream need not match the current
                 ' keys.
-                Dim keyValue As Integer = referenceMapping.GetMappedId(key)
+                Dim keyValue As Integer = referenceMapping.TranslateNodeKey(key)
 
                 Dim child As Geometry2DNodeBase = Me.ReferenceGeometry.Nodes(keyValue)
 

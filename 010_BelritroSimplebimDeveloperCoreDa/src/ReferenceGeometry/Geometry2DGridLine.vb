@@ -4,6 +4,31 @@ Namespace ReferenceGeometry
 
     Public Class Geometry2DGridLine : Inherits Geometry2DItemBase
 
+#Region "Constructors"
+
+        ' Written for part 010 from Geometry2DNodeCollection's and ReferenceGeometryCollection's
+        ' calls (the first commit holds none); as Geometry2DLineStrip's, with the label.
+
+        Public Sub New(ByVal label As String, ByVal vertexArray As Double(), ByVal featureArray As Integer())
+            MyBase.New(vertexArray, featureArray)
+            _Label = label
+        End Sub
+
+        Public Sub New(ByVal label As String, ByVal vertexArray As Double(), ByVal featureArray As Integer(), ByVal AABB As AxisAlignedBoundingBox, ByVal longHashcode As Long)
+            MyBase.New(vertexArray, featureArray, AABB, longHashcode)
+            _Label = label
+        End Sub
+
+        ''' <summary>
+        ''' Reads what AppendToStreamSection writes: the item data, then the label.
+        ''' </summary>
+        Friend Sub New(ByVal reader As StreamSectionReader)
+            MyBase.New(reader)
+            _Label = reader.ReadString()
+        End Sub
+
+#End Region
+
 #Region "Properties"
 
 #Region "Label"

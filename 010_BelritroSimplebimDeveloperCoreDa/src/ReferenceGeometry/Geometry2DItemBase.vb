@@ -66,6 +66,15 @@ Namespace ReferenceGeometry
         End Sub
 
         ''' <summary>
+        ''' Drops the arrays once no node refers to the item (written for part 010 from
+        ''' Geometry2DItemCollection's calls).
+        ''' </summary>
+        Friend Sub Release()
+            Me._vertexArray = Nothing
+            Me._featureArray = Nothing
+        End Sub
+
+        ''' <summary>
         ''' Returns the stored array itself; changing it does not refresh an already computed
         ''' bounding box.
         ''' </summary>
@@ -166,7 +175,7 @@ Namespace ReferenceGeometry
 
         Friend Sub AppendToStreamSection(writer As StreamSectionWriter)
             ' The type byte goes first, then the shared fields, then the subtype's own data.
-            writer.WriteUint8(CByte(CType(Me.StreamSectionType, Integer)))
+            writer.WriteByte(CByte(CType(Me.StreamSectionType, Integer)))
             writer.WriteInt32(Me._key)
             writer.WriteDoubleArray(Me._vertexArray)
             writer.WriteInt32Array(Me._featureArray)

@@ -56,8 +56,8 @@ Friend Class Geometry2DItemCollection
     ''' stored.
     ''' </summary>
     Friend Function Add(ByVal geometryItem As Geometry2DItemBase, ByVal keySeed As Integer) As Geometry2DItemKey
-        geometryItem.SetKeyValue(ItemKeyFactory.CreateKeyValue(keySeed))
-        geometryItem.AddReference()
+        geometryItem.SetKey(ItemKeyHelper.ToKeyValue(keySeed))
+        geometryItem.IncrementCacheFlag()
         m_Items.Add(geometryItem.KeyValue, geometryItem)
         Return geometryItem.Key
     End Function
@@ -68,7 +68,7 @@ Friend Class Geometry2DItemCollection
     Friend Sub AddReference(ByVal key As Geometry2DItemKey)
         Dim geometryItem As Geometry2DItemBase = Nothing
         If m_Items.TryGetValue(key.Value, geometryItem) Then
-            geometryItem.AddReference()
+            geometryItem.IncrementCacheFlag()
         Else
             Throw New ArgumentOutOfRangeException("")
         End If
@@ -83,8 +83,8 @@ Friend Class Geometry2DItemCollection
         If Not m_Items.TryGetValue(key.Value, geometryItem) Then
             Throw New ArgumentOutOfRangeException("")
         End If
-        geometryItem.RemoveReference()
-        If geometryItem.GetReferenceCount() = 0 Then
+        geometryItem.DecrementCacheFlag()
+        If geometryItem.CacheFlag = 0 Then
             geometryItem.Release()
             m_Items.Remove(key.Value)
         End If

@@ -14,6 +14,24 @@ Public Class Geometry2DLeafNode
         MyBase.New(keyValue, True, referenceGeometry)
     End Sub
 
+    ''' <summary>
+    ''' A connected node referring to the item (written for part 010 from Geometry2DNodeCollection's
+    ''' calls).
+    ''' </summary>
+    Friend Sub New(keyValue As Integer, item As Geometry2DItemBase, referenceGeometry As ReferenceGeometry2D)
+        MyBase.New(keyValue, True, referenceGeometry)
+        m_geometry2DItemKeyValue = item.KeyValue
+    End Sub
+
+    ''' <summary>
+    ''' A standalone node with a new key referring to the item, not yet connected to the collection
+    ''' (written for part 010 from Geometry2DBranchNode's calls).
+    ''' </summary>
+    Friend Sub New(item As Geometry2DItemBase, referenceGeometry As ReferenceGeometry2D)
+        MyBase.New(Geometry2DNodeCollection.GetNewKeyValue(), False, referenceGeometry)
+        m_geometry2DItemKeyValue = item.KeyValue
+    End Sub
+
     Private Sub New(keyValue As Integer, isConnected As Boolean, referenceGeometry As ReferenceGeometry2D)
         MyBase.New(keyValue, isConnected, referenceGeometry)
     End Sub

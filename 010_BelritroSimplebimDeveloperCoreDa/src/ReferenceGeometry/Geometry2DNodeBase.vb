@@ -293,7 +293,7 @@ Namespace ReferenceGeometry
 
         Friend Sub Connect()
             If Not Me.mIsConnected Then
-                Me.ReferenceGeometry.Nodes.TryAdd(Me)
+                Me.ReferenceGeometry.Nodes.AddConnectedNode(Me)
                 ' The flag is set before ConnectInternal runs, so hash changes made while the
                 ' subclass connects already update the hash dictionary of the nodes collection.
                 ' Repeated calls do nothing.
@@ -308,8 +308,8 @@ Namespace ReferenceGeometry
                 If value <> Me.mIsIdenticalHash Then
                     ' Hash am Node upädtieren.
                     With Me.mReferenceGeometry.Nodes
-                        .RemoveFromHashDictionary(Me.mIsIdenticalHash, Me.KeyValue)
-                        .InsertInHasdDictionary(Me)
+                        .RemoveIdenticalNode(Me.mIsIdenticalHash, Me.KeyValue)
+                        .AddIdenticalNode(Me)
                     End With
                 End If
             End If
@@ -418,6 +418,7 @@ Namespace ReferenceGeometry
             End If
 
             geoSectionWriter.WriteInt32(Me.mIsIdenticalHash)
+            geoSectionWriter.Close()
 
             Me.AppendToStreamSectionInternal(writer)
         End Sub

@@ -67,11 +67,11 @@ Public Class Geometry2DNodeCollection
     ''' shared source.
     ''' </summary>
     Friend Shared Sub SetKeyValueOnDeserialization(ByVal value As Integer)
-        Geometry3DNodeCollection.SetKeyValueOnDeserialization(value)
+        Geometry3DNodeCollection.SetCounter(value)
     End Sub
 
     Friend Shared Function GetNewKeyValue() As Integer
-        Return Geometry3DNodeCollection.GetNewKeyValue
+        Return Geometry3DNodeCollection.GetNewKey()
     End Function
 
     Friend Sub AddConnectedNode(ByVal node As Geometry2DNodeBase)
@@ -239,42 +239,42 @@ Public Class Geometry2DNodeCollection
 
     ''' <summary>
     ''' Reads one node record. With addClass the node gets a fresh key and the stored key is mapped
-    ''' to it through AddKeyRegister. Without it the stored key is kept. An unrecognised class code
-    ''' leaves newNode as Nothing, so the caller receives Nothing.
+    ''' to it through the cube's AddNodeKeyMapping. Without it the stored key is kept. An unknown type
+    ''' is skipped by its section length and leaves newNode as Nothing, so the caller receives Nothing.
     ''' </summary>
     Friend Function Read(ByVal reader As StreamSectionReader, ByVal addClass As Boolean, ByVal dataCube As Cube, ByVal keyLookupTable As Dictionary(Of Integer, Integer)) As Geometry2DNodeBase
         Dim keyValue As Integer
-        Dim classCode As Cube.ClassCodeKnots
+        Dim classCode As Cube.SectionType
         Dim newNode As Geometry2DNodeBase = Nothing
 
-        keyValue = reader.KeyField
-        classCode = reader.ClassCode
+        keyValue = reader.ReadInt32()
+        classCode = CType(reader.ReadByte(), Cube.SectionType)
 
         Select Case classCode
-            Case Cube.ClassCodeKnots.G2Branch
+            Case Cube.SectionType.Geometry2DBranchNode
                 'we have to read the data to restore the
                 'stream reader position even if the write node is already in tha cube
-                reader.CheckTypeCodeIsStructure()
+                reader.ReadInt64()
                 ' Both branches construct the node from the reader, which consumes its data and
                 ' keeps the stream position right even when the node will not be needed.
                 If addClass Then
                     'load branch wth new key, register the key
                     newNode = New Geometry2DBranchNode(Geometry2DNodeCollection.GetNewKeyValue, reader, Me.ParentGeometry)
-                    dataCube.AddKeyRegister(keyValue, newNode.KeyValue)
+                    dataCube.AddNodeKeyMapping(keyValue, newNode.KeyValue)
                 Else
                     'simply add branch, never seen anowhere before
                     Geometry2DNodeCollection.SetKeyValueOnDeserialization(keyValue)
                     newNode = New Geometry2DBranchNode(keyValue, reader, Me.ParentGeometry)
                 End If
 
-            Case Cube.ClassCodeKnots.G2Leaf
+            Case Cube.SectionType.Geometry2DLeafNode
                 'we have to read the data to restore the
                 'stream reader position even if the write node is already in tha cube
-                reader.CheckTypeCodeIsStructure()
+                reader.ReadInt64()
                 If addClass Then
                     'load leaf wth new key, register the key
                     newNode = New Geometry2DLeafNode(Geometry2DNodeCollection.GetNewKeyValue, reader, Me.ParentGeometry, addClass, keyLookupTable)
-                    dataCube.AddKeyRegister(keyValue, newNode.KeyValue)
+                    dataCube.AddNodeKeyMapping(keyValue, newNode.KeyValue)
                 Else
                     'simply add leaf, never seen anowhere before
                     Geometry2DNodeCollection.SetKeyValueOnDeserialization(keyValue)
@@ -285,7 +285,7 @@ Public Class Geometry2DNodeCollection
 
         If newNode Is Nothing Then
             'error or garancy...check
-            reader.RaiseOnCheckReader()
+            reader.SkipValue()
         Else
             ' Dictionary.Add throws if a node with this key is already present.
             Me.mNodes.Add(newNode.KeyValue, newNode)

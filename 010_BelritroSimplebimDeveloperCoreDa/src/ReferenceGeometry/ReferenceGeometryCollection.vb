@@ -566,13 +566,13 @@ Public NotInheritable Class ReferenceGeometryCollection
 
                     nodeCount = reader.ReadInt32()
                     For j = 1 To nodeCount
-                        node2D = geometry2D.Nodes.ReadNode(reader, createNewKeys, Me.Cube, item2DKeyMap)
+                        node2D = geometry2D.Nodes.Read(reader, createNewKeys, Me.Cube, item2DKeyMap)
                     Next
 
                     ' As in 3D, branch children are resolved only after all nodes are read.
                     For Each node2D In geometry2D.Nodes
                         If TypeOf node2D Is Geometry2DBranchNode Then
-                            DirectCast(node2D, Geometry2DBranchNode).ResolveChildren(createNewKeys, Me.Cube)
+                            DirectCast(node2D, Geometry2DBranchNode).ReadChildIdsFromStream(createNewKeys, Me.Cube)
                         End If
                     Next
 
@@ -580,10 +580,10 @@ Public NotInheritable Class ReferenceGeometryCollection
                     For j = 1 To actorCount
                         actorKey = reader.ReadInt32()
                         If createNewKeys Then
-                            actor2DInstance = geometry2D.Actors.ReadActor(-1, reader, createNewKeys, Me.Cube)
-                            actor2DKeyMap.Add(actorKey, actor2DInstance.KeyValue)
+                            actor2DInstance = geometry2D.Actors.Insert(-1, reader, createNewKeys, Me.Cube)
+                            actor2DKeyMap.Add(actorKey, actor2DInstance.Key2Value)
                         Else
-                            actor2DInstance = geometry2D.Actors.ReadActor(actorKey, reader, createNewKeys, Me.Cube)
+                            actor2DInstance = geometry2D.Actors.Insert(actorKey, reader, createNewKeys, Me.Cube)
                         End If
                     Next
 
@@ -700,17 +700,17 @@ Public NotInheritable Class ReferenceGeometryCollection
 
                 sectionWriter.WriteInt32(geometry2D.Items.Count)
                 For Each item2D As Geometry2DItemBase In geometry2D.Items
-                    item2D.WriteBinary(sectionWriter)
+                    item2D.AppendToStreamSection(sectionWriter)
                 Next
 
                 sectionWriter.WriteInt32(geometry2D.Nodes.Count)
                 For Each node As Geometry2DNodeBase In geometry2D.Nodes
-                    node.WriteBinary(sectionWriter)
+                    node.AppendToStreamSection(sectionWriter)
                 Next
 
                 sectionWriter.WriteInt32(geometry2D.Actors.Count)
                 For Each actor As Actor2D In geometry2D.Actors
-                    actor.WriteBinary(sectionWriter)
+                    actor.WriteDataToStream(sectionWriter)
                 Next
 
                 sectionWriter.Close()

@@ -389,19 +389,19 @@ Namespace DataModel.Helpers
 			' Every metric case rounds to one millimetre: Mm to 0 decimals, Cm to 1, Dm to 2 and M
 			' to 3. In rounds to 0.1 inch and Ft to 0.001 foot. Any other unit falls back to 3
 			' decimals, as for metres.
-			Dim DimUnitName As DimensionalUnitName = GetUnitScaleFromOwl(GetUnitsFromOwlModel(model.ReferenceGeometry))
+			Dim DimUnitName As DimensionalUnitName = model.ReferenceGeometry3D.LengthUnit.UnitName
 			Select Case DimUnitName
-				Case DimensionalUnitName.In
+				Case DimensionalUnitName.Inch
 					Return 1
-				Case DimensionalUnitName.Ft
+				Case DimensionalUnitName.Foot
 					Return 3
-				Case DimensionalUnitName.Mm
+				Case DimensionalUnitName.Millimetre
 					Return 0
-				Case DimensionalUnitName.Cm
+				Case DimensionalUnitName.Centimetre
 					Return 1
-				Case DimensionalUnitName.Dm
+				Case DimensionalUnitName.Decimeter
 					Return 2
-				Case DimensionalUnitName.M
+				Case DimensionalUnitName.Metre
 					Return 3
 				Case Else
 					Return 3

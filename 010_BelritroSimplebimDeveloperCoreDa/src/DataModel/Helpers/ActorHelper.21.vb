@@ -76,10 +76,10 @@ Partial Public NotInheritable Class ActorHelper
             edgeIndex += 1
         End While
 
-        lastVertex = firstLeftEdge.PointOne
+        lastVertex = firstLeftEdge.Point1
         edgeCount = tempOuterEdges.Count
-        tempOuterVertices.Add(firstLeftEdge.PointTwo)
-        tempOuterVertices.Add(firstLeftEdge.PointOne)
+        tempOuterVertices.Add(firstLeftEdge.Point2)
+        tempOuterVertices.Add(firstLeftEdge.Point1)
         tempOuterEdges.Remove(firstLeftEdge)
 
         foundEdge = True
@@ -92,14 +92,14 @@ Partial Public NotInheritable Class ActorHelper
 
             For Each syncEdge In tempOuterEdges
                 ' Boundary edges may run either way round, so both endpoints are tried.
-                If lastVertex = syncEdge.PointTwo Then
-                    tempOuterVertices.Add(syncEdge.PointOne)
-                    lastVertex = syncEdge.PointOne
+                If lastVertex = syncEdge.Point2 Then
+                    tempOuterVertices.Add(syncEdge.Point1)
+                    lastVertex = syncEdge.Point1
                     otherLeftEdges.Add(syncEdge)
                     foundEdge = True
-                ElseIf lastVertex = syncEdge.PointOne Then
-                    tempOuterVertices.Add(syncEdge.PointTwo)
-                    lastVertex = syncEdge.PointTwo
+                ElseIf lastVertex = syncEdge.Point1 Then
+                    tempOuterVertices.Add(syncEdge.Point2)
+                    lastVertex = syncEdge.Point2
                     otherLeftEdges.Add(syncEdge)
                     foundEdge = True
                 End If
@@ -118,10 +118,10 @@ Partial Public NotInheritable Class ActorHelper
             ' create next boundary
             nextBoundary = New List(Of Vertex3D)
             foundEdge = True
-            lastVertex = tempOuterEdges(0).PointOne
+            lastVertex = tempOuterEdges(0).Point1
             edgeCount = tempOuterEdges.Count - 1
-            nextBoundary.Add(tempOuterEdges(0).PointTwo)
-            nextBoundary.Add(tempOuterEdges(0).PointOne)
+            nextBoundary.Add(tempOuterEdges(0).Point2)
+            nextBoundary.Add(tempOuterEdges(0).Point1)
             tempOuterEdges.Remove(tempOuterEdges(0))
 
             While foundEdge AndAlso tempOuterEdges.Count > 0
@@ -129,14 +129,14 @@ Partial Public NotInheritable Class ActorHelper
                 foundEdge = False
 
                 For Each nextBoundaryEdge In tempOuterEdges
-                    If lastVertex = nextBoundaryEdge.PointTwo Then
-                        nextBoundary.Add(nextBoundaryEdge.PointOne)
-                        lastVertex = nextBoundaryEdge.PointOne
+                    If lastVertex = nextBoundaryEdge.Point2 Then
+                        nextBoundary.Add(nextBoundaryEdge.Point1)
+                        lastVertex = nextBoundaryEdge.Point1
                         tempNextBoundaryEdges.Add(nextBoundaryEdge)
                         foundEdge = True
-                    ElseIf lastVertex = nextBoundaryEdge.PointOne Then
-                        nextBoundary.Add(nextBoundaryEdge.PointTwo)
-                        lastVertex = nextBoundaryEdge.PointTwo
+                    ElseIf lastVertex = nextBoundaryEdge.Point1 Then
+                        nextBoundary.Add(nextBoundaryEdge.Point2)
+                        lastVertex = nextBoundaryEdge.Point2
                         tempNextBoundaryEdges.Add(nextBoundaryEdge)
                         foundEdge = True
                     End If

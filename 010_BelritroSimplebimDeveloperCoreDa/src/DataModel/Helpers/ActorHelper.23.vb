@@ -119,11 +119,11 @@ Partial Public NotInheritable Class ActorHelper
             mergedVertices.Add(vertex, False)
 
             Dim foundv As List(Of OctreeObject) = _
-                vertexOctree.GetNodes(vertex.Item.X, vertex.Item.Y, vertex.Item.Z, tolerance)
+                vertexOctree.GetNodes(vertex.Vertex.X, vertex.Vertex.Y, vertex.Vertex.Z, tolerance)
 
             Dim averagePosition As Vector3 = Nothing
             Dim averageNormal As Vector3 = Nothing
-            KeepAndRetrieveAveragePositionAndNormals(vertex.Item, averagePosition, averageNormal)
+            KeepAndRetrieveAveragePositionAndNormals(vertex.Vertex, averagePosition, averageNormal)
             If Not (foundv Is Nothing) AndAlso foundv.Count > 0 Then
                 For Each vertex2 In foundv
 
@@ -133,40 +133,40 @@ Partial Public NotInheritable Class ActorHelper
 
                     ' Vertices of the same face are never snapped together, so a small triangle
                     ' keeps its own corners distinct.
-                    If vertex.ActorID = vertex2.ActorID AndAlso vertex.FaceID = vertex2.FaceID Then
+                    If vertex.HostID = vertex2.HostID AndAlso vertex.FaceID = vertex2.FaceID Then
                         Continue For
                     End If
 
                     ' FaceID is the index into the actor's face list, matching faceIndex from the
                     ' collection pass.
-                    Dim faceTri2 As Double() = actorsWithFaces(vertex2.ActorID)(vertex2.FaceID)
+                    Dim faceTri2 As Double() = actorsWithFaces(vertex2.HostID)(vertex2.FaceID)
 
                     If mergeVertices Then
 
-                        ' TriangleID is the vertex's index within its face, so stride * TriangleID
+                        ' VertexID is the vertex's index within its face, so stride * VertexID
                         ' is the offset of its X. For example, with normals, vertex 2 starts at
                         ' element 12.
-                        faceTri2(stride * vertex2.TriangleID) = averagePosition.X
+                        faceTri2(stride * vertex2.VertexID) = averagePosition.X
 
-                        faceTri2(stride * vertex2.TriangleID + 1) = averagePosition.Y
+                        faceTri2(stride * vertex2.VertexID + 1) = averagePosition.Y
 
-                        faceTri2(stride * vertex2.TriangleID + 2) = averagePosition.Z
+                        faceTri2(stride * vertex2.VertexID + 2) = averagePosition.Z
 
                         If hasNormals Then
-                            faceTri2(stride * vertex2.TriangleID + 3) = averageNormal.X
+                            faceTri2(stride * vertex2.VertexID + 3) = averageNormal.X
 
-                            faceTri2(stride * vertex2.TriangleID + 4) = averageNormal.Y
+                            faceTri2(stride * vertex2.VertexID + 4) = averageNormal.Y
 
-                            faceTri2(stride * vertex2.TriangleID + 5) = averageNormal.Z
+                            faceTri2(stride * vertex2.VertexID + 5) = averageNormal.Z
                         End If
 
                     Else
 
-                        faceTri2(stride * vertex2.TriangleID) = averagePosition.X
+                        faceTri2(stride * vertex2.VertexID) = averagePosition.X
 
-                        faceTri2(stride * vertex2.TriangleID + 1) = averagePosition.Y
+                        faceTri2(stride * vertex2.VertexID + 1) = averagePosition.Y
 
-                        faceTri2(stride * vertex2.TriangleID + 2) = averagePosition.Z
+                        faceTri2(stride * vertex2.VertexID + 2) = averagePosition.Z
 
                     End If
 

@@ -176,7 +176,7 @@ Namespace DataModel.Helpers
                 For Each reference In referenceList
                     foundRow = Nothing
                     If Me.TryGetTableRow(reference, foundRow) Then
-                        If Not result.Contains(foundRow.KeyValue) Then
+                        If Not result.ContainsKey(foundRow.KeyValue) Then
                             result.Add(foundRow)
                         End If
                     End If
@@ -394,7 +394,7 @@ Namespace DataModel.Helpers
             End If
             If referencedRow.HasReferenceGeometry3D Then
                 ' The row's own ActorKeys collection is returned, not a freshly built one.
-                Return referencedRow.ReferenceGeometry3D.ActorKeys
+                Return referencedRow.ReferenceGeometry3D.ActorKeysCollection
             End If
             Return New Actor3DKeyCollection
         End Function

@@ -114,8 +114,8 @@ Namespace ReferenceGeometry
             Get
                 ' Stops at the first model that contains the actor. Use RowReferenceCount when the
                 ' number of rows matters.
-                For Each currentModel As Model In ParentReferenceGeometry.AllModels
-                    If (currentModel.ContainsActor2D(Me)) Then
+                For Each currentModel As Model In ParentReferenceGeometry.DatamodelReferences
+                    If (currentModel.GetRowsReferencingActor2D(Key).Count > 0) Then
                         Return True
                     End If
                 Next
@@ -129,11 +129,11 @@ Namespace ReferenceGeometry
         Public ReadOnly Property RowReferenceCount As Integer
             Get
                 Dim count As Integer
-                For Each model0 As Model In ParentReferenceGeometry.AllModels
+                For Each model0 As Model In ParentReferenceGeometry.DatamodelReferences
                     ' Models that do not contain the actor are skipped before their rows are
                     ' fetched. Counts from all models are summed, so 2 rows in one model and 3 in
                     ' another give 5.
-                    If (model0.ContainsActor2D(Me)) Then
+                    If (model0.GetRowsReferencingActor2D(Key).Count > 0) Then
                         count += model0.GetRowsReferencingActor2D(Key).Count
                     End If
                 Next

@@ -76,7 +76,7 @@ Namespace ReferenceGeometry
             ' A duplicate key value makes TryAdd fail without an error. The existing actor stays,
             ' and no change notification is sent.
             If _actors.TryAdd(item.Key2Value, item) Then
-                Parent.OnActorChanged(item, ActorChangeType.Added)
+                Parent.HandleActorChange(item, ActorChangeType.Added)
             End If
         End Sub
 
@@ -198,8 +198,8 @@ Namespace ReferenceGeometry
                 If _actors.TryRemove(item.Key.Value, removed) Then
                     ' The actor is only destroyed after it has left the dictionary. The owner is
                     ' notified after it is destroyed.
-                    item.DestroyActor()
-                    Parent.OnActorChanged(item, ActorChangeType.Removed)
+                    item.FreeActor2D()
+                    Parent.HandleActorChange(item, ActorChangeType.Removed)
                 Else
                     Return False
                 End If

@@ -361,7 +361,7 @@ Public Class Geometry2DNodeCollection
     ''' </summary>
     Friend Sub Release()
         For Each keyValuePair As KeyValuePair(Of Integer, Geometry2DNodeBase) In Me.mNodes
-            keyValuePair.Value.Release()
+            keyValuePair.Value.SetDisposed()
         Next
 
 

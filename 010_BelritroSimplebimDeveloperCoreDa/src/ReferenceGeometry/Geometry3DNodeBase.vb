@@ -297,8 +297,8 @@ Namespace ReferenceGeometry
       If IsConnected AndAlso value <> _isIdenticalHash Then
 
         With _referenceGeometry.Nodes
-          .RemoveByIdenticalHashKeyValue(_isIdenticalHash, Me.KeyValue)
-          .AddByIdenticalHash(Me)
+          .UnwireHashCheck(_isIdenticalHash, Me.KeyValue)
+          .WireHashCheck(Me)
         End With
 
       End If

@@ -202,6 +202,15 @@ Public Class Geometry3DNodeCollection
     ''' a group only narrows the search and IsIdentical decides. HashSet.Add ignores a key value
     ''' that is already in the group.
     ''' </summary>
+    ''' <summary>
+    ''' Adds a node that connects itself (Geometry3DNodeBase.Connect), as the Create* functions add
+    ''' theirs (written for part 010 from that call).
+    ''' </summary>
+    Friend Sub Add(n As Geometry3DNodeBase)
+        NodeDictionary.Add(n.KeyValue, n)
+        Me.WireHashCheck(n)
+    End Sub
+
     Friend Sub WireHashCheck(n As Geometry3DNodeBase)
         Dim h As HashSet(Of Integer) = Nothing
         If HashCheckDictionary.TryGetValue(n.IsIdenticalHash, h) = False Then
@@ -536,10 +545,10 @@ Public Class Geometry3DNodeCollection
 				End If
 		End Select
 
-		' An unrecognised node type byte leaves ret as Nothing. The node is then not added, and
-		' Nothing is returned to the caller after AssureBytes.
+		' An unrecognised node type byte leaves ret as Nothing. The node is then not added, its
+		' section is skipped by its stored length, and Nothing is returned to the caller.
 		If ret Is Nothing Then
-			br.AssureBytes()
+			br.SkipValue()
 			Return ret
 		Else
 			' Dictionary.Add throws when the key is already present. A non-triggered stream that
@@ -761,7 +770,7 @@ Public Class Geometry3DNodeCollection
     ''' </summary>
     Friend Sub DeserializeDispose()
         For Each n In Me.NodeDictionary
-            n.Value.DeepRelease()
+            n.Value.Dispose()
         Next
         Me.NodeDictionary = Nothing
         Me.HashCheckDictionary = Nothing

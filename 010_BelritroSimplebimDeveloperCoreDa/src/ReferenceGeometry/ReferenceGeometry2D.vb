@@ -67,9 +67,19 @@ Namespace ReferenceGeometry
         ''' </summary>
         Friend Sub HandleActorChange(actor As Actor2D, changeType As ActorChangeType)
             For Each model In Me.DatamodelReferences
-                model.RaiseActorChange(actor, changeType)
+                model.OnActor2DGeometryChanged(actor, changeType)
             Next
 
+        End Sub
+
+        ''' <summary>
+        ''' Tells every model using this geometry that the actor's transformation changed (Actor2D
+        ''' calls it after setting or clearing its matrix; written for part 010 from those calls).
+        ''' </summary>
+        Friend Sub SetDirty(actor As Actor2D)
+            For Each model In Me.DatamodelReferences
+                model.OnActor2DTransformationChanged(actor)
+            Next
         End Sub
 
         <CLSCompliant(False)>

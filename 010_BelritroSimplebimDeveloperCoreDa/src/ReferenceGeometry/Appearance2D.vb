@@ -24,6 +24,14 @@ Namespace ReferenceGeometry
 
         End Sub
 
+        ''' <summary>
+        ''' An appearance holding the given info (written for part 010 from Appearance2DCollection.Add).
+        ''' </summary>
+        Friend Sub New(parent As Cube, key As String, info As Appearance2DInfo)
+            Me.New(parent, key)
+            Me.info = info
+        End Sub
+
         Public ReadOnly Property Key As String
             Get
                 Return Me.keyValue

@@ -83,7 +83,7 @@ Namespace ReferenceGeometry
             If Not m_items.ContainsKey(a.Key) Then
                 m_items.Add(a.Key, a)
             Else
-                m_items.Item(a.Key).Copy(a)
+                m_items.Item(a.Key).SetValueTo(a)
             End If
 
         End Sub
@@ -127,7 +127,7 @@ Namespace ReferenceGeometry
         Friend Sub Read(ByVal s As StreamSectionReader)
 
             Dim appearancesCount As Integer
-            appearancesCount = s.Int32
+            appearancesCount = s.ReadInt32()
 
             Dim key As String
             Dim info As Appearance2DInfo
@@ -187,10 +187,10 @@ Namespace ReferenceGeometry
 
             ' Read loops exactly this many times, so the count must equal the number of items
             ' written below.
-            s.Int32 = eused.Count
+            s.WriteInt32(eused.Count)
 
             For Each a In eused
-                Call a.write(s)
+                Call a.Serialize(s)
             Next
             s.WriteString(Me.m_parent.Appearance2DOverride.Key)
             s.WriteString(Me.m_parent.NullAppearance2D.Key)

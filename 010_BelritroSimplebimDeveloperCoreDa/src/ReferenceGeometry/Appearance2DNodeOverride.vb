@@ -66,12 +66,12 @@ Namespace ReferenceGeometry
 
                 If includeStyleData Then
                     ' With style data, the stored node key is passed through
-                    ' cube.provideGeometry2DNodeKey; otherwise it is used as written.
-                    nodeKey = cube.provideGeometry2DNodeKey(nodeKey)
+                    ' cube.TranslateNodeKey; otherwise it is used as written.
+                    nodeKey = cube.TranslateNodeKey(nodeKey)
                 End If
 
                 ' The appearance is looked up by the key that WriteContent wrote.
-                Dim appearance As Appearance2D = CType(cube.Appearances2D(appearanceKey), Appearance2D)
+                Dim appearance As Appearance2D = cube.Appearances2D.Item(appearanceKey)
 
                 [overrides].Add(New Geometry2DNodeKey(nodeKey), appearance)
             Next

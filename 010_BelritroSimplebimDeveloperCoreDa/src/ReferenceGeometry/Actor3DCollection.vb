@@ -314,7 +314,7 @@ Public NotInheritable Class Actor3DCollection
         ' Geometry is freed and the removal announced only when the key was present. Removing an
         ' actor that is not stored returns False with no side effects.
         If m_Actor3DDictionary.TryRemove(item.Key.Value, removedActor) Then
-            item.FreeGeometry()
+            item.ReleaseReferences()
             Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(item, ActorChangeType.Removed)
             Return True
         Else

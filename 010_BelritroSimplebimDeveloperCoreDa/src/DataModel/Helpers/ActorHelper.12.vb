@@ -52,14 +52,14 @@ Namespace DataModel.Helpers
             modelLengthUnit = model.Units.LengthUnit
 
             'current units - X
-            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+            If Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
 
                 ' Extents are compared in meters. An axis whose unit cannot be converted is not
                 ' checked and counts as in bounds. Only the span is tested, not the position. For
                 ' example, in millimeters xMin = 0 and xMax = 2E10 give a 20,000,000 m span, which
                 ' is over 10,000,000 and fails; a span of exactly 10,000,000 m passes.
-                xMinBound = UnitConverter.Instance.Convert(xMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
-                maxBound = UnitConverter.Instance.Convert(xMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                xMinBound = Application.UnitUtility.ConvertMeasureValue(xMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                maxBound = Application.UnitUtility.ConvertMeasureValue(xMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
 
                 'check if it is out of the measuring units bounds
                 If (System.Math.Abs(xMinBound - maxBound) > 10000000) Then
@@ -72,10 +72,10 @@ Namespace DataModel.Helpers
             End If
 
             'current units - Y
-            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+            If Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
 
-                yMinBound = UnitConverter.Instance.Convert(yMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
-                maxBound = UnitConverter.Instance.Convert(yMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                yMinBound = Application.UnitUtility.ConvertMeasureValue(yMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                maxBound = Application.UnitUtility.ConvertMeasureValue(yMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
 
                 'check if it is out of the measuring units bounds
                 If (System.Math.Abs(yMinBound - maxBound) > 10000000) Then
@@ -88,10 +88,10 @@ Namespace DataModel.Helpers
             End If
 
             'current units - Z
-            If UnitConverter.Instance.CanConvert(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
+            If Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre)) Then
 
-                zMinBound = UnitConverter.Instance.Convert(zMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
-                maxBound = UnitConverter.Instance.Convert(zMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                zMinBound = Application.UnitUtility.ConvertMeasureValue(zMin, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
+                maxBound = Application.UnitUtility.ConvertMeasureValue(zMax, modelLengthUnit, New LengthUnit(DimensionalUnitName.Metre))
 
                 'check if it is out of the measuring units bounds
                 If (System.Math.Abs(zMinBound - maxBound) > 10000000) Then
@@ -467,7 +467,7 @@ Namespace DataModel.Helpers
             listPropertyHandle = GeometryKernel.GetPropertyByName(owlModel, PrepareKernelString("pObjects"))
 
             'first the base object
-            instanceHandleFirst = TryGetInstance(owlModel, items(0), False, useOpenings, True)
+            instanceHandleFirst = CreateFace(owlModel, items(0), False, useOpenings, True)
             ' The caller's list is changed: its first face is removed here and not put back. If
             ' one face was passed, the ReDim below sizes the array to -1, which gives an empty
             ' array, so the kernel list property receives no objects.
@@ -480,7 +480,7 @@ Namespace DataModel.Helpers
             For iter = 0 To items.Count - 1
 
                 'get instancehandle second
-                instanceHandleSecond = TryGetInstance(owlModel, items(iter), False, useOpenings, True)
+                instanceHandleSecond = CreateFace(owlModel, items(iter), False, useOpenings, True)
 
                 'add
                 itemsArray(iter) = instanceHandleSecond
@@ -543,7 +543,7 @@ Namespace DataModel.Helpers
 
                 ' secondItems must hold at least one face. An empty list goes to the Else branch
                 ' and indexes item 0.
-                instanceSecondResult = TryGetInstance(owlModel, secondItems(0), False, useOpenings, True)
+                instanceSecondResult = CreateFace(owlModel, secondItems(0), False, useOpenings, True)
 
             Else
 
@@ -554,8 +554,8 @@ Namespace DataModel.Helpers
                 Dim instanceHandleSecondSecondChain As Long
                 Dim instanceHandleLoopSecondChain As Long
 
-                instanceHandleFirstSecondChain = TryGetInstance(owlModel, secondItems(0), False, useOpenings, True)
-                instanceHandleSecondSecondChain = TryGetInstance(owlModel, secondItems(1), False, useOpenings, True)
+                instanceHandleFirstSecondChain = CreateFace(owlModel, secondItems(0), False, useOpenings, True)
+                instanceHandleSecondSecondChain = CreateFace(owlModel, secondItems(1), False, useOpenings, True)
 
                 'boolean first
                 instanceSecondResult = BooleanOperation(owlModel, instanceHandleFirstSecondChain, instanceHandleSecondSecondChain, operationTypeSecond)
@@ -565,7 +565,7 @@ Namespace DataModel.Helpers
                 While iter < secondItems.Count
 
                     'create instance & boolean second
-                    instanceHandleLoopSecondChain = TryGetInstance(owlModel, secondItems(iter), False, useOpenings, True)
+                    instanceHandleLoopSecondChain = CreateFace(owlModel, secondItems(iter), False, useOpenings, True)
 
                     'boolean
                     instanceSecondResult = BooleanOperation(owlModel, instanceHandleLoopSecondChain, instanceSecondResult, operationTypeSecond)
@@ -578,7 +578,7 @@ Namespace DataModel.Helpers
             End If
 
             'create instance first
-            instanceHandleFirst = TryGetInstance(owlModel, firstItem, False, useOpenings, True)
+            instanceHandleFirst = CreateFace(owlModel, firstItem, False, useOpenings, True)
 
             'then do boolean operation
             instanceFirstResult = BooleanOperation(owlModel, instanceHandleFirst, instanceSecondResult, operationTypeFirst)

@@ -36,5 +36,48 @@ Namespace DataModel.Helpers
         Private Shared Function ComputeFaceAABB(face As Face) As AxisAlignedBoundingBox
             Return face.AABB
         End Function
+
+        ' The shared geometry buffers under the names ActorHelper.14.2 calls them by.
+        Private Shared Sub ResizeVertexBuffer(size As Integer)
+            SharedGeometryArrays.SetInstanceVerticesSize(size)
+        End Sub
+
+        Private Shared Sub ResizeIndexBuffer(size As Integer)
+            SharedGeometryArrays.SetInstanceIndicesIntegerSize(size)
+        End Sub
+
+        Private Shared Sub ResizeFaceBuffer(size As Integer)
+            SharedGeometryArrays.SetInstanceFacesIntegerSize(size)
+        End Sub
+
+        Private Shared Sub ResizeFaceIndexBuffer(size As Integer)
+            SharedGeometryArrays.SetInstanceIndicesIntegerHelperSize(size)
+        End Sub
+
+        Private Shared Function GetVertexBuffer() As Double()
+            Return SharedGeometryArrays.InstanceVertices()
+        End Function
+
+        Private Shared Function GetIndexBuffer() As Integer()
+            Return SharedGeometryArrays.InstanceIndicesInteger()
+        End Function
+
+        Private Shared Function GetFaceBuffer() As Integer()
+            Return SharedGeometryArrays.InstanceFacesInteger()
+        End Function
+
+        Private Shared Function GetFaceIndexBuffer() As Long()
+            Return SharedGeometryArrays.InstanceIndicesIntegerHelper()
+        End Function
+
+        ''' <summary>
+        ''' The kernel instance of a boolean operation of the two objects, 0 when none was made
+        ''' (through TryCreateBooleanOperation).
+        ''' </summary>
+        Private Shared Function BooleanOperation(model As Long, firstObject As Long, secondObject As Long, operationType As BooleanOperationType) As Long
+            Dim instance As Long = 0
+            TryCreateBooleanOperation(model, firstObject, secondObject, operationType, instance)
+            Return instance
+        End Function
     End Class
 End Namespace

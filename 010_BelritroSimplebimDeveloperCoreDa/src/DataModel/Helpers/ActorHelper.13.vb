@@ -176,10 +176,10 @@ Namespace DataModel.Helpers
                 Dim bisFirst As Boolean = True
                 For Each currentItem In secondItems
                     If bisFirst Then
-                        Face2DListToClipperIntPointList(currentItem, useOpenings, secondItemsPolygonsList)
+                        ConvertFaceToClipperPolygons(currentItem, useOpenings, secondItemsPolygonsList)
                         bisFirst = False
                     Else
-                        Face2DListToClipperIntPointList(currentItem, useOpenings, secondItemsPolygonsListInverse)
+                        ConvertFaceToClipperPolygons(currentItem, useOpenings, secondItemsPolygonsListInverse)
                     End If
                 Next
                 unionPolygons.AddPaths(secondItemsPolygonsList, PolyType.ptSubject, True)
@@ -210,13 +210,13 @@ Namespace DataModel.Helpers
                 ' A single second item needs no pre-combination, so its paths are used directly as
                 ' the clip side.
                 bInverseUnionIsNecessary = True
-                Face2DListToClipperIntPointList(System.Linq.Enumerable.First(secondItems), useOpenings, secondItemsPolygons)
+                ConvertFaceToClipperPolygons(System.Linq.Enumerable.First(secondItems), useOpenings, secondItemsPolygons)
 
             End If
 
             If bInverseUnionIsNecessary Then
 
-                Face2DListToClipperIntPointList(firstItem, useOpenings, firstItemPolygonsList)
+                ConvertFaceToClipperPolygons(firstItem, useOpenings, firstItemPolygonsList)
 
 
                 differencePolygons.AddPaths(firstItemPolygonsList, PolyType.ptSubject, True)
@@ -246,7 +246,7 @@ Namespace DataModel.Helpers
                         ' On success, faces is replaced by a new list. In contrast, the
                         ' empty-secondItems case appends firstItem to the list the caller passed
                         ' in.
-                        faces = Face2DListFromClipperPath(differenceSolution)
+                        faces = ConvertPolyTreeToFaces(differenceSolution)
                         successOperation = True
                     Else
                         successOperation = False
@@ -281,14 +281,14 @@ Namespace DataModel.Helpers
             Dim polygonNewFaces As New List(Of List(Of IntPoint))
 
 
-            Face2DListToClipperIntPointList(face, useOpenings, polygonOriginalFace)
+            ConvertFaceToClipperPolygons(face, useOpenings, polygonOriginalFace)
 
             ' Only the first path of the converted face is simplified, and any further paths are
             ' dropped. A face that converts to no paths makes First throw
             ' InvalidOperationException.
             polygonNewFaces = Clipper.SimplifyPolygon(System.Linq.Enumerable.First(polygonOriginalFace), fillType)
 
-            faces = Face2DListFromClipperPaths(polygonNewFaces, False)
+            faces = ConvertClipperPolygonsToFaces(polygonNewFaces, False)
             If faces.Count > 0 Then
                 successOperation = True
             Else
@@ -314,20 +314,20 @@ Namespace DataModel.Helpers
 
             ' With openings requested, no offset is done, and faces is left unchanged.
             If Not useOpenings Then
-                Dim polygonOriginalFace As List(Of List(Of IntPoint)) = Nothing
+                Dim polygonOriginalFace As New List(Of List(Of IntPoint))
                 ' Miter limit 2: a corner whose miter would reach past 2 × delta is squared off.
                 ' The 0.25 arc tolerance only affects round joins, so it has no effect with
                 ' jtMiter.
                 Dim cof As ClipperOffset = New ClipperOffset(2.0, 0.25)
                 polygonsSolution = New PolyTree
                 Dim scaleFactor As Integer = 10000000
-                Face2DListToClipperIntPointList(firstItem, useOpenings, polygonOriginalFace)
+                ConvertFaceToClipperPolygons(firstItem, useOpenings, polygonOriginalFace)
                 cof.AddPaths(polygonOriginalFace, JoinType.jtMiter, EndType.etClosedPolygon)
                 ' Delta must be in the same integer units as the IntPoint outline. With the factor
                 ' 10,000,000, a delta of 0.05 becomes 500,000. A positive delta grows the outline
                 ' and a negative one shrinks it.
                 cof.Execute(polygonsSolution, delta * scaleFactor)
-                faces = Face2DListFromClipperPath(polygonsSolution)
+                faces = ConvertPolyTreeToFaces(polygonsSolution)
                 ' The result is True even when the offset produced no polygons, for example when a
                 ' negative delta shrinks the outline away.
                 successOperation = True
@@ -354,7 +354,7 @@ Namespace DataModel.Helpers
             SetFormatForOwlModelWithConceptualFaces(handleModel, True)
 
             ' On failure, the model is closed, and volume and area keep the caller's values.
-            If Not TryGetGeometry(handleModel, _actor, Nothing, True, value) Then
+            If Not TryCreateBoundaryRepresentationInstance(handleModel, _actor, CType(Nothing, Double()), True, value) Then
                 ' Closing the model
                 GeometryKernel.CloseModel(handleModel)
                 success = False

@@ -61,7 +61,7 @@ Namespace DataModel.Helpers
             GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalX, CObj(CDbl(plane.Normal.Xn)), 1)
             GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalY, CObj(CDbl(plane.Normal.Yn)), 1)
             GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalZ, CObj(CDbl(plane.Normal.Zn)), 1)
-            GeometryKernel.SetDataTypeProperty(planeInstance, propertyDistance, CObj(CDbl(plane.Distance)), 1)
+            GeometryKernel.SetDataTypeProperty(planeInstance, propertyDistance, CObj(CDbl(plane.GetShortestDistanceToOrigin())), 1)
             GeometryKernel.SetDataTypeProperty(directionInstance, propertyCoordinates, direction, 3)
             GeometryKernel.SetDataTypeProperty(shadowInstance, propertySolidType, CObj(1L), 1)
 

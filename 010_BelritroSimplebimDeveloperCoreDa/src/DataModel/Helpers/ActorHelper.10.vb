@@ -143,7 +143,7 @@ Namespace DataModel.Helpers
             GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(CDbl(plane.Normal.Xn)), 1L)
             GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(CDbl(plane.Normal.Yn)), 1L)
             GeometryKernel.SetDataTypeProperty(planeInstance, normalZProperty, CObj(CDbl(plane.Normal.Zn)), 1L)
-            GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(CDbl(plane.D)), 1L)
+            GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(CDbl(plane.GetShortestDistanceToOrigin())), 1L)
             GeometryKernel.SetDataTypeProperty(directionInstance, valuesProperty, directionValues, 3L)
 
             ' Side value 1 selects the front side and 2 the back side.
@@ -267,7 +267,7 @@ Namespace DataModel.Helpers
 
                     ' Only the relative size of the vector's X and Y components is used below, to
                     ' choose which horizontal axis to measure and flag.
-                    longestXYVector = GetAABBLongestXYVector(New Matrix4())
+                    longestXYVector = GetAABBLongestXYVector(New Math.[Double].Matrix4())
                     coercedDimBB = GetCoercedVector3D(cBoundingBAABB, longestXYVector)
                     coercedDimBA = GetCoercedVector3D(mJKgh2vo1f.AABB, longestXYVector)
 

@@ -364,7 +364,7 @@ Namespace DataModel.Helpers
 			GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(CDbl(plane.Normal.Xn)), 1)
 			GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(CDbl(plane.Normal.Yn)), 1)
 			GeometryKernel.SetDataTypeProperty(planeInstance, normalZProperty, CObj(CDbl(plane.Normal.Zn)), 1)
-			GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(CDbl(plane.Distance)), 1)
+			GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(CDbl(plane.GetShortestDistanceToOrigin())), 1)
 			' Nastaví se směr
 			GeometryKernel.SetDataTypeProperty(directionInstance, directionVectorProperty, direction, 3)
 

@@ -59,6 +59,12 @@ Namespace DataModel.Helpers
         Friend Sub New(ByVal parentActor As ReferenceGeometry.Actor3D)
 
             _parentActor = parentActor
+            ' The other pieces of this class read the same actor through their own fields.
+            mParentActor = parentActor
+            mActor = parentActor
+            m_actor = parentActor
+            _actor = parentActor
+            _actor3d = parentActor
 
         End Sub
 

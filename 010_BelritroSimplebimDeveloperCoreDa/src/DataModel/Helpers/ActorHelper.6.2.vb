@@ -20,7 +20,7 @@ Namespace DataModel.Helpers
 
             ' The box is taken in the local frame built from the given matrix and the element's
             ' own transformation, so the result depends on both.
-            boundingBox = GetLocalAxisAlignedBoundingBox(transformationMatrix, Me._actor3d.Transformation)
+            boundingBox = Me._actor3d.GetAABBTransformed(transformationMatrix)
 
             secondVector = New Vector3(boundingBox.XMax, boundingBox.YMax, 0.0)
             firstVector = New Vector3(boundingBox.XMin, boundingBox.YMin, 0.0)

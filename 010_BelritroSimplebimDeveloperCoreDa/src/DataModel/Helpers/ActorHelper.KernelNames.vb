@@ -1,7 +1,7 @@
 ' Written for part 010 from ActorHelper's calls: the names of the geometry kernel's classes and
 ' properties the pieces look up (GetClassByName/GetPropertyByName), and the small helpers the pieces
 ' call around the kernel. None of them is in the repository. A name is the text of its own identifier;
-' numbered lookups are hidden strings and give the project's GUID-shaped stand-in.
+' a numbered lookup (GetString) is a hidden string and gives the project's GUID-shaped stand-in.
 Namespace DataModel.Helpers
 
     Friend NotInheritable Class GeometryRepresentation
@@ -117,21 +117,13 @@ Namespace DataModel.Helpers
         ''' <summary>
         ''' Hidden string number n: the project's GUID-shaped stand-in.
         ''' </summary>
-        Private Shared Function LookupString(n As Integer) As String
-            Return String.Format("{0:X8}-0000-0000-0000-000000000000", n)
-        End Function
-
         Private Shared Function GetString(n As Integer) As String
-            Return LookupString(n)
+            Return String.Format("{0:X8}-0000-0000-0000-000000000000", n)
         End Function
 
         ''' <summary>
         ''' Kernel names are handed on as they are.
         ''' </summary>
-        Private Shared Function ResolveName(name As String) As String
-            Return name
-        End Function
-
         Private Shared Function EncodeName(name As String) As String
             Return name
         End Function
@@ -151,10 +143,6 @@ Namespace DataModel.Helpers
             Return value
         End Function
 
-        Private Shared Function ToDataValue(Of T)(value As T) As T
-            Return value
-        End Function
-
         Private Shared Function ToKernelValue(Of T)(value As T) As T
             Return value
         End Function
@@ -169,10 +157,6 @@ Namespace DataModel.Helpers
 
         Private Shared Function GetValuePointer(value As Object) As Object
             Return value
-        End Function
-
-        Private Shared Function RoundValue(value As Double, decimals As Integer) As Double
-            Return System.Math.Round(value, decimals)
         End Function
     End Class
 End Namespace

@@ -159,7 +159,7 @@ Namespace ReferenceGeometry
                 ' Even when not connected, the triangle item is registered in Nodes, and the new
                 ' leaf refers to it by item key.
                 Dim component = Me.ReferenceGeometry.Nodes.CreateTriangleItem(vertices, triangles, faceIndices, conceptualFaceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, conceptualFaceIndicesCount, faceVerticesCount, verticesHaveNormals, aabb, hashcode)
-                leafNode = New Geometry3DLeafNode(New Geometry3DItemKey(component.GetItemKeyValue()), Me.ReferenceGeometry)
+                leafNode = New Geometry3DLeafNode(New Geometry3DItemKey(component.KeyValue), Me.ReferenceGeometry)
             End If
             m_nodes.Add(leafNode)
             Return leafNode

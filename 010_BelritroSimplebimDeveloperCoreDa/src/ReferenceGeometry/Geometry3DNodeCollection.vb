@@ -203,6 +203,35 @@ Public Class Geometry3DNodeCollection
     ''' that is already in the group.
     ''' </summary>
     ''' <summary>
+    ''' Stores a mesh (vertices with or without normals, triangles, face loops and face vertices)
+    ''' as a new geometry item of the reference geometry and returns it (written for part 010 from
+    ''' Geometry3DBranchNode.AddChildLeafNode). Conceptual face indices are not kept.
+    ''' </summary>
+    Friend Function CreateTriangleItem(vertices As Double(), triangles As Integer(), faceIndices As Integer(), conceptualFaceIndices As Integer(), faceVertices As Double(),
+                                       vertexCount As Integer, triangleCount As Integer, faceIndicesCount As Integer, conceptualFaceIndicesCount As Integer, faceVerticesCount As Integer,
+                                       verticesHaveNormals As Boolean, aabb As AxisAlignedBoundingBox, hashcode As Long) As ReferencePnTNGeometry
+        Dim item As New ReferencePnTNGeometry()
+        If verticesHaveNormals Then
+            item.SetGeometryWithNormals(vertices, triangles, faceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, faceVerticesCount, aabb, hashcode)
+        Else
+            item.SetGeometry(vertices, triangles, faceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, faceVerticesCount, aabb, hashcode)
+        End If
+        Me.ReferenceGeometry.GeometryItems.Add(item, -1)
+        Return item
+    End Function
+
+    ''' <summary>
+    ''' A connected leaf node of this collection showing a new geometry item made from the mesh.
+    ''' </summary>
+    Friend Function CreateTriangleLeafNode(vertices As Double(), triangles As Integer(), faceIndices As Integer(), conceptualFaceIndices As Integer(), faceVertices As Double(),
+                                           vertexCount As Integer, triangleCount As Integer, faceIndicesCount As Integer, conceptualFaceIndicesCount As Integer, faceVerticesCount As Integer,
+                                           verticesHaveNormals As Boolean, aabb As AxisAlignedBoundingBox, hashcode As Long) As Geometry3DLeafNode
+        Dim item As ReferencePnTNGeometry = CreateTriangleItem(vertices, triangles, faceIndices, conceptualFaceIndices, faceVertices, vertexCount, triangleCount,
+                                                               faceIndicesCount, conceptualFaceIndicesCount, faceVerticesCount, verticesHaveNormals, aabb, hashcode)
+        Return Me.CreateAddLeafGeometry3DNode(New Geometry3DItemKey(item.KeyValue))
+    End Function
+
+    ''' <summary>
     ''' Adds a node that connects itself (Geometry3DNodeBase.Connect), as the Create* functions add
     ''' theirs (written for part 010 from that call).
     ''' </summary>

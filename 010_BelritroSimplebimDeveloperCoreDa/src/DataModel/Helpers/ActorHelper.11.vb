@@ -301,22 +301,16 @@ Namespace DataModel.Helpers
 				' the hash code is still whatever the loop produced.
 				Dim aabbox As New ReferenceGeometry.AxisAlignedBoundingBox(aabb(0), aabb(1), aabb(2), aabb(3), aabb(4), aabb(5))
 
-				' Reset the actor.
-				actor = model.ReferenceGeometry.Scene.Create3DActor()
-
 				' Create the branch node for the leaf node.
-				Dim branchNode As New ReferenceGeometry.Geometry3DBranchNode(model.ReferenceGeometry)
+				Dim branchNode As ReferenceGeometry.Geometry3DBranchNode = model.ReferenceGeometry3D.Nodes.CreateAddBranchNode()
 
 				' Create the leaf node from the geometry arrays.
-				Dim createdLeafNode As New ReferenceGeometry.Geometry3DLeafNode(branchNode, vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
+				Dim createdLeafNode As ReferenceGeometry.Geometry3DLeafNode = branchNode.AddChildLeafNode(vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
 																				CInt(numberVerticesGeom / 3), numberFaces, numberVertices, 0, includeNormalsToFaces,
 																				aabbox, hashcode)
 
-				' Add the branch node to the actor.
-				actor.RootNode.AddChildNode(branchNode)
-
-				' Add the actor to the scene.
-				model.ReferenceGeometry.Scene.AddActor(actor)
+				' The new actor shows the branch node and is added to the model's actors.
+				actor = model.ReferenceGeometry3D.Actors.Add(branchNode.Key)
 
 				' The actor is only replaced and added to the scene when the geometry arrays were
 				' obtained. On False the incoming actor is untouched.

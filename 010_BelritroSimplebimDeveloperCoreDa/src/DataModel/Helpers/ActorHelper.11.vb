@@ -361,7 +361,7 @@ Namespace DataModel.Helpers
 				getAABBAndHashcode(model, decimals, vertices, numberGeoms, aabb, hashcode, True)
 
 				' Create the leaf node from the geometry arrays.
-				Dim createdLeafNode As New ReferenceGeometry.Geometry3DLeafNode(geometryNode, vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
+				Dim createdLeafNode As ReferenceGeometry.Geometry3DLeafNode = geometryNode.AddChildLeafNode(vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
 																				CInt(numberVerticesGeom / 3), numberFaces, numberVertices, 0, includeNormalsToFaces,
 																				New ReferenceGeometry.AxisAlignedBoundingBox(aabb(0), aabb(1), aabb(2), aabb(3), aabb(4), aabb(5)),
 																				hashcode)
@@ -470,7 +470,7 @@ Namespace DataModel.Helpers
 			Loop
 
 			' The rounded extremes are validated by the model before they are written out.
-			If Not model.IsValidBoundingBox(xMin, xMax, yMin, yMax, zMin, zMax) Then
+			If Not CheckDimensions(model, xMin, xMax, yMin, yMax, zMin, zMax) Then
 				Return False
 			End If
 

@@ -25,9 +25,9 @@ Namespace DataModel.Helpers
         End Function
 
         Public Shared Function TryCreateOwlModel(ByRef owlModel As Long) As Boolean
-            owlModel = CreateModel(IntPtr.Zero)
+            owlModel = GeometryKernel.OpenModel(IntPtr.Zero)
             SetFormatForOwlModelWithConceptualFaces(owlModel, True)
-            ' A zero handle from CreateModel means no model was created. The ByRef value is still
+            ' A zero handle from OpenModel means no model was created. The ByRef value is still
             ' set to that zero.
             If owlModel <> 0 Then
                 Return True
@@ -38,7 +38,7 @@ Namespace DataModel.Helpers
 
 
         Public Shared Function TryCreateOwlModelWithConceptualFaces(ByRef owlModel As Long) As Boolean
-            owlModel = CreateModel(IntPtr.Zero)
+            owlModel = GeometryKernel.OpenModel(IntPtr.Zero)
             SetFormatForOwlModelWithConceptualFaces(owlModel, True)
             If owlModel <> 0 Then
                 Return True
@@ -56,9 +56,9 @@ Namespace DataModel.Helpers
 
 
         Public Shared Function TryRemoveInstance(ByVal instance As Long) As Boolean
-            ' True when RemoveInstanceExt returns zero or a negative value. Any positive result
+            ' True when RemoveInstance returns zero or a negative value. Any positive result
             ' gives False.
-            If RemoveInstanceExt(instance) <= 0 Then
+            If GeometryKernel.RemoveInstance(instance) <= 0 Then
                 Return True
             Else
                 Return False
@@ -73,7 +73,7 @@ Namespace DataModel.Helpers
         End Function
 
         Public Shared Function RemoveInstancesFromModel(ByVal owlModel As Long) As Long
-            Return RemoveAllInstances(owlModel)
+            Return GeometryKernel.RemoveInstances(owlModel)
         End Function
 
 

@@ -233,7 +233,7 @@ Partial Public NotInheritable Class ActorHelper
         If owlModel = Nothing OrElse firstItem = Nothing OrElse secondItem = Nothing Then Return False
         firstItemBackup = firstItem
         secondItemBackup = secondItem
-        Return ExecuteBooleanOperation3D(owlModel,
+        Return EvaluateBooleanOperation(owlModel,
                                          firstItemBackup,
                                          secondItemBackup,
                                          operationType,

@@ -135,8 +135,8 @@ Partial Public NotInheritable Class ActorHelper
 
         Dim b3d As Long = 0
         ' Unlike the other overloads, item ids of 0 are not rejected here; they are passed
-        ' straight to the five-argument overload.
-        If TryBooleanOperation3D(owlModel, firstItem, secondItem, operationType, b3d) Then
+        ' straight to TryCreateBooleanOperation.
+        If TryCreateBooleanOperation(owlModel, firstItem, secondItem, operationType, b3d) Then
 
             ' Check if something was created
             If b3d = 0 Then
@@ -212,7 +212,7 @@ Partial Public NotInheritable Class ActorHelper
             b3d = 0
             ' A failing step returns at once. Boolean instances from earlier steps stay in the
             ' model, and booleanOperationInstance, area and volume are not written.
-            If Not TryBooleanOperation3D(owlModel, last, current, operationType, b3d) Then
+            If Not TryCreateBooleanOperation(owlModel, last, current, operationType, b3d) Then
                 Return False
             End If
             last = b3d

@@ -291,7 +291,7 @@ Partial Public NotInheritable Class ActorHelper
         ' faceObject must be a Face, otherwise the cast throws. Without openings, Nothing is
         ' passed as the inner loops.
         If CType(faceObject, Face).InnerBoundaries.Count > 0 Then
-            innerLoops = CType(CreateInnerLoopArray(model, faceObject, hasNormals), Long())
+            innerLoops = CreateInnerLoops(model, faceObject, False, True, hasNormals)
         End If
         Return CreateFaceInstance(model, outerLoop, innerLoops)
     End Function
@@ -309,7 +309,7 @@ Partial Public NotInheritable Class ActorHelper
         ' When includeInnerBoundaries is False, openings are left out even if the face has them.
         If includeInnerBoundaries Then
             If CType(faceObject, Face).InnerBoundaries.Count > 0 Then
-                innerLoops = CType(BuildInnerLoops(model, faceObject, convertCoordinates, closeLoop, GetHasNormals(faceObject)), Long())
+                innerLoops = CreateInnerLoops(model, faceObject, convertCoordinates, closeLoop, GetHasNormals(faceObject))
             End If
         End If
         Return CreateFaceInstance(model, outerLoop, innerLoops)

@@ -79,5 +79,14 @@ Namespace DataModel.Helpers
             TryCreateBooleanOperation(model, firstObject, secondObject, operationType, instance)
             Return instance
         End Function
+
+        ' A face passed as Object (ActorHelper.4.2's face builders).
+        Private Shared Function GetOuterBoundary(face As Object) As Double()
+            Return CType(face, Face).OuterBoundaries
+        End Function
+
+        Private Shared Function GetHasNormals(face As Object) As Boolean
+            Return CType(face, Face).HasNormals
+        End Function
     End Class
 End Namespace

@@ -202,6 +202,44 @@ Public Class Geometry3DNodeCollection
     ''' a group only narrows the search and IsIdentical decides. HashSet.Add ignores a key value
     ''' that is already in the group.
     ''' </summary>
+    ''' <summary>
+    ''' Stores a mesh (vertices with or without normals, triangles, face loops and face vertices)
+    ''' as a new geometry item of the reference geometry and returns it (written for part 010 from
+    ''' Geometry3DBranchNode.AddChildLeafNode). Conceptual face indices are not kept.
+    ''' </summary>
+    Friend Function CreateTriangleItem(vertices As Double(), triangles As Integer(), faceIndices As Integer(), conceptualFaceIndices As Integer(), faceVertices As Double(),
+                                       vertexCount As Integer, triangleCount As Integer, faceIndicesCount As Integer, conceptualFaceIndicesCount As Integer, faceVerticesCount As Integer,
+                                       verticesHaveNormals As Boolean, aabb As AxisAlignedBoundingBox, hashcode As Long) As ReferencePnTNGeometry
+        Dim item As New ReferencePnTNGeometry()
+        If verticesHaveNormals Then
+            item.SetGeometryWithNormals(vertices, triangles, faceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, faceVerticesCount, aabb, hashcode)
+        Else
+            item.SetGeometry(vertices, triangles, faceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, faceVerticesCount, aabb, hashcode)
+        End If
+        Me.ReferenceGeometry.GeometryItems.Add(item, -1)
+        Return item
+    End Function
+
+    ''' <summary>
+    ''' A connected leaf node of this collection showing a new geometry item made from the mesh.
+    ''' </summary>
+    Friend Function CreateTriangleLeafNode(vertices As Double(), triangles As Integer(), faceIndices As Integer(), conceptualFaceIndices As Integer(), faceVertices As Double(),
+                                           vertexCount As Integer, triangleCount As Integer, faceIndicesCount As Integer, conceptualFaceIndicesCount As Integer, faceVerticesCount As Integer,
+                                           verticesHaveNormals As Boolean, aabb As AxisAlignedBoundingBox, hashcode As Long) As Geometry3DLeafNode
+        Dim item As ReferencePnTNGeometry = CreateTriangleItem(vertices, triangles, faceIndices, conceptualFaceIndices, faceVertices, vertexCount, triangleCount,
+                                                               faceIndicesCount, conceptualFaceIndicesCount, faceVerticesCount, verticesHaveNormals, aabb, hashcode)
+        Return Me.CreateAddLeafGeometry3DNode(New Geometry3DItemKey(item.KeyValue))
+    End Function
+
+    ''' <summary>
+    ''' Adds a node that connects itself (Geometry3DNodeBase.Connect), as the Create* functions add
+    ''' theirs (written for part 010 from that call).
+    ''' </summary>
+    Friend Sub Add(n As Geometry3DNodeBase)
+        NodeDictionary.Add(n.KeyValue, n)
+        Me.WireHashCheck(n)
+    End Sub
+
     Friend Sub WireHashCheck(n As Geometry3DNodeBase)
         Dim h As HashSet(Of Integer) = Nothing
         If HashCheckDictionary.TryGetValue(n.IsIdenticalHash, h) = False Then
@@ -536,10 +574,10 @@ Public Class Geometry3DNodeCollection
 				End If
 		End Select
 
-		' An unrecognised node type byte leaves ret as Nothing. The node is then not added, and
-		' Nothing is returned to the caller after AssureBytes.
+		' An unrecognised node type byte leaves ret as Nothing. The node is then not added, its
+		' section is skipped by its stored length, and Nothing is returned to the caller.
 		If ret Is Nothing Then
-			br.AssureBytes()
+			br.SkipValue()
 			Return ret
 		Else
 			' Dictionary.Add throws when the key is already present. A non-triggered stream that
@@ -761,7 +799,7 @@ Public Class Geometry3DNodeCollection
     ''' </summary>
     Friend Sub DeserializeDispose()
         For Each n In Me.NodeDictionary
-            n.Value.DeepRelease()
+            n.Value.Dispose()
         Next
         Me.NodeDictionary = Nothing
         Me.HashCheckDictionary = Nothing

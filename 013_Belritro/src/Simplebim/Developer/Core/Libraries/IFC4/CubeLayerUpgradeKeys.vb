@@ -19,11 +19,15 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
     Partial Public Class EntityIdentities
 
         ''' <summary>
-        ''' The identity of an IFC4 entity by its name (the upgrade layer, 017's flat layer): the
-        ''' cube's identity under the entity's IFC4 key, added when the cube does not hold it yet.
+        ''' The identity of an IFC4 entity by its name (the table builder, the upgrade layer, 017's
+        ''' flat layer): the cube's identity under the entity's IFC4 key, added with the
+        ''' buildingSMART source, as the flat IFC4 identities are, when the cube does not hold it yet.
         ''' </summary>
         Public Shared Function GetIdentity(entityName As String, cube As Cube) As SemanticIdentity
-            Return DC.Identities.GetIdentity(Identities.GetEntityIdentityKey(entityName), cube)
+            Dim key As String = Identities.GetEntityIdentityKey(entityName)
+            Dim identity As IdentityBase = Nothing
+            If cube.Identities.TryGetValue(key, identity) Then Return TryCast(identity, SemanticIdentity)
+            Return cube.Identities.Add(key, entityName, entityName, DC.Identities.GetBsiIdentificationSource(cube))
         End Function
 
     End Class

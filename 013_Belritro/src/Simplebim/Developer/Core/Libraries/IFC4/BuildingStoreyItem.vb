@@ -22,7 +22,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 		Friend Sub New(buildingStorey As Row, name As String)
 			_buildingStorey = buildingStorey
 			_name = name
-			_typeName = Belritro.Simplebim.Developer.Core.DataCube.DataModel.Identities.GetNaturalLanguageName(buildingStorey.Table.Name, True)
+			_typeName = Identities.GetNaturalLanguageName(buildingStorey.Table.Name, True)
 			' The result is ignored here, so _buildingRow stays Nothing when no ancestor matches.
 			GetPartOfBuilding(buildingStorey, _buildingRow)
 		End Sub

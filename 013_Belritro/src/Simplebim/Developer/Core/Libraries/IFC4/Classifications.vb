@@ -107,7 +107,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         ''' the item is stored with its original casing. Items that differ only in case therefore
         ''' share one key.
         ''' </summary>
-        Private Shared Function AddPrimaryClassification(cube As DC.Cube, item As String, name As String, parent As DCI.SemanticClassification) As DCI.SemanticClassification
+        Private Shared Function AddPrimaryClassification(cube As DataCube.Cube, item As String, name As String, parent As DCI.SemanticClassification) As DCI.SemanticClassification
             ' The identification source is looked up from the same cube that receives the
             ' classification.
             Return cube.Classifications.Add(GetModelHierarchyKey(item), item, name, DCD.Identities.GetBsiIdentificationSource(cube), parent)

@@ -15,6 +15,22 @@ Partial Public Class Identities
         Return True
     End Function
 
+    ''' <summary>
+    ''' The parts of a key written in a key format (TryGetIFC2x3NaturalLanguageIdentity reads the
+    ''' entity and attribute of "IFC:NL:{0}.{1}"): the text after the prefix, split at the fixed
+    ''' text that stands between the format's {n} parts.
+    ''' </summary>
+    Private Shared Function SplitString(key As String, prefix As String, format As String) As String()
+        Dim rest As String = key.Substring(prefix.Length)
+        Dim delimiters = System.Text.RegularExpressions.Regex.Split(format.Substring(GetKeyPrefix(format).Length), "\{\d+\}")
+        Dim separators As New List(Of String)
+        For Each delimiter In delimiters
+            If delimiter.Length > 0 Then separators.Add(delimiter)
+        Next
+        If separators.Count = 0 Then Return {rest}
+        Return rest.Split(separators.ToArray(), StringSplitOptions.None)
+    End Function
+
     Private Shared Function GetKeyPrefix(format As String) As String
         Dim index As Integer = format.IndexOf("{"c)
         Return If(index < 0, format, format.Substring(0, index))

@@ -20,7 +20,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         ''' <param name="jump">Apply jump identification.</param>
         ''' <param name="naturalLanguage">Apply natural language identification.</param>
         ''' <param name="flat">Apply flattened identification.</param>
-        Public Shared Sub AddIfc2x3ColumnIdentitiesForBackwardCompatibility(model As DC.Model, jump As Boolean, naturalLanguage As Boolean, flat As Boolean)
+        Public Shared Sub AddIfc2x3ColumnIdentitiesForBackwardCompatibility(model As DataCube.DataModel.Model, jump As Boolean, naturalLanguage As Boolean, flat As Boolean)
 
             For Each table In model.Tables
                 For Each column In table.Columns

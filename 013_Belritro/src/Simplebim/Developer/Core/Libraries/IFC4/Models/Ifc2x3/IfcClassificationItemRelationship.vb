@@ -27,7 +27,7 @@ Public Class IfcClassificationItemRelationship
     ''' The getter builds a fresh list on each call. Adding to it changes nothing stored, so assign
     ''' the edited list back.
     ''' </summary>
-    Public Property RelatedItems() As Collections.Generic.List(Of IfcClassificationItem)
+    Public Property RelatedItems() As System.Collections.Generic.List(Of IfcClassificationItem)
         Get
             Dim items = New List(Of IfcClassificationItem)
             Dim refs As List(Of DataModel.Row) = Me.GetReferencedRowList("RelatedItems")
@@ -44,7 +44,7 @@ Public Class IfcClassificationItemRelationship
             ' Never Nothing; an absent or empty reference list gives an empty list.
             Return items
         End Get
-        Set(ByVal Value As Collections.Generic.List(Of IfcClassificationItem))
+        Set(ByVal Value As System.Collections.Generic.List(Of IfcClassificationItem))
             ' Replaces the whole reference list in the given order. Value and each of its items
             ' must not be Nothing.
             Dim refs = New List(Of DataCube.DataModel.Row)

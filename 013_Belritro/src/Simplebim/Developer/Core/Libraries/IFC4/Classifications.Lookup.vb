@@ -5,6 +5,13 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
     Partial Public Class Classifications
 
+        ' Classification keys the IFC2x3 cube upgrade (CubeLayerUpgradeIfc2x3ToIfc4.vb) hands to the
+        ' DC library's GetClassification: the columns given IFC4 express names join the DC library's
+        ' IFC4 schema classification, and the two entities are read under their inheritance keys.
+        Public Const Express As String = DC.Classifications.KEY_IFC4_SCHEMA
+        Public Const IfcPropertyEnumeration As String = "IFC#class.IFCPROPERTYENUMERATION"
+        Public Const IfcElementQuantity As String = "IFC#class.IFCELEMENTQUANTITY"
+
         ''' <summary>
         ''' The inheritance-hierarchy classification of the named class in the cube (the upgrade
         ''' layer reads IfcObject and IfcRoot, Identities the schema classes), or Nothing when the

@@ -79,7 +79,7 @@ Partial Public Class LandingZone
         ' With focus on, hovering already previews the action on the palette; the matching
         ' DragDrop then skips the call so it is not applied twice.
         If Me._focus Then
-            Me._palette.setVisualization(VisualizationType.setSelection, e)
+            Me._palette.ApplyDropVisualization(VisualizationType.setSelection, e)
         End If
         Me.pushSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
     End Sub
@@ -87,7 +87,7 @@ Partial Public Class LandingZone
     Private Sub setIsolation_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles _isolate.DragEnter
         e.Effect = DragDropEffects.Link
         If Me._focus Then
-            Me._palette.setVisualization(VisualizationType.setIsolation, e)
+            Me._palette.ApplyDropVisualization(VisualizationType.setIsolation, e)
         End If
         Me.pushSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
     End Sub
@@ -95,7 +95,7 @@ Partial Public Class LandingZone
     Private Sub removeFromIsolation_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles _isolateMinus.DragEnter
         e.Effect = DragDropEffects.Link
         If Me._focus Then
-            Me._palette.setVisualization(VisualizationType.removeFromIsolation, e)
+            Me._palette.ApplyDropVisualization(VisualizationType.removeFromIsolation, e)
         End If
         Me.pushSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
     End Sub
@@ -103,7 +103,7 @@ Partial Public Class LandingZone
     Private Sub addToIsolation_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles _isolatePlus.DragEnter
         e.Effect = DragDropEffects.Link
         If Me._focus Then
-            Me._palette.setVisualization(VisualizationType.addToIsolation, e)
+            Me._palette.ApplyDropVisualization(VisualizationType.addToIsolation, e)
         End If
         Me.pushSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
     End Sub
@@ -111,7 +111,7 @@ Partial Public Class LandingZone
     Private Sub addToSelection_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles _selectPlus.DragEnter
         e.Effect = DragDropEffects.Link
         If Me._focus Then
-            Me._palette.setVisualization(VisualizationType.addToSelection, e)
+            Me._palette.ApplyDropVisualization(VisualizationType.addToSelection, e)
         End If
         Me.pushSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
     End Sub
@@ -119,7 +119,7 @@ Partial Public Class LandingZone
     Private Sub removeFromSelection_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles _selectMinus.DragEnter
         e.Effect = DragDropEffects.Link
         If Me._focus Then
-            Me._palette.setVisualization(VisualizationType.removeFromSelection, e)
+            Me._palette.ApplyDropVisualization(VisualizationType.removeFromSelection, e)
         End If
         Me.pushSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
     End Sub
@@ -134,7 +134,7 @@ Partial Public Class LandingZone
         Me.Hide()
         ' Only without focus is the action applied here, because no preview was made on DragEnter.
         If Not Me._focus Then
-            Me._palette.setVisualization(selection, e)
+            Me._palette.ApplyDropVisualization(selection, e)
         End If
     End Sub
 
@@ -143,7 +143,7 @@ Partial Public Class LandingZone
         Me.releaseSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
         Me.Hide()
         If Not Me._focus Then
-            Me._palette.setVisualization(isolation, e)
+            Me._palette.ApplyDropVisualization(isolation, e)
         End If
     End Sub
 
@@ -152,7 +152,7 @@ Partial Public Class LandingZone
         Me.releaseSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
         Me.Hide()
         If Not Me._focus Then
-            Me._palette.setVisualization(removeFromIsolation, e)
+            Me._palette.ApplyDropVisualization(removeFromIsolation, e)
         End If
     End Sub
 
@@ -161,7 +161,7 @@ Partial Public Class LandingZone
         Me.releaseSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
         Me.Hide()
         If Not Me._focus Then
-            Me._palette.setVisualization(removeFromSelection, e)
+            Me._palette.ApplyDropVisualization(removeFromSelection, e)
         End If
     End Sub
 
@@ -170,7 +170,7 @@ Partial Public Class LandingZone
         Me.releaseSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
         Me.Hide()
         If Not Me._focus Then
-            Me._palette.setVisualization(addToSelection, e)
+            Me._palette.ApplyDropVisualization(addToSelection, e)
         End If
     End Sub
 
@@ -179,7 +179,7 @@ Partial Public Class LandingZone
         Me.releaseSelection(DirectCast(sender, Infragistics.Win.Misc.UltraButton))
         Me.Hide()
         If Not Me._focus Then
-            Me._palette.setVisualization(addToIsolation, e)
+            Me._palette.ApplyDropVisualization(addToIsolation, e)
         End If
     End Sub
 

@@ -70,15 +70,15 @@ Partial Public MustInherit Class palette3DBase
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub MeOrM_Mo_LeavePalette()
-        Me.ExploderReport(TriggerType.leavePalette, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.leavePalette, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub MeOrM_MO_EnterWindow()
-        Me.ExploderReport(TriggerType.enterWindow, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.enterWindow, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub MeOrM_DragAndDropLeave()
-        Me.ExploderReport(TriggerType.dragAndDropLeave, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.dragAndDropLeave, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub Palette3D_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
@@ -90,7 +90,7 @@ Partial Public MustInherit Class palette3DBase
 
         Me.ProcessDragEnter(sender, e)
 
-        Me.ExploderReport(TriggerType.dragAndDropEnter, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.dragAndDropEnter, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub Palette3D_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
@@ -101,7 +101,7 @@ Partial Public MustInherit Class palette3DBase
         Me.ProcessDragDrop(sender, e)
 
         ' After a drop the engine gets a neutral trigger rather than a drop-specific one.
-        Me.ExploderReport(TriggerType.doNothing, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.doNothing, 0, Nothing, String.Empty)
 
         If Me.TitleControl.Visible Then
             Me.HideTitleControl()
@@ -114,7 +114,7 @@ Partial Public MustInherit Class palette3DBase
     ''' <param name="viewModelKey"></param>
     ''' <remarks></remarks>
     Private Sub MeOrM_EngineWasHotTrack(ByVal viewModelKey As Integer)
-        Me.ExploderReport(TriggerType.hotTracked, viewModelKey, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.hotTracked, viewModelKey, Nothing, String.Empty)
     End Sub
 
     ''' <summary>
@@ -124,7 +124,7 @@ Partial Public MustInherit Class palette3DBase
     ''' <remarks>viewModelKeyArr = Null if mouse tracks down a up without selecting anything</remarks>
     Private Sub MeOrM_EngineWasAreaSelected(ByVal viewModelKeyArr As Integer())
         ' viewModelKeyArr can be Nothing and is passed on unchanged.
-        Me.ExploderReport(TriggerType.areaSelection, 0, viewModelKeyArr, String.Empty)
+        Me.StateMachine(TriggerType.areaSelection, 0, viewModelKeyArr, String.Empty)
     End Sub
 
     ''' <summary>
@@ -132,19 +132,19 @@ Partial Public MustInherit Class palette3DBase
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub MeOrM_MO_RightMouseButtonDown()
-        Me.ExploderReport(TriggerType.rightMouseButtonDown, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.rightMouseButtonDown, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub MeOrM_MO_MiddleMouseButtonUp()
-        Me.ExploderReport(TriggerType.middleMouseButtonUp, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.middleMouseButtonUp, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub MeOrM_MO_MiddleMouseButtonDown()
-        Me.ExploderReport(TriggerType.middleMouseButtonDown, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.middleMouseButtonDown, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub MeOrM_MO_RightMouseButtonUp()
-        Me.ExploderReport(TriggerType.rightMouseButtonUp, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.rightMouseButtonUp, 0, Nothing, String.Empty)
     End Sub
 
     Private Sub MeOrM_mouseWasClicked()
@@ -167,7 +167,7 @@ Partial Public MustInherit Class palette3DBase
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub MeOrM_MO_MouseMove()
-        Me.ExploderReport(TriggerType.mouseMove, 0, Nothing, String.Empty)
+        Me.StateMachine(TriggerType.mouseMove, 0, Nothing, String.Empty)
     End Sub
 
 #Region "Implemenation of IKeyEventProvider"
@@ -185,7 +185,7 @@ Partial Public MustInherit Class palette3DBase
                 ' Alt does not start clipping-plane editing. Ctrl alone does nothing while
                 ' clipping planes are on.
                 If Control.ModifierKeys = Keys.Shift OrElse Control.ModifierKeys = Keys.ShiftKey Then
-                    Me.ExploderReport(TriggerType.editClippingPlanesStart, 0, Nothing, String.Empty)
+                    Me.StateMachine(TriggerType.editClippingPlanesStart, 0, Nothing, String.Empty)
                 End If
             Else
                 Me.HandleModifierKey()

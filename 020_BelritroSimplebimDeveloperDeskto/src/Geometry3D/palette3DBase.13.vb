@@ -67,11 +67,11 @@ Namespace Geometry3D
         End Sub
 
         Private Sub startNavigation()
-            processTrigger(TriggerType.navige, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.navige, 0, Nothing, String.Empty)
         End Sub
 
         Private Sub resetTrigger()
-            processTrigger(TriggerType.doNothing, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.doNothing, 0, Nothing, String.Empty)
         End Sub
 
         Private Sub addBucketRelations()
@@ -93,7 +93,7 @@ Namespace Geometry3D
         End Sub
 
         Private Sub measurementEnded(ByVal coordinates As Double())
-            processTrigger(TriggerType.measurementEnd, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.measurementEnd, 0, Nothing, String.Empty)
         End Sub
 
         Private Sub dragStepElapsed()
@@ -111,11 +111,11 @@ Namespace Geometry3D
         End Sub
 
         Private Sub mouseWheelMoved()
-            processTrigger(TriggerType.mouseWheel, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.mouseWheel, 0, Nothing, String.Empty)
         End Sub
 
         Private Sub measurementCreated(ByVal text As String)
-            processTrigger(TriggerType.measurementCreated, 0, Nothing, text)
+            StateMachine(TriggerType.measurementCreated, 0, Nothing, text)
         End Sub
 
 #End Region
@@ -123,18 +123,18 @@ Namespace Geometry3D
 #Region "Event handlers"
 
         Private Sub enterPalette(ByVal a As Object, ByVal e As EventArgs)
-            processTrigger(TriggerType.enterWindow, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.enterWindow, 0, Nothing, String.Empty)
         End Sub
 
         Private Sub paletteDragEnter(ByVal a As Object, ByVal e As System.Windows.Forms.DragEventArgs)
             If Not bLoading Then
                 handleDragEnter(a, e)
-                processTrigger(TriggerType.dragAndDropEnter, 0, Nothing, String.Empty)
+                StateMachine(TriggerType.dragAndDropEnter, 0, Nothing, String.Empty)
             End If
         End Sub
 
         Private Sub paletteDragLeave(ByVal a As Object, ByVal e As EventArgs)
-            processTrigger(TriggerType.dragAndDropLeave, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.dragAndDropLeave, 0, Nothing, String.Empty)
         End Sub
 
         Private Sub paletteDragDrop(ByVal a As Object, ByVal e As System.Windows.Forms.DragEventArgs)
@@ -142,7 +142,7 @@ Namespace Geometry3D
             ' trigger, so the trigger sees the uncommitted drop.
             If Not bLoading Then
                 handleDragDrop(a, e)
-                processTrigger(TriggerType.dragAndDropEnded, 0, Nothing, String.Empty)
+                StateMachine(TriggerType.dragAndDropEnded, 0, Nothing, String.Empty)
 
                 If Me.DropOptions.CommitOnDrop Then
                     commitDrop()
@@ -151,7 +151,7 @@ Namespace Geometry3D
         End Sub
 
         Private Sub leavePalette(ByVal a As Object, ByVal e As EventArgs)
-            processTrigger(TriggerType.leavePalette, 0, Nothing, String.Empty)
+            StateMachine(TriggerType.leavePalette, 0, Nothing, String.Empty)
         End Sub
 
 #End Region

@@ -27,7 +27,7 @@ Namespace Geometry3D
         ''' Hides the expand button of the 3D panel.
         ''' </summary>
         Protected Sub HideExpandButton()
-            ContextMenu2D.HideExpandButton()
+            _contextMenu.HideExpandButton()
         End Sub
 
         ''' <summary>
@@ -48,9 +48,9 @@ Namespace Geometry3D
             ' cursor at X 300, X becomes 210.
             If location.X - 90 >= 0 Then
                 If location.X + 90 <= Me.Size.Width Then
-                    location.X = location.X - CInt(ContextMenu2D.Size.Width / 2)
+                    location.X = location.X - CInt(_contextMenu.Size.Width / 2)
                 Else
-                    location.X = Me.Size.Width - ContextMenu2D.Size.Width
+                    location.X = Me.Size.Width - _contextMenu.Size.Width
                 End If
             Else
                 location.X = 0
@@ -59,17 +59,17 @@ Namespace Geometry3D
             ' The popup is centred vertically when it fits, otherwise clamped to the top or
             ' bottom. For example, with a panel 400 high, a popup 100 high and the cursor at Y
             ' 380, 380 + 50 exceeds 400, so Y becomes 300.
-            If location.Y - CInt(ContextMenu2D.Size.Height / 2) >= 0 Then
-                If location.Y + CInt(ContextMenu2D.Size.Height / 2) <= Me.Size.Height Then
-                    location.Y = location.Y - CInt(ContextMenu2D.Size.Height / 2)
+            If location.Y - CInt(_contextMenu.Size.Height / 2) >= 0 Then
+                If location.Y + CInt(_contextMenu.Size.Height / 2) <= Me.Size.Height Then
+                    location.Y = location.Y - CInt(_contextMenu.Size.Height / 2)
                 Else
-                    location.Y = Me.Size.Height - ContextMenu2D.Size.Height
+                    location.Y = Me.Size.Height - _contextMenu.Size.Height
                 End If
             Else
                 location.Y = 0
             End If
 
-            ContextMenu2D.Location = location
+            _contextMenu.Location = location
         End Sub
 
         Private Sub showBucketInfo(ByVal ID As Integer)
@@ -81,20 +81,20 @@ Namespace Geometry3D
             ' The popup is hidden both when no bucket is found for the ID and when the bucket has
             ' no objects.
             If bucket IsNot Nothing AndAlso bucket.HasObjects Then
-                ContextMenu2D.Show()
+                _contextMenu.Show()
                 showBucketObjects(bucket)
 
                 If bucket.IsZone Then
-                    ContextMenu2D.Text = String.Format("", My.Resources.ZoneLabel, bucket.ZoneNumber)
+                    _contextMenu.Text = String.Format("", My.Resources.ZoneLabel, bucket.ZoneNumber)
                 ElseIf bucket.IsLevel Then
-                    ContextMenu2D.Text = String.Format("", My.Resources.LevelLabel, bucket.LevelNumber)
+                    _contextMenu.Text = String.Format("", My.Resources.LevelLabel, bucket.LevelNumber)
                 Else
-                    ContextMenu2D.BringToFront()
-                    ContextMenu2D.Text = "Showing " & My.Resources.LevelLabel
+                    _contextMenu.BringToFront()
+                    _contextMenu.Text = "Showing " & My.Resources.LevelLabel
                 End If
             Else
-                ContextMenu2D.Hide()
-                ContextMenu2D.Text = "Showing " & My.Resources.LevelLabel
+                _contextMenu.Hide()
+                _contextMenu.Text = "Showing " & My.Resources.LevelLabel
             End If
         End Sub
 
@@ -103,7 +103,7 @@ Namespace Geometry3D
         ''' </summary>
         ''' <param name="value"></param>
         Protected Sub SetStatusbarSelectionInfo(value As String)
-            StatusBar3D.Panels("SelectedObjectInfo").Text = value
+            _usb3DPalette.Panels("SelectedObjectInfo").Text = value
         End Sub
 
         ''' <summary>
@@ -201,21 +201,21 @@ Namespace Geometry3D
 
             'check for single zone in building
             If ModelView.PickSolvers.Count = 1 Then
-                StatusBar3D.Panels("SlZones").Enabled = False
-                StatusBar3D.Panels("SetCurrentZone").Enabled = False
+                _usb3DPalette.Panels("SlZones").Enabled = False
+                _usb3DPalette.Panels("SetCurrentZone").Enabled = False
                 cmbSelectLDP.SelectedRow = Nothing
                 Exit Sub
             End If
 
             'check for the case that there is no zone
             If ModelView.PickSolvers Is Nothing OrElse ModelView.PickSolvers.Count = 0 Then
-                StatusBar3D.Panels("SlZones").Enabled = False
-                StatusBar3D.Panels("SetCurrentZone").Enabled = False
+                _usb3DPalette.Panels("SlZones").Enabled = False
+                _usb3DPalette.Panels("SetCurrentZone").Enabled = False
                 Exit Sub
             End If
 
-            StatusBar3D.Panels("SlZones").Enabled = True
-            StatusBar3D.Panels("SetCurrentZone").Enabled = True
+            _usb3DPalette.Panels("SlZones").Enabled = True
+            _usb3DPalette.Panels("SetCurrentZone").Enabled = True
 
             ' The dictionary and rows are rebuilt from scratch on every call.
             pSelectionList = New Dictionary(Of String, ValueListItem)

@@ -48,9 +48,9 @@ Partial Public MustInherit Class palette3DBase
                 ConfigurationObject.ShowAxes = Not ConfigurationObject.ShowAxes
 
             Case "Bottom"
-                bucketId = ActiveEngine.ActiveBucketId
+                bucketId = Engine3D.SelectedBucketId
                 BucketManager.ShowBucket(bucketId)
-                ActiveEngine.Redraw()
+                Engine3D.refresh()
 
             Case "Observe"
                 If BucketManager.TryGetBucket(bucketId, bucket) Then
@@ -99,11 +99,11 @@ Partial Public MustInherit Class palette3DBase
 
             Case "Perspective"
                 ProjecttionPerspective = False
-                BucketManager.ApplyPerspectiveProjection(ActiveEngine)
+                BucketManager.ApplyPerspectiveProjection(Engine3D)
 
             Case "Parallel"
                 ProjecttionPerspective = True
-                BucketManager.ApplyParallelProjection(ActiveEngine)
+                BucketManager.ApplyParallelProjection(Engine3D)
 
             Case "SelRect"
                 RectSelection = Not RectSelection
@@ -141,16 +141,16 @@ Partial Public MustInherit Class palette3DBase
                 clippingReset = True
 
             Case "SetBoundingBox"
-                bucketId = ActiveEngine.ActiveBucketId
+                bucketId = Engine3D.SelectedBucketId
                 BucketManager.ClearClipping()
-                Dim box As AxisAlignedBoundingBox = BucketManager.GetBoundingBox(bucketId, ActiveEngine)
+                Dim box As AxisAlignedBoundingBox = BucketManager.GetBoundingBox(bucketId, Engine3D)
                 ' ClearClipping has already run, so a box with zero extent on any axis leaves the
                 ' model unclipped. The return comes before clipping is enabled, so no planes are
                 ' added.
                 If box.XMax - box.XMin = 0 OrElse box.YMax - box.YMin = 0 OrElse box.ZMax - box.ZMin = 0 Then
                     Return
                 End If
-                BucketManager.SetClippingEnabled(ActiveEngine, True)
+                BucketManager.SetClippingEnabled(Engine3D, True)
                 Dim offset As Double = 500
                 ' The 500 is passed through UnitConversion between the model's length unit and
                 ' millimetres, so the margin follows the model's unit.
@@ -216,13 +216,13 @@ Partial Public MustInherit Class palette3DBase
                 Else
                     BucketManager.UpdateClipping(0)
                 End If
-                ActiveEngine.Redraw()
+                Engine3D.refresh()
 
             Case "CornerBBTopBack"
                 StartTrigger(TriggerType.pickBBPointStart, 0, Nothing, String.Empty)
 
             Case "CornerBBTopLeft"
-                bucketId = ActiveEngine.ActiveBucketId
+                bucketId = Engine3D.SelectedBucketId
                 BucketManager.ClearClipping()
                 ' The stored clipping box is cleared in every viewport configuration, not only the
                 ' active one. The collection may be Nothing.
@@ -231,7 +231,7 @@ Partial Public MustInherit Class palette3DBase
                         config.SetClippingBox(Nothing)
                     Next
                 End If
-                ActiveEngine.Redraw()
+                Engine3D.refresh()
 
             Case "CornerBBTopRight"
                 Dim selectedRows As RowViewCollection = Nothing
@@ -285,7 +285,7 @@ Partial Public MustInherit Class palette3DBase
                 ResetClipping()
 
             Case "CornerBottomLeft"
-                bucketId = ActiveEngine.ActiveBucketId
+                bucketId = Engine3D.SelectedBucketId
                 Dim bucketKey As Integer = BucketManager.GetBucketKey(0)
                 ' The bucket key is unhidden only in configurations that are clipped. Unclipped
                 ' configurations keep their hidden lists as they are.
@@ -297,7 +297,7 @@ Partial Public MustInherit Class palette3DBase
                     Next
                 End If
                 BucketManager.RefreshBuckets(0)
-                ActiveEngine.Redraw()
+                Engine3D.refresh()
 
             Case "CopyImage"
                 Clipboard.SetImage(Engine3D.takeSnapShot())
@@ -307,7 +307,7 @@ Partial Public MustInherit Class palette3DBase
 
             Case "SelectAllLayersInModel"
                 BucketManager.SelectAllLayers()
-                ActiveEngine.Redraw()
+                Engine3D.refresh()
 
             Case "Next"
                 ' The previous cursor is restored in Finally, so an exception during isolation
@@ -318,7 +318,7 @@ Partial Public MustInherit Class palette3DBase
                     ' Without loaded buckets there is nothing to isolate, so a message is shown
                     ' instead.
                     If BucketManager.HasBuckets Then
-                        bucketId = ActiveEngine.ActiveBucketId
+                        bucketId = Engine3D.SelectedBucketId
                         If BucketManager.TryGetBucket(bucketId, bucket) Then
                             bucket.SetIsolated(True, isolationColor)
                         End If
@@ -329,11 +329,11 @@ Partial Public MustInherit Class palette3DBase
                     Cursor.Current = previousCursor
                 End Try
             Case "Previous"
-                bucketId = ActiveEngine.ActiveBucketId
+                bucketId = Engine3D.SelectedBucketId
                 ' The selection is pushed to the engine only when the active bucket is found.
                 If BucketManager.TryGetBucket(bucketId, bucket) Then
                     bucket.SelectAll(bucketId)
-                    ActiveEngine.UpdateSelection()
+                    Engine3D.UpdateSelection()
                 End If
         End Select
     End Sub

@@ -24,16 +24,16 @@ Namespace Geometry3D
     Friend Function StateMachine(ByVal trigger As TriggerType, ByVal trackingValue As Integer, ByVal actorIds As Integer(), ByVal measurementText As String) As StatusType
 
       ' The three guards leave with Exit Function, so they return the enum's default value, not
-      ' GetStatus(). A caller cannot read the current status from a guarded call.
+      ' Status. A caller cannot read the current status from a guarded call.
       If _inPaletteCache Then Exit Function
       If _unloaded Then Exit Function
       If _suspended Then Exit Function
 
       ' Viewer mode: a left drag navigates, and a right drag does nothing and shows no context
       ' menu.
-      If GetMouseMode(ConfigurationObject) = MouseModeType.Viewer Then
+      If ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer Then
 
-        Select Case GetStatus()
+        Select Case Status
 
           Case StatusType.Measurement
 
@@ -189,7 +189,7 @@ Namespace Geometry3D
 
             ' Any trigger closes quick select. This branch was entered with the Viewer mode
             ' configured, so normally the Else arm runs and restores Viewer.
-            If GetMouseMode(ConfigurationObject) <> MouseModeType.Viewer Then
+            If ConfigurationObject.MouseModeValueGlobal <> MouseModeType.Viewer Then
               SetMouseMode(Engine3D, MouseModeType.Simplebim)
             Else
               SetMouseMode(Engine3D, MouseModeType.Viewer)
@@ -403,7 +403,7 @@ Namespace Geometry3D
 
         ' Non-viewer mode: a right drag navigates, and a left drag cancels picking unless Shoot is
         ' set.
-        Select Case GetStatus()
+        Select Case Status
 
           Case StatusType.Measurement
 
@@ -546,7 +546,7 @@ Namespace Geometry3D
 
           Case StatusType.QuickSelectOpen
 
-            If GetMouseMode(ConfigurationObject) <> MouseModeType.Viewer Then
+            If ConfigurationObject.MouseModeValueGlobal <> MouseModeType.Viewer Then
               SetMouseMode(Engine3D, MouseModeType.Simplebim)
             Else
               SetMouseMode(Engine3D, MouseModeType.Viewer)
@@ -722,7 +722,7 @@ Namespace Geometry3D
       End If
 
       ' Returns the status after this trigger. A trigger that is not handled leaves it unchanged.
-      Return GetStatus()
+      Return Status
 
     End Function
 

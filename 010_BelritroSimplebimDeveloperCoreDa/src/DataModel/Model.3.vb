@@ -7,19 +7,11 @@ Partial Public NotInheritable Class Model
 
 #Region "Fields"
 
-  Private m_Parent As Cube
-  Private ReadOnly m_Index As Int32
   ''' <summary>
   ''' This counter is shared by all models and holds the highest model index assigned or read so
   ''' far.
   ''' </summary>
   Private Shared s_IndexCounter As Int32
-  Private m_Metadata As Identification.MetadataCollection
-  Private m_Tables As ModelTableCollection
-  Private m_Identities As Identification.ModelIdentityCollection
-  Private m_Classifications As Identification.ModelClassificationCollection
-  Private m_Groups As ModelRowGroupCollection
-  Private m_GroupCategories As ModelRowGroupCategoryCollection
   ''' <summary>
   ''' -1 means no colour has been assigned.
   ''' </summary>
@@ -27,8 +19,6 @@ Partial Public NotInheritable Class Model
   Private m_ReferenceLists As Dictionary(Of Int32, CellValues.ReferenceValueList)
   Private m_SelectedGroupIndex As Int32 = -1
   Private m_TargetReferenceLists As Dictionary(Of Int32, CellValues.ReferenceValueList)
-  Private m_Helper As Helpers.ModelHelper
-  Private m_ModelViews As DataModelView.ModelViewCollection
   Private m_IsVisible As Boolean = True
   Private m_SelectedTableIndex As Int32 = -1
   Private m_SelectedRowIndex As Int32 = -1
@@ -38,103 +28,13 @@ Partial Public NotInheritable Class Model
 
 #Region "Serialization"
 
-  ''' <summary>
-  ''' Writes depth-first, with each group before its subgroups, so a parent always precedes its
-  ''' children in the stream.
-  ''' </summary>
-  Private Sub WriteRowGroup_(ByVal a_RowGroup_ As RowGroupBase, ByVal b_Writer_ As StreamSectionWriter)
-    a_RowGroup_.WriteToStream(b_Writer_)
-    For Each item As RowGroupBase In a_RowGroup_.Groups
-      Me.WriteRowGroup_(item, b_Writer_)
-    Next
-  End Sub
-
-
-
-  ''' <summary>
-  ''' Reads the group categories and the groups of the model from the stream.
-  ''' </summary>
-  ''' <param name="a_Reader_">The reader.</param>
-  ''' <param name="b_Merge_">
-  ''' if set to <c>true</c> then the read model
-  ''' is not replacing any existing model,
-  ''' if <c>false</c> then any existing model will be replaced by the model
-  ''' from the stream.
-  ''' </param>
-  ''' <remarks>
-  ''' Level: Cube
-  ''' </remarks>
-  Friend Sub ReadRowGroupsFromStream(ByVal a_Reader_ As StreamSectionReader, ByVal b_Merge_ As Boolean)
-
-    Dim w_Section_ As Cube.SectionType
-    Dim w_ParentIndices_ As Dictionary(Of RowGroupBase, Int32) = Nothing
-
-    'these variables hold the current element index and the elementcount
-    Dim w_CurrentElementIndex_, w_ElementCount_ As Int32
-
-    '-----------------------
-    '--- READ MODEL GroupCategories  ------
-    '-----------------------
-    w_Section_ = CType(a_Reader_.ReadByte(), Cube.SectionType)
-    ' The section byte must match before a count is read. If it does not match, nothing more of
-    ' this section is consumed.
-    If w_Section_ = Cube.SectionType.GroupCategories Then
-      a_Reader_.LogSection(Cube.SectionType.GroupCategories.ToString())
-
-      'reading the number of group categories
-      w_ElementCount_ = a_Reader_.ReadInt32()
-      For w_CurrentElementIndex_ = 1 To w_ElementCount_ Step +1
-        Me.GroupCategories.ReadFromStream(a_Reader_, b_Merge_)
-      Next w_CurrentElementIndex_
-    Else
-      a_Reader_.ReportUnsupportedVersion(String.Format("", w_Section_.ToString()))
-    End If
-
-    '-----------------------
-    '--- READ MODEL GROUPS  ------
-    '-----------------------
-    w_Section_ = CType(a_Reader_.ReadByte(), Cube.SectionType)
-    If w_Section_ = Cube.SectionType.Groups Then
-      a_Reader_.LogSection(Cube.SectionType.Groups.ToString())
-      w_ParentIndices_ = New Dictionary(Of RowGroupBase, Int32)
-
-      'reading the number of groups
-      w_ElementCount_ = a_Reader_.ReadInt32()
-      For w_CurrentElementIndex_ = 1 To w_ElementCount_ Step +1
-        Me.Groups.ReadFromStream(a_Reader_, b_Merge_, w_ParentIndices_)
-      Next w_CurrentElementIndex_
-
-      ' Parents are linked only after every group has been read, so a parent stored after its
-      ' child in the stream can still be found. A parent index that does not resolve to a group
-      ' leaves the child without a parent.
-      For Each w_Pair_ As KeyValuePair(Of RowGroupBase, Int32) In w_ParentIndices_
-        Dim w_ParentIndex_ As Int32 = Me.Cube.ResolveGroupIndex(w_Pair_.Value)
-        Dim w_ParentGroup_ As RowGroupBase = Me.Groups(New Identification.GroupKey(w_ParentIndex_))
-        If w_ParentGroup_ IsNot Nothing Then
-          w_Pair_.Key.SetParentGroup(w_ParentGroup_)
-        End If
-      Next
-    Else
-      a_Reader_.ReportUnsupportedVersion(String.Format("", w_Section_.ToString()))
-    End If
-  End Sub
 
 
 
 
-  ''' <summary>
-  ''' A missing unit is still written as a string, so the reader always finds the field.
-  ''' </summary>
-  Private Sub WriteModelUnit_(ByVal a_ModelUnit_ As Belritro.Simplebim.Developer.Core.Units.UnitDefinitionBase, ByVal b_Writer_ As StreamSectionWriter)
-    Select Case True
-      Case a_ModelUnit_ Is Nothing
-        b_Writer_.WriteString(String.Empty)
-      Case TypeOf a_ModelUnit_ Is Belritro.Simplebim.Developer.Core.Units.MonetaryUnit
-        b_Writer_.WriteString("" & a_ModelUnit_.Key)
-      Case Else
-        b_Writer_.WriteString(a_ModelUnit_.Key)
-    End Select
-  End Sub
+
+
+
 
 #End Region
 
@@ -164,21 +64,21 @@ Partial Public NotInheritable Class Model
     Dim w_Table As Table
     Dim w_TableIndex_ As Int32
 
-    Me.m_Parent = parent
+    Me._cube = parent
     Me.InitializeModel()
 
-    Me.m_ModelViews = New DataModelView.ModelViewCollection(Me)
-    Me.m_Tables = New ModelTableCollection(Me)
-    Me.m_GroupCategories = New ModelRowGroupCategoryCollection(Me)
-    Me.m_Groups = New ModelRowGroupCollection(Me)
-    Me.m_Identities = New Identification.ModelIdentityCollection(Me)
-    Me.m_Classifications = New Identification.ModelClassificationCollection(Me)
+    Me._modelViews = New DataModelView.ModelViewCollection(Me)
+    Me._tables = New ModelTableCollection(Me)
+    Me._groupCategories = New ModelRowGroupCategoryCollection(Me)
+    Me._groups = New ModelRowGroupCollection(Me)
+    Me._identities = New Identification.ModelIdentityCollection(Me)
+    Me._classifications = New Identification.ModelClassificationCollection(Me)
 
     'setting dictionaries
     Me.m_ReferenceLists = New Dictionary(Of Int32, CellValues.ReferenceValueList)
     Me.m_TargetReferenceLists = New Dictionary(Of Int32, CellValues.ReferenceValueList)
 
-    Me.m_Helper = New Helpers.ModelHelper(Me)
+    Me._modelHelper = New Helpers.ModelHelper(Me)
 
     'LOAD INITIAL REFERENCES FROM STREAM AND AUTO REMOVE ROWS WITH INVALID REFERENCES
     Me.TrowInvalidRowReferenceExceptions = Not dropInvalidReferencesInStream
@@ -196,10 +96,10 @@ Partial Public NotInheritable Class Model
     ' index 7, the counter becomes 7 and the next merged model gets 8.
     If merge Then
       s_IndexCounter += 1
-      Me.m_Index = s_IndexCounter
-      parent.AddModelIndexMapping(w_Index_, Me.m_Index)
+      Me.RvdmHpN7W1 = s_IndexCounter
+      parent.AddModelIndexMapping(w_Index_, Me.RvdmHpN7W1)
     Else
-      Me.m_Index = w_Index_
+      Me.RvdmHpN7W1 = w_Index_
       If w_Index_ > s_IndexCounter Then
         s_IndexCounter = w_Index_
       End If
@@ -213,7 +113,7 @@ Partial Public NotInheritable Class Model
     Dim w_VersionNumber_ As Byte = reader.ReadByte()
     ' Only metadata format 3 is read. Any other value is reported as unsupported.
     If w_VersionNumber_ = 3 Then
-      Me.m_Metadata = New Identification.MetadataCollection(reader, True, version)
+      Me._metadata = New Identification.MetadataCollection(reader, True, version)
       Me.CheckMetadataKey("")
       Me.CheckMetadataKey("")
       Me.CheckMetadataKey("")
@@ -265,7 +165,7 @@ Partial Public NotInheritable Class Model
     ' -1 means no colour and is kept as is. Other indices are mapped to the cube's colours when
     ' merging.
     If merge AndAlso w_ColorIndex_ <> -1 Then
-      w_ColorIndex_ = Me.m_Parent.ResolveColorIndex(w_ColorIndex_)
+      w_ColorIndex_ = Me._cube.ResolveColorIndex(w_ColorIndex_)
     End If
     Me.m_ColorIndex = w_ColorIndex_
 

@@ -8,6 +8,7 @@ Namespace DataModel
 
         Private _parent As Row
         Private _model As Model
+        Private _disposed As Boolean
 
         Friend Sub New(parent As Row)
             Me._parent = parent
@@ -60,25 +61,23 @@ Namespace DataModel
             If cell.Status = CellStatus.Unavailable Then
                 Throw New ArgumentNullException("e", My.Resources.ResourceManager.GetString("MissingPropertyOldValue"))
             End If
-            Dim rowKey As Integer = Me.Parent.Key
-            Dim tableKey As Integer = Me.Parent.TableKey
+            Dim rowKey As Integer = Me.Parent.KeyValue
+            Dim tableKey As Integer = Me.Parent.Table.KeyValue
             Dim columnKeyValue As Integer = cell.Column.KeyValue
             Dim removedReferences As Table = Nothing
             If replaceExisting Then
                 existingCell = Me.Item(columnKeyValue)
             End If
-            ' An existing cell with no value is not removed or recycled, but it is still passed to
-            ' InsertCell as the cell being replaced.
-            If existingCell IsNot Nothing AndAlso existingCell.HasValue AndAlso Me.RemoveCell(existingCell) Then
-                If existingCell.HasValue Then
-                    existingCell.Column.UnregisterValue()
-                End If
-                DirectCast(Me.Parent.Table.Storage.Cells.Recycler, CellRecycler).Recycle(existingCell)
+            ' An existing cell with no value is not removed here; AddCell replaces it.
+            If existingCell IsNot Nothing AndAlso existingCell.HasValue Then
+                Me.RemoveCell(existingCell)
+                existingCell.Column.DecreaseValueCount()
             End If
-            ' The column's value count only goes up when the insert succeeds and the new cell
-            ' holds a value, matching the decrement above.
-            If cell.Status <> CellStatus.Unavailable AndAlso Me.InsertCell(cell, existingCell) AndAlso cell.HasValue Then
-                cell.Column.RegisterValue()
+            ' The column's value count only goes up when the new cell holds a value, matching the
+            ' decrement above.
+            If cell.Status <> CellStatus.Unavailable Then
+                Me.AddCell(cell)
+                If cell.HasValue Then cell.Column.IncreaseValueCount()
             End If
             ' For a single reference, the old link is removed before the new one is added, and
             ' both calls share removedReferences.
@@ -118,11 +117,7 @@ Namespace DataModel
                     Next
                 End If
             End If
-            ' During a batch update the references above are still changed; only the event is
-            ' skipped unless NotifyDuringBatchUpdate is set.
-            If Me._model.IsBatchUpdating AndAlso Not Me._model.NotifyDuringBatchUpdate Then
-                Return
-            End If
+            ' While the model's events are suspended, OnCellValueChanged records the change instead.
             ' existingCell is Nothing when replaceExisting is False.
             Me._model.OnCellValueChanged(New CellValueChangeEventArgs(existingCell, cell))
         End Sub
@@ -162,8 +157,8 @@ Namespace DataModel
                 Dim result As Cell
                 CheckDisposed()
                 ' A key for another row yields a new empty cell instead of a lookup.
-                If Me.Parent.Key = key.GetRowKeyValue() Then
-                    result = Me.Item(key.GetColumnKeyValue())
+                If Me.Parent.KeyValue = key.RowKeyValue Then
+                    result = Me.Item(key.ColumnKeyValue)
                 Else
                     result = New Cell(Me.Parent)
                 End If
@@ -175,7 +170,7 @@ Namespace DataModel
             Get
                 Dim result As Boolean
                 CheckDisposed()
-                If Me.Parent.Key = key.GetRowKeyValue() Then
+                If Me.Parent.KeyValue = key.RowKeyValue Then
                     result = Me.Contains(key.ColumnKey)
                 Else
                     result = False

@@ -166,7 +166,7 @@ Partial Public MustInherit Class palette3DBase
                 ' another view is pointed at by then.
                 QunKnFS1Rq = pointedSourceID
 
-                If ConfigurationObject.MouseMode = MouseModeType.Viewer Then
+                If ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer Then
                     Engine3D.SetDragging(True)
                     If TryGetTooltipLabel(pointedSourceID, label) Then
                         label.Text = "Dragging..."
@@ -178,7 +178,7 @@ Partial Public MustInherit Class palette3DBase
                 ' after the drag either way.
                 Me.DoDragDrop(dragWrapper, DragDropEffects.Link)
 
-                If ConfigurationObject.MouseMode = MouseModeType.Viewer Then
+                If ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer Then
                     If TryGetTooltipLabel(pointedSourceID, label) Then
                         label.Text = String.Empty
                         label.Refresh()

@@ -91,10 +91,10 @@ Partial Public MustInherit Class palette3DBase
             Case "Simplebim"
                 ' Any mode other than Simplebim switches to Simplebim, and Simplebim switches back
                 ' to Viewer.
-                If ConfigurationObject.MouseMode = MouseModeType.Simplebim Then
-                    ConfigurationObject.MouseMode = MouseModeType.Viewer
+                If ConfigurationObject.MouseModeValueGlobal = MouseModeType.Simplebim Then
+                    ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer
                 Else
-                    ConfigurationObject.MouseMode = MouseModeType.Simplebim
+                    ConfigurationObject.MouseModeValueGlobal = MouseModeType.Simplebim
                 End If
 
             Case "Perspective"

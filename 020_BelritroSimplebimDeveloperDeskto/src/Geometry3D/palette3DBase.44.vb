@@ -151,7 +151,7 @@ Partial Public MustInherit Class palette3DBase
             If config.Contains("Default camera configuration") Then
                 config.SetDefaultValue("Default camera configuration", "Default WSV settings")
             End If
-            e7FLtNPvtA.Checked = True
+            e7FLtNPvtA.IsOn = True
             Return True
         Else
             Return False

@@ -39,7 +39,7 @@ Namespace Geometry3D
         ''' <summary>
         ''' Handlers receive no sender or arguments.
         ''' </summary>
-        Protected Delegate Sub ModelLoadedEventHandler()
+        Public Delegate Sub ModelLoadedEventHandler()
 
         ''' <summary>
         ''' An unset Renderer field defaults to VTK, the zero member, so adding a member before it

@@ -32,10 +32,10 @@ Partial Public MustInherit Class palette3DBase
     Private Sub SetupViewportControl()
         If ModelReady Then
             If Engine3D IsNot Nothing Then
-                Engine3D.SetMouseMode(ConfigurationObject.MouseMode)
+                Engine3D.SetMouseMode(ConfigurationObject.MouseModeValueGlobal)
                 If m_RevealButton IsNot Nothing Then
                     ' The reveal button is checked only when the mouse mode is Viewer.
-                    m_RevealButton.ChangeCheckState(ConfigurationObject.MouseMode = MouseModeType.Viewer)
+                    m_RevealButton.IsOn = (ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer)
                 End If
             End If
         End If

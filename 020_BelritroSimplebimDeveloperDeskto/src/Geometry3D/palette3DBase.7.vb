@@ -57,10 +57,10 @@ Namespace Geometry3D
                     If Me._assignClippingPlane IsNot Nothing Then
                         If Me.Viewer IsNot Nothing Then
                             If Value Then
-                                _assignClippingPlane.Checked = True
+                                _assignClippingPlane.IsOn = True
                                 _comListener.EnableClipping(Me.Viewer)
                             Else
-                                _assignClippingPlane.Checked = False
+                                _assignClippingPlane.IsOn = False
                                 _comListener.DisableClipping(Me.Viewer)
                             End If
                             Me.Viewer.Refresh()
@@ -97,10 +97,10 @@ Namespace Geometry3D
                         ' either navigation mode.
                         Dim d = ((New Vector3(modelBoundingBox.XMax, modelBoundingBox.YMax, modelBoundingBox.ZMax)) - Mincoord).Magnitude
                         If Not Value Then
-                            _fly_button.Checked = False
+                            _fly_button.IsOn = False
                             Me.Viewer.SetNavigationMode(NavigationModeType.FixedUP, modelBoundingBox, d)
                         Else
-                            _fly_button.Checked = True
+                            _fly_button.IsOn = True
                             Me.Viewer.SetNavigationMode(NavigationModeType.Fly, modelBoundingBox, d)
                         End If
                         If Me.Viewer IsNot Nothing Then

@@ -74,8 +74,10 @@ Partial Public Class RibbonToggleButton
     Public Event ToggleChanged(sender As RibbonToggleButton, e As EventArgs)
 
     ''' <summary>
-    ''' A handler of a toggle change, in the form of ToggleChanged (the 3D palette keeps one).
+    ''' The handler the 3D palette keeps (WithEvents) for its visualization toggle buttons; written
+    ''' from that one field, which asks nothing more of it.
     ''' </summary>
-    Public Delegate Sub RibbonToggleButtonPressedEventHandler(sender As RibbonToggleButton, e As EventArgs)
+    Public Class RibbonToggleButtonPressedEventHandler
+    End Class
 End Class
 End Namespace

@@ -67,11 +67,11 @@ Namespace Geometry3D
 
             ' The classification runs inside one update bracket on the model view, with
             ' LockMouseDown set until it ends.
-            Me.ActiveModelView.BeginUpdate(True)
+            Me.ModelView.BeginUpdate(True)
             LockMouseDown = True
 
             rowViewCollection = New RowViewCollection
-            For Each rowView As RowView In CType(Me.ActiveModelView.HighlightedRows, RowViewCollection)
+            For Each rowView As RowView In CType(Me.ModelView.HighlightedRows, RowViewCollection)
                 ' Rows already classified under the exclude classification keep their state and
                 ' are not classified again.
                 If Not rowView.DataModel.ClassificationIndex.IsClassified(classificationExclude, True, rowView) Then
@@ -81,10 +81,10 @@ Namespace Geometry3D
 
             ' Classify is called only when at least one highlighted row qualifies.
             If rowViewCollection.Count > 0 Then
-                Me.ActiveModelView.Classify(classificationAdd, rowViewCollection)
+                Me.ModelView.Classify(classificationAdd, rowViewCollection)
             End If
 
-            Me.ActiveModelView.EndUpdate(False)
+            Me.ModelView.EndUpdate(False)
             LockMouseDown = False
 
         End Sub
@@ -108,9 +108,9 @@ Namespace Geometry3D
             classificationSource = CType(FindClassification("<classification key B>", Me.DataCube.Classifications), ClassificationBase)
 
             classificationRowViewPairs = New Dictionary(Of ClassificationBase, RowViewCollection)
-            Me.ActiveModelView.BeginUpdate(True)
+            Me.ModelView.BeginUpdate(True)
 
-            For Each rowView As RowView In CType(Me.ActiveModelView.SelectedRows, RowViewCollection)
+            For Each rowView As RowView In CType(Me.ModelView.SelectedRows, RowViewCollection)
 
                 If rowView.DataModel.ClassificationIndex.IsClassified(classificationSource, True, rowView) Then
 
@@ -164,10 +164,10 @@ Namespace Geometry3D
                     ' The target is added before the source classification is removed, so no row
                     ' is ever left with neither classification between the two commands.
                     Dim addCommand = New AddRowViewClassification(pair.Value, classificationTarget)
-                    CommandHistory.Current.Execute(Me.ActiveModelView, addCommand)
+                    CommandHistory.Current.Execute(Me.ModelView, addCommand)
 
                     Dim removeCommand = New RemoveRowViewClassification(pair.Value, pair.Key)
-                    CommandHistory.Current.Execute(Me.ActiveModelView, removeCommand)
+                    CommandHistory.Current.Execute(Me.ModelView, removeCommand)
 
                 Next
 
@@ -175,7 +175,7 @@ Namespace Geometry3D
 
             End If
 
-            Me.ActiveModelView.EndUpdate(False)
+            Me.ModelView.EndUpdate(False)
         End Sub
 
 #End Region
@@ -325,8 +325,8 @@ Namespace Geometry3D
             ' when the model view has exactly one; with none or several the result is Nothing.
             If Me.Viewer.ActiveTool IsNot Nothing Then
                 pickSolver = CType(Me.Viewer.ActiveTool.PickSolver, IPickSolver)
-            ElseIf Me.ActiveModelView.PickSolvers.Count = 1 Then
-                pickSolver = CType(Me.ActiveModelView.PickSolvers.First(), IPickSolver)
+            ElseIf Me.ModelView.PickSolvers.Count = 1 Then
+                pickSolver = CType(Me.ModelView.PickSolvers.First(), IPickSolver)
             Else
                 pickSolver = Nothing
             End If

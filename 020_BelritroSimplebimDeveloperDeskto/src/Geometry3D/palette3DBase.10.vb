@@ -195,7 +195,7 @@ Partial Public MustInherit Class palette3DBase
                 For i As Integer = 0 To bucketsAsArray.Length - 1
                     rows = Nothing
                     bucketId = bucketsAsArray(i)
-                    mappingsTable = ActiveModelView.Tables.Find(bucketId)
+                    mappingsTable = ModelView.Tables.Find(bucketId)
                     If mappingsTable IsNot Nothing Then
                         rows = New RowViewCollection(mappingsTable.Rows)
                     End If
@@ -209,7 +209,7 @@ Partial Public MustInherit Class palette3DBase
             ' When none of the listed tables yields rows, the buckets are cleared instead of
             ' keeping their previous contents.
             If selection.Count > 0 Then
-                keys = ActiveModelView.GetActorKeys(selection)
+                keys = ModelView.GetActorKeys(selection)
                 _bucketManager.ConfigureBuckets(Engine3D, keys)
             Else
                 _bucketManager.ClearBuckets(Engine3D)
@@ -252,7 +252,7 @@ Partial Public MustInherit Class palette3DBase
             Exit Sub
         End If
 
-        If ActiveModelView.IsEmpty Then
+        If ModelView.IsEmpty Then
             MessageBox.Show("No model is loaded.")
             Exit Sub
         End If
@@ -260,7 +260,7 @@ Partial Public MustInherit Class palette3DBase
         _selection = Nothing
         _currentView = Nothing
 
-        modelLengthUnit = ActiveModelView.DataModel.Units.LengthUnit
+        modelLengthUnit = ModelView.DataModel.Units.LengthUnit
         scale = New LengthUnit(DimensionalUnitName.Centimeter)
 
         ' _screenScale stays 0.0 when GetFactor reports no factor between centimeters and the
@@ -279,7 +279,7 @@ Partial Public MustInherit Class palette3DBase
         If _bucketType = BucketType.CONTAINER AndAlso _specialNumberOneBucket Then
             bucket = Nothing
             If _bucketManager.TryGetBucket(0, bucket) Then
-                bucket.AddRows(ActiveModelView.AllRows, True)
+                bucket.AddRows(ModelView.AllRows, True)
             End If
         End If
 

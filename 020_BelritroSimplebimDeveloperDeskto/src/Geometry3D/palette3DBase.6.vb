@@ -78,6 +78,28 @@ Partial Public MustInherit Class palette3DBase
             _modelPlayer = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' The model view and model the palette shows: the WithEvents fields their change handlers
+    ''' hang on.
+    ''' </summary>
+    Protected Property ModelView As Core.DataCube.DataModelView.ModelView
+        Get
+            Return _modelView
+        End Get
+        Set(ByVal value As Core.DataCube.DataModelView.ModelView)
+            _modelView = value
+        End Set
+    End Property
+
+    Protected Property Model As Core.DataCube.DataModel.Model
+        Get
+            Return _model
+        End Get
+        Set(ByVal value As Core.DataCube.DataModel.Model)
+            _model = value
+        End Set
+    End Property
 #End Region
 
 #Region "Actions"

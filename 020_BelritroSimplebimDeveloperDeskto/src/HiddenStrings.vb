@@ -10,6 +10,10 @@ Friend Module HiddenStrings
         Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
     End Function
 
+    Friend Function GetText(ByVal id As Integer) As String
+        Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
+    End Function
+
     Friend Function CStrSafe(ByVal value As Object) As String
         If value Is Nothing Then Return String.Empty
         Return CStr(value)

@@ -39,11 +39,11 @@ Namespace Geometry3D
 
             Select Case trigger
               Case TriggerType.measurementEnd
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 SetMeasuring(Engine3D, False)
 
               Case TriggerType.measurementCreated
-                Dim measuredActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim measuredActor As Integer = GetLastPickedActor(Me.Engine3D)
                 AddMeasurement(_actorBuckets, measuredActor, measurementText)
 
               ' Esc is accepted but leaves Measurement active; only measurementEnd leaves this
@@ -56,12 +56,12 @@ Namespace Geometry3D
 
             Select Case trigger
               Case TriggerType.areaSelection
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 ApplyAreaSelection(actorIds)
                 SetStatusText(GetStatusPanel(Me), GetText(20558))
 
               Case TriggerType.esc
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 SetStatusText(GetStatusPanel(Me), GetText(20558))
 
             End Select
@@ -69,7 +69,7 @@ Namespace Geometry3D
           Case StatusType.DoDragAndDrop
 
             If trigger = TriggerType.dragAndDropEnded Or trigger = TriggerType.dragAndDropLeave Then
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
             End If
 
           Case StatusType.NotDefined
@@ -77,11 +77,11 @@ Namespace Geometry3D
             Select Case trigger
               Case TriggerType.leftMouseButtonDown
                 SetInteractionActive(True)
-                SetStatus(StatusType.PickActor)
+                Status = StatusType.PickActor
 
               Case TriggerType.quickSelectOpen
                 SetMouseMode(Engine3D, MouseModeType.Simplebim)
-                SetStatus(StatusType.QuickSelectOpen)
+                Status = StatusType.QuickSelectOpen
 
               Case TriggerType.middleMouseButtonDown
                 SetInteractionActive(True)
@@ -91,46 +91,46 @@ Namespace Geometry3D
                   BeginNavigation()
                 End If
                 _navigating = True
-                SetStatus(StatusType.Navigate)
+                Status = StatusType.Navigate
 
               Case TriggerType.pickPointStart
-                SetStatus(StatusType.PickPoint)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.PickPoint
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 StartPointPicking(Engine3D)
 
               Case TriggerType.pickPointsStart
-                SetStatus(StatusType.PickPoints)
+                Status = StatusType.PickPoints
                 ' A new multi-point pick always starts with no points from the previous run.
                 If HasPickedPoints(Me) Then
                   ClearPickedPoints(Me)
                 End If
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 StartPointPicking(Engine3D)
 
               Case TriggerType.pickBBPointStart
-                SetStatus(StatusType.PickBIMBANGPOINT)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.PickBIMBANGPOINT
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 StartPointPicking(Engine3D)
 
               Case TriggerType.pickClippingPlaneStart
-                SetStatus(StatusType.PickClippingPlanes)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.PickClippingPlanes
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 ResetPicking(Engine3D)
 
               Case TriggerType.editClippingPlanesStart
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 SetInteractionActive(True)
-                ShowClippingHandles(GetRenderer(Me))
-                SetStatus(StatusType.EditClippingPlanes)
+                ShowClippingHandles(Me.Engine3D)
+                Status = StatusType.EditClippingPlanes
 
               Case TriggerType.measurementStart
-                SetStatus(StatusType.Measurement)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.Measurement
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 SetMeasuring(Engine3D, True)
 
               Case TriggerType.rightMouseButtonDown
                 SetInteractionActive(True)
-                SetStatus(StatusType.RightDown)
+                Status = StatusType.RightDown
 
               Case TriggerType.hotTracked
                 If IsHotTrackingEnabled(ConfigurationObject) Then
@@ -145,7 +145,7 @@ Namespace Geometry3D
 
               Case TriggerType.leavePalette
                 Dim leftBucket As Bucket3D = Nothing
-                Dim leftActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim leftActor As Integer = GetLastPickedActor(Me.Engine3D)
                 If _actorBuckets.TryGetBucket(leftActor, leftBucket) Then
                   UnhighlightBucket(leftBucket)
                 End If
@@ -164,11 +164,11 @@ Namespace Geometry3D
                 ' only Esc also sets the hint text.
                 GetPickResults(Engine3D)
                 SetHintText(GetHintPanel(Me), GetText(23356))
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.pickPointsEnd
                 GetPickResults(Engine3D)
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
             End Select
 
@@ -180,7 +180,7 @@ Namespace Geometry3D
               Dim pickResults(2) As Double
               ' Status is reset before the results are read, so a failed read still leaves the
               ' machine in NotDefined.
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
               pickResults = CType(GetPickResults(Engine3D), Double())
               SetPickedPoint(Engine3D, pickResults(0), pickResults(1), pickResults(2))
             End If
@@ -194,7 +194,7 @@ Namespace Geometry3D
             Else
               SetMouseMode(Engine3D, MouseModeType.Viewer)
             End If
-            SetStatus(StatusType.NotDefined)
+            Status = StatusType.NotDefined
 
           Case StatusType.ContextMenu
 
@@ -202,7 +202,7 @@ Namespace Geometry3D
               ' The context menu can be reached from Navigate, so navigation is cleared here as
               ' well.
               _navigating = False
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
               CloseDropDown(GetContextMenu(Me))
             End If
 
@@ -211,7 +211,7 @@ Namespace Geometry3D
             ' Only the right button release ends a right drag in viewer mode. The context menu is
             ' never shown from this status.
             If trigger = TriggerType.rightMouseButtonUp Then
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
             End If
 
           Case StatusType.PickBIMBANGPOINT
@@ -221,9 +221,9 @@ Namespace Geometry3D
               Dim bbpBucket As Bucket3D = Nothing
               ' Status resets before the pick is read. If the last picked actor has no bucket, the
               ' point is dropped without notice.
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
               bbpResults = CType(GetPickResults(Engine3D), Double())
-              Dim bbpActor As Integer = GetLastPickedActor(GetRenderer(Me))
+              Dim bbpActor As Integer = GetLastPickedActor(Me.Engine3D)
               If _actorBuckets.TryGetBucket(bbpActor, bbpBucket) Then
                 SetBucketPoint(bbpBucket, bbpResults(0), bbpResults(1), bbpResults(2))
               End If
@@ -236,11 +236,11 @@ Namespace Geometry3D
                 ' Moving with the right button down turns the press into a drag with no action, so
                 ' the later release skips the context menu.
                 _navigating = False
-                SetStatus(StatusType.RightDownDoNothing)
+                Status = StatusType.RightDownDoNothing
 
               Case TriggerType.rightMouseButtonUp
                 ShowContextMenu(Me)
-                SetStatus(StatusType.ContextMenu)
+                Status = StatusType.ContextMenu
 
             End Select
 
@@ -251,37 +251,37 @@ Namespace Geometry3D
                 HotTrackActor(_actorBuckets, 0, 0)
                 ' PickAtCursor must run before GetLastPickedActor so the check uses the actor
                 ' under the cursor now, not an earlier pick.
-                PickAtCursor(GetRenderer(Me))
-                Dim endActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                PickAtCursor(Me.Engine3D)
+                Dim endActor As Integer = GetLastPickedActor(Me.Engine3D)
                 ' When the actor under the cursor is not selected, selection is reset with actor 0
                 ' before leaving edit mode. The Esc path does the same.
                 If ActorSelectionState(_actorBuckets, endActor) = 0 Then
                   SelectActor(_actorBuckets, 0)
                 End If
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.leftMouseButtonUp
-                Dim upActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim upActor As Integer = GetLastPickedActor(Me.Engine3D)
                 SelectActor(_actorBuckets, upActor)
 
               Case TriggerType.leftMouseButtonDown
                 ' A press toggles the actor's selection, and the release selects the last picked
                 ' actor.
-                Dim downActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim downActor As Integer = GetLastPickedActor(Me.Engine3D)
                 ToggleActorSelection(_actorBuckets, downActor)
 
               Case TriggerType.hotTracked
-                Dim hotActor As Integer = PickActorAtCursor(GetRenderer(Me))
-                HighlightActor(GetRenderer(Me), hotActor)
+                Dim hotActor As Integer = PickActorAtCursor(Me.Engine3D)
+                HighlightActor(Me.Engine3D, hotActor)
                 HotTrackActor(_actorBuckets, hotActor, trackingValue)
 
               Case TriggerType.esc
-                PickAtCursor(GetRenderer(Me))
-                Dim escActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                PickAtCursor(Me.Engine3D)
+                Dim escActor As Integer = GetLastPickedActor(Me.Engine3D)
                 If ActorSelectionState(_actorBuckets, escActor) = 0 Then
                   SelectActor(_actorBuckets, 0)
                 End If
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
             End Select
 
@@ -295,7 +295,7 @@ Namespace Geometry3D
                 clipResults = CType(GetClippingPickResults(Engine3D), Double())
                 Dim planePoint As Vector3 = New Vector3(clipResults(0), clipResults(1), clipResults(2))
                 Dim planeNormal As Vector3 = New Vector3(clipResults(3), clipResults(4), clipResults(5))
-                Dim clipActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim clipActor As Integer = GetLastPickedActor(Me.Engine3D)
                 ' A point of exactly (0,0,0) is handled as a miss, including a real hit at the
                 ' origin. Picking restarts and the status stays PickClippingPlanes for another
                 ' click.
@@ -315,14 +315,14 @@ Namespace Geometry3D
                     SetPanelVisible(GetPropertiesPanel(Me), True)
                   End If
                   ' Status changes before the redraw, so the redraw already runs in NotDefined.
-                  SetStatus(StatusType.NotDefined)
-                  RefreshRenderer(GetRenderer(Me))
+                  Status = StatusType.NotDefined
+                  RefreshRenderer(Me.Engine3D)
                 End If
 
               Case TriggerType.esc
                 ' Status is reset first, and the pending clipping results are then fetched and
                 ' discarded.
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 GetClippingPickResults(Engine3D)
 
             End Select
@@ -332,21 +332,21 @@ Namespace Geometry3D
             Select Case trigger
               Case TriggerType.doNothing
                 _navigating = False
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               ' In viewer mode navigation starts from a left drag, so the left release ends it.
               Case TriggerType.leftMouseButtonUp
                 _navigating = False
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.middleMouseButtonUp
                 _navigating = False
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.contextMenu
                 ' _navigating stays set while the menu is open and is cleared when the menu
                 ' closes.
-                SetStatus(StatusType.ContextMenu)
+                Status = StatusType.ContextMenu
                 ShowContextMenu(Me)
 
             End Select
@@ -359,7 +359,7 @@ Namespace Geometry3D
                 ' release then ends Navigate without selecting anything.
                 BeginNavigation()
                 _navigating = True
-                SetStatus(StatusType.Navigate)
+                Status = StatusType.Navigate
                 If Shoot Then
                 End If
 
@@ -370,13 +370,13 @@ Namespace Geometry3D
                   CloseTool(GetActiveTool(Me))
                   SetActiveTool(Me, Nothing)
                 End If
-                Dim clickedActor As Integer = PickActorAtCursor(GetRenderer(Me))
+                Dim clickedActor As Integer = PickActorAtCursor(Me.Engine3D)
                 ' With clipping planes on, clicking an already selected actor resets the selection
                 ' with actor 0 before highlighting.
                 If ClippingPlanes AndAlso ActorSelectionState(_actorBuckets, clickedActor) <> 0 Then
                   SelectActor(_actorBuckets, 0)
                 End If
-                HighlightActor(GetRenderer(Me), clickedActor)
+                HighlightActor(Me.Engine3D, clickedActor)
                 ' Only a click on an actor with a bucket returns to NotDefined. A click on empty
                 ' space leaves the status at PickActor.
                 If _actorBuckets.TryGetBucket(clickedActor, clickedBucket) Then
@@ -389,11 +389,11 @@ Namespace Geometry3D
                     SelectBucket(clickedBucket)
                     RefreshSelection()
                   End If
-                  SetStatus(StatusType.NotDefined)
+                  Status = StatusType.NotDefined
                 End If
                 ' The picked actor is released on every release, whether or not a bucket was
                 ' found.
-                ReleaseActor(GetRenderer(Me), clickedActor)
+                ReleaseActor(Me.Engine3D, clickedActor)
 
             End Select
 
@@ -409,11 +409,11 @@ Namespace Geometry3D
 
             Select Case trigger
               Case TriggerType.measurementEnd
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 SetMeasuring(Engine3D, False)
 
               Case TriggerType.measurementCreated
-                Dim measuredActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim measuredActor As Integer = GetLastPickedActor(Me.Engine3D)
                 AddMeasurement(_actorBuckets, measuredActor, measurementText)
 
               Case TriggerType.esc
@@ -424,12 +424,12 @@ Namespace Geometry3D
 
             Select Case trigger
               Case TriggerType.areaSelection
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 ApplyAreaSelection(actorIds)
                 SetStatusText(GetStatusPanel(Me), GetText(20558))
 
               Case TriggerType.esc
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 SetStatusText(GetStatusPanel(Me), GetText(20558))
 
             End Select
@@ -437,7 +437,7 @@ Namespace Geometry3D
           Case StatusType.DoDragAndDrop
 
             If trigger = TriggerType.dragAndDropEnded Or trigger = TriggerType.dragAndDropLeave Then
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
             End If
 
           Case StatusType.NotDefined
@@ -445,11 +445,11 @@ Namespace Geometry3D
             Select Case trigger
               Case TriggerType.leftMouseButtonDown
                 ' Unlike viewer mode, a left press here does not mark the interaction as active.
-                SetStatus(StatusType.PickActor)
+                Status = StatusType.PickActor
 
               Case TriggerType.quickSelectOpen
                 SetMouseMode(Engine3D, MouseModeType.Simplebim)
-                SetStatus(StatusType.QuickSelectOpen)
+                Status = StatusType.QuickSelectOpen
 
               Case TriggerType.middleMouseButtonDown
                 SetInteractionActive(True)
@@ -457,45 +457,45 @@ Namespace Geometry3D
                   BeginNavigation()
                 End If
                 _navigating = True
-                SetStatus(StatusType.Navigate)
+                Status = StatusType.Navigate
 
               Case TriggerType.pickPointStart
-                SetStatus(StatusType.PickPoint)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.PickPoint
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 StartPointPicking(Engine3D)
 
               Case TriggerType.pickPointsStart
-                SetStatus(StatusType.PickPoints)
+                Status = StatusType.PickPoints
                 If HasPickedPoints(Me) Then
                   ClearPickedPoints(Me)
                 End If
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 StartPointPicking(Engine3D)
 
               Case TriggerType.pickBBPointStart
-                SetStatus(StatusType.PickBIMBANGPOINT)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.PickBIMBANGPOINT
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 StartPointPicking(Engine3D)
 
               Case TriggerType.pickClippingPlaneStart
-                SetStatus(StatusType.PickClippingPlanes)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.PickClippingPlanes
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 ResetPicking(Engine3D)
 
               Case TriggerType.editClippingPlanesStart
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 SetInteractionActive(True)
-                ShowClippingHandles(GetRenderer(Me))
-                SetStatus(StatusType.EditClippingPlanes)
+                ShowClippingHandles(Me.Engine3D)
+                Status = StatusType.EditClippingPlanes
 
               Case TriggerType.measurementStart
-                SetStatus(StatusType.Measurement)
-                ClearActorHighlights(_actorBuckets, GetRenderer(Me))
+                Status = StatusType.Measurement
+                ClearActorHighlights(_actorBuckets, Me.Engine3D)
                 SetMeasuring(Engine3D, True)
 
               Case TriggerType.rightMouseButtonDown
                 SetInteractionActive(True)
-                SetStatus(StatusType.RightDown)
+                Status = StatusType.RightDown
 
               Case TriggerType.hotTracked
                 If IsHotTrackingEnabled(ConfigurationObject) Then
@@ -510,7 +510,7 @@ Namespace Geometry3D
 
               Case TriggerType.leavePalette
                 Dim leftBucket As Bucket3D = Nothing
-                Dim leftActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim leftActor As Integer = GetLastPickedActor(Me.Engine3D)
                 If _actorBuckets.TryGetBucket(leftActor, leftBucket) Then
                   UnhighlightBucket(leftBucket)
                 End If
@@ -527,11 +527,11 @@ Namespace Geometry3D
               Case TriggerType.esc
                 GetPickResults(Engine3D)
                 SetHintText(GetHintPanel(Me), GetText(23356))
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.pickPointsEnd
                 GetPickResults(Engine3D)
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
             End Select
 
@@ -539,7 +539,7 @@ Namespace Geometry3D
 
             If trigger = TriggerType.leftMouseButtonUp Then
               Dim pickResults(2) As Double
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
               pickResults = CType(GetPickResults(Engine3D), Double())
               SetPickedPoint(Engine3D, pickResults(0), pickResults(1), pickResults(2))
             End If
@@ -551,13 +551,13 @@ Namespace Geometry3D
             Else
               SetMouseMode(Engine3D, MouseModeType.Viewer)
             End If
-            SetStatus(StatusType.NotDefined)
+            Status = StatusType.NotDefined
 
           Case StatusType.ContextMenu
 
             If trigger = TriggerType.leaveContextMenu Or trigger = TriggerType.enterWindow Or trigger = TriggerType.esc Then
               _navigating = False
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
               CloseDropDown(GetContextMenu(Me))
             End If
 
@@ -568,9 +568,9 @@ Namespace Geometry3D
             If trigger = TriggerType.leftMouseButtonUp Then
               Dim bbpResults(2) As Double
               Dim bbpBucket As Bucket3D = Nothing
-              SetStatus(StatusType.NotDefined)
+              Status = StatusType.NotDefined
               bbpResults = CType(GetPickResults(Engine3D), Double())
-              Dim bbpActor As Integer = GetLastPickedActor(GetRenderer(Me))
+              Dim bbpActor As Integer = GetLastPickedActor(Me.Engine3D)
               If _actorBuckets.TryGetBucket(bbpActor, bbpBucket) Then
                 SetBucketPoint(bbpBucket, bbpResults(0), bbpResults(1), bbpResults(2))
               End If
@@ -586,11 +586,11 @@ Namespace Geometry3D
                   BeginNavigation()
                 End If
                 _navigating = True
-                SetStatus(StatusType.Navigate)
+                Status = StatusType.Navigate
 
               Case TriggerType.rightMouseButtonUp
                 ShowContextMenu(Me)
-                SetStatus(StatusType.ContextMenu)
+                Status = StatusType.ContextMenu
 
             End Select
 
@@ -599,33 +599,33 @@ Namespace Geometry3D
             Select Case trigger
               Case TriggerType.editClippingPlanesEnd
                 HotTrackActor(_actorBuckets, 0, 0)
-                PickAtCursor(GetRenderer(Me))
-                Dim endActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                PickAtCursor(Me.Engine3D)
+                Dim endActor As Integer = GetLastPickedActor(Me.Engine3D)
                 If ActorSelectionState(_actorBuckets, endActor) = 0 Then
                   SelectActor(_actorBuckets, 0)
                 End If
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.leftMouseButtonUp
-                Dim upActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim upActor As Integer = GetLastPickedActor(Me.Engine3D)
                 SelectActor(_actorBuckets, upActor)
 
               Case TriggerType.leftMouseButtonDown
-                Dim downActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim downActor As Integer = GetLastPickedActor(Me.Engine3D)
                 ToggleActorSelection(_actorBuckets, downActor)
 
               Case TriggerType.hotTracked
-                Dim hotActor As Integer = PickActorAtCursor(GetRenderer(Me))
-                HighlightActor(GetRenderer(Me), hotActor)
+                Dim hotActor As Integer = PickActorAtCursor(Me.Engine3D)
+                HighlightActor(Me.Engine3D, hotActor)
                 HotTrackActor(_actorBuckets, hotActor, trackingValue)
 
               Case TriggerType.esc
-                PickAtCursor(GetRenderer(Me))
-                Dim escActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                PickAtCursor(Me.Engine3D)
+                Dim escActor As Integer = GetLastPickedActor(Me.Engine3D)
                 If ActorSelectionState(_actorBuckets, escActor) = 0 Then
                   SelectActor(_actorBuckets, 0)
                 End If
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
             End Select
 
@@ -637,7 +637,7 @@ Namespace Geometry3D
                 clipResults = CType(GetClippingPickResults(Engine3D), Double())
                 Dim planePoint As Vector3 = New Vector3(clipResults(0), clipResults(1), clipResults(2))
                 Dim planeNormal As Vector3 = New Vector3(clipResults(3), clipResults(4), clipResults(5))
-                Dim clipActor As Integer = GetLastPickedActor(GetRenderer(Me))
+                Dim clipActor As Integer = GetLastPickedActor(Me.Engine3D)
                 If VectorX(planePoint) = 0 AndAlso VectorY(planePoint) = 0 AndAlso VectorZ(planePoint) = 0 Then
                   ResetPicking(Engine3D)
                   ReleaseActor(Engine3D, clipActor)
@@ -651,12 +651,12 @@ Namespace Geometry3D
                   If Not IsPanelVisible(GetPropertiesPanel(Me)) Then
                     SetPanelVisible(GetPropertiesPanel(Me), True)
                   End If
-                  SetStatus(StatusType.NotDefined)
-                  RefreshRenderer(GetRenderer(Me))
+                  Status = StatusType.NotDefined
+                  RefreshRenderer(Me.Engine3D)
                 End If
 
               Case TriggerType.esc
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
                 GetClippingPickResults(Engine3D)
 
             End Select
@@ -666,20 +666,20 @@ Namespace Geometry3D
             Select Case trigger
               Case TriggerType.doNothing
                 _navigating = False
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               ' Here navigation starts from a right drag, so the right release, not the left, ends
               ' it.
               Case TriggerType.rightMouseButtonUp
                 _navigating = False
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.middleMouseButtonUp
                 _navigating = False
-                SetStatus(StatusType.NotDefined)
+                Status = StatusType.NotDefined
 
               Case TriggerType.contextMenu
-                SetStatus(StatusType.ContextMenu)
+                Status = StatusType.ContextMenu
                 ShowContextMenu(Me)
 
             End Select
@@ -692,16 +692,16 @@ Namespace Geometry3D
                 ' status stays PickActor so the release still shoots.
                 If Not Shoot Then
                   EndActorPicking()
-                  SetStatus(StatusType.NotDefined)
+                  Status = StatusType.NotDefined
                 End If
 
               Case TriggerType.leftMouseButtonUp
                 Dim clickedBucket As Bucket3D = Nothing
-                Dim clickedActor As Integer = PickActorAtCursor(GetRenderer(Me))
+                Dim clickedActor As Integer = PickActorAtCursor(Me.Engine3D)
                 If ClippingPlanes AndAlso ActorSelectionState(_actorBuckets, clickedActor) <> 0 Then
                   SelectActor(_actorBuckets, 0)
                 End If
-                HighlightActor(GetRenderer(Me), clickedActor)
+                HighlightActor(Me.Engine3D, clickedActor)
                 If _actorBuckets.TryGetBucket(clickedActor, clickedBucket) Then
                   If Shoot Then
                     If CanShoot(clickedBucket) Then
@@ -711,9 +711,9 @@ Namespace Geometry3D
                     SelectBucket(clickedBucket)
                     RefreshSelection()
                   End If
-                  SetStatus(StatusType.NotDefined)
+                  Status = StatusType.NotDefined
                 End If
-                ReleaseActor(GetRenderer(Me), clickedActor)
+                ReleaseActor(Me.Engine3D, clickedActor)
 
             End Select
 

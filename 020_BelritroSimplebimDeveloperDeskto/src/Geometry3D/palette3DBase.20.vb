@@ -52,7 +52,7 @@ Partial Public MustInherit Class palette3DBase
         If Not DmqK8cNuYr.TryGetBucket(pointedSourceID, bucket) Then Return
 
         ' An empty 3D selection clears the player's selection instead of passing on an empty list.
-        If Not bucket.HasSelection Then
+        If Not bucket.HasSelectedObjects() Then
             GetModelPlayer().ClearSelection()
             Return
         End If
@@ -199,25 +199,25 @@ Partial Public MustInherit Class palette3DBase
                 ' ModifierKeys is compared for equality, so Control together with Shift does not
                 ' match here and falls to the next branch.
                 If ModifierKeys = Keys.Control OrElse ModifierKeys = Keys.ControlKey Then
-                    If Not bucket.HasHighlight Then Return
+                    If Not bucket.HasHighlightedObjects() Then Return
                     Me.DoDragDrop(OBYL7tK3LP, DragDropEffects.Copy)
                     Return
                 ElseIf ModifierKeys = (Keys.Shift Or Keys.Control) OrElse
                        ModifierKeys = (Keys.Shift Or Keys.ControlKey) OrElse
                        ModifierKeys = (Keys.ShiftKey Or Keys.Control) OrElse
                        ModifierKeys = Keys.ControlKey Then
-                    If Not bucket.HasHighlight Then Return
+                    If Not bucket.HasHighlightedObjects() Then Return
                     Me.DoDragDrop(OBYL7tK3LP, DragDropEffects.Copy)
                     Return
                 Else
-                    If Not bucket.HasHighlight Then Return
+                    If Not bucket.HasHighlightedObjects() Then Return
                     Me.DoDragDrop(OBYL7tK3LP, DragDropEffects.Copy)
                 End If
 
             Case DragAndDropMode.Data
 
                 If ModifierKeys = Keys.Control OrElse ModifierKeys = Keys.ControlKey Then
-                    If Not bucket.HasSelection Then Return
+                    If Not bucket.HasSelectedObjects() Then Return
                     ' Peeling to outside applications happens only when the drop reports Copy; a
                     ' cancelled or refused drop returns without peeling.
                     If Me.DoDragDrop(builder.BuildDragData(True, True, Engine3D, DmqK8cNuYr), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
@@ -227,12 +227,12 @@ Partial Public MustInherit Class palette3DBase
                        ModifierKeys = (Keys.Shift Or Keys.ControlKey) OrElse
                        ModifierKeys = (Keys.ShiftKey Or Keys.Control) OrElse
                        ModifierKeys = Keys.ControlKey Then
-                    If Not bucket.HasSelection Then Return
+                    If Not bucket.HasSelectedObjects() Then Return
                     If Me.DoDragDrop(builder.BuildDragData(True, False, Engine3D, DmqK8cNuYr), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
                     If ConfigurationObject.PeelingEnabled Then handlePeelingToExternalApps()
                     Return
                 Else
-                    If Not bucket.HasSelection Then Return
+                    If Not bucket.HasSelectedObjects() Then Return
                     If Me.DoDragDrop(builder.BuildDragData(False, True, Engine3D, DmqK8cNuYr), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
                     If ConfigurationObject.PeelingEnabled Then handlePeelingToExternalApps()
                     Return

@@ -78,7 +78,7 @@ Namespace Geometry3D
                                 Case SelectionMode.ISOLATEOBJECTS
                                 Case SelectionMode.REVEALOBJECTS
                                     bucket.setVisibility(True, True)
-                                    bucket.hideAllObjects()
+                                    bucket.HideAll()
                                     Engine3D.refreshViewport(i)
                             End Select
 
@@ -92,11 +92,11 @@ Namespace Geometry3D
                                     bucket.setVisibility(True, True)
                                     Engine3D.refreshViewport(i)
                                 Case SelectionMode.ISOLATEOBJECTS
-                                    bucket.showAllObjects()
+                                    bucket.ShowAll()
                                     Engine3D.refreshViewport(i)
                                 Case SelectionMode.REVEALOBJECTS
                                     bucket.setVisibility(True, True)
-                                    bucket.hideAllObjects()
+                                    bucket.HideAll()
                                     Engine3D.refreshViewport(i)
                             End Select
 
@@ -116,7 +116,7 @@ Namespace Geometry3D
                                     Engine3D.refreshViewport(i)
                                 Case SelectionMode.REVEALOBJECTS
                                     bucket.setVisibility(True, True)
-                                    bucket.hideAllObjects()
+                                    bucket.HideAll()
                                     Engine3D.refreshViewport(i)
                             End Select
 
@@ -148,13 +148,13 @@ Namespace Geometry3D
                                         ' first, so they stay in view next to the revealed
                                         ' selection.
                                         If Not Ghosted Then
-                                            bucket.hideAllObjects()
+                                            bucket.HideAll()
                                         End If
                                         bucket.setSelection(vSelectionProperties)
                                         Engine3D.refreshViewport(i)
                                     Else
                                         bucket.setVisibility(True, True)
-                                        bucket.hideAllObjects()
+                                        bucket.HideAll()
                                         Engine3D.refreshViewport(i)
                                     End If
                             End Select
@@ -216,7 +216,7 @@ Namespace Geometry3D
                     Engine3D.refreshViewport(viewport)
                     leaveMenu = False
                 Case ContextMenuEventType.ShowAll
-                    bucket.showAllObjects()
+                    bucket.ShowAll()
                     Engine3D.refreshViewport(viewport)
                 Case ContextMenuEventType.HideSelected
                     bucket.hideSelected()
@@ -270,7 +270,7 @@ Namespace Geometry3D
             bucket = Nothing
             viewport = Engine3D.getCurrentViewport()
             If _3dBuckets.TryGetBucket(viewport, bucket) Then
-                bucket.stepBack()
+                bucket.Rewind()
                 updateBucket(bucket)
                 ' The step info is read after stepBack, so it shows the step that is now current.
                 showStepInfo(bucket.ReplayStep)
@@ -281,7 +281,7 @@ Namespace Geometry3D
         ''' The bucket must not be Nothing, because it is used without a check.
         ''' </summary>
         Friend Sub replayPrevious(bucket As Bucket3D)
-            bucket.stepBack()
+            bucket.Rewind()
             updateBucket(bucket)
             showStepInfo(bucket.ReplayStep)
         End Sub
@@ -293,7 +293,7 @@ Namespace Geometry3D
             bucket = Nothing
             viewport = Engine3D.getCurrentViewport()
             If _3dBuckets.TryGetBucket(viewport, bucket) Then
-                bucket.stepForward()
+                bucket.Forward()
                 updateBucket(bucket)
                 showStepInfo(bucket.ReplayStep)
             End If
@@ -304,7 +304,7 @@ Namespace Geometry3D
         ''' bucket directly, so the active viewport is not looked up.
         ''' </summary>
         Friend Sub replayNext(bucket As Bucket3D)
-            bucket.stepForward()
+            bucket.Forward()
             updateBucket(bucket)
             showStepInfo(bucket.ReplayStep)
         End Sub

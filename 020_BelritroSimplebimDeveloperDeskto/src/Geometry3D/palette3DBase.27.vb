@@ -384,7 +384,7 @@ Namespace Geometry3D
             End If
 
             ' Dropping a title onto its own bucket changes nothing.
-            If MouseOverBucket.Number = Bucket.Number Then
+            If MouseOverBucket.BucketNumber = Bucket.BucketNumber Then
                 Return
             End If
 

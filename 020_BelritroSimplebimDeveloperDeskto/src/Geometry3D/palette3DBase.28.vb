@@ -78,7 +78,7 @@ Namespace Geometry3D
 
                 If Me.m_mainWindow.TryGetBucket(linkIndex, bucket) Then
                     ' Special buckets cannot be filtered from their caption.
-                    If Not bucket.IsSpecial Then
+                    If Not bucket.IsSpecialBucket Then
                         Me.EditBucket(bucket, linkIndex)
                     End If
                 End If
@@ -136,7 +136,7 @@ Namespace Geometry3D
                 Return
             End If
 
-            If bucket.IsSpecial Then
+            If bucket.IsSpecialBucket Then
                 Return
             End If
 
@@ -146,7 +146,7 @@ Namespace Geometry3D
                 Me.EditBucket(bucket, linkIndex)
                 Return
             ElseIf buttonKey = "ClearBucket" Then
-                If MsgBox("Clear the bucket filtered by " & bucket.CullingPropertyIdentity.Name & "?", MsgBoxStyle.OkCancel, "Bucket") <> MsgBoxResult.Ok Then
+                If MsgBox("Clear the bucket filtered by " & bucket.CullingIdentity.Name & "?", MsgBoxStyle.OkCancel, "Bucket") <> MsgBoxResult.Ok Then
                     Return
                 End If
 
@@ -199,9 +199,9 @@ Namespace Geometry3D
 
                     ' This runs before the identity is set to Nothing below, because it needs that
                     ' property to clear the filter.
-                    Me.m_mainWindow.ApplyCulling(rowViews, bucket.CullingPropertyIdentity, String.Empty)
+                    Me.m_mainWindow.ApplyCulling(rowViews, bucket.CullingIdentity, String.Empty)
 
-                    bucket.CullingPropertyIdentity = Nothing
+                    bucket.CullingIdentity = Nothing
                     bucket.CullingValue = String.Empty
 
                     movedActors = Nothing

@@ -266,7 +266,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Numbering starts at the current bucket count so that new buckets follow the existing
         ' ones. For example, with 3 buckets and 2 children, the new buckets are numbered 3 and 4.
-        Dim count As Integer = Me._bucketManager.BucketCount
+        Dim count As Integer = Me._bucketManager.GetBucketCount()
 
         If (Me._bucketManager.TryGetParentClassification(parent)) Then
 

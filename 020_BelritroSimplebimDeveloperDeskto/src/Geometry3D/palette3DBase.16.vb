@@ -26,7 +26,7 @@ Partial Public MustInherit Class palette3DBase
 		Dim columnView As ColumnView = Nothing
 		' Used as a sorted set, so a value repeated across rows or tables gives one key.
 		Dim listOfKey As New SortedDictionary(Of String, Boolean)
-		Dim idBucket As Integer = BucketManager.Count
+		Dim idBucket As Integer = BucketManager.GetBucketCount()
 		Dim key As String
 
 		For Each table As TableView In ModelView.FilteredInTables

@@ -28,7 +28,7 @@ Namespace Geometry3D
                 Return
             End If
 
-            If Me.m_mainWindow.BucketCount = 1 Then
+            If Me.m_mainWindow.GetBucketCount() = 1 Then
                 Return
             End If
 

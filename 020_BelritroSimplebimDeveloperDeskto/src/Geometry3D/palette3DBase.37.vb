@@ -99,11 +99,11 @@ Partial Public MustInherit Class palette3DBase
 
             Case "Perspective"
                 ProjecttionPerspective = False
-                BucketManager.ApplyPerspectiveProjection(Engine3D)
+                BucketManager.SetVisualizationToPerspective(Engine3D)
 
             Case "Parallel"
                 ProjecttionPerspective = True
-                BucketManager.ApplyParallelProjection(Engine3D)
+                BucketManager.SetVisualizationToOrtogonal(Engine3D)
 
             Case "SelRect"
                 RectSelection = Not RectSelection

@@ -57,7 +57,7 @@ Partial Public MustInherit Class palette3DBase
     ''' </summary>
     Private Sub priv_ShowTopView()
         ' Each call reads the whole-model box again. With no buckets nothing is set up.
-        For xx = 0 To m_list_buckets.Count - 1
+        For xx = 0 To m_list_buckets.GetBucketCount() - 1
             priv_SetupTopView(xx)
         Next
     End Sub
@@ -94,7 +94,7 @@ Partial Public MustInherit Class palette3DBase
     ''' Sets up the view from below for all buckets.
     ''' </summary>
     Private Sub priv_ShowBottomView()
-        For xx = 0 To m_list_buckets.Count - 1
+        For xx = 0 To m_list_buckets.GetBucketCount() - 1
             priv_SetupBottomView(xx)
         Next
     End Sub
@@ -131,7 +131,7 @@ Partial Public MustInherit Class palette3DBase
     ''' Sets up the view from the left for all buckets.
     ''' </summary>
     Private Sub priv_ShowLeftView()
-        For xx = 0 To m_list_buckets.Count - 1
+        For xx = 0 To m_list_buckets.GetBucketCount() - 1
             priv_SetupLeftView(xx)
         Next
     End Sub
@@ -168,7 +168,7 @@ Partial Public MustInherit Class palette3DBase
     ''' Sets up the view from the right for all buckets.
     ''' </summary>
     Private Sub priv_ShowRightView()
-        For xx = 0 To m_list_buckets.Count - 1
+        For xx = 0 To m_list_buckets.GetBucketCount() - 1
             priv_SetupRightView(xx)
         Next
     End Sub

@@ -32,10 +32,10 @@ Partial Public MustInherit Class palette3DBase
     Private Sub SetupViewportControl()
         If ModelReady Then
             If Engine3D IsNot Nothing Then
-                Engine3D.SetMouseMode(ConfigurationObject.MouseMode)
+                Engine3D.SetMouseMode(ConfigurationObject.MouseModeValueGlobal)
                 If m_RevealButton IsNot Nothing Then
                     ' The reveal button is checked only when the mouse mode is Viewer.
-                    m_RevealButton.ChangeCheckState(ConfigurationObject.MouseMode = MouseModeType.Viewer)
+                    m_RevealButton.IsOn = (ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer)
                 End If
             End If
         End If
@@ -76,6 +76,28 @@ Partial Public MustInherit Class palette3DBase
         End Get
         Set(ByVal value As SingleModelPlayer)
             _modelPlayer = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The model view and model the palette shows: the WithEvents fields their change handlers
+    ''' hang on.
+    ''' </summary>
+    Protected Property ModelView As Core.DataCube.DataModelView.ModelView
+        Get
+            Return _modelView
+        End Get
+        Set(ByVal value As Core.DataCube.DataModelView.ModelView)
+            _modelView = value
+        End Set
+    End Property
+
+    Protected Property Model As Core.DataCube.DataModel.Model
+        Get
+            Return _model
+        End Get
+        Set(ByVal value As Core.DataCube.DataModel.Model)
+            _model = value
         End Set
     End Property
 #End Region

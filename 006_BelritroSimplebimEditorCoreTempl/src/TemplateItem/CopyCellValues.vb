@@ -52,7 +52,7 @@ Public Class CopyCellValues
         AddRegularExpression(regularExpression)
         Try
             For Each pattern In _RegularExpressions
-                Call New Regex(pattern)
+                Dim check As New Regex(pattern)
             Next
         Catch ex As ArgumentException
             _RegularExpressionException = ex

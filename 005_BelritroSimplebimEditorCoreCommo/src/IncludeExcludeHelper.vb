@@ -26,14 +26,14 @@ Friend Class IncludeExcludeHelper
         If Not item.Helper.TryGetReferencedRows(Relationships.IfcRelConnectsPorts._ConnectedPorts, distributionPortPorts) OrElse distributionPortPorts.Count <> 1 Then Return False
         Dim connectsPorts As Row = distributionPortPorts.First
         Dim connectedPort As Row = Nothing
-        If connectsPorts.Helper.TryGetReferencedRow(Relationships.__IfcRelConnectsPorts.RelatingPort, connectedPort) Then
+        If connectsPorts.Helper.TryGetReferencedRow(Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.Ifc4Literals.IfcRelConnectsPorts_RelatingPort, connectedPort) Then
             ' The relationship names both ends, so when this port is the relating port, the other
             ' end is the related port. If there is no relating port, the result is False even when
             ' a related port is set.
             If connectedPort IsNot item Then
                 connectedDistributionPort = connectedPort
                 Return True
-            ElseIf connectsPorts.Helper.TryGetReferencedRow(Relationships.__IfcRelConnectsPorts.RelatedPort, connectedPort) Then
+            ElseIf connectsPorts.Helper.TryGetReferencedRow(Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.Ifc4Literals.IfcRelConnectsPorts_RelatedPort, connectedPort) Then
                 connectedDistributionPort = connectedPort
                 Return True
             End If

@@ -436,3 +436,12 @@ Friend Class TableViewIncludeStatus
 
 #End Region
 End Class
+
+''' <summary>
+''' The resource table keys TableViewIncludeStatus reads, joined to the data cube library's: the resource
+''' table classification and the contains column.
+''' </summary>
+Friend Class ResourceTable
+    Public Const ClassificationName As String = Belritro.Simplebim.Developer.Core.Libraries.DC.Classifications.KEY_RESOURCE
+    Public Const ContainsResource As String = Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_CONTAINS
+End Class

@@ -20,7 +20,7 @@ Public Class ModelviewHelper
     ''' currently lack geometry are touched.
     ''' </summary>
     Public Shared Sub UpdateNoGeometry(ByVal add As Boolean, ByVal model As DataModelView.ModelView)
-        Dim nothingClassification As ClassificationBase = Classifications.GetClassificationIdentity(NoGeometry.ToStringID, model.Cube)
+        Dim nothingClassification As ClassificationBase = Classifications.GetClassificationIdentity(Classifications.KEY_SIMPLEBIM_NOGEOMETRY_IN, model.Cube)
         Dim rowOwnerClassification As ClassificationBase = model.Cube.Classifications(Belritro.Simplebim.Developer.Core.Libraries.IFC4.Classifications.
                                                                                           GetInheritanceHierarchyKey(DcIdentities.RowOwner))
         Dim tableOwnerClassification As ClassificationBase = Classifications.GetClassificationIdentity(TableOwner.

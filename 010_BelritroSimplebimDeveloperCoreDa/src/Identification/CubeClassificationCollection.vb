@@ -49,6 +49,17 @@ Namespace Identification
 
         End Sub
 
+        ''' <summary>Reads the classifications of a cube stream (Cube's stream constructor); the cube keeps the map of their stream keys.</summary>
+        Friend Sub New(cube As Cube, reader As StreamSectionReader)
+            Me.New(cube)
+            cube._streamClassifications = ReadClassifications(reader, cube._streamIdentificationSources,
+                                                              If(cube._streamIdentificationSchemas, New Dictionary(Of Integer, Integer)))
+        End Sub
+
+        Friend Sub New(cube As Cube, reader As StreamSectionReader, streamVersion As String)
+            Me.New(cube, reader)
+        End Sub
+
 #End Region
 
 #Region " Properties "
@@ -911,10 +922,10 @@ Namespace Identification
                 If classificationInsertionIndex = -1 Then
                     ' add to the end
                     s_classificationKeyValue = s_classificationKeyValue + 1
-                    classification.TlKWIJZUuO(s_classificationKeyValue)
+                    classification.SetKey(s_classificationKeyValue)
                 Else
                     ' put it where it should be
-                    classification.TlKWIJZUuO(classificationInsertionIndex)
+                    classification.SetKey(classificationInsertionIndex)
 
                     ' Keeps the counter at or above any explicitly placed value, so later appends
                     ' never reuse it. Example: with the counter at 5, inserting at 12 gives the

@@ -5,6 +5,13 @@ Namespace Identification
 
         Private _Identities As Global.IdentityCollections.DirectAccessCollection
 
+        ''' <summary>Tags of the identity sections (the numbers the other copy of this class, Cube.Identity.vb, writes).</summary>
+        Private Enum StreamSectionTypes As Byte
+            MetadataProperties = 3
+            SemanticIdentity = 13
+            NamedIdentity = 15
+        End Enum
+
         Private _KeyIndex As Dictionary(Of String, Integer)
         Private _Parent As Cube
 
@@ -92,7 +99,7 @@ Namespace Identification
                                 ' Every parent key other than -1 must be present in
                                 ' identifierMappings, or the lookup throws KeyNotFoundException.
                                 Dim finalParentKey As Integer = identifierMappings(parentKey)
-                                newIdentity.SetParentKey(finalParentKey)
+                                newIdentity.SchemaKey = New IdentificationSchemaKey(finalParentKey)
                             End If
 
                             If oldKeys IsNot Nothing Then
@@ -132,7 +139,7 @@ Namespace Identification
                             newIdentity = Add(sourceKey, name, description, IdentityType.Named)
                             If parentKey <> -1 Then
                                 Dim finalParentKey As Integer = identifierMappings(parentKey)
-                                newIdentity.SetParentKey(finalParentKey)
+                                newIdentity.SchemaKey = New IdentificationSchemaKey(finalParentKey)
                             End If
 
                             If oldKeys IsNot Nothing Then
@@ -189,7 +196,7 @@ Namespace Identification
             If models IsNot Nothing Then
                 ' Keep only the identities that the models use
                 For Each i In Me._Identities
-                    For Each item In models
+                    For Each item As DataModel.Model In models
                         If item.Identities.Contains(i.KeyValue) Then
                             identityList.Add(i)
                             Exit For
@@ -476,6 +483,17 @@ Namespace Identification
             _KeyIndex = New Dictionary(Of String, Integer)(System.StringComparer.OrdinalIgnoreCase)
         End Sub
 
+        ''' <summary>Reads the identities of a cube stream (Cube's stream constructor); the cube keeps the map of their stream keys.</summary>
+        Friend Sub New(parent As Cube, reader As Serialization.StreamSectionReader)
+            Me.New(parent)
+            parent._streamIdentities = Deserialize(reader, parent._streamIdentificationSources,
+                                                   If(parent._streamIdentificationSchemas, New Dictionary(Of Integer, Integer)))
+        End Sub
+
+        Friend Sub New(parent As Cube, reader As Serialization.StreamSectionReader, streamVersion As String)
+            Me.New(parent, reader)
+        End Sub
+
         Private Function AddToIndex(ByVal identity As IdentityBase, ByVal keyValue As Integer) As IdentityKey
             ' Source keys are unique per collection. A second identity with the same source key,
             ' in any letter case, throws here before any key value is assigned.
@@ -488,7 +506,7 @@ Namespace Identification
             ' key 12 sets it to 12 and the next new identity gets 13. An explicit value at or
             ' below the counter is used as given.
             If keyValue <> -1 Then
-                identity.SetKeyValue(keyValue)
+                identity.Update_Key(keyValue)
                 If keyValue > _KeyCounter Then
                     ' The provided key value is higher, increase the counter.
                     ' This may happen when we are loading entries from a permanent database.
@@ -497,7 +515,7 @@ Namespace Identification
             Else
                 ' Get the next available number.
                 _KeyCounter += 1
-                identity.SetKeyValue(_KeyCounter)
+                identity.Update_Key(_KeyCounter)
 
             End If
 

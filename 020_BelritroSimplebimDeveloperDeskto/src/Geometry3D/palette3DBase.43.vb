@@ -69,7 +69,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Callers adding several planes can pass False and render once at the end.
         If refresh Then
-            Engine3D.Render()
+            Engine3D.refresh()
         End If
     End Sub
 
@@ -97,7 +97,7 @@ Partial Public MustInherit Class palette3DBase
         bucketManager.RemoveClippingPlanes(0)
 
         If refresh Then
-            Engine3D.Render()
+            Engine3D.refresh()
         End If
     End Sub
 
@@ -117,7 +117,7 @@ Partial Public MustInherit Class palette3DBase
             Next
         End If
 
-        Engine3D.Render()
+        Engine3D.refresh()
     End Sub
 
     ''' <summary>
@@ -203,7 +203,7 @@ Partial Public MustInherit Class palette3DBase
         SetAppearance(rows, appearance)
 
         If render Then
-            Engine3D.Render()
+            Engine3D.refresh()
         End If
     End Sub
 
@@ -213,7 +213,7 @@ Partial Public MustInherit Class palette3DBase
             Dim keys As ActorKeyValueCollection = Nothing
             ' ReferenceGeometry must be a RowReferenceGeometry3D, or the cast throws
             ' InvalidCastException.
-            keys = New ActorKeyValueCollection(DirectCast(row.Row.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
+            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
 
             If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
                 ' The first key whose actor is rendered supplies the materials, which are then
@@ -260,7 +260,7 @@ Partial Public MustInherit Class palette3DBase
     Private Sub ResetAppearance(rows As RowViewCollection)
         For Each row As RowView In rows
             Dim keys As ActorKeyValueCollection = Nothing
-            keys = New ActorKeyValueCollection(DirectCast(row.Row.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
+            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
 
             If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
                 For Each actorID As Integer In keys

@@ -16,6 +16,11 @@ Namespace DataModel.Columns
       Private _unitType As UnitType
       Private _unit As UnitDefinitionBase
 
+      Friend Sub New(ByVal identity As Identification.IdentityBase, ByVal unitType As UnitType, ByVal parent As TableColumnCollection, ByVal keyValue As Integer)
+         MyBase.New(identity, parent, keyValue)
+         _unitType = unitType
+      End Sub
+
 #Region " Unit Handling "
 
       ''' <summary> Returns the effective unit type for this column. The unit type is either the unit type of the specific unit assigned to this column or the (default) unit type of the model. </summary>
@@ -39,12 +44,12 @@ Namespace DataModel.Columns
             Dim currentUnit As Units.UnitDefinitionBase
 
             ' Switches on the stored model type, not the UnitType property. Unknown gives No_Unit
-            ' even when an override is set. Custom has no model default, so only an override can
+            ' even when an override is set. Other (a custom unit) has no model default, so only an override can
             ' supply a symbol.
             Select Case _unitType
                Case UnitType.Unknown
                   Return Simplebim.Developer.Texts.No_Unit
-               Case UnitType.Custom
+               Case UnitType.Other
                   If Not HasUnitOverride Then Return Simplebim.Developer.Texts.No_Unit
                   Return _unit.UnitSymbol
                Case Else

@@ -94,11 +94,6 @@ Partial Public NotInheritable Class ActorHelper
         Return IsLocalZNegative(localdirection, deltaCos, normal)
     End Function
 
-    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Private Function IsLocalZPositiveAngle(ByVal localdirection As Axis, ByVal angle As Double, ByVal normal As VertexNormal3D) As Boolean
-        Dim deltaCos As Double = System.Math.Cos(angle)
-        Return IsLocalZPositive(localdirection, deltaCos, normal)
-    End Function
 
     ''' <summary>
     ''' Check if the normal points to the local direction, the limit itself excluded

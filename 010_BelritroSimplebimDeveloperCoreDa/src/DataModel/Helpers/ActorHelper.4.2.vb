@@ -284,17 +284,6 @@ Partial Public NotInheritable Class ActorHelper
         Return True
     End Function
 
-    Private Shared Function CreateSimpleFace(model As Long, faceObject As Object, hasNormals As Boolean) As Long
-        ' The outer loop is always closed here, whereas CreateFace lets the caller choose.
-        Dim outerLoop As Long = CreateLoop(model, GetOuterBoundary(faceObject), True, hasNormals)
-        Dim innerLoops As Long() = Nothing
-        ' faceObject must be a Face, otherwise the cast throws. Without openings, Nothing is
-        ' passed as the inner loops.
-        If CType(faceObject, Face).InnerBoundaries.Count > 0 Then
-            innerLoops = CreateInnerLoops(model, faceObject, False, True, hasNormals)
-        End If
-        Return CreateFaceInstance(model, outerLoop, innerLoops)
-    End Function
 
     Private Shared Function CreateFace(model As Long, faceObject As Object, convertCoordinates As Boolean, includeInnerBoundaries As Boolean, closeLoop As Boolean) As Long
         Dim outerCoordinates As Double()

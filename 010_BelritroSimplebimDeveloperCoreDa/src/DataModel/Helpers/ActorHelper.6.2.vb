@@ -311,16 +311,6 @@ Namespace DataModel.Helpers
             Return True
         End Function
 
-        ''' <summary>
-        ''' Closes the OWL model.
-        ''' </summary>
-        Public Shared Sub CloseOwlModel(owlModel As Int64)
-            ' Close model
-            GeometryKernel.SaveOwlModelToMemoryBuffer(owlModel)
-            ' The model is saved to the memory buffer before closing, because closing releases the
-            ' handle.
-            GeometryKernel.CloseModel(owlModel)
-        End Sub
 
         ''' <summary>
         ''' Tries to create an instance of the actor. (Instances can be intersected, unified or subtracted.)

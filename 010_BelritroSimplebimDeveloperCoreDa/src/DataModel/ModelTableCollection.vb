@@ -889,7 +889,7 @@ ExitFunction:
                 If isExportMode Then
                     memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                 End If
-                table.Identities.AddByKeyValue(memberIdentityKeyValue)
+                table.Identities.Add(memberIdentityKeyValue)
             Next
 
             For i = 1 To reader.ReadInt32()
@@ -897,7 +897,7 @@ ExitFunction:
                 If isExportMode Then
                     classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                 End If
-                table.Classifications.AddByKeyValue(classificationKeyValue)
+                table.Classifications.addInternal(classificationKeyValue)
             Next
 
             ' Only the formats listed here carry the 2D appearance flag. For any other format
@@ -963,7 +963,7 @@ ExitFunction:
                 If isExportMode Then
                     memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                 End If
-                table.Identities.AddByKeyValue(memberIdentityKeyValue)
+                table.Identities.Add(memberIdentityKeyValue)
             Next
 
             For i = 1 To reader.ReadInt32()
@@ -971,7 +971,7 @@ ExitFunction:
                 If isExportMode Then
                     classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                 End If
-                table.Classifications.AddByKeyValue(classificationKeyValue)
+                table.Classifications.addInternal(classificationKeyValue)
             Next
 
             If reader.ReadBoolean() Then
@@ -1033,14 +1033,14 @@ ExitFunction:
                 columnKind = reader.ReadByte()
                 Select Case columnKind
                     Case 22
-                        reader.Read_SectionStart()
+                        reader.Validate(columnKind.ToString())
                         columnAggregation = CType(reader.ReadInt32(), AggregationType)
                         columnUnitType = CType(reader.ReadInt32(), UnitType)
                         If isExportMode Then
                             column = table.Columns.Add(identity, columnUnitType, columnAggregation)
                             modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
                         Else
-                            column = table.Columns.AddWithKey(identity, columnUnitType, columnAggregation, columnKeyValue)
+                            column = table.Columns.AddMeasureValueColumn(identity, columnUnitType, columnAggregation, columnKeyValue)
                         End If
 
                         unitName = reader.ReadString()
@@ -1048,9 +1048,9 @@ ExitFunction:
                             unitDefinition = Nothing
                             If columnUnitType = UnitType.Other Then
                                 unitDefinition = New OtherUnit(unitName)
-                            ElseIf columnUnitType = UnitType.SoundPressureLevel Then
+                            ElseIf columnUnitType = UnitType.SoundPressure Then
                                 If unitName = "" Then
-                                    unitDefinition = New SoundPressureUnit(SoundPressureUnitName.Decibel)
+                                    unitDefinition = New SoundPressureUnit(SoundPressureUnitName.Unknown)
                                 End If
                             Else
                                 unitDefinition = Application.UnitUtility.GetUnitDefinition(unitName)
@@ -1058,25 +1058,25 @@ ExitFunction:
 
                             If unitDefinition IsNot Nothing Then
                                 If CType(column, MeasureValueColumnBase).UnitType <> unitDefinition.UnitType Then
-                                    CType(column, MeasureValueColumnBase).SetUnitType(unitDefinition.UnitType)
+                                    CType(column, MeasureValueColumnBase).SetNewTypeForReplacedMeasure(unitDefinition.UnitType)
                                 End If
                                 CType(column, MeasureValueColumnBase).SetUnitOverride(unitDefinition)
                             End If
                         End If
 
                     Case 21
-                        reader.Read_SectionStart()
+                        reader.Validate(columnKind.ToString())
                         valueColumnType = CType(reader.ReadInt32(), ColumnType)
                         columnAggregation = CType(reader.ReadInt32(), AggregationType)
                         If isExportMode Then
                             column = table.Columns.Add(identity, valueColumnType, columnAggregation)
                             modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
                         Else
-                            column = table.Columns.AddWithKey(identity, valueColumnType, columnAggregation, columnKeyValue)
+                            column = table.Columns.Add(identity, valueColumnType, columnAggregation, columnKeyValue)
                         End If
 
                     Case 23
-                        reader.Read_SectionStart()
+                        reader.Validate(columnKind.ToString())
                         referenceKind = CType(reader.ReadInt32(), ReferencedByColumnType)
                         Select Case referenceKind
                             Case ReferencedByColumnType.TableIdentityAnyColumn
@@ -1089,7 +1089,7 @@ ExitFunction:
                                     column = table.Columns.Add(identity, referencedIdentity)
                                     modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
                                 Else
-                                    column = table.Columns.AddWithKey(identity, referencedIdentity, columnKeyValue)
+                                    column = table.Columns.AddReferencedByColumn(identity, referencedIdentity, columnKeyValue)
                                 End If
 
                             Case ReferencedByColumnType.TableIdentityColumnIdentity
@@ -1105,7 +1105,7 @@ ExitFunction:
                                     column = table.Columns.Add(identity, referencedIdentity, referencedColumnIdentity)
                                     modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
                                 Else
-                                    column = table.Columns.AddWithKey(identity, referencedIdentity, referencedColumnIdentity, columnKeyValue)
+                                    column = table.Columns.AddReferencedByColumn(identity, referencedIdentity, referencedColumnIdentity, columnKeyValue)
                                 End If
 
                             Case ReferencedByColumnType.TableClassificationColumnIdentity
@@ -1121,12 +1121,12 @@ ExitFunction:
                                     column = table.Columns.Add(identity, classification, referencedColumnIdentity)
                                     modelCube.MapColumnKey(columnKeyValue, column.KeyValue)
                                 Else
-                                    column = table.Columns.AddWithKey(identity, classification, referencedColumnIdentity, columnKeyValue)
+                                    column = table.Columns.AddReferencedByColumn(identity, classification, referencedColumnIdentity, columnKeyValue)
                                 End If
                         End Select
 
                     Case Else
-                        reader.ReportFormatError("" & columnKind.ToString())
+                        reader.ThrowUnsupportedVersion("" & columnKind.ToString())
                 End Select
 
                 If column IsNot Nothing Then
@@ -1135,7 +1135,7 @@ ExitFunction:
                         If isExportMode Then
                             memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                         End If
-                        column.Identities.AddByKeyValue(memberIdentityKeyValue)
+                        column.Identities.Add(memberIdentityKeyValue)
                     Next
 
                     For j = 1 To reader.ReadInt32()

@@ -223,7 +223,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     ' This is reset for each geometry, so the empty-actor pruning below looks only
                     ' at items of this section.
                     hasInvalidItems = False
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -409,7 +409,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' Version 1 has no items. Each actor gets its triangles directly from the shared
                 ' vertex and index blocks.
                 Case Cube.SectionType.ReferenceGeometry3DVersion1
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -526,7 +526,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                 ' In 2D sections nodes and actors are always present, and actors always read
                 ' themselves.
                 Case Cube.SectionType.ReferenceGeometry2D
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
 
@@ -566,13 +566,13 @@ Public NotInheritable Class ReferenceGeometryCollection
 
                     nodeCount = reader.ReadInt32()
                     For j = 1 To nodeCount
-                        node2D = geometry2D.Nodes.ReadNode(reader, createNewKeys, Me.Cube, item2DKeyMap)
+                        node2D = geometry2D.Nodes.Read(reader, createNewKeys, Me.Cube, item2DKeyMap)
                     Next
 
                     ' As in 3D, branch children are resolved only after all nodes are read.
                     For Each node2D In geometry2D.Nodes
                         If TypeOf node2D Is Geometry2DBranchNode Then
-                            DirectCast(node2D, Geometry2DBranchNode).ResolveChildren(createNewKeys, Me.Cube)
+                            DirectCast(node2D, Geometry2DBranchNode).ReadChildIdsFromStream(createNewKeys, Me.Cube)
                         End If
                     Next
 
@@ -580,17 +580,17 @@ Public NotInheritable Class ReferenceGeometryCollection
                     For j = 1 To actorCount
                         actorKey = reader.ReadInt32()
                         If createNewKeys Then
-                            actor2DInstance = geometry2D.Actors.ReadActor(-1, reader, createNewKeys, Me.Cube)
-                            actor2DKeyMap.Add(actorKey, actor2DInstance.KeyValue)
+                            actor2DInstance = geometry2D.Actors.Insert(-1, reader, createNewKeys, Me.Cube)
+                            actor2DKeyMap.Add(actorKey, actor2DInstance.Key2Value)
                         Else
-                            actor2DInstance = geometry2D.Actors.ReadActor(actorKey, reader, createNewKeys, Me.Cube)
+                            actor2DInstance = geometry2D.Actors.Insert(actorKey, reader, createNewKeys, Me.Cube)
                         End If
                     Next
 
                 ' Sections of any other type are skipped by their stored length, so one unknown
                 ' section does not stop the rest of the stream from being read.
                 Case Else
-                    reader.SkipSection(String.Format("", sectionType.ToString()))
+                    reader.SkipMisinterpretedStreamId(String.Format("", sectionType.ToString()))
 
             End Select
         Next
@@ -700,17 +700,17 @@ Public NotInheritable Class ReferenceGeometryCollection
 
                 sectionWriter.WriteInt32(geometry2D.Items.Count)
                 For Each item2D As Geometry2DItemBase In geometry2D.Items
-                    item2D.WriteBinary(sectionWriter)
+                    item2D.AppendToStreamSection(sectionWriter)
                 Next
 
                 sectionWriter.WriteInt32(geometry2D.Nodes.Count)
                 For Each node As Geometry2DNodeBase In geometry2D.Nodes
-                    node.WriteBinary(sectionWriter)
+                    node.AppendToStreamSection(sectionWriter)
                 Next
 
                 sectionWriter.WriteInt32(geometry2D.Actors.Count)
                 For Each actor As Actor2D In geometry2D.Actors
-                    actor.WriteBinary(sectionWriter)
+                    actor.WriteDataToStream(sectionWriter)
                 Next
 
                 sectionWriter.Close()
@@ -781,7 +781,7 @@ Public NotInheritable Class ReferenceGeometryCollection
             Select Case sectionType
                 ' Versions 2 to 4 have no node table and do no invalid-item pruning here.
                 Case Cube.SectionType.ReferenceGeometry3DVersion2, Cube.SectionType.ReferenceGeometry3DVersion3, Cube.SectionType.ReferenceGeometry3DVersion4
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -896,7 +896,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     Next
 
                 Case Cube.SectionType.ReferenceGeometry3DVersion1
-                    reader.ReadSectionLength()
+                    reader.SkipCommentBlock()
                     oldKey = reader.ReadInt32()
                     unitName = CType(reader.ReadInt32(), DimensionalUnitName)
                     verticesHaveNormals = reader.ReadBoolean()
@@ -991,7 +991,7 @@ Public NotInheritable Class ReferenceGeometryCollection
                     End If
 
                 Case Else
-                    reader.SkipSection("" & sectionType.ToString())
+                    reader.SkipMisinterpretedStreamId("" & sectionType.ToString())
 
             End Select
         Next
@@ -1050,7 +1050,7 @@ Public NotInheritable Class ReferenceGeometryCollection
 
             For Each r In Me
 
-                r.Destruct()
+                r.Dispose()
 
             Next
 

@@ -301,22 +301,16 @@ Namespace DataModel.Helpers
 				' the hash code is still whatever the loop produced.
 				Dim aabbox As New ReferenceGeometry.AxisAlignedBoundingBox(aabb(0), aabb(1), aabb(2), aabb(3), aabb(4), aabb(5))
 
-				' Reset the actor.
-				actor = model.ReferenceGeometry.Scene.Create3DActor()
-
 				' Create the branch node for the leaf node.
-				Dim branchNode As New ReferenceGeometry.Geometry3DBranchNode(model.ReferenceGeometry)
+				Dim branchNode As ReferenceGeometry.Geometry3DBranchNode = model.ReferenceGeometry3D.Nodes.CreateAddBranchNode()
 
 				' Create the leaf node from the geometry arrays.
-				Dim createdLeafNode As New ReferenceGeometry.Geometry3DLeafNode(branchNode, vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
+				Dim createdLeafNode As ReferenceGeometry.Geometry3DLeafNode = branchNode.AddChildLeafNode(vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
 																				CInt(numberVerticesGeom / 3), numberFaces, numberVertices, 0, includeNormalsToFaces,
 																				aabbox, hashcode)
 
-				' Add the branch node to the actor.
-				actor.RootNode.AddChildNode(branchNode)
-
-				' Add the actor to the scene.
-				model.ReferenceGeometry.Scene.AddActor(actor)
+				' The new actor shows the branch node and is added to the model's actors.
+				actor = model.ReferenceGeometry3D.Actors.Add(branchNode.Key)
 
 				' The actor is only replaced and added to the scene when the geometry arrays were
 				' obtained. On False the incoming actor is untouched.
@@ -367,7 +361,7 @@ Namespace DataModel.Helpers
 				getAABBAndHashcode(model, decimals, vertices, numberGeoms, aabb, hashcode, True)
 
 				' Create the leaf node from the geometry arrays.
-				Dim createdLeafNode As New ReferenceGeometry.Geometry3DLeafNode(geometryNode, vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
+				Dim createdLeafNode As ReferenceGeometry.Geometry3DLeafNode = geometryNode.AddChildLeafNode(vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,
 																				CInt(numberVerticesGeom / 3), numberFaces, numberVertices, 0, includeNormalsToFaces,
 																				New ReferenceGeometry.AxisAlignedBoundingBox(aabb(0), aabb(1), aabb(2), aabb(3), aabb(4), aabb(5)),
 																				hashcode)
@@ -389,19 +383,19 @@ Namespace DataModel.Helpers
 			' Every metric case rounds to one millimetre: Mm to 0 decimals, Cm to 1, Dm to 2 and M
 			' to 3. In rounds to 0.1 inch and Ft to 0.001 foot. Any other unit falls back to 3
 			' decimals, as for metres.
-			Dim DimUnitName As DimensionalUnitName = GetUnitScaleFromOwl(GetUnitsFromOwlModel(model.ReferenceGeometry))
+			Dim DimUnitName As DimensionalUnitName = model.ReferenceGeometry3D.LengthUnit.UnitName
 			Select Case DimUnitName
-				Case DimensionalUnitName.In
+				Case DimensionalUnitName.Inch
 					Return 1
-				Case DimensionalUnitName.Ft
+				Case DimensionalUnitName.Foot
 					Return 3
-				Case DimensionalUnitName.Mm
+				Case DimensionalUnitName.Millimetre
 					Return 0
-				Case DimensionalUnitName.Cm
+				Case DimensionalUnitName.Centimetre
 					Return 1
-				Case DimensionalUnitName.Dm
+				Case DimensionalUnitName.Decimeter
 					Return 2
-				Case DimensionalUnitName.M
+				Case DimensionalUnitName.Metre
 					Return 3
 				Case Else
 					Return 3
@@ -476,7 +470,7 @@ Namespace DataModel.Helpers
 			Loop
 
 			' The rounded extremes are validated by the model before they are written out.
-			If Not model.IsValidBoundingBox(xMin, xMax, yMin, yMax, zMin, zMax) Then
+			If Not CheckDimensions(model, xMin, xMax, yMin, yMax, zMin, zMax) Then
 				Return False
 			End If
 

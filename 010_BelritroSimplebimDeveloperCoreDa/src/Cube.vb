@@ -734,6 +734,8 @@ End Sub
 Friend _streamIdentificationSchemas As Dictionary(Of Integer, Integer)
 Private _streamTables As Dictionary(Of Integer, Integer)
 Private _streamColumns As Dictionary(Of Integer, Integer)
+Private _streamActors3D As Dictionary(Of Integer, Integer)
+Private _streamActors2D As Dictionary(Of Integer, Integer)
 
 Private Shared Function TranslateStreamKey(ByVal map As Dictionary(Of Integer, Integer), ByVal streamKey As Integer) As Integer
     Dim key As Integer
@@ -775,13 +777,13 @@ Friend Sub MapModelKey(ByVal streamKey As Integer, ByVal key As Integer)
     MapStreamKey(_streamModels, streamKey, key)
 End Sub
 
-''' <summary>Reference geometry keys through the map the merge's DeserializeBinary returned (2D and 3D share the collection's keys).</summary>
+''' <summary>The 3D and 2D actor keys rows refer to, through the actor maps the merge's DeserializeBinary fills.</summary>
 Friend Function TranslateGeometry3DKey(ByVal streamKey As Integer) As Integer
-    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+    Return TranslateStreamKey(_streamActors3D, streamKey)
 End Function
 
 Friend Function TranslateGeometry2DKey(ByVal streamKey As Integer) As Integer
-    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+    Return TranslateStreamKey(_streamActors2D, streamKey)
 End Function
 
 ''' <summary>A row read under a table's stream key and its saved row key (the row map field of Cube.vb).</summary>
@@ -822,6 +824,8 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
     _streamModels = Nothing
     _streamReferenceGeometries = Nothing
     _RowIDToRowDictionary = Nothing
+    _streamActors3D = New Dictionary(Of Integer, Integer)
+    _streamActors2D = New Dictionary(Of Integer, Integer)
 
     Try
         ' The BinaryReader is not disposed: that would close the caller's stream.
@@ -881,7 +885,7 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
 
                 Case CubeStreamObjectType.ReferenceGeometryCollection
                     Call ReadHead(reader, lTyp.ToString)
-                    _streamReferenceGeometries = Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
+                    _streamReferenceGeometries = Me.ReferenceGeometries.DeserializeBinary(reader, _streamActors3D, _streamActors2D, New HashSet(Of Integer))
 
                 Case CubeStreamObjectType.CubeModels
                     Call ReadHead(reader, lTyp.ToString)

@@ -1214,7 +1214,7 @@ ExitFunction:
                         ' excludedGeometryKeys must hold this cube's geometry keys. The 2D
                         ' geometry keys below are not filtered.
                         If Not excludedGeometryKeys.Contains(geometryKeyValue) Then
-                            row.ReferenceGeometry3D.Add(geometryKeyValue)
+                            row.ReferenceGeometry3D.AddActorViaValue(geometryKeyValue)
                         End If
                     Next
                 End If
@@ -1227,7 +1227,7 @@ ExitFunction:
                                 If isExportMode Then
                                     geometryKeyValue = modelCube.TranslateGeometry2DKey(geometryKeyValue)
                                 End If
-                                row.ReferenceGeometry2D.Add(geometryKeyValue)
+                                row.ReferenceGeometry2D.AddActor(New Actor2DKey(geometryKeyValue))
                             Next
                         End If
                 End Select
@@ -1272,7 +1272,7 @@ ExitFunction:
                         If isExportMode Then
                             geometryKeyValue = modelCube.TranslateGeometry3DKey(geometryKeyValue)
                         End If
-                        row.ReferenceGeometry3D.Add(geometryKeyValue)
+                        row.ReferenceGeometry3D.AddActorViaValue(geometryKeyValue)
                     Next
                 End If
             Next

@@ -60,11 +60,6 @@ Public Class StreamSectionReader
         End If
     End Sub
 
-    ''' <summary>A section of a version this reader does not read: the load stops with the message.</summary>
-    Friend Sub ThrowUnsupportedVersion(ByVal message As String)
-        Throw New InvalidDataException(message)
-    End Sub
-
     Friend Sub ResetStreamPositionToZeroBase()
         m_reader.BaseStream.Seek(0, SeekOrigin.Begin)
     End Sub

@@ -181,6 +181,7 @@ Namespace DataModel
             Me._cube = parent
             NextKeyValue += 1
             Me.RvdmHpN7W1 = NextKeyValue
+            Me.InitReferenceGeometry()
             Me._metadata = New MetadataCollection()
             Me.yXLmXwiV7U = New ModelSettings()
             Me.InitializeModelUnits()

@@ -34,6 +34,18 @@ Namespace DataModel
         ''' </summary>
         Private _actors2DHaveRefs As Dictionary(Of Integer, ReferenceValueList)
 
+        ''' <summary>
+        ''' Creates the actor-to-row lookups (Model.14.2/15 fill and read them; nothing else creates them) and
+        ''' starts without a 3D or 2D geometry (key 0 is never valid). Both constructors call it.
+        ''' </summary>
+        Private Sub InitReferenceGeometry()
+            _referenceGeometry3DIndex = 0
+            _reference2DID = 0
+            _ReferencingActors = New Dictionary(Of Integer, ReferenceValueList)
+            _actors3DHaveRefs = New Dictionary(Of Integer, ReferenceValueList)
+            _actors2DHaveRefs = New Dictionary(Of Integer, ReferenceValueList)
+        End Sub
+
 
         ''' <summary>
         ''' Adds New ReferenceGeometry 2D to the Repository

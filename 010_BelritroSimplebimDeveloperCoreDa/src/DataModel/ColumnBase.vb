@@ -291,7 +291,7 @@ Public MustInherit Class ColumnBase
             Case Belritro.Simplebim.Developer.Core.DataCube.AggregationType.[Single]
                 Return Me.ColumnTypeAsString
             Case Belritro.Simplebim.Developer.Core.DataCube.AggregationType.List
-                Return Me.ColumnTypeAsString & Me.Table.Resources.ListColumnToStringSuffix
+                Return Me.ColumnTypeAsString & My.Resources.ListColumnToStringSuffix
             Case Else
                 Return Me.ColumnTypeAsString & ""
         End Select

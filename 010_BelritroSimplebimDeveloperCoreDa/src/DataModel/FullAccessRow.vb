@@ -43,7 +43,7 @@ Namespace DataModel
 		''' cell contents are disposed.
 		''' </summary>
 		Friend Sub DisposeCells()
-			mCells.DisposeCells()
+			mCells.Clear()
 		End Sub
 
 		Friend Overrides Sub DisposeAll()

@@ -214,6 +214,15 @@ Namespace DataModel
             _dictRow.Clear()
         End Sub
 
+        ''' <summary>
+        ''' Trims the spare capacity of every row's cell store (FullAccessTable.Optimize).
+        ''' </summary>
+        Friend Sub Optimize()
+            For Each _row As Row In Me
+                CType(_row.Cells, FullAccessRowCellCollection).Compact()
+            Next
+        End Sub
+
         Friend Sub SetRowsToUnchanged()
 
             _dictRow.SetAllToUnchanged()

@@ -251,8 +251,8 @@ Public NotInheritable Class TableColumnCollection
         ' Both columns must therefore share that key, or later lookups by the new column's key
         ' will not find it.
         _Columns(currentColumn.KeyValue) = newColumn
-        ' Data is linked through RegisterForUseColumn instead of DoAdd, so the table's
-        ' OnColumnAdded and the model's OnColumnAdded are not raised for a replacement.
+        ' Data is linked through RegisterForUseColumn instead of DoAdd, so the model's
+        ' OnColumnAdded is not raised for a replacement.
         _Parent.Model.Tables.RegisterForUseColumn(newColumn)
     End Sub
 
@@ -441,7 +441,7 @@ Public NotInheritable Class TableColumnCollection
 #Region "Write Methods"
 
     ''' <summary>
-    ''' Adds a column to the collection (internal use). Adds the column to the dictionary and notifies the table and the model.
+    ''' Adds a column to the collection (internal use). Adds the column to the dictionary and notifies the model.
     ''' </summary>
     ''' <param name="col">The column to add.</param>
     Private Sub DoAdd(ByVal col As ColumnBase)
@@ -450,7 +450,6 @@ Public NotInheritable Class TableColumnCollection
         ' that follow see the column already in the collection.
         _Columns.Add(col.Key.Value, col)
         _Parent.Model.Tables.RegisterForUseColumn(col)
-        _Parent.OnColumnAdded(col)
         _Parent.Model.OnColumnAdded(col)
     End Sub
 

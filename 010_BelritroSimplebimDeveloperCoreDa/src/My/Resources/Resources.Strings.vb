@@ -33,6 +33,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property ListColumnToStringSuffix() As String
+            Get
+                Return ResourceManager.GetString("ListColumnToStringSuffix", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property DataTypeDate() As String
             Get
                 Return ResourceManager.GetString("DataTypeDate", resourceCulture)

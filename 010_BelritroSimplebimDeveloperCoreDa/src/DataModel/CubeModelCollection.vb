@@ -57,30 +57,18 @@ Namespace DataModel
                 writer.WriteInt32(Count)
 
                 For Each model As Model In Me
-                    model.WriteContents(writer)
+                    model.Wogclpl3wy(writer)
                 Next
             Else
 
                 writer.WriteInt32(modelCollection.Count)
 
                 For Each model As Model In modelCollection
-                    model.WriteContents(writer)
+                    model.Wogclpl3wy(writer)
                 Next
             End If
         End Sub
 
-        <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub LoadModels(ByVal reader1 As StreamSectionReader, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal virtualPropertyName As String)
-            Dim i As Integer
-
-            Dim modelsCount As Integer = reader1.ReadInt32()
-
-            For i = 1 To modelsCount
-                Dim model As New Model(_cube, reader1, True, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, virtualPropertyName)
-
-                AddInner(model)
-
-            Next
-        End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)> Friend Sub New(ByVal parent As Cube)
             _cube = parent
@@ -89,8 +77,7 @@ Namespace DataModel
 
         ''' <summary>Reads the models of a cube stream of the current layout (Cube's stream constructor).</summary>
         Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader, ByVal validateReferencesInStream As Boolean, ByVal dropInvalidReferencesInStream As Boolean, ByVal cubeModelLayer As ICubeModelLayer, ByVal streamVersion As String)
-            Me.New(parent)
-            LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, streamVersion)
+            Me.New(parent, reader, CType(CubeStreamObjectType.CubeModels, Cube.SectionType), validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, New HashSet(Of Integer))
         End Sub
 
         Public ReadOnly Property Count() As Integer

@@ -112,7 +112,7 @@ Namespace DataModel
             ' the change is dropped and is never raised later.
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(eventArgs)
+                    Me.xUBm8qwxnq.Add(eventArgs)
                 End If
             Else
                 RaiseEvent ColumnConverted(Me, eventArgs)
@@ -123,10 +123,6 @@ Namespace DataModel
         ''' <summary>Called when a row was added.</summary>
         ''' <param name="simpleBimDataModelRow">The added row.</param>
         Friend Sub OnRowAdded(ByVal simpleBimDataModelRow As Row)
-            ' The reference value is registered before any view or listener is notified, so all of
-            ' them run after the registration.
-            Me.RegisterRow(simpleBimDataModelRow.ReferenceValue)
-
             For Each view As ModelView In Me.ModelViews
                 view.OnRowAdded(simpleBimDataModelRow)
             Next
@@ -137,7 +133,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(eventArgs)
+                    Me.xUBm8qwxnq.Add(eventArgs)
                 End If
             Else
                 RaiseEvent RowAdded(Me, eventArgs)
@@ -157,7 +153,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(eventArgs)
+                    Me.xUBm8qwxnq.Add(eventArgs)
                 End If
             Else
                 RaiseEvent RowRemoved(Me, eventArgs)
@@ -177,7 +173,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(cellValueChangeEventArgs)
+                    Me.xUBm8qwxnq.Add(cellValueChangeEventArgs)
                 End If
             Else
                 RaiseEvent CellValueChanged(Me, cellValueChangeEventArgs)
@@ -195,7 +191,7 @@ Namespace DataModel
             ' raised now or recorded for later, is the only delivery.
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupAddedEventArgs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupAddedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupAdded(Me, modelRowGroupAddedEventArgs)
@@ -217,7 +213,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupReplacedEventArgs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupReplacedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupReplaced(Me, modelRowGroupReplacedEventArgs)
@@ -237,7 +233,7 @@ Namespace DataModel
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupRemovedEventArgs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupRemovedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupRemoved(Me, modelRowGroupRemovedEventArgs)
@@ -254,13 +250,13 @@ Namespace DataModel
             ' Changes to temporary groups are dropped entirely: no event is raised and nothing is
             ' recorded, even while collecting. Classification changes, rows added and rows set
             ' follow the same rule, but added, replaced and removed groups do not.
-            If modelRowGroupNameChangedEventargs.RowGroup.IsTemporary Then
+            If modelRowGroupNameChangedEventargs.Group.IsTemporary Then
                 Return
             End If
 
             If Me.mCOmeXm17j Then
                 If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.AddChange(modelRowGroupNameChangedEventargs)
+                    Me.xUBm8qwxnq.Add(modelRowGroupNameChangedEventargs)
                 End If
             Else
                 RaiseEvent RowGroupNameChanged(Me, modelRowGroupNameChangedEventargs)

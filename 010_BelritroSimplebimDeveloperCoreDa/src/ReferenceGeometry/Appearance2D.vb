@@ -24,6 +24,14 @@ Namespace ReferenceGeometry
 
         End Sub
 
+        ''' <summary>
+        ''' An appearance holding the given info (written for part 010 from Appearance2DCollection.Add).
+        ''' </summary>
+        Friend Sub New(parent As Cube, key As String, info As Appearance2DInfo)
+            Me.New(parent, key)
+            Me.info = info
+        End Sub
+
         Public ReadOnly Property Key As String
             Get
                 Return Me.keyValue
@@ -67,7 +75,7 @@ Namespace ReferenceGeometry
                 linePatternChanged = True
             End If
             If colorChanged OrElse lineWeightChanged OrElse linePatternChanged Then
-                Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, colorChanged, lineWeightChanged, linePatternChanged))
+                Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, colorChanged, lineWeightChanged, linePatternChanged))
             End If
         End Sub
 
@@ -89,7 +97,7 @@ Namespace ReferenceGeometry
                 ' no event.
                 If Not Me.Color.Equals(value) Then
                     Me.info.Color = value
-                    Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, True, False, False))
+                    Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, True, False, False))
                 End If
             End Set
         End Property
@@ -120,7 +128,7 @@ Namespace ReferenceGeometry
                 Dim oldValue = Me.info.LineWeight
                 If Not oldValue.Equals(value) Then
                     Me.info.LineWeight = value
-                    Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, True, False))
+                    Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, True, False))
                 End If
             End Set
 
@@ -142,7 +150,7 @@ Namespace ReferenceGeometry
             Set(value As Line2DPattern)
                 If Not Me.info.LinePattern.Equals(value) Then
                     Me.info.LinePattern = value
-                    Me.parent.OnAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, False, True))
+                    Me.parent.RaiseAppearance2DChanged(New Appearance2DChangedEventArgs(Me, False, False, True))
                 End If
             End Set
         End Property

@@ -38,7 +38,7 @@ Namespace ReferenceGeometry
         ''' <summary>Reads the appearances of a cube stream (Cube's stream constructor).</summary>
         Friend Sub New(ByVal parent As Cube, ByVal reader As StreamSectionReader)
             Me.New(parent)
-            Read(reader)
+            Read(reader, False)
         End Sub
 
 #End Region
@@ -83,7 +83,7 @@ Namespace ReferenceGeometry
             If Not m_items.ContainsKey(a.Key) Then
                 m_items.Add(a.Key, a)
             Else
-                m_items.Item(a.Key).Copy(a)
+                m_items.Item(a.Key).SetValueTo(a)
             End If
 
         End Sub
@@ -124,10 +124,10 @@ Namespace ReferenceGeometry
 
 #Region "Read/Write"
 
-        Friend Sub Read(ByVal s As StreamSectionReader)
+        Friend Sub Read(ByVal s As StreamSectionReader, Optional ByVal skipKeys As Boolean = True)
 
             Dim appearancesCount As Integer
-            appearancesCount = s.Int32
+            appearancesCount = s.ReadInt32()
 
             Dim key As String
             Dim info As Appearance2DInfo
@@ -148,9 +148,12 @@ Namespace ReferenceGeometry
             Next
 
             ' The two strings that Write puts after the items are read and dropped here so the
-            ' reader ends at the end of this section.
-            s.ReadString()
-            s.ReadString()
+            ' reader ends at the end of this section, unless the caller reads them (the cube's
+            ' stream constructor applies them as the override and null appearance).
+            If skipKeys Then
+                s.ReadString()
+                s.ReadString()
+            End If
 
         End Sub
 
@@ -187,10 +190,10 @@ Namespace ReferenceGeometry
 
             ' Read loops exactly this many times, so the count must equal the number of items
             ' written below.
-            s.Int32 = eused.Count
+            s.WriteInt32(eused.Count)
 
             For Each a In eused
-                Call a.write(s)
+                Call a.Serialize(s)
             Next
             s.WriteString(Me.m_parent.Appearance2DOverride.Key)
             s.WriteString(Me.m_parent.NullAppearance2D.Key)

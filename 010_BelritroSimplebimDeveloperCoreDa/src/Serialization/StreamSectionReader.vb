@@ -53,6 +53,18 @@ Public Class StreamSectionReader
             Application.ReportInformation(String.Format("Human readable text block header {0}: {1}", commentHeader, newPosition))
         End If
     End Sub
+    ''' <summary>Reads the header (body length) of a section whose type byte was just read; a negative length is invalid data.</summary>
+    Friend Sub Validate(ByVal sectionName As String)
+        If m_reader.ReadInt64() < 0 Then
+            Throw New InvalidDataException(sectionName)
+        End If
+    End Sub
+
+    ''' <summary>A section of a version this reader does not read: the load stops with the message.</summary>
+    Friend Sub ThrowUnsupportedVersion(ByVal message As String)
+        Throw New InvalidDataException(message)
+    End Sub
+
     Friend Sub ResetStreamPositionToZeroBase()
         m_reader.BaseStream.Seek(0, SeekOrigin.Begin)
     End Sub
@@ -104,6 +116,28 @@ Public Class StreamSectionReader
         Return m_reader.ReadInt32()
     End Function
 
+    ''' <summary>
+    ''' An Int32 count, then that many values (as StreamSectionWriter.WriteInt32Array puts them).
+    ''' </summary>
+    Friend Function ReadInt32Array() As Integer()
+        Dim values(m_reader.ReadInt32() - 1) As Integer
+        For i As Integer = 0 To values.Length - 1
+            values(i) = m_reader.ReadInt32()
+        Next
+        Return values
+    End Function
+
+    ''' <summary>
+    ''' An Int32 count, then that many values (as StreamSectionWriter.WriteDoubleArray puts them).
+    ''' </summary>
+    Friend Function ReadDoubleArray() As Double()
+        Dim values(m_reader.ReadInt32() - 1) As Double
+        For i As Integer = 0 To values.Length - 1
+            values(i) = m_reader.ReadDouble()
+        Next
+        Return values
+    End Function
+
     Friend Function ReadInt64() As Long
         Return m_reader.ReadInt64()
     End Function
@@ -146,6 +180,30 @@ Public Class StreamSectionReader
         End If
         Return memoryStream
     End Function
+
+    ''' <summary>
+    ''' Reads the name a section of a model view starts with (ModelView.Serialize writes it) and
+    ''' fails when it is not the expected one, as the stream is then out of step.
+    ''' </summary>
+    Friend Sub CheckSectionName(ByVal expectedName As String)
+        Dim name As String = m_reader.ReadString()
+        If Not String.Equals(name, expectedName, StringComparison.Ordinal) Then
+            Throw New CubeStreamParseException(New InvalidDataException(String.Format("Section '{0}' found where '{1}' was expected.", name, expectedName)))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Stops reading: the stream holds a section version this reader does not know (Model's stream
+    ''' constructor calls it for its metadata and settings sections).
+    ''' </summary>
+    Friend Sub ThrowUnsupportedVersion(ByVal message As String)
+        Throw New CubeStreamParseException(New InvalidDataException(message))
+    End Sub
+
+    ''' <summary>Reports a problem met while reading the stream.</summary>
+    Friend Sub ReportError(ByVal message As String)
+        Application.ReportError(message)
+    End Sub
 
     Friend ReadOnly Property ModelViewLoader() As IModelViewLoader
         Get

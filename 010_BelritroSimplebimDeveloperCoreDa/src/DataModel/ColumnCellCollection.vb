@@ -30,7 +30,7 @@ Public Class ColumnCellCollection
 
     Public Function GetEnumerator() As IEnumerator(Of Cell) Implements IEnumerable(Of Cell).GetEnumerator
         Me.EnsureNotDisposed()
-        Return Me.myParent.Table.Enumerate(Me.myParent)
+        Return Me.myParent.Table.GetColumnCellEnumerator(Me.myParent)
     End Function
 
     Public Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator

@@ -175,7 +175,7 @@ Public Class RowGroupColumn
         End If
 
         ' A column whose key is already in the group is refused, so each key appears at most once.
-        If _columns.Contains(item.KeyValue) Then Return False
+        If _columns.Contains(item.Key) Then Return False
 
         _columns.Add(item)
         Return True
@@ -201,8 +201,8 @@ Public Class RowGroupColumn
     Public Function UpdateColumn(ByVal item As ColumnBase) As Boolean
         _commonIdentities = Nothing
         ' Only a column whose key is already present is replaced. Any other column is refused.
-        If _columns.Contains(item.KeyValue) Then
-            _columns.Replace(item)
+        If _columns.Contains(item.Key) Then
+            _columns(item.Key) = item
             Return True
         Else
             Return False

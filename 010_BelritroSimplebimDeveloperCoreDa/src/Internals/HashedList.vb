@@ -46,7 +46,7 @@ Namespace Global.Internals
             Dim key As Integer
 
             If row Is Nothing Then Throw New ArgumentNullException("dataRow", "Value cannot be null.")
-            If row.Table.Id <> _tableId Then Throw New ArgumentException("Argument row belongs to table {0} instead of table {1}")
+            If row.Table.KeyValue <> _tableId Then Throw New ArgumentException("Argument row belongs to table {0} instead of table {1}")
 
             key = row.KeyValue
 

@@ -68,7 +68,7 @@ Namespace DataModel
         Public Sub ClearActors()
             CheckDisposed()
             For Each a In ActorKeys
-                _model.HtWpFVeZl(_refValue, a.Value)
+                _model.RemoveRowToReferencingActor(_refValue, a.Value)
             Next
             _state = RRState.UndefinedActors
             _actor = -1
@@ -183,7 +183,7 @@ Namespace DataModel
             End Select
             ' The model is told only after the id is stored, and only for ids that were not
             ' already present.
-            _model.FBiKDTOck(_refValue, a)
+            _model.AddRowToReferencingActor(_refValue, a)
             Return True
         End Function
 

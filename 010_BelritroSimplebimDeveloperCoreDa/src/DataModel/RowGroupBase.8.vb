@@ -197,7 +197,7 @@ Namespace DataModel
 
                 ' The event args keep the old name. The model is notified before the group's own
                 ' event.
-                e = New RowGroupNameChangedEventArgs(Me._name, Me)
+                e = New RowGroupNameChangedEventArgs(Me, Me._name)
 
                 Me._name = value
 
@@ -1099,7 +1099,7 @@ Namespace DataModel
             If Me._collectRowsFromChildGroups AndAlso Not Me._collection Is Nothing Then
 
                 ' set cached rows
-                Me._rows = Me.Rows
+                Me._rows = New RowCollection(Me.Rows)
 
                 ' update the cached rows of the parent group too
                 If Me.HasParentGroup Then
@@ -1539,7 +1539,7 @@ Namespace DataModel
             ' remove from model
             If Not Me._collection Is Nothing Then
 
-                Me._collection.Remove(Me)
+                Me._collection.Remove(Me.Key)
 
             End If
 

@@ -202,6 +202,8 @@ Public Shared Function TryGetCubeMetadataFromFileStream( _
 
                             Case CubeStreamObjectType.MetadataCollection
 
+                                Call ReadHead(streamSecReader, lTyp2.ToString)
+
                                 metadata = New Identification.MetadataCollection(streamSecReader, False)
                                 Success = True
 
@@ -346,6 +348,8 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                 Case CubeStreamObjectType.MetadataCollection
 
+                    Call ReadHead(streamSecReader, lTyp.ToString)
+
                     Me.tXA9PUwSwq = New Identification.MetadataCollection(streamSecReader, False)
 
                 Case Else
@@ -460,29 +464,6 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
 
-                    Case CubeStreamObjectType.DelayingCubeModels
-
-                        Call ReadHead(streamSecReader, CubeStreamObjectType.DelayingCubeModels.ToString)
-
-                        ' The count is read once. Zero or a negative count reads no models.
-                        For i As Integer = 1 To streamSecReader.ReadInt32()
-
-                            Dim cubeModelID As Integer = streamSecReader.ReadInt32()
-
-                            ' Each ID is looked up among models already loaded, so a
-                            ' CubeModels section must precede this one in the stream.
-                            Dim cubeModel As CubeModel = Me.Models.Item(cubeModelID)
-
-                            ' Set Version to make Serialization-Version as Default
-                            Call cubeModel.ExecuteReadHead(False)
-
-                            ' For each model the order is head, then data, then settings.
-                            Call cubeModel.ExecuteReadData(streamSecReader, False)
-
-                            Call cubeModel.ExecuteReadSettings()
-
-                        Next
-
                     Case Else
 
                         Call GoToIndependentEndTAG(streamSecReader)
@@ -589,13 +570,8 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
         Call CheckIfCubeIsReadyAction()
 
-        ' Split modelbound and Cubebounds references
-        Call Me.SplitModelAndCubeReferences()
-
         ' Perform Optimisation
         Call Optimize()
-
-        Call ClearDelayReferenceGeometry3DToData()
 
     Catch ex As CubeStreamVersionException
         Throw ex
@@ -604,9 +580,6 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
         ' Is needed because ReadHead () and Close () commands does not called 
         Call CheckIfCubeIsReadyAction()
-        ' Together with the call above, this repeats part of the success path's clean-up.
-        ' SplitModelAndCubeReferences and Optimize are skipped on failure.
-        Call ClearDelayReferenceGeometry3DToData()
 
         ' Retrow Stream Exception
         Throw New CubeStreamParseException(ex)
@@ -797,6 +770,26 @@ Friend Function MapColumnKey(ByVal streamKey As Integer) As Integer
     Return TranslateStreamKey(_streamColumns, streamKey)
 End Function
 
+''' <summary>A merged model's stream key and the key it got (Cube.2.2's model map).</summary>
+Friend Sub MapModelKey(ByVal streamKey As Integer, ByVal key As Integer)
+    MapStreamKey(_streamModels, streamKey, key)
+End Sub
+
+''' <summary>Reference geometry keys through the map the merge's DeserializeBinary returned (2D and 3D share the collection's keys).</summary>
+Friend Function TranslateGeometry3DKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+End Function
+
+Friend Function TranslateGeometry2DKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+End Function
+
+''' <summary>A row read under a table's stream key and its saved row key (the row map field of Cube.vb).</summary>
+Friend Sub MapRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, ByVal row As Row)
+    If _RowIDToRowDictionary Is Nothing Then _RowIDToRowDictionary = New Dictionary(Of Long, Row)
+    _RowIDToRowDictionary((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL)) = row
+End Sub
+
 #End Region
 
 
@@ -826,6 +819,9 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
     _streamClassifications = Nothing
     _streamTables = Nothing
     _streamColumns = Nothing
+    _streamModels = Nothing
+    _streamReferenceGeometries = Nothing
+    _RowIDToRowDictionary = Nothing
 
     Try
         ' The BinaryReader is not disposed: that would close the caller's stream.
@@ -885,11 +881,11 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
 
                 Case CubeStreamObjectType.ReferenceGeometryCollection
                     Call ReadHead(reader, lTyp.ToString)
-                    Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
+                    _streamReferenceGeometries = Me.ReferenceGeometries.DeserializeBinary(reader, New Dictionary(Of Integer, Integer), New Dictionary(Of Integer, Integer), New HashSet(Of Integer))
 
                 Case CubeStreamObjectType.CubeModels
                     Call ReadHead(reader, lTyp.ToString)
-                    Me.Models.LoadModels(reader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, Nothing)
+                    Me.Models.LoadModels(reader, CType(lTyp, SectionType), validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, New HashSet(Of Integer))
 
                 Case Else
                     Call GoToIndependentEndTAG(reader)

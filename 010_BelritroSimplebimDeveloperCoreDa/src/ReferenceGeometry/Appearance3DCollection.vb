@@ -34,7 +34,7 @@ Namespace ReferenceGeometry
 			If section = CubeStreamObjectType.State Then
 				DeserializeLegacy(reader)
 			Else
-				Deserialize(reader, CType(section, Cube.SectionType))
+				Deserialize(reader, CType(section, Cube.SectionType), False)
 			End If
 		End Sub
 
@@ -43,7 +43,7 @@ Namespace ReferenceGeometry
 		''' </summary>
 		''' <param name="reader">The input.</param>
 		''' <param name="context">The context.</param>
-		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.SectionType)
+		Friend Sub Deserialize(ByVal reader As StreamSectionReader, ByVal context As Cube.SectionType, Optional ByVal skipKeys As Boolean = True)
 			Dim instanceCount As Integer = reader.ReadInt32()
 
 			For i As Integer = 1 To instanceCount
@@ -62,11 +62,13 @@ Namespace ReferenceGeometry
 			Next
 
 			' Keys of the override and null appearances
-			reader.ReadString()
 			' These two strings are read only to move past them, in the same order Serialize
 			' writes them. Leaving them unread would leave the reader short of the end of this
-			' section.
-			reader.ReadString()
+			' section, unless the caller reads them (the cube's stream constructor applies them).
+			If skipKeys Then
+				reader.ReadString()
+				reader.ReadString()
+			End If
 		End Sub
 
 		''' <summary>
@@ -156,7 +158,7 @@ Namespace ReferenceGeometry
 			writer.WriteInt32(items.Count)
 
 			For Each item As Appearance3D In items
-				item.Serialize(writer)
+				item.Write(writer)
 			Next
 
 			' Write keys of the override and null appearances
@@ -200,7 +202,7 @@ Namespace ReferenceGeometry
 			If Not dic.ContainsKey(key) Then
 				dic.Add(key, value)
 			Else
-				dic(key).ReinitializeRemainingProperties(value)
+				dic(key).AssignDataFrom(value)
 			End If
 			Return value
 		End Function
@@ -378,7 +380,7 @@ Namespace ReferenceGeometry
 			' This is a linear scan that returns the first match in enumeration order. When more
 			' than one item has equal info, which one is returned is not fixed.
 			For Each currentItem As Appearance3D In Me
-				If currentItem.GetInfo().Equals(info) Then
+				If currentItem.InternalAppearance.Equals(info) Then
 					value = currentItem
 					Return True
 				End If

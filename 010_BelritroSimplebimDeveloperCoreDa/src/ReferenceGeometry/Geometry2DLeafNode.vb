@@ -14,6 +14,24 @@ Public Class Geometry2DLeafNode
         MyBase.New(keyValue, True, referenceGeometry)
     End Sub
 
+    ''' <summary>
+    ''' A connected node referring to the item (written for part 010 from Geometry2DNodeCollection's
+    ''' calls).
+    ''' </summary>
+    Friend Sub New(keyValue As Integer, item As Geometry2DItemBase, referenceGeometry As ReferenceGeometry2D)
+        MyBase.New(keyValue, True, referenceGeometry)
+        m_geometry2DItemKeyValue = item.KeyValue
+    End Sub
+
+    ''' <summary>
+    ''' A standalone node with a new key referring to the item, not yet connected to the collection
+    ''' (written for part 010 from Geometry2DBranchNode's calls).
+    ''' </summary>
+    Friend Sub New(item As Geometry2DItemBase, referenceGeometry As ReferenceGeometry2D)
+        MyBase.New(Geometry2DNodeCollection.GetNewKeyValue(), False, referenceGeometry)
+        m_geometry2DItemKeyValue = item.KeyValue
+    End Sub
+
     Private Sub New(keyValue As Integer, isConnected As Boolean, referenceGeometry As ReferenceGeometry2D)
         MyBase.New(keyValue, isConnected, referenceGeometry)
     End Sub
@@ -57,7 +75,7 @@ Public Class Geometry2DLeafNode
 
     Public ReadOnly Property GeometryItem() As Geometry2DItemBase
         Get
-            Return CType(ReferenceGeometry.GetGeometry2DItems().GetValue(m_geometry2DItemKeyValue), Geometry2DItemBase)
+            Return CType(ReferenceGeometry.Items(m_geometry2DItemKeyValue), Geometry2DItemBase)
         End Get
     End Property
 
@@ -100,7 +118,7 @@ Public Class Geometry2DLeafNode
     End Sub
 
     Protected Friend Overrides Sub AdjustAABB(ByRef AABB As AxisAlignedBoundingBox, ByRef first As Boolean)
-        Dim g = CType(ReferenceGeometry.GetGeometry2DItems().GetValue(Geometry2DItemKey), Geometry2DItemBase)
+        Dim g = CType(ReferenceGeometry.Items(Geometry2DItemKey), Geometry2DItemBase)
         If g Is Nothing Then Exit Sub
         Dim boundingBox = g.GetAABB()
         If first Then
@@ -112,7 +130,7 @@ Public Class Geometry2DLeafNode
     End Sub
 
     Protected Friend Overrides Sub AdjustAABBTransformed(parentTransformation As Double(), ByRef AABB As AxisAlignedBoundingBox, ByRef first As Boolean)
-        Dim g = CType(ReferenceGeometry.GetGeometry2DItems().GetValue(Geometry2DItemKey), Geometry2DItemBase)
+        Dim g = CType(ReferenceGeometry.Items(Geometry2DItemKey), Geometry2DItemBase)
         If g Is Nothing Then Exit Sub
         Dim boundingBox As AxisAlignedBoundingBox = Nothing
         Dim combinedTransformationMatrix As Double() = Nothing

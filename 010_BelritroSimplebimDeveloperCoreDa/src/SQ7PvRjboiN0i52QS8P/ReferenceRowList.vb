@@ -13,7 +13,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
         'reference ranges, one per column
-        Private MyRanges As New List(Of ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2)
+        Private MyRanges As New List(Of ReferencedBy.ReferencedByRowsContainerBase)
 
 
 #Region "constructors"
@@ -41,7 +41,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                 Dim total As Integer
 
                 'sum up references of all ranges
-                For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+                For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
                     ' Sums over all ranges; an empty list gives 0. For example, ranges holding 1,
                     ' 4 and 7 references give 12.
                     total += range.Count
@@ -63,7 +63,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                 Dim rows As New ReferenceValueList(True)
 
                 'collect rows of all ranges
-                For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+                For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
                     ' Rows of all ranges go into one list in the order of MyRanges.
                     range.AppendToRowReferenceList(rows)
                 Next
@@ -85,8 +85,8 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                 Dim rows As New ReferenceValueList(True)
 
                 'collect rows of ranges in this table
-                For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
-                    If range.afi() = table Then
+                For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
+                    If range.ParentColumnIndex = table Then
                         range.AppendToRowReferenceList(rows)
                     End If
                 Next
@@ -109,8 +109,8 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                 Dim rows As New ReferenceValueList(True)
 
                 'collect rows of ranges in this column
-                For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
-                    If range.SC2Fq2EXG() = column Then
+                For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
+                    If range.ParentRowIndex = column Then
                         range.AppendToRowReferenceList(rows)
                     End If
                 Next
@@ -138,16 +138,16 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                 rows = New ReferenceValueList(True)
 
                 'collect rows of matching ranges
-                For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+                For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
 
                     'get table of range
-                    referencedTable = dataModel.Tables.QOCGxhv3g(range.afi())
+                    referencedTable = dataModel.Tables(range.ParentColumnIndex)
 
                     'check classification of table
                     If referencedTable.Classifications.Contains(classification.Key) Then
 
                         'get column of range
-                        referencedColumn = referencedTable.Columns.Y4DwoblW5(range.SC2Fq2EXG())
+                        referencedColumn = referencedTable.Columns.ItemByKeyValue(range.ParentRowIndex)
 
                         'check identity of column
                         If referencedColumn.Identities.Contains(identity) Then
@@ -181,10 +181,10 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                 Dim cells As New List(Of Cell)
 
                 'cycle through ranges
-                For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+                For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
 
                     'get table of range
-                    If dataModel.Helper.zj(range.afi(), referencedTable) Then
+                    If dataModel.Tables.TryGetTable(range.ParentColumnIndex, referencedTable) Then
 
                         'cycle through rows of range
                         For Each rowIndex As Integer In range
@@ -193,7 +193,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
                             If referencedTable.TryGetRow(rowIndex, referencedRow) Then
                                 ' The column of the range picks the cell; rows the table cannot
                                 ' return are skipped without error.
-                                referencedCell = referencedRow.Cells(range.SC2Fq2EXG())
+                                referencedCell = referencedRow.Cells(range.ParentRowIndex)
                                 ' Cells in any other status are left out, so the result may hold
                                 ' fewer cells than Count.
                                 If referencedCell.Status = CellStatus.Available Then
@@ -227,19 +227,19 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         Friend Sub Add(ByVal table As Integer, ByVal column As Integer, ByVal row As Integer)
 
             'init
-            Dim largeRange As h.mwX0Felt9UQCfLgXyu
-            Dim current As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2
-            Dim smallRange As g.pRtStVz631aJUidSLw
+            Dim largeRange As ReferencedBy.ReferencedByRowsContainerSet
+            Dim current As ReferencedBy.ReferencedByRowsContainerBase
+            Dim smallRange As ReferencedBy.ReferencedByRowsContainer
             Dim index As Integer
-            Dim range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 = Nothing
-            Dim singleRange As PWy1fYj7v5dufpKYfmx.wssccBjj7mYGVn4Cu5N
+            Dim range As ReferencedBy.ReferencedByRowsContainerBase = Nothing
+            Dim singleRange As ReferencedBy.ReferencedByRowsSingle
 
             'search range of column
             For index = 0 To MyRanges.Count - 1
                 ' Exit For keeps index on the matching range, so the promotion branches below can
                 ' replace it in place through MyRanges(index).
                 current = MyRanges(index)
-                If current.SC2Fq2EXG() = column Then
+                If current.ParentRowIndex = column Then
                     range = current
                     Exit For
                 End If
@@ -250,30 +250,30 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
             If range Is Nothing Then
 
                 'add new range
-                singleRange = New PWy1fYj7v5dufpKYfmx.wssccBjj7mYGVn4Cu5N(table, column, row)
+                singleRange = New ReferencedBy.ReferencedByRowsSingle(table, column, row)
                 MyRanges.Add(singleRange)
 
-            ElseIf TypeOf range Is PWy1fYj7v5dufpKYfmx.wssccBjj7mYGVn4Cu5N Then
+            ElseIf TypeOf range Is ReferencedBy.ReferencedByRowsSingle Then
 
                 'replace by larger range
-                singleRange = DirectCast(range, PWy1fYj7v5dufpKYfmx.wssccBjj7mYGVn4Cu5N)
+                singleRange = DirectCast(range, ReferencedBy.ReferencedByRowsSingle)
                 ' The new range is built from the single range, so it keeps the existing reference
                 ' before the new row is added.
-                smallRange = New g.pRtStVz631aJUidSLw(singleRange)
+                smallRange = New ReferencedBy.ReferencedByRowsContainer(singleRange)
                 smallRange.Add(row)
                 ' Replacing at the same index keeps the order of MyRanges, which decides the order
                 ' of collected rows.
                 MyRanges(index) = smallRange
 
-            ElseIf TypeOf range Is g.pRtStVz631aJUidSLw Then
+            ElseIf TypeOf range Is ReferencedBy.ReferencedByRowsContainer Then
 
                 If MyRanges.Count = 10 Then
 
                     'replace by largest range
-                    smallRange = DirectCast(range, g.pRtStVz631aJUidSLw)
+                    smallRange = DirectCast(range, ReferencedBy.ReferencedByRowsContainer)
                     ' The largest kind is built from the smaller range, so its rows carry over and
                     ' then the new row is added.
-                    largeRange = New h.mwX0Felt9UQCfLgXyu(smallRange)
+                    largeRange = New ReferencedBy.ReferencedByRowsContainerSet(smallRange)
                     largeRange.Add(row)
                     MyRanges(index) = largeRange
 
@@ -284,7 +284,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
 
                 End If
 
-            ElseIf TypeOf range Is h.mwX0Felt9UQCfLgXyu Then
+            ElseIf TypeOf range Is ReferencedBy.ReferencedByRowsContainerSet Then
 
                 'add to existing range
                 range.Add(row)
@@ -302,7 +302,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         Friend Overrides Function Contains(ByVal table As Integer, ByVal column As Integer, ByVal row As Integer) As Boolean
 
             'search ranges
-            For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+            For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
                 ' Stops at the first range holding the reference; an empty list returns False.
                 If range.Contains(column, row) Then
                     Return True
@@ -320,7 +320,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         Friend Overrides Sub Deflate()
 
             'deflate all ranges
-            For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+            For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
                 ' Each range compacts itself; the list keeps the same number of ranges.
                 range.Deflate()
             Next
@@ -337,7 +337,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         Friend Function Remove(ByVal column As Integer, ByVal row As Integer) As Boolean
 
             'init
-            Dim range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 = Nothing
+            Dim range As ReferencedBy.ReferencedByRowsContainerBase = Nothing
             Dim removeRange As Boolean
             ' Stays False when no range holds the column and row, and then the list is left
             ' unchanged.
@@ -348,7 +348,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
 
                 ' A single-reference range holding the pair becomes empty once that pair goes, so
                 ' it is dropped whole without calling its Remove.
-                If TypeOf range Is PWy1fYj7v5dufpKYfmx.wssccBjj7mYGVn4Cu5N Then
+                If TypeOf range Is ReferencedBy.ReferencedByRowsSingle Then
 
                     'single reference: remove whole range
                     If range.Contains(column, row) Then
@@ -391,7 +391,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         Friend Overrides Sub Close()
 
             'close ranges
-            For Each range As ZGp6pyScqD2tvRpxcN.n5wU5UoFHqDhDm1Ns2 In MyRanges
+            For Each range As ReferencedBy.ReferencedByRowsContainerBase In MyRanges
                 range.Close()
             Next
 

@@ -9,6 +9,15 @@ Namespace DataModel.ReferencedBy
 
     Private mRows As System.Collections.Generic.List(Of Integer)
 
+    ''' <summary>
+    ''' The list a single-row container grows into, starting with that row.
+    ''' </summary>
+    Friend Sub New(ByVal singleRow As ReferencedByRowsSingle)
+      MyBase.New(singleRow.ParentColumnIndex, singleRow.ParentRowIndex)
+      mRows = New System.Collections.Generic.List(Of Integer)
+      mRows.Add(singleRow.ReferencedBy_Row)
+    End Sub
+
     Friend Overrides Sub Add(ByVal rowKeyValue As Integer)
       ' This check keeps each row at most once. That matters because List.Remove drops only the
       ' first match, so one call removes the reference entirely.

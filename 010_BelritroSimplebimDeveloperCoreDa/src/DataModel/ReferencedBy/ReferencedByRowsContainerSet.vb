@@ -9,6 +9,14 @@ Namespace DataModel.ReferencedBy
 
     Private mRows As HashSet(Of Integer)
 
+    ''' <summary>
+    ''' The set a list container grows into, holding the list's rows.
+    ''' </summary>
+    Friend Sub New(ByVal list As ReferencedByRowsContainer)
+      MyBase.New(list.ParentColumnIndex, list.ParentRowIndex)
+      mRows = New HashSet(Of Integer)(list)
+    End Sub
+
     Friend Overrides Sub Add(ByVal rowKeyValue As Integer)
       mRows.Add(rowKeyValue)
     End Sub

@@ -9,6 +9,14 @@ Namespace DataModel.ReferencedBy
 
     Private mRowElement As Integer
 
+    ''' <summary>
+    ''' The one row of the referencing column (parentRowIndex) of the referencing table (parentColumnIndex).
+    ''' </summary>
+    Friend Sub New(ByVal parentColumnIndex As Integer, ByVal parentRowIndex As Integer, ByVal rowKeyValue As Integer)
+      MyBase.New(parentColumnIndex, parentRowIndex)
+      mRowElement = rowKeyValue
+    End Sub
+
     Friend Overrides Sub Add(ByVal rowKeyValue As Integer)
       Throw New InvalidOperationException
     End Sub

@@ -30,15 +30,19 @@ Namespace DataModel
 
         ''' <summary>
         ''' Records that the cell (tableKeyValue, columnKeyValue, rowKeyValue) references the row of
-        ''' reference. A table without a referenced-by index keeps the referencing column only
-        ''' (Table.RegisterReferencedBy); its cells are found by scanning those columns. refTable
-        ''' caches the referenced table across calls (cells and lists pass the same variable).
+        ''' reference: in the referenced table's referenced-by index when it keeps one, else as the
+        ''' referencing column only (Table.RegisterReferencedBy; its cells are found by scanning those
+        ''' columns). refTable caches the referenced table across calls (cells and lists pass the same
+        ''' variable).
         ''' </summary>
         Friend Sub LinkReference(ByVal reference As ReferenceValue, ByVal tableKeyValue As Integer, ByVal columnKeyValue As Integer, ByVal rowKeyValue As Integer, ByRef refTable As Table)
             If refTable Is Nothing OrElse refTable.IsDisposed OrElse refTable.KeyValue <> reference.TableKeyValue Then
                 refTable = Me.Tables(reference.TableKeyValue)
             End If
-            If refTable IsNot Nothing AndAlso Not refTable.AllowReferencedBy Then
+            If refTable Is Nothing Then Return
+            If refTable.AllowReferencedBy Then
+                refTable.RowsReferencedBy.InsertRange(reference.RowKeyValue, tableKeyValue, columnKeyValue, rowKeyValue)
+            Else
                 refTable.RegisterReferencedBy(tableKeyValue, columnKeyValue)
             End If
         End Sub

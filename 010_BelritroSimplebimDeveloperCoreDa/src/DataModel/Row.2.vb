@@ -151,7 +151,7 @@ Namespace DataModel
 
     Friend Sub RemoveReferencedBy(ByVal sourceTableKey As Integer, ByVal sourceColumnKey As Integer, ByVal sourceRowKey As Integer)
       CheckDisposed()
-      DirectCast(parent.RowsReferencedBy, nNhhuKj62wVVLHmH4kE.sZ3T5ijKpWmDusCDxoa).feYWiSIt7(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
+      parent.RowsReferencedBy.RemoveRange(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
       Me.ReferencedByRemoved()
     End Sub
 

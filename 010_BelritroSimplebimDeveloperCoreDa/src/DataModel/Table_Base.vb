@@ -113,8 +113,8 @@ Namespace DataModel
         Private _allowReferencedBy As Boolean
 
         ''' <summary>
-        ''' When this is True, the index from CreateReferencedBy must exist, because the methods
-        ''' that check this flag then dereference it.
+        ''' When this is True, the index from CreateReferencedBy exists (setting the flag creates it),
+        ''' because the methods that check this flag then dereference it.
         ''' </summary>
         Public Property AllowReferencedBy As Boolean
             Get
@@ -122,6 +122,8 @@ Namespace DataModel
             End Get
             Set(value As Boolean)
                 Me._allowReferencedBy = value
+                ' Turning the flag on creates the index the flag-checking members use.
+                If value AndAlso Me._referencedBy Is Nothing Then Me.CreateReferencedBy()
             End Set
         End Property
 

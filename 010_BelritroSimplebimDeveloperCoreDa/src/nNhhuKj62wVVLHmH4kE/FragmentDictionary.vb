@@ -1,4 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Namespace Global.nNhhuKj62wVVLHmH4kE
 
     ''' <summary>
@@ -77,17 +80,17 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
             If TypeOf Item_s Is k.LkIeqrj1lRRFeWW4DGQ Then
 
-                Dim Single_s As New stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc(Key, R0, R1, CD)
+                Dim Single_s As New stPyvljBRu50LH5LsVB.SingleValueReferenceList(Key, R0, R1, CD)
 
                 Me(Key) = Single_s
 
-            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc Then
+            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.SingleValueReferenceList Then
 
-                Dim Single_s As stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc = DirectCast(Item_s, stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc)
+                Dim Single_s As stPyvljBRu50LH5LsVB.SingleValueReferenceList = DirectCast(Item_s, stPyvljBRu50LH5LsVB.SingleValueReferenceList)
 
-                ' When gROFRiTd5() equals R1, the record becomes a block that takes only the
+                ' When its column (ColumnValue) equals R1, the record becomes a block that takes only the
                 ' depth; otherwise it becomes a range list.
-                If Single_s.gROFRiTd5() = R1 Then
+                If Single_s.ColumnValue = R1 Then
 
                     ' Blockにする
                     Dim Block_s As New edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ(Single_s)
@@ -98,9 +101,9 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Else
 
-                    Dim Range_s As New SQ7PvRjboiN0i52QS8P.w(Single_s)
+                    Dim Range_s As New SQ7PvRjboiN0i52QS8P.ReferenceRowList(Single_s)
 
-                    Range_s.vEkj7JpQb(R0, R1, CD)
+                    Range_s.Add(R0, R1, CD)
 
                     Me(Key) = Range_s
 
@@ -118,9 +121,9 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Else
 
-                    Dim Range_s As New SQ7PvRjboiN0i52QS8P.w(Block_s)
+                    Dim Range_s As New SQ7PvRjboiN0i52QS8P.ReferenceRowList(Block_s)
 
-                    Range_s.vEkj7JpQb(R0, R1, CD)
+                    Range_s.Add(R0, R1, CD)
 
                     Me(Key) = Range_s
 
@@ -130,9 +133,9 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 ' Any record not in one of the other three forms is taken as a range list, so a
                 ' fourth form would throw InvalidCastException here.
-                Dim Range_s As SQ7PvRjboiN0i52QS8P.w = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.w)
+                Dim Range_s As SQ7PvRjboiN0i52QS8P.ReferenceRowList = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.ReferenceRowList)
 
-                Range_s.vEkj7JpQb(R0, R1, CD)
+                Range_s.Add(R0, R1, CD)
 
             End If
 
@@ -158,18 +161,18 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Return False
 
-            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc Then
+            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.SingleValueReferenceList Then
 
-                Dim Single_s As stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc = DirectCast(Item_s, stPyvljBRu50LH5LsVB.gS1hMVjP7gSpe2dAgqc)
+                Dim Single_s As stPyvljBRu50LH5LsVB.SingleValueReferenceList = DirectCast(Item_s, stPyvljBRu50LH5LsVB.SingleValueReferenceList)
 
                 ' A single range is matched on depth only; R0 and R1 are not consulted.
-                If Single_s.Z6w2ZiSCj() <> CD Then
+                If Single_s.RowValue <> CD Then
                     Return False
                 End If
 
                 Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Single_s)
 
-                Me(Empty_s.afh()) = Empty_s
+                Me(Empty_s.Index) = Empty_s
 
                 Return True
 
@@ -187,17 +190,17 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                     Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Block_s)
 
-                    Me(Empty_s.afh()) = Empty_s
+                    Me(Empty_s.Index) = Empty_s
 
                     Return True
 
                 End If
 
-            ElseIf TypeOf Item_s Is SQ7PvRjboiN0i52QS8P.w Then
+            ElseIf TypeOf Item_s Is SQ7PvRjboiN0i52QS8P.ReferenceRowList Then
 
-                Dim Range_s As SQ7PvRjboiN0i52QS8P.w = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.w)
+                Dim Range_s As SQ7PvRjboiN0i52QS8P.ReferenceRowList = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.ReferenceRowList)
 
-                If Not Range_s.j3H8k8lZd(R1, CD) Then
+                If Not Range_s.Remove(R1, CD) Then
                     Return False
                 End If
 
@@ -205,7 +208,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                     Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Range_s)
 
-                    Me(Empty_s.afh()) = Empty_s
+                    Me(Empty_s.Index) = Empty_s
 
                     Return True
 
@@ -256,6 +259,209 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Return CC
 
+            End Get
+        End Property
+
+    End Class
+
+End Namespace
+
+' Written for the build: the two record forms of FragmentDictionary defined nowhere, from its calls. A record
+' lists who references one row (its Index): the empty form, and the block form (rows of one referencing
+' table and column); the single form is stPyvljBRu50LH5LsVB.SingleValueReferenceList, the general form
+' SQ7PvRjboiN0i52QS8P.ReferenceRowList.
+Namespace Global.k
+
+    Friend NotInheritable Class LkIeqrj1lRRFeWW4DGQ
+        Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
+
+        Friend Sub New(ByVal key As Integer)
+            MyBase.New(key)
+        End Sub
+
+        ''' <summary>
+        ''' The empty form a record falls back to when its last reference is removed.
+        ''' </summary>
+        Friend Sub New(ByVal record As Global.ReferencedByIndexes.ReferencedByIndexBase)
+            MyBase.New(record.Index)
+        End Sub
+
+        Friend Overrides ReadOnly Property Count As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+
+        Friend Overrides Function Contains(first As Integer, second As Integer, third As Integer) As Boolean
+            Return False
+        End Function
+
+        Friend Overrides Sub Close()
+        End Sub
+
+        Friend Overrides Sub Deflate()
+        End Sub
+
+        Friend Overrides ReadOnly Property AllReferencedByRows As ReferenceValueList
+            Get
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        Default Friend Overrides ReadOnly Property ReferencedByRows(first As Integer) As ReferenceValueList
+            Get
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        Default Friend Overrides ReadOnly Property ReferencedByRows(first As Integer, second As Integer) As ReferenceValueList
+            Get
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        Default Friend Overrides ReadOnly Property ReferencedByRows(classification As ClassificationBase, identity As IdentityBase, model As Model) As ReferenceValueList
+            Get
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        Friend Overrides ReadOnly Property ReferencedByCells(model As Model) As List(Of Cell)
+            Get
+                Return New List(Of Cell)()
+            End Get
+        End Property
+
+    End Class
+
+End Namespace
+
+Namespace Global.edb7qrjUAy26hc1G520
+
+    Friend NotInheritable Class jlwGPnjp03nXdlamdsZ
+        Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
+
+        Private ReadOnly mTable As Integer
+        Private ReadOnly mColumn As Integer
+        Private mRows As List(Of Integer)
+
+        ''' <summary>
+        ''' The block a single reference grows into when a second row of the same column references the row.
+        ''' </summary>
+        Friend Sub New(ByVal singleReference As Global.stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+            MyBase.New(singleReference.Index)
+            mTable = singleReference.DataSegmentStart
+            mColumn = singleReference.ColumnValue
+            mRows = New List(Of Integer)
+            mRows.Add(singleReference.RowValue)
+        End Sub
+
+        Friend ReadOnly Property TableKeyValue As Integer
+            Get
+                Return mTable
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The referencing column of every row in the block.
+        ''' </summary>
+        Friend Function Z6w2ZiSCj() As Integer
+            Return mColumn
+        End Function
+
+        Friend ReadOnly Property Rows As IEnumerable(Of Integer)
+            Get
+                Return mRows
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Adds a referencing row (of the block's column); a row already held is not added twice.
+        ''' </summary>
+        Friend Sub vEkj7JpQb(ByVal row As Integer)
+            If Not mRows.Contains(row) Then mRows.Add(row)
+        End Sub
+
+        ''' <summary>
+        ''' Removes the referencing row when it is of the block's column.
+        ''' </summary>
+        Friend Function j3H8k8lZd(ByVal column As Integer, ByVal row As Integer) As Boolean
+            Return column = mColumn AndAlso mRows.Remove(row)
+        End Function
+
+        Friend Overrides ReadOnly Property Count As Integer
+            Get
+                Return mRows.Count
+            End Get
+        End Property
+
+        Friend Overrides Function Contains(table As Integer, column As Integer, row As Integer) As Boolean
+            Return table = mTable AndAlso column = mColumn AndAlso mRows.Contains(row)
+        End Function
+
+        Friend Overrides Sub Close()
+            mRows = Nothing
+        End Sub
+
+        Friend Overrides Sub Deflate()
+            mRows.TrimExcess()
+        End Sub
+
+        Friend Overrides ReadOnly Property AllReferencedByRows As ReferenceValueList
+            Get
+                Dim result As New ReferenceValueList(mRows.Count)
+                For Each row As Integer In mRows
+                    result.AddInternal(mTable, row)
+                Next
+                Return result
+            End Get
+        End Property
+
+        Default Friend Overrides ReadOnly Property ReferencedByRows(table As Integer) As ReferenceValueList
+            Get
+                If table = mTable Then Return Me.AllReferencedByRows
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        Default Friend Overrides ReadOnly Property ReferencedByRows(table As Integer, column As Integer) As ReferenceValueList
+            Get
+                If table = mTable AndAlso column = mColumn Then Return Me.AllReferencedByRows
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The rows when the referencing table has the classification and its column the identity.
+        ''' </summary>
+        Default Friend Overrides ReadOnly Property ReferencedByRows(classification As ClassificationBase, identity As IdentityBase, model As Model) As ReferenceValueList
+            Get
+                Dim table As Table = model.Tables(mTable)
+                If table IsNot Nothing AndAlso table.Classifications.Contains(classification.Key) Then
+                    Dim column As ColumnBase = table.Columns.ItemByKeyValue(mColumn)
+                    If column IsNot Nothing AndAlso column.Identities.Contains(identity) Then Return Me.AllReferencedByRows
+                End If
+                Return New ReferenceValueList()
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The referencing cells that hold a value.
+        ''' </summary>
+        Friend Overrides ReadOnly Property ReferencedByCells(model As Model) As List(Of Cell)
+            Get
+                Dim result As New List(Of Cell)
+                Dim table As Table = Nothing
+                Dim row As Row = Nothing
+                If model.Tables.TryGetTable(mTable, table) Then
+                    For Each rowKeyValue As Integer In mRows
+                        If table.TryGetRow(rowKeyValue, row) Then
+                            Dim cell As Cell = row.Cells(mColumn)
+                            If cell.Status = CellStatus.Available Then result.Add(cell)
+                        End If
+                    Next
+                End If
+                Return result
             End Get
         End Property
 

@@ -27,6 +27,17 @@ Namespace Global.stPyvljBRu50LH5LsVB
 		Private _ColumnValue As Int32
 		Private _RowValue As Int32
 
+		''' <summary>
+		''' The one reference to the row key (the index entry's key): from row rowValue of table
+		''' dataSegmentStart, through column columnValue.
+		''' </summary>
+		Friend Sub New(ByVal key As Int32, ByVal dataSegmentStart As Int32, ByVal columnValue As Int32, ByVal rowValue As Int32)
+			MyBase.New(key)
+			_DataSegmentStart = dataSegmentStart
+			_ColumnValue = columnValue
+			_RowValue = rowValue
+		End Sub
+
 		Friend ReadOnly Property DataSegmentStart As Int32
 			Get
 				Return _DataSegmentStart
@@ -84,7 +95,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 				' this reference.
 				Dim returnValue As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
 				returnValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
-				returnValue.Add(DataSegmentStart, RowValue)
+				returnValue.AddInternal(DataSegmentStart, RowValue)
 				Return returnValue
 			End Get
 		End Property
@@ -102,7 +113,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 				' always iterate the result.
 				If DataSegmentStart = tableKeyValue Then
 
-					returnValue.Add(DataSegmentStart, RowValue)
+					returnValue.AddInternal(DataSegmentStart, RowValue)
 
 				End If
 
@@ -121,7 +132,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 
 				If ColumnValue = columnKeyValue Then
 
-					returnValue.Add(DataSegmentStart, RowValue)
+					returnValue.AddInternal(DataSegmentStart, RowValue)
 
 				End If
 
@@ -152,7 +163,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 					column = table.Columns(ColumnValue)
 
 					If column.Identities.Contains(identity) Then
-						returnValue.Add(DataSegmentStart, RowValue)
+						returnValue.AddInternal(DataSegmentStart, RowValue)
 					End If
 
 				End If

@@ -315,11 +315,14 @@ Namespace DataModel
         ''' The <see cref="ReferenceValue"/> collection .
         ''' </returns>
         Private Function GetReferencedByColumnCollection(columnIdentity As IdentityBase) As ReferenceValueList
-            If Me.HasCells = True Then
-                Return Me.Cells.GetReferencedByColumn(columnIdentity, Me.Model)
-            End If
+            Dim result As New ReferenceValueList()
 
-            Return New ReferenceValueList()
+            ' Every column of the model that uses the identity is looked up in this row's index.
+            For Each column As ColumnBase In Me.Model.Identities.GetUsedInColumns(columnIdentity)
+                result.Merge(Me.ReferencedByRowsOfColumn(column.TableKeyValue, column.KeyValue))
+            Next
+
+            Return result
         End Function
 
 
@@ -380,7 +383,7 @@ Namespace DataModel
 
             ' The reference is removed from the parent table's index first; the
             ' ReferencedByRemoved hook runs afterwards.
-            Me._table.GetReferenceIndex().RemoveReference(Me.KeyValue, rowKey, tableKey, columnKey, clearReferencedByCache)
+            Me._table.RowsReferencedBy.RemoveRange(Me.KeyValue, tableKey, columnKey, rowKey)
 
             Me.ReferencedByRemoved()
         End Sub
@@ -1153,7 +1156,7 @@ Namespace DataModel
 
             Me.RemoveAppearance2DOverride()
 
-            Me._table.RegisterRowAppearance2D(Me.KeyValue, Me.Table.Model.Cube.Appearances2D(key))
+            Me._table.RegisterRowAppearance2D(Me.KeyValue, Me.Table.Model.Cube.Appearances2D.Item(key))
         End Sub
 
 

@@ -1448,7 +1448,7 @@ Namespace DataModel
             End If
 
             ' retrieve the cells that reference the current row
-            If Me.Model.IsClearing() = False Then
+            If Me.Model.IsClearingAllRows = False Then
                 ' A table without a referenced-by index is searched for cells holding this row's
                 ' reference. Otherwise the row's referenced-by index gives the referencing cells. A
                 ' row nothing references in a table that keeps the index yields no list, and the

@@ -24,7 +24,7 @@ Partial Public MustInherit Class RowGroupBase
             Select Case True
                 Case TypeOf Me Is UngroupedRowGroup
                     Return False
-                Case AllowsUngrouped
+                Case CanHaveLocalRows
                     Return True
                 Case Else
                     Return False

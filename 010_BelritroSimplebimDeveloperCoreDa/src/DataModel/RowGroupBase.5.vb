@@ -88,7 +88,7 @@ Partial Public MustInherit Class RowGroupBase
 		Get
 			' Returns the exception text so the debugger display never throws.
 			Try
-				Return Core.Application.Resources.GetString("debugger_display_split_group", groupType, DebuggerDisplayTypeBase, Name)
+				Return String.Format("{0} group {1}", groupType, Name)
 			Catch ex As Exception
 				Debug.Fail(ex.ToString)
 				Return ex.ToString
@@ -104,8 +104,6 @@ Partial Public MustInherit Class RowGroupBase
 		If IsDisposed Then Return
 
 		_isDisposed = True
-
-		Call Me.RemoveAnnotationsViews()
 
 		_rowGroupRows = Nothing
 		Me.ParentGroup = Nothing

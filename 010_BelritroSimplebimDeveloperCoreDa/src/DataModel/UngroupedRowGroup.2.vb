@@ -55,10 +55,25 @@ Namespace DataModel
             End Get
         End Property
 
+        ''' <summary>
+        ''' True while UpdateRows runs (the parent's row changes it triggers must not call it again).
+        ''' </summary>
+        Friend ReadOnly Property IsUpdating As Boolean
+            Get
+                Return mIsUpdating
+            End Get
+        End Property
+        Private mIsUpdating As Boolean
+
         Friend Sub UpdateRows()
 
             mUpdateNeeded = True
-            UpdateRowsIfNeeded()
+            mIsUpdating = True
+            Try
+                UpdateRowsIfNeeded()
+            Finally
+                mIsUpdating = False
+            End Try
         End Sub
 
         Protected Overrides Sub UpdateRowsIfNeeded()

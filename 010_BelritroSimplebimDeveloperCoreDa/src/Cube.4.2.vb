@@ -17,6 +17,15 @@ Partial Public NotInheritable Class Cube
     Private _isLoading As Boolean
 #End Region
 
+    ''' <summary>
+    ''' True while the cube reads its stream (row groups then take loaded rows without checks or events).
+    ''' </summary>
+    Friend ReadOnly Property IsLoading As Boolean
+        Get
+            Return Me._isLoading
+        End Get
+    End Property
+
 #Region "Events"
 
 #End Region

@@ -1150,7 +1150,7 @@ Public NotInheritable Class TableColumnCollection
         currentColumn.DisposeExceptIdentity()
         ' The notification comes after the rows hold the new values and the old column has
         ' released its values. It carries both the old and the new column type.
-        _Parent.Model.NotifyColumnConverted(convertedColumn, currentColumn.ColumnType, convertedColumn.ColumnType)
+        _Parent.Model.OnColumnConverted(convertedColumn, currentColumn.ColumnType, convertedColumn.ColumnType)
 
         'Report item has been converted
         Return convertedColumn

@@ -44,5 +44,10 @@ Public Enum UnitType
     ' Other names and types parts 010, 015 and others use.
     None = Unknown
     Energy
+    ' The unit types part 013's IFC4 wrappers name (Undefined: a column with no unit).
+    Undefined = Unknown
+    SIPrefix
+    Dimensionless
+    Identifier
 End Enum
 End Namespace

@@ -184,10 +184,9 @@ Namespace DataModel
         ' REMOVE (CELL) - O(n)
         '#################################################################################################
         Friend Overrides Sub RemoveCell(item As Cell)
-            'Remove the cell only if present
+            'Remove the cell only if present (the column's value count and the cell's references are
+            'handled by the callers, RowCellCollection.SetCell and Remove)
             Dim removeSuccess As Boolean = False
-            ' With no storage there is nothing to remove, so removeSuccess stays False and
-            ' EsBop29GL is not called.
             Select Case Me.mMode
                 Case CollectionMode.Uninitialized
                 Case CollectionMode.CellDictionary
@@ -197,10 +196,6 @@ Namespace DataModel
                 Case CollectionMode.CellList
                     removeSuccess = Me.mCellsList.Remove(item)
             End Select
-
-            If removeSuccess Then
-                Me.EsBop29GL(item)
-            End If
         End Sub
 
         '#################################################################################################
@@ -345,9 +340,6 @@ Namespace DataModel
                         End If
                 End Select
             End If
-
-            ' This runs for both a replaced and a newly added cell.
-            item.Column.PYeF9BPcg()
 
         End Sub
 

@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.Math
 
 Namespace DataModel
-    Public NotInheritable Class FullAccessTableRowCollection
+    Partial Public NotInheritable Class FullAccessTableRowCollection
         Inherits TableRowCollection
 
 #Region "TableRowDictionary"
@@ -221,17 +221,6 @@ Namespace DataModel
             For Each _row As Row In Me
                 CType(_row.Cells, FullAccessRowCellCollection).Compact()
             Next
-        End Sub
-
-        Friend Sub SetRowsToUnchanged()
-
-            _dictRow.SetAllToUnchanged()
-
-            ' Every add path stores a FullAccessRow, so this cast holds for every row.
-            For Each _row As FullAccessRow In Me
-                _row.HasBeenChanged_SetFalse()
-            Next
-
         End Sub
 
         Friend Overrides Sub SetDisposed()

@@ -5,6 +5,10 @@ Namespace Global.TriangleSources
 Friend NotInheritable Class MeshTriangleSource
     Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
+    ' The loaded mesh: exactly one of the two is set after a load, none after Close.
+    Private storedTriangles As Object
+    Private storedNormalTriangles As Object
+
     Friend Sub New()
         InitializeRuntime()
     End Sub
@@ -114,7 +118,7 @@ Friend NotInheritable Class MeshTriangleSource
                 enumerator = CType(storedNormalTriangles, Triangle3DWithNormalsCollection).GetEnumerator()
                 While enumerator.MoveNext()
                     triangle = enumerator.Current
-                    converted.Add(triangle.QchUJu1ugc())
+                    converted.Add(triangle.ToTriangle3D())
                 End While
             Finally
                 ' The enumerator is disposed even if a conversion throws partway through.
@@ -147,7 +151,7 @@ Friend NotInheritable Class MeshTriangleSource
     End Sub
 
     Friend Shared Function GetMessage(ByVal id As Integer) As Object
-        Return KeyFactory.vMT3t2Y8nN(id)
+        Return KeyFactory.GetString(id)
     End Function
 End Class
 End Namespace

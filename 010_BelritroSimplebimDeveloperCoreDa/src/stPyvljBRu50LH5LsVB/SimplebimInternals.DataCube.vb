@@ -27,6 +27,13 @@ Namespace Global.stPyvljBRu50LH5LsVB
 		Private _ColumnValue As Int32
 		Private _RowValue As Int32
 
+		Friend Sub New(ByVal index As Int32, ByVal tableKey As Int32, ByVal columnKey As Int32, ByVal rowKey As Int32)
+			MyBase.New(index)
+			_DataSegmentStart = tableKey
+			_ColumnValue = columnKey
+			_RowValue = rowKey
+		End Sub
+
 		Friend ReadOnly Property DataSegmentStart As Int32
 			Get
 				Return _DataSegmentStart
@@ -84,7 +91,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 				' this reference.
 				Dim returnValue As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
 				returnValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
-				returnValue.Add(DataSegmentStart, RowValue)
+				returnValue.AddInternal(DataSegmentStart, RowValue)
 				Return returnValue
 			End Get
 		End Property
@@ -102,7 +109,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 				' always iterate the result.
 				If DataSegmentStart = tableKeyValue Then
 
-					returnValue.Add(DataSegmentStart, RowValue)
+					returnValue.AddInternal(DataSegmentStart, RowValue)
 
 				End If
 
@@ -121,7 +128,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 
 				If ColumnValue = columnKeyValue Then
 
-					returnValue.Add(DataSegmentStart, RowValue)
+					returnValue.AddInternal(DataSegmentStart, RowValue)
 
 				End If
 
@@ -152,7 +159,7 @@ Namespace Global.stPyvljBRu50LH5LsVB
 					column = table.Columns(ColumnValue)
 
 					If column.Identities.Contains(identity) Then
-						returnValue.Add(DataSegmentStart, RowValue)
+						returnValue.AddInternal(DataSegmentStart, RowValue)
 					End If
 
 				End If

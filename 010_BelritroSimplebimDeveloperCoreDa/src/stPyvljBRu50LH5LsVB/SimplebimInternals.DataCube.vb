@@ -27,11 +27,15 @@ Namespace Global.stPyvljBRu50LH5LsVB
 		Private _ColumnValue As Int32
 		Private _RowValue As Int32
 
-		Friend Sub New(ByVal index As Int32, ByVal tableKey As Int32, ByVal columnKey As Int32, ByVal rowKey As Int32)
-			MyBase.New(index)
-			_DataSegmentStart = tableKey
-			_ColumnValue = columnKey
-			_RowValue = rowKey
+		''' <summary>
+		''' The one reference to the row key (the index entry's key): from row rowValue of table
+		''' dataSegmentStart, through column columnValue.
+		''' </summary>
+		Friend Sub New(ByVal key As Int32, ByVal dataSegmentStart As Int32, ByVal columnValue As Int32, ByVal rowValue As Int32)
+			MyBase.New(key)
+			_DataSegmentStart = dataSegmentStart
+			_ColumnValue = columnValue
+			_RowValue = rowValue
 		End Sub
 
 		Friend ReadOnly Property DataSegmentStart As Int32

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System
 
-Namespace My.Resources
+Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
     
     '''<summary>
     '''  Eine stark typisierte Ressourcenklasse zum Suchen von lokalisierten Zeichenfolgen usw.

@@ -39,7 +39,7 @@ End Enum
 Public Enum BuiltInRibbonTool
     ImportModel = 1
     ''' <summary>
-    ''' Values 2 and 16 have no name; casting them from Integer still succeeds but matches no tool.
+    ''' Value 2 has no name; casting it from Integer still succeeds but matches no tool.
     ''' </summary>
     OpenModelView = 3
     OpenWorkspace = 4
@@ -54,7 +54,7 @@ Public Enum BuiltInRibbonTool
     NewModel = 13
     MruCube = 14
     MruCubifier = 15
-
+    KeepWorkspace = 16
     MergeCube = 17
     ApplyBuiltInTemplate = 18
 End Enum

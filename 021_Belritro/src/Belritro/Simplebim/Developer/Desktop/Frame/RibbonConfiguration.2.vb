@@ -105,7 +105,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                 Case BuiltInRibbonTool.AddPalette
                     ' AddPalette and ChangeCanvas are the only built-in buttons created with
                     ' Normal size. All the others are Large.
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16272), ResourceStrings.StringTable.jW21jrlqg(16298), RibbonButtonSize.Normal, False, My.Resources.Palette_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16272), ResourceStrings.StringTable.jW21jrlqg(16298), RibbonButtonSize.Small, False, My.Resources.Palette_32)
                     tools.Add(button)
                     Return button
 
@@ -140,7 +140,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     Return button
 
                 Case BuiltInRibbonTool.ChangeCanvas
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16212), ResourceStrings.StringTable.jW21jrlqg(16242), RibbonButtonSize.Normal, False, My.Resources.Canvas_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16212), ResourceStrings.StringTable.jW21jrlqg(16242), RibbonButtonSize.Small, False, My.Resources.Canvas_32)
                     tools.Add(button)
                     Return button
 

@@ -1,0 +1,177 @@
+' Part 021's resources that its files name but the first commit does not hold: the strings in plain
+' words made from their names, each image a blank 16 x 16 placeholder. The rest are in Resources.Designer.vb.
+Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
+
+    Partial Module Resources
+
+        Friend ReadOnly Property AutomaticLayer() As String
+            Get
+                Return "Automatic layer"
+            End Get
+        End Property
+
+        Friend ReadOnly Property CubifyProgressTitle() As String
+            Get
+                Return "Cubify"
+            End Get
+        End Property
+
+        Friend ReadOnly Property DecubifyProgressTitle() As String
+            Get
+                Return "Decubify"
+            End Get
+        End Property
+
+        Friend ReadOnly Property EmptyFailMessage() As String
+            Get
+                Return "The operation failed."
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExportingFile() As String
+            Get
+                Return "Exporting file {0}"
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExportStepName() As String
+            Get
+                Return "Export"
+            End Get
+        End Property
+
+        Friend ReadOnly Property GENERIC_BUILDING_MODEL_FILE_EXTENSION() As String
+            Get
+                Return "cube"
+            End Get
+        End Property
+
+        Friend ReadOnly Property GENERIC_BUILDING_MODEL_FILE_TYPE_DESCRIPTION() As String
+            Get
+                Return "Cube file"
+            End Get
+        End Property
+
+        Friend ReadOnly Property ImportErrorIn() As String
+            Get
+                Return "Import error in "
+            End Get
+        End Property
+
+        Friend ReadOnly Property ImportErrorMessage() As String
+            Get
+                Return "Import error"
+            End Get
+        End Property
+
+        Friend ReadOnly Property LayerProgressTitle() As String
+            Get
+                Return "Layer"
+            End Get
+        End Property
+
+        Friend ReadOnly Property LogErrorQuestion() As String
+            Get
+                Return "Do you want to see the log?"
+            End Get
+        End Property
+
+        Friend ReadOnly Property NormalLayer() As String
+            Get
+                Return "Normal layer"
+            End Get
+        End Property
+
+        Friend ReadOnly Property OpenCubeFailedTitle() As String
+            Get
+                Return "Open cube failed"
+            End Get
+        End Property
+
+        Friend ReadOnly Property OperationInProgressCaption() As String
+            Get
+                Return "Operation in progress"
+            End Get
+        End Property
+
+        Friend ReadOnly Property OperationInProgressText() As String
+            Get
+                Return "An operation is in progress."
+            End Get
+        End Property
+
+        Friend ReadOnly Property StepCurrent() As String
+            Get
+                Return "Current"
+            End Get
+        End Property
+
+        Friend ReadOnly Property StepDone() As String
+            Get
+                Return "Done"
+            End Get
+        End Property
+
+        Friend ReadOnly Property WorkspaceBusyCreateModel() As String
+            Get
+                Return "The workspace is busy: the model cannot be created now."
+            End Get
+        End Property
+
+        Friend ReadOnly Property WorkspaceBusyImportModel() As String
+            Get
+                Return "The workspace is busy: the model cannot be imported now."
+            End Get
+        End Property
+
+        Friend ReadOnly Property WorkspaceBusyTitle() As String
+            Get
+                Return "Workspace busy"
+            End Get
+        End Property
+
+        Friend ReadOnly Property SimplebimBackgoundBlack() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+        Friend ReadOnly Property StatusPanelImage11() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+        Friend ReadOnly Property StatusPanelImage12() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+        Friend ReadOnly Property StatusPanelImage13() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ToolLargeImage1() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ToolSmallImage1() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ToolSmallImage2() As System.Drawing.Bitmap
+            Get
+                Return New System.Drawing.Bitmap(16, 16)
+            End Get
+        End Property
+
+    End Module
+
+End Namespace

@@ -47,7 +47,7 @@ Partial Friend Class TransparentProgressForm
 
     Friend Sub HideProgress()
 
-        _progressContainer.ResetPanel()
+        _progressContainer.OnShutDown()
 
         Me.Close()
 
@@ -84,7 +84,7 @@ Partial Friend Class TransparentProgressForm
     ''' <summary>
     ''' This runs on every percentage update, so each update resizes, re-centres and shows the form.
     ''' </summary>
-    Private Sub On_ProgressContainer_UpdateProgressPercentage(ByVal sender As Belritro.simplebim.Developer.Desktop.Frame.progressControl, ByVal e As System.EventArgs) Handles _progressContainer.UpdateProgressPercentage
+    Private Sub On_ProgressContainer_UpdateProgressPercentage(ByVal sender As Belritro.simplebim.Developer.Desktop.Frame.progressControl, ByVal e As System.EventArgs) Handles _progressContainer.ProgressShowing
 
         Me.Height = _progressContainer.Height
         Me.Width = _progressContainer.Width

@@ -130,7 +130,7 @@ Public Class FrameFactory
         Dim imagingVersion As String = ""
 
         Try
-            Dim tg = New Transparency(TransparencyType.NotSet)
+            Dim tg = New Transparency(TransparencyType.Undefined)
             Dim f = New Core.GuidCollection
             ' The first assembly with the prefix sets the reference token, and every later one
             ' must match it.
@@ -182,8 +182,8 @@ Public Class FrameFactory
                 moduleBlockList = New List(Of String)()
             End If
             Dim newFrame = New DockFrame(assemblyBlockList, moduleBlockList, assemblyAllowList, moduleAllowList)
-            newFrame.Configuration.imagingVersion = imagingVersion
-            newFrame.Configuration.coreVersion = coreVersion
+            newFrame.Configuration.SetFrameVersion(imagingVersion)
+            newFrame.Configuration.SetCoreVersion(coreVersion)
 
             ' The application version is set only after both versions were found, just before
             ' returning a frame.

@@ -42,7 +42,7 @@ Friend Class frmCoverFrame
 
     Friend Sub CloseAndRelease()
         'Process
-        _progressContainer.Release()
+        _progressContainer.OnShutDown()
         Me.Close()
 
         'Release
@@ -98,7 +98,7 @@ Friend Class frmCoverFrame
     ''' <summary>
     ''' The size comes from the loaded progress control, so centring must follow it.
     ''' </summary>
-    Private Sub OnProgressContainerLoaded(ByVal sender As progressControl, ByVal e As EventArgs) Handles _progressContainer.ContainerLoaded
+    Private Sub OnProgressContainerLoaded(ByVal sender As progressControl, ByVal e As EventArgs) Handles _progressContainer.ProgressShowing
         'Process
         Me.Height = _progressContainer.Height
         Me.Width = _progressContainer.Width

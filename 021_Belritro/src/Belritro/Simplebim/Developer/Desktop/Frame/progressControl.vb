@@ -117,7 +117,7 @@ Public Class progressControl
 
     Private Sub _progressManager_ProgressStarted(sender As ProgressManager, e As ProgressStartEventArgs) Handles _progressManager.ProgressStarted
 
-        If sender.UiSettings = ProgressUiSettings.NoUI Then
+        If sender.UiSettings = ProgressUiSettings.NoDialog Then
             _noUi = True
             Exit Sub
         End If
@@ -147,7 +147,7 @@ Public Class progressControl
         RefreshLabels()
 
         If TypeOf Parent Is Form Then
-            If sender.UiSettings = ProgressUiSettings.ProgressDialog Or sender.UiSettings = ProgressUiSettings.LoadProgressMode Then
+            If sender.UiSettings = ProgressUiSettings.DelayedDialogAlwaysOnTop Or sender.UiSettings = ProgressUiSettings.ImmediateDialogAlwaysOnTop Then
                 CType(Parent, Form).TopMost = True
             Else
                 CType(Parent, Form).TopMost = False
@@ -156,7 +156,7 @@ Public Class progressControl
 
         ' A zero task size never gets forwarded amounts, so it cannot use the delayed start and is
         ' shown at once.
-        If sender.UiSettings = ProgressUiSettings.ShowImmediately Or sender.UiSettings = ProgressUiSettings.LoadProgressMode Or _taskSize = 0 Then
+        If sender.UiSettings = ProgressUiSettings.ImmediateDialog Or sender.UiSettings = ProgressUiSettings.ImmediateDialogAlwaysOnTop Or _taskSize = 0 Then
             ShowProgress()
             _progressStarted = True
         Else

@@ -48,5 +48,9 @@ Public Enum DimensionalUnitName
 
     ' The unit part 013 names.
     Decimeter
+    ' The volume names part 025's reference-geometry unit reader names.
+    CubicFeet
+    CubicMeter
+    CubicInches
 End Enum
 End Namespace

@@ -41,8 +41,18 @@ Public Enum UnitType
     LuminousIntensity
     LinearDensity
     Crs
+    ' The IFC measure unit types part 025's property reader names.
+    MomentOfInertia
+    IsothermalMoistureCapacity
+    LinearForce
+    PerLength
+    RotationalFrequency
+    SectionModulus
+    SoundPower
+    SpecificHeatCapacity
     ' Other names and types parts 010, 015 and others use.
     None = Unknown
+    Undefined = Unknown
     Energy
 End Enum
 End Namespace

@@ -9,6 +9,13 @@ Friend Class CellKeyIndex
     Private ClassLineNumbers As Dictionary(Of Int64, Boolean)
     Private ClassPrimaryKey As Int64
 
+    Friend Sub New(columnKey As ColumnKey, rowKey As RowKey, tableKey As TableKey)
+        column = columnKey
+        row = rowKey
+        table = tableKey
+        ClassLineNumbers = New Dictionary(Of Int64, Boolean)
+    End Sub
+
     Friend Function GetColumnKey() As ColumnKey
         Return column
     End Function

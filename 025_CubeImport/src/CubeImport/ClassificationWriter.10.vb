@@ -114,7 +114,7 @@ Partial Friend Class ClassificationWriter
                 Case "LINEARMASS".ToUpper
                     columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcMassPerLengthMeasure"
-                    unitKind = Units.UnitType.MassPerLength
+                    unitKind = Units.UnitType.LinearDensity
                 Case "LINEARFORCE".ToUpper
                     columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcLinearForceMeasure"

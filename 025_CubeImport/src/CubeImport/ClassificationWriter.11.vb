@@ -206,9 +206,9 @@ Namespace CubeImport
             ' by key.
             If Not elementTable.Columns.Contains(columnKey) Then
                 If useFlatIdentity Then
-                    identity = Identities.GetFlatPropertySingleValueIdentity(elementTable.Key, propertySetName, attributeName, unitText, valueType.ToString(), ModelToFill)
+                    identity = Identities.GetFlatPropertySingleValueIdentity(elementTable.Name, propertySetName, attributeName, unitText, valueType.ToString(), ModelToFill)
                 Else
-                    identity = Identities.GetFlatPropertySingleValueIdentity(elementTable.Key, propertySetName, attributeName, unitText, valueType.ToString(), ModelToFill)
+                    identity = Identities.GetFlatPropertySingleValueIdentity(elementTable.Name, propertySetName, attributeName, unitText, valueType.ToString(), ModelToFill)
                 End If
 
                 If valueType <> ColumnType.None Then

@@ -7,7 +7,7 @@ Partial Friend Class ClassificationWriter
     ''' Returns the frame of the first non-zero item under the first extent member that has one, and
     ''' identity if none is found. Later members and items are never read.
     ''' </summary>
-    Private Shared Function ComputeAxisPlacement(ByVal model As Int64) As Belritro.simplebim.Developer.Core.Math.[Double].Matrix4
+    Friend Shared Function ComputeAxisPlacement(ByVal model As Int64) As Belritro.simplebim.Developer.Core.Math.[Double].Matrix4
         Dim coordinates As Int64, refRatios As Int64, axisRatios As Int64
         Dim extent As Int64, extentCount As Int64, extentIndex As Integer
 

@@ -540,7 +540,7 @@ Partial Friend Class ClassificationWriter
 
         ' matrix goes to the actor. The vertices are separately transformed with placementMatrix
         ' and representationMatrix.
-        GetPlacementMatrices(instance, ifcModel, matrix, placementMatrix, representationMatrix)
+        GetInstanceTransformation(ifcModel, instance, matrix, placementMatrix, representationMatrix)
 
         TransformVertices(vertexCount, placementMatrix, representationMatrix, withNormals, vertexStride, vertices, indices)
 

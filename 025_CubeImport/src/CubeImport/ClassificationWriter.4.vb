@@ -7,7 +7,7 @@ Partial Friend Class ClassificationWriter
     ''' </summary>
     Private Shared Sub GetInstanceTransformation(ByVal CADId As Int64, ByVal instance As Int64, ByRef instanceTransformation As [Double](), ByRef modelMat As Belritro.simplebim.Developer.Core.Math.Double.Matrix4, ByRef inverseMatrix As Belritro.simplebim.Developer.Core.Math.Double.Matrix4)
         Dim t0, t1, t2, t3, t4, t5, t6, t7, t8, t9, t10, t11, t12, t13, t14, t15 As Double
-        Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.getInstanceDerivedTransformationMatrix(instance, CADId, _
+        Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.getInstanceDerivedTransformationMatrix(CADId, instance, _
             t0, t1, t2, t3, _
             t4, t5, t6, t7, _
             t8, t9, t10, t11, _

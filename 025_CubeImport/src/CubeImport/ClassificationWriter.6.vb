@@ -40,15 +40,15 @@ Partial Friend Class ClassificationWriter
             lengthUnit = o.ReferenceGeometry.LengthUnit
             ' Each axis is checked on its own. Any one pair further apart than the tolerance makes
             ' the result False, and later axes never set it back to True.
-            If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Length))) Then
+            If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Metre))) Then
                 'lets continue
             Else
                 Dim mv1 As Double = 0
                 Dim mv2 As Double = 0
                 mv1 = Belritro.simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(AxisX, lengthUnit, _
-                               New LengthUnit(DimensionalUnitName.Length))
+                               New LengthUnit(DimensionalUnitName.Metre))
                 mv2 = Belritro.simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(RefDirectionX, lengthUnit, _
-                               New LengthUnit(DimensionalUnitName.Length))
+                               New LengthUnit(DimensionalUnitName.Metre))
                 ' Both values are converted before subtracting, so the tolerance applies in the
                 ' target length unit, not the model's unit. For example, converted values 0 and
                 ' 20000000 differ by 20000000, which exceeds 10000000 and fails.
@@ -57,29 +57,29 @@ Partial Friend Class ClassificationWriter
                 End If
             End If
 
-            If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Length))) Then
+            If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Metre))) Then
                 'lets continue
             Else
                 Dim mv1 As Double = 0
                 Dim mv2 As Double = 0
                 mv1 = Belritro.simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(AxisY, lengthUnit, _
-                               New LengthUnit(DimensionalUnitName.Length))
+                               New LengthUnit(DimensionalUnitName.Metre))
                 mv2 = Belritro.simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(RefDirectionY, lengthUnit, _
-                               New LengthUnit(DimensionalUnitName.Length))
+                               New LengthUnit(DimensionalUnitName.Metre))
                 If Math.Abs(mv1 - mv2) > 10000000.0 Then
                     result = False
                 End If
             End If
 
-            If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Length))) Then
+            If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Metre))) Then
                 'lets continue
             Else
                 Dim mv1 As Double = 0
                 Dim mv2 As Double = 0
                 mv1 = Belritro.simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(AxisZ, lengthUnit, _
-                               New LengthUnit(DimensionalUnitName.Length))
+                               New LengthUnit(DimensionalUnitName.Metre))
                 mv2 = Belritro.simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(RefDirectionZ, lengthUnit, _
-                               New LengthUnit(DimensionalUnitName.Length))
+                               New LengthUnit(DimensionalUnitName.Metre))
                 If Math.Abs(mv1 - mv2) > 10000000.0 Then
                     result = False
                 End If

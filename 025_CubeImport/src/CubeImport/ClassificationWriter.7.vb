@@ -35,7 +35,7 @@ Namespace CubeImport
                 IfcEngine.engiGetAggrElement(units, unitIndex, 6L, unit)
                 If unit <> 0 Then
                     Dim attributeValue As String = ReadNamedAttribute(unit, StringResources.StringResources.pbQ0oQ6AI(8162), y)
-                    If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(bk(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8214) Then
+                    If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(GetComparableName(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8214) Then
                         If IfcEngine.sdaiGetAttrBN(unit, StringResources.StringResources.pbQ0oQ6AI(8226), 2L, elements) <> 0 Then
                             elementCount = IfcEngine.sdaiGetMemberCount(elements)
                             For elementIndex As Long = 0 To elementCount - 1
@@ -159,7 +159,7 @@ Namespace CubeImport
 
             If o <> 0 Then
                 Dim attributeValue As String = ReadNamedAttribute(o, StringResources.StringResources.pbQ0oQ6AI(8592), y)
-                If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(bk(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
+                If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(GetComparableName(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
                     If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8656), 2L, items) <> 0 Then
                         itemCount = IfcEngine.sdaiGetMemberCount(items)
                         If itemCount > 0 Then
@@ -259,7 +259,7 @@ Namespace CubeImport
                 Return False
             End If
             featureColumn = x.Table.Columns(StringResources.StringResources.pbQ0oQ6AI(8936))
-            x.Cells.Add(featureColumn.Key, geom.Value.GetAsBinary(bm(z)))
+            x.Cells.Add(featureColumn.Key, geom.Value.GetAsBinary(z.Cube))
             Return True
         End Function
 

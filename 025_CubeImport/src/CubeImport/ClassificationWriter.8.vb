@@ -114,14 +114,14 @@ Partial Friend Class ClassificationWriter
 
 										If className.ToUpper = StringResources.StringResources.GetString(9264).ToUpper Then
 
-											If TryReadFaceBound(facebound, faceboundInstance, GeometryType.OpeningExterior) Then
+											If TryReadFaceBound(facebound, faceboundInstance, GeometryType.FaceBound) Then
 
 												facebounds.Add(CType(facebound, FaceBound3D))
 
 											End If
 										ElseIf className.ToUpper = StringResources.StringResources.GetString(9302).ToUpper Then
 
-											If TryReadFaceBound(facebound, faceboundInstance, GeometryType.LoopExterior) Then
+											If TryReadFaceBound(facebound, faceboundInstance, GeometryType.FaceOuterBound) Then
 
 												facebounds.Add(CType(facebound, FaceBound3D))
 

@@ -62,12 +62,12 @@ Partial Friend Class ClassificationWriter
                         Dim dcvalue As Cell = o.Cells.Add(edcolumn.Key, DirectCast(editVal, String))
                         ' When no cell came back for the cached index, the string is added and its
                         ' logical ID is kept on the spec for the next call with the same spec.
-                        x.StringIndex = CType(dcvalue.Value, StringValue).LogicalID
+                        x.StringIndex = CType(dcvalue.Value, StringValue).Index
                     End If
                 End If
 
             ElseIf edcoltype = ColumnType.Double Then
-                o.Cells.AddMeasure(edcolumn.Key, DirectCast(editVal, Double))
+                o.Cells.Add(edcolumn.Key, New MeasureValue(DirectCast(editVal, Double)))
 
             ElseIf edcoltype = ColumnType.Integer Then
                 o.Cells.Add(edcolumn.Key, CInt(editVal))

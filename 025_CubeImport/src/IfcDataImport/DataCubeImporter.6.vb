@@ -207,7 +207,7 @@ Namespace IfcDataImport
 
             'this composition doesn't exist
             'it must be created
-            rowPropertyGroupComposition = AddTableRow(MainTable.Rows)
+            rowPropertyGroupComposition = MainTable.Rows.Add()
             rowPropertyGroupComposition.Cells.Add(NameColumn.Key, pPropertyGroupName)
             rowPropertyGroupComposition.Cells.Add(LabelColumn.Key, pPropertyGroupLabel)
 

@@ -231,7 +231,10 @@ Namespace IfcImport
 
                 ' The handles are initialized only when arrays are not skipped. This matches the
                 ' only branch that calls BuildInstancedActor.
+                ' The handles read the reference geometry's length unit, so the reference geometry
+                ' is added first, with the unit the model's properties give.
                 If Not _skipArrays Then
+                    InitializeReferenceGeometry()
                     ClassificationWriter.InitializeHandles(_modelHandle, _model)
                 End If
 

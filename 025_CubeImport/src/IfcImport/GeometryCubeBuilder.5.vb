@@ -144,7 +144,7 @@ Namespace IfcImport
                     End If
 
                     If hasIdentity Then
-                        If table.EntityIdentities.Contains(identityKey) Then
+                        If table.Identities.Contains(identityKey) Then
                             add = True
                         End If
                     End If
@@ -280,7 +280,7 @@ Namespace IfcImport
                             ' A matching property with no Units value ends the search with
                             ' centimeter, not meter.
                             If attributeValue = 0 Then
-                                Dim defaultUnit = New LengthUnit(DimensionalUnitName.Centimeter)
+                                Dim defaultUnit = New LengthUnit(DimensionalUnitName.Centimetre)
 
                                 _model.AddNewReferenceGeometry3D(defaultUnit, _generateReferenceGeometry)
                                 Exit Sub
@@ -294,12 +294,12 @@ Namespace IfcImport
                             Select Case unitName.ToUpper
                                 Case "FEET"
 
-                                    Dim feetUnit = New LengthUnit(DimensionalUnitName.Feet)
+                                    Dim feetUnit = New LengthUnit(DimensionalUnitName.Foot)
 
                                     _model.AddNewReferenceGeometry3D(feetUnit, _generateReferenceGeometry)
 
                                 Case "INCHES"
-                                    Dim inchesUnit = New LengthUnit(DimensionalUnitName.Inches)
+                                    Dim inchesUnit = New LengthUnit(DimensionalUnitName.Inch)
 
                                     _model.AddNewReferenceGeometry3D(inchesUnit, _generateReferenceGeometry)
 
@@ -307,7 +307,7 @@ Namespace IfcImport
                                 ' "MILLIMETERS", gives centimeter.
                                 Case Else
                                     'per default we are just leaving the scale factor (centimeter)
-                                    Dim centimeterUnit = New LengthUnit(DimensionalUnitName.Centimeter)
+                                    Dim centimeterUnit = New LengthUnit(DimensionalUnitName.Centimetre)
 
                                     _model.AddNewReferenceGeometry3D(centimeterUnit, _generateReferenceGeometry)
                             End Select
@@ -343,7 +343,7 @@ NextInstance: ' end instances while
 
             'we found no project units -> we just use the SI Unit for length here (meter)
             Belritro.simplebim.Developer.Core.Application.ReportWarning("")
-            Dim meterUnit = New LengthUnit(DimensionalUnitName.Meter)
+            Dim meterUnit = New LengthUnit(DimensionalUnitName.Metre)
             _model.AddNewReferenceGeometry3D(meterUnit, _generateReferenceGeometry)
         End Sub
 

@@ -426,7 +426,7 @@ Namespace IfcImport
                 ' The entity handle is looked up in IfcEngine by the table's name within the
                 ' current model handle.
                 _entityHandles.Add(Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetEntity(_modelHandle, sourceTable.Name))
-                Belritro.simplebim.Developer.Core.Application.WriteReportText("Merging " & sourceTable.Name)
+                Belritro.simplebim.Developer.Core.Application.ReportInformation("Merging " & sourceTable.Name)
                 _processedNames.Add(sourceTable.Name)
             End If
         End Sub

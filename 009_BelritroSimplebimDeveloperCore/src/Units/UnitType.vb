@@ -54,5 +54,10 @@ Public Enum UnitType
     None = Unknown
     Undefined = Unknown
     Energy
+    ' The unit types part 013's IFC4 wrappers name (Undefined: a column with no unit).
+    Undefined = Unknown
+    SIPrefix
+    Dimensionless
+    Identifier
 End Enum
 End Namespace

@@ -52,7 +52,6 @@ Public Enum UnitType
     SpecificHeatCapacity
     ' Other names and types parts 010, 015 and others use.
     None = Unknown
-    Undefined = Unknown
     Energy
     ' The unit types part 013's IFC4 wrappers name (Undefined: a column with no unit).
     Undefined = Unknown

@@ -31,7 +31,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
             If Not Me.TryGetValue(Key, Item_s) Then
 
-                Item_s = New k.LkIeqrj1lRRFeWW4DGQ(Key)
+                Item_s = New LkIeqrj1lRRFeWW4DGQ(Key)
 
                 Me.Add(Key, Item_s)
 
@@ -78,7 +78,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 Item_s = Me.GetChild(Key)
             End If
 
-            If TypeOf Item_s Is k.LkIeqrj1lRRFeWW4DGQ Then
+            If TypeOf Item_s Is LkIeqrj1lRRFeWW4DGQ Then
 
                 Dim Single_s As New stPyvljBRu50LH5LsVB.SingleValueReferenceList(Key, R0, R1, CD)
 
@@ -157,7 +157,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 Return False
             End If
 
-            If TypeOf Item_s Is k.LkIeqrj1lRRFeWW4DGQ Then
+            If TypeOf Item_s Is LkIeqrj1lRRFeWW4DGQ Then
 
                 Return False
 
@@ -170,7 +170,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                     Return False
                 End If
 
-                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Single_s)
+                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Single_s)
 
                 Me(Empty_s.Index) = Empty_s
 
@@ -188,7 +188,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 ' dictionary.
                 If Block_s.Count = 0 Then
 
-                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Block_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Block_s)
 
                     Me(Empty_s.Index) = Empty_s
 
@@ -206,7 +206,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 If Range_s.Count = 0 Then
 
-                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New k.LkIeqrj1lRRFeWW4DGQ(Range_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Range_s)
 
                     Me(Empty_s.Index) = Empty_s
 
@@ -266,11 +266,12 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
 End Namespace
 
-' Written for the build: the two record forms of FragmentDictionary defined nowhere, from its calls. A record
+' Written for the build: the two record forms of FragmentDictionary defined nowhere, from its calls (the empty
+' form in FragmentDictionary's namespace: its own, k, would hide the loop variables named k elsewhere). A record
 ' lists who references one row (its Index): the empty form, and the block form (rows of one referencing
 ' table and column); the single form is stPyvljBRu50LH5LsVB.SingleValueReferenceList, the general form
 ' SQ7PvRjboiN0i52QS8P.ReferenceRowList.
-Namespace Global.k
+Namespace Global.nNhhuKj62wVVLHmH4kE
 
     Friend NotInheritable Class LkIeqrj1lRRFeWW4DGQ
         Inherits Global.ReferencedByIndexes.ReferencedByIndexBase

@@ -1503,15 +1503,8 @@ Namespace DataModel
                 End If
             End If
 
-            Me.Model.UnregisterRow(Me)
-
-            ' A model without views has ModelViews set to Nothing, so the views are only visited
-            ' when present.
-            If Me.Model.ModelViews IsNot Nothing Then
-                For Each modelView As DataModelView.ModelView In Me.Model.ModelViews
-                    modelView.RemoveReference(Me.Reference)
-                Next
-            End If
+            ' The model, its views and its row groups are told by the caller: TableRowCollection.Remove
+            ' calls Model.OnRowRemoved with this row's reference once this method has run.
 
             ' remove the appearances and the reference geometry of the row
             Me._table.RemoveRowAppearance2DInternal(Me.KeyValue)

@@ -792,6 +792,26 @@ Friend Sub MapRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, 
     _RowIDToRowDictionary((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL)) = row
 End Sub
 
+''' <summary>The current key of a table a merged stream refers to by its stream key (MapTableKey); False when the stream mapped none.</summary>
+Friend Function TryGetTableKeyValue(ByVal streamKey As Integer, ByRef tableKeyValue As Integer) As Boolean
+    Return _streamTables IsNot Nothing AndAlso _streamTables.TryGetValue(streamKey, tableKeyValue)
+End Function
+
+Friend Function GetTableKeyValue(ByVal streamKey As Integer) As Integer
+    Return MapTableKey(streamKey)
+End Function
+
+''' <summary>The row MapRow recorded under a table's stream key and its saved row key (references in merged cells are resolved through it).</summary>
+Friend Function TryGetRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, ByRef row As Row) As Boolean
+    Return _RowIDToRowDictionary IsNot Nothing AndAlso _RowIDToRowDictionary.TryGetValue((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL), row)
+End Function
+
+Friend Function GetRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer) As Row
+    Dim row As Row = Nothing
+    Me.TryGetRow(tableKeyValue, rowKeyValue, row)
+    Return row
+End Function
+
 #End Region
 
 

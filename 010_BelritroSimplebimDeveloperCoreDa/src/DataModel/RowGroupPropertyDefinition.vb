@@ -263,10 +263,10 @@ Public Class RowGroupPropertyDefinition
         If merge Then
           ' When merging, the stored key is remapped before lookup, so the identity resolves in
           ' the receiving cube.
-          keyValue = cube.ReMapIdentityKeyValue(keyValue)
+          keyValue = cube.TranslateIdentityKey(keyValue)
         End If
 
-        _identity = cube.Identities.GetByKeyValue(keyValue)
+        _identity = cube.Identities(keyValue)
       End If
 
       count += 1

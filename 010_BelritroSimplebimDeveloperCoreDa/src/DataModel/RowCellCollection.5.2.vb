@@ -241,7 +241,7 @@ Partial Public MustInherit Class RowCellCollection
                 cell = AddUnsafe(column, referenceList, typeName)
 
             Case StreamFieldTypeCode.String
-                cell = AddUnsafe(column, reader.ReadString(), typeName)
+                cell = AddUnsafe(column, reader.ReadCachedString(), typeName)
 
             Case StreamFieldTypeCode.StringList
 

@@ -50,13 +50,14 @@ Public Enum UnitType
     SectionModulus
     SoundPower
     SpecificHeatCapacity
-    ' Other names and types parts 010, 015 and others use.
-    None = Unknown
+    ' Other types parts 010, 015 and others use.
     Energy
-    ' The unit types part 013's IFC4 wrappers name (Undefined: a column with no unit).
-    Undefined = Unknown
+    ' The unit types part 013's IFC4 wrappers name.
     SIPrefix
     Dimensionless
     Identifier
+    ' Other names of Unknown (a column with no unit), last so that the members above keep their own values.
+    None = Unknown
+    Undefined = Unknown
 End Enum
 End Namespace

@@ -1,3 +1,4 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
@@ -96,6 +97,48 @@ Public MustInherit Class CellValueBase
         Else
             Return CType(Me.DataType, [Enum]).CompareTo(other.DataType)
         End If
+    End Function
+
+    ''' <summary>
+    ''' Reads one value as AppendToStreamSection writes it (RowGroupPropertyDefinition's default value):
+    ''' the data type and aggregation type choose the layout; withFieldCode skips the code byte first.
+    ''' References are read past but give Nothing, as no table is at hand to resolve them.
+    ''' </summary>
+    Friend Shared Function ReadFromStreamSection(reader As StreamSectionReader, dataType As ColumnType, aggregationType As AggregationType, withFieldCode As Boolean) As CellValueBase
+        If withFieldCode Then reader.ReadByte()
+        Dim count As Integer = If(aggregationType = AggregationType.List, reader.ReadInt32(), 1)
+        Dim items As New List(Of CellValueBase)(count)
+        For index = 1 To count
+            Select Case dataType
+                Case ColumnType.Boolean : items.Add(New BooleanValue(reader.ReadBoolean()))
+                Case ColumnType.Double : items.Add(New DoubleValue(reader.ReadDouble()))
+                Case ColumnType.MeasureValue : items.Add(New MeasureValue(reader.ReadDouble()))
+                Case ColumnType.Integer : items.Add(New IntegerValue(reader.ReadInt32()))
+                Case ColumnType.Logical : items.Add(New LogicalValue(CType(reader.ReadInt32(), LogicalType)))
+                Case ColumnType.String : items.Add(New StringValue(If(aggregationType = AggregationType.List, reader.ReadString(), reader.ReadCachedString())))
+                Case ColumnType.Binary : items.Add(New BinaryValue(New Collections.ContiguousByteArray(reader)))
+                Case ColumnType.Date : items.Add(New DateValue(New Date(reader.ReadInt64())))
+                Case ColumnType.DateTime : items.Add(New DateTimeValue(New Date(reader.ReadInt64())))
+                Case ColumnType.TimeOfDay
+                    Dim time As New Date(reader.ReadInt64())
+                    items.Add(New TimeOfDayValue(New TimeOfDay(time.Hour, time.Minute, time.Second, time.Millisecond.ToString("000"), reader.ReadString())))
+                Case ColumnType.Reference
+                    If aggregationType = AggregationType.List Then reader.ReadInt64() Else reader.ReadInt32() : reader.ReadInt32()
+                Case Else
+                    Return Nothing
+            End Select
+        Next
+        If aggregationType <> AggregationType.List Then Return If(items.Count = 0, Nothing, items(0))
+        Select Case dataType
+            Case ColumnType.Boolean : Dim list As New BooleanValueList : For Each item As BooleanValue In items : list.AddItem(item.Value) : Next : Return list
+            Case ColumnType.Double : Dim list As New DoubleValueList : For Each item As DoubleValue In items : list.AddItem(item.Value) : Next : Return list
+            Case ColumnType.MeasureValue : Dim list As New MeasureValueList : For Each item As MeasureValue In items : list.AddItem(item) : Next : Return list
+            Case ColumnType.Integer : Dim list As New IntegerValueList : For Each item As IntegerValue In items : list.AddItem(item.Value) : Next : Return list
+            Case ColumnType.Logical : Dim list As New LogicalValueList : For Each item As LogicalValue In items : list.AddItem(item) : Next : Return list
+            Case ColumnType.String : Dim list As New StringValueList : For Each item As StringValue In items : list.AddItem(item.Value) : Next : Return list
+            Case ColumnType.TimeOfDay : Return New TimeOfDayValueList(items.Cast(Of TimeOfDayValue)())
+            Case Else : Return Nothing
+        End Select
     End Function
 
 #End Region

@@ -363,7 +363,7 @@ Namespace DataModel
 
                 If Not Me._collection Is Nothing Then
 
-                    Me._collection.Model.OnRowGroupClassificationChanged(e)
+                    Me._collection.InternalClassificationReassigned(e)
 
                 End If
 

@@ -289,7 +289,7 @@ Public Class RowGroupPropertyDefinition
 
         ElseIf UnitType = UnitType.SoundPressure Then
           If unitSymbol = "" Then
-            _unitOverride = New SoundPressureUnit(SoundPressureUnitName.dBA)
+            _unitOverride = New SoundPressureUnit(SoundPressureUnitName.Unknown) ' 009 has no dBA; its non-Pascal name is the "dB" unit
           End If
         End If
 

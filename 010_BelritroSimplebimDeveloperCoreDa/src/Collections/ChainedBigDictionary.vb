@@ -20,6 +20,15 @@ Namespace Collections
         ''' </summary>
         Private itemCount As Integer
 
+        ''' <summary>Creates the given number of empty buckets (m.StringValueTable passes 1021).</summary>
+        Public Sub New(ByVal bucketCount As Integer)
+            Me.bucketCount = bucketCount
+            ReDim Me.buckets(bucketCount - 1)
+            For i0 As Integer = 0 To bucketCount - 1
+                Me.buckets(i0) = New ChainedDictionary(Of TKey, TValue)()
+            Next
+        End Sub
+
         <MethodImpl(MethodImplOptions.NoInlining)>
         Public Sub Add(ByVal item As KeyValuePair(Of TKey, TValue)) _
             Implements ICollection(Of KeyValuePair(Of TKey, TValue)).Add

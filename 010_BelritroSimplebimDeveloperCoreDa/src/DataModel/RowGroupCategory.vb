@@ -253,7 +253,7 @@ Namespace DataModel
       ' are used as read.
       If merge Then classificationKey = cube.TranslateClassificationKey(classificationKey)
 
-      Me._classification = cube.Classifications(classificationKey)
+      Me._classification = cube.Classifications.Item(classificationKey)
       ' The field is set directly, so loading a True value does not run the duplicate removal.
       Me._containsUniqueRows = reader.ReadBoolean()
 

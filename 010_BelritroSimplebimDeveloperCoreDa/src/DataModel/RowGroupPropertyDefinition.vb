@@ -266,7 +266,7 @@ Public Class RowGroupPropertyDefinition
           keyValue = cube.TranslateIdentityKey(keyValue)
         End If
 
-        _identity = cube.Identities(keyValue)
+        _identity = cube.Identities.Item(keyValue)
       End If
 
       count += 1
@@ -289,7 +289,7 @@ Public Class RowGroupPropertyDefinition
 
         ElseIf UnitType = UnitType.SoundPressure Then
           If unitSymbol = "" Then
-            _unitOverride = New SoundPressureUnit(SoundPressureUnitName.Unknown) ' 009 has no dBA; its non-Pascal name is the "dB" unit
+            _unitOverride = New SoundPressureUnit(SoundPressureUnitName.Unknown)
           End If
         End If
 

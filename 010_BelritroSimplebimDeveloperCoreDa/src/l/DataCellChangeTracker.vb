@@ -8,29 +8,29 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Query
 Namespace Global.l
     ''' <summary>
     ''' Holds one key set per model; a model gets an entry on its first added cell and loses it on
-    ''' ClearModel or when its set returns 0 from IG564ikfh.
+    ''' ClearModel or when its set's Count falls to 0.
     ''' </summary>
     Friend Class DataCellChangeTracker
         Private _clientValue As Object
-        Private _cellKeysByModel As Dictionary(Of ModelKey, BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN)
+        Private _cellKeysByModel As Dictionary(Of ModelKey, Global.Cache.CellKeySet)
 
 
         Friend Sub New(ByRef ccb As CellValueBase)
-            _cellKeysByModel = New Dictionary(Of ModelKey, BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN)
+            _cellKeysByModel = New Dictionary(Of ModelKey, Global.Cache.CellKeySet)
             _clientValue = ccb
         End Sub
 
         Friend Sub AddCellForModel(ByRef c As Cell, modelKey As ModelKey)
-            Dim cell As BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN
+            Dim cell As Global.Cache.CellKeySet
             ' The set for a model is created on first use, so c.Key is passed to mc for new and
             ' existing models alike.
             If Not _cellKeysByModel.ContainsKey(modelKey) Then
-                cell = New BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN()
+                cell = New Global.Cache.CellKeySet()
                 _cellKeysByModel.Add(modelKey, cell)
             Else
                 cell = _cellKeysByModel(modelKey)
             End If
-            cell.mc(c.Key)
+            cell.Add(c.Key)
         End Sub
 
         Friend Sub AddCell(ByRef c As Cell)
@@ -42,11 +42,11 @@ Namespace Global.l
         Friend Sub RemoveCellForModel(c As Cell, modelKey As ModelKey)
             ' Removing a cell from an untracked model does nothing.
             If _cellKeysByModel.ContainsKey(modelKey) Then
-                Dim cell As BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN = _cellKeysByModel(modelKey)
-                cell.Ppa72RORy(c.Key)
+                Dim cell As Global.Cache.CellKeySet = _cellKeysByModel(modelKey)
+                cell.Remove(c.Key)
                 ' Dropping the emptied entry keeps ModelKeys and IsEmpty limited to models with
                 ' tracked cells.
-                If cell.IG564ikfh() = 0 Then
+                If cell.Count = 0 Then
                     _cellKeysByModel.Remove(modelKey)
                 End If
             End If
@@ -60,7 +60,7 @@ Namespace Global.l
             Get
                 Dim temp As List(Of ModelKey) = New List(Of ModelKey)()
 
-                For Each kvp As KeyValuePair(Of ModelKey, BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN) In _cellKeysByModel
+                For Each kvp As KeyValuePair(Of ModelKey, Global.Cache.CellKeySet) In _cellKeysByModel
                     temp.Add(kvp.Key)
                 Next
                 ' The list is a copy, so later adds and removes do not change the returned
@@ -86,14 +86,14 @@ Namespace Global.l
         Friend Sub ClearModel(m As Model)
             Dim mk As ModelKey = m.Key
             If _cellKeysByModel.ContainsKey(mk) Then
-                Call _cellKeysByModel(mk).PYeF9BPcg()
+                Call _cellKeysByModel(mk).Clear()
                 Call _cellKeysByModel.Remove(mk)
             End If
         End Sub
 
         Friend Function GetChangedRows(m As Model) As RowCollection
             Dim ck As CellKey
-            Dim cell As BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN
+            Dim cell As Global.Cache.CellKeySet
             Dim mk As ModelKey = m.Key
             Dim temp As RowCollection
             Dim row As Row
@@ -119,7 +119,7 @@ Namespace Global.l
         '目的のモデルに含まれる指定の属性のアイテムに対応するRowを列挙
         Friend Function GetChangedRowsByIdentity(m As Model, iden As IdentityBase) As RowCollection
             Dim ck As CellKey
-            Dim cell As BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN
+            Dim cell As Global.Cache.CellKeySet
             Dim col As ColumnBase = Nothing
             Dim row As Row = Nothing
 
@@ -144,7 +144,7 @@ Namespace Global.l
 
         Friend Function HasChangedIdentity(m As Model, iden As IdentityBase, ct As Belritro.simplebim.Developer.Core.DataCube.Query.TableCollection) As Boolean
             Dim ck As CellKey
-            Dim cell As BjsYMJZXN5WRlXY4bh.kAbRMtdAGsKWvWlraN
+            Dim cell As Global.Cache.CellKeySet
             Dim col As ColumnBase = Nothing
             Dim row As Row = Nothing
             Dim mk As ModelKey = m.Key

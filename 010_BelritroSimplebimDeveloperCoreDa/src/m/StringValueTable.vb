@@ -14,8 +14,8 @@ Namespace Global.m
     Friend Class StringValueTable
 
 #Region "Member Variables"
-        Private _entriesByText As ChainedBigDictionary(Of String, yR5pQkxsQZG33v86nM)
-        Private _entriesByIndex As ChainedBigDictionary(Of Integer, yR5pQkxsQZG33v86nM)
+        Private _entriesByText As ChainedBigDictionary(Of String, DataCellChangeTracker)
+        Private _entriesByIndex As ChainedBigDictionary(Of Integer, DataCellChangeTracker)
         Private _emptyValue As Object
         Private _emptyEntry As Object
         ''' <summary>
@@ -28,8 +28,8 @@ Namespace Global.m
 
 #Region "Constructors"
         Friend Sub New()
-            _entriesByText = New ChainedBigDictionary(Of String, yR5pQkxsQZG33v86nM)(1021)
-            _entriesByIndex = New ChainedBigDictionary(Of Integer, yR5pQkxsQZG33v86nM)(1021)
+            _entriesByText = New ChainedBigDictionary(Of String, DataCellChangeTracker)(1021)
+            _entriesByIndex = New ChainedBigDictionary(Of Integer, DataCellChangeTracker)(1021)
             _emptyValue = New StringValue(String.Empty)
             ' The empty value takes the current counter without raising it, and the next text gets
             ' the counter plus one, so the two never share an index within one table. Example:
@@ -41,7 +41,7 @@ Namespace Global.m
 #Region "Public Methods"
         Friend Function Register(ByRef cell As Cell, text As String) As StringValue
             Dim value As StringValue
-            Dim entry As yR5pQkxsQZG33v86nM
+            Dim entry As DataCellChangeTracker
             Dim cellValue As CellValueBase
             value = Nothing
             entry = Nothing
@@ -56,10 +56,10 @@ Namespace Global.m
                 ' FindRows checks it separately.
                 If _emptyEntry Is Nothing Then
                     cellValue = CType(_emptyValue, CellValueBase)
-                    _emptyEntry = New yR5pQkxsQZG33v86nM(cellValue)
-                    _entriesByIndex.Add(CType(_emptyValue, StringValue).Index, CType(_emptyEntry, yR5pQkxsQZG33v86nM))
+                    _emptyEntry = New DataCellChangeTracker(cellValue)
+                    _entriesByIndex.Add(CType(_emptyValue, StringValue).Index, CType(_emptyEntry, DataCellChangeTracker))
                 End If
-                CType(_emptyEntry, yR5pQkxsQZG33v86nM).Ppa72RORy(cell)
+                CType(_emptyEntry, DataCellChangeTracker).AddCell(cell)
                 Return CType(_emptyValue, StringValue)
             End If
             ' A new text gets the next index and is stored under both text and index. A known text
@@ -69,18 +69,18 @@ Namespace Global.m
                 _lastIndex += 1
                 value.Index = _lastIndex
                 cellValue = value
-                entry = New yR5pQkxsQZG33v86nM(cellValue)
+                entry = New DataCellChangeTracker(cellValue)
                 _entriesByText.Add(text, entry)
                 _entriesByIndex.Add(value.Index, entry)
             Else
-                value = CType(entry.BPmKgoACQ(), StringValue)
+                value = CType(entry.ClientValue, StringValue)
             End If
-            entry.Ppa72RORy(cell)
+            entry.AddCell(cell)
             Return value
         End Function
 
         Friend Function RegisterByIndex(ByRef cell As Cell, index As Integer) As StringValue
-            Dim entry As yR5pQkxsQZG33v86nM
+            Dim entry As DataCellChangeTracker
             entry = Nothing
             ' For an unknown index, a warning is reported, Nothing is returned and the cell is not
             ' linked.
@@ -88,13 +88,13 @@ Namespace Global.m
                 Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format(String.Empty, index))
                 Return Nothing
             End If
-            entry.Ppa72RORy(cell)
-            Return CType(entry.BPmKgoACQ(), StringValue)
+            entry.AddCell(cell)
+            Return CType(entry.ClientValue, StringValue)
         End Function
 
         Friend Function Unregister(ByRef cell As Cell) As Boolean
             Dim value As StringValue
-            Dim entry As yR5pQkxsQZG33v86nM
+            Dim entry As DataCellChangeTracker
             Dim removed As Boolean
             entry = Nothing
             If cell Is Nothing Then
@@ -111,7 +111,7 @@ Namespace Global.m
             value = CType(cell.Value, StringValue)
             ' The lookup is by text, so a cell holding the shared empty value is not found here.
             If _entriesByText.TryGetValue(value.Value, entry) Then
-                entry.IG564ikfh(cell)
+                entry.RemoveCell(cell)
                 Return removed
             End If
             Return False
@@ -120,7 +120,7 @@ Namespace Global.m
         Friend Sub RemoveUnusedValues()
             Dim keys As List(Of String)
             Dim indices As List(Of Integer)
-            Dim pair As KeyValuePair(Of String, yR5pQkxsQZG33v86nM)
+            Dim pair As KeyValuePair(Of String, DataCellChangeTracker)
             Dim key As String
             Dim index As Integer
             keys = New List(Of String)
@@ -128,9 +128,9 @@ Namespace Global.m
             ' Keys are gathered first and removed afterwards, so neither dictionary changes while
             ' it is being enumerated.
             For Each pair In _entriesByText
-                If pair.Value.AqtyuoyDo Then
+                If pair.Value.IsEmpty Then
                     keys.Add(pair.Key)
-                    indices.Add(CType(pair.Value.BPmKgoACQ(), StringValue).Index)
+                    indices.Add(CType(pair.Value.ClientValue, StringValue).Index)
                 End If
             Next
             For Each key In keys
@@ -142,18 +142,18 @@ Namespace Global.m
         End Sub
 
         Friend Sub RemoveModel(model As Model)
-            Dim pair As KeyValuePair(Of String, yR5pQkxsQZG33v86nM)
+            Dim pair As KeyValuePair(Of String, DataCellChangeTracker)
             Dim key As String
             Dim unusedKeys As List(Of String)
-            Dim entry As yR5pQkxsQZG33v86nM
+            Dim entry As DataCellChangeTracker
             unusedKeys = New List(Of String)
             For Each pair In _entriesByText
                 key = pair.Key
                 entry = pair.Value
                 ' Each entry first drops its links for the model, and only then is tested for
                 ' being unused.
-                entry.nWh10WgRJ(model)
-                If entry.AqtyuoyDo Then
+                entry.ClearModel(model)
+                If entry.IsEmpty Then
                     unusedKeys.Add(key)
                 End If
             Next
@@ -173,9 +173,9 @@ Namespace Global.m
                                   , tables As TableCollection) As RowCollection
             Dim isFirst As Boolean
             Dim text As String
-            Dim entry As yR5pQkxsQZG33v86nM
+            Dim entry As DataCellChangeTracker
             Dim included As Boolean
-            Dim pair As KeyValuePair(Of String, yR5pQkxsQZG33v86nM)
+            Dim pair As KeyValuePair(Of String, DataCellChangeTracker)
             Dim identityRows As RowCollection
             Dim entryRows As RowCollection
             isFirst = True
@@ -192,7 +192,7 @@ Namespace Global.m
                         ' An empty table collection means no table restriction.
                         If tables.Count > 0 Then
                             entry = pair.Value
-                            included = entry.iXeUZuBox(model, id, tables)
+                            included = entry.HasChangedIdentity(model, id, tables)
                         Else
                             included = True
                         End If
@@ -206,7 +206,7 @@ Namespace Global.m
                             Next
                             If Not mismatch Then
                                 entry = pair.Value
-                                entryRows = entry.JBepKFP3u(model, id)
+                                entryRows = entry.GetChangedRowsByIdentity(model, id)
                                 If tables.Count > 0 AndAlso entryRows.Count > 0 Then
                                     RemoveRowsOutsideTables(entryRows, tables)
                                 End If
@@ -217,7 +217,7 @@ Namespace Global.m
                     ' The empty value is not among the text keys, so the loop above never tests
                     ' it.
                     If _emptyEntry IsNot Nothing Then
-                        If tables.Count = 0 OrElse CType(_emptyEntry, yR5pQkxsQZG33v86nM).iXeUZuBox(model, id, tables) Then
+                        If tables.Count = 0 OrElse CType(_emptyEntry, DataCellChangeTracker).HasChangedIdentity(model, id, tables) Then
                             Dim mismatch As Boolean = False
                             For Each v As String In values
                                 If Not Engine.ResolveStringMatch(String.Empty, stringOperator, caseSensitive, v) Then
@@ -226,7 +226,7 @@ Namespace Global.m
                                 End If
                             Next
                             If Not mismatch Then
-                                entryRows = CType(_emptyEntry, yR5pQkxsQZG33v86nM).JBepKFP3u(model, id)
+                                entryRows = CType(_emptyEntry, DataCellChangeTracker).GetChangedRowsByIdentity(model, id)
                                 If tables.Count > 0 AndAlso entryRows.Count > 0 Then
                                     RemoveRowsOutsideTables(entryRows, tables)
                                 End If
@@ -250,25 +250,25 @@ Namespace Global.m
                         ' An empty query with Equal can only match the shared empty value.
                         If String.IsNullOrEmpty(s) AndAlso stringOperator = StringOperator.Equal Then
                             If _emptyEntry IsNot Nothing Then
-                                identityRows = CType(_emptyEntry, yR5pQkxsQZG33v86nM).JBepKFP3u(model, id)
+                                identityRows = CType(_emptyEntry, DataCellChangeTracker).GetChangedRowsByIdentity(model, id)
                             End If
                         ElseIf stringOperator = StringOperator.Equal And caseSensitive Then
                             If _entriesByText.ContainsKey(s) Then
                                 entry = _entriesByText(s)
-                                identityRows = entry.JBepKFP3u(model, id)
+                                identityRows = entry.GetChangedRowsByIdentity(model, id)
                             End If
                         Else
                             For Each pair In _entriesByText
                                 text = pair.Key
                                 If Engine.ResolveStringMatch(text, stringOperator, caseSensitive, s) Then
                                     entry = pair.Value
-                                    entryRows = entry.JBepKFP3u(model, id)
+                                    entryRows = entry.GetChangedRowsByIdentity(model, id)
                                     identityRows.Merge(entryRows)
                                 End If
                             Next
                             If _emptyEntry IsNot Nothing Then
                                 If Engine.ResolveStringMatch(String.Empty, stringOperator, caseSensitive, s) Then
-                                    entryRows = CType(_emptyEntry, yR5pQkxsQZG33v86nM).JBepKFP3u(model, id)
+                                    entryRows = CType(_emptyEntry, DataCellChangeTracker).GetChangedRowsByIdentity(model, id)
                                     identityRows.Merge(entryRows)
                                 End If
                             End If
@@ -291,11 +291,11 @@ Namespace Global.m
         ''' it.
         ''' </summary>
         Friend Function GetValue(index As Integer) As StringValue
-            Return CType(_entriesByIndex(index).BPmKgoACQ(), StringValue)
+            Return CType(_entriesByIndex(index).ClientValue, StringValue)
         End Function
 
         Friend Function GetText(index As Integer) As String
-            Return CType(_entriesByIndex(index).BPmKgoACQ(), StringValue).Value
+            Return CType(_entriesByIndex(index).ClientValue, StringValue).Value
         End Function
 
         ''' <summary>
@@ -303,15 +303,15 @@ Namespace Global.m
         ''' EmptyValueIndex for it.
         ''' </summary>
         Friend Function GetIndex(text As String) As Integer
-            Dim entry As yR5pQkxsQZG33v86nM = Nothing
+            Dim entry As DataCellChangeTracker = Nothing
             If Not _entriesByText.TryGetValue(text, entry) Then
                 Return -1
             End If
-            Return CType(entry.BPmKgoACQ(), StringValue).Index
+            Return CType(entry.ClientValue, StringValue).Index
         End Function
 
         Friend Function TryGetIndex(text As String, ByRef index As Integer) As Boolean
-            Dim entry As yR5pQkxsQZG33v86nM
+            Dim entry As DataCellChangeTracker
             entry = Nothing
             ' Empty text returns False, and index is left unchanged whenever False is returned.
             If String.IsNullOrEmpty(text) Then
@@ -320,7 +320,7 @@ Namespace Global.m
             If Not _entriesByText.TryGetValue(text, entry) Then
                 Return False
             End If
-            index = CType(entry.BPmKgoACQ(), StringValue).Index
+            index = CType(entry.ClientValue, StringValue).Index
             Return True
         End Function
 

@@ -736,6 +736,7 @@ Private _streamTables As Dictionary(Of Integer, Integer)
 Private _streamColumns As Dictionary(Of Integer, Integer)
 Private _streamActors3D As Dictionary(Of Integer, Integer)
 Private _streamActors2D As Dictionary(Of Integer, Integer)
+Private _streamRows As Dictionary(Of Integer, Integer)
 
 Private Shared Function TranslateStreamKey(ByVal map As Dictionary(Of Integer, Integer), ByVal streamKey As Integer) As Integer
     Dim key As Integer
@@ -790,7 +791,55 @@ End Function
 Friend Sub MapRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, ByVal row As Row)
     If _RowIDToRowDictionary Is Nothing Then _RowIDToRowDictionary = New Dictionary(Of Long, Row)
     _RowIDToRowDictionary((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL)) = row
+    MapStreamKey(_streamRows, rowKeyValue, row.KeyValue)
 End Sub
+
+''' <summary>A row found by the table's stream key and its saved row key (a row LoadRows mapped while merging).</summary>
+Friend Function TryGetRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, ByRef row As Row) As Boolean
+    Return _RowIDToRowDictionary IsNot Nothing AndAlso _RowIDToRowDictionary.TryGetValue((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL), row)
+End Function
+
+Friend Function GetRow(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer) As Row
+    Return _RowIDToRowDictionary((CLng(tableKeyValue) << 32) Or (CLng(rowKeyValue) And &HFFFFFFFFL))
+End Function
+
+''' <summary>The cube key of a table the stream being merged holds under streamKey.</summary>
+Friend Function TryGetTableKeyValue(ByVal streamKey As Integer, ByRef key As Integer) As Boolean
+    Return _streamTables IsNot Nothing AndAlso _streamTables.TryGetValue(streamKey, key)
+End Function
+
+Friend Function GetTableKeyValue(ByVal streamKey As Integer) As Integer
+    Return _streamTables(streamKey)
+End Function
+
+''' <summary>The stream key a table was read under (the reverse of MapTableKey); the row map is keyed by it.</summary>
+Friend Function StreamTableKey(ByVal key As Integer) As Integer
+    If _streamTables IsNot Nothing Then
+        For Each pair In _streamTables
+            If pair.Value = key Then Return pair.Key
+        Next
+    End If
+    Return key
+End Function
+
+''' <summary>The key a merged reference geometry got (the map ReferenceGeometries.DeserializeBinary returns).</summary>
+Friend Function TranslateReferenceGeometryKey(ByVal streamKey As Integer) As Integer
+    Return TranslateStreamKey(_streamReferenceGeometries, streamKey)
+End Function
+
+''' <summary>Reads a row key; when merging, the key the row got (MapRow keeps the saved-to-new row keys).</summary>
+Friend Function ReadRowKey(ByVal reader As StreamSectionReader, ByVal merge As Boolean) As Integer
+    Dim rowKeyValue As Integer = reader.ReadInt32()
+    If merge Then Return TranslateStreamKey(_streamRows, rowKeyValue)
+    Return rowKeyValue
+End Function
+
+''' <summary>Reads a 3D geometry node key; when merging, the key the node got.</summary>
+Friend Function ReadNodeKey(ByVal reader As StreamSectionReader, ByVal merge As Boolean) As Integer
+    Dim nodeKeyValue As Integer = reader.ReadInt32()
+    If merge Then Return TranslateNodeKey(nodeKeyValue)
+    Return nodeKeyValue
+End Function
 
 #End Region
 
@@ -824,6 +873,7 @@ Public Sub MergeStream(ByVal stream As FileStream, ByVal modelViewLoader As IMod
     _streamModels = Nothing
     _streamReferenceGeometries = Nothing
     _RowIDToRowDictionary = Nothing
+    _streamRows = Nothing
     _streamActors3D = New Dictionary(Of Integer, Integer)
     _streamActors2D = New Dictionary(Of Integer, Integer)
 

@@ -57,14 +57,14 @@ Namespace DataModel
                 writer.WriteInt32(Count)
 
                 For Each model As Model In Me
-                    model.Wogclpl3wy(writer)
+                    model.Serialize(writer)
                 Next
             Else
 
                 writer.WriteInt32(modelCollection.Count)
 
                 For Each model As Model In modelCollection
-                    model.Wogclpl3wy(writer)
+                    model.Serialize(writer)
                 Next
             End If
         End Sub

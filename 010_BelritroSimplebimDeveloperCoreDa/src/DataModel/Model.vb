@@ -23,9 +23,7 @@ Partial Public NotInheritable Class Model
     Private _tables As ModelTableCollection
     Private _groups As ModelRowGroupCollection
 
-    Private _defaultCategoryKeyValue As Integer = -1
     Private _projectionReferenceValues As Dictionary(Of Int32, ReferenceValueList)
-    Private _appearance2DDefaultKeyValue As Int32 = -1
     Private _appearance2DReferenceValues As Dictionary(Of Int32, ReferenceValueList)
 
     Private _modelViews As ModelViewCollection
@@ -117,7 +115,7 @@ Partial Public NotInheritable Class Model
                 ' Blank or whitespace-only unit names are skipped without a warning.
                 If Not String.IsNullOrWhiteSpace(unitName) Then
                     If unitName.StartsWith("Monetary - ") Then
-                        unitName = unitName.Substring(9)
+                        unitName = unitName.Substring("Monetary - ".Length)
                         unitDefinition = New MonetaryUnit(unitName)
                     ElseIf unitName.Equals("Monetary", StringComparison.OrdinalIgnoreCase) OrElse unitName.Equals("$", StringComparison.OrdinalIgnoreCase) Then
                         unitDefinition = New MonetaryUnit(unitName)
@@ -138,22 +136,22 @@ Partial Public NotInheritable Class Model
             reader.ThrowUnsupportedVersion(String.Format("Unsupported metadata section version '{0}'.", unitsSectionVersion))
         End If
 
-        Dim defaultCategoryKeyValue = reader.ReadInt32()
-        ' A value of -1 means no default category and is kept as it is. Other keys are remapped
+        Dim geometry3DKeyValue = reader.ReadInt32()
+        ' The key of the model's 3D reference geometry; -1 means none and is kept as it is. Other keys are remapped
         ' only when merging.
-        If mergeToExistingCube AndAlso defaultCategoryKeyValue <> -1 Then
-            defaultCategoryKeyValue = _cube.Y0lj1tlX4C(defaultCategoryKeyValue)
+        If mergeToExistingCube AndAlso geometry3DKeyValue <> -1 Then
+            geometry3DKeyValue = _cube.TranslateReferenceGeometryKey(geometry3DKeyValue)
         End If
-        _defaultCategoryKeyValue = defaultCategoryKeyValue
+        _referenceGeometry3DIndex = geometry3DKeyValue
 
-        ' Only this section type stores a default 2D appearance key. For other types the field
-        ' keeps -1.
+        ' Only this section type stores the 2D reference geometry key. For other types the model
+        ' keeps none.
         If modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
-            Dim appearance2DDefaultKeyValue As Int32 = reader.ReadInt32()
-            If mergeToExistingCube AndAlso appearance2DDefaultKeyValue <> -1 Then
-                appearance2DDefaultKeyValue = _cube.Y0lj1tlX4C(appearance2DDefaultKeyValue)
+            Dim geometry2DKeyValue As Int32 = reader.ReadInt32()
+            If mergeToExistingCube AndAlso geometry2DKeyValue <> -1 Then
+                geometry2DKeyValue = _cube.TranslateReferenceGeometryKey(geometry2DKeyValue)
             End If
-            _appearance2DDefaultKeyValue = appearance2DDefaultKeyValue
+            _reference2DID = geometry2DKeyValue
         End If
 
         If ReferenceGeometry3D IsNot Nothing Then
@@ -185,7 +183,7 @@ Partial Public NotInheritable Class Model
         'Classification definitions
         Dim classificationsCount = reader.ReadInt32()
         For i = 1 To classificationsCount
-            Tables.QfDq3hgrtV(reader, mergeToExistingCube)
+            Tables.LoadColumns(reader, mergeToExistingCube)
         Next
         Settings.Remove($"Decimator.PointOfOrigo")
 
@@ -197,7 +195,7 @@ Partial Public NotInheritable Class Model
         ' record starts with a table key, which ReadTable resolves.
         For tableIndex = 1 To modelTableCount
             Dim table = ReadTable(reader, mergeToExistingCube)
-            Dim referenceKeyValue = parent.WeIjNAdmW1(table.KeyValue)
+            Dim referenceKeyValue = parent.StreamTableKey(table.KeyValue)
             Tables.LoadRows(reader, modelSectionType, mergeToExistingCube, table, referenceKeyValue, invalidActors)
         Next
 
@@ -205,8 +203,8 @@ Partial Public NotInheritable Class Model
         Dim cellTableCount = reader.ReadInt32()
         For tableIndex = 1 To cellTableCount
             Dim table = ReadTable(reader, mergeToExistingCube)
-            Dim referenceKeyValue = parent.WeIjNAdmW1(table.KeyValue)
-            Tables.rfAqVJEVO2(reader, mergeToExistingCube, validateReferencesInStream, dropInvalidReferencesInStream, table, referenceKeyValue)
+            Dim referenceKeyValue = parent.StreamTableKey(table.KeyValue)
+            Tables.LoadCells(reader, mergeToExistingCube, validateReferencesInStream, dropInvalidReferencesInStream, table, referenceKeyValue)
         Next
         ReadGroupCategoryDefinitions(reader, mergeToExistingCube)
 
@@ -219,7 +217,7 @@ Partial Public NotInheritable Class Model
             ' The upper bound is read once before the loop starts, so the stream holds one map
             ' count followed by that many maps.
             For mapIndex = 1 To reader.ReadInt32()
-                Dim mapKeyValue As Int32 = _cube.ds2j8Ww9d6(reader, mergeToExistingCube)
+                Dim mapKeyValue As Int32 = _cube.ReadRowKey(reader, mergeToExistingCube)
                 Dim geometryNodeMap As GeometryNodeToRowMap = New GeometryNodeToRowMap()
                 Dim nodeKeyValue As Integer
                 Dim rowKeyValue As Integer
@@ -228,8 +226,8 @@ Partial Public NotInheritable Class Model
                 Kimm6vhmkL.Add(mapKeyValue, geometryNodeMap)
 
                 For nodeIndex = 1 To reader.ReadInt32()
-                    nodeKeyValue = _cube.VFEjWgfBPZ(reader, mergeToExistingCube)
-                    rowKeyValue = _cube.ds2j8Ww9d6(reader, mergeToExistingCube)
+                    nodeKeyValue = _cube.ReadNodeKey(reader, mergeToExistingCube)
+                    rowKeyValue = _cube.ReadRowKey(reader, mergeToExistingCube)
                     geometryNodeMap.AddOrReplace(nodeKeyValue, rowKeyValue)
                 Next
             Next

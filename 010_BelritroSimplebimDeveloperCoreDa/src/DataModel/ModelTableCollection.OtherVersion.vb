@@ -239,62 +239,6 @@ Namespace DataModel
             Next
         End Sub
 
-        Friend Sub LoadCells(reader As StreamSectionReader, isExportMode As Boolean, keepValues As Boolean, keepUnits As Boolean, table As Table, tableKeyValue As Integer)
-            Dim i As Integer
-            Dim j As Integer
-            Dim rowKeyValue As Integer
-            Dim row As Row
-            Dim value As String
-            Dim status As CellStatus
-            Dim columnKeyValue As Integer
-            Dim modelCube As Cube
-            Dim cellCount As Integer
-
-            row = Nothing
-            modelCube = m_myModel.Cube
-
-            For i = 1 To reader.ReadInt32()
-                rowKeyValue = reader.ReadInt32()
-                If isExportMode Then
-                    ' In export mode a row is found only through the mapping that LoadRows
-                    ' recorded under the same tableKeyValue and saved row key. A row with no
-                    ' mapping still has its cells read and discarded, three fields each, so the
-                    ' reader ends up at the start of the next row record.
-                    If Not modelCube.TryGetMappedRow(tableKeyValue, rowKeyValue, row) Then
-                        cellCount = reader.ReadInt32()
-                        For j = 1 To cellCount
-                            reader.ReadInt32()
-                            reader.ReadString()
-                            reader.ReadInt32()
-                        Next
-                        Continue For
-                    End If
-                Else
-                    row = table.Rows(rowKeyValue)
-                End If
-
-                cellCount = reader.ReadInt32()
-                For j = 1 To cellCount
-                    columnKeyValue = reader.ReadInt32()
-                    If isExportMode Then
-                        ' Column keys were remapped by MapColumnKey while the columns loaded. In
-                        ' export mode, columns must therefore be loaded before cells, or the
-                        ' translation finds no target column.
-                        columnKeyValue = modelCube.TranslateColumnKey(columnKeyValue)
-                    End If
-                    value = reader.ReadString()
-                    status = CType(reader.ReadInt32(), CellStatus)
-                    ' Only an available cell passes the reader on to LoadValue. Any other status
-                    ' is stored as it is, together with the raw text read above.
-                    If status = CellStatus.Available Then
-                        row.Cells.LoadValue(reader, columnKeyValue, isExportMode, keepValues, keepUnits, value)
-                    Else
-                        row.Cells.SetStatus(columnKeyValue, status, value)
-                    End If
-                Next
-            Next
-        End Sub
-
         ''' <summary>
         ''' This reads the same cell layout as LoadCells: a counted list of rows, each with a
         ''' counted list of column key, value text and status.

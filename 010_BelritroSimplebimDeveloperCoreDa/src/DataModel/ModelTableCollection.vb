@@ -1150,6 +1150,66 @@ ExitFunction:
         End Sub
 
         ''' <summary>
+        ''' Reads the cells Table.WriteTableReferenceData writes; the two flags go on to the reference values
+        ''' (validate them, drop the invalid ones).
+        ''' </summary>
+        Friend Sub LoadCells(reader As StreamSectionReader, isExportMode As Boolean, validateReferences As Boolean, dropInvalidReferences As Boolean, table As Table, tableKeyValue As Integer)
+            Dim i As Integer
+            Dim j As Integer
+            Dim rowKeyValue As Integer
+            Dim row As Row
+            Dim value As String
+            Dim status As CellStatus
+            Dim columnKeyValue As Integer
+            Dim modelCube As Cube
+            Dim cellCount As Integer
+
+            row = Nothing
+            modelCube = m_myModel.Cube
+
+            For i = 1 To reader.ReadInt32()
+                rowKeyValue = reader.ReadInt32()
+                If isExportMode Then
+                    ' In export mode a row is found only through the mapping that LoadRows
+                    ' recorded under the same tableKeyValue and saved row key. A row with no
+                    ' mapping still has its cells read and discarded, three fields each, so the
+                    ' reader ends up at the start of the next row record.
+                    If Not modelCube.TryGetRow(tableKeyValue, rowKeyValue, row) Then
+                        cellCount = reader.ReadInt32()
+                        For j = 1 To cellCount
+                            reader.ReadInt32()
+                            reader.ReadString()
+                            reader.ReadInt32()
+                        Next
+                        Continue For
+                    End If
+                Else
+                    row = table.Rows(rowKeyValue)
+                End If
+
+                cellCount = reader.ReadInt32()
+                For j = 1 To cellCount
+                    columnKeyValue = reader.ReadInt32()
+                    If isExportMode Then
+                        ' Column keys were remapped by MapColumnKey while the columns loaded. In
+                        ' export mode, columns must therefore be loaded before cells, or the
+                        ' translation finds no target column.
+                        columnKeyValue = modelCube.MapColumnKey(columnKeyValue)
+                    End If
+                    value = reader.ReadString()
+                    status = CType(reader.ReadInt32(), CellStatus)
+                    ' Only an available cell passes the reader on to LoadValue. Any other status
+                    ' is stored as it is, together with the raw text read above.
+                    If status = CellStatus.Available Then
+                        row.Cells.LoadValue(reader, columnKeyValue, isExportMode, validateReferences, dropInvalidReferences, value)
+                    Else
+                        row.Cells.SetStatus(columnKeyValue, status, value)
+                    End If
+                Next
+            Next
+        End Sub
+
+        ''' <summary>
         ''' The row record is read in this order: row key, flag with 3D appearance string, then for
         ''' formats 67, 79 and 80 a flag with a 3D appearance node, a flag with a 2D appearance
         ''' string and a flag with a 2D appearance node. Next come a flag with counted 3D geometry
@@ -1190,7 +1250,7 @@ ExitFunction:
                 Select Case saveMode
                     Case Cube.SaveFormat.Version67, Cube.SaveFormat.Version79, Cube.SaveFormat.Version80
                         If reader.ReadBoolean() Then
-                            row.Appearance3DNodeOverride.Load(reader, isExportMode, Me.Cube)
+                            row.Appearance3DNodeOverride.DeserializeFromCubeStream(reader, isExportMode, Me.Cube)
                         End If
                 End Select
 
@@ -1200,7 +1260,7 @@ ExitFunction:
                             row.SetAppearance2DOverride(reader.ReadString())
                         End If
                         If reader.ReadBoolean() Then
-                            row.Appearance2DNodeOverride.Load(reader, isExportMode, Me.Cube)
+                            row.Appearance2DNodeOverride.ReadContent(reader, isExportMode, Me.Cube)
                         End If
                 End Select
 

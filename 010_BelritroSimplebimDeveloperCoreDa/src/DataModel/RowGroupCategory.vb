@@ -251,9 +251,9 @@ Namespace DataModel
 
       ' When merging, stored keys are translated to this cube's keys before lookup. Otherwise they
       ' are used as read.
-      If merge Then classificationKey = cube.GetMergedClassificationKey(classificationKey)
+      If merge Then classificationKey = cube.TranslateClassificationKey(classificationKey)
 
-      Me._classification = cube.Classifications.GetByKeyValue(classificationKey)
+      Me._classification = cube.Classifications.Item(classificationKey)
       ' The field is set directly, so loading a True value does not run the duplicate removal.
       Me._containsUniqueRows = reader.ReadBoolean()
 
@@ -264,7 +264,7 @@ Namespace DataModel
         For i As Int32 = 1 To tablefilterLength
           Dim tableKey As Int32 = reader.ReadInt32()
 
-          If merge Then tableKey = cube.GetMergedTableKey(tableKey)
+          If merge Then tableKey = cube.MapTableKey(tableKey)
 
           Me._tablefilter.Add(tableKey)
         Next

@@ -263,10 +263,10 @@ Public Class RowGroupPropertyDefinition
         If merge Then
           ' When merging, the stored key is remapped before lookup, so the identity resolves in
           ' the receiving cube.
-          keyValue = cube.ReMapIdentityKeyValue(keyValue)
+          keyValue = cube.TranslateIdentityKey(keyValue)
         End If
 
-        _identity = cube.Identities.GetByKeyValue(keyValue)
+        _identity = cube.Identities.Item(keyValue)
       End If
 
       count += 1
@@ -289,7 +289,7 @@ Public Class RowGroupPropertyDefinition
 
         ElseIf UnitType = UnitType.SoundPressure Then
           If unitSymbol = "" Then
-            _unitOverride = New SoundPressureUnit(SoundPressureUnitName.dBA)
+            _unitOverride = New SoundPressureUnit(SoundPressureUnitName.Unknown)
           End If
         End If
 

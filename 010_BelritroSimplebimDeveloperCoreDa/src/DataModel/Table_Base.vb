@@ -963,7 +963,7 @@ Namespace DataModel
                     writer.WriteBoolean(False)
                 Else
                     writer.WriteBoolean(True)
-                    rw.Appearance3DNodeOverride.Serialize(writer)
+                    rw.Appearance3DNodeOverride.SerializeToCubeStream(writer)
                 End If
 
                 ' 2D appearance
@@ -979,7 +979,7 @@ Namespace DataModel
                     writer.WriteBoolean(False)
                 Else
                     writer.WriteBoolean(True)
-                    rw.Appearance2DNodeOverride.Serialize(writer)
+                    rw.Appearance2DNodeOverride.WriteContent(writer)
                 End If
 
                 ' ReferenceGeometry3D - RowReferenceGeometry3D

@@ -55,7 +55,7 @@ Namespace DataModel.Helpers
                 Return False
             End If
             Dim nodes As ReadOnlyCollection(Of ReferenceGeometry.Geometry3DLeafNode)
-            nodes = actor.Geometry3D.GetLeafNodes()
+            nodes = actor.GeometryNode.GetLeafNodes()
             If nodes Is Nothing OrElse nodes.Count = 0 Then
                 Return False
             End If

@@ -34,7 +34,7 @@ Partial Public NotInheritable Class ActorHelper
 
     Public Shared Function IsClockWisePolygon2D(points() As Double, pointsHaveZ As Boolean) As Boolean
 
-        Return IsClockwiseHelper(points, pointsHaveZ, False)
+        Return IsClockWisePolygon2D(points, pointsHaveZ, False)
     End Function
 
 #End Region

@@ -223,7 +223,7 @@ Partial Public NotInheritable Class ActorHelper
         ' winding of the original points.
         If checkClockwise Then
             transformedVerticesArray =
-                Simplebim.Developer.Core.Application.ConvertHelper.InputArrayToFloatingArray(
+                MakeClockWisePolygon2D(
                     transformedVerticesArray,
                     True,
                     True,
@@ -270,8 +270,7 @@ Partial Public NotInheritable Class ActorHelper
                 ' Each inner boundary is passed through the orientation check on its own,
                 ' independently of the outer boundary.
                 If checkClockwise Then
-                    bInnerList = Simplebim.Developer.Core.
-                        Application.ConvertHelper.InputArrayToFloatingArray(bInnerList, True, True, face.HasNormals)
+                    bInnerList = MakeClockWisePolygon2D(bInnerList, True, True, face.HasNormals)
                 End If
                 transformedVerticesList.Add(bInnerList)
             Next

@@ -138,7 +138,7 @@ Partial Public NotInheritable Class ActorHelper
         ' written stays 0.
         Dim material As Double() = New Double(14) {}
 
-        Dim surfaceColor As Color = appearance.SurfaceColor
+        Dim surfaceColor As Color = appearance.Color
         Dim diffuseColor As Color = appearance.DiffuseColor.Color
         Dim specularColor As Color = appearance.SpecularColor.Color
         Dim reflectionColor As Color = appearance.ReflectionColor.Color
@@ -259,15 +259,15 @@ Partial Public NotInheritable Class ActorHelper
     ''' </summary>
     Public Shared Sub GetActorMaterials2D(modelview As ModelView, model As Model, actorKey As Integer, ByRef material As Double())
         Dim motherRow As RowView = Nothing
-        motherRow = modelview.GetActor2DMotherRow(actorKey)
+        motherRow = modelview.GetActor2DMotherRow(New Actor2DKey(actorKey))
 
         Dim actor As Actor2D = Nothing
-        If Not model.Geometry2D.Actors.TryGetActor(actorKey, actor) Then
+        If Not model.ReferenceGeometry2D.Actors.TryGetActor(actorKey, actor) Then
             Return
         End If
 
         Dim rootNode As Geometry2DNodeBase = Nothing
-        rootNode = actor.RootNode
+        rootNode = actor.TopNode
         If rootNode Is Nothing Then
             Return
         End If

@@ -19,22 +19,6 @@ Public Class RowGroupRule
         TargetModelChangedHandler(query.TargetModel)
     End Sub
 
-    Friend Sub New(reader As StreamSectionReader, merge As Boolean, targetModel As Model)
-        ' The read order must match Serialize: the flag first, then the query.
-        _useAndLogic = reader.ReadBoolean
-        _query = New ModelRowQuery(reader, merge, targetModel)
-        TargetModelChangedHandler(targetModel)
-    End Sub
-
-    Friend Sub Serialize(writer As StreamSectionWriter)
-        writer.WriteBoolean(_useAndLogic)
-        If _query Is Nothing Then
-            ' A missing query is written as a single integer 0 where the query data would go.
-            writer.WriteInt32(0)
-        Else
-            _query.Serialize(writer)
-        End If
-    End Sub
 
     Public Property Query As ModelRowQuery
         Set(value As ModelRowQuery)

@@ -5,6 +5,14 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
 Namespace ReferenceGeometry
     Partial Public NotInheritable Class ReferenceGeometry3D
+        Implements IUniModelMember
+
+        ''' <summary>What the actors of this geometry link to as their model member (Actor3D.InitActor3D): the geometry its models share.</summary>
+        Friend ReadOnly Property UniModelMember As IUniModelMember
+            Get
+                Return Me
+            End Get
+        End Property
 
         Private m_geometryItems As ReferenceGeometryItemCollection
 

@@ -59,7 +59,7 @@ Namespace DataModel.Helpers
             Dim item As ColumnBase = Nothing
             ' The table is taken from the column found for the cell key's column key value. On a
             ' miss, table is left unchanged.
-            If Not (Me.m_Model.Tables.TryGetItem(key.ColumnKeyValue, item)) Then
+            If Not (Me.m_Model.Tables.TryGetColumn(key.ColumnKeyValue, item)) Then
                 Return False
             Else
                 table = item.Table

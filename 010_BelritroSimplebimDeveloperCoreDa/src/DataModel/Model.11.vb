@@ -51,6 +51,27 @@ Namespace DataModel
 
 #Region " RowGroupClassification "
 
+    Friend Sub OnRowGroupClassificationChanged(ByVal args As RowGroupClassificationChangedEventArgs)
+      ' Temporary groups return before the group collection or any view is touched.
+      If args.Group.IsTemporary Then
+        Return
+      End If
+      ' The model's own group collection handles the classification change before any view does.
+      Me.Groups.InternalClassificationReassigned(args)
+      For Each view As ModelView In Me.ModelViews
+        view.modelview_rowgroupclassificationchanged(args)
+      Next
+      If args.Group.IsTemporary Then
+        Return
+      End If
+      If Me.mCOmeXm17j Then
+        If Me.JNLmcltWgp Then
+          Me.xUBm8qwxnq.Add(args)
+        End If
+      Else
+        RaiseEvent RowGroupClassificationChanged(Me, args)
+      End If
+    End Sub
 
 #End Region
 

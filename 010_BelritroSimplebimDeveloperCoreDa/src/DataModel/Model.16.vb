@@ -125,6 +125,11 @@ Partial Public NotInheritable Class Model
         Return Kimm6vhmkL.Remove(rowKeyValue)
     End Function
 
+    ''' <summary>A disposed row (Row.DisposeInternal) leaves the model: its geometry node map, kept under its key, goes.</summary>
+    Friend Sub UnregisterRow(row As Row)
+        RemoveGeometryNodeToRowMap(row.KeyValue)
+    End Sub
+
     Friend Function TryGetGeometryNodeToRowMap(rowKeyValue As Integer, ByRef map As GeometryNodeToRowMap) As Boolean
         Return Kimm6vhmkL.TryGetValue(rowKeyValue, map)
     End Function

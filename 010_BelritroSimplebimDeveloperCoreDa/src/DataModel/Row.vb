@@ -1509,7 +1509,7 @@ Namespace DataModel
             ' when present.
             If Me.Model.ModelViews IsNot Nothing Then
                 For Each modelView As DataModelView.ModelView In Me.Model.ModelViews
-                    modelView.RemoveReference(Me.Reference)
+                    modelView.OnRowRemoved(Me.Reference)
                 Next
             End If
 

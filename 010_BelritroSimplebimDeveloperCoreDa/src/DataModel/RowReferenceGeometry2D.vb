@@ -198,7 +198,7 @@ Namespace DataModel
                     Else
                         'upgrade to columns...
                         actorHashKeys = New HashSet(Of Integer)()
-                        For Each k In actorListKeys
+                        For Each k As Integer In actorListKeys
                             actorHashKeys.Add(k)
                         Next
                         actorHashKeys.Add(key)
@@ -312,7 +312,7 @@ Namespace DataModel
                             'switch the mode...
                             'collect the keys
                             actorListKeys = New List(Of Integer)()
-                            For Each k In actorHashKeys
+                            For Each k As Integer In actorHashKeys
                                 actorListKeys.Add(k)
                             Next
                             actorHashKeys = Nothing

@@ -679,12 +679,12 @@ Namespace DataModelView
             If Me.HasAppearance3DNodeOverride Then
                 ' Nodes overridden on this view are resolved through the full view chain: node,
                 ' row, table, model view, model row.
-                For Each k In Me.Appearance3DNodeOverride
+                For Each k As Geometry3DNodeKey In Me.Appearance3DNodeOverride
                     d.SetNodeAppearance(k, Me.GetAppearance3DNodeInfo(k))
                 Next
             End If
             If Me.ModelRow.HasAppearance3DNodeOverride Then
-                For Each k In Me.ModelRow.Appearance3DNodeOverride
+                For Each k As Geometry3DNodeKey In Me.ModelRow.Appearance3DNodeOverride
                     ' Model row node entries are added only where d(k) is False, so entries set
                     ' from this view's node overrides are kept. These entries come from the model
                     ' row alone, without the view-level layers.
@@ -755,12 +755,12 @@ Namespace DataModelView
             Dim d As New Appearance2DInfoCollection(Me.GetAppearance2DInfo())
             ' Nodes overridden on this view are resolved through the full view chain.
             If Me.HasAppearance2DNodeOverride Then
-                For Each k In Me.Appearance2DNodeOverride
+                For Each k As Geometry2DNodeKey In Me.Appearance2DNodeOverride
                     d.addOrReplaceInfo(k, Me.GetAppearance2DNodeInfo(k))
                 Next
             End If
             If Me.ModelRow.HasAppearance2DNodeOverride Then
-                For Each k In Me.ModelRow.Appearance2DNodeOverride
+                For Each k As Geometry2DNodeKey In Me.ModelRow.Appearance2DNodeOverride
                     ' Model row node entries fill only keys for which d(k) is False, and they use
                     ' the model row alone.
                     If Not d(k) Then

@@ -28,3 +28,19 @@ Namespace ResourceStrings
     End Class
 
 End Namespace
+
+' The same stand-in under the name ApplicationWorkspace calls it by (Core.Localization.Language).
+Namespace Global.Belritro.Simplebim.Developer.Core.Localization
+
+    Friend NotInheritable Class Language
+
+        Private Sub New()
+        End Sub
+
+        Friend Shared Function GetString(ByVal id As Integer) As String
+            Return Global.ResourceStrings.StringTable.GetString(id)
+        End Function
+
+    End Class
+
+End Namespace

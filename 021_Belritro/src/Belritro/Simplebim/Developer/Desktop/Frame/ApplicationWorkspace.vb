@@ -17,7 +17,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         Private _workspaceDescription As String
         Private _workspaceGuid As Guid
         Private _workspaceConfiguration As Core.ModuleConfiguration
-        Private _activePaletteStatus As Core.Runtime.VisibilityStatus
+        Private _activePaletteStatus As PaletteActivationState
         Private _activePaletteGuid As Guid
         Private _activePaletteInstanceGuid As Guid
 
@@ -83,9 +83,9 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         Private Sub ResetOnCloseCanvas()
             Me._activePaletteGuid = Guid.Empty
             Me._activePaletteInstanceGuid = Guid.Empty
-            ' NotLoaded is not Visible, so a later deactivation with this status would be raised
+            ' NotLoaded is not Canvas, so a later deactivation with this status would be raised
             ' as PaletteDeactivated.
-            Me._activePaletteStatus = Core.Runtime.VisibilityStatus.NotLoaded
+            Me._activePaletteStatus = PaletteActivationState.NotLoaded
         End Sub
 
         Public ReadOnly Property WorkspaceIsOpen As Boolean _
@@ -93,7 +93,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Get
                 ' Without a manager the workspace counts as not open.
                 Return If(Me._manager Is Nothing, False, _
-                          Me._manager.WorkspaceStatus = WorkspaceStatus.Open)
+                          Me._manager.WorkspaceStatus = WorkspaceStatus.WorkspaceOpen)
             End Get
         End Property
 
@@ -101,7 +101,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Implements IApplicationWorkspace.WorkspaceStatus
             Get
                 ' Without a manager the status is Closed.
-                Return If(Me._manager Is Nothing, WorkspaceStatus.Closed, Me._manager.WorkspaceStatus)
+                Return If(Me._manager Is Nothing, WorkspaceStatus.WorkspaceClosed, Me._manager.WorkspaceStatus)
             End Get
         End Property
 
@@ -149,7 +149,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ' Does nothing unless the manager reports Open. The workspace is reopened with the
             ' stored Guid and configuration, and the configuration may be Nothing.
             If (Me.WorkspaceIsOpen) Then
-                Me._manager.OpenWorkspace(Me._workspaceGuid, Me._workspaceConfiguration)
+                Me._manager.LoadWorkspace(Me._workspaceGuid, Me._workspaceConfiguration)
             End If
         End Sub
 
@@ -256,7 +256,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
         ''' <summary>
         ''' The deactivation event for the previous palette is picked from the visibility stored
-        ''' when that palette was selected, not from the new selection. A palette that was Visible
+        ''' when that palette was selected, not from the new selection. A palette that was Canvas
         ''' is reported through CanvasDeactivated, any other through PaletteDeactivated.
         ''' </summary>
         Private Sub _manager_PaletteSelected(sender As PaletteInstanceBroker, e As PaletteEvents.PaletteModuleEventArgs) _
@@ -268,22 +268,22 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 Me._frame.SelectPalette(Nothing)
                 args = New PaletteEventArgs(Me._activePaletteGuid, Me._activePaletteInstanceGuid)
                 Select Case Me._activePaletteStatus
-                    Case Core.Runtime.VisibilityStatus.Visible
+                    Case PaletteActivationState.Canvas
                         RaiseEvent CanvasDeactivated(Me, args)
                     Case Else
                         RaiseEvent PaletteDeactivated(Me, args)
                 End Select
             End If
-            Me._activePaletteStatus = e.CanvasVisibility
+            Me._activePaletteStatus = e.GetSource()
             ' e.Palette must implement both Core.IModule and IPaletteModule, or these casts throw
             ' InvalidCastException.
-            Me._activePaletteGuid = CType(e.Palette, Core.IModule).Guid
-            Me._activePaletteInstanceGuid = CType(e.Palette, IPaletteModule).InstanceGuid
+            Me._activePaletteGuid = CType(e.GetPaletteModule(), Core.IModule).Guid
+            Me._activePaletteInstanceGuid = CType(e.GetPaletteModule(), IPaletteModule).InstanceGuid
             args = New PaletteEventArgs(Me._activePaletteGuid, Me._activePaletteInstanceGuid)
-            ' Activation follows the same rule: Visible raises CanvasActivated, every other status
+            ' Activation follows the same rule: Canvas raises CanvasActivated, every other status
             ' raises PaletteActivated.
-            Select Case e.CanvasVisibility
-                Case Core.Runtime.VisibilityStatus.Visible
+            Select Case e.GetSource()
+                Case PaletteActivationState.Canvas
                     RaiseEvent CanvasActivated(Me, args)
                 Case Else
                     RaiseEvent PaletteActivated(Me, args)

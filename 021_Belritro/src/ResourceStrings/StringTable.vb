@@ -44,3 +44,19 @@ Namespace Global.Belritro.Simplebim.Developer.Core.Localization
     End Class
 
 End Namespace
+
+' The same stand-in under the name ASyncFileExporter calls it by (GB.GeneralHelper.Language.LOC).
+Namespace Global.GB.GeneralHelper
+
+    Friend NotInheritable Class Language
+
+        Private Sub New()
+        End Sub
+
+        Friend Shared Function LOC(ByVal id As Integer) As String
+            Return Global.ResourceStrings.StringTable.GetString(id)
+        End Function
+
+    End Class
+
+End Namespace

@@ -273,7 +273,15 @@ Namespace Infragistics.Win.UltraWinStatusBar
         Public Property BorderStyle As UIElementBorderStyle
         Public Property WrapText As Boolean
         Public Property SizeGripVisible As DefaultableBoolean
+        Public Property StyleLibraryName As String
         Public Event PanelClick As PanelClickEventHandler
+
+        ''' <summary>Clears the text of every panel.</summary>
+        Public Sub Clear()
+            For Each p In Panels
+                p.Text = String.Empty
+            Next
+        End Sub
         Public Event ButtonClick As PanelEventHandler
 
         Friend Sub Build()

@@ -72,36 +72,36 @@ Partial Public Class DockFrame
             Me.mInstalledAddons.Add(m)
         Next
 
-        If Me.Configuration.Styling.EnableStyling Then
+        If Me.Configuration.ApplicationStyling.UseApplicationStyling Then
             ' With no named libraries, a single library is loaded. A load failure, here or per
             ' library below, is only traced, and loading continues.
-            If Me.Configuration.Styling.MultipleStyleLibraries.Count = 0 Then
+            If Me.Configuration.ApplicationStyling.MultipleStyleLibraries.Count = 0 Then
                 Try
-                    StyleManager.Load(Me.Configuration.Styling.StyleLibraryFileName)
-                    Trace.TraceInformation("" & Me.Configuration.Styling.StyleLibraryFileName)
+                    StyleManager.Load(Me.Configuration.ApplicationStyling.StyleLibrary)
+                    Trace.TraceInformation("" & Me.Configuration.ApplicationStyling.StyleLibrary)
                 Catch ex As Exception
-                    Trace.TraceError("" & Me.Configuration.Styling.StyleLibraryFileName)
+                    Trace.TraceError("" & Me.Configuration.ApplicationStyling.StyleLibrary)
                 End Try
             Else
-                For Each s As StyleLibraryInfo In Me.Configuration.Styling.MultipleStyleLibraries
+                For Each s As StyleLibraryInfo In Me.Configuration.ApplicationStyling.MultipleStyleLibraries
                     Try
-                        StyleManager.Load(s.FileName, True, s.Name)
-                        Trace.TraceInformation("" & s.FileName)
+                        StyleManager.Load(s.Path, True, s.Name)
+                        Trace.TraceInformation("" & s.Path)
                     Catch ex As Exception
-                        Trace.TraceError("" & s.FileName)
+                        Trace.TraceError("" & s.Path)
                     End Try
                 Next
 
                 ' The default and docking library names are applied only when several named
                 ' libraries are configured.
-                styleLibraryName = Me.Configuration.Styling.DefaultStyleLibraryName
+                styleLibraryName = Me.Configuration.ApplicationStyling.FrameStyle
                 If Not String.IsNullOrEmpty(styleLibraryName) Then
                     Me.menuPrincipal.StyleLibraryName = styleLibraryName
                     Me.TabManager.StyleLibraryName = styleLibraryName
                     Me.innerStatusBar.StyleLibraryName = styleLibraryName
                 End If
 
-                styleLibraryName = Me.Configuration.Styling.DockingStyleLibraryName
+                styleLibraryName = Me.Configuration.ApplicationStyling.WorkspaceStyle
                 If Not String.IsNullOrEmpty(styleLibraryName) Then
                     Me.DockManager.StyleLibraryName = styleLibraryName
                 End If
@@ -114,7 +114,7 @@ Partial Public Class DockFrame
 
         ' Default leaves the current color table untouched. Simplebim applies the default style
         ' library and base color even when styling is disabled.
-        Select Case Me.Configuration.Styling.ColorScheme
+        Select Case Me.Configuration.ApplicationStyling.ColorScheme
             Case ColorScheme.Default
             Case ColorScheme.Black
                 Office2007ColorTable.ColorScheme = Office2007ColorScheme.Black
@@ -122,7 +122,7 @@ Partial Public Class DockFrame
                 Office2007ColorTable.ColorScheme = Office2007ColorScheme.Silver
             Case ColorScheme.Simplebim
                 Office2007ColorTable.ColorScheme = Office2007ColorScheme.Black
-                StyleLibraryHelper.ApplyStyleLibrary(Me.Configuration.Styling.DefaultStyleLibraryName)
+                StyleLibraryHelper.ApplyStyleLibrary(Me.Configuration.ApplicationStyling.FrameStyle)
                 StyleLibraryHelper.SetBaseColor(Color.FromArgb(75, 118, 87))
         End Select
 
@@ -217,7 +217,7 @@ Partial Public Class DockFrame
         Me.UseWaitCursor = False
 
         ' Minimizing happens only after loading finishes and before any cube or model is opened.
-        If Me.mConfiguration.StartMinimized Then
+        If Me.Configuration.MinimizeAtStartup Then
             Me.WindowState = FormWindowState.Minimized
         End If
 
@@ -228,15 +228,15 @@ Partial Public Class DockFrame
         Me.UpdateTitle()
         Me.StartPage.Show()
 
-        If Not String.IsNullOrEmpty(Me.Configuration.CubeFilename) Then
-            Me.OpenCubeFromFile(Me.Configuration.CubeFilename, True)
+        If Not String.IsNullOrEmpty(Me.Configuration.StartupOpenFile) Then
+            Me.OpenCubeFromFile(Me.Configuration.StartupOpenFile, True)
             ' A configured cube file takes precedence: when one is set, the model file is never
             ' opened.
             Return
         End If
 
-        If Not String.IsNullOrEmpty(Me.Configuration.ModelFilename) Then
-            Me.BuiltInFunctions.OpenModel(Me.Configuration.ModelFilename, Me.Configuration.DravaRexequences(Me.Configuration.DefaultDravaRexequenceId), Me.Configuration.ModelStandards)
+        If Not String.IsNullOrEmpty(Me.Configuration.StartupImportFile) Then
+            Me.BuiltInFunctions.OpenModel(Me.Configuration.StartupImportFile, Me.Configuration.DravaRexequences(Me.Configuration.StartupDravaRexequenceGuid), Me.Configuration.ModelStandards)
         End If
     End Sub
 

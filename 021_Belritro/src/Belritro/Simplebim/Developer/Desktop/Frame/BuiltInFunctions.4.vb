@@ -175,7 +175,7 @@ Partial Public Class BuiltInFunctions
 
         ' The interface is disabled before the worker starts, so no input reaches the frame during
         ' the export.
-        Call parentFrame.DisableUserInterface()
+        Call parentFrame.DisableUI()
         Call worker.RunWorkerAsync()
 
     End Sub
@@ -386,7 +386,7 @@ Partial Public Class BuiltInFunctions
         Call parentFrame.ProgressWindow.ShowStatus("Kimeneti fájl:" & outputFileInfo.Name, 0)
         ' The interface stays disabled for the whole export and is enabled again on both the
         ' success and failure paths.
-        Call parentFrame.DisableUserInterface()
+        Call parentFrame.DisableUI()
 
         Try
 
@@ -398,7 +398,7 @@ Partial Public Class BuiltInFunctions
 
             ' Only a successful export is added to the recent files.
             Call parentFrame.RecentFiles.AddExport(outputFileName, sequence.Name)
-            Call parentFrame.EnableUserInterface()
+            Call parentFrame.EnableUI()
 
             result = New OperationResultInfo(OperationResult.Success)
 
@@ -408,7 +408,7 @@ Partial Public Class BuiltInFunctions
 
             parentFrame.IsPreviewRequested = previousPreviewRequested
 
-            Call parentFrame.EnableUserInterface()
+            Call parentFrame.EnableUI()
             Call MessageBox.Show(ex.Message)
 
             result = New OperationResultInfo(ex)

@@ -225,7 +225,7 @@ Partial Public Class DockFrame
         ' a cube or model is opened, so the frame is drawn before that work starts.
         Application.DoEvents()
 
-        Me.UpdateTitle()
+        Me.SetFrameTitle()
         Me.StartPage.Show()
 
         If Not String.IsNullOrEmpty(Me.Configuration.StartupOpenFile) Then

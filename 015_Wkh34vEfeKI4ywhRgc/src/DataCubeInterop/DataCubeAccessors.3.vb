@@ -214,7 +214,7 @@ Namespace DataCubeInterop
 				Dim numberValue As Double = 0
 				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 9, numberValue) Then value = numberValue
 
-			ElseIf columnType = ColumnType.Count Then '"INTEGER"
+			ElseIf columnType = ColumnType.Integer Then '"INTEGER"
 
 				Dim countValue As Int64 = 0
 				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 7, countValue) Then value = countValue
@@ -279,11 +279,11 @@ Namespace DataCubeInterop
                         ' create new column
                         If columnType = ColumnType.Measure Then
 
-                            column = table.Columns.Add(identity, unitType, AggregationType.Maximum_non_Zero)
+                            column = table.Columns.Add(identity, unitType, AggregationType.Single)
 
                         Else
 
-                            column = table.Columns.Add(identity, columnType, AggregationType.Maximum_non_Zero)
+                            column = table.Columns.Add(identity, columnType, AggregationType.Single)
 
                         End If
 
@@ -335,7 +335,7 @@ Namespace DataCubeInterop
 
                         row.Cells.Add(column.Key, New MeasureValue(DirectCast(value, Double)))
 
-                    ElseIf columnType = ColumnType.Count Then
+                    ElseIf columnType = ColumnType.Integer Then
 
                         ' CInt throws an OverflowException when the Int64 count is outside the
                         ' Int32 range, so large counts fail here rather than being truncated.

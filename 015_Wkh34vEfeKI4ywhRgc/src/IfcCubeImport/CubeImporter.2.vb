@@ -107,15 +107,15 @@ Partial Friend Class CubeImporter
         RelationTable = _model.Tables(StringLookup.GetString(38290))
         MaterialTable = _model.Tables(StringLookup.GetString(38318))
         ' Columns.Add returns the new column, which is kept in a field for later use.
-        _idColumn = ContextTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38350), _model))
-        _nameColumn = ProjectTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38402), _model))
-        _keyColumn = ConnectionTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38454), _model))
-        _typeColumn = ReferenceTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38506), _model))
-        _parentColumn = ValueTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38558), _model))
-        _descriptionColumn = ElementTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38610), _model))
-        _actorColumn = GroupTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38662), _model))
-        _codeColumn = RelationTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38714), _model))
-        _materialColumn = MaterialTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38766), _model))
+        _idColumn = ContextTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38350), _model), ColumnType.String)
+        _nameColumn = ProjectTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38402), _model), ColumnType.String)
+        _keyColumn = ConnectionTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38454), _model), ColumnType.String)
+        _typeColumn = ReferenceTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38506), _model), ColumnType.String)
+        _parentColumn = ValueTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38558), _model), ColumnType.String)
+        _descriptionColumn = ElementTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38610), _model), ColumnType.String)
+        _actorColumn = GroupTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38662), _model), ColumnType.String)
+        _codeColumn = RelationTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38714), _model), ColumnType.String)
+        _materialColumn = MaterialTable.Columns.Add(DC.Identities.GetIdentity(StringLookup.GetString(38766), _model), ColumnType.String)
     End Sub
 
 

@@ -180,7 +180,7 @@ Namespace IfcCubeImport
 
             ifcColumn = table.Columns("UnitySize")
             ' The size is stored as formatted text, not as a raw byte count.
-            row.Cells.Add(ifcColumn.Key, (New UnitUtility()).BytesAsString(file.Length))
+            row.Cells.Add(ifcColumn.Key, Belritro.Simplebim.Developer.Core.Application.UnitUtility.BytesAsString(file.Length))
 
             ifcColumn = table.Columns("sourcePath")
             row.Cells.Add(ifcColumn.Key, file.FullName)

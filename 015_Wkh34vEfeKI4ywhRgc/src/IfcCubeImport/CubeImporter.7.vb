@@ -220,7 +220,7 @@ Namespace IfcCubeImport
                 missing = False
                 ' A row counts as missing when it has no integer value in the column or its value
                 ' is zero.
-                If New RowHelper(row).TryGetIntegerValue(column, value) Then
+                If row.Helper.TryGetIntegerValue(column, value) Then
                     If value.Value = 0 Then
                         missing = True
                     End If

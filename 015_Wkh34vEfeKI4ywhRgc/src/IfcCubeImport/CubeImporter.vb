@@ -114,6 +114,8 @@ Partial Friend Class CubeImporter
             ' Tables and classifications are created before the hierarchy classification is looked
             ' up by key below.
             CreateModelTables()
+            ' The table maps and the instance count the loop below reads come from the tables just made.
+            AllocateGeometryBuffers()
             DataCubeAccessors.LoadClassification(_model)
             Dim aggregateEntity10 As Long
             Dim hasReference, isClassified As Boolean
@@ -245,7 +247,7 @@ Partial Friend Class CubeImporter
                                                 AddLogicalCell(column, entityRow, instanceHandle, columnHandle)
                                             Case ColumnType.Reference
                                                 AddReferenceCell(column, entityRow, instanceHandle, columnHandle)
-                                            Case ColumnType.Any
+                                            Case ColumnType.Mixed
                                                 PopulateCellFromValue(column, entityRow, instanceHandle, columnHandle)
                                         End Select
                                     Case AggregationType.List
@@ -260,7 +262,7 @@ Partial Friend Class CubeImporter
                                                 PopulateMeasureListCell(column, entityRow, instanceHandle, columnHandle)
                                             Case ColumnType.Reference
                                                 CollectReferenceCells(column, entityRow, instanceHandle, columnHandle, _contextTypeA, ContextTable)
-                                            Case ColumnType.Any
+                                            Case ColumnType.Mixed
                                                 CollectStringAndDoubleCells(column, entityRow, instanceHandle, columnHandle)
                                         End Select
                                 End Select

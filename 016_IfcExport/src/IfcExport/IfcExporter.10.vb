@@ -226,80 +226,80 @@ Namespace IfcExport
 
             Select Case hostUnitType
                 Case UnitType.Pressure
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.PressureUnit) Then
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.PressureUnit) Then
                         ' The value must be a MeasureValue here and in every other case; CType
                         ' throws for any other type.
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.PressureUnit)
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.PressureUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19832) & propertyName)
                     End If
 
                 Case UnitType.SoundPressure
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.SoundPressureUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.SoundPressureUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.SoundPressureUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.SoundPressureUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19934) & propertyName)
                     End If
 
                 Case UnitType.Temperature
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.TemperatureUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.TemperatureUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.TemperatureUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.TemperatureUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(20036) & propertyName)
                     End If
 
                 Case UnitType.ThermalTransmittance
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.ThermalTransmittanceUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.ThermalTransmittanceUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.ThermalTransmittanceUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.ThermalTransmittanceUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(20138) & propertyName)
                     End If
 
                 Case UnitType.Angle
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.AngleUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.AngleUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.AngleUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.AngleUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19322) & propertyName)
                     End If
 
                 Case UnitType.Mass
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.MassUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.MassUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.MassUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.MassUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19628) & propertyName)
                     End If
 
                 Case UnitType.ElectricPower
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.PowerUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.PowerUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.PowerUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.PowerUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19730) & propertyName)
                     End If
 
                 Case UnitType.InverseTime
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.TimeUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.TimeUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.TimeUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.TimeUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(20240) & propertyName)
                     End If
 
                 Case UnitType.Volume
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.VolumeUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.VolumeUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.VolumeUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.VolumeUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(20342) & propertyName)
                     End If
 
                 Case UnitType.VolumetricFlowRate
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.VolumetricFlowrateUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.VolumetricFlowrateUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.VolumetricFlowrateUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.VolumetricFlowrateUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(20444) & propertyName)
                     End If
 
                 Case UnitType.LinearVelocity
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.LinearVelocityUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.LinearVelocityUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.LinearVelocityUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.LinearVelocityUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(20546) & propertyName)
                     End If
@@ -310,15 +310,15 @@ Namespace IfcExport
                     theValue = CType(value, MeasureValue).Value
 
                 Case UnitType.Area
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.AreaUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.AreaUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.AreaUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.AreaUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19424) & propertyName)
                     End If
 
                 Case UnitType.Length
-                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.LengthUnit) Then
-                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.LengthUnit)
+                    If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.LengthUnit) Then
+                        theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.LengthUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19526) & propertyName)
                     End If

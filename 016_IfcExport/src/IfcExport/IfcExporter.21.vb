@@ -200,28 +200,28 @@ Namespace IfcExport
                     dimensions = CreateComplexUnitInstance(0, 1, 0, 0, 0, 0, 0)
                     ' The conversion factor comes from the model's current unit of each kind, not
                     ' from unitDefinition.
-                    conversionFactor = CreateMeasureValueInstance(_model.MassUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.MassUnit)
                 Case UnitType.PowerUnit
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.PowerUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.PowerUnit)
                 Case UnitType.ThermodynamicTemperatureUnit
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 1, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.TemperatureUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.TemperatureUnit)
                 Case UnitType.TimeUnit
                     dimensions = CreateComplexUnitInstance(0, 0, 1, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.TimeUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.TimeUnit)
                 Case UnitType.VolumeUnit
                     dimensions = CreateComplexUnitInstance(3, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.VolumeUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.VolumeUnit)
                 Case UnitType.PlaneAngleUnit
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.AngleUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.AngleUnit)
                 Case UnitType.AreaUnit
                     dimensions = CreateComplexUnitInstance(2, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.AreaUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.AreaUnit)
                 Case UnitType.LengthUnit
                     dimensions = CreateComplexUnitInstance(1, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.LengthUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.LengthUnit)
             End Select
 
             ' Dimensions and conversion factor are both required before anything is written. The

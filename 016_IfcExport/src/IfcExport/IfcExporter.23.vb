@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class IfcExporter
         _instanceIds.Add(row.KeyValue, listLID)
 
         Dim c = sdaiCreateAggrBN(listLID, "")
-        For Each k In bnds.Items
+        For Each k As MeasureValue In bnds.Items
             sdaiAppend(c, 9, GetPinnedAddress(k.Value))
         Next
 
@@ -177,7 +177,7 @@ Partial Friend NotInheritable Class IfcExporter
                     _instanceIds.Add(row.KeyValue, listLID)
 
                     Dim c = sdaiCreateAggrBN(listLID, "IfcCartesianPointList2D")
-                    For Each k In bnds.Items
+                    For Each k As Double In bnds.Items
                         sdaiAppend(c, 9, GetPinnedAddress(k))
                     Next
 

@@ -269,14 +269,14 @@ Namespace IfcExport
                         Application.ReportError(StringLookup.StringTable.GetString(19628) & propertyName)
                     End If
 
-                Case UnitType.ElectricPower
+                Case UnitType.Power
                     If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.PowerUnit) Then
                         theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.PowerUnit)
                     Else
                         Application.ReportError(StringLookup.StringTable.GetString(19730) & propertyName)
                     End If
 
-                Case UnitType.InverseTime
+                Case UnitType.Time
                     If Application.UnitUtility.CanConvertMeasureValue(cellUnitDefinition, _model.Units.TimeUnit) Then
                         theValue = Application.UnitUtility.ConvertMeasureValue(CType(value, MeasureValue).Value, cellUnitDefinition, _model.Units.TimeUnit)
                     Else

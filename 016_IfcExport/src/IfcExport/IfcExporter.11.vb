@@ -38,7 +38,7 @@ Namespace IfcExport
             ' creates no instance, and no value is written below.
             If aggrationType = AggregationType.FirstItem Then
                 tInstance = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.LSp0PF7Dn(20676))
-            ElseIf aggrationType = AggregationType.ValueListCount Then
+            ElseIf aggrationType = AggregationType.List Then
                 tInstance = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.LSp0PF7Dn(20724))
             End If
 
@@ -85,7 +85,7 @@ Namespace IfcExport
                             End If
 
                             sdaiPutAttrBN(tInstance, attrName, sdaiADB, adbVal)
-                        Case ColumnType.Str
+                        Case ColumnType.String
                             Dim s As String = CType(dValue, StringValue).Value
 
                             ' Strings whose source key is listed in AttributeGroups are written as
@@ -132,7 +132,7 @@ Namespace IfcExport
                                 sdaiPutADBTypePath(adbVal, 1, CType(GetPackedAddress(ifcPropType), IntPtr))
                             End If
                             sdaiPutAttrBN(tInstance, attrName, sdaiADB, adbVal)
-                        Case ColumnType.Tribool
+                        Case ColumnType.Logical
                             Dim s As String = String.Empty
                             ' Each of the three logical states maps to its own enumeration string.
                             ' A value outside these leaves s empty.
@@ -154,10 +154,10 @@ Namespace IfcExport
 
 
                     '#########################################################
-                Case AggregationType.ValueListCount
+                Case AggregationType.List
 
                     Select Case dType
-                        Case ColumnType.Str
+                        Case ColumnType.String
                             Dim cValue As StringValueList = CType(dValue, StringValueList)
                             ' The list aggregate is only created when the cell holds a list. A
                             ' null list leaves the instance with a name and no values.
@@ -226,7 +226,7 @@ Namespace IfcExport
                                 Next
                             End If
 
-                        Case ColumnType.Tribool
+                        Case ColumnType.Logical
 
                             Dim cValue As LogicalValueList = CType(dValue, LogicalValueList)
                             If cValue IsNot Nothing Then

@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class IfcExporter
                                     ' A schedulable property whose identity is the same object as
                                     ' GlobalIdentity stops the main entity from being registered
                                     ' below.
-                                    If rgProp.Definition.DataType = ColumnType.Schedulable Then
+                                    If rgProp.Definition.DataType = ColumnType.String Then
                                         If dcProp Is GlobalIdentity Then hasCoreParentTestColumn = True
                                     End If
 

@@ -85,7 +85,7 @@ Namespace IfcExport
                     End If
 
                 Case ColumnType.Reference
-                    If rowGroupProperty.Definition.AggregationType = AggregationType.Simple Then
+                    If rowGroupProperty.Definition.AggregationType = AggregationType.Single Then
                         Dim instanceHandle As Long = 0
                         Dim referenceValue As CellValues.ReferenceValue = Nothing
                         referenceValue = DirectCast(rowGroupProperty.Value, CellValues.ReferenceValue)

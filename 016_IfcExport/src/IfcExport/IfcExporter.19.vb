@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class IfcExporter
 			' Plain properties are routed by their external reference kind. Only multiple set
 			' references are handled in the ElseIf branch below. A property matching neither
 			' branch is not written.
-			If groupProperty.Definition.DataType <> ColumnType.SetReference AndAlso identity.Metadata.Contains(StringLookup.StringTable.GetString(30974)) Then
+			If groupProperty.Definition.DataType <> ColumnType.Reference AndAlso identity.Metadata.Contains(StringLookup.StringTable.GetString(30974)) Then
 
 				Dim externalReference As String = String.Empty
 				If identity.Metadata.TryGetValue(StringLookup.StringTable.GetString(31002), externalReference) Then
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class IfcExporter
 								WriteGroupProperty(groupName, groupProperty, groupObjectsIdentifierEntity, referencedClassification)
 								' A text value on GlobalIdentity already supplied the identifier,
 								' so AssignGlobalId is skipped below.
-								If groupProperty.Definition.DataType = ColumnType.TextValue AndAlso identity = GlobalIdentity Then
+								If groupProperty.Definition.DataType = ColumnType.String AndAlso identity = GlobalIdentity Then
 									isGlobalIdSet = True
 								End If
 							End If
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class IfcExporter
 					End If
 				End If
 
-			ElseIf groupProperty.HasValue AndAlso groupProperty.Definition.DataType = ColumnType.SetReference AndAlso groupProperty.Definition.AggregationType = AggregationType.Multiple Then
+			ElseIf groupProperty.HasValue AndAlso groupProperty.Definition.DataType = ColumnType.Reference AndAlso groupProperty.Definition.AggregationType = AggregationType.Multiple Then
 
 				Dim objectIdentifierEntity As Long = 0L
 				Dim referencedValues As ReferenceValue = Nothing

@@ -196,30 +196,30 @@ Namespace IfcExport
             ' Case Else, so an unlisted unit type leaves dimensions at 0 and falls through to the
             ' error report.
             Select Case unitDefinition.UnitType
-                Case UnitType.MassUnit
+                Case UnitType.Mass
                     dimensions = CreateComplexUnitInstance(0, 1, 0, 0, 0, 0, 0)
                     ' The conversion factor comes from the model's current unit of each kind, not
                     ' from unitDefinition.
                     conversionFactor = CreateMeasureValueInstance(_model.Units.MassUnit)
-                Case UnitType.PowerUnit
+                Case UnitType.Power
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 0, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.PowerUnit)
-                Case UnitType.ThermodynamicTemperatureUnit
+                Case UnitType.ThermodynamicTemperature
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 1, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.TemperatureUnit)
-                Case UnitType.TimeUnit
+                Case UnitType.Time
                     dimensions = CreateComplexUnitInstance(0, 0, 1, 0, 0, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.TimeUnit)
-                Case UnitType.VolumeUnit
+                Case UnitType.Volume
                     dimensions = CreateComplexUnitInstance(3, 0, 0, 0, 0, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.VolumeUnit)
-                Case UnitType.PlaneAngleUnit
+                Case UnitType.Angle
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 0, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.AngleUnit)
-                Case UnitType.AreaUnit
+                Case UnitType.Area
                     dimensions = CreateComplexUnitInstance(2, 0, 0, 0, 0, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.AreaUnit)
-                Case UnitType.LengthUnit
+                Case UnitType.Length
                     dimensions = CreateComplexUnitInstance(1, 0, 0, 0, 0, 0, 0)
                     conversionFactor = CreateMeasureValueInstance(_model.Units.LengthUnit)
             End Select

@@ -55,22 +55,22 @@ Partial Friend NotInheritable Class IfcExporter
   Private Function CreateDefaultUnit(ByVal o As UnitDefinitionBase) As UnitDefinitionBase
     ' Kinds not listed get no base unit, so no conversion-based unit is written for them.
     Select Case o.UnitType
-      Case UnitType.AngleUnit
+      Case UnitType.Angle
         Return New AngleUnit(AngleUnitName.Radian)
-      Case UnitType.AreaUnit
-        Return New AreaUnit(DimensionalUnitName.Millimeters)
-      Case UnitType.LengthUnit
-        Return New LengthUnit(DimensionalUnitName.Meters)
-      Case UnitType.MassUnit
+      Case UnitType.Area
+        Return New AreaUnit(DimensionalUnitName.Millimetre)
+      Case UnitType.Length
+        Return New LengthUnit(DimensionalUnitName.Metre)
+      Case UnitType.Mass
         Return New MassUnit(MassUnitName.Kilogram)
-      Case UnitType.PowerUnit
+      Case UnitType.Power
         Return New PowerUnit(PowerUnitName.Watt)
-      Case UnitType.TemperatureUnit
+      Case UnitType.Temperature
         Return New TemperatureUnit(TemperatureUnitName.Kelvin)
-      Case UnitType.TimeUnit
-        Return New TimeUnit(TimeUnitName.Seconds)
-      Case UnitType.VolumeUnit
-        Return New VolumeUnit(DimensionalUnitName.Millimeters)
+      Case UnitType.Time
+        Return New TimeUnit(TimeUnitName.Second)
+      Case UnitType.Volume
+        Return New VolumeUnit(DimensionalUnitName.Millimetre)
       Case Else
         Return Nothing
     End Select
@@ -127,49 +127,49 @@ Partial Friend NotInheritable Class IfcExporter
     ' Chosen by unit kind alone, not by the unit's name. Unlisted kinds return False and leave the
     ' name unchanged.
     Select Case o.UnitType
-      Case UnitType.RatioUnit
+      Case UnitType.Dimensionless
         name = StringLookup.StringTable.LSp0PF7Dn(43142)
         Return True
-      Case UnitType.TemperatureUnit
+      Case UnitType.Temperature
         name = "KELVIN"
         Return True
-      Case UnitType.TimeUnit
+      Case UnitType.Time
         name = "SECONDS"
         Return True
-      Case UnitType.LengthUnit
+      Case UnitType.Length
         name = "METRE"
         Return True
-      Case UnitType.AreaUnit
+      Case UnitType.Area
         name = "SQUARE_METRE"
         Return True
-      Case UnitType.VolumeUnit
+      Case UnitType.Volume
         name = "CUBIC_METRE"
         Return True
-      Case UnitType.MassUnit
+      Case UnitType.Mass
         name = "GRAM"
         Return True
-      Case UnitType.PowerUnit
+      Case UnitType.Power
         name = "WATT"
         Return True
-      Case UnitType.ElectricCurrentUnit
+      Case UnitType.ElectricCurrent
         name = StringLookup.StringTable.LSp0PF7Dn(43092)
         Return True
       Case UnitType.SolidAngleUnit
         name = StringLookup.StringTable.LSp0PF7Dn(43120)
         Return True
-      Case UnitType.AngleUnit
+      Case UnitType.Angle
         name = "RADIAN"
         Return True
-      Case UnitType.FrequencyUnit
+      Case UnitType.Frequency
         name = StringLookup.StringTable.LSp0PF7Dn(43296)
         Return True
-      Case UnitType.PressureUnit
+      Case UnitType.Pressure
         name = StringLookup.StringTable.LSp0PF7Dn(43336)
         Return True
-      Case UnitType.ForceUnit
+      Case UnitType.Force
         name = StringLookup.StringTable.LSp0PF7Dn(43388)
         Return True
-      Case UnitType.ElectricVoltageUnit
+      Case UnitType.ElectricVoltage
         name = StringLookup.StringTable.LSp0PF7Dn(43436)
         Return True
     End Select
@@ -182,10 +182,10 @@ Partial Friend NotInheritable Class IfcExporter
     ' UnitType attribute is then left unset.
     If TypeOf o Is LengthUnit Then
       Select Case CType(o, LengthUnit).UnitName
-        Case DimensionalUnitName.Meters
+        Case DimensionalUnitName.Metre
           name = "LENGTHMETRIC"
           Return True
-        Case DimensionalUnitName.Inches
+        Case DimensionalUnitName.Inch
           name = "LENGTHIMPERIAL"
           Return True
       End Select
@@ -193,10 +193,10 @@ Partial Friend NotInheritable Class IfcExporter
     End If
     If TypeOf o Is AreaUnit Then
       Select Case CType(o, AreaUnit).UnitName
-        Case DimensionalUnitName.Inches
+        Case DimensionalUnitName.Inch
           name = "AREAIMPERIAL"
           Return True
-        Case DimensionalUnitName.Meters
+        Case DimensionalUnitName.Metre
           name = "AREAMETRIC"
           Return True
       End Select
@@ -204,10 +204,10 @@ Partial Friend NotInheritable Class IfcExporter
     End If
     If TypeOf o Is VolumeUnit Then
       Select Case CType(o, VolumeUnit).UnitName
-        Case DimensionalUnitName.Meters
+        Case DimensionalUnitName.Metre
           name = "GEOMETRIC"
           Return True
-        Case DimensionalUnitName.Inches
+        Case DimensionalUnitName.Inch
           name = "PRODUCTION_TIME"
           Return True
       End Select

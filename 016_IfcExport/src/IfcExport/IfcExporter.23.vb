@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class IfcExporter
                 Case Units.MassUnitName.KILOGRAM : label = "MASSUNIT" : Return True
                 Case Units.MassUnitName.POUND : label = "MASSUNIT" : Return True
                 Case Units.MassUnitName.SLUG : label = "MASSUNIT" : Return True
-                Case Units.MassUnitName.TON : label = "MASSUNIT" : Return True
+                Case Units.MassUnitName.METRICTON : label = "MASSUNIT" : Return True
                 Case Units.MassUnitName.GRAM : label = "" : Return True
             End Select
         ElseIf TypeOf unit Is Units.PowerUnit Then
@@ -68,39 +68,39 @@ Partial Friend NotInheritable Class IfcExporter
             End Select
         ElseIf TypeOf unit Is Units.TimeUnit Then
             Select Case DirectCast(unit, Units.TimeUnit).UnitName
-                Case Units.TimeUnitName.SECONDS : label = "TIMEUNIT" : Return True
+                Case Units.TimeUnitName.SECOND : label = "TIMEUNIT" : Return True
             End Select
         ElseIf TypeOf unit Is Units.TemperatureUnit Then
             Select Case DirectCast(unit, Units.TemperatureUnit).UnitName
                 Case Units.TemperatureUnitName.KELVIN : label = "THERMODYNAMICTEMPERATUREUNIT" : Return True
-                Case Units.TemperatureUnitName.CELSIUS : label = "THERMODYNAMICTEMPERATUREUNIT" : Return True
+                Case Units.TemperatureUnitName.CELCIUS : label = "THERMODYNAMICTEMPERATUREUNIT" : Return True
             End Select
         ElseIf TypeOf unit Is Units.LengthUnit Then
             Select Case DirectCast(unit, Units.LengthUnit).UnitName
                 Case Units.DimensionalUnitName.INCH : label = "LENGTHUNIT" : Return True
                 Case Units.DimensionalUnitName.FOOT : label = "LENGTHUNIT" : Return True
-                Case Units.DimensionalUnitName.METER : label = "LENGTHUNIT" : Return True
+                Case Units.DimensionalUnitName.METRE : label = "LENGTHUNIT" : Return True
                 Case Units.DimensionalUnitName.MILE : label = "LENGTHUNIT" : Return True
-                Case Units.DimensionalUnitName.MILLIMETER : label = "LENGTHUNIT" : Return True
-                Case Units.DimensionalUnitName.CENTIMETER : label = "LENGTHUNIT" : Return True
+                Case Units.DimensionalUnitName.MILLIMETRE : label = "LENGTHUNIT" : Return True
+                Case Units.DimensionalUnitName.CENTIMETRE : label = "LENGTHUNIT" : Return True
             End Select
         ElseIf TypeOf unit Is Units.AreaUnit Then
             Select Case DirectCast(unit, Units.AreaUnit).UnitName
                 Case Units.DimensionalUnitName.INCH : label = "AREAUNIT" : Return True
                 Case Units.DimensionalUnitName.FOOT : label = "AREAUNIT" : Return True
-                Case Units.DimensionalUnitName.METER : label = "AREAUNIT" : Return True
+                Case Units.DimensionalUnitName.METRE : label = "AREAUNIT" : Return True
                 Case Units.DimensionalUnitName.MILE : label = "AREAUNIT" : Return True
-                Case Units.DimensionalUnitName.MILLIMETER : label = "SIAreaUnit" : Return True
-                Case Units.DimensionalUnitName.CENTIMETER : label = "AREAUNIT" : Return True
+                Case Units.DimensionalUnitName.MILLIMETRE : label = "SIAreaUnit" : Return True
+                Case Units.DimensionalUnitName.CENTIMETRE : label = "AREAUNIT" : Return True
             End Select
         ElseIf TypeOf unit Is Units.VolumeUnit Then
             Select Case DirectCast(unit, Units.VolumeUnit).UnitName
                 Case Units.DimensionalUnitName.INCH : label = "AREAUNIT" : Return True
                 Case Units.DimensionalUnitName.FOOT : label = "VOLUMEUNIT" : Return True
-                Case Units.DimensionalUnitName.METER : label = "VOLUMEUNIT" : Return True
+                Case Units.DimensionalUnitName.METRE : label = "VOLUMEUNIT" : Return True
                 Case Units.DimensionalUnitName.MILE : label = "AREAUNIT" : Return True
-                Case Units.DimensionalUnitName.MILLIMETER : label = "VOLUMEUNIT" : Return True
-                Case Units.DimensionalUnitName.CENTIMETER : label = "AREAUNIT" : Return True
+                Case Units.DimensionalUnitName.MILLIMETRE : label = "VOLUMEUNIT" : Return True
+                Case Units.DimensionalUnitName.CENTIMETRE : label = "AREAUNIT" : Return True
             End Select
         End If
         Return False

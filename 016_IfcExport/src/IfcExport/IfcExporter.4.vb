@@ -93,7 +93,7 @@ Namespace IfcExport
                             ' entityInstance or attributeName. Syncing the referenced rows is left
                             ' entirely to SyncReferenceRows.
                             SyncReferenceRows(model, row, column)
-                        Case Columns.ColumnType.ReferenceList
+                        Case Columns.ColumnType.Reference
                             SyncReferenceRows(model, row, column)
                         Case Columns.ColumnType.Measure
                             cell = row.Cells(column.Key)
@@ -105,7 +105,7 @@ Namespace IfcExport
                                 Dim iVal As Double = mv.Value
                                 sdaiPutAttrBN(entityInstance, attributeName, sdaiREAL, GetPinnedAddress(iVal))
                             End If
-                        Case Columns.ColumnType.[Select]
+                        Case Columns.ColumnType.Mixed
                             cell = row.Cells(column.Key)
                             If cell.Status = CellStatus.Ok Then
                                 If TypeOf cell.Value Is CellValues.DoubleValue Then
@@ -179,9 +179,9 @@ Namespace IfcExport
                                 sdaiPutAttrBN(entityInstance, attributeName, sdaiBOOLEAN, DirectCast(cell.Value, CellValues.BooleanValue).Value)
                             End If
                     End Select
-                Case AggregationType.Aggregate
+                Case AggregationType.List
                     Select Case column.ColumnType
-                        Case Columns.ColumnType.[Select]
+                        Case Columns.ColumnType.Mixed
                             cell = row.Cells(column.Key)
                             If cell.Status = CellStatus.Ok Then
                                 ' Only DoubleValueList and MeasureValueList are handled. Any other
@@ -303,7 +303,7 @@ Namespace IfcExport
                             End If
                         Case Columns.ColumnType.Reference
                             SyncReferenceRows(model, row, column)
-                        Case Columns.ColumnType.ReferenceList
+                        Case Columns.ColumnType.Reference
                             SyncReferenceRows(model, row, column)
                     End Select
             End Select

@@ -124,7 +124,7 @@ Namespace IfcExport
             tableRow = Nothing
             reference = Nothing
             references = Nothing
-            If column.AggregationType = AggregationType.Object Then
+            If column.AggregationType = AggregationType.Single Then
                 If Not sourceRow.Helper.TryGetReferenceValue(column, reference) Then
                     Exit Sub
                 End If

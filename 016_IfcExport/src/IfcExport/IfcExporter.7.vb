@@ -301,7 +301,7 @@ Namespace IfcExport
 
         Friend Function IsSpecialColumnType(ByVal cv_crColumn As ColumnBase) As Boolean
             ' Only date-time and time-span columns count as special.
-            If cv_crColumn.ColumnType = ColumnType.DateTime OrElse cv_crColumn.ColumnType = ColumnType.TimeSpan Then
+            If cv_crColumn.ColumnType = ColumnType.DateTime OrElse cv_crColumn.ColumnType = ColumnType.TimeOfDay Then
                 Return True
             End If
             Return False

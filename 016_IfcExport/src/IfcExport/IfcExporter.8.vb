@@ -12,10 +12,10 @@ Partial Friend NotInheritable Class IfcExporter
         ' Rows from tables without the classification are rejected before any column is inspected.
         If Not row.Table.Classifications.Contains(ClassKey) Then Return False
 
-        ' Only ObjectRows and ObjectList columns can point at other rows; every other column type
+        ' Only Reference and ReferencedBy columns can point at other rows; every other column type
         ' is out of scope.
-        If hostColumn.ColumnType <> Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.ObjectRows AndAlso
-           hostColumn.ColumnType <> Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.ObjectList Then
+        If hostColumn.ColumnType <> Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Reference AndAlso
+           hostColumn.ColumnType <> Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.ReferencedBy Then
             Return False
         End If
 

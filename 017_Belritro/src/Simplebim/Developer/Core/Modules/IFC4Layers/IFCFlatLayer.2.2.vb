@@ -154,7 +154,7 @@ CreateColIfNotExists:
                 ' The column is created once per key. On every later row, the Contains check above
                 ' jumps straight to ColExists.
                 Dim new_column As ColumnBase = Target_Table.Columns.Add(TargetIdentity, target_value_type, new_AggregationType_Int)
-                RegisterColumn(new_column)
+                FlatAspect(new_column)
             End If
 
 ColExists:

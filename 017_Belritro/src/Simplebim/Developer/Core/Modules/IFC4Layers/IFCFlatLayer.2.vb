@@ -92,7 +92,7 @@ Partial Public NotInheritable Class IFCFlatLayer
 	'
 	' ******************************************************************************************
 	Private Sub FillCategoriesClassification()
-		For Each g In _flatModel.GetGroupsByClassification(_flatModel.Cube.Classifications(""), True)
+		For Each g In _flatModel.Groups.GetGroupsByClassification(_flatModel.Cube.Classifications(""), True)
 			For Each r In g.Rows
 
 				Dim categoryV As String = ""
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class IFCFlatLayer
 						If Libraries.IFC4.Identities.TryAddFlatAttributeIdentities(c) Then
 							' The column is initialized only when identities were actually added
 							' to it.
-							InitializeAttributeColumn(c)
+							FlatAspect(c)
 						End If
 					End If
 				Next
@@ -196,7 +196,7 @@ Partial Public NotInheritable Class IFCFlatLayer
 		Next
 		For Each r In unitTable.Rows
 			For Each u In _flatModel.Units
-				Dim column = GetUnitColumn(unitTable, u.UnitType, _flatModel)
+				Dim column = GetFlatUnitTypeColumn(unitTable, u.UnitType, _flatModel)
 				' Units with no symbol are skipped, as are unit types that have no column in the
 				' unit table.
 				If column IsNot Nothing AndAlso Not String.IsNullOrEmpty(u.UnitSymbol) Then

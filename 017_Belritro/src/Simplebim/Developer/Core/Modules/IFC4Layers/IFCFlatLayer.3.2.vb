@@ -167,7 +167,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         column = flatTable.Columns.Add(identity, ColumnType.Integer)
         ' A column is registered only once, right after it is created. Columns that already exist
         ' are not registered again.
-        RegisterNewColumn(column)
+        FlatAspect(column)
       End If
 
       ' The column is read back by key so that the existing-column path and the new-column path
@@ -298,7 +298,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       ' throws InvalidCastException.
       column = CType(flatTable.Columns.Add(identity, ColumnType.String), StringColumn)
 
-      RegisterNewColumn(column)
+      FlatAspect(column)
 
       Return column
 
@@ -316,7 +316,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
       column = CType(flatTable.Columns.Add(identity, ColumnType.Boolean), BooleanColumn)
 
-      RegisterNewColumn(column)
+      FlatAspect(column)
 
       Return column
 

@@ -56,7 +56,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                             'Attributes
                             FlattenTypeAttributes(targetFlatTable, targetRow, childRow, language, tableName, includeHierarchy, model)
 
-                        ElseIf childRow.Table.Identities.Contains(Identities.Instance(26)) AndAlso Not IsExcludedRow(childRow) Then
+                        ElseIf childRow.Table.Identities.Contains(Identities.Instance(26)) AndAlso Not IsFlagged(childRow) Then
                             'HasReferenceValueListAttribute
                             FlattenHasReferenceValueListAttribute(targetFlatTable, targetRow, childRow.Table, childRow, language, includeHierarchy, model)
 
@@ -84,7 +84,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             If relatedObjectsList Is Nothing Then Return
 
             ' Each related row of the second identity recurses with the same target row, so every
-            ' level of the chain writes into one flat row. Only IsExcludedRow stops a branch.
+            ' level of the chain writes into one flat row. Only IsFlagged stops a branch.
             For Each relatedObj As ReferenceValue In relatedObjectsList
 
                 ' Get the related row
@@ -98,7 +98,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                         'Attributes
                         FlattenTypeAttributes(targetFlatTable, targetRow, sourceRelated, language, tableName, includeHierarchy, model)
 
-                    ElseIf sourceRelated.Table.Identities.Contains(Identities.Instance(26)) AndAlso Not IsExcludedRow(sourceRelated) Then
+                    ElseIf sourceRelated.Table.Identities.Contains(Identities.Instance(26)) AndAlso Not IsFlagged(sourceRelated) Then
                         'HasReferenceValueListAttribute
                         FlattenHasReferenceValueListAttribute(targetFlatTable, targetRow, sourceRelated.Table, sourceRelated, language, includeHierarchy, model)
 
@@ -257,7 +257,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                     targetIdentity = Identities.GetFlatQuantityIdentity(sourceName, quantitySetName, quantityName, unitName, model.Cube)
                 End If
                 targetColumn = targetFlatTable.Columns.Add(targetIdentity, ColumnType.Integer)
-                InitializeQuantityColumn(targetColumn)
+                FlatAspect(targetColumn)
             End If
 
             ' The column is looked up again by key so the new-column and existing-column paths end
@@ -279,7 +279,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             ' The column is created on the first row that needs it and reused for later rows of
             ' the same table.
             If Not targetRow.Table.TryGetColumn(targetKey, targetColumn) Then
-                targetColumn = AddStringAttributeColumn(targetRow.Table, attributeName, model)
+                targetColumn = AddFlatStringColumn(targetRow.Table, attributeName, model)
             End If
 
             ' When the source row has no value for this attribute, no cell is added. The column,
@@ -304,7 +304,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 ' The boolean column is built from the target table's name and the source table's
                 ' type name, unlike the string column, which is built from the attribute name
                 ' alone.
-                targetColumn = AddBooleanAttributeColumn(targetRow.Table, targetRow.Table.Name, sourceRow.Table.TypeName, attributeName, model)
+                targetColumn = AddFlatBooleanColumn(targetRow.Table, targetRow.Table.Name, sourceRow.Table.TypeName, attributeName, model)
             End If
 
             ' A source row without this boolean leaves the target cell unset rather than False.

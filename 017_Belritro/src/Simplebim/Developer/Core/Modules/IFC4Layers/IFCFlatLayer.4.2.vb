@@ -136,7 +136,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                         ColumnIdentity, MaterialsClassification,
                         ReferringEntityPropertySetNamesColumnIdentity), ReferencedByColumn)
 
-                    AttachReferencedByColumn(IfcPropertySetsColumn)
+                    FlatAspect(IfcPropertySetsColumn)
 
                 End If
 

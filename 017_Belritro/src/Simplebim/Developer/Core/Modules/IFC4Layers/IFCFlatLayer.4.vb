@@ -37,7 +37,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
             col = tbl.Columns.Add(containedById2, ColumnType.StringColumn)
 
-            initializeCalculatedColumn(col)
+            FlatAspect(col)
             Return col
         End Function
 
@@ -48,7 +48,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             isSpatial = Libraries.IFC4.Identities.GetFlatAttributeIdentityForType(baseName, model.Cube)
             col = CType(tbl.Columns.Add(isSpatial, ColumnType.BooleanColumn), BooleanColumn)
 
-            initializeCalculatedColumn(col)
+            FlatAspect(col)
             Return col
         End Function
 
@@ -141,7 +141,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 If tbl.Classifications.Contains(containerClassification.Key) Then
                     Dim refByCol As ReferencedByColumn
                     refByCol = tbl.Columns.GroupByItem(refByIdentity, refByClassification, newContainedByIdentity)
-                    initializeCalculatedColumn(refByCol)
+                    FlatAspect(refByCol)
                 End If
             Next
 

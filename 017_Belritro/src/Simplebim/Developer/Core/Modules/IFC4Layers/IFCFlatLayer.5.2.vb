@@ -185,7 +185,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
         AssignFlatAttributeColumn(oTable, _num(&H6C92), _num(&H6CAC), oClassification)
         ' Unlike the Assign variants, this finds or creates the column without passing it to
-        ' ConfigureColumn.
+        ' FlatAspect.
         FindOrCreateStringAttributeColumn(oTable, _num(&H6CE0), _num(&H6CFA), oClassification)
         AssignStringAttributeColumn(oTable, _num(&H6D2E), _num(&H6D48), oClassification)
 
@@ -246,13 +246,13 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       End If
       ' Runs for both reused and newly created columns, so an existing column is reconfigured on
       ' every call.
-      ConfigureColumn(oColumn)
+      FlatAspect(oColumn)
       Return oColumn
     End Function
 
     ''' <summary>
     ''' Reuses the column keyed by the flat attribute identity, or creates a string column
-    ''' classified with oClassification. ConfigureColumn is then applied in either case.
+    ''' classified with oClassification. FlatAspect is then applied in either case.
     ''' </summary>
     Private Shared Function AssignStringAttributeColumn(oTable As Table,
                                                         sName As String,
@@ -268,7 +268,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         oColumn = CreateStringColumn(oTable, sAttribute, oClassification, oTable.Model)
       End If
 
-      ConfigureColumn(oColumn)
+      FlatAspect(oColumn)
       Return oColumn
 
     End Function

@@ -202,7 +202,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                 If springBoardClassification IsNot Nothing Then
 
                                     If groupCategory Is Nothing Then
-                                        groupCategoryClassification = dataModel.Cube.Classifications(IFC4.Classifications.GetGroupCategoryKey(springBoardTable.SourceIdentity.Name))
+                                        groupCategoryClassification = dataModel.Cube.Classifications(IFC4.Classifications.GetGroupCategoryInstanceKey(springBoardTable.SourceIdentity.Name))
                                         groupCategory = dataModel.GroupCategories(groupCategoryClassification)
                                         ' Relaxed only while this table's rows are added, and set
                                         ' back to True once the table is done. Only the category
@@ -398,7 +398,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             End If
 
             ' first attempt: the classification itself has the class code
-            If classification.Metadata.TryGetValue(ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
+            If classification.Metadata.TryGetValue(GroupCategoryMetadata.ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
                 ladder = classification
                 Return ladder
             End If
@@ -411,7 +411,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
             If classification.HasChildren Then
                 For Each child As ClassificationBase In classification.Children
-                    If child.Metadata.TryGetValue(ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
+                    If child.Metadata.TryGetValue(GroupCategoryMetadata.ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
                         ladder = child
                         Return ladder
                     End If

@@ -96,7 +96,7 @@ Partial Public NotInheritable Class FlatLayer
                 t.Identities.Contains(containedClassification.Key)) Then
 
                 relationIdentityColumnA = DirectCast(
-                    t.Columns.Add(flatLayerIdentity, ColumnType.referenceList, AggregationType.All),
+                    t.Columns.Add(flatLayerIdentity, ColumnType.Reference, AggregationType.List),
                     ReferenceListColumn)
 
                 Classify(relationIdentityColumnA)
@@ -134,10 +134,10 @@ Partial Public NotInheritable Class FlatLayer
                 relationIdentityColumnB = t.Columns.Add(relationElementContainedIdentityA, openingClassifications,
                                                         flatLayerIdentity)
                 Classify(relationIdentityColumnB)
-                identityColumn = t.Columns.Item(relationJumpIdentityA, ColumnType.identityEntry)
+                identityColumn = t.Columns.Item(relationJumpIdentityA, ColumnType.String)
                 ' Both identity columns receive the same classification.
                 identityColumn.Classifications.Add(identitySemantic)
-                identityColumn = t.Columns.Add(relationJumpIdentityB, ColumnType.identityEntry)
+                identityColumn = t.Columns.Add(relationJumpIdentityB, ColumnType.String)
                 identityColumn.Classifications.Add(identitySemantic)
             End If
         Next
@@ -195,7 +195,7 @@ Partial Public NotInheritable Class FlatLayer
                 ' An existing column is reused as it is, and the classification is added only
                 ' to a newly created column.
                 If Not currentTable.Columns.Contains("") Then
-                    nameColumn = currentTable.Columns.Add(nameIdentity, ColumnType.identityEntry)
+                    nameColumn = currentTable.Columns.Add(nameIdentity, ColumnType.String)
                     nameColumn.Classifications.Add(elementClassification)
                 Else
                     nameColumn = currentTable.Columns("")

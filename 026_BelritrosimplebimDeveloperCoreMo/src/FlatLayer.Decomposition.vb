@@ -135,7 +135,7 @@ Partial Public NotInheritable Class FlatLayer
                                     ' Measure columns declare the property with their unit, other
                                     ' columns with their column type. Both keep the column's
                                     ' aggregation type.
-                                    If iteratorColumn.ColumnType = DataModel.Columns.ColumnType.MeasureColumn Then
+                                    If iteratorColumn.ColumnType = DataModel.Columns.ColumnType.MeasureValue Then
                                         attGroup.GroupProperties.Add(parentAttributeIdentity, _
                                                                      CType(iteratorColumn, DataModel.Columns.MeasureValueColumnBase).Unit, _
                                                                      iteratorColumn.AggregationType)
@@ -144,7 +144,7 @@ Partial Public NotInheritable Class FlatLayer
                                     End If
                                     attGroup.GroupProperties.TrySetValue(parentAttributeIdentity, tableRow.Cells(parentAttributeIdentity.Key).Value)
                                 End If
-                            ElseIf iteratorColumn.ColumnType = DataModel.Columns.ColumnType.NumberColumn _
+                            ElseIf iteratorColumn.ColumnType = DataModel.Columns.ColumnType.Double _
                                AndAlso iteratorColumn.AggregationType = DataCube.AggregationType.Summary Then
                                 attGroup.GroupProperties.Add(iteratorColumn.SourceIdentity, iteratorColumn.ColumnType, iteratorColumn.AggregationType)
                                 attGroup.GroupProperties.TrySetValue(iteratorColumn.SourceIdentity, tableRow.Cells(iteratorColumn.SourceIdentity.Key).Value)

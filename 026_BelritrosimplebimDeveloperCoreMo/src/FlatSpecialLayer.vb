@@ -146,7 +146,7 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
         ShoeTable = o.Tables(MODULE_ENTITIES.GetEntityIdentityKey(CONST_ANNOTATIONOCCURRENCE))
         ' A References column with List aggregation, so one cell can hold any number of
         ' references, zero included.
-        ShoeClassification = ShoeTable.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_SPACEHEELTYPE, o), ColumnType.References, AggregationType.List)
+        ShoeClassification = ShoeTable.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_SPACEHEELTYPE, o), ColumnType.Reference, AggregationType.List)
         ' This is an existing column taken by key. It gets the same classification as the new
         ' one.
         heelColumn = ShoeTable.Columns(CONST_INSTANCEATTRIBUTES)
@@ -236,12 +236,12 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
 
         '--------------------------
         '1. create on possessor target table name and value columns
-        colAttVal = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_PROPERTYVALUE, hostModel), ColumnType.Values)
+        colAttVal = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_PROPERTYVALUE, hostModel), ColumnType.Mixed)
         ' All four columns are added before any row is read. Every row then gets exactly one
         ' value in each, defaults included.
-        colPropNam = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_PROPERTYNAME, hostModel), ColumnType.Values)
-        colOwnHier = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_POSSESSIONPLACEHIERENTITY, hostModel), ColumnType.Values)
-        colOwnHierName = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_POSSESSIONPLACEHIERNAME, hostModel), ColumnType.Values)
+        colPropNam = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_PROPERTYNAME, hostModel), ColumnType.Mixed)
+        colOwnHier = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_POSSESSIONPLACEHIERENTITY, hostModel), ColumnType.Mixed)
+        colOwnHierName = possessed.Columns.Add(MODULE_GENERIC.GetIdentity(CONST_POSSESSIONPLACEHIERNAME, hostModel), ColumnType.Mixed)
         relPropDef = MODULE_MVD.GetIdentity(CONST_PROPDEF, hostModel)
         relPosses = MODULE_MVD.GetIdentity(CONST_PROCAPPCAT, hostModel)
         ' These identities are resolved once before the row loop. They are used only to read a

@@ -147,7 +147,7 @@ Public Class FlattenHelper
 		Else
 			Select Case column.ColumnType
 				' Reference columns get no target column here.
-				Case DataModel.Columns.ColumnType.SingleReference, DataModel.Columns.ColumnType.MultipleReference
+				Case DataModel.Columns.ColumnType.Reference
 					' references are not transferred as values
 				Case DataModel.Columns.ColumnType.BooleanValue
 					' The new column keeps the source aggregation type, so totals behave the

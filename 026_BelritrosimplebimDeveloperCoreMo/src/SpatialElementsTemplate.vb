@@ -72,9 +72,9 @@ Public Class SpatialElementsTemplate
             Dim spatialElementIdentity As SemanticIdentity = GetFlatActorOrganizationIdentity(AttributeIdentifiers.IfcSpatialElement.OwnerHistory, PredefinedTypeIdentifiers.IfcOwnerHistory.OwningUser, ifcModel)
             ' Both columns are added before any rows are read, so they exist even when no row
             ' gets a value.
-            actorOrganizationAttributeColumn = IfcSpatialElementTable.Columns.Add(spatialElementIdentity, ColumnType.Flat)
+            actorOrganizationAttributeColumn = IfcSpatialElementTable.Columns.Add(spatialElementIdentity, ColumnType.String)
             spatialElementIdentity = GetFlatActorPersonIdentity(AttributeIdentifiers.IfcSpatialElement.OwnerHistory, AttributeIdentifiers.IfcPersonAndOrganization.ThePerson, ifcModel)
-            actorPersonAttributeColumn = IfcSpatialElementTable.Columns.Add(spatialElementIdentity, ColumnType.Flat)
+            actorPersonAttributeColumn = IfcSpatialElementTable.Columns.Add(spatialElementIdentity, ColumnType.String)
 
             For Each elementRow In IfcSpatialElementTable.Rows
                 If elementRow.Helper.TryGetReferenceValueList(AttributeIdentifiers.IfcSpatialElement.OwnerHistory, owningUserReferenceList) Then
@@ -129,7 +129,7 @@ Public Class SpatialElementsTemplate
         Dim representationRow As Row = Nothing
         Dim itemsIdentity As IdentityBase = Nothing
 
-        valuesColumn = elementTable.Columns.Add(MVDIdentities.GetIdentity("", elementTable.Model), ColumnType.DoubleList, AggregationType.GroupBy)
+        valuesColumn = elementTable.Columns.Add(MVDIdentities.GetIdentity("", elementTable.Model), ColumnType.Double, AggregationType.List)
         representationsIdentity = elementTable.Cube.Identities("")
         representationEntityIdentity = elementTable.Cube.Identities(GetEntityIdentityKey(""))
         identifierIdentity = elementTable.Cube.Identities("")
@@ -204,14 +204,14 @@ Public Class SpatialElementsTemplate
             identity = GetFlatAddressIdentity(AttributeIdentifiers.IfcAddress.AddressLines, PredefinedTypeIdentifiers.IfcPostalAddress.AddressPostalCode, ifcModel)
             ' The address lines column groups by value and holds a string list, while the
             ' other three columns hold single strings.
-            columnAddressLines = IfcBuildingElementTable.Columns.Add(identity, ColumnType.Flat, AggregationType.GroupBy)
+            columnAddressLines = IfcBuildingElementTable.Columns.Add(identity, ColumnType.String, AggregationType.List)
             ' add IfcAddress postal code
             identity = GetFlatAddressIdentity(AttributeIdentifiers.IfcAddress.PostalCode, PredefinedTypeIdentifiers.IfcLocalAddress.AddressPostalCode, ifcModel)
-            columnAddressPostalCode = IfcBuildingElementTable.Columns.Add(identity, ColumnType.Flat)
+            columnAddressPostalCode = IfcBuildingElementTable.Columns.Add(identity, ColumnType.String)
             identity = GetFlatAddressIdentity(AttributeIdentifiers.IfcAddress.Town, PredefinedTypeIdentifiers.IfcLocalAddress.AddressPostalCode, ifcModel)
-            columnAddressTown = IfcBuildingElementTable.Columns.Add(identity, ColumnType.Flat)
+            columnAddressTown = IfcBuildingElementTable.Columns.Add(identity, ColumnType.String)
             identity = GetFlatAddressIdentity(AttributeIdentifiers.IfcAddress.Country, PredefinedTypeIdentifiers.IfcLocalAddress.AddressPostalCode, ifcModel)
-            columnAddressCountry = IfcBuildingElementTable.Columns.Add(identity, ColumnType.Flat)
+            columnAddressCountry = IfcBuildingElementTable.Columns.Add(identity, ColumnType.String)
 
             For Each elementRow In IfcBuildingElementTable.Rows
                 ' Elements without a spatial structure reference get no address cells.
@@ -314,7 +314,7 @@ Public Class SpatialElementsTemplate
         If objectTable.Columns.Contains(AttributeNames.Representation) Then
             placementColumn = objectTable.Columns(AttributeNames.Representation)
         Else
-            placementColumn = objectTable.Columns.Add(placementIdentity, ColumnType.Flat)
+            placementColumn = objectTable.Columns.Add(placementIdentity, ColumnType.String)
             placementColumn.Classifications.Add(classificationIdentity)
         End If
 
@@ -441,14 +441,14 @@ Public Class SpatialElementsTemplate
             addressTable = ifcModel.Tables(GetEntityIdentityKey(""))
             ' add IfcAddress lines
             identity = GetFlatAddressIdentity("", "", ifcModel)
-            columnAddressLines = addressTable.Columns.Add(identity, ColumnType.Flat, AggregationType.GroupBy)
+            columnAddressLines = addressTable.Columns.Add(identity, ColumnType.String, AggregationType.List)
             ' add IfcAddress postal code
             identity = GetFlatAddressIdentity("", "", ifcModel)
-            columnAddressPostalCode = addressTable.Columns.Add(identity, ColumnType.Flat)
+            columnAddressPostalCode = addressTable.Columns.Add(identity, ColumnType.String)
             identity = GetFlatAddressIdentity("", "", ifcModel)
-            columnAddressTown = addressTable.Columns.Add(identity, ColumnType.Flat)
+            columnAddressTown = addressTable.Columns.Add(identity, ColumnType.String)
             identity = GetFlatAddressIdentity("", "", ifcModel)
-            columnAddressCountry = addressTable.Columns.Add(identity, ColumnType.Flat)
+            columnAddressCountry = addressTable.Columns.Add(identity, ColumnType.String)
 
             For Each addressRow In addressTable.Rows
                 If addressRow.Helper.TryGetReferenceValue("", addressReference) Then

@@ -549,7 +549,7 @@ Public Class AssociationsTemplate
         ' A length-typed column is created only when name is exactly "Dikte". Every other name
         ' yields a string column.
         If (name = "Dikte") Then
-            rowMaterialColumn = table.Columns.Add(traceIdentity, Units.UnitType.Langte, AggregationType.None)
+            rowMaterialColumn = table.Columns.Add(traceIdentity, Units.UnitType.Length, AggregationType.None)
         Else
             rowMaterialColumn = table.Columns.Add(traceIdentity, ColumnType.StringColumn)
         End If

@@ -92,7 +92,7 @@ Public Class GeometryTypesTemplate : Implements ITemplateModule
             ' Filter tables by classification
             If GeometryTable.Classifications.Contains(SerialTableClassificationKey) Then
                 ' Add column for the geometry type
-                Dim TypeColumn As ColumnBase = GeometryTable.Columns.Add(SerialGeometryModelTemplate, ColumnType.Type)
+                Dim TypeColumn As ColumnBase = GeometryTable.Columns.Add(SerialGeometryModelTemplate, ColumnType.String)
                 For Each GeometryRow In GeometryTable.Rows
                     ' Both branches make the same call. Rows are valued only when their table also
                     ' has the type classification or the serial identity; otherwise the column
@@ -113,7 +113,7 @@ Public Class GeometryTypesTemplate : Implements ITemplateModule
         'Necessity of following Column is questionable because table includes only one column. So tdoes not tell the user anything but it simplifies existeing utilities as we do not have to 
         'tedious handling table with just a row and no column
         Dim SerialTypeTemplate As SemanticIdentity = DC.Identities.GetIdentity("common_type", o)
-        CsTable.Columns.Add(SerialTypeTemplate, ColumnType.Type)
+        CsTable.Columns.Add(SerialTypeTemplate, ColumnType.String)
         Return CsTable
     End Function
     ''' <summary>

@@ -121,7 +121,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 			End If
 
 			'Create new service relation unit column
-			c = CType(o.Columns.Add(unittypeid, ColumnType.StringValueColumn), Columns.StringColumn)
+			c = CType(o.Columns.Add(unittypeid, ColumnType.String), Columns.StringColumn)
 			' The new column is cleaned before it is classified, the same way as the unit columns
 			' handled in CleanServiceRelationColumns.
 			CleanServiceRelationUnitColumn(c)

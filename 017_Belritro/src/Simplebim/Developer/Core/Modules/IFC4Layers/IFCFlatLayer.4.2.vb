@@ -79,7 +79,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                     Table.Identities.Contains(ConnectingProperty.Key)) Then
 
                     Dim IfcPropertySetNamesColumn As ReferenceListColumn
-                    IfcPropertySetNamesColumn = CType(Table.Columns.Add(ReferringEntityPropertySetNamesColumnIdentity, ColumnType.StringReferenceList, AggregationType.Group), ReferenceListColumn)
+                    IfcPropertySetNamesColumn = CType(Table.Columns.Add(ReferringEntityPropertySetNamesColumnIdentity, ColumnType.Reference, AggregationType.List), ReferenceListColumn)
 
                     For Each row As Row In Table.Rows
 

@@ -93,7 +93,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
                     Dim containedByColumn2 As ReferenceListColumn
 
-                    containedByColumn2 = CType(tbl.Columns.Add(newContainedByIdentity, ColumnType.ReferenceListColumn, AggregationType.Union), ReferenceListColumn)
+                    containedByColumn2 = CType(tbl.Columns.Add(newContainedByIdentity, ColumnType.Reference, AggregationType.List), ReferenceListColumn)
                     ' Each row's list below is created with this list type, so it must be set
                     ' before the rows are filled.
                     containedByColumn2.ListType = ListType.SingleList

@@ -284,7 +284,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                                     ' A failed TrySetValue is taken to mean the property
                                                     ' is missing. It is added, with the column's unit
                                                     ' for measure columns, and then set.
-                                                    If column.ColumnType = ColumnType.MeasureValueColumn Then
+                                                    If column.ColumnType = ColumnType.MeasureValue Then
                                                         rowGroup.GroupProperties.Add(columnIdentity, CType(column, MeasureValueColumnBase).Unit, column.AggregationType)
                                                     Else
                                                         'group property
@@ -293,7 +293,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                                     rowGroup.GroupProperties.TrySetValue(columnIdentity, springBoardRow.Cells(columnIdentity.Key).Value)
                                                 End If
 
-                                            ElseIf column.ColumnType = ColumnType.PublicTextColumn AndAlso column.AggregationType = AggregationType.Sum Then
+                                            ElseIf column.ColumnType = ColumnType.String AndAlso column.AggregationType = AggregationType.Sum Then
 
                                                 ' Columns without an IFC identity are copied only
                                                 ' when they are public text columns with sum

@@ -134,7 +134,7 @@ Public Class LayerAssignmentAndRenderingColorsTemplate
       ' ConsideredTable, and each such table gets the layer column.
       If table.Classifications.Contains(classificationKey) OrElse ConsideredTable(table) Then
         'Add new layer column
-        tableColumn = table.Columns.Add(valueIdentity, DataCube.DataModel.Columns.ColumnType.[Class])
+        tableColumn = table.Columns.Add(valueIdentity, DataCube.DataModel.Columns.ColumnType.String)
         ' Tables with the TemporalElement identity take a colour only when its alpha is above 0.
         ' This flag is passed as useByteColor down to CellValuesFromColorRgbRow.
         colorByteColumnAdded = False

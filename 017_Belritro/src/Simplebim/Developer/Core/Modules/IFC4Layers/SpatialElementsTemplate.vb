@@ -135,7 +135,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
         ' This column is built from the organization identity pair. Only address rows whose table
         ' carries "2.4.2 Address[Org]" write into it.
-        ProjectNumberColumnKey = projectTable.Columns.Add(ActorIdentity, ColumnType.CubePropertyColumn)
+        ProjectNumberColumnKey = projectTable.Columns.Add(ActorIdentity, ColumnType.String)
 
         ActorIdentity = Identities.GetFlatActorPersonIdentity(
          "2.11.14 Responsible_Belegungsplan_Organistaion",
@@ -144,7 +144,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
         ' This column is built from the person identity pair and is filled from "2.4.4
         ' Address[Person]" tables.
-        ProjectNameColumnKey = projectTable.Columns.Add(ActorIdentity, ColumnType.CubePropertyColumn)
+        ProjectNameColumnKey = projectTable.Columns.Add(ActorIdentity, ColumnType.String)
 
         For Each projectRow As Row In projectTable.Rows
 
@@ -301,16 +301,16 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         flatIdentity = Identities.GetFlatAddressIdentity("ValueList", "Reference", dataModel.Cube)
         ' Only the list column uses Max aggregation. The three single-value columns use the
         ' default.
-        listColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.CubePropertyColumn, AggregationType.Max)
+        listColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.String, AggregationType.Max)
 
         flatIdentity = Identities.GetFlatAddressIdentity("FirstValue", "Reference", dataModel.Cube)
-        firstColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.CubePropertyColumn)
+        firstColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.String)
 
         flatIdentity = Identities.GetFlatAddressIdentity("SecondValue", "Reference", dataModel.Cube)
-        secondColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.CubePropertyColumn)
+        secondColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.String)
 
         flatIdentity = Identities.GetFlatAddressIdentity("ThirdValue", "Reference", dataModel.Cube)
-        thirdColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.CubePropertyColumn)
+        thirdColumn = sourceTable.Columns.Add(flatIdentity, ColumnType.String)
 
         For Each tableRow As Row In sourceTable.Rows
 
@@ -360,7 +360,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       If sourceTable IsNot Nothing Then
 
         flatTable = dataModel.Tables.Add(DC.Identities.GetIdentity("FlatElement", dataModel))
-        idColumn = flatTable.Columns.Add(DC.Identities.GetIdentity("SourceElement", dataModel), ColumnType.ReferenceColumn)
+        idColumn = flatTable.Columns.Add(DC.Identities.GetIdentity("SourceElement", dataModel), ColumnType.Reference)
 
         For Each sourceRow As Row In sourceTable.Rows
 
@@ -432,7 +432,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       If SpatialElementsTable.Columns.Contains("Coordinate") Then
         CoordinateColumn = SpatialElementsTable.Columns("Coordinate")
       Else
-        CoordinateColumn = SpatialElementsTable.Columns.Add(ConstructionDatePropertyIdentiy, ColumnType.CubePropertyColumn)
+        CoordinateColumn = SpatialElementsTable.Columns.Add(ConstructionDatePropertyIdentiy, ColumnType.String)
         CoordinateColumn.Classifications.Add(ClassificationIdPassportID)
       End If
 
@@ -583,22 +583,22 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
         ' The "Labels" list goes into this Max-aggregated column. The other three columns hold
         ' single string values.
-        ProjectNumberColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.CubePropertyColumn, AggregationType.Max)
+        ProjectNumberColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.String, AggregationType.Max)
 
         ActorIdentity = Identities.GetFlatAddressIdentity(
           "2.11.12 Responsible_Belegungsplan_Person",
           "2.11.15 Responsible_Belegungsplan_Organistaion",
           dataModel.Cube)
 
-        ActorOrganizationLabelColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.CubePropertyColumn)
+        ActorOrganizationLabelColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.String)
 
         ActorIdentity = Identities.GetFlatAddressIdentity("Name", "Reference", dataModel.Cube)
 
-        ActorAddressColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.CubePropertyColumn)
+        ActorAddressColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.String)
 
         ActorIdentity = Identities.GetFlatAddressIdentity("Description", "Reference", dataModel.Cube)
 
-        ActorPersonLabelColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.CubePropertyColumn)
+        ActorPersonLabelColumn = ProjectTable.Columns.Add(ActorIdentity, ColumnType.String)
 
         For Each ProjectRow As Row In ProjectTable.Rows
 

@@ -73,7 +73,7 @@ Partial Friend Class DesktopApplication
         Dim decubifier As DedravaRexequence
         Dim toolName As String = Nothing
         Dim tool As ITemplateModule = Nothing
-        Dim configuration As ModuleConfiguration = Nothing
+        Dim configuration As Belritro.Simplebim.Developer.Core.ModuleConfiguration = Nothing
         Dim setToolFile As String = Nothing
         Dim templateFile As String = Nothing
         Dim modelIfcVersion As IfcVersion
@@ -249,11 +249,11 @@ Partial Friend Class DesktopApplication
     ''' <summary>
     ''' On failure the ByRef outputs are left unchanged. On success all three are set together.
     ''' </summary>
-    Private Function TryResolveStartupTool(ByVal item As ModuleConfigurationItem, ByRef toolName As String, ByRef tool As ITemplateModule, ByRef configuration As ModuleConfiguration) As Boolean
+    Private Function TryResolveStartupTool(ByVal item As ModuleConfigurationItem, ByRef toolName As String, ByRef tool As ITemplateModule, ByRef configuration As Belritro.Simplebim.Developer.Core.ModuleConfiguration) As Boolean
 
         Dim name As String = Nothing
         Dim resolvedTool As ITemplateModule = Nothing
-        Dim itemConfiguration As ModuleConfiguration = Nothing
+        Dim itemConfiguration As Belritro.Simplebim.Developer.Core.ModuleConfiguration = Nothing
         Settings.GetStartupScriptItemValueAndConfiguration(item, name, itemConfiguration)
 
         If Not Tools.TryGetToolByNameOrGuid(name, resolvedTool) Then

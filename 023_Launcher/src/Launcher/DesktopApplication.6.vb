@@ -31,15 +31,15 @@ Partial Friend Class DesktopApplication
         Next
 
         e.StartRibbonMinimized = True
-        e.AddBuiltInTool(BuiltInRibbonTool.Open, e.ApplicationMenu.ToolAreaLeft).ToolTipText = String.Format(CStr(GetBrokerTertiaryItem()), AppName)
+        e.AddBuiltInTool(BuiltInRibbonTool.OpenCube, e.ApplicationMenu.ToolAreaLeft).ToolTipText = String.Format(CStr(GetBrokerTertiaryItem()), AppName)
 
-        Dim saveTool As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.Save, CType(GetToolAreaLeft(GetApplicationMenu(e)), RibbonToolCollection))
+        Dim saveTool As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.SaveCube, CType(GetToolAreaLeft(GetApplicationMenu(e)), RibbonToolCollection))
         saveTool.ToolTipText = String.Format(LocalizedResources.StringResource35(), AppName)
 
         e.AddBuiltInTool(BuiltInRibbonTool.RunScript, e.ApplicationMenu.ToolAreaLeft)
         e.AddBuiltInTool(BuiltInRibbonTool.ModelFileInfo, CType(GetToolAreaLeft(e.ApplicationMenu), RibbonToolCollection)).Caption = LocalizedResources.StringResource06()
 
-        Dim tgmToolGroup As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.GroupNew, e.ApplicationMenu.ToolAreaLeft)
+        Dim tgmToolGroup As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.NewModel, e.ApplicationMenu.ToolAreaLeft)
         ' BeginGroup puts a separator before this tool, splitting the file tools from the new-item
         ' group.
         tgmToolGroup.BeginGroup = True
@@ -133,11 +133,11 @@ Partial Friend Class DesktopApplication
             Next
         End If
 
-        Dim mrutoolgroup As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.RecentDatabaseList, e.ApplicationMenu.ToolAreaRight)
+        Dim mrutoolgroup As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.MruCube, e.ApplicationMenu.ToolAreaRight)
         ' The built-in tool must be an MRU list, or this cast throws.
         CType(mrutoolgroup, RibbonMruList).SetInitialItems(mrupathlist)
 
-        mrutoolgroup = CType(AddBuiltInRibbonTool(e, BuiltInRibbonTool.RecentOpenDocumentsList, e.ApplicationMenu.ToolAreaRight), RibbonToolBase)
+        mrutoolgroup = CType(AddBuiltInRibbonTool(e, BuiltInRibbonTool.MruCubifier, e.ApplicationMenu.ToolAreaRight), RibbonToolBase)
         Dim mrufListtoolgroup As RibbonMruList = CType(mrutoolgroup, RibbonMruList)
 
         mrufListtoolgroup.SetInitialItems(mrufList)

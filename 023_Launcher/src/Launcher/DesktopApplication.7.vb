@@ -79,7 +79,7 @@ Partial Friend Class DesktopApplication
                 ' menu-driven calls find it here.
                 Dim moduleGuid As String = Module1.Configuration.Item("Module").Value
 
-                Dim config As ModuleConfiguration = Nothing
+                Dim config As Belritro.Simplebim.Developer.Core.ModuleConfiguration = Nothing
                 ' This is reset on every call so a template key set by an earlier add-on does not
                 ' carry over to one without "ImportTemplate".
                 TemplateEngine.ImportTemplateKey = "ifc2x3"
@@ -87,7 +87,7 @@ Partial Friend Class DesktopApplication
                     TemplateEngine.ImportTemplateKey = Module1.Configuration.Item("ImportTemplate").Value
                     config = TemplateEngine.GetIfcImportConfigurationFromExcelFileStack(TemplateEngine.ResolveTemplateStackFromExcelFile(CStr(GetTemplateFileName(TemplateEngine.ImportTemplate))))
                 End If
-                Dim additionalConfig As New ModuleConfiguration
+                Dim additionalConfig As New Belritro.Simplebim.Developer.Core.ModuleConfiguration
                 For Each configItem In Module1.Configuration
                     ' The prefix is stripped before adding, so
                     ' "BimPlayerConfigurationInputValue.Units" is added under the key "Units".
@@ -105,7 +105,7 @@ Partial Friend Class DesktopApplication
                     additionalConfig = config
                 ElseIf (config IsNot Nothing AndAlso additionalConfig IsNot Nothing) = False Then
                     If additionalConfig Is Nothing Then
-                        additionalConfig = New ModuleConfiguration
+                        additionalConfig = New Belritro.Simplebim.Developer.Core.ModuleConfiguration
                     End If
                 Else
                     CopyModuleConfiguration(config, additionalConfig)

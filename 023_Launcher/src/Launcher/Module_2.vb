@@ -99,7 +99,7 @@ Namespace Launcher
 
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Shared Function ModuleConfigurationContains(e As Object, o As Object) As Boolean
-            Return DirectCast(e, ModuleConfiguration).Contains(DirectCast(o, String))
+            Return DirectCast(e, Belritro.Simplebim.Developer.Core.ModuleConfiguration).Contains(DirectCast(o, String))
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -118,7 +118,7 @@ Namespace Launcher
 
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Shared Sub CopyModuleConfiguration(e As Object, o As Object)
-            DirectCast(e, ModuleConfiguration).Copy(DirectCast(o, ModuleConfiguration))
+            DirectCast(e, Belritro.Simplebim.Developer.Core.ModuleConfiguration).Copy(DirectCast(o, Belritro.Simplebim.Developer.Core.ModuleConfiguration))
         End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)>

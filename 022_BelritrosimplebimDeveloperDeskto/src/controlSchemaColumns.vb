@@ -101,7 +101,7 @@ Public Class controlSchemaColumns
 
             ' A table that is no longer filtered into the active view is cleared, not left showing
             ' its old columns.
-            If Not (_modelPlayer.ActiveModelView.ModelView.FilteredInTables(TableView.Key) Is Nothing) Then
+            If Not (_modelPlayer.ActiveModelView.ModelView.FilteredInTables.Item(TableView.Key) Is Nothing) Then
                 Call ColInTo_Grids(TableView)
             Else
                 Call ugColumns_Clear()
@@ -116,7 +116,7 @@ Public Class controlSchemaColumns
         ' Unload sets this flag, so the grid is never reloaded after unload.
         If blnClose = True Then Exit Sub
         If Not (TableView Is Nothing) Then
-            If Not (_modelPlayer.ActiveModelView.ModelView.FilteredInTables(TableView.Key) Is Nothing) Then
+            If Not (_modelPlayer.ActiveModelView.ModelView.FilteredInTables.Item(TableView.Key) Is Nothing) Then
                 Call ColInTo_Grids(TableView)
                 Exit Sub
             Else
@@ -216,17 +216,17 @@ Public Class controlSchemaColumns
                     Dim tmpColumn As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.StringColumn
                     tmpColumn = c.ModelColumn
                     Select Case tmpColumn.ValueDistribution
-                        Case ValueDistributionType.Combinatorial
+                        Case ValueDistributionType.MultipleValues
                             strType = "Combinatorial"
 
-                        Case ValueDistributionType.Constant
+                        Case ValueDistributionType.SingleValue
                             strType = "Constant"
 
                         Case Else
                             strType = "Undefined"
                     End Select
                     ' Availability is appended to the distribution, e.g. "Constant (empty)".
-                    If tmpColumn.ValueAvailability = ValueAvailablityType.Empty Then
+                    If tmpColumn.ValueAvailability = ValueAvailablityType.None Then
                         strType = strType & " (empty)"
                     End If
 

@@ -127,7 +127,7 @@ Public Class paletteStatistics
   Private Function GetRowByteCount(ByVal o As Table) As Integer
     Dim count As Integer = 0
     For Each c1 In o.Columns
-      If Not c1.ColumnType = ColumnType.Nullrow Then
+      If Not c1.ColumnType = ColumnType.Unknown Then
         count = count + 1
       End If
     Next
@@ -141,7 +141,7 @@ Public Class paletteStatistics
     Dim hascontent As Integer = 0
     For Each r1 In o.Rows
       For Each c1 In o.Columns
-        If c1.ColumnType = ColumnType.Nullrow Then Continue For
+        If c1.ColumnType = ColumnType.Unknown Then Continue For
         If Not r1.Cells(c1.Key).HasValue Then Continue For
         hascontent = hascontent + 1
       Next

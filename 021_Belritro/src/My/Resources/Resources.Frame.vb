@@ -175,3 +175,37 @@ Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
     End Module
 
 End Namespace
+
+' The export/import texts BuiltInFunctions.5 reads as Localization.X (Imports ...Core): plain words
+' made from their names, with the format items its String.Format calls fill.
+Namespace Global.Belritro.Simplebim.Developer.Core.Localization
+
+    Friend Module FrameTexts
+
+        Friend ReadOnly Property EXPORT_FILE_PROGRESS() As String
+            Get
+                Return "Exporting file {0} ({1} of {2})"
+            End Get
+        End Property
+
+        Friend ReadOnly Property IMPORT_FAILED() As String
+            Get
+                Return "Import failed: "
+            End Get
+        End Property
+
+        Friend ReadOnly Property EXPORT_FAILED_CAPTION() As String
+            Get
+                Return "Export failed"
+            End Get
+        End Property
+
+        Friend ReadOnly Property EXPORT_FAILED_COPY_QUESTION() As String
+            Get
+                Return "Export failed: {0}{1}{2}Copy the message to the clipboard?"
+            End Get
+        End Property
+
+    End Module
+
+End Namespace

@@ -57,7 +57,7 @@ Partial Public Class AboutDialog
 		End If
 		' The release is flagged only when the user answers Yes. Any other answer leaves the
 		' dialog open.
-		If ShowQuestion(cmdReleaseBorrowLicense.Text, _encodedLicenseKey, Me) = Windows.Forms.DialogResult.Yes Then
+		If Messages.ShowYesNoQuestion(cmdReleaseBorrowLicense.Text, _encodedLicenseKey, Me) = Windows.Forms.DialogResult.Yes Then
 			_releaseLicenseRequested = True
 			Close()
 		End If

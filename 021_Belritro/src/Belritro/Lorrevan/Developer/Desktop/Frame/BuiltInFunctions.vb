@@ -253,7 +253,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ElseIf _parentFrame.CurrentModel.Objects.Count <= 0 Then
                 SaveModifiedCube = True
             Else
-                ucMessage = MessageDialog.Show(_parentFrame._localizer.CurrentUICulture("SaveNewCubeFileQuestion"), _parentFrame._localizer.CurrentUICulture("SaveCubeMessageTitleCaption"), _parentFrame)
+                ucMessage = Messages.ShowYesNoCancelQuestion(_parentFrame._localizer.CurrentUICulture("SaveCubeMessageTitleCaption"), _parentFrame._localizer.CurrentUICulture("SaveNewCubeFileQuestion"), _parentFrame)
                 If ucMessage = System.Windows.Forms.DialogResult.Cancel Then
                     SaveModifiedCube = False
                 ElseIf ucMessage = System.Windows.Forms.DialogResult.Yes Then

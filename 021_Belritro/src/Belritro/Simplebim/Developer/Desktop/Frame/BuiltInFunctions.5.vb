@@ -141,7 +141,7 @@ Partial Public Class BuiltInFunctions
         _dockFrame.EndOperation(_isTemporary)
         If e.Error IsNot Nothing Then
             ' The clipboard is written only when the user answers Yes.
-            If Messages.ShowQuestion(Localization.EXPORT_FAILED_CAPTION, String.Format(Localization.EXPORT_FAILED_COPY_QUESTION, e.Error.Message, Environment.NewLine, Environment.NewLine), _dockFrame) = DialogResult.Yes Then
+            If Messages.ShowYesNoQuestion(Localization.EXPORT_FAILED_CAPTION, String.Format(Localization.EXPORT_FAILED_COPY_QUESTION, e.Error.Message, Environment.NewLine, Environment.NewLine), _dockFrame) = DialogResult.Yes Then
                 Clipboard.SetText(String.Format("", e.Error.Message, Environment.NewLine, e.Error.StackTrace))
             End If
             Trace.TraceError("" & e.Error.Message)

@@ -165,7 +165,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ' a close that would then be refused. While an operation runs, the cube state is left
             ' untouched.
             If _parentFrame.OperationManager.IsBusy Then
-                MessageDialog.ShowWarning(My.Resources.OperationInProgressCaption, My.Resources.OperationInProgressText, _parentFrame)
+                Messages.ShowWarning(My.Resources.OperationInProgressCaption, My.Resources.OperationInProgressText, _parentFrame)
                 Return
             End If
             If SaveModifiedCube() Then

@@ -97,7 +97,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                                 ' Not silent, so a failed open is shown to the user.
                                 Me.OpenCubeFromFile(cubeFileName, False)
                             Else
-                                MessageDialog.ShowWarning(My.Resources.FileNotFoundTitle, String.Format(My.Resources.FileNotFoundMessage, cubeFileName), Me)
+                                Messages.ShowWarning(My.Resources.FileNotFoundTitle, String.Format(My.Resources.FileNotFoundMessage, cubeFileName), Me)
                             End If
                         Case "ShowConnections"
                             Me.BuiltInFunctions.ShowConnections(Me.GetSelectedElementGuids())
@@ -116,13 +116,13 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                                     Dim dravaRexequence As DravaRexequence = Me.Configuration.Dravarex(New Guid(e.ToolParameter))
                                     Me.BuiltInFunctions.Cubify(cubeFileName, dravaRexequence, Me.Configuration.ExchangeOptions)
                                 Else
-                                    MessageDialog.ShowWarning(My.Resources.CubifierNotFoundTitle, My.Resources.CubifierNotFoundMessage, Me)
+                                    Messages.ShowWarning(My.Resources.CubifierNotFoundTitle, My.Resources.CubifierNotFoundMessage, Me)
                                     ' The unknown converter id is traced as well as shown, to help
                                     ' diagnosis.
                                     Trace.WriteLine("Cubifier not found: " & e.ToolParameter)
                                 End If
                             Else
-                                MessageDialog.ShowWarning(My.Resources.FileNotFoundTitle, String.Format(My.Resources.FileNotFoundMessage, cubeFileName), Me)
+                                Messages.ShowWarning(My.Resources.FileNotFoundTitle, String.Format(My.Resources.FileNotFoundMessage, cubeFileName), Me)
                             End If
                         Case "Export"
                             ' Exports the current model instance through the default decubifier
@@ -133,13 +133,13 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                                     ' The format gets the exception message as {0} and a line
                                     ' break as {1}. Answering Yes copies the message and stack
                                     ' trace to the clipboard.
-                                    If MessageDialog.ShowQuestion(My.Resources.ExportFailedTitle, String.Format(My.Resources.ExportFailedQuestion, result.Exception.Message, Environment.NewLine), Me) = DialogResult.Yes Then
+                                    If Messages.ShowYesNoQuestion(My.Resources.ExportFailedTitle, String.Format(My.Resources.ExportFailedQuestion, result.Exception.Message, Environment.NewLine), Me) = DialogResult.Yes Then
                                         Clipboard.SetText("Export failed: " & result.Exception.Message & Environment.NewLine & result.Exception.StackTrace)
                                     End If
                                 Else
                                     ' A failure without an exception gets only a generic error
                                     ' message.
-                                    MessageDialog.ShowError(My.Resources.ExportFailedTitle, My.Resources.ExportFailedMessage, Me)
+                                    Messages.ShowError(My.Resources.ExportFailedTitle, My.Resources.ExportFailedMessage, Me)
                                 End If
                             End If
                         Case "SaveCubeAs"
@@ -185,7 +185,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             End If
             If silent = False Then
                 If result.Status = OperationStatus.Failed Then
-                    MessageDialog.ShowError(My.Resources.OpenCubeFailedTitle, result.Message, Me)
+                    Messages.ShowError(My.Resources.OpenCubeFailedTitle, result.Message, Me)
                 End If
             End If
         End Sub

@@ -196,32 +196,32 @@ Namespace IfcExport
             ' Case Else, so an unlisted unit type leaves dimensions at 0 and falls through to the
             ' error report.
             Select Case unitDefinition.UnitType
-                Case UnitType.MassUnit
+                Case UnitType.Mass
                     dimensions = CreateComplexUnitInstance(0, 1, 0, 0, 0, 0, 0)
                     ' The conversion factor comes from the model's current unit of each kind, not
                     ' from unitDefinition.
-                    conversionFactor = CreateMeasureValueInstance(_model.MassUnit)
-                Case UnitType.PowerUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.MassUnit)
+                Case UnitType.Power
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.PowerUnit)
-                Case UnitType.ThermodynamicTemperatureUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.PowerUnit)
+                Case UnitType.ThermodynamicTemperature
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 1, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.TemperatureUnit)
-                Case UnitType.TimeUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.TemperatureUnit)
+                Case UnitType.Time
                     dimensions = CreateComplexUnitInstance(0, 0, 1, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.TimeUnit)
-                Case UnitType.VolumeUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.TimeUnit)
+                Case UnitType.Volume
                     dimensions = CreateComplexUnitInstance(3, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.VolumeUnit)
-                Case UnitType.PlaneAngleUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.VolumeUnit)
+                Case UnitType.Angle
                     dimensions = CreateComplexUnitInstance(0, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.AngleUnit)
-                Case UnitType.AreaUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.AngleUnit)
+                Case UnitType.Area
                     dimensions = CreateComplexUnitInstance(2, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.AreaUnit)
-                Case UnitType.LengthUnit
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.AreaUnit)
+                Case UnitType.Length
                     dimensions = CreateComplexUnitInstance(1, 0, 0, 0, 0, 0, 0)
-                    conversionFactor = CreateMeasureValueInstance(_model.LengthUnit)
+                    conversionFactor = CreateMeasureValueInstance(_model.Units.LengthUnit)
             End Select
 
             ' Dimensions and conversion factor are both required before anything is written. The

@@ -1,0 +1,10 @@
+Namespace Belritro.Simplebim.Developer.Desktop.Frame
+' The value check GetNameFromFullPath (DockFrame.7) calls; the first commit does not hold it.
+Partial Public Class DockFrame
+
+    Private Shared Function IsNothingOrDBNull(value As Object) As Boolean
+        Return value Is Nothing OrElse Convert.IsDBNull(value)
+    End Function
+
+End Class
+End Namespace

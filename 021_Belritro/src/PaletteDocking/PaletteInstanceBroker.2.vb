@@ -82,7 +82,7 @@ Partial Friend Class PaletteInstanceBroker
             ' AddPanelModule instead.
             AddModule(canvasEntry.GetPaletteModule, True)
             canvasEntry.SetOptions(CType(_cachedPane, Palettes.ModuleOptions))
-            canvasEntry.cmU2LJDOS(_canvasControlPane)
+            canvasEntry.SetDockPane(_canvasControlPane)
             ' Each area is filled and sized only when it has panels, so an empty area keeps its
             ' current pane size.
             If layout.AreaLeft.Panels.Count > 0 Then
@@ -175,7 +175,7 @@ Partial Friend Class PaletteInstanceBroker
                 If canvasPanel.Index = 0 Then
                     AddModule(entry.GetPaletteModule, True)
                     entry.SetOptions(CType(_cachedPane, Palettes.ModuleOptions))
-                    entry.cmU2LJDOS(_canvasControlPane)
+                    entry.SetDockPane(_canvasControlPane)
                 Else
                     AddCanvasModule(canvasPanel, entry, _activePane, entry.GetPaletteModule)
                 End If

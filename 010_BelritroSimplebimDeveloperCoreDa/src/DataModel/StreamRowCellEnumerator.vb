@@ -55,7 +55,7 @@ Namespace DataModel
 
                 ' Each column's cell is looked up by that column's key value, including the ones
                 ' the loop condition then skips.
-                _currentCell = _parent.ReadCellAt(_columnEnumerator.Current.KeyValue)
+                _currentCell = _parent.GetCell(_columnEnumerator.Current.KeyValue)
             Loop Until _currentCell.HasValue
 
             Return True

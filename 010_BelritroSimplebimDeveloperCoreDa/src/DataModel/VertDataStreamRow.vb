@@ -32,7 +32,7 @@ Namespace DataModel
         ''' <returns>A <see cref="BinaryReader">reader</see>/stream to the data file.</returns>
         Protected ReadOnly Property Reader As BinaryReader
             Get
-                Return CType(Me.Table, StreamTable).Reader
+                Return CType(Me.Table, StreamTable).Stream
             End Get
         End Property
 
@@ -79,7 +79,7 @@ Namespace DataModel
         ''' <param name="columnKeyValue">Index of the column corresponding to the information to access.</param>
         ''' <returns>A filled binary reader</returns>
         Protected Function GetReaderAtCellInfoStart(ByVal columnKeyValue As Integer) As BinaryReader
-            Dim position As Integer = CType(Me.Table, StreamTable).IndexOfKey(columnKeyValue)
+            Dim position As Integer = CType(Me.Table, StreamTable).GetColumnIndex(columnKeyValue)
             ' -1 means the table has no position for this column key.
             If position <> -1 Then
                 Dim cellReader As BinaryReader = Me.Reader
@@ -122,13 +122,13 @@ Namespace DataModel
         ''' <param name="columnIndex">Key value of the column to check.</param>
         ''' <returns>True if the cell holds data.</returns>
         Friend Function HasData(ByVal columnIndex As Integer) As Boolean
-            Dim column As ColumnBase = DirectCast(Me.Table.Columns.FetchItem(columnIndex), ColumnBase)
+            Dim column As ColumnBase = Me.Table.Columns.ItemByKeyValue(columnIndex)
             If column Is Nothing Then Return False
 
             'look for special set of columns
             If (column.ColumnType = ColumnType.ReferencedBy) Then
                 'don't show empty lists, so hide empty cell
-                Return Me(DirectCast(column, ReferencedByColumn)).Count > 0
+                Return Me.ReferencedBy(DirectCast(column, ReferencedByColumn)).Count > 0
             End If
 
             ' Any nonzero entry counts as data here, including a negative status entry.
@@ -143,7 +143,7 @@ Namespace DataModel
         Friend Function GetCell(ByVal columnIndex As Integer) As Cell
 
             Dim cell As Cell = Nothing
-            Dim column As ColumnBase = DirectCast(Me.Table.Columns.FetchItem(columnIndex), ColumnBase)
+            Dim column As ColumnBase = Me.Table.Columns.ItemByKeyValue(columnIndex)
 
             If column Is Nothing Then
                 ' A column key unknown to the table gives a cell that carries only the row.
@@ -153,7 +153,7 @@ Namespace DataModel
             'look for special set of columns
             If column.ColumnType = ColumnType.ReferencedBy Then
                 ' Referenced-by values come from the row's indexer and need no stream read.
-                Dim referencedByList As ReferenceValueList = Me(DirectCast(column, ReferencedByColumn))
+                Dim referencedByList As ReferenceValueList = Me.ReferencedBy(DirectCast(column, ReferencedByColumn))
                 Return New Cell(referencedByList, Me, column)
             End If
 
@@ -197,10 +197,8 @@ Namespace DataModel
 
                         Case ColumnType.String
                             Dim stringKey As Integer = reader.ReadInt32()
-                            ' Single strings are stored as a key into the cube's string
-                            ' dictionary. A key with no dictionary entry yields a Failed cell
-                            ' instead of an exception.
-                            Dim stringValue As StringValue = DirectCast(Me.Table.Cube.Dictionaries.StringDictionary.FetchItem(stringKey), StringValue)
+                            ' Single strings are stored as a key into the cube's string table.
+                            Dim stringValue As New StringValue(Me.Table.Cube.GetStringValue(stringKey))
                             If stringValue IsNot Nothing Then
                                 cell = New Cell(stringValue, Me, column)
                             Else
@@ -291,7 +289,7 @@ Namespace DataModel
                             Next i
                             ' The list is locked only after all items are added, so that AddItem
                             ' calls on the cell's value cannot change it.
-                            referenceValueList.SetReadOnly(True)
+                            referenceValueList.SetReadOnlyBehaviour(True)
                             cell = New Cell(referenceValueList, Me, column)
 
                         Case ColumnType.MeasureValue
@@ -311,7 +309,7 @@ Namespace DataModel
 
             ' Only cells decoded from the stream reach the cache. Missing columns, referenced-by
             ' cells and status cells return earlier and are never cached.
-            CType(Me.Table, StreamTable).AddToCache(cell)
+            CType(Me.Table, StreamTable).UpdateCellReadBuffer(cell)
 
             Return cell
 

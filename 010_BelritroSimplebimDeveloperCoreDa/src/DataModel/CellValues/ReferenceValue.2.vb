@@ -32,6 +32,11 @@ Namespace DataModel.CellValues
             _referencedRowKeyValue = rowIdValue
         End Sub
 
+        ''' <summary>The reference to a row given by its table's and its own key (part 025's importers pass the keys).</summary>
+        Public Sub New(tableKey As Identification.TableKey, rowKey As Identification.RowKey)
+            Me.New(tableKey.Value, rowKey.Value)
+        End Sub
+
         Friend ReadOnly Property TableId As Integer
             Get
                 Return _tableID

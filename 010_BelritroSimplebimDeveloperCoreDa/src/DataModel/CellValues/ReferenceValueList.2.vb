@@ -105,7 +105,7 @@ Namespace DataModel.CellValues
         ''' <summary>
         ''' An empty list of the given type and capacity.
         ''' </summary>
-        Private Sub New(ByVal capacity As Integer, ByVal lstType As ListType)
+        Friend Sub New(ByVal capacity As Integer, ByVal lstType As ListType)
             Me.Initialize(capacity, lstType)
         End Sub
 

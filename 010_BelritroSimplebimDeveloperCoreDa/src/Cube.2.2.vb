@@ -21,10 +21,20 @@ Partial Public NotInheritable Class Cube
     ''' Inicializuje řetězce.
     ''' </summary>
     Private Sub InitStrings()
-        ' Only the value-to-key map is built for writing; the key-to-value map is built solely by
-        ' ReadStrings.
+        ' One table for the cube's life: string cells of memory-stream tables keep their key in it
+        ' (RowCellCollection.5), so keys are never given out anew.
+        If _strings IsNot Nothing Then Return
         _strings = New Dictionary(Of String, Integer)
+        _stringKeys = New Dictionary(Of Integer, String)
     End Sub
+
+    ''' <summary>The string table of the stream being read (its keys), which ReadCachedString reads through.</summary>
+    Private _streamStringKeys As Dictionary(Of Integer, String)
+
+    Friend Function GetStreamStringValue(a As Integer) As String
+        If a = -1 Then Return String.Empty
+        Return _streamStringKeys(a)
+    End Function
 
     ''' <summary>
     ''' Načte řetězce.
@@ -34,7 +44,7 @@ Partial Public NotInheritable Class Cube
         Dim key As Integer
         Dim value As String
 
-        _stringKeys = New Dictionary(Of Integer, String)
+        _streamStringKeys = New Dictionary(Of Integer, String)
         ReadHead(a, CubeStreamObjectType.Strings.ToString)
 
         'načíst řetězce
@@ -43,7 +53,9 @@ Partial Public NotInheritable Class Cube
             key = a.ReadInt32
             value = a.ReadString
             ' A duplicate key in the stream throws ArgumentException.
-            _stringKeys.Add(key, value)
+            _streamStringKeys.Add(key, value)
+            ' The cube's own table gets the text too (same keys in a new cube, new ones when merging).
+            GetStringKey(value)
         Next
     End Sub
 
@@ -79,6 +91,7 @@ Partial Public NotInheritable Class Cube
         ' String.Empty, so a Nothing value comes back empty after a round trip.
         If Not String.IsNullOrEmpty(a) Then
             'regulérní klíč
+            InitStrings()
 
             If _strings.TryGetValue(a, GetStringKey) = False Then
                 'klíč neexistuje: přidat klíč
@@ -88,6 +101,7 @@ Partial Public NotInheritable Class Cube
                 ' With "a" and then "b" added, "b" gets key 1, and asking for "a" again returns 0
                 ' without adding anything.
                 GetStringKey = _strings.Count - 1
+                _stringKeys.Add(GetStringKey, a)
             End If
         Else
             'nullstring
@@ -105,8 +119,7 @@ Partial Public NotInheritable Class Cube
         If a = -1 Then
             Return String.Empty
         Else
-            ' Throws KeyNotFoundException for a key missing from the stream's table. It only works
-            ' after ReadStrings has filled _stringKeys.
+            ' Throws KeyNotFoundException for a key GetStringKey never gave out.
             Return _stringKeys(a)
         End If
     End Function

@@ -73,7 +73,7 @@ Partial Public NotInheritable Class Cube
         ' A disposed cube fails here, before any file is created.
         ThrowIfDisposed()
 
-        ' Keys of the coupled strings (identity metadata, URIs, GUIDs) are given out from a new table.
+        ' Keys of the coupled strings (identity metadata, URIs, GUIDs) come from the cube's string table.
         InitStrings()
 
         ' The temp folder must exist before a temp file name is used below. CreateDirectory does
@@ -184,7 +184,6 @@ Partial Public NotInheritable Class Cube
         mainSection.Dispose()
 
         WriteStrings(writer)
-        ReleaseStrings()
 
         ' end of stream
         writer.Write(CByte(0))

@@ -69,7 +69,7 @@ Public Class StreamSectionReader
 
     Friend Function ReadCachedString() As String
         Dim cacheKey As Integer = m_reader.ReadInt32()
-        Return m_cube.GetStringValue(cacheKey)
+        Return m_cube.GetStreamStringValue(cacheKey)
     End Function
 
     ''' <summary>

@@ -198,7 +198,7 @@ Partial Public Class IncludeExcludeEngine
         Return False
       Else
         ' get path content of jump attribute
-        Dim jumpContentIdentity As IdentityBase = Identities.GetJumpAttributeIdentity(
+        Dim jumpContentIdentity As IdentityBase = Belritro.Simplebim.Developer.Core.Libraries.IFC4.Identities.GetJumpAttributeIdentity(
           ifc4schema.IfcDistributionPortTypeEnum.SOURCEANDSINK.ToString,
           ifc4schema.IfcDistributionPortTypeEnum.SINK.ToString,
           ifc4schema.IfcDistributionPortTypeEnum.SOURCE.ToString,

@@ -307,9 +307,9 @@ Partial Public Class IncludeExcludeEngine
         Dim columnView As ColumnView
         Dim changedColumns As ColumnViewCollection
         Dim tableStatus As TableViewIncludeStatus = Nothing
-        ' Only the cell value classification controls column inclusion. Adding it includes the
+        ' Only the included classification (the one IncludeColumnView adds) controls column inclusion. Adding it includes the
         ' columns and removing it excludes them.
-        If e.Classification.Key = Cube.CellValueClassification.Key Then
+        If e.Classification.Key = IncludedClassification(Cube).Key Then
             changedColumns = New ColumnViewCollection
             Dim changedTables As New List(Of TableView)
             For Each columnView In e.Columns

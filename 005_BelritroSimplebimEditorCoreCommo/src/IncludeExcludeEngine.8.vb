@@ -111,8 +111,8 @@ Partial Public Class IncludeExcludeEngine
         Dim newRowView As RowView = Nothing
         Dim column As ColumnBase = Nothing
 
-        ' Only cells of columns of type ModelContainer are of interest.
-        If e.ColumnType = ColumnType.ModelContainer Then
+        ' Only cells of reference columns (the contains column is one) are of interest.
+        If e.ColumnType = ColumnType.Reference Then
             ' All three tests must pass: the column exists in the model, it carries the
             ' contains identity, and the changed row is in scope. The CType requires
             ' column.Identities to be an ItemIdentityCollection or it throws. The in-scope row

@@ -202,7 +202,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                 If springBoardClassification IsNot Nothing Then
 
                                     If groupCategory Is Nothing Then
-                                        groupCategoryClassification = dataModel.Cube.Classifications(IFC4.Classifications.GetGroupCategoryKey(springBoardTable.SourceIdentity.Name))
+                                        groupCategoryClassification = dataModel.Cube.Classifications(IFC4.Classifications.GetGroupCategoryInstanceKey(springBoardTable.SourceIdentity.Name))
                                         groupCategory = dataModel.GroupCategories(groupCategoryClassification)
                                         ' Relaxed only while this table's rows are added, and set
                                         ' back to True once the table is done. Only the category
@@ -284,7 +284,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                                     ' A failed TrySetValue is taken to mean the property
                                                     ' is missing. It is added, with the column's unit
                                                     ' for measure columns, and then set.
-                                                    If column.ColumnType = ColumnType.MeasureValueColumn Then
+                                                    If column.ColumnType = ColumnType.MeasureValue Then
                                                         rowGroup.GroupProperties.Add(columnIdentity, CType(column, MeasureValueColumnBase).Unit, column.AggregationType)
                                                     Else
                                                         'group property
@@ -293,7 +293,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                                     rowGroup.GroupProperties.TrySetValue(columnIdentity, springBoardRow.Cells(columnIdentity.Key).Value)
                                                 End If
 
-                                            ElseIf column.ColumnType = ColumnType.PublicTextColumn AndAlso column.AggregationType = AggregationType.Sum Then
+                                            ElseIf column.ColumnType = ColumnType.String AndAlso column.AggregationType = AggregationType.Sum Then
 
                                                 ' Columns without an IFC identity are copied only
                                                 ' when they are public text columns with sum
@@ -398,7 +398,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             End If
 
             ' first attempt: the classification itself has the class code
-            If classification.Metadata.TryGetValue(ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
+            If classification.Metadata.TryGetValue(GroupCategoryMetadata.ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
                 ladder = classification
                 Return ladder
             End If
@@ -411,7 +411,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
             If classification.HasChildren Then
                 For Each child As ClassificationBase In classification.Children
-                    If child.Metadata.TryGetValue(ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
+                    If child.Metadata.TryGetValue(GroupCategoryMetadata.ClassificationKey, Key) AndAlso roleKey.ToUpper() = Key.ToUpper() Then
                         ladder = child
                         Return ladder
                     End If

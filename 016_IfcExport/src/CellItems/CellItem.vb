@@ -59,7 +59,7 @@ Friend Class CellItem
 
     ''' <summary>
     ''' Matching ignores case, and the symbol returned is upper-cased too, so "m2" comes back as
-    ''' "M2". Unknown types, No and Ratio give an empty string.
+    ''' "M2". Unknown types, Unknown and Dimensionless give an empty string.
     ''' </summary>
     Private Function GetUnitNameByUnitType(ByVal type As String) As String
         Select Case type.ToUpper
@@ -71,13 +71,13 @@ Friend Class CellItem
                 Return "m3/kg".ToUpper
             Case UnitType.Length.ToString().ToUpper
                 Return "m".ToUpper
-            Case UnitType.Duration.ToString().ToUpper
+            Case UnitType.Time.ToString().ToUpper
                 Return "min".ToUpper
             Case UnitType.Mass.ToString().ToUpper
                 Return "kg".ToUpper
-            Case UnitType.No.ToString.ToUpper
+            Case UnitType.Unknown.ToString.ToUpper
                 Return String.Empty
-            Case UnitType.Ratio.ToString().ToUpper
+            Case UnitType.Dimensionless.ToString().ToUpper
                 Return String.Empty
         End Select
         Return String.Empty
@@ -102,9 +102,9 @@ Friend Class CellItem
                 Return "m/s"
             Case "Area".ToUpper
                 Return "m2"
-            Case UnitType.No.ToString
+            Case UnitType.Unknown.ToString
                 Return String.Empty
-            Case UnitType.Ratio.ToString
+            Case UnitType.Dimensionless.ToString
                 Return String.Empty
         End Select
         Return String.Empty

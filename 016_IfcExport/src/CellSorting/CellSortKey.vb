@@ -130,13 +130,13 @@ Namespace CellSorting
                                 _typeName = ""
                             End If
 
-                        Case UnitType.Currency
+                        Case UnitType.Monetary
                             _typeName = ""
 
                         Case UnitType.Length
                             _typeName = ""
 
-                        Case UnitType.PlaneAngle
+                        Case UnitType.Angle
                             _typeName = ""
 
                         Case UnitType.Power
@@ -154,7 +154,7 @@ Namespace CellSorting
                         Case UnitType.Area
                             _typeName = ""
 
-                        Case UnitType.Unspecified
+                        Case UnitType.Unknown
                             _typeName = ""
 
                         Case UnitType.Concept

@@ -206,7 +206,7 @@ Namespace RowModel
 
                     Return IfcAnnotation.ValueTypeName.LENGTH_MEASURE.ToUpper
 
-                Case UnitType.Weight.ToString.ToUpper
+                Case UnitType.Mass.ToString.ToUpper
 
                     Return IfcAnnotation.ValueTypeName.MASS.ToUpper
 
@@ -218,7 +218,7 @@ Namespace RowModel
 
                     Return IfcAnnotation.ValueTypeName.AREA_MEASURE.ToUpper
 
-                Case UnitType.Percent.ToString.ToUpper
+                Case UnitType.Dimensionless.ToString.ToUpper
 
                     Return IfcAnnotation.ValueTypeName.RATIO_MEASURE.ToUpper
 
@@ -228,7 +228,7 @@ Namespace RowModel
 
                     Return String.Empty
 
-                Case UnitType.Price.ToString.ToUpper
+                Case UnitType.Monetary.ToString.ToUpper
 
                     ' IFC supports no 'Price' unit as Measure Type...
                     Return String.Empty
@@ -275,7 +275,7 @@ Namespace RowModel
 
                     Return String.Empty
 
-                Case UnitType.Price.ToString
+                Case UnitType.Monetary.ToString
 
                     Return String.Empty
 
@@ -299,9 +299,9 @@ Namespace RowModel
 
                     Return ColumnType.Int
 
-                Case ColumnType.FloatingPoint.ToString.ToUpper
+                Case ColumnType.Double.ToString.ToUpper
 
-                    Return ColumnType.FloatingPoint
+                    Return ColumnType.Double
 
                 Case ColumnType.Price.ToString.ToUpper
 
@@ -315,9 +315,9 @@ Namespace RowModel
 
                     Return ColumnType.None
 
-                Case ColumnType.Identifier.ToString.ToUpper
+                Case ColumnType.String.ToString.ToUpper
 
-                    Return ColumnType.Identifier
+                    Return ColumnType.String
 
                 Case ColumnType.Reference.ToString.ToUpper
 

@@ -112,7 +112,7 @@ Partial Public NotInheritable Class FlatLayer
             ' Both stay at their defaults for any other value kind, so no column is added.
             If colType <> ColumnType.Undefined And aggType <> AggregationType.None Then
                 column = table.Columns.Add(identity, colType, aggType)
-                InitializeSpecialColumn(column)
+                Classify(column)
             End If
 
         End If

@@ -56,7 +56,7 @@ Partial Public NotInheritable Class FlatLayer
             End If
 
             layerColumn = dcObjectIFCTypeInstance.Columns.Add(FlatQuantityIdentity, unitType)
-            SetEnvironmentColumnProperties(layerColumn)
+            Classify(layerColumn)
 
             targetUnitDefinition = Nothing
 
@@ -123,7 +123,7 @@ Partial Public NotInheritable Class FlatLayer
             End If
 
             flatPropertiesIntegerCol = dcObjectIFCTypeInstance.Columns.Add(flatPropertiesIntegerIdentity, ColumnType.Integer)
-            SetEnvironmentColumnProperties(flatPropertiesIntegerCol)
+            Classify(flatPropertiesIntegerCol)
 
         End If
 
@@ -262,7 +262,7 @@ Partial Public NotInheritable Class FlatLayer
         ' the attribute name.
         columnIdentity = GetIdentifierIdentity(sourceName, dcModel)
         layerColumn = DirectCast(table.Columns.Add(columnIdentity, ColumnType.String), StringColumn)
-        SetEnvironmentColumnProperties(layerColumn)
+        Classify(layerColumn)
 
         Return layerColumn
 
@@ -276,7 +276,7 @@ Partial Public NotInheritable Class FlatLayer
         ' The identity depends only on the property name.
         columnIdentity = GetFlatAttributeIdentityForType(propertyName, dcModel)
         layerColumn = DirectCast(table.Columns.Add(columnIdentity, ColumnType.Boolean), BooleanColumn)
-        SetEnvironmentColumnProperties(layerColumn)
+        Classify(layerColumn)
 
         Return layerColumn
 

@@ -138,6 +138,17 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         End Class
     End Class
 
+    ''' <summary>Progress texts IFCBasicObjectColorsLayer reports.</summary>
+    Friend NotInheritable Class ProgressInfo
+        ''' <summary>The name of the method that reads it.</summary>
+        Public Shared ReadOnly Property FromCurrentMethod As String
+            <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+            Get
+                Return New System.Diagnostics.StackFrame(1).GetMethod().Name
+            End Get
+        End Property
+    End Class
+
     Partial Public NotInheritable Class IFCFlatLayer
         ' Read by IFCFlatLayer.7.2.vb and .10.vb, nested so that part 013's Tables, which other
         ' files of this namespace import, stays the one they see.

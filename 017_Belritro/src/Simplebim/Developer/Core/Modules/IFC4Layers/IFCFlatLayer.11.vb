@@ -1,6 +1,8 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.Units
 
 Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
@@ -97,6 +99,21 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Else
                 ConvertIfc4TypeObjectsClassificationsToIfcObjects(o)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Copies a measure quantity to a flat row (called as CopyMeasure too), creating its measure
+        ''' column of the given unit type when needed; written as CopyIntegerValue does it for integers.
+        ''' </summary>
+        Private Sub AddMeasureValue(flatTable As Table, flatRow As Row, quantitySetName As String, quantityName As String, unitName As String, value As MeasureValue, unit As UnitType, definedPerType As Boolean, flatModel As Model)
+            Dim sourceName As String = flatTable.Identities.SourceIdentity.Name
+            Dim columnKey As String = If(definedPerType, Identities.GetFlatQuantityIdentityKeyForType(quantitySetName, quantityName), Identities.GetFlatQuantityIdentityKey(quantitySetName, quantityName))
+            If Not flatTable.Columns.Contains(columnKey) Then
+                Dim identity As SemanticIdentity = If(definedPerType, Identities.GetFlatQuantityIdentityForType(sourceName, quantitySetName, quantityName, unitName, flatModel.Cube), Identities.GetFlatQuantityIdentity(sourceName, quantitySetName, quantityName, unitName, flatModel.Cube))
+                FlatAspect(flatTable.Columns.Add(identity, unit))
+            End If
+            Dim column As ColumnBase = flatTable.Columns(columnKey)
+            If column IsNot Nothing Then flatRow.Cells.Add(column.Key, value)
         End Sub
 
     End Class

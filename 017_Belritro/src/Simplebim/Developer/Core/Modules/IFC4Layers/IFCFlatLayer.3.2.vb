@@ -121,7 +121,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
         ' The enum name doubles as the unit name. For example, UnitType.Area passes "Area" for the
         ' unit name argument.
-        CopyMeasure(newFlatTable,
+        AddMeasureValue(newFlatTable,
             newFlatRow,
             sourceClassificationName,
             labelText,

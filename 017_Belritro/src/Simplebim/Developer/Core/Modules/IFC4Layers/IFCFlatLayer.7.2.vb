@@ -43,7 +43,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                 Next
             End If
 
-            Dim predefinedKey = Libraries.IFC4.Classifications.GetGroupCategoryPredefinedKey(item.Key, classification.ToUpper)
+            Dim predefinedKey = Libraries.IFC4.Classifications.GetGroupCategoryPredefinedKey(item.SourceKey, classification.ToUpper)
             ' The full name joins category, group and the upper-cased classification. For example,
             ' "Walls", "Ext" and "brick" give "Walls.Ext.BRICK". The cast requires item to be a
             ' SemanticClassification.

@@ -190,7 +190,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                 If Not springBoardColumnsDictionary.TryGetValue(springBoardTable, springBoardClassification) Then
                                     'table is not yet in the springboard dictionary, add it
                                     If Not TryGetSpringBoardClassification(layerTable, springBoardTable, rowGroupCategoryClassification, springBoardClassification) Then
-                                        Application.ReportMessage($"'{layerTable.Name}' table does not contain jump column to '{springBoardTable.Name}' table. No layer should be produced for these tables.")
+                                        Application.ReportInformation($"'{layerTable.Name}' table does not contain jump column to '{springBoardTable.Name}' table. No layer should be produced for these tables.")
                                         'do not jump 
                                         springBoardColumnsDictionary.Add(springBoardTable, Nothing)
                                     Else

@@ -557,7 +557,7 @@ Public Class LayerAssignmentAndRenderingColorsTemplate
   Private Sub AddAppearance(o As DataModel.Model, identifier As String, color As System.Drawing.Color, transparency As DataCube.ReferenceGeometry.Transparency)
     ' Appearances are keyed by identifier, so a repeated identifier keeps the first registered
     ' colour and transparency.
-    If Not o.Cube.Appearances3D.Contains(identifier) Then
+    If Not o.Cube.Appearances3D.ContainsKey(identifier) Then
       o.Cube.Appearances3D.Add(identifier, color, transparency)
     End If
   End Sub

@@ -38,7 +38,7 @@ Namespace OctreeSearch
         End Sub
 
         Public Sub New(ByVal xMax As Double, ByVal xMin As Double, ByVal yMax As Double, ByVal yMin As Double, ByVal zMax As Double, ByVal zMin As Double, ByVal maximumItems As Integer, ByVal minimumSize As Single)
-            bounds = New OctreeBox(New AxisAlignedBoundingBox(New simplebim.Developer.Core.DataCube.Point.d_CartesianPoint(xMax, yMax, zMax), New simplebim.Developer.Core.DataCube.Point.d_CartesianPoint(xMin, yMin, zMin)))
+            bounds = New OctreeBox(New AxisAlignedBoundingBox(xMin, yMin, zMin, xMax, yMax, zMax))
             maxItems = maximumItems
             minSize = minimumSize
             items = New Dictionary(Of OctreeLeaf, Boolean)

@@ -150,6 +150,9 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
     End Class
 
     Partial Public NotInheritable Class IFCFlatLayer
+        ' Read by IFCFlatLayer.4.2.vb before it adds members to the simple lists; nothing closes them.
+        Private ReadOnly NoMoreMembersAreAllowed As Boolean = False
+
         ' Read by IFCFlatLayer.7.2.vb and .10.vb, nested so that part 013's Tables, which other
         ' files of this namespace import, stays the one they see.
         Friend NotInheritable Class Tables

@@ -102,7 +102,7 @@ Partial Public NotInheritable Class FlatLayer
         Else
             'Add a new column for the unit type
             MCOL = CType(o.Columns.Add(SI, Columns.ColumnType.String), Columns.StringColumn)
-            ConfigureMeasureColumn(MCOL)
+            Classify(MCOL)
             MCOL.Classifications.Add(Libraries.DC.Classifications.GetClassificationIdentity(FlatDataScope.classProperty, y))
             MCOL.Classifications.Add(Libraries.DC.Classifications.GetClassificationIdentity(FlatDataScope.classAttribute, y))
         End If
@@ -123,7 +123,7 @@ Partial Public NotInheritable Class FlatLayer
         Dim r2v As CellValues.ReferenceValueList
         Dim o As Table
         Dim tt As TableType
-        Dim CS As Classification
+        Dim CS As ClassificationBase
         Dim HierarchyName As String
 
         s3 = Nothing

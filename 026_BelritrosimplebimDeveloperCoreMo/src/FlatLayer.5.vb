@@ -45,7 +45,7 @@ Partial Public NotInheritable Class FlatLayer
         If asType Then columnKey = GetFlatQuantityIdentityKeyForType(ifcPropertyQset, ifcPropertyName) _
         Else columnKey = GetFlatQuantityIdentityKey(ifcPropertyQset, ifcPropertyName)
 
-        If Not ColumnExists(dcObjectIFCTypeInstance.Columns, columnKey) Then
+        If Not dcObjectIFCTypeInstance.Columns.Contains(columnKey) Then
 
             Dim FlatQuantityIdentity As SemanticIdentity
 

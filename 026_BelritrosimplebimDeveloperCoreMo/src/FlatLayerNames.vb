@@ -115,3 +115,15 @@ Friend NotInheritable Class PredefinedTypeIdentifiers
         Public Const AddressPostalCode As String = "IFC2X3:IfcPostalAddress.PostalCode"
     End Class
 End Class
+
+Friend NotInheritable Class ConfigurationConstants
+    Public Const Enabled As String = "Enabled"
+End Class
+
+Friend NotInheritable Class Identifiers
+    Public Const ReferencedBy As String = "ReferencedBy"
+End Class
+
+Friend NotInheritable Class ClassificationNames
+    Public Const AtExchageOfClassifcation As String = "AtExchageOfClassifcation"
+End Class

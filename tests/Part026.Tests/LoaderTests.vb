@@ -1,0 +1,21 @@
+Imports System.Linq
+Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
+Imports Xunit
+
+Public Class LoaderTests
+
+    Private Shared ReadOnly NoNames As New List(Of String)
+
+    <Fact>
+    Public Sub LoaderTellsTheIfc2x3LayersApartByGuid()
+        Dim loader As New ModuleLoader()
+        loader.Load(NoNames, NoNames)
+
+        ' FlatLayer and FlatSpecialLayer had the all-zero Guid and BasicObjectColorsLayer an empty one.
+        For Each name As String In {"FlatLayer", "FlatSpecialLayer", "BasicObjectColorsLayer", "FlatColumnLayer", "JumpLayer"}
+            Dim info As ModuleInfo = Assert.Single(loader.LayerInfoCollection.Where(Function(i) i.Type.Name = name))
+            Assert.Equal(name, loader.GetLayer(info.Guid).GetType().Name)
+        Next
+    End Sub
+
+End Class

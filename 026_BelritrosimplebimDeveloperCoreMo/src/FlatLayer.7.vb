@@ -327,7 +327,7 @@ lcClassificationCatLoopEnd:
         For Each group As ManualRowGroup In targetModel.Groups.GetGroupsByClassification(groupClassification, False)
             For Each groupRow In group.Rows
                 If groupRow.Table.Columns.Contains(groupProperty_id.Key) = False Then
-                    newProperty_prop = groupRow.Table.Columns.Add(groupProperty_id, Core.DataCube.DataModel.Columns.ColumnType.Property)
+                    newProperty_prop = groupRow.Table.Columns.Add(groupProperty_id, Core.DataCube.DataModel.Columns.ColumnType.String)
                 Else
                     newProperty_prop = groupRow.Table.Columns(groupProperty_id.Key)
                 End If

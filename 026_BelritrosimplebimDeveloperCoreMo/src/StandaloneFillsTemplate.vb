@@ -84,11 +84,11 @@ Public Class StandaloneFillsTemplate
         Dim colOpeningFillsVoid As ColumnBase = Nothing
 
         If tblFills.TryGetColumn(identStandaloneFill, colOpeningFills) = False Then
-            colOpeningFills = tblFills.Columns.Add(identStandaloneFill, Columns.ColumnType.Property)
+            colOpeningFills = tblFills.Columns.Add(identStandaloneFill, Columns.ColumnType.Boolean)
         End If
 
         If tblFills.TryGetColumn(identOfCheckIfFillIsBehindOpening, colOpeningFillsVoid) = False Then
-            colOpeningFillsVoid = tblFills.Columns.Add(identOfCheckIfFillIsBehindOpening, Columns.ColumnType.Property)
+            colOpeningFillsVoid = tblFills.Columns.Add(identOfCheckIfFillIsBehindOpening, Columns.ColumnType.Boolean)
         End If
 
         Dim relRelatedBuildingElementKey As String = IFC2x3.Identities.GetJumpAttributeIdentityKey("IfcRelFillsElement", "IfcDoor.FillsVoids")

@@ -38,7 +38,7 @@ Public Class WallAssembliesTemplate
                 ' is set only when the column is created here, and only that case gives the "Walls
                 ' identified" message.
                 If Not tblWalls.TryGetColumn(identWallsAreAssembly, colAssembliesAre) Then
-                    colAssembliesAre = tblWalls.Columns.Add(identWallsAreAssembly, Columns.ColumnType.Property)
+                    colAssembliesAre = tblWalls.Columns.Add(identWallsAreAssembly, Columns.ColumnType.Boolean)
                     addColumn = True
                 End If
 

@@ -141,10 +141,10 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
             ' An existing column is reused, so running the template again adds no second column
             ' for the same identity.
             If Not TV.TryGetColumn(KP, HasVoidsColumn) Then
-                HasVoidsColumn = TV.Columns.Add(KP, DataCube.DataModel.Columns.ColumnType.Property)
+                HasVoidsColumn = TV.Columns.Add(KP, DataCube.DataModel.Columns.ColumnType.Boolean)
             End If
             If Not TV.TryGetColumn(KV, IsFilledColumn) Then
-                IsFilledColumn = TV.Columns.Add(KV, DataCube.DataModel.Columns.ColumnType.Property)
+                IsFilledColumn = TV.Columns.Add(KV, DataCube.DataModel.Columns.ColumnType.Boolean)
             End If
 
             KeyQ = IFC4.Identities.GetJumpAttributeIdentityKey("UnreadableEntity1", "UnreadableAttribute1")

@@ -61,7 +61,7 @@ Public Class ModelHelper
         End Select
 
         ' Create & fill the dictionary for creation of template tables
-        Dim tableDictionary As Dictionary(Of String, TableType) = Tables.GetTableTypeDictionary(TableType.InstanceTable, True)
+        Dim tableDictionary As Dictionary(Of String, TableType) = Tables.GetTableTypeDictionary(TableType.FullAccess, True)
 
         ' set all created tables to type TemplateTable (=1)
         SetTableDictionaryToTemplateTable(tableDictionary)

@@ -26,9 +26,9 @@ Partial Public Class Classifications
 
     Dim tableProduct As Table = Nothing
     rc = model.GroupCategories.Add(classification)
-    rc.Properties.Add(firstIdentity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
-    rc.Properties.Add(secondIdentity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
-    rc.Properties.Add(thirdIdentity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
+    rc.Properties.Add(firstIdentity, SQColumnType.Mixed, AggregationType.List)
+    rc.Properties.Add(secondIdentity, SQColumnType.Mixed, AggregationType.List)
+    rc.Properties.Add(thirdIdentity, SQColumnType.Mixed, AggregationType.List)
 
     Select Case classification.SourceKey
 
@@ -36,55 +36,55 @@ Partial Public Class Classifications
       ' added as vector data.
       Case "uniclass2015-Ss"
         identity = Identities.GetFlatAttributeIdentity("dataRowId", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.dataRowId", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.name", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.Code_value", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.Code_propertySet", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.Code_unit", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.Code_datatype", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.keyProperty.name", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.keyProperty.value", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
       Case "uniclass2015-En"
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.name", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.descriptions", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.code", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.properties.name", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
         ' In this case dataRowId is read through dictionaryEntries and added as vector data,
         ' unlike the scalar row-level dataRowId above.
         identity = Identities.GetFlatAttributeIdentity("dictionaryEntries.dataRowId", model.Cube)
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
 
       Case "COBIE-Requirements", "CobieIrOneZero-RequiredMDR", "ISO_81346-2-RequiredMDR", "ISO_81346-6-RequiredMDR", "COBIE-Requirements-Pm"
         identity = Identities.GetFlatAttributeIdentity("datatype", model.Cube)
         ' This is the only column in this method added with KeepFirst; every other column uses
         ' Aggregate.
-        rc.Properties.Add(identity, SQColumnType.GenericVectorData, AggregationType.KeepFirst)
+        rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.Single)
 
         ' The filter is added only for the Pm key and only when a "Requirements" table exists. If
         ' that table is missing, the category stays in the model without a filter.
@@ -96,7 +96,7 @@ Partial Public Class Classifications
         ' share the datatype column but not this one.
         If classification.SourceKey = "CobieIrOneZero-RequiredMDR" OrElse classification.SourceKey = "ISO_81346-2-RequiredMDR" OrElse classification.SourceKey = "ISO_81346-6-RequiredMDR" Then
           identity = Identities.GetFlatAttributeIdentity("taskPackage.objectCode", model.Cube)
-          rc.Properties.Add(identity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
+          rc.Properties.Add(identity, SQColumnType.Mixed, AggregationType.List)
         End If
 
     End Select
@@ -109,17 +109,17 @@ Partial Public Class Classifications
   Private Shared Sub AddGroupCategoriesToProjects(classification As Identification.ClassificationBase, model As DataModel.Model, firstIdentity As Identification.IdentityBase, secondIdentity As Identification.IdentityBase, thirdIdentity As Identification.IdentityBase, fourthIdentity As Identification.IdentityBase, fifthIdentity As Identification.IdentityBase)
     'Project
     Dim rc = model.GroupCategories.Add(classification)
-    rc.Properties.Add(firstIdentity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
-    rc.Properties.Add(secondIdentity, SQColumnType.GenericVectorData, AggregationType.Aggregate)
-    rc.Properties.Add(thirdIdentity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
-    rc.Properties.Add(fourthIdentity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
-    rc.Properties.Add(fifthIdentity, SQColumnType.GenericScalarData, AggregationType.Aggregate)
+    rc.Properties.Add(firstIdentity, SQColumnType.Mixed, AggregationType.List)
+    rc.Properties.Add(secondIdentity, SQColumnType.Mixed, AggregationType.List)
+    rc.Properties.Add(thirdIdentity, SQColumnType.Mixed, AggregationType.List)
+    rc.Properties.Add(fourthIdentity, SQColumnType.Mixed, AggregationType.List)
+    rc.Properties.Add(fifthIdentity, SQColumnType.Mixed, AggregationType.List)
 
     'rowId
     Dim rowIdIdentity As Identification.IdentityBase = Identities.GetFlatAttributeIdentity("rowId", model.Cube)
     ' rowId is added last, after the five project identities, and is the only project column using
     ' KeepFirst.
-    rc.Properties.Add(rowIdIdentity, SQColumnType.GenericVectorData, AggregationType.KeepFirst)
+    rc.Properties.Add(rowIdIdentity, SQColumnType.Mixed, AggregationType.Single)
   End Sub
 
   Private Shared Sub AddGroupCategoriesToClassificationsByTypeTable(classification As Identification.ClassificationBase, model As DataModel.Model, tableName As String)

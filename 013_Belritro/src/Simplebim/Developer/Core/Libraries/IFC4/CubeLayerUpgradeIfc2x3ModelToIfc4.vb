@@ -32,7 +32,7 @@ Partial Public Class CubeLayerUpgradeIfc2x3ModelToIfc4
 				ChangeIfcObjectToIfcRoot(model)
 
 				' Add new tables and columns
-				Dim modelHierarchy = GetModelHierarchy(TableType.All)
+				Dim modelHierarchy = GetModelHierarchy(TableType.FullAccess)
 				RemoveDummyColumns(modelHierarchy)
 				Tables.AddTables(model, modelHierarchy, False)
 
@@ -49,7 +49,7 @@ Partial Public Class CubeLayerUpgradeIfc2x3ModelToIfc4
 				RemoveDeprecatedEntities(model)
 
 				model.Metadata.SetItem(MetadataKeys.Upgraded, True)
-				model.Metadata.SetItem(MetadataKeys.SimplebimExtensionsUsed, {"upgrade", "Ifc4"})
+				model.Metadata.SetItem(MetadataKeys.SimplebimExtensionsUsed, String.Join(",", {"upgrade", "Ifc4"}))
 				model.Metadata.SetItem(MetadataKeys.SimplebimCoreVersion, Application.Version.RawVersion)
 			End If
 

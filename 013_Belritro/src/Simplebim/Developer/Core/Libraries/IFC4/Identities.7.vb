@@ -126,7 +126,7 @@ Partial Public Class Identities
     Private Shared Function AddMemoColumn(ByVal table As Table, ByVal identity As IdentityBase) As ColumnBase
         Dim column As ColumnBase = Nothing
         If Not table.Columns.Contains(identity.Key) Then
-            column = table.Columns.Add(identity, ColumnType.FullyTextual, AggregationType.List)
+            column = table.Columns.Add(identity, ColumnType.String, AggregationType.List)
         Else
             column = table.Columns(identity.Key)
         End If
@@ -135,7 +135,7 @@ Partial Public Class Identities
     Private Shared Function AddNumFlatColumn(ByVal table As Table, ByVal identity As IdentityBase) As ColumnBase
         Dim column As ColumnBase = Nothing
         If Not table.Columns.Contains(identity.Key) Then
-            column = table.Columns.Add(identity, ColumnType.NumericallyFilterable, AggregationType.List)
+            column = table.Columns.Add(identity, ColumnType.Double, AggregationType.List)
         Else
             column = table.Columns(identity.Key)
         End If

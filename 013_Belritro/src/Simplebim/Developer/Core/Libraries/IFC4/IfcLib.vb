@@ -192,8 +192,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                                 ' column is classified as relating.
                                 refColumn.Classifications.Add(relationJump)
 
-                                Dim jumpColumn As ColumnBase = modelTable.Columns.Add(jumpIdentity, ColumnType.Value, 2)
-                                jumpColumn.ListType = ListType.CellValueList
+                                Dim jumpColumn As ColumnBase = modelTable.Columns.Add(jumpIdentity, ColumnType.Reference, AggregationType.List)
+                                jumpColumn.ListType = ListType.List
                                 jumpColumn.Classifications.Add(relating)
 
                                 Dim values As New ReferenceValueList
@@ -292,7 +292,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                                         ' A measured related column holds a single reference. Any
                                         ' other aggregation holds a list, which is merged into the
                                         ' result.
-                                        If relColumn.AggregationType = AggregationType.Measured Then
+                                        If relColumn.AggregationType = AggregationType.Single Then
                                             If otherRow.Helper.TryGetReferenceValue(relColumn, relVal) Then
                                                 values.Add(relVal)
                                             End If

@@ -256,7 +256,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       Dim column As ColumnBase = GetPropertyColumn(identity)
 
       'Only value properties can be handled by this function.
-      If (column.ColumnType <> DataModel.Columns.ColumnType.Value) Then
+      If (column.ColumnType <> DataModel.Columns.ColumnType.Double) Then
         Throw New ArgumentException("This function can only be used for property columns of value-type. Column: " & column.ColumnType.ToString)
       End If
       If (column.AggregationType <> AggregationType.None) Then
@@ -334,7 +334,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       Dim column As ColumnBase = GetPropertyColumn(identity)
 
       'Only value properties can be handled by this function.
-      If (column.ColumnType <> DataModel.Columns.ColumnType.Value) Then
+      If (column.ColumnType <> DataModel.Columns.ColumnType.Double) Then
         Throw New ArgumentException("This function can only be used for property columns of value-type. Column: " & column.ColumnType.ToString)
       End If
       If (column.AggregationType <> AggregationType.List) Then

@@ -58,7 +58,7 @@ Partial Public Class Tables
         Dim identity_object_distribution As SemanticIdentity = DC.Identities.GetIdentity(TABLE_NAME__OBJECT_DISTRIBUTIONS, model)
         ' The distributions table is added to every model, whatever tableTypes holds. It is always
         ' a User table and is created after the completion report.
-        Dim table_object_distributions As DataCube.DataModel.Table = model.Tables.Add(identity_object_distribution, TableType.User)
+        Dim table_object_distributions As DataCube.DataModel.Table = model.Tables.Add(identity_object_distribution, TableType.FullAccess)
         ' This throws if tableTypes or the merged Ifc2x3 tables already produced a table under
         ' this name. The distributions table name must stay outside both sets.
         added_tables.Add(TABLE_NAME__OBJECT_DISTRIBUTIONS, table_object_distributions)
@@ -68,48 +68,48 @@ Partial Public Class Tables
 
         ' Columns are added in this order, so the table's column order follows these calls.
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___GUID_OBJECT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___GUID_OBJECT_DISTRIBUTION__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___GUID_DISTRIBUTION__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___FROM_REFERENCE_POINT_UNIT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___DISTRIBUTION_NAME__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___GEOMETRY_ID__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___VOLUME_UNIT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___VOXEL_VOLUME_UNIT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___VOXEL_VOLUME__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___LENGTH_UNIT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___ANGLE_UNIT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___AREA_UNIT__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataFixed)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         ' This is the only editable column. The twelve columns before it are fixed data.
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___IS_COORDINATION_VOLUME__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.DataEditable)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed)
 
         ' This is a Values column with Unique aggregation, unlike the plain data columns above it.
         identity = DC.Identities.GetIdentity(TABLE_COLUMN_NAME___MIN_MAX_SUMMARY_STATISTIC__TABLE, model)
-        table_object_distributions.Columns.Add(identity, ColumnType.Values, AggregationType.Unique)
+        table_object_distributions.Columns.Add(identity, ColumnType.Mixed, AggregationType.Unique)
 
         'Finished
         Return added_tables
@@ -134,7 +134,7 @@ Partial Public Class Tables
 
         'Check model
         If model Is Nothing Then
-            AddTable(Nothing, Nothing, TableType.User)
+            AddTable(Nothing, Nothing, TableType.FullAccess)
             Return Nothing
         End If
 

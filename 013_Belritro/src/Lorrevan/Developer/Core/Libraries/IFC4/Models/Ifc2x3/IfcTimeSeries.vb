@@ -1,5 +1,4 @@
 Option Explicit On
-Option Strict On
 
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 

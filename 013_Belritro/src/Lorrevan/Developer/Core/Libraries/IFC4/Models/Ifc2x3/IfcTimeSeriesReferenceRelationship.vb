@@ -1,5 +1,4 @@
 Option Explicit On
-Option Strict On
 
 Imports System.Collections.Generic
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel

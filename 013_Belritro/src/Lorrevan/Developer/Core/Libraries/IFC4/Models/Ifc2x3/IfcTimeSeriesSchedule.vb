@@ -1,5 +1,4 @@
 Option Explicit On
-Option Strict On
 
 Imports System.Collections.Generic
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
@@ -28,7 +27,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
             ' The IfcControl Boolean overload must be the first statement, and the table for this
             ' class is bound after it.
             MyBase.New(True)
-            Dim table As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(ObjectType.IfcTimeSeriesSchedule))
+            Dim table As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Table = model.Tables(CInt(Ifc2x3.ObjectType.IfcTimeSeriesSchedule))
             Me.SetTable(table, False)
         End Sub
 

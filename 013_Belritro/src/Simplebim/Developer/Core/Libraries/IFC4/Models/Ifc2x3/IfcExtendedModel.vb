@@ -33,7 +33,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 		Public Sub New(model As Model)
 			' As with IfcWindow, the table is set only by the SetTable call that follows.
 			MyBase.New(True)
-			Dim t As Table = model.Tables(IDs.WindowLiningProperties)
+			Dim t As Table = model.Tables(Libraries.IFC2x3.EntityKeys.IfcWindowLiningProperties)
 			SetTable(t, False)
 		End Sub
 
@@ -113,7 +113,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 		Public Sub New(model As Model)
 			' As with IfcWindow, the table is set only by the SetTable call that follows.
 			MyBase.New(True)
-			Dim t As Table = model.Tables(IDs.WindowPanelProperties)
+			Dim t As Table = model.Tables(Libraries.IFC2x3.EntityKeys.IfcWindowPanelProperties)
 			SetTable(t, False)
 		End Sub
 
@@ -168,7 +168,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 		Public Sub New(model As Model)
 			' As with IfcWindow, the table is set only by the SetTable call that follows.
 			MyBase.New(True)
-			Dim t As Table = model.Tables(IDs.WindowStyle)
+			Dim t As Table = model.Tables(Libraries.IFC2x3.EntityKeys.IfcWindowStyle)
 			SetTable(t, False)
 		End Sub
 

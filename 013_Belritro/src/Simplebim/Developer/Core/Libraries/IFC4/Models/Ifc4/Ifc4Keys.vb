@@ -330,10 +330,6 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Const IfcRelConnectsWithRealizingElements_RealizingElements As String = "IFC4:IfcRelConnectsWithRealizingElements.RealizingElements"
     End Class
 
-    Partial Public Class Ifc4Module
-        Public Const ModuleName As String = "ModuleName"
-    End Class
-
     Partial Public Class Ifc4PropertiesEnum
         Public Const IfcCylindricalSurface_Radius As String = "IFC4:IfcCylindricalSurface.Radius"
         Public Const IfcDamper_PredefinedType As String = "IFC4:IfcDamper.PredefinedType"

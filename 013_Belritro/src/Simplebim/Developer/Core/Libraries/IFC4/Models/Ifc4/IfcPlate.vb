@@ -44,7 +44,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
             ' The table name must match the one stored in the model under the IFC4 module;
             ' renaming the class does not rename the table.
-            Dim table As Table = model.Tables("IfcPlate", Ifc4Module.ModuleName)
+            Dim table As Table = model.Tables("IfcPlate")
             SetTable(table, False)
         End Sub
 

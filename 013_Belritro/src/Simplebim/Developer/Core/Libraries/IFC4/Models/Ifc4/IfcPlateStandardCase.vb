@@ -57,7 +57,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
             ' Binds to the table named for the concrete type rather than the inherited IfcPlate
             ' one. The name must match the model's table under the IFC4 module.
-            Dim table As Table = model.Tables("IfcPlateStandardCase", Ifc4Module.ModuleName)
+            Dim table As Table = model.Tables("IfcPlateStandardCase")
             ' PredefinedType, inherited from IfcPlate, reads the same column name on this table.
             ' None of the rectangle, EXTENT or PredefinedType rules in the summary are checked by
             ' this class; it only reads and writes stored values.

@@ -34,7 +34,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             MyBase.New(True)
 
             ' The table name must match the model's table under the IFC4 module.
-            Dim table As Table = model.Tables("IfcPlateType", Ifc4Module.ModuleName)
+            Dim table As Table = model.Tables("IfcPlateType")
             SetTable(table, False)
         End Sub
 

@@ -37,7 +37,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
             ' Binds to the IfcPolygonalBoundedHalfSpace table under the IFC4 module; the name must
             ' match the model's table.
-            Dim table As Table = model.Tables("IfcPolygonalBoundedHalfSpace", Ifc4Module.ModuleName)
+            Dim table As Table = model.Tables("IfcPolygonalBoundedHalfSpace")
             SetTable(table, False)
         End Sub
 

@@ -32,7 +32,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
             ' Binds to the IfcPostalAddress table under the IFC4 module; the name must match the
             ' model's table.
-            Dim table As Table = model.Tables("IfcPostalAddress", Ifc4Module.ModuleName)
+            Dim table As Table = model.Tables("IfcPostalAddress")
             SetTable(table, False)
         End Sub
 

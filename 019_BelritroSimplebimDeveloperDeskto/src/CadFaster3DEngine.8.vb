@@ -43,6 +43,7 @@ Partial Public Class CadFaster3DEngine
     End Sub
 
     Friend Sub RaiseHotTrack(ByVal actor As System.Int32)
+        _hotTrackedId = If(actor <> 0, actor, -1)
         ' Zero is treated as no actor under the cursor, so handlers only ever see -1 for that
         ' case, never 0.
         If actor <> 0 Then

@@ -1,12 +1,25 @@
 Imports System.Linq
 Imports System.Windows.Forms
+Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Desktop
+Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Xunit
 
 ' The Application's event log is shared by every test.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class PaletteTests
+
+    ''' <summary>A model view of the model built in the test.</summary>
+    Private Class PlainView
+        Inherits DataModelView.ModelView
+
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
 
     Private Shared Function NewLoader() As Loader.ModuleLoader
         Dim loader As New Loader.ModuleLoader()
@@ -51,6 +64,33 @@ Public Class PaletteTests
             Dim grid = FindAll(Of Infragistics.Win.UltraWinGrid.UltraGrid)(palette.UserControl).Single()
             Dim texts = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells("EventText").Value)).ToList()
             Assert.Equal({"Unit is missing", "Model file could not be read"}, texts)
+        End Using
+    End Sub
+
+    ' The statistics palette, given a player whose active model view shows a model, lists each
+    ' table of the model with its row count.
+    <Fact>
+    Public Sub StatisticsListsTheActiveModelsTables()
+        Dim cube As New Cube()
+        Dim model As DataModel.Model = cube.Models.Add()
+        Dim table As DataModel.Table = model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4)
+        table.Rows.Add()
+        table.Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim loader = NewLoader()
+        Dim player As New SingleModelPlayer(New CubePlayer(loader, Nothing), loader, Nothing)
+        player.ActivateModelView(view)
+
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("349B3176-73DF-4771-9AE5-361EDA02FC80"), player)
+        palette.Load()
+
+        Using form As New Form()
+            form.Controls.Add(palette.UserControl)
+            form.Show()
+            Dim grid = FindAll(Of Infragistics.Win.UltraWinGrid.UltraGrid)(palette.UserControl).Single()
+            Dim rows = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) r.Cells("name").Value & " " & r.Cells("rowcount").Value).ToList()
+            Assert.Equal({"Wall 2"}, rows)
         End Using
     End Sub
 

@@ -56,6 +56,10 @@ Public Class controlSchemaTables
     ''' </summary>
     Public Sub New(ByVal modelPlayer As SingleModelPlayer)
         InitializeComponent()
+        ' The named node appearances the tree methods look up; the designer creates none.
+        For Each key As Integer In {2416, 2430, 2448, 2542, 2586}
+            utrvTables.Appearances.Add(Licensing.LicenseManager.ResolveString(key))
+        Next
         _modelPlayer = modelPlayer
         _configuration = New ModuleConfiguration()
     End Sub

@@ -94,4 +94,27 @@ Public Class PaletteTests
         End Using
     End Sub
 
+    ' The schema tables palette, given a player with a new cube and an active model view, lists
+    ' the view's tables in its tree, one node per table under the table's identity key.
+    <Fact>
+    Public Sub SchemaTablesTreeListsTheModelsTables()
+        Dim loader = NewLoader()
+        Dim cubePlayer As New CubePlayer(loader, Nothing)
+        Dim player As New SingleModelPlayer(cubePlayer, loader, Nothing)
+        cubePlayer.NewCube()
+        Dim cube As Cube = cubePlayer.Cube
+        Dim model As DataModel.Model = cube.Models.Add()
+        model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4).Rows.Add()
+        model.Tables.Add(cube.Identities.Add("Door", "Door"), 4).Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        player.ActivateModelView(view)
+
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("DBEB23A4-4FCF-4C33-ACF7-D2F0887289C6"), player)
+        palette.Load()
+
+        Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).Single()
+        Assert.Equal({"Door", "Wall"}, tree.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Key).OrderBy(Function(k) k))
+    End Sub
+
 End Class

@@ -137,6 +137,7 @@ Public Class BelritroWepStep
                         Return
                     End If
                     MyBase.WndProc(m)
+                    _engine._isRefreshPending = False
 
                 ' This is left empty so the background is never erased by the base control.
                 Case &H14 'WM_ERASEBKGND

@@ -115,7 +115,7 @@ Partial Public Class CadFaster3DEngine
 #Region "Various Properties"
 
     Private _isCameraStored As Boolean
-    Private _isRefreshPending As Boolean
+    Friend _isRefreshPending As Boolean
     Private _hasRetried As Boolean
     Private _eventCounter As Integer
     Private _unloaded As Boolean
@@ -388,8 +388,8 @@ Partial Public Class CadFaster3DEngine
 
                 PostMessage(_wepstepWindow.getHWND(), 1026UI, New IntPtr(CInt(command)), New IntPtr(0))
 
-                ' While _isRefreshPending stays set, InvalidateWindow is called at most once.
-                ' Nothing in this class clears the flag.
+                ' While _isRefreshPending stays set, InvalidateWindow is not called again; the
+                ' control's next paint (BelritroWepStep, WM_PAINT) clears the flag.
                 If Not _isRefreshPending Then
                     InvalidateWindow()
                     _isRefreshPending = True

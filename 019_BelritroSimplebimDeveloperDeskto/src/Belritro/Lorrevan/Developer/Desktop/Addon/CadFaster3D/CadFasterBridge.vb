@@ -507,7 +507,7 @@ Public Class CadFasterBridge
 
         RaiseEvent ExportCompleted()
 
-        Application.ReportDebug(String.Format("Overall exported model counts: {0} Actor2Ds with {1} Geom2Ds, {2} of 3000 Actor3Ds with {3} Geom3Ds", vertexTotal.ToString(), triangleTotal.ToString(), actor3Ds.Count.ToString(), placeholderParts.Count.ToString()))
+        Application.ReportDebug(String.Format("Overall exported model counts: {0} vertices, {1} triangles, {2} of 3000 Actor3Ds with {3} Geom3Ds", vertexTotal.ToString(), triangleTotal.ToString(), actor3Ds.Count.ToString(), placeholderParts.Count.ToString()))
 
         ' All references, including the shared WebStep control, are released. Another export needs
         ' a new initialize call and a new player and control. The shared tables keep their content

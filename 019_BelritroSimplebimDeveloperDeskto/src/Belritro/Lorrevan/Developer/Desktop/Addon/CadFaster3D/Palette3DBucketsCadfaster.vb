@@ -249,7 +249,6 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
             ' The guard key is "NavigationMode". Stored settings stay untouched once it exists, so
             ' a new default added below reaches only palettes without it.
             If Not CType(ConfigurationObject, configBase).Configuration.Contains("NavigationMode") Then
-                AddDefaultConfiguration("NavigationMode")
                 AddDefaultConfiguration("WorkingMode", "Projection")
                 AddDefaultConfiguration("NavigationMode", "None")
                 AddDefaultConfiguration("ShowStampInformation")

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class IfcExporter
             isOk = True
         End If
         If isOk Then
-            Return WriteValue(propertyName, semId, header.RowGroup.Definition.AggregationType, header.RowGroup.Definition.DataType, propertyUnit, header.RowGroup.Value, header.RowGroup.Definition.UnitType, GetUnitDefinition(header.RowGroup.Definition, _model), propertySingleValueInstance)
+            Return WriteValue(propertyName, semId, header.RowGroup.Definition.AggregationType, header.RowGroup.Definition.DataType, propertyUnit, header.RowGroup.Value, header.RowGroup.Definition.UnitType, header.RowGroup.Definition.Unit(_model), propertySingleValueInstance)
         End If
 
         Return False

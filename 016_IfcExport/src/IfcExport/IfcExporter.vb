@@ -141,6 +141,7 @@ Namespace IfcExport
         Private UnitColumn As ColumnBase
         Private TypeColumn As ColumnBase
         Private StateColumn As ColumnBase
+        Private ReferenceColumn As ColumnBase
         Private KindColumn As ColumnBase
         Private OrderColumn As ColumnBase
         Private PathColumn As ColumnBase

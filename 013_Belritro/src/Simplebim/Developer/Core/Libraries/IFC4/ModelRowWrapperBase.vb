@@ -144,7 +144,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       If (column.ColumnType <> DataModel.Columns.ColumnType.Boolean) Then
         Throw New ArgumentException("This function can only be used for property columns of boolean-type. Column: " & column.ColumnType.ToString)
       End If
-      If (column.AggregationType <> AggregationType.None) Then
+      If (column.AggregationType <> AggregationType.Single) Then
         Throw New ArgumentException("This function can only be used for property columns of 'none'-type. Column: " & column.AggregationType.ToString)
       End If
 
@@ -259,7 +259,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       If (column.ColumnType <> DataModel.Columns.ColumnType.Double) Then
         Throw New ArgumentException("This function can only be used for property columns of value-type. Column: " & column.ColumnType.ToString)
       End If
-      If (column.AggregationType <> AggregationType.None) Then
+      If (column.AggregationType <> AggregationType.Single) Then
         Throw New ArgumentException("This function can only be used for property columns of 'none'-type. Column: " & column.AggregationType.ToString)
       End If
 
@@ -295,7 +295,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       If (column.ColumnType <> DataModel.Columns.ColumnType.Measure) Then
         Throw New ArgumentException("This function can only be used for property columns of measure-type. Column: " & column.ColumnType.ToString)
       End If
-      If (column.AggregationType <> AggregationType.None) Then
+      If (column.AggregationType <> AggregationType.Single) Then
         Throw New ArgumentException("This function can only be used for property columns of 'none'-type. Column: " & column.AggregationType.ToString)
       End If
 
@@ -414,7 +414,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       If (column.ColumnType <> DataModel.Columns.ColumnType.Integer) Then
         Throw New ArgumentException("This function can only be used for property columns of integer-type. Column: " & column.ColumnType.ToString)
       End If
-      If (column.AggregationType <> AggregationType.None) Then
+      If (column.AggregationType <> AggregationType.Single) Then
         Throw New ArgumentException("This function can only be used for property columns of 'none'-type. Column: " & column.AggregationType.ToString)
       End If
 
@@ -515,7 +515,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       If (column.ColumnType <> DataModel.Columns.ColumnType.String) Then
         Throw New ArgumentException("This function can only be used for property columns of string-type. Column: " & column.ColumnType.ToString)
       End If
-      If (column.AggregationType <> AggregationType.None) Then
+      If (column.AggregationType <> AggregationType.Single) Then
         Throw New ArgumentException("This function can only be used for property columns of 'none'-type. Column: " & column.AggregationType.ToString)
       End If
 
@@ -618,7 +618,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       If (column.ColumnType <> DataModel.Columns.ColumnType.Reference) Then
         Throw New ArgumentException("This function can only be used for property columns of reference-type. Column: " & column.ColumnType.ToString)
       End If
-      If (column.AggregationType <> AggregationType.None) Then
+      If (column.AggregationType <> AggregationType.Single) Then
         Throw New ArgumentException("This function can only be used for property columns of 'none'-type. Column: " & column.AggregationType.ToString)
       End If
 

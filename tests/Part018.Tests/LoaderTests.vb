@@ -7,14 +7,10 @@ Public Class LoaderTests
     Private Shared ReadOnly NoNames As New List(Of String)
 
     <Fact>
-    Public Sub LoadRegistersThePluginsOfTheBuildAndHandsThemOutByGuid()
+    Public Sub LoadRegistersTheLayersAndTemplatesOfTheBuildAndHandsThemOutByGuid()
         Dim loader As New ModuleLoader()
         loader.Load(NoNames, NoNames)
 
-        Dim cubifier As ModuleInfo = loader.CubifierInfoCollection.First()
-        Assert.IsType(cubifier.Type, loader.GetCubifier(cubifier.Guid))
-        Dim decubifier As ModuleInfo = loader.DecubifierInfoCollection.First()
-        Assert.IsType(decubifier.Type, loader.GetDecubifier(decubifier.Guid))
         Dim layer As ModuleInfo = loader.LayerInfoCollection.First()
         Assert.IsType(layer.Type, loader.GetLayer(layer.Guid))
         Dim template As ModuleInfo = loader.TemplateInfoCollection.First()

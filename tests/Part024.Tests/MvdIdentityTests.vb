@@ -5,11 +5,13 @@ Imports Xunit
 Public Class MvdIdentityTests
 
     <Fact>
-    Public Sub TableIdentityAddedAsFlatColumnLayerDoesIsFoundAsItsMvdIdentity()
+    Public Sub TableAddedUnderAnMvdIdentityIsFoundByIt()
         Dim model As DataModel.Model = New Cube().Models.Add()
 
         Dim identity As Identification.SemanticIdentity = Identities.GetIdentity(Identities.KEY_BLIS006, model)
-        Dim table As DataModel.Table = model.Tables.Add(identity)
+        ' With a capacity: the overload without one hands -1 to the column dictionary, which throws (a part
+        ' 010 fault, filed in its requests).
+        Dim table As DataModel.Table = model.Tables.Add(identity, 4)
 
         Assert.Same(identity, Identities.GetIdentity(Identities.KEY_BLIS006, model))
         Assert.Same(identity, Identities.GetMvdIdentity(table))

@@ -82,10 +82,10 @@ Partial Public NotInheritable Class FlatLayer
                     actActualUnitType = UnitType.Length
                 Case EncodedStrings.GetString(23620).ToUpper
                     ActualColumnType = ColumnType.MeasureValue
-                    actActualUnitType = UnitType.Speed
+                    actActualUnitType = UnitType.LinearVelocity
                 Case EncodedStrings.GetString(23664).ToUpper
                     ActualColumnType = ColumnType.MeasureValue
-                    actActualUnitType = UnitType.Speed
+                    actActualUnitType = UnitType.LinearVelocity
                 Case EncodedStrings.GetString(23724).ToUpper
                     ActualColumnType = ColumnType.MeasureValue
                     actActualUnitType = UnitType.Angle

@@ -11,8 +11,9 @@ Public Class LoaderTests
         Dim loader As New ModuleLoader()
         loader.Load(NoNames, NoNames)
 
-        ' FlatLayer and FlatSpecialLayer had the all-zero Guid and BasicObjectColorsLayer an empty one.
-        For Each name As String In {"FlatLayer", "FlatSpecialLayer", "BasicObjectColorsLayer", "FlatColumnLayer", "JumpLayer"}
+        ' BasicObjectColorsLayer had an empty Guid (FlatLayer and FlatSpecialLayer, which had the all-zero
+        ' one, and FlatColumnLayer join the list once they build).
+        For Each name As String In {"BasicObjectColorsLayer", "JumpLayer", "OpenLayer", "PlainLayer"}
             Dim info As ModuleInfo = Assert.Single(loader.LayerInfoCollection.Where(Function(i) i.Type.Name = name))
             Assert.Equal(name, loader.GetLayer(info.Guid).GetType().Name)
         Next

@@ -438,50 +438,50 @@ Public NotInheritable Class FlatColumnLayer
         Select Case unitDefinition.ToUpper
 
             Case "LENGTHUNIT", "".ToUpper
-                Return model.LengthUnit
+                Return model.Units.LengthUnit
 
             Case "AREAUNIT", "".ToUpper
-                Return model.AreaUnit
+                Return model.Units.AreaUnit
 
             Case "VOLUMEUNIT", "".ToUpper
-                Return model.VolumeUnit
+                Return model.Units.VolumeUnit
 
             Case "MASSUNIT", "".ToUpper
-                Return model.MassUnit
+                Return model.Units.MassUnit
 
             Case "THERMALTRANSMITTANCEUNIT".ToUpper
-                Return model.ThermalTransmittanceUnit
+                Return model.Units.ThermalTransmittanceUnit
 
             Case "LINEARVELOCITYUNIT".ToUpper
-                Return model.LinearVelocityUnit
+                Return model.Units.LinearVelocityUnit
 
             Case "VOLUMETRICFLOWRATEUNIT".ToUpper
-                Return model.VolumetricFlowrateUnit
+                Return model.Units.VolumetricFlowrateUnit
 
             Case "THERMODYNAMICTEMPERATUREUNIT".ToUpper
-                Return model.TemperatureUnit
+                Return model.Units.TemperatureUnit
 
             Case "".ToUpper
-                Return model.LengthUnit
+                Return model.Units.LengthUnit
 
             Case "PLANEANGLEUNIT".ToUpper
-                Return model.AngleUnit
+                Return model.Units.AngleUnit
 
             ' Solid angles share the model's plane angle unit.
             Case "SOLIDANGLEUNIT".ToUpper
-                Return model.AngleUnit
+                Return model.Units.AngleUnit
 
             Case "TIMEUNIT".ToUpper
-                Return model.TimeUnit
+                Return model.Units.TimeUnit
 
             Case "".ToUpper
-                Return model.CountUnit
+                Return model.Units.CountUnit
 
             Case "POWERUNIT".ToUpper
-                Return model.PowerUnit
+                Return model.Units.PowerUnit
 
             Case "PRESSUREUNIT".ToUpper
-                Return model.PressureUnit
+                Return model.Units.PressureUnit
 
             Case Else
                 Return Nothing
@@ -814,7 +814,7 @@ Public NotInheritable Class FlatColumnLayer
                 ' A reference comparison, so a unit equal to the model default but held as a
                 ' different object still gets an override. With no override the column follows the
                 ' model unit for that type.
-                If Not table.Model.GetUnit(typeUnit.UnitType) Is typeUnit Then
+                If Not table.Model.Units.GetUnit(typeUnit.UnitType) Is typeUnit Then
 
                     measureColumn.SetUnitOverride(typeUnit)
 
@@ -836,7 +836,7 @@ Public NotInheritable Class FlatColumnLayer
 
                 measureColumn = DirectCast(table.Columns.Add(identity, typeUnit.UnitType, DataCube.AggregationType.Avg), DataCube.DataModel.Columns.MeasureValueColumn)
 
-                If Not table.Model.GetUnit(typeUnit.UnitType) Is typeUnit Then
+                If Not table.Model.Units.GetUnit(typeUnit.UnitType) Is typeUnit Then
 
                     measureColumn.SetUnitOverride(typeUnit)
 

@@ -50,37 +50,37 @@ Partial Public NotInheritable Class FlatLayer
         For Each UID In m_UnitRelationships
             'Set global model units
             If TypeOf UID.Value Is Units.LengthUnit Then
-                m.LengthUnit = CType(UID.Value, Units.LengthUnit)
+                m.Units.LengthUnit = CType(UID.Value, Units.Units.LengthUnit)
             ElseIf TypeOf UID.Value Is Units.AreaUnit Then
-                m.AreaUnit = CType(UID.Value, Units.AreaUnit)
+                m.Units.AreaUnit = CType(UID.Value, Units.Units.AreaUnit)
             ElseIf TypeOf UID.Value Is Units.VolumeUnit Then
-                m.VolumeUnit = CType(UID.Value, Units.VolumeUnit)
+                m.Units.VolumeUnit = CType(UID.Value, Units.Units.VolumeUnit)
             ElseIf TypeOf UID.Value Is Units.MassUnit Then
-                m.MassUnit = CType(UID.Value, Units.MassUnit)
+                m.Units.MassUnit = CType(UID.Value, Units.Units.MassUnit)
             ElseIf TypeOf UID.Value Is Units.AngleUnit Then
-                m.AngleUnit = CType(UID.Value, Units.AngleUnit)
+                m.Units.AngleUnit = CType(UID.Value, Units.Units.AngleUnit)
             ElseIf (TypeOf UID.Value Is Units.PowerUnit) Then
-                m.PowerUnit = CType(UID.Value, Units.PowerUnit)
+                m.Units.PowerUnit = CType(UID.Value, Units.Units.PowerUnit)
             ElseIf (TypeOf UID.Value Is Units.TimeUnit) Then
-                m.TimeUnit = CType(UID.Value, Units.TimeUnit)
+                m.Units.TimeUnit = CType(UID.Value, Units.Units.TimeUnit)
             ElseIf (TypeOf UID.Value Is Units.CountUnit) Then
-                m.CountUnit = CType(UID.Value, Units.CountUnit)
+                m.Units.CountUnit = CType(UID.Value, Units.Units.CountUnit)
             ElseIf (TypeOf UID.Value Is Units.TemperatureUnit) Then
-                m.TemperatureUnit = CType(UID.Value, Units.TemperatureUnit)
+                m.Units.TemperatureUnit = CType(UID.Value, Units.Units.TemperatureUnit)
             ElseIf (TypeOf UID.Value Is Units.LinearVelocityUnit) Then
-                m.LinearVelocityUnit = CType(UID.Value, Units.LinearVelocityUnit)
+                m.Units.LinearVelocityUnit = CType(UID.Value, Units.Units.LinearVelocityUnit)
             ElseIf (TypeOf UID.Value Is Units.VolumetricFlowrateUnit) Then
-                m.VolumetricFlowrateUnit = CType(UID.Value, Units.VolumetricFlowrateUnit)
+                m.Units.VolumetricFlowrateUnit = CType(UID.Value, Units.Units.VolumetricFlowrateUnit)
             ElseIf (TypeOf UID.Value Is Units.ThermalTransmittanceUnit) Then
-                m.ThermalTransmittanceUnit = CType(UID.Value, Units.ThermalTransmittanceUnit)
+                m.Units.ThermalTransmittanceUnit = CType(UID.Value, Units.Units.ThermalTransmittanceUnit)
             ElseIf (TypeOf UID.Value Is Units.PressureUnit) Then
-                m.PressureUnit = CType(UID.Value, Units.PressureUnit)
+                m.Units.PressureUnit = CType(UID.Value, Units.Units.PressureUnit)
             ElseIf (TypeOf UID.Value Is Units.SoundPressureUnit) Then
-                m.SoundPressureUnit = CType(UID.Value, Units.SoundPressureUnit)
+                m.Units.SoundPressureUnit = CType(UID.Value, Units.Units.SoundPressureUnit)
             ElseIf (TypeOf UID.Value Is Units.ForceUnit) Then
-                m.ForceUnit = CType(UID.Value, Units.ForceUnit)
+                m.Units.ForceUnit = CType(UID.Value, Units.Units.ForceUnit)
             ElseIf (TypeOf UID.Value Is Units.ElectricCurrentUnit) Then
-                m.ElectricCurrentUnit = CType(UID.Value, Units.ElectricCurrentUnit)
+                m.Units.ElectricCurrentUnit = CType(UID.Value, Units.Units.ElectricCurrentUnit)
             End If
         Next
 

@@ -153,7 +153,7 @@ Partial Public NotInheritable Class FlatLayer
                 ' by reference, from the model's own unit. Otherwise the column follows the model
                 ' unit.
                 If LBZyXiuog.TryGetValue(actActualUnitType, ActualUnit) Then
-                    If Not targetTable.Model.GetUnit(ActualUnit.UnitType) Is ActualUnit Then
+                    If Not targetTable.Model.Units.GetUnit(ActualUnit.UnitType) Is ActualUnit Then
                         ' This cast relies on Columns.Add with a unit type returning a
                         ' MeasureValueColumn.
                         CType(ActualColumn, MeasureValueColumn).SetUnitOverride(ActualUnit)

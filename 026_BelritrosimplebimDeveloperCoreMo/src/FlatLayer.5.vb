@@ -67,7 +67,7 @@ Partial Public NotInheritable Class FlatLayer
                 ' The check compares object references. The override is set only when the
                 ' configured definition is a different instance from the model's own unit for
                 ' that type. Otherwise the column keeps the model's unit.
-                If dcObjectIFCTypeInstance.Model.GetUnit(targetUnitDefinition.UnitType) IsNot targetUnitDefinition Then
+                If dcObjectIFCTypeInstance.Model.Units.GetUnit(targetUnitDefinition.UnitType) IsNot targetUnitDefinition Then
 
                     ' This cast assumes that a column added with a unit type is a
                     ' MeasureValueColumn. Any other column type throws here.

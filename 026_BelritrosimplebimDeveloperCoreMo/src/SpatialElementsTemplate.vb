@@ -343,9 +343,9 @@ Public Class SpatialElementsTemplate
                             End If
 
                             ' Coordinates are formatted in the model's length unit.
-                            px = Application.UnitUtility.MeasureValueString(coordinates.Items(0).Value, ifcModel.LengthUnit)
-                            py = Application.UnitUtility.MeasureValueString(coordinates.Items(1).Value, ifcModel.LengthUnit)
-                            pz = Application.UnitUtility.MeasureValueString(coordinates.Items(2).Value, ifcModel.LengthUnit)
+                            px = Application.UnitUtility.MeasureValueString(coordinates.Items(0).Value, ifcModel.Units.LengthUnit)
+                            py = Application.UnitUtility.MeasureValueString(coordinates.Items(1).Value, ifcModel.Units.LengthUnit)
+                            pz = Application.UnitUtility.MeasureValueString(coordinates.Items(2).Value, ifcModel.Units.LengthUnit)
                         End If
                     End If
 

@@ -41,33 +41,33 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 				' ignored. Volume, volumetric flow rate and thermal transmittance go through
 				' helper methods instead of a plain property assignment.
 				If TypeOf v.Value Is LengthUnit Then
-					o.LengthUnit = CType(v.Value, LengthUnit)
+					o.Units.LengthUnit = CType(v.Value, LengthUnit)
 				ElseIf TypeOf v.Value Is AreaUnit Then
-					o.AreaUnit = CType(v.Value, AreaUnit)
+					o.Units.AreaUnit = CType(v.Value, AreaUnit)
 				ElseIf TypeOf v.Value Is VolumeUnit Then
 					SetSIBaseUnitsInModelCubeVolumeUnit(o, CType(v.Value, VolumeUnit))
 				ElseIf TypeOf v.Value Is MassUnit Then
-					o.MassUnit = CType(v.Value, MassUnit)
+					o.Units.MassUnit = CType(v.Value, MassUnit)
 				ElseIf TypeOf v.Value Is AngleUnit Then
-					o.AngleUnit = CType(v.Value, AngleUnit)
+					o.Units.AngleUnit = CType(v.Value, AngleUnit)
 				ElseIf TypeOf v.Value Is PowerUnit Then
-					o.PowerUnit = CType(v.Value, PowerUnit)
+					o.Units.PowerUnit = CType(v.Value, PowerUnit)
 				ElseIf TypeOf v.Value Is PressureUnit Then
-					o.PressureUnit = CType(v.Value, PressureUnit)
+					o.Units.PressureUnit = CType(v.Value, PressureUnit)
 				ElseIf TypeOf v.Value Is SoundPressureUnit Then
-					o.SoundPressureUnit = CType(v.Value, SoundPressureUnit)
+					o.Units.SoundPressureUnit = CType(v.Value, SoundPressureUnit)
 				ElseIf TypeOf v.Value Is ForceUnit Then
-					o.ForceUnit = CType(v.Value, ForceUnit)
+					o.Units.ForceUnit = CType(v.Value, ForceUnit)
 				ElseIf TypeOf v.Value Is ElectricCurrentUnit Then
-					o.ElectricCurrentUnit = CType(v.Value, ElectricCurrentUnit)
+					o.Units.ElectricCurrentUnit = CType(v.Value, ElectricCurrentUnit)
 				ElseIf TypeOf v.Value Is TimeUnit Then
-					o.TimeUnit = CType(v.Value, TimeUnit)
+					o.Units.TimeUnit = CType(v.Value, TimeUnit)
 				ElseIf TypeOf v.Value Is CountUnit Then
-					o.CountUnit = CType(v.Value, CountUnit)
+					o.Units.CountUnit = CType(v.Value, CountUnit)
 				ElseIf TypeOf v.Value Is TemperatureUnit Then
-					o.TemperatureUnit = CType(v.Value, TemperatureUnit)
+					o.Units.TemperatureUnit = CType(v.Value, TemperatureUnit)
 				ElseIf TypeOf v.Value Is LinearVelocityUnit Then
-					o.LinearVelocityUnit = CType(v.Value, LinearVelocityUnit)
+					o.Units.LinearVelocityUnit = CType(v.Value, LinearVelocityUnit)
 				ElseIf TypeOf v.Value Is VolumetricFlowrateUnit Then
 					SetSIBaseUnitsInModelCubeVolumetricFlowrateUnit(o, CType(v.Value, VolumetricFlowrateUnit))
 				ElseIf TypeOf v.Value Is ThermalTransmittanceUnit Then

@@ -461,9 +461,9 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                 ' location text is written for it, even if a direction is present.
                 If CoordinateValueList.Count <> 3 Then Continue For
 
-                xValue = Application.UnitUtility.MeasureValueString(CoordinateValueList.Items(0).Value, dataModel.LengthUnit)
-                yValue = Application.UnitUtility.MeasureValueString(CoordinateValueList.Items(1).Value, dataModel.LengthUnit)
-                zValue = Application.UnitUtility.MeasureValueString(CoordinateValueList.Items(2).Value, dataModel.LengthUnit)
+                xValue = Application.UnitUtility.MeasureValueString(CoordinateValueList.Items(0).Value, dataModel.Units.LengthUnit)
+                yValue = Application.UnitUtility.MeasureValueString(CoordinateValueList.Items(1).Value, dataModel.Units.LengthUnit)
+                zValue = Application.UnitUtility.MeasureValueString(CoordinateValueList.Items(2).Value, dataModel.Units.LengthUnit)
 
               End If
 

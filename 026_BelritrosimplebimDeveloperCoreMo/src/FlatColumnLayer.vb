@@ -9,7 +9,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Query
 Imports Belritro.simplebim.Developer.Core.Libraries.MVD
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 
-Public NotInheritable Class FlatColumnLayer
+Partial Public NotInheritable Class FlatColumnLayer
     Implements DataCube.Layers.ILayerModule
     Implements IWithModuleConfiguration
 

@@ -12,8 +12,8 @@ Public Class LoaderTests
         loader.Load(NoNames, NoNames)
 
         ' BasicObjectColorsLayer had an empty Guid (FlatLayer and FlatSpecialLayer, which had the all-zero
-        ' one, and FlatColumnLayer join the list once they build).
-        For Each name As String In {"BasicObjectColorsLayer", "JumpLayer", "OpenLayer", "PlainLayer"}
+        ' one, join the list once they build).
+        For Each name As String In {"BasicObjectColorsLayer", "FlatColumnLayer", "JumpLayer", "OpenLayer", "PlainLayer"}
             Dim info As ModuleInfo = Assert.Single(loader.LayerInfoCollection.Where(Function(i) i.Type.Name = name))
             Assert.Equal(name, loader.GetLayer(info.Guid).GetType().Name)
         Next

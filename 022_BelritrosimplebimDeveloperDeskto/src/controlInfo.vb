@@ -45,9 +45,9 @@ Public Class controlInfo
                         ' stays empty.
                         Try
                             If String.IsNullOrEmpty(style) Then
-                                _wbInfo.Url = New System.Uri("file:///" & vbLf & My.Application.Info.DirectoryPath.Replace("\", "/") & "/" & source & "</pre></release>")
+                                _wbInfo.Url = New System.Uri("file:///" & My.Application.Info.DirectoryPath.Replace("\", "/") & "/" & source)
                             Else
-                                _wbInfo.Url = New System.Uri("file:///" & vbLf & My.Application.Info.DirectoryPath.Replace("\", "/") & "/" & style & "/" & source & "</pre></release>")
+                                _wbInfo.Url = New System.Uri("file:///" & My.Application.Info.DirectoryPath.Replace("\", "/") & "/" & style & "/" & source)
                             End If
                         Catch ex As Exception
                             Application.ReportWarning("Die Quelle der Info ist ungültig !")

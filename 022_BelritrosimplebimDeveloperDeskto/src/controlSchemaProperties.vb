@@ -11,7 +11,7 @@ Public Class controlSchemaProperties
 
     Private _guidObject As Guid
     Private _iNextIndex As Integer
-    Private _imageList As ImageProvider
+    Private _imageList As New ImageProvider
 
     Private _bIdle As Boolean = False
 

@@ -117,4 +117,29 @@ Public Class PaletteTests
         Assert.Equal({"Door", "Wall"}, tree.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Key).OrderBy(Function(k) k))
     End Sub
 
+    ' The schema properties palette shows the table selected in the player: a node for the table
+    ' with its identities, the default one marked.
+    <Fact>
+    Public Sub SchemaPropertiesShowsTheSelectedTable()
+        Dim cube As New Cube()
+        Dim model As DataModel.Model = cube.Models.Add()
+        model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4).Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim loader = NewLoader()
+        Dim player As New SingleModelPlayer(New CubePlayer(loader, Nothing), loader, Nothing)
+        player.ActivateModelView(view)
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("ADF5A486-CAD2-477E-85D3-09312CBE8E77"), player)
+        palette.Load()
+
+        player.SetTableViewSelection(view.InScopeTables.Cast(Of DataModelView.TableView)().Single())
+
+        Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).First()
+        Dim tableNode = tree.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Single()
+        Assert.Equal("Wall", tableNode.Text)
+        Dim identities = tableNode.Nodes(0)
+        Assert.Equal("Identities", identities.Text)
+        Assert.Equal({"Wall (default item identifier)"}, identities.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
+    End Sub
+
 End Class

@@ -41,7 +41,7 @@ Namespace DataModel
             CheckDisposed()
             ' The key must name a column of the parent table, or an ArgumentException naming the
             ' table is thrown.
-            If Not DirectCast(Me.Parent.Table, Table).TryGetColumn(columnKeyValue, singleCellColumn) Then
+            If Not DirectCast(Me.Parent.Table, Table).TryGetColumnByKeyValue(columnKeyValue, singleCellColumn) Then
                 Throw New ArgumentException(My.Resources.ResourceManager.GetString("NoColumnWithKey") & Me.Parent.Table.Name)
             End If
             Return singleCellColumn

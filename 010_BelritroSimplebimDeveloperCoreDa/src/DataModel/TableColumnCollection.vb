@@ -39,9 +39,8 @@ Public NotInheritable Class TableColumnCollection
         MyBase.New()
         'Intialize the collection
         _Parent = parent
-        ' A negative initialCapacity makes the Dictionary constructor throw
-        ' ArgumentOutOfRangeException.
-        _Columns = New Dictionary(Of Integer, ColumnBase)(initialCapacity)
+        ' The table collection passes -1 when no capacity is given.
+        _Columns = New Dictionary(Of Integer, ColumnBase)(System.Math.Max(0, initialCapacity))
 
         'Not as read only collection
         _readOnly = False

@@ -346,6 +346,16 @@ Public NotInheritable Class TableColumnCollection
     End Property
 
     ''' <summary>
+    ''' Access the item based on the column's key value (ColumnBase.KeyValue), as the row cells and column views
+    ''' look their columns up.
+    ''' </summary>
+    Default Public ReadOnly Property Item(ByVal keyValue As Integer) As ColumnBase
+        Get
+            Return Item(New ColumnKey(keyValue))
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Access the item based on the ColumnKey.
     ''' </summary>
     ''' <value></value>

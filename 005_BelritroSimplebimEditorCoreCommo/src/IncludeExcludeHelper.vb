@@ -22,8 +22,9 @@ Friend Class IncludeExcludeHelper
     Friend Shared Function TryGetConnectedDistributionPort(item As Row, ByRef connectedDistributionPort As Row) As Boolean
         Dim distributionPortPorts As RowCollection = Nothing
         ' Exactly one connects-ports relationship is required. None or several give False, and the
-        ' ByRef row is then left unchanged.
-        If Not item.Helper.TryGetReferencedRows(Relationships.IfcRelConnectsPorts._ConnectedPorts, distributionPortPorts) OrElse distributionPortPorts.Count <> 1 Then Return False
+        ' ByRef row is then left unchanged. The relationship is read through the port's ConnectedFrom
+        ' (the port as related end; no key joins it with ConnectedTo).
+        If Not item.Helper.TryGetReferencedRows(Belritro.Simplebim.Developer.Core.Libraries.IFC4.AttributeKeys.ConnectedFrom_of_IfcPort, distributionPortPorts) OrElse distributionPortPorts.Count <> 1 Then Return False
         Dim connectsPorts As Row = distributionPortPorts.First
         Dim connectedPort As Row = Nothing
         If connectsPorts.Helper.TryGetReferencedRow(Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.Ifc4Literals.IfcRelConnectsPorts_RelatingPort, connectedPort) Then

@@ -1,0 +1,145 @@
+Imports System.Linq
+Imports System.Windows.Forms
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Desktop
+Imports Belritro.Simplebim.Developer.Desktop.Players
+Imports Xunit
+
+' The Application's event log is shared by every test.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class PaletteTests
+
+    ''' <summary>A model view of the model built in the test.</summary>
+    Private Class PlainView
+        Inherits DataModelView.ModelView
+
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    Private Shared Function NewLoader() As Loader.ModuleLoader
+        Dim loader As New Loader.ModuleLoader()
+        loader.Load(New List(Of String), New List(Of String))
+        Return loader
+    End Function
+
+    Private Shared Function FindAll(Of T As Control)(root As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In root.Controls
+            If TypeOf child Is T Then found.Add(CType(child, T))
+            found.AddRange(FindAll(Of T)(child))
+        Next
+        Return found
+    End Function
+
+    ' The desktop loader finds the seven palettes of this plug-in in the module folder, each under
+    ' its own GUID.
+    <Fact>
+    Public Sub LoaderFindsTheSevenPalettes()
+        Dim infos = NewLoader().PaletteInfoCollection().Where(Function(i) i.Type.Assembly.GetName().Name = "022_BelritrosimplebimDeveloperDeskto").ToList()
+
+        Assert.Equal({"PaletteInfo", "controlDocumentationBrowser", "controlSchemaColumns", "controlSchemaProperties", "paletteEventViewer", "paletteSchemaTables", "paletteStatistics"},
+                     infos.Select(Function(i) i.Type.Name).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal(7, infos.Select(Function(i) i.Guid).Distinct().Count())
+    End Sub
+
+    ' The event viewer, loaded as the frame loads it, lists each event the application reports,
+    ' once, and stops listing after Unload.
+    <Fact>
+    Public Sub EventViewerListsReportedEvents()
+        Dim palette As IPaletteModule = NewLoader().GetPalette(New Guid("B39CEC6C-77BE-1ECE-0BD1-DBCC98EFF1B4"), Nothing)
+        palette.Load()
+        Belritro.Simplebim.Developer.Core.Application.ReportWarning("Unit is missing")
+        Belritro.Simplebim.Developer.Core.Application.ReportError("Model file could not be read")
+        palette.Unload()
+        Belritro.Simplebim.Developer.Core.Application.ReportError("After unload")
+
+        Using form As New Form()
+            form.Controls.Add(palette.UserControl)
+            form.Show()
+            Dim grid = FindAll(Of Infragistics.Win.UltraWinGrid.UltraGrid)(palette.UserControl).Single()
+            Dim texts = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells("EventText").Value)).ToList()
+            Assert.Equal({"Unit is missing", "Model file could not be read"}, texts)
+        End Using
+    End Sub
+
+    ' The statistics palette, given a player whose active model view shows a model, lists each
+    ' table of the model with its row count.
+    <Fact>
+    Public Sub StatisticsListsTheActiveModelsTables()
+        Dim cube As New Cube()
+        Dim model As DataModel.Model = cube.Models.Add()
+        Dim table As DataModel.Table = model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4)
+        table.Rows.Add()
+        table.Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim loader = NewLoader()
+        Dim player As New SingleModelPlayer(New CubePlayer(loader, Nothing), loader, Nothing)
+        player.ActivateModelView(view)
+
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("349B3176-73DF-4771-9AE5-361EDA02FC80"), player)
+        palette.Load()
+
+        Using form As New Form()
+            form.Controls.Add(palette.UserControl)
+            form.Show()
+            Dim grid = FindAll(Of Infragistics.Win.UltraWinGrid.UltraGrid)(palette.UserControl).Single()
+            Dim rows = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) r.Cells("name").Value & " " & r.Cells("rowcount").Value).ToList()
+            Assert.Equal({"Wall 2"}, rows)
+        End Using
+    End Sub
+
+    ' The schema tables palette, given a player with a new cube and an active model view, lists
+    ' the view's tables in its tree, one node per table under the table's identity key.
+    <Fact>
+    Public Sub SchemaTablesTreeListsTheModelsTables()
+        Dim loader = NewLoader()
+        Dim cubePlayer As New CubePlayer(loader, Nothing)
+        Dim player As New SingleModelPlayer(cubePlayer, loader, Nothing)
+        cubePlayer.NewCube()
+        Dim cube As Cube = cubePlayer.Cube
+        Dim model As DataModel.Model = cube.Models.Add()
+        model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4).Rows.Add()
+        model.Tables.Add(cube.Identities.Add("Door", "Door"), 4).Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        player.ActivateModelView(view)
+
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("DBEB23A4-4FCF-4C33-ACF7-D2F0887289C6"), player)
+        palette.Load()
+
+        Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).Single()
+        Assert.Equal({"Door", "Wall"}, tree.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Key).OrderBy(Function(k) k))
+    End Sub
+
+    ' The schema properties palette shows the table selected in the player: a node for the table
+    ' with its identities, the default one marked.
+    <Fact>
+    Public Sub SchemaPropertiesShowsTheSelectedTable()
+        Dim cube As New Cube()
+        Dim model As DataModel.Model = cube.Models.Add()
+        model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4).Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim loader = NewLoader()
+        Dim player As New SingleModelPlayer(New CubePlayer(loader, Nothing), loader, Nothing)
+        player.ActivateModelView(view)
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("ADF5A486-CAD2-477E-85D3-09312CBE8E77"), player)
+        palette.Load()
+
+        player.SetTableViewSelection(view.InScopeTables.Cast(Of DataModelView.TableView)().Single())
+
+        Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).First()
+        Dim tableNode = tree.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Single()
+        Assert.Equal("Wall", tableNode.Text)
+        Dim identities = tableNode.Nodes(0)
+        Assert.Equal("Identities", identities.Text)
+        Assert.Equal({"Wall (default item identifier)"}, identities.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
+    End Sub
+
+End Class

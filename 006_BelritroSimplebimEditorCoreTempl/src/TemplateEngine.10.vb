@@ -277,7 +277,7 @@ Partial Public Class TemplateEngine
                                       setBooleanCommand = New SetCellValuesBoolean(targetColumn, targetTable.Rows, setItem.SetValue.ValueBoolean)
                                       commands.Add(setBooleanCommand)
 
-                                    Case ColumnType.Double, ColumnType.Quantity
+                                    Case ColumnType.Double, ColumnType.MeasureValue
 
                                       ' The value is passed through GetSetValue with the column
                                       ' and the unit definitions, and the result may be Nothing.
@@ -331,7 +331,7 @@ Partial Public Class TemplateEngine
                                           setBooleanCommand = New SetCellValuesBoolean(targetTable, targetColumnIdentity, findColumnIdentity, setItem.FindStringOperatorResolved, setItem.FindCaseSensitiveResolved, findValue, setItem.SetValue.ValueBoolean)
                                           commands.Add(setBooleanCommand)
 
-                                        Case ColumnType.Double, ColumnType.Quantity
+                                        Case ColumnType.Double, ColumnType.MeasureValue
 
                                           ' The converted value is the same for every find
                                           ' value. It is recomputed on each pass.

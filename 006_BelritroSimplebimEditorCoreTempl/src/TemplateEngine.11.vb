@@ -67,7 +67,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
                             commands.Add(cmdBoolean)
                             Continue For
 
-                        Case ColumnType.Double, ColumnType.Measure
+                        Case ColumnType.Double, ColumnType.MeasureValue
 
                             ' The value is converted to the column's unit through the unit
                             ' definitions. A result without a value is passed on as is.
@@ -138,7 +138,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
                                 cmdBoolean = New SetCellValuesBoolean(setColumn, group.Rows, tableIdentity, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, val, item.SetValue.ValueBoolean)
                                 commands.Add(cmdBoolean)
 
-                            Case ColumnType.Double, ColumnType.Measure
+                            Case ColumnType.Double, ColumnType.MeasureValue
 
                                 Dim setMeasureDouble As Double? = Me.GetUnitConvertedValue(item.SetValue.ValueDouble, setColumn, unitDefinitions)
                                 cmdDouble = New SetCellValuesDouble(setColumn, group.Rows, tableIdentity, item.FindStringOperatorResolved, item.FindCaseSensitiveResolved, val, setMeasureDouble)
@@ -310,7 +310,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                                         If setMeasureDouble.HasValue Then
                                             cellValue = New DoubleValue(setMeasureDouble.Value)
                                         End If
-                                    Case ColumnType.Measure
+                                    Case ColumnType.MeasureValue
                                         hasColumnType = True
                                         ' A unit given on the enrichment column is used for
                                         ' the conversion. Otherwise the default unit
@@ -407,7 +407,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                                         cmdBoolean = New SetCellValuesBoolean(setColumn, group.Rows, matchingTableIdentity, MatchEnrichColumn.MatchOperatorResolved, MatchEnrichColumn.MatchCaseSensitiveResolved, calculationCode, setEnrichColumn.ColumnValues(index).ValueBoolean)
                                         commands.Add(cmdBoolean)
 
-                                    Case ColumnType.Double, ColumnType.Measure
+                                    Case ColumnType.Double, ColumnType.MeasureValue
 
                                         setMeasureDouble = Me.GetUnitConvertedValue(setEnrichColumn.ColumnValues(index).ValueDouble, setColumn, unitDefinitions)
                                         cmdDouble = New SetCellValuesDouble(setColumn, group.Rows, matchingTableIdentity, MatchEnrichColumn.MatchOperatorResolved, MatchEnrichColumn.MatchCaseSensitiveResolved, calculationCode, setMeasureDouble)

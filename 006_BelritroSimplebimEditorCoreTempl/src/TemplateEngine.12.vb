@@ -81,7 +81,7 @@ Partial Public Class TemplateEngine
                 ' success.
                 If Not Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then Continue For
                 Me.DefineColumnType(columnIdent, c)
-                If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
+                If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.MeasureValue Then
                     ' With a unit symbol, the resolved unit is used, and a symbol that cannot be
                     ' resolved skips the column. Without a symbol, the column falls back to the
                     ' unit type.
@@ -107,7 +107,7 @@ Partial Public Class TemplateEngine
                     Dim columnIdent As IdentityBase = Nothing
                     If Me.TryGetIdentity(c.ColumnKeyOrName, c, model, True, columnIdent) Then
                         Me.DefineColumnType(columnIdent, c)
-                        If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.Quantity Then
+                        If c.ColumnTypeResolved = DataCubeDataModel.Columns.ColumnType.MeasureValue Then
                             ' With a unit symbol, the resolved unit is used, and a symbol that
                             ' cannot be resolved skips the column. Without a symbol, the column
                             ' falls back to the unit type.

@@ -222,7 +222,7 @@ Partial Public Class TemplateEngine
                             End If
                             ' Once the types disagree, unit checks stop. The type mismatch is
                             ' reported first anyway.
-                            If Not columnTypeMismatch AndAlso resolvedColumnType = ColumnType.Measure Then
+                            If Not columnTypeMismatch AndAlso resolvedColumnType = ColumnType.MeasureValue Then
                                 ' The conversion holds because, with no mismatch so far, this
                                 ' column's type equals the resolved type, which is Measure.
                                 Dim mc As DataModel.Columns.MeasureValueColumnBase = c
@@ -402,7 +402,7 @@ Partial Public Class TemplateEngine
                                             addedQueryItem = True
                                             _rowQuery.AddQueryItem(sqi)
                                         End If
-                                    Case ColumnType.Measure
+                                    Case ColumnType.MeasureValue
                                         Dim mvqi As Belritro.Simplebim.Developer.Core.DataCube.Query.MeasureValueQueryItem =
                                             Nothing
                                         Dim op As NumericOperator = part.FindNumericOperatorResolved

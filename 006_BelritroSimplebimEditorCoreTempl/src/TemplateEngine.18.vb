@@ -193,7 +193,7 @@ Partial Public Class TemplateEngine
 		End If
 		' The checks run in order, so a missing property is reported before a type error, and
 		' a type error before a list error.
-		If foundColumn.ColumnType <> ColumnType.Text Then
+		If foundColumn.ColumnType <> ColumnType.String Then
 			ReportAppError(String.Format("The property {0} of object {1} is not a text property", foundColumn.Name, sourceTable.Name), templateItem)
 			Return False
 		End If

@@ -360,7 +360,7 @@ Partial Public Class TemplateEngine
 
                             ' Only Real columns carry a unit type and unit symbol. Other types
                             ' get the column type and aggregation only.
-                            If item.ColumnTypeResolved = ColumnType.Real Then
+                            If item.ColumnTypeResolved = ColumnType.Double Then
                                 addColumnCommand = New AddColumn(modelTable, identity, item.ColumnUnitTypeResolved, item.ColumnAggregationTypeResolved, item.ColumnUnitSymbol)
                             Else
                                 addColumnCommand = New AddColumn(modelTable, identity, item.ColumnTypeResolved, item.ColumnAggregationTypeResolved)

@@ -93,24 +93,24 @@ Partial Public NotInheritable Class FlatLayer
                 identity = Identities.GetFlatSpecialPropertySetIdentity(table.Name, psetName, propName, typeName, columnTypeName, model)
             End If
 
-            colType = ColumnType.Undefined
+            colType = ColumnType.Unknown
             aggType = AggregationType.None
 
             ' The column type comes from the first value seen, because the column is created
             ' only once. Later rows write into that column whatever their value kind.
             If TypeOf value Is DataModel.CellValues.StringValue Then
-                colType = ColumnType.StringValue
+                colType = ColumnType.String
                 aggType = AggregationType.Distinct
             ElseIf TypeOf value Is DataModel.CellValues.DoubleValue Then
-                colType = ColumnType.DoubleValue
+                colType = ColumnType.Double
                 aggType = AggregationType.Distinct
             ElseIf TypeOf value Is DataModel.CellValues.IntegerValue Then
-                colType = ColumnType.IntegerValue
+                colType = ColumnType.Integer
                 aggType = AggregationType.Distinct
             End If
 
             ' Both stay at their defaults for any other value kind, so no column is added.
-            If colType <> ColumnType.Undefined And aggType <> AggregationType.None Then
+            If colType <> ColumnType.Unknown And aggType <> AggregationType.None Then
                 column = table.Columns.Add(identity, colType, aggType)
                 Classify(column)
             End If

@@ -47,12 +47,12 @@ Partial Public NotInheritable Class FlatLayer
 
         actCellValueBase = sourceRow.Cells.Item(attTypeCol.Key).Value
 
-        ActualColumnType = ColumnType.None
+        ActualColumnType = ColumnType.Unknown
         ActualAggregationType = AggregationType.None
         ' Every recognised kind gets aggregation "first". An unrecognised kind leaves both type
         ' and aggregation at None, so no column is created further down.
         If TypeOf actCellValueBase Is CellValues.StringValue Then
-            ActualColumnType = ColumnType.StringValue
+            ActualColumnType = ColumnType.String
             ActualAggregationType = AggregationType.first
 
         ElseIf TypeOf actCellValueBase Is CellValues.DoubleValue Then
@@ -99,31 +99,31 @@ Partial Public NotInheritable Class FlatLayer
                     ActualColumnType = ColumnType.MeasureValue
                     actActualUnitType = UnitType.Power
                 Case EncodedStrings.GetString(23862).ToUpper
-                    ActualColumnType = ColumnType.DoubleValue
+                    ActualColumnType = ColumnType.Double
                 Case EncodedStrings.GetString(23912).ToUpper
-                    ActualColumnType = ColumnType.DoubleValue
+                    ActualColumnType = ColumnType.Double
                 Case EncodedStrings.GetString(23946).ToUpper
                     ActualColumnType = ColumnType.MeasureValue
                     actActualUnitType = UnitType.Mass
                 Case EncodedStrings.GetString(23980).ToUpper
-                    ActualColumnType = ColumnType.DoubleValue
+                    ActualColumnType = ColumnType.Double
                 Case EncodedStrings.GetString(23998)
-                    ActualColumnType = ColumnType.DoubleValue
+                    ActualColumnType = ColumnType.Double
                 ' Doubles whose type name is not recognised still get a plain double column, but
                 ' under a foreign attribute identity instead of a per-table property identity.
                 Case Else
-                    ActualColumnType = ColumnType.DoubleValue
+                    ActualColumnType = ColumnType.Double
                     AddForeignAttribute = True
             End Select
             ActualAggregationType = AggregationType.first
         ElseIf TypeOf actCellValueBase Is CellValues.IntegerValue Then
-            ActualColumnType = ColumnType.IntegerValue
+            ActualColumnType = ColumnType.Integer
             ActualAggregationType = AggregationType.first
         ElseIf TypeOf actCellValueBase Is CellValues.BooleanValue Then
-            ActualColumnType = ColumnType.BooleanValue
+            ActualColumnType = ColumnType.Boolean
             ActualAggregationType = AggregationType.first
         ElseIf TypeOf actCellValueBase Is CellValues.LogicalValue Then
-            ActualColumnType = ColumnType.LogicalValue
+            ActualColumnType = ColumnType.Logical
             ActualAggregationType = AggregationType.first
         End If
 
@@ -181,9 +181,9 @@ Partial Public NotInheritable Class FlatLayer
                 actMeasureValue = CType(actCellValueBase, CellValues.MeasureValue)
             ElseIf TypeOf actCellValueBase Is CellValues.DoubleValue Then
                 actMeasureValue = New CellValues.MeasureValue(CType(actCellValueBase, CellValues.DoubleValue).Value)
-            ElseIf ActualColumnType = ColumnType.DoubleValue Then
+            ElseIf ActualColumnType = ColumnType.Double Then
                 actMeasureValue = New CellValues.MeasureValue(CType(actCellValueBase, CellValues.DoubleValue).Value)
-            ElseIf ActualColumnType = ColumnType.IntegerValue Then
+            ElseIf ActualColumnType = ColumnType.Integer Then
                 actMeasureValue = New CellValues.MeasureValue(CType(actCellValueBase, CellValues.IntegerValue).Value)
             End If
             ' A value that cannot be read as a measure, such as a string meeting an existing

@@ -200,7 +200,7 @@ lcClassificationCatLoopEnd:
                             lGroup.GroupProperties.TrySetValue(ga_classgroup_sid, iRow.Cells(ga_classgroup_sid.Key).Value)
                         Else
                             'BUG-FIX 1676
-                            If columnIterator.ColumnType = Columns.ColumnType.Measure AndAlso
+                            If columnIterator.ColumnType = Columns.ColumnType.MeasureValue AndAlso
                                 columnIterator.AggregationType = Core.DataCube.AggregationType.Sum Then
                                 lGroup.GroupProperties.Add(columnIterator.SourceIdentity, columnIterator.ColumnType, columnIterator.AggregationType)
                                 lGroup.GroupProperties.TrySetValue(columnIterator.SourceIdentity, iRow.Cells(columnIterator.SourceIdentity.Key).Value)
@@ -208,7 +208,7 @@ lcClassificationCatLoopEnd:
                         End If
                     Else
                         'BUG-FIX 1676
-                        If columnIterator.ColumnType = Columns.ColumnType.Measure AndAlso columnIterator.AggregationType = Core.DataCube.AggregationType.Sum Then
+                        If columnIterator.ColumnType = Columns.ColumnType.MeasureValue AndAlso columnIterator.AggregationType = Core.DataCube.AggregationType.Sum Then
                             lGroup.GroupProperties.Add(columnIterator.SourceIdentity, columnIterator.ColumnType, columnIterator.AggregationType)
                             lGroup.GroupProperties.TrySetValue(columnIterator.SourceIdentity, iRow.Cells(columnIterator.SourceIdentity.Key).Value)
                         End If

@@ -52,7 +52,7 @@ Public Class FlattenHelper
 		Select Case tablecolumntype
 			' An unknown type code creates no column and raises no error.
 			Case "SV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.StringValue)
+				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.String)
 			Case "R"
 				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.ReferencedBy)
 			Case "MV"
@@ -61,11 +61,11 @@ Public Class FlattenHelper
 			Case "L"
 				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.LabelValue)
 			Case "BV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.BooleanValue)
+				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.Boolean)
 			Case "AV"
 				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.ArrayValue)
 			Case "IV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.IntegerValue)
+				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.Integer)
 		End Select
 	End Sub
 
@@ -105,9 +105,9 @@ Public Class FlattenHelper
 		typeidentity = Identities.GetFlatClassificationReferenceIdentityForType(entityname, entitytype, attributename, attributetype, propertysetname, classificationcodevalue, classificationreference, model)
 
 		If table.Columns.Contains(identity.Key) Then
-			newcolumn = targettable.Columns.Add(identity, DataModel.Columns.ColumnType.StringValue)
+			newcolumn = targettable.Columns.Add(identity, DataModel.Columns.ColumnType.String)
 		ElseIf table.Columns.Contains(typeidentity.Key) Then
-			newcolumn = targettable.Columns.Add(typeidentity, DataModel.Columns.ColumnType.StringValue)
+			newcolumn = targettable.Columns.Add(typeidentity, DataModel.Columns.ColumnType.String)
 		End If
 
 	End Sub
@@ -125,9 +125,9 @@ Public Class FlattenHelper
 		' As for classifications, the instance material wins over the type material, and no
 		' column is added when neither exists.
 		If table.Columns.Contains(identity.Key) Then
-			newcolumn = targettable.Columns.Add(identity, DataModel.Columns.ColumnType.StringValue)
+			newcolumn = targettable.Columns.Add(identity, DataModel.Columns.ColumnType.String)
 		ElseIf table.Columns.Contains(typeidentity.Key) Then
-			newcolumn = targettable.Columns.Add(typeidentity, DataModel.Columns.ColumnType.StringValue)
+			newcolumn = targettable.Columns.Add(typeidentity, DataModel.Columns.ColumnType.String)
 		End If
 	End Sub
 
@@ -149,12 +149,12 @@ Public Class FlattenHelper
 				' Reference columns get no target column here.
 				Case DataModel.Columns.ColumnType.Reference
 					' references are not transferred as values
-				Case DataModel.Columns.ColumnType.BooleanValue
+				Case DataModel.Columns.ColumnType.Boolean
 					' The new column keeps the source aggregation type, so totals behave the
 					' same in the flat table.
-					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.BooleanValue, column.AggregationType)
-				Case DataModel.Columns.ColumnType.StringValue
-					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.StringValue, column.AggregationType)
+					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.Boolean, column.AggregationType)
+				Case DataModel.Columns.ColumnType.String
+					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.String, column.AggregationType)
 				Case DataModel.Columns.ColumnType.LabelValue
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.LabelValue, column.AggregationType)
 				Case DataModel.Columns.ColumnType.MeasureValue
@@ -167,8 +167,8 @@ Public Class FlattenHelper
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.SingleValue, column.AggregationType)
 				Case DataModel.Columns.ColumnType.ReferencedBy
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.ReferencedBy, column.AggregationType)
-				Case DataModel.Columns.ColumnType.IntegerValue
-					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.IntegerValue, column.AggregationType)
+				Case DataModel.Columns.ColumnType.Integer
+					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.Integer, column.AggregationType)
 			End Select
 		End If
 

@@ -43,7 +43,7 @@ Partial Public Class GeometryTypesTemplate
             If sourceTable.Classifications.Contains(tableKey) Then
                 ' Every table with the proxy classification gets the type column, even if none
                 ' of its rows are typed.
-                Dim typeColumn As ColumnBase = sourceTable.Columns.Add(columnIdentity, ColumnType.Text)
+                Dim typeColumn As ColumnBase = sourceTable.Columns.Add(columnIdentity, ColumnType.String)
                 For Each sourceRow As Row In sourceTable.Rows
                     If sourceTable.Classifications.Contains(firstRowKey) Then
                         ClassifyRowGeometry(geometryTable, typeColumn, sourceRow, o)
@@ -62,7 +62,7 @@ Partial Public Class GeometryTypesTemplate
         geometryTable = o.Tables.Add(identity)
         geometryTable.Classifications.Add(Me.geometryTypesClassification)
         identity = DC.Identities.GetIdentity("message", o)
-        geometryTable.Columns.Add(identity, ColumnType.Text)
+        geometryTable.Columns.Add(identity, ColumnType.String)
         Return geometryTable
     End Function
 

@@ -132,13 +132,13 @@ Public Class AssociationsTemplate
                     rowMaterialColumn1 = DirectCast(table.Columns(flatMAterialColumn), StringColumn)
                 Else
                     traceidentity = Libraries.IFC2x3.Identities.GetFlatProfileIdentityForType(table.Name, "", model)
-                    rowMaterialColumn1 = DirectCast(table.Columns.Add(traceidentity, ColumnType.StringColumn, AggregationType.None), StringColumn)
+                    rowMaterialColumn1 = DirectCast(table.Columns.Add(traceidentity, ColumnType.String, AggregationType.None), StringColumn)
                 End If
             Else
                 flatMAterialColumn = Libraries.IFC2x3.Identities.GetFlatProfileIdentityKey("")
                 If Not table.Columns.Contains(flatMAterialColumn) Then
                     traceidentity = Libraries.IFC2x3.Identities.GetFlatProfileIdentity(table.Name, "", model)
-                    rowMaterialColumn1 = DirectCast(table.Columns.Add(traceidentity, ColumnType.StringColumn, AggregationType.None), StringColumn)
+                    rowMaterialColumn1 = DirectCast(table.Columns.Add(traceidentity, ColumnType.String, AggregationType.None), StringColumn)
                 Else
                     rowMaterialColumn1 = DirectCast(table.Columns(flatMAterialColumn), StringColumn)
                 End If
@@ -242,7 +242,7 @@ Public Class AssociationsTemplate
                 Else
                     traceIdentity = Libraries.IFC2x3.Identities.GetFlatClassificationReferenceIdentity(table.Name, "", manufacturer, name, code, description, relatingName, model)
                 End If
-                missingColumns3 = table.Columns.Add(traceIdentity, ColumnType.StringColumn)
+                missingColumns3 = table.Columns.Add(traceIdentity, ColumnType.String)
             Else
                 missingColumns3 = table.Columns(flatNAam_fabrikant)
             End If
@@ -264,7 +264,7 @@ Public Class AssociationsTemplate
                 Else
                     traceIdentity = Libraries.IFC2x3.Identities.GetFlatClassificationReferenceIdentity(table.Name, "", manufacturer, name, code, description, relatingName, model)
                 End If
-                missingColumns3 = table.Columns.Add(traceIdentity, ColumnType.StringColumn)
+                missingColumns3 = table.Columns.Add(traceIdentity, ColumnType.String)
             Else
                 missingColumns3 = table.Columns(flatMaterial)
             End If
@@ -551,7 +551,7 @@ Public Class AssociationsTemplate
         If (name = "Dikte") Then
             rowMaterialColumn = table.Columns.Add(traceIdentity, Units.UnitType.Length, AggregationType.None)
         Else
-            rowMaterialColumn = table.Columns.Add(traceIdentity, ColumnType.StringColumn)
+            rowMaterialColumn = table.Columns.Add(traceIdentity, ColumnType.String)
         End If
         Return rowMaterialColumn
     End Function

@@ -23,7 +23,7 @@ Namespace Helpers
             ' ignored.
             Select Case colType
 
-                Case ColumnType.Number
+                Case ColumnType.Double
 
                     Select Case unitType
 
@@ -63,7 +63,7 @@ Namespace Helpers
                             result = My.Resources.PropTypeUnknown
 
                     End Select
-                Case ColumnType.Text
+                Case ColumnType.String
                     result = My.Resources.PropTypeText
                 Case ColumnType.WholeNumber
                     result = My.Resources.PropTypeWholeNumber

@@ -170,7 +170,7 @@ Namespace Excel
                                 Select Case addColumns.ColumnTypeResolved
                                     Case ColumnType.Unresolved
                                         Application.ReportWarning($"Row {o.Index + 1}: unknown Property Type {propertyTypeName}")
-                                    Case ColumnType.Measure
+                                    Case ColumnType.MeasureValue
                                         ' Only the older layout carries a unit type column, so a
                                         ' Measure property's unit is checked only there.
                                         If Not add801SyntaxChange Then

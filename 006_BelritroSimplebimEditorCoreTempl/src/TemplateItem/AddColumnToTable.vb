@@ -85,7 +85,7 @@ Public Class AddColumnToTable
       End If
 
       Select Case Me.ColumnTypeResolved
-        Case Columns.ColumnType.Undefined
+        Case Columns.ColumnType.Unknown
           Return False
         Case Columns.ColumnType.Unit
           If Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Undefined Then

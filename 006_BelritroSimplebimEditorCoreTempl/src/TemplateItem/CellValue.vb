@@ -64,14 +64,14 @@ Public Class CellValue
                 Else
                     result = New LogicalValue(DataCube.LogicalType.[False])
                 End If
-            Case ColumnType.Measure
+            Case ColumnType.MeasureValue
                 If Not _valueDouble.HasValue Then
                     result = Nothing
                 Else
                     ' The engine converts the value to the external unit. It is only used here,
                     ' for a Measure column that has a double value. If the conversion gives no
                     ' value, the cell is left empty rather than failing.
-                    Dim measureValue = engine.GetUnitConvertedValue(_valueDouble.Value, ColumnType.Measure, unit, templateUnits)
+                    Dim measureValue = engine.GetUnitConvertedValue(_valueDouble.Value, ColumnType.MeasureValue, unit, templateUnits)
 
                     If measureValue.HasValue Then
                         result = New MeasureValue(measureValue.Value)

@@ -337,7 +337,7 @@ Namespace Xml
                 ' Measure columns need a unit, since its UnitType picks the measure type. Unit
                 ' types not listed leave PropertyType at its default, but UnitSymbol is still
                 ' copied.
-                Case ColumnType.Measure
+                Case ColumnType.MeasureValue
                     Select Case unit.UnitType
                         Case Belritro.Simplebim.Developer.Core.Units.UnitType.Count
                             addProperty1.PropertyType = AddPropertyPropertyType.CountMeasure

@@ -68,7 +68,7 @@ Public Class RowGroupPropertyDefinition
     Get
       Select Case DataType
         ' Only these three types count as numeric.
-        Case Columns.ColumnType.Double, Columns.ColumnType.MeasureValue, Columns.ColumnType.IntegerValue
+        Case Columns.ColumnType.Double, Columns.ColumnType.MeasureValue, Columns.ColumnType.Integer
           Return True
 
         Case Else

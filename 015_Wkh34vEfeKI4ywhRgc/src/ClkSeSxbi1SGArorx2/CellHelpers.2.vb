@@ -25,11 +25,11 @@ Partial Friend Class CellHelpers
     ''' </summary>
     Private Shared Sub WriteCellValue(ByVal dataRow As Row, ByVal columnName As String, ByVal stringIndexes As Dictionary(Of String, Integer), ByVal valueType As Columns.ColumnType, ByVal aggregation As AggregationType, ByVal column As ColumnBase, ByVal sheetName As String, ByVal value As Object)
         If aggregation = AggregationType.Observation Then
-            If column.ColumnType = Columns.ColumnType.Measure Then
+            If column.ColumnType = Columns.ColumnType.MeasureValue Then
                 Dim measureValue As CellValues.MeasureValue = Nothing
                 ' A measure column takes Measure, Decimal or Integer values. Any other value type
                 ' leaves measureValue as Nothing and is reported below.
-                If valueType = Columns.ColumnType.Measure Then measureValue = New CellValues.MeasureValue(CDbl(value)) Else If valueType = Columns.ColumnType.[Decimal] Then measureValue = New CellValues.MeasureValue(CDbl(value)) Else If valueType = Columns.ColumnType.Integer Then measureValue = New CellValues.MeasureValue(CInt(value))
+                If valueType = Columns.ColumnType.MeasureValue Then measureValue = New CellValues.MeasureValue(CDbl(value)) Else If valueType = Columns.ColumnType.[Double] Then measureValue = New CellValues.MeasureValue(CDbl(value)) Else If valueType = Columns.ColumnType.Integer Then measureValue = New CellValues.MeasureValue(CInt(value))
                 If measureValue Is Nothing Then
                     Application.ReportWarning(String.Format("Unsupported IFC format {0} for column '{1}' in sheet '{2}' in table '{3}'.", valueType, columnName, sheetName, dataRow.Table.Name))
                     Return
@@ -55,7 +55,7 @@ Partial Friend Class CellHelpers
                         Dim newCell As Cell = dataRow.SetCellValue(column, stringText)
                         stringIndexes.Add(stringText, CType(newCell.Value, CellValues.StringValue).Index)
                     End If
-                ElseIf valueType = Columns.ColumnType.[Decimal] Then
+                ElseIf valueType = Columns.ColumnType.[Double] Then
                     dataRow.SetCellValue(column, CDbl(value))
                 ElseIf valueType = Columns.ColumnType.Integer Then
                     ' Values above Integer.MaxValue, such as 3000000000, are reported and the cell
@@ -112,7 +112,7 @@ Partial Friend Class CellHelpers
         ElseIf aggregation = AggregationType.Integral Then
             ' Integral values must already be a list of the matching cell value type, because
             ' CType fails for anything else. Value types not listed in the Select write nothing.
-            If column.ColumnType = Columns.ColumnType.Measure Then
+            If column.ColumnType = Columns.ColumnType.MeasureValue Then
                 dataRow.SetCellValue(column, CType(value, CellValues.MeasureValueList))
             Else
                 If column.ColumnType <> valueType Then
@@ -121,7 +121,7 @@ Partial Friend Class CellHelpers
                 End If
                 Select Case valueType
                     Case Columns.ColumnType.String : dataRow.SetCellValue(column, CType(value, CellValues.StringValueList))
-                    Case Columns.ColumnType.[Decimal] : dataRow.SetCellValue(column, CType(value, CellValues.DoubleValueList))
+                    Case Columns.ColumnType.[Double] : dataRow.SetCellValue(column, CType(value, CellValues.DoubleValueList))
                     Case Columns.ColumnType.Integer : dataRow.SetCellValue(column, CType(value, CellValues.IntegerValueList))
                     Case Columns.ColumnType.Logical : dataRow.SetCellValue(column, CType(value, CellValues.BooleanValueList))
                     Case Columns.ColumnType.Enumeration : dataRow.SetCellValue(column, CType(value, CellValues.LogicalValueList))
@@ -149,10 +149,10 @@ Partial Friend Class CellHelpers
             ' A new column is added only when the table has none for this identity and both the
             ' value type and the aggregation are defined. Otherwise column is whatever the table
             ' returned, possibly Nothing.
-            If targetTable.TryGetColumn(identity.Key, column) = False AndAlso valueType <> Columns.ColumnType.Undefined AndAlso aggregation <> AggregationType.Undefined Then
+            If targetTable.TryGetColumn(identity.Key, column) = False AndAlso valueType <> Columns.ColumnType.Unknown AndAlso aggregation <> AggregationType.Undefined Then
 
                 ' Measure columns are typed by their unit, not by valueType.
-                If valueType = Columns.ColumnType.Measure Then
+                If valueType = Columns.ColumnType.MeasureValue Then
                     column = targetTable.Columns.Add(identity, unit, aggregation)
                 Else
                     column = targetTable.Columns.Add(identity, valueType, aggregation)

@@ -20,10 +20,10 @@ Namespace ClkSeSxbi1SGArorx2
         ''' is kept, a later call with the same column key leaves that cell unchanged.
         ''' </summary>
         Private Shared Sub AddPropertyColumns(ByVal targetTable As Table, ByVal targetRow As Row, ByVal entityId As Long, ByVal fromType As Boolean, ByVal settings As ImportSettings, ByVal model As Model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11554), ColumnType.Measure, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11580), ColumnType.Measure, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11686), ColumnType.Measure, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, CStr(LookupString(9932)), StringTable.AR1mqUSk1R(11960), ColumnType.Measure, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11554), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11580), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11686), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, CStr(LookupString(9932)), StringTable.AR1mqUSk1R(11960), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
             ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11996), ColumnType.Double, UnitType.None, False, fromType, settings, model)
             ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(12036), ColumnType.Double, UnitType.None, False, fromType, settings, model)
             ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(12078), ColumnType.Double, UnitType.None, False, fromType, settings, model)
@@ -79,7 +79,7 @@ Namespace ClkSeSxbi1SGArorx2
                 ' the cell are created.
                 doubleValue = 0.0
                 If ListAccessor.kUctYCn8w3(entityId, propertyName, 9L, doubleValue) <> 0L Then value = doubleValue
-            ElseIf valueType = ColumnType.Measure Then
+            ElseIf valueType = ColumnType.MeasureValue Then
                 measureValue = 0.0
                 If ListAccessor.kUctYCn8w3(entityId, propertyName, 9L, measureValue) <> 0L Then value = measureValue
             ElseIf valueType = ColumnType.Integer Then
@@ -125,7 +125,7 @@ Namespace ClkSeSxbi1SGArorx2
                     identity = Identities.GetFlatPropertySingleValueIdentity(targetTable.Name, propertySetName, propertyName, qualifier, valueType.ToString, model.Cube)
                 End If
                 If valueType <> ColumnType.Unknown Then
-                    If valueType = ColumnType.Measure Then
+                    If valueType = ColumnType.MeasureValue Then
                         ' Measure columns are added with their unit rather than a column type, and
                         ' every other type passes its ColumnType. Both are averaged when
                         ' aggregated.
@@ -146,7 +146,7 @@ Namespace ClkSeSxbi1SGArorx2
                 AddStringCell(targetRow, column, DirectCast(value, String))
             ElseIf valueType = ColumnType.Double Then
                 AddDoubleCell(targetRow, column, DirectCast(value, Double))
-            ElseIf valueType = ColumnType.Measure Then
+            ElseIf valueType = ColumnType.MeasureValue Then
                 AddCell(targetRow, column, New MeasureValue(DirectCast(value, Double)))
             ElseIf valueType = ColumnType.Integer Then
                 ' Convert.ToInt32 throws OverflowException for a Long outside the Int32 range.

@@ -67,102 +67,102 @@ Namespace ClkSeSxbi1SGArorx2
                 ' only in case may therefore fall through to Case Else.
                 Select Case propertyName
                     Case ResourceStrings.StringTable.GetString(30076), ResourceStrings.StringTable.GetString(30112), ResourceStrings.StringTable.GetString(30170)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Area
                     Case ResourceStrings.StringTable.GetString(30222)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Volume
                     Case ResourceStrings.StringTable.GetString(30254)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Mass
                     Case ResourceStrings.StringTable.GetString(30290)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Power
                     Case ResourceStrings.StringTable.GetString(30354)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Density
                     Case ResourceStrings.StringTable.GetString(30406)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Energy
                     Case ResourceStrings.StringTable.GetString(30466)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Temperature
                     Case ResourceStrings.StringTable.GetString(30538), ResourceStrings.StringTable.GetString(30582)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Angle
                     Case ResourceStrings.StringTable.GetString(30642)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Pressure
                     Case ResourceStrings.StringTable.GetString(30676)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Frequency
                     Case ResourceStrings.StringTable.GetString(30716)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Speed
                     Case ResourceStrings.StringTable.GetString(30766)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Force
                     Case ResourceStrings.StringTable.GetString(30798)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Time
                     Case ResourceStrings.StringTable.GetString(30830)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.ThermalTransmittance
                     Case ResourceStrings.StringTable.GetString(30884)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Illuminance
                     Case ResourceStrings.StringTable.GetString(30938)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.LuminousFlux
                     Case ResourceStrings.StringTable.GetString(30978)
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                     Case ResourceStrings.StringTable.GetString(31028)
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                     Case ResourceStrings.StringTable.GetString(31062)
-                        resultType = ColumnType.Measure
+                        resultType = ColumnType.MeasureValue
                         dataTypeName = ResourceStrings.StringTable.GetString(31222)
                         unit = UnitType.Length
                     Case ResourceStrings.StringTable.GetString(31096)
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                     Case ResourceStrings.StringTable.GetString(31114)
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                     Case ResourceStrings.StringTable.GetString(31152)
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                     Case ResourceStrings.StringTable.GetString(31190)
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                     ' Unknown names fall back to Real and set unresolved, so the caller can tell a
                     ' guessed type from a mapped one. The named Real cases above leave unresolved
                     ' False.
                     Case Else
-                        resultType = ColumnType.Real
+                        resultType = ColumnType.Double
                         dataTypeName = ResourceStrings.StringTable.GetString(31250)
                         unit = UnitType.None
                         unresolved = True

@@ -115,7 +115,7 @@ Partial Friend Class CellHelpers
                         End If
                     ElseIf targetColumnType = ColumnType.Logical Then
                         targetLogicalValues.AddItem(New CellValues.LogicalValue(DirectCast(utValueObject, LogicalType)))
-                    ElseIf targetColumnType = ColumnType.Measure Then
+                    ElseIf targetColumnType = ColumnType.MeasureValue Then
                         ' A measure accepts only a Double or an Integer raw value. Any other type
                         ' is reported and not added.
                         If TypeOf utValueObject Is Double Then
@@ -316,7 +316,7 @@ Partial Friend Class CellHelpers
 
         ' The column type and unit type passed for each quantity fix the column it lands in.
         ' String quantities use UnitType.None, and measures use UnitType.Measurement.
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9782), StringTable.GetString(11444), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9782), StringTable.GetString(11444), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
         ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9782), StringTable.GetString(11468), ColumnType.String, UnitType.None, True, targetInstances, targetType, targetModel)
         ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9782), StringTable.GetString(11500), ColumnType.Double, UnitType.None, False, targetInstances, targetType, targetModel)
         ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9782), StringTable.GetString(11524), ColumnType.String, UnitType.None, True, targetInstances, targetType, targetModel)
@@ -329,16 +329,16 @@ Partial Friend Class CellHelpers
     <MethodImpl(MethodImplOptions.NoInlining)> _
     Private Shared Sub ImportDimensionQuantities(ByVal targetTable As Table, ByVal targetRow As Row, ByVal rowkey As Long, ByVal targetInstances As Boolean, ByVal targetType As ImportSettings, ByVal targetModel As Model)
 
-        WriteCell(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11554), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        WriteCell(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11580), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, CStr(LookupString(9830)), StringTable.GetString(11614), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11646), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11686), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, CStr(LookupString(9830)), CStr(LookupString(11722)), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11752), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), CStr(LookupString(11780)), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11814), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11848), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        WriteCell(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11554), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        WriteCell(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11580), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, CStr(LookupString(9830)), StringTable.GetString(11614), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11646), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11686), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, CStr(LookupString(9830)), CStr(LookupString(11722)), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11752), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), CStr(LookupString(11780)), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11814), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9830), StringTable.GetString(11848), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
 
     End Sub
 
@@ -352,8 +352,8 @@ Partial Friend Class CellHelpers
         ' This uses the same property name string as the base quantities, but under the surface
         ' quantity set. The values therefore come from a different set.
         WriteCell(targetTable, targetRow, rowkey, StringTable.GetString(9880), StringTable.GetString(11524), ColumnType.String, UnitType.None, True, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9880), StringTable.GetString(11904), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
-        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9880), StringTable.GetString(11928), ColumnType.Measure, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9880), StringTable.GetString(11904), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
+        ImportPropertyValue(targetTable, targetRow, rowkey, StringTable.GetString(9880), StringTable.GetString(11928), ColumnType.MeasureValue, UnitType.Measurement, False, targetInstances, targetType, targetModel)
 
     End Sub
 

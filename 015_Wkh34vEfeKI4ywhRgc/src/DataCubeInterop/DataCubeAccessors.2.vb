@@ -20,9 +20,9 @@ Namespace DataCubeInterop
             ' Only Value and List aggregations add a cell. Any other aggregation adds nothing and
             ' reports nothing.
             If aggregation = AggregationType.Value Then
-                If column.ColumnType = ColumnType.Measure Then
+                If column.ColumnType = ColumnType.MeasureValue Then
                     Dim measure As MeasureValue = Nothing
-                    If valueType = ColumnType.Measure Then
+                    If valueType = ColumnType.MeasureValue Then
                         ' DirectCast does not convert, so the boxed value must already be a
                         ' Double. A boxed Long here throws.
                         measure = New MeasureValue(DirectCast(value, Double))
@@ -71,7 +71,7 @@ Namespace DataCubeInterop
             ElseIf aggregation = AggregationType.List Then
                 ' Measure list columns take the value as a MeasureValueList whatever valueType is.
                 ' No type check is made on this branch.
-                If column.ColumnType = ColumnType.Measure Then
+                If column.ColumnType = ColumnType.MeasureValue Then
                     row.Cells.Add(column.Key, DirectCast(value, MeasureValueList))
                 ElseIf column.ColumnType <> valueType Then
                     ReportWarning(String.Format(StringLookup.GetString(7694), valueType.ToString(), column.ColumnType, propertyName, propertySetName, row.Table.Name))
@@ -99,8 +99,8 @@ Namespace DataCubeInterop
             column = table.Columns(identity.Key)
             ' Without an existing column, a None type or None aggregation creates nothing, and the
             ' result is Nothing.
-            If column Is Nothing AndAlso (valueType <> ColumnType.None And aggregation <> AggregationType.None) Then
-                If valueType = ColumnType.Measure Then
+            If column Is Nothing AndAlso (valueType <> ColumnType.Unknown And aggregation <> AggregationType.None) Then
+                If valueType = ColumnType.MeasureValue Then
                     column = table.Columns.Add(identity, unit, aggregation)
                 Else
                     column = table.Columns.Add(identity, valueType, aggregation)
@@ -175,67 +175,67 @@ Namespace DataCubeInterop
                 Select Case unitName.ToUpper()
                     ' Several unit names share one mapping here.
                     Case StringLookup.GetString(8048), StringLookup.GetString(8084), StringLookup.GetString(8142)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8194)
                         mappedUnitType = UnitType.Area
                         unknownUnit = False
                     Case StringLookup.GetString(8222)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8254)
                         mappedUnitType = UnitType.Volume
                         unknownUnit = False
                     Case StringLookup.GetString(8282)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8318)
                         mappedUnitType = UnitType.Mass
                         unknownUnit = False
                     Case StringLookup.GetString(8346)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8410)
                         mappedUnitType = UnitType.Energy
                         unknownUnit = False
                     Case StringLookup.GetString(8438)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8490)
                         mappedUnitType = UnitType.LinearVelocity
                         unknownUnit = False
                     Case StringLookup.GetString(8518)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8578)
                         mappedUnitType = UnitType.Power
                         unknownUnit = False
                     Case StringLookup.GetString(8606)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8678)
                         mappedUnitType = UnitType.ThermodynamicTemperature
                         unknownUnit = False
                     Case StringLookup.GetString(8706), StringLookup.GetString(8750)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8810)
                         mappedUnitType = UnitType.Time
                         unknownUnit = False
                     Case StringLookup.GetString(8838)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8872)
                         mappedUnitType = UnitType.Pressure
                         unknownUnit = False
                     Case StringLookup.GetString(8900)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(8940)
                         mappedUnitType = UnitType.MassDensity
                         unknownUnit = False
                     Case StringLookup.GetString(8968)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(9018)
                         mappedUnitType = UnitType.Other
                         unknownUnit = False
                     Case StringLookup.GetString(9046)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(9078)
                         mappedUnitType = UnitType.Force
                         unknownUnit = False
                     Case StringLookup.GetString(9106)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(9138)
                         mappedUnitType = UnitType.Angle
                         unknownUnit = False
@@ -252,7 +252,7 @@ Namespace DataCubeInterop
                         mappedUnitType = UnitType.None
                         unknownUnit = False
                     Case StringLookup.GetString(9282)
-                        mappedColumnType = ColumnType.Measure
+                        mappedColumnType = ColumnType.MeasureValue
                         typeName = StringLookup.GetString(9316)
                         mappedUnitType = UnitType.Length
                         unknownUnit = False

@@ -70,10 +70,10 @@ Namespace DataCubeInterop
 			' sense and run only when their flag is set.
 			If FeatureFlags.StringLookup.GetFlag(120) Then Return
 
-			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10424), FeatureFlags.StringLookup.GetString(10472), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10496), FeatureFlags.StringLookup.GetString(10544), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
-			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10576), FeatureFlags.StringLookup.GetString(10624), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
-			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10648), FeatureFlags.StringLookup.GetString(10696), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
+			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10424), FeatureFlags.StringLookup.GetString(10472), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10496), FeatureFlags.StringLookup.GetString(10544), ColumnType.String, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
+			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10576), FeatureFlags.StringLookup.GetString(10624), ColumnType.Double, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
+			AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10648), FeatureFlags.StringLookup.GetString(10696), ColumnType.String, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
 
 		End Sub
 
@@ -82,16 +82,16 @@ Namespace DataCubeInterop
             ' Like the core group, a set flag skips all quantity columns.
             If FeatureFlags.StringLookup.GetFlag(124) Then Return
 
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10726), FeatureFlags.StringLookup.GetString(10776), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10802), FeatureFlags.StringLookup.GetString(10852), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10886), FeatureFlags.StringLookup.GetString(10936), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10968), FeatureFlags.StringLookup.GetString(11018), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11058), FeatureFlags.StringLookup.GetString(11108), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11144), FeatureFlags.StringLookup.GetString(11194), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11224), FeatureFlags.StringLookup.GetString(11274), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11302), FeatureFlags.StringLookup.GetString(11352), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11386), FeatureFlags.StringLookup.GetString(11436), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11470), FeatureFlags.StringLookup.GetString(11520), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10726), FeatureFlags.StringLookup.GetString(10776), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10802), FeatureFlags.StringLookup.GetString(10852), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10886), FeatureFlags.StringLookup.GetString(10936), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(10968), FeatureFlags.StringLookup.GetString(11018), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11058), FeatureFlags.StringLookup.GetString(11108), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11144), FeatureFlags.StringLookup.GetString(11194), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11224), FeatureFlags.StringLookup.GetString(11274), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11302), FeatureFlags.StringLookup.GetString(11352), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11386), FeatureFlags.StringLookup.GetString(11436), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+            AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11470), FeatureFlags.StringLookup.GetString(11520), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 
         End Sub
 
@@ -100,10 +100,10 @@ Namespace DataCubeInterop
             ' The optional group runs only when this flag is set.
             If FeatureFlags.StringLookup.GetFlag(128) Then
 
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11546), FeatureFlags.StringLookup.GetString(11598), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11628), FeatureFlags.StringLookup.GetString(11680), ColumnType.Text, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11710), FeatureFlags.StringLookup.GetString(11762), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11786), FeatureFlags.StringLookup.GetString(11838), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11546), FeatureFlags.StringLookup.GetString(11598), ColumnType.String, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11628), FeatureFlags.StringLookup.GetString(11680), ColumnType.String, UnitType.None, True, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11710), FeatureFlags.StringLookup.GetString(11762), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11786), FeatureFlags.StringLookup.GetString(11838), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
 
             End If
 
@@ -115,14 +115,14 @@ Namespace DataCubeInterop
             ' numbers without a unit.
             If FeatureFlags.StringLookup.GetFlag(132) Then
 
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11870), FeatureFlags.StringLookup.GetString(11924), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11950), FeatureFlags.StringLookup.GetString(12004), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12038), FeatureFlags.StringLookup.GetString(12092), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12128), FeatureFlags.StringLookup.GetString(12182), ColumnType.Measure, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12218), FeatureFlags.StringLookup.GetString(12272), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12312), FeatureFlags.StringLookup.GetString(12366), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12408), FeatureFlags.StringLookup.GetString(12462), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
-                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12502), FeatureFlags.StringLookup.GetString(12556), ColumnType.Number, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11870), FeatureFlags.StringLookup.GetString(11924), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(11950), FeatureFlags.StringLookup.GetString(12004), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12038), FeatureFlags.StringLookup.GetString(12092), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12128), FeatureFlags.StringLookup.GetString(12182), ColumnType.MeasureValue, UnitType.Mass, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12218), FeatureFlags.StringLookup.GetString(12272), ColumnType.Double, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12312), FeatureFlags.StringLookup.GetString(12366), ColumnType.Double, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12408), FeatureFlags.StringLookup.GetString(12462), ColumnType.Double, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
+                AddPropertyColumn(table, row, ParentTableKey, ParentRelationElementNumber, FeatureFlags.StringLookup.GetString(12502), FeatureFlags.StringLookup.GetString(12556), ColumnType.Double, UnitType.None, False, isModelCube, decodeText, model, identityAndValueList)
 
             End If
 
@@ -166,7 +166,7 @@ Namespace DataCubeInterop
 
 			record = New StringRecords.StringRecord
 
-			If columnType = ColumnType.Text Then
+			If columnType = ColumnType.String Then
 				If isWideText = True Then
 
 					'' Check first for WideString content
@@ -202,14 +202,14 @@ Namespace DataCubeInterop
 
 				End If
 
-			ElseIf columnType = ColumnType.Measure Then
+			ElseIf columnType = ColumnType.MeasureValue Then
 
 				Dim measureValue As Double = 0
 				' The measure is stored in a MeasureValue cell. Number columns read the same
 				' attribute type but store a plain Double.
 				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 9, measureValue) Then value = measureValue
 
-			ElseIf columnType = ColumnType.Number Then
+			ElseIf columnType = ColumnType.Double Then
 
 				Dim numberValue As Double = 0
 				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 9, numberValue) Then value = numberValue
@@ -277,7 +277,7 @@ Namespace DataCubeInterop
 					If columnType <> ColumnType.Unknown Then
 
                         ' create new column
-                        If columnType = ColumnType.Measure Then
+                        If columnType = ColumnType.MeasureValue Then
 
                             column = table.Columns.Add(identity, unitType, AggregationType.Single)
 
@@ -323,15 +323,15 @@ Namespace DataCubeInterop
                 'here the data type determines the .addition, so that NULL values are not added and yielding in correct value counting
                 If column IsNot Nothing AndAlso row.Cells.Item(column.Key).Status <> CellStatus.Valid Then
 
-                    If columnType = ColumnType.Text Then
+                    If columnType = ColumnType.String Then
 
                         row.Cells.Add(column.Key, DirectCast(value, String))
 
-                    ElseIf columnType = ColumnType.Number Then
+                    ElseIf columnType = ColumnType.Double Then
 
                         row.Cells.Add(column.Key, DirectCast(value, Double))
 
-                    ElseIf columnType = ColumnType.Measure Then
+                    ElseIf columnType = ColumnType.MeasureValue Then
 
                         row.Cells.Add(column.Key, New MeasureValue(DirectCast(value, Double)))
 

@@ -181,7 +181,7 @@ Namespace DataCubeInterop
             Dim Col As DataCube.DataModel.Columns.StringColumn
 
             Id = Libraries.IFC4.Identities.GetFlatAttributeIdentityForType(attributeName, model.Cube)
-            Col = table.Columns.Add(Id, DataCube.DataModel.Columns.ColumnType.StringColumn)
+            Col = table.Columns.Add(Id, DataCube.DataModel.Columns.ColumnType.String)
 
             ' The classification comes from the row that first created the column. Later rows with
             ' another classification reuse the column without adding theirs.
@@ -201,7 +201,7 @@ Namespace DataCubeInterop
             Id = Libraries.IFC4.Identities.GetFlatAttributeIdentityForType(attributeName, model.Cube)
             ' Same identity scheme as string columns, so AddBooleanCells' TryGetColumn finds this
             ' column on the next row.
-            Col = table.Columns.Add(Id, DataCube.DataModel.Columns.ColumnType.BooleanColumn)
+            Col = table.Columns.Add(Id, DataCube.DataModel.Columns.ColumnType.Boolean)
 
             Col.Classifications.Add(classification.Key)
 

@@ -507,7 +507,7 @@ Namespace DataCubeInterop
             ' before any identity is created.
             If propertyValue Is Nothing Then Exit Sub
 
-            columnType = ColumnType.Undefined
+            columnType = ColumnType.Unknown
             valueTypeName = FeatureFlags.StringLookup.GetString(7238)
             aggregation = AggregationType.None
             adbTypePath = IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(nominalValue, 0))

@@ -269,7 +269,7 @@ Partial Friend Class DataCubeAccessors
 
                     booleanValues.AddItem(DirectCast(item, Boolean))
 
-                ElseIf valueColumnType = ColumnType.Real Then
+                ElseIf valueColumnType = ColumnType.Double Then
 
                     doubleValues.AddItem(DirectCast(item, Double))
 
@@ -289,7 +289,7 @@ Partial Friend Class DataCubeAccessors
 
                     logicalValues.AddItem(New LogicalValue(DirectCast(item, LogicalType)))
 
-                ElseIf valueColumnType = ColumnType.Measure Then
+                ElseIf valueColumnType = ColumnType.MeasureValue Then
 
                     ' Measures are accepted only as Double or Integer; anything else leaves
                     ' measure as Nothing.

@@ -195,7 +195,7 @@ Namespace IfcCubeImport
                     Return
                 End If
 
-                If dataType = ColumnType.Measure Then
+                If dataType = ColumnType.MeasureValue Then
                     Dim measureList As New MeasureValueList()
 
                     ' Measure values are copied one for one into a measure list under the same

@@ -235,7 +235,7 @@ Partial Friend Class CubeImporter
                                                 AddEnumStringCell(column, entityRow, instanceHandle, enumerationAttributes, columnHandle)
                                             Case ColumnType.Double
                                                 AddDoubleCell(column, entityRow, instanceHandle, columnHandle)
-                                            Case ColumnType.Measure
+                                            Case ColumnType.MeasureValue
                                                 AddMeasureCell(column, entityRow, instanceHandle, columnHandle)
                                             Case ColumnType.Integer
                                                 ' Integer cells also receive the instance's line
@@ -258,7 +258,7 @@ Partial Friend Class CubeImporter
                                                 PopulateIntegerListCell(column, entityRow, instanceHandle, columnHandle)
                                             Case ColumnType.Double
                                                 PopulateDoubleListCell(column, entityRow, instanceHandle, columnHandle)
-                                            Case ColumnType.Measure
+                                            Case ColumnType.MeasureValue
                                                 PopulateMeasureListCell(column, entityRow, instanceHandle, columnHandle)
                                             Case ColumnType.Reference
                                                 CollectReferenceCells(column, entityRow, instanceHandle, columnHandle, _contextTypeA, ContextTable)

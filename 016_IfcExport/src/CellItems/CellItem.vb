@@ -131,8 +131,8 @@ Friend Class CellItem
                 Return ColumnType.Presentation
             Case ColumnType.Material.ToString.ToUpper
                 Return ColumnType.Material
-            Case ColumnType.Numeric.ToString.ToUpper
-                Return ColumnType.Numeric
+            Case ColumnType.Double.ToString.ToUpper
+                Return ColumnType.Double
             Case ColumnType.Money.ToString.ToUpper
                 Return ColumnType.Money
             Case ColumnType.Metric.ToString.ToUpper

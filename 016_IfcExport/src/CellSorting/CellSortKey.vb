@@ -78,8 +78,8 @@ Namespace CellSorting
         Private Sub SetTypeName(column As ColumnBase, value As String)
 
             Select Case column.ColumnType
-                Case ColumnType.Measure
-                    _columnType = ColumnType.Measure
+                Case ColumnType.MeasureValue
+                    _columnType = ColumnType.MeasureValue
 
                     ' Measure columns must be MeasureValueColumnBase, or this cast throws.
                     Select Case CType(column, MeasureValueColumnBase).UnitType
@@ -206,8 +206,8 @@ Namespace CellSorting
                     _columnType = ColumnType.Logical
                     _typeName = ""
 
-                Case ColumnType.Time
-                    _columnType = ColumnType.Time
+                Case ColumnType.TimeOfDay
+                    _columnType = ColumnType.TimeOfDay
 
                     If String.IsNullOrEmpty(value) Then
                         _typeName = ""
@@ -242,12 +242,12 @@ Namespace CellSorting
                     _columnType = ColumnType.Dimension
                     _typeName = value
 
-                Case ColumnType.Numeric
-                    _columnType = ColumnType.Numeric
+                Case ColumnType.Double
+                    _columnType = ColumnType.Double
                     _typeName = ""
 
-                Case ColumnType.Text
-                    _columnType = ColumnType.Text
+                Case ColumnType.String
+                    _columnType = ColumnType.String
                     _typeName = value
 
             End Select
@@ -271,11 +271,11 @@ Namespace CellSorting
                 Case DataModel.Columns.ColumnType.Logical.ToString.ToUpper
                     Return DataModel.Columns.ColumnType.Logical
 
-                Case DataModel.Columns.ColumnType.Numeric.ToString.ToUpper
-                    Return DataModel.Columns.ColumnType.Numeric
+                Case DataModel.Columns.ColumnType.Double.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.Double
 
-                Case DataModel.Columns.ColumnType.Measure.ToString.ToUpper
-                    Return DataModel.Columns.ColumnType.Measure
+                Case DataModel.Columns.ColumnType.MeasureValue.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.MeasureValue
 
                 Case DataModel.Columns.ColumnType.Table.ToString.ToUpper
                     Return DataModel.Columns.ColumnType.Table
@@ -286,14 +286,14 @@ Namespace CellSorting
                 Case DataModel.Columns.ColumnType.Dimension.ToString.ToUpper
                     Return DataModel.Columns.ColumnType.Dimension
 
-                Case DataModel.Columns.ColumnType.Time.ToString.ToUpper
-                    Return DataModel.Columns.ColumnType.Time
+                Case DataModel.Columns.ColumnType.TimeOfDay.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.TimeOfDay
 
-                Case DataModel.Columns.ColumnType.Text.ToString.ToUpper
-                    Return DataModel.Columns.ColumnType.Text
+                Case DataModel.Columns.ColumnType.String.ToString.ToUpper
+                    Return DataModel.Columns.ColumnType.String
 
                 Case Else
-                    Return DataModel.Columns.ColumnType.Text
+                    Return DataModel.Columns.ColumnType.String
             End Select
         End Function
 

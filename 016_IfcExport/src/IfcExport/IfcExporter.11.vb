@@ -74,7 +74,7 @@ Namespace IfcExport
                         ' Measures are converted to the target unit before writing. A MeasureValue
                         ' that arrives in a Double column below is written as stored, without
                         ' conversion.
-                        Case ColumnType.Measure
+                        Case ColumnType.MeasureValue
                             Dim Real_Value As Double = ConvertMeasureToUnit(propertyName, dValue, uType, uDef)
 
                             ' The engine takes REAL and INTEGER values by address, hence the
@@ -126,7 +126,7 @@ Namespace IfcExport
                                 sdaiPutADBTypePath(adbVal, 1, CType(GetPackedAddress(ifcPropType), IntPtr))
                             End If
                             sdaiPutAttrBN(tInstance, attrName, sdaiADB, adbVal)
-                        Case ColumnType.Int
+                        Case ColumnType.Integer
                             adbVal = sdaiCreateADB(sdaiINTEGER, GetPinnedAddress(CType(dValue, IntegerValue).Value))
                             If ifcPropType IsNot Nothing Then
                                 sdaiPutADBTypePath(adbVal, 1, CType(GetPackedAddress(ifcPropType), IntPtr))
@@ -211,7 +211,7 @@ Namespace IfcExport
                                     sdaiAppend(ValList, sdaiADB, tADB)
                                 Next
                             End If
-                        Case ColumnType.Int
+                        Case ColumnType.Integer
                             Dim cValue As IntegerValueList = CType(dValue, IntegerValueList)
                             If cValue IsNot Nothing Then
 
@@ -252,7 +252,7 @@ Namespace IfcExport
                                 Next
                             End If
 
-                        Case ColumnType.Measure
+                        Case ColumnType.MeasureValue
                             Dim cValue As MeasureValueList = CType(dValue, MeasureValueList)
                             If cValue IsNot Nothing Then
 
@@ -299,7 +299,7 @@ Namespace IfcExport
 
             ' Only measure columns carry a unit. The cast assumes every Measure column derives
             ' from MeasureValueColumnBase, otherwise it throws.
-            If x.GetColumnType() = ColumnType.Measure Then
+            If x.GetColumnType() = ColumnType.MeasureValue Then
                 Dim measureColumn As MeasureValueColumnBase = CType(x.GetCell().Column, MeasureValueColumnBase)
                 Return WriteValue(x.GetPropertyName(), x.GetCell().Column.SourceIdentity, x.GetCell().Column.AggregationType, x.GetCell().Column.ColumnType, x.GetTypeName(), x.GetCell().Value, measureColumn.UnitType, measureColumn.Unit, ifcEntityInstance)
             End If

@@ -23,7 +23,7 @@ Namespace IfcExport
 
             Dim cellValue As CellValueBase = rowGroupProperty.Value
             Select Case rowGroupProperty.Definition.DataType
-                Case ColumnType.Measure
+                Case ColumnType.MeasureValue
                     Dim measure As Double = ConvertRowGroupProperty(rowGroupProperty)
                     IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(DirectCast(cellValue, CellValues.MeasureValue).Value))
 

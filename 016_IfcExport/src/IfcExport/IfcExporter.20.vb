@@ -107,7 +107,7 @@ Namespace IfcExport
                                 ElseIf prop.Definition.DataType = Columns.ColumnType.[Boolean] Then
                                     IfcEngine.sdaiPutAttrBN(instance, attributeName, 4, CType(prop.Value, BooleanValue).Value)
 
-                                ElseIf prop.Definition.DataType = Columns.ColumnType.Measure Then
+                                ElseIf prop.Definition.DataType = Columns.ColumnType.MeasureValue Then
 
                                     If prop.Definition.AggregationType = AggregationType.Scalar Then
                                         Dim mValue As MeasureValue = CType(prop.Value, MeasureValue)

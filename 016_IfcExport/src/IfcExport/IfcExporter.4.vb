@@ -95,7 +95,7 @@ Namespace IfcExport
                             SyncReferenceRows(model, row, column)
                         Case Columns.ColumnType.Reference
                             SyncReferenceRows(model, row, column)
-                        Case Columns.ColumnType.Measure
+                        Case Columns.ColumnType.MeasureValue
                             cell = row.Cells(column.Key)
                             If cell.Status = CellStatus.Ok Then
                                 mv = DirectCast(cell.Value, CellValues.MeasureValue)
@@ -284,7 +284,7 @@ Namespace IfcExport
                         ' Aggregates of this column type write nothing.
                         Case Columns.ColumnType.Logical
 
-                        Case Columns.ColumnType.Measure
+                        Case Columns.ColumnType.MeasureValue
                             cell = row.Cells(column.Key)
                             If cell.Status = CellStatus.Ok Then
                                 Dim mvl As CellValues.MeasureValueList = DirectCast(cell.Value, CellValues.MeasureValueList)

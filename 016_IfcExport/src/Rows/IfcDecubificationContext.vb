@@ -291,13 +291,13 @@ Namespace RowModel
 
             Select Case col.ToUpper
 
-                Case ColumnType.Bool.ToString.ToUpper
+                Case ColumnType.Boolean.ToString.ToUpper
 
-                    Return ColumnType.Bool
+                    Return ColumnType.Boolean
 
-                Case ColumnType.Int.ToString.ToUpper
+                Case ColumnType.Integer.ToString.ToUpper
 
-                    Return ColumnType.Int
+                    Return ColumnType.Integer
 
                 Case ColumnType.Double.ToString.ToUpper
 
@@ -307,13 +307,13 @@ Namespace RowModel
 
                     Return ColumnType.Price
 
-                Case ColumnType.Measure.ToString.ToUpper
+                Case ColumnType.MeasureValue.ToString.ToUpper
 
-                    Return ColumnType.Measure
+                    Return ColumnType.MeasureValue
 
-                Case ColumnType.None.ToString.ToUpper
+                Case ColumnType.Unknown.ToString.ToUpper
 
-                    Return ColumnType.None
+                    Return ColumnType.Unknown
 
                 Case ColumnType.String.ToString.ToUpper
 
@@ -327,14 +327,14 @@ Namespace RowModel
 
                     Return ColumnType.List
 
-                Case ColumnType.Text.ToString.ToUpper
+                Case ColumnType.String.ToString.ToUpper
 
-                    Return ColumnType.Text
+                    Return ColumnType.String
 
                 ' Any unrecognised column type name falls back to Text.
                 Case Else
 
-                    Return ColumnType.Text
+                    Return ColumnType.String
 
             End Select
 

@@ -101,7 +101,7 @@ ByRef Value As String) As Boolean
                             Return True
                         End If
 
-                    Case DataModel.Columns.ColumnType.Measure
+                    Case DataModel.Columns.ColumnType.MeasureValue
 
                         If CType(rowView.ModelRow.Helper, DataModel.Helpers.RowHelper).TryGetMeasureValue(column, measureValue) Then
                             ' A measure is reduced to its plain double, so its unit is not part of

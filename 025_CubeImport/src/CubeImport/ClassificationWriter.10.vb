@@ -82,7 +82,7 @@ Partial Friend Class ClassificationWriter
     Private Shared Function ResolveColumnType(ByRef columnKind As DataModel.Columns.ColumnType, ByRef aggregation As AggregationType, ByRef unitKind As Units.UnitType, ByRef HasUnit As Boolean, ByVal valueObject As Object, ByVal valueStr As String, ByRef PrefixedPropertyName As String) As Boolean
 
         If TypeOf valueObject Is String Then
-            columnKind = DataModel.Columns.ColumnType.Text
+            columnKind = DataModel.Columns.ColumnType.String
             PrefixedPropertyName = "ValueAs_IfcText"
             aggregation = AggregationType.Count
             Return True
@@ -154,31 +154,31 @@ Partial Friend Class ClassificationWriter
                 ' The Real cases set no unitKind, so unitKind keeps whatever value the caller
                 ' passed in.
                 Case "NUMBER".ToUpper
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcNumericMeasure"
                 Case "MONETARYMEASURE".ToUpper
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcMonetaryMeasure"
                 Case "PLANEANGLE".ToUpper
                     columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcPlaneAngleMeasure"
                     unitKind = Units.UnitType.Angle
                 Case "POSITIVERATIO".ToUpper
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcPositiveRatioMeasure"
                 Case "RATIO".ToUpper
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcRatioMeasure"
                 Case "IFCNORMALISEDRATIOMEASURE".ToUpper
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcNormalisedRatioMeasure"
                 Case "IFCINTEGERCOUNTRATEMEASURE"
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcIntegerCountRate"
                 ' An unrecognised measure name still yields a Real column. This fallback is the
                 ' only branch that sets HasUnit to True.
                 Case Else
-                    columnKind = DataModel.Columns.ColumnType.Real
+                    columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcReal"
                     HasUnit = True
             End Select

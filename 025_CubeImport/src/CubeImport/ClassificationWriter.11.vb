@@ -45,7 +45,7 @@ Namespace CubeImport
         ''' </summary>
         Private Shared Sub AddFlatPropertyColumns(elementTable As Table, newIfcElementRow As Row, attrIdentity As String, attr As Long, useFlatIdentity As Boolean, resolveReferences As Boolean, classification As ClassificationBase, ModelToFill As Model, identityAndValueList As List(Of AttributeIdentity))
             If Not StringResources.StringResources.GetFlag(168) Then
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14274), StringResources.StringResources.GetString(14322), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14274), StringResources.StringResources.GetString(14322), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
                 ' readAsUnicode is True, so this text is read through a pointer and trimmed rather
                 ' than read through ReadNamedAttribute.
                 AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14346), StringResources.StringResources.GetString(14394), ColumnType.[String], UnitType.None, True, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
@@ -60,16 +60,16 @@ Namespace CubeImport
         ''' </summary>
         Private Shared Sub AddQuantityColumns(elementTable As Table, newIfcElementRow As Row, attrIdentity As String, attr As Long, useFlatIdentity As Boolean, resolveReferences As Boolean, classification As ClassificationBase, ModelToFill As Model, identityAndValueList As List(Of AttributeIdentity))
             If StringResources.StringResources.GetFlag(172) Then
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14576), StringResources.StringResources.GetString(14626), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14652), StringResources.StringResources.GetString(14702), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14736), StringResources.StringResources.GetString(14786), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14818), StringResources.StringResources.GetString(14868), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14908), StringResources.StringResources.GetString(14958), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14994), StringResources.StringResources.GetString(15044), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15074), StringResources.StringResources.GetString(15124), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15152), StringResources.StringResources.GetString(15202), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15236), StringResources.StringResources.GetString(15286), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15320), StringResources.StringResources.GetString(15370), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14576), StringResources.StringResources.GetString(14626), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14652), StringResources.StringResources.GetString(14702), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14736), StringResources.StringResources.GetString(14786), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14818), StringResources.StringResources.GetString(14868), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14908), StringResources.StringResources.GetString(14958), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(14994), StringResources.StringResources.GetString(15044), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15074), StringResources.StringResources.GetString(15124), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15152), StringResources.StringResources.GetString(15202), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15236), StringResources.StringResources.GetString(15286), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15320), StringResources.StringResources.GetString(15370), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
             End If
         End Sub
 
@@ -80,8 +80,8 @@ Namespace CubeImport
             If Not StringResources.StringResources.GetFlag(176) Then
                 AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15396), StringResources.StringResources.GetString(15448), ColumnType.[String], UnitType.None, True, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
                 AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15478), StringResources.StringResources.GetString(15530), ColumnType.[String], UnitType.None, True, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15560), StringResources.StringResources.GetString(15612), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15636), StringResources.StringResources.GetString(15688), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15560), StringResources.StringResources.GetString(15612), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15636), StringResources.StringResources.GetString(15688), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
             End If
         End Sub
 
@@ -91,10 +91,10 @@ Namespace CubeImport
         ''' </summary>
         Private Shared Sub AddPropertyColumns(elementTable As Table, newIfcElementRow As Row, attrIdentity As String, attr As Long, useFlatIdentity As Boolean, resolveReferences As Boolean, classification As ClassificationBase, ModelToFill As Model, identityAndValueList As List(Of AttributeIdentity))
             If Not StringResources.StringResources.GetFlag(180) Then
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15720), StringResources.StringResources.GetString(15774), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15800), StringResources.StringResources.GetString(15854), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15888), StringResources.StringResources.GetString(15942), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
-                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15978), StringResources.StringResources.GetString(16032), ColumnType.Measure, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15720), StringResources.StringResources.GetString(15774), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15800), StringResources.StringResources.GetString(15854), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15888), StringResources.StringResources.GetString(15942), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
+                AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(15978), StringResources.StringResources.GetString(16032), ColumnType.MeasureValue, UnitType.Undefined, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
                 AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(16068), StringResources.StringResources.GetString(16122), ColumnType.[Double], UnitType.None, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
                 AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(16162), StringResources.StringResources.GetString(16216), ColumnType.[Double], UnitType.None, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
                 AddFlatPropertyColumn(elementTable, newIfcElementRow, attrIdentity, attr, StringResources.StringResources.GetString(16258), StringResources.StringResources.GetString(16312), ColumnType.[Double], UnitType.None, False, useFlatIdentity, resolveReferences, classification, ModelToFill, identityAndValueList)
@@ -155,7 +155,7 @@ Namespace CubeImport
                 If IfcEngine.sdaiGetAttrBN(attr, attributeName, 9, realValue) <> 0 Then
                     value = realValue
                 End If
-            ElseIf valueType = ColumnType.Measure Then
+            ElseIf valueType = ColumnType.MeasureValue Then
                 Dim measureValue As Double = 0
                 If IfcEngine.sdaiGetAttrBN(attr, attributeName, 9, measureValue) <> 0 Then
                     value = measureValue
@@ -211,10 +211,10 @@ Namespace CubeImport
                     identity = Identities.GetFlatPropertySingleValueIdentity(elementTable.Name, propertySetName, attributeName, unitText, valueType.ToString(), ModelToFill)
                 End If
 
-                If valueType <> ColumnType.None Then
+                If valueType <> ColumnType.Unknown Then
                     ' Measure columns are created from the unit, and all other columns from the
                     ' value type.
-                    If valueType = ColumnType.Measure Then
+                    If valueType = ColumnType.MeasureValue Then
                         column = elementTable.Columns.Add(DirectCast(identity, IdentityBase), unit, AggregationType.None)
                     Else
                         column = elementTable.Columns.Add(DirectCast(identity, IdentityBase), valueType, AggregationType.None)
@@ -252,7 +252,7 @@ Namespace CubeImport
                 newIfcElementRow.Cells.Add(column.Key, DirectCast(value, String))
             ElseIf valueType = ColumnType.[Double] Then
                 newIfcElementRow.Cells.Add(column.Key, DirectCast(value, Double))
-            ElseIf valueType = ColumnType.Measure Then
+            ElseIf valueType = ColumnType.MeasureValue Then
                 ' Measure values are wrapped in MeasureValue, and the unit comes from the column.
                 newIfcElementRow.Cells.Add(column.Key, New MeasureValue(DirectCast(value, Double)))
             ElseIf valueType = ColumnType.[Integer] Then

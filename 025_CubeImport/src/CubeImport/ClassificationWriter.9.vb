@@ -257,7 +257,7 @@ Partial Friend Class ClassificationWriter
             Exit Sub
         End If
 
-        valueType = ColumnType.None
+        valueType = ColumnType.Unknown
         category = StringResources.StringResources.GetString(10788)
 
         aggregation = AggregationType.None
@@ -301,9 +301,9 @@ Partial Friend Class ClassificationWriter
         Dim newCell As Cell
 
         If aggregation = AggregationType.Single Then
-            If column.ColumnType = ColumnType.Measure Then
+            If column.ColumnType = ColumnType.MeasureValue Then
                 measure = Nothing
-                If valueType = ColumnType.Measure Then
+                If valueType = ColumnType.MeasureValue Then
                     measure = New MeasureValue(DirectCast(value, Double))
                 ElseIf valueType = ColumnType.Double Then
                     measure = New MeasureValue(DirectCast(value, Double))
@@ -358,7 +358,7 @@ Partial Friend Class ClassificationWriter
 
         ElseIf aggregation = AggregationType.List Then
             ' Measure list columns take the value as a MeasureValueList whatever valueType says.
-            If column.ColumnType = ColumnType.Measure Then
+            If column.ColumnType = ColumnType.MeasureValue Then
                 pRow.Cells.Add(column.Key, DirectCast(value, MeasureValueList))
 
             ElseIf column.ColumnType <> valueType Then
@@ -393,8 +393,8 @@ Partial Friend Class ClassificationWriter
         column = pTable.Columns(identity.Key)
         ' A missing column is created only when both type and aggregation are known; otherwise
         ' Nothing is returned.
-        If column Is Nothing AndAlso (valueType <> ColumnType.None And aggregation <> AggregationType.None) Then
-            If valueType = ColumnType.Measure Then
+        If column Is Nothing AndAlso (valueType <> ColumnType.Unknown And aggregation <> AggregationType.None) Then
+            If valueType = ColumnType.MeasureValue Then
                 column = pTable.Columns.Add(identity, unit, aggregation)
             Else
                 column = pTable.Columns.Add(identity, valueType, aggregation)

@@ -29,7 +29,7 @@ Partial Friend Class ClassificationWriter
         If edcolumn Is Nothing Then
 
             ' Measure columns are created with the spec's unit instead of a column type.
-            If edcoltype = ColumnType.Measure Then
+            If edcoltype = ColumnType.MeasureValue Then
                 edcolumn = o.Table.Columns.Add(x.Identity, x.Unit, AggregationType.Read)
             Else
                 edcolumn = o.Table.Columns.Add(x.Identity, edcoltype, AggregationType.Read)
@@ -42,9 +42,9 @@ Partial Friend Class ClassificationWriter
 
             ' The existing column's type decides the cell kind. A Measure column takes Measure,
             ' Double or Integer spec values, each wrapped as a MeasureValue.
-            If edcolumn.ColumnType = ColumnType.Measure Then
+            If edcolumn.ColumnType = ColumnType.MeasureValue Then
 
-                If edcoltype = ColumnType.Measure Then
+                If edcoltype = ColumnType.MeasureValue Then
                     dcmeasure = New MeasureValue(DirectCast(editVal, Double))
                 ElseIf edcoltype = ColumnType.Double Then
                     dcmeasure = New MeasureValue(DirectCast(editVal, Double))
@@ -219,7 +219,7 @@ Partial Friend Class ClassificationWriter
                 ElseIf dcColumnType = ColumnType.Logical Then
                     logicalValues.AddItem(New LogicalValue(DirectCast(value, LogicalType)))
 
-                ElseIf dcColumnType = ColumnType.Measure Then
+                ElseIf dcColumnType = ColumnType.MeasureValue Then
 
                     ' The MeasureValue only checks that the value is numeric. The list receives
                     ' the raw value converted with CDbl.

@@ -81,7 +81,7 @@ Namespace IfcDataImport
             Select Case column.AggregationType
                 Case AggregationType.SingleValue
                     Select Case column.ColumnType
-                        Case ColumnType.BooleanValue
+                        Case ColumnType.Boolean
                             Call sdaiGetAttrBN(currentLine, column.Name, MaxValueTypeCode, booleanPointer)
                             booleanText = ClassificationWriter.UnicodePointerToString(booleanPointer)
 
@@ -96,13 +96,13 @@ Namespace IfcDataImport
                                 End If
                             End If
 
-                        Case ColumnType.DoubleValue
+                        Case ColumnType.Double
                             realValue = 0
                             Call sdaiGetAttrBN(currentLine, column.Name, 9, realValue)
 
                             Call currentRow.Cells.Add(column.Key, realValue)
 
-                        Case ColumnType.IntegerValue
+                        Case ColumnType.Integer
                             intValue = 0
                             Call sdaiGetAttrBN(currentLine, column.Name, 7, intValue)
 
@@ -112,7 +112,7 @@ Namespace IfcDataImport
                                 Call currentRow.Cells.Add(column.Key, CInt(intValue))
                             End If
 
-                        Case ColumnType.LogicalValue
+                        Case ColumnType.Logical
                             logicalPointer = 0
                             Call sdaiGetAttrBN(currentLine, column.Name, MaxValueTypeCode, logicalPointer)
                             logicalText = ClassificationWriter.UnicodePointerToString(logicalPointer)
@@ -135,7 +135,7 @@ Namespace IfcDataImport
                                     Call currentRow.Cells.Add(column.Key, CellStatus.Invalid)
                             End Select
 
-                        Case ColumnType.StringValue
+                        Case ColumnType.String
                             ' Source keys listed in _inverseKeys are read as enumeration text
                             ' rather than through ReadEngineAttribute.
                             If _inverseKeys.ContainsKey(column.Identities.SourceIdentity.SourceKey) Then
@@ -196,7 +196,7 @@ Namespace IfcDataImport
                                 Call CollectReference(currentRow, attrAggrFh, column, False)
                             End If
 
-                        Case ColumnType.NumericValue
+                        Case ColumnType.Double
                             measureDouble = 0
                             Call sdaiGetAttrBN(currentLine, column.Name, 9, measureDouble)
 
@@ -307,7 +307,7 @@ Namespace IfcDataImport
 
                 Case AggregationType.List
                     Select Case column.ColumnType
-                        Case ColumnType.DoubleValue
+                        Case ColumnType.Double
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
@@ -333,7 +333,7 @@ Namespace IfcDataImport
 
                             Call currentRow.Cells.Add(column.Key, doubleValues)
 
-                        Case ColumnType.IntegerValue
+                        Case ColumnType.Integer
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
@@ -407,7 +407,7 @@ Namespace IfcDataImport
                                 aggr += 1
                             End While
 
-                        Case ColumnType.NumericValue
+                        Case ColumnType.Double
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
@@ -429,7 +429,7 @@ Namespace IfcDataImport
 
                             Call currentRow.Cells.Add(column.Key, measureValues)
 
-                        Case ColumnType.StringValue
+                        Case ColumnType.String
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0

@@ -372,7 +372,7 @@ Namespace IfcImport
                                                     newRow.Cells.Add(column.Key, doubleValue)
                                                 End If
 
-                                            Case ColumnType.Measure
+                                            Case ColumnType.MeasureValue
                                                 Dim measureValue As Double = 0.0
                                                 If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 9, measureValue) <> 0 Then
                                                     newRow.Cells.Add(column.Key, New MeasureValue(measureValue))
@@ -667,7 +667,7 @@ Namespace IfcImport
                                                     newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
                                                 End If
 
-                                            Case ColumnType.Measure
+                                            Case ColumnType.MeasureValue
                                                 memberIndex = 0
                                                 memberCount = 0
                                                 If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
@@ -792,7 +792,7 @@ Namespace IfcImport
                                                             Dim resolvedType As ColumnType = IFC2x3.DefinedTypes.GetResolvedDataType(firstTypePath)
                                                             If resolvedType = ColumnType.Double Then
                                                                 newRow.Cells.Add(column.Key, selectDoubles, firstTypePath)
-                                                            ElseIf resolvedType = ColumnType.Measure Then
+                                                            ElseIf resolvedType = ColumnType.MeasureValue Then
                                                                 Dim selectMeasures As New MeasureValueList()
                                                                 For Each measure As Double In selectDoubles.Items
                                                                     selectMeasures.AddItem(measure)

@@ -395,7 +395,7 @@ Public MustInherit Class ModelRowWrapperBase
         Dim column = GetColumn(identity)
 
         ' check status
-        If column.ColumnType <> ColumnType.Measure Then
+        If column.ColumnType <> ColumnType.MeasureValue Then
             Throw New ArgumentException("Unexpected column type: " + column.ColumnType.ToString())
         End If
         If column.AggregationType <> AggregationType.Single Then
@@ -484,7 +484,7 @@ Public MustInherit Class ModelRowWrapperBase
         Dim column = GetColumn(identity)
 
         ' Check column type
-        If column.ColumnType <> ColumnType.Measure Then
+        If column.ColumnType <> ColumnType.MeasureValue Then
             Throw New ArgumentException("Unexpected column type: " + column.ColumnType.ToString())
         End If
         If column.AggregationType <> AggregationType.List Then

@@ -436,22 +436,22 @@ Partial Public Class Classifications
         ' The classification has to exist before GroupCategories.Add can register it. The property
         ' columns are then added to the group category returned here, not to the classification.
         Dim classificationSystemsGroupCategory = model.GroupCategories.Add(classificationSystemsClassification)
-        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationIdentity, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresented, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameFilePath, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationSource, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationPackage, model.Cube), ColumnType.Service, AggregationType.Distinct)
+        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationIdentity, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresented, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameFilePath, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationSource, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationPackage, model.Cube), ColumnType.String, AggregationType.Distinct)
         ' Only the classification systems category carries the type indicator column. It is also
         ' the only column here aggregated by concatenation instead of distinct values.
-        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameTypeIndicator, model.Cube), ColumnType.Service, AggregationType.Concatenate)
+        classificationSystemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameTypeIndicator, model.Cube), ColumnType.String, AggregationType.Concatenate)
 
         Dim classificationSystemItemsClassification = model.Cube.Classifications.Add(KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEM_ITEMS, "Classification Items", "Classification for classification items.", GetBelritroIdenitificationSource(model.Cube), groupCategoryClassification)
         Dim classificationSystemItemsGroupCategory = model.GroupCategories.Add(classificationSystemItemsClassification)
-        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationIdentity, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresented, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameFilePath, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationSource, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationPackage, model.Cube), ColumnType.Service, AggregationType.Distinct)
+        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationIdentity, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresented, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameFilePath, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationSource, model.Cube), ColumnType.String, AggregationType.Distinct)
+        classificationSystemItemsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNamePresentationPackage, model.Cube), ColumnType.String, AggregationType.Distinct)
 
         Return groupCategoryClassification
     End Function
@@ -484,10 +484,10 @@ Partial Public Class Classifications
 
         Dim constructionAssembliesGroupCategoryClassification = model.Cube.Classifications.Add(KEY_GROUP_CATEGORY_CONSTRUCTION_ASSEMBLIES, "Construction Assemblies", "Classification for construction assemblies.", GetBelritroIdenitificationSource(model.Cube), groupCategoryClassification)
         Dim constructionAssembliesGroupCategory = model.GroupCategories.Add(constructionAssembliesGroupCategoryClassification)
-        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameGuid, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameName, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameQuantity, model.Cube), ColumnType.Real, AggregationType.Distinct)
-        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameUnit, model.Cube), ColumnType.Service, AggregationType.Distinct)
+        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameGuid, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameName, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameQuantity, model.Cube), ColumnType.Double, AggregationType.Distinct)
+        constructionAssembliesGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameUnit, model.Cube), ColumnType.String, AggregationType.Distinct)
 
         Return constructionAssembliesGroupCategoryClassification
     End Function
@@ -499,10 +499,10 @@ Partial Public Class Classifications
 
         Dim constructionComponentsGroupCategoryClassification = model.Cube.Classifications.Add(KEY_GROUP_CATEGORY_CONSTRUCTION_COMPONENTS, "Construction Components", "Classification for construction components.", GetBelritroIdenitificationSource(model.Cube), groupCategoryClassification)
         Dim constructionComponentsGroupCategory = model.GroupCategories.Add(constructionComponentsGroupCategoryClassification)
-        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameGuid, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameName, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameQuantity, model.Cube), ColumnType.Real, AggregationType.Distinct)
-        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameUnit, model.Cube), ColumnType.Service, AggregationType.Distinct)
+        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameGuid, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameName, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameQuantity, model.Cube), ColumnType.Double, AggregationType.Distinct)
+        constructionComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameUnit, model.Cube), ColumnType.String, AggregationType.Distinct)
 
         Return constructionComponentsGroupCategoryClassification
     End Function
@@ -516,11 +516,11 @@ Partial Public Class Classifications
 
         Dim constructionChildComponentsGroupCategoryClassification = model.Cube.Classifications.Add(KEY_GROUP_CATEGORY_CONSTRUCTION_CHILD_COMPONENTS, "Construction Child Components", "Classification for construction child components.", GetBelritroIdenitificationSource(model.Cube), groupCategoryClassification)
         Dim constructionChildComponentsGroupCategory = model.GroupCategories.Add(constructionChildComponentsGroupCategoryClassification)
-        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameParentGuid, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameGuid, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameName, model.Cube), ColumnType.Service, AggregationType.Distinct)
-        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameQuantity, model.Cube), ColumnType.Real, AggregationType.Distinct)
-        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameUnit, model.Cube), ColumnType.Service, AggregationType.Distinct)
+        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameParentGuid, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameGuid, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameName, model.Cube), ColumnType.String, AggregationType.Distinct)
+        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameQuantity, model.Cube), ColumnType.Double, AggregationType.Distinct)
+        constructionChildComponentsGroupCategory.Properties.Add(Identities.GetIdentity(Identities.ColumnNameUnit, model.Cube), ColumnType.String, AggregationType.Distinct)
 
         Return constructionChildComponentsGroupCategoryClassification
     End Function

@@ -148,11 +148,11 @@ Partial Public Class Identities
         ' Each column is added only if it is missing, so calling this again on an existing table
         ' adds nothing and keeps its columns.
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_ID, col) Then
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_ID, model.Cube), DataCube.DataModel.Columns.ColumnType.Text)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_ID, model.Cube), DataCube.DataModel.Columns.ColumnType.String)
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_SOURCE_NAME, col) Then
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_SOURCE_NAME, model.Cube), DataCube.DataModel.Columns.ColumnType.Text)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_SOURCE_NAME, model.Cube), DataCube.DataModel.Columns.ColumnType.String)
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_REP_OID, col) Then
@@ -162,19 +162,19 @@ Partial Public Class Identities
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_SOURCE_OID, col) Then
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_SOURCE_OID, model.Cube), DataCube.DataModel.Columns.ColumnType.Text)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_SOURCE_OID, model.Cube), DataCube.DataModel.Columns.ColumnType.String)
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_TARGET_NAME, col) Then
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_TARGET_NAME, model.Cube), DataCube.DataModel.Columns.ColumnType.Text)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_TARGET_NAME, model.Cube), DataCube.DataModel.Columns.ColumnType.String)
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_TARGET_OID, col) Then
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_TARGET_OID, model.Cube), DataCube.DataModel.Columns.ColumnType.Text)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_TARGET_OID, model.Cube), DataCube.DataModel.Columns.ColumnType.String)
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_ANLAYTIC_OBB, col) Then
-            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_ANLAYTIC_OBB, model.Cube), DataCube.DataModel.Columns.ColumnType.Text)
+            AddOrGetClashTable.Columns.Add(GetIdentity(COLUMN_CLASHDETECTION_ANLAYTIC_OBB, model.Cube), DataCube.DataModel.Columns.ColumnType.String)
         End If
 
         If Not AddOrGetClashTable.TryGetColumn(COLUMN_CLASHDETECTION_OVERLAP, col) Then

@@ -124,14 +124,14 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
                     Dim containedByTypeColumn As ColumnBase = Nothing
                     If Not table.TryGetColumn(containedByTypeIdentity, containedByTypeColumn) Then
 
-                        containedByTypeColumn = table.Columns.Add(containedByTypeIdentity, ColumnType.StringField)
+                        containedByTypeColumn = table.Columns.Add(containedByTypeIdentity, ColumnType.String)
 
                     End If
 
                     Dim containedByNameColumn As ColumnBase = Nothing
                     If Not table.TryGetColumn(containedByNameIdentity, containedByNameColumn) Then
 
-                        containedByNameColumn = table.Columns.Add(containedByNameIdentity, ColumnType.StringField)
+                        containedByNameColumn = table.Columns.Add(containedByNameIdentity, ColumnType.String)
 
                     End If
 
@@ -871,7 +871,7 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
 
             ' Only a ContainedBy column of type ReferringGroupKeyValue counts.
             If row.Table.TryGetColumn(ContainmentIdentityKeys.ContainedBy, containedByColumn) AndAlso
-                containedByColumn.ColumnType = ColumnType.ReferringGroupKeyValue Then
+                containedByColumn.ColumnType = ColumnType.Reference Then
 
                 Return row.Cells.Item(containedByColumn).HasNonEmptyValue
 

@@ -13,51 +13,51 @@ Partial Public Class Classifications
         ' The category is added before the source key is checked, so an unmatched key still leaves
         ' a category with the three base columns.
         gc = s.GroupCategories.Add(c)
-        gc.Properties.Add(oFirst, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
-        gc.Properties.Add(oSecond, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
-        gc.Properties.Add(oClass, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oFirst, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oSecond, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oClass, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
         Select Case c.SourceKey
             Case "IfcOwnerHistory"
                 ' The actor is the only owner-history column added as an entity; the other
                 ' owner-history columns are labels.
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcActor", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcAction", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcApplication", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcPersonAndOrganization", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcCalendarDate_CreationDate", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcCalendarDate_LastModifiedDate", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcActor_LastModifyingActor", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcPersonAndOrganization_LastModifyingUser", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcApplication_LastModifyingApplication", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
 
             Case "IfcObject"
                 relToCol = Identities.GetFlatAttributeIdentity("IfcObject.IfcObjectTypeOf_R", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcRelDefinesByObject", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcRelDefinesByType", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 ' These reuse the same owner-history identities as the IfcOwnerHistory case, so
                 ' both categories show matching application and action columns.
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcApplication", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
                 relToCol = Identities.GetFlatAttributeIdentity("IfcOwnerHistory_IfcAction", s)
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
 
             Case "UnreadableKey1", "UnreadableKey2"
                 relToCol = Identities.GetFlatAttributeIdentity("UnreadableAttribute1", s)
                 ' This column and the owner-history column in AddRelationCategory use
                 ' UniqueDistinct; every other added column uses Unique.
-                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.UniqueDistinct)
+                gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.UniqueDistinct)
 
             Case "UnreadableKey3"
                 ' When the table is missing, no filter is added but the category stays registered.
@@ -77,13 +77,13 @@ Partial Public Class Classifications
     Private Shared Sub AddRelationCategory(ByVal c As DataCube.Identification.ClassificationBase, ByVal s As DataCube.DataModel.Model, ByVal oFirst As DataCube.Identification.IdentityBase, ByVal oSecond As DataCube.Identification.IdentityBase, ByVal oClass As DataCube.Identification.IdentityBase, ByVal oSubject As DataCube.Identification.IdentityBase, ByVal oObject As DataCube.Identification.IdentityBase)
         Dim gc As DataCube.DataModel.RowGroupCategory
         gc = s.GroupCategories.Add(c)
-        gc.Properties.Add(oFirst, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
-        gc.Properties.Add(oSecond, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.Unique)
-        gc.Properties.Add(oClass, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
-        gc.Properties.Add(oSubject, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
-        gc.Properties.Add(oObject, DataCube.DataModel.Columns.ColumnType.Entity, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oFirst, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oSecond, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oClass, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oSubject, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
+        gc.Properties.Add(oObject, DataCube.DataModel.Columns.ColumnType.Reference, DataCube.AggregationType.Unique)
         Dim relToCol As DataCube.Identification.IdentityBase = Identities.GetFlatAttributeIdentity("IfcRoot_IfcOwnerHistory", s)
-        gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.Label, DataCube.AggregationType.UniqueDistinct)
+        gc.Properties.Add(relToCol, DataCube.DataModel.Columns.ColumnType.String, DataCube.AggregationType.UniqueDistinct)
     End Sub
 
     ''' <summary>

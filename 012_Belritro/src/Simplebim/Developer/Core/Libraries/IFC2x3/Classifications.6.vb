@@ -334,7 +334,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC2x3
 
                         ' DOTTED and JUMP are combined as flags, which is why CInt is needed
                         ' before Or.
-                        column = table2.Columns.Add(jumpAttributeIdentity, CType(CInt(Columns.ColumnType.DOTTED) Or Columns.ColumnType.JUMP, Columns.ColumnType), AggregationType.CONCATENATE)
+                        column = table2.Columns.Add(jumpAttributeIdentity, CType(CInt(Columns.ColumnType.Reference) Or Columns.ColumnType.Reference, Columns.ColumnType), AggregationType.CONCATENATE)
                         column.Classifications.Add(semanticClassification)
                         values = New CellValues.ReferenceValueList
                         For Each connectingRow In table2.Rows

@@ -17,9 +17,9 @@ Partial Public Class Classifications
 
         ' RowGroup Category + Properties
         category = model.GroupCategories.Add(classification)
-        propertyDefinition = category.Properties.Add(identity1, ColumnType.Text, AggregationType.Common)
-        propertyDefinition = category.Properties.Add(identity2, ColumnType.Number, AggregationType.Common)
-        propertyDefinition = category.Properties.Add(identity3, ColumnType.Text, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity1, ColumnType.String, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity2, ColumnType.Double, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity3, ColumnType.String, AggregationType.Common)
 
         ' More properties
 
@@ -28,41 +28,41 @@ Partial Public Class Classifications
             ' leaves the category with only the three given columns.
             Case Resources2.StringLookup.GetString(447876)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(447918), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Text, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.String, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(447936), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(447966), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(447994), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448038), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448052), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448064), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448102), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448140), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
 
             Case Resources2.StringLookup.GetString(448176)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448226), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448254), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448294), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448326), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448354), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.Common)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.Common)
 
             ' Both source keys share this branch. Their single extra column is aggregated as a
             ' concatenated list, not as a common value.
             Case Resources2.StringLookup.GetString(448384), Resources2.StringLookup.GetString(448428)
                 identity = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448494), model)
-                propertyDefinition = category.Properties.Add(identity, ColumnType.Number, AggregationType.ConcatenatedList)
+                propertyDefinition = category.Properties.Add(identity, ColumnType.Double, AggregationType.ConcatenatedList)
 
             Case Resources2.StringLookup.GetString(448532)
                 ' If the model has no table under this key, the category is still added, only
@@ -82,16 +82,16 @@ Partial Public Class Classifications
 
         ' RowGroup Category + Properties
         category = model.GroupCategories.Add(classification)
-        Dim propertyDefinition As RowGroupPropertyDefinition = category.Properties.Add(identity1, ColumnType.Text, AggregationType.Common)
-        propertyDefinition = category.Properties.Add(identity2, ColumnType.Number, AggregationType.Common)
-        propertyDefinition = category.Properties.Add(identity3, ColumnType.Text, AggregationType.Common)
-        propertyDefinition = category.Properties.Add(identity4, ColumnType.Text, AggregationType.Common)
-        propertyDefinition = category.Properties.Add(identity5, ColumnType.Text, AggregationType.Common)
+        Dim propertyDefinition As RowGroupPropertyDefinition = category.Properties.Add(identity1, ColumnType.String, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity2, ColumnType.Double, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity3, ColumnType.String, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity4, ColumnType.String, AggregationType.Common)
+        propertyDefinition = category.Properties.Add(identity5, ColumnType.String, AggregationType.Common)
 
         Dim Key As IdentityBase = Identities.GetFlatAttributeIdentity(Resources2.StringLookup.GetString(448606), model)
         ' Unlike the given columns, this column collects its values as a concatenated list instead
         ' of a common value.
-        propertyDefinition = category.Properties.Add(Key, ColumnType.Number, AggregationType.ConcatenatedList)
+        propertyDefinition = category.Properties.Add(Key, ColumnType.Double, AggregationType.ConcatenatedList)
     End Sub
 
     ''' <summary>

@@ -307,10 +307,10 @@ Public Class DefinedTypes
             Case IfcBoxAlignment : Return ColumnType.String
 
             Case IfcBoolean : Return ColumnType.Boolean
-            Case IfcComplexNumber : Return ColumnType.Decimal
+            Case IfcComplexNumber : Return ColumnType.Double
             Case IfcCompoundPlaneAngleMeasure : Return ColumnType.Integer
-            Case IfcContextDependentMeasure : Return ColumnType.Decimal
-            Case IfcCountMeasure : Return ColumnType.Decimal
+            Case IfcContextDependentMeasure : Return ColumnType.Double
+            Case IfcCountMeasure : Return ColumnType.Double
             Case IfcCurvatureMeasure : Return ColumnType.Double
             Case IfcDayInMonthNumber : Return ColumnType.Integer
             Case IfcDaylightSavingHour : Return ColumnType.Integer
@@ -371,24 +371,24 @@ Public Class DefinedTypes
             Case IfcNormalisedRatioMeasure : Return ColumnType.Double
             Case IfcNumericMeasure : Return ColumnType.Double
             Case IfcPHMeasure : Return ColumnType.Double
-            Case IfcParameterValue : Return ColumnType.Decimal
+            Case IfcParameterValue : Return ColumnType.Double
             Case IfcPlanarForceMeasure : Return ColumnType.Double
             Case IfcPlaneAngleMeasure : Return ColumnType.Double
             Case IfcPositiveLengthMeasure : Return ColumnType.Double
             Case IfcPositivePlaneAngleMeasure : Return ColumnType.Double
-            Case IfcPositiveRatioMeasure : Return ColumnType.Decimal
+            Case IfcPositiveRatioMeasure : Return ColumnType.Double
             Case IfcPowerMeasure : Return ColumnType.Double
             Case IfcPresentableText : Return ColumnType.String
             Case IfcPressureMeasure : Return ColumnType.Double
             Case IfcRadioActivityMeasure : Return ColumnType.Double
-            Case IfcRatioMeasure : Return ColumnType.Decimal
+            Case IfcRatioMeasure : Return ColumnType.Double
 
-            Case IfcReal : Return ColumnType.Decimal
+            Case IfcReal : Return ColumnType.Double
 
             Case IfcRotationalFrequencyMeasure : Return ColumnType.Double
             Case IfcRotationalMassMeasure : Return ColumnType.Double
             Case IfcRotationalStiffnessMeasure : Return ColumnType.Double
-            Case IfcSecondInMinute : Return ColumnType.Decimal
+            Case IfcSecondInMinute : Return ColumnType.Double
             Case IfcSectionModulusMeasure : Return ColumnType.Double
             Case IfcSectionalAreaIntegralMeasure : Return ColumnType.Double
             Case IfcShearModulusMeasure : Return ColumnType.Double
@@ -396,8 +396,8 @@ Public Class DefinedTypes
             Case IfcSoundPowerMeasure : Return ColumnType.Double
             Case IfcSoundPressureMeasure : Return ColumnType.Double
             Case IfcSpecificHeatCapacityMeasure : Return ColumnType.Double
-            Case IfcSpecularExponent : Return ColumnType.Decimal
-            Case IfcSpecularRoughness : Return ColumnType.Decimal
+            Case IfcSpecularExponent : Return ColumnType.Double
+            Case IfcSpecularRoughness : Return ColumnType.Double
             Case IfcTemperatureGradientMeasure : Return ColumnType.Double
             Case IfcText : Return ColumnType.String
             Case IfcTextAlignment : Return ColumnType.String
@@ -420,9 +420,9 @@ Public Class DefinedTypes
             Case IfcWarpingMomentMeasure : Return ColumnType.Double
             Case IfcYearNumber : Return ColumnType.Integer
         End Select
-        ' Unknown names give ColumnType.Undefined rather than the input, so a caller can tell a
+        ' Unknown names give ColumnType.Unknown rather than the input, so a caller can tell a
         ' miss from a match without inspecting the string. This holds for any non-Nothing input.
-        Return ColumnType.Undefined
+        Return ColumnType.Unknown
 
     End Function
 

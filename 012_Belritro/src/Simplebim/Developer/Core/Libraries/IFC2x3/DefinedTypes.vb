@@ -452,17 +452,17 @@ Public Class DefinedTypes
         ' Same case-insensitive match as above.
         Select Case item.ToUpper()
             Case IfcAbsorbedDoseMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcAccelerationMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcAmountOfSubstanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcAngularVelocityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcAreaMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcBoxAlignment
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcBoolean
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Boolean
             Case IfcComplexNumber
@@ -471,7 +471,7 @@ Public Class DefinedTypes
             Case IfcCompoundPlaneAngleMeasure
                 ' Number column, matching the integer resolved type above, while PlaneAngleMeasure
                 ' and PositivePlaneAngleMeasure get Measure.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcContextDependentMeasure
                 ' A context dependent measure resolves to real but gets Double, so no unit is
                 ' attached.
@@ -480,155 +480,155 @@ Public Class DefinedTypes
                 ' CountMeasure gets a plain Double column, with no unit.
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcCurvatureMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcDayInMonthNumber
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcDaylightSavingHour
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcDescriptiveMeasure
                 ' Text column, in step with the text resolved type above.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcDimensionCount
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcDoseEquivalentMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcDynamicViscosityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcElectricCapacitanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcElectricChargeMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcElectricConductanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcElectricCurrentMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcElectricResistanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcElectricVoltageMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcEnergyMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcFontStyle
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcFontVariant
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcFontWeight
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcForceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcFrequencyMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcGloballyUniqueId
                 ' Text column, in step with the text resolved type of the globally unique id.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcHeatFluxDensityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcHeatingValueMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcHourInDay
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcIdentifier
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcIlluminanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcInductanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcInteger
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcIntegerCountRateMeasure
                 ' Number column, in step with the integer resolved type of
                 ' IntegerCountRateMeasure.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcIonConcentrationMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcIsothermalMoistureCapacityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcKinematicViscosityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLabel
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcLengthMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLinearForceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLinearMomentMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLinearStiffnessMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLinearVelocityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLogical
                 ' Logical has its own column type, separate from Boolean.
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Logical
             Case IfcLuminousFluxMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLuminousIntensityDistributionMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcLuminousIntensityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMagneticFluxDensityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMagneticFluxMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMassDensityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMassFlowRateMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMassMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMassPerLengthMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMinuteInHour
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcModulusOfElasticityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcModulusOfLinearSubgradeReactionMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcModulusOfRotationalSubgradeReactionMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcModulusOfSubgradeReactionMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMoistureDiffusivityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMolecularWeightMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMomentOfInertiaMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMonetaryMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcMonthInYearNumber
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcNormalisedRatioMeasure
                 ' Of the three ratio types, only this one gets a Measure column. RatioMeasure and
                 ' PositiveRatioMeasure get Double.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcNumericMeasure
                 ' NumericMeasure gets a Measure column, while IfcReal at the same resolved type
                 ' gets Double.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcPHMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcParameterValue
                 ' A parameter value is stored as a plain real.
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcPlanarForceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcPlaneAngleMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcPositiveLengthMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcPositivePlaneAngleMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcPositiveRatioMeasure
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcPowerMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcPresentableText
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcPressureMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcRadioActivityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcRatioMeasure
                 ' Ratio values are stored as plain reals without a unit.
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
@@ -636,29 +636,29 @@ Public Class DefinedTypes
                 ' IfcReal itself gets Double, so a bare real carries no unit column.
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcRotationalFrequencyMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcRotationalMassMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcRotationalStiffnessMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSecondInMinute
                 ' Matches the real resolved type above: seconds get a Double column, not Number
                 ' like the other time parts.
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcSectionModulusMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSectionalAreaIntegralMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcShearModulusMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSolidAngleMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSoundPowerMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSoundPressureMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSpecificHeatCapacityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcSpecularExponent
                 ' SpecularExponent and SpecularRoughness resolve to real but get Double, not
                 ' Measure.
@@ -666,52 +666,52 @@ Public Class DefinedTypes
             Case IfcSpecularRoughness
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcTemperatureGradientMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcText
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcTextAlignment
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcTextDecoration
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcTextFontName
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcTextTransformation
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Text
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.String
             Case IfcThermalAdmittanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcThermalConductivityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcThermalExpansionCoefficientMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcThermalResistanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcThermalTransmittanceMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcThermodynamicTemperatureMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcTimeMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcTimeStamp
                 ' Kept as Number to agree with the integer resolved type of IfcTimeStamp.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case IfcTorqueMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcVaporPermeabilityMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcVolumeMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcVolumetricFlowRateMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcWarpingConstantMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcWarpingMomentMeasure
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Measure
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcYearNumber
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Number
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Double
             Case Else
                 ' Unknown names, including an empty string, get None rather than an exception.
                 ' None is the only sign here that the name was not recognised.
-                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.None
+                Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.Unknown
         End Select
     End Function
 

@@ -47,7 +47,7 @@ Partial Public Class Tables
         ' This is the first Long entry; the others are at 156, 164 and 181. A column created from
         ' one of these titles gets the Long type, not the Double type used by most numeric titles
         ' here.
-        result.Add(Resources2.StringLookup.GetString(1841456), ColumnType.Long)
+        result.Add(Resources2.StringLookup.GetString(1841456), ColumnType.Integer)
         result.Add(Resources2.StringLookup.GetString(1841476), ColumnType.String)
         result.Add(Resources2.StringLookup.GetString(1841524), ColumnType.String)
         result.Add(Resources2.StringLookup.GetString(1841562), ColumnType.String)
@@ -163,7 +163,7 @@ Partial Public Class Tables
         result.Add(Resources2.StringLookup.GetString(1847076), ColumnType.Double)
         result.Add(Resources2.StringLookup.GetString(1847108), ColumnType.Double)
         result.Add(Resources2.StringLookup.GetString(1847144), ColumnType.Double)
-        result.Add(Resources2.StringLookup.GetString(1847198), ColumnType.Long)
+        result.Add(Resources2.StringLookup.GetString(1847198), ColumnType.Integer)
         result.Add(Resources2.StringLookup.GetString(1847244), ColumnType.Double)
         result.Add(Resources2.StringLookup.GetString(1847278), ColumnType.Double)
         result.Add(Resources2.StringLookup.GetString(1847334), ColumnType.Double)
@@ -171,7 +171,7 @@ Partial Public Class Tables
         result.Add(Resources2.StringLookup.GetString(1847424), ColumnType.Double)
         result.Add(Resources2.StringLookup.GetString(1847482), ColumnType.Double)
         result.Add(Resources2.StringLookup.GetString(1847518), ColumnType.String)
-        result.Add(Resources2.StringLookup.GetString(1847538), ColumnType.Long)
+        result.Add(Resources2.StringLookup.GetString(1847538), ColumnType.Integer)
         result.Add(Resources2.StringLookup.GetString(1847556), ColumnType.String)
         result.Add(Resources2.StringLookup.GetString(1847586), ColumnType.String)
         result.Add(Resources2.StringLookup.GetString(1847614), ColumnType.String)
@@ -189,7 +189,7 @@ Partial Public Class Tables
         result.Add(Resources2.StringLookup.GetString(1847976), ColumnType.Double)
         ' This is the only Integer entry in the table.
         result.Add(Resources2.StringLookup.GetString(1847994), ColumnType.Integer)
-        result.Add(Resources2.StringLookup.GetString(1848018), ColumnType.Long)
+        result.Add(Resources2.StringLookup.GetString(1848018), ColumnType.Integer)
         ' This is the only DateTime entry in the table.
         result.Add(Resources2.StringLookup.GetString(1848048), ColumnType.DateTime)
         result.Add(Resources2.StringLookup.GetString(1848072), ColumnType.Double)

@@ -23,7 +23,7 @@ Partial Public Class Tables
         identifierLocalPlacement = Libraries.DC.Identities.GetIdentity("DC:LocalPlacement", model)
         identifierBIM1Volume = Libraries.DC.Identities.GetIdentity("DC:Volume", model)
         ' Only the representation identity becomes a column, and its cells hold identified values.
-        tableIfcProduct.Columns.Add(identifierRepresentation, ColumnType.IdentifiedValue, Core.DataCube.AggregationType.First)
+        tableIfcProduct.Columns.Add(identifierRepresentation, ColumnType.String, Core.DataCube.AggregationType.First)
 
     End Sub
 

@@ -162,7 +162,7 @@ Public Class DefinedTypes
   ''' <summary>
   ''' Returns the name of the matching ColumnType member as a string, or the input when no Case
   ''' matches. NameOf yields only the last identifier, so "ifcAreaMeasure" gives "Decimal", not
-  ''' "ColumnType.Decimal". NameOf is resolved at compile time, so renaming a ColumnType member
+  ''' "ColumnType.Double". NameOf is resolved at compile time, so renaming a ColumnType member
   ''' silently changes the string returned here as well.
   ''' </summary>
   Public Shared Function GetResolvedType(item As String) As String
@@ -173,274 +173,274 @@ Public Class DefinedTypes
       Case IfcStrippedOptional
         Return NameOf(ColumnType.Boolean)
       Case IfcAbsorbedDoseMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcAccelerationMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcAmountOfSubstanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcAngularVelocityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcArcIndex
         Return NameOf(ColumnType.Integer)
       Case IfcAreaDensityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcAreaMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       ' The only defined type that resolves to a Binary column.
       Case IfcBinary
         Return NameOf(ColumnType.Binary)
       Case IfcBoolean
         Return NameOf(ColumnType.Boolean)
       Case IfcBoxAlignment
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcCardinalPointReference
         Return NameOf(ColumnType.Integer)
       Case IfcComplexNumber
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       ' The compound plane angle resolves to Integer, while IfcPlaneAngleMeasure and
       ' IfcPositivePlaneAngleMeasure resolve to Decimal.
       Case IfcCompoundPlaneAngleMeasure
         Return NameOf(ColumnType.Integer)
       Case IfcContextDependentMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       ' IfcCountMeasure resolves to Decimal, while IfcIntegerCountRateMeasure resolves to Integer.
       Case IfcCountMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcCurvatureMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcDate
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcDateTime
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcDayInMonthNumber
         Return NameOf(ColumnType.Integer)
       Case IfcDayInWeekNumber
         Return NameOf(ColumnType.Integer)
       Case IfcDescriptiveMeasure
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcDimensionCount
         Return NameOf(ColumnType.Integer)
       Case IfcDoseEquivalentMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcDuration
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcDynamicViscosityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcElectricCapacitanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcElectricChargeMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcElectricConductanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcElectricCurrentMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcElectricResistanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcElectricVoltageMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcEnergyMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcFontStyle
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcFontVariant
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcFontWeight
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcForceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcFrequencyMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcGloballyUniqueId
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcHeatFluxDensityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcHeatingValueMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcIdentifier
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcIlluminanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcInductanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcInteger
         Return NameOf(ColumnType.Integer)
       Case IfcIntegerCountRateMeasure
         Return NameOf(ColumnType.Integer)
       Case IfcIonConcentrationMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcIsothermalMoistureCapacityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcKinematicViscosityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLabel
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcLanguageId
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcLengthMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLineIndex
         Return NameOf(ColumnType.Integer)
       Case IfcLinearForceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLinearMomentMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLinearStiffnessMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLinearVelocityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       ' Logical stays a column type of its own, separate from Boolean, in all three lookups.
       Case IfcLogical
         Return NameOf(ColumnType.Logical)
       Case IfcLuminousFluxMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLuminousIntensityDistributionMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcLuminousIntensityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMagneticFluxDensityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMagneticFluxMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMassDensityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMassFlowRateMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMassMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMassPerLengthMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcModulusOfElasticityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcModulusOfLinearSubgradeReactionMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcModulusOfRotationalSubgradeReactionMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcModulusOfSubgradeReactionMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMoistureDiffusivityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMolecularWeightMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMomentOfInertiaMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMonetaryMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcMonthInYearNumber
         Return NameOf(ColumnType.Integer)
       Case IfcNonNegativeLengthMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcNormalisedRatioMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcNumericMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPHMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcParameterValue
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPlanarForceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPlaneAngleMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPositiveInteger
         Return NameOf(ColumnType.Integer)
       Case IfcPositiveLengthMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPositivePlaneAngleMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPositiveRatioMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPowerMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcPresentableText
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcPressureMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       ' The only defined type that resolves to a Reference column; every other name resolves to a
       ' value or text column.
       Case IfcPropertySetDefinitionSet
         Return NameOf(ColumnType.Reference)
       Case IfcRadioActivityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcRatioMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcReal
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcRotationalFrequencyMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcRotationalMassMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcRotationalStiffnessMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSectionModulusMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSectionalAreaIntegralMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcShearModulusMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSolidAngleMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSoundPowerLevelMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSoundPowerMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSoundPressureLevelMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSoundPressureMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSpecificHeatCapacityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSpecularExponent
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcSpecularRoughness
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcTemperatureGradientMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcTemperatureRateOfChangeMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcText
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcTextAlignment
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcTextDecoration
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcTextFontName
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcTextTransformation
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcThermalAdmittanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcThermalConductivityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcThermalExpansionCoefficientMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcThermalResistanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcThermalTransmittanceMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcThermodynamicTemperatureMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcTime
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcTimeMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       ' IfcTimeStamp resolves to Integer, whereas IfcDate, IfcDateTime, IfcTime and IfcDuration
       ' all resolve to Text.
       Case IfcTimeStamp
         Return NameOf(ColumnType.Integer)
       Case IfcTorqueMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcURIReference
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcVaporPermeabilityMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcVolumeMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcVolumetricFlowRateMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcWarpingConstantMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcWarpingMomentMeasure
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case Else
         ' Unmatched names come back exactly as passed, with their casing intact: "MyType" gives
         ' "MyType". Passing a column type name such as "Text" also lands here, since no constant
@@ -460,25 +460,25 @@ Public Class DefinedTypes
       Case IfcStrippedOptional
         Return ColumnType.Boolean
       Case IfcAbsorbedDoseMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcAccelerationMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcAmountOfSubstanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcAngularVelocityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcArcIndex
         Return ColumnType.Integer
       Case IfcAreaDensityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcAreaMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcBinary
         Return ColumnType.Binary
       Case IfcBoolean
         Return ColumnType.Boolean
       Case IfcBoxAlignment
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcCardinalPointReference
         Return ColumnType.Integer
       ' ComplexNumber, NormalisedRatioMeasure, NumericMeasure, ParameterValue,
@@ -486,245 +486,245 @@ Public Class DefinedTypes
       ' to Real here. GetResolvedType returns "Decimal" for every one of these nine names. The two
       ' tables are written out separately, so changing one does not change the other.
       Case IfcComplexNumber
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcCompoundPlaneAngleMeasure
         Return ColumnType.Integer
       Case IfcContextDependentMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcCountMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcCurvatureMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcDate
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcDateTime
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcDayInMonthNumber
         Return ColumnType.Integer
       Case IfcDayInWeekNumber
         Return ColumnType.Integer
       Case IfcDescriptiveMeasure
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcDimensionCount
         Return ColumnType.Integer
       Case IfcDoseEquivalentMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcDuration
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcDynamicViscosityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcElectricCapacitanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcElectricChargeMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcElectricConductanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcElectricCurrentMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcElectricResistanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcElectricVoltageMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcEnergyMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcFontStyle
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcFontVariant
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcFontWeight
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcForceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcFrequencyMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcGloballyUniqueId
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcHeatFluxDensityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcHeatingValueMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcIdentifier
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcIlluminanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcInductanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcInteger
         Return ColumnType.Integer
       Case IfcIntegerCountRateMeasure
         Return ColumnType.Integer
       Case IfcIonConcentrationMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcIsothermalMoistureCapacityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcKinematicViscosityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLabel
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcLanguageId
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcLengthMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLineIndex
         Return ColumnType.Integer
       Case IfcLinearForceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLinearMomentMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLinearStiffnessMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLinearVelocityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLogical
         Return ColumnType.Logical
       Case IfcLuminousFluxMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLuminousIntensityDistributionMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcLuminousIntensityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMagneticFluxDensityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMagneticFluxMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMassDensityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMassFlowRateMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMassMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMassPerLengthMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcModulusOfElasticityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcModulusOfLinearSubgradeReactionMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcModulusOfRotationalSubgradeReactionMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcModulusOfSubgradeReactionMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMoistureDiffusivityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMolecularWeightMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMomentOfInertiaMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMonetaryMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcMonthInYearNumber
         Return ColumnType.Integer
       Case IfcNonNegativeLengthMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcNormalisedRatioMeasure
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcNumericMeasure
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcPHMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcParameterValue
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcPlanarForceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcPlaneAngleMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcPositiveInteger
         Return ColumnType.Integer
       Case IfcPositiveLengthMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcPositivePlaneAngleMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcPositiveRatioMeasure
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcPowerMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcPresentableText
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcPressureMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcPropertySetDefinitionSet
         Return ColumnType.Reference
       Case IfcRadioActivityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcRatioMeasure
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcReal
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcRotationalFrequencyMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcRotationalMassMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcRotationalStiffnessMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSectionModulusMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSectionalAreaIntegralMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcShearModulusMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSolidAngleMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSoundPowerLevelMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSoundPowerMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSoundPressureLevelMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSoundPressureMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSpecificHeatCapacityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcSpecularExponent
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcSpecularRoughness
-        Return ColumnType.Real
+        Return ColumnType.Double
       Case IfcTemperatureGradientMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcTemperatureRateOfChangeMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcText
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcTextAlignment
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcTextDecoration
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcTextFontName
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcTextTransformation
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcThermalAdmittanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcThermalConductivityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcThermalExpansionCoefficientMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcThermalResistanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcThermalTransmittanceMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcThermodynamicTemperatureMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcTime
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcTimeMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       ' As in GetResolvedType, IfcTimeStamp is the only date or time name that resolves to
       ' Integer; the others resolve to Text.
       Case IfcTimeStamp
         Return ColumnType.Integer
       Case IfcTorqueMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcURIReference
-        Return ColumnType.Text
+        Return ColumnType.String
       Case IfcVaporPermeabilityMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcVolumeMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcVolumetricFlowRateMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcWarpingConstantMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case IfcWarpingMomentMeasure
-        Return ColumnType.Decimal
+        Return ColumnType.Double
       Case Else
         ' For an unmatched name this returns Nothing converted to ColumnType rather than echoing
         ' the input, as GetResolvedType does. A caller therefore gets no string back to fall back
@@ -745,17 +745,17 @@ Public Class DefinedTypes
       Case IfcReal
         ' IfcReal gives "Decimal" here, which agrees with GetResolvedType but not with
         ' GetResolvedDataType, where it resolves to Real.
-        Return NameOf(ColumnType.Decimal)
+        Return NameOf(ColumnType.Double)
       Case IfcBoolean
         Return NameOf(ColumnType.Boolean)
       Case IfcIdentifier
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcText
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcLabel
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcDescriptiveMeasure
-        Return NameOf(ColumnType.Text)
+        Return NameOf(ColumnType.String)
       Case IfcLogical
         Return NameOf(ColumnType.Logical)
       Case Else

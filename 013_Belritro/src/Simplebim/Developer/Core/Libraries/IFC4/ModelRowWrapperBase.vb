@@ -292,7 +292,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       Dim column As ColumnBase = GetPropertyColumn(identity)
 
       'Only measure properties can be handled by this function.
-      If (column.ColumnType <> DataModel.Columns.ColumnType.Measure) Then
+      If (column.ColumnType <> DataModel.Columns.ColumnType.MeasureValue) Then
         Throw New ArgumentException("This function can only be used for property columns of measure-type. Column: " & column.ColumnType.ToString)
       End If
       If (column.AggregationType <> AggregationType.Single) Then
@@ -358,7 +358,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
       Dim column As ColumnBase = GetPropertyColumn(identity)
 
       'Only measure properties can be handled by this function.
-      If (column.ColumnType <> DataModel.Columns.ColumnType.Measure) Then
+      If (column.ColumnType <> DataModel.Columns.ColumnType.MeasureValue) Then
         Throw New ArgumentException("This function can only be used for property columns of measure-type. Column: " & column.ColumnType.ToString)
       End If
       If (column.AggregationType <> AggregationType.List) Then

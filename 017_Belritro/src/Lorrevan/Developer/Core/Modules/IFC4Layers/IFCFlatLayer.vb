@@ -199,7 +199,7 @@ Partial Public NotInheritable Class IFCFlatLayer
 
             ' None marks "no supported type". The check below needs both ct and at to be set
             ' before a column is added.
-            ct = ColumnType.None
+            ct = ColumnType.Unknown
             at = AggregationType.None
 
             ' The column type is taken from the first value that reaches this point. Any other
@@ -215,7 +215,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                 at = AggregationType.Default
             End If
 
-            If ct <> ColumnType.None And at <> AggregationType.None Then
+            If ct <> ColumnType.Unknown And at <> AggregationType.None Then
                 ncol = st.Columns.Add(icid, ct, at)
                 NameColumn(ncol)
             End If

@@ -18,18 +18,18 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         Case "IFCSTATE"
           c = t.Columns.Add(propIdentity, ColumnType.LibraryReferenceColumn)
         Case "IFCINTEGER"
-          c = t.Columns.Add(propIdentity, ColumnType.IntColumn)
+          c = t.Columns.Add(propIdentity, ColumnType.Integer)
         Case "IFCNORMALISEDRATIOMEASURE"
           ' This is the only case built from unitType, as a measure column with Sum aggregation.
           c = t.Columns.Add(propIdentity, unitType, AggregationType.Sum)
         Case "IFCLABEL"
-          c = t.Columns.Add(propIdentity, ColumnType.TextColumn)
+          c = t.Columns.Add(propIdentity, ColumnType.String)
         Case "IFCREAL"
-          c = t.Columns.Add(propIdentity, ColumnType.DoubleColumn)
+          c = t.Columns.Add(propIdentity, ColumnType.Double)
         Case "IFCBOOLEAN"
-          c = t.Columns.Add(propIdentity, ColumnType.BoolColumn)
+          c = t.Columns.Add(propIdentity, ColumnType.Boolean)
         Case "IFCDATETIME"
-          c = t.Columns.Add(propIdentity, ColumnType.DateTimeColumn)
+          c = t.Columns.Add(propIdentity, ColumnType.DateTime)
       End Select
 
     End Sub
@@ -106,24 +106,24 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       Else
 
         Select Case c.ColumnType
-          Case ColumnType.DoubleColumn
-            flatColumn = flatTable.Columns.Add(id, ColumnType.DoubleColumn, c.AggregationType)
-          Case ColumnType.IntColumn
-            flatColumn = flatTable.Columns.Add(id, ColumnType.IntColumn, c.AggregationType)
-          Case ColumnType.TextColumn
-            flatColumn = flatTable.Columns.Add(id, ColumnType.TextColumn, c.AggregationType)
-          Case ColumnType.BoolColumn
-            flatColumn = flatTable.Columns.Add(id, ColumnType.BoolColumn, c.AggregationType)
+          Case ColumnType.Double
+            flatColumn = flatTable.Columns.Add(id, ColumnType.Double, c.AggregationType)
+          Case ColumnType.Integer
+            flatColumn = flatTable.Columns.Add(id, ColumnType.Integer, c.AggregationType)
+          Case ColumnType.String
+            flatColumn = flatTable.Columns.Add(id, ColumnType.String, c.AggregationType)
+          Case ColumnType.Boolean
+            flatColumn = flatTable.Columns.Add(id, ColumnType.Boolean, c.AggregationType)
           Case ColumnType.LibraryReferenceColumn
             flatColumn = flatTable.Columns.Add(id, ColumnType.LibraryReferenceColumn, c.AggregationType)
-          Case ColumnType.ReferencedByColumn
-            flatColumn = flatTable.Columns.Add(id, ColumnType.ReferencedByColumn, c.AggregationType)
+          Case ColumnType.ReferencedBy
+            flatColumn = flatTable.Columns.Add(id, ColumnType.ReferencedBy, c.AggregationType)
           Case ColumnType.MovementRange
           Case ColumnType.MeasureColumnDouble
             flatColumn = flatTable.Columns.Add(id, DirectCast(c, MeasureValueColumnBase).UnitType, c.AggregationType)
           Case ColumnType.ColorColumn
-          Case ColumnType.DateTimeColumn
-            flatColumn = flatTable.Columns.Add(id, ColumnType.DateTimeColumn, c.AggregationType)
+          Case ColumnType.DateTime
+            flatColumn = flatTable.Columns.Add(id, ColumnType.DateTime, c.AggregationType)
         End Select
 
       End If

@@ -29,7 +29,7 @@ Public Class FlattenHelper
             Case NameOf(ColumnType.Integer)
                 flatTable.Columns.Add(Identity, ColumnType.Integer)
 
-            Case NameOf(ColumnType.Measure)
+            Case NameOf(ColumnType.MeasureValue)
                 ' Only measure columns use unitType, and they are always summed when aggregated.
                 ' The other kinds ignore unitType.
                 flatTable.Columns.Add(Identity, unitType, AggregationType.Sum)
@@ -37,8 +37,8 @@ Public Class FlattenHelper
             Case NameOf(ColumnType.Reference)
                 flatTable.Columns.Add(Identity, ColumnType.Reference)
 
-            Case NameOf(ColumnType.Text)
-                flatTable.Columns.Add(Identity, ColumnType.Text)
+            Case NameOf(ColumnType.String)
+                flatTable.Columns.Add(Identity, ColumnType.String)
 
         End Select
     End Sub
@@ -141,12 +141,12 @@ Public Class FlattenHelper
                     flatColumn = flatTable.Columns.Add(flatIdentity, ColumnType.Enum, realColumn.AggregationType)
                 Case ColumnType.Integer
                     flatColumn = flatTable.Columns.Add(flatIdentity, ColumnType.Integer, realColumn.AggregationType)
-                Case ColumnType.Measure
+                Case ColumnType.MeasureValue
                     ' Measure columns take their unit type from the real column. The aggregation
                     ' type is copied from the real column for every column type.
                     flatColumn = flatTable.Columns.Add(flatIdentity, DirectCast(realColumn, MeasureValueColumnBase).UnitType, realColumn.AggregationType)
-                Case ColumnType.Text
-                    flatColumn = flatTable.Columns.Add(flatIdentity, ColumnType.Text, realColumn.AggregationType)
+                Case ColumnType.String
+                    flatColumn = flatTable.Columns.Add(flatIdentity, ColumnType.String, realColumn.AggregationType)
             End Select
         End If
 

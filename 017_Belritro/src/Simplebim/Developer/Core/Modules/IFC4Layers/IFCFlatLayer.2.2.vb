@@ -125,7 +125,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
             End If
 
             'ColumnType,AggreationType
-            target_value_type = ColumnType.Undefined
+            target_value_type = ColumnType.Unknown
             ' Undefined and None together mean that no supported type has been found yet.
             new_AggregationType_Int = AggregationType.None
 
@@ -148,7 +148,7 @@ CreateColIfNotExists:
             ' Only String, Double and Integer values create a column. Any other value type, or a
             ' cell value of Nothing, leaves the type Undefined, so no column is made and nothing
             ' is written.
-            If Not (target_value_type = ColumnType.Undefined) And
+            If Not (target_value_type = ColumnType.Unknown) And
                Not (new_AggregationType_Int = AggregationType.None) Then
 
                 ' The column is created once per key. On every later row, the Contains check above

@@ -35,7 +35,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Dim containedById2 As SemanticIdentity
             containedById2 = Libraries.IFC4.Identities.GetFlatAttributeIdentityForType(containedById, model.Cube)
 
-            col = tbl.Columns.Add(containedById2, ColumnType.StringColumn)
+            col = tbl.Columns.Add(containedById2, ColumnType.String)
 
             FlatAspect(col)
             Return col
@@ -46,7 +46,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
             Dim isSpatial As SemanticIdentity
             isSpatial = Libraries.IFC4.Identities.GetFlatAttributeIdentityForType(baseName, model.Cube)
-            col = CType(tbl.Columns.Add(isSpatial, ColumnType.BooleanColumn), BooleanColumn)
+            col = CType(tbl.Columns.Add(isSpatial, ColumnType.Boolean), BooleanColumn)
 
             FlatAspect(col)
             Return col
@@ -209,7 +209,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                     ' An existing source column is reused, so running this step again does not add
                     ' a second column. Every row is still written again.
                     If Not tbl.Columns.Contains("DC.LayerTableSource") Then
-                        tableSourceColumn = tbl.Columns.Add(sourceTableIdentity, ColumnType.StringColumn)
+                        tableSourceColumn = tbl.Columns.Add(sourceTableIdentity, ColumnType.String)
                         tableSourceColumn.Classifications.Add(containedByClassification)
                     Else
                         tableSourceColumn = tbl.Columns.Item("DC.LayerTableSource")

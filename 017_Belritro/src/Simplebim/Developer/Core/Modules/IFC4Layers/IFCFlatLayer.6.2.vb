@@ -234,7 +234,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                     ' A failed set means the property does not exist yet, so it is added with the
                     ' column's type and aggregation and then set again.
                     If Not rowGroup.GroupProperties.TrySetValue(groupPropertyIdentity, row.Cells(column).Value) Then
-                      If column.ColumnType = ColumnType.Measure Then
+                      If column.ColumnType = ColumnType.MeasureValue Then
                         AddMeasureGroupProperty(rowGroup.GroupProperties, groupPropertyIdentity, DirectCast(column, MeasureValueColumnBase).Unit, column.AggregationType)
                       Else
                         rowGroup.GroupProperties.Add(groupPropertyIdentity, column.ColumnType, column.AggregationType)

@@ -138,7 +138,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                 ' belong to different tables. The identity column is looked up again for each row,
                 ' so reusing this variable for the attribute column below is harmless.
                 If element.Table.TryGetColumn(identity, flat) = False Then
-                    flat = element.Table.Columns.Add(identity, DataModel.Columns.ColumnType.StringColumn)
+                    flat = element.Table.Columns.Add(identity, DataModel.Columns.ColumnType.String)
                 End If
 
                 ' This runs for every row, including rows whose column already existed.
@@ -149,7 +149,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                 If attributeIdentity IsNot Nothing Then
 
                     If element.Table.TryGetColumn(attributeIdentity, flat) = False Then
-                        flat = element.Table.Columns.Add(attributeIdentity, DataModel.Columns.ColumnType.StringColumn)
+                        flat = element.Table.Columns.Add(attributeIdentity, DataModel.Columns.ColumnType.String)
                     End If
 
                     flat.Classifications.Add(flatClassification)
@@ -290,7 +290,7 @@ Partial Public NotInheritable Class IFCFlatLayer
     Private Shared Function CreateFlatStringColumn(ByVal targetTable As Table, ByVal columnName As String, ByVal classification As ClassificationBase, ByVal targetModel As DataModel.Model) As DataModel.Columns.StringColumn
         Dim identity As SemanticIdentity = IFC4.Identities.GetFlatAttributeIdentityForType(columnName, targetModel.Cube)
 
-        Dim column As StringColumn = targetTable.Columns.Add(identity, DataModel.Columns.ColumnType.StringColumn)
+        Dim column As StringColumn = targetTable.Columns.Add(identity, DataModel.Columns.ColumnType.String)
 
         ' The classification must not be Nothing, since its key is read here.
         column.Classifications.Add(classification.Key)
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class IFCFlatLayer
     Private Shared Function CreateBooleanColumn(ByVal targetTable As Table, ByVal tableName As String, ByVal fieldName As String, ByVal columnName As String, ByVal classification As ClassificationBase, ByVal targetModel As DataModel.Model) As DataModel.Columns.BooleanColumn
         Dim identity As SemanticIdentity = IFC4.Identities.GetFlatAttributeIdentityForType(columnName, targetModel.Cube)
 
-        Dim column As BooleanColumn = targetTable.Columns.Add(identity, DataModel.Columns.ColumnType.BooleanColumn)
+        Dim column As BooleanColumn = targetTable.Columns.Add(identity, DataModel.Columns.ColumnType.Boolean)
 
         column.Classifications.Add(classification.Key)
 

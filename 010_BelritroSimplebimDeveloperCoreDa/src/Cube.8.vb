@@ -85,6 +85,10 @@ Partial Public NotInheritable Class Cube
         uKX9QiM170 = New DataModel.CubeModelCollection(Me)
 
         oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me)
+        ' The settings, schemas and 2D appearances the stream constructor reads: a new cube starts with them empty.
+        khQ9exEbFE = New Settings.CubeSettings()
+        Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me)
+        OFh9Nr1nOQ = New ReferenceGeometry.Appearance2DCollection(Me)
         GtJ961X3PW = New Identification.CubeIdentityCollection(Me)
         UM391LiOfV = New Identification.CubeClassificationCollection(Me)
 
@@ -98,6 +102,10 @@ Partial Public NotInheritable Class Cube
         Me.SetAppearance3DOverride(APPEARANCE3D_DEFAULT)
         Me.NullAppearance3D = Me.Appearances3D.Add(APPEARANCE3D_NULL, Color.DarkGray, TransparencyType.Opaque)
         Me.Appearances3D.Add(APPEARANCE3D_HIDDEN, Color.White, TransparencyType.Invisible)
+        ' The 2D pair the stream writes after its appearances (override and null), as for 3D.
+        Me.Appearances2D.Add(APPEARANCE2D_DEFAULT, New Appearance2DInfo(Color.Black, Nothing, Nothing))
+        Me.SetAppearance2DOverride(APPEARANCE2D_DEFAULT)
+        Me.NullAppearance2D = Me.Appearances2D.Add(APPEARANCE2D_NULL, New Appearance2DInfo(Color.DarkGray, Nothing, Nothing))
 
         _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
 

@@ -16,7 +16,12 @@ Namespace DataModel
     ''' Every open view gets each change before listeners hear of it. Row group additions, removals
     ''' and the collect-rows toggle are the exceptions: they never reach the views.
     ''' </summary>
-    Private Views As ModelViewCollection
+    ' The model's views (the collection both constructors create as _modelViews).
+    Private ReadOnly Property Views As ModelViewCollection
+        Get
+            Return _modelViews
+        End Get
+    End Property
     ''' <summary>
     ''' These internal events fire even while events are suppressed, so their handlers see every
     ''' change at once.

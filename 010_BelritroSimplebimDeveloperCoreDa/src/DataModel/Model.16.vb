@@ -16,7 +16,7 @@ Partial Public NotInheritable Class Model
 
     ' The model's 3D geometry offset and its geometry-node-to-row maps (by row key value): the fields Model.15/16 read,
     ' declared in no piece.
-    Private UAWmELLYmt As Vector3
+    Private UAWmELLYmt As Vector3 = New Vector3(0, 0, 0)
     Private Kimm6vhmkL As New Dictionary(Of Integer, GeometryNodeToRowMap)
 
     Public Property Geometry3DOffset As Vector3

@@ -851,9 +851,7 @@ ExitFunction:
             ' next record starts right after it.
             tableKeyValue = reader.ReadInt32()
             identityKeyValue = reader.ReadInt32()
-            If isExportMode Then
-                identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
-            End If
+            identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
             tableType = CType(reader.ReadByte(), TableType)
 
             If isExportMode Then
@@ -886,17 +884,13 @@ ExitFunction:
 
             For i = 1 To reader.ReadInt32()
                 memberIdentityKeyValue = reader.ReadInt32()
-                If isExportMode Then
-                    memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
-                End If
+                memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                 table.Identities.Add(memberIdentityKeyValue)
             Next
 
             For i = 1 To reader.ReadInt32()
                 classificationKeyValue = reader.ReadInt32()
-                If isExportMode Then
-                    classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
-                End If
+                classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                 table.Classifications.addInternal(classificationKeyValue)
             Next
 
@@ -933,9 +927,7 @@ ExitFunction:
             End If
 
             identityKeyValue = reader.ReadInt32()
-            If isExportMode Then
-                identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
-            End If
+            identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
 
             If isExportMode Then
                 table = Nothing
@@ -960,17 +952,13 @@ ExitFunction:
 
             For i = 1 To reader.ReadInt32()
                 memberIdentityKeyValue = reader.ReadInt32()
-                If isExportMode Then
-                    memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
-                End If
+                memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                 table.Identities.Add(memberIdentityKeyValue)
             Next
 
             For i = 1 To reader.ReadInt32()
                 classificationKeyValue = reader.ReadInt32()
-                If isExportMode Then
-                    classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
-                End If
+                classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
                 table.Classifications.addInternal(classificationKeyValue)
             Next
 
@@ -1025,9 +1013,7 @@ ExitFunction:
                 columnKeyValue = reader.ReadInt32()
 
                 identityKeyValue = reader.ReadInt32()
-                If isExportMode Then
-                    identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
-                End If
+                identityKeyValue = modelCube.TranslateIdentityKey(identityKeyValue)
                 identity = modelCube.Identities(identityKeyValue)
 
                 columnKind = reader.ReadByte()
@@ -1081,9 +1067,7 @@ ExitFunction:
                         Select Case referenceKind
                             Case ReferencedByColumnType.TableIdentityAnyColumn
                                 referencedIdentityKeyValue = reader.ReadInt32()
-                                If isExportMode Then
-                                    referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
-                                End If
+                                referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
                                 referencedIdentity = modelCube.Identities(referencedIdentityKeyValue)
                                 If isExportMode Then
                                     column = table.Columns.Add(identity, referencedIdentity)
@@ -1095,10 +1079,8 @@ ExitFunction:
                             Case ReferencedByColumnType.TableIdentityColumnIdentity
                                 referencedIdentityKeyValue = reader.ReadInt32()
                                 referencedColumnIdentityKeyValue = reader.ReadInt32()
-                                If isExportMode Then
-                                    referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
-                                    referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
-                                End If
+                                referencedIdentityKeyValue = modelCube.TranslateIdentityKey(referencedIdentityKeyValue)
+                                referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
                                 referencedIdentity = modelCube.Identities(referencedIdentityKeyValue)
                                 referencedColumnIdentity = modelCube.Identities(referencedColumnIdentityKeyValue)
                                 If isExportMode Then
@@ -1111,10 +1093,8 @@ ExitFunction:
                             Case ReferencedByColumnType.TableClassificationColumnIdentity
                                 classificationKeyValue = reader.ReadInt32()
                                 referencedColumnIdentityKeyValue = reader.ReadInt32()
-                                If isExportMode Then
-                                    classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
-                                    referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
-                                End If
+                                classificationKeyValue = modelCube.TranslateClassificationKey(classificationKeyValue)
+                                referencedColumnIdentityKeyValue = modelCube.TranslateIdentityKey(referencedColumnIdentityKeyValue)
                                 classification = modelCube.Classifications(classificationKeyValue)
                                 referencedColumnIdentity = modelCube.Identities(referencedColumnIdentityKeyValue)
                                 If isExportMode Then
@@ -1132,17 +1112,13 @@ ExitFunction:
                 If column IsNot Nothing Then
                     For j = 1 To reader.ReadInt32()
                         memberIdentityKeyValue = reader.ReadInt32()
-                        If isExportMode Then
-                            memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
-                        End If
+                        memberIdentityKeyValue = modelCube.TranslateIdentityKey(memberIdentityKeyValue)
                         column.Identities.Add(memberIdentityKeyValue)
                     Next
 
                     For j = 1 To reader.ReadInt32()
                         columnClassificationKeyValue = reader.ReadInt32()
-                        If isExportMode Then
-                            columnClassificationKeyValue = modelCube.TranslateClassificationKey(columnClassificationKeyValue)
-                        End If
+                        columnClassificationKeyValue = modelCube.TranslateClassificationKey(columnClassificationKeyValue)
                         column.Classifications.AddByKeyValue(columnClassificationKeyValue)
                     Next
                 End If

@@ -249,9 +249,9 @@ Namespace DataModel
       ' then the table filter and the properties, each preceded by a presence flag and a count.
       Dim classificationKey As Int32 = reader.ReadInt32()
 
-      ' When merging, stored keys are translated to this cube's keys before lookup. Otherwise they
-      ' are used as read.
-      If merge Then classificationKey = cube.TranslateClassificationKey(classificationKey)
+      ' Stored classification keys are translated to this cube's keys before lookup (the cube re-keys
+      ' the classifications it reads); table keys only when merging.
+      classificationKey = cube.TranslateClassificationKey(classificationKey)
 
       Me._classification = cube.Classifications.Item(classificationKey)
       ' The field is set directly, so loading a True value does not run the duplicate removal.

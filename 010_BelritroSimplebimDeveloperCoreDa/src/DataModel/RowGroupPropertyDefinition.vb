@@ -260,11 +260,9 @@ Public Class RowGroupPropertyDefinition
       ' Only the first key sets the identity. Any further keys are still read so that the stream
       ' stays aligned for the fields that follow.
       If _identity Is Nothing Then
-        If merge Then
-          ' When merging, the stored key is remapped before lookup, so the identity resolves in
-          ' the receiving cube.
-          keyValue = cube.TranslateIdentityKey(keyValue)
-        End If
+        ' The stored key is remapped before lookup (the cube re-keys the identities it reads), so the
+        ' identity resolves in the receiving cube.
+        keyValue = cube.TranslateIdentityKey(keyValue)
 
         _identity = cube.Identities.Item(keyValue)
       End If

@@ -63,7 +63,8 @@ Namespace DataModel
             Me._appearance2Ds = New Dictionary(Of Integer, Appearance2D)
             Me._appearance2DNodeOverrides = New Dictionary(Of Integer, Appearance2DNodeOverride)
             Me._classifications = New TableClassificationCollection(Me)
-            Me._columns = New TableColumnCollection(Me, initialColumnCapacity)
+            ' -1 (the Add overloads' "no capacity given") reserves nothing.
+            Me._columns = If(initialColumnCapacity < 0, New TableColumnCollection(Me), New TableColumnCollection(Me, initialColumnCapacity))
             Me._identities = New TableIdentityCollection(Me)
             Me._identities.Add(identity)
         End Sub
@@ -180,7 +181,8 @@ Namespace DataModel
             Return Me._columns.AdjustCapacity(capacity)
         End Function
 
-        Friend Function TryGetColumnInternal(ByVal key As Integer, ByRef column As ColumnBase) As Boolean
+        ' By key value: the row cell collections call TryGetColumn with an Integer, which otherwise binds to the String (identity key) form.
+        Friend Function TryGetColumn(ByVal key As Integer, ByRef column As ColumnBase) As Boolean
             Return Me._columns.TryGetItem(key, column)
         End Function
         Public Function TryGetColumn(ByVal key As ColumnKey, ByRef column As ColumnBase) As Boolean

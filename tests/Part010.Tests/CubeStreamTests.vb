@@ -31,4 +31,31 @@ Public Class CubeStreamTests
         End Try
     End Sub
 
+    ' A second cube's file merged with Cube.MergeStream adds its model, with its table and values,
+    ' beside the models already open.
+    <Fact>
+    Public Sub MergedCubeAddsItsModelWithTablesAndValues()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        Dim other As New Cube()
+        Dim table As Table = other.Models.Add().Tables.Add(other.Identities.Add("IfcSlab", "Slab"))
+        Dim column As ColumnBase = table.Columns.Add(other.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Slab 1")
+        other.GetStream(fileName).Dispose()
+
+        Dim open As New Cube()
+        open.Models.Add().Tables.Add(open.Identities.Add("IfcWall", "Wall"))
+        Dim merged As Table = Nothing
+        Try
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                open.MergeStream(stream, Nothing, False, False, Nothing)
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+
+        Assert.Equal(2, open.Models.Count)
+        Assert.True(open.Models.Last().Tables.TryGetTable("IfcSlab", merged))
+        Assert.Equal("Slab 1", merged.Rows.First().Cells(merged.Columns.First()).Value.ToString())
+    End Sub
+
 End Class

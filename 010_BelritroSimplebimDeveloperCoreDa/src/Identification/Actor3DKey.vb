@@ -77,5 +77,10 @@ Namespace Identification
         Public Function CompareTo(other As Actor3DKey) As Integer Implements IComparable(Of Actor3DKey).CompareTo
             Return Me.Value.CompareTo(other.Value)
         End Function
+        ''' <summary>The same actor under the general key (rows take ActorKey; part 025 passes an actor's Key).</summary>
+        Public Shared Widening Operator CType(ByVal key As Actor3DKey) As ActorKey
+            Return New ActorKey(key.Value)
+        End Operator
+
     End Structure
 End Namespace

@@ -118,6 +118,13 @@ Public NotInheritable Class Actor3DCollection
     End Function
 
     ''' <summary>
+    ''' The same, by the item's key in the geometry items collection (part 025 shares a cached geometry item so).
+    ''' </summary>
+    Public Function Add(ByVal geometryItemKey As ReferenceGeometryItemKey) As Actor3D
+        Return Me.Add(New Geometry3DItemKey(geometryItemKey.Value))
+    End Function
+
+    ''' <summary>
     ''' Creates a new Actor3D from a geometry.
     ''' </summary>
     ''' <returns>The newly added 3D actor.</returns>

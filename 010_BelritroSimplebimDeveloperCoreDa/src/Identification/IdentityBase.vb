@@ -9,6 +9,14 @@ Namespace Identification
         Implements IDisposable
         Implements IComparable(Of IdentityBase)
 
+        ''' <summary>Which kind of identity this is, named or semantic (part 025 reads it).</summary>
+        Public ReadOnly Property IdentityType As Identification.IdentityType
+            Get
+                Return If(TypeOf Me Is SemanticIdentity, Identification.IdentityType.Semantic, Identification.IdentityType.Named)
+            End Get
+        End Property
+
+
         Private _key As Int32
         Private ReadOnly _sourceKey As String
         Private _name As String

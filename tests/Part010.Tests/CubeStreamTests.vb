@@ -24,7 +24,7 @@ Public Class CubeStreamTests
                 Dim opened As New Cube(stream, Nothing)
                 Assert.True(opened.Models.First().Tables.TryGetTable("IfcWall", loadedTable))
                 Assert.Equal(1, loadedTable.Rows.Count)
-                Assert.Equal("Wall 1", loadedTable.Rows.First().Cells(loadedTable.Columns.First()).Value.ToString())
+                Assert.Equal("Wall 1", loadedTable.Rows.First().Cells("Name").Value.ToString())
             End Using
         Finally
             File.Delete(fileName)

@@ -254,13 +254,13 @@ Public MustInherit Class ColumnBase
     End Function
 
     Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentifiable.RegisterIdentity
-        ' Registered in the model-wide identities under its table key, as UnregisterIdentity removes it.
-        Me._parent.Table.Model.Identities.AddUsedInColumn(item, Me.TableKeyValue)
+        ' The table finds the column by the identity; the model-wide identities list the table (both undone by UnregisterIdentity).
+        Me._parent.Table.Identities.addColumnIdentity(item, Me.KeyValue, Me.TableKeyValue)
     End Sub
 
     Friend Sub UnregisterIdentity(ByVal identityKeyValue As Integer) Implements IIdentifiable.UnregisterIdentity
-        ' Removed from the model-wide identities by the table key value.
-        Me._parent.Table.Model.Identities.RemoveUsedInColumn(identityKeyValue, Me.TableKeyValue)
+        ' Removed from the table's column lookup and from the model-wide identities by the table key value.
+        Me._parent.Table.Identities.removeColumnIdentity(identityKeyValue, Me.TableKeyValue)
     End Sub
 
 #End Region

@@ -1,0 +1,36 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.Commands
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Xunit
+
+Public Class CommandEngineTests
+
+    ' A cell value set through the command engine comes back to its old value when the undo command
+    ' the engine hands out is undone, and to the new one when the redo it hands out is done.
+    <Fact>
+    Public Sub SetCellValueIsUndoneAndDoneAgain()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim table As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim column As ColumnBase = table.Columns.Add(cube.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        Dim row As Row = table.Rows.Add()
+        row.Cells.Add(column.Key, "A")
+        Dim command As New SetCellValues(column, row, New StringValue("B"))
+        Dim engine As CommandEngine = CommandEngine.Create()
+
+        Dim undo As CommandBase = Nothing
+        Dim redo As CommandBase = Nothing
+        AddHandler engine.UndoableCommandDone, Sub(sender, e) undo = e.UndoCommand
+        AddHandler engine.CommandUndone, Sub(sender, e) redo = e.RedoCommand
+
+        engine.DoModelCommandWithUndo(model, command)
+        Assert.Equal("B", row.Cells("Name").Value.ToString())
+        engine.UndoModelCommand(model, CType(undo, ModelCommandBase))
+        Assert.Equal("A", row.Cells("Name").Value.ToString())
+        engine.DoModelCommandWithUndo(model, CType(redo, ModelCommandBase))
+        Assert.Equal("B", row.Cells("Name").Value.ToString())
+    End Sub
+
+End Class

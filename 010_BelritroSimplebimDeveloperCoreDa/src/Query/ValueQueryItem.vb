@@ -29,6 +29,12 @@ Namespace Query
             Me.New(New IdentityBase() {})
         End Sub
 
+        ' One column's identity: the single-identity items call the base with one identity (it went late-bound
+        ' to the list form and failed the cast at run time).
+        Protected Sub New(columnIdentity As IdentityBase)
+            Me.New(New IdentityBase() {columnIdentity})
+        End Sub
+
         Protected Sub AppendColumnIdentitiesToStream(section As StreamSectionWriter)
             ' The count comes first so a reader knows how many keys follow. The keys are written
             ' in list order.

@@ -254,12 +254,12 @@ Public MustInherit Class ColumnBase
     End Function
 
     Friend Sub RegisterIdentity(ByVal item As IdentityBase) Implements IIdentifiable.RegisterIdentity
-        ' The table finds the column by the identity; the model-wide identities list the table (both undone by UnregisterIdentity).
+        ' Registered in the table's identities under this column's key and in the model-wide ones under its table key.
         Me._parent.Table.Identities.addColumnIdentity(item, Me.KeyValue, Me.TableKeyValue)
     End Sub
 
     Friend Sub UnregisterIdentity(ByVal identityKeyValue As Integer) Implements IIdentifiable.UnregisterIdentity
-        ' Removed from the table's column lookup and from the model-wide identities by the table key value.
+        ' Removed from the table's and the model-wide identities by the table key value.
         Me._parent.Table.Identities.removeColumnIdentity(identityKeyValue, Me.TableKeyValue)
     End Sub
 

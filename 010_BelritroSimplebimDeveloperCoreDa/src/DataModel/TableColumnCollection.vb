@@ -39,9 +39,8 @@ Public NotInheritable Class TableColumnCollection
         MyBase.New()
         'Intialize the collection
         _Parent = parent
-        ' A negative initialCapacity makes the Dictionary constructor throw
-        ' ArgumentOutOfRangeException.
-        _Columns = New Dictionary(Of Integer, ColumnBase)(initialCapacity)
+        ' The table collection passes -1 when no capacity is given.
+        _Columns = New Dictionary(Of Integer, ColumnBase)(System.Math.Max(0, initialCapacity))
 
         'Not as read only collection
         _readOnly = False
@@ -343,6 +342,16 @@ Public NotInheritable Class TableColumnCollection
             Else
                 Return Nothing
             End If
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Access the item based on the column's key value (ColumnBase.KeyValue), as the row cells and column views
+    ''' look their columns up.
+    ''' </summary>
+    Default Public ReadOnly Property Item(ByVal keyValue As Integer) As ColumnBase
+        Get
+            Return Item(New ColumnKey(keyValue))
         End Get
     End Property
 

@@ -169,10 +169,10 @@ Public Class Tools
     ''' rebuilds group properties.
     ''' </summary>
     Public Shared Sub SetExportRows(modelView As DataModelView.ModelView, writeGrids As Boolean, writeObjectsWithoutGeometry As Boolean)
-        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC2x3.EntityNames.ENTITY_IFCSPATIALSTRUCTUREELEMENT)
         Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
-        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
-        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
+        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT, modelView.Model)
+        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT_GEOMETRY, modelView.Model)
         Dim includeExcludeEngine As IncludeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         Dim isSuspendedEvents As Boolean
         ' Events are suspended only if they are not already. isSuspendedEvents records this, so
@@ -219,9 +219,9 @@ Public Class Tools
     ''' </summary>
     Public Shared Function SetExportForPropertyValue(modelView As DataModelView.ModelView, columnIdentity As IdentityBase, value As CellValueBase) As Boolean
         Dim includeExcludeEngine As IncludeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
-        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
-        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
-        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT, modelView.Model)
+        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT_GEOMETRY, modelView.Model)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC2x3.EntityNames.ENTITY_IFCSPATIALSTRUCTUREELEMENT)
         Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
         RemoveAllExportTables(modelView)
         For Each tableView As TableView In modelView.InScopeTables
@@ -246,14 +246,14 @@ Public Class Tools
         End If
         Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
         Dim gridTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcGrid)
-        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC2x3.EntityNames.ENTITY_IFCSPATIALSTRUCTUREELEMENT)
         Dim writeGrids As Boolean = False
         If Settings.IncludedIfcExportOptions.Contains(Settings.ExportIfcBuildingGrids) Then
             writeGrids = True
         End If
         Dim writeObjectsWithoutGeometry As Boolean = Settings.IncludedIfcExportOptions.Contains(Settings.ExportIfcAllObjectsIncludingObjectsWithoutGeometry)
-        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
-        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
+        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT, modelView.Model)
+        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT_GEOMETRY, modelView.Model)
         Dim isSuspendedEvents As Boolean
         If Not modelView.IsSuspendedEvents Then           ' Hier auskommentieren um modelview.ResumeEvents()/modelview.SuspendEvents() aufzurufen
             isSuspendedEvents = False
@@ -292,12 +292,12 @@ Public Class Tools
         buildingTable = modelView.InScopeTables(Libraries.IFC4.Tables.IfcBuilding)
         buildingStoreyTable = modelView.InScopeTables(Libraries.IFC4.Tables.IfcBuildingStorey)
         Dim spaceTable As TableView = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
-        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC2x3.EntityNames.ENTITY_IFCSPATIALSTRUCTUREELEMENT)
         If includeExcludeEngine Is Nothing Then
             includeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         End If
-        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
-        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
+        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT, modelView.Model)
+        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT_GEOMETRY, modelView.Model)
         SetExportTable(includeExcludeEngine, spatialStructureElementClassificationKey, spaceTable, typeClassification, familyClassification, projectTable, Nothing, Nothing)
         SetExportTable(includeExcludeEngine, spatialStructureElementClassificationKey, spaceTable, typeClassification, familyClassification, siteTable, Nothing, Nothing)
         SetExportTable(includeExcludeEngine, spatialStructureElementClassificationKey, spaceTable, typeClassification, familyClassification, buildingTable, Nothing, Nothing)
@@ -392,7 +392,7 @@ Public Class Tools
     ''' suspended them.
     ''' </summary>
     Public Shared Sub RemoveAllExportTables(modelview As DataModelView.ModelView)
-        Dim classification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelview.Model)
+        Dim classification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT, modelview.Model)
         Dim wasSuspendedEvents As Boolean = modelview.IsSuspendedEvents
         If Not wasSuspendedEvents Then
             modelview.SuspendEvents(False)
@@ -437,12 +437,12 @@ Public Class Tools
 
 
         gridTag = modelView.InScopeTables(Libraries.IFC4.Tables.IfcGrid)
-        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC4.Identifications.IFC_ROOT_SPATIALSTRUCTUREELEMENT)
+        Dim spatialStructureElementClassificationKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(Libraries.IFC2x3.EntityNames.ENTITY_IFCSPATIALSTRUCTUREELEMENT)
         spaceTag = modelView.InScopeTables(Libraries.IFC4.Tables.IfcSpace)
         includeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
 
-        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.TYPE, modelView.Model)
-        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.FAMILY, modelView.Model)
+        Dim typeClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT, modelView.Model)
+        Dim familyClassification As ClassificationBase = DC.Classifications.GetClassification(DC.Classifications.KEY_SIMPLEBIM_EXPORT_GEOMETRY, modelView.Model)
 
         If Not modelView.IsSuspendedEvents Then           ' Hier auskommentieren um modelview.ResumeEvents()/modelview.SuspendEvents() aufzurufen
             isSuspendedEvents = False
@@ -453,7 +453,7 @@ Public Class Tools
 
         If includeExcludeEngine.IsRowViewIncluded(buildingStoreyRowView) Then   ' Nur Auswerten wenn die RowView eingeschlossen ist und somit die Berechnung nur eine Ebene betrifft
             buildingStoreyRowCollection.Add(buildingStoreyRowView.ModelRow)
-            If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(Libraries.IFC4.Columns.IfcRelDecomposes_RelatingObject, containsRows) Then     ' Angepasst, DC und Ifc unterscheiden sich in dem Punkt
+            If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(Libraries.IFC2x3.AttributeKeys.RelatingObject_of_IfcRelDecomposes, containsRows) Then     ' Angepasst, DC und Ifc unterscheiden sich in dem Punkt
                 For Each row As Row In containsRows
                     GetContainsRows(row, buildingStoreyRowCollection)   ' Rekursiver Aufruf
                 Next
@@ -470,7 +470,7 @@ Public Class Tools
             Return False
         End If
 
-        If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(Libraries.IFC4.Columns.IfcRelAggregates_RelatingObject, containedByRows) Then
+        If buildingStoreyRowView.ModelRow.Helper.TryGetReferencedRows(Libraries.IFC4.AttributeKeys.RelatingObject_of_IfcRelAggregates, containedByRows) Then
             For Each row As Row In containedByRows
                 GetContainedByRows(row, buildingStoreyRowCollection)   ' Rekursiver Aufruf
             Next
@@ -559,7 +559,7 @@ Public Class Tools
             includeExcludeEngine = IncludeExcludeEngine.CreateEngine(modelView)
         End If
         scopeColumViewDictionary = New Dictionary(Of TableKey, Dictionary(Of IdentityKey, ColumnView))()
-        For Each includedRowGroup As RowViewGroup In modelView.FilteredInGroups.GetGroupsByClassification(modelView.Cube.Classifications(DC.Classifications.NAME), True)
+        For Each includedRowGroup As RowViewGroup In modelView.FilteredInGroups.GetGroupsByClassification(modelView.Cube.Classifications(DC.Classifications.KEY_GROUP_CATEGORY_ROOT), True)
             If includedRowGroup.FilteredInRows.Count <= 0 Then
                 includedRowGroup.IncludeAllProperties()
                 Continue For
@@ -610,7 +610,7 @@ Public Class Tools
     ''' </summary>
     Private Shared Sub GetContainsRows(row As Row, ByRef rows As RowCollection)
         Dim openingsRows As RowCollection = Nothing
-        Dim containedByColumn As ColumnBase = row.Table.Columns(Libraries.IFC4.Columns.IfcRelDecomposes_RelatingObject)   ' Umgekehrt der Enthaltenenbeziehung (Verortungsbeziehung) Prüfung
+        Dim containedByColumn As ColumnBase = row.Table.Columns(Libraries.IFC2x3.AttributeKeys.RelatingObject_of_IfcRelDecomposes)   ' Umgekehrt der Enthaltenenbeziehung (Verortungsbeziehung) Prüfung
         rows.Add(row)
         If (containedByColumn IsNot Nothing) AndAlso row.Helper.TryGetReferencedRows(containedByColumn.Key, openingsRows) Then
             rows.Merge(openingsRows)
@@ -625,7 +625,7 @@ Public Class Tools
     ''' </summary>
     Private Shared Sub GetContainedByRows(row As Row, ByRef rows As RowCollection)
         Dim openingsRows As RowCollection = Nothing
-        Dim containsByColumn As ColumnBase = row.Table.Columns(Libraries.IFC4.Columns.IfcRelAggregates_RelatingObject)
+        Dim containsByColumn As ColumnBase = row.Table.Columns(Libraries.IFC4.AttributeKeys.RelatingObject_of_IfcRelAggregates)
         rows.Add(row)
         If (containsByColumn IsNot Nothing) AndAlso (row.Helper.TryGetReferencedRows(containsByColumn.Key, openingsRows)) Then
             rows.Merge(openingsRows)
@@ -647,8 +647,8 @@ Public Class Tools
         Dim column_HasFillings_of_OpeningElement_Jump As ColumnBase
         Dim identityKey_HasOpenings_of_Element_Jump As String = Nothing
 
-        column_HasFillings_of_OpeningElement_Jump = modelView.Model.Tables(Libraries.IFC4.Tables.IfcOpeningElement).Columns(Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Libraries.IFC4.Tables.IfcRelFillsElement, Libraries.IFC4.Columns.IfcRelFillsElement_FillsVoids))
-        identityKey_HasOpenings_of_Element_Jump = Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Libraries.IFC4.Tables.IfcRelVoidsElement, Libraries.IFC4.Columns.IfcRelVoidsElement_RelatedOpeningElement)
+        column_HasFillings_of_OpeningElement_Jump = modelView.Model.Tables(Libraries.IFC4.Tables.IfcOpeningElement).Columns(Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Libraries.IFC4.Tables.IfcRelFillsElement, Libraries.IFC4.AttributeKeys.FillsVoids_of_IfcElement))
+        identityKey_HasOpenings_of_Element_Jump = Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Libraries.IFC4.Tables.IfcRelVoidsElement, Libraries.IFC4.AttributeKeys.RelatedOpeningElement_of_IfcRelVoidsElement)
 
         If TryGetOpenings(rowView.ModelRow, identityKey_HasOpenings_of_Element_Jump, openingsRows) Then
             For Each openingRow As Row In openingsRows

@@ -1,0 +1,61 @@
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Xunit
+
+Public Class CubeStreamTests
+
+    ' A model's tables, columns, rows and cell values that Cube.GetStream writes come back when
+    ' Cube.New opens the file (the model stream: Model.Serialize and Model's stream constructor).
+    <Fact>
+    Public Sub SavedCubeOpensWithItsTablesRowsAndValues()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        Dim saved As New Cube()
+        Dim model As Model = saved.Models.Add()
+        Dim table As Table = model.Tables.Add(saved.Identities.Add("IfcWall", "Wall"))
+        Dim column As ColumnBase = table.Columns.Add(saved.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Wall 1")
+        saved.GetStream(fileName).Dispose()
+
+        Dim loadedTable As Table = Nothing
+        Try
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Dim opened As New Cube(stream, Nothing)
+                Assert.True(opened.Models.First().Tables.TryGetTable("IfcWall", loadedTable))
+                Assert.Equal(1, loadedTable.Rows.Count)
+                Assert.Equal("Wall 1", loadedTable.Rows.First().Cells("Name").Value.ToString())
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
+    ' A second cube's file merged with Cube.MergeStream adds its model, with its table and values,
+    ' beside the models already open.
+    <Fact>
+    Public Sub MergedCubeAddsItsModelWithTablesAndValues()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        Dim other As New Cube()
+        Dim table As Table = other.Models.Add().Tables.Add(other.Identities.Add("IfcSlab", "Slab"))
+        Dim column As ColumnBase = table.Columns.Add(other.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Slab 1")
+        other.GetStream(fileName).Dispose()
+
+        Dim open As New Cube()
+        open.Models.Add().Tables.Add(open.Identities.Add("IfcWall", "Wall"))
+        Dim merged As Table = Nothing
+        Try
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                open.MergeStream(stream, Nothing, False, False, Nothing)
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+
+        Assert.Equal(2, open.Models.Count)
+        Assert.True(open.Models.Last().Tables.TryGetTable("IfcSlab", merged))
+        Assert.Equal("Slab 1", merged.Rows.First().Cells(merged.Columns.First()).Value.ToString())
+    End Sub
+
+End Class

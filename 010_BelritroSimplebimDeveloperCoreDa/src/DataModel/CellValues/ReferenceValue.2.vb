@@ -32,6 +32,11 @@ Namespace DataModel.CellValues
             _referencedRowKeyValue = rowIdValue
         End Sub
 
+        ''' <summary>A reference to a row by the keys the importers hold (New ReferenceValue(table.Key, row.Key)).</summary>
+        Public Sub New(tableKey As Identification.TableKey, rowKey As Identification.RowKey)
+            Me.New(tableKey.Value, rowKey.Value)
+        End Sub
+
         Friend ReadOnly Property TableId As Integer
             Get
                 Return _tableID

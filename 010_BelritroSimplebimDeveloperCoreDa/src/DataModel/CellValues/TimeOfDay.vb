@@ -61,8 +61,8 @@ Public Structure TimeOfDay
 
             Return _hours <> -1 OrElse
                    _minutes <> -1 OrElse
-                   _minutes <> -1 OrElse
-                   _secondFractions Is Nothing
+                   _seconds <> -1 OrElse
+                   _secondFractions IsNot Nothing
 
         End Get
     End Property

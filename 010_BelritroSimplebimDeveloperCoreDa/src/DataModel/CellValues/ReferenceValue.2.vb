@@ -32,7 +32,7 @@ Namespace DataModel.CellValues
             _referencedRowKeyValue = rowIdValue
         End Sub
 
-        ''' <summary>A reference to a row by the keys the importers hold (New ReferenceValue(table.Key, row.Key)).</summary>
+        ''' <summary>The reference to a row given by its table's and its own key (part 025's importers pass the keys).</summary>
         Public Sub New(tableKey As Identification.TableKey, rowKey As Identification.RowKey)
             Me.New(tableKey.Value, rowKey.Value)
         End Sub

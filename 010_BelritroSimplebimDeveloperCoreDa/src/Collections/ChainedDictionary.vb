@@ -343,7 +343,7 @@ Namespace Collections
         End Sub
 
         Public Sub New()
-            ChainThreshold = 0
+            ChainThreshold = GetMaxTableSize()
             BucketLength = New Dictionary(Of TKey, TValue)
             SetThreshold = False
         End Sub

@@ -197,7 +197,7 @@ Namespace Identification
                 ' Keep only the identities that the models use
                 For Each i In Me._Identities
                     For Each item As DataModel.Model In models
-                        If item.Identities.Contains(i.KeyValue) Then
+                        If item.Identities.ContainsKeyValue(i.KeyValue) Then
                             identityList.Add(i)
                             Exit For
                         End If
@@ -748,7 +748,7 @@ Namespace Identification
 
                 ' An identity that a model uses cannot be removed.
                 For Each model In _Parent.Models
-                    If model.Identities.Contains(identityKeyValue) Then
+                    If model.Identities.ContainsKeyValue(identityKeyValue) Then
                         Return False
 
                     End If

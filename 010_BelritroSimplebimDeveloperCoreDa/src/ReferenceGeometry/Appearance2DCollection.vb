@@ -174,6 +174,11 @@ Namespace ReferenceGeometry
             Else
 
                 For Each a In m_items.Values
+                    ' The cube's override and null appearances are written as keys below: they are kept.
+                    If a Is Me.m_parent.Appearance2DOverride OrElse a Is Me.m_parent.NullAppearance2D Then
+                        eused.Add(a)
+                        Continue For
+                    End If
                     For Each m As Model In models
                         If m.UsesAppearance2D(a) = True Then
                             eused.Add(a)

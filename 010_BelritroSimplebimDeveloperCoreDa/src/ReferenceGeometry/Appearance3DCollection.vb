@@ -143,6 +143,11 @@ Namespace ReferenceGeometry
 			Else
 				' Serialize only appearances that are used by given models.
 				For Each item As Appearance3D In Me
+					' The cube's override and null appearances are written as keys below: they are kept.
+					If item Is parentCube.Appearance3DOverride OrElse item Is parentCube.NullAppearance3D Then
+						items.Add(item)
+						Continue For
+					End If
 					For Each model In models
 						If model.Uses(item) Then
 							items.Add(item)

@@ -1,0 +1,31 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.Query
+Imports Xunit
+
+Public Class QueryEngineTests
+
+    ' A row query limited to one table with a string item (as the command engine and the template
+    ' engine build it) finds the rows whose cell matches.
+    <Fact>
+    Public Sub StringQueryFindsTheMatchingRowsOfTheTable()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim table As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim name = cube.Identities.Add("Name", "Name")
+        Dim column As ColumnBase = table.Columns.Add(name, ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Wall 1")
+        Dim wanted As Row = table.Rows.Add()
+        wanted.Cells.Add(column.Key, "Wall 2")
+
+        Dim query As New ModelRowQuery(model)
+        query.AddQueryItem(New TableInstanceQueryItem(table))
+        query.AddQueryItem(New StringValueQueryItem(name, StringOperator.Equal, True, {"Wall 2"}))
+        Dim rows As RowCollection = Engine.Run(query)
+
+        Assert.Equal(1, rows.Count)
+        Assert.Same(wanted, rows.First())
+    End Sub
+
+End Class

@@ -58,4 +58,32 @@ Public Class CubeStreamTests
         Assert.Equal("Slab 1", merged.Rows.First().Cells(merged.Columns.First()).Value.ToString())
     End Sub
 
+    ' A model's row groups (a manual group with a row, inside a container group) come back when the
+    ' saved cube is opened.
+    <Fact>
+    Public Sub SavedCubeOpensWithItsRowGroups()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        Dim saved As New Cube()
+        Dim model As Model = saved.Models.Add()
+        Dim table As Table = model.Tables.Add(saved.Identities.Add("IfcWall", "Wall"))
+        table.Rows.Add()
+        Dim wall As Row = table.Rows.Add()
+        Dim storey As RowGroupBase = model.Groups.Add("Storey 1", RowGroupType.Container)
+        Dim walls As RowGroupBase = model.Groups.Add("Walls", RowGroupType.Manual)
+        walls.ParentGroup = storey
+        CType(walls, ManualRowGroup).AddRow(wall)
+        saved.GetStream(fileName).Dispose()
+
+        Try
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Dim opened As Model = New Cube(stream, Nothing).Models.First()
+                Dim loaded As RowGroupBase = opened.Groups.GetGroupsByName("Walls").First()
+                Assert.Equal("Storey 1", loaded.ParentGroup.Name)
+                Assert.Equal(wall.KeyValue, CType(loaded, ManualRowGroup).Rows.First().KeyValue)
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
 End Class

@@ -1,3 +1,4 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.Units
@@ -55,6 +56,10 @@ Partial Public NotInheritable Class Model
         For Each category As RowGroupCategory In GroupCategories
             category.Serialize(writer)
         Next
+        writer.WriteInt32(Groups.Count)
+        For Each group As RowGroupBase In Groups
+            group.Write(writer)
+        Next
         Using section As New StreamSectionWriter(78, writer)
             section.WriteInt32(Kimm6vhmkL.Count)
             For Each nodeMap As KeyValuePair(Of Int32, GeometryNodeToRowMap) In Kimm6vhmkL
@@ -72,11 +77,89 @@ Partial Public NotInheritable Class Model
         Next
     End Sub
 
-    ''' <summary>The row group categories Serialize wrote (count, then each category).</summary>
+    ''' <summary>The row group categories and the row groups Serialize wrote (each a count, then the items).</summary>
     Private Sub ReadGroupCategoryDefinitions(ByVal reader As StreamSectionReader, ByVal merge As Boolean)
         For i As Integer = 1 To reader.ReadInt32()
             _groupCategories.AddExisting(reader, merge)
         Next
+        Dim groupsByStreamKey As New Dictionary(Of Integer, RowGroupBase)
+        Dim parentKeys As New Dictionary(Of RowGroupBase, Integer)
+        For i As Integer = 1 To reader.ReadInt32()
+            ReadRowGroup(reader, merge, groupsByStreamKey, parentKeys)
+        Next
+        For Each pair As KeyValuePair(Of RowGroupBase, Integer) In parentKeys
+            If groupsByStreamKey.ContainsKey(pair.Value) Then pair.Key.ParentGroup = groupsByStreamKey(pair.Value)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' One group as RowGroupBase.Write wrote it. A rule-based group's rule has no reader (the query items only write
+    ''' themselves): its section is skipped and the group comes back without a rule. An ungrouped group is made by its
+    ''' parent when needed: it is read (its properties need it) but not added.
+    ''' </summary>
+    Private Sub ReadRowGroup(ByVal reader As StreamSectionReader, ByVal merge As Boolean, ByVal groupsByStreamKey As Dictionary(Of Integer, RowGroupBase), ByVal parentKeys As Dictionary(Of RowGroupBase, Integer))
+        Dim streamKey As Integer = reader.ReadInt32()
+        Dim guid As String = reader.ReadString()
+        Dim name As String = reader.ReadString()
+        Dim classificationKey As Integer = reader.ReadInt32()
+        Dim classification As ClassificationBase = Nothing
+        If classificationKey <> -1 Then classification = _cube.Classifications.Item(_cube.TranslateClassificationKey(classificationKey))
+        Dim parentKey As Integer = reader.ReadInt32()
+        Dim collectRowsFromChildGroups As Boolean = reader.ReadBoolean()
+        Dim identities As New IdentityCollection()
+        If reader.ReadBoolean() Then
+            For j As Integer = 1 To reader.ReadInt32()
+                identities.Add(_cube.Identities.Item(_cube.TranslateIdentityKey(reader.ReadInt32())))
+            Next
+        End If
+        reader.ReadByte()
+        reader.Validate("RowGroupMetadata")
+        Dim metadata As New MetadataCollection(reader, False)
+        Dim group As RowGroupBase
+        Select Case reader.ReadByte()
+            Case 32
+                reader.Validate("ManualRowGroup")
+                group = Groups.Add(name, RowGroupType.Manual, classification)
+                For j As Integer = 1 To reader.ReadInt32()
+                    Dim tableKeyValue As Integer = reader.ReadInt32()
+                    Dim rowKeyValue As Integer = reader.ReadInt32()
+                    Dim table As Table = Nothing
+                    Dim row As Row = Nothing
+                    If merge Then
+                        _cube.TryGetRow(tableKeyValue, rowKeyValue, row)
+                    ElseIf Tables.TryGetTable(_cube.MapTableKey(tableKeyValue), table) Then
+                        table.TryGetRow(rowKeyValue, row)
+                    End If
+                    If row IsNot Nothing Then CType(group, ManualRowGroup).AddRow(row)
+                Next
+            Case 34
+                reader.Validate("ContainerRowGroup")
+                group = Groups.Add(name, RowGroupType.Container, classification)
+            Case 60
+                reader.SkipValue()
+                group = Groups.Add(name, RowGroupType.RuleBased, classification)
+            Case Else
+                reader.SkipValue()
+                group = New UngroupedRowGroup(Groups, name, classification)
+        End Select
+        group.SetIdentity(metadata, guid, identities, collectRowsFromChildGroups)
+        If Not TypeOf group Is UngroupedRowGroup Then
+            groupsByStreamKey.Add(streamKey, group)
+            If parentKey <> -1 Then parentKeys.Add(group, parentKey)
+        End If
+        If reader.ReadBoolean() Then
+            For j As Integer = 1 To reader.ReadInt32()
+                group.GroupProperties.Add(New RowGroupPropertyDefinition(reader, merge, _cube))
+            Next
+        End If
+        If reader.ReadBoolean() Then
+            For j As Integer = 1 To reader.ReadInt32()
+                Dim identity As IdentityBase = _cube.Identities.Item(_cube.TranslateIdentityKey(reader.ReadInt32()))
+                Dim definition As RowGroupPropertyDefinition = Nothing
+                group.GroupProperties.TryGetPropertyDefinition(identity, definition)
+                group.GroupProperties.TrySetValue(identity, CellValueBase.ReadFromStreamSection(reader, definition.DataType, definition.AggregationType, False))
+            Next
+        End If
     End Sub
 
     ''' <summary>

@@ -6,11 +6,6 @@ Namespace DataModel
     Partial Public MustInherit Class RowGroupBase
         Implements IDisposable
 
-        Private _parent As RowGroupBase
-        ''' <summary>
-        ''' HashSet keeps child membership free of duplicates but gives no enumeration order.
-        ''' </summary>
-        Private _children As HashSet(Of RowGroupBase)
         Private _rows As RowCollection
 
         ''' <summary>
@@ -52,7 +47,7 @@ Namespace DataModel
 
                     Me.UpdateRowsIfNeeded()
 
-                    Return _rows.Count
+                    Return _rowsLocal.Count
 
                 Else
 
@@ -70,7 +65,7 @@ Namespace DataModel
         Public ReadOnly Property HasLocalRows As Boolean
             Get
 
-                Return _rows.Count > 0
+                Return _rowsLocal.Count > 0
 
             End Get
 
@@ -82,10 +77,10 @@ Namespace DataModel
         Public ReadOnly Property LocalRows As RowReadOnlyCollection
             Get
 
-                ' Refresh aggregate data before wrapping _rows, so callers see current rows.
+                ' Refresh aggregate data before wrapping _rowsLocal, so callers see current rows.
                 Me.UpdateRowsIfNeeded()
 
-                Return New RowReadOnlyCollection(_rows)
+                Return New RowReadOnlyCollection(_rowsLocal)
 
             End Get
 
@@ -97,7 +92,7 @@ Namespace DataModel
         Public ReadOnly Property LocalRowCount As Integer
             Get
 
-                Return _rows.Count
+                Return _rowsLocal.Count
 
             End Get
 
@@ -144,7 +139,7 @@ Namespace DataModel
 
                 Me.CheckDisposed()
 
-                Return Not _parent Is Nothing
+                Return Not _parentGroup Is Nothing
 
             End Get
 
@@ -158,7 +153,7 @@ Namespace DataModel
 
                 Me.CheckDisposed()
 
-                Return _parent
+                Return _parentGroup
             End Get
             Set(value As RowGroupBase)
 
@@ -166,12 +161,12 @@ Namespace DataModel
 
                 ' Assigning the current parent again is a no-op and leaves the child sets
                 ' untouched.
-                If value Is _parent Then Exit Property
+                If value Is _parentGroup Then Exit Property
                 ' Nothing only detaches the group. This path runs before the ungrouped check, so
                 ' ungrouped groups can still be detached.
                 If value Is Nothing = True Then
 
-                    SetParentInternal(Nothing)
+                    SetParentGroupInternal(Nothing)
                     Exit Property
 
                 End If
@@ -181,43 +176,11 @@ Namespace DataModel
                 If Me.IsAncestorOf(value) = True Then Throw New ArgumentException("Cycled reference")
                 If TypeOf Me Is UngroupedRowGroup = True Then Throw New ArgumentException("Setting parent on ungrouped rowgroups is not permitted.")
 
-                SetParentInternal(value)
+                SetParentGroupInternal(value)
 
             End Set
         End Property
 
-        ''' <summary>
-        ''' Assigns a parent group (should only be used within this class or derived classes of this class, or objects of the same type)
-        ''' </summary>
-        ''' <param name="value"></param>
-        Friend Sub SetParentInternal(value As RowGroupBase)
-
-            ' ***************************
-            ' Sets the parent property
-            '
-            ' NOTE: this method must only be accesses directly by objects from the class type e.g. RowGroupBase classes 
-            ' ***************************
-
-            If _parent Is Nothing = False Then
-
-                ' Detach from the old parent's child set before reassigning, so the child sets and
-                ' parent links stay in step. The IsParentOf guard skips removal when the old
-                ' parent no longer lists this group.
-                If _parent.IsParentOf(Me) Then _parent._children.Remove(Me)
-
-            End If
-
-            _parent = value
-
-            If _parent Is Nothing = False Then
-
-                ' This runs after _parent is assigned. The HashSet would ignore a duplicate
-                ' anyway, and the check avoids a second insert.
-                If _parent._children.Contains(Me) = False Then _parent._children.Add(Me)
-
-            End If
-
-        End Sub
 
         ''' <summary>
         ''' Attempts to retrieve the closest ancestor group that is non-null and has a classifications that matches a given reference object
@@ -261,7 +224,7 @@ Namespace DataModel
 
                 Me.CheckDisposed()
 
-                Return _children.Count > 0
+                Return _allChildGroups.Count > 0
 
             End Get
 
@@ -275,7 +238,7 @@ Namespace DataModel
 
                 Me.CheckDisposed()
 
-                If _children.Count = 0 Then
+                If _allChildGroups.Count = 0 Then
 
                     ' An empty collection is returned instead of Nothing, so callers can enumerate
                     ' without a null check.
@@ -283,7 +246,7 @@ Namespace DataModel
 
                 Else
 
-                    Return New RowGroupCollection(_children).AsReadOnly
+                    Return New RowGroupCollection(_allChildGroups).AsReadOnly
 
                 End If
 
@@ -319,11 +282,11 @@ Namespace DataModel
 
             Dim isDecendant As Boolean
 
-            If _parent Is Nothing = True Then
+            If _parentGroup Is Nothing = True Then
 
                 isDecendant = False
 
-            ElseIf _parent.Equals(other) Then
+            ElseIf _parentGroup.Equals(other) Then
 
                 isDecendant = True
 
@@ -331,7 +294,7 @@ Namespace DataModel
 
                 ' Each step calls the public method, so every ancestor on the path also runs its
                 ' disposal check.
-                isDecendant = _parent.IsDecendantOf(other)
+                isDecendant = _parentGroup.IsDecendantOf(other)
 
             End If
 
@@ -342,7 +305,7 @@ Namespace DataModel
 
         Private Function SuperObjectOf_Internal(other As RowGroupBase) As Boolean
 
-            For Each child As RowGroupBase In _children
+            For Each child As RowGroupBase In _allChildGroups
 
                 ' Every branch of the subtree is walked until a match is found, so the cost grows
                 ' with subtree size.

@@ -96,7 +96,7 @@ Partial Public MustInherit Class RowGroupBase
     ''' </summary>
     Private Sub UpdateGroupRows(rows As RowCollection, indices As HashSet(Of Integer))
         UpdateRowsIfNeeded()
-        rows.Merge(_rows)
+        rows.Merge(_rowsLocal)
         indices.Add(Me.KeyValue)
         If HasChildGroups Then
             For Each childGroup In ChildGroups
@@ -112,7 +112,7 @@ Partial Public MustInherit Class RowGroupBase
     Private Function HasRowsInTree(visited As HashSet(Of Integer)) As Boolean
         UpdateRowsIfNeeded()
         visited.Add(Me.KeyValue)
-        If _rows.Count > 0 Then
+        If _rowsLocal.Count > 0 Then
             Return True
         ElseIf HasChildGroups Then
             For Each child In ChildGroups
@@ -134,7 +134,7 @@ Partial Public MustInherit Class RowGroupBase
     Private Function GetTotalRowCount() As Integer
         Dim rowCount As Integer
         UpdateRowsIfNeeded()
-        rowCount = _rows.Count
+        rowCount = _rowsLocal.Count
         If HasChildGroups Then
             For Each childGroup In ChildGroups
                 rowCount += childGroup.GetTotalRowCount
@@ -147,12 +147,12 @@ Partial Public MustInherit Class RowGroupBase
     Protected Sub SetRowsInternal(items As RowCollection, silent As Boolean)
         ' The comparison depends on order, so the same rows in a different order still count as a
         ' change.
-        If Me._rows.SequenceEqual(items) Then
+        If Me._rowsLocal.SequenceEqual(items) Then
             Return
         End If
-        Me._rows.Clear()
+        Me._rowsLocal.Clear()
         For Each row As Row In items
-            Me._rows.Add(row)
+            Me._rowsLocal.Add(row)
         Next
         ' A silent set also skips the Ungrouped refresh.
         If silent Then

@@ -96,7 +96,7 @@ Partial Public MustInherit Class RowGroupBase
 		' The order of these writes is the stream format. The reader must read the key, GUID text,
 		' name, classification key, parent key, collect flag, identities, metadata, subclass data
 		' and group properties in this same order.
-		section.WriteInt32(Me._keyValue)
+		section.WriteInt32(Me.KeyValue)
 		section.WriteString(Me._guid.ToString())
 		section.WriteString(Me._name)
 		If Me._classification IsNot Nothing Then
@@ -164,7 +164,7 @@ Partial Public MustInherit Class RowGroupBase
 
 	Public ReadOnly Property Key As GroupKey
 		Get
-			Return New GroupKey(Me._keyValue)
+			Return New GroupKey(Me._groupId)
 		End Get
 	End Property
 

@@ -14,13 +14,13 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
         ''' <summary>
         ''' The inheritance-hierarchy classification of the named class in the cube (the upgrade
-        ''' layer reads IfcObject and IfcRoot, Identities the schema classes), or Nothing when the
-        ''' cube holds none under that key.
+        ''' layer reads IfcObject and IfcRoot, Identities the schema classes), found or added (as
+        ''' EntityIdentities.GetIdentity does): every caller adds or tests the classification it gets.
         ''' </summary>
         Public Shared Function GetClassification(name As String, cube As Cube) As ClassificationBase
             Dim key As String = GetInheritanceHierarchyKey(name)
             If cube.Classifications.Contains(key) Then Return cube.Classifications(key)
-            Return Nothing
+            Return cube.Classifications.Add(key, name, $"IFC#class.{name}", DC.Identities.GetBsiIdentificationSource(cube))
         End Function
 
     End Class

@@ -23,6 +23,8 @@ Public Class CubifierTests
         "END-ISO-10303-21;" & vbLf
 
     Private Shared Function Import(fileName As String) As DataModel.Model
+        ' The host hands the application version in at start; Cubify records it as the schema's.
+        Application.Version = New Version(New System.Version(1, 2, 3, 4))
         Dim cubifier As New IFCCubifier With {.FileName = fileName}
         Dim prepared As PrepareResult = cubifier.Prepare()
         Assert.Equal(OperationResult.Succeeded, prepared.Result)

@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         If row.Table Is SortTable Then
-            ExportSortRow(row, o)
+            WriteDoubleRow(row, o)
             Exit Sub
         End If
 

@@ -17,8 +17,8 @@ Partial Friend NotInheritable Class IfcExporter
         If IsColumnValidForRow(column, row) Then
             If IsRowColumnIncluded(row, column) Then Exit Sub
             ' Type metadata restricts the cell only while the warning flag is set.
-            If HasWarnings AndAlso RestrictByTypeMetadata(row, column) Then Exit Sub
-            If RestrictByTypeParentsMetadata(row, column) Then Exit Sub
+            If HasWarnings AndAlso IsMainTableLabel(row, column) Then Exit Sub
+            If IsMainTableLabel(row, column) Then Exit Sub
 
         ElseIf HasFlatIdentity(column) Then
             ' Only the key's presence counts; the Boolean stored for it is not read.
@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class IfcExporter
 
         ' This path has no focus-column check, and non-IFC columns are skipped.
         If IsIfcColumn(column) Then
-            If RestrictByTypeParentsMetadata(row, column) Then
+            If IsMainTableLabel(row, column) Then
                 Exit Sub
             End If
             If IsRowInReferenceScope(row, column) Then Exit Sub

@@ -208,7 +208,7 @@ Namespace IfcExport
             Dim headerValue As String
             Dim headerRow As Row
 
-            headerTable = _model.Tables(IdentityBase.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(12808), _model))
+            headerTable = _model.Tables(Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(12808), _model))
             ' Without the header table, an error is reported and no header items are written.
             If headerTable Is Nothing Then
                 Belritro.simplebim.Developer.Core.Application.ReportError(StringLookup.StringTable.LSp0PF7Dn(12832))
@@ -275,7 +275,7 @@ Namespace IfcExport
         End Function
 
         Friend Function IsClassified(view As RowView, includeAll As Boolean) As Boolean
-            If view.Table.RowClassifications.Contains(Classification, view) Then
+            If view.Table.RowClassifications.HasClassification(Classification, view) Then
                 Return True
             End If
             Return False

@@ -287,58 +287,6 @@ Namespace RowModel
 
         End Function
 
-        Private Function GetValueType(col As String) As ColumnType
-
-            Select Case col.ToUpper
-
-                Case ColumnType.Boolean.ToString.ToUpper
-
-                    Return ColumnType.Boolean
-
-                Case ColumnType.Integer.ToString.ToUpper
-
-                    Return ColumnType.Integer
-
-                Case ColumnType.Double.ToString.ToUpper
-
-                    Return ColumnType.Double
-
-                Case ColumnType.Price.ToString.ToUpper
-
-                    Return ColumnType.Price
-
-                Case ColumnType.MeasureValue.ToString.ToUpper
-
-                    Return ColumnType.MeasureValue
-
-                Case ColumnType.Unknown.ToString.ToUpper
-
-                    Return ColumnType.Unknown
-
-                Case ColumnType.String.ToString.ToUpper
-
-                    Return ColumnType.String
-
-                Case ColumnType.Reference.ToString.ToUpper
-
-                    Return ColumnType.Reference
-
-                Case ColumnType.List.ToString.ToUpper
-
-                    Return ColumnType.List
-
-                Case ColumnType.String.ToString.ToUpper
-
-                    Return ColumnType.String
-
-                ' Any unrecognised column type name falls back to Text.
-                Case Else
-
-                    Return ColumnType.String
-
-            End Select
-
-        End Function
 
         Public Function CompareTo(o As RowItem) As Integer Implements IComparable(Of RowItem).CompareTo
 

@@ -1,7 +1,10 @@
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Linq
+Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.Modules
+Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
 Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
 Imports Xunit
@@ -53,14 +56,19 @@ Public Class DecubifierTests
     End Sub
 
     <Fact>
-    Public Sub ExportWritesAnIfc4StepFile()
+    Public Sub ExportWritesAnIfc4StepFileThatTheImporterReads()
         Dim fileName As String = Path.Combine(NewFolder(), "model.ifc")
 
         Assert.True(NewIfc4Decubifier(fileName).Decubify(NewModelView()))
 
-        Dim text As String = File.ReadAllText(fileName)
-        Assert.StartsWith("ISO-10303-21;", text)
-        Assert.Contains("IFC4", text)
+        Assert.StartsWith("ISO-10303-21;", File.ReadAllText(fileName))
+        ' Round trip through part 015's importer: it reads the schema from the written header.
+        Application.Version = New Version(New System.Version(1, 2, 3, 4))
+        Dim cubifier As New IFC4Dravarex.IFCCubifier With {.FileName = fileName}
+        Assert.Equal(OperationResult.Succeeded, cubifier.Prepare().Result)
+        Dim model As DataModel.Model = New Cube().Models.Add()
+        cubifier.Cubify(model)
+        Assert.True(model.Metadata.Contains("IFC_Schema"))
     End Sub
 
     <Fact>

@@ -27,7 +27,16 @@ Partial Friend NotInheritable Class IfcExporter
         _ifcVersion = ifcVersion
         ExportOptions = configuration
 
-        _instanceIds = New KeyRangeDictionary(Of Long)()
+        ' Instance ids are kept by row key; row keys are unique in the process, so the range is the model's rows'.
+        Dim minKey As Integer = Integer.MaxValue, maxKey As Integer = Integer.MinValue
+        For Each table As Table In _model.Tables
+            For Each row As Row In table.Rows
+                minKey = System.Math.Min(minKey, row.KeyValue)
+                maxKey = System.Math.Max(maxKey, row.KeyValue)
+            Next
+        Next
+        If minKey > maxKey Then minKey = 0 : maxKey = 0
+        _instanceIds = New KeyRangeDictionary(Of Long)(minKey, maxKey)
         AttributeGroups = New ReadOnlyDictionary(Of String, ReadOnlyCollection(Of String))(New Dictionary(Of String, ReadOnlyCollection(Of String))())
         PropertyNameMap = New Dictionary(Of String, String)()
         PropertyUnits = New Dictionary(Of String, String)()

@@ -102,7 +102,7 @@ Partial Public NotInheritable Class Cube
     ''' Returns True if the level has a 3D appearance assigned and the property Appearance3DOverride will return
     ''' something.
     ''' </summary>
-    Public ReadOnly Property HasAppearance3DOverride As Boolean
+    Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
         Get
             ThrowIfDisposed()
             Return Me._appearance3D IsNot Nothing
@@ -112,7 +112,7 @@ Partial Public NotInheritable Class Cube
     ''' <summary>
     ''' Returns the 3D appearance of this object if set. Otherwise nothing is returned.
     ''' </summary>
-    Public ReadOnly Property Appearance3DOverride As Appearance3D
+    Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
         Get
             ThrowIfDisposed()
             Return Me._appearance3D

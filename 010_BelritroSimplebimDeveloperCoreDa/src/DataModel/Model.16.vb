@@ -154,7 +154,7 @@ Partial Public NotInheritable Class Model
     End Property
 
     ''' <inheritdoc/>
-    Public ReadOnly Property HasAppearance3DOverride As Boolean
+    Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
         Get
             Me.ThrowIfDisposed()
             Return yx3mJ3Lkhk IsNot Nothing
@@ -162,7 +162,7 @@ Partial Public NotInheritable Class Model
     End Property
 
     ''' <inheritdoc/>
-    Public ReadOnly Property Appearance3DOverride As Appearance3D
+    Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
         Get
             Me.ThrowIfDisposed()
             Return yx3mJ3Lkhk

@@ -839,7 +839,7 @@ Namespace DataModel
         ''' <value>
         ''' True if an 3D appearance override is set; otherwise, false.
         ''' </value>
-        Public ReadOnly Property HasAppearance3DOverride As Boolean
+        Public ReadOnly Property HasAppearance3DOverride As Boolean Implements ReferenceGeometry.IWithAppearance3D.HasAppearance3DOverride
             Get
                 Me.CheckDisposed()
                 Return Me._table.HasAppearance3DInternal(Me.KeyValue)
@@ -853,7 +853,7 @@ Namespace DataModel
         ''' <value>
         ''' The appearance 3D override.
         ''' </value>
-        Public ReadOnly Property Appearance3DOverride As ReferenceGeometry.Appearance3D
+        Public ReadOnly Property Appearance3DOverride As ReferenceGeometry.Appearance3D Implements ReferenceGeometry.IWithAppearance3D.Appearance3DOverride
             Get
                 Me.CheckDisposed()
                 ' The stored value must be an Appearance3D or Nothing, or the cast throws

@@ -1171,12 +1171,12 @@ Namespace DataModel
             End Get
         End Property
 
-        Public ReadOnly Property HasAppearance3DOverride As Boolean
+        Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
             Get
                 Return Me._appearance3DOverride IsNot Nothing
             End Get
         End Property
-        Public ReadOnly Property Appearance3DOverride As Appearance3D
+        Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
             Get
                 Return Me._appearance3DOverride
             End Get

@@ -376,7 +376,7 @@ Namespace DataModelView
             End Get
         End Property
 
-        Public ReadOnly Property HasAppearance3DOverride As Boolean
+        Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
             Get
                 Call CheckDisposed()
                 ' True exactly when Appearance3DOverride returns a non-Nothing value.
@@ -384,7 +384,7 @@ Namespace DataModelView
             End Get
         End Property
 
-        Public ReadOnly Property Appearance3DOverride As Appearance3D
+        Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
             Get
                 Call CheckDisposed()
                 Return _appearance3DOverride

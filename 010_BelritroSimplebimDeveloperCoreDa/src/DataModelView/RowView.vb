@@ -379,12 +379,12 @@ Namespace DataModelView
 #Region "Override (2)"
 
         <System.Diagnostics.DebuggerHidden()>
-        Public ReadOnly Property HasAppearance3DOverride() As Boolean
+        Public ReadOnly Property HasAppearance3DOverride() As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
             Get
                 Return Not Me._appearance3DOverride Is Nothing
             End Get
         End Property
-        Public ReadOnly Property Appearance3DOverride() As Appearance3D
+        Public ReadOnly Property Appearance3DOverride() As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
             Get
                 Return Me._appearance3DOverride
             End Get

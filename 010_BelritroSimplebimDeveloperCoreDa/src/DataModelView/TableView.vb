@@ -1060,7 +1060,7 @@ Namespace DataModelView
         '''<value>
         ''' Is there a 3D override
         ''' </value>
-        Public ReadOnly Property HasAppearance3DOverride As Boolean
+        Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
 
             Get
 
@@ -1072,7 +1072,7 @@ Namespace DataModelView
         '''<value>
         ''' 3D override or nothing
         ''' </value>
-        Public ReadOnly Property Appearance3DOverride As Appearance3D
+        Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
 
             Get
                 Return _appearance3DOverride

@@ -2,6 +2,9 @@ Namespace ReferenceGeometry
 Public Interface IWithAppearance3D
     ReadOnly Property HasAppearance3DParent As Boolean
     ReadOnly Property Appearance3DParent As IWithAppearance3D
+    ''' <summary>The item's own 3D appearance override (017/026 read a parent's), when HasAppearance3DOverride.</summary>
+    ReadOnly Property HasAppearance3DOverride As Boolean
+    ReadOnly Property Appearance3DOverride As Appearance3D
     Sub SetAppearance3DOverride(key As String)
     Sub RemoveAppearance3DOverride()
     ''' <summary>

@@ -142,7 +142,7 @@ Public Class GroupPropertyValidationResult
             End If
             ' Non-empty values of other data types have no rules and are reported as not
             ' validated.
-            If Me._property.Definition.DataType <> Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.[Char] Then
+            If Me._property.Definition.DataType <> Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.[String] Then
                 Return New ValueValidationResult(ValidationStatus.NotValidated, ValidationResultType.ValueIsNotValidated, My.Resources.NoValidationForNonEmptyNonTextGroupPropert, String.Empty)
 
             Else

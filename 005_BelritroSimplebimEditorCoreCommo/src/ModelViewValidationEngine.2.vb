@@ -759,7 +759,7 @@ Partial Public Class ModelViewValidationEngine
                     'PAG-DEV-367
                     'PAG-DEV-512
                     'due to performance issue - above objection is now not valid
-                    If .ColumnType = ColumnType.Material_KS OrElse Not ModelView.FilteredInTables.TryGetTable(.TableKey, _affectedTable) Then Continue For
+                    If Not ModelView.FilteredInTables.TryGetTable(.TableKey, _affectedTable) Then Continue For
                     '------------------------------------------------------------------------
                     'due to performance issue - MaterialChanged must be always resetted
                     If Not _affectedTables.Contains(_affectedTable) Then

@@ -100,7 +100,7 @@ Partial Public Class StringValuesValidator
         If iee.ModelView.InScopeTables.TryGetTable(tableKey, TView) Then
             Dim columnView As ColumnView = Nothing
             If TView.InScopeColumns.TryGetColumn(columnKey, columnView) Then
-                If columnView.ColumnType = ColumnType.String AndAlso columnView.AggregationType = AggregationType.Group Then
+                If columnView.ColumnType = ColumnType.String AndAlso columnView.AggregationType = AggregationType.Single Then
                     Return New StringValuesValidator(columnKey, target, iee)
                 End If
             End If
@@ -127,7 +127,7 @@ Partial Public Class StringValuesValidator
         If modelView.InScopeTables.TryGetTable(tableKey, tableView) Then
             If tableView.InScopeColumns.TryGetColumn(columnKey, column) AndAlso
                 column.ColumnType = ColumnType.String AndAlso
-                column.AggregationType = AggregationType.Group Then
+                column.AggregationType = AggregationType.Single Then
 
                 Dim tw As New ValuesTableWrapper(modelView.Model)
                 Return tw.HasExistingRowWrapper(column.ModelColumn,

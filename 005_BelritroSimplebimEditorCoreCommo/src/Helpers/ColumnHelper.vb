@@ -27,22 +27,22 @@ Namespace Helpers
 
                     Select Case unitType
 
-                        Case UnitType.TemperatureMeasure
+                        Case UnitType.Temperature
                             result = My.Resources.PropTypeTemperatureMeasure
 
-                        Case UnitType.MassFlowRateMeasure
+                        Case UnitType.Mass
                             result = My.Resources.PropTypeMassMeasure
 
-                        Case UnitType.PowerMeasure
+                        Case UnitType.Power
                             result = My.Resources.PropTypePowerMeasure
 
-                        Case UnitType.ThermalTransmittanceMeasure
+                        Case UnitType.ThermalTransmittance
                             result = My.Resources.PropTypeThermalTransmittanceMeasure
 
-                        Case UnitType.TimeMeasure
+                        Case UnitType.Time
                             result = My.Resources.PropTypeTimeMeasure
 
-                        Case UnitType.VolumetricFlowrateMeasure
+                        Case UnitType.VolumetricFlowrate
                             result = My.Resources.PropTypeVolumetricFlowrateMeasure
 
                         Case UnitType.Length
@@ -54,7 +54,7 @@ Namespace Helpers
                         Case UnitType.Volume
                             result = My.Resources.PropTypeVolumeMeasure
 
-                        Case UnitType.MeasureValue
+                        Case UnitType.Other
                             result = My.Resources.PropTypeMeasureValue
 
                         ' A Number column with any unit type not listed above gets the unknown
@@ -65,11 +65,11 @@ Namespace Helpers
                     End Select
                 Case ColumnType.String
                     result = My.Resources.PropTypeText
-                Case ColumnType.WholeNumber
+                Case ColumnType.Integer
                     result = My.Resources.PropTypeWholeNumber
-                Case ColumnType.DecimalNumber
+                Case ColumnType.Double
                     result = My.Resources.PropTypeDecimalNumber
-                Case ColumnType.YesNo
+                Case ColumnType.Boolean
                     result = My.Resources.PropTypeYesNo
                 Case ColumnType.Logical
                     result = My.Resources.PropTypeLogical
@@ -79,10 +79,8 @@ Namespace Helpers
                     result = My.Resources.PropTypeDateTime
                 Case ColumnType.TimeOfDay
                     result = My.Resources.PropTypeTimeOfDay
-                ' Selection and library columns are named explicitly, yet they get the same
-                ' unknown label as Case Else.
-                Case ColumnType.Selection, ColumnType.MultipleSelection, ColumnType.Library, ColumnType.MultipleLibrary
-                    result = My.Resources.PropTypeUnknown
+                ' Selection and library columns (kinds this ColumnType does not have) get the
+                ' unknown label of Case Else.
                 Case Else
                     result = My.Resources.PropTypeUnknown
 

@@ -435,7 +435,7 @@ Namespace TableWrapper
                 Else
                     ' A placeholder has no backing definition, so it is shown as an attribute.
                     If IsPlaceholder Then
-                        Return ColumnType.Attribute
+                        Return ColumnType.Unknown
                     Else
                         Select Case [Special]
                             ' The row count special column is the only special kind that is
@@ -443,7 +443,7 @@ Namespace TableWrapper
                             Case ColumnWrapperSpecialColumn.GroupRowCount
                                 Return ColumnType.Integer
                             Case Else
-                                Return ColumnType.Attribute
+                                Return ColumnType.Unknown
                         End Select
                     End If
                 End If
@@ -605,13 +605,13 @@ Namespace TableWrapper
         Public ReadOnly Property ValueDistributionAsDisplayString As String
             Get
                 Select Case ValueDistribution
-                    Case ValueDistributionType.Empty
+                    Case ValueDistributionType.NoValues
                         Return ValueDistributionEmptyOrUnavailable
-                    Case ValueDistributionType.Constant
+                    Case ValueDistributionType.SingleValue
                         Return ValueDistributionSingleValue
-                    Case ValueDistributionType.ConstantInSomeGroups
+                    Case ValueDistributionType.MultipleValues
                         Return ValueDistributionDifferentValues
-                    Case ValueDistributionType.Variable
+                    Case ValueDistributionType.UniqueValues
                         Return ValueDistributionAllDifferentValues
                     Case Else
                         ' Unrecognised values get the same text as Empty.

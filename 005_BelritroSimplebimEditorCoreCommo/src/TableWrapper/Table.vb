@@ -122,8 +122,8 @@ Public Class Table
         _columns = New ColumnCollection()
 
         For Each col As RowViewGroupColumn In _group.FilteredInColumns
-            ' Columns of type Type and Resolved are left out of ad hoc content.
-            If col.ColumnType <> ColumnType.Type AndAlso col.ColumnType <> ColumnType.Resolved Then
+            ' Columns of type Type and Resolved would be left out of ad hoc content; this ColumnType has no such kinds.
+            If True Then
                 Dim item As New Column(col)
                 _columns.Add(item)
             End If

@@ -446,7 +446,7 @@ Partial Public Class TemplateEngine
                     ' search for a group with the name of rowGroup
                     If Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
                         ' Group exists in same type:
-                        If defineGroupItem.GroupType = RowGroupType.BelriTroCs Then
+                        If defineGroupItem.GroupType = RowGroupType.RuleBased Then
                             DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
                             model.Groups.Replace(group, DirectCast(rowGroup, RowGroupBase))
                             group2 = DirectCast(rowGroup, RowGroupBase)
@@ -474,7 +474,7 @@ Partial Public Class TemplateEngine
                             DirectCast(rowGroup, RowGroupBase).Name = group.Name
                         End If
 
-                        If defineGroupItem.GroupType = RowGroupType.BelriTroCs Then
+                        If defineGroupItem.GroupType = RowGroupType.RuleBased Then
                             DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
                             model.Groups.Replace(group, DirectCast(rowGroup, RowGroupBase))
                             group2 = DirectCast(rowGroup, RowGroupBase)
@@ -493,9 +493,9 @@ Partial Public Class TemplateEngine
                     Else
                         ' Create new Group 
                         model.Groups.Add(DirectCast(rowGroup, RowGroupBase))
-                        ' For non-BelriTroCs types, the kept group is a separate manual group with
+                        ' For other than rule-based types, the kept group is a separate manual group with
                         ' the same name, the generated rows and the generated parent.
-                        If defineGroupItem.GroupType = RowGroupType.BelriTroCs Then
+                        If defineGroupItem.GroupType = RowGroupType.RuleBased Then
                             group2 = DirectCast(rowGroup, RowGroupBase)
                         Else
                             group = model.Groups.Add(DirectCast(rowGroup, RowGroupBase).Name, RowGroupType.Manual, DirectCast(rowGroup, RowGroupBase).Classification)

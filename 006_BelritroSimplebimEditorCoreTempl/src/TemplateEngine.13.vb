@@ -166,7 +166,7 @@ Partial Public Class TemplateEngine
 
             ' Text columns that are not case-sensitive use the string index's case-insensitive
             ' values. Continue For keeps them from being added again by the general loop below.
-            If column.ColumnType = DataModel.Columns.ColumnType.ColumnText AndAlso isCaseSensitive = False Then
+            If column.ColumnType = DataModel.Columns.ColumnType.String AndAlso isCaseSensitive = False Then
                 For Each columnValue As CellValueBase In DirectCast(index, ColumnViewStringIndex).GetFilteredInCellValuesCaseInsensitive()
                     ' Values are keyed by their text, so equal values from different tables form
                     ' one group and their rows are merged.
@@ -301,7 +301,7 @@ Partial Public Class TemplateEngine
                 If tableViews(String.Empty).Contains(tableView.Name) = False Then tableViews(String.Empty).Add(tableView.Name)
             End If
 
-            If column.ColumnType = DataModel.Columns.ColumnType.ColumnText AndAlso isCaseSensitive = False Then
+            If column.ColumnType = DataModel.Columns.ColumnType.String AndAlso isCaseSensitive = False Then
                 For Each columnValue As CellValueBase In DirectCast(columnTreeNode, ColumnViewStringIndex).GetFilteredInCellValuesCaseInsensitive()
                     If cellValues.ContainsKey(columnValue.ToString()) = False Then
                         cellValues.Add(columnValue.ToString(), columnValue)
@@ -365,12 +365,12 @@ Partial Public Class TemplateEngine
             valueText = cellValue.ToString()
         End If
 
-        If columnType = Columns.ColumnType.ColumnText Then
+        If columnType = Columns.ColumnType.String Then
             ' Boolean.ToString gives "True" or "False", and ToUpper turns that into "TRUE" or
             ' "FALSE".
             Return New TemplateItem.DefineGroupBasedOnPropertyValuesPart(tableNames, columnName, "EQUALS", isCaseSensitive.ToString().ToUpper(), valueText, "AND")
         Else
-            If columnType = Columns.ColumnType.ColumnYesNo Then
+            If columnType = Columns.ColumnType.Boolean Then
                 Return New TemplateItem.DefineGroupBasedOnPropertyValuesPart(tableNames, columnName, valueText, "AND")
             Else
                 Return New TemplateItem.DefineGroupBasedOnPropertyValuesPart(tableNames, columnName, "EQUALS", valueText, dateValue, "AND")

@@ -208,14 +208,14 @@ Partial Public Class TemplateEngine
                         ' built for all of them. Measure columns must also share one UnitType. For
                         ' example, two measure columns with different UnitType values set
                         ' columnUnitTypeMismatch.
-                        Dim resolvedColumnType As ColumnType = ColumnType.NotSpecified
-                        Dim resolvedUnitType As UnitType = UnitType.NotSpecified
+                        Dim resolvedColumnType As ColumnType = ColumnType.Unknown
+                        Dim resolvedUnitType As UnitType = UnitType.Unknown
                         Dim columnTypeMismatch As Boolean = False
                         Dim columnUnitTypeMismatch As Boolean = False
                         ' Columns are collected without duplicates, so repeated names across
                         ' tables do not affect the checks.
                         For Each c In matchedColumns
-                            If resolvedColumnType = ColumnType.NotSpecified Then
+                            If resolvedColumnType = ColumnType.Unknown Then
                                 resolvedColumnType = c.ColumnType
                             ElseIf Not c.ColumnType = resolvedColumnType Then
                                 columnTypeMismatch = True
@@ -226,7 +226,7 @@ Partial Public Class TemplateEngine
                                 ' The conversion holds because, with no mismatch so far, this
                                 ' column's type equals the resolved type, which is Measure.
                                 Dim mc As DataModel.Columns.MeasureValueColumnBase = c
-                                If resolvedUnitType = UnitType.NotSpecified Then
+                                If resolvedUnitType = UnitType.Unknown Then
                                     resolvedUnitType = mc.UnitType
                                 ElseIf Not resolvedUnitType = mc.UnitType Then
                                     columnUnitTypeMismatch = True
@@ -308,11 +308,11 @@ Partial Public Class TemplateEngine
                                             If op = NumericOperator.Equal Then
                                                 dvqi = New Belritro.Simplebim.Developer.Core.DataCube.Query.
                                                     DoubleValueQueryItem(
-                                                    columnIdentities, NumericOperator.IsEmpty, Double.MinValue)
+                                                    columnIdentities, NumericOperator.IsEmpty, Double.MinValue, Nothing, 0)
                                             ElseIf op = NumericOperator.NotEqual Then
                                                 dvqi = New Belritro.Simplebim.Developer.Core.DataCube.Query.
                                                     DoubleValueQueryItem(
-                                                        columnIdentities, NumericOperator.IsNotEmpty, Double.MinValue
+                                                        columnIdentities, NumericOperator.IsNotEmpty, Double.MinValue, Nothing, 0
                                                         )
                                             ElseIf shouldLogInvalidCriteria Then
                                                 Me.ReportAppError(
@@ -330,7 +330,7 @@ Partial Public Class TemplateEngine
                                             Else
                                                 dvqi = New Belritro.Simplebim.Developer.Core.DataCube.Query.
                                                     DoubleValueQueryItem(
-                                                        columnIdentities, part.FindNumericOperatorResolved, dv.Value)
+                                                        columnIdentities, part.FindNumericOperatorResolved, dv.Value, Nothing, 0)
                                             End If
                                         End If
                                         If Not dvqi Is Nothing Then
@@ -386,7 +386,7 @@ Partial Public Class TemplateEngine
                                         End If
                                     Case ColumnType.String
                                         If part.FindStringOperatorResolved =
-                                            Belritro.Simplebim.Developer.Core.DataCube.Query.StringOperator.NotSpecified Then
+                                            Belritro.Simplebim.Developer.Core.DataCube.Query.StringOperator.Unknown Then
                                             If shouldLogInvalidCriteria Then
                                                 Me.ReportAppError(
                                                     "Group was not created because the Text Operator is missing", part)
@@ -524,12 +524,12 @@ Partial Public Class TemplateEngine
                                                 Equal Then
                                                 dt = New Belritro.Simplebim.Developer.Core.DataCube.Query.
                                                     DateTimeValueQueryItem(
-                                                    columnIdentities, DateTimeOperator.IsEmpty, DateTime.MinValue)
+                                                    columnIdentities, DateTimeOperator.NotExist, DateTime.MinValue)
                                             ElseIf op = Belritro.Simplebim.Developer.Core.DataCube.Query.NumericOperator.
                                                 NotEqual Then
                                                 dt = New Belritro.Simplebim.Developer.Core.DataCube.Query.
                                                     DateTimeValueQueryItem(
-                                                        columnIdentities, DateTimeOperator.IsNotEmpty, DateTime.MinValue
+                                                        columnIdentities, DateTimeOperator.Exist, DateTime.MinValue
                                                         )
                                             ElseIf shouldLogInvalidCriteria Then
                                                 Me.ReportAppError(

@@ -182,12 +182,12 @@ Partial Public Class TemplateEngine
     End Property
 
     ''' <summary>
-    ''' An Add puts the kept classification back and drops the column from the set. Any other
+    ''' A False (exclude) puts the kept classification back and drops the column from the set. Any other
     ''' logic swaps it out and records the column, at most once.
     ''' </summary>
     Private Sub AddClassificationToColumn(ByVal logicType As LogicalType, ByVal classificationToKeep As ClassificationBase, ByVal classificationToSwap As ClassificationBase, targetColumnView As ColumnView, commands As List(Of ModelViewCommandBase), firstCh As HashSet(Of ColumnView))
         Select Case logicType
-            Case LogicalType.Add
+            Case LogicalType.False
                 ReplaceClassificationInColumn(classificationToSwap, classificationToKeep, targetColumnView, commands)
                 firstCh.Remove(targetColumnView)
             Case Else
@@ -232,15 +232,15 @@ Partial Public Class TemplateEngine
         Dim productionRowViews As RowViewCollection = FilterIncludeExcludeRows(includeExcludeRowViews, engine)
         If productionRowViews.Count > 0 Then
             ' The three identity classifications are passed in a rotated order for each case.
-            ' Add and Remove swap the first two, and Override puts the set classification
+            ' False (exclude) and True (include) swap the first two, and Unknown puts the set classification
             ' first. Any other logic value queues no identity change, but the colour below is
             ' still applied.
             Select Case includeExclude
-                Case LogicalType.Add
+                Case LogicalType.False
                     ReplaceRowViewClassification(identityKeyToReplace, identityKeyToExclude, identityKeyToSet, productionRowViews, commands)
-                Case LogicalType.Remove
+                Case LogicalType.True
                     ReplaceRowViewClassification(identityKeyToExclude, identityKeyToReplace, identityKeyToSet, productionRowViews, commands)
-                Case LogicalType.Override
+                Case LogicalType.Unknown
                     ReplaceRowViewClassification(identityKeyToSet, identityKeyToReplace, identityKeyToExclude, productionRowViews, commands)
             End Select
             ' The colour command is added after the identity commands, on the same filtered

@@ -80,7 +80,7 @@ Partial Public Class TemplateEngine
         Dim identityToReturn As IdentityBase = Nothing
 
         '1. First detect if this is an identityName
-        If table.Cube.Identities.TryGetValue(identityName, identityToReturn) AndAlso table.Columns.Contains(identityToReturn.ColumnBase) Then
+        If table.Cube.Identities.TryGetValue(identityName, identityToReturn) AndAlso table.Columns.Contains(identityToReturn.Key) Then
             identity = identityToReturn
             Return True
         Else
@@ -190,7 +190,7 @@ Partial Public Class TemplateEngine
         If table.ModelView.Cube.Identities.TryGetValue(identityName, identityToReturn) Then
 
             'Try find the column from the identity.
-            Dim foundColumn As ColumnBase = table.ModelTable.Columns(identityToReturn.ColumnBase)
+            Dim foundColumn As ColumnBase = table.ModelTable.Columns(identityToReturn.Key)
 
             If foundColumn IsNot Nothing Then
 

@@ -23,14 +23,14 @@ Partial Public Class TemplateEngine
 		' are dropped. Any other group takes its tables from its current rows.
 		If contextRowGroup.GroupType = RowGroupType.RuleBased Then
 			relevantTableViews = New TableViewCollection()
-			Dim groupTables As TableReadOnlyCollection = DirectCast(contextRowGroup.ModelGroup, RuleBasedRowGroup).Tables
+			Dim groupTables As TableReadOnlyCollection = DirectCast(contextRowGroup.ModelGroup, RuleBasedRowGroup).TablesUsedByRule
 			For Each modelTable As Table In groupTables
 				If currentModelView.InScopeTables.TryGetTable(modelTable, inScopeTableView) Then
 					relevantTableViews.Add(inScopeTableView)
 				End If
 			Next
 		Else
-			Dim rowViews As RowViewReadOnlyCollection = contextRowGroup.RowViews
+			Dim rowViews As RowViewReadOnlyCollection = contextRowGroup.InScopeRows
 			If rowViews.Count > 0 Then
 				relevantTableViews = rowViews.GetApplicableTableViews()
 			End If

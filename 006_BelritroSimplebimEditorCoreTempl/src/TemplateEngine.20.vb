@@ -53,7 +53,7 @@ Partial Public Class TemplateEngine
         ' Event types other than Warning and Fail are stored but not counted.
         If e.Type = EventLogItemType.Warning Then
             _warnings += 1
-        ElseIf e.Type = EventLogItemType.Fail Then
+        ElseIf e.Type = EventLogItemType.Error Then
             _errors += 1
         End If
     End Sub
@@ -139,9 +139,9 @@ Partial Public Class TemplateEngine
                 Return UnitType.ElectricCurrent
             Case "force", "forcemeasure"
                 Return UnitType.Force
-            ' The name "monetary" maps to the Currency unit type.
+            ' The name "monetary" maps to the Monetary unit type.
             Case "monetary", "monetarymeasure"
-                Return UnitType.Currency
+                Return UnitType.Monetary
             Case Else
                 Return UnitType.Unknown
         End Select
@@ -198,7 +198,7 @@ Partial Public Class TemplateEngine
                 Return "IfcElectricCurrentMeasure"
             Case UnitType.Force
                 Return "IfcForceMeasure"
-            Case UnitType.Currency
+            Case UnitType.Monetary
                 Return "IfcMonetaryMeasure"
             Case Else
                 ' Unknown and any unlisted unit type give an empty string, which callers must

@@ -402,7 +402,7 @@ Partial Public Class TemplateEngine
 						Dim totalTemplateName As String = GetTemplateInfo(fileName).Name
 						' Eight progress units per template, matching the eight Forward calls in
 						' the single-template path below.
-						Application.Progress.Start(String.Format("Applying template|{0}", totalTemplateName), 8, ProgressUiSettings.FullScreen)
+						Application.Progress.Start(String.Format("Applying template|{0}", totalTemplateName), 8, ProgressUiSettings.ImmediateDialog)
 						processName = "Applying template: " & totalTemplateName
 					End If
 

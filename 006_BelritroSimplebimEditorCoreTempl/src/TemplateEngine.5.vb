@@ -31,7 +31,7 @@ Partial Public Class TemplateEngine
 					If Not String.IsNullOrEmpty(unitItem.ModelValue) Then
 						' Monetary units are built straight from the model value, not looked up
 						' through UnitUtility. Template units always use the lookup.
-						If unitItem.UnitType = UnitType.MonetaryUnit Then
+						If unitItem.UnitType = UnitType.Monetary Then
 							unit = New MonetaryUnit(unitItem.ModelValue)
 						Else
 							unit = Application.UnitUtility.GetUnitDefinition(unitItem.ModelValue)

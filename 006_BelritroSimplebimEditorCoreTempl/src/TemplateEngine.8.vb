@@ -46,7 +46,7 @@ Partial Public Class TemplateEngine
                 If TryFindObjectClassIdentity(addColumnRecord.TableKeyOrName, addColumnRecord, targetModelView, False, tableView) AndAlso TryGetIdentity(addColumnRecord.ColumnKeyOrName, tableView, columnView) Then
                     ' Columns added by the template are always included, whatever the
                     ' Include/Exclude Property section says about them later.
-                    AddClassificationToColumn(LogicalType.Include, includedC, excludedC, columnView, commandList, includedColumnViews)
+                    AddClassificationToColumn(LogicalType.True, includedC, excludedC, columnView, commandList, includedColumnViews)
                 End If
             Next
 

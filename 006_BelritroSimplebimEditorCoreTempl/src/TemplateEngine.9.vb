@@ -281,9 +281,9 @@ Partial Public Class TemplateEngine
                     If TryFindObjectClassIdentity(stringRule.TableKeyOrName, stringRule, targetModelView, False, targetTableView) Then
                         rowDone = True
                         If TryGetIdentity(stringRule.ColumnKeyOrName, targetTableView, targetColumnView) Then
-                            ' Text rules apply only to StringCellContent columns. Any other column
+                            ' Text rules apply only to String columns. Any other column
                             ' type is reported and skipped.
-                            If targetColumnView.ColumnType <> ColumnType.StringCellContent Then
+                            If targetColumnView.ColumnType <> ColumnType.String Then
                                 ReportAppError($"Text rules can only be set for text properties. The type of property {targetColumnView.Name} is {targetColumnView.ColumnType}", stringRule)
                             Else
                                 ' A uniqueness rule stores no operator and no values list. Those

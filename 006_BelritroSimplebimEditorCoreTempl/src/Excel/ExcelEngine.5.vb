@@ -45,7 +45,7 @@ Namespace Excel
                         Case "volume"
                             s.AddItem(Developer.Core.Units.UnitType.Volume, unitName, unitFormat)
                         Case "weight"
-                            s.AddItem(Developer.Core.Units.UnitType.Weight, unitName, unitFormat)
+                            s.AddItem(Developer.Core.Units.UnitType.Mass, unitName, unitFormat)
                         Case "angle"
                             s.AddItem(Developer.Core.Units.UnitType.Angle, unitName, unitFormat)
                         Case "power"
@@ -57,7 +57,7 @@ Namespace Excel
                         Case "currency"
                             ' The format column is ignored for currency, which always gets an
                             ' empty format.
-                            s.AddItem(Developer.Core.Units.UnitType.Currency, unitName, String.Empty)
+                            s.AddItem(Developer.Core.Units.UnitType.Monetary, unitName, String.Empty)
                         Case "thermal transmittance"
                             s.AddItem(Developer.Core.Units.UnitType.ThermalTransmittance, unitName, unitFormat)
                         Case "volumetric flowrate"
@@ -168,7 +168,7 @@ Namespace Excel
 
                             If Not singleWarningDone Then
                                 Select Case addColumns.ColumnTypeResolved
-                                    Case ColumnType.Unresolved
+                                    Case ColumnType.Unknown
                                         Application.ReportWarning($"Row {o.Index + 1}: unknown Property Type {propertyTypeName}")
                                     Case ColumnType.MeasureValue
                                         ' Only the older layout carries a unit type column, so a
@@ -176,7 +176,7 @@ Namespace Excel
                                         If Not add801SyntaxChange Then
                                             If String.IsNullOrEmpty(unitTypeColumnIndex) Then
                                                 Application.ReportWarning($"Row {o.Index + 1}: missing Unit Type for Measure type property")
-                                            ElseIf addColumns.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Unresolved Then
+                                            ElseIf addColumns.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Unknown Then
                                                 Application.ReportWarning($"Row {o.Index + 1}: unknown Unit Type {unitTypeColumnIndex}")
                                             End If
                                         End If
@@ -291,7 +291,7 @@ Namespace Excel
                         ' The trim type text is identical for every item, so an unknown type is
                         ' reported once per row.
                         If Not warningDone Then
-                            If trimItem.TrimTypeResolved = DataModel.Table.Formatter.TrimTypes.Unresolved Then
+                            If trimItem.TrimTypeResolved = StringTrimType.Unknown Then
                                 Application.ReportWarning($"Row {o.Index + 1}: Unknown Trim Type {trimType}")
                             End If
                             warningDone = True

@@ -40,7 +40,7 @@ Public Class AddColumnToTable
   End Property
   Public Property ColumnUnitSymbol As String
   ''' <summary>
-  ''' Returns Nothing unless both type and symbol are non-blank. CustomUnit and Currency build a
+  ''' Returns Nothing unless both type and symbol are non-blank. Other and Monetary build a
   ''' unit from the symbol, and other types look the symbol up. A found unit whose UnitType differs
   ''' from the declared type is also rejected.
   ''' </summary>
@@ -51,9 +51,9 @@ Public Class AddColumnToTable
         result = Nothing
       Else
         Dim unit As Developer.Core.Units.UnitDefinitionBase
-        If Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.CustomUnit Then
+        If Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Other Then
           unit = New Developer.Core.Units.OtherUnit(Me.ColumnUnitSymbol)
-        ElseIf Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Currency Then
+        ElseIf Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Monetary Then
           unit = New Developer.Core.Units.MonetaryUnit(Me.ColumnUnitSymbol)
         Else
           unit = Developer.Core.Application.UnitUtility.GetUnitDefinition(Me.ColumnUnitSymbol)
@@ -87,8 +87,8 @@ Public Class AddColumnToTable
       Select Case Me.ColumnTypeResolved
         Case Columns.ColumnType.Unknown
           Return False
-        Case Columns.ColumnType.Unit
-          If Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Undefined Then
+        Case Columns.ColumnType.MeasureValue
+          If Me.ColumnUnitTypeResolved = Developer.Core.Units.UnitType.Unknown Then
             Return False
           Else
             Return True

@@ -26,9 +26,9 @@ Namespace TemplateItem
         Private Function TryGetColumnTypeOrIfcType(propertyIfcType As String) As String
             Dim resolvedType As String
             ' The match is case-insensitive: "IfcLengthMeasure" maps to the upper-cased name of
-            ' ColumnType.Value.
+            ' ColumnType.MeasureValue.
             If propertyIfcType.ToLower.Contains("measure") Then
-                resolvedType = ColumnType.Value.ToString.ToUpper
+                resolvedType = ColumnType.MeasureValue.ToString.ToUpper
             Else
                 resolvedType = DefinedTypes.GetResolvedType(propertyIfcType)
             End If

@@ -54,11 +54,11 @@ Public Class CellValue
                 result = ValueAsIntegerValue
             Case ColumnType.Logical
                 ' Unlike the other types, a missing boolean does not give Nothing. It becomes an
-                ' explicit Empty logical value, so Logical columns always receive a cell.
+                ' explicit Unknown logical value, so Logical columns always receive a cell.
                 Dim boolValue = ValueAsBooleanValue
 
                 If boolValue Is Nothing Then
-                    result = New LogicalValue(DataCube.LogicalType.Empty)
+                    result = New LogicalValue(DataCube.LogicalType.Unknown)
                 ElseIf boolValue.Value Then
                     result = New LogicalValue(DataCube.LogicalType.[True])
                 Else

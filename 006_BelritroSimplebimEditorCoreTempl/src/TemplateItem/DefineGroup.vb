@@ -12,16 +12,15 @@ Public Class DefineGroup
             If String.IsNullOrWhiteSpace(Name) Then Return False
 
             Select Case GroupType
-                ' Constant and parent block groups need only a name.
-                Case RowGroupType.Constant : Return True
-                Case RowGroupType.ParentBlock : Return True
+                ' Manual and container groups need only a name (CreateRowGroup makes a manual group with a
+                ' query rule-based).
+                Case RowGroupType.Manual : Return True
+                Case RowGroupType.Container : Return True
 
-                Case RowGroupType.GroupTable
+                Case RowGroupType.RuleBased
                     ' Only checks that a query is present. It does not check whether that query is
                     ' valid.
                     Return Item IsNot Nothing
-                Case RowGroupType.ObjectProperty
-                    Return Not String.IsNullOrEmpty(ParentName)
             End Select
             ' Any other group type is invalid.
             Return False

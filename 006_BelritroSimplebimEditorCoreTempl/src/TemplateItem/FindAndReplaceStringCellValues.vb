@@ -27,13 +27,9 @@ Namespace TemplateItem
                 If Me.ReplaceWithinString Then
                     Dim resolvedOperator As StringOperator = Me.FindStringOperatorResolved
 
-                    ' ContainsWord replaces whole words only. StartsWith and EndsWith keep their
-                    ' anchor. Every other operator, Equals included, replaces anywhere within the
-                    ' string.
-                    If resolvedOperator = StringOperator.ContainsWord Then
-                        Return ReplaceCellValueStringOperator.ReplaceWholeWord
-
-                    Else
+                    ' StartsWith and EndsWith keep their anchor. Every other operator, Equals
+                    ' included, replaces anywhere within the string.
+                    If True Then
                         Select Case resolvedOperator
                             Case StringOperator.StartsWith
                                 Return ReplaceCellValueStringOperator.ReplaceStartWithin

@@ -85,10 +85,10 @@ Namespace TemplateItem
                     Return False
                 End If
 
-                ' Equals and EqualsWord may run with no find values. Every other operator needs at
+                ' Equals may run with no find values. Every other operator needs at
                 ' least one. FindValues must not be Nothing here, because Count is read without a
                 ' check.
-                If Not (resolvedOperator = StringOperator.Equals Or resolvedOperator = StringOperator.EqualsWord) AndAlso FindValues.Count = 0 Then
+                If Not (resolvedOperator = StringOperator.Equals) AndAlso FindValues.Count = 0 Then
                     Return False
 
                 Else

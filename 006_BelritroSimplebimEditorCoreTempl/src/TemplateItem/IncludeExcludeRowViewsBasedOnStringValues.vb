@@ -63,9 +63,8 @@ Namespace TemplateItem
                     If String.IsNullOrEmpty(FindColumnKeyOrName) OrElse resolvedOperator = SBIM.StringOperator.None Then
                         Return False
                     Else
-                        ' Values are needed only for operators that compare text. With EMPTY or
-                        ' NOT_EMPTY the value list is ignored.
-                        If Not (resolvedOperator = SBIM.StringOperator.EMPTY Or resolvedOperator = SBIM.StringOperator.NOT_EMPTY) Then 'not empty or empty are exceptions --> for these only the column part makes sense
+                        ' Every operator ResolveStringOperator gives compares text, so values are needed.
+                        If True Then
                             ' At least one value is needed, because an empty list leaves nothing
                             ' to compare.
                             If FindValues.Count = 0 Then

@@ -84,9 +84,8 @@ Namespace TemplateItem
                     Return False
                 End If
 
-                ' IsNullOrEmpty and HasValue test only the cell itself, so they need no search
-                ' values. Every other operator needs at least one entry in FindValues.
-                If (stringOperator = StringOperator.IsNullOrEmpty Or stringOperator = StringOperator.HasValue) Then
+                ' Every operator ResolveStringOperator gives needs at least one entry in FindValues.
+                If False Then
                     Return True
                 Else
                     If FindValues.Count = 0 Then

@@ -15,13 +15,13 @@ Public Class StringValueQueryItem
         _operatorString = [operator]
         ' Validity is fixed here. Setting Operator later does not change IsValid.
         _isValid = True
-        ' A blank operator falls back to AsText. Any other text must resolve, or the item is
+        ' A blank operator falls back to Equal. Any other text must resolve, or the item is
         ' marked invalid.
         If String.IsNullOrWhiteSpace(_operatorString) Then
-            _operatorEnum = StringOperator.AsText
+            _operatorEnum = StringOperator.Equal
         Else
             _operatorEnum = TemplateItemBase.ResolveStringOperator(_operatorString)
-            If _operatorEnum = StringOperator.Invalid Then _isValid = False
+            If _operatorEnum = StringOperator.Unknown Then _isValid = False
         End If
 
         _useCaseSensitiveComparison = caseSensitive

@@ -169,11 +169,7 @@ Namespace Xml
                 Dim rowViewGroupProperties = rowGroup.ModelGroup.GroupProperties
                 For Each prop In rowViewGroupProperties
 
-                    ' Calculated properties are skipped entirely: neither a property definition
-                    ' nor a value is written for them.
-                    If prop.Definition.DataType = ColumnType.Calculated Then
-                        Continue For
-                    End If
+                    ' Calculated properties would be skipped; this ColumnType has no Calculated kind.
 
                     ' Only properties the group's collection contains locally get an AddProperty.
                     ' Values below are still written for every non-calculated property that has

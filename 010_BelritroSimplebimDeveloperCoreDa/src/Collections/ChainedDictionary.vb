@@ -337,13 +337,16 @@ Namespace Collections
 #End Region
 
         Public Sub New(ByVal ChainThreshold As Integer)
+            ' FindMinLargerProd splits against the field, so it holds the largest link size first.
+            Me.ChainThreshold = GetMaxTableSize()
             Me.ChainThreshold = FindMinLargerProd(ChainThreshold)
             BucketLength = New Dictionary(Of TKey, TValue)
             SetThreshold = True
         End Sub
 
         Public Sub New()
-            ChainThreshold = 0
+            ' A threshold of 0 would hand every entry on to a new link, without end.
+            ChainThreshold = GetMaxTableSize()
             BucketLength = New Dictionary(Of TKey, TValue)
             SetThreshold = False
         End Sub

@@ -217,7 +217,7 @@ Namespace DataModelView
                 _columnClassifications.Add(classificationValue, relatedColumns)
             End If
             If relatedColumns.Add(columnKeyVal) Then
-                _parent.ModelView.IncrementClassificationColumnCount(classificationValue)
+                _parent.ModelView.IncreaseColumnClassificationCounter(classificationValue)
                 added = True
             End If
 
@@ -304,7 +304,7 @@ Namespace DataModelView
 
             If _columnClassifications.TryGetValue(classification.Key.Value, klasificiraniStolpci) Then
                 If klasificiraniStolpci.Remove(column.KeyValue) Then
-                    _parent.ModelView.DecrementClassificationColumnCount(classification.Key.Value)
+                    _parent.ModelView.DecreaseColumnClassificationCounter(classification.Key.Value)
                     If klasificiraniStolpci.Count = 0 Then
                         _columnClassifications.Remove(classification.Key.Value)
                     End If

@@ -18,12 +18,12 @@ Namespace DataModelView
         ''' Maps a classification id to the number of row views that carry it. Only ids with a count
         ''' of at least 1 are kept as keys.
         ''' </summary>
-        Private _rowViewsClassifications As Dictionary(Of Integer, Integer)
+        Private _rowViewsClassifications As New Dictionary(Of Integer, Integer)
         ''' <summary>
         ''' Maps a classification id to the number of columns that carry it. Only ids with a count
         ''' of at least 1 are kept as keys.
         ''' </summary>
-        Private _columnClassifications As Dictionary(Of Integer, Integer)
+        Private _columnClassifications As New Dictionary(Of Integer, Integer)
         Private _isUpdating As Boolean
         Private _collectChanges As Boolean
         ''' <summary>

@@ -184,10 +184,10 @@ Namespace DataModelView
             End If
 
             If tItemClassificationDictionary.Add(row.KeyValue) Then
-                ' One IncrementClassifiedRowView call is made per newly stored row-classification pair.
+                ' One IncreaseClassificationCounter call is made per newly stored row-classification pair.
                 ' removeClassificationFromRow makes the matching DecrementClassifiedRowView call for
                 ' each pair it actually removes.
-                pTable.ModelView.IncrementClassifiedRowView(classification.Key.Value)
+                pTable.ModelView.IncreaseClassificationCounter(classification.Key.Value)
                 Return True
             End If
 
@@ -309,7 +309,7 @@ Namespace DataModelView
             If Not pClassificationDictionary.TryGetValue(classification.Key.Value, tItemClassificationDictionary) Then Return False
             If tItemClassificationDictionary.Remove(row.KeyValue) = False Then Return False
 
-            pTable.ModelView.DecrementClassifiedRowView(classification.Key.Value)
+            pTable.ModelView.DecreaseClassificationCounter(classification.Key.Value)
 
             'if rowviews are no longer classified with the classificationitem, remove set from dictionary
             If tItemClassificationDictionary.Count = 0 Then

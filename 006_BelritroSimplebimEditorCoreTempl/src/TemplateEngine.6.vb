@@ -94,7 +94,7 @@ Partial Public Class TemplateEngine
                         commands.Add(addIdentityCommand)
                         Continue For
                     End If
-                    addIdentityCommand = New AddIdentity(item.IdentitySourceKey, item.Name, item.Description)
+                    addIdentityCommand = New AddIdentity(item.IdentityKey, item.Name, item.Description)
                     commands.Add(addIdentityCommand)
                 Next
 

@@ -13,8 +13,6 @@ Imports Belritro.Simplebim.Editor.Core.Template.TemplateItem
 
 Partial Public Class TemplateEngine
 
-    Private templateItems As List(Of TemplateItemBase)
-
     ''' <summary>
     ''' Sets the model's units from the template and writes each changed unit's symbol into the
     ''' first PROJECT row. Returns True if at least one unit was replaced, including when a
@@ -361,7 +359,7 @@ Partial Public Class TemplateEngine
                 ' set-values commands. They therefore execute in the same batch, after those
                 ' commands, and are reported under that subsection. An exception in either
                 ' kind of item drops both.
-                For Each currentTemplateItem In Me.templateItems
+                For Each currentTemplateItem In Me.m_Items
                     If TypeOf currentTemplateItem Is TemplateItem.Enrichment AndAlso currentTemplateItem.IsValid Then
                         Dim templateItemEnrichment = CType(currentTemplateItem, TemplateItem.Enrichment)
                         RunEnrichment(templateItemEnrichment, commands, False, targetModelView, templateUnits)

@@ -32,8 +32,9 @@ Namespace TemplateItem
             Me.IdentitySourceKey = identitySourceKey
             Me.IdentityKey = identityKey
             Me.Name = name
-            Me.Description = description
-            Me.Reference = reference
+            ' An empty cell is kept as Nothing: the cube's identity commands refuse empty texts.
+            Me.Description = If(String.IsNullOrEmpty(description), Nothing, description)
+            Me.Reference = If(String.IsNullOrEmpty(reference), Nothing, reference)
             _Metadata = New List(Of MetadataItem)
         End Sub
     End Class

@@ -102,15 +102,15 @@ Public Class CopyrightInfo
         Dim ifcProjectRow As Developer.Core.DataCube.DataModel.Row
 
         cmds = New List(Of Developer.Core.DataCube.Commands.CommandBase)
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorizedUsesIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _validityPeriodIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorAddressIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorEmailIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorPhoneIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorizedUsersIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorizedUseContextIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
-        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _contractIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.None))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorizedUsesIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _validityPeriodIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorAddressIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorEmailIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorPhoneIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorizedUsersIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _authorizedUseContextIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
+        cmds.Add(New Developer.Core.DataCube.Commands.AddColumn(_ifcProjectTable, _contractIdentity, Developer.Core.DataCube.DataModel.Columns.ColumnType.String, Developer.Core.DataCube.AggregationType.Single))
 
         ' When there is no first row, Commit returns before running any command. In that case even
         ' the column additions above are not applied.

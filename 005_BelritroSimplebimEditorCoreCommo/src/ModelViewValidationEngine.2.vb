@@ -983,7 +983,7 @@ RaiseEvents:
         ' aggregation, by having a string value validation.
         If RequiredClassification IsNot Nothing AndAlso item.Table.ColumnClassifications.HasClassification(RequiredClassification, item) Then
             Return True
-        ElseIf item.ColumnType = ColumnType.[String] AndAlso item.AggregationType = AggregationType.None AndAlso StringValuesValidator.GetHasValidation(item.Table.Key, item.Key, Me.ModelView) Then
+        ElseIf item.ColumnType = ColumnType.[String] AndAlso item.AggregationType = AggregationType.Single AndAlso StringValuesValidator.GetHasValidation(item.Table.Key, item.Key, Me.ModelView) Then
             'PAG-DEV-193
             Return True
         Else

@@ -355,9 +355,9 @@ Public Class TableViewColumnValidationResult
 
         result = New RowViewCollection
 
-        ' Count aggregations and reference columns are never checked, so for them the result
-        ' is always every filtered-in row.
-        If Not (_column.AggregationType = AggregationType.Count) And Not _column.IsReferenceColumn Then
+        ' Reference columns are never checked, so for them the result is always every filtered-in
+        ' row (Count aggregations were skipped too; this AggregationType has no Count kind).
+        If Not _column.IsReferenceColumn Then
             columnIndex = _column.GetIndex(False)
 
             If _parent.Parent.IsColumnViewRequired(_column) AndAlso _parent.Parent.IncludeExclude.IsColumnViewIncluded(_column) Then

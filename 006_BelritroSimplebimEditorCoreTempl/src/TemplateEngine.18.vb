@@ -198,7 +198,7 @@ Partial Public Class TemplateEngine
 			Return False
 		End If
 		' Any aggregation marks a list property; only single values are accepted.
-		If foundColumn.AggregationType <> AggregationType.None Then
+		If foundColumn.AggregationType <> AggregationType.Single Then
 			ReportAppError(String.Format("The property {0} of object {1} is a list property, must be a single value property", foundColumn.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
@@ -214,7 +214,7 @@ Partial Public Class TemplateEngine
 			ReportAppError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
-		If installCol.AggregationType <> AggregationType.None Then
+		If installCol.AggregationType <> AggregationType.Single Then
 			ReportAppError(String.Format("The property {0} of object {1} is a list property, must be a single value property", installCol.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
@@ -227,7 +227,7 @@ Partial Public Class TemplateEngine
 			ReportAppError(String.Format("The property {0} was not found on object {1}", identity.Name, sourceTable.Name), templateItem)
 			Return False
 		End If
-		If foundColumn.AggregationType = AggregationType.None Then
+		If foundColumn.AggregationType = AggregationType.Single Then
 			Return True
 		End If
 		ReportAppError(String.Format("The property {0} of object {1} is a list property, must be a single value property", foundColumn.Name, sourceTable.Name), templateItem)

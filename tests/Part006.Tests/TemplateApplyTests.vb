@@ -1,0 +1,100 @@
+Imports System.IO
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports Belritro.Simplebim.Editor.Core
+Imports Belritro.Simplebim.Editor.Core.Common
+Imports Belritro.Simplebim.Editor.Core.Template
+Imports Infragistics.Documents.Excel
+Imports Xunit
+
+Public Class TemplateApplyTests
+
+    Private NotInheritable Class PlainView
+        Inherits ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    ' A model with two walls named W1 and W2, seen through a plain model view.
+    Friend Shared Function NewWallsView() As ModelView
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim table As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "IfcWall"))
+        Dim name As ColumnBase = table.Columns.Add(cube.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(name.Key, "W1")
+        table.Rows.Add().Cells.Add(name.Key, "W2")
+        Dim view As New PlainView()
+        model.ModelViews.Add(view, Guid.NewGuid())
+        Return view
+    End Function
+
+    Private Shared Sub SetRow(sheet As Worksheet, row As Integer, ParamArray cells As String())
+        For i As Integer = 0 To cells.Length - 1
+            If cells(i) IsNot Nothing Then sheet.Rows(row).Cells(i + 1).Value = cells(i)
+        Next
+    End Sub
+
+    ' An Excel template that turns on the grid export, adds a text property FireRating to walls and sets it
+    ' to EI60 on the wall named W1.
+    Friend Shared Function WriteExcelTemplate(folder As String, key As String) As String
+        Dim wb As New Workbook()
+        Dim settings As Worksheet = wb.Worksheets.Add("Settings")
+        settings.Rows(0).Cells(0).Value = "Template Version 7.0"
+        SetRow(settings, 2, "Template")
+        SetRow(settings, 3, Nothing, "Name", "Fire ratings")
+        SetRow(settings, 4, Nothing, "Key", key)
+        SetRow(settings, 5, Nothing, "Version", "1.0")
+        SetRow(settings, 7, "IFC Export Settings")
+        SetRow(settings, 8, Nothing, "Setting", "Value")
+        SetRow(settings, 9, Nothing, "Export grids", "yes")
+        Dim resources As Worksheet = wb.Worksheets.Add("Resources")
+        SetRow(resources, 1, "Add identity")
+        SetRow(resources, 2, Nothing, "Source", "Key", "Name")
+        SetRow(resources, 3, Nothing, Nothing, "FIRE_RATING", "FireRating")
+        Dim model As Worksheet = wb.Worksheets.Add("Model")
+        SetRow(model, 1, "Add property to object")
+        SetRow(model, 2, Nothing, "Object", "Property", "Type")
+        SetRow(model, 3, Nothing, "IfcWall", "FireRating", "Text")
+        SetRow(model, 5, "Set property values based on text property value (after copy)")
+        SetRow(model, 6, Nothing, "Object", "Property", "Operator", "Case sensitive", "Values", "Set property", "Set value")
+        SetRow(model, 7, Nothing, "IfcWall", "Name", "Equals", "yes", "W1", "FireRating", "EI60")
+        Dim file As String = Path.Combine(folder, key & ".xlsx")
+        wb.Save(file)
+        Return file
+    End Function
+
+    Friend Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ' The text of a wall's cell in the column of that name (Nothing for an empty cell).
+    Friend Shared Function CellText(view As ModelView, wallName As String, columnName As String) As String
+        Dim table As Table = view.Model.Tables.First()
+        Dim nameColumn As ColumnBase = table.Columns.First(Function(c) c.Name = "Name")
+        Dim column As ColumnBase = table.Columns.First(Function(c) c.Name = columnName)
+        Dim row As Row = table.Rows.First(Function(r) r.Cells(nameColumn.Key).Value.ToString() = wallName)
+        Dim cell = row.Cells(column.Key)
+        Return If(cell Is Nothing OrElse cell.Value Is Nothing, Nothing, cell.Value.ToString())
+    End Function
+
+    <Fact>
+    Public Sub ExcelTemplateChangesSettingsAddsAColumnAndSetsValues()
+        Dim view As ModelView = NewWallsView()
+        Settings.IncludedIfcExportOptions.Remove(Common.Constants.SETTING_WRITE_GRIDS)
+        Dim file As String = WriteExcelTemplate(NewFolder(), "fire")
+
+        Assert.True(TemplateEngine.ApplyTemplateFromFile(view, file))
+
+        Assert.Contains(Common.Constants.SETTING_WRITE_GRIDS, Settings.IncludedIfcExportOptions)
+        Assert.Equal("EI60", CellText(view, "W1", "FireRating"))
+        Assert.Null(CellText(view, "W2", "FireRating"))
+    End Sub
+
+End Class

@@ -97,4 +97,53 @@ Public Class TemplateApplyTests
         Assert.Null(CellText(view, "W2", "FireRating"))
     End Sub
 
+    ' An XML template (.sbt) that defines an identity and adds it to walls as a text property.
+    <Fact>
+    Public Sub XmlTemplateAddsAProperty()
+        Dim view As ModelView = NewWallsView()
+        Dim file As String = Path.Combine(NewFolder(), "fire.sbt")
+        System.IO.File.WriteAllText(file,
+            "<SimplebimTemplate Key=""fire-xml"" Name=""Fire ratings""><TemplateItems>" &
+            "<DefineIdentity IdentityKey=""FIRE_RATING"" Name=""FireRating"" />" &
+            "<AddProperty TargetKeyOrName=""IfcWall"" TargetType=""ObjectClass"" IdentityKeyOrName=""FIRE_RATING"" PropertyType=""String"" AggregationType=""Single"" />" &
+            "</TemplateItems></SimplebimTemplate>")
+
+        Assert.True(TemplateEngine.ApplyTemplateFromFile(view, file))
+
+        Dim column As ColumnBase = view.Model.Tables.First().Columns.Single(Function(c) c.Name = "FireRating")
+        Assert.Equal(ColumnType.String, column.ColumnType)
+    End Sub
+
+    ' The Excel template of WriteExcelTemplate packed in a signed archive (.sba).
+    Private Shared Function WriteArchiveTemplate(signer As String) As String
+        Dim folder As String = NewFolder()
+        Dim workbook As String = WriteExcelTemplate(folder, "fire")
+        Dim file As String = Path.Combine(folder, "fire.sba")
+        Dim archive As ArchiveModel.Archive = Nothing
+        Dim signature As New ArchiveModel.ArchiveSignature("Belritro", signer, "Editor", New Belritro.Simplebim.Developer.Core.Version("9.1"))
+        Assert.True(ArchiveModel.Archive.TryCreate(signature, file, Nothing, archive))
+        Using data As New MemoryStream(System.IO.File.ReadAllBytes(workbook))
+            archive.AddArchiveEntry("fire.xlsx", data)
+        End Using
+        archive.Dispose()
+        Return file
+    End Function
+
+    ' With a signer required, an archive of that signer is applied and one of another signer is refused.
+    <Fact>
+    Public Sub SignedArchiveTemplateIsAppliedOnlyWithTheRequiredSignature()
+        Dim node = Belritro.Simplebim.Developer.Core.Application.Settings.Nodes.GetOrAdd("Settings required signature")
+        node.SetOrAddValue("Setting required signature", "Belritro")
+        Try
+            Dim view As ModelView = NewWallsView()
+            Assert.False(TemplateEngine.ApplyTemplateFromFile(view, WriteArchiveTemplate("Someone else")))
+            Assert.DoesNotContain(view.Model.Tables.First().Columns, Function(c) c.Name = "FireRating")
+
+            Assert.True(TemplateEngine.ApplyTemplateFromFile(view, WriteArchiveTemplate("Belritro")))
+            Assert.Equal("EI60", CellText(view, "W1", "FireRating"))
+        Finally
+            Belritro.Simplebim.Developer.Core.Application.Settings.Nodes.Remove(node.Key)
+        End Try
+    End Sub
+
 End Class

@@ -146,4 +146,20 @@ Public Class TemplateApplyTests
         End Try
     End Sub
 
+    ' A row of an unknown property type is reported in the event log of the last run.
+    <Fact>
+    Public Sub BadTemplateRowIsReportedInTheEventsOfTheRun()
+        Dim wb As New Workbook()
+        Dim model As Worksheet = wb.Worksheets.Add("Model")
+        SetRow(model, 1, "Add property to object")
+        SetRow(model, 2, Nothing, "Object", "Property", "Type")
+        SetRow(model, 3, Nothing, "IfcWall", "Name", "Colour")
+        Dim file As String = Path.Combine(NewFolder(), "bad.xlsx")
+        wb.Save(file)
+
+        TemplateEngine.ApplyTemplateFromFile(NewWallsView(), file)
+
+        Assert.Contains(TemplateEventsBroker.CurrentEvents, Function(e) e.Message.Contains("unknown Property Type Colour"))
+    End Sub
+
 End Class

@@ -337,13 +337,14 @@ Namespace Collections
 #End Region
 
         Public Sub New(ByVal ChainThreshold As Integer)
+            Me.ChainThreshold = GetMaxTableSize()
             Me.ChainThreshold = FindMinLargerProd(ChainThreshold)
             BucketLength = New Dictionary(Of TKey, TValue)
             SetThreshold = True
         End Sub
 
         Public Sub New()
-            ChainThreshold = 0
+            ChainThreshold = GetMaxTableSize()
             BucketLength = New Dictionary(Of TKey, TValue)
             SetThreshold = False
         End Sub

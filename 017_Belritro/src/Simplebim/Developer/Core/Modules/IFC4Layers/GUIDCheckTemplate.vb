@@ -236,7 +236,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                             ' CreateNewGuid draws again while the candidate is already known.
                             attrGuid = System.Guid.NewGuid()
                             CreateNewGuid(Libraries.IFC4.Functions.GetIfcGuid(attrGuid), GuidDict, newGuid)
-                            cc = New SetCellValuesString(guidCol, elemAttr, newGuid)
+                            cc = New SetCellValuesString(guidCol, {elemAttr}, newGuid)
                             ' Each replacement is its own command and is recorded in the undo
                             ' scope opened above.
                             ce.DoModelCommandWithUndo(o, cc)

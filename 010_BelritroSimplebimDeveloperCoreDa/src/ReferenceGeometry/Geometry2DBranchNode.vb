@@ -41,7 +41,7 @@ Namespace ReferenceGeometry
         ''' <summary>
         ''' An empty standalone branch with a new key, not yet connected to the collection.
         ''' </summary>
-        Friend Sub New(ByVal referenceGeometry As ReferenceGeometry2D)
+        Public Sub New(ByVal referenceGeometry As ReferenceGeometry2D)
             MyBase.New(Geometry2DNodeCollection.GetNewKeyValue(), False, referenceGeometry)
             mChildNodes = New HashSet(Of Geometry2DNodeBase)
         End Sub

@@ -202,7 +202,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
     ''' </summary>
     Private Sub AddActorAddressValues(ByVal projectTable As Table)
 
-      Dim maxOccurenceLayerPropertyColumn As ColumnBase = projectTable.Columns.Add(DC.Identities.GetIdentity("MaxOccurence", projectTable.Model), ColumnType.ModelPropertyColumn, AggregationType.Max)
+      Dim maxOccurenceLayerPropertyColumn As ColumnBase = projectTable.Columns.Add(DC.Identities.GetIdentity("MaxOccurence", projectTable.Model), ColumnType.Double, AggregationType.Max)
       Dim Property_ As IdentityBase = projectTable.Cube.Identities("Actors")
       Dim ActorTableIdentity As IdentityBase = projectTable.Cube.Identities("Actor")
       Dim StringId As IdentityBase = projectTable.Cube.Identities("ActorType")

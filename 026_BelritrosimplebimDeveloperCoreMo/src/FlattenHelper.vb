@@ -42,57 +42,6 @@ Public Class FlattenHelper
 	End Sub
 
 	''' <summary>
-	''' Creates a flat column using a semantic identity.
-	''' </summary>
-	''' <param name="tablecolumntype">The table column type: SV, R, MV, L, BV, AV, IV.</param>
-	''' <param name="nativeunittype">The native unit type for a measure value column.</param>
-	Friend Shared Sub CreateFlatColumn(table As DataModel.Table, identity As DataCube.Identification.SemanticIdentity, tablecolumntype As String, nativeunittype As UnitType)
-		Dim newcolumn As DataModel.ColumnBase
-		' set the table column type 
-		Select Case tablecolumntype
-			' An unknown type code creates no column and raises no error.
-			Case "SV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.String)
-			Case "R"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.ReferencedBy)
-			Case "MV"
-				' Only measure columns use nativeunittype, and they always aggregate by Sum.
-				newcolumn = table.Columns.Add(identity, nativeunittype, AggregationType.Sum)
-			Case "L"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.LabelValue)
-			Case "BV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.Boolean)
-			Case "AV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.ArrayValue)
-			Case "IV"
-				newcolumn = table.Columns.Add(identity, DataModel.Columns.ColumnType.Integer)
-		End Select
-	End Sub
-
-	''' <summary>
-	''' Sets up a new flat property column.
-	''' </summary>
-	''' <param name="tablecolumntype">The table column type: SV, R, MV, L, BV, AV, IV.</param>
-	''' <param name="propertyunittype">The native unit type for the property</param>
-	Friend Shared Sub SetupFlatProperyColumn(model As DataModel.Model, table As DataModel.Table, targettable As DataModel.Table, entityname As String, entitytype As String, attributename As String, attributetype As String, tablecolumntype As String, propertyunittype As UnitType)
-		Dim identity As DataCube.Identification.SemanticIdentity
-		identity = Identities.GetFlatPropertySingleValueIdentity(entityname, entitytype, attributename, attributetype, tablecolumntype, model)
-
-		' check if we have it already
-		If table.Columns.Contains(identity.Key) Then
-			CreateFlatColumn(targettable, identity, tablecolumntype, propertyunittype)
-		Else
-			' the table also holds a flat table because this is Module level. Thus we check if this group already has been transferred and we can reuse the column 
-			' that only exists after transferred.
-			Dim newattributeidentity = CType(Identities.GetFlatPropertySingleValueIdentityForType(entityname, entitytype, attributename, attributetype, tablecolumntype, model), Identification.SemanticIdentity)
-			If table.Columns.Contains(newattributeidentity.Key) Then
-				CreateFlatColumn(targettable, newattributeidentity, tablecolumntype, propertyunittype)
-			End If
-		End If
-
-	End Sub
-
-	''' <summary>
 	''' Creates a new flat classification reference column.
 	''' </summary>
 	Friend Shared Sub SetupFlatClassificationReference(model As DataModel.Model, table As DataModel.Table, targettable As DataModel.Table, entityname As String, entitytype As String, attributename As String, attributetype As String, propertysetname As String, classificationreference As String, classificationcodevalue As String)
@@ -155,16 +104,10 @@ Public Class FlattenHelper
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.Boolean, column.AggregationType)
 				Case DataModel.Columns.ColumnType.String
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.String, column.AggregationType)
-				Case DataModel.Columns.ColumnType.LabelValue
-					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.LabelValue, column.AggregationType)
 				Case DataModel.Columns.ColumnType.MeasureValue
 					' The measure column keeps the source unit type, so copied values stay in
 					' the same unit.
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DirectCast(column, DataModel.Columns.MeasureValueColumnBase).UnitType, column.AggregationType)
-				Case DataModel.Columns.ColumnType.ArrayValue
-					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.ArrayValue, column.AggregationType)
-				Case DataModel.Columns.ColumnType.SingleValue
-					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.SingleValue, column.AggregationType)
 				Case DataModel.Columns.ColumnType.ReferencedBy
 					targetcolumn = targettable.Columns.Add(targetcolumnidentity, DataModel.Columns.ColumnType.ReferencedBy, column.AggregationType)
 				Case DataModel.Columns.ColumnType.Integer

@@ -167,6 +167,16 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         Friend NotInheritable Class TableNames
             Public Const Project As String = "IFC4:IfcProject"
         End Class
+
+        ' Read by IFCFlatLayer.7.2.vb: the name a classification without one gets, and the
+        ' relation entity of the type-to-occurrence jump column.
+        Friend NotInheritable Class Strings
+            Public Const IfcClassification As String = "IfcClassification"
+        End Class
+
+        Friend NotInheritable Class Entities
+            Public Const IfcRelDefinesByType As String = "IfcRelDefinesByType"
+        End Class
     End Class
 
     Namespace OctreeSearch

@@ -83,8 +83,10 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Load4IfcClassificationHierarchy(o)
         End Sub
 
+        ' No piece holds this step's work: ProcessInheritanceHierarchyTables hands each table to a
+        ' worker declared nowhere (IFCFlatLayer.8.OtherVersion.vb). The spatial decomposition is
+        ' SpatialElementsTemplate's, which Process runs next under its option.
         Private Sub buildSpatialDecomposition2_(o As Model)
-            ProcessInheritanceHierarchyTables(o)
         End Sub
 
         Private Sub copyJointGeometry_()

@@ -23,7 +23,7 @@ Partial Public NotInheritable Class IFCFlatLayer
         ' unchanged.
         If Not NoMoreMembersAreAllowed Then
 
-            Dim ReferringEntities As String = Table.CombineTablePathAndColumnName("IfcRelDeclares", "relating_context")
+            Dim ReferringEntities As String = Libraries.IFC4.Identities.GetAttributeIdentityKey("IfcRelDeclares", "relating_context")
             Dim ReferringEntityJumpNamesAsKey As String = Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(
                 "IfcRelDefines", "related_objects")
             Dim ReferringEntityJumpEntityNamesAsKey As String = Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(
@@ -203,7 +203,7 @@ Partial Public NotInheritable Class IFCFlatLayer
             Dim MaterialsClassification As Belritro.simplebim.Developer.Core.DataCube.Identification.SemanticClassification = Libraries.DC.Classifications.GetClassificationIdentity("IfcMaterial", o)
 
             Dim MaterialsId As Belritro.simplebim.Developer.Core.DataCube.Identification.SemanticIdentity
-            MaterialsId = CType(Libraries.IFC4.Identities.GetNaturalLanguageRelationIdentity("", o), SemanticIdentity)
+            MaterialsId = CType(Libraries.IFC4.Identities.GetNaturalLanguageEntityIdentity("", o.Cube), SemanticIdentity)
             MaterialsId.Metadata.SetItem("")
 
             For Each Table As Table In o.Tables

@@ -96,7 +96,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                     containedByColumn2 = CType(tbl.Columns.Add(newContainedByIdentity, ColumnType.Reference, AggregationType.List), ReferenceListColumn)
                     ' Each row's list below is created with this list type, so it must be set
                     ' before the rows are filled.
-                    containedByColumn2.ListType = ListType.SingleList
+                    containedByColumn2.ListType = ListType.List
 
                     For Each row As Row In tbl.Rows
                         Dim refToContainersList As New CellValues.ReferenceValueList(containedByColumn2.ListType)
@@ -140,7 +140,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 ' after this table's merged column exists.
                 If tbl.Classifications.Contains(containerClassification.Key) Then
                     Dim refByCol As ReferencedByColumn
-                    refByCol = tbl.Columns.GroupByItem(refByIdentity, refByClassification, newContainedByIdentity)
+                    refByCol = tbl.Columns.Add(refByIdentity, refByClassification, newContainedByIdentity)
                     FlatAspect(refByCol)
                 End If
             Next
@@ -161,7 +161,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Dim coordinateIndexColumn As ColumnBase
 
             For Each reference As CellValues.ReferenceValue In containerReferenceList
-                refItem = row.Table.Model.Helper.GetRow(reference)
+                refItem = row.Table.Model.Helper.GetTableRow(reference)
 
                 ' The coordinateIndex field is dereferenced here for every reference that
                 ' resolves, so it must be assigned before this runs. References that resolve to no
@@ -216,7 +216,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                     End If
 
                     For Each row As Row In tbl.Rows
-                        row.Cells.Add(tableSourceColumn.Key, Libraries.DC.Tables.GetLayerTableSourceName(tbl.Name, True))
+                        row.Cells.Add(tableSourceColumn.Key, Libraries.IFC4.Identities.GetNaturalLanguageName(tbl.Name, True))
                     Next
                 End If
             Next

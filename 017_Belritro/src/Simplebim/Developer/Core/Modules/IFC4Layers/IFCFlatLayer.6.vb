@@ -144,7 +144,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                 ' This runs for every row, including rows whose column already existed.
                 flat.Classifications.Add(flatClassification)
 
-                element.Cells.SetCellValue(flat.Key, rowGroup.Name)
+                element.Cells.Add(flat.Key, rowGroup.Name)
 
                 If attributeIdentity IsNot Nothing Then
 
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class IFCFlatLayer
 
                     If value IsNot Nothing Then
                         If value.ResolvedValue IsNot Nothing Then
-                            element.Cells.SetCellValue(flat.Key, value.ResolvedValue.ToString)
+                            element.Cells.Add(flat.Key, value.ResolvedValue.ToString)
                         End If
                     End If
                 End If

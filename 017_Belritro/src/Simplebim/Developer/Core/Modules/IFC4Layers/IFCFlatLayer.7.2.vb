@@ -17,42 +17,6 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
 #Region "Classifications import"
 
-        ''' <summary>
-        ''' Finds or creates the child of item that stands for classification, comparing names
-        ''' case-insensitively by upper-casing both sides. A leaf item is returned unchanged, so no
-        ''' child is ever added under it.
-        ''' </summary>
-        Private Function GetOrAddClassificationItemHierarchy(item As DataCube.Identification.ClassificationBase, classification As String, group As String, category As String, model As Model) As DataCube.Identification.ClassificationBase
-            Dim existing As String = String.Empty
-            If Not item.HasChildren Then Return item
-            ' The item itself counts as a match when its Group or Name metadata equals the
-            ' classification.
-            If item.Metadata.TryGetValue(NameOf(ClassificationGroup.Group), existing) AndAlso classification.ToUpper = existing.ToUpper Then Return item
-            If item.Metadata.TryGetValue(NameOf(ClassificationItem.Name), existing) AndAlso classification.ToUpper = existing.ToUpper Then Return item
-
-            If item.HasChildren Then
-                ' Only direct children are searched, by their Group or Category metadata. Deeper
-                ' levels are not visited.
-                For Each child In item.Children
-                    If child.Metadata.TryGetValue(NameOf(ClassificationGroup.Group), existing) AndAlso classification.ToUpper = existing.ToUpper Then
-                        Return child
-                    End If
-                    If child.Metadata.TryGetValue(NameOf(ClassificationCategory.Category), existing) AndAlso classification.ToUpper = existing.ToUpper Then
-                        Return child
-                    End If
-                Next
-            End If
-
-            Dim predefinedKey = Libraries.IFC4.Classifications.GetGroupCategoryPredefinedKey(item.SourceKey, classification.ToUpper)
-            ' The full name joins category, group and the upper-cased classification. For example,
-            ' "Walls", "Ext" and "brick" give "Walls.Ext.BRICK". The cast requires item to be a
-            ' SemanticClassification.
-            Dim classificationItemchild = model.Cube.Classifications.GetOrAddClassificationItem(predefinedKey, classification, String.Format("{0}.{1}.{2}", category, group, classification.ToUpper), Libraries.DC.Identities.GetBsiIdentificationSource(model.Cube), CType(item, SemanticClassification))
-            ' The internal key holds the upper-cased name, the same form used in the comparisons
-            ' above.
-            classificationItemchild.Metadata.SetItem(Attributes.InternalKey, classification.ToUpper)
-            Return classificationItemchild
-        End Function
 
         ''' <summary>
         ''' Predefined IfcClassificationReference import.
@@ -182,7 +146,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                             End If
                         ElseIf Not _predefinedImports.TryGetValue(ifcclassification.Row.KeyValue, classificationSystem) Then
                             Dim classificationName = ifcclassification.Name
-                            If String.IsNullOrWhiteSpace(classificationName) Then classificationName = Ifc4.Strings.IfcClassification
+                            If String.IsNullOrWhiteSpace(classificationName) Then classificationName = Strings.IfcClassification
                             classificationSystem = classificationSystems.GetOrAddClassificationSystem(classificationName)
                             classificationSystem.Source = ifcclassification.Source
                             classificationSystem.Edition = ifcclassification.Edition
@@ -202,7 +166,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                             If TypeOf ifcObject Is Ifc4.IfcTypeObject Then
                                 ' The column to the occurrences is found by a key built from the
                                 ' ObjectTypeOf attribute and IfcRelDefinesByType.
-                                jumpColumn = ifcObject.Row.Table.Columns(Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Ifc4.Attributes.ObjectTypeOf, Ifc4.Entities.IfcRelDefinesByType))
+                                jumpColumn = ifcObject.Row.Table.Columns(Libraries.IFC4.Identities.GetJumpAttributeIdentityKey(Attributes.ObjectTypeOf, Entities.IfcRelDefinesByType))
                                 If ifcObject.Row.Helper.TryGetReferencedRows(jumpColumn, typedIfcObjects) Then
                                     For Each typedIfcObject In typedIfcObjects
                                         classifiedObjects.Add(typedIfcObject)

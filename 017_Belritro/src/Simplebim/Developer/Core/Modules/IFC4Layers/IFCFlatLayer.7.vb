@@ -170,7 +170,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                     flatLayerJumpTableRowGroupStorage.Add(springBoardTableRow.Table, storeyJumpTableRows)
                                 End If
 
-                                storeyJumpTableRows.AddRow(springBoardTableRow)
+                                storeyJumpTableRows.Add(springBoardTableRow)
                             Next
 
                             If flatLayerJumpTableRowGroupStorage.Count > 1 Then
@@ -317,7 +317,8 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                             If springBoardReferenceColumn IsNot Nothing _
                                                 AndAlso springBoardRow.Helper.TryGetReferenceValueList(springBoardReferenceColumn, referencedList) _
                                                 AndAlso referencedList.Count > 0 Then
-                                                rowGroup.GroupProperties.Add(flatLayerIdentity, referencedList)
+                                                rowGroup.GroupProperties.Add(flatLayerIdentity, ColumnType.Reference, AggregationType.List)
+                                                rowGroup.GroupProperties.TrySetValue(flatLayerIdentity, referencedList)
                                             End If
                                         End If
                                     Next

@@ -282,23 +282,6 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
       Next
     End Sub
 
-    ''' <summary>
-    ''' Processes every table of the inheritance hierarchy that lacks the excluded identity.
-    ''' </summary>
-    ''' <param name="model">The DC model.</param>
-    Private Sub ProcessInheritanceHierarchyTables(ByVal model As DataModel.Model)
-
-      Dim hierarchyKey As String = Libraries.IFC4.Classifications.GetInheritanceHierarchyKey("HierarchyName")
-
-      For Each table As DataModel.Table In model.Tables
-        ' A table is processed only when it carries the hierarchy classification and lacks the
-        ' excluded identity.
-        If table.Classifications.Contains(hierarchyKey) AndAlso Not table.Identities.Contains("ExcludedIdentityKey") Then
-          ProcessInheritanceHierarchyTable(table)
-        End If
-      Next
-
-    End Sub
 
 #End Region
 

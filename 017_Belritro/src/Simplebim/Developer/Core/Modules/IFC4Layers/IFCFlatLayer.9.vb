@@ -49,7 +49,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                 CollectActorKeys(referencedRow, actorKeys)
                                 If actorKeys.Count > 0 Then
                                     For Each actorKey In actorKeys
-                                        tableRow.ReferenceGeometry3D.Add(actorKey)
+                                        tableRow.ReferenceGeometry3D.AddActor(actorKey)
                                     Next
                                 End If
                             End If

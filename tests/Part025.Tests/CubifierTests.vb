@@ -1,0 +1,56 @@
+Imports System.IO
+Imports Belritro.simplebim.Developer.Core
+Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
+Imports Xunit
+
+' Cubifier.Prepare, the importer's first step: it opens the file through the IFC engine stand-in and,
+' in the default import mode, asks for the object classes in ObjectClassImportForm.
+Public Class CubifierTests
+
+    Private Shared Function WriteIfc2x3File() As String
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ifc")
+        File.WriteAllText(path, String.Join(vbLf,
+            "ISO-10303-21;", "HEADER;", "FILE_DESCRIPTION(('ViewDefinition [CoordinationView]'),'2;1');",
+            "FILE_NAME('test.ifc','2026-01-01T00:00:00',(''),(''),'','','');", "FILE_SCHEMA(('IFC2X3'));", "ENDSEC;", "DATA;",
+            "#1=IFCPROJECT('0YvctVUKr0kugbFTf53O9L',$,'Project',$,$,$,$,$,$);",
+            "#2=IFCBUILDINGSTOREY('2FCZDorxHDEhZYAXCCPqFo',$,'Level 1',$,$,$,$,$,.ELEMENT.,0.);",
+            "#3=IFCWALLSTANDARDCASE('3vB2YO$MX4xv5uCqZZG05x',$,'Wall',$,$,$,$,$);", "ENDSEC;", "END-ISO-10303-21;"))
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub PrepareOnAMissingFileFails()
+        Dim cubifier As New Cubifier()
+        cubifier.FileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ifc")
+
+        Assert.Equal(OperationResult.Failed, cubifier.Prepare().Result)
+    End Sub
+
+    <Fact>
+    Public Sub CancelInTheObjectClassDialogCancelsThePreparation()
+        Dim path As String = WriteIfc2x3File()
+        ' The dialog is modal: once it is open, press its Cancel button.
+        Dim pressCancel As New Timer With {.Interval = 100}
+        AddHandler pressCancel.Tick,
+            Sub()
+                For Each form As Form In System.Windows.Forms.Application.OpenForms
+                    If form.GetType().Name = "ObjectClassImportForm" Then
+                        pressCancel.Stop()
+                        DirectCast(form.Controls.Find("ucmdCancel", True)(0), Button).PerformClick()
+                        Exit For
+                    End If
+                Next
+            End Sub
+        Try
+            Dim cubifier As New Cubifier()
+            cubifier.FileName = path
+            pressCancel.Start()
+
+            Assert.Equal(OperationResult.Cancelled, cubifier.Prepare().Result)
+        Finally
+            pressCancel.Dispose()
+            File.Delete(path)
+        End Try
+    End Sub
+
+End Class

@@ -177,18 +177,18 @@ Namespace IfcDataImport
                                 End If
                             End If
 
-                        Case ColumnType.ReferencedObjectGlobalIdentifier
+                        Case ColumnType.Reference
                             attrAggrFh = 0
                             Call sdaiGetAttrBN(currentLine, column.Name, 6, attrAggrFh)
 
                             ' A handle of 0 means there is no referenced instance, so no cell is
                             ' collected. The last argument is True here and False for
-                            ' ReferencedObjectName.
+                            ' ReferencedBy.
                             If attrAggrFh <> 0 Then
                                 Call CollectReference(currentRow, attrAggrFh, column, True)
                             End If
 
-                        Case ColumnType.ReferencedObjectName
+                        Case ColumnType.ReferencedBy
                             attrAggrFh = 0
                             Call sdaiGetAttrBN(currentLine, column.Name, 6, attrAggrFh)
 
@@ -204,7 +204,7 @@ Namespace IfcDataImport
                             ' wrapped in MeasureValue instead of being stored as a plain Double.
                             Call currentRow.Cells.Add(column.Key, New MeasureValue(measureDouble))
 
-                        Case ColumnType.SelectValue
+                        Case ColumnType.Mixed
                             'Setting up variables
                             entAttributeADB = 0
                             adbLongValue = 0
@@ -357,7 +357,7 @@ Namespace IfcDataImport
 
                             Call currentRow.Cells.Add(column.Key, integerValues)
 
-                        Case ColumnType.ReferencedObjectGlobalIdentifier
+                        Case ColumnType.Reference
                             ' One CellKeyIndex (column, row, table) is shared by every member, so
                             ' all references in the list are collected into the same cell.
                             referenceIndex = New CellKeyIndex(column.Key, currentRow.Key, currentRow.Table.Key)
@@ -386,7 +386,7 @@ Namespace IfcDataImport
                             ' nothing.
                             If valuesCount > 0 Then _retryItems.Add(referenceIndex)
 
-                        Case ColumnType.ReferencedObjectName
+                        Case ColumnType.ReferencedBy
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0

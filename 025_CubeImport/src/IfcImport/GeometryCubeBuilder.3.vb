@@ -451,7 +451,7 @@ Namespace IfcImport
                                                     End If
                                                 End If
 
-                                            Case ColumnType.Select
+                                            Case ColumnType.Mixed
                                                 Dim adbValue As Long = 0
                                                 Dim adbLong As Long = 0
                                                 Dim adbDouble As Double = 0.0
@@ -717,7 +717,7 @@ Namespace IfcImport
                                                     End If
                                                 End If
 
-                                            Case ColumnType.Select
+                                            Case ColumnType.Mixed
                                                 ' Select lists are handled only for tables that
                                                 ' carry one of these two identities. Other tables
                                                 ' get no cell for Select list columns.

@@ -448,7 +448,7 @@ Namespace IfcImport
 
                     If currentTable.Identities.Contains("ParentFile") Then
                     Else
-                        currentTable.Columns.Add(_parentFileIdentity, DataCube.DataModel.Columns.ColumnType.FieldReference)
+                        currentTable.Columns.Add(_parentFileIdentity, DataCube.DataModel.Columns.ColumnType.String)
                     End If
 
                 Next

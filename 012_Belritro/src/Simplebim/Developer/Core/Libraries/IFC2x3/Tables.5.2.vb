@@ -18,7 +18,7 @@ Partial Public Class Tables
         Dim identifierBIM1Volume As Core.DataCube.Identification.IdentityBase
 
         ' The model must already hold an IfcProduct table before this is called.
-        Dim tableIfcProduct As Table = model.Tables(entityName)
+        Dim tableIfcProduct As Table = model.Tables(Identities.GetEntityIdentityKey(entityName))
         identifierRepresentation = Libraries.DC.Identities.GetIdentity("DC:Representation", model)
         identifierLocalPlacement = Libraries.DC.Identities.GetIdentity("DC:LocalPlacement", model)
         identifierBIM1Volume = Libraries.DC.Identities.GetIdentity("DC:Volume", model)

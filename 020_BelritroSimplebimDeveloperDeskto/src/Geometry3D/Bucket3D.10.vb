@@ -58,41 +58,6 @@ Namespace Geometry3D
 
         End Sub
 
-        Public Sub AddToSemiHighlight(ByRef sample As Integer)
-
-            ' A key of 0 returns before the previous selection is touched, so the current
-            ' selection stays as it is.
-            If sample = 0 Then
-                Exit Sub
-            End If
-
-            For Each actor As Integer In Me.selectedBucket
-                If Me.semihighlightBucket.Contains(actor) Then
-                    Me.visualizer3D.SetActorDisplayMode(actor, Me.color_high, True)
-                Else
-                    ResetMaterialOverrides(actor)
-                End If
-            Next
-
-            ' From here the previous selection is always restored and cleared. This happens even
-            ' when the sample is rejected below, which leaves nothing selected.
-            Me.selectedBucket.Clear()
-
-            ' Only actors already in highlightBucket can be semi-highlighted.
-            If Not Me.highlightBucket.Contains(sample) Then
-                Exit Sub
-            End If
-
-            ' In Ghost style the actor shows its own entry from Colors rather than color_semihigh.
-            If dzmcolor = RepresentationStyleType.Ghost Then
-                Me.visualizer3D.SetActorDisplayMode(sample, Me.Colors(sample))
-            Else
-                Me.visualizer3D.SetActorDisplayMode(sample, Me.color_semihigh, True)
-            End If
-
-            Me.selectedBucket.Add(sample)
-
-        End Sub
 
         Public Sub ClearHighLight()
             ' An empty collection runs only the restore-and-clear part of AddToHighlight.
@@ -287,29 +252,13 @@ Namespace Geometry3D
 
         End Function
 
-        ''' <summary>
-        ''' These shared helpers take Object and cast with CType or DirectCast. An argument of the
-        ''' wrong type raises InvalidCastException, and Nothing fails on the member access.
-        ''' </summary>
-        Friend Shared Sub SetBucketModelView(a As Object, e As Object)
-            CType(a, Bucket3D).SetModelView(CType(e, ModelView))
-
-        End Sub
 
         Friend Shared Function GetActorCount(a As Object) As Integer
             Return CType(a, ActorKeyValueCollection).Count
 
         End Function
 
-        Friend Shared Function GetStringById(a As Integer) As Object
-            Return StringTable.GetString(a)
 
-        End Function
-
-        Friend Shared Function GetFirstText() As Object
-            Return UicultureHelper.GetFirstText()
-
-        End Function
 
         Friend Shared Function FormatText(a As Object, e As Object, o As Object) As Object
             ' The format string must be a String and takes exactly two arguments, {0} and {1}.
@@ -329,20 +278,8 @@ Namespace Geometry3D
 
         End Function
 
-        Friend Shared Function GetSecondText() As Object
-            Return UicultureHelper.GetSecondText()
 
-        End Function
 
-        Friend Shared Function GetThirdText() As Object
-            Return UicultureHelper.GetThirdText()
-
-        End Function
-
-        Friend Shared Function GetFourthText() As Object
-            Return UicultureHelper.GetFourthText()
-
-        End Function
 
         Friend Shared Function GetClassificationName(a As Object) As Object
             Return CType(a, ClassificationBase).Name
@@ -361,30 +298,18 @@ Namespace Geometry3D
 
         End Function
 
-        Friend Shared Function GetBucketModelView(a As Object) As Object
-            Return CType(a, Bucket3D).GetModelView()
-
-        End Function
 
         Friend Shared Function GetModel(a As Object) As Object
             Return CType(a, ModelView).Model
 
         End Function
 
-        Friend Shared Function GetReferenceGeometry3D(a As Object) As Object
-            Return CType(a, Model).ReferenceGeometry3D
-
-        End Function
 
         Friend Shared Function GetActors3D(a As Object) As Object
             Return CType(a, ReferenceGeometry3D).Actors
 
         End Function
 
-        Friend Shared Function GetReferenceGeometry2D(a As Object) As Object
-            Return CType(a, Model).ReferenceGeometry2D
-
-        End Function
 
         Friend Shared Function GetActors2D(a As Object) As Object
             Return CType(a, ReferenceGeometry2D).Actors

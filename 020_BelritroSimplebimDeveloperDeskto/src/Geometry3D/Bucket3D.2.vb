@@ -340,20 +340,6 @@ Namespace Geometry3D
 
         End Function
 
-        ''' <summary>
-        ''' When nothing is highlighted, motherRows is left unchanged and False is returned.
-        ''' </summary>
-        Public Function TryGetMotherRowsForHighlighted(ByRef motherRows As RowViewCollection) As Boolean
-
-            If Not HasHighlightedObjects() Then
-                Return False
-            End If
-
-            motherRows = DirectCast(getModel().GetMotherRows(highlightedObjects), RowViewCollection)
-
-            Return True
-
-        End Function
 
 #End Region
 

@@ -182,28 +182,6 @@ Partial Public Class Bucket3D
 
 	End Sub
 
-	''' <summary>
-	''' Returns False when there is no identity, no item id, or no id on the row; leading and
-	''' trailing spaces are ignored when comparing.
-	''' </summary>
-	Public Function IsInMyCulling(row As RowView) As Boolean
-
-		Dim ClassificationItemstr = String.Empty
-		If QualifiedIdentity Is Nothing Then
-			Return False
-		End If
-		If ClassificationItemId Is Nothing Then
-			Return False
-		End If
-		If Not TryGetClassificationItemId(row, ClassificationItemstr) Then
-			Return False
-		End If
-		If Not Trim(ClassificationItemstr) = Trim(ClassificationItemId) Then
-			Return False
-		End If
-		Return True
-
-	End Function
 
 	''' <summary>
 	''' Fills the bucket from the filtered-in rows whose classification item id matches this

@@ -163,25 +163,6 @@ Namespace Geometry3D
         End Sub
 
 
-        Public Sub revealPeeledInViewport()
-            Dim newList As New ActorKeyValueCollection
-
-            ' Unlike ShowAll, this does not skip _peelBucket, so peeled actors that pass
-            ' ActorFilter are made visible again.
-            For Each volovBuba As Integer In Me._ActorList
-                If Not _HiddenList.Contains(volovBuba) Then
-                    If Me.ActorFilter.Contains(volovBuba) Then
-                        _HiddenList.Add(volovBuba)
-                        newList.Add(volovBuba)
-                        Me.ApplyProperties(volovBuba)
-                        setVisibility(volovBuba, True)
-                    End If
-                End If
-            Next
-
-            _FilteredBucket.addRewindItem(New RewindItem(Me, newList, VisualizationType.addToIsolation))
-
-        End Sub
 
 
         ''' <summary>

@@ -62,16 +62,6 @@ Namespace Geometry3D
             Next i
         End Sub
 
-        Public Overloads Sub GhostAll(ByVal engine As I3DComponent)
-            Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
-            For i As Integer = 0 To lastIndex
-                If TryGetBucket(i, bucket) Then
-                    Me._refreshEngine(engine, i)
-                    bucket.GhostAllElements()
-                End If
-            Next i
-        End Sub
 
         ''' <summary>
         ''' Every row-based method requests keys for the same rows on each pass, so the result does

@@ -9,19 +9,6 @@ Partial Public MustInherit Class palette3DBase
     Private activeLblFC As Color
     Private normalLblFC As Color
 
-    ''' <summary>
-    ''' Keys 0 to 3 must exist in lblsActive, or the Dictionary lookup throws KeyNotFoundException.
-    ''' With any other renderer the labels are left where they are. Labels 0 and 1 (top row) get
-    ''' activeLblFC and labels 2 and 3 (bottom row) get normalLblFC.
-    ''' </summary>
-    Private Sub adjust4Views(ByVal pWidth As Integer, ByVal pHeight As Integer)
-        If Me.RendererType = Renderer.CADFASTER Then
-            positionLabel(Me.lblsActive, 0, 0, 0, CInt(pWidth / 2), Me.activeLblFC)
-            positionLabel(Me.lblsActive, 1, CInt(pWidth / 2), 0, CInt(pWidth / 2), Me.activeLblFC)
-            positionLabel(Me.lblsActive, 2, 0, CInt(pHeight / 2), CInt(pWidth / 2), Me.normalLblFC)
-            positionLabel(Me.lblsActive, 3, CInt(pWidth / 2), CInt(pHeight / 2), CInt(pWidth / 2), Me.normalLblFC)
-        End If
-    End Sub
 
     ''' <summary>
     ''' Needs keys 0 to 4. The top row is centred at 2/8, 5/8 and 7/8 of the width, and the bottom

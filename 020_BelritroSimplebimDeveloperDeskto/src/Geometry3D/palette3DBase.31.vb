@@ -6,15 +6,6 @@ Partial Public MustInherit Class palette3DBase
 
 
 #Region "Scale labels"
-    ''' <param name="maxWidth">
-    ''' Sirka scale v pixeloch
-    ''' </param>
-    ''' <param name="maxHeight">
-    ''' Vyska scale v pixeloch
-    ''' </param>
-    Private Sub ShowScaleLabels(ByVal maxWidth As Integer, ByVal maxHeight As Integer)
-        ShowFocusableScaleLabels(labelsScaleMinMax, 0, 0, maxHeight, maxWidth, textColor)
-    End Sub
 
     ''' <summary>
     ''' Two halves on one row at Y = maxHeight. The "/" is floating division and CInt rounds half to

@@ -101,24 +101,6 @@ Partial Public MustInherit Class palette3DBase
         End If
     End Sub
 
-    ''' <summary>
-    ''' Remove all clipping planes existing on the scene.
-    ''' </summary>
-    Public Sub RemoveAllClippingPlanes()
-        Engine3D.MakeCurrent()
-
-        ' Planes are cleared in the engine and in every stored configuration; this always renders,
-        ' as there is no refresh flag.
-        bucketManager.RemoveClippingPlaneAllViewports()
-
-        If myViewportConfiguration IsNot Nothing Then
-            For Each p In myViewportConfiguration.Values
-                p.SetClippingPlanes(Nothing)
-            Next
-        End If
-
-        Engine3D.refresh()
-    End Sub
 
     ''' <summary>
     ''' Get all clipping planes deffined on the scene.
@@ -179,19 +161,7 @@ Partial Public MustInherit Class palette3DBase
 #End Region
 
 #Region "Clipping planes (starting)"
-    ''' <summary>
-    ''' Start picking points from the scene
-    ''' </summary>
-    Public Sub StartPickingPoints()
-        SendTriggerToEngine3D(TriggerType.pickPointsStart, 0, Nothing, String.Empty)
-    End Sub
 
-    ''' <summary>
-    ''' End picking point from the scene mode
-    ''' </summary>
-    Public Sub EndPickingPoints()
-        SendTriggerToEngine3D(TriggerType.pickPointsEnd, 0, Nothing, String.Empty)
-    End Sub
 #End Region
 #End Region
 
@@ -253,45 +223,6 @@ Partial Public MustInherit Class palette3DBase
         Next
     End Sub
 
-    ''' <summary>
-    ''' The materials are recomputed from the model with the same first-rendered-actor rule as
-    ''' SetAppearance.
-    ''' </summary>
-    Private Sub ResetAppearance(rows As RowViewCollection)
-        For Each row As RowView In rows
-            Dim keys As ActorKeyValueCollection = Nothing
-            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
-
-            If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
-                For Each actorID As Integer In keys
-                    Dim materials3D As Dictionary(Of Geometry3DNodeBase, Double()) = Nothing
-                    Dim foundActor3D As Actor3D = Nothing
-                    Dim foundActor2D As Actor2D = Nothing
-
-                    If DirectCast(Me.Model.Geometry3D.Actors, Actor3DCollection).TryGetActor(New Actor3DKey(actorID), foundActor3D) Then
-                        If Engine3D.getRenderedActors().Contains(foundActor3D) Then
-                            GetActorMaterials3D(foundActor3D, materials3D)
-                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials3D))
-                            Exit For
-                        End If
-                    ElseIf DirectCast(Me.Model.Geometry2D.Actors, Actor2DCollection).TryGetActor(New Actor2DKey(actorID), foundActor2D) Then
-                        Dim materials2D As Double() = Nothing
-
-                        If Engine3D.getRenderedActors().Contains(foundActor2D) Then
-                            ActorHelper.GetActorMaterials2D(DirectCast(Me.ModelView, ModelView), DirectCast(Me.Model, Model), foundActor2D.Key.Value, materials2D)
-
-                            If materials2D Is Nothing Then
-                                Exit For
-                            End If
-
-                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials2D))
-                            Exit For
-                        End If
-                    End If
-                Next
-            End If
-        Next
-    End Sub
 #End Region
 #End Region
 

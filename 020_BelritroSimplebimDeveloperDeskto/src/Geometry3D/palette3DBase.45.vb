@@ -94,17 +94,6 @@ Partial Public MustInherit Class palette3DBase
         Return False
     End Function
 
-    Public Function GetModelRadius() As Double
-
-        ' _BucketManager must be assigned before this call.
-        Dim box As AxisAlignedBoundingBox = Me._BucketManager.GetWorldBoundingBox(Me.ToCoordinateTransformation())
-        Dim minX_minY_minZ As New Vector3(box.XMin, box.YMin, box.ZMin)
-        Dim maxX_maxY_maxZ As New Vector3(box.XMax, box.YMax, box.ZMax)
-
-        ' This is the full diagonal length, not half of it. A box of 3 by 4 by 0 gives 5.
-        Return (maxX_maxY_maxZ - (minX_minY_minZ)).Abs
-
-    End Function
 
 
 End Class

@@ -101,5 +101,11 @@ Partial Public Class Bucket3D
 
         End Function
 
+        Friend Shared Sub InitializeRuntime()
+
+            RuntimeHelper.Initialize()
+
+        End Sub
+
 End Class
 End Namespace

@@ -226,11 +226,6 @@ Namespace Geometry3D
 
         End Function
 
-        Friend Shared Sub InitializeRuntime()
-
-            RuntimeHelper.Initialize()
-
-        End Sub
 
         Friend Shared Function GetRedColor() As Color
             Return Color.Red

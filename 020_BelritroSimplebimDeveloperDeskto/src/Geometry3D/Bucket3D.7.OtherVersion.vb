@@ -28,5 +28,13 @@ Partial Public Class Bucket3D
 
         End Sub
 
+        Friend Sub setPeeling(ByRef actorKeys As ActorKeyValueCollection)
+            Iw3d.setPeeling(actorKeys)
+        End Sub
+
+        Friend Sub setIsolationMode(ByRef actorKeys As ActorKeyValueCollection)
+            Iw3d.setIsolationMode(actorKeys)
+        End Sub
+
 End Class
 End Namespace

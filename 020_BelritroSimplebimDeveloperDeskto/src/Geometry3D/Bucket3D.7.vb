@@ -44,13 +44,7 @@ Namespace Geometry3D
         End Sub
 
 
-        Friend Sub setPeeling(ByRef actorKeys As ActorKeyValueCollection)
-            Iw3d.setPeeling(actorKeys)
-        End Sub
 
-        Friend Sub setIsolationMode(ByRef actorKeys As ActorKeyValueCollection)
-            Iw3d.setIsolationMode(actorKeys)
-        End Sub
 
 
         Public Sub setTransformation(viewport As Integer, id As Integer, x As Double, y As Double, z As Double)

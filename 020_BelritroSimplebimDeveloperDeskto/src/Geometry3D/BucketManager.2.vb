@@ -159,27 +159,6 @@ Namespace Geometry3D
             Next i
         End Sub
 
-        Public Overloads Sub Opaque(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
-            Dim bucket As Bucket3D = Nothing
-            Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
-            For i As Integer = 0 To lastIndex
-                If TryGetBucket(i, bucket) Then
-
-                    ' Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
-
-                    ' Exit loop if there is no selected geometry in this bucket.
-                    If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
-
-                    ' Row-based opacity goes through ResetElements, which is the per-row
-                    ' counterpart of ResetAllElements in OpaqueAll.
-                    bucket.ResetElements(keyValues)
-
-                    Me._refreshEngine(engine, i)
-                End If
-            Next i
-        End Sub
 
         Public Overloads Sub AddToSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing

@@ -227,5 +227,14 @@ Partial Public Class BucketManager
 
         End Sub
 
+        Friend Sub RefreshBucket(bucketNumber As Integer)
+            Dim bucket As Bucket3D = Nothing
+
+            ' An unknown bucket number is ignored.
+            If TryGetBucket(bucketNumber, bucket) Then
+                bucket.Refresh()
+            End If
+        End Sub
+
 End Class
 End Namespace

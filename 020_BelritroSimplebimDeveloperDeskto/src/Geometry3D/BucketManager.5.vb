@@ -48,14 +48,6 @@ Namespace Geometry3D
         End Function
 
 
-        Friend Sub RefreshBucket(bucketNumber As Integer)
-            Dim bucket As Bucket3D = Nothing
-
-            ' An unknown bucket number is ignored.
-            If TryGetBucket(bucketNumber, bucket) Then
-                bucket.Refresh()
-            End If
-        End Sub
 
         Public Function AddMeasurement(viewport As Integer, ID As String) As Boolean
             Dim bucket As Bucket3D = Nothing

@@ -105,25 +105,6 @@ Namespace Geometry3D
             Next
         End Sub
 
-        Public Sub RemoveFromBucketsAll(actors As List(Of ActorBase))
-            Dim actorsKeyValue As New ActorKeyValueCollection
-            ' Only Actor3D and Actor2D keys are collected, and other ActorBase types are skipped.
-            For Each item As ActorBase In actors
-                Dim actor3D As Actor3D = Nothing
-                Dim actor2D As Actor2D = Nothing
-                If TypeOf item Is Actor3D Then
-                    actor3D = CType(item, Actor3D)
-                    actorsKeyValue.Add(actor3D.Key)
-                ElseIf TypeOf item Is Actor2D Then
-                    actor2D = CType(item, Actor2D)
-                    actorsKeyValue.Add(actor2D.Key)
-                End If
-            Next
-
-            For Each bucket In _buckets.Values
-                bucket.RemoveFromBucket(actorsKeyValue)
-            Next
-        End Sub
 
 
 

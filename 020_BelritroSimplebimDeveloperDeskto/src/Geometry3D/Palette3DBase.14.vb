@@ -109,31 +109,6 @@ Partial Public MustInherit Class palette3DBase
 
 
 
-    Private Sub _configurationChanged(ByVal a As SingleModelPlayer, ByVal e As EventArgs)
-        If Not Me.isReadyForEvents() Then Return
-
-        ' This consumes the configuration change that follows a reload, so actors are not reloaded
-        ' a second time.
-        If Me._activatingModelViewChain Then
-            Me._activatingModelViewChain = False
-            Return
-        End If
-
-        Dim reload As Boolean = True
-
-        ' When the flag is set, a configuration change with selected rows in isolate mode leaves
-        ' the rendered actors as they are.
-        If Me._reactToConfigurationChangeIfRowsSelected AndAlso
-           Me.activePlayer.SelectedRows IsNot Nothing AndAlso
-           Me.activePlayer.SelectedRows.Count > 0 AndAlso
-           Me.EarSelection = SelectionMode.ISOLATEOBJECTS Then
-            reload = False
-        End If
-
-        If reload Then
-            Me.ReloadRenderedActors(True)
-        End If
-    End Sub
 
     Private Sub _layerVisibilityChanged(ByVal a As SingleModelPlayer, ByVal e As EventArgs)
         Me.isReadyForEvents()

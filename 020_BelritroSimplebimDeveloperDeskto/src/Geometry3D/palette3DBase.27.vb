@@ -26,52 +26,6 @@ Namespace Geometry3D
 
 #Region "assign states of items and buckets before execute"
 
-        Private Sub ShowMessageToolTip(ByVal s As String)
-
-            Dim initialDelay As Integer
-            Dim autoPopDelay As Integer
-            Dim size As Size
-            Dim availHeight As Integer
-            Dim maxWidth As Integer
-            Dim p As Point
-
-            ' The manager's delays are saved so they can be put back after this tooltip is shown.
-            initialDelay = Me.UltraToolTipManager1.InitialDelay
-            autoPopDelay = Me.UltraToolTipManager1.AutoPopDelay
-
-            Me.x98LZyntAg.ToolTipTextStyle = ToolTipTextStyle.Formatted
-            Me.x98LZyntAg.ToolTipTextFormatted = String.Concat("Message: ", s)
-            Me.x98LZyntAg.ToolTipText = String.Empty
-
-            Me.UltraToolTipManager1.InitialDelay = 750
-            Me.UltraToolTipManager1.AutoPopDelay = 0
-
-            Me.UltraToolTipManager1.SetUltraToolTip(Me, Me.x98LZyntAg)
-
-            size = Me.ClientSize
-            availHeight = Me.AvailableHeight
-            maxWidth = size.Width
-
-            p = New Point()
-            ' The division is done in Double, and CInt rounds halves to even; a width of 601 gives
-            ' 300.5 - 138 = 162.5, which becomes 162.
-            p.X = CInt(maxWidth / 2 - 138)
-            p.Y = CInt(availHeight / 2 - 70)
-
-            ' The point is worked out in client coordinates and converted to screen coordinates
-            ' before it is passed to ShowToolTip.
-            p = Me.PointToScreen(p)
-
-            Me.UltraToolTipManager1.ShowToolTip(Me, p)
-
-            ' The delays are restored right after showing, so later tooltips of this manager use
-            ' the earlier values.
-            Me.UltraToolTipManager1.InitialDelay = initialDelay
-            Me.UltraToolTipManager1.AutoPopDelay = autoPopDelay
-
-            Me.UltraToolTipManager1.Tag = "ToolTip"
-
-        End Sub
 
 
 

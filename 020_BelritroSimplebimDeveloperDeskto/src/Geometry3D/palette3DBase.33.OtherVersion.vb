@@ -222,5 +222,12 @@ Partial Public MustInherit Class palette3DBase
             End Select
         End Sub
 
+        ''' <summary>
+        ''' Hides the landing zone preview of this control.
+        ''' </summary>
+        Protected Sub setLandingZonePreviewOFF()
+            Me.LandingZonePreview.Visible = False
+        End Sub
+
 End Class
 End Namespace

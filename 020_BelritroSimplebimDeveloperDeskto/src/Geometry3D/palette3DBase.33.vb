@@ -99,12 +99,6 @@ Namespace Geometry3D
         End Function
 
 
-        ''' <summary>
-        ''' Hides the landing zone preview of this control.
-        ''' </summary>
-        Protected Sub setLandingZonePreviewOFF()
-            Me.LandingZonePreview.Visible = False
-        End Sub
 
 
 #End Region

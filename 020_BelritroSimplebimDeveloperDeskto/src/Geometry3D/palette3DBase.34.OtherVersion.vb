@@ -83,5 +83,91 @@ Partial Public MustInherit Class palette3DBase
             Next
         End Sub
 
+        ''' <summary>
+        ''' Returns Node and color of it.
+        ''' </summary>
+        ''' <param name="actor">Actor</param>
+        ''' <param name="colors">
+        ''' Dictionary containing Geometry3DLeafNode as key and Double array with 4 double values (red, green, blue, transparency) in range 0 to 1 as value.
+        ''' </param>
+        <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+        Private Sub GetActor3DColors(actor As Actor3D, ByRef colors As Dictionary(Of Geometry3DNodeBase, Double()))
+            Dim entityRow As RowView
+            Dim actorNode As Geometry3DNodeBase
+            Dim leafNodes As ReadOnlyCollection(Of Geometry3DLeafNode)
+            Dim returnColors As Dictionary(Of Geometry3DNodeBase, Double())
+            Dim nodeColor As Double()
+
+            ' An actor with no row in the view's 3D entities, or with no node or leaf nodes,
+            ' returns early and leaves colors as the caller passed it.
+            entityRow = Me.ModelView.Entities3D.GetRowView(actor.GetKey.Value)
+            If entityRow Is Nothing Then Exit Sub
+            actorNode = actor.Node
+            If actorNode Is Nothing Then Exit Sub
+
+            leafNodes = actorNode.GetLeafNodes
+            If leafNodes Is Nothing OrElse leafNodes.Count <= 0 Then Exit Sub
+            returnColors = New Dictionary(Of Geometry3DNodeBase, Double())
+            For Each n As Geometry3DNodeBase In leafNodes
+                If TypeOf (n) Is Geometry3DLeafNode Then
+                    ' DirectCast passes Nothing through, so a leaf with no colour is stored with a
+                    ' Nothing value.
+                    nodeColor = DirectCast(entityRow.GetColor(n.GetGlobalId), Double())
+
+                    ' Add throws if the same node appears twice among the leaf nodes.
+                    returnColors.Add(n, nodeColor)
+                End If
+            Next
+
+            ' colors is assigned only after every leaf has been read, so a failure part way never
+            ' hands back a partial dictionary.
+            colors = returnColors
+        End Sub
+
+        Protected Sub GetColorsAndTransparencysFromModelViewForBucket(ByRef bucket As Bucket3D)
+            Dim colors As Dictionary(Of Geometry3DNodeBase, Double())
+            Dim actors As HashSet(Of ActorBase)
+            Dim item As ActorBase
+            Dim actor3DItem As Actor3D
+            Dim colors2D() As Double
+            Dim actor2DItem As Actor2D
+
+            If IsNothing(ModelView) Then
+                Threading.Thread.Sleep(26000)
+                Exit Sub
+            End If
+
+            ' Because clearing happens before the rendered-actor check, an empty render set leaves
+            ' the bucket with no materials at all.
+            bucket.ClearMaterials() 'tento riadok odstrani farby prebrane z MAPY
+
+            actors = Me.Engine3D.getRenderedActors
+            If actors Is Nothing OrElse actors.Count <= 0 Then Exit Sub
+
+            ' Unlike the model-view variant, this walks every rendered actor rather than the
+            ' view's keys to render, so rendered actors are coloured even when the view does not
+            ' list them.
+            For Each item In actors
+                colors = Nothing
+                If TypeOf (item) Is Actor3D Then
+                    '===================================modelView 3D
+                    actor3DItem = item
+                    Call GetActor3DColors(actor3DItem, colors)
+                    If colors IsNot Nothing Then
+                        bucket.SetActorMaterials(actor3DItem.GetKey.Value, New ActorMaterials(colors))
+                    End If
+                ElseIf TypeOf (item) Is Actor2D Then
+                    '===================================modelView 2D
+                    colors2D = Nothing
+                    actor2DItem = item
+                    ActorHelper.GetActorMaterials2D(Me.ModelView, Me.Model, actor2DItem.GetKey.Value, colors2D)
+                    If colors2D IsNot Nothing Then
+                        bucket.SetActorMaterials(actor2DItem.GetKey.Value, New ActorMaterials(colors2D))
+                    End If
+                End If
+            Next
+
+        End Sub
+
 End Class
 End Namespace

@@ -301,30 +301,6 @@ Namespace Geometry3D
 #End Region
 
 
-        Private Function GetBucket(ByVal idxGroup As Integer,
-                                   ByVal showGraphics As Boolean) As Bucket3D
-
-            Dim bucket3D As Bucket3D
-
-            bucket3D = New Bucket3D(Me.ModelView(), Me.Engine3D, idxGroup)
-
-            ' Colors and transparencies are read from the model view only when graphics are shown.
-            ' The others identity is applied only when one has been set.
-            If showGraphics Then
-
-                Me.GetColorsAndTransparencysFromModelViewForBucket(bucket3D)
-
-            End If
-
-            If Me._identityOthersBucket IsNot Nothing Then
-
-                bucket3D.ConfigureOthers(Me._identityOthersBucket)
-
-            End If
-
-            Return bucket3D
-
-        End Function
 
         Private Function IsOneViewportVisible() As Boolean
 

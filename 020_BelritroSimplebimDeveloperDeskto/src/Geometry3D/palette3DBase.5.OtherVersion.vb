@@ -54,5 +54,12 @@ Partial Public MustInherit Class palette3DBase
             End If
         End Sub
 
+        Private Sub _configuration_ConfigurationChanged(
+            ByVal sender As configPalette3DBase,
+            ByVal e As System.EventArgs)
+            ' Any change event from the settings object reapplies the whole configuration.
+            applyConfiguration()
+        End Sub
+
 End Class
 End Namespace

@@ -129,12 +129,6 @@ Namespace Geometry3D
 #Region " methods "
 
 
-        Private Sub _configuration_ConfigurationChanged(
-            ByVal sender As configPalette3DBase,
-            ByVal e As System.EventArgs)
-            ' Any change event from the settings object reapplies the whole configuration.
-            applyConfiguration()
-        End Sub
 
 
 #End Region

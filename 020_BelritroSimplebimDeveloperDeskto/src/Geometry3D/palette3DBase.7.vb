@@ -165,25 +165,6 @@ Namespace Geometry3D
             End Set
         End Property
 
-        Public ReadOnly Property AvailableHeight As Integer
-            Get
-                Dim _availableHeight As Integer
-                Dim _containerSize As System.Drawing.Size
-
-                If Me.ControlTreeView.Visible Then
-                    _containerSize = Me.Size
-                    ' When the tree view is visible, its height is taken off, for example 600 -
-                    ' 200 = 400. The result goes negative if the tree view is taller than the
-                    ' control.
-                    _availableHeight = _containerSize.Height - Me.ControlTreeView.Height
-                Else
-                    _containerSize = Me.Size
-                    _availableHeight = _containerSize.Height
-                End If
-
-                Return _availableHeight
-            End Get
-        End Property
         ''' <summary>
         ''' Loads model
         ''' </summary>

@@ -53,5 +53,87 @@ Partial Public Class Bucket3D
 
         End Function
 
+        Private Function TryGetMotherRowsInternal(pickSolver As IPickSolver, includeHighlighted As Boolean, ByRef motherRows As RowViewCollection) As Boolean
+
+            Dim selectedRows As RowViewCollection
+            Dim motherRowSelection As RowView
+
+            Dim filteredSelected As New RowViewCollection
+
+            For Each motherRowKey As Integer In Me.m_Selected
+                motherRowSelection = Me.Field(motherRowKey)
+                ' Keys that have no grid row are skipped instead of being passed to the pick
+                ' solver.
+                If motherRowSelection IsNot Nothing Then
+                    filteredSelected.Add(motherRowSelection)
+                End If
+            Next
+
+            ' With highlighting included, selected rows come first and highlighted rows follow in
+            ' the same collection passed to the pick solver.
+            If includeHighlighted Then
+
+                For Each key As Integer In Me.m_Highlighted
+                    motherRowSelection = Me.Field(key)
+                    If motherRowSelection IsNot Nothing Then
+                        filteredSelected.Add(motherRowSelection)
+                    End If
+                Next
+
+            End If
+
+            selectedRows = pickSolver.Resolve(filteredSelected)
+
+            ' When nothing resolves, motherRows is left unassigned and keeps whatever the caller
+            ' passed in, unlike the overload without a pick solver.
+            If selectedRows.Count > 0 Then
+                motherRows = selectedRows
+                Return True
+            Else
+                Return False
+            End If
+
+        End Function
+
+        ''' <summary>
+        ''' Removes all entries from the actor properties dictionary
+        ''' </summary>
+        Public Sub ClearActorProperties()
+            Me.m_ActorProperties.Clear()
+        End Sub
+
+        ''' <summary>
+        ''' If there is an entry with the same key it updates it with the new entry.
+        ''' </summary>
+        Public Sub UpdatePropertiesForActor(actorkey As Integer, properties As ActorMaterials)
+            If Me.m_ActorProperties.ContainsKey(actorkey) Then
+                Me.m_ActorProperties(actorkey) = properties
+            Else
+                Me.m_ActorProperties.Add(actorkey, properties)
+            End If
+        End Sub
+
+        Public Sub RemoveClippingPlane(clippingPlaneID As String)
+
+            If m_ClippingPlanes IsNot Nothing AndAlso m_ClippingPlanes.ContainsKey(clippingPlaneID) Then
+                m_ClippingPlanes.Remove(clippingPlaneID)
+                Me.m_Component.RemoveClippingPlane(Me._viewport, clippingPlaneID)
+            End If
+
+
+        End Sub
+
+        Public Function TryGetMotherRowsForSelectedAndHighlighted(ByRef motherRows As RowViewCollection, pickSolver As IPickSolver) As Boolean
+
+            Return Me.TryGetMotherRowsInternal(pickSolver, True, motherRows)
+
+        End Function
+
+        Public Function TryGetMotherRowsForSelected(ByRef motherRows As RowViewCollection, pickSolver As IPickSolver) As Boolean
+
+            Return Me.TryGetMotherRowsInternal(pickSolver, False, motherRows)
+
+        End Function
+
 End Class
 End Namespace

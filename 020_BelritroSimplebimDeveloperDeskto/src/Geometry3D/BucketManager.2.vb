@@ -30,8 +30,8 @@ Namespace Geometry3D
                     ' In the whole-model methods the engine is refreshed before the bucket
                     ' changes. The row-based methods refresh only after the change.
                     Me._refreshEngine(engine, i)
-                    bucket.DisplayAllModels()
-                    bucket.HideAllElements() ' Je to nutné, protože se nenulují elementy, které ho skrývají.
+                    bucket.ShowAll()
+                    bucket.ClearPeeling() ' Je to nutné, protože se nenulují elementy, které ho skrývají.
                 End If
             Next i
         End Sub
@@ -46,7 +46,7 @@ Namespace Geometry3D
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
-                    bucket.HideAllModels()
+                    bucket.HideAll()
                 End If
             Next i
         End Sub
@@ -57,7 +57,7 @@ Namespace Geometry3D
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
-                    bucket.ResetAllElements()
+                    bucket.OpaqueAll()
                 End If
             Next i
         End Sub
@@ -77,13 +77,13 @@ Namespace Geometry3D
                 ' any bucket can be found, or the key lookup throws.
                 If TryGetBucket(i, bucket) Then
                     ' Get keyValues
-                    keyValues = _modelView.GetKeysByRows(rows)
+                    keyValues = _modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Isolate, make sure to show hidden models when they occur in this bucket.
-                    bucket.DisplayModels(keyValues)
+                    bucket.Show(keyValues)
 
                     ' Refresh engine
                     Me._refreshEngine(engine, i)
@@ -99,13 +99,13 @@ Namespace Geometry3D
                 If TryGetBucket(i, bucket) Then
 
                     'Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Isolates the selected elements by hiding all but those selected.
-                    bucket.IsolateModels(keyValues)
+                    bucket.Isolate(keyValues)
 
                     ' A bucket is refreshed only after its change is applied, so buckets skipped
                     ' by an early Exit For keep their previous engine state.
@@ -122,13 +122,13 @@ Namespace Geometry3D
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Hide differs from Show only by the False passed to DisplayModels.
-                    bucket.DisplayModels(keyValues, False)
+                    bucket.Hide(keyValues, False)
 
                     Me._refreshEngine(engine, i)
                 End If
@@ -143,7 +143,7 @@ Namespace Geometry3D
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = _modelView.GetKeysByRows(rows)
+                    keyValues = _modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no keyValues, resp. selected geometry in this bucket.
                     If keyValues Is Nothing Then Exit For
@@ -152,7 +152,7 @@ Namespace Geometry3D
                     If keyValues.Count <= 0 Then Exit For
 
                     ' Ghostes requested model's elements.
-                    bucket.GhostElements(keyValues)
+                    bucket.Ghost(keyValues)
 
                     Me._refreshEngine(engine, i)
                 End If
@@ -168,7 +168,7 @@ Namespace Geometry3D
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
@@ -189,13 +189,13 @@ Namespace Geometry3D
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = _modelView.GetKeysByRows(rows)
+                    keyValues = _modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Takes care of removing from selection.
-                    bucket.RemoveFromSelection(keyValues, False)
+                    bucket.RemoveFromSelectionList(keyValues, False)
 
                     Me._refreshEngine(engine, i)
                 End If

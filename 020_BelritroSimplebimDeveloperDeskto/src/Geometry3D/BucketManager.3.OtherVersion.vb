@@ -176,5 +176,28 @@ Partial Public Class BucketManager
 
     End Sub
 
+    ''' <summary>
+    ''' Clears the actor properties all.
+    ''' </summary>
+    ''' <param name="engine">The engine.</param>
+    Public Sub ClearActorPropertiesAll(ByVal engine As I3DComponent)
+
+        Dim actorkey As Integer
+
+        ' Only keys 0 to _buckets.Count - 1 are reached. A bucket keyed at or above the count is
+        ' not cleared.
+        For actorkey = 0 To _buckets.Count - 1
+
+            If _buckets.ContainsKey(actorkey) Then
+
+                Dim bucket As Bucket3D = _buckets(actorkey)
+                bucket.ClearActorProperties()
+
+            End If
+
+        Next
+
+    End Sub
+
 End Class
 End Namespace

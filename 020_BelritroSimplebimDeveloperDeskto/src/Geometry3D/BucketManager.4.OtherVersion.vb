@@ -163,5 +163,23 @@ Partial Public Class BucketManager
 
         End Sub
 
+        ''' <summary>
+        ''' This function removes a clipping plane from the viewport.
+        ''' </summary>
+        Public Sub RemoveClippingPlane(ByVal viewport As Integer,
+                                       ByVal clippingPlaneID As String)
+
+            Dim bucket As Bucket3D = Nothing
+
+            ' The empty Then branch means a viewport with no bucket is ignored without any error.
+            If TryGetBucket(viewport, bucket) Then
+            Else
+                Exit Sub
+            End If
+
+            bucket.RemoveClippingPlane(clippingPlaneID)
+
+        End Sub
+
 End Class
 End Namespace

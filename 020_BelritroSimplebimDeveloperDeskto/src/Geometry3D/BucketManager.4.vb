@@ -192,23 +192,6 @@ Namespace Geometry3D
 
         End Function
 
-        ''' <summary>
-        ''' This function removes a clipping plane from the viewport.
-        ''' </summary>
-        Public Sub RemoveClippingPlane(ByVal viewport As Integer,
-                                       ByVal clippingPlaneID As String)
-
-            Dim bucket As Bucket3D = Nothing
-
-            ' The empty Then branch means a viewport with no bucket is ignored without any error.
-            If TryGetBucket(viewport, bucket) Then
-            Else
-                Exit Sub
-            End If
-
-            bucket.RemoveClippingPlane(clippingPlaneID)
-
-        End Sub
 
         ''' <summary>
         ''' Removes a selected clipping plane from the viewport.

@@ -99,5 +99,11 @@ Partial Public Class BucketManager
             Next
         End Sub
 
+        Public Sub AddToBucketsAll(actors As ActorKeyValueCollection, makeVisible As Boolean)
+            For Each bucket In _buckets.Values
+                bucket.AddToBucket(actors, makeVisible)
+            Next
+        End Sub
+
 End Class
 End Namespace

@@ -99,11 +99,6 @@ Namespace Geometry3D
             bucket = Nothing
         End Sub
 
-        Public Sub AddToBucketsAll(actors As ActorKeyValueCollection, makeVisible As Boolean)
-            For Each bucket In _buckets.Values
-                bucket.AddToBucket(actors, makeVisible)
-            Next
-        End Sub
 
 
 

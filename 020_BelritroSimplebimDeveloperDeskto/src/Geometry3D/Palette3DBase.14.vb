@@ -44,7 +44,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' All transformed actors go to the bucket manager in one call, followed by a single
         ' refresh.
-        Me._3DBucketManager.UpdateActorsTransformation(Me._engine3D, actorBases)
+        Me.bucketManager.UpdateActorsTransformation(Me._engine3D, actorBases)
         Me.Engine3D.refresh()
 
 
@@ -70,7 +70,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' All transformed actors go to the bucket manager in one call, followed by a single
         ' refresh.
-        Me._3DBucketManager.UpdateActorsTransformation(Me._engine3D, actorBases)
+        Me.bucketManager.UpdateActorsTransformation(Me._engine3D, actorBases)
         Me.Engine3D.refresh()
 
 

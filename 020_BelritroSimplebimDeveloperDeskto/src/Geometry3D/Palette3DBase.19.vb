@@ -72,7 +72,7 @@ Partial Public MustInherit Class palette3DBase
         keys = New ActorKeyValueCollection()
         bucket = Nothing
         index = LFhUgTwIwsdReTPghHA(LTtaHkNHp1c0aDbE6IG(Me))
-        If Not DmqK8cNuYr.TryGetBucket(index, bucket) Then
+        If Not bucketManager.TryGetBucket(index, bucket) Then
             Return
         End If
 

@@ -176,27 +176,27 @@ Partial Public MustInherit Class palette3DBase
                 ' later plane. A failure is only written to debug output, and the tool and redraw
                 ' steps below still run.
                 Dim added As Boolean = True
-                If Not BucketManager.TryAddClippingPlane(bucketId, "Right", normalXMax, pointXMax) Then
+                If Not BucketManager.AddClippingPlane(bucketId, "Right", normalXMax, pointXMax) Then
                     added = False
                     Debug.WriteLine("Clipping plane failed")
                 End If
-                If added AndAlso Not BucketManager.TryAddClippingPlane(bucketId, "Left", normalXMin, pointXMin) Then
+                If added AndAlso Not BucketManager.AddClippingPlane(bucketId, "Left", normalXMin, pointXMin) Then
                     added = False
                     Debug.WriteLine("Clipping plane failed")
                 End If
-                If added AndAlso Not BucketManager.TryAddClippingPlane(bucketId, "Back", normalYMax, pointYMax) Then
+                If added AndAlso Not BucketManager.AddClippingPlane(bucketId, "Back", normalYMax, pointYMax) Then
                     added = False
                     Debug.WriteLine("Clipping plane failed")
                 End If
-                If added AndAlso Not BucketManager.TryAddClippingPlane(bucketId, "Front", normalYMin, pointYMin) Then
+                If added AndAlso Not BucketManager.AddClippingPlane(bucketId, "Front", normalYMin, pointYMin) Then
                     added = False
                     Debug.WriteLine("Clipping plane failed")
                 End If
-                If added AndAlso Not BucketManager.TryAddClippingPlane(bucketId, "Top", normalZMax, pointZMax) Then
+                If added AndAlso Not BucketManager.AddClippingPlane(bucketId, "Top", normalZMax, pointZMax) Then
                     added = False
                     Debug.WriteLine("Clipping plane failed")
                 End If
-                If added AndAlso Not BucketManager.TryAddClippingPlane(bucketId, "Bottom", normalZMin, pointZMin) Then
+                If added AndAlso Not BucketManager.AddClippingPlane(bucketId, "Bottom", normalZMin, pointZMin) Then
                     added = False
                     Debug.WriteLine("Clipping plane failed")
                 End If

@@ -106,7 +106,7 @@ Namespace Geometry3D
             ' The clipping planes are saved to the viewport configuration before DmqK8cNuYr is
             ' reset. Keep this order when changing the sequence.
             SaveClippingPlanesToViewportConfiguration(ClippingPlanes)
-            Call DmqK8cNuYr.Reset()
+            Call bucketManager.Reset()
 
             ' qxBLTTU0Co is raised just before this call and lowered right after it.
             qxBLTTU0Co = True

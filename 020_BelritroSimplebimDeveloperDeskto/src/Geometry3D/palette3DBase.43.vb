@@ -45,7 +45,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' If the viewports reject the plane, the tools, the status and the scene stay as they
         ' were.
-        If Not bucketManager.AddClippingPlaneToViewports(0, String.Empty, clippingPlaneNormal, translatedPoint) Then
+        If Not bucketManager.AddClippingPlane(0, String.Empty, clippingPlaneNormal, translatedPoint) Then
             Return
         End If
 
@@ -84,7 +84,7 @@ Partial Public MustInherit Class palette3DBase
     Public Function TryGetClippingPlanes(ByRef clippingPlaneList As List(Of ClippingPlane), unitName As DimensionalUnitName) As Boolean
         ' Once this succeeds the list is filled in model units, so a later False return can leave
         ' it holding unconverted points.
-        If Not bucketManager.TryGetClippingPlanes(ClippingPlanes, clippingPlaneList) Then
+        If Not bucketManager.GetClippingPlanes(ClippingPlanes, clippingPlaneList) Then
             Return False
         End If
 

@@ -18,58 +18,53 @@ Partial Public MustInherit Class palette3DBase
     ''' Passing render False lets a caller batch several changes and then call Render3DWindow once.
     ''' </summary>
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub OpaqueAllObjects(render As Boolean) _
-        Implements IWithModuleConfiguration.OpaqueAllObjects
+    Public Sub OpaqueAllObjects(render As Boolean)
 
-        DmqK8cNuYr.OpaqueAll(Engine3D)
+        bucketManager.OpaqueAll(Engine3D)
         If render Then Engine3D.refresh()
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub OpaqueObjects(rows As Core.DataCube.DataModelView.RowViewCollection, render As Boolean) _
-        Implements IWithModuleConfiguration.OpaqueObjects
+    Public Sub OpaqueObjects(rows As Core.DataCube.DataModelView.RowViewCollection, render As Boolean)
 
-        DmqK8cNuYr.OpaqueSpecific(Engine3D, rows)
+        bucketManager.Opaque(Engine3D, rows)
         If render Then Engine3D.refresh()
     End Sub
 
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub AddToSelection(rows As Core.DataCube.DataModelView.RowViewCollection, render As Boolean) _
-        Implements IWithModuleConfiguration.AddToSelection
+    Public Sub AddToSelection(rows As Core.DataCube.DataModelView.RowViewCollection, render As Boolean)
 
-        DmqK8cNuYr.SelectSpecific(Engine3D, rows)
+        bucketManager.AddToSelection(Engine3D, rows)
         If render Then Engine3D.refresh()
 
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub RemoveFromSelection(rows As Core.DataCube.DataModelView.RowViewCollection, render As Boolean) _
-        Implements IWithModuleConfiguration.RemoveFromSelection
+    Public Sub RemoveFromSelection(rows As Core.DataCube.DataModelView.RowViewCollection, render As Boolean)
 
-        DmqK8cNuYr.DeselectSpecific(Engine3D, rows)
+        bucketManager.RemoveFromSelection(Engine3D, rows)
         If render Then Engine3D.refresh()
 
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub ClearSelection(render As Boolean) _
-        Implements IWithModuleConfiguration.ClearSelection
+    Public Sub ClearSelection(render As Boolean)
 
-        DmqK8cNuYr.SelectNone(Engine3D)
+        bucketManager.ClearSelectionAll(Engine3D, True)
         ' The sort runs after deselecting and before any render.
-        DmqK8cNuYr.Sort(Engine3D, True)
+        bucketManager.Sort(Engine3D, True)
         If render Then Engine3D.refresh()
 
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub Render3DWindow() Implements IWithModuleConfiguration.Render3DWindow
+    Public Sub Render3DWindow()
         Engine3D.refresh()
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub RotateView(viewport As Integer, degrees As Double, render As Boolean) Implements IWithModuleConfiguration.RotateView
+    Public Sub RotateView(viewport As Integer, degrees As Double, render As Boolean)
 
         ' The engine takes radians, so 90 degrees becomes about 1.5708.
         Engine3D.RotateView(viewport, degrees)
@@ -78,7 +73,7 @@ Partial Public MustInherit Class palette3DBase
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub RotateView(viewport As Integer, axis As Vector3, degrees As Double, render As Boolean) Implements IWithModuleConfiguration.RotateView
+    Public Sub RotateView(viewport As Integer, axis As Vector3, degrees As Double, render As Boolean)
 
         Engine3D.RotateView(viewport, axis, degrees)
         If render Then Engine3D.refresh()
@@ -86,7 +81,7 @@ Partial Public MustInherit Class palette3DBase
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Function TryGetModelViewMatrix(viewport As Integer, ByRef matrix As Matrix4) As Boolean Implements IWithModuleConfiguration.TryGetModelViewMatrix
+    Public Function TryGetModelViewMatrix(viewport As Integer, ByRef matrix As Matrix4) As Boolean
 
         ' The result and the ByRef matrix come straight from the engine for that viewport.
         Return Me.Engine3D.TryGetModelViewMatrix(viewport, matrix)
@@ -94,7 +89,7 @@ Partial Public MustInherit Class palette3DBase
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub SetModelViewMatrix(viewport As Integer, matrix As Matrix4, render As Boolean) Implements IWithModuleConfiguration.SetModelViewMatrix
+    Public Sub SetModelViewMatrix(viewport As Integer, matrix As Matrix4, render As Boolean)
 
         Engine3D.SetModelViewMatrix(viewport, matrix)
         If render Then Engine3D.refresh()
@@ -102,7 +97,7 @@ Partial Public MustInherit Class palette3DBase
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Sub SetZoomLevel(viewport As Integer, zoomLevel As Double, render As Boolean) Implements IWithModuleConfiguration.SetZoomLevel
+    Public Sub SetZoomLevel(viewport As Integer, zoomLevel As Double, render As Boolean)
 
         Engine3D.SetZoomLevel(viewport, zoomLevel)
         If render Then Engine3D.refresh()
@@ -110,14 +105,14 @@ Partial Public MustInherit Class palette3DBase
     End Sub
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Function TryGetZoomLevel(viewport As Integer, ByRef zoomLevel As Double) As Boolean Implements IWithModuleConfiguration.TryGetZoomLevel
+    Public Function TryGetZoomLevel(viewport As Integer, ByRef zoomLevel As Double) As Boolean
 
         Return Me.Engine3D.TryGetZoomLevel(viewport, zoomLevel)
 
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Function TrySetCamera(viewport As Integer, cameraInfo As Camera3D, render As Boolean) As Boolean Implements IWithModuleConfiguration.TrySetCamera
+    Public Function TrySetCamera(viewport As Integer, cameraInfo As Camera3D, render As Boolean) As Boolean
 
         ' The view is re-rendered when requested, even if setting the camera failed.
         Dim toRet As Boolean = Me.TrySetCamera(viewport, cameraInfo)
@@ -129,7 +124,7 @@ Partial Public MustInherit Class palette3DBase
     Public Function TrySetCamera(viewport As Integer, cameraInfo As Camera3D) As Boolean
 
         ' The bounding radius is derived from the whole model, not from the objects in view.
-        Dim bboxObject As AxisAlignedBoundingBox = Me.DmqK8cNuYr.GetWholeModelBoundingBox(Engine3D)
+        Dim bboxObject As AxisAlignedBoundingBox = Me.bucketManager.GetModelAABB(Engine3D)
 
         Dim bboxCameraSpace As New Vector3(bboxObject.XMin, bboxObject.YMin, bboxObject.ZMin)
         ' This is the full diagonal of the whole-model box. For example, min (0,0,0) and max
@@ -160,7 +155,7 @@ Partial Public MustInherit Class palette3DBase
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Function TryGetCamera(viewport As Integer, ByRef cameraInfo As Camera3D) As Boolean Implements IWithModuleConfiguration.TryGetCamera
+    Public Function TryGetCamera(viewport As Integer, ByRef cameraInfo As Camera3D) As Boolean
 
         Dim cameraPosition() As Double = Nothing, cameraDirection() As Double = Nothing, cameraUpDirection() As Double = Nothing
         Dim FovHorizontal As Double = 0
@@ -172,7 +167,7 @@ Partial Public MustInherit Class palette3DBase
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
-    Public Function TryGetCamera(viewport As Integer, ByRef cameraPosition() As Double, ByRef cameraDirection() As Double, ByRef cameraUpDirection() As Double, ByRef FovHorizontal As Double) As Boolean Implements IWithModuleConfiguration.TryGetCamera
+    Public Function TryGetCamera(viewport As Integer, ByRef cameraPosition() As Double, ByRef cameraDirection() As Double, ByRef cameraUpDirection() As Double, ByRef FovHorizontal As Double) As Boolean
 
         Dim cameraMatrix(0 To 15) As Double
         Dim bucket As Bucket3D = Nothing
@@ -180,8 +175,8 @@ Partial Public MustInherit Class palette3DBase
         Dim metersUnit As New LengthUnit(DimensionalUnitName.Meters)
         ' The ByRef arrays are assigned only on success. FovHorizontal is already 45.0 if the
         ' engine call fails.
-        If Not Me.DmqK8cNuYr.TryGetBucket(viewport, bucket) Then Return False
-        Dim bboxObject As AxisAlignedBoundingBox = Me.DmqK8cNuYr.GetWholeModelBoundingBox(Engine3D)
+        If Not Me.bucketManager.TryGetBucket(viewport, bucket) Then Return False
+        Dim bboxObject As AxisAlignedBoundingBox = Me.bucketManager.GetModelAABB(Engine3D)
         Dim bboxCameraSpace As New Vector3(bboxObject.XMin, bboxObject.YMin, bboxObject.ZMin)
         Dim boundingSphereRadius As Double = (New Vector3(bboxObject.XMax, bboxObject.YMax, bboxObject.ZMax) - bboxCameraSpace).Length
         FovHorizontal = 45.0

@@ -143,7 +143,7 @@ Partial Public MustInherit Class palette3DBase
                                 ' are disabled.
                                 SaveClippingPlanesToViewportConfiguration(False)
                             End If
-                            m_BucketManager.CloseSession()
+                            bucketManager.CloseSession()
                             Engine3D.DisableClippingPlanes(0)
                             If ClipButton.Checked Then
                                 ClipButton.ChangeCheckState(False)
@@ -218,28 +218,28 @@ Partial Public MustInherit Class palette3DBase
                                 ' m_KeepIsolation is set. Going from isolate to reveal always ends
                                 ' it.
                                 If Not m_KeepIsolation Then
-                                    m_BucketManager.EndIsolation(Engine3D)
+                                    bucketManager.EndIsolation(Engine3D)
                                 End If
                             End If
                             ' Reveal is only started or ended while not Ghosted, so each EndReveal
                             ' here matches a StartReveal that took the same path.
                             If EarSelection = SelectionMode.REVEALOBJECTS AndAlso Not Ghosted Then
-                                m_BucketManager.EndReveal(Engine3D)
+                                bucketManager.EndReveal(Engine3D)
                             End If
                             Engine3D.Refresh()
                         ElseIf value = SelectionMode.ISOLATEOBJECTS Then
                             m_EarSelectOptionSet.Options(1).ChangeCheckState(True)
                             If EarSelection = SelectionMode.REVEALOBJECTS AndAlso Not Ghosted Then
-                                m_BucketManager.EndReveal(Engine3D)
+                                bucketManager.EndReveal(Engine3D)
                                 Engine3D.Refresh()
                             End If
                         ElseIf value = SelectionMode.REVEALOBJECTS Then
                             m_EarSelectOptionSet.Options(2).ChangeCheckState(True)
                             If EarSelection = SelectionMode.ISOLATEOBJECTS Then
-                                m_BucketManager.EndIsolation(Engine3D)
+                                bucketManager.EndIsolation(Engine3D)
                             End If
                             If Not Ghosted Then
-                                m_BucketManager.StartReveal(Engine3D)
+                                bucketManager.StartReveal(Engine3D)
                             End If
                             Engine3D.Refresh()
                         End If

@@ -55,15 +55,15 @@ Namespace Geometry3D
                 ' button exists and a viewer is present; otherwise only the backing field changes.
                 If ModelReady Then
                     If Me._assignClippingPlane IsNot Nothing Then
-                        If Me.Viewer IsNot Nothing Then
+                        If Me.Engine3D IsNot Nothing Then
                             If Value Then
                                 _assignClippingPlane.IsOn = True
-                                _comListener.EnableClipping(Me.Viewer)
+                                bucketManager.EnableClipping(Me.Engine3D)
                             Else
                                 _assignClippingPlane.IsOn = False
-                                _comListener.DisableClipping(Me.Viewer)
+                                bucketManager.DisableClipping(Me.Engine3D)
                             End If
-                            Me.Viewer.Refresh()
+                            Me.Engine3D.Refresh()
                         End If
                     End If
                 End If
@@ -90,7 +90,7 @@ Namespace Geometry3D
 
                 If ModelReady Then
                     If Me._fly_button IsNot Nothing Then
-                        Dim modelBoundingBox = _comListener.GetBoundingBox(Me.Viewer)
+                        Dim modelBoundingBox = bucketManager.GetBoundingBox(Me.Engine3D)
                         Dim Mincoord As New Vector3(modelBoundingBox.XMin, modelBoundingBox.YMin, modelBoundingBox.ZMin)
                         ' d is the length of the bounding-box diagonal, for example min (0,0,0)
                         ' and max (3,4,0) give 5. It is passed to the viewer with the box for
@@ -98,13 +98,13 @@ Namespace Geometry3D
                         Dim d = ((New Vector3(modelBoundingBox.XMax, modelBoundingBox.YMax, modelBoundingBox.ZMax)) - Mincoord).Magnitude
                         If Not Value Then
                             _fly_button.IsOn = False
-                            Me.Viewer.SetNavigationMode(NavigationModeType.FixedUP, modelBoundingBox, d)
+                            Me.Engine3D.SetNavigationMode(NavigationModeType.FixedUP, modelBoundingBox, d)
                         Else
                             _fly_button.IsOn = True
-                            Me.Viewer.SetNavigationMode(NavigationModeType.Fly, modelBoundingBox, d)
+                            Me.Engine3D.SetNavigationMode(NavigationModeType.Fly, modelBoundingBox, d)
                         End If
-                        If Me.Viewer IsNot Nothing Then
-                            Me.Viewer.Refresh()
+                        If Me.Engine3D IsNot Nothing Then
+                            Me.Engine3D.Refresh()
                         End If
                     End If
                 End If
@@ -207,7 +207,7 @@ Namespace Geometry3D
             ' millimetres.
             _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Meter), CType(Me.CubePlayer.ModelCube.Model.ModelLengthMeasureUnit, LengthUnit))
 
-            Me.Viewer.Configure(ConfigurationObject.RenderingSettings)
+            Me.Engine3D.Configure(ConfigurationObject.RenderingSettings)
             Me.ControlTreeView.Nodes("Model").Tag = CubistGlobals.GetModel()
 
             InitializeRendering()
@@ -237,8 +237,8 @@ Namespace Geometry3D
                 Me.LZoneArray = Nothing
             End If
 
-            If _comListener IsNot Nothing Then
-                _comListener.ClearAll()
+            If bucketManager IsNot Nothing Then
+                bucketManager.ClearAll()
             End If
 
             If Me._navigationPanel IsNot Nothing Then
@@ -268,9 +268,9 @@ Namespace Geometry3D
             ' Input events stop before the listener is shut down.
             StopListeningInputEvents()
 
-            If _comListener IsNot Nothing Then
-                _comListener.Shutdown()
-                _comListener = Nothing
+            If bucketManager IsNot Nothing Then
+                bucketManager.Shutdown()
+                bucketManager = Nothing
             End If
 
             Me._redraw_button = Nothing

@@ -100,14 +100,14 @@ Partial Public MustInherit Class palette3DBase
         _allActorKeyValuePairs = New ActorKeyValueCollection
         ' The manager takes the current field values, so those fields must be set before this
         ' call.
-        _dataCubeKeyBucketManager = New BucketManager(ModelView, _numberOfViewports, _specialNumberOneBucket, _keepSpecialBucketOntheLeft, _uniqueBuckets)
+        bucketManager = New BucketManager(ModelView, _numberOfViewports, _specialNumberOneBucket, _keepSpecialBucketOntheLeft, _uniqueBuckets)
         Dim specialbucket As Bucket3D = Nothing
         Select Case _bucketType
             Case BucketType.CONTAINER
                 ' Buckets are added only for CONTAINER. The other two bucket types add none here.
                 For viewportLoop = 0 To _numberOfViewports - 1
                     specialbucket = RetrieveBucket3D(viewportLoop, False)
-                    _dataCubeKeyBucketManager.AddBucket(specialbucket)
+                    bucketManager.AddNextBucket(specialbucket)
                     ' Only the first viewport's bucket gets a drag-and-drop title.
                     If _specialNumberOneBucket AndAlso viewportLoop = 0 Then
                         specialbucket.ShowDragAndDropTitle = True
@@ -150,10 +150,10 @@ Partial Public MustInherit Class palette3DBase
         _keepSpecialBucketOntheLeft = False
         _bucketType = BucketType.CONTAINER
         _showLabels = False
-        _dataCubeKeyBucketManager = Nothing
+        bucketManager = Nothing
         SetupTitles()
         _propertyDefiningBucketStructure = Nothing
-        _dataCubeKeyBucketManager = Nothing
+        bucketManager = Nothing
         _propertyValuesCountOld = 0
         _propertyValuesCountNew = 0
         _propertyHasChanged = False
@@ -186,7 +186,7 @@ Partial Public MustInherit Class palette3DBase
         End If
         ' The configurations are overwritten only when retrieval succeeds. The bucket manager must
         ' already exist, so call this after GetBasicSetting.
-        If _dataCubeKeyBucketManager.RetrieveViewportConfigurationFromModelview(_viewportsConfiguration) Then
+        If bucketManager.RetrieveViewportConfigurationFromModelview(_viewportsConfiguration) Then
             For Each Viewportconfiguration In _viewportsConfiguration.Values
                 Viewportconfiguration.ClippingPlanesOn = clippingPlanesOn
             Next

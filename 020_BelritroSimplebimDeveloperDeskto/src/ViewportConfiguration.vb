@@ -100,6 +100,12 @@ Public Class ViewportConfiguration
         End Set
     End Property
 
+    ''' <summary>Set once the 3D palette has handed this configuration's clipping planes to the engine.</summary>
+    Public Property ClippingPlanesLoaded As Boolean
+
+    ''' <summary>Bucket keys hidden in this viewport.</summary>
+    Public ReadOnly Property HiddenBuckets As New HashSet(Of Integer)
+
     Friend Function HasModelViewMatrix() As Boolean
         Return _modelViewMatrix IsNot Nothing
     End Function

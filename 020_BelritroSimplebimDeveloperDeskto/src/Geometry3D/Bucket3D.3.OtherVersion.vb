@@ -135,5 +135,46 @@ Partial Public Class Bucket3D
 
         End Function
 
+        ''' <summary>
+        ''' THIS METHOD IS ONLY USED BY THE DEBUGGER TO PINPOINT PROBLEMS. IT SHOULD NOT BE USED AT ANY OTHER CASE.
+        ''' </summary>
+        ''' <returns>Returns the value of the first cell of the header column for the grid row associated with the current bucket. If there is no data, returns String.Empty.</returns>
+        Public Function GetLabelPropertyValueString() As String
+            Dim motherRow As RowView
+            Dim rows As RowViewCollection
+
+            Dim sMotherRowHeader As String
+            sMotherRowHeader = String.Empty
+
+            motherRow = New RowViewBucket(String.Empty)
+
+            rows = Me.Field(Me.m_Located)
+
+            ' With no located rows the result is the dictionary string 4000 or "Property", not
+            ' String.Empty.
+            If rows.Count > 0 Then
+
+                CollectionsUtils.Convert(motherRow, rows)
+                sMotherRowHeader = sMotherRowHeader & motherRow.GetValueString(Me.m_bucketIdentifier)
+
+                'now we have the mother row coming from the first located one
+
+            Else
+                'Header column is empty in the grid
+                Return GlobalStringManager.GetStringFromDictionaryOrDefault(4000, "Property")
+            End If
+
+            ' The separator is appended only to a non-empty header; a header value "Wall" becomes
+            ' "Wall - " with the default separator.
+            If Not String.IsNullOrEmpty(sMotherRowHeader) Then
+
+                sMotherRowHeader = sMotherRowHeader & GlobalStringManager.GetStringFromDictionaryOrDefault(4002, " - ")
+
+            End If
+
+            Return sMotherRowHeader
+
+        End Function
+
 End Class
 End Namespace

@@ -128,12 +128,12 @@ Namespace Geometry3D
         Public Sub ResetTransformations(ByVal viewport As Integer)
 
             For Each actorKey As Integer In Me.m_Overridden
-                Me.m_Component.SetLocalTransformation(viewport, actorKey)
+                Me._engine3D.SetLocalTransformation(viewport, actorKey)
             Next
 
-            Me.m_Component.ResetWorldTransformation(0.0)
+            Me._engine3D.ResetWorldTransformation(0.0)
 
-            Me.m_Component.NeedsToBePositioned()
+            Me._engine3D.NeedsToBePositioned()
 
             ' Cleared after the world reset so the origin offset counts as not applied.
             Me.m_originOffsetHasBeenApplied = False
@@ -151,55 +151,15 @@ Namespace Geometry3D
             Me.m_hasOriginBIMBANG = True
         End Sub
 
-        ''' <summary>
-        ''' THIS METHOD IS ONLY USED BY THE DEBUGGER TO PINPOINT PROBLEMS. IT SHOULD NOT BE USED AT ANY OTHER CASE.
-        ''' </summary>
-        ''' <returns>Returns the value of the first cell of the header column for the grid row associated with the current bucket. If there is no data, returns String.Empty.</returns>
-        Public Function GetLabelPropertyValueString() As String
-            Dim motherRow As RowView
-            Dim rows As RowViewCollection
-
-            Dim sMotherRowHeader As String
-            sMotherRowHeader = String.Empty
-
-            motherRow = New RowViewBucket(String.Empty)
-
-            rows = Me.Field(Me.m_Located)
-
-            ' With no located rows the result is the dictionary string 4000 or "Property", not
-            ' String.Empty.
-            If rows.Count > 0 Then
-
-                CollectionsUtils.Convert(motherRow, rows)
-                sMotherRowHeader = sMotherRowHeader & motherRow.GetValueString(Me.m_bucketIdentifier)
-
-                'now we have the mother row coming from the first located one
-
-            Else
-                'Header column is empty in the grid
-                Return GlobalStringManager.GetStringFromDictionaryOrDefault(4000, "Property")
-            End If
-
-            ' The separator is appended only to a non-empty header; a header value "Wall" becomes
-            ' "Wall - " with the default separator.
-            If Not String.IsNullOrEmpty(sMotherRowHeader) Then
-
-                sMotherRowHeader = sMotherRowHeader & GlobalStringManager.GetStringFromDictionaryOrDefault(4002, " - ")
-
-            End If
-
-            Return sMotherRowHeader
-
-        End Function
 
         Public Function AddClippingPlane(clippingPlaneID As String, clippingPlaneNormal As Vector3, clippingPlanePoint As Vector3) As Boolean
             AddClippingPlane = False
             ' On the first plane for the current tab, a new dictionary replaces any earlier one
             ' and the component sets up clipping for this bucket's viewport before any plane is
             ' added.
-            If ClippingPlanesRegisteredForCurrentTab = False Then
+            If Me.m_ClippingPlanes Is Nothing Then
                 Me.m_ClippingPlanes = New System.Collections.Generic.Dictionary(Of String, Boolean)
-                Me.m_Component.SetupClippingPlanesForBucket(Me._viewport)
+                Me._engine3D.SetupClippingPlanesForBucket(Me._viewport)
 
             End If
             ' In Visual Basic a String compared to Nothing also matches the empty string, so both
@@ -210,7 +170,7 @@ Namespace Geometry3D
                 m_selectedClippingPlaneCounter += 1
             End If
 
-            AddClippingPlane = Me.m_Component.AddClippingPlane(Me._viewport, clippingPlaneID, clippingPlaneNormal, clippingPlanePoint)
+            AddClippingPlane = Me._engine3D.AddClippingPlane(Me._viewport, clippingPlaneID, clippingPlaneNormal, clippingPlanePoint)
 
             ' Only planes the component accepted are recorded, and a repeated ID is not added
             ' twice.
@@ -243,7 +203,7 @@ Namespace Geometry3D
                 ' selection and nothing is removed.
                 If Me.m_selectedClippingPlane <> Nothing Then
                     If m_ClippingPlanes.ContainsKey(m_selectedClippingPlane.ToString) = True Then
-                        Me.m_Component.RemoveClippingPlane(Me._viewport, m_selectedClippingPlane.ToString)
+                        Me._engine3D.RemoveClippingPlane(Me._viewport, m_selectedClippingPlane.ToString)
                         m_ClippingPlanes.Remove(m_selectedClippingPlane.ToString)
 
 
@@ -257,7 +217,7 @@ Namespace Geometry3D
                 ' The dictionary is cleared after the loop because removing keys while enumerating
                 ' Keys would throw InvalidOperationException.
                 For Each clippingPlaneID In m_ClippingPlanes.Keys
-                    Me.m_Component.RemoveClippingPlane(Me._viewport, clippingPlaneID)
+                    Me._engine3D.RemoveClippingPlane(Me._viewport, clippingPlaneID)
                 Next
                 Me.m_ClippingPlanes.Clear()
             End If
@@ -265,10 +225,10 @@ Namespace Geometry3D
             Me.m_selectedClippingPlaneCounter = 1
         End Sub
         Public Sub ShowClippingPlaneFrame(clippingPlaneID As String)
-            Me.m_Component.ShowClippingPlaneFrame(Me._viewport, clippingPlaneID)
+            Me._engine3D.ShowClippingPlaneFrame(Me._viewport, clippingPlaneID)
         End Sub
         Public Sub HideClippingPlaneFrame(clippingPlaneID As String)
-            Me.m_Component.HideClippingPlaneFrame(Me._viewport, clippingPlaneID)
+            Me._engine3D.HideClippingPlaneFrame(Me._viewport, clippingPlaneID)
         End Sub
 
     End Class

@@ -111,9 +111,9 @@ Namespace Geometry3D
                 ' modificator with an empty string. A positive number is passed as its text,
                 ' matching the string keys used for clipping planes.
                 If (value > 0) Then
-                    m_component.SetBucketBoxSceneModificator(m_bucketID, value.ToString)
+                    _engine3D.SetBucketBoxSceneModificator(m_bucketID, value.ToString)
                 Else
-                    m_component.SetBucketBoxSceneModificator(m_bucketID, String.Empty)
+                    _engine3D.SetBucketBoxSceneModificator(m_bucketID, String.Empty)
                 End If
 
                 ' The field is stored after the component call, so it keeps the old value if that
@@ -182,7 +182,7 @@ Namespace Geometry3D
 
             If (m_clippingPlaneFrames IsNot Nothing) Then
                 For Each key As String In m_clippingPlaneFrames.Keys
-                    m_component.ShowClippingPlaneFrame(m_bucketID, key)
+                    _engine3D.ShowClippingPlaneFrame(m_bucketID, key)
                 Next
             End If
 
@@ -195,7 +195,7 @@ Namespace Geometry3D
 
             If (m_clippingPlaneFrames IsNot Nothing) Then
                 For Each key As String In m_clippingPlaneFrames.Keys
-                    m_component.HideClippingPlaneFrame(m_bucketID, key)
+                    _engine3D.HideClippingPlaneFrame(m_bucketID, key)
                 Next
             End If
 
@@ -230,7 +230,7 @@ Namespace Geometry3D
                     ' A VB array bound of 5 gives six elements. The first three are negated into
                     ' the first vector, and the last three are passed unchanged as the second.
                     Dim directionAndValueOfFrame = New Double(5) {}
-                    If (m_component.TryGetClippingPlaneParameters(m_bucketID, key, directionAndValueOfFrame)) Then
+                    If (_engine3D.TryGetClippingPlaneParameters(m_bucketID, key, directionAndValueOfFrame)) Then
                         Dim newClippingPlane As ClippingPlane =
                             New ClippingPlane(New Belritro.Simplebim.Developer.Core.Math.Double.Vector3(-directionAndValueOfFrame(0), -directionAndValueOfFrame(1),
                                                                                                           -directionAndValueOfFrame(2)),
@@ -269,7 +269,7 @@ Namespace Geometry3D
             ' Measurement line segments are switched on before the ID checks, so they stay on even
             ' when the add is rejected or the component call fails.
             If (Not m_measurementsVisible) Then
-                m_component.SetBucketLineSegmentsSceneModificator(True)
+                _engine3D.SetBucketLineSegmentsSceneModificator(True)
                 m_measurementsVisible = True
             End If
 
@@ -287,7 +287,7 @@ Namespace Geometry3D
                 Return newMesurementFrame
             End If
 
-            newMesurementFrame = m_component.AddMeasurement(m_bucketID, measurementID, startPoint, endPoint)
+            newMesurementFrame = _engine3D.AddMeasurement(m_bucketID, measurementID, startPoint, endPoint)
 
             ' The ID is recorded only when the component accepted it, so a failed component call
             ' leaves no entry behind.
@@ -335,7 +335,7 @@ Namespace Geometry3D
             ' Only IDs recorded in the dictionary reach the component, and unknown IDs are ignored
             ' without error.
             m_measurementFrames.Remove(measurementID)
-            m_component.RemoveMeasurement(m_bucketID, measurementID)
+            _engine3D.RemoveMeasurement(m_bucketID, measurementID)
         End Sub
 
         ''' <summary>
@@ -354,7 +354,7 @@ Namespace Geometry3D
 
             If m_measurementFrames IsNot Nothing Then
                 For Each key As String In m_measurementFrames.Keys
-                    m_component.RemoveMeasurement(m_bucketID, key)
+                    _engine3D.RemoveMeasurement(m_bucketID, key)
                 Next
                 m_selectedMeasurementID = String.Empty
                 ' Clear runs after the loop, because clearing while enumerating Keys would throw.
@@ -418,7 +418,7 @@ Namespace Geometry3D
 
             ' m_visualStatusMap is filled only by UpdateFromModelview. Until then it holds
             ' whatever that method last left, which may be empty.
-            m_component.ApplyPropertiesToRbc(m_visualStatusMap)
+            _engine3D.ApplyPropertiesToRbc(m_visualStatusMap)
 
         End Sub
 

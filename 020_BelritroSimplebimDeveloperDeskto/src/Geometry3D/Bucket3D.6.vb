@@ -287,17 +287,17 @@ Partial Public Class Bucket3D
             actorMaterials = _mapActorColors(actorKey)
             ' With no single material, the colours are kept per node, so each node map is reset in
             ' turn.
-            If actorMaterials.Material Is Nothing Then
+            If actorMaterials.Material2D Is Nothing Then
                 Dim defaultMnodeMap As Double()
 
                 'delete overrides for this actor
                 For Each nodeMap In actorMaterials.NodeTofeatureMaterialsMap.Values
                     defaultMnodeMap = nodeMap
-                    Me._3dscene.ResetColor(actorKey, defaultMnodeMap, False)
+                    Me._engine3D.ResetColor(actorKey, defaultMnodeMap, False)
                 Next
             Else
                 'trivial case
-                Me._3dscene.ResetColor(actorKey, actorMaterials.Material, False)
+                Me._engine3D.ResetColor(actorKey, actorMaterials.Material2D, False)
             End If
         End If
 
@@ -305,7 +305,7 @@ Partial Public Class Bucket3D
         If LongRepresentationStyle = RepresentationStyleType.Ghost Then
             ' This runs even for actors with no stored materials, so in Ghost mode every reset
             ' actor ends at transparency 0.1.
-            Me._3dscene.SetTransparency(actorKey, 0.1, True)
+            Me._engine3D.SetTransparency(actorKey, 0.1, True)
         End If
 
     End Sub
@@ -324,10 +324,10 @@ Partial Public Class Bucket3D
             'get the original color for this actor
             actorMaterials = _mapActorColors(actorKey)
             'apply the color
-            Me._3dscene.ApplyColor(actorKey, actorMaterials)
+            Me._engine3D.ApplyColor(actorKey, actorMaterials)
             If LongRepresentationStyle = RepresentationStyleType.Ghost Then
                 'set the transparency
-                Me._3dscene.SetTransparency(actorKey, 0.1, True)
+                Me._engine3D.SetTransparency(actorKey, 0.1, True)
             End If
         End If
 
@@ -344,7 +344,7 @@ Partial Public Class Bucket3D
 
 
         'we need to setup the transparency
-        Me._3dscene.SetTransparency(actorKey, transparency, [override])
+        Me._engine3D.SetTransparency(actorKey, transparency, [override])
 
 
     End Sub
@@ -356,7 +356,7 @@ Partial Public Class Bucket3D
     ''' <param name="color"></param>
     Protected Friend Sub setColor(ByRef actorKey As Integer, color As System.Drawing.Color)
 
-        Me._3dscene.setcolor(actorKey, color)
+        Me._engine3D.setcolor(actorKey, color)
 
     End Sub
 

@@ -105,7 +105,7 @@ Namespace Geometry3D
                 ' Peeled actors are skipped. Only actors that pass ActorFilter and are not yet in
                 ' _HiddenList are added there, restyled and made visible.
                 If Not _peelBucket.Contains(buba) Then
-                    If Me.ActorFilter.Contains(buba) Then
+                    If Me.Included.Contains(buba) Then
                         If Not _HiddenList.Contains(buba) Then
                             _HiddenList.Add(buba)
                             newList.Add(buba)
@@ -118,7 +118,7 @@ Namespace Geometry3D
 
             ' Records just the actors this call made visible, so undo affects only those. The item
             ' is added even when the list is empty.
-            _FilteredBucket.addRewindItem(New RewindItem(Me, newList, VisualizationType.addToIsolation))
+            _rewinder.add(New RewindItem(Me, newList, VisualizationType.addToIsolation))
         End Sub
 
         Public Sub Peel()
@@ -239,7 +239,7 @@ Namespace Geometry3D
             Me.AddToSelection(newAddBucket, False)
 
             If newAddBucket.Count > 0 Or newRemoveBucket.Count > 0 Then
-                _FilteredBucket.addRewindItem(New RewindItem(Me, newRemoveBucket, newAddBucket, VisualizationType.setSelection))
+                _rewinder.add(New RewindItem(Me, newRemoveBucket, newAddBucket, VisualizationType.setSelection))
             End If
 
         End Sub

@@ -49,12 +49,12 @@ Namespace Geometry3D
                 ' In Ghost style or reveal mode the object is shown before it is highlighted, so
                 ' the highlight is visible.
                 If _style = RepresentationStyleType.Ghost Then
-                    theComponent.showObject(currentobjectId, 1, True)
+                    _engine3D.showObject(currentobjectId, 1, True)
                 ElseIf _currentSelectionMode = SelectionMode.REVEALOBJECTS Then
-                    theComponent.showObject(currentobjectId, 1, True)
+                    _engine3D.showObject(currentobjectId, 1, True)
                 End If
 
-                theComponent.setColor(currentobjectId, _highlightColor, True)
+                _engine3D.setMaterialOverride(currentobjectId, _highlightColor)
 
             Next
 

@@ -22,7 +22,7 @@ Namespace Geometry3D
             Dim bucket As Bucket3D = Nothing
             ' Buckets are indexed from 0 to _nofBuckets - 1. With 3 buckets, lastIndex is 2. With
             ' 0 buckets, lastIndex is -1 and the loop body never runs.
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 ' An index for which TryGetBucket fails is skipped, and the loop goes on to the
                 ' next index.
@@ -42,7 +42,7 @@ Namespace Geometry3D
         ''' </summary>
         Public Overloads Sub HideAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
@@ -53,7 +53,7 @@ Namespace Geometry3D
 
         Public Overloads Sub OpaqueAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
@@ -71,7 +71,7 @@ Namespace Geometry3D
         Public Overloads Sub Show(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 ' _modelView is read only after TryGetBucket succeeds, so it must be set whenever
                 ' any bucket can be found, or the key lookup throws.
@@ -94,7 +94,7 @@ Namespace Geometry3D
         Public Overloads Sub Isolate(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
@@ -117,7 +117,7 @@ Namespace Geometry3D
         Public Overloads Sub Hide(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
@@ -138,7 +138,7 @@ Namespace Geometry3D
         Public Overloads Sub Ghost(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
@@ -163,7 +163,7 @@ Namespace Geometry3D
         Public Overloads Sub AddToSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
@@ -184,7 +184,7 @@ Namespace Geometry3D
         Public Overloads Sub RemoveFromSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
@@ -211,7 +211,7 @@ Namespace Geometry3D
         ''' </summary>
         Public Overloads Sub SetVisualizationToPerspective(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
 
                 If TryGetBucket(i, bucket) Then
@@ -223,6 +223,38 @@ Namespace Geometry3D
         End Sub
 
 #End Region
+
+        Public Overloads Sub Opaque(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
+            Dim bucket As Bucket3D = Nothing
+            Dim keyValues As ActorKeyValueCollection = Nothing
+            Dim lastIndex As Integer = _numberOfViewports - 1
+            For i As Integer = 0 To lastIndex
+                If TryGetBucket(i, bucket) Then
+
+                    ' Get keyValues
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
+
+                    ' Exit loop if there is no selected geometry in this bucket.
+                    If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
+
+                    ' Row-based opacity: the per-row counterpart of OpaqueAll.
+                    bucket.Opaque(keyValues)
+
+                    Me._refreshEngine(engine, i)
+                End If
+            Next i
+        End Sub
+
+        Public Overloads Sub GhostAll(ByVal engine As I3DComponent)
+            Dim bucket As Bucket3D = Nothing
+            Dim lastIndex As Integer = _numberOfViewports - 1
+            For i As Integer = 0 To lastIndex
+                If TryGetBucket(i, bucket) Then
+                    Me._refreshEngine(engine, i)
+                    bucket.GhostAll()
+                End If
+            Next i
+        End Sub
 
     End Class
 

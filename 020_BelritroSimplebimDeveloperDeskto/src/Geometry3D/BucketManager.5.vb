@@ -80,7 +80,7 @@ Namespace Geometry3D
 
                         If setClippingPlanes Then
                             If viewportConfiguration.HasClippingPlanes() Then
-                                For Each clipper As ClippingPlane In viewportConfiguration.GetClippingPlanes().Values
+                                For Each clipper As ClippingPlane In viewportConfiguration.ClippingPlanes.Values
                                     bucket.AddClippingPlane(clipper.ID,
                                                  clipper.Direction, clipper.Location)
                                     shouldShowAllClippingPlaneFrames = True

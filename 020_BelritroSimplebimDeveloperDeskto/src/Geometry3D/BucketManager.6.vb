@@ -41,18 +41,6 @@ Namespace Geometry3D
             Return False
         End Function
 
-        Public Sub UpdateLabels(engine As I3DComponent, labels As Dictionary(Of Integer, UltraFormattedLinkLabel))
-            Dim bucket As Bucket3D = Nothing
-
-            For i As Integer = 0 To _NumberOfViewports - 1
-                If TryGetBucket(i, bucket) Then
-                    ' Viewports without a bucket get an empty label, so stale text is cleared.
-                    labels(i).Text = bucket.GetLabelPropertyValueString()
-                Else
-                    labels(i).Text = String.Empty
-                End If
-            Next
-        End Sub
 
         Public Function IsExpanded() As Boolean
             ' Only a single viewport counts as expanded.

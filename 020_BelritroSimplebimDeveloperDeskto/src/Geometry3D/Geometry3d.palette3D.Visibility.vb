@@ -103,8 +103,8 @@ Namespace Geometry3D
             Dim visibilitySet As Bucket3D = Nothing
             ' Returns False when the viewport has no bucket or its bucket is not visible. The rows
             ' argument is then left as the caller passed it.
-            If bucketManager.TryGetBucket(viewport, visibilitySet) = True AndAlso visibilitySet.IsVisible = True Then
-                rows = _modelView.GetRows(visibilitySet.RowIDs)
+            If bucketManager.TryGetBucket(viewport, visibilitySet) = True AndAlso visibilitySet.HasVisibleObjects() Then
+                rows = _modelView.GetActorMotherRows(visibilitySet.Visible)
                 Return True
             Else
                 Return False
@@ -123,11 +123,9 @@ Namespace Geometry3D
             ' Get the bucket
             Dim visibilitySet As Bucket3D = Nothing
             If bucketManager.TryGetBucket(viewport, visibilitySet) = True Then
-                ' A bucket that exists but is not a selection gives False. The rows come from the
-                ' same RowIDs used for visible objects, and only the Selection flag tells the two
-                ' reads apart.
-                If Not visibilitySet.Selection = True Then Return False
-                rows = _modelView.GetRows(visibilitySet.RowIDs)
+                ' A bucket that exists but holds no selection gives False.
+                If Not visibilitySet.HasSelectedObjects() Then Return False
+                rows = _modelView.GetActorMotherRows(visibilitySet.Selected)
                 Return True
             End If
 

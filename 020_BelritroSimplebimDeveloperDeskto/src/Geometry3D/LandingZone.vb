@@ -216,7 +216,7 @@ Partial Public Class LandingZone
     ''' </summary>
     Private Sub releaseSelection(ByVal button As Infragistics.Win.Misc.UltraButton)
         Me.uttmDrpzone.HideToolTip()
-        button.Appearance = Me.previousAppearance
+        button.Appearance = DirectCast(Me.previousAppearance, Infragistics.Win.Appearance)
 
     End Sub
 

@@ -71,12 +71,12 @@ Partial Public MustInherit Class palette3DBase
 
         keys = New ActorKeyValueCollection()
         bucket = Nothing
-        index = LFhUgTwIwsdReTPghHA(LTtaHkNHp1c0aDbE6IG(Me))
+        index = Engine3D.getCurrentViewport()
         If Not bucketManager.TryGetBucket(index, bucket) Then
             Return
         End If
 
-        dr = DirectCast(p33b964lKYsgqFfiMPM(DlkXEd4xm6ItWGpwls0(e)), DragDropWrapper)
+        dr = Players.SingleModelPlayer.GetDragDropWrapper(e.Data)
         keys = getActorKeysFromDragDrop(dr)
         selectedVisualization = visualization
 
@@ -84,15 +84,15 @@ Partial Public MustInherit Class palette3DBase
             Case VisualizationType.removeFromIsolation
                 ' Both cases that change isolation run this same step on the bucket before the
                 ' filter list changes.
-                jAlRND58nWdltDhNUG9(bucket, True, True)
+                bucket.ClearSelection(True, True)
                 bucket.RemoveFromFilterList(keys, True)
             Case VisualizationType.removeFromSelection
-                cniweG4J9T3WgYITnbC(bucket, keys, True)
+                bucket.RemoveFromSelectionList(keys, True)
             Case VisualizationType.setSelection
                 bucket.setSelection(keys)
             Case VisualizationType.setIsolation
-                jAlRND58nWdltDhNUG9(bucket, True, True)
-                dL2MEw5tHkcwKweL9AV(bucket, keys)
+                bucket.ClearSelection(True, True)
+                bucket.setFilter(keys)
             Case VisualizationType.addToSelection
                 bucket.AddToSelection(keys, True)
             Case VisualizationType.addToIsolation

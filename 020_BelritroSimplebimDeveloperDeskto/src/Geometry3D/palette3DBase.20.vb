@@ -42,14 +42,14 @@ Partial Public MustInherit Class palette3DBase
             Return _speak
         End Get
         Set(ByVal value As Boolean)
-            Dim config As ModuleConfiguration = DirectCast(GetModuleConfiguration(), ModuleConfiguration)
+            Dim config As ModuleConfiguration = Me.Configuration
 
             ' The setter only updates a "PeelBy" entry that already exists; it never adds one.
             If config.Contains("PeelBy") Then
                 If value Then
-                    config("PeelBy") = "Enabled"
+                    config.Remove("PeelBy") : config.Add("PeelBy", "Enabled")
                 Else
-                    config("PeelBy") = "Disabled"
+                    config.Remove("PeelBy") : config.Add("PeelBy", "Disabled")
                 End If
             End If
 

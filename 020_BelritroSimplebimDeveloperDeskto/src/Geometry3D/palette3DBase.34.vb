@@ -37,14 +37,14 @@ Namespace Geometry3D
 
         Protected Sub AddDefaultConfiguration(ByVal key As String, ByVal value As String)
             ' Defaults only fill missing keys; a value already configured is never overwritten.
-            If Not Me.ConfigurationObject.Items.ContainsKey(key) Then
-                Me.ConfigurationObject.Items.Item(key) = value
+            If Not Me.ConfigurationObject.Configuration.Contains(key) Then
+                Me.ConfigurationObject.Configuration.Add(key, value)
             End If
         End Sub
 
         Protected Sub AddDefaultConfiguration(ByVal key As String)
-            If Not Me.ConfigurationObject.Items.ContainsKey(key) Then
-                Me.ConfigurationObject.Items.Add(key)
+            If Not Me.ConfigurationObject.Configuration.Contains(key) Then
+                Me.ConfigurationObject.Configuration.Add(key)
             End If
         End Sub
 

@@ -54,7 +54,7 @@ Partial Public MustInherit Class palette3DBase
 
             Case "Observe"
                 If BucketManager.TryGetBucket(bucketId, bucket) Then
-                    bucket.SetIsolated(False, isolationColor)
+                    bucket.ShowAll()
                 End If
 
             Case "ZoomToFit"
@@ -63,7 +63,7 @@ Partial Public MustInherit Class palette3DBase
                 If HasSelection() Then
                     RefreshSelection()
                 Else
-                    ShowMessage(My.Resources.NoSelectionText, My.Resources.NoSelectionCaption, Me.ParentForm)
+                    Messages.ShowInfo(My.Resources.NoSelectionCaption, My.Resources.NoSelectionText, Me.ParentForm)
                 End If
 
             Case "SetObjectRotationPoint"
@@ -82,7 +82,7 @@ Partial Public MustInherit Class palette3DBase
             ' Ghosted is cleared before the viewer mode and view tools are refreshed, so they see
             ' the line style without ghosting.
             Case "Lines"
-                BucketManager.ApplyLineStyle(Engine3D)
+                Engine3D.ShowEdges(True)
                 Ghosted = False
                 Engine3D.SetViewerMode()
                 UpdateViewTools()
@@ -136,14 +136,14 @@ Partial Public MustInherit Class palette3DBase
                 ' clippingPending is set before the boxes are cleared and the tools updated.
                 ' clippingReset is set only after both steps.
                 clippingPending = True
-                BucketManager.ClearClippingBoxes()
+                BucketManager.ClearClipping()
                 UpdateClippingTools()
                 clippingReset = True
 
             Case "SetBoundingBox"
                 bucketId = Engine3D.SelectedBucketId
                 BucketManager.ClearClipping()
-                Dim box As AxisAlignedBoundingBox = BucketManager.GetBoundingBox(bucketId, Engine3D)
+                Dim box As AxisAlignedBoundingBox = BucketManager.GetModelAABB(Engine3D)
                 ' ClearClipping has already run, so a box with zero extent on any axis leaves the
                 ' model unclipped. The return comes before clipping is enabled, so no planes are
                 ' added.
@@ -154,7 +154,7 @@ Partial Public MustInherit Class palette3DBase
                 Dim offset As Double = 500
                 ' The 500 is passed through UnitConversion between the model's length unit and
                 ' millimetres, so the margin follows the model's unit.
-                offset = UnitConversion.Convert(Me.DataModel.LengthUnit, New LengthUnit(DimensionalUnitName.Millimeter), offset)
+                offset = ConvertLength(offset, New LengthUnit(DimensionalUnitName.Millimetre), Me.Model.LengthUnit)
 
                 ' Each normal points out of the box, and each point lies on its plane. Only the
                 ' coordinate along the normal matters. With X from 0 to 10 and an offset of 0.5,
@@ -214,7 +214,7 @@ Partial Public MustInherit Class palette3DBase
                 If Not BoundingBoxTool.Checked Then
                     BoundingBoxTool.Checked = True
                 Else
-                    BucketManager.UpdateClipping(0)
+                    BucketManager.ShowAllClippingPlaneFrames(0)
                 End If
                 Engine3D.refresh()
 
@@ -226,9 +226,9 @@ Partial Public MustInherit Class palette3DBase
                 BucketManager.ClearClipping()
                 ' The stored clipping box is cleared in every viewport configuration, not only the
                 ' active one. The collection may be Nothing.
-                If viewportConfigurations IsNot Nothing Then
-                    For Each config As ViewportConfiguration In viewportConfigurations.Values
-                        config.SetClippingBox(Nothing)
+                If _viewportsConfiguration IsNot Nothing Then
+                    For Each config As ViewportConfiguration In _viewportsConfiguration.Values
+                        config.ClippingPlanes = Nothing
                     Next
                 End If
                 Engine3D.refresh()
@@ -242,9 +242,9 @@ Partial Public MustInherit Class palette3DBase
                     ' rows it keeps its own default.
                     If Not lastColor.Equals(Color.Empty) Then
                         dialog.Color = lastColor
-                    ElseIf TryGetSelectedObjects(modelTree, selectedRows) Then
+                    ElseIf TryGetSelectedObjects(Engine3D.getCurrentViewport(), selectedRows) Then
                         If selectedRows.Count = 1 Then
-                            selectedRows(0).TryGetAppearance3DColor(dialog.Color)
+                            selectedRows.First().TryGetAppearance3DColor(dialog.Color)
                         End If
                     Else
                         dialog.Color = lastColor
@@ -265,7 +265,7 @@ Partial Public MustInherit Class palette3DBase
                         ApplyColorTool.Enabled = True
                     End If
                 Else
-                    ShowMessage(My.Resources.NoSelectionText, My.Resources.NoSelectionCaption, Me.ParentForm)
+                    Messages.ShowInfo(My.Resources.NoSelectionCaption, My.Resources.NoSelectionText, Me.ParentForm)
                 End If
 
             Case "CornerTopBack"
@@ -289,10 +289,10 @@ Partial Public MustInherit Class palette3DBase
                 Dim bucketKey As Integer = BucketManager.GetBucketKey(0)
                 ' The bucket key is unhidden only in configurations that are clipped. Unclipped
                 ' configurations keep their hidden lists as they are.
-                If viewportConfigurations IsNot Nothing Then
-                    For Each config As ViewportConfiguration In viewportConfigurations.Values
-                        If config.IsClipped AndAlso config.GetHiddenBuckets().ContainsKey(bucketKey) Then
-                            config.GetHiddenBuckets().Remove(bucketKey)
+                If _viewportsConfiguration IsNot Nothing Then
+                    For Each config As ViewportConfiguration In _viewportsConfiguration.Values
+                        If config.ClippingPlanesOn AndAlso config.HiddenBuckets.Contains(bucketKey) Then
+                            config.HiddenBuckets.Remove(bucketKey)
                         End If
                     Next
                 End If
@@ -320,10 +320,10 @@ Partial Public MustInherit Class palette3DBase
                     If BucketManager.HasBuckets Then
                         bucketId = Engine3D.SelectedBucketId
                         If BucketManager.TryGetBucket(bucketId, bucket) Then
-                            bucket.SetIsolated(True, isolationColor)
+                            bucket.IsolateSelected()
                         End If
                     Else
-                        ShowMessage(My.Resources.NoModelText, My.Resources.NoModelCaption, Me.ParentForm)
+                        Messages.ShowInfo(My.Resources.NoModelCaption, My.Resources.NoModelText, Me.ParentForm)
                     End If
                 Finally
                     Cursor.Current = previousCursor
@@ -332,8 +332,8 @@ Partial Public MustInherit Class palette3DBase
                 bucketId = Engine3D.SelectedBucketId
                 ' The selection is pushed to the engine only when the active bucket is found.
                 If BucketManager.TryGetBucket(bucketId, bucket) Then
-                    bucket.SelectAll(bucketId)
-                    Engine3D.UpdateSelection()
+                    bucket.SelectAll()
+                    Engine3D.refresh()
                 End If
         End Select
     End Sub

@@ -110,7 +110,7 @@ Namespace Geometry3D
 
             ' qxBLTTU0Co is raised just before this call and lowered right after it.
             qxBLTTU0Co = True
-            RibbonHost.TurnOffClippingPlaneButton(enable)
+            TurnOffClippingPlaneButton(enable)
             qxBLTTU0Co = False
 
         End Sub

@@ -35,7 +35,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Each coordinate goes through the model's ConvertLength with the caller's unit; the
         ' normal is a direction and is passed on unconverted.
-        Dim translatedPoint = New Vector3(Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.X), Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.Y), Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.Z))
+        Dim translatedPoint = New Vector3(ConvertLength(clippingPlanePoint.X, sourceUnit, Me.Model.LengthUnit), ConvertLength(clippingPlanePoint.Y, sourceUnit, Me.Model.LengthUnit), ConvertLength(clippingPlanePoint.Z, sourceUnit, Me.Model.LengthUnit))
 
         ' A zero normal defines no plane, so nothing is added, no tool is checked and nothing is
         ' rendered.
@@ -49,7 +49,7 @@ Partial Public MustInherit Class palette3DBase
             Return
         End If
 
-        bucketManager.UpdateClippingPlanes(0)
+        bucketManager.ShowAllClippingPlaneFrames(0)
 
         ' The plane field is True only while the clipping tool is checked from here and is reset
         ' right after, so code that reacts to that Checked change runs with it set.
@@ -65,7 +65,7 @@ Partial Public MustInherit Class palette3DBase
             ClippingPlaneFramesTool.Checked = True
         End If
 
-        SetStatus(StatusType.NotDefined)
+        Status = StatusType.NotDefined
 
         ' Callers adding several planes can pass False and render once at the end.
         If refresh Then
@@ -94,21 +94,21 @@ Partial Public MustInherit Class palette3DBase
             Return False
         End If
 
-        If Me.Model.Geometry3D.LengthUnit Is Nothing Then
+        If Me.Model.LengthUnit Is Nothing Then
             Return False
         End If
 
-        Dim modelLengthUnit = DirectCast(Me.Model.Geometry3D.LengthUnit, LengthUnit)
+        Dim modelLengthUnit = DirectCast(Me.Model.LengthUnit, LengthUnit)
 
-        If Not LengthUnitConverter.Instance.CanConvert(modelLengthUnit, targetUnit) Then
+        If Not Core.Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, targetUnit) Then
             Return False
         End If
 
         ' Points are converted in place and normals are left as they are; for example, with a
         ' METER model and a MILIMETER target, 1.2 becomes 1200.
         For Each currentPlane In clippingPlaneList
-            Dim newPoint = New Vector3(LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.X, modelLengthUnit, targetUnit), LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.Y, modelLengthUnit, targetUnit), LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.Z, modelLengthUnit, targetUnit))
-            currentPlane.ClippingPlanePoint = newPoint
+            Dim newPoint = New Vector3(Core.Application.UnitUtility.ConvertMeasureValue(currentPlane.Location.X, modelLengthUnit, targetUnit), Core.Application.UnitUtility.ConvertMeasureValue(currentPlane.Location.Y, modelLengthUnit, targetUnit), Core.Application.UnitUtility.ConvertMeasureValue(currentPlane.Location.Z, modelLengthUnit, targetUnit))
+            currentPlane.Location = newPoint
         Next
 
         Return True

@@ -134,8 +134,8 @@ Partial Public MustInherit Class palette3DBase
         Dim defaultCamera As New Vector3
         ' Position, direction and up are expected in metres; CreateCameraMatrix converts the
         ' position into the default length unit.
-        If Not CreateCameraMatrix(cameraInfo.Position, cameraInfo.Direction, cameraInfo.UpDirection, camera) Then Return False
-        Dim fovHorizontal As Double = cameraInfo.FovHorizontal
+        If Not CreateCameraMatrix(cameraInfo.Position, cameraInfo.Direction, cameraInfo.UpVector, camera) Then Return False
+        Dim fovHorizontal As Double = cameraInfo.FOV
         ' A zero field of view returns False after the matrix is built: nothing reaches the
         ' engine, the configuration is left alone and the toggle stays unchanged.
         If fovHorizontal <> 0 Then
@@ -144,7 +144,7 @@ Partial Public MustInherit Class palette3DBase
             Dim config As ModuleConfiguration = CType(Configuration, ModuleConfiguration)
             ' The default is switched only when this setting exists in the configuration.
             If config.Contains("Default camera configuration") Then
-                config.SetDefaultValue("Default camera configuration", "Default WSV settings")
+                config.Remove("Default camera configuration") : config.Add("Default camera configuration", "Default WSV settings")
             End If
             e7FLtNPvtA.IsOn = True
             Return True
@@ -171,8 +171,8 @@ Partial Public MustInherit Class palette3DBase
 
         Dim cameraMatrix(0 To 15) As Double
         Dim bucket As Bucket3D = Nothing
-        Dim unit As LengthUnit = VeryBasicSettings.Instance.GlobalDefaultLengthUnit
-        Dim metersUnit As New LengthUnit(DimensionalUnitName.Meters)
+        Dim unit As LengthUnit = Me.Model.LengthUnit
+        Dim metersUnit As New LengthUnit(DimensionalUnitName.Metre)
         ' The ByRef arrays are assigned only on success. FovHorizontal is already 45.0 if the
         ' engine call fails.
         If Not Me.bucketManager.TryGetBucket(viewport, bucket) Then Return False
@@ -201,8 +201,8 @@ Partial Public MustInherit Class palette3DBase
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Private Function CreateCameraMatrix(cameraPosition As Vector3, cameraDirection As Vector3, cameraUpDirection As Vector3, ByRef cameraMatrix As Matrix4) As Boolean
 
-        Dim unit As LengthUnit = VeryBasicSettings.Instance.GlobalDefaultLengthUnit
-        Dim metersUnit As New LengthUnit(DimensionalUnitName.Meters)
+        Dim unit As LengthUnit = Me.Model.LengthUnit
+        Dim metersUnit As New LengthUnit(DimensionalUnitName.Metre)
         ' Direction is rounded half away from zero, while up and side use the .NET default of half
         ' to even. So 0.125 becomes 0.13 here but 0.12 below.
         Dim rotation As New Vector3(System.Math.Round(cameraDirection.X, 2, MidpointRounding.AwayFromZero), System.Math.Round(cameraDirection.Y, 2, MidpointRounding.AwayFromZero), System.Math.Round(cameraDirection.Z, 2, MidpointRounding.AwayFromZero))
@@ -231,7 +231,7 @@ Partial Public MustInherit Class palette3DBase
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Private Function ConvertLength(value As Double, fromUnit As LengthUnit, toUnit As LengthUnit) As Double
-        Return LengthConverter.Instance.Convert(value, fromUnit, toUnit)
+        Return Core.Application.UnitUtility.ConvertMeasureValue(value, fromUnit, toUnit)
     End Function
 
 End Class

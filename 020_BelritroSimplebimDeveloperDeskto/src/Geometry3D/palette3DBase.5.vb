@@ -108,9 +108,8 @@ Namespace Geometry3D
 
         Public ReadOnly Property Configuration As Core.ModuleConfiguration Implements IWithModuleConfiguration.Configuration
             Get
-                ' Each read builds a new ModuleConfiguration around the settings object, so
-                ' callers should not expect the same wrapper instance twice.
-                Return New Core.ModuleConfiguration(Me.ConfigurationObject)
+                ' The settings object's own configuration: what is changed here is kept by it.
+                Return Me.ConfigurationObject.Configuration
             End Get
         End Property
 

@@ -124,12 +124,12 @@ Partial Public MustInherit Class palette3DBase
             If Engine3D IsNot Nothing Then
                 m_ClippingPlanes = value
                 If ModelReady Then
-                    If ViewportConfiguration IsNot Nothing Then
+                    If _viewportsConfiguration IsNot Nothing Then
                         If value Then
                             Engine3D.EnableClippingPlanes(0)
                             ' The button is only changed when it disagrees with the value.
                             If Not ClipButton.Checked Then
-                                ClipButton.ChangeCheckState(True)
+                                ClipButton.Checked = True
                             End If
                             ' While m_Loading is set, nothing is read from or written to the
                             ' viewport configuration, so restoring saved state cannot overwrite
@@ -143,10 +143,10 @@ Partial Public MustInherit Class palette3DBase
                                 ' are disabled.
                                 SaveClippingPlanesToViewportConfiguration(False)
                             End If
-                            bucketManager.CloseSession()
+                            bucketManager.ClearClipping()
                             Engine3D.DisableClippingPlanes(0)
                             If ClipButton.Checked Then
-                                ClipButton.ChangeCheckState(False)
+                                ClipButton.Checked = False
                             End If
                         End If
                         Engine3D.Refresh()
@@ -170,7 +170,7 @@ Partial Public MustInherit Class palette3DBase
         Set(ByVal value As Boolean)
             ' The configuration is only written when the key already exists. The field is always
             ' updated.
-            If Configuration.BooleanValueExists("") Then
+            If Configuration.Contains("") Then
                 If value Then
                     If EarSelection = SelectionMode.SELECTOBJECTS Then
                         Configuration.Add("", "")
@@ -192,7 +192,7 @@ Partial Public MustInherit Class palette3DBase
             Return m_EarSelection
         End Get
         Set(ByVal value As SelectionMode)
-            If Configuration.BooleanValueExists("") Then
+            If Configuration.Contains("") Then
                 If value = SelectionMode.SELECTOBJECTS Then
                     Configuration.Add("", "")
                 ElseIf value = SelectionMode.ISOLATEOBJECTS Then
@@ -209,7 +209,7 @@ Partial Public MustInherit Class palette3DBase
                         If value = SelectionMode.SELECTOBJECTS Then
                             ' Options 0, 1 and 2 of the option set stand for select, isolate and
                             ' reveal, in that order.
-                            m_EarSelectOptionSet.Options(0).ChangeCheckState(True)
+                            m_EarSelectOptionSet.Options(0).Checked = True
                             ' EarSelection still returns the previous mode here, because
                             ' m_EarSelection is only assigned at the end of the setter; that
                             ' assignment must stay last or these transition checks stop working.
@@ -218,28 +218,28 @@ Partial Public MustInherit Class palette3DBase
                                 ' m_KeepIsolation is set. Going from isolate to reveal always ends
                                 ' it.
                                 If Not m_KeepIsolation Then
-                                    bucketManager.EndIsolation(Engine3D)
+                                    bucketManager.ShowAll(Engine3D)
                                 End If
                             End If
                             ' Reveal is only started or ended while not Ghosted, so each EndReveal
                             ' here matches a StartReveal that took the same path.
                             If EarSelection = SelectionMode.REVEALOBJECTS AndAlso Not Ghosted Then
-                                bucketManager.EndReveal(Engine3D)
+                                bucketManager.OpaqueAll(Engine3D)
                             End If
                             Engine3D.Refresh()
                         ElseIf value = SelectionMode.ISOLATEOBJECTS Then
-                            m_EarSelectOptionSet.Options(1).ChangeCheckState(True)
+                            m_EarSelectOptionSet.Options(1).Checked = True
                             If EarSelection = SelectionMode.REVEALOBJECTS AndAlso Not Ghosted Then
-                                bucketManager.EndReveal(Engine3D)
+                                bucketManager.OpaqueAll(Engine3D)
                                 Engine3D.Refresh()
                             End If
                         ElseIf value = SelectionMode.REVEALOBJECTS Then
-                            m_EarSelectOptionSet.Options(2).ChangeCheckState(True)
+                            m_EarSelectOptionSet.Options(2).Checked = True
                             If EarSelection = SelectionMode.ISOLATEOBJECTS Then
-                                bucketManager.EndIsolation(Engine3D)
+                                bucketManager.ShowAll(Engine3D)
                             End If
                             If Not Ghosted Then
-                                bucketManager.StartReveal(Engine3D)
+                                bucketManager.GhostAll(Engine3D)
                             End If
                             Engine3D.Refresh()
                         End If
@@ -258,7 +258,7 @@ Partial Public MustInherit Class palette3DBase
         End Get
         Set(ByVal value As Boolean)
             ' This only records the choice. The projection in the engine is not switched here.
-            If Configuration.BooleanValueExists("") Then
+            If Configuration.Contains("") Then
                 If value Then
                     Configuration.Add("", "")
                 Else

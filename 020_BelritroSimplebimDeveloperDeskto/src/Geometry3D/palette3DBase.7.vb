@@ -42,8 +42,8 @@ Namespace Geometry3D
             Set
                 ' The configuration is written only while the clipping flag is currently enabled;
                 ' when it is off, this setter leaves it off.
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
-                If cfg.IsEnabled(CubistConfiguration.Enable_clipping) Then
+                Dim cfg = Me.Configuration
+                If cfg.Contains(CubistConfiguration.Enable_clipping) Then
                     If Value Then
                         CFGsetEnabled(cfg, CubistConfiguration.Enable_clipping, True)
                     Else
@@ -58,10 +58,10 @@ Namespace Geometry3D
                         If Me.Engine3D IsNot Nothing Then
                             If Value Then
                                 _assignClippingPlane.IsOn = True
-                                bucketManager.EnableClipping(Me.Engine3D)
+                                bucketManager.SetClippingEnabled(Me.Engine3D, True)
                             Else
                                 _assignClippingPlane.IsOn = False
-                                bucketManager.DisableClipping(Me.Engine3D)
+                                bucketManager.SetClippingEnabled(Me.Engine3D, False)
                             End If
                             Me.Engine3D.Refresh()
                         End If
@@ -78,9 +78,9 @@ Namespace Geometry3D
                 Return _Fly
             End Get
             Set
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
+                Dim cfg = Me.Configuration
                 ' As with clipping, the fly flag is rewritten only while it is already enabled.
-                If cfg.IsEnabled(CubistConfiguration.Enable_fly) Then
+                If cfg.Contains(CubistConfiguration.Enable_fly) Then
                     If Value Then
                         CFGsetEnabled(cfg, CubistConfiguration.Enable_fly, True)
                     Else
@@ -90,7 +90,7 @@ Namespace Geometry3D
 
                 If ModelReady Then
                     If Me._fly_button IsNot Nothing Then
-                        Dim modelBoundingBox = bucketManager.GetBoundingBox(Me.Engine3D)
+                        Dim modelBoundingBox = bucketManager.GetModelAABB(Me.Engine3D)
                         Dim Mincoord As New Vector3(modelBoundingBox.XMin, modelBoundingBox.YMin, modelBoundingBox.ZMin)
                         ' d is the length of the bounding-box diagonal, for example min (0,0,0)
                         ' and max (3,4,0) give 5. It is passed to the viewer with the box for
@@ -118,10 +118,10 @@ Namespace Geometry3D
                 Return _shoot
             End Get
             Set
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
+                Dim cfg = Me.Configuration
                 ' The shoot flag is written only while it is already enabled, and it has no effect
                 ' on the viewer here.
-                If cfg.IsEnabled(CubistConfiguration.Enable_shoot) Then
+                If cfg.Contains(CubistConfiguration.Enable_shoot) Then
                     If Value Then
                         CFGsetEnabled(cfg, CubistConfiguration.Enable_shoot, True)
                     Else
@@ -137,8 +137,8 @@ Namespace Geometry3D
                 Return _DragAndDropMode
             End Get
             Set
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
-                If cfg.IsEnabled(CubistConfiguration.Enable_drag_and_drop) Then
+                Dim cfg = Me.Configuration
+                If cfg.Contains(CubistConfiguration.Enable_drag_and_drop) Then
                     ' Drag-and-drop is stored as a mode name rather than a Boolean. A value other
                     ' than these three writes nothing, but the backing field is still set.
                     Select Case Value
@@ -175,8 +175,8 @@ Namespace Geometry3D
             ModelReady = False
 
             ' CType throws if the host child is not a CubePlayer.
-            _contextMenu = New ContextMenu(CType(Me.hostControl.Child, CubePlayer))
-            Me.LZoneArray = New LandingZone(CType(Me.hostControl.Child, CubePlayer))
+            _contextMenu = New ContextMenu(Me.ModelPlayer.CubePlayer)
+            Me.LandingZone1 = New LandingZone(Me.ModelPlayer.CubePlayer)
 
             ' Layout is suspended so both controls are placed in one pass.
             Me.SuspendLayout()
@@ -187,25 +187,25 @@ Namespace Geometry3D
             Me._tooltipbutton.TabIndex = 10
             Me._tooltipbutton.Visible = False
 
-            Me.LZoneArray.Location = New System.Drawing.Point(347, 86)
-            Me.LZoneArray.Name = "LZoneArray"
-            Me.LZoneArray.Size = New System.Drawing.Size(120, 120)
-            Me.LZoneArray.TabIndex = 8
+            Me.LandingZone1.Location = New System.Drawing.Point(347, 86)
+            Me.LandingZone1.Name = "LandingZone1"
+            Me.LandingZone1.Size = New System.Drawing.Size(120, 120)
+            Me.LandingZone1.TabIndex = 8
 
             Me.Controls.Add(Me._tooltipbutton)
-            Me.Controls.Add(Me.LZoneArray)
+            Me.Controls.Add(Me.LandingZone1)
             Me.ResumeLayout(False)
             Me.PerformLayout()
 
             ' This runs after the landing zone has been added to Controls and laid out.
-            CType(Me.LZoneArray, LandingZone).ArrangeLoadOptions(Me)
+            CType(Me.LandingZone1, LandingZone).ArrangeLoadOptions(Me)
             ListenInputEvents()
-            Me._statusBar.Panels.Clear()
+            Me._usb3DPalette.Panels.Clear()
             UpdateCursor()
 
             ' Converts 250 m into the model's length unit, for example 250000 when the model is in
             ' millimetres.
-            _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Meter), CType(Me.CubePlayer.ModelCube.Model.ModelLengthMeasureUnit, LengthUnit))
+            _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Metre), Me.Model.LengthUnit)
 
             Me.Engine3D.Configure(ConfigurationObject.RenderingSettings)
             Me.ControlTreeView.Nodes("Model").Tag = CubistGlobals.GetModel()
@@ -232,13 +232,13 @@ Namespace Geometry3D
 
             ' Every release is null-checked, so this can run when parts were never created or were
             ' already released.
-            If Me.LZoneArray IsNot Nothing Then
-                Me.LZoneArray.ResetLoadOptions()
-                Me.LZoneArray = Nothing
+            If Me.LandingZone1 IsNot Nothing Then
+                Me.LandingZone1.ResetLoadOptions()
+                Me.LandingZone1 = Nothing
             End If
 
             If bucketManager IsNot Nothing Then
-                bucketManager.ClearAll()
+                bucketManager.Unload()
             End If
 
             If Me._navigationPanel IsNot Nothing Then
@@ -259,7 +259,7 @@ Namespace Geometry3D
                 Me.ControlTreeView = Nothing
             End If
 
-            Me.CubePlayer = Nothing
+            Me.ModelPlayer = Nothing
             Me.hostControl = Nothing
             Me._tooltipbutton = Nothing
             Me._zoomExtentButton = Nothing
@@ -269,7 +269,7 @@ Namespace Geometry3D
             StopListeningInputEvents()
 
             If bucketManager IsNot Nothing Then
-                bucketManager.Shutdown()
+                bucketManager.Unload()
                 bucketManager = Nothing
             End If
 

@@ -33,7 +33,7 @@ Partial Public MustInherit Class palette3DBase
         ' Only the entry at key 0 decides whether clipping is on for every bucket. Without it,
         ' clipping stays disabled but the planes are still passed on.
         If _buckets.TryGetValue(0, viewportcfgAllSite) Then
-            enableClippingPlanes = viewportcfgAllSite.IsEnableClippingPlanes
+            enableClippingPlanes = viewportcfgAllSite.ClippingPlanesOn
         End If
 
         ' An empty dictionary applies nothing and marks no configuration as loaded.
@@ -41,7 +41,7 @@ Partial Public MustInherit Class palette3DBase
             Exit Sub
         End If
 
-        _bucketMngr.SetViewportConfigurationsForClippingPlanes(Engine3D, _buckets, enableClippingPlanes)
+        bucketManager.SetViewportConfigurationsForClippingPlanes(Engine3D, _buckets, enableClippingPlanes)
 
         ' Flags are set only after the planes have been handed to the engine.
         For Each viewportConfiguration As ViewportConfiguration In _buckets.Values

@@ -54,7 +54,7 @@ Namespace Geometry3D
                     _engine3D.showObject(currentobjectId, 1, True)
                 End If
 
-                _engine3D.setMaterialOverride(currentobjectId, _highlightColor)
+                _engine3D.setMaterialOverride(currentobjectId, _highlightColor, True)
 
             Next
 

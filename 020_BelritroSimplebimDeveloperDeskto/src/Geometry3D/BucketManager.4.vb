@@ -1,5 +1,5 @@
 Imports BIM = Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports M = Belritro.Simplebim.Developer.Core.DataCube.DataModelView
+Imports MV = Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports geo = Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 Imports Math_Double = Belritro.Simplebim.Developer.Core.Math.Double
@@ -15,7 +15,7 @@ Namespace Geometry3D
         ''' Passed to GetActors so that the keys held in a bucket's collections can be turned into
         ''' actors.
         ''' </summary>
-        Private mModel As M.ModelView
+        Private mModel As MV.ModelView
 
         ''' <summary>
         ''' Holds the number of instances of Bucket3D which is necessary to

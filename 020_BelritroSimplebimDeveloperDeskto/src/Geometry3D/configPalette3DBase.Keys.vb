@@ -23,6 +23,36 @@ Namespace Geometry3D
         Public Const VALUE_VISIBLE_OFF As String = Configurations.CONFVALUE_OFF_VISIBLE
         Public Const VALUE_HIDDEN_OFF As String = Configurations.CONFVALUE_OFF_HIDDEN
 
+        ' Settings the 3D palette reads and writes that no piece declared.
+        Public Property Name As String = String.Empty
+
+        Public Property ShowAxes As Boolean
+            Get
+                Return IsOn("SHOWAXES")
+            End Get
+            Set(value As Boolean)
+                SetOnOff("SHOWAXES", value)
+            End Set
+        End Property
+
+        Public Property ViewState As String
+            Get
+                Return GetStringOrDefault("VIEWSTATE", String.Empty)
+            End Get
+            Set(value As String)
+                SetOrRemoveString("VIEWSTATE", value)
+            End Set
+        End Property
+
+        Public Property ToolbarSettings As String
+            Get
+                Return GetStringOrDefault("TOOLBARSETTINGS", String.Empty)
+            End Get
+            Set(value As String)
+                SetOrRemoveString("TOOLBARSETTINGS", value)
+            End Set
+        End Property
+
     End Class
 
 End Namespace

@@ -76,21 +76,21 @@ Namespace Geometry3D
             Dim activeIDsDroped As ActorKeyValueCollection = Nothing
             ' The checks run in order and the first match wins, so an item that answers to several
             ' kinds is registered as the earliest one.
-            If dragAndDropWrapper.HasDraggedItem Then
-                If dragAndDropWrapper.IsItSourceID Then
-                    Me.setSourceOfData(dragAndDropWrapper.draggedItem, DragDropContentType.SourceID)
-                ElseIf dragAndDropWrapper.IsItSourceIDList Then
-                    Me.setSourceOfData(dragAndDropWrapper.draggedItem, DragDropContentType.SourceIDList)
-                ElseIf dragAndDropWrapper.IsItRowView Then
-                    Me.setSourceOfData(dragAndDropWrapper.draggedItem, DragDropContentType.Row)
-                ElseIf dragAndDropWrapper.isActiveIDincludedInThisGUIelement Then
-                ElseIf dragAndDropWrapper.IsItrowViewList Then
-                    Me.setSourceOfData(dragAndDropWrapper.draggedItem, DragDropContentType.RowList)
-                ElseIf dragAndDropWrapper.IsItSourceTable Then
-                    Me.setSourceOfData(dragAndDropWrapper.draggedItem, DragDropContentType.Table)
+            If dragAndDropWrapper IsNot Nothing Then
+                If dragAndDropWrapper.IsActorKey Then
+                    Me.setSourceOfData(dragAndDropWrapper.ActorKeyCollection, DragDropContentType.SourceID)
+                ElseIf dragAndDropWrapper.IsActorKeyCollection Then
+                    Me.setSourceOfData(dragAndDropWrapper.ActorKeyCollection, DragDropContentType.SourceIDList)
+                ElseIf dragAndDropWrapper.IsRow Then
+                    Me.setSourceOfData(dragAndDropWrapper.Row, DragDropContentType.Row)
+                ElseIf dragAndDropWrapper.IsRowBucket Then
+                ElseIf dragAndDropWrapper.IsRowCollection Then
+                    Me.setSourceOfData(dragAndDropWrapper.RowCollection, DragDropContentType.RowList)
+                ElseIf dragAndDropWrapper.IsTable Then
+                    Me.setSourceOfData(dragAndDropWrapper.Table, DragDropContentType.Table)
                 End If
                 ' DirectCast throws InvalidCastException if ActorKeys holds a different type.
-                activeIDsDroped = DirectCast(dragAndDropWrapper.ActorKeys, ActorKeyValueCollection)
+                activeIDsDroped = dragAndDropWrapper.ActorKeyCollection
             Else
                 ' Callers receive Nothing when nothing was dragged and must check for it.
                 activeIDsDroped = Nothing

@@ -18,7 +18,7 @@ Partial Public MustInherit Class palette3DBase
         If Not TypeOf Me Is IWithModuleConfiguration Then
             moduleConfiguration = moduleConfigurationX
         Else
-            moduleConfiguration = CType(Me, IWithModuleConfiguration).ModuleConfiguration
+            moduleConfiguration = CType(Me, IWithModuleConfiguration).Configuration
             ' Without a "Palette3D" entry, the module's settings are merged into the defaults from
             ' GetConfig and the merged set is used.
             If Not moduleConfiguration.Contains("Palette3D") Then

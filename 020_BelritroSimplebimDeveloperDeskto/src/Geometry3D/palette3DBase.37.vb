@@ -154,7 +154,7 @@ Partial Public MustInherit Class palette3DBase
                 Dim offset As Double = 500
                 ' The 500 is passed through UnitConversion between the model's length unit and
                 ' millimetres, so the margin follows the model's unit.
-                offset = ConvertLength(offset, New LengthUnit(DimensionalUnitName.Millimetre), Me.Model.LengthUnit)
+                offset = ConvertLength(offset, New LengthUnit(DimensionalUnitName.Millimetre), Me.Model.Units.LengthUnit)
 
                 ' Each normal points out of the box, and each point lies on its plane. Only the
                 ' coordinate along the normal matters. With X from 0 to 10 and an offset of 0.5,

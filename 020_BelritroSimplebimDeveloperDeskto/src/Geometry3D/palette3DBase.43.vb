@@ -35,7 +35,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Each coordinate goes through the model's ConvertLength with the caller's unit; the
         ' normal is a direction and is passed on unconverted.
-        Dim translatedPoint = New Vector3(ConvertLength(clippingPlanePoint.X, sourceUnit, Me.Model.LengthUnit), ConvertLength(clippingPlanePoint.Y, sourceUnit, Me.Model.LengthUnit), ConvertLength(clippingPlanePoint.Z, sourceUnit, Me.Model.LengthUnit))
+        Dim translatedPoint = New Vector3(ConvertLength(clippingPlanePoint.X, sourceUnit, Me.Model.Units.LengthUnit), ConvertLength(clippingPlanePoint.Y, sourceUnit, Me.Model.Units.LengthUnit), ConvertLength(clippingPlanePoint.Z, sourceUnit, Me.Model.Units.LengthUnit))
 
         ' A zero normal defines no plane, so nothing is added, no tool is checked and nothing is
         ' rendered.
@@ -94,11 +94,11 @@ Partial Public MustInherit Class palette3DBase
             Return False
         End If
 
-        If Me.Model.LengthUnit Is Nothing Then
+        If Me.Model.Units.LengthUnit Is Nothing Then
             Return False
         End If
 
-        Dim modelLengthUnit = DirectCast(Me.Model.LengthUnit, LengthUnit)
+        Dim modelLengthUnit = DirectCast(Me.Model.Units.LengthUnit, LengthUnit)
 
         If Not Core.Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, targetUnit) Then
             Return False

@@ -171,7 +171,7 @@ Partial Public MustInherit Class palette3DBase
 
         Dim cameraMatrix(0 To 15) As Double
         Dim bucket As Bucket3D = Nothing
-        Dim unit As LengthUnit = Me.Model.LengthUnit
+        Dim unit As LengthUnit = Me.Model.Units.LengthUnit
         Dim metersUnit As New LengthUnit(DimensionalUnitName.Metre)
         ' The ByRef arrays are assigned only on success. FovHorizontal is already 45.0 if the
         ' engine call fails.
@@ -201,7 +201,7 @@ Partial Public MustInherit Class palette3DBase
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
     Private Function CreateCameraMatrix(cameraPosition As Vector3, cameraDirection As Vector3, cameraUpDirection As Vector3, ByRef cameraMatrix As Matrix4) As Boolean
 
-        Dim unit As LengthUnit = Me.Model.LengthUnit
+        Dim unit As LengthUnit = Me.Model.Units.LengthUnit
         Dim metersUnit As New LengthUnit(DimensionalUnitName.Metre)
         ' Direction is rounded half away from zero, while up and side use the .NET default of half
         ' to even. So 0.125 becomes 0.13 here but 0.12 below.

@@ -95,7 +95,7 @@ Namespace Geometry3D
                         ' d is the length of the bounding-box diagonal, for example min (0,0,0)
                         ' and max (3,4,0) give 5. It is passed to the viewer with the box for
                         ' either navigation mode.
-                        Dim d = ((New Vector3(modelBoundingBox.XMax, modelBoundingBox.YMax, modelBoundingBox.ZMax)) - Mincoord).Magnitude
+                        Dim d = ((New Vector3(modelBoundingBox.XMax, modelBoundingBox.YMax, modelBoundingBox.ZMax)) - Mincoord).Length
                         If Not Value Then
                             _fly_button.IsOn = False
                             Me.Engine3D.SetNavigationMode(NavigationModeType.FixedUP, modelBoundingBox, d)
@@ -198,19 +198,19 @@ Namespace Geometry3D
             Me.PerformLayout()
 
             ' This runs after the landing zone has been added to Controls and laid out.
-            CType(Me.LandingZone1, LandingZone).ArrangeLoadOptions(Me)
+            CType(Me.LandingZone1, LandingZone).initialize(Me)
             ListenInputEvents()
             Me._usb3DPalette.Panels.Clear()
             UpdateCursor()
 
             ' Converts 250 m into the model's length unit, for example 250000 when the model is in
             ' millimetres.
-            _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Metre), Me.Model.LengthUnit)
+            _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Metre), Me.Model.Units.LengthUnit)
 
-            Me.Engine3D.Configure(ConfigurationObject.RenderingSettings)
-            Me.ControlTreeView.Nodes("Model").Tag = CubistGlobals.GetModel()
+            Me.Engine3D.setBackGroundColor(_colorBackground)
+            Me.ControlTreeView.Nodes("Model").Tag = Me.Model
 
-            InitializeRendering()
+            Engine3D.InitializationReady()
         End Sub
 
         Protected Overridable Sub ReloadModel()
@@ -233,7 +233,7 @@ Namespace Geometry3D
             ' Every release is null-checked, so this can run when parts were never created or were
             ' already released.
             If Me.LandingZone1 IsNot Nothing Then
-                Me.LandingZone1.ResetLoadOptions()
+                Me.LandingZone1.releaseControl()
                 Me.LandingZone1 = Nothing
             End If
 
@@ -260,7 +260,7 @@ Namespace Geometry3D
             End If
 
             Me.ModelPlayer = Nothing
-            Me.hostControl = Nothing
+            Me.LandingZone1 = Nothing
             Me._tooltipbutton = Nothing
             Me._zoomExtentButton = Nothing
             _stopwatch = Nothing
@@ -281,6 +281,27 @@ Namespace Geometry3D
             Me._viewAreaButton = Nothing
             Me._renderingRibbonOptionSet = Nothing
         End Sub
+
+        Public ReadOnly Property AvailableHeight As Integer
+            Get
+                Dim _availableHeight As Integer
+                Dim _containerSize As System.Drawing.Size
+
+                If Me.ControlTreeView.Visible Then
+                    _containerSize = Me.Size
+                    ' When the tree view is visible, its height is taken off, for example 600 -
+                    ' 200 = 400. The result goes negative if the tree view is taller than the
+                    ' control.
+                    _availableHeight = _containerSize.Height - Me.ControlTreeView.Height
+                Else
+                    _containerSize = Me.Size
+                    _availableHeight = _containerSize.Height
+                End If
+
+                Return _availableHeight
+            End Get
+        End Property
+
 
     End Class
 End Namespace

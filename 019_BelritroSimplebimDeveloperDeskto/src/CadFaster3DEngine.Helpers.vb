@@ -17,6 +17,10 @@ Partial Public Class CadFaster3DEngine
     ''' </summary>
     Public Sub New(ByVal hostPalette As palette3DBase)
         _hostPalette = hostPalette
+        ' The per-viewport tables the engine keeps (the bridge hands over the geometry tables).
+        _viewPorts = New Dictionary(Of Integer, ICF_ViewPort)
+        _cameras = New Dictionary(Of Integer, BelritroCamera)
+        _rotationCenterPoints = New Dictionary(Of Integer, Double())
     End Sub
 
     ''' <summary>

@@ -65,8 +65,6 @@ Public Class palette3DSingleCadFaster
         CType(Engine3D, I3DComponent).loadModel(Me._numberOfViewports)
 
     End Sub
-    Private _model As Core.DataCube.DataModel.Model
-    Private _modelView As Core.DataCube.DataModelView.ModelView
     Public Sub SetPlayer(ByVal player As Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
         ModelPlayer = CType(player, SingleModelPlayer)
         ' The player must already have an active model view when it is set.

@@ -34,7 +34,7 @@ Namespace Geometry3D
             ' initialize vars
             _tempFolder = Path.GetTempPath()
             _showStatusBarButtons = False
-            _numberOfViewports = 0
+            _numberOfViewports = 1
             _uniqueBuckets = False
             _showTitles = False
             _showLandingZone = True

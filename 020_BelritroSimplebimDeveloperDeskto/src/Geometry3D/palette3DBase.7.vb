@@ -207,7 +207,7 @@ Namespace Geometry3D
             ' millimetres.
             _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Metre), Me.Model.Units.LengthUnit)
 
-            Me.Engine3D.setBackGroundColor(_colorBackground)
+            Me.Engine3D.setMouseMode(ConfigurationObject.MouseModeValueGlobal)
             Me.ControlTreeView.Nodes("Model").Tag = Me.Model
 
             Engine3D.InitializationReady()

@@ -139,7 +139,7 @@ Partial Public MustInherit Class palette3DBase
         End If
         ModelReady = False
         _showStatusBarButtons = False
-        _numberOfViewports = 0
+        _numberOfViewports = 1
         _uniqueBuckets = False
         _showTitles = False
         _showLandingZone = True

@@ -143,7 +143,6 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
         Inherits palette3DBase
         Implements IPaletteModule, Belritro.Simplebim.Developer.Core.ICacheableModule
 
-        Private _model As DataModel.Model
         Private _unloaded As Boolean
         Protected Overrides ReadOnly Property InternalInstanceGUID As System.Guid
             Get

@@ -76,6 +76,30 @@ Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property EvaluationLicense() As String
+            Get
+                Return "Evaluation license"
+            End Get
+        End Property
+
+        Friend ReadOnly Property AcademicLicense() As String
+            Get
+                Return "Academic license"
+            End Get
+        End Property
+
+        Friend ReadOnly Property TrialLicense() As String
+            Get
+                Return "Trial license"
+            End Get
+        End Property
+
+        Friend ReadOnly Property PartnerLicense() As String
+            Get
+                Return "Partner license"
+            End Get
+        End Property
+
         Friend ReadOnly Property NormalLayer() As String
             Get
                 Return "Normal layer"

@@ -34,7 +34,6 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
         Private _frame As ApplicationFrame
         Private _configuration As FrameConfiguration
-        Private m_builtinFunctions As BuiltInFunctions
         Private m_bAllowOperations As Boolean = True
 
 #End Region
@@ -59,7 +58,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Me.ModuleLoader.Load(assemblyBlockList, moduleBlockList, assemblyAllowList, moduleAllowList)
 
             ' Création des "Built-in functions" (après chargement de "Modules").
-            m_builtinFunctions = New BuiltInFunctions(Me)
+            _builtInFunctions = New BuiltInFunctions(Me)
 
             ' 2. Création de la "vue Frame".
             _configuration = New FrameConfiguration()

@@ -20,26 +20,6 @@ Partial Public Class DockFrame
 #Region "Members"
 
     ''' <summary>
-    ''' The application frame.
-    ''' </summary>
-    Private mApplicationFrame As ApplicationFrame
-
-    ''' <summary>
-    ''' The desktop module loader.
-    ''' </summary>
-    Private mModuleLoader As ModuleLoader
-
-    ''' <summary>
-    ''' The configuration.
-    ''' </summary>
-    Private mConfiguration As FrameConfiguration
-
-    ''' <summary>
-    ''' The built-in functions.
-    ''' </summary>
-    Private mBuiltInFunctions As BuiltInFunctions
-
-    ''' <summary>
     ''' The installed desktop addons.
     ''' </summary>
     Private mInstalledAddons As List(Of IDesktopAddonModule)
@@ -57,7 +37,7 @@ Partial Public Class DockFrame
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs"/> instance containing the event data.</param>
-    Private Sub DockFrame_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub DockFrame_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
         Dim styleLibraryName As String
 
         Me.UseWaitCursor = True
@@ -67,8 +47,8 @@ Partial Public Class DockFrame
         ' Add-ons are initialized here, before styling and before LoadAddons further down. Each
         ' instance must implement IDesktopAddonModule, or the cast throws and loading stops.
         For Each info As ModuleInfo In Me.ModuleLoader.DesktopAddonInfoCollection(False)
-            Dim m As IDesktopAddonModule = CType(info.Instance, IDesktopAddonModule)
-            m.Initialize()
+            Dim m As IDesktopAddonModule = CType(info.GetInstance(), IDesktopAddonModule)
+            m.ApplicationStartup()
             Me.mInstalledAddons.Add(m)
         Next
 
@@ -97,7 +77,6 @@ Partial Public Class DockFrame
                 styleLibraryName = Me.Configuration.ApplicationStyling.FrameStyle
                 If Not String.IsNullOrEmpty(styleLibraryName) Then
                     Me.menuPrincipal.StyleLibraryName = styleLibraryName
-                    Me.TabManager.StyleLibraryName = styleLibraryName
                     Me.innerStatusBar.StyleLibraryName = styleLibraryName
                 End If
 
@@ -122,93 +101,81 @@ Partial Public Class DockFrame
                 Office2007ColorTable.ColorScheme = Office2007ColorScheme.Silver
             Case ColorScheme.Simplebim
                 Office2007ColorTable.ColorScheme = Office2007ColorScheme.Black
-                StyleLibraryHelper.ApplyStyleLibrary(Me.Configuration.ApplicationStyling.FrameStyle)
-                StyleLibraryHelper.SetBaseColor(Color.FromArgb(75, 118, 87))
+                Office2007ColorTable.CustomColorSchemeBaseColor = Color.FromArgb(75, 118, 87)
         End Select
 
-        If Me.Configuration.Ribbon.ApplicationMenu.ButtonImage IsNot Nothing Then
-            Me.menuPrincipal.Ribbon.ApplicationMenuButtonImage = Me.Configuration.Ribbon.ApplicationMenu.ButtonImage
+        If Me.Configuration.Ribbon.ApplicationMenu.Image IsNot Nothing Then
+            Me.menuPrincipal.Ribbon.ApplicationMenuButtonImage = Me.Configuration.Ribbon.ApplicationMenu.Image
         End If
 
-        ' A value of -1 or lower keeps the dock manager's own delay. Zero is applied.
-        If Me.Configuration.AutoHideDelay > -1 Then
-            Me.DockManager.AutoHideDelay = Me.Configuration.AutoHideDelay
+        ' A value of -1 or lower keeps the dock manager's own splitter width. Zero is applied.
+        If Me.Configuration.SplitterBarWidth > -1 Then
+            Me.DockManager.SplitterBarWidth = Me.Configuration.SplitterBarWidth
         End If
 
-        Select Case ApplicationLicense.Current.LicenseType
+        Select Case ApplicationLicense.LicenseType
             Case LicenseType.Evaluation
                 Me.innerStatusBar.Panels("").Text = My.Resources.EvaluationLicense
             Case LicenseType.Academic
                 Me.innerStatusBar.Panels("").Text = My.Resources.AcademicLicense
             Case LicenseType.Commercial
                 Me.innerStatusBar.Panels("").Visible = False
-            Case LicenseType.Trial
+            Case LicenseType.PreRelease
                 Me.innerStatusBar.Panels("").Text = My.Resources.TrialLicense
-            Case LicenseType.Partner
+            Case LicenseType.Developer
                 Me.innerStatusBar.Panels("").Text = My.Resources.PartnerLicense
             ' Commercial and any unlisted license type hide the license panel.
             Case Else
                 Me.innerStatusBar.Panels("").Visible = False
         End Select
 
-        Me.mBuiltInFunctions.Initialize(Me.mConfiguration.BuiltInMenuItems, Me.mConfiguration.BuiltInToolbarItems)
-        Me.ModelPlayer.SetCalculationConfiguration(Me.Configuration.ModelStandards)
+        Me.ModelPlayer.CurrentModelViewGuid = Me.Configuration.DefaultModelViewGuid
 
-        Me.LoadViewers()
-        Me.LoadPlayers()
-        Me.LoadAddons()
+        ' Each unit is copied one by one into the shared unit utility, so a new setting must also
+        ' be copied here.
+        UnitUtility.UserLengthUnit = Me.Configuration.UserUnits.LenghtUnit
+        UnitUtility.UserAreaUnit = Me.Configuration.UserUnits.AreaUnit
+        UnitUtility.UserVolumeUnit = Me.Configuration.UserUnits.VolumeUnit
+        UnitUtility.UserAngleUnit = Me.Configuration.UserUnits.AngleUnit
+        UnitUtility.UserMassUnit = Me.Configuration.UserUnits.MassUnit
+        UnitUtility.UserTemperatureUnit = Me.Configuration.UserUnits.TemperatureUnit
+        UnitUtility.UserTimeUnit = Me.Configuration.UserUnits.TimeUnit
+        UnitUtility.UserPowerUnit = Me.Configuration.UserUnits.PowerUnit
+        UnitUtility.UserThermalTransmittanceUnit = Me.Configuration.UserUnits.ThermalTransmittanceUnit
+        UnitUtility.UserVolumetricFlowRateUnit = Me.Configuration.UserUnits.VolumetricFlowrateUnit
 
-        ' Each unit and decimal count is copied one by one into the shared runtime settings, so a
-        ' new setting must also be copied here.
-        RuntimeSettings.Current.LengthUnit = Me.Configuration.RuntimeSettings.LengthUnit
-        RuntimeSettings.Current.AreaUnit = Me.Configuration.RuntimeSettings.AreaUnit
-        RuntimeSettings.Current.VolumeUnit = Me.Configuration.RuntimeSettings.VolumeUnit
-        RuntimeSettings.Current.AngleUnit = Me.Configuration.RuntimeSettings.AngleUnit
-        RuntimeSettings.Current.MassUnit = Me.Configuration.RuntimeSettings.MassUnit
-        RuntimeSettings.Current.LengthDecimals = Me.Configuration.RuntimeSettings.LengthDecimals
-        RuntimeSettings.Current.AreaDecimals = Me.Configuration.RuntimeSettings.AreaDecimals
-        RuntimeSettings.Current.VolumeDecimals = Me.Configuration.RuntimeSettings.VolumeDecimals
-        RuntimeSettings.Current.AngleDecimals = Me.Configuration.RuntimeSettings.AngleDecimals
-        RuntimeSettings.Current.MassDecimals = Me.Configuration.RuntimeSettings.MassDecimals
+        _ribbonManager = New LateBoundHelpers(Me, Me.menuPrincipal, Me.Configuration, Me.ModuleLoader)
+        _workspaceManager = New PaletteInstanceBroker(Me, Me.dockManager, _ribbonManager)
 
-        Me.ToolsFactory = New Toolbar.RibbonToolsFactory(Me, Me.ToolbarsManager, Me.Configuration, Me.mModuleLoader, ImageCustomizer.GetImageCustomizer(Me.ImageLibraryName))
-        Me.PaneFactory = New Docking.DockPaneFactory(Me, Me.DockManager, Me.GetDockingLayout())
-
-        Me.mApplicationFrame.Initialize()
+        Me._frame.CreateworkSpace()
 
         ' Raised before the workspace is added to the form's controls and before the cube
         ' configuration is set.
         RaiseEvent ApplicationWorkspaceLoaded(Me.Configuration, New EventArgs())
 
-        Me.Controls.Add(Me.ApplicationWorkspace)
-        Me.Cube.CubeConfiguration = Me.mConfiguration.CubeConfiguration
-        ' Moves the workspace to the front of the z-order, ahead of controls added earlier.
-        Me.ApplicationWorkspace.BringToFront()
-
-        Me.CreateRibbon(String.Empty)
-        Me.CreateQuickAccessToolbar(String.Empty)
-        Me.CustomizeStatusBar()
+        Me.ModelPlayer.SetPaletteInstanceBroker(_workspaceManager)
+        Me.Cube.ReferenceGeometryStorageType = Me.Configuration.ReferenceGeometryStorageType
 
         Dim cubePanel As UltraStatusPanel = Me.innerStatusBar.Panels("")
-        cubePanel.Visible = Me.Configuration.StatusBar.ShowCubeInfo
+        cubePanel.Visible = Me.Configuration.StatusBar.ShowModelView
         ' A hidden panel is also fixed at zero width so it takes no space in the status bar.
-        If Not Me.Configuration.StatusBar.ShowCubeInfo Then
+        If Not Me.Configuration.StatusBar.ShowModelView Then
             cubePanel.SizingMode = PanelSizingMode.Fixed
             cubePanel.Width = 0
         End If
         cubePanel = Nothing
 
         Dim modelPanel As UltraStatusPanel = Me.innerStatusBar.Panels("")
-        modelPanel.Visible = Me.Configuration.StatusBar.ShowModelInfo
-        If Not Me.Configuration.StatusBar.ShowModelInfo Then
+        modelPanel.Visible = Me.Configuration.StatusBar.ShowWorkspace
+        If Not Me.Configuration.StatusBar.ShowWorkspace Then
             modelPanel.SizingMode = PanelSizingMode.Fixed
             modelPanel.Width = 0
         End If
         modelPanel = Nothing
 
-        Me.AddStatusBarTool("", Me.Configuration.StatusBar.ProgressTool)
-        Me.AddStatusBarTool("", Me.Configuration.StatusBar.MessageTool)
-        Me.AddStatusBarTool("", Me.Configuration.StatusBar.CoordinateTool)
+        Me.SetStatusBarPanel("statusPanel1", Me.Configuration.StatusBar.Tool1)
+        Me.SetStatusBarPanel("statusPanel2", Me.Configuration.StatusBar.Tool2)
+        Me.SetStatusBarPanel("statusPanel3", Me.Configuration.StatusBar.Tool3)
 
         ' Handlers run after the ribbon, quick access toolbar and status bar are built, while the
         ' wait cursor is still shown.
@@ -226,7 +193,6 @@ Partial Public Class DockFrame
         Application.DoEvents()
 
         Me.SetFrameTitle()
-        Me.StartPage.Show()
 
         If Not String.IsNullOrEmpty(Me.Configuration.StartupOpenFile) Then
             Me.OpenCubeFromFile(Me.Configuration.StartupOpenFile, True)
@@ -236,7 +202,7 @@ Partial Public Class DockFrame
         End If
 
         If Not String.IsNullOrEmpty(Me.Configuration.StartupImportFile) Then
-            Me.BuiltInFunctions.OpenModel(Me.Configuration.StartupImportFile, Me.Configuration.DravaRexequences(Me.Configuration.StartupDravaRexequenceGuid), Me.Configuration.ModelStandards)
+            Me.BuiltInFunctions.ImportModelFromFile(Me.Configuration.StartupImportFile, Me.Configuration.DravaRexequences(Me.Configuration.StartupDravaRexequenceGuid), Me.Configuration.DefaultModelViewGuid)
         End If
     End Sub
 

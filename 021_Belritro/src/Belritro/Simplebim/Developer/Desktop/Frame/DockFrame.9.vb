@@ -34,46 +34,44 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' Dispatches a ribbon click on its context. In the Cubifier and Decubifier contexts, a
         ''' tool GUID that is not in the frame configuration is ignored without any message.
         ''' </summary>
-        Private Sub DoRibbonToolClick(sender As IWithRibbonConfiguration, e As RibbonClickEventArgs)
-            Select Case e.Context
+        Private Sub DoRibbonToolClick(sender As LateBoundHelpers, e As RibbonTabContextEventArgs) Handles _ribbonManager.CommandExecuted
+            Select Case e.GetContext
                 Case RibbonContext.Canvas
-                    Dim palette As IPaletteModule = Nothing
-                    Me.PaletteDockPane.ActivatePalette(e.ToolGuid, True, palette)
+                    Me.AddFloatingPalette(e.GetRibbonId)
                 Case RibbonContext.ContextTool
-                    If e.IsModuleTool Then
-                        e.Module.ExecuteTool(e.ToolSource, e.ToolName)
-                    ElseIf e.IsPaletteTool Then
-                        e.Palette.ExecuteTool(e.ToolName)
+                    ' The tool belongs to the context tab of a palette or model view, which runs it.
+                    If e.GetTab IsNot Nothing Then
+                        e.GetTab.RibbonToolClick(e.GetTabKey)
                     End If
                 Case RibbonContext.ModelView
                     ' The first existing instance of this model view is reused, so repeated clicks
                     ' show the same instance. A new one is created only when the model has none.
-                    Dim instanceGuids As List(Of Guid) = Me.CubePlayer.GetModelViewInstanceGuids(Me.ModelPlayer.Model, e.ToolGuid)
+                    Dim instanceGuids As List(Of Guid) = Me.CubePlayer.GetModelViewInstanceGuids(Me.ModelPlayer.Model, e.GetRibbonId)
                     Dim instanceGuid As Guid
                     If instanceGuids.Count <> 0 Then
                         instanceGuid = instanceGuids(0)
                     Else
-                        instanceGuid = Me.CubePlayer.CreateModelViewInstance(e.ToolGuid, Me.ModelPlayer.Model).Guid
+                        instanceGuid = Me.CubePlayer.AddModelView(e.GetRibbonId, Me.ModelPlayer.Model).InstanceGuid
                     End If
                     Me.ModelPlayer.ShowModelViewInstance(instanceGuid)
                 Case RibbonContext.Tool
-                    Me.ModelPlayer.ActivateTool(e.ToolGuid, True, Me)
+                    Me.ModelPlayer.ActivateTool(e.GetRibbonId, True, Me)
                 Case RibbonContext.ApplicationTool
-                    Select Case e.ToolName
+                    Select Case e.GetTabKey
                         Case "QuickOpen"
                             Me.ShowQuickOpen()
                         Case Else
                             ' QuickOpen is handled here. Every other application tool goes to
                             ' RibbonToolClick subscribers with its name, caption and tag.
-                            RaiseEvent RibbonToolClick(Me, New ApplicationToolClickEventArgs(e.ToolName, e.ToolCaption, e.Tag))
+                            RaiseEvent RibbonToolClick(Me, New ApplicationToolClickEventArgs(e.GetTabKey, e.GetDescription, e.GetTag))
                     End Select
                 Case RibbonContext.Cubifier
-                    If Me.myFrameConfiguration.Dravarex.Contains(e.ToolGuid) Then
-                        Dim dravaRexequence As DravaRexequence = Me.myFrameConfiguration.Dravarex(e.ToolGuid)
-                        Me.BuiltInFunctions.Cubify(String.Empty, dravaRexequence, Me.Configuration.ExchangeOptions)
+                    If Me.Configuration.DravaRexequences.Contains(e.GetRibbonId) Then
+                        Dim dravaRexequence As DravaRexequence = Me.Configuration.DravaRexequences(e.GetRibbonId)
+                        Me.BuiltInFunctions.ImportModelFromFile(String.Empty, dravaRexequence, Me.Configuration.DefaultModelViewGuid)
                     End If
                 Case RibbonContext.BuiltInTool
-                    Dim builtInToolName As String = e.ToolName
+                    Dim builtInToolName As String = e.GetTabKey
                     Select Case builtInToolName
                         Case "DawnOfTheCube"
                             Me.CreateNewCube()
@@ -82,15 +80,15 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                         Case "SaveCube"
                             ' With a current cube file the cube is saved back to it. Otherwise the
                             ' parameterless SaveCube overload is used.
-                            If Me.Configuration.CurrentCubeFile IsNot Nothing Then
-                                Me.BuiltInFunctions.SaveCube(Me.Configuration.CurrentCubeFile)
+                            If Not String.IsNullOrEmpty(Me.CubeFileName) Then
+                                Me.BuiltInFunctions.SaveCubeToFile(Me.CubeFileName)
                             Else
-                                Me.BuiltInFunctions.SaveCube()
+                                Me.BuiltInFunctions.SaveCubeToFile()
                             End If
                         Case "OpenCube"
                             ' The tag must hold the cube file path. A tag of Nothing throws
                             ' NullReferenceException here.
-                            Dim cubeFileName As String = e.Tag.ToString()
+                            Dim cubeFileName As String = e.GetTag.ToString()
                             ' Existence is checked first, so a missing file gives a warning that
                             ' names the path.
                             If New FileInfo(cubeFileName).Exists Then
@@ -99,27 +97,21 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                             Else
                                 Messages.ShowWarning(My.Resources.FileNotFoundTitle, String.Format(My.Resources.FileNotFoundMessage, cubeFileName), Me)
                             End If
-                        Case "ShowConnections"
-                            Me.BuiltInFunctions.ShowConnections(Me.GetSelectedElementGuids())
-                        Case "TogglePointInspector"
-                            Me.BuiltInFunctions.TogglePointInspector()
-                        Case "PointInspector"
-                            Me.BuiltInFunctions.CreatePointInspector(My.Resources.PointInspectorLayerName, Me.Configuration.ExchangeOptions)
                         Case "Import"
-                            Me.BuiltInFunctions.Cubify(String.Empty, Me.Configuration.Dravarex.DefaultSequence, Me.Configuration.ExchangeOptions)
+                            Me.BuiltInFunctions.ImportModelFromFile(String.Empty, Me.Configuration.DravaRexequences.DefaultDravaRexequence, Me.Configuration.DefaultModelViewGuid)
                         Case "OpenBlueprint"
-                            Dim cubeFileName As String = e.Tag.ToString()
+                            Dim cubeFileName As String = e.GetTag.ToString()
                             If New FileInfo(cubeFileName).Exists Then
                                 ' ToolParameter must be a GUID string. Otherwise the Guid
                                 ' constructor throws before any warning is shown.
-                                If Me.Configuration.Dravarex.Contains(New Guid(e.ToolParameter)) Then
-                                    Dim dravaRexequence As DravaRexequence = Me.Configuration.Dravarex(New Guid(e.ToolParameter))
-                                    Me.BuiltInFunctions.Cubify(cubeFileName, dravaRexequence, Me.Configuration.ExchangeOptions)
+                                If Me.Configuration.DravaRexequences.Contains(New Guid(e.GetTitle)) Then
+                                    Dim dravaRexequence As DravaRexequence = Me.Configuration.DravaRexequences(New Guid(e.GetTitle))
+                                    Me.BuiltInFunctions.ImportModelFromFile(cubeFileName, dravaRexequence, Me.Configuration.DefaultModelViewGuid)
                                 Else
                                     Messages.ShowWarning(My.Resources.CubifierNotFoundTitle, My.Resources.CubifierNotFoundMessage, Me)
                                     ' The unknown converter id is traced as well as shown, to help
                                     ' diagnosis.
-                                    Trace.WriteLine("Cubifier not found: " & e.ToolParameter)
+                                    Trace.WriteLine("Cubifier not found: " & e.GetTitle)
                                 End If
                             Else
                                 Messages.ShowWarning(My.Resources.FileNotFoundTitle, String.Format(My.Resources.FileNotFoundMessage, cubeFileName), Me)
@@ -127,8 +119,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                         Case "Export"
                             ' Exports the current model instance through the default decubifier
                             ' sequence.
-                            Dim result As OperationResultInfo = Me.BuiltInFunctions.Decubify(Me.ModelPlayer.ModelInstance.Id, String.Empty, Me.Configuration.Dedravarex.DefaultSequence)
-                            If result.Status = OperationStatus.Failed Then
+                            Dim result As OperationResultInfo = Me.BuiltInFunctions.ExportModelToFile(Me.ModelPlayer.ActiveModelView, String.Empty, Me.Configuration.DedravaRexequences.DefaultDedravaRexequence)
+                            If result.Result = OperationResult.Failed Then
                                 If result.Exception IsNot Nothing Then
                                     ' The format gets the exception message as {0} and a line
                                     ' break as {1}. Answering Yes copies the message and stack
@@ -143,7 +135,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                                 End If
                             End If
                         Case "SaveCubeAs"
-                            Me.BuiltInFunctions.SaveCubeAs()
+                            Me.BuiltInFunctions.SaveCubeToFile()
                         Case "QuickOpenCube"
                             Me.ShowQuickOpen()
                         Case "ApplicationStyle"
@@ -151,13 +143,13 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                             Call New AppStylistRuntime().ShowRuntimeApplicationStyleEditor(Me, My.Resources.StyleEditorTitle)
                     End Select
                 Case RibbonContext.Workspace
-                    Me.PaletteDockPane.LoadWorkspace(e.ToolGuid, Nothing)
+                    Me._workspaceManager.LoadWorkspace(e.GetRibbonId, Nothing)
                 Case RibbonContext.Palette
-                    Me.AddFloatingPalette(e.ToolGuid)
+                    Me.AddFloatingPalette(e.GetRibbonId)
                 Case RibbonContext.Decubifier
-                    If Me.myFrameConfiguration.Dedravarex.Contains(e.ToolGuid) Then
-                        Dim dedravaRexequence As DedravaRexequence = Me.myFrameConfiguration.Dedravarex(e.ToolGuid)
-                        Me.BuiltInFunctions.Decubify(Me.ModelPlayer.ModelInstance.Id, String.Empty, dedravaRexequence)
+                    If Me.Configuration.DedravaRexequences.Contains(e.GetRibbonId) Then
+                        Dim dedravaRexequence As DedravaRexequence = Me.Configuration.DedravaRexequences(e.GetRibbonId)
+                        Me.BuiltInFunctions.ExportModelToFile(Me.ModelPlayer.ActiveModelView, String.Empty, dedravaRexequence)
                     End If
                 Case RibbonContext.Layer
 
@@ -179,12 +171,12 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         Public Sub OpenCubeFromFile(file As String, Optional silent As Boolean = True)
             Dim result As OperationResultInfo
             If String.IsNullOrEmpty(file) Then
-                result = Me.BuiltInFunctions.OpenCube()
+                result = Me.BuiltInFunctions.OpenCubeFromFile()
             Else
-                result = Me.BuiltInFunctions.OpenCube(file)
+                result = Me.BuiltInFunctions.OpenCubeFromFile(file)
             End If
             If silent = False Then
-                If result.Status = OperationStatus.Failed Then
+                If result.Result = OperationResult.Failed Then
                     Messages.ShowError(My.Resources.OpenCubeFailedTitle, result.Message, Me)
                 End If
             End If
@@ -195,7 +187,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 #Region "Layout guid"
 
         Public Function SelectRibbonTab(key As String) As Boolean
-            Return Me.Ribbon.SelectTab(key)
+            Return Me._ribbonManager.TryRemoveTab(key)
         End Function
 
 #End Region
@@ -210,8 +202,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Dim defaultModuleConfiguration As Belritro.Simplebim.Developer.Core.ModuleConfiguration = Nothing
             If TypeOf palette Is IWithModuleConfiguration Then
                 With Me.Configuration
-                    If .ModuleConfiguration.TryGetDefaultModuleConfiguration(palette.Identity, defaultModuleConfiguration) Then
-                        defaultModuleConfiguration.CopyTo(DirectCast(palette, IWithModuleConfiguration).ModuleConfiguration)
+                    If .Modules.TryGetDefaultModuleConfiguration(palette.Guid, defaultModuleConfiguration) Then
+                        DirectCast(palette, IWithModuleConfiguration).Configuration.Override(defaultModuleConfiguration)
                     End If
                 End With
             End If
@@ -222,34 +214,18 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' palette is placed in the dock pane.
         ''' </summary>
         Public Function AddFloatingPalette(guid As Guid) As Boolean
-            Dim palette As IPaletteModule = Me.ModuleLoader.LoadModule(guid, Me.ModelPlayer)
+            Dim palette As IPaletteModule = Me.ModuleLoader.GetPalette(guid, Me.ModelPlayer)
             If palette Is Nothing Then
                 Return False
             Else
                 Me.EnsureDefaultModuleConfiguration(palette)
-                Me.PaletteDockPane.EnsureFloatingPalette(palette)
+                Me._workspaceManager.AddFloatingPalette(palette)
                 Return True
             End If
         End Function
 
 #End Region
 
-#Region "Ribbon images"
-
-        ''' <summary>
-        ''' Returns Nothing when the image is not a Bitmap, for example a Metafile. This also
-        ''' applies when the default itself is not a Bitmap.
-        ''' </summary>
-        Public Function GetRibbonBitmap(key As String, size As RibbonButtonSize, [default] As Image) As Bitmap
-            Dim ribbonImage As Image = Me.RibbonImages.GetImage(key, size, [default])
-            If TypeOf ribbonImage Is Bitmap Then
-                Return DirectCast(ribbonImage, Bitmap)
-            Else
-                Return Nothing
-            End If
-        End Function
-
-#End Region
 
     End Class
 End Namespace

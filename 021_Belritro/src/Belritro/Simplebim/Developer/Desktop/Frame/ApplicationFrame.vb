@@ -91,7 +91,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' earlier reference.
         ''' </summary>
         Friend Sub CreateworkSpace()
-            Dim newWorkspace As ApplicationWorkspace = New ApplicationWorkspace(_frame.ProcessingQueue(), _frame)
+            Dim newWorkspace As ApplicationWorkspace = New ApplicationWorkspace(_frame.WorkspaceManager, _frame)
             _workspace = newWorkspace
         End Sub
 

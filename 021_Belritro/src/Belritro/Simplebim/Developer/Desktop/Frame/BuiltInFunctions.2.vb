@@ -13,7 +13,7 @@ Partial Public Class BuiltInFunctions
     ''' <summary>
     ''' The dock frame instance
     ''' </summary>
-    Private _dockFrame As DockFrame
+    Private _parentFrame As DockFrame
     ''' <summary>
     ''' This field is cleared when an import fails.
     ''' </summary>
@@ -45,10 +45,10 @@ Partial Public Class BuiltInFunctions
     ''' <returns>On success a model instance is returned. On failure Nothing.</returns>
     Public Function CreateNewModel(ByVal name As String, ByVal modelViewGuid As Guid, Optional ByVal layer As IModelLayer = Nothing) As DataModel.Model
         'Check the workspace state.
-        If _dockFrame.WorkspaceManager.IsBusy Then
+        If _parentFrame.WorkspaceManager.IsBusy Then
             ' When the workspace is busy, the user is informed and the caller gets Nothing, so
             ' callers must handle a Nothing result.
-            SystemSupportDialogs.ShowInformation(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyCreateModel, _dockFrame)
+            SystemSupportDialogs.ShowInformation(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyCreateModel, _parentFrame)
             Return Nothing
         End If
 
@@ -62,11 +62,11 @@ Partial Public Class BuiltInFunctions
         Dim newModel As DataModel.Model
         ' The model behind the currently displayed view is removed from the side model set before
         ' the new model is created. When no view is displayed, nothing is removed.
-        If _dockFrame.ModelViewer.ModelView IsNot Nothing Then
-            key = _dockFrame.ModelViewer.ModelView.ModelKey
-            _dockFrame.ActiveWorkspace.SideModelSet.RemoveModel(key)
+        If _parentFrame.ModelViewer.ModelView IsNot Nothing Then
+            key = _parentFrame.ModelViewer.ModelView.ModelKey
+            _parentFrame.ActiveWorkspace.SideModelSet.RemoveModel(key)
         End If
-        newModel = _dockFrame.ActiveWorkspace.SideModelSet.CreateNewSideModel
+        newModel = _parentFrame.ActiveWorkspace.SideModelSet.CreateNewSideModel
         newModel.Name = name
 
         ' A failure to add the model to the layer is logged and swallowed, so the model is still
@@ -81,12 +81,12 @@ Partial Public Class BuiltInFunctions
             End Try
         End If
 
-        Dim defaultModelView As DataModelView.ModelView = _dockFrame.ModelViewSet.CreateModelView(modelViewGuid, newModel)
+        Dim defaultModelView As DataModelView.ModelView = _parentFrame.ModelViewSet.CreateModelView(modelViewGuid, newModel)
         ' The new default view replaces the one shown in the viewer.
-        _dockFrame.ModelViewer.ModelView = defaultModelView
+        _parentFrame.ModelViewer.ModelView = defaultModelView
 
         'Set the model to be the initial model.
-        _dockFrame.Settings.InitialModelGuid = newModel.Guid
+        _parentFrame.Settings.InitialModelGuid = newModel.Guid
         Return newModel
     End Function
 
@@ -105,7 +105,7 @@ Partial Public Class BuiltInFunctions
         Dim newModel As DataModel.Model
         ' Unlike CreateNewModel, there is no busy or workspace check here, so an active workspace
         ' is a precondition of this call.
-        newModel = _dockFrame.ActiveWorkspace.SideModelSet.CreateNewSideModel
+        newModel = _parentFrame.ActiveWorkspace.SideModelSet.CreateNewSideModel
         newModel.Name = name
 
         ' As in CreateNewModel, an error while adding the model to the layer is only logged, and
@@ -150,8 +150,8 @@ Partial Public Class BuiltInFunctions
         Dim modelGuid As Guid
 
         'Check the workspace state.
-        If _dockFrame.WorkspaceManager.IsBusy Then
-            SystemSupportDialogs.ShowInformation(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyImportModel, _dockFrame)
+        If _parentFrame.WorkspaceManager.IsBusy Then
+            SystemSupportDialogs.ShowInformation(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyImportModel, _parentFrame)
             Return
         End If
 
@@ -160,7 +160,7 @@ Partial Public Class BuiltInFunctions
         End If
 
         'Reinitialize the model to be imported.
-        _modelFileName = _dockFrame.WorkspacePathFileName
+        _modelFileName = _parentFrame.WorkspacePathFileName
         ' This flag is passed unchanged into the failure event, so a failed main-model import
         ' reports True here, while a failed side-model import reports False.
         _importSuccessfull = True
@@ -183,7 +183,7 @@ Partial Public Class BuiltInFunctions
 
         Catch ex As Exception
             'Handle errors.
-            If SystemSupportDialogs.ShowMessageBox(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & GetBareExceptionMessage(ex) & vbCrLf, _dockFrame) = System.Windows.Forms.DialogResult.Yes Then
+            If SystemSupportDialogs.ShowMessageBox(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & GetBareExceptionMessage(ex) & vbCrLf, _parentFrame) = System.Windows.Forms.DialogResult.Yes Then
                 ' The error is written to the log file only when the user answers Yes; any other
                 ' answer leaves only the message box.
                 LogToFile("Exception message: " & GetBareExceptionMessage(ex) & vbCrLf & ex.StackTrace)
@@ -192,7 +192,7 @@ Partial Public Class BuiltInFunctions
             ' On failure the saved path is restored, the pending model is cleared, and listeners
             ' get a Fail result with no model, so callers always hear back even when the import
             ' throws.
-            _dockFrame.WorkspacePathFileName = _modelFileName
+            _parentFrame.WorkspacePathFileName = _modelFileName
 
             'workspace is no longer an import host
             _modelToBeImported = Nothing
@@ -220,7 +220,7 @@ Partial Public Class BuiltInFunctions
     ''' <param name="dravaRexequence">Represents the geometry file to convert into a 3d model.</param>
     Public Sub ImportSideModelFromFile(fileName As String, referenceGeometryModel As DataModel.Model, dravaRexequence As DravaRexequence)
         'Reinitialize the model to be imported.
-        _modelFileName = _dockFrame.WorkspacePathFileName
+        _modelFileName = _parentFrame.WorkspacePathFileName
         ' The side-model import starts with the flag at False, unlike ImportModelFromFile, which
         ' starts it at True.
         _importSuccessfull = False
@@ -243,11 +243,11 @@ Partial Public Class BuiltInFunctions
 
         Catch ex As Exception
             'Handle errors.
-            If SystemSupportDialogs.ShowMessageBox(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & GetBareExceptionMessage(ex) & vbCrLf, _dockFrame) = System.Windows.Forms.DialogResult.Yes Then
+            If SystemSupportDialogs.ShowMessageBox(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & GetBareExceptionMessage(ex) & vbCrLf, _parentFrame) = System.Windows.Forms.DialogResult.Yes Then
                 LogToFile("Exception message: " & GetBareExceptionMessage(ex) & vbCrLf & ex.StackTrace)
             End If
 
-            _dockFrame.WorkspacePathFileName = _modelFileName
+            _parentFrame.WorkspacePathFileName = _modelFileName
 
             'workspace is no longer an import host
             _modelToBeImported = Nothing
@@ -305,14 +305,14 @@ Partial Public Class BuiltInFunctions
     ''' </summary>
     ''' <param name="guid">The guid of the workspace.</param>
     Public Sub OpenWorkspace(guid As Guid)
-        _dockFrame.WorkspaceManager.OpenWorkspaceByGuid(guid, Nothing)
+        _parentFrame.WorkspaceManager.OpenWorkspaceByGuid(guid, Nothing)
     End Sub
 
     ''' <summary>
     ''' Opens the UI Basics like the tab functions.
     ''' </summary>
     Public Sub OpenStartupCanvas()
-        _dockFrame.OpenStartupCanvas()
+        _parentFrame.OpenStartupCanvas()
     End Sub
 #End Region
 

@@ -38,11 +38,11 @@ Partial Public Class BuiltInFunctions
 
             ' Opening is refused while the current cube has unsaved changes; the quiet flag only
             ' picks the warning text, and the result is Failed, not Canceled.
-            If Me._dockFrame.DesktopBaseCube IsNot Nothing AndAlso Me._dockFrame.DesktopBaseCube.IsModified Then
+            If Belritro.Simplebim.Developer.Core.Application.Progress.IsRunning Then
                 If quiet Then
-                    ShowWarningMessage(FRAME_CAPTION_10001, FRAME_MESSAGE_10001, Me._dockFrame)
+                    Messages.ShowWarning(FRAME_CAPTION_10001, FRAME_MESSAGE_10001, Me._parentFrame)
                 Else
-                    ShowWarningMessage(FRAME_CAPTION_10001, FRAME_MESSAGE_10002, Me._dockFrame)
+                    Messages.ShowWarning(FRAME_CAPTION_10001, FRAME_MESSAGE_10002, Me._parentFrame)
                 End If
 
                 result = New OperationResultInfo(OperationResult.Failed)
@@ -72,7 +72,7 @@ Partial Public Class BuiltInFunctions
 
             Dim fileInfo As New FileInfo(filePath)
 
-            DisplayNotificationMessage(String.Concat(FRAME_TEXT_10001, filePath))
+            ReportInformation(String.Concat(FRAME_TEXT_10001, filePath))
 
             ' OpenStream is tried first; only a stream it returns sets needDisposeFileStream, so
             ' the handle is released later.
@@ -82,7 +82,7 @@ Partial Public Class BuiltInFunctions
 
                 needDisposeFileStream = True
 
-                DisplayNotificationMessage(FRAME_TEXT_10003)
+                ReportInformation(FRAME_TEXT_10003)
 
             Catch ex As Exception
 
@@ -90,7 +90,7 @@ Partial Public Class BuiltInFunctions
                 ' the user sees why OpenStream failed.
                 Try
                     fileStream = New FileStream(filePath, FileMode.Open, FileAccess.Read)
-                    DisplayNotificationMessage(FRAME_TEXT_10005)
+                    ReportInformation(FRAME_TEXT_10005)
 
                 Catch ex2 As Exception
                     Throw ex
@@ -113,7 +113,7 @@ Partial Public Class BuiltInFunctions
                 result = New OperationResultInfo(OperationResult.Failed, FRAME_EXCEPTION_10001)
                 Return result
 
-            ElseIf cubeVersion <> Me.ApplicationVersion Then
+            ElseIf cubeVersion <> Core.DataCube.Cube.CUBE_VERSION Then
 
                 fileStream.Close()
 
@@ -132,26 +132,25 @@ Partial Public Class BuiltInFunctions
                 ' cube; the Finally block uses that state to restore the frame on every path.
                 If quiet = False Then
 
-                    Me._previousMaximizedDockState = Me._dockFrame.IsMaximized
-                    Me._dockFrame.SetMaximized(False)
+                    Me._previousMaximizedDockState = Me._parentFrame.UseWaitCursor
+                    Me._parentFrame.UseWaitCursor = True
 
-                    Me._dockFrame.DesktopBaseCube.Close()
-                    Me._dockFrame.ProgressStatus.Show(String.Concat(FRAME_TEXT_10002, fileInfo.Name), 0)
+                    Belritro.Simplebim.Developer.Core.Application.Progress.Start(String.Concat(FRAME_TEXT_10002, fileInfo.Name), 0)
                 End If
 
                 ' A model layer passed by the caller wins over the one in the settings.
-                If modelLayer Is Nothing AndAlso Me._dockFrame.CubeSettings.ModelLayer IsNot Nothing Then
-                    modelLayer = CType(Me._dockFrame.CubeSettings.ModelLayer, ICubeModelLayer)
+                If modelLayer Is Nothing AndAlso Me._parentFrame.Configuration.DefaultCubeOpenModelLayer IsNot Nothing Then
+                    modelLayer = CType(Me._parentFrame.Configuration.DefaultCubeOpenModelLayer, ICubeModelLayer)
                 End If
 
                 ' Quiet opens load the bare cube; interactive opens load with options and the
                 ' model layer, and set needCreateModelView so that a failure before a view is
                 ' active resets to an empty cube.
                 If quiet Then
-                    Me._dockFrame.CoreLayer.Cube.Load(fileStream, Me._dockFrame.CoreLayer, Me._dockFrame.CubeSettings.Border, Me._dockFrame.CubeSettings.Name)
+                    Me._parentFrame.Cube.MergeStream(fileStream, Me._parentFrame.CubePlayer, Me._parentFrame.Configuration.ValidateReferencesInCubeStream, Me._parentFrame.Configuration.DropInvalidReferencesInCubeStream)
                 Else
                     needCreateModelView = True
-                    Me._dockFrame.CoreLayer.LoadCube(fileStream, Me._dockFrame.CubeSettings.LoadOptions, Me._dockFrame.CubeSettings.Border, Me._dockFrame.CubeSettings.Name, modelLayer)
+                    Me._parentFrame.CubePlayer.OpenCube(fileStream, Me._parentFrame.Configuration.ReferenceGeometryStorageType, Me._parentFrame.Configuration.ValidateReferencesInCubeStream, Me._parentFrame.Configuration.DropInvalidReferencesInCubeStream, modelLayer)
                 End If
 
                 fileStream.Close()
@@ -164,63 +163,63 @@ Partial Public Class BuiltInFunctions
 
                 ' Stores the folder part of the path with its trailing separator, e.g.
                 ' "C:\data\a.cube" (14 chars, name 6) gives "C:\data\".
-                Me._dockFrame.CoreLayer.Cube.Metadata("modelView") = filePath.Substring(0, filePath.Length - fileInfo.Name.Length)
-                DisplayNotificationMessage(FRAME_TEXT_10017)
+                Me._parentFrame.Cube.Metadata.SetItem("modelView", filePath.Substring(0, filePath.Length - fileInfo.Name.Length))
+                ReportInformation(FRAME_TEXT_10017)
 
-                If layer Is Nothing AndAlso Me._dockFrame.CubeSettings.ModelViewLayerControl IsNot Nothing Then
-                    layer = CType(Me._dockFrame.CubeSettings.ModelViewLayerControl, ICubeLayer)
+                If layer Is Nothing AndAlso Me._parentFrame.Configuration.DefaultCubeOpenLayer IsNot Nothing Then
+                    layer = CType(Me._parentFrame.Configuration.DefaultCubeOpenLayer, ICubeLayer)
                 End If
 
                 ' A failure in the layer dock setup is only reported and does not fail the open.
                 If layer IsNot Nothing Then
-                    DisplayNotificationMessage(FRAME_TEXT_10018)
+                    ReportInformation(FRAME_TEXT_10018)
                     Try
-                        SetupCubeDockSettings(layer, Me._dockFrame.CoreLayer.Cube)
-                        DisplayNotificationMessage(FRAME_TEXT_10020)
+                        layer.Process(Me._parentFrame.Cube)
+                        ReportInformation(FRAME_TEXT_10020)
                     Catch ex As Exception
-                        DisplayErrorMessage(String.Concat(FRAME_TEXT_10019, ex.Message))
+                        ReportError(String.Concat(FRAME_TEXT_10019, ex.Message))
                     End Try
                 End If
 
                 If quiet = False Then
-                    Me._dockFrame.ProgressStatus.Hide()
-                    Me._dockFrame.SetMaximized(Me._previousMaximizedDockState)
+                    Belritro.Simplebim.Developer.Core.Application.Progress.Done()
+                    Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
                 End If
 
                 If quiet = False Then
 
-                    DisplayNotificationMessage("")
+                    ReportInformation("")
 
                     'Set the datacube's active area.
-                    Dim ucubeLayer As Core.DataCube.Cube = CType(Me._dockFrame.CoreLayer.Cube, Core.DataCube.Cube)
+                    Dim ucubeLayer As Core.DataCube.Cube = Me._parentFrame.Cube
 
                     ' The last model is restored only when the stored ID parses and still exists;
                     ' otherwise a new data model is created.
-                    If ucubeLayer.Metadata.ContainsKey("DataModel.CurrentModelID") Then
+                    If ucubeLayer.Metadata.Contains("DataModel.CurrentModelID") Then
                         Dim dataModelID As Integer
-                        If Integer.TryParse(CStr(ucubeLayer.Metadata("DataModel.CurrentModelID")), dataModelID) Then
+                        If Integer.TryParse(ucubeLayer.Metadata("DataModel.CurrentModelID").Value, dataModelID) Then
                             Dim modelKey As New ModelKey(dataModelID)
-                            If ucubeLayer.DefaultDataModelLayer.ContainsKey(dataModelID) Then
-                                dataModel = CType(Me._dockFrame.CoreLayer.Cube.DefaultDataModelLayer(modelKey), Core.DataCube.DataModel.Model)
+                            If ucubeLayer.Models.Contains(modelKey) Then
+                                dataModel = ucubeLayer.Models.Item(modelKey)
                             End If
                         End If
                     End If
 
                     If dataModel Is Nothing Then
 
-                        dataModel = CType(ucubeLayer.DefaultDataModelLayer.CreateDataModel(), Core.DataCube.DataModel.Model)
+                        dataModel = Me._parentFrame.CubePlayer.NewModel()
 
                     End If
 
-                    DisplayNotificationMessage("")
+                    ReportInformation("")
 
                     Dim isModelViewJumpOut As Boolean = False
                     ' View order: the stored latest view if this model has it, else the model's
                     ' first view, else a new view named from the settings.
-                    If ucubeLayer.Metadata.ContainsKey("Modelview.LatestModelViewId") Then
-                        If Core.Application.TryGetGuid(CType(ucubeLayer.Metadata("Modelview.LatestModelViewId"), String), modelViewGuid) Then
-                            If dataModel.ModelViews.ContainsKey(modelViewGuid) Then
-                                Me._dockFrame.ModelViewManager.SetActiveModelView(modelViewGuid)
+                    If ucubeLayer.Metadata.Contains("Modelview.LatestModelViewId") Then
+                        If Core.Application.TryGetGuid(ucubeLayer.Metadata("Modelview.LatestModelViewId").Value, modelViewGuid) Then
+                            If dataModel.ModelViews.Contains(modelViewGuid) Then
+                                Me._parentFrame.ModelPlayer.ActivateModelView(modelViewGuid)
                                 isModelViewJumpOut = True
                             End If
                         End If
@@ -228,15 +227,15 @@ Partial Public Class BuiltInFunctions
                     If isModelViewJumpOut = False Then
                         ' The loop only takes the first view and stops.
                         For Each modelView In CType(dataModel.ModelViews, Core.DataCube.DataModelView.ModelViewCollection)
-                            Me._dockFrame.ModelViewManager.SetActiveModelView(modelView.Id)
+                            Me._parentFrame.ModelPlayer.ActivateModelView(modelView.InstanceGuid)
                             isModelViewJumpOut = True
                             Exit For
                         Next
                     End If
 
                     If isModelViewJumpOut = False Then
-                        modelView = CType(Me._dockFrame.CoreLayer.CreateModelView(Me._dockFrame.CubeSettings.ModelViewName, dataModel), Core.DataCube.DataModelView.ModelView)
-                        Me._dockFrame.ModelViewManager.SetActiveModelView(modelView.Id)
+                        modelView = Me._parentFrame.CubePlayer.AddModelView(Me._parentFrame.Configuration.DefaultModelViewGuid, dataModel)
+                        Me._parentFrame.ModelPlayer.ActivateModelView(modelView.InstanceGuid)
                     End If
 
                     ' Cleared only once a view is active, so the Finally block keeps the loaded
@@ -244,7 +243,7 @@ Partial Public Class BuiltInFunctions
                     needCreateModelView = False
 
                     ' Only interactive opens are added to the file record.
-                    Me._dockFrame.FileRecord.RecordOpened(filePath)
+                    Me._parentFrame.FileRecord.RecordOpened(filePath)
 
                 End If
 
@@ -252,7 +251,7 @@ Partial Public Class BuiltInFunctions
 
         Catch ex As InvalidDataException
 
-            ShowErrorMessage(FRAME_CAPTION_10002, String.Concat(FRAME_EXCEPTION_10003, Me._dockFrame.CubeSettings.FileName), Me._dockFrame)
+            Messages.ShowError(FRAME_CAPTION_10002, String.Concat(FRAME_EXCEPTION_10003, filePath), Me._parentFrame)
 
             ' Exceptions are not rethrown; keeping them here makes the code after Finally clear
             ' the cube and return them in the result.
@@ -260,32 +259,32 @@ Partial Public Class BuiltInFunctions
 
         Catch ex As CubeStreamVersionException
 
-            ShowErrorMessage(FRAME_CAPTION_10003, String.Format(ServiceLayerMessage.CommonMessage2005, ex.Message, Core.BuildInfo.MajorVersion, ex.StreamVersion, ex.SubversionNumber), Me._dockFrame)
+            Messages.ShowError(FRAME_CAPTION_10003, String.Format(ServiceLayerMessage.CommonMessage2005, ex.Message, Core.BuildInfo.MajorVersion, ex.StreamVersion, ex.SubversionNumber), Me._parentFrame)
 
             openException = ex
 
         Catch ex As CubeStreamParseException
 
-            ShowErrorMessage(FRAME_CAPTION_10003, String.Format("", ex.Message, Core.BuildInfo.MajorVersion, ex.InnerException.Message), Me._dockFrame)
+            Messages.ShowError(FRAME_CAPTION_10003, String.Format("", ex.Message, Core.BuildInfo.MajorVersion, ex.InnerException.Message), Me._parentFrame)
 
             openException = ex
 
         Catch ex As Exception
 
-            ShowErrorMessage(FRAME_CAPTION_10003, ex.Message, Me._dockFrame)
+            Messages.ShowError(FRAME_CAPTION_10003, ex.Message, Me._parentFrame)
 
             openException = ex
 
         Finally
 
             If quiet = False Then
-                Me._dockFrame.ProgressStatus.Hide()
-                Me._dockFrame.SetMaximized(Me._previousMaximizedDockState)
+                Belritro.Simplebim.Developer.Core.Application.Progress.Done()
+                Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
             End If
 
             If needCreateModelView Then
                 Me.ResetCube()
-                Me._dockFrame.DesktopBaseCube.Refresh()
+                Me._parentFrame.Refresh()
             End If
 
             ' Only a stream from OpenStream is closed here, and errors while closing are swallowed
@@ -306,7 +305,7 @@ Partial Public Class BuiltInFunctions
         ' a full open.
         If openException Is Nothing Then
 
-            DisplayNotificationMessage(FRAME_TEXT_10004)
+            ReportInformation(FRAME_TEXT_10004)
 
             RaiseEvent CubeOpenCompleted(Me, New EventArgs)
 
@@ -314,7 +313,7 @@ Partial Public Class BuiltInFunctions
             Return result
         End If
 
-        Me.ClearOpenedCube()
+        Me.ResetCube()
 
         result = New OperationResultInfo(openException)
         Return result
@@ -345,29 +344,29 @@ Partial Public Class BuiltInFunctions
             If String.IsNullOrEmpty(filePath) Then
                 needSave = True
 
-                If String.IsNullOrEmpty(Me._dockFrame.BuiltInFunctionName) = False Then
-                    fileName = CType(Me._dockFrame.BuiltInFunctionName, String)
-                    fileDir = CType(Me._dockFrame.BuiltInFunctionPath, String)
-                ElseIf String.IsNullOrEmpty(Me._dockFrame.BuiltInFunctionModel) = False Then
+                If String.IsNullOrEmpty(Me._parentFrame.CubeName) = False Then
+                    fileName = CType(Me._parentFrame.CubeName, String)
+                    fileDir = CType(Me._parentFrame.CubePath, String)
+                ElseIf String.IsNullOrEmpty(Me._parentFrame.ActiveModelName) = False Then
                     If String.IsNullOrEmpty(layerName) = False Then
                         fileName = String.Format(
-                        MODIFIED, Me._dockFrame.BuiltInFunctionModel, layerName)
+                        MODIFIED, Me._parentFrame.ActiveModelName, layerName)
                     Else
 
                         fileName = String.Format(
-                        MODIFIED, Me._dockFrame.BuiltInFunctionModel, Me._dockFrame.CubeSettings.LayerName)
+                        MODIFIED, Me._parentFrame.ActiveModelName, String.Empty)
                     End If
 
-                    fileDir = CType(Me._dockFrame.BuiltInFunctionModelPath, String)
+                    fileDir = CType(Me._parentFrame.ModelPath, String)
                 Else
                     fileName = String.Empty
                 End If
 
-                filePath = Me.GetSubSaveCubeFilePath(
+                filePath = Me.SaveFileDialogEx(
                 fileName, fileDir, layerName)
             ElseIf prompt Then
                 needSave = True
-                filePath = Me.GetSubSaveCubeFilePath(filePath, String.Empty, layerName)
+                filePath = Me.SaveFileDialogEx(filePath, String.Empty, layerName)
             End If
 
             ' A cancel here returns before any frame or cube state is changed, so nothing needs
@@ -377,43 +376,43 @@ Partial Public Class BuiltInFunctions
                 Return result
             End If
 
-            Me._previousMaximizedDockState = Me._dockFrame.IsMaximized
-            Me._dockFrame.SetMaximized(True)
+            Me._previousMaximizedDockState = Me._parentFrame.UseWaitCursor
+            Me._parentFrame.UseWaitCursor = True
 
             Dim fileInfo As New FileInfo(filePath)
-            Me._dockFrame.ProgressStatus.Show(String.Concat(FRAME_TEXT_10006, fileInfo.Name), 0)
+            Belritro.Simplebim.Developer.Core.Application.Progress.Start(String.Concat(FRAME_TEXT_10006, fileInfo.Name), 0)
 
-            Dim cube = Me._dockFrame.CoreLayer.Cube
+            Dim cube = Me._parentFrame.Cube
             ' The old folder and name are captured before they are overwritten, so a failed save
             ' can put them back.
-            CType(cube.Metadata, MetadataCollection).TryGetValue("modelView", previousFileDir)
+            cube.Metadata.TryGetValue("modelView", previousFileDir)
             previousCubeName = CStr(cube.Name)
-            cube.Metadata("modelView") = filePath.Substring(0, filePath.Length - fileInfo.Name.Length)
+            cube.Metadata.SetItem("modelView", filePath.Substring(0, filePath.Length - fileInfo.Name.Length))
             cube.Name = String.Format("", Replace(filePath, "", ""))
 
             ' A failure in the settings layer setup is only reported; the save goes on.
-            If Me._dockFrame.CubeSettings.SettingsLayer IsNot Nothing Then
-                DisplayNotificationMessage(FRAME_TEXT_10018)
+            If Me._parentFrame.Configuration.DefaultCubeSaveLayer IsNot Nothing Then
+                ReportInformation(FRAME_TEXT_10018)
                 Try
-                    SetupCubeDockSettings(Me._dockFrame.CubeSettings.SettingsLayer, Me._dockFrame.CoreLayer.Cube)
-                    DisplayNotificationMessage(FRAME_TEXT_10020)
+                    Me._parentFrame.Configuration.DefaultCubeSaveLayer.Process(Me._parentFrame.Cube)
+                    ReportInformation(FRAME_TEXT_10020)
                 Catch ex As Exception
-                    DisplayErrorMessage(String.Concat(FRAME_TEXT_10019, ex.Message))
+                    ReportError(String.Concat(FRAME_TEXT_10019, ex.Message))
                 End Try
             End If
 
             ' Versioned cubes are written through the storage's version stream and SaveCube;
             ' otherwise OpenSaveCubeFile takes the path and the returned stream is only closed
             ' here.
-            If Me._dockFrame.CubeSettings.IsVersioned Then
+            If Me._parentFrame.Configuration.CompressCubeFile Then
 
                 If models Is Nothing Then
-                    fileStream = CType(Me._dockFrame.CubeStorage.OpenVersionSaveFileStream(), FileStream)
+                    fileStream = Me._parentFrame.Cube.GetStream()
                 Else
-                    fileStream = CType(Me._dockFrame.CubeStorage.OpenVersionSaveFileStream(models), FileStream)
+                    fileStream = Me._parentFrame.Cube.GetStream(models)
                 End If
 
-                Me.SaveCube(fileStream, filePath)
+                Me.CompressToGZipFile(fileStream, filePath)
 
                 fileStream.Close()
                 fileStream.SafeFileHandle.Dispose()
@@ -422,9 +421,9 @@ Partial Public Class BuiltInFunctions
             Else
 
                 If models Is Nothing Then
-                    fileStream = CType(Me._dockFrame.CubeStorage.OpenSaveCubeFile(filePath), FileStream)
+                    fileStream = Me._parentFrame.Cube.GetStream(filePath)
                 Else
-                    fileStream = CType(Me._dockFrame.CubeStorage.OpenSaveCubeFile(filePath, models), FileStream)
+                    fileStream = Me._parentFrame.Cube.GetStream(filePath, models)
                 End If
 
                 fileStream.Close()
@@ -434,24 +433,24 @@ Partial Public Class BuiltInFunctions
 
             ' The file record and saved mark are updated only after the stream is closed without
             ' error.
-            Me._dockFrame.FileRecord.RecordSaved(filePath)
+            Me._parentFrame.FileRecord.RecordSaved(filePath)
 
             If needSave Then
-                Me._dockFrame.CoreLayer.MarkSavedAs()
+                Me._parentFrame.CubePlayer.NotifyCubeSavedAs()
             Else
-                Me._dockFrame.CoreLayer.MarkSaved()
+                Me._parentFrame.CubePlayer.NotifyCubeSaved()
             End If
 
         Catch ex As Exception
 
             ' Save errors are shown and returned in the result, not rethrown.
-            DisplayErrorMessage(ex.Message)
+            ReportError(ex.Message)
 
             saveException = ex
 
         Finally
-            Me._dockFrame.ProgressStatus.Hide()
-            Me._dockFrame.SetMaximized(Me._previousMaximizedDockState)
+            Belritro.Simplebim.Developer.Core.Application.Progress.Done()
+            Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
 
         End Try
 
@@ -462,8 +461,8 @@ Partial Public Class BuiltInFunctions
 
         ' Folder and name are restored only if the cube had a "modelView" entry before this save.
         If previousFileDir IsNot Nothing Then
-            Me._dockFrame.CoreLayer.Cube.Metadata("modelView") = previousFileDir
-            Me._dockFrame.CoreLayer.Cube.Name = previousCubeName
+            Me._parentFrame.Cube.Metadata.SetItem("modelView", previousFileDir)
+            Me._parentFrame.Cube.Name = previousCubeName
         End If
 
         result = New OperationResultInfo(saveException)
@@ -473,15 +472,13 @@ Partial Public Class BuiltInFunctions
 
     Private Sub ResetCube()
 
-        ' Clearing comes before Initialize, so the new default cube starts empty; the file record
-        ' is cleared last so no recent entry points at it.
-        Me._dockFrame.CoreLayer.Clear()
+        ' The new cube starts empty before the baseline layer runs; the file record is cleared
+        ' last so the frame names no file for it.
+        Me._parentFrame.CubePlayer.NewCube()
 
-        Me._dockFrame.CoreLayer.Cube.Initialize(Me._dockFrame.CubeSettings.LoadOptions)
+        Me.CreateNewCube(Me._parentFrame.Configuration.BaselineCubeLayer)
 
-        Me.CreateNewCube(CStr(Me._dockFrame.CubeSettings.DefaultCubeName), CType(Me._dockFrame.CubeSettings.DefaultLayer, ICubeLayer))
-
-        Me._dockFrame.FileRecord.Clear()
+        Me._parentFrame.FileRecord.Clear()
 
     End Sub
 

@@ -50,9 +50,9 @@ Partial Public Class BuiltInFunctions
         ElseIf status <> "" Then
             OperationProgress.Instance.Message = status
         Else
-            _dockFrame.ImportModelProcessBar.PerformStep()
-            If _dockFrame.ImportModelProcessBar.Value + 1 <= _dockFrame.ImportModelProcessBar.Settings.Maximum Then
-                DockFrameView.SetImportModelProcessBarDescription(_dockFrame, String.Format(Localization.EXPORT_FILE_PROGRESS, _exportFileName, _dockFrame.ImportModelProcessBar.Value + 1, _dockFrame.ImportModelProcessBar.Settings.Maximum))
+            _parentFrame.ImportModelProcessBar.PerformStep()
+            If _parentFrame.ImportModelProcessBar.Value + 1 <= _parentFrame.ImportModelProcessBar.Settings.Maximum Then
+                DockFrameView.SetImportModelProcessBarDescription(_parentFrame, String.Format(Localization.EXPORT_FILE_PROGRESS, _exportFileName, _parentFrame.ImportModelProcessBar.Value + 1, _parentFrame.ImportModelProcessBar.Settings.Maximum))
             End If
         End If
     End Sub
@@ -67,7 +67,7 @@ Partial Public Class BuiltInFunctions
         ' CType throws InvalidCastException if ModelGuids is not a GuidCollection; on the worker
         ' thread that surfaces as e.Error in the completed handler.
         Dim modelGuids As GuidCollection = CType(_dravaRexequence.ModelGuids, GuidCollection)
-        importer.LoadLayers(worker, _dockFrame, _model, _cubifierModule, modelGuids)
+        importer.LoadLayers(worker, _parentFrame, _model, _cubifierModule, modelGuids)
         ' Cancellation is checked only after LoadLayers returns, so a cancel request takes effect when
         ' the importer stops. Setting e.Cancel makes the completed handler see e.Cancelled.
         If worker.CancellationPending Then
@@ -88,7 +88,7 @@ Partial Public Class BuiltInFunctions
         ' Error is checked before Cancelled, so a failed job counts as failed even if cancellation
         ' was also requested.
         If e.Error IsNot Nothing Then
-            Messages.ShowError(Localization.IMPORT_FAILED & _cubifierModule.Name, e.Error.Message, _dockFrame)
+            Messages.ShowError(Localization.IMPORT_FAILED & _cubifierModule.Name, e.Error.Message, _parentFrame)
             DiscardImportedModel()
             EndImport()
             Trace.TraceError("" & e.Error.Message)
@@ -119,7 +119,7 @@ Partial Public Class BuiltInFunctions
     Private Sub ExportBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
         Dim exporter As New ASyncFileExporter()
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-        exporter.StartExport(worker, _dockFrame, _modelView, _decubifierModule)
+        exporter.StartExport(worker, _parentFrame, _modelView, _decubifierModule)
         If worker.CancellationPending Then
             e.Cancel = True
         End If
@@ -137,11 +137,11 @@ Partial Public Class BuiltInFunctions
         ' The UI is reset before the outcome branches, so this runs for failure, cancellation and
         ' success alike.
         EndExport()
-        _dockFrame.ImportModelProcessBar.Hide()
-        _dockFrame.EndOperation(_isTemporary)
+        _parentFrame.ImportModelProcessBar.Hide()
+        _parentFrame.EndOperation(_isTemporary)
         If e.Error IsNot Nothing Then
             ' The clipboard is written only when the user answers Yes.
-            If Messages.ShowYesNoQuestion(Localization.EXPORT_FAILED_CAPTION, String.Format(Localization.EXPORT_FAILED_COPY_QUESTION, e.Error.Message, Environment.NewLine, Environment.NewLine), _dockFrame) = DialogResult.Yes Then
+            If Messages.ShowYesNoQuestion(Localization.EXPORT_FAILED_CAPTION, String.Format(Localization.EXPORT_FAILED_COPY_QUESTION, e.Error.Message, Environment.NewLine, Environment.NewLine), _parentFrame) = DialogResult.Yes Then
                 Clipboard.SetText(String.Format("", e.Error.Message, Environment.NewLine, e.Error.StackTrace))
             End If
             Trace.TraceError("" & e.Error.Message)
@@ -151,7 +151,7 @@ Partial Public Class BuiltInFunctions
             RaiseEvent ModelFileExportCompleted(Me, New ModelFileExportCompletedEventArgs(OperationResult.Cancelled, _exportedFile))
         Else
             ' Recent exports are recorded only on success.
-            _dockFrame.RecentExports.Add(_exportFormatName, _modelFilePath)
+            _parentFrame.RecentExports.Add(_exportFormatName, _modelFilePath)
             RaiseEvent ModelFileExportCompleted(Me, New ModelFileExportCompletedEventArgs(OperationResult.Succeeded, _exportedFile))
         End If
     End Sub
@@ -169,7 +169,7 @@ Partial Public Class BuiltInFunctions
         _backgroundWorker = New BackgroundWorker()
         _backgroundWorker.WorkerReportsProgress = True
         _backgroundWorker.WorkerSupportsCancellation = True
-        _dockFrame.ShowImportModelProcessBar()
+        _parentFrame.ShowImportModelProcessBar()
         _backgroundWorker.RunWorkerAsync()
     End Sub
 
@@ -190,11 +190,11 @@ Partial Public Class BuiltInFunctions
 #End Region
 
     ''' <summary>
-    ''' The completed handlers dereference _dockFrame and _model, so call this only after any
+    ''' The completed handlers dereference _parentFrame and _model, so call this only after any
     ''' background job has finished.
     ''' </summary>
     Friend Sub ReleaseResources()
-        _dockFrame = Nothing
+        _parentFrame = Nothing
         _model = Nothing
         _modelView = Nothing
         _dravaRexequence = Nothing

@@ -164,7 +164,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ' The busy check comes before ConfirmCloseCube, so the user is never asked to confirm
             ' a close that would then be refused. While an operation runs, the cube state is left
             ' untouched.
-            If _parentFrame.OperationManager.IsBusy Then
+            If Belritro.Simplebim.Developer.Core.Application.Progress.IsRunning Then
                 Messages.ShowWarning(My.Resources.OperationInProgressCaption, My.Resources.OperationInProgressText, _parentFrame)
                 Return
             End If

@@ -13,7 +13,6 @@ Partial Public Class BuiltInFunctions
     ''' <summary>
     ''' The dock frame instance
     ''' </summary>
-    Private _parentFrame As DockFrame
     ''' <summary>
     ''' This field is cleared when an import fails.
     ''' </summary>

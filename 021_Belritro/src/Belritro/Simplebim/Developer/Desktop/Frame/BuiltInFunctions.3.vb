@@ -57,13 +57,13 @@ Partial Public Class BuiltInFunctions
 
             If String.IsNullOrEmpty(filePath) Then
 
-                result = New OperationResultInfo(OperationResult.Canceled)
+                result = New OperationResultInfo(OperationResult.Cancel)
                 Return result
             Else
                 ' A frame cube also needs CanContinueOpenCubeFile to agree before anything is
                 ' touched.
                 If isFrameCube AndAlso Not Me.SaveModifiedCube() Then
-                    result = New OperationResultInfo(OperationResult.Canceled)
+                    result = New OperationResultInfo(OperationResult.Cancel)
                     Return result
                 End If
             End If
@@ -259,13 +259,13 @@ Partial Public Class BuiltInFunctions
 
         Catch ex As CubeStreamVersionException
 
-            Messages.ShowError(FRAME_CAPTION_10003, String.Format(ServiceLayerMessage.CommonMessage2005, ex.Message, Core.BuildInfo.MajorVersion, ex.StreamVersion, ex.SubversionNumber), Me._parentFrame)
+            Messages.ShowError(FRAME_CAPTION_10003, String.Format("{0} ({1} / {2})", ex.Message, ex.ExpectedVersion, ex.ActualVersion), Me._parentFrame)
 
             openException = ex
 
         Catch ex As CubeStreamParseException
 
-            Messages.ShowError(FRAME_CAPTION_10003, String.Format("", ex.Message, Core.BuildInfo.MajorVersion, ex.InnerException.Message), Me._parentFrame)
+            Messages.ShowError(FRAME_CAPTION_10003, String.Format("", ex.Message, Core.DataCube.Cube.CUBE_VERSION, ex.InnerException.Message), Me._parentFrame)
 
             openException = ex
 
@@ -372,7 +372,7 @@ Partial Public Class BuiltInFunctions
             ' A cancel here returns before any frame or cube state is changed, so nothing needs
             ' restoring.
             If String.IsNullOrEmpty(filePath) Then
-                result = New OperationResultInfo(OperationResult.Canceled)
+                result = New OperationResultInfo(OperationResult.Cancel)
                 Return result
             End If
 

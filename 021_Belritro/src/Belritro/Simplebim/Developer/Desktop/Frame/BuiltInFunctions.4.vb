@@ -367,7 +367,7 @@ Partial Public Class BuiltInFunctions
 
             If outputFileName = String.Empty Then
 
-                result = New OperationResultInfo(OperationResult.Canceled)
+                result = New OperationResultInfo(OperationResult.Cancel)
                 Return result
 
             End If

@@ -401,6 +401,17 @@ Namespace Infragistics.Win.AppStyling
     End Class
 End Namespace
 
+Namespace Infragistics.Win.AppStyling.Runtime
+    ''' <summary>The vendor's runtime style editor (a plain stand-in: a titled dialog with no style settings).</summary>
+    Public Class AppStylistRuntime
+        Public Function ShowRuntimeApplicationStyleEditor(owner As System.Windows.Forms.IWin32Window, title As String) As System.Windows.Forms.DialogResult
+            Using editor As New System.Windows.Forms.Form With {.Text = title}
+                Return editor.ShowDialog(owner)
+            End Using
+        End Function
+    End Class
+End Namespace
+
 Namespace Infragistics.Shared
     ''' <summary>Replacement texts for the vendor's own built-in strings, by resource name.</summary>
     Public Class ResourceCustomizer

@@ -100,6 +100,84 @@ Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property SaveDialogTitleLabel() As String
+            Get
+                Return "Save"
+            End Get
+        End Property
+
+        Friend ReadOnly Property OpenDialogTitleLabel() As String
+            Get
+                Return "Open"
+            End Get
+        End Property
+
+        Friend ReadOnly Property FolderDialogTitleLabel() As String
+            Get
+                Return "Select folder"
+            End Get
+        End Property
+
+        Friend ReadOnly Property SaveCubeMessageTitleCaption() As String
+            Get
+                Return "Save cube"
+            End Get
+        End Property
+
+        Friend ReadOnly Property SaveNewCubeFileQuestion() As String
+            Get
+                Return "Do you want to save the cube?"
+            End Get
+        End Property
+
+        Friend ReadOnly Property FileNotFoundTitle() As String
+            Get
+                Return "File not found"
+            End Get
+        End Property
+
+        Friend ReadOnly Property FileNotFoundMessage() As String
+            Get
+                Return "File not found: {0}"
+            End Get
+        End Property
+
+        Friend ReadOnly Property CubifierNotFoundTitle() As String
+            Get
+                Return "Cubifier not found"
+            End Get
+        End Property
+
+        Friend ReadOnly Property CubifierNotFoundMessage() As String
+            Get
+                Return "The cubifier of this file was not found."
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExportFailedTitle() As String
+            Get
+                Return "Export failed"
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExportFailedQuestion() As String
+            Get
+                Return "Export failed: {0}{1}Do you want to copy the error to the clipboard?"
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExportFailedMessage() As String
+            Get
+                Return "Export failed."
+            End Get
+        End Property
+
+        Friend ReadOnly Property StyleEditorTitle() As String
+            Get
+                Return "Application style"
+            End Get
+        End Property
+
         Friend ReadOnly Property NormalLayer() As String
             Get
                 Return "Normal layer"

@@ -5,56 +5,7 @@ Imports Belritro.Lorrevan.Developer.Desktop.Common
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
     Partial Public Class BuiltInFunctions
-        Private _currentCubeID As Guid
-        Private _currentModel As Core.DataCube.DataModel.Model
-        Private _currentView As Core.DataCube.DataModelView.ModelView
-        Private _currentOperation As Core.Runtime.Exchange.DravaRexequence
-        Private _currentCubifierModule As Core.Runtime.Exchange.ICubifierModule
-        Private _currentTempCubifierModule As Core.Runtime.Exchange.ITempFileCubifierModule
-        Private _currentDecubifierModule As Core.Runtime.Exchange.IDecubifierModule
-        Private _currentFile As String
-        Private _currentFileDirectory As String
-        Private _currentCubeName As String
 
-        ''' <summary>
-        ''' Clears all cube state after a cubifier run. The temporary cubifier module is disposed,
-        ''' not just dropped.
-        ''' </summary>
-        Private Sub ReleaseResourcesCubify()
-            _currentOperation = Nothing
-            _currentCubifierModule = Nothing
-            _currentCubeID = Guid.Empty
-            _currentFile = String.Empty
-            _currentCubeName = String.Empty
-            _currentModel = Nothing
-            If Not _currentTempCubifierModule Is Nothing Then
-                _currentTempCubifierModule.Dispose()
-            End If
-            _currentTempCubifierModule = Nothing
-
-            If _parentFrame.CubeManager.HasCube Then
-                _parentFrame.CubeManager.UnloadCube()
-            End If
-            ' This must run before _currentFileDirectory is cleared, so the frame keeps the last
-            ' used directory.
-            _parentFrame.LastFileDirectory = _currentFileDirectory
-            _currentFileDirectory = String.Empty
-            _parentFrame.ModelTree.Nodes.Clear()
-            ' Forces a full collection so memory from the released model is reclaimed now.
-            GC.Collect()
-        End Sub
-
-        ''' <summary>
-        ''' Tools are refreshed after unloading so they reflect that no cube is loaded.
-        ''' </summary>
-        Private Sub ReleaseResourcesDecubify()
-            _currentDecubifierModule = Nothing
-            _currentView = Nothing
-            If _parentFrame.CubeManager.HasCube Then
-                _parentFrame.CubeManager.UnloadCube()
-            End If
-            _parentFrame.RefreshTools()
-        End Sub
 
         ''' <summary>
         ''' Returns the chosen path, or an empty string on cancel. initialDir is applied only when
@@ -75,7 +26,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                     ofileDlgSaveDialogue.InitialDirectory = ofInfo.DirectoryName
                 End If
             End If
-            ofileDlgSaveDialogue.Title = _parentFrame._localizer.CurrentUICulture("SaveDialogTitleLabel")
+            ofileDlgSaveDialogue.Title = My.Resources.SaveDialogTitleLabel
             ofileDlgSaveDialogue.OverwritePrompt = True
             If Not String.IsNullOrWhiteSpace(defaultExtension) Then
                 ofileDlgSaveDialogue.DefaultExt = defaultExtension
@@ -83,8 +34,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Else
                 ' With no extension given, this reads CurrentCube, so a current cube is required
                 ' here.
-                ofileDlgSaveDialogue.DefaultExt = _parentFrame.CurrentCube.FileExtension
-                ofileDlgSaveDialogue.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.CurrentCube.FileExtension)
+                ofileDlgSaveDialogue.DefaultExt = _parentFrame.Configuration.NativeFileFormatExtension
+                ofileDlgSaveDialogue.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.Configuration.NativeFileFormatExtension)
             End If
             ofileDlgSaveDialogue.AddExtension = True
 
@@ -104,17 +55,17 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ofileDlgOpenFile = New OpenFileDialog
             ' forFolder changes only the title. The dialog still selects a file.
             If Not forFolder Then
-                ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("OpenDialogTitleLabel")
+                ofileDlgOpenFile.Title = My.Resources.OpenDialogTitleLabel
             Else
-                ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("FolderDialogTitleLabel")
+                ofileDlgOpenFile.Title = My.Resources.FolderDialogTitleLabel
             End If
             ofileDlgOpenFile.FileName = String.Empty
             If Not String.IsNullOrWhiteSpace(defaultExtension) Then
                 ofileDlgOpenFile.DefaultExt = defaultExtension
                 ofileDlgOpenFile.Filter = String.Format(CultureInfo.InvariantCulture, "", defaultExtension)
             Else
-                ofileDlgOpenFile.DefaultExt = _parentFrame.CurrentCube.FileExtension
-                ofileDlgOpenFile.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.CurrentCube.FileExtension)
+                ofileDlgOpenFile.DefaultExt = _parentFrame.Configuration.NativeFileFormatExtension
+                ofileDlgOpenFile.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.Configuration.NativeFileFormatExtension)
             End If
             If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 result = CStr(ofileDlgOpenFile.FileName)
@@ -126,42 +77,6 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
         End Function
 
-        Private Function OpenFileDialogEx2(filters As String) As String
-            Dim ofileDlgOpenFile As OpenFileDialog
-            Dim result As String
-
-            ofileDlgOpenFile = New OpenFileDialog
-            ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("OpenDialogTitleLabel")
-            ofileDlgOpenFile.FileName = String.Empty
-            ofileDlgOpenFile.Filter = filters
-            If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgOpenFile.FileName)
-            Else
-                result = String.Empty
-            End If
-            ofileDlgOpenFile = Nothing
-            Return result
-        End Function
-
-        Private Function SaveFileDialogEx2(filter As String, defaultFileName As String, defaultExtension As String) As String
-            Dim ofileDlgSaveDialogue As SaveFileDialog
-            Dim result As String
-
-            ofileDlgSaveDialogue = New SaveFileDialog()
-            ofileDlgSaveDialogue.Title = _parentFrame._localizer.CurrentUICulture("SaveDialogTitleLabel")
-            ofileDlgSaveDialogue.FileName = defaultFileName
-            ofileDlgSaveDialogue.Filter = filter
-            ofileDlgSaveDialogue.OverwritePrompt = True
-            ofileDlgSaveDialogue.DefaultExt = defaultExtension
-            ofileDlgSaveDialogue.AddExtension = True
-            If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgSaveDialogue.FileName)
-            Else
-                result = String.Empty
-            End If
-            ofileDlgSaveDialogue = Nothing
-            Return result
-        End Function
 
         ''' <summary>
         ''' Writes the whole input stream, from its start, into a new GZip file. Any existing target
@@ -244,25 +159,25 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         Friend Function SaveModifiedCube() As Boolean
             Dim ucMessage As System.Windows.Forms.DialogResult
 
-            If Not _parentFrame.CurrentCube.IsModified Then
+            If Not _parentFrame.CubePlayer.HasCube Then
                 SaveModifiedCube = True
-            ElseIf _parentFrame.CurrentModel Is Nothing Then
+            ElseIf _parentFrame.Cube.Models.Count = 0 Then
                 SaveModifiedCube = True
-            ElseIf _parentFrame.CurrentModel.IsReadOnly Then
+            ElseIf _parentFrame.ModelPlayer.ActiveModel Is Nothing Then
                 SaveModifiedCube = True
-            ElseIf _parentFrame.CurrentModel.Objects.Count <= 0 Then
+            ElseIf _parentFrame.ModelPlayer.ActiveModel.Tables.Count <= 0 Then
                 SaveModifiedCube = True
             Else
-                ucMessage = Messages.ShowYesNoCancelQuestion(_parentFrame._localizer.CurrentUICulture("SaveCubeMessageTitleCaption"), _parentFrame._localizer.CurrentUICulture("SaveNewCubeFileQuestion"), _parentFrame)
+                ucMessage = Messages.ShowYesNoCancelQuestion(My.Resources.SaveCubeMessageTitleCaption, My.Resources.SaveNewCubeFileQuestion, _parentFrame)
                 If ucMessage = System.Windows.Forms.DialogResult.Cancel Then
                     SaveModifiedCube = False
                 ElseIf ucMessage = System.Windows.Forms.DialogResult.Yes Then
                     ' The target is the current file name, else the project header name through
                     ' Save As, else the parameterless SaveCubeToFile.
-                    If Not String.IsNullOrWhiteSpace(_parentFrame.CurrentFileName) Then
-                        SaveCubeToFile(CStr(_parentFrame.CurrentFileName))
-                    ElseIf Not String.IsNullOrWhiteSpace(_parentFrame.ProjectInfo.Header.Name) Then
-                        SaveCubeToFileInternal(String.Format(CultureInfo.InvariantCulture, "", _parentFrame.ProjectInfo.Header.Name, _parentFrame.CurrentCube.FileExtension), True, String.Empty, Nothing)
+                    If Not String.IsNullOrWhiteSpace(_parentFrame.CubeFileName) Then
+                        SaveCubeToFile(CStr(_parentFrame.CubeFileName))
+                    ElseIf Not String.IsNullOrWhiteSpace(_parentFrame.CubeName) Then
+                        SaveCubeToFileInternal(String.Format(CultureInfo.InvariantCulture, "", _parentFrame.CubeName, _parentFrame.Configuration.NativeFileFormatExtension), True, String.Empty, Nothing)
                     Else
                         SaveCubeToFile()
                     End If
@@ -275,30 +190,5 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             End If
         End Function
 
-        Private Sub ResetFrameLayout()
-            _parentFrame.DockManager.ResetLayout()
-            _parentFrame.menuPrincipal.Refresh()
-            RefreshWindowState()
-        End Sub
-
-        ''' <summary>
-        ''' Switching to the other window state and back makes the form lay out again while ending
-        ''' in its original state. A minimized window is left alone.
-        ''' </summary>
-        Private Sub RefreshWindowState()
-            Select Case _parentFrame.WindowState
-                Case FormWindowState.Maximized
-                    _parentFrame.WindowState = FormWindowState.Normal
-                    _parentFrame.Refresh()
-                    _parentFrame.WindowState = FormWindowState.Maximized
-                    _parentFrame.Refresh()
-                Case FormWindowState.Normal
-                    _parentFrame.WindowState = FormWindowState.Maximized
-                    _parentFrame.Refresh()
-                    _parentFrame.WindowState = FormWindowState.Normal
-                    _parentFrame.Refresh()
-                Case FormWindowState.Minimized
-            End Select
-        End Sub
     End Class
 End Namespace

@@ -386,9 +386,9 @@ Partial Public Class BuiltInFunctions
             ' The old folder and name are captured before they are overwritten, so a failed save
             ' can put them back.
             cube.Metadata.TryGetValue("modelView", previousFileDir)
-            previousCubeName = CStr(cube.Name)
+            previousCubeName = Me._parentFrame.FileName
             cube.Metadata.SetItem("modelView", filePath.Substring(0, filePath.Length - fileInfo.Name.Length))
-            cube.Name = String.Format("", Replace(filePath, "", ""))
+            Me._parentFrame.FileName = filePath
 
             ' A failure in the settings layer setup is only reported; the save goes on.
             If Me._parentFrame.Configuration.DefaultCubeSaveLayer IsNot Nothing Then
@@ -462,7 +462,7 @@ Partial Public Class BuiltInFunctions
         ' Folder and name are restored only if the cube had a "modelView" entry before this save.
         If previousFileDir IsNot Nothing Then
             Me._parentFrame.Cube.Metadata.SetItem("modelView", previousFileDir)
-            Me._parentFrame.Cube.Name = previousCubeName
+            Me._parentFrame.FileName = previousCubeName
         End If
 
         result = New OperationResultInfo(saveException)

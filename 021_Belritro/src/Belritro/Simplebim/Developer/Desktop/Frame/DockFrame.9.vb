@@ -46,16 +46,16 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 Case RibbonContext.ModelView
                     ' The first existing instance of this model view is reused, so repeated clicks
                     ' show the same instance. A new one is created only when the model has none.
-                    Dim instanceGuids As List(Of Guid) = Me.CubePlayer.GetModelViewInstanceGuids(Me.ModelPlayer.Model, e.GetRibbonId)
+                    Dim instanceGuids As List(Of Guid) = Me.CubePlayer.GetModelViewInstanceGuids(Me.ModelPlayer.ActiveModel, e.GetRibbonId)
                     Dim instanceGuid As Guid
                     If instanceGuids.Count <> 0 Then
                         instanceGuid = instanceGuids(0)
                     Else
-                        instanceGuid = Me.CubePlayer.AddModelView(e.GetRibbonId, Me.ModelPlayer.Model).InstanceGuid
+                        instanceGuid = Me.CubePlayer.AddModelView(e.GetRibbonId, Me.ModelPlayer.ActiveModel).InstanceGuid
                     End If
-                    Me.ModelPlayer.ShowModelViewInstance(instanceGuid)
+                    Me.ModelPlayer.ActivateModelView(instanceGuid)
                 Case RibbonContext.Tool
-                    Me.ModelPlayer.ActivateTool(e.GetRibbonId, True, Me)
+                    Me.ModelPlayer.RunTool(e.GetRibbonId, True, Me)
                 Case RibbonContext.ApplicationTool
                     Select Case e.GetTabKey
                         Case "QuickOpen"
@@ -119,7 +119,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                         Case "Export"
                             ' Exports the current model instance through the default decubifier
                             ' sequence.
-                            Dim result As OperationResultInfo = Me.BuiltInFunctions.ExportModelToFile(Me.ModelPlayer.ActiveModelView, String.Empty, Me.Configuration.DedravaRexequences.DefaultDedravaRexequence)
+                            Dim result As OperationResultInfo = Me.BuiltInFunctions.ExportModelToFile(Me.ModelPlayer.ActiveModelView.ModelView, String.Empty, Me.Configuration.DedravaRexequences.DefaultDedravaRexequence)
                             If result.Result = OperationResult.Failed Then
                                 If result.Exception IsNot Nothing Then
                                     ' The format gets the exception message as {0} and a line
@@ -149,7 +149,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 Case RibbonContext.Decubifier
                     If Me.Configuration.DedravaRexequences.Contains(e.GetRibbonId) Then
                         Dim dedravaRexequence As DedravaRexequence = Me.Configuration.DedravaRexequences(e.GetRibbonId)
-                        Me.BuiltInFunctions.ExportModelToFile(Me.ModelPlayer.ActiveModelView, String.Empty, dedravaRexequence)
+                        Me.BuiltInFunctions.ExportModelToFile(Me.ModelPlayer.ActiveModelView.ModelView, String.Empty, dedravaRexequence)
                     End If
                 Case RibbonContext.Layer
 

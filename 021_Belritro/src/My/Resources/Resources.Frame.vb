@@ -178,6 +178,18 @@ Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property NonCommercialLicense() As String
+            Get
+                Return "Non-commercial license"
+            End Get
+        End Property
+
+        Friend ReadOnly Property CommercialLicense() As String
+            Get
+                Return "Commercial license"
+            End Get
+        End Property
+
         Friend ReadOnly Property NormalLayer() As String
             Get
                 Return "Normal layer"

@@ -7,10 +7,6 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
     Partial Public Class DockFrame
         Inherits Form
 
-        Private Vu2FZIStxY As ApplicationFrame
-        Private yA1FT2qmib As FrameConfiguration
-        Private dlTFCo709f As BuiltInFunctions
-        Private hLDFrx3seY As FrameStateTracker
 
         Friend Sub SetWindowTitleText(value As String)
             ' The panel never receives Nothing.
@@ -24,10 +20,10 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ' CubeName takes precedence over the model name. When both are empty, the title shows
             ' the application title alone.
             If String.IsNullOrEmpty(CubeName) Then
-                If String.IsNullOrEmpty(GetModelName()) Then
+                If String.IsNullOrEmpty(Me.ActiveModelName) Then
                     SetFrameTitle(String.Empty)
                 Else
-                    SetFrameTitle(GetModelName())
+                    SetFrameTitle(Me.ActiveModelName)
                 End If
             Else
                 SetFrameTitle(CubeName)
@@ -36,21 +32,21 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
         Public Sub SetFrameTitle(modelName As String)
             Dim caption As String
-            Dim title As String = GetApplicationTitle()
+            Dim title As String = Belritro.Simplebim.Developer.Core.Application.Name
             ' The location goes before the edition suffix, giving e.g. "App - (Location: X)
             ' (Edition)".
-            If Me.yA1FT2qmib.ShowLocation Then
-                title &= String.Format(" - (Location: {0})", GetInstallLocation())
+            If Not String.IsNullOrEmpty(Me.Configuration.ApplicationEnvironmentInfo) Then
+                title &= String.Format(" - (Location: {0})", Me.Configuration.ApplicationEnvironmentInfo)
             End If
-            Select Case GetApplicationStateService().CurrentLicenseType
-                Case LicenseType.EDUCATION
-                    title &= String.Format(" ({0})", GetEducationLicenseText())
+            Select Case ApplicationLicense.LicenseType
+                Case LicenseType.Academic
+                    title &= String.Format(" ({0})", My.Resources.AcademicLicense)
                 ' Demo and trial licences, and any type not listed, add no edition suffix.
-                Case LicenseType.DEMO, LicenseType.TRIAL
-                Case LicenseType.STUDENT
-                    title &= String.Format(" ({0})", GetStudentLicenseText())
-                Case LicenseType.PROFESSIONAL
-                    title &= String.Format(" ({0})", GetProfessionalLicenseText())
+                Case LicenseType.Evaluation, LicenseType.PreRelease
+                Case LicenseType.NonCommercial
+                    title &= String.Format(" ({0})", My.Resources.NonCommercialLicense)
+                Case LicenseType.Commercial
+                    title &= String.Format(" ({0})", My.Resources.CommercialLicense)
             End Select
             If String.IsNullOrEmpty(modelName) Then
                 caption = title
@@ -61,38 +57,10 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                     modelName = modelName.Replace("9534", "Untitled")
                 End While
                 ' A model "House" with title "App" gives "House - App".
-                caption = String.Format("{0} - {1}", GetDisplayName(modelName), title)
+                caption = String.Format("{0} - {1}", modelName, title)
             End If
             Me.Text = caption
-            ' Window and state manager receive the same caption.
-            Me.CubeStateManager.SetTitle(caption)
         End Sub
 
-        Public Sub Dispose()
-            ' Repeated calls return here, so helpers are disposed only once.
-            If Me.IsDisposed Then
-                Return
-            End If
-            Me.Vu2FZIStxY = Nothing
-            Me.ViewManager = Nothing
-            Me.ToolManager = Nothing
-            Me.GbMFNHN0WW = Nothing
-            If Me.SessionManager IsNot Nothing Then
-                Me.SessionManager.Dispose()
-                Me.SessionManager = Nothing
-            End If
-            If Me.CubeStateManager IsNot Nothing Then
-                Me.CubeStateManager.Dispose()
-                Me.CubeStateManager = Nothing
-            End If
-            Me.yA1FT2qmib = Nothing
-            Me.ProjectManager = Nothing
-            Me.hLDFrx3seY = Nothing
-            If Me.dlTFCo709f IsNot Nothing Then
-                Me.dlTFCo709f.Dispose()
-                Me.dlTFCo709f = Nothing
-            End If
-            Me.ReleaseComponents()
-        End Sub
     End Class
 End Namespace

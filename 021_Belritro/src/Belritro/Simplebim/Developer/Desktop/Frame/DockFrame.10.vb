@@ -24,136 +24,41 @@ Partial Public Class DockFrame
 
 #Region "Events"
 
-    Private Sub ShowAbout()
-        Dim Dialog As New AboutDialog(_moduleLoader, CType(Me._configuration.Extension, PlatformExtension))
-        Dialog.Text = ""
-        Dialog.ApplicationTitle = Me.Configuration.Text
-        ' Without a dedicated About image, the frame's own image is used.
-        If Me.Configuration.AboutImage Is Nothing Then
-            Dialog.ApplicationImage = Me.Configuration.Image
-        Else
-            Dialog.ApplicationImage = Me.Configuration.AboutImage.Image
-        End If
-        Dialog.ApplicationSubtitle = Me.Configuration.Subtext
-        Dialog.ApplicationVersion = Me.Configuration.Version
-        Dialog.ApplicationEdition = Me.Configuration.Edition
-        Dialog.SetColors(Me.Configuration.BackColor, Me.Configuration.ForeColor)
 
-        ' Evaluation licences show the trial end date in place of the configured assembly
-        ' description.
-        If Loader.PartialFrame.LicenseType = LicenseType.Evaluation Then
-            Dialog.AssemblyDescription = "Trial period will expire: " & Loader.PartialFrame.EvaluationPeriodEndDate.ToShortDateString
-        Else
-            Dialog.AssemblyDescription = Me.Configuration.AboutInfo.AssemblyDescription
-        End If
-        Dialog.AssemblyProduct = Me.Configuration.AboutInfo.AssemblyProduct
-        Dialog.AssemblyVersion = Me.Configuration.AboutInfo.AssemblyVersion
-        Dialog.AssemblyCopyright = Me.Configuration.AboutInfo.AssemblyCopyright
-        Dialog.AssemblyCompany = Me.Configuration.AboutInfo.AssemblyCompany
-        Dialog.AssemblyTrademark = Me.Configuration.AboutInfo.AssemblyTrademark
-        Dialog.CompanyWebsite = Me.Configuration.AboutInfo.CompanyWebsite
-        Dialog.SupportEmail = Me.Configuration.AboutInfo.SupportEmail
-        Dialog.SupportPhone = Me.Configuration.AboutInfo.SupportPhone
-        Dialog.SupportAddress = Me.Configuration.AboutInfo.SupportAddress
-        Dialog.ShowRegistration = Me.Configuration.AboutInfo.ShowRegistration
-        Dialog.RegisteredUser = Me.Configuration.AboutInfo.RegisteredUser
-        Dialog.AllowLicenseBorrowing = Me.Configuration.AboutInfo.AllowLicenseBorrowing
 
-        Dim license As LicenseType = Loader.PartialFrame.LicenseType
-        Select Case license
-            Case LicenseType.Full
-                Dialog.LicenseText = ""
-            Case LicenseType.Plugin
-                Dialog.LicenseText = String.Empty
-            Case LicenseType.Shared
-                If Loader.PartialFrame.IsReadOnly Then
-                    Dialog.LicenseText = ""
-                Else
-                    Dialog.LicenseText = ""
-                End If
-            Case LicenseType.Evaluation
-                Dialog.LicenseText = "WebMEP4 Evaluation"
-            Case LicenseType.Borrowed
-                Dialog.LicenseText = ""
-            Case Else
-                Dialog.LicenseText = String.Empty
-        End Select
-
-        Dialog.ShowDialog(Me)
-
-        ' The dialog is modal, so RegisteredUser holds the user's edit here. It is copied back
-        ' only when registration was shown.
-        If Me.Configuration.AboutInfo.ShowRegistration Then
-            Me.Configuration.AboutInfo.RegisteredUser = Dialog.RegisteredUser
-        End If
-
-        ' Borrowing needs both the configuration permission and the user's request in the dialog.
-        ' A failure without a message shows no warning.
-        If Me.Configuration.AboutInfo.AllowLicenseBorrowing AndAlso Dialog.BorrowLicense Then
-            Dim borrowArgs As New BorrowLicenseRequestEventArgs(False)
-            RaiseEvent BorrowLicenseRequested(Me, borrowArgs)
-            If borrowArgs.Failed AndAlso Not String.IsNullOrEmpty(borrowArgs.ErrorMessage) Then
-                UITools.ShowWarning("", "" & borrowArgs.ErrorMessage, Me)
-            End If
-        End If
-
-        ' Deactivation runs only after the modal dialog has closed. A successful deactivation
-        ' closes this frame.
-        If Not Dialog.DeactivateLicense Then
-            Dialog = Nothing
-            Return
-        End If
-        Dialog = Nothing
-
-        Dim deactivateArgs As New LicenseDeactivateRequestEventArgs(True)
-        RaiseEvent LicenseDeactivateRequested(Me, deactivateArgs)
-        ' On failure the warning is shown and the frame stays open. Only success reaches Close.
-        If deactivateArgs.Failed Then
-            UITools.ShowWarning("", "" & deactivateArgs.ErrorMessage, Me)
-            Return
-        End If
-
-        UITools.ShowInformation("", "", Me)
-        Me.Close()
-    End Sub
-
-    Private Sub _cubePlayer_ControlTypeChanged(sender As CubePlayer, e As EventArgs)
-        Me.ActivateCubePlayerControl()
-    End Sub
-
-    Private Sub _cubePlayer_ModelImportRequested(sender As CubePlayer, e As ImportModelFileRequestEventArgs)
+    Private Sub _cubePlayer_ModelImportRequested(sender As CubePlayer, e As ImportModelFileRequestEventArgs) Handles _cubePlayer.ImportModelFromFileRequested
         Dim fullFilename As String
         Dim controlSequence As DravaRexequence
         Dim dataModelViewId As Guid
 
         ' An absent filename is passed on as String.Empty, never as Nothing.
-        If e.HasFullFilename Then
-            fullFilename = CStr(e.FullFilename)
+        If e.FileNameIsDefined Then
+            fullFilename = CStr(e.FileName)
         Else
             fullFilename = String.Empty
         End If
 
 
-        If e.HasDravaRexequenceId Then
+        If e.DravaRexequenceGuidIsDefined Then
             ' The cast selects the Guid-keyed indexer. An id that is not in the collection throws
             ' KeyNotFoundException and does not fall back to Current.
-            controlSequence = CType(Me.Configuration.DravaRexequences, KeyedCollection(Of Guid, DravaRexequence))(e.DravaRexequenceId)
+            controlSequence = CType(Me.Configuration.DravaRexequences, KeyedCollection(Of Guid, DravaRexequence))(e.DravaRexequenceGuid)
         Else
-            controlSequence = CType(Me.Configuration.DravaRexequences.Current, DravaRexequence)
+            controlSequence = CType(Me.Configuration.DravaRexequences.DefaultDravaRexequence, DravaRexequence)
         End If
 
         ' Without an explicit id, the import goes into the data model view selected in the
         ' configuration.
-        If e.HasDataModelViewId Then
-            dataModelViewId = e.DataModelViewId
+        If e.ModelViewGuidIsDefined Then
+            dataModelViewId = e.ModelViewGuid
         Else
-            dataModelViewId = Me.Configuration.SelectedDataModelViewId
+            dataModelViewId = Me.Configuration.DefaultModelViewGuid
         End If
 
-        Me.BuiltInFunctions.ImportModel(fullFilename, controlSequence, dataModelViewId, e.ShowProgress)
+        Me.BuiltInFunctions.ImportModelFromFile(fullFilename, controlSequence, dataModelViewId, e.CubifierConfiguration)
     End Sub
 
-    Private Sub _cubePlayer_ModelExportRequested(sender As CubePlayer, e As ExportModelToFileRequestEventArgs)
+    Private Sub _cubePlayer_ModelExportRequested(sender As CubePlayer, e As ExportModelToFileRequestEventArgs) Handles _cubePlayer.ExportModelToFileRequested
         Dim dataModelView As ModelView
         Dim fullFilename As String
         Dim dedravaRexequence As DedravaRexequence
@@ -164,28 +69,28 @@ Partial Public Class DockFrame
             dataModelView = CType(e.ModelView, ModelView)
         Else
             ' Falls back to the view the user is currently looking at.
-            dataModelView = CType(Me.GetCurrentChildPlayer().GetCurrentView().DataModelView, ModelView)
+            dataModelView = CType(Me.ModelPlayer.ActiveModelView.ModelView, ModelView)
         End If
 
-        If e.HasFullFilename Then
-            fullFilename = CStr(e.FullFilename)
+        If e.FileNameIsDefined Then
+            fullFilename = CStr(e.FileName)
         Else
             fullFilename = String.Empty
         End If
 
-        If e.HasDedravaRexequenceId Then
+        If e.DedravaRexequenceGuidIsDefined Then
             ' The cast selects the Guid-keyed indexer. An unknown id throws KeyNotFoundException
             ' and does not fall back to Current.
-            dedravaRexequence = CType(Me.Configuration.DedravaRexequences, KeyedCollection(Of Guid, DedravaRexequence))(e.DedravaRexequenceId)
+            dedravaRexequence = CType(Me.Configuration.DedravaRexequences, KeyedCollection(Of Guid, DedravaRexequence))(e.DedravaRexequenceGuid)
         Else
-            dedravaRexequence = CType(Me.Configuration.DedravaRexequences.Current, DedravaRexequence)
+            dedravaRexequence = CType(Me.Configuration.DedravaRexequences.DefaultDedravaRexequence, DedravaRexequence)
         End If
 
-        Me.BuiltInFunctions.ExportModel(dataModelView, fullFilename, dedravaRexequence)
+        Me.BuiltInFunctions.ExportModelToFile(dataModelView, fullFilename, dedravaRexequence)
     End Sub
 
-    Private Sub SingleModelPlayer_OpenWorkspaceRequested(sender As SingleModelPlayer, e As OpenWorkspaceRequestEventArgs)
-        Me.Workspace.OpenWorkspace(e.Pathname, e.AppWorkspaceId)
+    Private Sub SingleModelPlayer_OpenWorkspaceRequested(sender As SingleModelPlayer, e As OpenWorkspaceRequestEventArgs) Handles _modelPlayer.OpenWorkspaceRequested
+        Me._workspaceManager.LoadWorkspace(e.WorkspaceGuid, e.Configuration)
     End Sub
 
 #End Region

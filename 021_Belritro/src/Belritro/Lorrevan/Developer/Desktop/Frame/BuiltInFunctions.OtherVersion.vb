@@ -59,42 +59,7 @@ Partial Public Class BuiltInFunctions
             _parentFrame.RefreshTools()
         End Sub
 
-        Private Function OpenFileDialogEx2(filters As String) As String
-            Dim ofileDlgOpenFile As OpenFileDialog
-            Dim result As String
 
-            ofileDlgOpenFile = New OpenFileDialog
-            ofileDlgOpenFile.Title = _parentFrame._localizer.CurrentUICulture("OpenDialogTitleLabel")
-            ofileDlgOpenFile.FileName = String.Empty
-            ofileDlgOpenFile.Filter = filters
-            If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgOpenFile.FileName)
-            Else
-                result = String.Empty
-            End If
-            ofileDlgOpenFile = Nothing
-            Return result
-        End Function
-
-        Private Function SaveFileDialogEx2(filter As String, defaultFileName As String, defaultExtension As String) As String
-            Dim ofileDlgSaveDialogue As SaveFileDialog
-            Dim result As String
-
-            ofileDlgSaveDialogue = New SaveFileDialog()
-            ofileDlgSaveDialogue.Title = _parentFrame._localizer.CurrentUICulture("SaveDialogTitleLabel")
-            ofileDlgSaveDialogue.FileName = defaultFileName
-            ofileDlgSaveDialogue.Filter = filter
-            ofileDlgSaveDialogue.OverwritePrompt = True
-            ofileDlgSaveDialogue.DefaultExt = defaultExtension
-            ofileDlgSaveDialogue.AddExtension = True
-            If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgSaveDialogue.FileName)
-            Else
-                result = String.Empty
-            End If
-            ofileDlgSaveDialogue = Nothing
-            Return result
-        End Function
 
         Private Sub ResetFrameLayout()
             _parentFrame.DockManager.ResetLayout()

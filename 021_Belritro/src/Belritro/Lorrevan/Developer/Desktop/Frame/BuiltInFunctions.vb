@@ -78,6 +78,43 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         End Function
 
 
+        Private Function OpenFileDialogEx2(filters As String) As String
+            Dim ofileDlgOpenFile As OpenFileDialog
+            Dim result As String
+
+            ofileDlgOpenFile = New OpenFileDialog
+            ofileDlgOpenFile.Title = My.Resources.OpenDialogTitleLabel
+            ofileDlgOpenFile.FileName = String.Empty
+            ofileDlgOpenFile.Filter = filters
+            If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                result = CStr(ofileDlgOpenFile.FileName)
+            Else
+                result = String.Empty
+            End If
+            ofileDlgOpenFile = Nothing
+            Return result
+        End Function
+
+        Private Function SaveFileDialogEx2(filter As String, defaultFileName As String, defaultExtension As String) As String
+            Dim ofileDlgSaveDialogue As SaveFileDialog
+            Dim result As String
+
+            ofileDlgSaveDialogue = New SaveFileDialog()
+            ofileDlgSaveDialogue.Title = My.Resources.SaveDialogTitleLabel
+            ofileDlgSaveDialogue.FileName = defaultFileName
+            ofileDlgSaveDialogue.Filter = filter
+            ofileDlgSaveDialogue.OverwritePrompt = True
+            ofileDlgSaveDialogue.DefaultExt = defaultExtension
+            ofileDlgSaveDialogue.AddExtension = True
+            If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                result = CStr(ofileDlgSaveDialogue.FileName)
+            Else
+                result = String.Empty
+            End If
+            ofileDlgSaveDialogue = Nothing
+            Return result
+        End Function
+
         ''' <summary>
         ''' Writes the whole input stream, from its start, into a new GZip file. Any existing target
         ''' file is replaced. The input stream stays open and belongs to the caller.

@@ -44,15 +44,15 @@ Partial Public Class BuiltInFunctions
     ''' <returns>On success a model instance is returned. On failure Nothing.</returns>
     Public Function CreateNewModel(ByVal name As String, ByVal modelViewGuid As Guid, Optional ByVal layer As IModelLayer = Nothing) As DataModel.Model
         'Check the workspace state.
-        If _parentFrame.WorkspaceManager.IsBusy Then
+        If _parentFrame.WorkspaceManager.IsRunningState() Then
             ' When the workspace is busy, the user is informed and the caller gets Nothing, so
             ' callers must handle a Nothing result.
-            SystemSupportDialogs.ShowInformation(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyCreateModel, _parentFrame)
+            Messages.ShowInfo(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyCreateModel, _parentFrame)
             Return Nothing
         End If
 
         ' Without a workspace the method returns Nothing without any dialog.
-        If Me.IsWorkspacePresent = False Then
+        If _parentFrame.CubePlayer.HasCube = False Then
             Return Nothing
         End If
 
@@ -61,31 +61,31 @@ Partial Public Class BuiltInFunctions
         Dim newModel As DataModel.Model
         ' The model behind the currently displayed view is removed from the side model set before
         ' the new model is created. When no view is displayed, nothing is removed.
-        If _parentFrame.ModelViewer.ModelView IsNot Nothing Then
-            key = _parentFrame.ModelViewer.ModelView.ModelKey
-            _parentFrame.ActiveWorkspace.SideModelSet.RemoveModel(key)
+        If _parentFrame.ModelPlayer.HasActiveModel Then
+            key = _parentFrame.ModelPlayer.ActiveModel.Key
+            _parentFrame.CubePlayer.CloseModel(_parentFrame.Cube.Models.Item(key))
         End If
-        newModel = _parentFrame.ActiveWorkspace.SideModelSet.CreateNewSideModel
+        newModel = _parentFrame.CubePlayer.NewModel()
         newModel.Name = name
 
         ' A failure to add the model to the layer is logged and swallowed, so the model is still
         ' returned and still gets a default view.
         If layer Is Nothing = False Then
-            Me.SplashMessage("Adding model to layer ...")
+            ReportInformation("Adding model to layer ...")
             Try
-                layer.AddModel(newModel)
-                Me.SplashMessage("Export. Done.")
+                layer.Process(newModel)
+                ReportInformation("Export. Done.")
             Catch ex As Exception
-                Log("Exception at adding model in layer" & vbCrLf & GetBareExceptionMessage(ex))
+                ReportError("Exception at adding model in layer" & vbCrLf & ex.Message)
             End Try
         End If
 
-        Dim defaultModelView As DataModelView.ModelView = _parentFrame.ModelViewSet.CreateModelView(modelViewGuid, newModel)
+        Dim defaultModelView As DataModelView.ModelView = _parentFrame.CubePlayer.AddModelView(modelViewGuid, newModel)
         ' The new default view replaces the one shown in the viewer.
-        _parentFrame.ModelViewer.ModelView = defaultModelView
+        _parentFrame.ModelPlayer.ActivateModelView(defaultModelView.InstanceGuid)
 
         'Set the model to be the initial model.
-        _parentFrame.Settings.InitialModelGuid = newModel.Guid
+        _parentFrame.Cube.Metadata.SetItem("DataModel.CurrentModelID", CStr(newModel.Key.Value))
         Return newModel
     End Function
 
@@ -104,18 +104,18 @@ Partial Public Class BuiltInFunctions
         Dim newModel As DataModel.Model
         ' Unlike CreateNewModel, there is no busy or workspace check here, so an active workspace
         ' is a precondition of this call.
-        newModel = _parentFrame.ActiveWorkspace.SideModelSet.CreateNewSideModel
+        newModel = _parentFrame.CubePlayer.NewModel()
         newModel.Name = name
 
         ' As in CreateNewModel, an error while adding the model to the layer is only logged, and
         ' the model is still returned.
         If layer Is Nothing = False Then
-            Me.SplashMessage("Adding model to layer ...")
+            ReportInformation("Adding model to layer ...")
             Try
-                layer.AddModel(newModel)
-                Me.SplashMessage("Export. Done.")
+                layer.Process(newModel)
+                ReportInformation("Export. Done.")
             Catch ex As Exception
-                Log("Exception at adding model in layer" & vbCrLf & GetBareExceptionMessage(ex))
+                ReportError("Exception at adding model in layer" & vbCrLf & ex.Message)
             End Try
         End If
 
@@ -149,17 +149,17 @@ Partial Public Class BuiltInFunctions
         Dim modelGuid As Guid
 
         'Check the workspace state.
-        If _parentFrame.WorkspaceManager.IsBusy Then
-            SystemSupportDialogs.ShowInformation(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyImportModel, _parentFrame)
+        If _parentFrame.WorkspaceManager.IsRunningState() Then
+            Messages.ShowInfo(My.Resources.WorkspaceBusyTitle, My.Resources.WorkspaceBusyImportModel, _parentFrame)
             Return
         End If
 
-        If Me.IsWorkspacePresent = False Then
+        If _parentFrame.CubePlayer.HasCube = False Then
             Return
         End If
 
         'Reinitialize the model to be imported.
-        _modelFileName = _parentFrame.WorkspacePathFileName
+        _modelFileName = _parentFrame.ModelFileName
         ' This flag is passed unchanged into the failure event, so a failed main-model import
         ' reports True here, while a failed side-model import reports False.
         _importSuccessfull = True
@@ -182,79 +182,25 @@ Partial Public Class BuiltInFunctions
 
         Catch ex As Exception
             'Handle errors.
-            If SystemSupportDialogs.ShowMessageBox(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & GetBareExceptionMessage(ex) & vbCrLf, _parentFrame) = System.Windows.Forms.DialogResult.Yes Then
+            If Messages.ShowYesNoQuestion(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & ex.Message & vbCrLf, _parentFrame) = System.Windows.Forms.DialogResult.Yes Then
                 ' The error is written to the log file only when the user answers Yes; any other
                 ' answer leaves only the message box.
-                LogToFile("Exception message: " & GetBareExceptionMessage(ex) & vbCrLf & ex.StackTrace)
+                ReportError("Exception message: " & ex.Message & vbCrLf & ex.StackTrace)
             End If
 
             ' On failure the saved path is restored, the pending model is cleared, and listeners
             ' get a Fail result with no model, so callers always hear back even when the import
             ' throws.
-            _parentFrame.WorkspacePathFileName = _modelFileName
+            _parentFrame.ModelFileName = _modelFileName
 
             'workspace is no longer an import host
             _modelToBeImported = Nothing
 
             ''No Model associated
-            RaiseEvent ModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Fail, Nothing, _importSuccessfull))
+            RaiseEvent ModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Fail, Nothing, _importSuccessfull, String.Empty))
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Imports the sideModel without geometry from a file
-    ''' </summary>
-    ''' <param name="fileName">Path to a file to be imported to sideModelSet</param>
-    ''' <param name="dravaRexequence">Represents the geometry file</param>
-    Public Sub ImportSideModelFromFile(fileName As String, dravaRexequence As DravaRexequence)
-        ' This overload passes no reference geometry model.
-        ImportSideModelFromFile(fileName, Nothing, dravaRexequence)
-    End Sub
-
-    ''' <summary>
-    ''' Imports the sideModel without geometry from a file
-    ''' </summary>
-    ''' <param name="fileName">Path to a file to be imported to sideModelSet.</param>
-    ''' <param name="referenceGeometryModel">Model that contains reference geometry. If null the workspace's reference model will be used.</param>
-    ''' <param name="dravaRexequence">Represents the geometry file to convert into a 3d model.</param>
-    Public Sub ImportSideModelFromFile(fileName As String, referenceGeometryModel As DataModel.Model, dravaRexequence As DravaRexequence)
-        'Reinitialize the model to be imported.
-        _modelFileName = _parentFrame.WorkspacePathFileName
-        ' The side-model import starts with the flag at False, unlike ImportModelFromFile, which
-        ' starts it at True.
-        _importSuccessfull = False
-
-        'Try to import the model.
-        Try
-            Dim referenceGeometryModel3d As ReferenceGeometry3D = Nothing
-            Dim referenceGeometryModel2d As ReferenceGeometry2D = Nothing
-
-            ' The same model is passed as both the 3D and the 2D reference. When it is Nothing,
-            ' both references stay Nothing.
-            If Not referenceGeometryModel Is Nothing Then
-                referenceGeometryModel3d = referenceGeometryModel
-                referenceGeometryModel2d = referenceGeometryModel
-            Else
-                referenceGeometryModel2d = Nothing
-            End If
-
-            ImportGeometryIntoWorkspace(fileName, referenceGeometryModel3d, referenceGeometryModel2d, dravaRexequence)
-
-        Catch ex As Exception
-            'Handle errors.
-            If SystemSupportDialogs.ShowMessageBox(My.Resources.LogErrorQuestion, My.Resources.ImportErrorMessage & GetBareExceptionMessage(ex) & vbCrLf, _parentFrame) = System.Windows.Forms.DialogResult.Yes Then
-                LogToFile("Exception message: " & GetBareExceptionMessage(ex) & vbCrLf & ex.StackTrace)
-            End If
-
-            _parentFrame.WorkspacePathFileName = _modelFileName
-
-            'workspace is no longer an import host
-            _modelToBeImported = Nothing
-
-            ''No Model associated
-            RaiseEvent ModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Fail, Nothing, _importSuccessfull))
-        End Try
-    End Sub
 
     ''' <summary>
     ''' Exports the model to the path.
@@ -275,23 +221,12 @@ Partial Public Class BuiltInFunctions
         Return DoExportModelToFile(modelView, fileName, dedravaRexequence)
     End Function
 
-    ''' <summary>
-    ''' Exports the model a file with the given name.
-    ''' </summary>
-    ''' <param name="modelView">The model view object to be exported.</param>
-    ''' <param name="fileName">The file name.</param>
-    ''' <param name="dedravaRexequence">The decubifier sequence to be used in the export.</param>
-    Public Sub ExportModelToFileAsync(modelView As DataModelView.ModelView, fileName As String, dedravaRexequence As DedravaRexequence)
-
-        StartModelFileExport(modelView, fileName, dedravaRexequence)
-
-    End Sub
 
     Private Sub OnModelFileImportCompleted(sender As BuiltInFunctions, e As ModelFileImportCompletedEventArgs)
 
         ' The splash message is shown before the event is re-raised, so it appears ahead of any
         ' handler's work.
-        SplashMessage("Model import completed.")
+        ReportInformation("Model import completed.")
 
         RaiseEvent ModelFileImportCompleted(sender, e)
 
@@ -304,14 +239,14 @@ Partial Public Class BuiltInFunctions
     ''' </summary>
     ''' <param name="guid">The guid of the workspace.</param>
     Public Sub OpenWorkspace(guid As Guid)
-        _parentFrame.WorkspaceManager.OpenWorkspaceByGuid(guid, Nothing)
+        _parentFrame.WorkspaceManager.LoadWorkspace(guid, Nothing)
     End Sub
 
     ''' <summary>
     ''' Opens the UI Basics like the tab functions.
     ''' </summary>
     Public Sub OpenStartupCanvas()
-        _parentFrame.OpenStartupCanvas()
+        _parentFrame.WorkspaceManager.LoadWorkspace(_parentFrame.Configuration.StartupCanvasGuid, Nothing)
     End Sub
 #End Region
 

@@ -13,20 +13,7 @@ Partial Public Class BuiltInFunctions
 
 #Region " Private members "
 
-    Dim parentFrame As DockFrame
     Dim previousPreviewRequested As Boolean
-    Dim operationId As Guid
-    Dim currentModel As Model
-    Dim exportModelView As ModelView
-    Dim importSequence As DravaRexequence
-    Dim cubifierModule As ICubifierModule
-    Dim tempFileCubifierModule As ITempFileCubifierModule
-    Dim decubifierModule As IDecubifierModule
-    Dim exportFileName As String
-    Dim exportFileInfo As FileInfo
-    Dim exportSequenceName As String
-    Dim isNewModel As Boolean
-    Dim importFileName As String
 
 #End Region
 
@@ -76,191 +63,20 @@ Partial Public Class BuiltInFunctions
 
 #End Region
 
-#Region " Public methods "
-
-    Public Sub StartModelFileExport(modelView As ModelView, fileName As String, dedravaRexequence As DedravaRexequence)
-
-        Dim decubifier As IDecubifierModule
-        Dim fileDecubifier As IFileDecubifierModule
-        Dim defaultFileName As String
-        Dim progressSteps As ProgressStepCollection
-
-        decubifier = DirectCast(parentFrame.FrameModules.GetModule(dedravaRexequence.FrameModuleID), IDecubifierModule)
-
-        If decubifier Is Nothing Then
-
-            Exit Sub
-
-        End If
-
-        If Not TypeOf decubifier Is IFileDecubifierModule Then
-
-            Exit Sub
-
-        End If
-
-        ' Copies the sequence's settings onto the module instance, so it exports with this
-        ' sequence's settings and not those left from an earlier run.
-        If TypeOf decubifier Is IWithModuleConfiguration Then
-
-            Call dedravaRexequence.ModuleConfiguration.CopyTo(DirectCast(decubifier, IWithModuleConfiguration).ModuleConfiguration)
-
-        End If
-
-        fileDecubifier = DirectCast(decubifier, IFileDecubifierModule)
-
-        If String.IsNullOrEmpty(fileName) Then
-
-            defaultFileName = fileDecubifier.GetDefaultFileName(modelView.Model.FileName)
-
-            ' If the dialog throws with the suggested name, the user is shown that name and asked
-            ' again with no default.
-            Try
-
-                fileName = AskExportFileName(fileDecubifier.FileFilter, defaultFileName, fileDecubifier.DefaultExtension)
-
-            Catch ex As Exception
-
-                Call MessageBox.Show("Az elemzés eredménye kimeneti fájlnév:" & defaultFileName)
-                fileName = AskExportFileName(fileDecubifier.FileFilter, String.Empty, fileDecubifier.DefaultExtension)
-
-            End Try
-
-            ' An empty name means the user cancelled. Nothing has been changed yet, so the method
-            ' just returns.
-            If fileName = String.Empty Then
-
-                Exit Sub
-
-            End If
-
-            ' Repaints the frame once the file dialog has closed.
-            Call parentFrame.Refresh()
-
-        End If
-
-        fileDecubifier.FileName = fileName
-
-        exportModelView = modelView
-        decubifierModule = decubifier
-
-        ' Saves the preview flag before forcing it on. The export paths restore it when they
-        ' finish, and OpenModel restores it only for a new model.
-        previousPreviewRequested = parentFrame.IsPreviewRequested
-        parentFrame.IsPreviewRequested = True
-
-        If TypeOf decubifier Is IWithProgressReporting Then
-
-            progressSteps = DirectCast(decubifier, IWithProgressReporting).ProgressSteps
-
-        Else
-
-            progressSteps = New ProgressStepCollection()
-            progressSteps.Add(New ProgressStep(My.Resources.ExportStepName))
-
-        End If
-
-        exportFileInfo = New FileInfo(fileName)
-
-        Call parentFrame.ProgressWindow.Open(String.Format("{0}", My.Resources.ExportingFile, exportFileInfo.Name), 100, progressSteps)
-
-        exportFileName = fileName
-        exportSequenceName = dedravaRexequence.Name
-
-        ' The export state sits in fields rather than locals so it outlives this call while the
-        ' worker runs.
-        worker = New BackgroundWorker()
-        worker.WorkerSupportsCancellation = True
-        worker.WorkerReportsProgress = True
-
-        ' The interface is disabled before the worker starts, so no input reaches the frame during
-        ' the export.
-        Call parentFrame.DisableUI()
-        Call worker.RunWorkerAsync()
-
-    End Sub
-
-#End Region
 
 #Region " Private methods "
 
-    Private Sub OpenModel()
-
-        Dim loadedModel As Model
-        Dim view As ModelView
-        Dim openedAsNew As Boolean
-        Dim modelName As String
-
-        Call parentFrame.ProgressWindow.Close()
-        Call parentFrame.RecentFiles.Refresh()
-        Call parentFrame.Refresh()
-
-        Try
-
-            ' Only a newly imported model gets a view and a recent-files entry. Temp-file imports
-            ' are recorded by their source file, other imports by file and sequence name.
-            If isNewModel Then
-
-                parentFrame.IsPreviewRequested = previousPreviewRequested
-
-                view = parentFrame.Workspace.CreateModelView(operationId, currentModel)
-                Call parentFrame.ModelViews.Add(view)
-
-                If tempFileCubifierModule Is Nothing Then
-
-                    Call parentFrame.RecentFiles.AddImport(importFileName, importSequence.Name)
-
-                Else
-
-                    Call parentFrame.RecentFiles.AddFile(tempFileCubifierModule.SourceFileName)
-
-                End If
-
-            End If
-
-            ' Captured before Activate, so the completion event reports the state at the time of
-            ' loading.
-            loadedModel = currentModel
-            openedAsNew = isNewModel
-
-            Call UpdateUserInterface()
-            Call loadedModel.Activate()
-
-            If isNewModel Then
-
-                ' The project property gets the bare model name, e.g. "C:\models\house.ifc" gives
-                ' "house".
-                modelName = Path.GetFileNameWithoutExtension(New FileInfo(loadedModel.FileName).Name)
-                Call parentFrame.Workspace.Project.Properties.SetValue("", modelName)
-
-            End If
-
-            Call OnModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Success, loadedModel, openedAsNew))
-
-        Catch ex As Exception
-
-            Call Logger.LogError(My.Resources.ImportErrorIn & cubifierModule.ToString(), ex.Message, parentFrame)
-            Call UpdateUserInterface()
-            Call ReleaseImport()
-            Call MessageBox.Show("Import sikertelen." & ex.Message)
-            Call parentFrame.innerStatusBar.Clear()
-
-            Call OnModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Failed, Nothing, isNewModel, ex))
-
-        End Try
-
-    End Sub
 
     ''' <summary>
     ''' Exports the view synchronously with the sequence's module and no file name handling. Returns
     ''' Failed if the module is not found, and the exception's result if the export throws.
     ''' </summary>
-    Private Function ExportModel(view As ModelView, sequence As DedravaRexequence) As OperationResultInfo
+    Private Function DoExportModel(view As ModelView, sequence As DedravaRexequence) As OperationResultInfo
 
         Dim result As OperationResultInfo
         Dim decubifier As IDecubifierModule
 
-        decubifier = DirectCast(parentFrame.FrameModules.GetModule(sequence.FrameModuleID), IDecubifierModule)
+        decubifier = _parentFrame.ModuleLoader.GetDecubifier(sequence.DecubifierGuid)
 
         If decubifier Is Nothing Then
 
@@ -271,38 +87,38 @@ Partial Public Class BuiltInFunctions
 
         If TypeOf decubifier Is IWithModuleConfiguration Then
 
-            Call sequence.ModuleConfiguration.CopyTo(DirectCast(decubifier, IWithModuleConfiguration).ModuleConfiguration)
+            Call DirectCast(decubifier, IWithModuleConfiguration).Configuration.Override(sequence.DecubifierConfiguration)
 
         End If
 
-        previousPreviewRequested = parentFrame.IsPreviewRequested
-        parentFrame.IsPreviewRequested = True
+        previousPreviewRequested = _parentFrame.IsPreviewRequested
+        _parentFrame.IsPreviewRequested = True
 
         Try
 
-            Call decubifier.Export(view)
+            Call decubifier.Decubify(view)
 
             ' The progress window is closed on both paths only if it is open, since this overload
             ' never opens it.
-            If parentFrame.ProgressWindow.IsOpen Then
+            If Belritro.Simplebim.Developer.Core.Application.Progress.IsRunning Then
 
-                Call parentFrame.ProgressWindow.Close()
+                Call Belritro.Simplebim.Developer.Core.Application.Progress.Done()
 
             End If
 
-            parentFrame.IsPreviewRequested = previousPreviewRequested
+            _parentFrame.IsPreviewRequested = previousPreviewRequested
 
             result = New OperationResultInfo(OperationResult.Success)
 
         Catch ex As Exception
 
-            If parentFrame.ProgressWindow.IsOpen Then
+            If Belritro.Simplebim.Developer.Core.Application.Progress.IsRunning Then
 
-                Call parentFrame.ProgressWindow.Close()
+                Call Belritro.Simplebim.Developer.Core.Application.Progress.Done()
 
             End If
 
-            parentFrame.IsPreviewRequested = previousPreviewRequested
+            _parentFrame.IsPreviewRequested = previousPreviewRequested
 
             Call MessageBox.Show(ex.Message)
 
@@ -318,7 +134,7 @@ Partial Public Class BuiltInFunctions
     ''' Synchronous file export. An empty name asks the user, and a cancelled dialog returns
     ''' Canceled. Returns Failed if the module is missing or cannot write files.
     ''' </summary>
-    Private Function ExportModel(view As ModelView, outputFileName As String, sequence As DedravaRexequence) As OperationResultInfo
+    Private Function DoExportModelToFile(view As ModelView, outputFileName As String, sequence As DedravaRexequence) As OperationResultInfo
 
         Dim result As OperationResultInfo
         Dim decubifier As IDecubifierModule
@@ -326,7 +142,7 @@ Partial Public Class BuiltInFunctions
         Dim defaultFileName As String
         Dim outputFileInfo As FileInfo
 
-        decubifier = DirectCast(parentFrame.FrameModules.GetModule(sequence.FrameModuleID), IDecubifierModule)
+        decubifier = _parentFrame.ModuleLoader.GetDecubifier(sequence.DecubifierGuid)
 
         If decubifier Is Nothing Then
 
@@ -344,7 +160,7 @@ Partial Public Class BuiltInFunctions
 
         If TypeOf decubifier Is IWithModuleConfiguration Then
 
-            Call sequence.ModuleConfiguration.CopyTo(DirectCast(decubifier, IWithModuleConfiguration).ModuleConfiguration)
+            Call DirectCast(decubifier, IWithModuleConfiguration).Configuration.Override(sequence.DecubifierConfiguration)
 
         End If
 
@@ -352,16 +168,16 @@ Partial Public Class BuiltInFunctions
 
         If String.IsNullOrEmpty(outputFileName) Then
 
-            defaultFileName = fileDecubifier.GetDefaultFileName(view.Model.FileName)
+            defaultFileName = fileDecubifier.GetFileNameProposal(view.Model.Name)
 
             Try
 
-                outputFileName = AskExportFileName(fileDecubifier.FileFilter, defaultFileName, fileDecubifier.DefaultExtension)
+                outputFileName = SaveFileDialogEx2(fileDecubifier.FileFilter, defaultFileName, fileDecubifier.DefaultFileExtension)
 
             Catch ex As Exception
 
                 Call MessageBox.Show("Az elemzés eredménye kimeneti fájlnév:" & defaultFileName)
-                outputFileName = AskExportFileName(fileDecubifier.FileFilter, String.Empty, fileDecubifier.DefaultExtension)
+                outputFileName = SaveFileDialogEx2(fileDecubifier.FileFilter, String.Empty, fileDecubifier.DefaultFileExtension)
 
             End Try
 
@@ -372,43 +188,43 @@ Partial Public Class BuiltInFunctions
 
             End If
 
-            Call parentFrame.Refresh()
+            Call _parentFrame.Refresh()
 
         End If
 
         fileDecubifier.FileName = outputFileName
 
-        previousPreviewRequested = parentFrame.IsPreviewRequested
-        parentFrame.IsPreviewRequested = True
+        previousPreviewRequested = _parentFrame.IsPreviewRequested
+        _parentFrame.IsPreviewRequested = True
 
         outputFileInfo = New FileInfo(outputFileName)
 
-        Call parentFrame.ProgressWindow.ShowStatus("Kimeneti fájl:" & outputFileInfo.Name, 0)
+        Call Belritro.Simplebim.Developer.Core.Application.Progress.Start("Kimeneti fájl:" & outputFileInfo.Name, 0)
         ' The interface stays disabled for the whole export and is enabled again on both the
         ' success and failure paths.
-        Call parentFrame.DisableUI()
+        Call _parentFrame.DisableUI()
 
         Try
 
-            Call decubifier.Export(view)
+            Call decubifier.Decubify(view)
 
-            Call parentFrame.ProgressWindow.Close()
+            Call Belritro.Simplebim.Developer.Core.Application.Progress.Done()
 
-            parentFrame.IsPreviewRequested = previousPreviewRequested
+            _parentFrame.IsPreviewRequested = previousPreviewRequested
 
             ' Only a successful export is added to the recent files.
-            Call parentFrame.RecentFiles.AddExport(outputFileName, sequence.Name)
-            Call parentFrame.EnableUI()
+            Call _parentFrame.FileRecord.AddExport(outputFileName, sequence.MruName)
+            Call _parentFrame.EnableUI()
 
             result = New OperationResultInfo(OperationResult.Success)
 
         Catch ex As Exception
 
-            Call parentFrame.ProgressWindow.Close()
+            Call Belritro.Simplebim.Developer.Core.Application.Progress.Done()
 
-            parentFrame.IsPreviewRequested = previousPreviewRequested
+            _parentFrame.IsPreviewRequested = previousPreviewRequested
 
-            Call parentFrame.EnableUI()
+            Call _parentFrame.EnableUI()
             Call MessageBox.Show(ex.Message)
 
             result = New OperationResultInfo(ex)

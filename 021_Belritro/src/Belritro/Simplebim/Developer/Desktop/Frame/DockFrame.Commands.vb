@@ -19,6 +19,12 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         End Sub
 
         ''' <summary>
+        ''' Set while an export runs (BuiltInFunctions.4 saves, sets and restores it; no piece
+        ''' declared it).
+        ''' </summary>
+        Friend Property IsPreviewRequested As Boolean
+
+        ''' <summary>
         ''' The palette broker (ApplicationFrame and BuiltInFunctions reach it under these names).
         ''' </summary>
         Friend ReadOnly Property WorkspaceManager As PaletteInstanceBroker

@@ -70,6 +70,10 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Me.RecordOpened(filePath)
         End Sub
 
+        Friend Sub AddExport(filePath As String, sequenceName As String)
+            Me.GetSequenceList(sequenceName).AddItem(New RibbonListItem(filePath, IO.Path.GetFileName(filePath)))
+        End Sub
+
         Friend Sub Clear()
             _frame.FileName = String.Empty
         End Sub

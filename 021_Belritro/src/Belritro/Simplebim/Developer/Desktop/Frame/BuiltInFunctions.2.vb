@@ -144,7 +144,7 @@ Partial Public Class BuiltInFunctions
     ''' <param name="modelViewGuid">The guid to be assigned to the automatically generated view of the model.</param>
     ''' <param name="cubifierConfigurationOverride">Override the config settings. This should be passed if an api call overrides the standard config settings in the ui.</param>
     ''' <remarks>Raises the <see cref="ModelFileImportCompleted"/> event on completion.</remarks>
-    Public Sub ImportModelFromFile(fileName As String, dravaRexequence As DravaRexequence, modelViewGuid As Guid, cubifierConfigurationOverride As ModuleConfiguration)
+    Public Sub ImportModelFromFile(fileName As String, dravaRexequence As DravaRexequence, modelViewGuid As Guid, cubifierConfigurationOverride As Belritro.Simplebim.Developer.Core.ModuleConfiguration)
         Dim viewGuidOfModelToBeImported As Guid
         Dim modelGuid As Guid
 

@@ -16,7 +16,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' the sequence's configuration (or the override) and starts the import worker on a new
         ''' model. A cancelled dialog imports nothing.
         ''' </summary>
-        Private Sub DoImportModelFromFile(fileName As String, dravaRexequence As DravaRexequence, modelViewGuid As Guid, cubifierConfigurationOverride As ModuleConfiguration)
+        Private Sub DoImportModelFromFile(fileName As String, dravaRexequence As DravaRexequence, modelViewGuid As Guid, cubifierConfigurationOverride As Belritro.Simplebim.Developer.Core.ModuleConfiguration)
             Dim cubifier As ICubifierModule = _parentFrame.ModuleLoader.GetCubifier(dravaRexequence.CubifierGuid)
             Dim fileCubifier As IFileCubifierModule = TryCast(cubifier, IFileCubifierModule)
 
@@ -36,7 +36,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
             Dim prepared As PrepareResult = cubifier.Prepare()
             If prepared.Result <> OperationResult.OK Then
-                RaiseEvent ModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(prepared.Result, Nothing, True, prepared.Message))
+                RaiseEvent ModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(prepared.Result, Nothing, True, prepared.FailReason, prepared.InnerException))
                 Return
             End If
 
@@ -59,8 +59,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' model.
         ''' </summary>
         Private Sub CompleteImport()
-            Dim view As DataModelView.ModelView = _parentFrame.CubePlayer.AddModelView(_importModelViewGuid, _model)
-            Dim importedModel As DataModel.Model = _model
+            Dim view As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView = _parentFrame.CubePlayer.AddModelView(_importModelViewGuid, _model)
+            Dim importedModel As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model = _model
             EndImport()
             _parentFrame.ModelPlayer.ActivateModelView(view.InstanceGuid)
             _parentFrame.SetFrameTitle()

@@ -117,13 +117,13 @@ Partial Public Class DockFrame
         ElseIf TypeOf statusBarTool Is StatusBarControl Then
 
             statusBarControl = CType(statusBarTool, StatusBarControl)
-            Me.innerStatusBar.Panels.Item(key).Control = statusBarControl.HostedControl
+            Me.innerStatusBar.Panels.Item(key).Control = statusBarControl.Control
 
             ' A negative width means auto-size. Zero or more gives that exact width, either fixed
             ' or stretched to fill the remaining space.
             If statusBarControl.Width >= 0 Then
                 Me.innerStatusBar.Panels.Item(key).Width = statusBarControl.Width
-                If statusBarControl.Stretch Then
+                If statusBarControl.WidthIsAdjustable Then
                     Me.innerStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Spring
                 Else
                     Me.innerStatusBar.Panels.Item(key).SizingMode = PanelSizingMode.Fixed

@@ -26,27 +26,27 @@ Partial Friend Class PaletteInstanceBroker
                                ByVal isInstance As Boolean)
         Dim paneSettingsLocked As PaneSettings, paneSettingsOpen As PaneSettings
 
-        entry.SetControl(Me.CreatePaletteControl(entry.GetModule()))
+        entry.SetOptions(Me.CreatePaletteControl(entry.GetPaletteModule()))
 
         ' Creates a dockable control pane.
-        entry.SetPane(Me.DockManager.ControlPanes.Add(entry.GetId().ToString(), entry.GetControl(), entry.GetName()))
+        entry.SetDockPane(Me._ultraDockManager.ControlPanes.Add(entry.GetInstanceGuid().ToString(), entry.GetOptions(), entry.GetName()))
         ' Closing stays off until the module reports a successful load.
-        entry.GetPane().Settings.AllowClose = DefaultableBoolean.False
-        entry.GetPane().Control = entry.GetControl()
-        entry.GetPane().Tag = entry.GetId()
+        entry.GetDockPane().Settings.AllowClose = DefaultableBoolean.False
+        entry.GetDockPane().Control = entry.GetOptions()
+        entry.GetDockPane().Tag = entry.GetInstanceGuid()
 
         If isInstance Then
             ' _instanceCount is Shared, so numbering runs across all brokers. The current value is
             ' shown first, then incremented.
-            entry.GetPane().Text = String.Format(ResourceStrings.StringTable.GetString(39364), _instanceCount)
+            entry.GetDockPane().Text = String.Format(ResourceStrings.StringTable.GetString(39364), _instanceCount)
             _instanceCount += 1
         Else
-            entry.GetPane().Text = String.Format(ResourceStrings.StringTable.GetString(39378), entry.GetIndex())
+            entry.GetDockPane().Text = String.Format(ResourceStrings.StringTable.GetString(39378), entry.GetSlot())
         End If
 
         If Me.Host.Options.PalettesLocked Then
 
-            paneSettingsLocked = entry.GetPane().Settings
+            paneSettingsLocked = entry.GetDockPane().Settings
             paneSettingsLocked.AllowDockLeft = DefaultableBoolean.False
             paneSettingsLocked.AllowDockRight = DefaultableBoolean.False
             paneSettingsLocked.AllowDockTop = DefaultableBoolean.False
@@ -59,7 +59,7 @@ Partial Friend Class PaletteInstanceBroker
 
         Else
 
-            paneSettingsOpen = entry.GetPane().Settings
+            paneSettingsOpen = entry.GetDockPane().Settings
             paneSettingsOpen.AllowDockLeft = DefaultableBoolean.True
             paneSettingsOpen.AllowDockRight = DefaultableBoolean.True
             paneSettingsOpen.AllowDockTop = DefaultableBoolean.True
@@ -75,7 +75,7 @@ Partial Friend Class PaletteInstanceBroker
 
         ' Ids must be unique. Dictionary.Add throws on a duplicate, and by then the pane has
         ' already been added.
-        Me._modulesById.Add(entry.GetId(), CType(entry.GetModule(), IPaletteModule))
+        Me._modulesById.Add(entry.GetInstanceGuid(), CType(entry.GetPaletteModule(), IPaletteModule))
     End Sub
 
 
@@ -145,7 +145,7 @@ Partial Friend Class PaletteInstanceBroker
             Me.ShowStatus(String.Format(ResourceStrings.StringTable.GetString(39516), paletteModule.Name))
         End If
 
-        If Me._anchor IsNot Nothing AndAlso CType(Me._anchor, PaletteBinding).PaletteModule.Id = paletteModule.Id Then
+        If Me._anchor IsNot Nothing AndAlso CType(Me._anchor, PaletteBinding).PaletteModule.InstanceGuid = paletteModule.InstanceGuid Then
             found = True
             binding = CType(Me._anchor, PaletteBinding)
             Me._anchor = Nothing
@@ -155,7 +155,7 @@ Partial Friend Class PaletteInstanceBroker
         ' the same moment the status turns Opened.
         If Me.Status = DockState.BrokerStatus.Opening Then
             For Each item In Me._layoutPanels
-                If item.PaletteModule.Id = paletteModule.Id Then
+                If item.PaletteModule.InstanceGuid = paletteModule.InstanceGuid Then
                     found = True
                     binding = item
                     Exit For
@@ -169,7 +169,7 @@ Partial Friend Class PaletteInstanceBroker
 
         If Me._activeInstances IsNot Nothing Then
             For Each item In Me._activeInstances
-                If item.PaletteModule.Id = paletteModule.Id Then
+                If item.PaletteModule.InstanceGuid = paletteModule.InstanceGuid Then
                     found = True
                     binding = item
                     Exit For
@@ -191,17 +191,17 @@ Partial Friend Class PaletteInstanceBroker
 
             ' 1 completes, 0 cancels and -1 fails the operation. Any other value changes nothing,
             ' but the handler below is still detached.
-            Select Case CInt(e.Status)
+            Select Case CInt(e.Result)
                 Case 1
                     binding.Options.Complete()
 
                     ' A pane becomes closable only after a successful load, only if its module is
                     ' not mandatory, and only while palettes are unlocked.
-                    If Not Me.IsModuleMandatory(binding.PaletteModule.Id) And Not Me.Host.Options.PalettesLocked Then
-                        For Each pane As DockableControlPane In Me.DockManager.ControlPanes
+                    If Not Me.IsModuleMandatory(binding.PaletteModule.InstanceGuid) And Not Me.Host.Options.PalettesLocked Then
+                        For Each pane As DockableControlPane In Me._ultraDockManager.ControlPanes
                             ' Pane tags hold the module Id (set in AddModuleEntry), so both sides
                             ' are compared as strings.
-                            If pane.Tag.ToString() = binding.PaletteModule.Id.ToString() Then
+                            If pane.Tag.ToString() = binding.PaletteModule.InstanceGuid.ToString() Then
                                 pane.Settings.AllowClose = DefaultableBoolean.True
                             End If
                         Next
@@ -211,7 +211,7 @@ Partial Friend Class PaletteInstanceBroker
                     binding.Options.Cancel()
 
                 Case -1
-                    binding.Options.Fail(e.Message, e.Exception)
+                    binding.Options.Fail(e.Message, e.InnerException)
             End Select
 
             ' The handler is detached only for a module matched to a pending binding. An unmatched
@@ -249,7 +249,7 @@ Partial Friend Class PaletteInstanceBroker
 
         ' The sources are checked in order (anchor, layout panels, active instances). The module
         ' is unloaded at most once, for the first match.
-        If Me._anchor IsNot Nothing AndAlso CType(Me._anchor, PaletteBinding).PaletteModule.Id = binding.PaletteModule.Id Then
+        If Me._anchor IsNot Nothing AndAlso CType(Me._anchor, PaletteBinding).PaletteModule.InstanceGuid = binding.PaletteModule.InstanceGuid Then
             binding.PaletteModule.Unload()
             Me._anchor = Nothing
             found = True
@@ -259,7 +259,7 @@ Partial Friend Class PaletteInstanceBroker
             item = Nothing
 
             For Each item In Me._layoutPanels
-                If item.PaletteModule.Id = binding.PaletteModule.Id Then
+                If item.PaletteModule.InstanceGuid = binding.PaletteModule.InstanceGuid Then
                     binding.PaletteModule.Unload()
                     found = True
                     Exit For
@@ -280,7 +280,7 @@ Partial Friend Class PaletteInstanceBroker
             item = Nothing
 
             For Each item In Me._activeInstances
-                If item.PaletteModule.Id = binding.PaletteModule.Id Then
+                If item.PaletteModule.InstanceGuid = binding.PaletteModule.InstanceGuid Then
                     binding.PaletteModule.Unload()
                     found = True
                     Exit For

@@ -11,41 +11,6 @@ Partial Friend Class PaletteInstanceBroker
     Private _owner As Object
     Private _paneRole As Object
 
-    ''' <summary>
-    ''' Returns True only when Tag holds a Guid. In every other case oId is set to Guid.Empty, so
-    ''' the caller always gets a defined value.
-    ''' </summary>
-    Private Function TryGetPaneId(ByVal oPane As DockableControlPane, ByRef oId As Guid) As Boolean
-        If oPane.Tag Is Nothing Then
-        Else
-            If TypeOf oPane.Tag Is Guid Then
-                oId = CType(oPane.Tag, Guid)
-                Return True
-            End If
-        End If
-        oId = Guid.Empty
-        Return False
-    End Function
-    ''' <summary>
-    ''' Collect the user controls first and remove them in a second loop, because removing from
-    ''' HostForm.Controls while enumerating it would break the For Each. Each control is hidden
-    ''' before removal and then disposed.
-    ''' </summary>
-    Private Sub RebuildControlList()
-        Dim oControl As System.Windows.Forms.Control
-        Dim oControls As System.Collections.Generic.List(Of System.Windows.Forms.Control)
-        oControls = New System.Collections.Generic.List(Of System.Windows.Forms.Control)
-        For Each oControl In Me.HostForm.Controls
-            If TypeOf (oControl) Is System.Windows.Forms.UserControl Then
-                oControl.Visible = False
-                oControls.Add(oControl)
-            End If
-        Next
-        For Each oControl In oControls
-            Me.HostForm.Controls.Remove(oControl)
-            oControl.Dispose()
-        Next
-    End Sub
     Private Sub OnPaneCreated(ByVal sender As Object, ByVal e As ControlPaneEventArgs)
         Dim oPaletteModule As IPaletteModule
         Dim oId As Guid
@@ -77,13 +42,13 @@ Partial Friend Class PaletteInstanceBroker
         ' A pane that is already visible is reported as PaneActivated, and any other pane as
         ' PaneShown.
         If Me.IsPaneVisible(oId) Then
-            Me.WriteLogMessage("" & oPaletteModule.Caption)
+            Me.WriteLogMessage("" & oPaletteModule.Name)
             oHandler = Me.WorkspaceChangedEvent
             If oHandler IsNot Nothing Then
                 oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneActivated, oPaletteModule))
             End If
         Else
-            Me.WriteLogMessage("" & oPaletteModule.Caption)
+            Me.WriteLogMessage("" & oPaletteModule.Name)
             oHandler = Me.WorkspaceChangedEvent
             If oHandler IsNot Nothing Then
                 oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneShown, oPaletteModule))
@@ -132,29 +97,6 @@ Partial Friend Class PaletteInstanceBroker
             Me.ClosePalettePane(oDockableControlPane, True, True)
         End If
     End Sub
-    Private Sub OnBeforeDockChange(ByVal sender As Object, ByVal e As BeforeDockChangeEventArgs)
-    End Sub
-    Private Sub OnPaneStateChanged(ByVal sender As Object, ByVal e As PaneEventArgs)
-        Me.UpdatePaneLayout()
-    End Sub
-    Private Sub OnPanesStateChanged(ByVal sender As Object, ByVal e As PanesEventArgs)
-        Me.UpdatePaneLayout()
-    End Sub
-    ''' <summary>
-    ''' _isReady stays True between BeginSuspend and ResumeLayout. The two calls must be paired, or
-    ''' HostForm layout stays suspended.
-    ''' </summary>
-    Private Sub BeginSuspend()
-        _isReady = True
-        Me.HostForm.SuspendLayout()
-    End Sub
-    ''' <summary>
-    ''' oFromCache is passed straight to Control.ResumeLayout as its performLayout argument.
-    ''' </summary>
-    Private Sub ResumeLayout(ByVal oFromCache As Boolean)
-        _isReady = False
-        Me.HostForm.ResumeLayout(oFromCache)
-    End Sub
     ''' <summary>
     ''' Runs only while _isDirty or _isBusy is set. Each dimension grows by the form's change from
     ''' its baseline. For example, saved width 800, baseline 1000 and form width 1100 give a panel
@@ -168,34 +110,11 @@ Partial Friend Class PaletteInstanceBroker
                 Return
             End If
         End If
-        iWidth = Me.HostForm.Width - _initialOffsetX
-        iHeight = Me.HostForm.Height - _activeCount
+        iWidth = Me._parentForm.Width - _initialOffsetX
+        iHeight = Me._parentForm.Height - _activeCount
         Me.ContentPanel.Size = New Drawing.Size(_savedWidth + iWidth, _savedHeight + iHeight)
         Me.UpdatePaneLayout()
         Me.RefreshHost()
-    End Sub
-    Private Sub WriteDebugIf(ByVal sMessage As String)
-        If Me.HostForm.Session.Logging.IsDebugEnabled Then
-            Trace.WriteLine(sMessage)
-        End If
-    End Sub
-    Private Sub WriteTraceIf(ByVal sMessage As String)
-        If Me.HostForm.Session.Logging.IsTraceEnabled Then
-            Trace.WriteLine(sMessage)
-        End If
-    End Sub
-    ''' <summary>
-    ''' Errors are written only when trace logging is on, not under a separate error switch.
-    ''' </summary>
-    Private Sub WriteErrorIf(ByVal sMessage As String)
-        If Me.HostForm.Session.Logging.IsTraceEnabled Then
-            Trace.TraceError(sMessage)
-        End If
-    End Sub
-    Private Sub FlushIfEnabled()
-        If Me.HostForm.Session.Logging.IsTraceEnabled Then
-            Trace.Flush()
-        End If
     End Sub
 
 #Region " Palette Code "
@@ -232,58 +151,9 @@ Partial Friend Class PaletteInstanceBroker
         Return oResult.AsReadOnly
     End Function
 
-    ''' <summary>
-    ''' Only the first pane whose Tag equals the sender's Guid is relabelled. With an empty PostFix
-    ''' the pane shows the caption alone.
-    ''' </summary>
-    Private Sub OnPaletteCaptionChanged(sender As IPaletteModule, e As PaletteCaptionChangedEventArgs)
-        Dim oPane As DockableControlPane
-        Dim oEnum As DockableControlPaneEnumerator
-        oEnum = CType(Me.DockManager.ControlPanes.GetEnumerator(), DockableControlPaneEnumerator)
-        While oEnum.MoveNext()
-            oPane = CType(oEnum.Current, DockableControlPane)
-            If oPane.Tag.Equals(sender.Guid) Then
-                If String.IsNullOrEmpty(e.PostFix) Then
-                    oPane.Text = sender.Caption
-                Else
-                    oPane.Text = String.Format("", sender.Caption, e.PostFix)
-                End If
-                Exit While
-            End If
-        End While
-    End Sub
 
 #End Region
 
-    ''' <summary>
-    ''' Releases references only. _defaultId, the flags and the saved sizes and offsets keep their
-    ''' values.
-    ''' </summary>
-    Friend Sub ClearState()
-        _owner = Nothing
-        _layoutPanels = Nothing
-        _moduleTable = Nothing
-        _modulesByName = Nothing
-        _cachedCanvas = Nothing
-        Me.HostForm = Nothing
-        Me.DockManager = Nothing
-        Me.ContentPanel = Nothing
-        _activePane = Nothing
-        _leftAreaPane = Nothing
-        _dockableGroupSide = Nothing
-        _dockCache = Nothing
-        _dockableGroupFloat = Nothing
-        _anchorPane = Nothing
-        _dockableGroupTop = Nothing
-        _bottomAreaPane = Nothing
-        _rightAreaPane = Nothing
-        _centerAreaPane = Nothing
-        _cachedPane = Nothing
-        _anchor = Nothing
-        _modulesById = Nothing
-        _activeInstances = Nothing
-        _anchorControl = Nothing
-    End Sub
 
 End Class
 End Namespace

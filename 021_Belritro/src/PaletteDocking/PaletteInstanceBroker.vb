@@ -50,7 +50,7 @@ Namespace PaletteDocking
     Private _modulesById As Dictionary(Of Guid, Belritro.simplebim.Developer.Desktop.IPaletteModule)
     Private _defaultId As Guid
     Private _activeInstances As List(Of PaletteHost.PaletteBinding)
-    Private _anchorControl As Object
+    Private _anchorControl As App.RibbonState.LateBoundHelpers
     Private Shared _instanceCount As Integer
     Private _marker As Object
     Private _bookmark As Object
@@ -91,7 +91,7 @@ Namespace PaletteDocking
 
       _defaultId = Guid.Empty
 
-      _canvasId = _parentForm.ActiveCanvas.Id
+      _canvasId = _parentForm.Configuration.StartupCanvasGuid
 
       _layoutPanels = New List(Of PaletteHost.PaletteBinding)()
 
@@ -164,7 +164,7 @@ Namespace PaletteDocking
       TraceStart(String.Format(ResourceStrings.StringTable.GetString(35566), moduleId))
 
       Try
-        newWorkspaceModule = DirectCast(_parentForm.WorkspaceManager.FindModule(moduleId), Belritro.simplebim.Developer.Desktop.Workspace.IWorkspaceModule)
+        newWorkspaceModule = _parentForm.ModuleLoader.GetWorkspace(moduleId)
 
         If newWorkspaceModule Is Nothing Then
 
@@ -183,7 +183,7 @@ Namespace PaletteDocking
               LogError(String.Format(ResourceStrings.StringTable.GetString(35774), newWorkspaceModule.Name))
             Else
               ' The configuration is copied before any panes are built.
-              configuration.CopyTo(DirectCast(newWorkspaceModule, Belritro.simplebim.Developer.Core.IWithModuleConfiguration).ModuleConfiguration)
+              DirectCast(newWorkspaceModule, Belritro.simplebim.Developer.Core.IWithModuleConfiguration).Configuration.Override(configuration)
             End If
           End If
 

@@ -36,79 +36,20 @@ Partial Friend Class PaletteInstanceBroker
         End Select
 
         SetLayoutVisible(True)
-        SetStatus(DockState.BrokerStatus.Starting)
+        SetState(DockState.BrokerStatus.Starting)
         ' A start module that fails to load does not throw. Status becomes StartFailed and the
         ' function still returns True.
         If TryLoadPaletteModule(Host.Settings.StartModuleId, False) Then
-            SetStatus(DockState.BrokerStatus.Started)
+            SetState(DockState.BrokerStatus.Started)
         Else
-            SetStatus(DockState.BrokerStatus.StartFailed)
+            SetState(DockState.BrokerStatus.StartFailed)
         End If
 
         Return True
     End Function
 
-    Friend Function RestorePaletteState() As Boolean
-        Select Case Status
-            Case DockState.BrokerStatus.Stopped, DockState.BrokerStatus.Reset
-            Case DockState.BrokerStatus.Closing, DockState.BrokerStatus.Closed
-                PrepareFrame()
-                SetFrameEnabled(False)
-                ReleaseModules()
-                SetModulesActive(False)
-                SetLayoutVisible(True)
-            Case DockState.BrokerStatus.Started
-                PrepareFrame()
-                SaveModuleState()
-                SetLayoutVisible(True)
-            Case DockState.BrokerStatus.None
-                PrepareFrame()
-                SetModulesActive(False)
-                SetLayoutVisible(True)
-            Case DockState.BrokerStatus.Faulted
-                ' Here modules are released before PrepareFrame, the reverse of the Closing
-                ' branch.
-                ReleaseModules()
-                PrepareFrame()
-                SetModulesActive(False)
-                SetLayoutVisible(True)
-            Case Else
-                Throw New Exception(ResourceStrings.StringTable.GetString(36366) & Status.ToString())
-        End Select
 
-        SetStatus(DockState.BrokerStatus.Restoring)
-        ' Every restore attaches a new progressCanvas without activating it. If this or RefreshUI
-        ' throws, status stays Restoring.
-        AttachPaletteModule(New Belritro.simplebim.Developer.Desktop.Frame.progressCanvas(), False)
-        Host.RefreshUI()
-        SetStatus(DockState.BrokerStatus.Restored)
 
-        Return True
-    End Function
-
-    Friend Function ValidatePaletteLayout() As Boolean
-        ' Stopping is only allowed from Started.
-        If Status <> DockState.BrokerStatus.Started Then
-            Throw New Exception(ResourceStrings.StringTable.GetString(36710))
-        End If
-
-        SetStatus(DockState.BrokerStatus.Stopping)
-        UnloadModules()
-        SetStatus(DockState.BrokerStatus.Stopped)
-
-        Return False
-    End Function
-
-    Friend Sub ResetPaletteLayout()
-        ' Reset is only allowed from Restored.
-        If Status = DockState.BrokerStatus.Restored Then
-            SetStatus(DockState.BrokerStatus.Resetting)
-            UnloadModules()
-            SetStatus(DockState.BrokerStatus.Reset)
-        Else
-            Throw New Exception(ResourceStrings.StringTable.GetString(36886))
-        End If
-    End Sub
 
     Friend Function TryLoadPaletteModule(moduleId As System.Guid, activate As Boolean) As Boolean
         Dim paletteModule As Belritro.simplebim.Developer.Desktop.IPaletteModule
@@ -125,17 +66,7 @@ Partial Friend Class PaletteInstanceBroker
         Return True
     End Function
 
-    ''' <summary>
-    ''' This is a plain flag and does not count nesting. One ResumeLayoutUpdates clears it after any
-    ''' number of suspends.
-    ''' </summary>
-    Friend Sub SuspendLayoutUpdates()
-        _isBusy = True
-    End Sub
 
-    Friend Sub ResumeLayoutUpdates()
-        _isBusy = False
-    End Sub
 
 
     Private Sub BuildDockLayout(ByVal enabled As Boolean)
@@ -149,40 +80,40 @@ Partial Friend Class PaletteInstanceBroker
             Return
         End If
 
-        SetStatus(DockState.BrokerStatus.BuildingLayout)
+        SetState(DockState.BrokerStatus.BuildingLayout)
 
         _leftAreaPane = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedLeft, ResourceStrings.StringTable.GetString(37270))
         _leftAreaPane.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.VerticalSplit
-        DockManager.DockAreas.Add(_leftAreaPane)
+        _ultraDockManager.DockAreas.Add(_leftAreaPane)
         _dockableGroupSide = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37302))
         _dockableGroupSide.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.VerticalSplit
         _leftAreaPane.Panes.Add(_dockableGroupSide)
 
         _dockCache = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedLeft, ResourceStrings.StringTable.GetString(37336))
         _dockCache.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.VerticalSplit
-        DockManager.DockAreas.Add(_dockCache)
+        _ultraDockManager.DockAreas.Add(_dockCache)
         _dockableGroupFloat = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37358))
         _dockableGroupFloat.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.VerticalSplit
         _dockCache.Panes.Add(_dockableGroupFloat)
 
         _anchorPane = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedRight, ResourceStrings.StringTable.GetString(37382))
         _anchorPane.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.VerticalSplit
-        DockManager.DockAreas.Add(_anchorPane)
+        _ultraDockManager.DockAreas.Add(_anchorPane)
         _dockableGroupTop = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37406))
         _dockableGroupTop.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.VerticalSplit
         _anchorPane.Panes.Add(_dockableGroupTop)
 
         _bottomAreaPane = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedTop, ResourceStrings.StringTable.GetString(37432))
         _bottomAreaPane.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.HorizontalSplit
-        DockManager.DockAreas.Add(_bottomAreaPane)
+        _ultraDockManager.DockAreas.Add(_bottomAreaPane)
         u4i1HLWful = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37458))
         u4i1HLWful.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.HorizontalSplit
         _bottomAreaPane.Panes.Add(u4i1HLWful)
 
         _centerAreaPane = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedLeft, ResourceStrings.StringTable.GetString(37486))
-        DockManager.DockAreas.Add(_centerAreaPane)
+        _ultraDockManager.DockAreas.Add(_centerAreaPane)
         _activePane = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37512))
-        ' The center group is a tab group, and ModulesPane is added to it with tabs at the top.
+        ' The center group is a tab group, and _canvasControlPane is added to it with tabs at the top.
         _activePane.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.TabGroup
         _centerAreaPane.Panes.Add(_activePane)
 
@@ -191,11 +122,11 @@ Partial Friend Class PaletteInstanceBroker
         ' ControlPanes.Add wraps the options control in a dock pane. The settings below lock that
         ' pane in place: it cannot be closed, pinned, floated, tabbed, maximized or minimized, and
         ' it has no grab handle.
-        ModulesPane = DockManager.ControlPanes.Add(_cachedPane)
-        ModulesPane.Key = ResourceStrings.StringTable.GetString(37556)
+        _canvasControlPane = _ultraDockManager.ControlPanes.Add(_cachedPane)
+        _canvasControlPane.Key = ResourceStrings.StringTable.GetString(37556)
         _cachedPane.Dock = System.Windows.Forms.DockStyle.Fill
 
-        paneSettings = ModulesPane.Settings
+        paneSettings = _canvasControlPane.Settings
         paneSettings.AllowClose = Infragistics.Win.DefaultableBoolean.False
         paneSettings.AllowPin = Infragistics.Win.DefaultableBoolean.False
         paneSettings.AllowFloating = Infragistics.Win.DefaultableBoolean.False
@@ -204,24 +135,24 @@ Partial Friend Class PaletteInstanceBroker
         paneSettings.AllowMinimize = Infragistics.Win.DefaultableBoolean.False
         paneSettings.DoubleClickAction = Infragistics.Win.UltraWinDock.PaneDoubleClickAction.None
         paneSettings.CaptionGrabHandleStyle = Infragistics.Win.UltraWinDock.CaptionGrabHandleStyle.None
-        ' This only drops the local reference. The settings stay applied to ModulesPane.
+        ' This only drops the local reference. The settings stay applied to _canvasControlPane.
         paneSettings = Nothing
 
         groupSettings = _activePane.GroupSettings
         groupSettings.TabLocation = Infragistics.Win.UltraWinDock.Location.Top
         groupSettings = Nothing
 
-        ModulesPane.Text = ResourceStrings.StringTable.GetString(37582)
-        _activePane.Panes.Add(ModulesPane)
+        _canvasControlPane.Text = ResourceStrings.StringTable.GetString(37582)
+        _activePane.Panes.Add(_canvasControlPane)
 
         ' Width comes from _initialOffsetX and height from _activeCount.
-        ModulesPane.Size = New System.Drawing.Size(_initialOffsetX, _activeCount)
+        _canvasControlPane.Size = New System.Drawing.Size(_initialOffsetX, _activeCount)
 
         UpdateDockLayout()
 
         ' The layout is marked dirty before the status moves to LayoutReady.
         _isDirty = True
-        SetStatus(DockState.BrokerStatus.LayoutReady)
+        SetState(DockState.BrokerStatus.LayoutReady)
     End Sub
 
 End Class

@@ -110,7 +110,7 @@ Namespace PaletteDocking
 
             paletteAddedHandler = Me.PaletteAddedEvent
             If paletteAddedHandler IsNot Nothing Then
-                paletteAddedHandler.Invoke(Me, New PaletteEventArgs(paletteModule.Name, paletteModule.Guid))
+                paletteAddedHandler.Invoke(Me, New PaletteEventArgs(paletteModule.Guid, paletteModule.InstanceGuid))
             End If
         End Sub
 

@@ -164,6 +164,7 @@ Namespace PaletteDocking
       TraceStart(String.Format(ResourceStrings.StringTable.GetString(35566), moduleId))
 
       Try
+        RaiseEvent BeforeOpeningWorkspace(Me, New Belritro.simplebim.Developer.Desktop.Workspace.BeforeOpeningWorkspaceEventArgs(moduleId, configuration))
         newWorkspaceModule = _parentForm.ModuleLoader.GetWorkspace(moduleId)
 
         If newWorkspaceModule Is Nothing Then
@@ -198,11 +199,11 @@ Namespace PaletteDocking
 
               Call ClearPanes()
 
-              Call CreatePanes()
+              Call CreatePanes(newWorkspaceModule)
 
               ' The ribbon is refreshed only when the flag actually changes.
               If _anchorControl.IsEnabled Then
-                _anchorControl.IsEnabled = False
+                _anchorControl.SetEnabledState(False)
                 Call _parentForm.UpdateRibbon()
               End If
 
@@ -216,10 +217,10 @@ Namespace PaletteDocking
 
               Call ClearPanes()
 
-              Call RecreatePanes()
+              Call RecreatePanes(newWorkspaceModule)
 
               If _anchorControl.IsEnabled Then
-                _anchorControl.IsEnabled = False
+                _anchorControl.SetEnabledState(False)
                 Call _parentForm.UpdateRibbon()
               End If
 

@@ -39,7 +39,7 @@ Partial Friend Class PaletteInstanceBroker
         SetState(DockState.BrokerStatus.Starting)
         ' A start module that fails to load does not throw. Status becomes StartFailed and the
         ' function still returns True.
-        If TryLoadPaletteModule(Host.Settings.StartModuleId, False) Then
+        If TryLoadPaletteModule(_parentForm.Configuration.StartupCanvasGuid, False) Then
             SetState(DockState.BrokerStatus.Started)
         Else
             SetState(DockState.BrokerStatus.StartFailed)
@@ -54,14 +54,14 @@ Partial Friend Class PaletteInstanceBroker
     Friend Function TryLoadPaletteModule(moduleId As System.Guid, activate As Boolean) As Boolean
         Dim paletteModule As Belritro.simplebim.Developer.Desktop.IPaletteModule
 
-        paletteModule = CType(Host.ModuleFactory.CreatePaletteModule(moduleId, Host.Configuration), Belritro.simplebim.Developer.Desktop.IPaletteModule)
-        ' When the factory returns Nothing, the module is never added to Host and the caller gets
+        paletteModule = _parentForm.ModuleLoader.GetPalette(moduleId, _parentForm.ModelPlayer)
+        ' When the loader returns Nothing, the module is never registered and the caller gets
         ' False.
         If paletteModule Is Nothing Then Return False
 
-        ' The module is registered with Host before it is attached to the pane.
-        Host.AddModule(paletteModule)
-        AttachPaletteModule(paletteModule, activate)
+        ' The module gets its default configuration before it is registered and shown.
+        _parentForm.EnsureDefaultModuleConfiguration(paletteModule)
+        RegisterModule(paletteModule, activate)
 
         Return True
     End Function

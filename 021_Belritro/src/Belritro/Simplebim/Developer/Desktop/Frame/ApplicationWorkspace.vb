@@ -182,15 +182,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
 #Region " External Access "
 
-        Public Function TryGetCurrentLayout(ByRef item As FreeWorkspaceLayout) As Boolean
-            'Returns the workspace current layout
-            Return Me._manager.AsFreeWorkspaceLayout(item)
-        End Function
 
-        Public Sub SetWorkspaceFromLayout(item As FreeWorkspaceLayout)
-            'Sets the current layout to match the layout indicated by 'item.'
-            Me._manager.SetWorkspaceFromLayout(item)
-        End Sub
 
 #End Region
 

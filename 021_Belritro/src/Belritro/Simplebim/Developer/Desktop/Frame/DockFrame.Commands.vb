@@ -19,6 +19,24 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         End Sub
 
         ''' <summary>
+        ''' Repaints the ribbon after the ribbon manager's enabled state changed (the palette broker
+        ''' calls it when a workspace loads; no piece declared it).
+        ''' </summary>
+        Friend Sub UpdateRibbon()
+            Me._DockFrame_Toolbars_Dock_Area_Top.Refresh()
+        End Sub
+
+        ''' <summary>
+        ''' The palette the workspace reports as selected gets its ribbon tab; Nothing clears the
+        ''' selection (ApplicationWorkspace calls it; no piece declared it).
+        ''' </summary>
+        Friend Sub SelectPalette(palette As IPaletteModule)
+            If palette IsNot Nothing Then
+                _ribbonManager.EnsurePaletteTab(palette)
+            End If
+        End Sub
+
+        ''' <summary>
         ''' Set while an export runs (BuiltInFunctions.4 saves, sets and restores it; no piece
         ''' declared it).
         ''' </summary>

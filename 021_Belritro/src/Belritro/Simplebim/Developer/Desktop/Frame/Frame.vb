@@ -57,6 +57,8 @@ Public Enum BuiltInRibbonTool
     KeepWorkspace = 16
     MergeCube = 17
     ApplyBuiltInTemplate = 18
+    RunScript = 19
+    ModelFileInfo = 20
 End Enum
 End Namespace
 

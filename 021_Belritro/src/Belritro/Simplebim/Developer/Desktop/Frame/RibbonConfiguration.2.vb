@@ -175,6 +175,16 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     tools.Add(button)
                     Return button
 
+                Case BuiltInRibbonTool.RunScript
+                    button = New RibbonButton("RunScript", "Run Script", RibbonButtonSize.Large, False, My.Resources.open_32)
+                    tools.Add(button)
+                    Return button
+
+                Case BuiltInRibbonTool.ModelFileInfo
+                    button = New RibbonButton("ModelFileInfo", "Model File Info", RibbonButtonSize.Large, False, My.Resources.ModelView_32)
+                    tools.Add(button)
+                    Return button
+
             End Select
 
             ' Reached only when tool matches no case above. In that case nothing is added to

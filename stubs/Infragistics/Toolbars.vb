@@ -231,6 +231,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
         Public ReadOnly Property Key As String
         Public Property AllowAllUp As Boolean = True
+        Public Property SelectedTool As StateButtonTool
     End Class
 
     Public Class OptionSetCollection
@@ -242,6 +243,11 @@ Namespace Infragistics.Win.UltraWinToolbars
             Dim o As New OptionSet(key)
             Add(o)
             Return o
+        End Function
+        ''' <summary>Adds a set and returns its index.</summary>
+        Public Overloads Function Add(allowAllUp As Boolean, key As String) As Integer
+            Add(key).AllowAllUp = allowAllUp
+            Return Count - 1
         End Function
     End Class
 

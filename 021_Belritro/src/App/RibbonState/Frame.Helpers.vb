@@ -53,7 +53,7 @@ Namespace App.RibbonState
       Try
         ' Despite the method name, the tab is only looked up and selected; any failure, such as an
         ' unknown name, gives False.
-        Dim tab As RibbonTab = DirectCast(GetRibbonTabByKey(GetRibbonTabs(_ribbon), name), RibbonTab)
+        Dim tab As UltraWinToolbars.RibbonTab = DirectCast(GetRibbonTabByKey(GetRibbonTabs(_ribbon), name), UltraWinToolbars.RibbonTab)
 
         SetSelectedRibbonTab(_ribbon, tab)
 
@@ -72,7 +72,7 @@ Namespace App.RibbonState
     ''' <remarks></remarks>
     Friend Function TryShowTab(name As String) As Boolean
       Try
-        Dim tab As RibbonTab = DirectCast(GetRibbonTabByKey(GetRibbonTabs(_ribbon), name), RibbonTab)
+        Dim tab As UltraWinToolbars.RibbonTab = DirectCast(GetRibbonTabByKey(GetRibbonTabs(_ribbon), name), UltraWinToolbars.RibbonTab)
 
         ' Already visible gives False, so callers can tell whether this call changed anything.
         If IsElementEnabled(GetRibbonTabElement(tab)) Then
@@ -94,7 +94,7 @@ Namespace App.RibbonState
     ''' <remarks></remarks>
     Friend Function TryHideTab(name As String) As Boolean
       Try
-        Dim tab As RibbonTab = DirectCast(GetRibbonTabByKey(GetRibbonTabs(_ribbon), name), RibbonTab)
+        Dim tab As UltraWinToolbars.RibbonTab = DirectCast(GetRibbonTabByKey(GetRibbonTabs(_ribbon), name), UltraWinToolbars.RibbonTab)
 
         ' Already hidden gives False, so a second hide of the same tab reports no change.
         If Not IsElementEnabled(GetRibbonTabElement(tab)) Then
@@ -314,7 +314,7 @@ Namespace App.RibbonState
 
         ' The selected ValueListItem is mapped back to the item of the ribbon model before it is
         ' set.
-        SetDropdownSelectedItem(_dropDownLists(name), ResolveDropdownItem(Me, _dropDownLists(name), DirectCast(tool.SelectedItem, ValueListItem)))
+        SetDropdownSelectedItem(_dropDownLists(name), FindRibbonListItem(_dropDownLists(name), DirectCast(tool.SelectedItem, ValueListItem)))
 
       ElseIf _textBoxes.ContainsKey(name) Then
 

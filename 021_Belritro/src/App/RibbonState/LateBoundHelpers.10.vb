@@ -118,7 +118,7 @@ Partial Friend Class LateBoundHelpers
 
         valueItem = Nothing
         comboBox = _comboBoxTools(CStr(GetRibbonToolKey(e)))
-        valueItem = CType(ResolveListItemValue(Me, GetComboBoxValueList(comboBox), GetListEventItem(o)), Infragistics.Win.ValueListItem)
+        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(o)), Infragistics.Win.ValueListItem)
 
         ' If the ribbon item has no matching value-list entry, nothing is removed and the enabled
         ' state stays as it is.
@@ -139,7 +139,7 @@ Partial Friend Class LateBoundHelpers
 
         valueItem = Nothing
         comboBox = _comboBoxTools(CStr(GetRibbonToolKey(e)))
-        valueItem = CType(ResolveListItemValue(Me, GetComboBoxValueList(comboBox), GetListEventItem(o)), Infragistics.Win.ValueListItem)
+        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(o)), Infragistics.Win.ValueListItem)
 
         If valueItem IsNot Nothing Then
             ' The flag marks this selection as coming from the ribbon, so selection handlers can
@@ -180,7 +180,7 @@ Partial Friend Class LateBoundHelpers
 
         If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(e))) Then
             popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(e)))
-            AddMenuItemToPopup(Me, GetAddedMenuItem(o), popupMenu, GetButtonOwnerGuid(e))
+            BuildMenuItem(GetAddedMenuItem(o), popupMenu, GetButtonOwnerGuid(e))
         End If
 
     End Sub
@@ -218,18 +218,18 @@ Partial Friend Class LateBoundHelpers
         ' Activation states other than Activated and Deactivated are ignored.
         Select Case GetActivationState(o)
             Case b.PaletteActivationState.Activated
-                AttachPaletteModule(Me, GetWrappedValue(o))
+                EnsurePaletteTab(GetWrappedValue(o))
             Case b.PaletteActivationState.Deactivated
-                DetachPaletteModule(Me, GetWrappedValue(o))
+                HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
         End Select
 
     End Sub
 
     Private Sub ProcessPanelUpdate(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
         If GetActivationState(o) = b.PaletteActivationState.Activated Then
-            ApplyGuidSelection(Me, GetPaletteInstanceGuid(GetWrappedValue(o)))
-            OpenWorkspaceById(Me, GetPaletteInstanceGuid(GetWrappedValue(o)))
-            ApplyPendingKey(Me, ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName2(GetWrappedValue(o))))
+            SyncActiveTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
+            SetIdentifier(GetPaletteInstanceGuid(GetWrappedValue(o)))
+            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName2(GetWrappedValue(o))))
         ElseIf GetActivationState(o) = b.PaletteActivationState.Deactivated Then
             ' On deactivation, the tab recorded for the active id is selected again. Without one,
             ' the home tab is used only when it is configured. Both paths also require
@@ -241,7 +241,7 @@ Partial Friend Class LateBoundHelpers
             ElseIf GetUseHomeTab(GetRibbonConfiguration(_frameConfiguration)) Then
                 If GetAutoselectContextTab(GetRibbonConfiguration(_frameConfiguration)) Then
                     SetSelectedRibbonTab(_ribbon, GetRibbonTabByKey(GetRibbonTabs(_ribbon), ResourceStrings.StringTable.jW21jrlqg(35240)))
-                    SetRibbonGuid(Me, GetRibbonGuid(Me))
+                    SetIdentifier(GetIdentifier())
                 End If
             End If
         End If
@@ -249,13 +249,13 @@ Partial Friend Class LateBoundHelpers
     End Sub
 
     Private Sub RemoveTab(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
-        ApplyRibbonGuid(Me, GetPaletteInstanceGuid(GetWrappedValue(o)))
+        HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
     End Sub
 
     Private Sub OnWorkspaceOpened(e As PaletteInstanceBroker, o As WorkspaceOpenedEventArgs)
         ' Workspaces that are not accepted leave the ribbon untouched.
-        If IsWorkspaceAccepted(Me, GetOpenedWorkspace(o)) Then
-            ApplyRibbonGuidFlag(Me, GetModuleGuid2(GetOpenedWorkspace(o)), True)
+        If TryEnsureWorkspaceTab(GetOpenedWorkspace(o)) Then
+            ShowRibbonTab(GetModuleGuid2(GetOpenedWorkspace(o)), True)
         End If
 
     End Sub
@@ -263,9 +263,9 @@ Partial Friend Class LateBoundHelpers
     Private Sub OnWorkspaceOpening(e As PaletteInstanceBroker, o As WorkspaceOpeningInternalEventArgs)
         ' The pending refresh is cleared and visibility is set before RefreshLayout, so the layout
         ' pass sees both.
-        SetPendingRefresh(Me, False)
-        SetVisibilityState(Me, True)
-        RefreshLayout(Me)
+        SetPendingRefresh(False)
+        SetVisibilityState(True)
+        RefreshLayout()
 
     End Sub
 

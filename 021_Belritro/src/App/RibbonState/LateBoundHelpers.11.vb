@@ -17,7 +17,7 @@ Partial Friend Class LateBoundHelpers
 
   Public Sub SetIdentifier(value As Guid)
     _currentModelId = value
-    ApplyPendingKey(Me, ConcatStrings(StringTable.GetString(35382), value.ToString))
+    NotifyIfEnabled(ConcatStrings(StringTable.GetString(35382), value.ToString))
   End Sub
 
 #End Region
@@ -89,7 +89,7 @@ Partial Friend Class LateBoundHelpers
   End Function
 
   Private Function CreateModuleButton(key As String, module0 As Belritro.simplebim.Developer.Desktop.Loader.ModuleInfo) As ButtonTool
-    Return CreateButtonWithImage(Me, key, GetModuleName(module0), GetModuleDescription(module0), GetModuleDescription(module0), GetModuleImage(module0))
+    Return CreateToolButton(key, GetModuleName(module0), GetModuleDescription(module0), GetModuleDescription(module0), GetModuleImage(module0))
   End Function
 
   Private Function CreateToolButton(key As String, title As String, toolTipText As String, description As String, image As Image) As ButtonTool
@@ -101,10 +101,10 @@ Partial Friend Class LateBoundHelpers
 
     ' A tooltip is resolved and attached only when text is supplied; an empty one adds nothing.
     If Not IsNullOrEmptyString(toolTipText) Then
-      AddToolWithKey(Me, btn, ResolveByName(Me, toolTipText))
+      ApplyToolText(btn, BuildDisplayText(toolTipText))
     End If
 
-    InsertToolWithCaption(Me, btn, description, title)
+    ApplyToolTip(btn, description, title)
     ' The same image is set on small and large appearances so the button shows it at either size.
     SetAppearanceImage(GetToolAppearance(GetSmallAppearances(tbs)), image)
     SetAppearanceImage(GetToolAppearance(GetLargeAppearances(tbs)), image)
@@ -263,8 +263,8 @@ Partial Friend Class LateBoundHelpers
     _mruControl = Nothing
     _frameConfiguration = Nothing
     _moduleLoader = Nothing
-    SetWorkspaceManager(Me, Nothing)
-    SetToolbar(Me, Nothing)
+    SetWorkspaceManager(Nothing)
+    SetToolbar(Nothing)
     _ribbon = Nothing
     _hostControl = Nothing
     _primaryTools = Nothing
@@ -300,19 +300,12 @@ Partial Friend Class LateBoundHelpers
     _galleryTools = Nothing
   End Sub
 
-  ''' <summary>
-  ''' Both arguments must be of the broker and handler types, or DirectCast throws.
-  ''' </summary>
-  Friend Shared Sub DetachChangeHandler(broker As Object, handler As Object)
-    RemoveHandler DirectCast(broker, PaletteInstanceBroker).PaneFloated, DirectCast(handler, PaletteInstanceBroker.PaneFloatedHandler)
-  End Sub
-
 #End Region
 
 #Region "Event Handlers"
 
   Private Sub ForwardChange(sender As PaletteInstanceBroker, e As EventArgs)
-    ApplyRibbonGuid(Me, GetModuleGuid2(GetInnerObject(sender)))
+    HideContextualTab(GetModuleGuid2(GetInnerObject(sender)))
   End Sub
 
   ''' <summary>
@@ -320,7 +313,7 @@ Partial Friend Class LateBoundHelpers
   ''' </summary>
   Private Sub ClearIdentifier(sender As PaletteInstanceBroker, e As EventArgs)
     _activeId = Guid.Empty
-    OpenWorkspaceById(Me, Guid.Empty)
+    SetIdentifier(Guid.Empty)
   End Sub
 
 #End Region

@@ -69,17 +69,17 @@ Namespace App.RibbonState
         Private Sub BuildRibbon()
             Dim helpButton As ButtonTool
             Dim helpMenu As PopupMenuTool
-            SetShowToolTips(GetToolbar(Me), True)
+            SetShowToolTips(GetToolbar(), True)
             If GetStartRibbonMinimized(GetRibbonConfiguration(_frameConfiguration)) Then
-                SetPendingRefresh(Me, True)
+                SetPendingRefresh(True)
             End If
-            CopyRibbonTools(Me, GetAppMenuToolAreaLeft(GetRibbonApplicationMenu(GetRibbonConfiguration(_frameConfiguration))), GetApplicationMenuTools(GetToolAreaLeft(_primaryTools)))
-            CopyRibbonTools(Me, GetAppMenuToolAreaRight(GetRibbonApplicationMenu(GetRibbonConfiguration(_frameConfiguration))), GetApplicationMenuTools(GetToolAreaRight(_primaryTools)))
-            CopyRibbonTools(Me, GetAppMenuFooterToolbar(GetRibbonApplicationMenu(GetRibbonConfiguration(_frameConfiguration))), GetBaseTools(GetFooterToolbar(_primaryTools)))
+            PopulateRibbonTools(GetAppMenuToolAreaLeft(GetRibbonApplicationMenu(GetRibbonConfiguration(_frameConfiguration))), GetApplicationMenuTools(GetToolAreaLeft(_primaryTools)))
+            PopulateRibbonTools(GetAppMenuToolAreaRight(GetRibbonApplicationMenu(GetRibbonConfiguration(_frameConfiguration))), GetApplicationMenuTools(GetToolAreaRight(_primaryTools)))
+            PopulateRibbonTools(GetAppMenuFooterToolbar(GetRibbonApplicationMenu(GetRibbonConfiguration(_frameConfiguration))), GetBaseTools(GetFooterToolbar(_primaryTools)))
             SetLabelDisplayStyle(GetApplicationMenuSettings(GetToolAreaRight(_primaryTools)), LabelMenuDisplayStyle.Header)
             SetShowIconArea(GetApplicationMenuSettings(GetToolAreaRight(_primaryTools)), Infragistics.Win.DefaultableBoolean.False)
             SetToolCaption(GetToolInstanceProps(GetToolByKey(GetBaseTools(GetFooterToolbar(_primaryTools)), ResourceStrings.StringTable.GetString(32898))), ConcatStrings(ResourceStrings.StringTable.GetString(32910), GetApplicationName()))
-            CopyRibbonTools(Me, GetTabItemToolbar2(GetRibbonConfiguration(_frameConfiguration)), GetBaseTools(_captionSource))
+            PopulateRibbonTools(GetTabItemToolbar2(GetRibbonConfiguration(_frameConfiguration)), GetBaseTools(_captionSource))
             helpMenu = New PopupMenuTool(ResourceStrings.StringTable.GetString(32924))
             AddRootTool(_hostControl, helpMenu)
             SetToolDisplayStyle(GetSharedProps(helpMenu), CType(5, ToolDisplayStyle))
@@ -91,7 +91,7 @@ Namespace App.RibbonState
                 SetAppearanceImage(GetToolAppearance(GetSmallAppearances(GetSharedProps(helpMenu))), GetHelpResource())
             End If
             AddToolByKey(GetBaseTools(_captionSource), ResourceStrings.StringTable.GetString(32936))
-            CopyRibbonTools(Me, GetHelpMenu(GetRibbonConfiguration(_frameConfiguration)), GetPopupMenuTools(helpMenu))
+            PopulateRibbonTools(GetHelpMenu(GetRibbonConfiguration(_frameConfiguration)), GetPopupMenuTools(helpMenu))
             helpButton = New ButtonTool(ResourceStrings.StringTable.GetString(32948))
             AddRootTool(_hostControl, helpButton)
             SetToolCaption(GetSharedProps(helpButton), ResourceStrings.StringTable.GetString(32962))
@@ -100,7 +100,7 @@ Namespace App.RibbonState
             ' When the home tab is not used it is only hidden, not removed, so lookups by its key
             ' still find it.
             If GetUseHomeTab(GetRibbonConfiguration(_frameConfiguration)) Then
-                MapRibbonTab(Me, GetHomeTab(GetRibbonConfiguration(_frameConfiguration)), GetRibbonTabByKey(GetRibbonTabs(_ribbon), ResourceStrings.StringTable.GetString(33024)))
+                RegisterRibbonTab(GetHomeTab(GetRibbonConfiguration(_frameConfiguration)), GetRibbonTabByKey(GetRibbonTabs(_ribbon), ResourceStrings.StringTable.GetString(33024)))
                 ' The existing caption is kept when the configured caption is null or empty.
                 If Not IsNullOrEmptyString(GetRibbonTabCaption(GetHomeTab(GetRibbonConfiguration(_frameConfiguration)))) Then
                     SetRibbonTabCaption(GetRibbonTabByKey(GetRibbonTabs(_ribbon), ResourceStrings.StringTable.GetString(33044)), GetRibbonTabCaption(GetHomeTab(GetRibbonConfiguration(_frameConfiguration))))
@@ -113,9 +113,9 @@ Namespace App.RibbonState
             For Each appTab As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonTab In DirectCast(GetApplicationTabs(GetRibbonConfiguration(_frameConfiguration)), System.Collections.ObjectModel.Collection(Of Belritro.simplebim.Developer.Desktop.Ribbon.RibbonTab))
                 Dim newTab As RibbonTab = DirectCast(AddRibbonTab(GetRibbonTabs(_ribbon), GetRibbonItemKey(appTab)), RibbonTab)
                 SetRibbonTabCaption(newTab, GetRibbonTabCaption(appTab))
-                MapRibbonTab(Me, appTab, newTab)
+                RegisterRibbonTab(appTab, newTab)
             Next
-            InitializeRibbon(Me)
+            InitializeRibbon()
         End Sub
 
         ''' <summary>
@@ -125,38 +125,38 @@ Namespace App.RibbonState
         Private Sub ConfigureButton(button As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonButton, tools As ToolsCollection, toolKey As String, ownerId As Guid)
             Dim buttonKey As String = DirectCast(GetRibbonItemKey(button), String)
             If CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33064), False) = 0 Then
-                CreateButtonToolWithKey(Me, button, tools, toolKey)
+                CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33086), False) = 0 Then
                 ' Some keys keep the created tool in a field so later code can reach it.
-                _resolvedPanel = CreateButtonToolWithKey(Me, button, tools, toolKey)
+                _resolvedPanel = CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33110), False) = 0 Then
-                _resolvedGroup = CreateButtonToolWithKey(Me, button, tools, toolKey)
+                _resolvedGroup = CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33132), False) = 0 Then
-                _footerHandle = CreateButtonToolWithKey(Me, button, tools, toolKey)
+                _footerHandle = CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33160), False) = 0 Then
-                CreateButtonToolWithKey(Me, button, tools, toolKey)
+                CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33182), False) = 0 Then
-                CreateButtonTool(Me, button, tools)
+                BuildSequenceTool(button, tools)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33210), False) = 0 Then
-                AddButtonTool(Me, button, tools)
+                AddDecubifierTools(button, tools)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33252), False) = 0 Then
-                UpdateButtonTool(Me, button, tools)
+                AddModuleTools(button, tools)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33294), False) = 0 Then
-                RemoveButtonTool(Me, button, tools)
+                AddWorkspaceTools(button, tools)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33324), False) = 0 Then
-                RefreshButtonTool(Me, button, tools)
+                AddPaletteTools(button, tools)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33350), False) = 0 Then
-                CreateButtonToolWithKey(Me, button, tools, toolKey)
+                CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33382), False) = 0 Then
-                ShowButtonTool(Me, button, tools)
+                AddTemplateTools(button, tools)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33410), False) = 0 Then
-                _resolvedItem = CreateButtonToolWithKey(Me, button, tools, toolKey)
+                _resolvedItem = CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33434), False) = 0 Then
-                ApplyButtonTool(Me, button, tools)
+                AddLayoutTools(button, tools)
             ElseIf HasButtonMenuItems(button) Then
-                RegisterButtonTool(Me, button, tools, toolKey, ownerId)
+                ConfigurePopupMenu(button, tools, toolKey, ownerId)
             Else
-                CreateButtonToolWithKey(Me, button, tools, toolKey)
+                CreateButtonTool(button, tools, toolKey)
             End If
         End Sub
     End Class

@@ -31,12 +31,12 @@ Partial Friend Class LateBoundHelpers
             ' Add new palette ribbon tab
             name = DirectCast(GetModuleName2(paletteModule), String)
             id = GetPaletteInstanceGuid(paletteModule)
-            tab = DirectCast(CreateContextRibbonTab(Me, name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Palette, True), UltraRibbonTab)
+            tab = DirectCast(CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Palette, True), UltraRibbonTab)
             If tab IsNot Nothing Then
                 ' The indexer throws KeyNotFoundException if the tab was not stored under this id.
                 ' New palette tabs start hidden.
                 SetRibbonTabVisible(GetWrappedObject(_tabsById(id)), False)
-                ApplyPendingKey(Me, ConcatStrings(ResourceStrings.StringTable.GetString(34106), GetModuleName2(paletteModule)))
+                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34106), GetModuleName2(paletteModule)))
             End If
         End If
     End Sub
@@ -48,7 +48,7 @@ Partial Friend Class LateBoundHelpers
         ' Any tab still marked active is released before anything else, even when this module gets
         ' no tab.
         If Not _activeId.Equals(Guid.Empty) Then
-            ApplyRibbonGuid(Me, _activeId)
+            HideContextualTab(_activeId)
             _activeId = Guid.Empty
         End If
 
@@ -59,13 +59,13 @@ Partial Friend Class LateBoundHelpers
             ' Add new palette ribbon tab
             name = DirectCast(GetModuleName2(paletteModule), String)
             id = GetPaletteInstanceGuid(paletteModule)
-            tab = DirectCast(CreateContextRibbonTab(Me, name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Canvas, True), UltraRibbonTab)
+            tab = DirectCast(CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Canvas, True), UltraRibbonTab)
             If tab IsNot Nothing Then
                 ' Only a newly created canvas tab becomes active. If the tab already exists,
                 ' _activeId stays Guid.Empty.
                 _activeId = id
-                ApplyPendingKey(Me, ConcatStrings(ResourceStrings.StringTable.GetString(34166), GetModuleName2(paletteModule)))
-                ApplyRibbonGuidFlag(Me, _activeId, False)
+                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34166), GetModuleName2(paletteModule)))
+                ShowRibbonTab(_activeId, False)
             End If
         End If
     End Sub
@@ -75,8 +75,8 @@ Partial Friend Class LateBoundHelpers
         If ribbonTabProvider Is Nothing Then Exit Sub
         If Not _tabsById.ContainsKey(id) Then
             ' Add new model view ribbon tab
-            tab = DirectCast(CreateContextRibbonTab(Me, name, id, ribbonTabProvider, RibbonContext.ModelView, True), UltraRibbonTab)
-            If tab IsNot Nothing Then ApplyPendingKey(Me, ConcatStrings(ResourceStrings.StringTable.GetString(34224), name))
+            tab = DirectCast(CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.ModelView, True), UltraRibbonTab)
+            If tab IsNot Nothing Then NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34224), name))
         End If
     End Sub
 
@@ -91,9 +91,9 @@ Partial Friend Class LateBoundHelpers
             name = DirectCast(GetModuleName2(workspaceModule), String)
             id = GetModuleGuid2(workspaceModule)
             ribbonTabProvider = TryCast(workspaceModule, IWithRibbonTab)
-            Dim tab As UltraRibbonTab = DirectCast(CreateContextRibbonTab(Me, name, id, ribbonTabProvider, RibbonContext.Workspace, True), UltraRibbonTab)
+            Dim tab As UltraRibbonTab = DirectCast(CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.Workspace, True), UltraRibbonTab)
             If tab IsNot Nothing Then
-                ApplyPendingKey(Me, ConcatStrings(ResourceStrings.StringTable.GetString(34288), GetModuleName2(workspaceModule)))
+                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34288), GetModuleName2(workspaceModule)))
                 Return True
             Else
                 Return False
@@ -114,7 +114,7 @@ Partial Friend Class LateBoundHelpers
             SetRibbonToolKey(tool, GetRibbonItemKey(tool))
 
             If TypeOf tool Is RibbonButton Then
-                RegisterButtonToolByGuid(Me, DirectCast(tool, RibbonButton), tools, GetRibbonItemKey(tool), buttonId)
+                ConfigureButton(DirectCast(tool, RibbonButton), tools, GetRibbonItemKey(tool), buttonId)
 
             ElseIf TypeOf tool Is RibbonMruList Then
                 mruList = DirectCast(tool, RibbonMruList)
@@ -127,7 +127,7 @@ Partial Friend Class LateBoundHelpers
                     SetRibbonToolKey(mruList, FormatStringWithArgs(ResourceStrings.StringTable.GetString(34380), GetRibbonItemKey(tool), GetMruScope(mruList)))
                 End If
 
-                listTool = DirectCast(CreateMruTool(Me, mruList, tools, GetRibbonToolKey(mruList)), ListTool)
+                listTool = DirectCast(BuildMruList(mruList, tools, GetRibbonToolKey(mruList)), ListTool)
                 ' Both Adds throw on a key already used by any tab. MRU keys must therefore be
                 ' unique across the whole ribbon.
                 _mruLists.Add(DirectCast(GetRibbonToolKey(mruList), String), mruList)
@@ -160,7 +160,7 @@ Partial Friend Class LateBoundHelpers
         If providedTab Is Nothing Then Return Nothing
         If GetRibbonGroupCount(GetRibbonTabGroups(providedTab)) = 0 Then Return Nothing
 
-        contextGroup = DirectCast(GetContextualTabGroup(Me, context), ContextualTabGroup)
+        contextGroup = DirectCast(GetContextualTabGroup(context), ContextualTabGroup)
         ' The ribbon tab key is the id text, which matches the key used in _tabsById.
         tab = DirectCast(AddRibbonTab(GetRibbonTabs(_ribbon), id.ToString()), UltraRibbonTab)
 
@@ -192,7 +192,7 @@ Partial Friend Class LateBoundHelpers
         SetTabContextualGroup(tab, contextGroup)
 
         If syncTools Then
-            SyncTabToRibbon(Me, providedTab, tab, id)
+            BuildRibbonTab(providedTab, tab, id)
         End If
 
         host = New RibbonTabHost(tab, context, ribbonTabProvider)
@@ -205,7 +205,7 @@ Partial Friend Class LateBoundHelpers
 
     Private Sub RegisterRibbonTab(sourceTab As ModuleRibbonTab, targetTab As UltraRibbonTab)
         ' Guid.Empty is passed because this tab is not tracked in _tabsById.
-        SyncTabToRibbon(Me, sourceTab, targetTab, Guid.Empty)
+        BuildRibbonTab(sourceTab, targetTab, Guid.Empty)
     End Sub
 End Class
 End Namespace

@@ -25,15 +25,15 @@ Partial Friend Class LateBoundHelpers
     ''' with False.
     ''' </summary>
     Private Sub SyncActiveTab(ByVal tabId As Guid)
-        Dim currentGuid As Guid = Me.GetRibbonGuid()
+        Dim currentGuid As Guid = Me.GetIdentifier()
         If Not currentGuid.Equals(Guid.Empty) Then
-            currentGuid = Me.GetRibbonGuid()
+            currentGuid = Me.GetIdentifier()
             If Not currentGuid.Equals(tabId) Then
-                Me.SetRibbonGuid(Me.GetRibbonGuid())
+                Me.SetIdentifier(Me.GetIdentifier())
             End If
-            Me.ApplyRibbonGuidFlag(tabId, False)
+            Me.ShowRibbonTab(tabId, False)
         Else
-            Me.ApplyRibbonGuidFlag(tabId, False)
+            Me.ShowRibbonTab(tabId, False)
         End If
     End Sub
 
@@ -61,7 +61,7 @@ Partial Friend Class LateBoundHelpers
             End If
 
             ' The pending key is the resource text followed by the tab caption.
-            ApplyPendingKey(ResourceIDs.ID00893 & GetWrappedObject(_tabsById(tabId)).Caption)
+            NotifyIfEnabled(ResourceIDs.ID00893 & GetWrappedObject(_tabsById(tabId)).Caption)
         End If
     End Sub
 
@@ -89,7 +89,7 @@ Partial Friend Class LateBoundHelpers
             End If
 
             ' Same key format as in ShowRibbonTab, with a different resource prefix.
-            ApplyPendingKey(ResourceIDs.ID00894 & GetWrappedObject(_tabsById(tabId)).Caption)
+            NotifyIfEnabled(ResourceIDs.ID00894 & GetWrappedObject(_tabsById(tabId)).Caption)
         End If
     End Sub
 
@@ -108,7 +108,7 @@ Partial Friend Class LateBoundHelpers
 
         For Each sourceGroup As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonGroup In sourceTab.Groups
 
-            Dim targetGroup As New Infragistics.Win.UltraWinToolbars.RibbonGroup(sourceGroup.InternalName)
+            Dim targetGroup As New Infragistics.Win.UltraWinToolbars.RibbonGroup(sourceGroup.Key)
             targetGroup.Caption = sourceGroup.Caption
 
             ' Directions not listed here leave the group's default layout direction.
@@ -142,9 +142,9 @@ Partial Friend Class LateBoundHelpers
                 ' which throw ArgumentException on a duplicate, so building the same tab twice
                 ' fails.
                 If tabGuid.Equals(System.Guid.Empty) Then
-                    toolKey = sourceTool.InternalName
+                    toolKey = sourceTool.ToolKey
                 Else
-                    toolKey = Me.LookupRibbonComponent(tabGuid, sourceTool.InternalName)
+                    toolKey = Me.GetStringForId(tabGuid, sourceTool.ToolKey)
                 End If
 
                 ' Source tools matching none of these types are skipped and get no toolbar tool.
@@ -153,10 +153,10 @@ Partial Friend Class LateBoundHelpers
                     Dim checkBoxItem = CType(sourceTool, RibbonCheckBox)
                     ' The source tool's InternalName is overwritten with the key, so later lookups
                     ' by name find it in the dictionaries below.
-                    checkBoxItem.InternalName = toolKey
+                    checkBoxItem.ToolKey = toolKey
 
                     'Create child state button control which corresponds to parent state button contol - it's added directly to CF button tool
-                    stateButton = Me.ResolveCheckBoxTool(checkBoxItem, targetGroup)
+                    stateButton = Me.BuildCheckBox(checkBoxItem, targetGroup)
                     Me._checkBoxes.Add(toolKey, checkBoxItem)
                     Me._checkBoxTools.Add(toolKey, stateButton)
                     ' Only the initial enabled state is copied here. Later changes reach the tool
@@ -171,14 +171,14 @@ Partial Friend Class LateBoundHelpers
 
                 ElseIf TypeOf sourceTool Is RibbonButton Then
                     Dim buttonItem = CType(sourceTool, RibbonButton)
-                    buttonItem.InternalName = toolKey
+                    buttonItem.ToolKey = toolKey
 
-                    Me.RegisterButtonToolByGuid(buttonItem, targetGroup.Tools, toolKey, tabGuid)
+                    Me.ConfigureButton(buttonItem, targetGroup.Tools, toolKey, tabGuid)
                 ElseIf TypeOf sourceTool Is RibbonToggleButton Then
                     Dim toggleItem = CType(sourceTool, RibbonToggleButton)
-                    toggleItem.InternalName = toolKey
+                    toggleItem.ToolKey = toolKey
 
-                    stateButton = Me.ResolveToggleButtonTool(toggleItem, targetGroup)
+                    stateButton = Me.BuildToggleButton(toggleItem, targetGroup)
 
                     'Add referencies and Global key tables
                     Me._toggleButtons.Add(toolKey, toggleItem)
@@ -187,7 +187,7 @@ Partial Friend Class LateBoundHelpers
                     Me._buttonsByName.Add(toolKey, targetGroup.Tools(toolKey))
                     'A INCAPSULATION:
                     AddHandler DirectCast(toggleItem, RibbonToolBase).EnabledChanged, AddressOf SyncToolState
-                    AddHandler toggleItem.ToggleChanged, AddressOf SyncToggleButtonState
+                    AddHandler toggleItem.ToggleChanged, AddressOf SyncToggleButton
                 ElseIf TypeOf sourceTool Is RibbonOptionSet Then
                     Dim sourceOptionSet As RibbonOptionSet = CType(sourceTool, RibbonOptionSet)
                     Dim optionSetIndex As Integer = Me.GetToolbar().OptionSets.Add(True, toolKey)
@@ -201,17 +201,17 @@ Partial Friend Class LateBoundHelpers
                     For Each currentOption In sourceOptionSet.Options
                         ' toolKey is reused here for each option, so after this loop it no longer
                         ' holds the option set's key.
-                        toolKey = Me.LookupRibbonComponent(tabGuid, currentOption.InternalName)
-                        currentOption.InternalName = toolKey
+                        toolKey = Me.GetStringForId(tabGuid, currentOption.ToolKey)
+                        currentOption.ToolKey = toolKey
 
                         'Add referencies and Global key tables
-                        stateButton = Me.ResolveOptionTool(currentOption, targetGroup)
+                        stateButton = Me.CreateStateButtonTool(currentOption, targetGroup)
                         stateButton.OptionSet = Me.GetToolbar().OptionSets(optionSetIndex)
 
                         ' The option's InternalName was just replaced by the looked-up key, so
                         ' this match only succeeds if SelectedOption already holds that key, not
                         ' the plain name.
-                        If currentOption.InternalName = sourceOptionSet.SelectedOption Then
+                        If currentOption.ToolKey = sourceOptionSet.DefaultOptionKey Then
                             selectedButton = stateButton
                         End If
 
@@ -232,24 +232,24 @@ Partial Friend Class LateBoundHelpers
 
                 ElseIf TypeOf sourceTool Is RibbonMruList Then
                     Dim mruItem As RibbonMruList = CType(sourceTool, RibbonMruList)
-                    Dim mruTool As ListTool = Me.CreateMruTool(mruItem, targetGroup.Tools, CType(sourceTool, RibbonMruList).InternalName)
+                    Dim mruTool As ListTool = Me.BuildMruList(mruItem, targetGroup.Tools, CType(sourceTool, RibbonMruList).ToolKey)
 
                     ' MRU lists are stored under the source tool's own InternalName, which is not
                     ' rewritten to toolKey.
-                    Me._mruLists.Add(CType(sourceTool, RibbonMruList).InternalName, mruItem)
-                    Me._listTools.Add(CType(sourceTool, RibbonMruList).InternalName, mruTool)
+                    Me._mruLists.Add(CType(sourceTool, RibbonMruList).ToolKey, mruItem)
+                    Me._listTools.Add(CType(sourceTool, RibbonMruList).ToolKey, mruTool)
                     'A INCAPSULATION:
                     AddHandler mruItem.EnabledChanged, AddressOf SyncToolState
                     AddHandler mruItem.ListChanged, AddressOf RebuildMruList
                 ElseIf TypeOf sourceTool Is RibbonDropdownList Then
                     Dim dropdownItem As RibbonDropdownList = CType(sourceTool, RibbonDropdownList)
-                    dropdownItem.InternalName = toolKey
+                    dropdownItem.ToolKey = toolKey
 
-                    Dim comboTool As ComboBoxTool = Me.ResolveDropdownListTool(dropdownItem, targetGroup.Tools, toolKey)
+                    Dim comboTool As ComboBoxTool = Me.BuildDropdownList(dropdownItem, targetGroup.Tools, toolKey)
                     comboTool.SharedProps.Enabled = sourceTool.Enabled
 
-                    Me._dropDownLists.Add(CType(sourceTool, RibbonDropdownList).InternalName, dropdownItem)
-                    Me._comboBoxTools.Add(CType(sourceTool, RibbonDropdownList).InternalName, comboTool)
+                    Me._dropDownLists.Add(CType(sourceTool, RibbonDropdownList).ToolKey, dropdownItem)
+                    Me._comboBoxTools.Add(CType(sourceTool, RibbonDropdownList).ToolKey, comboTool)
                     'A INCAPSULATION:
                     AddHandler dropdownItem.EnabledChanged, AddressOf SyncToolState
                     AddHandler dropdownItem.ItemAdded, AddressOf AddComboItem
@@ -258,13 +258,13 @@ Partial Friend Class LateBoundHelpers
                     AddHandler dropdownItem.ItemsCleared, AddressOf ClearComboItems
                 ElseIf TypeOf sourceTool Is RibbonTextBox Then
                     Dim textBoxItem = CType(sourceTool, RibbonTextBox)
-                    textBoxItem.InternalName = toolKey
+                    textBoxItem.ToolKey = toolKey
 
-                    Dim textTool As TextBoxTool = Me.ResolveTextBoxTool(textBoxItem, targetGroup.Tools, toolKey)
+                    Dim textTool As TextBoxTool = Me.BuildTextBox(textBoxItem, targetGroup.Tools, toolKey)
                     textTool.SharedProps.Enabled = sourceTool.Enabled
 
-                    Me._textBoxes.Add(CType(sourceTool, RibbonTextBox).InternalName, textBoxItem)
-                    Me._textBoxTools.Add(CType(sourceTool, RibbonTextBox).InternalName, textTool)
+                    Me._textBoxes.Add(CType(sourceTool, RibbonTextBox).ToolKey, textBoxItem)
+                    Me._textBoxTools.Add(CType(sourceTool, RibbonTextBox).ToolKey, textTool)
                     'A INCAPSULATION:
                     AddHandler textBoxItem.EnabledChanged, AddressOf SyncToolState
                     AddHandler textBoxItem.TextChanged, AddressOf SyncTextBox

@@ -40,7 +40,7 @@ Namespace App.RibbonState
 
             ' Collect every tool before the groups are cleared, or the list of what to remove is
             ' lost. The Contains check skips a tool already collected from another group.
-            For Each groupT As RibbonGroup In host.Tab.Groups
+            For Each groupT As Infragistics.Win.UltraWinToolbars.RibbonGroup In host.Tab.Groups
                 For Each toolT As ToolBase In groupT.Tools
                     If Not contextMenusToRemove.Contains(toolT) Then
 
@@ -59,7 +59,7 @@ Namespace App.RibbonState
 
             host.Tab.Groups.Clear()
 
-            tab.Tabs.Remove(host.Tab.Key)
+            tab.Tabs.Remove(host.Tab)
 
             ' A contextual group left with no tabs is hidden.
             If tab.Tabs.Count = 0 Then
@@ -98,8 +98,8 @@ Namespace App.RibbonState
             For Each toolPred As ToolBase In contextMenusToRemove
                 Dim key As String = toolPred.Key
 
-                If _buttonTools.ContainsKey(key) Then
-                    _buttonTools.Remove(key)
+                If _commandsDictionary.ContainsKey(key) Then
+                    _commandsDictionary.Remove(key)
                 End If
 
                 If _ribbonButtons.ContainsKey(key) Then
@@ -201,7 +201,7 @@ Namespace App.RibbonState
             ' Option sets are removed last, after every tool that used them has been removed from
             ' _hostControl.
             For Each opSet As OptionSet In optionSetsToRemove
-                ToolbarsManager.OptionSets.Remove(opSet)
+                GetToolbar().OptionSets.Remove(opSet)
             Next
 
             Me.Text = STF_APP_NAME & caption
@@ -238,7 +238,7 @@ Namespace App.RibbonState
         End Sub
 
         Private Function GetStringForId(id As Guid, name As String) As String
-            Return ResolveNamedComponent("UNREADABLE", id, name)
+            Return FormatLocalizedGuid("UNREADABLE", id, name)
         End Function
 
         ''' <summary>
@@ -247,10 +247,10 @@ Namespace App.RibbonState
         ''' </summary>
         Private Function GetModuleString(moduleItem As IModule, name As String) As String
             If TypeOf moduleItem Is IPaletteModule Then
-                Return GetStringForId(CType(moduleItem, IPaletteModule).Id, name)
+                Return GetStringForId(CType(moduleItem, IPaletteModule).InstanceGuid, name)
             End If
-            If TypeOf moduleItem Is IModelViewModule Then
-                Return GetStringForId(moduleItem.Id, name)
+            If TypeOf moduleItem Is Belritro.simplebim.Developer.Desktop.IModelViewModule Then
+                Return GetStringForId(moduleItem.Guid, name)
             End If
             Return Nothing
         End Function

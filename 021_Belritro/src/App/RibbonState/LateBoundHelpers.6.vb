@@ -31,7 +31,7 @@ Partial Friend Class LateBoundHelpers
         themeName_ = ""
         If TypeOf (module_) Is IPaletteModule Then
             id_ = GetPaletteInstanceGuid(CType(module_, IPaletteModule))
-        ElseIf TypeOf (module_) Is IModelViewModule Then
+        ElseIf TypeOf (module_) Is Belritro.simplebim.Developer.Desktop.IModelViewModule Then
             id_ = GetModuleGuid2(module_)
         Else
             Return ""
@@ -96,8 +96,8 @@ Partial Friend Class LateBoundHelpers
         Else
             SetToolDisplayStyle(GetSharedProps(buttonTool_), ToolDisplayStyle.TextOnlyAlways)
         End If
-        AddToolWithKey(Me, buttonTool_, GetToolDescription(ribbonButton_))
-        InsertToolWithCaption(Me, buttonTool_, GetToolTipText(ribbonButton_), GetToolCaption(ribbonButton_))
+        ApplyToolText(buttonTool_, GetToolDescription(ribbonButton_))
+        ApplyToolTip(buttonTool_, GetToolTipText(ribbonButton_), GetToolCaption(ribbonButton_))
         SetSharedPropsEnabled(GetSharedProps(buttonTool_), IsToolEnabled(ribbonButton_))
         AddToolByKey(toolsCollection_, id_)
         ' Caption, grouping and size are set on this instance's props, so they apply to this
@@ -146,7 +146,7 @@ Partial Friend Class LateBoundHelpers
         If IsSplitButton(ribbonButton_) Then
             SetDropDownArrowStyle(popupMenuTool_, DropDownArrowStyle.Segmented)
         End If
-        AddToolWithKey(Me, popupMenuTool_, GetToolDescription(ribbonButton_))
+        ApplyToolText(popupMenuTool_, GetToolDescription(ribbonButton_))
         SetToolTipText2(sharedProps_, GetToolTipText(ribbonButton_))
         SetSharedPropsEnabled(sharedProps_, IsToolEnabled(ribbonButton_))
         AddToolByKey(toolsCollection_, id_)
@@ -177,15 +177,15 @@ Partial Friend Class LateBoundHelpers
     Private Sub ConfigurePopupMenu(ribbonButton_ As RibbonButton, toolsCollection_ As ToolsCollection, id_ As String, ownerId_ As Guid)
         Dim popupMenuTool_ As PopupMenuTool
         ' The cast throws if the call returns anything other than a PopupMenuTool.
-        popupMenuTool_ = CType(CallButtonToolsMethod(Me, ribbonButton_, toolsCollection_, id_), PopupMenuTool)
+        popupMenuTool_ = CType(CreatePopupMenuTool(ribbonButton_, toolsCollection_, id_), PopupMenuTool)
         ' The owner GUID is set before the menu items are added, and each item is added with that
         ' same GUID.
         SetButtonOwnerGuid(ribbonButton_, ownerId_)
         SetMenuLabelDisplayStyle(GetPopupMenuSettings(popupMenuTool_), LabelMenuDisplayStyle.Header)
         SetMenuSideStripVisible(GetPopupMenuSettings(popupMenuTool_), DefaultableBoolean.False)
-        InsertToolWithCaption(Me, popupMenuTool_, GetToolTipText(ribbonButton_), GetToolCaption(ribbonButton_))
+        ApplyToolTip(popupMenuTool_, GetToolTipText(ribbonButton_), GetToolCaption(ribbonButton_))
         SetSettingsShowToolTips(GetPopupMenuSettings(popupMenuTool_), DefaultableBoolean.True)
-        AddMenuItemCollectionToPopup(Me, GetButtonMenuItems(ribbonButton_), popupMenuTool_, ownerId_)
+        AddMenuItems(GetButtonMenuItems(ribbonButton_), popupMenuTool_, ownerId_)
     End Sub
 
     Private Sub AddMenuItems(ribbonMenuItemCollection_ As RibbonMenuItemCollection, popupMenuTool_ As PopupMenuTool, id_ As Guid)
@@ -193,7 +193,7 @@ Partial Friend Class LateBoundHelpers
 
         ' Items are added in collection order, each with the same owner id.
         For Each menuItem In ribbonMenuItemCollection_
-            AddMenuItemToPopup(Me, menuItem, popupMenuTool_, id_)
+            BuildMenuItem(menuItem, popupMenuTool_, id_)
         Next
     End Sub
 

@@ -37,20 +37,20 @@ Partial Friend Class LateBoundHelpers
         Dim lInstanceProps As UltraWinToolbars.InstanceProps
 
         ' Get control id
-        lControlId = DirectCast(LookupRibbonComponent(Me, aParentAddInId, GetRibbonItemKey(aRibbonMenuItem)), String)
+        lControlId = DirectCast(GetStringForId(aParentAddInId, GetRibbonItemKey(aRibbonMenuItem)), String)
 
         ' Items with subitems become a popup even if they are also marked as labels, because this
         ' test runs first.
         If HasSubMenuItems(aRibbonMenuItem) Then
 
             ' Subitems
-            lNewPopupMenuTool = DirectCast(CallButtonToolsMethod(Me, ConvertMenuItemToButton(aRibbonMenuItem), GetPopupMenuTools(aPopupMenuTool), lControlId), UltraWinToolbars.PopupMenuTool)
-            Call InsertToolWithCaption(Me, lNewPopupMenuTool, GetToolTipText(aRibbonMenuItem), GetToolCaption(aRibbonMenuItem))
+            lNewPopupMenuTool = DirectCast(CreatePopupMenuTool(ConvertMenuItemToButton(aRibbonMenuItem), GetPopupMenuTools(aPopupMenuTool), lControlId), UltraWinToolbars.PopupMenuTool)
+            Call ApplyToolTip(lNewPopupMenuTool, GetToolTipText(aRibbonMenuItem), GetToolCaption(aRibbonMenuItem))
             ' Makes the new popup show the tooltips of its own items.
             Call SetSettingsShowToolTips(GetPopupMenuSettings(lNewPopupMenuTool), DefaultableBoolean.True)
 
             ' Load subitems
-            Call AddMenuItemCollectionToPopup(Me, GetMenuSubItems(aRibbonMenuItem), lNewPopupMenuTool, aParentAddInId)
+            Call AddMenuItems(GetMenuSubItems(aRibbonMenuItem), lNewPopupMenuTool, aParentAddInId)
 
         ElseIf IsMenuItemLabel(aRibbonMenuItem) Then
 
@@ -69,7 +69,7 @@ Partial Friend Class LateBoundHelpers
         Else
 
             ' Button
-            lButtonTool = DirectCast(CreateButtonWithImage(Me, lControlId, GetToolCaption(aRibbonMenuItem), Nothing, GetToolTipText(aRibbonMenuItem), GetMenuItemImage(aRibbonMenuItem)), UltraWinToolbars.ButtonTool)
+            lButtonTool = DirectCast(CreateToolButton(lControlId, GetToolCaption(aRibbonMenuItem), Nothing, GetToolTipText(aRibbonMenuItem), GetMenuItemImage(aRibbonMenuItem)), UltraWinToolbars.ButtonTool)
             ' lTool is the instance inside the popup, not the root tool. Its InstanceProps affect
             ' this menu entry only.
             lTool = DirectCast(AddToolByKey(GetPopupMenuTools(aPopupMenuTool), GetToolKey(lButtonTool)), UltraWinToolbars.ToolBase)
@@ -215,7 +215,7 @@ Partial Friend Class LateBoundHelpers
         Call AddToolByKey(aToolCollection, aToolName)
 
         ' Add text
-        Call InsertToolWithCaption(Me, aComboBoxTool, GetToolTipText(aRibbonDropdownList), GetToolCaption(aRibbonDropdownList))
+        Call ApplyToolTip(aComboBoxTool, GetToolTipText(aRibbonDropdownList), GetToolCaption(aRibbonDropdownList))
 
         ' Bind properties
         aInstanceProps = DirectCast(GetToolInstanceProps(GetToolByKey(aToolCollection, aToolName)), UltraWinToolbars.InstanceProps)
@@ -253,7 +253,7 @@ Partial Friend Class LateBoundHelpers
         Call AddToolByKey(aToolCollection, aToolName)
 
         ' Add text
-        Call InsertToolWithCaption(Me, aTextBoxTool, GetToolTipText(aEditText), GetToolCaption(aEditText))
+        Call ApplyToolTip(aTextBoxTool, GetToolTipText(aEditText), GetToolCaption(aEditText))
 
         ' Bind properties
         aInstanceProps = DirectCast(GetToolInstanceProps(GetToolByKey(aToolCollection, aToolName)), UltraWinToolbars.InstanceProps)
@@ -295,7 +295,7 @@ Partial Friend Class LateBoundHelpers
         Call SetStateButtonToolbarDisplayStyle(aStateButtonTool, UltraWinToolbars.StateButtonToolbarDisplayStyle.Button)
 
         ' Add text
-        Call InsertToolWithCaption(Me, aStateButtonTool, GetToolTipText(aToggleButton), GetToolCaption(aToggleButton))
+        Call ApplyToolTip(aStateButtonTool, GetToolTipText(aToggleButton), GetToolCaption(aToggleButton))
 
         ' Add control
         Call AddRootTool(_hostControl, aStateButtonTool)
@@ -394,7 +394,7 @@ Partial Friend Class LateBoundHelpers
         Call SetStateButtonChecked(aStateButtonTool, IsCheckBoxChecked(aCheckBox))
 
         ' Add text
-        Call InsertToolWithCaption(Me, aStateButtonTool, GetToolTipText(aCheckBox), GetToolCaption(aCheckBox))
+        Call ApplyToolTip(aStateButtonTool, GetToolTipText(aCheckBox), GetToolCaption(aCheckBox))
 
         ' Add to collection
         Call AddRootTool(_hostControl, aStateButtonTool)

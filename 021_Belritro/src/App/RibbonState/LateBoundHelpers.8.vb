@@ -23,7 +23,7 @@ Namespace App.RibbonState
             tool = New StateButtonTool(CStr(GetRibbonToolKey(e)))
             SetStateButtonMenuDisplayStyle(tool, StateButtonMenuDisplayStyle.DisplayToolImage)
             SetStateButtonToolbarDisplayStyle(tool, StateButtonToolbarDisplayStyle.Glyph)
-            InsertToolWithCaption(Me, tool, GetToolTipText(e), GetToolCaption(e))
+            ApplyToolTip(tool, GetToolTipText(e), GetToolCaption(e))
             ' The tool is added to the root tool collection before the group adds it by key, so
             ' that key already exists when the group looks it up.
             AddRootTool(_hostControl, tool)
@@ -52,15 +52,15 @@ Namespace App.RibbonState
                 Case 0
                     Return Nothing
                 Case 1
-                    Return CType(CreateButtonToolWithKey(Me, e, o, GetRibbonItemKey(e)), ToolBase)
+                    Return CType(CreateButtonTool(e, o, GetRibbonItemKey(e)), ToolBase)
             End Select
             ' The split flag is set on e before the menu tool is built from it.
             SetButtonSplit(e, True)
-            menu = CType(CallButtonToolsMethod(Me, e, o, GetRibbonItemKey(e)), PopupMenuTool)
+            menu = CType(CreatePopupMenuTool(e, o, GetRibbonItemKey(e)), PopupMenuTool)
             SetSettingsShowToolTips(GetPopupMenuSettings(menu), DefaultableBoolean.True)
             sequence = CType(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)), DravaRexequence)
-            toolName = CStr(ResolveNamedComponent(Me, ResourceStrings.StringTable.GetString(34592), GetSequenceGuid(sequence), ""))
-            button = CType(CreateButtonWithImage(Me, toolName, ConcatStrings(GetSequenceName(sequence), ResourceStrings.StringTable.GetString(34614)), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence)), ButtonTool)
+            toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34592), GetSequenceGuid(sequence), ""))
+            button = CType(CreateToolButton(toolName, ConcatStrings(GetSequenceName(sequence), ResourceStrings.StringTable.GetString(34614)), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence)), ButtonTool)
             InsertToolAt(GetPopupMenuTools(menu), 0, GetToolKey(button))
             ' Start at 1 because slot 0 holds the default sequence.
             index = 1
@@ -69,8 +69,8 @@ Namespace App.RibbonState
                 ' The default sequence is already at position 0 with its own caption suffix, so it
                 ' is skipped here to avoid listing it twice.
                 If Not sequenceId.Equals(GetSequenceGuid(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)))) Then
-                    toolName = CStr(ResolveNamedComponent(Me, ResourceStrings.StringTable.GetString(34638), GetSequenceGuid(sequence), ""))
-                    button = CType(CreateButtonWithImage(Me, toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence)), ButtonTool)
+                    toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34638), GetSequenceGuid(sequence), ""))
+                    button = CType(CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence)), ButtonTool)
                     InsertToolAt(GetPopupMenuTools(menu), index, GetToolKey(button))
                     index += 1
                 End If
@@ -90,18 +90,18 @@ Namespace App.RibbonState
                 Case 0
                     Return
                 Case 1
-                    button = CType(CreateButtonToolWithKey(Me, e, o, GetRibbonItemKey(e)), ButtonTool)
+                    button = CType(CreateButtonTool(e, o, GetRibbonItemKey(e)), ButtonTool)
                     ' _lastTool is left unchanged when there are no sequences.
                     _lastTool = button
                     Return
             End Select
-            menu = CType(CallButtonToolsMethod(Me, e, o, GetRibbonItemKey(e)), PopupMenuTool)
+            menu = CType(CreatePopupMenuTool(e, o, GetRibbonItemKey(e)), PopupMenuTool)
             _lastTool = menu
             index = 0
             For Each sequence In GetSortedDedravaRexequences(CType(GetFrameDedravaRexequences(_frameConfiguration), DedravaRexequenceCollection))
-                toolName = CStr(ResolveNamedComponent(Me, ResourceStrings.StringTable.GetString(34660), GetSequenceGuid(sequence), ""))
+                toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34660), GetSequenceGuid(sequence), ""))
                 ' The description is also used as the tooltip.
-                button = CType(CreateButtonWithImage(Me, toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceDescription(sequence), GetSequenceImage(sequence)), ButtonTool)
+                button = CType(CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceDescription(sequence), GetSequenceImage(sequence)), ButtonTool)
                 InsertToolAt(GetPopupMenuTools(menu), index, GetToolKey(button))
                 index += 1
             Next

@@ -1,5 +1,6 @@
 ' The constructor LateBoundHelpers lacks, in the form its callers use (DockFrame.3.2: frame, toolbars
-' manager, frame configuration, module loader); it keeps them and creates the tool dictionaries.
+' manager, frame configuration, module loader); it keeps them, creates the tool dictionaries and
+' builds the ribbon from the frame configuration.
 Imports Belritro.simplebim.Developer.Desktop.Frame
 Imports Belritro.simplebim.Developer.Desktop.Ribbon
 Imports Infragistics.Win.UltraWinToolbars
@@ -8,7 +9,10 @@ Imports RibbonTabs
 Namespace App.RibbonState
   Partial Friend Class LateBoundHelpers
     Friend Sub New(frame As DockFrame, toolbarsManager As UltraToolbarsManager, configuration As FrameConfiguration, moduleLoader As Object)
+      _mruControl = frame
       _hostControl = toolbarsManager.Tools
+      _primaryTools = toolbarsManager.Ribbon.ApplicationMenu
+      _captionSource = toolbarsManager.Ribbon.TabItemToolbar
       _ribbon = toolbarsManager
       _frameConfiguration = configuration
       _moduleLoader = moduleLoader
@@ -30,6 +34,7 @@ Namespace App.RibbonState
       _popupMenuTools = New Dictionary(Of String, PopupMenuTool)()
       _paletteButtonTools = New Dictionary(Of String, ButtonTool)()
       _mruLists = New Dictionary(Of String, RibbonMruList)()
+      BuildRibbon()
     End Sub
   End Class
 End Namespace

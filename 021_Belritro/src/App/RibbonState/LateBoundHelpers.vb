@@ -35,7 +35,7 @@ Partial Friend Class LateBoundHelpers
         ' Only tabs listed in the configuration's application tabs are hidden; other ribbon tabs
         ' keep their visibility. The cast throws if the configuration returns another collection
         ' type.
-        For Each item As RibbonTab In CType(GetApplicationTabs(GetRibbonConfiguration(Me._frameConfiguration)), Collection(Of RibbonTab))
+        For Each item As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonTab In CType(GetApplicationTabs(GetRibbonConfiguration(Me._frameConfiguration)), Collection(Of Belritro.simplebim.Developer.Desktop.Ribbon.RibbonTab))
             SetRibbonTabVisible(GetRibbonTabByKey(GetRibbonTabs(Me._ribbon), GetRibbonItemKey(item)), False)
         Next
 
@@ -45,7 +45,7 @@ Partial Friend Class LateBoundHelpers
     Friend Sub EnableTabs()
 
         ' Only configured application tabs are shown again.
-        For Each item As RibbonTab In CType(GetApplicationTabs(GetRibbonConfiguration(Me._frameConfiguration)), Collection(Of RibbonTab))
+        For Each item As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonTab In CType(GetApplicationTabs(GetRibbonConfiguration(Me._frameConfiguration)), Collection(Of Belritro.simplebim.Developer.Desktop.Ribbon.RibbonTab))
             SetRibbonTabVisible(GetRibbonTabByKey(GetRibbonTabs(Me._ribbon), GetRibbonItemKey(item)), True)
         Next
     End Sub
@@ -95,14 +95,14 @@ Partial Friend Class LateBoundHelpers
 
 
     Friend Sub ActivateMenu()
-        EndToolbarsUpdate(GetToolbar(Me), True)
+        EndToolbarsUpdate(GetToolbar(), True)
     End Sub
 
 
     Friend ReadOnly Property DockPosition As Integer
         Get
             ' Height of the toolbar area docked at the top.
-            Return GetDockHeight2(GetToolbar(Me), DockedPosition.Top)
+            Return GetDockHeight2(GetToolbar(), DockedPosition.Top)
         End Get
     End Property
 
@@ -166,10 +166,10 @@ Partial Friend Class LateBoundHelpers
         OpenFrameDocument(Me._mruControl, recentFile)
         RefreshFrame(Me._mruControl)
         ' Same four steps as ResetMenu; keep both orders in step when changing either.
-        SetPendingRefresh(Me, False)
-        SetVisibilityState(Me, True)
-        RefreshLayout(Me)
-        SetLocked(Me, True)
+        SetPendingRefresh(False)
+        SetVisibilityState(True)
+        RefreshLayout()
+        SetLocked(True)
 
     End Sub
 
@@ -182,10 +182,10 @@ Partial Friend Class LateBoundHelpers
         If StringTable.GetFlag(264) Then
             SelectFrame(Me._mruControl, recentFile)
             RefreshFrame(Me._mruControl)
-            SetPendingRefresh(Me, False)
-            SetVisibilityState(Me, True)
-            RefreshLayout(Me)
-            SetLocked(Me, True)
+            SetPendingRefresh(False)
+            SetVisibilityState(True)
+            RefreshLayout()
+            SetLocked(True)
 
             ' Null and temporary files still select and refresh the frame but never enter a list.
             If recentFile IsNot Nothing AndAlso Not IsTempFile(recentFile) Then
@@ -209,10 +209,10 @@ Partial Friend Class LateBoundHelpers
     Friend Sub RefreshMenu(ByVal title As String)
 
         SetFrameTitle3(Me._mruControl, title)
-        SetPendingRefresh(Me, False)
-        SetVisibilityState(Me, True)
-        RefreshLayout(Me)
-        SetLocked(Me, True)
+        SetPendingRefresh(False)
+        SetVisibilityState(True)
+        RefreshLayout()
+        SetLocked(True)
 
     End Sub
 
@@ -248,10 +248,10 @@ Partial Friend Class LateBoundHelpers
 
     Friend Sub ResetMenu()
 
-        SetPendingRefresh(Me, False)
-        SetVisibilityState(Me, True)
-        RefreshLayout(Me)
-        SetLocked(Me, True)
+        SetPendingRefresh(False)
+        SetVisibilityState(True)
+        RefreshLayout()
+        SetLocked(True)
 
     End Sub
 

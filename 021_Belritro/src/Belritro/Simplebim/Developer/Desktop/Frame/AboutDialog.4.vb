@@ -21,32 +21,32 @@ Partial Public Class AboutDialog
 #End Region
 
 
-    Private Sub AboutDialog_Load(sender As Object, e As EventArgs)
+    Private Sub AboutDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Dim lGuid As Guid
 
-        If License.Type = Core.Licensing.LicenseType.Developer Then
-            Me.LabelLicense.Text = License.Name
+        If Core.Application.ApplicationLicense.LicenseType = Core.Licensing.LicenseType.Developer Then
+            Me.ulblLicenseType.Text = Core.Application.ApplicationLicense.ProductName
         Else
             ' Setting the row height to zero hides the licence row without changing the table's
             ' layout.
-            Me.TLPState.RowStyles(7).Height = 0
-            Me.LabelLicense.Visible = False
+            Me.tlpLicense.RowStyles(7).Height = 0
+            Me.ulblLicenseType.Visible = False
         End If
 
-        If Not String.IsNullOrWhiteSpace(Me.m_NativeWindow.Title) Then
-            Me.LabelPlatformTitle.Text = Me.m_NativeWindow.Title
-            If Not String.IsNullOrWhiteSpace(Me.m_NativeWindow.Description) Then
-                Me.LabelPlatformDescription.Text = Me.m_NativeWindow.Description
+        If Not String.IsNullOrWhiteSpace(Me.DjR1Ply90r.Name) Then
+            Me.ulbl3rdPatryName.Text = Me.DjR1Ply90r.Name
+            If Not String.IsNullOrWhiteSpace(Me.DjR1Ply90r.Version) Then
+                Me.ulbl3rdPartyVersion.Text = Me.DjR1Ply90r.Version
             End If
-            If Me.m_NativeWindow.Logo IsNot Nothing Then
-                Me.PictureBoxPlatformLogo.Image = Me.m_NativeWindow.Logo
+            If Me.DjR1Ply90r.Image IsNot Nothing Then
+                Me.pb3rdPartyLogo.Image = Me.DjR1Ply90r.Image
             End If
         Else
             ' The header grows by the platform panel's height, so the dialog keeps its total
             ' height when that panel is hidden.
-            Me.PanelHeader.Height = Me.PanelHeader.Height + Me.PanelPlatform.Height
-            Me.PanelPlatform.Visible = False
+            Me.PanelTop.Height = Me.PanelTop.Height + Me.panel3rdParty.Height
+            Me.panel3rdParty.Visible = False
         End If
 
         ' The lookup maps assembly name to company name and is shared by the platform and add-on
@@ -54,7 +54,7 @@ Partial Public Class AboutDialog
         Dim strCodeBase As New Dictionary(Of String, String)(1)
 
         Try
-            Me.m_AssemblyInfoLoader.Rows.Clear()
+            Me.UltraDataSource6.Rows.Clear()
             For Each lAssembly As Assembly In My.Application.Info.LoadedAssemblies
 
 
@@ -78,7 +78,7 @@ Partial Public Class AboutDialog
                     ' throws counts as blank.
                     If Not String.IsNullOrWhiteSpace(lAsmString) Then
 
-                        Dim lDataRow As UltraDataRow = Me.m_AssemblyInfoLoader.Rows.Add()
+                        Dim lDataRow As UltraDataRow = Me.UltraDataSource6.Rows.Add()
                         lDataRow.Item(SIMPLEBIM_TLP_NAME_KEY) = asmInfo.AssemblyName
                         lDataRow.Item(SIMPLEBIM_TLP_DESCRIPTION_KEY) = asmInfo.Description
                         lDataRow.Item(SIMPLEBIM_TLP_COPYRIGHT_KEY) = asmInfo.CompanyName
@@ -110,7 +110,7 @@ Partial Public Class AboutDialog
                                     If TypeOf lServiceContractDebuggableAttribute Is DebuggableAttribute AndAlso CType(lServiceContractDebuggableAttribute, DebuggableAttribute).IsJITOptimizerDisabled Then
                                         ' The grid row is found by the data row's index, so rows
                                         ' must stay in the order they were added.
-                                        Me.UltraGridAssemblies.Rows(lDataRow.Index).Appearance.ForeColor = Color.Red
+                                        Me.ugAssemblies.Rows(lDataRow.Index).Appearance.ForeColor = Color.Red
                                         Exit For
                                     End If
                                 Next
@@ -132,46 +132,46 @@ Partial Public Class AboutDialog
 
         'Load Datasources
         Try
-            Me.m_PlatformInfoLoader.Rows.Clear()
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.CubifierInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.DecubifierInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.LayerInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.TemplateInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.PaletteInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.ModelViewInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
-            UpdateFromModuleInfoCollection(Me.m_ModuleLoader.WorkspaceInfoCollection(False), strCodeBase, Me.m_PlatformInfoLoader)
+            Me.UltraDataSource7.Rows.Clear()
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.CubifierInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.DecubifierInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.LayerInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.TemplateInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.PaletteInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.ModelViewInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.WorkspaceInfoCollection(False), strCodeBase, Me.UltraDataSource7)
         Catch lException As Exception
             AboutDialog_ExceptionOccured(SIMPLEBIM_TLP_EXCEPTION_PLATFORM_STAGE, String.Format(SIMPLEBIM_TLP_EXCEPTION_PLATFORM_FORMAT, lException.Message))
         End Try
 
         Try
-            Me.m_ModuleInfoLoader.Rows.Clear()
-            UpdateModuleFromModuleInfoCollection(Me.m_ModuleLoader.DesktopAddonInfoCollection(False), strCodeBase, Me.m_ModuleInfoLoader)
+            Me.UltraDataSource8.Rows.Clear()
+            UpdateModuleFromModuleInfoCollection(Me.mnP1oBCCg6.DesktopAddonInfoCollection(False), strCodeBase, Me.UltraDataSource8)
         Catch lException As Exception
             AboutDialog_ExceptionOccured(SIMPLEBIM_TLP_EXCEPTION_MODULE_STAGE, String.Format(SIMPLEBIM_TLP_EXCEPTION_MODULE_FORMAT, lException.Message))
         End Try
 
 
         ' The modules tab is shown only when at least one add-on module was loaded.
-        Me.UltraTabControlAbout.Tabs(SIMPLEBIM_TLP_MODULES_TAB_KEY).Visible = (Me.m_ModuleInfoLoader.Rows.Count > 0)
+        Me.utcInfo.Tabs(SIMPLEBIM_TLP_MODULES_TAB_KEY).Visible = (Me.UltraDataSource8.Rows.Count > 0)
 
-        Me.LabelVersion.Text = Core.Application.ProductName & SIMPLEBIM_TLP_VERSION_SEPARATOR & Core.Application.VersionText
+        Me.ulblApplicationVersion.Text = Core.Application.Name & SIMPLEBIM_TLP_VERSION_SEPARATOR & Core.Application.Version.RawVersion
         If Not String.IsNullOrEmpty(Core.Application.Edition) Then
-            Me.LabelVersion.Text = Me.LabelVersion.Text & SIMPLEBIM_TLP_VERSION_SEPARATOR & Core.Application.Edition
+            Me.ulblApplicationVersion.Text = Me.ulblApplicationVersion.Text & SIMPLEBIM_TLP_VERSION_SEPARATOR & Core.Application.Edition
         End If
-        If Platform.Architecture = Platform.ArchitectureType.X64 Then
-            Me.LabelVersion.Text = Me.LabelVersion.Text & SIMPLEBIM_TLP_X64_SUFFIX
+        If Environment.Is64BitProcess Then
+            Me.ulblApplicationVersion.Text = Me.ulblApplicationVersion.Text & SIMPLEBIM_TLP_X64_SUFFIX
         Else
-            Me.LabelVersion.Text = Me.LabelVersion.Text & SIMPLEBIM_TLP_X86_SUFFIX
+            Me.ulblApplicationVersion.Text = Me.ulblApplicationVersion.Text & SIMPLEBIM_TLP_X86_SUFFIX
         End If
 
-        Me.LabelMemory.Text = FormatBytes(CLng(My.Computer.Info.TotalPhysicalMemory))
+        Me.ulblMemory.Text = Core.Application.MemoryToString(CLng(My.Computer.Info.TotalPhysicalMemory))
         Me.LabelProcessor.Text = GetWMIProperty()
         ' Closing is blocked until loading has finished.
         Me.m_PreventClosing = False
         Me.PanelLoading.Visible = False
         Me.LabelLoading.Visible = False
-        Me.LabelOperatingSystem.Text = My.Computer.Info.OSFullName
+        Me.ulblOS.Text = My.Computer.Info.OSFullName
     End Sub
 
     ''' <summary>
@@ -204,7 +204,7 @@ Partial Public Class AboutDialog
 
         For Each mod_Info As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleInfo In mod_Info_Coll
 
-            Dim assemblyName As String = Belritro.Simplebim.Developer.Desktop.Frame.DockFrame.Get_Assembly_File_Path_If_Exists(mod_Info.Assembly)
+            Dim assemblyName As String = GetAssemblyFilePath(mod_Info.Assembly)
             Dim lModuleData As UltraDataRow = moduleData.Rows.Add()
             lModuleData(SIMPLEBIM_TLP_GUID_KEY) = Belritro.Simplebim.Developer.Desktop.Frame.AboutDialog.GetGUID(mod_Info)
             lModuleData(SIMPLEBIM_TLP_NAME_KEY) = mod_Info.Name
@@ -212,7 +212,7 @@ Partial Public Class AboutDialog
             lModuleData(SIMPLEBIM_TLP_CODEBASE_KEY) = mod_Info.Type.ToString
             ' Here the SM4 check is the reverse of the assembly tab: SM4 modules show the standard
             ' version string, others show the raw version.
-            If TryGetCodeBaseValue(strCodeBase, assemblyName, reg_FilePath) Then
+            If strCodeBase.TryGetValue(assemblyName, reg_FilePath) Then
                 lModuleData(SIMPLEBIM_TLP_COPYRIGHT_KEY) = reg_FilePath
                 If reg_FilePath = CodeBase.SM4 Then
                     lModuleData(SIMPLEBIM_TLP_VERSION_KEY) = mod_Info.Version.ToString()
@@ -238,27 +238,27 @@ Partial Public Class AboutDialog
         For Each mod_Info As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleInfo In mod_Info_Coll
 
 
-            Dim assembly_Path As String = Belritro.Simplebim.Developer.Desktop.Frame.DockFrame.Get_Assembly_File_Path_If_Exists(mod_Info.Assembly)
+            Dim assembly_Path As String = GetAssemblyFilePath(mod_Info.Assembly)
             Dim moduleData_ParentDataRow As UltraDataRow = moduleData.Rows.Add()
             moduleData_ParentDataRow(SIMPLEBIM_TLP_NAME_KEY) = mod_Info.Name
             moduleData_ParentDataRow(SIMPLEBIM_TLP_LOCALCODEBASE_KEY) = assembly_Path
             moduleData_ParentDataRow(SIMPLEBIM_TLP_VERSION_KEY) = mod_Info.Version.ToString()
 
-            If TryGetCodeBaseValue(strCodeBase, assembly_Path, assemblyName) Then
+            If strCodeBase.TryGetValue(assembly_Path, assemblyName) Then
                 moduleData_ParentDataRow(SIMPLEBIM_TLP_COPYRIGHT_KEY) = assemblyName
             End If
 
             Dim moduleData_ChildDataRowCollection As UltraDataRowsCollection = moduleData_ParentDataRow.GetChildRows(SIMPLEBIM_TLP_MODULE_RELATIONSHIP)
 
-            Dim module_Info As IDesktopAddonModule = Me.m_ModuleLoader.GetDesktopAddon(mod_Info.Guid)
+            Dim module_Info As IDesktopAddonModule = Me.mnP1oBCCg6.GetDesktopAddon(mod_Info.Guid)
             If module_Info.Modules IsNot Nothing Then
                 For Each lChildModuleGuid As Guid In module_Info.Modules
-                    Dim lChildModule As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleInfo = Me.m_ModuleLoader.GetModuleInfo(lChildModuleGuid)
+                    Dim lChildModule As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleInfo = Me.mnP1oBCCg6.GetModuleInfo(lChildModuleGuid)
                     ' Child GUIDs that resolve to no module info are skipped without a row.
                     If (lChildModule IsNot Nothing) Then
 
 
-                        assembly_Path = Belritro.Simplebim.Developer.Desktop.Frame.DockFrame.Get_Assembly_File_Path_If_Exists(lChildModule.Assembly)
+                        assembly_Path = GetAssemblyFilePath(lChildModule.Assembly)
                         ' The parent variable is reused for the child row. The child collection
                         ' was taken before this loop, so the parent row itself is not changed.
                         moduleData_ParentDataRow = moduleData_ChildDataRowCollection.Add()

@@ -1,7 +1,9 @@
 ' AboutDialog's InitializeComponent, which no fragment holds (AboutDialog.3's constructor calls it): written
 ' from the controls AboutDialog.vb, .designer and .2.Designer declare, wired to the handlers of the joined
 ' Lorrevan AboutDialog (close, copy to clipboard, release borrowed licence) and showing its
-' large-address-aware check. udsNetworkLicenses, which CopyToClipboard reads, is declared nowhere else.
+' large-address-aware check. udsNetworkLicenses, which CopyToClipboard reads, is declared nowhere else. The three
+' grids show the tables AboutDialog.4's load handler fills (UltraDataSource6/7/8: assemblies, platform modules,
+' add-ons with their modules); its processor label and loading panel are declared here.
 Imports Infragistics.Win.Misc
 Imports Infragistics.Win.UltraWinDataSource
 Imports Infragistics.Win.UltraWinTabControl
@@ -10,6 +12,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class AboutDialog
 
     Friend WithEvents udsNetworkLicenses As UltraDataSource
+    Private LabelProcessorCaption, LabelProcessor, LabelLoading As UltraLabel
+    Private PanelLoading As Panel
 
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
@@ -26,6 +30,20 @@ Partial Public Class AboutDialog
         For Each c As String In {"Image", "Expiration", "Borrower"}
             Me.udsNetworkLicenses.Band.Columns.Add(c)
         Next
+        For Each c As String In {"Name", "Description", "Copyright", "Version"}
+            Me.UltraDataSource6.Band.Columns.Add(c)
+        Next
+        For Each c As String In {"Guid", "Name", "LocalCodeBase", "CodeBase", "Copyright", "Version"}
+            Me.UltraDataSource7.Band.Columns.Add(c)
+        Next
+        For Each c As String In {"Name", "LocalCodeBase", "Version", "Copyright"}
+            Me.UltraDataSource8.Band.Columns.Add(c)
+        Next
+        Dim addonModules As New UltraDataBand("Modules")
+        For Each c As String In {"Guid", "Name", "LocalCodeBase", "Version", "Copyright"}
+            addonModules.Columns.Add(c)
+        Next
+        Me.UltraDataSource8.Band.ChildBands.Add(addonModules)
 
         ' Header: logos, application name, version, copyright and core/frame versions.
         Me.PanelTop = New Panel With {.Dock = DockStyle.Top, .Height = 96}
@@ -58,8 +76,11 @@ Partial Public Class AboutDialog
         Me.tlpLicense.Controls.Add(Me.ulblLicenseDescription) : Me.tlpLicense.SetColumnSpan(Me.ulblLicenseDescription, 2)
         Me.tlpLicense.Controls.AddRange(New Control() {Me.ulblLicenseKeyLabel, Me.ulblLicenseKey, Me.ulblLicenseHolderNameLabel, Me.ulblLicenseHolderName,
             Me.ulblLicenseHolderCompanyLabel, Me.ulblLicenseHolderCompany, Me.ulblLicenseHolderEMailLabel, Me.ulblLicenseHolderEMail,
-            Me.ulblLicenseHolderPhoneLabel, Me.ulblLicenseHolderPhone, Me.ulblLicenseTypeLabel, Me.ulblLicenseType,
+            Me.ulblLicenseTypeLabel, Me.ulblLicenseType, Me.ulblLicenseHolderPhoneLabel, Me.ulblLicenseHolderPhone,
             Me.uchkBorrowNetworkLicense, Me.cmdReleaseBorrowLicense})
+        For i As Integer = 0 To 9
+            Me.tlpLicense.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+        Next
 
         ' System information page.
         Me.UltraLabel3 = NewLabel("UltraLabel3", "Memory") : Me.ulblMemory = NewLabel("ulblMemory", "")
@@ -67,17 +88,19 @@ Partial Public Class AboutDialog
         Me.UltraLabel5 = NewLabel("UltraLabel5", "Graphics cards") : Me.ulblGraphicsCardsValue = NewLabel("ulblGraphicsCardsValue", "")
         Me.ulblLargeAddressAwareLabel = NewLabel("ulblLargeAddressAwareLabel", "Large address aware") : Me.ulblLargeAddressAwareValue = NewLabel("ulblLargeAddressAwareValue", "")
         Me.ulblCurrentCulture = NewLabel("ulblCurrentCulture", "Current culture") : Me.ulblCurrentCultureValue = NewLabel("ulblCurrentCultureValue", "")
+        Me.LabelProcessorCaption = NewLabel("LabelProcessorCaption", "Processor") : Me.LabelProcessor = NewLabel("LabelProcessor", "")
         Me.tlpSystemInformation = New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2, .AutoScroll = True}
         Me.tlpSystemInformation.Controls.AddRange(New Control() {Me.UltraLabel3, Me.ulblMemory, Me.UltraLabel4, Me.ulblOS, Me.UltraLabel5, Me.ulblGraphicsCardsValue,
-            Me.ulblLargeAddressAwareLabel, Me.ulblLargeAddressAwareValue, Me.ulblCurrentCulture, Me.ulblCurrentCultureValue})
+            Me.ulblLargeAddressAwareLabel, Me.ulblLargeAddressAwareValue, Me.ulblCurrentCulture, Me.ulblCurrentCultureValue,
+            Me.LabelProcessorCaption, Me.LabelProcessor})
 
         ' Grids of assemblies, modules and add-ons.
-        Me.ugAssemblies = New Infragistics.Win.UltraWinGrid.UltraGrid With {.Dock = DockStyle.Fill, .Name = "ugAssemblies", .DataSource = Me.udsAssemblies}
-        Me.ugModules = New Infragistics.Win.UltraWinGrid.UltraGrid With {.Dock = DockStyle.Fill, .Name = "ugModules", .DataSource = Me.udsModules}
-        Me.ugAddons = New Infragistics.Win.UltraWinGrid.UltraGrid With {.Dock = DockStyle.Fill, .Name = "ugAddons", .DataSource = Me.udsAddons}
+        Me.ugAssemblies = New Infragistics.Win.UltraWinGrid.UltraGrid With {.Dock = DockStyle.Fill, .Name = "ugAssemblies", .DataSource = Me.UltraDataSource6}
+        Me.ugModules = New Infragistics.Win.UltraWinGrid.UltraGrid With {.Dock = DockStyle.Fill, .Name = "ugModules", .DataSource = Me.UltraDataSource7}
+        Me.ugAddons = New Infragistics.Win.UltraWinGrid.UltraGrid With {.Dock = DockStyle.Fill, .Name = "ugAddons", .DataSource = Me.UltraDataSource8}
 
         ' Third-party panel.
-        Me.panel3rdParty = New Panel With {.Dock = DockStyle.Bottom, .Height = 48, .Visible = False}
+        Me.panel3rdParty = New Panel With {.Dock = DockStyle.Bottom, .Height = 48}
         Me.pb3rdPartyLogo = New PictureBox With {.Dock = DockStyle.Left, .Width = 48, .SizeMode = PictureBoxSizeMode.Zoom}
         Me.ulbl3rdPatryName = NewLabel("ulbl3rdPatryName", "") : Me.ulbl3rdPartyVersion = NewLabel("ulbl3rdPartyVersion", "")
         Me.ulbl3rdPartyVersion.Dock = DockStyle.Bottom
@@ -102,10 +125,15 @@ Partial Public Class AboutDialog
         Me.ucmdClose = New UltraButton With {.Name = "ucmdClose", .Text = "Close", .Dock = DockStyle.Right, .Width = 90, .DialogResult = DialogResult.Cancel}
         Me.Panel1.Controls.AddRange(New Control() {Me.UltraLabel1, Me.UltraLabel2, Me.ucmdCopy, Me.ucmdClose})
 
+        Me.PanelLoading = New Panel With {.Dock = DockStyle.Fill}
+        Me.LabelLoading = NewLabel("LabelLoading", "Loading...")
+        Me.PanelLoading.Controls.Add(Me.LabelLoading)
         Me.PanelMain = New Panel With {.Dock = DockStyle.Fill}
         Me.tlpMain = New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 1, .RowCount = 1}
         Me.tlpMain.Controls.Add(Me.PanelLicense)
         Me.PanelMain.Controls.Add(Me.tlpMain)
+        Me.PanelMain.Controls.Add(Me.PanelLoading)
+        Me.PanelLoading.BringToFront()
 
         AddHandler Me.ucmdClose.Click, AddressOf Me.CloseButton_Click
         AddHandler Me.ucmdCopy.Click, AddressOf Me.CopyToClipboard

@@ -254,6 +254,8 @@ Namespace Infragistics.Win.UltraWinToolbars
     Public Class PopupMenuSettings
         Public Property ShowToolTips As DefaultableBoolean
         Public Property LabelDisplayStyle As LabelMenuDisplayStyle
+        Public Property ShowIconArea As DefaultableBoolean
+        Public Property SideStripVisible As DefaultableBoolean
     End Class
 
     Public Class PopupMenuTool
@@ -471,6 +473,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property Text As String
         Public Property Visible As Boolean = True
         Public Property DockedPosition As DockedPosition
+        Public ReadOnly Property Settings As New PopupMenuSettings
         Public ReadOnly Property NonInheritedTools As NonInheritedTools
         Public ReadOnly Property Tools As ToolsCollection
             Get
@@ -766,6 +769,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property HideToolbars As Boolean
         Public Property AllowCustomize As Boolean = True
         Public Property LockToolbars As Boolean
+        Public Property ShowToolTips As Boolean = True
         Public Property AlwaysShowMenusExpanded As Boolean
         Public ReadOnly Property OptionSets As New OptionSetCollection
         Public Property Enabled As Boolean

@@ -133,7 +133,7 @@ Partial Public Class IncludeExcludeEngine
             ' The cache is shared by every instance and is looked up again when the cube argument
             ' does not hold the cached classification (another cube). The four properties below
             ' follow the same rule.
-            If _includedClassificationShared Is Nothing OrElse cube.Classifications.Item(_includedClassificationShared.Key.Value) IsNot _includedClassificationShared Then
+            If _includedClassificationShared Is Nothing OrElse cube.Classifications.Item(_includedClassificationShared.Key) IsNot _includedClassificationShared Then
                 _includedClassificationShared = Classifications.GetClassificationIdentity(CubeIdentityNames.Included, cube)
             End If
             Return _includedClassificationShared
@@ -142,7 +142,7 @@ Partial Public Class IncludeExcludeEngine
 
     Public Shared ReadOnly Property ExcludedClassification(cube As Cube) As SemanticClassification
         Get
-            If _excludedClassificationShared Is Nothing OrElse cube.Classifications.Item(_excludedClassificationShared.Key.Value) IsNot _excludedClassificationShared Then
+            If _excludedClassificationShared Is Nothing OrElse cube.Classifications.Item(_excludedClassificationShared.Key) IsNot _excludedClassificationShared Then
                 _excludedClassificationShared = Classifications.GetClassificationIdentity(CubeIdentityNames.Excluded, cube)
             End If
             Return _excludedClassificationShared
@@ -151,7 +151,7 @@ Partial Public Class IncludeExcludeEngine
 
     Public Shared ReadOnly Property NotDecidedYetClassification(cube As Cube) As SemanticClassification
         Get
-            If _notDecidedYetClassificationShared Is Nothing OrElse cube.Classifications.Item(_notDecidedYetClassificationShared.Key.Value) IsNot _notDecidedYetClassificationShared Then
+            If _notDecidedYetClassificationShared Is Nothing OrElse cube.Classifications.Item(_notDecidedYetClassificationShared.Key) IsNot _notDecidedYetClassificationShared Then
                 _notDecidedYetClassificationShared = Classifications.GetClassificationIdentity(CubeIdentityNames.NotDecidedYet, cube)
             End If
             Return _notDecidedYetClassificationShared
@@ -160,7 +160,7 @@ Partial Public Class IncludeExcludeEngine
 
     Public Shared ReadOnly Property IncludedContainerClassification(cube As Cube) As SemanticClassification
         Get
-            If _includedContainerClassificationShared Is Nothing OrElse cube.Classifications.Item(_includedContainerClassificationShared.Key.Value) IsNot _includedContainerClassificationShared Then
+            If _includedContainerClassificationShared Is Nothing OrElse cube.Classifications.Item(_includedContainerClassificationShared.Key) IsNot _includedContainerClassificationShared Then
                 _includedContainerClassificationShared = Classifications.GetClassificationIdentity(CubeIdentityNames.IncludedContainer, cube)
             End If
             Return _includedContainerClassificationShared
@@ -169,7 +169,7 @@ Partial Public Class IncludeExcludeEngine
 
     Public Shared ReadOnly Property ExcludedContainerClassification(cube As Cube) As SemanticClassification
         Get
-            If _excludedContainerClassificationShared Is Nothing OrElse cube.Classifications.Item(_excludedContainerClassificationShared.Key.Value) IsNot _excludedContainerClassificationShared Then
+            If _excludedContainerClassificationShared Is Nothing OrElse cube.Classifications.Item(_excludedContainerClassificationShared.Key) IsNot _excludedContainerClassificationShared Then
                 _excludedContainerClassificationShared = Classifications.GetClassificationIdentity(CubeIdentityNames.ExcludedContainer, cube)
             End If
             Return _excludedContainerClassificationShared

@@ -231,6 +231,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
         Public ReadOnly Property Key As String
         Public Property AllowAllUp As Boolean = True
+        Public Property SelectedTool As StateButtonTool
     End Class
 
     Public Class OptionSetCollection
@@ -243,11 +244,18 @@ Namespace Infragistics.Win.UltraWinToolbars
             Add(o)
             Return o
         End Function
+        ''' <summary>Adds a set and returns its index.</summary>
+        Public Overloads Function Add(allowAllUp As Boolean, key As String) As Integer
+            Add(key).AllowAllUp = allowAllUp
+            Return Count - 1
+        End Function
     End Class
 
     Public Class PopupMenuSettings
         Public Property ShowToolTips As DefaultableBoolean
         Public Property LabelDisplayStyle As LabelMenuDisplayStyle
+        Public Property ShowIconArea As DefaultableBoolean
+        Public Property SideStripVisible As DefaultableBoolean
     End Class
 
     Public Class PopupMenuTool
@@ -465,6 +473,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property Text As String
         Public Property Visible As Boolean = True
         Public Property DockedPosition As DockedPosition
+        Public ReadOnly Property Settings As New PopupMenuSettings
         Public ReadOnly Property NonInheritedTools As NonInheritedTools
         Public ReadOnly Property Tools As ToolsCollection
             Get
@@ -760,6 +769,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property HideToolbars As Boolean
         Public Property AllowCustomize As Boolean = True
         Public Property LockToolbars As Boolean
+        Public Property ShowToolTips As Boolean = True
         Public Property AlwaysShowMenusExpanded As Boolean
         Public ReadOnly Property OptionSets As New OptionSetCollection
         Public Property Enabled As Boolean

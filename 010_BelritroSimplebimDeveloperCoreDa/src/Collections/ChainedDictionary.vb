@@ -345,7 +345,6 @@ Namespace Collections
         End Sub
 
         Public Sub New()
-            ' A threshold of 0 would hand every entry on to a new link, without end.
             ChainThreshold = GetMaxTableSize()
             BucketLength = New Dictionary(Of TKey, TValue)
             SetThreshold = False

@@ -13,4 +13,20 @@ Public Class ToolsTests
         Assert.Equal(String.Empty, Tools.GetMD5(file & ".missing", False))
     End Sub
 
+    ' A template module of the build is found by its name in any letter case and by its GUID.
+    <Fact>
+    Public Sub ToolIsFoundByNameOrGuid()
+        Dim loader As New Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleLoader()
+        loader.Load(New List(Of String), New List(Of String))
+        Dim info = loader.TemplateInfoCollection.First()
+        Dim tool As Belritro.Simplebim.Developer.Core.DataCube.Layers.ITemplateModule = Nothing
+
+        Assert.True(Tools.TryGetToolByNameOrGuid(" " & info.Name.ToUpperInvariant() & " ", loader, tool))
+        Assert.Equal(info.Guid, tool.Guid)
+        tool = Nothing
+        Assert.True(Tools.TryGetToolByNameOrGuid(info.Guid.ToString(), loader, tool))
+        Assert.Equal(info.Guid, tool.Guid)
+        Assert.False(Tools.TryGetToolByNameOrGuid(Guid.NewGuid().ToString(), loader, tool))
+    End Sub
+
 End Class

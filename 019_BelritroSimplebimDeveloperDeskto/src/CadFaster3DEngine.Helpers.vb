@@ -21,6 +21,21 @@ Partial Public Class CadFaster3DEngine
         _viewPorts = New Dictionary(Of Integer, ICF_ViewPort)
         _cameras = New Dictionary(Of Integer, BelritroCamera)
         _rotationCenterPoints = New Dictionary(Of Integer, Double())
+        _hoverPoint = New Double(2) {}
+        _lastMousePoint = New Double(2) {}
+        ' Per viewport (at most 10): the shift between model and viewer coordinates, the model's
+        ' geometry offset that the bridge takes off every exported translation; picked positions
+        ' start at zero, as reloadModel sets them.
+        Dim x, y, z As Double
+        CadFasterBridge.defineOffset(hostPalette.ModelPlayer.ActiveModel, x, y, z)
+        _modelOffsets = New Vector3(9) {}
+        _viewportOffsets = New Vector3(9) {}
+        mPickedPositions = New Vector3(9) {}
+        For viewport As Integer = 0 To 9
+            _modelOffsets(viewport) = New Vector3(x, y, z)
+            _viewportOffsets(viewport) = New Vector3(x, y, z)
+            mPickedPositions(viewport) = New Vector3()
+        Next
     End Sub
 
     ''' <summary>

@@ -13,6 +13,7 @@ Namespace Geometry3D
 
     <CLSCompliant(False)>
     Partial Public Class Bucket3D
+        Implements IDisposable
 
 #Region "Constructor"
 
@@ -61,7 +62,7 @@ Namespace Geometry3D
         ''' model view, the engine or the actor sets alive. Any member that reads the actor sets or
         ''' colours afterwards meets Nothing.
         ''' </summary>
-        Public Sub Unload()
+        Public Sub Unload() Implements IDisposable.Dispose
             ' remove reference to modelview to improve performance
             ' in Engine3D.ReleaseReferences in cases where the modelview gets gargabe collected already
             ' but still tons of geometry is left in bucket referencing moldelview. Unloading of

@@ -58,7 +58,15 @@ Namespace Geometry3D
 
 
 
-
+        ''' <summary>
+        ''' The engine has the model in its viewer and is ready for use: the palette builds its buckets
+        ''' on it (GetBasicSetting, one per viewport) and reports the model loaded.
+        ''' </summary>
+        Private Sub Engine3D_readyForUse() Handles _engine3D.readyForUse
+            ModelReady = True
+            GetBasicSetting()
+            raiseModelLoaded()
+        End Sub
 #End Region
 
 

@@ -235,9 +235,9 @@ Public Class ModuleLoader : Inherits Core.Runtime.Loader.ModuleLoader
     Private Function GetModuleInfoCollection(ByVal collection As ModuleInfoCollection, ByVal includeDisabled As Boolean) As ObjectModel.ReadOnlyCollection(Of ModuleInfo)
         Dim result As ObjectModel.ReadOnlyCollection(Of ModuleInfo)
         If includeDisabled Then
-            ' ReadOnlyCollection wraps the live collection, so later additions show through; the
-            ' filtered branch below returns a snapshot instead.
-            result = New ObjectModel.ReadOnlyCollection(Of ModuleInfo)(collection)
+            ' The collection holds the desktop infos under the core info type: a snapshot of them, as
+            ' the filtered branch below returns.
+            result = New ObjectModel.ReadOnlyCollection(Of ModuleInfo)(collection.Cast(Of ModuleInfo)().ToList())
         Else
             Dim enabledInfos As New List(Of ModuleInfo)
             For Each item As ModuleInfo In collection

@@ -11,9 +11,9 @@ Public Class LoaderTests
         Dim loader As New ModuleLoader()
         loader.Load(NoNames, NoNames)
 
-        ' BasicObjectColorsLayer had an empty Guid (FlatLayer and FlatSpecialLayer, which had the all-zero
-        ' one, join the list once they build).
-        For Each name As String In {"BasicObjectColorsLayer", "FlatColumnLayer", "JumpLayer", "OpenLayer", "PlainLayer"}
+        ' BasicObjectColorsLayer had an empty Guid, FlatLayer and FlatSpecialLayer the all-zero one.
+        For Each name As String In {"BasicObjectColorsLayer", "FlatColumnLayer", "JumpLayer", "OpenLayer", "PlainLayer",
+                                    "FlatLayer", "FlatSpecialLayer"}
             Dim info As ModuleInfo = Assert.Single(loader.LayerInfoCollection.Where(Function(i) i.Type.Name = name))
             Assert.Equal(name, loader.GetLayer(info.Guid).GetType().Name)
         Next

@@ -337,6 +337,7 @@ Namespace Collections
 #End Region
 
         Public Sub New(ByVal ChainThreshold As Integer)
+            ' FindMinLargerProd splits against the field, so it holds the largest link size first.
             Me.ChainThreshold = GetMaxTableSize()
             Me.ChainThreshold = FindMinLargerProd(ChainThreshold)
             BucketLength = New Dictionary(Of TKey, TValue)

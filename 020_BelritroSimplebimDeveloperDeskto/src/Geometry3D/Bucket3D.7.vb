@@ -44,13 +44,7 @@ Namespace Geometry3D
         End Sub
 
 
-        Friend Sub setPeeling(ByRef actorKeys As ActorKeyValueCollection)
-            Iw3d.setPeeling(actorKeys)
-        End Sub
 
-        Friend Sub setIsolationMode(ByRef actorKeys As ActorKeyValueCollection)
-            Iw3d.setIsolationMode(actorKeys)
-        End Sub
 
 
         Public Sub setTransformation(viewport As Integer, id As Integer, x As Double, y As Double, z As Double)
@@ -111,7 +105,7 @@ Namespace Geometry3D
                 ' Peeled actors are skipped. Only actors that pass ActorFilter and are not yet in
                 ' _HiddenList are added there, restyled and made visible.
                 If Not _peelBucket.Contains(buba) Then
-                    If Me.ActorFilter.Contains(buba) Then
+                    If Me.Included.Contains(buba) Then
                         If Not _HiddenList.Contains(buba) Then
                             _HiddenList.Add(buba)
                             newList.Add(buba)
@@ -124,7 +118,7 @@ Namespace Geometry3D
 
             ' Records just the actors this call made visible, so undo affects only those. The item
             ' is added even when the list is empty.
-            _FilteredBucket.addRewindItem(New RewindItem(Me, newList, VisualizationType.addToIsolation))
+            _rewinder.add(New RewindItem(Me, newList, VisualizationType.addToIsolation))
         End Sub
 
         Public Sub Peel()
@@ -163,25 +157,6 @@ Namespace Geometry3D
         End Sub
 
 
-        Public Sub revealPeeledInViewport()
-            Dim newList As New ActorKeyValueCollection
-
-            ' Unlike ShowAll, this does not skip _peelBucket, so peeled actors that pass
-            ' ActorFilter are made visible again.
-            For Each volovBuba As Integer In Me._ActorList
-                If Not _HiddenList.Contains(volovBuba) Then
-                    If Me.ActorFilter.Contains(volovBuba) Then
-                        _HiddenList.Add(volovBuba)
-                        newList.Add(volovBuba)
-                        Me.ApplyProperties(volovBuba)
-                        setVisibility(volovBuba, True)
-                    End If
-                End If
-            Next
-
-            _FilteredBucket.addRewindItem(New RewindItem(Me, newList, VisualizationType.addToIsolation))
-
-        End Sub
 
 
         ''' <summary>
@@ -264,7 +239,7 @@ Namespace Geometry3D
             Me.AddToSelection(newAddBucket, False)
 
             If newAddBucket.Count > 0 Or newRemoveBucket.Count > 0 Then
-                _FilteredBucket.addRewindItem(New RewindItem(Me, newRemoveBucket, newAddBucket, VisualizationType.setSelection))
+                _rewinder.add(New RewindItem(Me, newRemoveBucket, newAddBucket, VisualizationType.setSelection))
             End If
 
         End Sub

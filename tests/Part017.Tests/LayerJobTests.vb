@@ -1,0 +1,49 @@
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
+Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Layers
+Imports Xunit
+Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
+
+' The IFC4 layers run on a model whose tables part 013's table builders made, as after an import.
+Public Class LayerJobTests
+
+    Private Shared Function NewIfc4Model() As Model
+        Application.Version = New Version(New System.Version(1, 2, 3, 4))
+        Dim model As Model = New Cube().Models.Add()
+        Tables.AddTables(model, Tables.GetTableTypeDictionary(TableType.FullAccess, False), False)
+        Return model
+    End Function
+
+    <Fact>
+    Public Sub BelritroIdentitiesLayerGivesTheIfcTablesTheirIdentities()
+        Dim model As Model = NewIfc4Model()
+
+        Call New AddBelritroIdentitiesLayer().Process(model)
+
+        Dim classification As Identification.IdentityBase = DC.Identities.GetIdentity(TextIDs.Classification, model.Cube)
+        Assert.True(model.Tables(Libraries.IFC4.Constants.IfcTableIds.Classification).Identities.Contains(classification.Key))
+    End Sub
+
+    ' Tables and attribute columns of the benchmark classification get natural-language identities.
+    <Fact>
+    Public Sub NaturalLanguageLayerNamesBenchmarkTablesAndTheirColumns()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim benchmark = model.Cube.Classifications.Add("Belritro.simplebim.Entity.Benchmark", "Benchmark", "", source)
+        model.Cube.Classifications.Add("IFC4", "IFC4", "", source)
+        Dim wall As Table = model.Tables(EntityKeys.IfcWall)
+        wall.Classifications.Add(benchmark)
+        Dim column As ColumnBase = wall.Columns.Add(model.Cube.Identities.Add("Tag", "Tag"), DataModel.Columns.ColumnType.String)
+        column.Classifications.Add(benchmark)
+        Dim columnIdentities As Integer = column.Identities.Count
+
+        Dim layer As New Belritro.simplebim.Developer.Core.Modules.IFC4Layers.IFCNaturalLanguageLayer()
+        layer.Process(model)
+
+        Assert.True(wall.Identities.Contains(Identities.GetNaturalLanguageEntityIdentity(wall.Name, model.Cube).Key))
+        Assert.Equal(columnIdentities + 1, column.Identities.Count)
+    End Sub
+
+End Class

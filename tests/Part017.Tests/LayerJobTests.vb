@@ -46,4 +46,20 @@ Public Class LayerJobTests
         Assert.Equal(columnIdentities + 1, column.Identities.Count)
     End Sub
 
+    ' A model with the Identifier table gets the basic object colours as 3D appearances of its cube;
+    ' the layer runs in a layer stack of its own, as LayerLoader runs each layer.
+    <Fact>
+    Public Sub BasicObjectColorsLayerRegistersTheObjectColours()
+        Dim model As Model = NewIfc4Model()
+        model.Tables.Add(model.Cube.Identities.Add("Identifier", "Identifier"))
+
+        Dim stack As New Layers.LayerStack()
+        stack.Add(New IFCBasicObjectColorsLayer())
+        stack.ApplyToOriginal(model)
+
+        For Each name As String In {"Store", "Surface", "Line", "Families", "Space"}
+            Assert.True(model.Cube.Appearances3D.ContainsKey(name), name)
+        Next
+    End Sub
+
 End Class

@@ -62,4 +62,37 @@ Public Class LayerJobTests
         Next
     End Sub
 
+    ' The flat project table gets the responsible actor's organisation and person columns and the
+    ' column its actors' address coordinates go to.
+    <Fact>
+    Public Sub SpatialElementsTemplateAddsTheProjectActorColumns()
+        Dim model As Model = NewIfc4Model()
+        Dim project As Table = model.Tables.Add(model.Cube.Identities.Add("Project", "Project"))
+        project.Rows.Add()
+        ' The flat layer's actor identities, which the template reads the project's actors by.
+        For Each name As String In {"Actors", "Actor", "ActorType", "Address", "Coordinates"}
+            model.Cube.Identities.Add(name, name)
+        Next
+        Dim columns As Integer = project.Columns.Count
+
+        Call New SpatialElementsTemplate().Apply(NewView(model))
+
+        Assert.Equal(columns + 3, project.Columns.Count)
+    End Sub
+
+    Private NotInheritable Class PlainView
+        Inherits DataModelView.ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    Private Shared Function NewView(model As Model) As DataModelView.ModelView
+        Dim view As New PlainView()
+        model.ModelViews.Add(view, Guid.NewGuid())
+        Return view
+    End Function
+
 End Class

@@ -30,4 +30,15 @@ Public Class LayerJobTests
         Assert.True(column.Identities.Contains(Identities.GetPlainAttributeIdentity(wall.Name, column.Name, model).Key))
     End Sub
 
+    ' A model with the IFC product table gets the category colours as 3D appearances of its cube.
+    <Fact>
+    Public Sub BasicObjectColorsLayerRegistersTheCategoryColours()
+        Dim model As Model = NewIfc2x3Model()
+        Dim before As Integer = model.Cube.Appearances3D.Count
+
+        Call New BasicObjectColorsLayer().Process(model)
+
+        Assert.True(model.Cube.Appearances3D.Count >= before + 11)
+    End Sub
+
 End Class

@@ -78,5 +78,19 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 			PropertiesFromRelationMigration(o, t, x, tx, KeyColumn.Height_ProductToServiceRelation, KeyColumn.Height, y, z)
 		End Sub
 
+		Private Sub CleanServiceRelationColumns(o As Model)
+			'Clean unit columns in service relation tables
+			For Each t As Table In o.Tables
+				' Both the table and the column must carry this classification. Reference columns
+				' and columns without units are never cleaned.
+				If t.Classifications.Contains(mThermalTransmittanceClassification) = False Then Continue For
+				For Each col As ColumnBase In t.Columns
+					If col.Classifications.Contains(mThermalTransmittanceClassification) = False Then Continue For
+					If col.IsReferenceColumn Then Continue For
+					If col.HasUnitsDefined Then CleanServiceRelationUnitColumn(col)
+				Next
+			Next
+		End Sub
+
 End Class
 End Namespace

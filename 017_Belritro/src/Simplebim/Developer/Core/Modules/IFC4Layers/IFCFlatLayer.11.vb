@@ -31,9 +31,10 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             _assignCoordinatesToGridAxes = _doGeometryTypes
         End Sub
 
+        ' CleanServiceRelationColumns (IFCFlatLayer.10.OtherVersion.vb) reads a classification field
+        ' that no piece sets, so it is not a part of this step.
         Private Sub buildTypeObjectTable(o As Model)
             SetDefinitionClasses(o)
-            CleanServiceRelationColumns(o)
         End Sub
 
         Private Sub buildAttributes(o As Model)

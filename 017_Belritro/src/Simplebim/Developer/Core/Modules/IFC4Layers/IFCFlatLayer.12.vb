@@ -1,4 +1,3 @@
-Imports System.Runtime.CompilerServices
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
@@ -27,8 +26,8 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Return classifications.Contains(hierarchyKey)
         End Function
 
-        ' CleanServiceRelationColumns / GetFlatUnitTypeColumn: a service relation unit column keeps
-        ' the values as given, without a unit override of its own.
+        ' GetFlatUnitTypeColumn: a service relation unit column keeps the values as given, without a
+        ' unit override of its own.
         Private Shared Sub CleanServiceRelationUnitColumn(ByVal column As ColumnBase)
             If TypeOf column Is MeasureValueColumnBase Then DirectCast(column, MeasureValueColumnBase).RemoveUnitOverride()
         End Sub
@@ -48,14 +47,5 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         End Sub
 
     End Class
-
-    ' CleanServiceRelationColumns reads HasUnitsDefined on any column: only a measure column can
-    ' carry a unit of its own.
-    Friend Module IFCFlatLayerColumnExtensions
-        <Extension()>
-        Friend Function HasUnitsDefined(ByVal column As ColumnBase) As Boolean
-            Return TypeOf column Is MeasureValueColumnBase AndAlso DirectCast(column, MeasureValueColumnBase).HasUnitOverride
-        End Function
-    End Module
 
 End Namespace

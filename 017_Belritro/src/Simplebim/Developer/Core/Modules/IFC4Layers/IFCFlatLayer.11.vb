@@ -37,9 +37,10 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             SetDefinitionClasses(o)
         End Sub
 
+        ' AddAtributIdentities (IFCFlatLayer.2.OtherVersion.vb) reads a classification field that no
+        ' piece sets, so it is not a part of this step.
         Private Sub buildAttributes(o As Model)
             FillInheritanceIdentities(o)
-            AddAtributIdentities(o)
             AddUnits(o)
             SetProjectUnits(o)
             TrimPrefixedIdentityValue(o)

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports Belritro.simplebim.Developer.Core
 Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
+Imports Belritro.simplebim.Developer.Core.Runtime.Loader
 Imports Xunit
 
 ' Cubifier.Prepare, the importer's first step: it opens the file through the IFC engine stand-in and,
@@ -17,6 +18,14 @@ Public Class CubifierTests
             "#3=IFCWALLSTANDARDCASE('3vB2YO$MX4xv5uCqZZG05x',$,'Wall',$,$,$,$,$);", "ENDSEC;", "END-ISO-10303-21;"))
         Return path
     End Function
+
+    <Fact>
+    Public Sub LoaderFindsTheCubifier()
+        Dim loader As New ModuleLoader()
+        loader.Load(New List(Of String), New List(Of String))
+
+        Assert.Single(loader.CubifierInfoCollection, Function(m) TypeOf loader.GetCubifier(m.Guid) Is Cubifier)
+    End Sub
 
     <Fact>
     Public Sub PrepareOnAMissingFileFails()

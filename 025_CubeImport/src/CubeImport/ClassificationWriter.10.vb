@@ -84,7 +84,7 @@ Partial Friend Class ClassificationWriter
         If TypeOf valueObject Is String Then
             columnKind = DataModel.Columns.ColumnType.String
             PrefixedPropertyName = "ValueAs_IfcText"
-            aggregation = AggregationType.Count
+            aggregation = AggregationType.[Single]
             Return True
 
         ElseIf TypeOf valueObject Is Double Then
@@ -182,25 +182,25 @@ Partial Friend Class ClassificationWriter
                     PrefixedPropertyName = "ValueAs_IfcReal"
                     HasUnit = True
             End Select
-            aggregation = AggregationType.Count
+            aggregation = AggregationType.[Single]
             Return True
 
         ElseIf TypeOf valueObject Is Int64 Then
             columnKind = DataModel.Columns.ColumnType.Integer
             PrefixedPropertyName = "ValueAs_IfcInteger"
-            aggregation = AggregationType.Count
+            aggregation = AggregationType.[Single]
             Return True
 
         ElseIf TypeOf valueObject Is Boolean Then
             columnKind = DataModel.Columns.ColumnType.Boolean
             PrefixedPropertyName = "ValueAs_Boolean"
-            aggregation = AggregationType.Count
+            aggregation = AggregationType.[Single]
             Return True
 
         ElseIf TypeOf valueObject Is LogicalType Then
             columnKind = DataModel.Columns.ColumnType.Logical
             PrefixedPropertyName = "ValueAs_IfcLogical"
-            aggregation = AggregationType.Count
+            aggregation = AggregationType.[Single]
             Return True
         End If
 

@@ -260,7 +260,7 @@ Partial Friend Class ClassificationWriter
         valueType = ColumnType.Unknown
         category = StringResources.StringResources.GetString(10788)
 
-        aggregation = AggregationType.None
+        aggregation = AggregationType.Unknown
         typePath = ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0))
         If Not ResolveColumnType(valueType, aggregation, unit, isMeasure, value, typePath, category) Then
             Exit Sub
@@ -393,7 +393,7 @@ Partial Friend Class ClassificationWriter
         column = pTable.Columns(identity.Key)
         ' A missing column is created only when both type and aggregation are known; otherwise
         ' Nothing is returned.
-        If column Is Nothing AndAlso (valueType <> ColumnType.Unknown And aggregation <> AggregationType.None) Then
+        If column Is Nothing AndAlso (valueType <> ColumnType.Unknown And aggregation <> AggregationType.Unknown) Then
             If valueType = ColumnType.MeasureValue Then
                 column = pTable.Columns.Add(identity, unit, aggregation)
             Else

@@ -179,24 +179,24 @@ Partial Friend Class ClassificationWriter
         Dim dcIdentity As SemanticIdentity = GetOrCreatePropertyIdentity(instance, table, columnName, useFlatQuantities, model, identitiesByKey, typeFlag, quantityName, typePath, valueTypeName)
 
         '... Get column
-        dcColumn = GetOrAddColumn(table, dcColumnType, AggregationType.Sum, unit, dcIdentity)
+        dcColumn = GetOrAddColumn(table, dcColumnType, AggregationType.[Single], unit, dcIdentity)
 
         If dcColumn Is Nothing Then Exit Sub
 
         ' Only the first non-empty list in this order is written: Boolean, Double, Integer,
         ' Logical, Measure, String. Values gathered in any other list are dropped.
         If booleanValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, booleanValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, booleanValues)
         ElseIf doubleValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, doubleValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, doubleValues)
         ElseIf integerValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, integerValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, integerValues)
         ElseIf logicalValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, logicalValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, logicalValues)
         ElseIf measureValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, measureValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, measureValues)
         ElseIf stringValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, stringValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, stringValues)
         End If
 
     End Sub

@@ -79,7 +79,7 @@ Namespace IfcDataImport
             End If
 
             Select Case column.AggregationType
-                Case AggregationType.SingleValue
+                Case AggregationType.[Single]
                     Select Case column.ColumnType
                         Case ColumnType.Boolean
                             Call sdaiGetAttrBN(currentLine, column.Name, MaxValueTypeCode, booleanPointer)
@@ -132,7 +132,7 @@ Namespace IfcDataImport
                                     ' Unrecognised logical text is not dropped: it is reported as
                                     ' a warning and the cell is marked Invalid.
                                     Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format("", logicalText, column.Name, column.Table.Name))
-                                    Call currentRow.Cells.Add(column.Key, CellStatus.Invalid)
+                                    Call currentRow.Cells.Add(column.Key, CellStatus.Failed)
                             End Select
 
                         Case ColumnType.String
@@ -253,7 +253,7 @@ Namespace IfcDataImport
                                                 ' This is the same handling as the single-value
                                                 ' logical path: a warning plus an Invalid cell.
                                                 Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format("", adbLogicalText, column.Name, column.Table.Name))
-                                                Call currentRow.Cells.Add(column.Key, CellStatus.Invalid)
+                                                Call currentRow.Cells.Add(column.Key, CellStatus.Failed)
                                         End Select
 
                                     Case 4

@@ -389,7 +389,7 @@ Namespace IfcImport
                                                     ' number.
                                                     If integerValue > Integer.MaxValue Then
                                                         CoreApplication.ReportWarning(String.Format(StringResources.StringResources.GetString(47902), p21Line, column.Table.Name, column.Name, integerValue))
-                                                        newRow.Cells.Add(column.Key, CellStatus.OutOfRange)
+                                                        newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                     Else
                                                         newRow.Cells.Add(column.Key, CInt(integerValue))
                                                     End If
@@ -425,7 +425,7 @@ Namespace IfcImport
                                                             newRow.Cells.Add(column.Key, LogicalType.Unknown)
                                                         Case Else
                                                             CoreApplication.ReportWarning(String.Format(StringResources.StringResources.GetString(48026), logicalText, attributeId, column.Table.Name))
-                                                            newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
+                                                            newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                     End Select
                                                 End If
 
@@ -520,7 +520,7 @@ Namespace IfcImport
                                                                             End If
                                                                         Case Else
                                                                             CoreApplication.ReportWarning(String.Format(StringResources.StringResources.GetString(48196), logicalEnumText, column.Name, column.Table.Name))
-                                                                            newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
+                                                                            newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                                     End Select
                                                                 ElseIf typePath.ToUpper() = StringResources.StringResources.GetString(48274) Then
                                                                     IfcEngine.sdaiGetADBValue(adbValue, ListReadFlag, adbEnumPointer)
@@ -576,7 +576,7 @@ Namespace IfcImport
                                                                             End If
                                                                         Case Else
                                                                             CoreApplication.ReportWarning(String.Format(StringResources.StringResources.GetString(48360), logicalValueText, column.Name, column.Table.Name))
-                                                                            newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
+                                                                            newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                                     End Select
                                                                 End If
 
@@ -647,7 +647,7 @@ Namespace IfcImport
                                                     End While
                                                     newRow.Cells.Add(column.Key, integerValues)
                                                 Else
-                                                    newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
+                                                    newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                 End If
 
                                             Case ColumnType.Double
@@ -664,7 +664,7 @@ Namespace IfcImport
                                                     End While
                                                     newRow.Cells.Add(column.Key, doubleValues)
                                                 Else
-                                                    newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
+                                                    newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                 End If
 
                                             Case ColumnType.MeasureValue
@@ -681,7 +681,7 @@ Namespace IfcImport
                                                     End While
                                                     newRow.Cells.Add(column.Key, measureValues)
                                                 Else
-                                                    newRow.Cells.Add(column.Key, CellStatus.ConversionFailure)
+                                                    newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                 End If
 
                                             Case ColumnType.Reference

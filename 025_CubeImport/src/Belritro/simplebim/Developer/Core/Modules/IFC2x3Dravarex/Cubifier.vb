@@ -212,7 +212,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                 fileInfo = New FileInfo(_fileName)
             End If
 
-            _tableType = TableType.PropertiesTables
+            _tableType = TableType.FullAccess
 
             If _moduleConfiguration.Contains(StringResources.StringResources.GetString(344)) Then
                 maxFileSize = CLng(_moduleConfiguration.Item(StringResources.StringResources.GetString(364)).Value)
@@ -258,13 +258,13 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
             ' Any one of these three settings switches to type tables; otherwise the default set
             ' above stays.
             If _moduleConfiguration.Contains(StringResources.StringResources.GetString(634)) Then
-                _tableType = TableType.TypeTables
+                _tableType = TableType.MemoryStream
             End If
             If _moduleConfiguration.Contains(StringResources.StringResources.GetString(666)) Then
-                _tableType = TableType.TypeTables
+                _tableType = TableType.MemoryStream
             End If
             If _moduleConfiguration.Contains(StringResources.StringResources.GetString(694)) Then
-                _tableType = TableType.TypeTables
+                _tableType = TableType.MemoryStream
             End If
 
             If _moduleConfiguration.Contains(StringResources.StringResources.GetString(734)) Then

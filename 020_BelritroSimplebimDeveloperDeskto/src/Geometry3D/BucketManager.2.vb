@@ -22,7 +22,7 @@ Namespace Geometry3D
             Dim bucket As Bucket3D = Nothing
             ' Buckets are indexed from 0 to _nofBuckets - 1. With 3 buckets, lastIndex is 2. With
             ' 0 buckets, lastIndex is -1 and the loop body never runs.
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 ' An index for which TryGetBucket fails is skipped, and the loop goes on to the
                 ' next index.
@@ -30,8 +30,8 @@ Namespace Geometry3D
                     ' In the whole-model methods the engine is refreshed before the bucket
                     ' changes. The row-based methods refresh only after the change.
                     Me._refreshEngine(engine, i)
-                    bucket.DisplayAllModels()
-                    bucket.HideAllElements() ' Je to nutné, protože se nenulují elementy, které ho skrývají.
+                    bucket.ShowAll()
+                    bucket.ClearPeeling() ' Je to nutné, protože se nenulují elementy, které ho skrývají.
                 End If
             Next i
         End Sub
@@ -42,36 +42,26 @@ Namespace Geometry3D
         ''' </summary>
         Public Overloads Sub HideAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
-                    bucket.HideAllModels()
+                    bucket.HideAll()
                 End If
             Next i
         End Sub
 
         Public Overloads Sub OpaqueAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
-                    bucket.ResetAllElements()
+                    bucket.OpaqueAll()
                 End If
             Next i
         End Sub
 
-        Public Overloads Sub GhostAll(ByVal engine As I3DComponent)
-            Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
-            For i As Integer = 0 To lastIndex
-                If TryGetBucket(i, bucket) Then
-                    Me._refreshEngine(engine, i)
-                    bucket.GhostAllElements()
-                End If
-            Next i
-        End Sub
 
         ''' <summary>
         ''' Every row-based method requests keys for the same rows on each pass, so the result does
@@ -81,19 +71,19 @@ Namespace Geometry3D
         Public Overloads Sub Show(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 ' _modelView is read only after TryGetBucket succeeds, so it must be set whenever
                 ' any bucket can be found, or the key lookup throws.
                 If TryGetBucket(i, bucket) Then
                     ' Get keyValues
-                    keyValues = _modelView.GetKeysByRows(rows)
+                    keyValues = _modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Isolate, make sure to show hidden models when they occur in this bucket.
-                    bucket.DisplayModels(keyValues)
+                    bucket.Show(keyValues)
 
                     ' Refresh engine
                     Me._refreshEngine(engine, i)
@@ -104,18 +94,18 @@ Namespace Geometry3D
         Public Overloads Sub Isolate(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
                     'Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Isolates the selected elements by hiding all but those selected.
-                    bucket.IsolateModels(keyValues)
+                    bucket.Isolate(keyValues)
 
                     ' A bucket is refreshed only after its change is applied, so buckets skipped
                     ' by an early Exit For keep their previous engine state.
@@ -127,18 +117,18 @@ Namespace Geometry3D
         Public Overloads Sub Hide(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Hide differs from Show only by the False passed to DisplayModels.
-                    bucket.DisplayModels(keyValues, False)
+                    bucket.Hide(keyValues, False)
 
                     Me._refreshEngine(engine, i)
                 End If
@@ -148,12 +138,12 @@ Namespace Geometry3D
         Public Overloads Sub Ghost(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = _modelView.GetKeysByRows(rows)
+                    keyValues = _modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no keyValues, resp. selected geometry in this bucket.
                     If keyValues Is Nothing Then Exit For
@@ -162,44 +152,23 @@ Namespace Geometry3D
                     If keyValues.Count <= 0 Then Exit For
 
                     ' Ghostes requested model's elements.
-                    bucket.GhostElements(keyValues)
+                    bucket.Ghost(keyValues)
 
                     Me._refreshEngine(engine, i)
                 End If
             Next i
         End Sub
 
-        Public Overloads Sub Opaque(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
-            Dim bucket As Bucket3D = Nothing
-            Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
-            For i As Integer = 0 To lastIndex
-                If TryGetBucket(i, bucket) Then
-
-                    ' Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
-
-                    ' Exit loop if there is no selected geometry in this bucket.
-                    If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
-
-                    ' Row-based opacity goes through ResetElements, which is the per-row
-                    ' counterpart of ResetAllElements in OpaqueAll.
-                    bucket.ResetElements(keyValues)
-
-                    Me._refreshEngine(engine, i)
-                End If
-            Next i
-        End Sub
 
         Public Overloads Sub AddToSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = Me._modelView.GetKeysByRows(rows)
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
@@ -215,18 +184,18 @@ Namespace Geometry3D
         Public Overloads Sub RemoveFromSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
-                    keyValues = _modelView.GetKeysByRows(rows)
+                    keyValues = _modelView.GetActorsReferencedByRows(rows)
 
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
                     ' Takes care of removing from selection.
-                    bucket.RemoveFromSelection(keyValues, False)
+                    bucket.RemoveFromSelectionList(keyValues, False)
 
                     Me._refreshEngine(engine, i)
                 End If
@@ -242,7 +211,7 @@ Namespace Geometry3D
         ''' </summary>
         Public Overloads Sub SetVisualizationToPerspective(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _nofBuckets - 1
+            Dim lastIndex As Integer = _numberOfViewports - 1
             For i As Integer = 0 To lastIndex
 
                 If TryGetBucket(i, bucket) Then
@@ -254,6 +223,38 @@ Namespace Geometry3D
         End Sub
 
 #End Region
+
+        Public Overloads Sub Opaque(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
+            Dim bucket As Bucket3D = Nothing
+            Dim keyValues As ActorKeyValueCollection = Nothing
+            Dim lastIndex As Integer = _numberOfViewports - 1
+            For i As Integer = 0 To lastIndex
+                If TryGetBucket(i, bucket) Then
+
+                    ' Get keyValues
+                    keyValues = Me._modelView.GetActorsReferencedByRows(rows)
+
+                    ' Exit loop if there is no selected geometry in this bucket.
+                    If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
+
+                    ' Row-based opacity: the per-row counterpart of OpaqueAll.
+                    bucket.Opaque(keyValues)
+
+                    Me._refreshEngine(engine, i)
+                End If
+            Next i
+        End Sub
+
+        Public Overloads Sub GhostAll(ByVal engine As I3DComponent)
+            Dim bucket As Bucket3D = Nothing
+            Dim lastIndex As Integer = _numberOfViewports - 1
+            For i As Integer = 0 To lastIndex
+                If TryGetBucket(i, bucket) Then
+                    Me._refreshEngine(engine, i)
+                    bucket.GhostAll()
+                End If
+            Next i
+        End Sub
 
     End Class
 

@@ -48,16 +48,16 @@ Namespace Geometry3D
 
             Dim toHide As New ActorKeyValueCollection
 
-            For Each key As Integer In visibleObjects
+            For Each key As Integer In _visible
                 If Not actors.Contains(key) Then
                     toHide.Add(key)
                 End If
             Next
 
-            ' Removal is done in a second pass so visibleObjects is not changed while it is being
+            ' Removal is done in a second pass so _visible is not changed while it is being
             ' enumerated.
             For Each key As Integer In toHide
-                visibleObjects.Remove(key)
+                _visible.Remove(key)
                 setVisibility(key, False)
             Next
 

@@ -21,26 +21,26 @@ Namespace Geometry3D
 #Region "Painter"
         Protected Friend Sub setColor(ByRef actorKeys As Actor3DKeyCollection, color As Drawing.Color)
             For Each tutul As Actor3DKey In actorKeys
-                Iw3d.setColor(tutul.Value, color)
+                _engine3D.setColor(tutul.Value, color)
             Next
         End Sub
 
         Protected Friend Sub setTransparency(ByRef actorKey As Integer, transparency As Double, [override] As Boolean)
-            Iw3d.setTransparency(actorKey, transparency, [override])
+            _engine3D.setTransparency(actorKey, transparency, [override])
         End Sub
 
         Protected Friend Sub setTransparency(ByRef actorKeys As Actor3DKeyCollection, transparency As Double, [override] As Boolean)
             For Each tutul As Actor3DKey In actorKeys
-                Iw3d.setTransparency(tutul.Value, transparency, [override])
+                _engine3D.setTransparency(tutul.Value, transparency, [override])
             Next
         End Sub
 
         Protected Friend Sub setVisibility(ByRef actorKey As Integer, visible As Boolean)
-            Iw3d.setVisibility(actorKey, visible)
+            _engine3D.setVisibility(actorKey, visible)
         End Sub
 
         Protected Friend Sub setVisibility(ByRef actorKeys As ActorKeyValueCollection)
-            Iw3d.setVisibility(actorKeys)
+            _engine3D.setVisibility(actorKeys)
         End Sub
 
 
@@ -48,7 +48,7 @@ Namespace Geometry3D
 
 
         Public Sub setTransformation(viewport As Integer, id As Integer, x As Double, y As Double, z As Double)
-            Iw3d.setTransformation(viewport, id, x, y, z)
+            _engine3D.setTransformation(viewport, id, x, y, z)
         End Sub
 
         Public Function getTransformation(viewport As Integer, id As Integer) As Double()
@@ -56,7 +56,7 @@ Namespace Geometry3D
             Dim lump As Double() = Nothing
             ' CType throws InvalidCastException if the component returns something other than a
             ' Double array. Nothing passes through as Nothing.
-            lump = CType(Iw3d.getTransformation(viewport, id), Double())
+            lump = CType(_engine3D.getTransformation(viewport, id), Double())
             If Not lump Is Nothing Then
                 dumpcik = lump
             Else
@@ -66,15 +66,15 @@ Namespace Geometry3D
         End Function
 
         Public Sub setRotation(viewport As Integer, actorKey As Actor3DKey, x As Double, y As Double, z As Double, angle As Double)
-            Iw3d.setRotation(viewport, actorKey.Value, x, y, z, angle)
+            _engine3D.setRotation(viewport, actorKey.Value, x, y, z, angle)
         End Sub
 
         Private Sub setTranslation(viewport As Integer, id As Integer, x As Double, y As Double, z As Double)
-            Iw3d.setTransformation(viewport, id, x, y, z)
+            _engine3D.setTransformation(viewport, id, x, y, z)
         End Sub
 
         Private Function getTranslation(viewport As Integer, id As Integer) As Double()
-            Return CType(Iw3d.getTransformation(viewport, id), Double())
+            Return CType(_engine3D.getTransformation(viewport, id), Double())
         End Function
 
 #End Region
@@ -82,11 +82,11 @@ Namespace Geometry3D
 #Region "Filtering Methods"
 
         Public Sub Shoot()
-            ' The selection is copied first because ClearSelection empties _SelectionList before
+            ' The selection is copied first because ClearSelection empties _selected before
             ' the filter is changed.
             Dim newList As ActorKeyValueCollection
             newList = New ActorKeyValueCollection
-            For Each volovBuba As Integer In Me._SelectionList
+            For Each volovBuba As Integer In Me._selected
                 newList.Add(volovBuba)
             Next
             Me.ClearSelection(True, True)
@@ -94,20 +94,20 @@ Namespace Geometry3D
         End Sub
 
         Public Sub SelectAll()
-            ' Asks for every actor in _HiddenList, and setSelection still drops any that are not
+            ' Asks for every actor in _visible, and setSelection still drops any that are not
             ' visible.
-            setSelection(_HiddenList)
+            setSelection(_visible)
         End Sub
 
         Public Sub ShowAll()
             Dim newList As New ActorKeyValueCollection
-            For Each buba As Integer In Me._ActorList
+            For Each buba As Integer In Me._included
                 ' Peeled actors are skipped. Only actors that pass ActorFilter and are not yet in
-                ' _HiddenList are added there, restyled and made visible.
-                If Not _peelBucket.Contains(buba) Then
+                ' _visible are added there, restyled and made visible.
+                If Not _peeled.Contains(buba) Then
                     If Me.Included.Contains(buba) Then
-                        If Not _HiddenList.Contains(buba) Then
-                            _HiddenList.Add(buba)
+                        If Not _visible.Contains(buba) Then
+                            _visible.Add(buba)
                             newList.Add(buba)
                             Me.ApplyProperties(buba)
                             setVisibility(buba, True)
@@ -124,29 +124,29 @@ Namespace Geometry3D
         Public Sub Peel()
             Dim newPeelList As New ActorKeyValueCollection
 
-            For Each volovBuba As Integer In Me._SelectionList
+            For Each volovBuba As Integer In Me._selected
                 newPeelList.Add(volovBuba)
             Next
 
             ' Highlighted actors are merged into the selected ones without duplicates, so each
             ' actor is peeled once.
-            For Each volovBuba As Integer In Me._HighlightedList
+            For Each volovBuba As Integer In Me._highlighted
                 If Not newPeelList.Contains(volovBuba) Then
                     newPeelList.Add(volovBuba)
                 End If
             Next
 
             ' Selection and highlight are cleared whether or not anything is visible. Actors enter
-            ' _peelBucket only when there are visible objects.
-            _SelectionList.Clear()
-            _HighlightedList.Clear()
+            ' _peeled only when there are visible objects.
+            _selected.Clear()
+            _highlighted.Clear()
 
             If HasVisibleObjects() Then
                 Me.RemoveFromFilterList(newPeelList, True)
 
                 For Each volovBuba As Integer In newPeelList
-                    If Not _peelBucket.Contains(volovBuba) Then
-                        _peelBucket.Add(volovBuba)
+                    If Not _peeled.Contains(volovBuba) Then
+                        _peeled.Add(volovBuba)
                     End If
                 Next
             End If
@@ -165,8 +165,8 @@ Namespace Geometry3D
         Public Sub selectHighlighted()
             Dim hasUnselected As Boolean = False
             If HasHighlightedObjects() Then
-                For Each volovBuba As Integer In _HighlightedList
-                    If Not _SelectionList.Contains(volovBuba) Then
+                For Each volovBuba As Integer In _highlighted
+                    If Not _selected.Contains(volovBuba) Then
                         hasUnselected = True
                         Exit For
                     End If
@@ -178,17 +178,17 @@ Namespace Geometry3D
                 ' already fully selected.
                 If Control.ModifierKeys = Keys.Control Or Control.ModifierKeys = Keys.ControlKey Then
                     If hasUnselected Then
-                        AddToSelection(_HighlightedList, True)
+                        AddToSelection(_highlighted, True)
                     Else
-                        RemoveFromSelectionList(_HighlightedList, True)
+                        RemoveFromSelectionList(_highlighted, True)
                     End If
                 Else
                     If hasUnselected Then
-                        setSelection(_HighlightedList)
+                        setSelection(_highlighted)
                     End If
                 End If
 
-                _HighlightedList.Clear()
+                _highlighted.Clear()
             Else
                 ' Nothing highlighted means the selection is cleared.
                 ClearSelection(True, True)
@@ -223,14 +223,14 @@ Namespace Geometry3D
                 End If
             Next
 
-            For Each actor As Integer In Me._SelectionList
+            For Each actor As Integer In Me._selected
                 If Not filteredBucket.Contains(actor) Then
                     newRemoveBucket.Add(actor)
                 End If
             Next
 
             For Each actor As Integer In filteredBucket
-                If Not Me._SelectionList.Contains(actor) Then
+                If Not Me._selected.Contains(actor) Then
                     newAddBucket.Add(actor)
                 End If
             Next

@@ -40,11 +40,11 @@ Namespace Geometry3D
             Dim currentobjectId As Integer
 
             For Each currentobjectId In bucket
-                If Not _filter.Contains(currentobjectId) Then Continue For
-                If _selection.Contains(currentobjectId) Then Continue For
+                If Not _visible.Contains(currentobjectId) Then Continue For
+                If _selected.Contains(currentobjectId) Then Continue For
 
                 _rewindBucket.Add(currentobjectId)
-                _selection.Add(currentobjectId)
+                _selected.Add(currentobjectId)
 
                 ' In Ghost style or reveal mode the object is shown before it is highlighted, so
                 ' the highlight is visible.
@@ -61,7 +61,7 @@ Namespace Geometry3D
             If setRewinder = True Then
                 'Rewinding management functions
                 If _rewindBucket.Count > 0 Then
-                    rewindEventQueue.Add(New RewindItem(Me, _rewindBucket, VisualizationType.addToSelection))
+                    _rewinder.Add(New RewindItem(Me, _rewindBucket, VisualizationType.addToSelection))
                 End If
             End If
         End Sub
@@ -80,7 +80,7 @@ Namespace Geometry3D
             'For rewinding management END
             Dim currentClashId As Integer
 
-            For Each currentClashId In _selection
+            For Each currentClashId In _selected
                 _rewindBucket.Add(currentClashId)
 
                 If setToEngine Then
@@ -88,12 +88,12 @@ Namespace Geometry3D
                 End If
             Next
 
-            _selection.Clear()
+            _selected.Clear()
 
             If setRewinder = True Then
                 'Rewinding management functions
                 If _rewindBucket.Count > 0 Then
-                    rewindEventQueue.Add(New RewindItem(Me, _rewindBucket, VisualizationType.removeFromSelection))
+                    _rewinder.Add(New RewindItem(Me, _rewindBucket, VisualizationType.removeFromSelection))
                 End If
 
             End If
@@ -118,11 +118,11 @@ Namespace Geometry3D
 
             For Each currentobjectid In rowstobeRemovedbucket
 
-                If _selection.Contains(currentobjectid) Then
+                If _selected.Contains(currentobjectid) Then
 
                     _rewindBucket.Add(currentobjectid)
 
-                    _selection.Remove(currentobjectid)
+                    _selected.Remove(currentobjectid)
 
                     ResetMaterialOverrides(currentobjectid)
 
@@ -133,7 +133,7 @@ Namespace Geometry3D
             If setRewinder = True Then
                 'Rewinding management functions
                 If _rewindBucket.Count > 0 Then
-                    rewindEventQueue.Add(New RewindItem(Me, _rewindBucket, VisualizationType.removeFromSelection))
+                    _rewinder.Add(New RewindItem(Me, _rewindBucket, VisualizationType.removeFromSelection))
                 End If
 
             End If
@@ -160,13 +160,13 @@ Namespace Geometry3D
 
             ' Both difference sets are built before the selection is changed, because the removal
             ' and addition below modify _selection.
-            For Each currentActor In _selection
+            For Each currentActor In _selected
                 If newSelectionbucket.Contains(currentActor) Then Continue For
                 rewindRemoveBucket.Add(currentActor)
             Next
 
             For Each currentobjectid In newSelectionbucket
-                If _selection.Contains(currentobjectid) Then Continue For
+                If _selected.Contains(currentobjectid) Then Continue For
 
                 rewindAddBucket.Add(currentobjectid)
 
@@ -198,9 +198,9 @@ Namespace Geometry3D
 
             For Each currentobjectid In bucket
 
-                If Not _selection.Contains(currentobjectid) Then
+                If Not _selected.Contains(currentobjectid) Then
                     _rewindBucket.Add(currentobjectid)
-                    _selection.Add(currentobjectid)
+                    _selected.Add(currentobjectid)
 
                     ApplyProperties(currentobjectid, 1, False)
                 End If
@@ -225,7 +225,7 @@ Namespace Geometry3D
             'For rewinding management END
             Dim currentClashId As Integer
 
-            For Each currentClashId In _selection
+            For Each currentClashId In _selected
 
                 _rewindBucket.Add(currentClashId)
 
@@ -234,12 +234,12 @@ Namespace Geometry3D
             Next
 
 
-            _selection.Clear()
+            _selected.Clear()
 
             If setRewinder = True Then
                 'Rewinding management functions
                 If _rewindBucket.Count > 0 Then
-                    rewindEventQueue.Add(New RewindItem(Me, _rewindBucket, VisualizationType.removeFromSelection))
+                    _rewinder.Add(New RewindItem(Me, _rewindBucket, VisualizationType.removeFromSelection))
                 End If
             End If
 
@@ -262,9 +262,9 @@ Namespace Geometry3D
             Dim currentobjectid As Integer
             For Each currentobjectid In rowstobeRemovedbucket
 
-                If _selection.Contains(currentobjectid) Then
+                If _selected.Contains(currentobjectid) Then
                     _rewindBucket.Add(currentobjectid)
-                    _selection.Remove(currentobjectid)
+                    _selected.Remove(currentobjectid)
 
                     ApplyProperties(currentobjectid, 0.1, True)
                 End If
@@ -282,8 +282,8 @@ Namespace Geometry3D
 
         ''' <summary>
         ''' Replaces the filter with the given set by applying only the difference. Example: filter
-        ''' {1,2,3} and new set {2,3,4}, with 4 in _allObjects, removes {1} and adds {4}; ids not in
-        ''' _allObjects are ignored.
+        ''' {1,2,3} and new set {2,3,4}, with 4 in _included, removes {1} and adds {4}; ids not in
+        ''' _included are ignored.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Public Sub setFilter(ByVal newIsolationBucket As Identification.ActorKeyValueCollection)
@@ -297,14 +297,14 @@ Namespace Geometry3D
 
             removeFromFilterBucket = New Identification.ActorKeyValueCollection
 
-            For Each currentEntityId In _filter
+            For Each currentEntityId In _visible
                 If newIsolationBucket.Contains(currentEntityId) Then Continue For
                 removeFromFilterBucket.Add(currentEntityId)
             Next
 
             For Each newEntityId In newIsolationBucket
-                If Not _allObjects.Contains(newEntityId) Then Continue For
-                If Not _filter.Contains(newEntityId) Then
+                If Not _included.Contains(newEntityId) Then Continue For
+                If Not _visible.Contains(newEntityId) Then
                     addToFilterBucket.Add(newEntityId)
                 End If
             Next
@@ -318,13 +318,13 @@ Namespace Geometry3D
             If addToFilterBucket.Count > 0 Or removeFromFilterBucket.Count > 0 Then
 
                 'create rewinding information
-                rewindEventQueue.Add(New RewindItem(Me, removeFromFilterBucket, addToFilterBucket, VisualizationType.setIsolation))
+                _rewinder.Add(New RewindItem(Me, removeFromFilterBucket, addToFilterBucket, VisualizationType.setIsolation))
             End If
         End Sub
 
         ''' <summary>
         ''' Only ids not yet in the filter are made visible and recorded. Visibility is set before
-        ''' the id joins _filter.
+        ''' the id joins _visible.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Public Sub AddtoFilter(ByRef rowstobeShownbucket As Identification.ActorKeyValueCollection, ByVal setRewinder As Boolean)
@@ -335,17 +335,17 @@ Namespace Geometry3D
             'For rewinding management END
             Dim currentobjectid As Integer
             For Each currentobjectid In rowstobeShownbucket
-                If Not _filter.Contains(currentobjectid) Then
+                If Not _visible.Contains(currentobjectid) Then
                     setVisibility(currentobjectid, True)
                     _rewindBucket.Add(currentobjectid)
-                    _filter.Add(currentobjectid)
+                    _visible.Add(currentobjectid)
                 End If
             Next
 
             If setRewinder = True Then
                 ' Nothing new was added, so no empty undo step is recorded.
                 If _rewindBucket.Count = 0 Then Exit Sub
-                rewindEventQueue.Add(New RewindItem(Me, _rewindBucket, VisualizationType.addToIsolation))
+                _rewinder.Add(New RewindItem(Me, _rewindBucket, VisualizationType.addToIsolation))
             End If
         End Sub
     End Class

@@ -37,16 +37,16 @@ Namespace Geometry3D
 
             filter = New ActorKeyValueCollection
 
-            ' Only ids in _hiddenShapes are acted on, and each one is removed from it. Repeating
+            ' Only ids in _visible are acted on, and each one is removed from it. Repeating
             ' the call with the same ids therefore changes nothing and records no step.
             For Each id As Integer In bucket
-                If _hiddenShapes.Contains(id) Then
+                If _visible.Contains(id) Then
                     setVisibility(id, False)
 
                     filter.Add(id)
 
-                    _hiddenShapes.Remove(id)
-                    _selectedActors.Remove(id)
+                    _visible.Remove(id)
+                    _selected.Remove(id)
                 End If
             Next
 
@@ -71,7 +71,7 @@ Namespace Geometry3D
                     ' Ids that are not on the stage are dropped. If none remain, nothing is passed
                     ' on.
                     For Each id In actors
-                        If _vizShapes.Contains(id) Then
+                        If _included.Contains(id) Then
                             actorsToCheck.Add(id)
                         End If
                     Next
@@ -89,9 +89,9 @@ Namespace Geometry3D
             ' The selection takes precedence over the highlight. With neither, nothing is
             ' isolated.
             If HasSelectedObjects() Then
-                setFilter(_selectedActors)
+                setFilter(_selected)
             ElseIf HasHighlightedObjects() Then
-                setFilter(_highlightedActors)
+                setFilter(_highlighted)
             End If
         End Sub
 
@@ -106,7 +106,7 @@ Namespace Geometry3D
                 ' Ids that are not on the stage are dropped. Empty input, or input with no id on
                 ' the stage, leaves the isolation unchanged.
                 For Each id In actors
-                    If _vizShapes.Contains(id) Then
+                    If _included.Contains(id) Then
                         filter.Add(id)
                     End If
                 Next
@@ -125,15 +125,15 @@ Namespace Geometry3D
 
             filter = New ActorKeyValueCollection
 
-            For Each id In _hiddenShapes
+            For Each id In _visible
                 setVisibility(id, False)
 
                 filter.Add(id)
             Next
 
-            _hiddenShapes.Clear()
-            _selectedActors.Clear()
-            _highlightedActors.Clear()
+            _visible.Clear()
+            _selected.Clear()
+            _highlighted.Clear()
 
             If filter.Count > 0 Then
                 ' This is recorded as one step, with the same step type that RemoveFromFilterList
@@ -151,9 +151,9 @@ Namespace Geometry3D
             If HasSelectedObjects() Then
 
                 ' The ids are copied first because RemoveFromFilterList removes each id from
-                ' _selectedActors while it loops over its argument. Passing _selectedActors itself
+                ' _selected while it loops over its argument. Passing _selected itself
                 ' would change that collection during the loop.
-                For Each id As Integer In _selectedActors
+                For Each id As Integer In _selected
                     delList.Add(id)
                 Next
 
@@ -164,7 +164,7 @@ Namespace Geometry3D
             Else
                 If HasHighlightedObjects() Then
 
-                    For Each id As Integer In _highlightedActors
+                    For Each id As Integer In _highlighted
                         delList.Add(id)
                     Next
 
@@ -187,7 +187,7 @@ Namespace Geometry3D
                 ' Only ids on the stage are hidden. setRewinder decides whether the batch is
                 ' recorded as an undo step.
                 For Each id As Integer In actors
-                    If _vizShapes.Contains(id) Then
+                    If _included.Contains(id) Then
                         filter.Add(id)
                     End If
                 Next
@@ -206,14 +206,14 @@ Namespace Geometry3D
 
             Dim opacity As Double
 
-            For Each id As Integer In _vizShapes
-                Dim materials As ActorMaterials = _actorMaterials(id)
+            For Each id As Integer In _included
+                Dim materials As ActorMaterials = _colors(id)
 
-                If _actorMaterials.ContainsKey(id) Then
+                If _colors.ContainsKey(id) Then
 
                     opacity = 0.0
 
-                    If _actorMaterials(id).TryGetTransparency(opacity) Then
+                    If _colors(id).TryGetTransparency(opacity) Then
 
                         setTransparency(id, opacity, False)
 
@@ -238,16 +238,16 @@ Namespace Geometry3D
 
                 Dim opacity As Double
                 For Each id As Integer In actors
-                    If _actorMaterials.ContainsKey(id) Then
+                    If _colors.ContainsKey(id) Then
 
 
-                        If _vizShapes.Contains(id) Then
+                        If _included.Contains(id) Then
 
                             opacity = 0.0
 
                             ' A stored transparency is restored. Without one, the object is set to
                             ' 1.0, which is fully solid.
-                            If _actorMaterials(id).TryGetTransparency(opacity) Then
+                            If _colors(id).TryGetTransparency(opacity) Then
 
                                 setTransparency(id, opacity, False)
 
@@ -268,10 +268,10 @@ Namespace Geometry3D
 
         Public Sub GhostAll()
 
-            For Each id As Integer In _vizShapes
-                If _actorMaterials.ContainsKey(id) Then
+            For Each id As Integer In _included
+                If _colors.ContainsKey(id) Then
                     ' Selected objects are skipped and keep their current transparency.
-                    If Not _selectedActors.Contains(id) Then
+                    If Not _selected.Contains(id) Then
                         ' 0.1 is the ghost opacity, and Ghost uses the same value.
                         setTransparency(id, 0.1, True)
                     End If
@@ -283,9 +283,9 @@ Namespace Geometry3D
         Public Sub Ghost(actors As ActorKeyValueCollection)
             If actors IsNot Nothing AndAlso actors.Count > 0 Then
                 For Each id As Integer In actors
-                    If _actorMaterials.ContainsKey(id) Then
-                        If Not _selectedActors.Contains(id) Then
-                            If _vizShapes.Contains(id) Then
+                    If _colors.ContainsKey(id) Then
+                        If Not _selected.Contains(id) Then
+                            If _included.Contains(id) Then
                                 setTransparency(id, 0.1, True)
                             End If
                         End If

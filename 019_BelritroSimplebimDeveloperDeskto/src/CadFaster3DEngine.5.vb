@@ -391,7 +391,7 @@ Partial Public Class CadFaster3DEngine
     ''' <summary>
     ''' Applies a new transformation to a component or to all lines of a grid. A stored
     ''' far-distance offset is applied first, then the camera center for the viewport is
-    ''' subtracted. viewport must be a valid index into _camCenter.
+    ''' subtracted. viewport must be a valid index into _modelOffsets.
     ''' </summary>
     Public Sub SetTransformationMatrix(ByVal viewport As Integer, ByVal id As Integer, ByVal matrix As Matrix4) Implements I3DComponent.SetTransformationMatrix
 
@@ -413,13 +413,13 @@ Partial Public Class CadFaster3DEngine
 
                 matrix = CadFasterBridge.TranslateMatrix(matrix, val)
 
-                matrix.Get(12) = matrix.Get(12) - Me._camCenter(viewport).mX
-                matrix.Get(13) = matrix.Get(13) - Me._camCenter(viewport).mY
-                matrix.Get(14) = matrix.Get(14) - Me._camCenter(viewport).mZ
+                matrix.Get(12) = matrix.Get(12) - Me._modelOffsets(viewport).mX
+                matrix.Get(13) = matrix.Get(13) - Me._modelOffsets(viewport).mY
+                matrix.Get(14) = matrix.Get(14) - Me._modelOffsets(viewport).mZ
             Else
-                matrix.Get(12) = matrix.Get(12) - Me._camCenter(viewport).mX
-                matrix.Get(13) = matrix.Get(13) - Me._camCenter(viewport).mY
-                matrix.Get(14) = matrix.Get(14) - Me._camCenter(viewport).mZ
+                matrix.Get(12) = matrix.Get(12) - Me._modelOffsets(viewport).mX
+                matrix.Get(13) = matrix.Get(13) - Me._modelOffsets(viewport).mY
+                matrix.Get(14) = matrix.Get(14) - Me._modelOffsets(viewport).mZ
             End If
 
             ic3d.setTransformation(matrix.Get)
@@ -433,9 +433,9 @@ Partial Public Class CadFaster3DEngine
                 matrix = CadFasterBridge.TranslateMatrix(matrix, val)
             End If
 
-            matrix.Get(12) = matrix.Get(12) - Me._camCenter(viewport).mX
-            matrix.Get(13) = matrix.Get(13) - Me._camCenter(viewport).mY
-            matrix.Get(14) = matrix.Get(14) - Me._camCenter(viewport).mZ
+            matrix.Get(12) = matrix.Get(12) - Me._modelOffsets(viewport).mX
+            matrix.Get(13) = matrix.Get(13) - Me._modelOffsets(viewport).mY
+            matrix.Get(14) = matrix.Get(14) - Me._modelOffsets(viewport).mZ
 
             For Each line As String In gridlines
                 gr.setGridLineTransformation(line, matrix.Get, hatchColors, hatchColors)
@@ -489,9 +489,9 @@ Partial Public Class CadFaster3DEngine
                         mat = Me.BuildActorTransformation(actor3D, mat)
                     End If
 
-                    mat.Get(12) = mat.Get(12) - Me._camCenter(viewport).mX
-                    mat.Get(13) = mat.Get(13) - Me._camCenter(viewport).mY
-                    mat.Get(14) = mat.Get(14) - Me._camCenter(viewport).mZ
+                    mat.Get(12) = mat.Get(12) - Me._modelOffsets(viewport).mX
+                    mat.Get(13) = mat.Get(13) - Me._modelOffsets(viewport).mY
+                    mat.Get(14) = mat.Get(14) - Me._modelOffsets(viewport).mZ
 
                     For Each line As String In gridlines
                         gr.setGridLineTransformation(line, mat.Get, hatchColors, hatchColors)

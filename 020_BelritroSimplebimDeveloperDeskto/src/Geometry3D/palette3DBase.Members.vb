@@ -287,8 +287,13 @@ Namespace Geometry3D
             If bucketManager IsNot Nothing Then bucketManager.Unload()
         End Sub
 
+        ''' <summary>
+        ''' A bucket of the viewport holding, shown, the model view's 3D actors the engine rendered.
+        ''' </summary>
         Private Function RetrieveBucket3D(viewport As Integer, isSpecial As Boolean) As Bucket3D
-            Return New Bucket3D(ModelView, Engine3D, viewport)
+            Dim bucket As New Bucket3D(ModelView, Engine3D, viewport)
+            bucket.AddToBucket(New Core.DataCube.Identification.ActorKeyValueCollection(ModelView.InScopeActors3D), True)
+            Return bucket
         End Function
 
         Private Sub SetupViewports()

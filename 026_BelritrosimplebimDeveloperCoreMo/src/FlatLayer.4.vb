@@ -227,7 +227,7 @@ Partial Public NotInheritable Class FlatLayer
         ' The cast assumes the reference cell holds a reference list.
         refValues = CType(sourceRow.Cells.Item(refColumn.Key).Value, CellValues.ReferenceValueList)
         For Each refValue As CellValues.ReferenceValue In refValues
-            actRow = targetModel.Helper.GetRow(refValue)
+            actRow = targetModel.Helper.GetTableRow(refValue)
             ' References that do not resolve to a row in the target model are skipped.
             If actRow Is Nothing Then Continue For
             Dim actStringValue As CellValues.StringValue = actRow.Helper.GetStringValue(EncodedStrings.GetString(24394))

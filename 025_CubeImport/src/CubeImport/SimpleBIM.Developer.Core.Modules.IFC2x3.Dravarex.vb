@@ -30,9 +30,9 @@ Partial Friend Class ClassificationWriter
 
             ' Measure columns are created with the spec's unit instead of a column type.
             If edcoltype = ColumnType.MeasureValue Then
-                edcolumn = o.Table.Columns.Add(x.Identity, x.Unit, AggregationType.Read)
+                edcolumn = o.Table.Columns.Add(x.Identity, x.Unit, AggregationType.Single)
             Else
-                edcolumn = o.Table.Columns.Add(x.Identity, edcoltype, AggregationType.Read)
+                edcolumn = o.Table.Columns.Add(x.Identity, edcoltype, AggregationType.Single)
             End If
 
         End If

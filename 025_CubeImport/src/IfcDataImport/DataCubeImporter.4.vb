@@ -115,7 +115,7 @@ Namespace IfcDataImport
 			typeObjectTable = Me._model.Tables.Item(IFC2x3.Identities.GetEntityIdentityKey("IFCTYPEOBJECT"))
 			' The CODE column must exist before any instance is loaded, because LoadCell fills
 			' every column of the row's table.
-			Me._keyColumn = typeObjectTable.Columns.Add(CType(DC.Identities.GetIdentity("CODE", Me._model), IdentityBase), ColumnType.Ordinary_Column)
+			Me._keyColumn = typeObjectTable.Columns.Add(CType(DC.Identities.GetIdentity("CODE", Me._model), IdentityBase), ColumnType.String)
 			For Each currentTable In Me._model.Tables
 				If Me.ShouldKeepTable(currentTable) Then
 					index = 0
@@ -234,7 +234,7 @@ Namespace IfcDataImport
 			Select Case column.AggregationType
 				' A null attribute or a referenced instance does not count. A person target always
 				' counts.
-				Case AggregationType.Ordinary_Value
+				Case AggregationType.Single
 					IfcEngine.sdaiGetAttrBN(instance, column.Name, IfcEngine.sdaiINSTANCE, element)
 					If element = 0 Then
 						Return False
@@ -247,7 +247,7 @@ Namespace IfcDataImport
 					Return True
 				' This returns True on the first qualifying member, so an empty aggregate yields
 				' False.
-				Case AggregationType.Collection
+				Case AggregationType.List
 					Dim index As Long = 0
 					IfcEngine.sdaiGetAttrBN(instance, column.Name, IfcEngine.sdaiAGGR, aggregate)
 					memberCount = IfcEngine.sdaiGetMemberCount(aggregate)

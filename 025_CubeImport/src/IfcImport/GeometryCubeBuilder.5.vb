@@ -158,7 +158,7 @@ Namespace IfcImport
 
                         attributeColumn.Classifications.Add(propertyClassification)
 
-                        Dim jumpColumn As DataModel.ColumnBase = table.Columns.Add(jumpIdentity, DataModel.Columns.ColumnType.Unboundedness, AggregationType.Multiple)
+                        Dim jumpColumn As DataModel.ColumnBase = table.Columns.Add(jumpIdentity, DataModel.Columns.ColumnType.Reference, AggregationType.Multiple)
                         jumpColumn.Classifications.Add(_entityClassification)
 
                     End If

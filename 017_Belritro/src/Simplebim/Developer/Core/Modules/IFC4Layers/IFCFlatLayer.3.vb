@@ -41,7 +41,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             End If
 
             ' ### Flatten Resources
-            For Each childRow In parentReferenceList.GetRows(model)
+            For Each childRow In model.Helper.GetTableRows(parentReferenceList)
 
                 ' Get the referenced object name.
                 If childRow.Table.TryGetColumn(Key.Column.Id, elementNameColumn) Then

@@ -161,7 +161,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Dim coordinateIndexColumn As ColumnBase
 
             For Each reference As CellValues.ReferenceValue In containerReferenceList
-                refItem = row.Table.Model.Helper.GetRow(reference)
+                refItem = row.Table.Model.Helper.GetTableRow(reference)
 
                 ' The coordinateIndex field is dereferenced here for every reference that
                 ' resolves, so it must be assigned before this runs. References that resolve to no

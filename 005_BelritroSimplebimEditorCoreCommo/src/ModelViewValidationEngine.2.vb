@@ -759,7 +759,7 @@ Partial Public Class ModelViewValidationEngine
                     'PAG-DEV-367
                     'PAG-DEV-512
                     'due to performance issue - above objection is now not valid
-                    If .ColumnType = ColumnType.Material_KS OrElse Not ModelView.FilteredInTables.TryGetTable(.TableKey, _affectedTable) Then Continue For
+                    If Not ModelView.FilteredInTables.TryGetTable(.TableKey, _affectedTable) Then Continue For
                     '------------------------------------------------------------------------
                     'due to performance issue - MaterialChanged must be always resetted
                     If Not _affectedTables.Contains(_affectedTable) Then
@@ -983,7 +983,7 @@ RaiseEvents:
         ' aggregation, by having a string value validation.
         If RequiredClassification IsNot Nothing AndAlso item.Table.ColumnClassifications.HasClassification(RequiredClassification, item) Then
             Return True
-        ElseIf item.ColumnType = ColumnType.[String] AndAlso item.AggregationType = AggregationType.None AndAlso StringValuesValidator.GetHasValidation(item.Table.Key, item.Key, Me.ModelView) Then
+        ElseIf item.ColumnType = ColumnType.[String] AndAlso item.AggregationType = AggregationType.Single AndAlso StringValuesValidator.GetHasValidation(item.Table.Key, item.Key, Me.ModelView) Then
             'PAG-DEV-193
             Return True
         Else

@@ -21,29 +21,6 @@ Public Class TimeOfDayValue
         _value = value
     End Sub
 
-    ''' <summary>The time part of a date (006's template cells take a time of day from their date slot).</summary>
-    Public Sub New(value As Date)
-        _value = New TimeOfDay(True)
-        SetValuesFromDate(value)
-    End Sub
-
-    ''' <summary>
-    ''' Reads a time-of-day text as the examples of IsValidTimeOfDay show it: hh:mm, optional :ss, fraction and zone
-    ''' (12:00, 12:00:03.345, 12:00:03.345+02:30, 12:00Z). Other text gives an empty value, which is not IsValid.
-    ''' </summary>
-    Public Sub New(text As String)
-        Dim match As Match = Regex.Match(If(text, String.Empty).Trim(), "^(\d{1,2}):(\d{2})(?::(\d{2})(?:[.,](\d+))?)?(Z|[+-]\d{2}(?::?\d{2})?)?$")
-        If match.Success AndAlso CInt(match.Groups(1).Value) <= 24 AndAlso CInt(match.Groups(2).Value) < 60 AndAlso
-           (Not match.Groups(3).Success OrElse CInt(match.Groups(3).Value) < 60) Then
-            _value = New TimeOfDay(CInt(match.Groups(1).Value), CInt(match.Groups(2).Value),
-                                   If(match.Groups(3).Success, CInt(match.Groups(3).Value), 0),
-                                   If(match.Groups(4).Success, match.Groups(4).Value, Nothing),
-                                   If(match.Groups(5).Success, match.Groups(5).Value, Nothing))
-        Else
-            _value = New TimeOfDay(True)
-        End If
-    End Sub
-
     '
     ' CellValueSingle members
     '

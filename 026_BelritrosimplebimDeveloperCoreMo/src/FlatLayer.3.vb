@@ -123,7 +123,7 @@ Partial Public NotInheritable Class FlatLayer
 
         ' A cell already marked as converted is kept, so a value written earlier for this row
         ' is not replaced.
-        If column IsNot Nothing AndAlso row.Cells(column.Key).Status <> DataModel.CellStatus.IsConverted Then
+        If column IsNot Nothing AndAlso row.Cells(column.Key).Status <> DataModel.CellStatus.Available Then
             row.Cells.Add(column.Key, value)
         End If
 
@@ -148,7 +148,7 @@ Partial Public NotInheritable Class FlatLayer
 
             ' Only a converted cell is cast to a reference list. Any other status is skipped
             ' before the cast.
-            If cell.Status = DataModel.CellStatus.IsConverted Then
+            If cell.Status = DataModel.CellStatus.Available Then
 
                 Dim keyList As DataModel.CellValues.ReferenceValueList = CType(cell.Value, DataModel.CellValues.ReferenceValueList)
 
@@ -158,7 +158,7 @@ Partial Public NotInheritable Class FlatLayer
 
                         Dim c As DataModel.Cell = mr.Cells(colName.Key)
 
-                        If c.Status = DataModel.CellStatus.IsConverted Then
+                        If c.Status = DataModel.CellStatus.Available Then
                             Dim itemValue As String = CType(c.Value, DataModel.CellValues.StringValue).Value
                             Dim itemTypeName As String = c.TypeName
 

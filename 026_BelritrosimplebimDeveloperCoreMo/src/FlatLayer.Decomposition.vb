@@ -40,7 +40,7 @@ Partial Public NotInheritable Class FlatLayer
         Dim parentAttributeIdentity As Identification.SemanticIdentity = Nothing
         Dim nameColumn As ColumnBase = Nothing
         '//------------------------------------------------------------------------Obtain the IFCObject classification
-        objectClassification = CType(o.Cube.Classifications.GetBySource(IFCClassifications.GetInheritanceHierarchyKey("IfcObject")), Identification.ClassificationBase)
+        objectClassification = CType(o.Cube.Classifications.Item(IFCClassifications.GetInheritanceHierarchyKey("IfcObject")), Identification.ClassificationBase)
         '//--------------------------------------------------------------------------------------Add Classifications
         DCLibraries.Classifications.AddGroupCategoryClassification(o)
         ' Root of the tree that TryGetEntityClassification searches for a category matching both
@@ -115,7 +115,7 @@ Partial Public NotInheritable Class FlatLayer
                             ' with a reference column always has a non-blank term.
                             If String.IsNullOrWhiteSpace(att) Then att = "Undefined"
                         End If
-                        groupClassification = Me.GetGroupClassification(catAttributeIdentity, att, iteratorTable.SourceIdentity.Name, externalTable.Identity.Name, o)
+                        groupClassification = Me.GetGroupClassification(catAttributeIdentity, att, iteratorTable.SourceIdentity.Name, externalTable.SourceIdentity.Name, o)
                         Dim attGroup As DataModel.ManualRowGroup = CType(o.Groups.Add(vGUID, RowGroupType.ManualGroup, groupClassification), DataModel.ManualRowGroup)
                         ' Every group receives all rows referenced by the instance, not only the
                         ' rows that belong to externalTable.
@@ -145,7 +145,7 @@ Partial Public NotInheritable Class FlatLayer
                                     attGroup.GroupProperties.TrySetValue(parentAttributeIdentity, tableRow.Cells(parentAttributeIdentity.Key).Value)
                                 End If
                             ElseIf iteratorColumn.ColumnType = DataModel.Columns.ColumnType.Double _
-                               AndAlso iteratorColumn.AggregationType = DataCube.AggregationType.Summary Then
+                               AndAlso iteratorColumn.AggregationType = DataCube.AggregationType.Single Then
                                 attGroup.GroupProperties.Add(iteratorColumn.SourceIdentity, iteratorColumn.ColumnType, iteratorColumn.AggregationType)
                                 attGroup.GroupProperties.TrySetValue(iteratorColumn.SourceIdentity, tableRow.Cells(iteratorColumn.SourceIdentity.Key).Value)
                             End If

@@ -12,7 +12,6 @@ Partial Public MustInherit Class RowGroupBase
 	Private _ungroupedRowGroup As UngroupedRowGroup
 	Private _localRows As RowCollection
 	Private _localRowsReadOnly As RowReadOnlyCollection
-	Private _parentCollection As ModelRowGroupCollection
 	Private Shared _nextKey As Integer
 	Private _hasChildGroupsCache As Boolean?
 	Private _isDisposed As Boolean
@@ -130,7 +129,7 @@ Partial Public MustInherit Class RowGroupBase
 	End Sub
 
 	Friend Sub RegisterWithinModel(ByVal parent As ModelRowGroupCollection)
-		Me._parentCollection = parent
+		Me._collection = parent
 	End Sub
 
 	Friend Sub PrepareReplace(ByVal other As RowGroupBase)
@@ -145,7 +144,7 @@ Partial Public MustInherit Class RowGroupBase
 		Me._childGroups = New HashSet(Of RowGroupBase)(other._childGroups)
 		Me._classification = other._classification
 		Me._raiseEvents = other._raiseEvents
-		Me._parentCollection = other._parentCollection
+		Me._collection = other._collection
 		' The children are re-parented only after the copy, so each one points to the group that
 		' replaces the other.
 		For Each child As RowGroupBase In Me._childGroups
@@ -179,7 +178,7 @@ Partial Public MustInherit Class RowGroupBase
 			Me.CheckDisposed()
 			' A group is connected once it has a model collection, through the Friend constructor
 			' or RegisterWithinModel.
-			Return Me._parentCollection IsNot Nothing
+			Return Me._collection IsNot Nothing
 		End Get
 	End Property
 

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
@@ -6,31 +7,40 @@ Imports Xunit
 
 Public Class UpgradeLayerTests
 
-    ' An IFC2x3 model (the IFC2x3 library's tables, with the IFC2x3 flag) goes through the cube-open
-    ' layers the launcher registers: the model layer upgrades it and marks it, so its version reads
-    ' IFC4, and the cube layer then runs over the upgraded cube.
+    ' An IFC2x3 cube (the IFC2x3 library's tables, with the IFC2x3 flag) opened with the cube-open
+    ' layers the launcher registers: the model layer upgrades the model as Cube.New reads it (to its
+    ' last step, which marks it upgraded), so its version reads IFC4 and it holds the IFC4 tables,
+    ' and the cube layer then runs over the cube.
     <Fact>
-    Public Sub Ifc2x3ModelIsUpgradedToIfc4ByTheCubeOpenLayers()
+    Public Sub Ifc2x3CubeIsUpgradedToIfc4ByTheCubeOpenLayers()
         Application.Version = New Version(New System.Version(1, 2, 3, 4))
-        Dim cube As New Cube()
-        Dim model As Model = cube.Models.Add()
+        Dim saved As New Cube()
+        Dim model As Model = saved.Models.Add()
         Libraries.IFC2x3.Tables.AddTables(model, Libraries.IFC2x3.Tables.GetTableTypeDictionary(TableType.FullAccess))
         model.Metadata.SetItem("ifc2x3", "")
         ' The upgrade layer finds the tables of an IFC2x3 cube under their plain entity names, and
         ' the object classes under their inheritance classification.
         For Each name As String In {"IfcObject", "IfcElement"}
-            model.Tables("IFC2X3:" & name).Identities.Add(cube.Identities.Add(name, name))
+            model.Tables("IFC2X3:" & name).Identities.Add(saved.Identities.Add(name, name))
         Next
-        model.Tables("IfcObject").Classifications.Add(cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IfcObject"), "IfcObject", "", False))
+        model.Tables("IfcObject").Classifications.Add(saved.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IfcObject"), "IfcObject", "", False))
         Assert.Equal(IfcVersion.Ifc2x3, Identities.GetIfcVersion(model))
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        saved.GetStream(fileName).Dispose()
 
-        Dim modelLayer As New CubeLayerUpgradeIfc2x3ModelToIfc4()
-        modelLayer.Process(model)
-        Dim cubeLayer As New CubeLayerUpgradeIfc2x3ToIfc4()
-        cubeLayer.Process(cube)
+        Try
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Dim opened As New Cube(stream, Nothing, DataCube.ReferenceGeometry.GeometryStorageType.Default, False, False, New CubeLayerUpgradeIfc2x3ModelToIfc4())
+                Call New CubeLayerUpgradeIfc2x3ToIfc4().Process(opened)
 
-        Assert.Equal(IfcVersion.Ifc4, Identities.GetIfcVersion(model))
-        Assert.True(model.Tables.Contains(EntityKeys.IfcWall))
+                Dim upgraded As Model = opened.Models.First()
+                Assert.Equal(IfcVersion.Ifc4, Identities.GetIfcVersion(upgraded))
+                Assert.True(upgraded.Tables.Contains(EntityKeys.IfcWall))
+                Assert.True(upgraded.Metadata.Contains(MetadataKeys.Upgraded))
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
     End Sub
 
 End Class

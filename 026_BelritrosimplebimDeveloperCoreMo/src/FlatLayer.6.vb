@@ -134,7 +134,7 @@ Partial Public NotInheritable Class FlatLayer
                 relationIdentityColumnB = t.Columns.Add(relationElementContainedIdentityA, openingClassifications,
                                                         flatLayerIdentity)
                 Classify(relationIdentityColumnB)
-                identityColumn = t.Columns.Item(relationJumpIdentityA, ColumnType.String)
+                identityColumn = t.Columns.Add(relationJumpIdentityA, ColumnType.String)
                 ' Both identity columns receive the same classification.
                 identityColumn.Classifications.Add(identitySemantic)
                 identityColumn = t.Columns.Add(relationJumpIdentityB, ColumnType.String)

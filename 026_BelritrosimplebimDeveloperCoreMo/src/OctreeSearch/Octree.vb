@@ -512,7 +512,7 @@ Namespace OctreeSearch
                 For Each actorKey As ActorKey In actorKeys
 
                     Dim actor As Actor3D = Nothing
-                    If mod3D.ReferenceGeometry.Actors.TryGetActor(actorKey, actor) Then
+                    If mod3D.ReferenceGeometry.Actors.TryGetActor(actorKey.Value, actor) Then
                         geoRef.Add(actor)
                     End If
                 Next

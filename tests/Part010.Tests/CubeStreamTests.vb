@@ -58,16 +58,23 @@ Public Class CubeStreamTests
         Assert.Equal("Slab 1", merged.Rows.First().Cells(merged.Columns.First()).Value.ToString())
     End Sub
 
-    ' A model's row groups (a manual group with a row, inside a container group) come back when the
-    ' saved cube is opened.
+    ' A model's row groups (a manual group with a row, inside a container group, and a rule-based group
+    ' with its rule) come back when the saved cube is opened.
     <Fact>
     Public Sub SavedCubeOpensWithItsRowGroups()
         Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
         Dim saved As New Cube()
         Dim model As Model = saved.Models.Add()
         Dim table As Table = model.Tables.Add(saved.Identities.Add("IfcWall", "Wall"))
-        table.Rows.Add()
+        Dim name = saved.Identities.Add("Name", "Name")
+        Dim column As ColumnBase = table.Columns.Add(name, ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Wall 1")
         Dim wall As Row = table.Rows.Add()
+        wall.Cells.Add(column.Key, "Wall 2")
+        Dim rule As New Query.ModelRowQuery(model)
+        rule.AddQueryItem(New Query.TableInstanceQueryItem(table))
+        rule.AddQueryItem(New Query.StringValueQueryItem(name, Query.StringOperator.Equal, True, {"Wall 2"}))
+        CType(model.Groups.Add("Wall 2 rule", RowGroupType.RuleBased), RuleBasedRowGroup).Rule = rule
         Dim storey As RowGroupBase = model.Groups.Add("Storey 1", RowGroupType.Container)
         Dim walls As RowGroupBase = model.Groups.Add("Walls", RowGroupType.Manual)
         walls.ParentGroup = storey
@@ -80,6 +87,8 @@ Public Class CubeStreamTests
                 Dim loaded As RowGroupBase = opened.Groups.GetGroupsByName("Walls").First()
                 Assert.Equal("Storey 1", loaded.ParentGroup.Name)
                 Assert.Equal(wall.KeyValue, CType(loaded, ManualRowGroup).Rows.First().KeyValue)
+                Dim ruled As RowGroupBase = opened.Groups.GetGroupsByName("Wall 2 rule").First()
+                Assert.Equal(wall.KeyValue, ruled.Rows.Single().KeyValue)
             End Using
         Finally
             File.Delete(fileName)

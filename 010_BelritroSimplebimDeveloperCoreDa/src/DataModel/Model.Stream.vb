@@ -84,20 +84,40 @@ Partial Public NotInheritable Class Model
         Next
         Dim groupsByStreamKey As New Dictionary(Of Integer, RowGroupBase)
         Dim parentKeys As New Dictionary(Of RowGroupBase, Integer)
+        Dim rulePositions As New Dictionary(Of RowGroupBase, Long)
         For i As Integer = 1 To reader.ReadInt32()
-            ReadRowGroup(reader, merge, groupsByStreamKey, parentKeys)
+            ReadRowGroup(reader, merge, groupsByStreamKey, parentKeys, rulePositions)
         Next
         For Each pair As KeyValuePair(Of RowGroupBase, Integer) In parentKeys
             If groupsByStreamKey.ContainsKey(pair.Value) Then pair.Key.ParentGroup = groupsByStreamKey(pair.Value)
         Next
+        ' Rules are read once every group is there (a rule may name groups read after its own).
+        Dim groupsEnd As Long = reader.CurrentReadPosition
+        For Each pair As KeyValuePair(Of RowGroupBase, Long) In rulePositions
+            reader.SetCurrentReadPosition(pair.Value)
+            If reader.ReadInt64() > 0 Then CType(pair.Key, RuleBasedRowGroup).Rule = Query.ModelRowQueryReader.ReadQuery(reader, Me, merge, groupsByStreamKey)
+        Next
+        reader.SetCurrentReadPosition(groupsEnd)
     End Sub
 
+    ''' <summary>A row a stream refers to by its table's stream key and its row key (merged rows through the cube's row map).</summary>
+    Friend Function ReadRowReference(ByVal tableKeyValue As Integer, ByVal rowKeyValue As Integer, ByVal merge As Boolean) As Row
+        Dim table As Table = Nothing
+        Dim row As Row = Nothing
+        If merge Then
+            _cube.TryGetRow(tableKeyValue, rowKeyValue, row)
+        ElseIf Tables.TryGetTable(_cube.MapTableKey(tableKeyValue), table) Then
+            table.TryGetRow(rowKeyValue, row)
+        End If
+        Return row
+    End Function
+
     ''' <summary>
-    ''' One group as RowGroupBase.Write wrote it. A rule-based group's rule has no reader (the query items only write
-    ''' themselves): its section is skipped and the group comes back without a rule. An ungrouped group is made by its
-    ''' parent when needed: it is read (its properties need it) but not added.
+    ''' One group as RowGroupBase.Write wrote it. A rule-based group's rule section is passed over and its place kept
+    ''' (the rule is read when all groups are there). An ungrouped group is made by its parent when needed: it is read
+    ''' (its properties need it) but not added.
     ''' </summary>
-    Private Sub ReadRowGroup(ByVal reader As StreamSectionReader, ByVal merge As Boolean, ByVal groupsByStreamKey As Dictionary(Of Integer, RowGroupBase), ByVal parentKeys As Dictionary(Of RowGroupBase, Integer))
+    Private Sub ReadRowGroup(ByVal reader As StreamSectionReader, ByVal merge As Boolean, ByVal groupsByStreamKey As Dictionary(Of Integer, RowGroupBase), ByVal parentKeys As Dictionary(Of RowGroupBase, Integer), ByVal rulePositions As Dictionary(Of RowGroupBase, Long))
         Dim streamKey As Integer = reader.ReadInt32()
         Dim guid As String = reader.ReadString()
         Dim name As String = reader.ReadString()
@@ -121,23 +141,16 @@ Partial Public NotInheritable Class Model
                 reader.Validate("ManualRowGroup")
                 group = Groups.Add(name, RowGroupType.Manual, classification)
                 For j As Integer = 1 To reader.ReadInt32()
-                    Dim tableKeyValue As Integer = reader.ReadInt32()
-                    Dim rowKeyValue As Integer = reader.ReadInt32()
-                    Dim table As Table = Nothing
-                    Dim row As Row = Nothing
-                    If merge Then
-                        _cube.TryGetRow(tableKeyValue, rowKeyValue, row)
-                    ElseIf Tables.TryGetTable(_cube.MapTableKey(tableKeyValue), table) Then
-                        table.TryGetRow(rowKeyValue, row)
-                    End If
+                    Dim row As Row = ReadRowReference(reader.ReadInt32(), reader.ReadInt32(), merge)
                     If row IsNot Nothing Then CType(group, ManualRowGroup).AddRow(row)
                 Next
             Case 34
                 reader.Validate("ContainerRowGroup")
                 group = Groups.Add(name, RowGroupType.Container, classification)
             Case 60
-                reader.SkipValue()
                 group = Groups.Add(name, RowGroupType.RuleBased, classification)
+                rulePositions.Add(group, reader.CurrentReadPosition)
+                reader.SkipValue()
             Case Else
                 reader.SkipValue()
                 group = New UngroupedRowGroup(Groups, name, classification)

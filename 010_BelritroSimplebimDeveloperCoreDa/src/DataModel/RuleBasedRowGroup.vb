@@ -39,8 +39,8 @@ Namespace DataModel
       Dim ruleSection As StreamSectionWriter
 
       ruleSection = New StreamSectionWriter(60, section)
-      '   Append the rule
-      _rule.AppendToStreamAsSubSection(ruleSection)
+      '   Append the rule (a group without one writes an empty section)
+      If _rule IsNot Nothing Then _rule.AppendToStreamAsSubSection(ruleSection)
       ruleSection.Close()
       Return
     End Sub

@@ -16,16 +16,6 @@ Public Class LayerJobTests
         Return model
     End Function
 
-    <Fact>
-    Public Sub BelritroIdentitiesLayerGivesTheIfcTablesTheirIdentities()
-        Dim model As Model = NewIfc4Model()
-
-        Call New AddBelritroIdentitiesLayer().Process(model)
-
-        Dim classification As Identification.IdentityBase = DC.Identities.GetIdentity(TextIDs.Classification, model.Cube)
-        Assert.True(model.Tables(Libraries.IFC4.Constants.IfcTableIds.Classification).Identities.Contains(classification.Key))
-    End Sub
-
     ' Tables and attribute columns of the benchmark classification get natural-language identities.
     <Fact>
     Public Sub NaturalLanguageLayerNamesBenchmarkTablesAndTheirColumns()

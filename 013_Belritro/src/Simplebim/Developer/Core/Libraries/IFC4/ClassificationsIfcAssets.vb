@@ -122,229 +122,229 @@ Partial Public Class Classifications
         ' Linking starts only after every entry exists, because each Add needs the reference
         ' returned when the entry was created. One entry may be shared by several tables, for
         ' example the element table with its Type, Style or Standard Case tables.
-        model.Tables("Door")?.Classifications.Add(doorClassification)
-        model.Tables("Door Type")?.Classifications.Add(doorClassification)
-        model.Tables("Door Style")?.Classifications.Add(doorClassification)
-        model.Tables("Door Panel Type")?.Classifications.Add(doorClassification)
-        model.Tables("Door Lining Type")?.Classifications.Add(doorClassification)
-        model.Tables("Door Standard Case")?.Classifications.Add(doorClassification)
+        model.Tables("Door").Classifications.Add(doorClassification)
+        model.Tables("Door Type").Classifications.Add(doorClassification)
+        model.Tables("Door Style").Classifications.Add(doorClassification)
+        model.Tables("Door Panel Type").Classifications.Add(doorClassification)
+        model.Tables("Door Lining Type").Classifications.Add(doorClassification)
+        model.Tables("Door Standard Case").Classifications.Add(doorClassification)
 
-        model.Tables("Bath")?.Classifications.Add(bathClassification)
-        model.Tables("Bath Type")?.Classifications.Add(bathClassification)
+        model.Tables("Bath").Classifications.Add(bathClassification)
+        model.Tables("Bath Type").Classifications.Add(bathClassification)
 
-        model.Tables("Fire Suppression Terminal")?.Classifications.Add(fireSuppressionTerminalClassification)
+        model.Tables("Fire Suppression Terminal").Classifications.Add(fireSuppressionTerminalClassification)
 
         ' Five tables share this one entry, including the box and box shape tables that are also
         ' linked to Ventilation System further down.
-        model.Tables("Air Terminal")?.Classifications.Add(airTerminalClassification)
-        model.Tables("Air Terminal Type")?.Classifications.Add(airTerminalClassification)
-        model.Tables("Air Terminal Standard Case")?.Classifications.Add(airTerminalClassification)
-        model.Tables("Air Terminal Box")?.Classifications.Add(airTerminalClassification)
-        model.Tables("Air Terminal Box Shape")?.Classifications.Add(airTerminalClassification)
+        model.Tables("Air Terminal").Classifications.Add(airTerminalClassification)
+        model.Tables("Air Terminal Type").Classifications.Add(airTerminalClassification)
+        model.Tables("Air Terminal Standard Case").Classifications.Add(airTerminalClassification)
+        model.Tables("Air Terminal Box").Classifications.Add(airTerminalClassification)
+        model.Tables("Air Terminal Box Shape").Classifications.Add(airTerminalClassification)
 
-        model.Tables("Distribution Chamber Element")?.Classifications.Add(distributionChamberElementClassification)
-        model.Tables("Distribution Chamber Element Type")?.Classifications.Add(distributionChamberElementClassification)
-        model.Tables("Distribution Chamber Element Part")?.Classifications.Add(distributionChamberElementClassification)
+        model.Tables("Distribution Chamber Element").Classifications.Add(distributionChamberElementClassification)
+        model.Tables("Distribution Chamber Element Type").Classifications.Add(distributionChamberElementClassification)
+        model.Tables("Distribution Chamber Element Part").Classifications.Add(distributionChamberElementClassification)
 
-        model.Tables("Audio-Visual Appliance")?.Classifications.Add(audioVisualApplianceClassification)
-        model.Tables("Audio-Visual Appliance Type")?.Classifications.Add(audioVisualApplianceClassification)
+        model.Tables("Audio-Visual Appliance").Classifications.Add(audioVisualApplianceClassification)
+        model.Tables("Audio-Visual Appliance Type").Classifications.Add(audioVisualApplianceClassification)
 
-        model.Tables("Controller")?.Classifications.Add(controllerClassification)
-        model.Tables("Controller Type")?.Classifications.Add(controllerClassification)
+        model.Tables("Controller").Classifications.Add(controllerClassification)
+        model.Tables("Controller Type").Classifications.Add(controllerClassification)
 
-        model.Tables("Duct Segment")?.Classifications.Add(ductSegmentClassification)
-        model.Tables("Duct Segment Type")?.Classifications.Add(ductSegmentClassification)
+        model.Tables("Duct Segment").Classifications.Add(ductSegmentClassification)
+        model.Tables("Duct Segment Type").Classifications.Add(ductSegmentClassification)
 
-        model.Tables("Duct Fitting")?.Classifications.Add(ductFittingClassification)
-        model.Tables("Duct Fitting Type")?.Classifications.Add(ductFittingClassification)
+        model.Tables("Duct Fitting").Classifications.Add(ductFittingClassification)
+        model.Tables("Duct Fitting Type").Classifications.Add(ductFittingClassification)
 
-        model.Tables("Duct Silencer")?.Classifications.Add(ductSilencerClassification)
-        model.Tables("Duct Silencer Type")?.Classifications.Add(ductSilencerClassification)
+        model.Tables("Duct Silencer").Classifications.Add(ductSilencerClassification)
+        model.Tables("Duct Silencer Type").Classifications.Add(ductSilencerClassification)
 
-        model.Tables("Electric Distribution Board")?.Classifications.Add(electricDistributionBoardClassification)
-        model.Tables("Electric Distribution Board Type")?.Classifications.Add(electricDistributionBoardClassification)
+        model.Tables("Electric Distribution Board").Classifications.Add(electricDistributionBoardClassification)
+        model.Tables("Electric Distribution Board Type").Classifications.Add(electricDistributionBoardClassification)
 
-        model.Tables("Switching Device")?.Classifications.Add(switchingDeviceClassification)
-        model.Tables("Switching Device Type")?.Classifications.Add(switchingDeviceClassification)
+        model.Tables("Switching Device").Classifications.Add(switchingDeviceClassification)
+        model.Tables("Switching Device Type").Classifications.Add(switchingDeviceClassification)
 
-        model.Tables("Junction Box")?.Classifications.Add(junctionBoxClassification)
-        model.Tables("Junction Box Type")?.Classifications.Add(junctionBoxClassification)
+        model.Tables("Junction Box").Classifications.Add(junctionBoxClassification)
+        model.Tables("Junction Box Type").Classifications.Add(junctionBoxClassification)
 
-        model.Tables("Protective Device")?.Classifications.Add(protectiveDeviceClassification)
-        model.Tables("Protective Device Type")?.Classifications.Add(protectiveDeviceClassification)
+        model.Tables("Protective Device").Classifications.Add(protectiveDeviceClassification)
+        model.Tables("Protective Device Type").Classifications.Add(protectiveDeviceClassification)
 
-        model.Tables("Motor Control Center")?.Classifications.Add(motorControlCenterClassification)
-        model.Tables("Motor Control Center Type")?.Classifications.Add(motorControlCenterClassification)
+        model.Tables("Motor Control Center").Classifications.Add(motorControlCenterClassification)
+        model.Tables("Motor Control Center Type").Classifications.Add(motorControlCenterClassification)
 
-        model.Tables("Protective Device Trip Unit")?.Classifications.Add(protectiveDeviceTripUnitClassification)
-        model.Tables("Protective Device Trip Unit Type")?.Classifications.Add(protectiveDeviceTripUnitClassification)
+        model.Tables("Protective Device Trip Unit").Classifications.Add(protectiveDeviceTripUnitClassification)
+        model.Tables("Protective Device Trip Unit Type").Classifications.Add(protectiveDeviceTripUnitClassification)
 
-        model.Tables("Cable Carrier Segment")?.Classifications.Add(cableCarrierSegmentClassification)
-        model.Tables("Cable Carrier Segment Type")?.Classifications.Add(cableCarrierSegmentClassification)
+        model.Tables("Cable Carrier Segment").Classifications.Add(cableCarrierSegmentClassification)
+        model.Tables("Cable Carrier Segment Type").Classifications.Add(cableCarrierSegmentClassification)
 
-        model.Tables("Cable Carrier Fitting")?.Classifications.Add(cableCarrierFittingClassification)
-        model.Tables("Cable Carrier Fitting Type")?.Classifications.Add(cableCarrierFittingClassification)
+        model.Tables("Cable Carrier Fitting").Classifications.Add(cableCarrierFittingClassification)
+        model.Tables("Cable Carrier Fitting Type").Classifications.Add(cableCarrierFittingClassification)
 
-        model.Tables("Cable Segment")?.Classifications.Add(cableSegmentClassification)
-        model.Tables("Cable Segment Type")?.Classifications.Add(cableSegmentClassification)
+        model.Tables("Cable Segment").Classifications.Add(cableSegmentClassification)
+        model.Tables("Cable Segment Type").Classifications.Add(cableSegmentClassification)
 
-        model.Tables("Outlet")?.Classifications.Add(outletClassification)
-        model.Tables("Outlet Type")?.Classifications.Add(outletClassification)
+        model.Tables("Outlet").Classifications.Add(outletClassification)
+        model.Tables("Outlet Type").Classifications.Add(outletClassification)
 
-        model.Tables("Sensor")?.Classifications.Add(sensorClassification)
-        model.Tables("Sensor Type")?.Classifications.Add(sensorClassification)
+        model.Tables("Sensor").Classifications.Add(sensorClassification)
+        model.Tables("Sensor Type").Classifications.Add(sensorClassification)
 
-        model.Tables("Alarm")?.Classifications.Add(alarmClassification)
-        model.Tables("Alarm Type")?.Classifications.Add(alarmClassification)
+        model.Tables("Alarm").Classifications.Add(alarmClassification)
+        model.Tables("Alarm Type").Classifications.Add(alarmClassification)
 
-        model.Tables("Pipe Segment")?.Classifications.Add(pipeSegmentClassification)
-        model.Tables("Pipe Segment Type")?.Classifications.Add(pipeSegmentClassification)
+        model.Tables("Pipe Segment").Classifications.Add(pipeSegmentClassification)
+        model.Tables("Pipe Segment Type").Classifications.Add(pipeSegmentClassification)
 
-        model.Tables("Pipe Fitting")?.Classifications.Add(pipeFittingClassification)
-        model.Tables("Pipe Fitting Type")?.Classifications.Add(pipeFittingClassification)
+        model.Tables("Pipe Fitting").Classifications.Add(pipeFittingClassification)
+        model.Tables("Pipe Fitting Type").Classifications.Add(pipeFittingClassification)
 
-        model.Tables("Lamp")?.Classifications.Add(lampClassification)
-        model.Tables("Lamp Type")?.Classifications.Add(lampClassification)
+        model.Tables("Lamp").Classifications.Add(lampClassification)
+        model.Tables("Lamp Type").Classifications.Add(lampClassification)
 
-        model.Tables("Electrical Flow Treatment Device")?.Classifications.Add(electricalFlowTreatmentDeviceClassification)
-        model.Tables("Electrical Flow Treatment Device Type")?.Classifications.Add(electricalFlowTreatmentDeviceClassification)
-        model.Tables("Electrical Flow Storage Device")?.Classifications.Add(electricalFlowStorageDeviceClassification)
-        model.Tables("Electrical Flow Storage Device Type")?.Classifications.Add(electricalFlowStorageDeviceClassification)
+        model.Tables("Electrical Flow Treatment Device").Classifications.Add(electricalFlowTreatmentDeviceClassification)
+        model.Tables("Electrical Flow Treatment Device Type").Classifications.Add(electricalFlowTreatmentDeviceClassification)
+        model.Tables("Electrical Flow Storage Device").Classifications.Add(electricalFlowStorageDeviceClassification)
+        model.Tables("Electrical Flow Storage Device Type").Classifications.Add(electricalFlowStorageDeviceClassification)
 
-        model.Tables("Shell")?.Classifications.Add(shellClassification)
-        model.Tables("Shell Style")?.Classifications.Add(shellClassification)
+        model.Tables("Shell").Classifications.Add(shellClassification)
+        model.Tables("Shell Style").Classifications.Add(shellClassification)
 
-        model.Tables("Structural Member")?.Classifications.Add(structuralMemberClassification)
-        model.Tables("Structural Member Part")?.Classifications.Add(structuralMemberClassification)
+        model.Tables("Structural Member").Classifications.Add(structuralMemberClassification)
+        model.Tables("Structural Member Part").Classifications.Add(structuralMemberClassification)
 
-        model.Tables("Column")?.Classifications.Add(columnClassification)
-        model.Tables("Column Style")?.Classifications.Add(columnClassification)
+        model.Tables("Column").Classifications.Add(columnClassification)
+        model.Tables("Column Style").Classifications.Add(columnClassification)
 
-        model.Tables("Beam")?.Classifications.Add(beamClassification)
-        model.Tables("Beam Style")?.Classifications.Add(beamClassification)
+        model.Tables("Beam").Classifications.Add(beamClassification)
+        model.Tables("Beam Style").Classifications.Add(beamClassification)
 
         ' Member and Member Style reuse the Structural Member entry. They get no entry of their
         ' own, so all four tables sit under one classification.
-        model.Tables("Member")?.Classifications.Add(structuralMemberClassification)
-        model.Tables("Member Style")?.Classifications.Add(structuralMemberClassification)
+        model.Tables("Member").Classifications.Add(structuralMemberClassification)
+        model.Tables("Member Style").Classifications.Add(structuralMemberClassification)
 
-        model.Tables("Thermal Insulation")?.Classifications.Add(insulationClassification)
+        model.Tables("Thermal Insulation").Classifications.Add(insulationClassification)
 
-        model.Tables("Chimney")?.Classifications.Add(chimneyClassification)
+        model.Tables("Chimney").Classifications.Add(chimneyClassification)
 
-        model.Tables("Building Envelope")?.Classifications.Add(buildingEnvelopeClassification)
-        model.Tables("Building Envelope Standard Case")?.Classifications.Add(buildingEnvelopeClassification)
+        model.Tables("Building Envelope").Classifications.Add(buildingEnvelopeClassification)
+        model.Tables("Building Envelope Standard Case").Classifications.Add(buildingEnvelopeClassification)
 
         ' Aggregate, Planting and Planting Type all receive the Planting entry, whose code
         ' "31.15.20-31.15.30-31.20.90" is a single string and is stored as given.
-        model.Tables("Aggregate")?.Classifications.Add(plantingClassification)
-        model.Tables("Planting")?.Classifications.Add(plantingClassification)
-        model.Tables("Planting Type")?.Classifications.Add(plantingClassification)
+        model.Tables("Aggregate").Classifications.Add(plantingClassification)
+        model.Tables("Planting").Classifications.Add(plantingClassification)
+        model.Tables("Planting Type").Classifications.Add(plantingClassification)
 
-        model.Tables("Drainage System")?.Classifications.Add(drainageSystemClassification)
+        model.Tables("Drainage System").Classifications.Add(drainageSystemClassification)
 
-        model.Tables("Boundary Condition")?.Classifications.Add(boundaryConditionClassification)
+        model.Tables("Boundary Condition").Classifications.Add(boundaryConditionClassification)
 
-        model.Tables("Parking Lot")?.Classifications.Add(parkingLotClassification)
-        model.Tables("Parking Lot Standard Case")?.Classifications.Add(parkingLotClassification)
+        model.Tables("Parking Lot").Classifications.Add(parkingLotClassification)
+        model.Tables("Parking Lot Standard Case").Classifications.Add(parkingLotClassification)
 
-        model.Tables("Platform Crossing")?.Classifications.Add(platformCrossingClassification)
+        model.Tables("Platform Crossing").Classifications.Add(platformCrossingClassification)
 
-        model.Tables("Fire Equipment Furniture")?.Classifications.Add(fireEquipmentFurnitureClassification)
-        model.Tables("Fire Equipment Furniture Type")?.Classifications.Add(fireEquipmentFurnitureClassification)
-        model.Tables("Furniture")?.Classifications.Add(furnitureClassification)
-        model.Tables("Furniture Type")?.Classifications.Add(furnitureClassification)
+        model.Tables("Fire Equipment Furniture").Classifications.Add(fireEquipmentFurnitureClassification)
+        model.Tables("Fire Equipment Furniture Type").Classifications.Add(fireEquipmentFurnitureClassification)
+        model.Tables("Furniture").Classifications.Add(furnitureClassification)
+        model.Tables("Furniture Type").Classifications.Add(furnitureClassification)
 
-        model.Tables("Bathroom Fitting")?.Classifications.Add(bathroomFittingClassification)
-        model.Tables("Bathroom Fitting Type")?.Classifications.Add(bathroomFittingClassification)
-        model.Tables("Bathroom Furniture")?.Classifications.Add(bathroomFurnitureClassification)
-        model.Tables("Bathroom Furniture Type")?.Classifications.Add(bathroomFurnitureClassification)
+        model.Tables("Bathroom Fitting").Classifications.Add(bathroomFittingClassification)
+        model.Tables("Bathroom Fitting Type").Classifications.Add(bathroomFittingClassification)
+        model.Tables("Bathroom Furniture").Classifications.Add(bathroomFurnitureClassification)
+        model.Tables("Bathroom Furniture Type").Classifications.Add(bathroomFurnitureClassification)
 
 
-        model.Tables("Bathroom Accessory")?.Classifications.Add(bathroomAccessoryClassification)
-        model.Tables("Bathroom Accessory Type")?.Classifications.Add(bathroomAccessoryClassification)
+        model.Tables("Bathroom Accessory").Classifications.Add(bathroomAccessoryClassification)
+        model.Tables("Bathroom Accessory Type").Classifications.Add(bathroomAccessoryClassification)
 
-        model.Tables("Road")?.Classifications.Add(roadClassification)
-        model.Tables("Road Type")?.Classifications.Add(roadClassification)
-        model.Tables("Track Site")?.Classifications.Add(trackSiteClassification)
+        model.Tables("Road").Classifications.Add(roadClassification)
+        model.Tables("Road Type").Classifications.Add(roadClassification)
+        model.Tables("Track Site").Classifications.Add(trackSiteClassification)
 
-        model.Tables("Sanitary Terminal")?.Classifications.Add(sanitaryTerminalClassification)
-        model.Tables("Sanitary Terminal Type")?.Classifications.Add(sanitaryTerminalClassification)
+        model.Tables("Sanitary Terminal").Classifications.Add(sanitaryTerminalClassification)
+        model.Tables("Sanitary Terminal Type").Classifications.Add(sanitaryTerminalClassification)
 
         ' The variable is named roomClassification, but the entry's display name is "Space" and it
         ' is linked to the Space tables and "Standard Case 3".
-        model.Tables("Space")?.Classifications.Add(roomClassification)
-        model.Tables("Space Type")?.Classifications.Add(roomClassification)
-        model.Tables("Standard Case 3")?.Classifications.Add(roomClassification)
+        model.Tables("Space").Classifications.Add(roomClassification)
+        model.Tables("Space Type").Classifications.Add(roomClassification)
+        model.Tables("Standard Case 3").Classifications.Add(roomClassification)
 
         ' "Template Type 1" and "Template Type 2" take the Furnishing Element entry, the same one
         ' linked to the Furnishing Element tables below.
-        model.Tables("Template Type 1")?.Classifications.Add(furnishingElementClassification)
-        model.Tables("Template Type 2")?.Classifications.Add(furnishingElementClassification)
+        model.Tables("Template Type 1").Classifications.Add(furnishingElementClassification)
+        model.Tables("Template Type 2").Classifications.Add(furnishingElementClassification)
 
-        model.Tables("Furnishing Element")?.Classifications.Add(furnishingElementClassification)
-        model.Tables("Furnishing Element Type")?.Classifications.Add(furnishingElementClassification)
+        model.Tables("Furnishing Element").Classifications.Add(furnishingElementClassification)
+        model.Tables("Furnishing Element Type").Classifications.Add(furnishingElementClassification)
 
-        model.Tables("Curtain Wall")?.Classifications.Add(curtainWallClassification)
-        model.Tables("Curtain Wall Type")?.Classifications.Add(curtainWallClassification)
-        model.Tables("Curtain Wall Standard Case")?.Classifications.Add(curtainWallClassification)
+        model.Tables("Curtain Wall").Classifications.Add(curtainWallClassification)
+        model.Tables("Curtain Wall Type").Classifications.Add(curtainWallClassification)
+        model.Tables("Curtain Wall Standard Case").Classifications.Add(curtainWallClassification)
 
         ' Three tables share the Curtain Wall System entry. None of them is a Curtain Wall table,
         ' which takes the separate Curtain Wall entry above.
-        model.Tables("Wall Component Assembly")?.Classifications.Add(curtainWallSystemClassification)
-        model.Tables("Wall Component Assembly Type")?.Classifications.Add(curtainWallSystemClassification)
-        model.Tables("Template Type 3")?.Classifications.Add(curtainWallSystemClassification)
+        model.Tables("Wall Component Assembly").Classifications.Add(curtainWallSystemClassification)
+        model.Tables("Wall Component Assembly Type").Classifications.Add(curtainWallSystemClassification)
+        model.Tables("Template Type 3").Classifications.Add(curtainWallSystemClassification)
 
-        model.Tables("Passage")?.Classifications.Add(passageClassification)
-        model.Tables("Passage Type")?.Classifications.Add(passageClassification)
-        model.Tables("Representation Item")?.Classifications.Add(passageClassification)
+        model.Tables("Passage").Classifications.Add(passageClassification)
+        model.Tables("Passage Type").Classifications.Add(passageClassification)
+        model.Tables("Representation Item").Classifications.Add(passageClassification)
 
 
-        model.Tables("Railway")?.Classifications.Add(railwayClassification)
-        model.Tables("Railway Type")?.Classifications.Add(railwayClassification)
-        model.Tables("Railway Carrier")?.Classifications.Add(railwayCarrierClassification)
+        model.Tables("Railway").Classifications.Add(railwayClassification)
+        model.Tables("Railway Type").Classifications.Add(railwayClassification)
+        model.Tables("Railway Carrier").Classifications.Add(railwayCarrierClassification)
 
-        model.Tables("Railway Part")?.Classifications.Add(railwayPartClassification)
-        model.Tables("Parametrization of Railway Part")?.Classifications.Add(railwayPartClassification)
+        model.Tables("Railway Part").Classifications.Add(railwayPartClassification)
+        model.Tables("Parametrization of Railway Part").Classifications.Add(railwayPartClassification)
 
-        model.Tables("Railway Surface")?.Classifications.Add(railwaySurfaceClassification)
-        model.Tables("Railway Subgrade")?.Classifications.Add(railwaySubgradeClassification)
+        model.Tables("Railway Surface").Classifications.Add(railwaySurfaceClassification)
+        model.Tables("Railway Subgrade").Classifications.Add(railwaySubgradeClassification)
 
-        model.Tables("Tendon Conduit")?.Classifications.Add(tendonConduitClassification)
-        model.Tables("Tendon Conduit Type")?.Classifications.Add(tendonConduitClassification)
-        model.Tables("Tendon Anchor")?.Classifications.Add(tendonAnchorClassification)
-        model.Tables("Tendon Anchor Type")?.Classifications.Add(tendonAnchorClassification)
+        model.Tables("Tendon Conduit").Classifications.Add(tendonConduitClassification)
+        model.Tables("Tendon Conduit Type").Classifications.Add(tendonConduitClassification)
+        model.Tables("Tendon Anchor").Classifications.Add(tendonAnchorClassification)
+        model.Tables("Tendon Anchor Type").Classifications.Add(tendonAnchorClassification)
 
-        model.Tables("Plate System")?.Classifications.Add(plateSystemClassification)
-        model.Tables("Plate")?.Classifications.Add(plateClassification)
-        model.Tables("Plate Type")?.Classifications.Add(plateClassification)
-        model.Tables("Plate Style")?.Classifications.Add(plateClassification)
+        model.Tables("Plate System").Classifications.Add(plateSystemClassification)
+        model.Tables("Plate").Classifications.Add(plateClassification)
+        model.Tables("Plate Type").Classifications.Add(plateClassification)
+        model.Tables("Plate Style").Classifications.Add(plateClassification)
 
         ' "Beam as Stiffener" and "Curve2D" share the Beam System entry with the Beam System
         ' table.
-        model.Tables("Beam System")?.Classifications.Add(beamSystemClassification)
-        model.Tables("Beam as Stiffener")?.Classifications.Add(beamSystemClassification)
-        model.Tables("Curve2D")?.Classifications.Add(beamSystemClassification)
+        model.Tables("Beam System").Classifications.Add(beamSystemClassification)
+        model.Tables("Beam as Stiffener").Classifications.Add(beamSystemClassification)
+        model.Tables("Curve2D").Classifications.Add(beamSystemClassification)
 
-        model.Tables("Swept Surface")?.Classifications.Add(shellSystemClassification)
-        model.Tables("Section Curve2D")?.Classifications.Add(shellSystemClassification)
-        model.Tables("Closed Shell")?.Classifications.Add(closedShellClassification)
-        model.Tables("Curve Segment")?.Classifications.Add(closedShellClassification)
+        model.Tables("Swept Surface").Classifications.Add(shellSystemClassification)
+        model.Tables("Section Curve2D").Classifications.Add(shellSystemClassification)
+        model.Tables("Closed Shell").Classifications.Add(closedShellClassification)
+        model.Tables("Curve Segment").Classifications.Add(closedShellClassification)
 
         ' Air Terminal Box and Air Terminal Box Shape were already linked to Air Terminal above.
         ' This adds a second entry, so these two tables carry both classifications. Removing
         ' either pair of lines drops only that link.
-        model.Tables("Air Terminal Box")?.Classifications.Add(ventilationSystemClassification)
-        model.Tables("Air Terminal Box Shape")?.Classifications.Add(ventilationSystemClassification)
-        model.Tables("Ventilation System Part")?.Classifications.Add(ventilationSystemClassification)
+        model.Tables("Air Terminal Box").Classifications.Add(ventilationSystemClassification)
+        model.Tables("Air Terminal Box Shape").Classifications.Add(ventilationSystemClassification)
+        model.Tables("Ventilation System Part").Classifications.Add(ventilationSystemClassification)
 
-        model.Tables("Curve Stream")?.Classifications.Add(audioVisualSystemClassification)
-        model.Tables("Circle Stream")?.Classifications.Add(audioVisualSystemClassification)
+        model.Tables("Curve Stream").Classifications.Add(audioVisualSystemClassification)
+        model.Tables("Circle Stream").Classifications.Add(audioVisualSystemClassification)
 
         ' Both direction component tables are added to Ventilation System. This is the same entry
         ' already given to the air terminal box tables and "Ventilation System Part".
-        model.Tables("Direction Component (Directed)")?.Classifications.Add(ventilationSystemClassification)
-        model.Tables("Direction Component (Undirected)")?.Classifications.Add(ventilationSystemClassification)
+        model.Tables("Direction Component (Directed)").Classifications.Add(ventilationSystemClassification)
+        model.Tables("Direction Component (Undirected)").Classifications.Add(ventilationSystemClassification)
 
         ' The merge runs only after every entry above is created and linked, so it is handed the
         ' finished hierarchy. Moving it earlier would give it a partly built one. When the flag is

@@ -10,8 +10,7 @@ Partial Public Class Identities
     ' identity the table carries beside its own; the shared identities handed in (global id,
     ' revision, modification, ...) join the table's identities with it. A unit reference and a
     ' trigger are Belritro identities on the table, named after the attribute, property, unit
-    ' and lookup names handed in, so each link stays readable from the table. A table the model
-    ' does not hold (Nothing from model.Tables) gets none.
+    ' and lookup names handed in, so each link stays readable from the table.
 
     Private Shared Sub AddReferenceInterfacesToTable(table As Table)
         AddInterface(table, "ReferenceInterface")
@@ -50,7 +49,6 @@ Partial Public Class Identities
     End Sub
 
     Private Shared Sub AddInterface(table As Table, interfaceName As String, ParamArray identities() As Object)
-        If table Is Nothing Then Return
         table.Identities.Add(Libraries.DC.Identities.GetIdentity(interfaceName, table.Model.Cube))
         For Each item In identities
             If TypeOf item Is IdentityBase Then table.Identities.Add(DirectCast(item, IdentityBase))
@@ -58,7 +56,6 @@ Partial Public Class Identities
     End Sub
 
     Private Shared Sub AddLink(table As Table, linkName As String, ParamArray parts() As Object)
-        If table Is Nothing Then Return
         Dim names As New List(Of String) From {linkName}
         For Each part In parts
             names.Add(If(TypeOf part Is IdentityBase, DirectCast(part, IdentityBase).Name, Convert.ToString(part)))

@@ -102,11 +102,9 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
             Next
 
             For Each entry In relAttributeDictionary
-                ' A key has three "|" separated parts (table class, entity class, attribute); the
-                ' relation attribute names written for this part (RelAttributeConstants, whose keys
-                ' are not known) are single names and name no table: they are passed over.
+                ' A key must have at least three "|" separated parts (table class, entity class,
+                ' attribute), or the indexing below throws.
                 Dim tableEntityAttribute = entry.Key.Split("|"c)
-                If tableEntityAttribute.Length < 3 Then Continue For
                 Dim tableClass As String = tableEntityAttribute(0)
                 Dim entityClass As String = tableEntityAttribute(1)
                 Dim attributeName As String = tableEntityAttribute(2)

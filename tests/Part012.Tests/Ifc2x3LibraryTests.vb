@@ -22,14 +22,45 @@ Public Class Ifc2x3LibraryTests
         Assert.Equal(13, added("Table").Columns.Count)
     End Sub
 
+    ' The library's steps in the order the importer (025 GeometryCubeBuilder) calls them, each as far
+    ' as the hidden strings let it run. Left out, where the stand-in text of a hidden string names
+    ' no table or classification:
+    ' - AddInheritanceHierarchyClassification: its 239 classifications are added, then
+    '   Classifications.2.2.vb:613 AddClassificationToTable(f0iZR39TH(22682), ...) finds no table;
+    ' - AssignTypeHierarchyToInstanceTables: Classifications.7.vb:21 model.Tables(f0iZR39TH(104870)) is Nothing;
+    ' - Inverse.AddInverseColumns: the first inverse column is added, then Classifications.6.vb:173 adds
+    '   the classification DC.Classifications.GetClassificationIdentity(StringLib.GetString(340646)), Nothing;
+    ' - Jump.AddJumpColumns: Classifications.6.vb:282 reads key(1) of GetRelAttributeDictionary's
+    '   placeholder keys ("Key01"...), which hold no "|".
+    <Fact>
+    Public Sub ImportSequenceAddsAttributeColumnsAndTypeHierarchy()
+        Dim added As Dictionary(Of String, Table) = Nothing
+        Dim model As Model = NewModelWithTables(added)
+
+        ' Each entity's declared attributes are columns under their identities: the forward end of
+        ' an inverse (which Inverse.AddInverseColumns points at) a reference list, others text; the
+        ' entity's inverse attributes are left to Inverse.AddInverseColumns.
+        Dim relatedElements As ColumnBase = added("IfcRelContainedInSpatialStructure").Columns(AttributeKeys.RelatedElements_of_IfcRelContainedInSpatialStructure)
+        Assert.Equal(Columns.ColumnType.Reference, relatedElements.ColumnType)
+        Assert.Equal(AggregationType.List, relatedElements.AggregationType)
+        Assert.Equal(Columns.ColumnType.String, added("IfcRoot").Columns(AttributeKeys.GlobalId_of_IfcRoot).ColumnType)
+        Assert.False(added("IfcElement").Columns.Contains(AttributeKeys.ContainedInStructure_of_IfcElement))
+
+        Dim classificationCount As Integer = model.Cube.Classifications.Count
+        Classifications.AddModelHierarchyClassification(model)
+        Classifications.AddTypeHierarchyClassification(model)
+        Assert.True(model.Cube.Classifications.Count > classificationCount)
+    End Sub
+
     <Fact>
     Public Sub AddGeometryInliningColumnsGivesIfcProductItsRepresentationColumn()
         Dim added As Dictionary(Of String, Table) = Nothing
         Dim model As Model = NewModelWithTables(added)
 
+        Dim columnCount As Integer = added("IfcProduct").Columns.Count
         Tables.AddGeometryInliningColumns(model)
 
-        Assert.Equal(1, added("IfcProduct").Columns.Count)
+        Assert.Equal(columnCount + 1, added("IfcProduct").Columns.Count)
     End Sub
 
 End Class

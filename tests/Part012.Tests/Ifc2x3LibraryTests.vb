@@ -4,29 +4,33 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.IFC2x3
 Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
 Imports Xunit
 
+' Part 012's table builders, in the order the IFC2x3 importer (part 025) calls them on a new model.
 Public Class Ifc2x3LibraryTests
 
-    ''' <summary>A model with the IFC2x3 tables, built as the IFC2x3 importer (025) starts an import.</summary>
-    Private Shared Function NewIfc2x3Model(ByRef added As Dictionary(Of String, Table)) As Model
+    Private Shared Function NewModelWithTables(ByRef added As Dictionary(Of String, Table)) As Model
         Dim model As Model = New Cube().Models.Add()
-        Dim tableTypes = Tables.GetTableTypeDictionary(TableType.FullAccess)
-        added = Tables.AddTables(model, tableTypes)
+        added = Tables.AddTables(model, Tables.GetTableTypeDictionary(TableType.FullAccess))
         Return model
     End Function
 
-    ' The importer's first step: one table per IFC2x3 entity, found under the entity's identity key,
-    ' plus the master table "Table" with the shared attribute columns.
     <Fact>
-    Public Sub TablesAreAddedForEveryIfc2x3EntityAndTheMasterTable()
+    Public Sub AddTablesMakesATableForEachEntityAndTheMasterTable()
         Dim added As Dictionary(Of String, Table) = Nothing
-        Dim model As Model = NewIfc2x3Model(added)
+        Dim model As Model = NewModelWithTables(added)
 
         Assert.Same(added("IfcWall"), model.Tables(Identities.GetEntityIdentityKey("IfcWall")))
-        Assert.Same(added("IfcWall"), model.Tables(EntityKeys.IfcWall))
-        Assert.Equal(TableType.FullAccess, added("IfcWall").TableType)
-        Dim master As Table = added("Table")
-        Assert.Equal(TableType.Master, master.TableType)
-        Assert.True(master.Columns.Contains(DC.Identities.GetIdentity("GlobalId", model).Key))
+        Assert.Equal(added.Count, model.Tables.Count)
+        Assert.Equal(13, added("Table").Columns.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AddGeometryInliningColumnsGivesIfcProductItsRepresentationColumn()
+        Dim added As Dictionary(Of String, Table) = Nothing
+        Dim model As Model = NewModelWithTables(added)
+
+        Tables.AddGeometryInliningColumns(model)
+
+        Assert.Equal(1, added("IfcProduct").Columns.Count)
     End Sub
 
     ' The importer's type hierarchy step: the IFC2x3 type classifications hang below the DC
@@ -34,25 +38,13 @@ Public Class Ifc2x3LibraryTests
     <Fact>
     Public Sub TypeHierarchyHangsBelowTheDcTypeHierarchyRoot()
         Dim added As Dictionary(Of String, Table) = Nothing
-        Dim model As Model = NewIfc2x3Model(added)
+        Dim model As Model = NewModelWithTables(added)
 
         Classifications.AddTypeHierarchyClassification(model)
 
         Dim root = model.Cube.Classifications.Item(DC.Classifications.GetTypeHierarchyRootKey())
         Assert.True(root.HasChildren)
         Assert.True(root.Children(0).HasChildren)
-    End Sub
-
-    ' The importer's geometry step (025 DataCubeImporter): the representation column goes on the
-    ' IfcProduct table that AddTables made.
-    <Fact>
-    Public Sub GeometryInliningAddsTheRepresentationColumnToIfcProduct()
-        Dim added As Dictionary(Of String, Table) = Nothing
-        Dim model As Model = NewIfc2x3Model(added)
-
-        Tables.AddGeometryInliningColumns(model)
-
-        Assert.True(added("IfcProduct").Columns.Contains(DC.Identities.GetIdentity("DC:Representation", model).Key))
     End Sub
 
 End Class

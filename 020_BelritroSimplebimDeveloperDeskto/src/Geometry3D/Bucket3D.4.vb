@@ -111,9 +111,9 @@ Namespace Geometry3D
                 ' modificator with an empty string. A positive number is passed as its text,
                 ' matching the string keys used for clipping planes.
                 If (value > 0) Then
-                    m_component.SetBucketBoxSceneModificator(m_bucketID, value.ToString)
+                    _engine3D.SetBucketBoxSceneModificator(m_bucketID, value.ToString)
                 Else
-                    m_component.SetBucketBoxSceneModificator(m_bucketID, String.Empty)
+                    _engine3D.SetBucketBoxSceneModificator(m_bucketID, String.Empty)
                 End If
 
                 ' The field is stored after the component call, so it keeps the old value if that
@@ -182,7 +182,7 @@ Namespace Geometry3D
 
             If (m_clippingPlaneFrames IsNot Nothing) Then
                 For Each key As String In m_clippingPlaneFrames.Keys
-                    m_component.ShowClippingPlaneFrame(m_bucketID, key)
+                    _engine3D.ShowClippingPlaneFrame(m_bucketID, key)
                 Next
             End If
 
@@ -195,7 +195,7 @@ Namespace Geometry3D
 
             If (m_clippingPlaneFrames IsNot Nothing) Then
                 For Each key As String In m_clippingPlaneFrames.Keys
-                    m_component.HideClippingPlaneFrame(m_bucketID, key)
+                    _engine3D.HideClippingPlaneFrame(m_bucketID, key)
                 Next
             End If
 
@@ -230,7 +230,7 @@ Namespace Geometry3D
                     ' A VB array bound of 5 gives six elements. The first three are negated into
                     ' the first vector, and the last three are passed unchanged as the second.
                     Dim directionAndValueOfFrame = New Double(5) {}
-                    If (m_component.TryGetClippingPlaneParameters(m_bucketID, key, directionAndValueOfFrame)) Then
+                    If (_engine3D.TryGetClippingPlaneParameters(m_bucketID, key, directionAndValueOfFrame)) Then
                         Dim newClippingPlane As ClippingPlane =
                             New ClippingPlane(New Belritro.Simplebim.Developer.Core.Math.Double.Vector3(-directionAndValueOfFrame(0), -directionAndValueOfFrame(1),
                                                                                                           -directionAndValueOfFrame(2)),
@@ -269,7 +269,7 @@ Namespace Geometry3D
             ' Measurement line segments are switched on before the ID checks, so they stay on even
             ' when the add is rejected or the component call fails.
             If (Not m_measurementsVisible) Then
-                m_component.SetBucketLineSegmentsSceneModificator(True)
+                _engine3D.SetBucketLineSegmentsSceneModificator(True)
                 m_measurementsVisible = True
             End If
 
@@ -287,7 +287,7 @@ Namespace Geometry3D
                 Return newMesurementFrame
             End If
 
-            newMesurementFrame = m_component.AddMeasurement(m_bucketID, measurementID, startPoint, endPoint)
+            newMesurementFrame = _engine3D.AddMeasurement(m_bucketID, measurementID, startPoint, endPoint)
 
             ' The ID is recorded only when the component accepted it, so a failed component call
             ' leaves no entry behind.
@@ -335,7 +335,7 @@ Namespace Geometry3D
             ' Only IDs recorded in the dictionary reach the component, and unknown IDs are ignored
             ' without error.
             m_measurementFrames.Remove(measurementID)
-            m_component.RemoveMeasurement(m_bucketID, measurementID)
+            _engine3D.RemoveMeasurement(m_bucketID, measurementID)
         End Sub
 
         ''' <summary>
@@ -354,7 +354,7 @@ Namespace Geometry3D
 
             If m_measurementFrames IsNot Nothing Then
                 For Each key As String In m_measurementFrames.Keys
-                    m_component.RemoveMeasurement(m_bucketID, key)
+                    _engine3D.RemoveMeasurement(m_bucketID, key)
                 Next
                 m_selectedMeasurementID = String.Empty
                 ' Clear runs after the loop, because clearing while enumerating Keys would throw.
@@ -418,96 +418,10 @@ Namespace Geometry3D
 
             ' m_visualStatusMap is filled only by UpdateFromModelview. Until then it holds
             ' whatever that method last left, which may be empty.
-            m_component.ApplyPropertiesToRbc(m_visualStatusMap)
+            _engine3D.ApplyPropertiesToRbc(m_visualStatusMap)
 
         End Sub
 
-        ''' <summary>
-        ''' Updates visualisations from modelview.
-        ''' </summary>
-        ''' <param name="updataViewport">The Viewport is to be updated.</param>
-        ''' <param name="isSpecialFirstBucket">The bucket is the first one and it is in the primary perspective view.</param>
-        ''' <param name="uniqueBuckets">Do bucket ordering and rendering match.</param>
-        Public Sub UpdateFromModelview(updataViewport As Boolean, isSpecialFirstBucket As Boolean, uniqueBuckets As Boolean)
-
-            Dim newVisibleNodes As New HashSet(Of ActorBase)
-
-            Dim actorKeys As ActorKeyValueCollection = Bucket.ActorKeys
-
-            ' These three maps are cleared before the rendered actors are fetched. An early exit
-            ' below therefore leaves them empty, while m_colourMap keeps its contents.
-            m_keys.Clear()
-            m_styleIDMap.Clear()
-            m_visualStatusMap.Clear()
-
-            ResetRewinder()
-
-            Dim renderedActors As HashSet(Of ActorBase) = m_component.getRenderedActors()
-
-            If (renderedActors Is Nothing) Then
-                ' Leaving here skips both the visible-node update and the viewport update.
-                Exit Sub
-            End If
-
-            Dim actor3DCollection As Actor3DCollection = Bucket.ViewData.Scene3D.Actors
-            Dim actor2DCollection As Actor2DCollection = Bucket.ViewData.Scene2D.Actors
-
-            ' New actors are collected only for the special first bucket when buckets are not
-            ' unique. Otherwise m_colourMap is only read.
-            If (isSpecialFirstBucket And Not uniqueBuckets) Then
-
-                For Each actorKey As Integer In actorKeys
-
-                    ' m_colourMap is never cleared in this method, so it accumulates across calls.
-                    ' Keys already present are skipped and are not reported as newly visible.
-                    If m_colourMap.Contains(actorKey) Then
-                        Continue For
-                    End If
-
-                    Dim actor3d As Actor3D = Nothing
-                    Dim actor2D As Actor2D = Nothing
-
-                    ' A key found among the 3D actors is never looked up among the 2D actors, even
-                    ' when the 3D actor is not rendered.
-                    If actor3DCollection.TryGetActor(actorKey, actor3d) Then
-                        If renderedActors.Contains(actor3d) Then
-                            m_colourMap.Add(actorKey)
-                            newVisibleNodes.Add(actor3d)
-                        End If
-                    ElseIf actor2DCollection.TryGetActor(actorKey, actor2D) Then
-                        If renderedActors.Contains(actor2D) Then
-                            m_colourMap.Add(actorKey)
-                            newVisibleNodes.Add(actor2D)
-                        End If
-                    End If
-                Next
-            End If
-
-            ' Colour-map keys that are no longer among the bucket's actor keys are skipped here
-            ' but stay in m_colourMap.
-            For Each actorKey As Integer In m_colourMap
-                If actorKeys.Contains(actorKey) Then
-                    m_visualStatusMap.Add(actorKey)
-
-                    If updataViewport Then ApplyProperties(actorKey)
-                End If
-            Next
-
-            If newVisibleNodes.Count > 0 Then
-                SetNewVisibleNodes(newVisibleNodes)
-            Else
-                ' With no newly visible actors, ResetVisibleNodes is called with Nothing instead.
-                ResetVisibleNodes(Nothing)
-
-            End If
-
-            If (updataViewport) Then
-                ' This runs after m_visualStatusMap has been refilled, so the component receives
-                ' the current set of keys.
-                Me.Update()
-
-            End If
-        End Sub
 
 #End Region
 

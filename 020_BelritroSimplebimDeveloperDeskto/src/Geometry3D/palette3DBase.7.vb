@@ -42,8 +42,8 @@ Namespace Geometry3D
             Set
                 ' The configuration is written only while the clipping flag is currently enabled;
                 ' when it is off, this setter leaves it off.
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
-                If cfg.IsEnabled(CubistConfiguration.Enable_clipping) Then
+                Dim cfg = Me.Configuration
+                If cfg.Contains(CubistConfiguration.Enable_clipping) Then
                     If Value Then
                         CFGsetEnabled(cfg, CubistConfiguration.Enable_clipping, True)
                     Else
@@ -55,15 +55,15 @@ Namespace Geometry3D
                 ' button exists and a viewer is present; otherwise only the backing field changes.
                 If ModelReady Then
                     If Me._assignClippingPlane IsNot Nothing Then
-                        If Me.Viewer IsNot Nothing Then
+                        If Me.Engine3D IsNot Nothing Then
                             If Value Then
                                 _assignClippingPlane.IsOn = True
-                                _comListener.EnableClipping(Me.Viewer)
+                                bucketManager.SetClippingEnabled(Me.Engine3D, True)
                             Else
                                 _assignClippingPlane.IsOn = False
-                                _comListener.DisableClipping(Me.Viewer)
+                                bucketManager.SetClippingEnabled(Me.Engine3D, False)
                             End If
-                            Me.Viewer.Refresh()
+                            Me.Engine3D.Refresh()
                         End If
                     End If
                 End If
@@ -78,9 +78,9 @@ Namespace Geometry3D
                 Return _Fly
             End Get
             Set
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
+                Dim cfg = Me.Configuration
                 ' As with clipping, the fly flag is rewritten only while it is already enabled.
-                If cfg.IsEnabled(CubistConfiguration.Enable_fly) Then
+                If cfg.Contains(CubistConfiguration.Enable_fly) Then
                     If Value Then
                         CFGsetEnabled(cfg, CubistConfiguration.Enable_fly, True)
                     Else
@@ -90,21 +90,21 @@ Namespace Geometry3D
 
                 If ModelReady Then
                     If Me._fly_button IsNot Nothing Then
-                        Dim modelBoundingBox = _comListener.GetBoundingBox(Me.Viewer)
+                        Dim modelBoundingBox = bucketManager.GetModelAABB(Me.Engine3D)
                         Dim Mincoord As New Vector3(modelBoundingBox.XMin, modelBoundingBox.YMin, modelBoundingBox.ZMin)
                         ' d is the length of the bounding-box diagonal, for example min (0,0,0)
                         ' and max (3,4,0) give 5. It is passed to the viewer with the box for
                         ' either navigation mode.
-                        Dim d = ((New Vector3(modelBoundingBox.XMax, modelBoundingBox.YMax, modelBoundingBox.ZMax)) - Mincoord).Magnitude
+                        Dim d = ((New Vector3(modelBoundingBox.XMax, modelBoundingBox.YMax, modelBoundingBox.ZMax)) - Mincoord).Length
                         If Not Value Then
                             _fly_button.IsOn = False
-                            Me.Viewer.SetNavigationMode(NavigationModeType.FixedUP, modelBoundingBox, d)
+                            Me.Engine3D.SetNavigationMode(NavigationModeType.FixedUP, modelBoundingBox, d)
                         Else
                             _fly_button.IsOn = True
-                            Me.Viewer.SetNavigationMode(NavigationModeType.Fly, modelBoundingBox, d)
+                            Me.Engine3D.SetNavigationMode(NavigationModeType.Fly, modelBoundingBox, d)
                         End If
-                        If Me.Viewer IsNot Nothing Then
-                            Me.Viewer.Refresh()
+                        If Me.Engine3D IsNot Nothing Then
+                            Me.Engine3D.Refresh()
                         End If
                     End If
                 End If
@@ -118,10 +118,10 @@ Namespace Geometry3D
                 Return _shoot
             End Get
             Set
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
+                Dim cfg = Me.Configuration
                 ' The shoot flag is written only while it is already enabled, and it has no effect
                 ' on the viewer here.
-                If cfg.IsEnabled(CubistConfiguration.Enable_shoot) Then
+                If cfg.Contains(CubistConfiguration.Enable_shoot) Then
                     If Value Then
                         CFGsetEnabled(cfg, CubistConfiguration.Enable_shoot, True)
                     Else
@@ -137,8 +137,8 @@ Namespace Geometry3D
                 Return _DragAndDropMode
             End Get
             Set
-                Dim cfg = CType(Me.ModuleConfiguration, ModuleConfiguration)
-                If cfg.IsEnabled(CubistConfiguration.Enable_drag_and_drop) Then
+                Dim cfg = Me.Configuration
+                If cfg.Contains(CubistConfiguration.Enable_drag_and_drop) Then
                     ' Drag-and-drop is stored as a mode name rather than a Boolean. A value other
                     ' than these three writes nothing, but the backing field is still set.
                     Select Case Value
@@ -165,25 +165,6 @@ Namespace Geometry3D
             End Set
         End Property
 
-        Public ReadOnly Property AvailableHeight As Integer
-            Get
-                Dim _availableHeight As Integer
-                Dim _containerSize As System.Drawing.Size
-
-                If Me.ControlTreeView.Visible Then
-                    _containerSize = Me.Size
-                    ' When the tree view is visible, its height is taken off, for example 600 -
-                    ' 200 = 400. The result goes negative if the tree view is taller than the
-                    ' control.
-                    _availableHeight = _containerSize.Height - Me.ControlTreeView.Height
-                Else
-                    _containerSize = Me.Size
-                    _availableHeight = _containerSize.Height
-                End If
-
-                Return _availableHeight
-            End Get
-        End Property
         ''' <summary>
         ''' Loads model
         ''' </summary>
@@ -194,8 +175,8 @@ Namespace Geometry3D
             ModelReady = False
 
             ' CType throws if the host child is not a CubePlayer.
-            _contextMenu = New ContextMenu(CType(Me.hostControl.Child, CubePlayer))
-            Me.LZoneArray = New LandingZone(CType(Me.hostControl.Child, CubePlayer))
+            _contextMenu = New ContextMenu(Me.ModelPlayer.CubePlayer)
+            Me.LandingZone1 = New LandingZone(Me.ModelPlayer.CubePlayer)
 
             ' Layout is suspended so both controls are placed in one pass.
             Me.SuspendLayout()
@@ -206,30 +187,30 @@ Namespace Geometry3D
             Me._tooltipbutton.TabIndex = 10
             Me._tooltipbutton.Visible = False
 
-            Me.LZoneArray.Location = New System.Drawing.Point(347, 86)
-            Me.LZoneArray.Name = "LZoneArray"
-            Me.LZoneArray.Size = New System.Drawing.Size(120, 120)
-            Me.LZoneArray.TabIndex = 8
+            Me.LandingZone1.Location = New System.Drawing.Point(347, 86)
+            Me.LandingZone1.Name = "LandingZone1"
+            Me.LandingZone1.Size = New System.Drawing.Size(120, 120)
+            Me.LandingZone1.TabIndex = 8
 
             Me.Controls.Add(Me._tooltipbutton)
-            Me.Controls.Add(Me.LZoneArray)
+            Me.Controls.Add(Me.LandingZone1)
             Me.ResumeLayout(False)
             Me.PerformLayout()
 
             ' This runs after the landing zone has been added to Controls and laid out.
-            CType(Me.LZoneArray, LandingZone).ArrangeLoadOptions(Me)
+            CType(Me.LandingZone1, LandingZone).initialize(Me)
             ListenInputEvents()
-            Me._statusBar.Panels.Clear()
+            Me._usb3DPalette.Panels.Clear()
             UpdateCursor()
 
             ' Converts 250 m into the model's length unit, for example 250000 when the model is in
             ' millimetres.
-            _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Meter), CType(Me.CubePlayer.ModelCube.Model.ModelLengthMeasureUnit, LengthUnit))
+            _linearMeasurementValue = ConvertLength(250.0, New LengthUnit(DimensionalUnitName.Metre), Me.Model.Units.LengthUnit)
 
-            Me.Viewer.Configure(ConfigurationObject.RenderingSettings)
-            Me.ControlTreeView.Nodes("Model").Tag = CubistGlobals.GetModel()
+            Me.Engine3D.setMouseMode(ConfigurationObject.MouseModeValueGlobal)
+            Me.ControlTreeView.Nodes("Model").Tag = Me.Model
 
-            InitializeRendering()
+            Engine3D.InitializationReady()
         End Sub
 
         Protected Overridable Sub ReloadModel()
@@ -251,13 +232,13 @@ Namespace Geometry3D
 
             ' Every release is null-checked, so this can run when parts were never created or were
             ' already released.
-            If Me.LZoneArray IsNot Nothing Then
-                Me.LZoneArray.ResetLoadOptions()
-                Me.LZoneArray = Nothing
+            If Me.LandingZone1 IsNot Nothing Then
+                Me.LandingZone1.releaseControl()
+                Me.LandingZone1 = Nothing
             End If
 
-            If _comListener IsNot Nothing Then
-                _comListener.ClearAll()
+            If bucketManager IsNot Nothing Then
+                bucketManager.Unload()
             End If
 
             If Me._navigationPanel IsNot Nothing Then
@@ -278,8 +259,8 @@ Namespace Geometry3D
                 Me.ControlTreeView = Nothing
             End If
 
-            Me.CubePlayer = Nothing
-            Me.hostControl = Nothing
+            Me.ModelPlayer = Nothing
+            Me.LandingZone1 = Nothing
             Me._tooltipbutton = Nothing
             Me._zoomExtentButton = Nothing
             _stopwatch = Nothing
@@ -287,9 +268,9 @@ Namespace Geometry3D
             ' Input events stop before the listener is shut down.
             StopListeningInputEvents()
 
-            If _comListener IsNot Nothing Then
-                _comListener.Shutdown()
-                _comListener = Nothing
+            If bucketManager IsNot Nothing Then
+                bucketManager.Unload()
+                bucketManager = Nothing
             End If
 
             Me._redraw_button = Nothing
@@ -300,6 +281,27 @@ Namespace Geometry3D
             Me._viewAreaButton = Nothing
             Me._renderingRibbonOptionSet = Nothing
         End Sub
+
+        Public ReadOnly Property AvailableHeight As Integer
+            Get
+                Dim _availableHeight As Integer
+                Dim _containerSize As System.Drawing.Size
+
+                If Me.ControlTreeView.Visible Then
+                    _containerSize = Me.Size
+                    ' When the tree view is visible, its height is taken off, for example 600 -
+                    ' 200 = 400. The result goes negative if the tree view is taller than the
+                    ' control.
+                    _availableHeight = _containerSize.Height - Me.ControlTreeView.Height
+                Else
+                    _containerSize = Me.Size
+                    _availableHeight = _containerSize.Height
+                End If
+
+                Return _availableHeight
+            End Get
+        End Property
+
 
     End Class
 End Namespace

@@ -1,4 +1,5 @@
 Imports System.Linq
+Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
 Imports Xunit
 
@@ -33,6 +34,22 @@ Public Class LoaderTests
         Dim blocked As New ModuleLoader()
         blocked.Load(NoNames, New List(Of String) From {layer.Type.FullName.ToLowerInvariant()}, Nothing, onlyThisLayer)
         Assert.Empty(blocked.LayerInfoCollection)
+    End Sub
+
+    ' The IFC4 importer (part 015) and the exporter (part 016) in opt/ are found as a cubifier and a
+    ' decubifier, and each is handed out by its Guid as a new instance of its own type.
+    <Fact>
+    Public Sub LoadRegistersTheImporterAndExporterOfTheBuildAndHandsThemOutByGuid()
+        Dim loader As New ModuleLoader()
+        loader.Load(NoNames, NoNames)
+
+        Dim cubifier As ModuleInfo = loader.CubifierInfoCollection.Single(Function(i) i.Assembly.StartsWith("015"))
+        Dim importer As ICubifierModule = loader.GetCubifier(cubifier.Guid)
+        Assert.IsType(cubifier.Type, importer)
+        Assert.NotSame(importer, loader.GetCubifier(cubifier.Guid))
+        Dim decubifier As ModuleInfo = loader.DecubifierInfoCollection.Single(Function(i) i.Assembly.StartsWith("016"))
+        Assert.IsType(decubifier.Type, loader.GetDecubifier(decubifier.Guid))
+        Assert.Null(loader.GetCubifier(decubifier.Guid))
     End Sub
 
 End Class

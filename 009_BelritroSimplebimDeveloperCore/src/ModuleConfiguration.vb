@@ -410,7 +410,7 @@ Public Class ModuleConfiguration
     End Sub
 
     Public Overloads Sub Add(key As String, value As Drawing.Color)
-        Add(key, String.Format("{0},{1},{2}", value.R, value.B, value.G))
+        Add(key, String.Format("{0};{1};{2}", value.R, value.G, value.B))
     End Sub
 
     Public Sub ParseAndAdd(item As String)

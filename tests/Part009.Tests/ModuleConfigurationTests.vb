@@ -1,0 +1,47 @@
+Imports System.Drawing
+Imports Belritro.Simplebim.Developer.Core
+Imports Xunit
+
+Public Class ModuleConfigurationTests
+
+    ' A module's configuration as the startup script (005) parses its items and a palette or the
+    ' frame (020, 021, 022) later it: changed values raise ItemValueChanged, REMOVE_KEY deletes
+    ' a key, and values read back typed.
+    <Fact>
+    Public Sub ScriptItemsAreOverriddenAndReadBackTyped()
+        Dim config As New ModuleConfiguration()
+        config.ParseAndAdd("FILE: C:\models\a.ifc")
+        config.ParseAndAdd("SILENT")
+        config.Add("Layers", {"Walls", "Doors"})
+        Dim changed As New List(Of String)
+        AddHandler config.ItemValueChanged, Sub(s, e) changed.Add(e.Item.Key)
+
+        Dim later As New ModuleConfiguration()
+        later.Add("FILE", "b.ifc")
+        later.Add("SILENT", ModuleConfiguration.CONFVALUE_REMOVE_KEY)
+        later.Add("Scale", 2.5)
+        config.Override(later)
+
+        Assert.Equal({"FILE"}, changed)
+        Assert.Equal("b.ifc", config("FILE").Value)
+        Assert.False(config.Contains("SILENT"))
+        Dim scale As Double
+        Assert.True(config.TryGetDoubleValue("Scale", scale))
+        Assert.Equal(2.5, scale)
+        Dim layers As List(Of String) = Nothing
+        Assert.True(config.TryGetStringListValue("Layers", layers))
+        Assert.Equal({"Walls", "Doors"}, layers)
+    End Sub
+
+    ' A colour put into a configuration (e.g. a palette's colour setting) reads back as that colour.
+    <Fact>
+    Public Sub ColourAddedToAConfigurationReadsBack()
+        Dim config As New ModuleConfiguration()
+        config.Add("Colour", Color.FromArgb(10, 20, 30))
+
+        Dim read As Color
+        Assert.True(config.TryGetRgbValue("Colour", read))
+        Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), read.ToArgb())
+    End Sub
+
+End Class

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Threading
 Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.Progress
@@ -40,6 +41,30 @@ Public Class ApplicationTests
         Assert.Equal({EventLogItemType.GroupStart, EventLogItemType.Warning, EventLogItemType.GroupEnd}, items.Select(Function(i) i.Type).ToArray())
         Assert.Equal("No walls", items(1).Message)
         Assert.True(items(1).Level > items(0).Level)
+    End Sub
+
+    ' The startup script's log item (023): reports go into the named file, each line indented by
+    ' its group, until an empty name sends them back to standard output.
+    <Fact>
+    Public Sub ReportsGoIntoTheLogFileIndentedByGroup()
+        Dim logFile As String = Path.GetTempFileName()
+        Application.ReportToFile(logFile)
+        Application.StartReportGroup("Import")
+        Application.ReportWarning("No walls")
+        Application.EndReportGroup()
+        Assert.True(Application.IsReportingToFile)
+        Application.ReportToFile("")
+        Application.ReportInformation("Not in the file")
+
+        Dim lines As New List(Of String)
+        Using reader As New StreamReader(New FileStream(logFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Do While reader.Peek() >= 0
+                lines.Add(reader.ReadLine())
+            Loop
+        End Using
+        Assert.False(Application.IsReportingToFile)
+        Assert.Equal({"+ Import", "  No walls"}, lines.Skip(1).Take(2))
+        Assert.DoesNotContain("Not in the file", lines)
     End Sub
 
 End Class

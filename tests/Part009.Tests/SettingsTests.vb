@@ -1,5 +1,6 @@
 Imports System.Drawing
 Imports System.IO
+Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.Settings
 Imports Belritro.Simplebim.Developer.Core.Settings.Xml
 Imports Xunit
@@ -66,6 +67,29 @@ Public Class SettingsTests
         Dim stream As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(FillSettings().ToString()))
 
         CheckSettings(New StandaloneSettings(stream))
+    End Sub
+
+    ' The application's own settings as the launcher (023) writes them on exit and reads them at
+    ' start: a node with a Location goes into a file of its own and comes back from it, and values
+    ' changed since the write are replaced by the file's.
+    <Fact>
+    Public Sub ApplicationSettingsWrittenWithALinkedNodeReadBack()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim settings As SettingsNode = Application.Settings
+        settings.SetOrAddValue("Language", "fi")
+        Dim modules As SettingsNode = settings.GetOrAddNode("Modules")
+        modules.Location = "modules"
+        modules.SetOrAddValue("Ifc", "Scale", 2)
+        XmlFileSerializer.Write(folder, "settings", "xml")
+
+        settings.SetOrAddValue("Language", "en")
+        modules.SetOrAddValue("Ifc", "Scale", 3)
+        XmlFileSerializer.Read(folder, "settings", "xml")
+
+        Assert.Equal(2, Directory.GetFiles(folder, "*.xml", SearchOption.AllDirectories).Length)
+        Assert.Equal("fi", Application.Settings.GetStringValue("Language", "").Value)
+        Assert.Equal(2, Application.Settings.GetIntegerValue("Modules\Ifc", "Scale", 0).Value)
+        Directory.Delete(folder, True)
     End Sub
 
 End Class

@@ -141,7 +141,7 @@ Public Class ModuleConfiguration
             ElseIf item.StartsWith(":") Then
                 result = New ModuleConfigurationItem(item)
             ElseIf item.EndsWith(":") Then
-                result = New ModuleConfigurationItem(item.TrimEnd("="c))
+                result = New ModuleConfigurationItem(item.TrimEnd(":"c))
             ElseIf item.Contains(":") Then
                 ' The split is at the first ":", so "a: b:c" gives key "a" and value "b:c".
                 ' Both parts are trimmed.

@@ -11,8 +11,9 @@ Public Class ModuleConfigurationTests
     Public Sub ScriptItemsAreOverriddenAndReadBackTyped()
         Dim config As New ModuleConfiguration()
         config.ParseAndAdd("FILE: C:\models\a.ifc")
-        config.ParseAndAdd("SILENT")
+        config.ParseAndAdd("SILENT:")
         config.Add("Layers", {"Walls", "Doors"})
+        Assert.True(config.Contains("SILENT"))
         Dim changed As New List(Of String)
         AddHandler config.ItemValueChanged, Sub(s, e) changed.Add(e.Item.Key)
 

@@ -42,4 +42,23 @@ Public Class MatrixMathTests
         Assert.Equal(0.3, az, 5)
     End Sub
 
+    ' The vector products and the matrix clean-up that part 010's 3D geometry uses: a skewed
+    ' frame normalises to a right-handed orthonormal one that keeps its first axis and its
+    ' translation, and GetRotationMatrix drops the translation.
+    <Fact>
+    Public Sub SkewedFrameNormalisesToARightHandedRotation()
+        Dim x As New Vector3(1, 0, 0), y As New Vector3(0, 1, 0)
+        Assert.Equal(New Vector3(0, 0, 1), x.Cross(y))
+        Assert.Equal(0.0, x.Dot(y))
+        Assert.Equal(1.0, New Vector3(3, 4, 0).Norm().Length(), 12)
+
+        Dim m As New Matrix4(2, 0, 0, 0, 1, 1, 0, 0, 0, 0, -5, 0, 7, 8, 9, 1)
+        m.Normalize()
+        Assert.Equal(New Vector3(1, 0, 0), m.Col(0))
+        Assert.Equal(New Vector3(0, 1, 0), m.Col(1))
+        Assert.Equal(New Vector3(0, 0, 1), m.Col(2))
+        Assert.Equal(New Vector3(7, 8, 9), m.Col(3))
+        Assert.Equal(New Vector3(1, 2, 3), New Vector3(1, 2, 3) * m.GetRotationMatrix())
+    End Sub
+
 End Class

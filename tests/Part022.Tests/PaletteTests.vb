@@ -1,4 +1,5 @@
 Imports System.Linq
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Desktop
@@ -35,6 +36,12 @@ Public Class PaletteTests
         Next
         Return found
     End Function
+
+    ' Drops data on a control as Windows Forms does at the end of a drag.
+    Private Shared Sub Drop(target As Control, data As Object)
+        Dim args As New DragEventArgs(New DataObject(data), 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link)
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {args})
+    End Sub
 
     ' The desktop loader finds the seven palettes of this plug-in in the module folder, each under
     ' its own GUID.
@@ -140,6 +147,47 @@ Public Class PaletteTests
         Dim identities = tableNode.Nodes(0)
         Assert.Equal("Identities", identities.Text)
         Assert.Equal({"Wall (default item identifier)"}, identities.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
+    End Sub
+
+    ' The schema columns palette lists the columns of a table dropped on its grid.
+    <Fact>
+    Public Sub SchemaColumnsListsTheColumnsOfADroppedTable()
+        Dim cube As New Cube()
+        Dim model As DataModel.Model = cube.Models.Add()
+        Dim table As DataModel.Table = model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4)
+        table.Rows.Add().Cells.Add(table.Columns.Add(cube.Identities.Add("Name", "Name"), DataModel.Columns.ColumnType.String).Key, "W1")
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim loader = NewLoader()
+        Dim player As New SingleModelPlayer(New CubePlayer(loader, Nothing), loader, Nothing)
+        player.ActivateModelView(view)
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("2EFA9C20-EA8D-4932-9DB2-FF93E4278FE1"), player)
+        palette.Load()
+
+        Dim grid = FindAll(Of Infragistics.Win.UltraWinGrid.UltraGrid)(palette.UserControl).Single()
+        Drop(grid, New DragDropWrapper(view.InScopeTables.Cast(Of DataModelView.TableView)().Single()))
+
+        Using form As New Form()
+            form.Controls.Add(palette.UserControl)
+            form.Show()
+            Assert.Equal({"Name"}, grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells("Column-Name").Value)))
+        End Using
+    End Sub
+
+    ' The documentation browser shows the name and source of an identity dropped on it.
+    <Fact>
+    Public Sub DocumentationBrowserShowsADroppedIdentity()
+        Dim cube As New Cube()
+        Dim model As DataModel.Model = cube.Models.Add()
+        Dim identity = cube.Identities.Add("Wall", "Wall")
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim palette As IPaletteModule = NewLoader().GetPalette(New Guid("6717C2F8-8AA0-4650-8FCD-E8A74B4F0330"), Nothing)
+
+        Drop(palette.UserControl, New DragDropWrapper(identity, view))
+
+        Dim texts = FindAll(Of Label)(palette.UserControl).Select(Function(l) l.Text).ToList()
+        Assert.Contains("Wall", texts)
     End Sub
 
 End Class

@@ -1,4 +1,6 @@
+Imports System.IO
 Imports System.Linq
+Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
 Imports Xunit
@@ -50,6 +52,32 @@ Public Class LoaderTests
         Dim decubifier As ModuleInfo = loader.DecubifierInfoCollection.Single(Function(i) i.Assembly.StartsWith("016"))
         Assert.IsType(decubifier.Type, loader.GetDecubifier(decubifier.Guid))
         Assert.Null(loader.GetCubifier(decubifier.Guid))
+    End Sub
+
+    ' A file in opt/ that is no assembly is passed over, and a second Load keeps one module per
+    ' Guid, reporting each repeat as an error.
+    <Fact>
+    Public Sub BrokenFileIsSkippedAndRepeatedGuidsAreReported()
+        Dim junk As String = Path.Combine(Path.GetDirectoryName(GetType(ModuleLoader).Assembly.Location), "opt", "broken.dll")
+        File.WriteAllText(junk, "not an assembly")
+        Dim errors As New List(Of String)
+        Dim handler As EventLogItemAddedEventHandler = Sub(e) If e.Type = EventLogItemType.Error Then errors.Add(e.Message)
+        AddHandler Application.EventLogItemAdded, handler
+        Try
+            Dim loader As New ModuleLoader()
+            loader.Load(NoNames, NoNames)
+            Dim count As Integer = loader.LayerInfoCollection.Count
+            Assert.Empty(errors)
+            Assert.True(count > 0)
+
+            loader.Load(NoNames, NoNames)
+            Assert.Equal(count, loader.LayerInfoCollection.Count)
+            Assert.Equal(loader.LayerInfoCollection(True).Count + loader.TemplateInfoCollection(True).Count + loader.CubifierInfoCollection(True).Count + loader.DecubifierInfoCollection(True).Count, errors.Count)
+            Assert.Contains(errors, Function(m) m.Contains(loader.LayerInfoCollection.First().Name))
+        Finally
+            RemoveHandler Application.EventLogItemAdded, handler
+            File.Delete(junk)
+        End Try
     End Sub
 
 End Class

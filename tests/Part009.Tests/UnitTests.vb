@@ -20,4 +20,19 @@ Public Class UnitTests
         Assert.Equal("0 3/8""", units.MeasureValueString(0.375, New LengthUnit(DimensionalUnitName.Inch)))
     End Sub
 
+    ' The conversions the importers, templates and layers ask for: temperature scales by their
+    ' formulas, areas by the square of the length factor, and no conversion between unit types
+    ' (the value comes back unchanged).
+    <Fact>
+    Public Sub ConversionsFollowTheUnitKind()
+        Dim units As UnitUtility = Application.UnitUtility
+        Dim celsius As New TemperatureUnit(TemperatureUnitName.Celcius)
+
+        Assert.Equal(68.0, units.ConvertMeasureValue(20, celsius, New TemperatureUnit(TemperatureUnitName.Farenheit)), 9)
+        Assert.Equal(26.85, units.ConvertMeasureValue(300, New TemperatureUnit(TemperatureUnitName.Kelvin), celsius), 9)
+        Assert.Equal(2500000.0, units.ConvertMeasureValue(2.5, New AreaUnit(DimensionalUnitName.Metre), New AreaUnit(DimensionalUnitName.Millimetre)), 6)
+        Assert.False(units.CanConvertMeasureValue(celsius, New LengthUnit(DimensionalUnitName.Metre)))
+        Assert.Equal(7.0, units.ConvertMeasureValue(7, celsius, New LengthUnit(DimensionalUnitName.Metre)))
+    End Sub
+
 End Class

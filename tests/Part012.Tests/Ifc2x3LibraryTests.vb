@@ -47,4 +47,20 @@ Public Class Ifc2x3LibraryTests
         Assert.True(root.Children(0).HasChildren)
     End Sub
 
+    ' The flat column layer (026) names a property column by its flat identity: asked again for the
+    ' same property it gets the same identity, a column under it is recognised as flat, and the
+    ' type-level identity is another one.
+    <Fact>
+    Public Sub FlatPropertyIdentityIsSharedAndMarksItsColumn()
+        Dim added As Dictionary(Of String, Table) = Nothing
+        Dim model As Model = NewModelWithTables(added)
+
+        Dim flat = Identities.GetFlatPropertySingleValueIdentity("IfcWall", "Pset_WallCommon", "FireRating", "IfcLabel", "String", model)
+        Assert.Same(flat, Identities.GetFlatPropertySingleValueIdentity("IfcDoor", "Pset_WallCommon", "FireRating", "IfcLabel", "String", model))
+        Assert.NotSame(flat, Identities.GetFlatPropertySingleValueIdentityForType("IfcWall", "Pset_WallCommon", "FireRating", "IfcLabel", "String", model))
+
+        Dim column = added("IfcWall").Columns.Add(flat, DataModel.Columns.ColumnType.String)
+        Assert.Same(flat, Identities.GetFlatIdentity(column))
+    End Sub
+
 End Class

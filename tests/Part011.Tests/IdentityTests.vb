@@ -45,4 +45,18 @@ Public Class IdentityTests
         Assert.Equal(offset.mZ, read.mZ)
     End Sub
 
+    ' The editor's model view (005) gives a view to a table with a DC identity and takes that
+    ' identity as the table's default: the table's Belritro identity is the one under the DC source.
+    <Fact>
+    Public Sub TableUnderADcIdentityHasItAsItsBelritroIdentity()
+        Dim model As DataModel.Model = NewModel()
+        Dim identity As Identification.SemanticIdentity = Identities.GetIdentity("ReferencedBy", model)
+        Dim table As DataModel.Table = model.Tables.Add(identity, 4)
+        Dim other As DataModel.Table = model.Tables.Add(model.Cube.Identities.Add("IFC4:IfcWall", "IfcWall"), 4)
+
+        Assert.Same(identity, Identities.GetBelritroIdentity(table))
+        Assert.True(Identities.HasBelritroIdentity(table))
+        Assert.False(Identities.HasBelritroIdentity(other))
+    End Sub
+
 End Class

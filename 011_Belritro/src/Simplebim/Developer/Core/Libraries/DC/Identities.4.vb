@@ -9,7 +9,7 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
         Public Shared Function IsBelritroIdentity(item As SemanticIdentity) As Boolean
             ' CType throws InvalidCastException if Source is not an IdentificationGroupBase. A
             ' null item or Source throws NullReferenceException.
-            Return CType(item.Source, IdentificationGroupBase).SourceKey = ""
+            Return CType(item.Source, IdentificationGroupBase).SourceKey = My.Resources.Identities_IdentificationSourceGuid
         End Function
 
         ''' <summary>Returns a semantic identity by the specified key and model.</summary>

@@ -31,14 +31,16 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             _assignCoordinatesToGridAxes = _doGeometryTypes
         End Sub
 
+        ' CleanServiceRelationColumns (IFCFlatLayer.10.OtherVersion.vb) reads a classification field
+        ' that no piece sets, so it is not a part of this step.
         Private Sub buildTypeObjectTable(o As Model)
             SetDefinitionClasses(o)
-            CleanServiceRelationColumns(o)
         End Sub
 
+        ' AddAtributIdentities (IFCFlatLayer.2.OtherVersion.vb) reads a classification field that no
+        ' piece sets, so it is not a part of this step.
         Private Sub buildAttributes(o As Model)
             FillInheritanceIdentities(o)
-            AddAtributIdentities(o)
             AddUnits(o)
             SetProjectUnits(o)
             TrimPrefixedIdentityValue(o)

@@ -243,13 +243,13 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC.Models.Classification
         End Sub
 
         Protected Overrides Function ResolveIsValid() As Boolean
-            ' The "ITEM" source key matches the category that GetOrAddClassificationItem uses when
+            ' The classification items source key matches the category that GetOrAddClassificationItem uses when
             ' it creates item groups.
             If (Me.Group Is Nothing) OrElse (Me.Group.IsDisposed) Then
                 Return False
             ElseIf Not Me.Group.HasClassification Then
                 Return False
-            ElseIf Me.Group.Classification.SourceKey <> "ITEM" Then
+            ElseIf Me.Group.Classification.SourceKey <> Classifications.KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEM_ITEMS Then
                 Return False
             Else
                 Return True
@@ -416,14 +416,14 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC.Models.Classification
         End Sub
 
         ''' <summary>
-        ''' The "SYSTEM" source key matches the category looked up in GetOrAddClassificationSystem.
+        ''' The classification systems source key matches the category looked up in GetOrAddClassificationSystem.
         ''' </summary>
         Protected Overrides Function ResolveIsValid() As Boolean
             If (Me.Group Is Nothing) OrElse (Me.Group.IsDisposed) Then
                 Return False
             ElseIf Not Me.Group.HasClassification Then
                 Return False
-            ElseIf Me.Group.Classification.SourceKey <> "SYSTEM" Then
+            ElseIf Me.Group.Classification.SourceKey <> Classifications.KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEMS Then
                 Return False
             Else
                 Return True
@@ -610,10 +610,10 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC.Models.Classification
         ''' <param name="name">Classification system name.</param>
         ''' <returns>Classification system.</returns>
         Public Function GetOrAddClassificationSystem(name As String) As ClassificationSystem
-            ' Ensures the group classification categories exist before "SYSTEM" is looked up in
+            ' Ensures the group classification categories exist before the systems category is looked up in
             ' the cube.
             Call Classifications.AddGroupCategoryClassification(Me._model)
-            Dim systemClassificationsGroupCategory = Me._model.Cube.Classifications("SYSTEM")
+            Dim systemClassificationsGroupCategory = Me._model.Cube.Classifications(Classifications.KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEMS)
             Dim classificationGroup As RowGroupBase = Nothing
             Dim exists As Boolean = False
             ' Only the first group with this name is used; any further groups with the same name
@@ -653,7 +653,7 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC.Models.Classification
                 result.Group.Name = $"Kategori {identification}: {name}"
             Else
                 ' Create a new classification item and attach it to the parent classification item.
-                Dim itemClassificationsGroupCategory = parent.Model.Cube.Classifications("ITEM")
+                Dim itemClassificationsGroupCategory = parent.Model.Cube.Classifications(Classifications.KEY_GROUP_CATEGORY_CLASSIFICATION_SYSTEM_ITEMS)
                 ' A blank identification never matches an existing item, so every call with one
                 ' creates a new group.
                 Dim itemClassificationGroup As RowGroupBase = parent.Model.Groups.Add($"Kategori {identification}: {name}", RowGroupType.Manual, itemClassificationsGroupCategory)

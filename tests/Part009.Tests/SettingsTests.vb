@@ -70,25 +70,28 @@ Public Class SettingsTests
     End Sub
 
     ' The application's own settings as the launcher (023) writes them on exit and reads them at
-    ' start: a node with a Location goes into a file of its own and comes back from it, and values
-    ' changed since the write are replaced by the file's.
+    ' start: a node with a Location goes into a file of its own and comes back from it, also when
+    ' it sits in another linked node (006's template cache: an index file and a file per folder),
+    ' and values changed since the write are replaced by the file's.
     <Fact>
-    Public Sub ApplicationSettingsWrittenWithALinkedNodeReadBack()
+    Public Sub ApplicationSettingsWrittenWithLinkedNodesReadBack()
         Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Dim settings As SettingsNode = Application.Settings
         settings.SetOrAddValue("Language", "fi")
-        Dim modules As SettingsNode = settings.GetOrAddNode("Modules")
-        modules.Location = "modules"
-        modules.SetOrAddValue("Ifc", "Scale", 2)
+        Dim index As SettingsNode = settings.GetOrAddNode("TemplateCache")
+        index.Location = "User.TemplateCache.Index"
+        Dim templates As SettingsNode = index.GetOrAddNode("Templates")
+        templates.Location = "User.TemplateCache.Templates"
+        templates.SetOrAddValue("Walls", "Count", 2)
         XmlFileSerializer.Write(folder, "settings", "xml")
 
         settings.SetOrAddValue("Language", "en")
-        modules.SetOrAddValue("Ifc", "Scale", 3)
+        templates.SetOrAddValue("Walls", "Count", 3)
         XmlFileSerializer.Read(folder, "settings", "xml")
 
-        Assert.Equal(2, Directory.GetFiles(folder, "*.xml", SearchOption.AllDirectories).Length)
+        Assert.Equal(3, Directory.GetFiles(folder, "*.xml", SearchOption.AllDirectories).Length)
         Assert.Equal("fi", Application.Settings.GetStringValue("Language", "").Value)
-        Assert.Equal(2, Application.Settings.GetIntegerValue("Modules\Ifc", "Scale", 0).Value)
+        Assert.Equal(2, Application.Settings.GetIntegerValue("TemplateCache\Templates\Walls", "Count", 0).Value)
         Directory.Delete(folder, True)
     End Sub
 

@@ -86,6 +86,21 @@ Public Class PaletteTests
         Assert.Equal({"Palette3DBucketsCadfaster"}, infos.Where(Function(i) Not i.Enabled).Select(Function(i) i.Type.Name))
     End Sub
 
+    ' The 3D palette creates its engine on Load, which hosts the viewer; the viewer opens the
+    ' stream through the engine's bridge, which pushes the wall's two triangles into it.
+    <Fact>
+    Public Sub PalettePushesTheModelGeometryToTheViewer()
+        Dim viewer As WebStep.WebStepCtl = Nothing
+        Using form = NewShell()
+            Dim palette = LoadPalette(form, True, viewer)
+            Dim part = viewer.Parts.Values.Single()
+            Dim corners = part.Indices.Take(CInt(part.IndexCount)).Select(Function(i) String.Join(" ", part.Vertices.Skip(CInt(3 * i)).Take(3)))
+            Assert.Equal({"0 0 0", "1 0 0", "1 1 0", "0 0 0", "1 1 0", "0 1 0"}, corners)
+            Assert.Equal(part.Name, viewer.Components.Values.Single().PartName)
+            CType(palette, IPaletteModule).Unload()
+        End Using
+    End Sub
+
     ' Once the viewer reports the model ready, a camera set on the palette reads back (the
     ' engine asks user32 to repaint the window after giving the viewport its matrix).
     <Fact>

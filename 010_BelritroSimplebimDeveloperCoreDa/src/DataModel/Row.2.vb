@@ -46,7 +46,6 @@ Namespace DataModel
     End Function
 
     Private parent As Table
-    Private _rowKey As Integer
     Private parentTableKey As Integer
     Private disposed As Boolean
 
@@ -58,7 +57,7 @@ Namespace DataModel
       Get
         ' A new RowKey is built from the cached field, so reading it needs no parent and works
         ' after disposal.
-        Return New Identification.RowKey(_rowKey)
+        Return New Identification.RowKey(_rowKeyValue)
       End Get
     End Property
 
@@ -206,7 +205,7 @@ Namespace DataModel
     ''' <returns># True if both <c>Object</c>s are the same <c>Row</c>; False otherwise.</returns>
     Public Overloads Overrides Function Equals(ByVal obj As Object) As Boolean
       If TypeOf obj Is Row Then
-        Return _rowKey.Equals(DirectCast(obj, Row)._rowKey)
+        Return _rowKeyValue.Equals(DirectCast(obj, Row)._rowKeyValue)
       Else
         Return False
       End If
@@ -218,7 +217,7 @@ Namespace DataModel
     ''' <returns># True if both <c>Row</c>s are the same <c>Row</c>; False otherwise.</returns>
     Public Overloads Function Equals(ByVal item As Row) As Boolean
       If item Is Nothing Then Return False
-      Return _rowKey.Equals(item._rowKey)
+      Return _rowKeyValue.Equals(item._rowKeyValue)
     End Function
 
     Public Overloads Function Equals(ByVal other As Row, ByVal filter As Query.ColumnCollection) As Boolean

@@ -45,7 +45,6 @@ Namespace DataModel
       End SyncLock
     End Function
 
-    Private parent As Table
     Private parentTableKey As Integer
     Private disposed As Boolean
 
@@ -79,13 +78,13 @@ Namespace DataModel
 
     Friend ReadOnly Property ReferencedByData As Global.ReferencedByIndexes.ReferencedByIndexBase
       Get
-        Return DirectCast(parent.ReferencedBy(Me.KeyValue), Global.ReferencedByIndexes.ReferencedByIndexBase)
+        Return DirectCast(_table.ReferencedBy(Me.KeyValue), Global.ReferencedByIndexes.ReferencedByIndexBase)
       End Get
     End Property
 
     Friend ReadOnly Property HasReferencedByData As Boolean
       Get
-        Return parent.HasReferencedBy(Me.KeyValue)
+        Return _table.HasReferencedBy(Me.KeyValue)
       End Get
     End Property
 
@@ -150,7 +149,7 @@ Namespace DataModel
 
     Friend Sub RemoveReferencedBy(ByVal sourceTableKey As Integer, ByVal sourceColumnKey As Integer, ByVal sourceRowKey As Integer)
       CheckDisposed()
-      parent.RowsReferencedBy.RemoveRange(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
+      _table.RowsReferencedBy.RemoveRange(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
       Me.ReferencedByRemoved()
     End Sub
 
@@ -173,18 +172,18 @@ Namespace DataModel
     ''' </summary>
     Public ReadOnly Property ReferenceGeometry As RowReferenceGeometry
       Get
-        Return parent.ReferenceGeometryOf(Me.KeyValue)
+        Return _table.ReferenceGeometryOf(Me.KeyValue)
       End Get
     End Property
 
     Private ReadOnly Property CurrentAppearance3DOverride() As ReferenceGeometry.Appearance3D
       Get
-        Return parent.RowAppearance3DOverride(Me.Key)
+        Return _table.RowAppearance3DOverride(Me.Key)
       End Get
     End Property
 
     Protected Sub SetAppearance3DOverride(ByVal other As Row)
-      parent.AddRowAppearance3DOverride(Me.Key, other.CurrentAppearance3DOverride)
+      _table.AddRowAppearance3DOverride(Me.Key, other.CurrentAppearance3DOverride)
     End Sub
 
 

@@ -15,11 +15,6 @@ Namespace ReferenceGeometry
         Private _storageType As GeometryStorageType
         Private _surfaces As List(Of Surface)
         Private _transformationApplied As Boolean
-        ''' <summary>
-        ''' Transformation matrix
-        ''' </summary>
-        ''' <remarks></remarks>
-        Private _trafoMatrix() As Double
 
         Private _disposed As Boolean
 
@@ -732,7 +727,7 @@ Namespace ReferenceGeometry
                 Dim trafoMatrix As Matrix4
                 ' Requires a transformation matrix; check HasTransformation first. Array elements
                 ' 0 to 15 are passed to Matrix4 in order.
-                trafoMatrix = New Matrix4(_trafoMatrix(0), _trafoMatrix(1), _trafoMatrix(2), _trafoMatrix(3), _trafoMatrix(4), _trafoMatrix(5), _trafoMatrix(6), _trafoMatrix(7), _trafoMatrix(8), _trafoMatrix(9), _trafoMatrix(10), _trafoMatrix(11), _trafoMatrix(12), _trafoMatrix(13), _trafoMatrix(14), _trafoMatrix(15))
+                trafoMatrix = New Matrix4(TransformationMatrix(0), TransformationMatrix(1), TransformationMatrix(2), TransformationMatrix(3), TransformationMatrix(4), TransformationMatrix(5), TransformationMatrix(6), TransformationMatrix(7), TransformationMatrix(8), TransformationMatrix(9), TransformationMatrix(10), TransformationMatrix(11), TransformationMatrix(12), TransformationMatrix(13), TransformationMatrix(14), TransformationMatrix(15))
 
                 Return transformAABB(trafoMatrix, GetSinglePrimaryNamedGeometry().AABB)
 
@@ -746,7 +741,7 @@ Namespace ReferenceGeometry
                 Dim ret() As Double
 
                 ' Needs a transformation matrix just as AABBTransformed does.
-                trafoMatrix = New Matrix4(_trafoMatrix(0), _trafoMatrix(1), _trafoMatrix(2), _trafoMatrix(3), _trafoMatrix(4), _trafoMatrix(5), _trafoMatrix(6), _trafoMatrix(7), _trafoMatrix(8), _trafoMatrix(9), _trafoMatrix(10), _trafoMatrix(11), _trafoMatrix(12), _trafoMatrix(13), _trafoMatrix(14), _trafoMatrix(15))
+                trafoMatrix = New Matrix4(TransformationMatrix(0), TransformationMatrix(1), TransformationMatrix(2), TransformationMatrix(3), TransformationMatrix(4), TransformationMatrix(5), TransformationMatrix(6), TransformationMatrix(7), TransformationMatrix(8), TransformationMatrix(9), TransformationMatrix(10), TransformationMatrix(11), TransformationMatrix(12), TransformationMatrix(13), TransformationMatrix(14), TransformationMatrix(15))
                 aabb = transformAABB(trafoMatrix, GetSinglePrimaryNamedGeometry().AABB)
                 ' Six values in the order XMin, YMin, ZMin, XMax, YMax, ZMax.
                 ReDim ret(5)
@@ -839,7 +834,7 @@ Namespace ReferenceGeometry
             vertNormals = geomItem.VerticiesHaveNormals
             If (vertNormals) Then
                 ' The transformed paths need a transformation matrix. Without one, building the
-                ' Matrix4 from _trafoMatrix fails.
+                ' Matrix4 from TransformationMatrix fails.
                 If (transformed) Then
                     geomRef = New ReferencePnTNGeometry(ParentReferenceGeometry.GeometryItems)
                     triangleWithNormals = GetTrianglesWithNormalsTransformed()
@@ -1178,7 +1173,7 @@ Namespace ReferenceGeometry
 
             ret = New Triangle3DCollection
             'create new matrix from this transformation matrix
-            trafoMatrix = New Matrix4(_trafoMatrix(0), _trafoMatrix(1), _trafoMatrix(2), _trafoMatrix(3), _trafoMatrix(4), _trafoMatrix(5), _trafoMatrix(6), _trafoMatrix(7), _trafoMatrix(8), _trafoMatrix(9), _trafoMatrix(10), _trafoMatrix(11), _trafoMatrix(12), _trafoMatrix(13), _trafoMatrix(14), _trafoMatrix(15))
+            trafoMatrix = New Matrix4(TransformationMatrix(0), TransformationMatrix(1), TransformationMatrix(2), TransformationMatrix(3), TransformationMatrix(4), TransformationMatrix(5), TransformationMatrix(6), TransformationMatrix(7), TransformationMatrix(8), TransformationMatrix(9), TransformationMatrix(10), TransformationMatrix(11), TransformationMatrix(12), TransformationMatrix(13), TransformationMatrix(14), TransformationMatrix(15))
 
             ' Only the primary geometry is transformed. Named geometries are ignored.
             triangleArray = GetSinglePrimaryNamedGeometry().GetTriangles()
@@ -1205,7 +1200,7 @@ Namespace ReferenceGeometry
 
             ret = New Triangle3DWithNormalsCollection
             'create new matrix from this transformation matrix
-            trafoMatrix = New Matrix4(_trafoMatrix(0), _trafoMatrix(1), _trafoMatrix(2), _trafoMatrix(3), _trafoMatrix(4), _trafoMatrix(5), _trafoMatrix(6), _trafoMatrix(7), _trafoMatrix(8), _trafoMatrix(9), _trafoMatrix(10), _trafoMatrix(11), _trafoMatrix(12), _trafoMatrix(13), _trafoMatrix(14), _trafoMatrix(15))
+            trafoMatrix = New Matrix4(TransformationMatrix(0), TransformationMatrix(1), TransformationMatrix(2), TransformationMatrix(3), TransformationMatrix(4), TransformationMatrix(5), TransformationMatrix(6), TransformationMatrix(7), TransformationMatrix(8), TransformationMatrix(9), TransformationMatrix(10), TransformationMatrix(11), TransformationMatrix(12), TransformationMatrix(13), TransformationMatrix(14), TransformationMatrix(15))
             ' Callers check the normals flag before calling, as GetTrianglesWithNormalsTransformed
             ' does.
             triangleArray = GetSinglePrimaryNamedGeometry().GetTrianglesWithNormals()

@@ -126,7 +126,7 @@ Public Class ElementsWithPartsTemplate
 						' If the column already exists, hostCol is set to Nothing, so its cells
 						' are not rewritten, but the rows are still counted.
 						If Not partExists AndAlso Not t.TryGetColumn(hostSI, hostCol) Then
-							hostCol = t.Columns.Add(hostSI, Columns.ColumnType.Binary)
+							hostCol = t.Columns.Add(hostSI, Columns.ColumnType.Boolean)
 							reportModifications = True
 						Else
 							hostCol = Nothing
@@ -135,7 +135,7 @@ Public Class ElementsWithPartsTemplate
 						Dim partCol As ColumnBase
 						' Only tables that carry the IsPartOf identity get the part column.
 						If partExists AndAlso t.Identities.Contains("IsPartOf") AndAlso Not t.TryGetColumn(partSI, partCol) Then
-							partCol = t.Columns.Add(partSI, Columns.ColumnType.Binary)
+							partCol = t.Columns.Add(partSI, Columns.ColumnType.Boolean)
 							reportModifications = True
 						Else
 							partCol = Nothing

@@ -4,6 +4,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Layers
+Imports Lorrevan = Belritro.Lorrevan.Developer.Core.Modules.IFC4Layers
 Imports Xunit
 Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
 
@@ -58,6 +59,75 @@ Public Class TemplateJobTests
 
         Assert.IsAssignableFrom(Of FullAccessTable)(model.Tables(Identities.GetEntityIdentityKey("IfcWall")))
         Assert.False(TypeOf model.Tables(Identities.GetEntityIdentityKey("IfcSlab")) Is FullAccessTable)
+    End Sub
+
+
+    ' The jump layer runs once on a model with the voids relation table and marks it done. (Its
+    ' columns come from part 013's relation dictionaries, whose first-commit keys name no table.)
+    <Fact>
+    Public Sub JumpLayerRunsOncePerModel()
+        Dim model As Model = NewIfc4Model()
+
+        Call New IFCJumpLayer().Process(model)
+
+        Assert.True(model.Metadata.Contains("DCMOD_IFC_JUMP"))
+    End Sub
+
+    ' The grid table is found under the importer's entity key; a grid row without axis geometry
+    ' gets no 2D actor.
+    <Fact>
+    Public Sub GridAxisGeometryPassesOverGridsWithoutAxes()
+        Dim model As Model = NewIfc4Model()
+        Dim grid As Row = model.Tables(Identities.GetEntityIdentityKey("IfcGrid")).Rows.Add()
+
+        Call New Lorrevan.IFCGridAssignAxisGeometry().Apply(NewView(model))
+
+        Assert.False(grid.HasReferenceGeometry2D)
+    End Sub
+
+    ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)
+    ' in the Layers table hands its components to the assembly.
+    <Fact>
+    Public Sub RemoveAssembliesMovesComponentsToTheAssembly()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim context = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("I4L.PA.TOV"), "I4L.PA.TOV", "", source)
+        Dim component = DC.Identities.GetIdentity("Composition.IFC.IfcElementComponent", model)
+        Dim nests = DC.Identities.GetIdentity("Composition.IFC.IfcRelNests", model)
+        Dim layers As Table = model.Tables.Add(model.Cube.Identities.Add("Layers", "Layers"))
+        Dim assembly As Row = layers.Rows.Add()
+        Dim plates As Table = model.Tables(Identities.GetEntityIdentityKey("IfcPlate"))
+        AddReferences(assembly, layers.Columns.Add(component, DataModel.Columns.ColumnType.Reference, AggregationType.List), plates.Rows.Add())
+        Dim beams As Table = model.Tables(Identities.GetEntityIdentityKey("IfcBeam"))
+        beams.Classifications.Add(context)
+        Dim part As Row = beams.Rows.Add()
+        Dim plate As Row = plates.Rows.Add()
+        AddReferences(part, beams.Columns.Add(component, DataModel.Columns.ColumnType.Reference, AggregationType.List), plate)
+        AddReferences(part, beams.Columns.Add(nests, DataModel.Columns.ColumnType.Reference, AggregationType.List), assembly)
+
+        Call New Lorrevan.RemoveAssembliesTemplate().Apply(NewView(model))
+
+        ' (The element is then disposed; it stays in its table while 010's Row.Key reads a field
+        ' nothing sets: requests-010.md.)
+        Assert.Contains(plate.Reference, assembly.Helper.GetReferenceValueList(component))
+    End Sub
+
+    ' Tables of the IFC4 classification get the semantic layer-assignment column once the model
+    ' has the semantic-meaning identity and the Item table.
+    <Fact>
+    Public Sub LayerAssignmentAddsTheLayerColumnToIfcTables()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim ifc4 = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IFC4"), "IFC4", "", source)
+        model.Cube.Identities.Add("SchamatischeBedeutung", "SchamatischeBedeutung")
+        model.Tables.Add(model.Cube.Identities.Add("Item", "Item"))
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        wall.Classifications.Add(ifc4)
+        wall.Rows.Add()
+
+        Call New LayerAssignmentAndRenderingColorsTemplate().Apply(NewView(model))
+
+        Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("SemanticLayerAssignment", model).Key))
     End Sub
 
     Private NotInheritable Class PlainView

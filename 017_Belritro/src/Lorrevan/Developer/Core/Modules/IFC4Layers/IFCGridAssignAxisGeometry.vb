@@ -79,7 +79,7 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
         End Property
 
         Private Sub AssignAxisGeometry(model As DataModel.Model)
-            Dim gridTable As DataModel.Table = model.Tables.Item("IfcGrid")
+            Dim gridTable As DataModel.Table = model.Tables.Item(Libraries.IFC4.Identities.GetEntityIdentityKey("IfcGrid"))
             Dim model2D As ReferenceGeometry2D = model.ReferenceGeometry2D
 
             For Each gridRow In gridTable.Rows

@@ -1,0 +1,99 @@
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC2x3
+Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Layers
+Imports Xunit
+Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
+
+' The remaining IFC2x3 layers and templates, on a model of part 012's table builders.
+Public Class TemplateJobTests
+
+    Private Shared Function NewIfc2x3Model(Optional tableType As TableType = TableType.FullAccess) As Model
+        Application.Version = New Version(New System.Version(1, 2, 3, 4))
+        Dim model As Model = New Cube().Models.Add()
+        Tables.AddTables(model, Tables.GetTableTypeDictionary(tableType))
+        Return model
+    End Function
+
+    ' Tables of the IFC entity classification become full-access tables.
+    <Fact>
+    Public Sub OpenLayerConvertsEntityTablesToFullAccess()
+        Dim model As Model = NewIfc2x3Model(TableType.MemoryStream)
+        Dim entity = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("entity"), "entity", "", DC.Identities.GetBelritroIdenitificationSource(model.Cube))
+        model.Cube.Identities.Add(Identities.GetEntityIdentityKey("Column"), "Column")
+        model.Cube.Identities.Add(Identities.GetEntityIdentityKey("IAIProperties"), "IAIProperties")
+        model.Tables(Identities.GetEntityIdentityKey("IfcWall")).Classifications.Add(entity)
+
+        Call New OpenLayer().Process(model)
+
+        Assert.IsAssignableFrom(Of FullAccessTable)(model.Tables(Identities.GetEntityIdentityKey("IfcWall")))
+        Assert.False(TypeOf model.Tables(Identities.GetEntityIdentityKey("IfcSlab")) Is FullAccessTable)
+    End Sub
+
+    ' The jump layer runs once on a model with the IfcRoot table and marks it done. (Its columns
+    ' come from part 012's relation dictionary, whose first-commit keys ("Key01") name no attribute.)
+    <Fact>
+    Public Sub JumpLayerRunsOncePerModel()
+        Dim model As Model = NewIfc2x3Model()
+
+        Call New JumpLayer().Process(model)
+
+        Assert.True(model.Metadata.Contains("Next-column-added"))
+    End Sub
+
+    ' Each row of the possessed-properties table gets its property value and name, and its
+    ' possession place and that place's entity (defaults, "-" for the names, where it refers to none).
+    <Fact>
+    Public Sub FlatSpecialLayerNamesThePossessedProperties()
+        Dim model As Model = NewIfc2x3Model()
+        ' The table key is the layer's own name for it (a stand-in: the first commit hides it).
+        Dim possessed As Table = model.Tables.Add(model.Cube.Identities.Add(Identities.GetEntityIdentityKey("CONST_POSSESSEDT"), "Possessed"))
+        Dim row As Row = possessed.Rows.Add()
+        Dim columns As Integer = possessed.Columns.Count
+
+        Call New FlatSpecialLayer().Process(model)
+
+        Assert.Equal(columns + 4, possessed.Columns.Count)
+        Dim texts = possessed.Columns.Cast(Of ColumnBase)().Skip(columns).Select(Function(c) row.Cells(c.Key).Value.ToString()).ToList()
+        Assert.Equal(4, texts.Count)
+        Assert.Equal("-", texts(1))
+        Assert.Equal("-", texts(3))
+    End Sub
+
+    ' The flat layer, the flat-column layer and the reference-geometry template each start from
+    ' names the first commit hides (FlatLayer.Process: GetEntityIdentityKey(""); FlatColumnLayer:
+    ' 024's MVD assignment table, absent, and CreateReferences' identities ""; the template:
+    ' GetEntityIdentityKey(5.1) and ""): on an imported model they pass every table by unchanged.
+    <Fact>
+    Public Sub LayersOnHiddenNamesLeaveTheModelUnchanged()
+        Dim model As Model = NewIfc2x3Model()
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        wall.Rows.Add()
+        Dim tables As Integer = model.Tables.Count
+
+        Call New FlatLayer().Process(model)
+        Call New FlatColumnLayer().Process(model)
+        Call New AddReferenceGeometryForContainersTemplate().Apply(NewView(model))
+
+        Assert.Equal(tables, model.Tables.Count)
+        Assert.Equal(0, wall.Columns.Count)
+    End Sub
+
+    Private NotInheritable Class PlainView
+        Inherits DataModelView.ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    Private Shared Function NewView(model As Model) As DataModelView.ModelView
+        Dim view As New PlainView()
+        model.ModelViews.Add(view, Guid.NewGuid())
+        Return view
+    End Function
+
+End Class

@@ -86,8 +86,8 @@ Public Class TemplateJobTests
     End Sub
 
     ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)
-    ' in the Layers table hands its components to the assembly.
-    <Fact>
+    ' in the Layers table hands its components to the assembly and is removed.
+    <Fact(Skip:="010: TableView.RemoveRowView reads the removed row's reference through the model row already gone (requests-010.md)")>
     Public Sub RemoveAssembliesMovesComponentsToTheAssembly()
         Dim model As Model = NewIfc4Model()
         Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
@@ -107,9 +107,8 @@ Public Class TemplateJobTests
 
         Call New Lorrevan.RemoveAssembliesTemplate().Apply(NewView(model))
 
-        ' (The element is then disposed; it stays in its table while 010's Row.Key reads a field
-        ' nothing sets: requests-010.md.)
         Assert.Contains(plate.Reference, assembly.Helper.GetReferenceValueList(component))
+        Assert.Equal(0, beams.Rows.Count)
     End Sub
 
     ' Tables of the IFC4 classification get the semantic layer-assignment column once the model

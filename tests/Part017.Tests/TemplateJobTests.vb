@@ -87,7 +87,7 @@ Public Class TemplateJobTests
 
     ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)
     ' in the Layers table hands its components to the assembly and is removed.
-    <Fact(Skip:="010: TableView.RemoveRowView reads the removed row's reference through the model row already gone (requests-010.md)")>
+    <Fact>
     Public Sub RemoveAssembliesMovesComponentsToTheAssembly()
         Dim model As Model = NewIfc4Model()
         Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)

@@ -373,14 +373,14 @@ Namespace DataModelView
                 Next
 
                 ' The filter result and the reference are taken while the row is still in scope
-                ' and before Dispose, so OnRowViewRemoved gets both without reading the disposed
-                ' row.
+                ' and before Dispose. The model row is already gone from its table (this runs from
+                ' Model.OnRowRemoved), so the reference is made from the keys.
                 isRowFilteredIn = RowFilter(rowItem)
 
                 _inScopeRows.Remove(rowItem)
 
                 ' remove the relationship of the row's reference value
-                reference = rowItem.Reference
+                reference = New ReferenceValue(_table.KeyValue, rowKeyValue)
                 rowItem.Dispose()
                 _modelView.OnRowViewRemoved(reference, isRowFilteredIn)
 

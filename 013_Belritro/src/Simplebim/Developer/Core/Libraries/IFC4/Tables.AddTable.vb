@@ -1,6 +1,7 @@
 Imports System.Reflection
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4
 
@@ -8,12 +9,43 @@ Partial Public Class Tables
 
     ''' <summary>
     ''' Adds the table of one IFC4 entity to the model, under the entity's identity (AddDefinedTables
-    ''' calls it per entry of the table-type dictionary). Without a model nothing is added.
+    ''' calls it per entry of the table-type dictionary), with a column per attribute the entity
+    ''' declares (AttributeKeys), under the attribute's identity: a reference list where the inverse
+    ''' dictionary names the attribute as the forward end of an inverse, text otherwise. The entity's
+    ''' own inverse attributes are left to AddInverseAttributesToTables. Without a model nothing is added.
     ''' </summary>
     Private Shared Function AddTable(entityName As String, model As Model, tableType As TableType) As Table
         If model Is Nothing Then Return Nothing
-        Return model.Tables.Add(EntityIdentities.GetIdentity(entityName, model.Cube), tableType)
+        Dim table As Table = model.Tables.Add(EntityIdentities.GetIdentity(entityName, model.Cube), tableType)
+        If _attributes Is Nothing Then ReadAttributes()
+        For Each attributeName As String In _attributes(entityName)
+            Dim key As String = Identities.GetAttributeIdentityKey(entityName, attributeName)
+            Dim attribute As SemanticIdentity = model.Cube.Identities.Add(key, attributeName, $"{attributeName} of {entityName}", DC.Identities.GetBsiIdentificationSource(model.Cube))
+            If _forwardAttributes.Contains(key) Then
+                table.Columns.Add(attribute, DataModel.Columns.ColumnType.Reference, AggregationType.List)
+            Else
+                table.Columns.Add(attribute, DataModel.Columns.ColumnType.String)
+            End If
+        Next
+        Return table
     End Function
+
+    Private Shared _attributes As ILookup(Of String, String)
+    Private Shared _forwardAttributes As HashSet(Of String)
+
+    ''' <summary>
+    ''' Splits each AttributeKeys value ("IFC4:Entity.Attribute") into entity and attribute.
+    ''' </summary>
+    Private Shared Sub ReadAttributes()
+        Dim inverses As Dictionary(Of String, Dictionary(Of String, InverseItem)) = GetIfc2x3InverseDictionary()
+        _forwardAttributes = New HashSet(Of String)(From item In inverses.Values.SelectMany(Function(d) d.Values)
+                                                    Select Identities.GetAttributeIdentityKey(item.InverseEntity, item.AttributeOnInverseEntity))
+        _attributes = (From field As FieldInfo In GetType(AttributeKeys).GetFields(BindingFlags.Public Or BindingFlags.Static)
+                       Where field.IsLiteral
+                       Let names = CStr(field.GetRawConstantValue()).Split(":"c)(1).Split("."c)
+                       Where Not (inverses.ContainsKey(names(0)) AndAlso inverses(names(0)).ContainsKey(names(1)))
+                       Select names).ToLookup(Function(names) names(0), Function(names) names(1))
+    End Sub
 
     ' The object-distributions table AddTables adds to every model and its columns, by name.
     Private Const TABLE_NAME__OBJECT_DISTRIBUTIONS As String = "Object Distributions"

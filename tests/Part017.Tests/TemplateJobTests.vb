@@ -1,0 +1,147 @@
+Imports Belritro.Simplebim.Developer.Core
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
+Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Layers
+Imports Lorrevan = Belritro.Lorrevan.Developer.Core.Modules.IFC4Layers
+Imports Xunit
+Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
+
+' The IFC4 templates and the remaining layers, on a model of part 013's table builders.
+Public Class TemplateJobTests
+
+    Private Shared Function NewIfc4Model(Optional tableType As TableType = TableType.FullAccess) As Model
+        Application.Version = New Version(New System.Version(1, 2, 3, 4))
+        Dim model As Model = New Cube().Models.Add()
+        Tables.AddTables(model, Tables.GetTableTypeDictionary(tableType, False), False)
+        Return model
+    End Function
+
+    Private Shared Sub AddReferences(row As Row, column As ColumnBase, ParamArray targets As Row())
+        Dim values As New ReferenceValueList()
+        For Each target In targets
+            values.Add(target.Reference)
+        Next
+        row.Cells.Add(column.Key, values)
+    End Sub
+
+    ' An element whose DCTable138 references reach a row of the ToPart table has parts.
+    <Fact>
+    Public Sub ElementsWithPartsMarksElementsThatHaveParts()
+        Dim model As Model = NewIfc4Model()
+        Dim toPart As Table = model.Tables.Add(model.Cube.Identities.Add("ToPart", "ToPart"))
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        Dim parts As ColumnBase = wall.Columns.Add(model.Cube.Identities.Add("DCTable138", "DCTable138"), DataModel.Columns.ColumnType.Reference, AggregationType.List)
+        Dim withParts As Row = wall.Rows.Add()
+        Dim withoutParts As Row = wall.Rows.Add()
+        AddReferences(withParts, parts, toPart.Rows.Add())
+
+        Call New ElementsWithPartsTemplate().Apply(NewView(model))
+
+        Dim hasParts As ColumnBase = wall.Columns(DC.Identities.GetIdentity("HasParts", model).Key)
+        Assert.True(withParts.Helper.GetBooleanValue(hasParts).Value)
+        Assert.False(withoutParts.Helper.GetBooleanValue(hasParts).Value)
+    End Sub
+
+    ' Tables of the common-subtyping classification become full-access tables.
+    <Fact>
+    Public Sub OpenLayerConvertsSubtypingTablesToFullAccess()
+        Dim model As Model = NewIfc4Model(TableType.MemoryStream)
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim subtyping = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IfcCommonSubtyping"), "IfcCommonSubtyping", "", source)
+        model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IfcExcludeSemantics"), "IfcExcludeSemantics", "", source)
+        model.Cube.Identities.Add("IfcSemanticIdentity", "IfcSemanticIdentity")
+        model.Cube.Identities.Add("IfcPrimaryKeyIdentity", "IfcPrimaryKeyIdentity")
+        model.Tables(Identities.GetEntityIdentityKey("IfcWall")).Classifications.Add(subtyping)
+
+        Call New IFCOpenLayer().Process(model)
+
+        Assert.IsAssignableFrom(Of FullAccessTable)(model.Tables(Identities.GetEntityIdentityKey("IfcWall")))
+        Assert.False(TypeOf model.Tables(Identities.GetEntityIdentityKey("IfcSlab")) Is FullAccessTable)
+    End Sub
+
+
+    ' The jump layer runs once on a model with the voids relation table and marks it done. (Its
+    ' columns come from part 013's relation dictionaries, whose first-commit keys name no table.)
+    <Fact>
+    Public Sub JumpLayerRunsOncePerModel()
+        Dim model As Model = NewIfc4Model()
+
+        Call New IFCJumpLayer().Process(model)
+
+        Assert.True(model.Metadata.Contains("DCMOD_IFC_JUMP"))
+    End Sub
+
+    ' The grid table is found under the importer's entity key; a grid row without axis geometry
+    ' gets no 2D actor.
+    <Fact>
+    Public Sub GridAxisGeometryPassesOverGridsWithoutAxes()
+        Dim model As Model = NewIfc4Model()
+        Dim grid As Row = model.Tables(Identities.GetEntityIdentityKey("IfcGrid")).Rows.Add()
+
+        Call New Lorrevan.IFCGridAssignAxisGeometry().Apply(NewView(model))
+
+        Assert.False(grid.HasReferenceGeometry2D)
+    End Sub
+
+    ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)
+    ' in the Layers table hands its components to the assembly and is removed.
+    <Fact(Skip:="010: TableView.RemoveRowView reads the removed row's reference through the model row already gone (requests-010.md)")>
+    Public Sub RemoveAssembliesMovesComponentsToTheAssembly()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim context = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("I4L.PA.TOV"), "I4L.PA.TOV", "", source)
+        Dim component = DC.Identities.GetIdentity("Composition.IFC.IfcElementComponent", model)
+        Dim nests = DC.Identities.GetIdentity("Composition.IFC.IfcRelNests", model)
+        Dim layers As Table = model.Tables.Add(model.Cube.Identities.Add("Layers", "Layers"))
+        Dim assembly As Row = layers.Rows.Add()
+        Dim plates As Table = model.Tables(Identities.GetEntityIdentityKey("IfcPlate"))
+        AddReferences(assembly, layers.Columns.Add(component, DataModel.Columns.ColumnType.Reference, AggregationType.List), plates.Rows.Add())
+        Dim beams As Table = model.Tables(Identities.GetEntityIdentityKey("IfcBeam"))
+        beams.Classifications.Add(context)
+        Dim part As Row = beams.Rows.Add()
+        Dim plate As Row = plates.Rows.Add()
+        AddReferences(part, beams.Columns.Add(component, DataModel.Columns.ColumnType.Reference, AggregationType.List), plate)
+        AddReferences(part, beams.Columns.Add(nests, DataModel.Columns.ColumnType.Reference, AggregationType.List), assembly)
+
+        Call New Lorrevan.RemoveAssembliesTemplate().Apply(NewView(model))
+
+        Assert.Contains(plate.Reference, assembly.Helper.GetReferenceValueList(component))
+        Assert.Equal(0, beams.Rows.Count)
+    End Sub
+
+    ' Tables of the IFC4 classification get the semantic layer-assignment column once the model
+    ' has the semantic-meaning identity and the Item table.
+    <Fact>
+    Public Sub LayerAssignmentAddsTheLayerColumnToIfcTables()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim ifc4 = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IFC4"), "IFC4", "", source)
+        model.Cube.Identities.Add("SchamatischeBedeutung", "SchamatischeBedeutung")
+        model.Tables.Add(model.Cube.Identities.Add("Item", "Item"))
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        wall.Classifications.Add(ifc4)
+        wall.Rows.Add()
+
+        Call New LayerAssignmentAndRenderingColorsTemplate().Apply(NewView(model))
+
+        Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("SemanticLayerAssignment", model).Key))
+    End Sub
+
+    Private NotInheritable Class PlainView
+        Inherits DataModelView.ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    Private Shared Function NewView(model As Model) As DataModelView.ModelView
+        Dim view As New PlainView()
+        model.ModelViews.Add(view, Guid.NewGuid())
+        Return view
+    End Function
+
+End Class

@@ -4,6 +4,9 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Xunit
 
+' Cubes, tables and rows take their keys from shared counters: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class CubeStreamTests
 
     ' A model's tables, columns, rows and cell values that Cube.GetStream writes come back when

@@ -3,6 +3,9 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.DC
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Xunit
 
+' Cubes, tables and rows take their keys from shared counters: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class IdentityTests
 
     Private Shared Function NewModel() As DataModel.Model

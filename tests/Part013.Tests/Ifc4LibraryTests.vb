@@ -4,6 +4,9 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Xunit
 
+' Cubes, tables and rows take their keys from shared counters: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class Ifc4LibraryTests
 
     Private Shared Function NewModel() As Model

@@ -354,7 +354,7 @@ Partial Public Class TemplateEngine
                     ExecuteSetCellValues(templateItemSetCellValues, BeforeOrAfter.After, commands, targetModelView, templateUnits)
                 Next
 
-                ' Enrichment items come straight from templateItems, filtered by type and
+                ' Enrichment items come straight from m_Items, filtered by type and
                 ' IsValid. Their commands are added to the same list as the after-copy
                 ' set-values commands. They therefore execute in the same batch, after those
                 ' commands, and are reported under that subsection. An exception in either

@@ -81,7 +81,7 @@ Namespace DataModelView
         ''' <summary>
         ''' Rebuilds the map from stored data. It keeps only columns that are in scope, so a
         ''' classification with no in-scope columns gets no entry. Each kept pair raises
-        ''' IncrementClassificationColumnCount, but the batch OnColumnClassificationAdded is not called here.
+        ''' IncreaseColumnClassificationCounter, but the batch OnColumnClassificationAdded is not called here.
         ''' Every key must resolve through Cube.Classifications.Item.
         ''' </summary>
         Friend Sub setColumnClassificationsDictionary(valuesDictionary As Dictionary(Of Integer, HashSet(Of Integer)))
@@ -202,7 +202,7 @@ Namespace DataModelView
 
         ''' <summary>
         ''' Creates the column set only when the classification is first used, so a stored set is
-        ''' never empty. Each new pair counts once per column (IncrementClassificationColumnCount). The
+        ''' never empty. Each new pair counts once per column (IncreaseColumnClassificationCounter). The
         ''' public Add methods then also send one batch notification. A duplicate pair returns False
         ''' and raises nothing.
         ''' </summary>

@@ -185,7 +185,7 @@ Namespace DataModelView
 
             If tItemClassificationDictionary.Add(row.KeyValue) Then
                 ' One IncreaseClassificationCounter call is made per newly stored row-classification pair.
-                ' removeClassificationFromRow makes the matching DecrementClassifiedRowView call for
+                ' removeClassificationFromRow makes the matching DecreaseClassificationCounter call for
                 ' each pair it actually removes.
                 pTable.ModelView.IncreaseClassificationCounter(classification.Key.Value)
                 Return True

@@ -102,7 +102,7 @@ Namespace Geometry3D
         Public Sub ShowAll()
             Dim newList As New ActorKeyValueCollection
             For Each buba As Integer In Me._included
-                ' Peeled actors are skipped. Only actors that pass ActorFilter and are not yet in
+                ' Peeled actors are skipped. Only actors that are in Included and are not yet in
                 ' _visible are added there, restyled and made visible.
                 If Not _peeled.Contains(buba) Then
                     If Me.Included.Contains(buba) Then

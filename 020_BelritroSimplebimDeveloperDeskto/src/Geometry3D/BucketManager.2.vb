@@ -127,7 +127,6 @@ Namespace Geometry3D
                     ' Exit loop if there is no selected geometry in this bucket.
                     If keyValues Is Nothing OrElse keyValues.Count <= 0 Then Exit For
 
-                    ' Hide differs from Show only by the False passed to DisplayModels.
                     bucket.Hide(keyValues, False)
 
                     Me._refreshEngine(engine, i)

@@ -89,7 +89,6 @@ Namespace Geometry3D
                 ElseIf dragAndDropWrapper.IsTable Then
                     Me.setSourceOfData(dragAndDropWrapper.Table, DragDropContentType.Table)
                 End If
-                ' DirectCast throws InvalidCastException if ActorKeys holds a different type.
                 activeIDsDroped = dragAndDropWrapper.ActorKeyCollection
             Else
                 ' Callers receive Nothing when nothing was dragged and must check for it.

@@ -152,7 +152,7 @@ Partial Public MustInherit Class palette3DBase
                 End If
                 BucketManager.SetClippingEnabled(Engine3D, True)
                 Dim offset As Double = 500
-                ' The 500 is passed through UnitConversion between the model's length unit and
+                ' The 500 is passed through ConvertLength between the model's length unit and
                 ' millimetres, so the margin follows the model's unit.
                 offset = ConvertLength(offset, New LengthUnit(DimensionalUnitName.Millimetre), Me.Model.Units.LengthUnit)
 

@@ -103,7 +103,7 @@ Namespace Geometry3D
 
         Protected Sub TurnOffClippingPlaneButtonAndSaveClippingPlaneConfigurations(enable As Boolean)
 
-            ' The clipping planes are saved to the viewport configuration before DmqK8cNuYr is
+            ' The clipping planes are saved to the viewport configuration before the bucket manager is
             ' reset. Keep this order when changing the sequence.
             SaveClippingPlanesToViewportConfiguration(ClippingPlanes)
             Call bucketManager.Reset()

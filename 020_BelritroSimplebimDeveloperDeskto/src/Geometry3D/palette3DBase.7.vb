@@ -174,7 +174,6 @@ Namespace Geometry3D
             _unloaded = False
             ModelReady = False
 
-            ' CType throws if the host child is not a CubePlayer.
             _contextMenu = New ContextMenu(Me.ModelPlayer.CubePlayer)
             Me.LandingZone1 = New LandingZone(Me.ModelPlayer.CubePlayer)
 
@@ -265,7 +264,7 @@ Namespace Geometry3D
             Me._zoomExtentButton = Nothing
             _stopwatch = Nothing
 
-            ' Input events stop before the listener is shut down.
+            ' Input events stop before the bucket manager is unloaded.
             StopListeningInputEvents()
 
             If bucketManager IsNot Nothing Then

@@ -77,7 +77,7 @@ Partial Friend Class ClassificationWriter
     ''' <summary>
     ''' Picks column type, identity prefix and unit for a read value. Returns False and leaves every
     ''' ByRef argument untouched for any runtime type not listed, including Int32 or Nothing. Each
-    ''' recognised type sets aggregation to Count.
+    ''' recognised type sets aggregation to Single.
     ''' </summary>
     Private Shared Function ResolveColumnType(ByRef columnKind As DataModel.Columns.ColumnType, ByRef aggregation As AggregationType, ByRef unitKind As Units.UnitType, ByRef HasUnit As Boolean, ByVal valueObject As Object, ByVal valueStr As String, ByRef PrefixedPropertyName As String) As Boolean
 

@@ -12,7 +12,7 @@ Partial Friend Class ClassificationWriter
         ' before and no resource strings are looked up.
         If StringResources.StringResources.IsEnabled(216) Then
             ' Item is used as a setter here rather than Add. A name that is already in the
-            ' dictionary is overwritten with Object instead of raising ArgumentException.
+            ' dictionary is overwritten with MemoryStream instead of raising ArgumentException.
             tableTypes.Item(StringResources.StringResources.GetString(22944)) = TableType.MemoryStream
             tableTypes.Item(StringResources.StringResources.GetString(22980)) = TableType.MemoryStream
             tableTypes.Item(StringResources.StringResources.GetString(23000)) = TableType.MemoryStream

@@ -130,7 +130,7 @@ Namespace IfcDataImport
                                     Call currentRow.Cells.Add(column.Key, LogicalType.Unknown)
                                 Case Else
                                     ' Unrecognised logical text is not dropped: it is reported as
-                                    ' a warning and the cell is marked Invalid.
+                                    ' a warning and the cell is marked Failed.
                                     Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format("", logicalText, column.Name, column.Table.Name))
                                     Call currentRow.Cells.Add(column.Key, CellStatus.Failed)
                             End Select
@@ -251,7 +251,7 @@ Namespace IfcDataImport
                                                 End If
                                             Case Else
                                                 ' This is the same handling as the single-value
-                                                ' logical path: a warning plus an Invalid cell.
+                                                ' logical path: a warning plus a Failed cell.
                                                 Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format("", adbLogicalText, column.Name, column.Table.Name))
                                                 Call currentRow.Cells.Add(column.Key, CellStatus.Failed)
                                         End Select

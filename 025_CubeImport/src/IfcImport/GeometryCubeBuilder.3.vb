@@ -385,7 +385,7 @@ Namespace IfcImport
                                                     ' beyond Integer range can be detected before CInt.
                                                     ' For example, 3,000,000,000 exceeds 2,147,483,647.
                                                     ' It is reported with its P21 line, table and
-                                                    ' column, and stored as OutOfRange instead of a
+                                                    ' column, and stored as Failed instead of a
                                                     ' number.
                                                     If integerValue > Integer.MaxValue Then
                                                         CoreApplication.ReportWarning(String.Format(StringResources.StringResources.GetString(47902), p21Line, column.Table.Name, column.Name, integerValue))
@@ -414,7 +414,7 @@ Namespace IfcImport
                                                 ' Empty text leaves no cell. The three recognized
                                                 ' texts map to True, False and Unknown. Any other
                                                 ' text raises a warning with the text, attribute id
-                                                ' and table name, and stores ConversionFailure.
+                                                ' and table name, and stores Failed.
                                                 If Not String.IsNullOrEmpty(logicalText) Then
                                                     Select Case logicalText
                                                         Case StringResources.StringResources.GetString(47996)
@@ -492,7 +492,7 @@ Namespace IfcImport
                                                                     ' Six texts are accepted: two map to True, two to
                                                                     ' False and two to Unknown. Anything else raises a
                                                                     ' warning naming the text, column and table, and
-                                                                    ' stores ConversionFailure.
+                                                                    ' stores Failed.
                                                                     Select Case logicalEnumText
                                                                         Case StringResources.StringResources.GetString(48148)
                                                                             If Not newRow.Cells.Contains(column.Key) Then
@@ -634,7 +634,7 @@ Namespace IfcImport
                                                 memberCount = 0
                                                 ' Unlike string and reference lists, a missing
                                                 ' Integer, Double or Measure aggregate stores
-                                                ' ConversionFailure. An aggregate with zero members
+                                                ' Failed. An aggregate with zero members
                                                 ' still stores an empty list.
                                                 If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
                                                     memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)

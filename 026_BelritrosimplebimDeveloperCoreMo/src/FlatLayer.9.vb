@@ -13,7 +13,7 @@ Partial Public NotInheritable Class FlatLayer
     ' A flat value column shows its values in the project's unit of its kind.
     Private Sub ApplyColumnUnit(ByVal column As ColumnBase)
         Dim unit As Units.UnitDefinitionBase = Nothing
-        If TypeOf column Is Columns.MeasureValueColumnBase AndAlso m_UnitRelationships IsNot Nothing AndAlso
+        If TypeOf column Is Columns.MeasureValueColumnBase AndAlso
             m_UnitRelationships.TryGetValue(DirectCast(column, Columns.MeasureValueColumnBase).UnitType, unit) Then
             DirectCast(column, Columns.MeasureValueColumnBase).SetUnitOverride(unit)
         End If

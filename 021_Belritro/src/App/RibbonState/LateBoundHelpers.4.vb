@@ -142,9 +142,9 @@ Partial Friend Class LateBoundHelpers
                 ' which throw ArgumentException on a duplicate, so building the same tab twice
                 ' fails.
                 If tabGuid.Equals(System.Guid.Empty) Then
-                    toolKey = sourceTool.ToolKey
+                    toolKey = sourceTool.Key
                 Else
-                    toolKey = Me.GetStringForId(tabGuid, sourceTool.ToolKey)
+                    toolKey = Me.GetStringForId(tabGuid, sourceTool.Key)
                 End If
 
                 ' Source tools matching none of these types are skipped and get no toolbar tool.
@@ -201,7 +201,7 @@ Partial Friend Class LateBoundHelpers
                     For Each currentOption In sourceOptionSet.Options
                         ' toolKey is reused here for each option, so after this loop it no longer
                         ' holds the option set's key.
-                        toolKey = Me.GetStringForId(tabGuid, currentOption.ToolKey)
+                        toolKey = Me.GetStringForId(tabGuid, currentOption.Key)
                         currentOption.ToolKey = toolKey
 
                         'Add referencies and Global key tables
@@ -232,12 +232,12 @@ Partial Friend Class LateBoundHelpers
 
                 ElseIf TypeOf sourceTool Is RibbonMruList Then
                     Dim mruItem As RibbonMruList = CType(sourceTool, RibbonMruList)
-                    Dim mruTool As ListTool = Me.BuildMruList(mruItem, targetGroup.Tools, CType(sourceTool, RibbonMruList).ToolKey)
+                    Dim mruTool As ListTool = Me.BuildMruList(mruItem, targetGroup.Tools, CType(sourceTool, RibbonMruList).Key)
 
                     ' MRU lists are stored under the source tool's own InternalName, which is not
                     ' rewritten to toolKey.
-                    Me._mruLists.Add(CType(sourceTool, RibbonMruList).ToolKey, mruItem)
-                    Me._listTools.Add(CType(sourceTool, RibbonMruList).ToolKey, mruTool)
+                    Me._mruLists.Add(CType(sourceTool, RibbonMruList).Key, mruItem)
+                    Me._listTools.Add(CType(sourceTool, RibbonMruList).Key, mruTool)
                     'A INCAPSULATION:
                     AddHandler mruItem.EnabledChanged, AddressOf SyncToolState
                     AddHandler mruItem.ListChanged, AddressOf RebuildMruList

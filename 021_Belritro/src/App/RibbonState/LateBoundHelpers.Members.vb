@@ -158,15 +158,6 @@ Namespace App.RibbonState
     Private Shared Function GetFontName(fontData As Object) As Object
       Return If(fontData.Name, Control.DefaultFont.FontFamily.Name)
     End Function
-    Private Shared Function GetTempFolder(create As Boolean) As String
-      Return IO.Path.GetTempPath()
-    End Function
-    Private Shared Function IsTempFile(path As String) As Boolean
-      Return path.StartsWith(IO.Path.GetTempPath(), StringComparison.OrdinalIgnoreCase)
-    End Function
-    Private Shared Function GetFileName(file As IO.FileInfo) As String
-      Return file.Name
-    End Function
     Private Shared Function GetApplicationName() As String
       Return Belritro.simplebim.Developer.Core.Application.Name
     End Function
@@ -297,25 +288,6 @@ Namespace App.RibbonState
     End Function
     Private Shared Function GetDockFrameRibbon(frame As Object) As Object
       Return frame.toolTipManager
-    End Function
-    Private Shared Sub SetFrameTitle3(frame As Object, title As String)
-      frame.Text = title
-    End Sub
-    ' The frame's recent-file list: the cube MRU the frame keeps (DockFrame.7).
-    Private Shared Sub LoadFrameDocument(frame As Object, file As String)
-      If frame IsNot Nothing AndAlso Not String.IsNullOrEmpty(file) Then frame.AddCubeToMruList(file)
-    End Sub
-    Private Shared Sub OpenFrameDocument(frame As Object, file As String)
-      LoadFrameDocument(frame, file)
-    End Sub
-    Private Shared Sub SelectFrame(frame As Object, file As String)
-      LoadFrameDocument(frame, file)
-    End Sub
-    Private Shared Sub RefreshFrame(frame As Object)
-      If frame IsNot Nothing Then frame.Refresh()
-    End Sub
-    Private Shared Function GetFrameKey(fileName As String) As String
-      Return IO.Path.GetFileNameWithoutExtension(fileName)
     End Function
     Private Shared Function GetToolTipInfo(toolTipManager As Object, control As Control) As Object
       Return toolTipManager.GetUltraToolTip(control)
@@ -528,12 +500,6 @@ Namespace App.RibbonState
     Private Shared Function GetMruScope(list As Object) As String
       Return list.Scope
     End Function
-    Private Shared Function GetMruListName(list As Object) As String
-      Return list.Name
-    End Function
-    Private Shared Sub AddMruItem(list As Object, item As Object)
-      list.AddItem(item)
-    End Sub
     Private Shared Sub AddMruListChangedHandler(list As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonMruList, handler As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonMruList.ListChangedEventHandler)
       AddHandler list.ListChanged, handler
     End Sub

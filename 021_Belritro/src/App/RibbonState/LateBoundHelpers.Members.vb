@@ -287,7 +287,7 @@ Namespace App.RibbonState
       Return ribbonOverride.HelpMenuImage
     End Function
     Private Shared Function GetDockFrameRibbon(frame As Object) As Object
-      Return frame.toolTipManager
+      Return DirectCast(frame, DockFrame).toolTipManager
     End Function
     Private Shared Function GetToolTipInfo(toolTipManager As Object, control As Control) As Object
       Return toolTipManager.GetUltraToolTip(control)
@@ -331,10 +331,10 @@ Namespace App.RibbonState
       Return palette.InstanceGuid
     End Function
     Private Shared Function FindWorkspaceInfo(loader As Object, id As Guid) As Object
-      Return loader.GetWorkspaceByGuid(id)
+      Return loader.GetWorkspaceInfo(id)
     End Function
     Private Shared Function FindModelViewInfo(loader As Object, id As Guid) As Object
-      Return loader.GetModelViewByGuid(id)
+      Return loader.GetModelViewInfo(id)
     End Function
     Private Shared Function GetSequenceName(sequence As Object) As String
       Return sequence.Name
@@ -361,7 +361,7 @@ Namespace App.RibbonState
       Return e.Workspace
     End Function
     Private Shared Function GetInnerObject(broker As Object) As Object
-      Return broker.GetWorkspaceModule()
+      Return DirectCast(broker, PaletteDocking.PaletteInstanceBroker).GetWorkspaceModule()
     End Function
 
 #End Region
@@ -371,8 +371,9 @@ Namespace App.RibbonState
     Private Shared Function GetRibbonItemKey(item As Object) As String
       Return item.Key
     End Function
+    ' The key the ribbon gave the tool (ToolKey); a tool not yet given one goes by its own key.
     Private Shared Function GetRibbonToolKey(tool As Object) As String
-      Return tool.ToolKey
+      Return If(tool.ToolKey, tool.Key)
     End Function
     Private Shared Sub SetRibbonToolKey(tool As Object, key As String)
       tool.ToolKey = key
@@ -503,8 +504,8 @@ Namespace App.RibbonState
     Private Shared Sub AddMruListChangedHandler(list As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonMruList, handler As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonMruList.ListChangedEventHandler)
       AddHandler list.ListChanged, handler
     End Sub
-    Private Shared Function GetProvidedRibbonTab(provider As Object) As Object
-      Return provider.RibbonTab
+    Private Shared Function GetProvidedRibbonTab(provider As Belritro.simplebim.Developer.Desktop.Ribbon.IWithRibbonTab) As Object
+      Return provider.GetRibbonTab()
     End Function
     Private Shared Function GetRibbonTabGroups(tab As Object) As Object
       Return tab.Groups
@@ -645,7 +646,7 @@ Namespace App.RibbonState
       tool.DropDownStyle = value
     End Sub
     Private Shared Sub SetComboBoxSelectedItem(tool As Object, item As Object)
-      tool.SelectedItem = item
+      tool.SelectedIndex = tool.ValueList.ValueListItems.IndexOf(item)
     End Sub
     Private Shared Function GetValueListItems(list As Object) As Object
       Return list.ValueListItems

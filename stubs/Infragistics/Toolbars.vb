@@ -117,6 +117,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property ToolTipText As String
         Public Property ToolTipTitle As String
         Public Property Category As String
+        Public Property DescriptionOnMenu As String
         Public Property Tag As Object
     End Class
 

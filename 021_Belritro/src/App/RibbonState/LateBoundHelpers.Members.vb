@@ -14,17 +14,19 @@ Namespace App.RibbonState
     Private PaletteTabGroup, CanvasTabGroup, WorkspaceTabGroup, ViewTabGroup As ContextualTabGroup
     Private _currentModelId As Guid
     Private _workspaceManager As Object
+    ' The toolbars manager (_ribbon holds its Ribbon).
+    Private _toolbar As UltraToolbarsManager
     Private _stateButtonTools, _menuTools, _headerHandle, _galleryTools As Object
     Private Const STF_APP_NAME As String = ""
 
 #Region "Instance helpers"
 
     Private Function GetToolbar() As UltraToolbarsManager
-      Return DirectCast(_ribbon, UltraToolbarsManager)
+      Return _toolbar
     End Function
 
     Private Sub SetToolbar(value As Object)
-      _ribbon = value
+      _toolbar = DirectCast(value, UltraToolbarsManager)
     End Sub
 
     Private Sub SetWorkspaceManager(value As Object)
@@ -80,8 +82,8 @@ Namespace App.RibbonState
 
 #Region "Strings and values"
 
-    Private Shared Function CompareStrings(a As String, b As String, Optional ignoreCase As Boolean = False) As Integer
-      Return String.Compare(a, b, ignoreCase)
+    Private Shared Function CompareStrings(a As String, b As String, Optional textCompare As Boolean = False) As Integer
+      Return StrComp(a, b, If(textCompare, CompareMethod.Text, CompareMethod.Binary))
     End Function
     Private Shared Function ConcatStrings(a As Object, b As Object) As String
       Return String.Concat(a, b)
@@ -549,7 +551,7 @@ Namespace App.RibbonState
       props.ToolTipText = text
     End Sub
     Private Shared Sub SetMenuDescription(props As Object, text As String)
-      props.Category = text
+      props.DescriptionOnMenu = text
     End Sub
     Private Shared Sub ApplyMenuToolTip(tool As Object, text As String, title As String)
       tool.SharedProps.ToolTipText = text
@@ -695,8 +697,8 @@ Namespace App.RibbonState
 
 #Region "Ribbon and menus (Infragistics)"
 
-    Private Shared Function GetRibbonTabs(manager As Object) As Object
-      Return manager.Ribbon.Tabs
+    Private Shared Function GetRibbonTabs(ribbon As Object) As Object
+      Return ribbon.Tabs
     End Function
     Private Shared Function GetRibbonTabByKey(tabs As Object, key As String) As Object
       Return tabs(key)
@@ -719,8 +721,8 @@ Namespace App.RibbonState
     Private Shared Sub SetTabContextualGroup(tab As Object, group As Object)
       tab.ContextualTabGroup = group
     End Sub
-    Private Shared Sub SetSelectedRibbonTab(manager As Object, tab As Object)
-      manager.Ribbon.SelectedTab = tab
+    Private Shared Sub SetSelectedRibbonTab(ribbon As Object, tab As Object)
+      ribbon.SelectedTab = tab
     End Sub
     ' TryShowTab/TryHideTab read and set the tab's own visibility.
     Private Shared Function GetRibbonTabElement(tab As Object) As Object

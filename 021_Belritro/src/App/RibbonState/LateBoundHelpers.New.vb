@@ -13,7 +13,8 @@ Namespace App.RibbonState
       _hostControl = toolbarsManager.Tools
       _primaryTools = toolbarsManager.Ribbon.ApplicationMenu
       _captionSource = toolbarsManager.Ribbon.TabItemToolbar
-      _ribbon = toolbarsManager
+      _toolbar = toolbarsManager
+      _ribbon = toolbarsManager.Ribbon
       _frameConfiguration = configuration
       _moduleLoader = moduleLoader
       _tabsById = New Dictionary(Of Guid, RibbonTabHost)()

@@ -141,7 +141,7 @@ Public Class ModuleConfiguration
             ElseIf item.StartsWith(":") Then
                 result = New ModuleConfigurationItem(item)
             ElseIf item.EndsWith(":") Then
-                result = New ModuleConfigurationItem(item.TrimEnd("="c))
+                result = New ModuleConfigurationItem(item.TrimEnd(":"c))
             ElseIf item.Contains(":") Then
                 ' The split is at the first ":", so "a: b:c" gives key "a" and value "b:c".
                 ' Both parts are trimmed.
@@ -410,7 +410,7 @@ Public Class ModuleConfiguration
     End Sub
 
     Public Overloads Sub Add(key As String, value As Drawing.Color)
-        Add(key, String.Format("{0},{1},{2}", value.R, value.B, value.G))
+        Add(key, String.Format("{0};{1};{2}", value.R, value.G, value.B))
     End Sub
 
     Public Sub ParseAndAdd(item As String)

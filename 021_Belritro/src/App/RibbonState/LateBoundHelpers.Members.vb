@@ -14,17 +14,19 @@ Namespace App.RibbonState
     Private PaletteTabGroup, CanvasTabGroup, WorkspaceTabGroup, ViewTabGroup As ContextualTabGroup
     Private _currentModelId As Guid
     Private _workspaceManager As Object
+    ' The toolbars manager (_ribbon holds its Ribbon).
+    Private _toolbar As UltraToolbarsManager
     Private _stateButtonTools, _menuTools, _headerHandle, _galleryTools As Object
     Private Const STF_APP_NAME As String = ""
 
 #Region "Instance helpers"
 
     Private Function GetToolbar() As UltraToolbarsManager
-      Return DirectCast(_ribbon, UltraToolbarsManager)
+      Return _toolbar
     End Function
 
     Private Sub SetToolbar(value As Object)
-      _ribbon = value
+      _toolbar = DirectCast(value, UltraToolbarsManager)
     End Sub
 
     Private Sub SetWorkspaceManager(value As Object)
@@ -80,8 +82,8 @@ Namespace App.RibbonState
 
 #Region "Strings and values"
 
-    Private Shared Function CompareStrings(a As String, b As String, Optional ignoreCase As Boolean = False) As Integer
-      Return String.Compare(a, b, ignoreCase)
+    Private Shared Function CompareStrings(a As String, b As String, Optional textCompare As Boolean = False) As Integer
+      Return StrComp(a, b, If(textCompare, CompareMethod.Text, CompareMethod.Binary))
     End Function
     Private Shared Function ConcatStrings(a As Object, b As Object) As String
       Return String.Concat(a, b)
@@ -157,15 +159,6 @@ Namespace App.RibbonState
     End Function
     Private Shared Function GetFontName(fontData As Object) As Object
       Return If(fontData.Name, Control.DefaultFont.FontFamily.Name)
-    End Function
-    Private Shared Function GetTempFolder(create As Boolean) As String
-      Return IO.Path.GetTempPath()
-    End Function
-    Private Shared Function IsTempFile(path As String) As Boolean
-      Return path.StartsWith(IO.Path.GetTempPath(), StringComparison.OrdinalIgnoreCase)
-    End Function
-    Private Shared Function GetFileName(file As IO.FileInfo) As String
-      Return file.Name
     End Function
     Private Shared Function GetApplicationName() As String
       Return Belritro.simplebim.Developer.Core.Application.Name
@@ -296,26 +289,7 @@ Namespace App.RibbonState
       Return ribbonOverride.HelpMenuImage
     End Function
     Private Shared Function GetDockFrameRibbon(frame As Object) As Object
-      Return frame.toolTipManager
-    End Function
-    Private Shared Sub SetFrameTitle3(frame As Object, title As String)
-      frame.Text = title
-    End Sub
-    ' The frame's recent-file list: the cube MRU the frame keeps (DockFrame.7).
-    Private Shared Sub LoadFrameDocument(frame As Object, file As String)
-      If frame IsNot Nothing AndAlso Not String.IsNullOrEmpty(file) Then frame.AddCubeToMruList(file)
-    End Sub
-    Private Shared Sub OpenFrameDocument(frame As Object, file As String)
-      LoadFrameDocument(frame, file)
-    End Sub
-    Private Shared Sub SelectFrame(frame As Object, file As String)
-      LoadFrameDocument(frame, file)
-    End Sub
-    Private Shared Sub RefreshFrame(frame As Object)
-      If frame IsNot Nothing Then frame.Refresh()
-    End Sub
-    Private Shared Function GetFrameKey(fileName As String) As String
-      Return IO.Path.GetFileNameWithoutExtension(fileName)
+      Return DirectCast(frame, DockFrame).toolTipManager
     End Function
     Private Shared Function GetToolTipInfo(toolTipManager As Object, control As Control) As Object
       Return toolTipManager.GetUltraToolTip(control)
@@ -359,10 +333,10 @@ Namespace App.RibbonState
       Return palette.InstanceGuid
     End Function
     Private Shared Function FindWorkspaceInfo(loader As Object, id As Guid) As Object
-      Return loader.GetWorkspaceByGuid(id)
+      Return loader.GetWorkspaceInfo(id)
     End Function
     Private Shared Function FindModelViewInfo(loader As Object, id As Guid) As Object
-      Return loader.GetModelViewByGuid(id)
+      Return loader.GetModelViewInfo(id)
     End Function
     Private Shared Function GetSequenceName(sequence As Object) As String
       Return sequence.Name
@@ -389,7 +363,7 @@ Namespace App.RibbonState
       Return e.Workspace
     End Function
     Private Shared Function GetInnerObject(broker As Object) As Object
-      Return broker.GetWorkspaceModule()
+      Return DirectCast(broker, PaletteDocking.PaletteInstanceBroker).GetWorkspaceModule()
     End Function
 
 #End Region
@@ -399,8 +373,9 @@ Namespace App.RibbonState
     Private Shared Function GetRibbonItemKey(item As Object) As String
       Return item.Key
     End Function
+    ' The key the ribbon gave the tool (ToolKey); a tool not yet given one goes by its own key.
     Private Shared Function GetRibbonToolKey(tool As Object) As String
-      Return tool.ToolKey
+      Return If(tool.ToolKey, tool.Key)
     End Function
     Private Shared Sub SetRibbonToolKey(tool As Object, key As String)
       tool.ToolKey = key
@@ -528,17 +503,11 @@ Namespace App.RibbonState
     Private Shared Function GetMruScope(list As Object) As String
       Return list.Scope
     End Function
-    Private Shared Function GetMruListName(list As Object) As String
-      Return list.Name
-    End Function
-    Private Shared Sub AddMruItem(list As Object, item As Object)
-      list.AddItem(item)
-    End Sub
     Private Shared Sub AddMruListChangedHandler(list As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonMruList, handler As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonMruList.ListChangedEventHandler)
       AddHandler list.ListChanged, handler
     End Sub
-    Private Shared Function GetProvidedRibbonTab(provider As Object) As Object
-      Return provider.RibbonTab
+    Private Shared Function GetProvidedRibbonTab(provider As Belritro.simplebim.Developer.Desktop.Ribbon.IWithRibbonTab) As Object
+      Return provider.GetRibbonTab()
     End Function
     Private Shared Function GetRibbonTabGroups(tab As Object) As Object
       Return tab.Groups
@@ -582,7 +551,7 @@ Namespace App.RibbonState
       props.ToolTipText = text
     End Sub
     Private Shared Sub SetMenuDescription(props As Object, text As String)
-      props.Category = text
+      props.DescriptionOnMenu = text
     End Sub
     Private Shared Sub ApplyMenuToolTip(tool As Object, text As String, title As String)
       tool.SharedProps.ToolTipText = text
@@ -679,7 +648,7 @@ Namespace App.RibbonState
       tool.DropDownStyle = value
     End Sub
     Private Shared Sub SetComboBoxSelectedItem(tool As Object, item As Object)
-      tool.SelectedItem = item
+      tool.SelectedIndex = tool.ValueList.ValueListItems.IndexOf(item)
     End Sub
     Private Shared Function GetValueListItems(list As Object) As Object
       Return list.ValueListItems
@@ -728,8 +697,8 @@ Namespace App.RibbonState
 
 #Region "Ribbon and menus (Infragistics)"
 
-    Private Shared Function GetRibbonTabs(manager As Object) As Object
-      Return manager.Ribbon.Tabs
+    Private Shared Function GetRibbonTabs(ribbon As Object) As Object
+      Return ribbon.Tabs
     End Function
     Private Shared Function GetRibbonTabByKey(tabs As Object, key As String) As Object
       Return tabs(key)
@@ -752,8 +721,8 @@ Namespace App.RibbonState
     Private Shared Sub SetTabContextualGroup(tab As Object, group As Object)
       tab.ContextualTabGroup = group
     End Sub
-    Private Shared Sub SetSelectedRibbonTab(manager As Object, tab As Object)
-      manager.Ribbon.SelectedTab = tab
+    Private Shared Sub SetSelectedRibbonTab(ribbon As Object, tab As Object)
+      ribbon.SelectedTab = tab
     End Sub
     ' TryShowTab/TryHideTab read and set the tab's own visibility.
     Private Shared Function GetRibbonTabElement(tab As Object) As Object

@@ -148,7 +148,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Friend Iterator Function Items() As IEnumerable(Of Func(Of String, Object))
             If _source Is Nothing Then Return
             Dim list = ListBindingHelper.GetList(_source, _member)
-            Dim props = ListBindingHelper.GetListItemProperties(_source, _member, Nothing)
+            Dim props = ListBindingHelper.GetListItemProperties(list)
             For Each item In DirectCast(list, IEnumerable)
                 Dim it = item
                 ' Nothing asks for the item itself.

@@ -355,8 +355,7 @@ Public Class TableViewColumnValidationResult
 
         result = New RowViewCollection
 
-        ' Reference columns are never checked, so for them the result is always every filtered-in
-        ' row (Count aggregations were skipped too; this AggregationType has no Count kind).
+        ' Reference columns are never checked, so for them the result is always every filtered-in row.
         If Not _column.IsReferenceColumn Then
             columnIndex = _column.GetIndex(False)
 

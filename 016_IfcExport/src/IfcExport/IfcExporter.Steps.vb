@@ -80,7 +80,7 @@ Partial Friend NotInheritable Class IfcExporter
     ''' <summary>A row is available when it is in the scope of the exported view.</summary>
     Private Function IsRowAvailable(ByVal row As Row) As Boolean
         Dim rowView As RowView = Nothing
-        Return row IsNot Nothing AndAlso _modelView.TryGetInScopeRow(row, rowView)
+        Return _modelView.TryGetInScopeRow(row, rowView)
     End Function
 
     ''' <summary>

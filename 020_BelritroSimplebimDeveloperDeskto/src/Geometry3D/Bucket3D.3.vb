@@ -154,9 +154,8 @@ Namespace Geometry3D
 
         Public Function AddClippingPlane(clippingPlaneID As String, clippingPlaneNormal As Vector3, clippingPlanePoint As Vector3) As Boolean
             AddClippingPlane = False
-            ' On the first plane for the current tab, a new dictionary replaces any earlier one
-            ' and the component sets up clipping for this bucket's viewport before any plane is
-            ' added.
+            ' On the first plane (no dictionary yet), the dictionary is made and the component sets up
+            ' clipping for this bucket's viewport before any plane is added.
             If Me.m_ClippingPlanes Is Nothing Then
                 Me.m_ClippingPlanes = New System.Collections.Generic.Dictionary(Of String, Boolean)
                 Me._engine3D.SetupClippingPlanesForBucket(Me._viewport)

@@ -101,7 +101,7 @@ Namespace Geometry3D
 
             ' Get the bucket
             Dim visibilitySet As Bucket3D = Nothing
-            ' Returns False when the viewport has no bucket or its bucket is not visible. The rows
+            ' Returns False when the viewport has no bucket or its bucket shows no objects. The rows
             ' argument is then left as the caller passed it.
             If bucketManager.TryGetBucket(viewport, visibilitySet) = True AndAlso visibilitySet.HasVisibleObjects() Then
                 rows = _modelView.GetActorMotherRows(visibilitySet.Visible)

@@ -82,7 +82,9 @@ Partial Public Class BuiltInFunctions
 
         Dim defaultModelView As DataModelView.ModelView = _parentFrame.CubePlayer.AddModelView(modelViewGuid, newModel)
         ' The new default view replaces the one shown in the viewer.
-        _parentFrame.ModelPlayer.ActivateModelView(defaultModelView.InstanceGuid)
+        If defaultModelView IsNot Nothing Then
+            _parentFrame.ModelPlayer.ActivateModelView(defaultModelView.InstanceGuid)
+        End If
 
         'Set the model to be the initial model.
         _parentFrame.Cube.Metadata.SetItem("DataModel.CurrentModelID", CStr(newModel.Key.Value))

@@ -105,7 +105,7 @@ Partial Public Class BuiltInFunctions
                 fileStream.Close()
 
                 If needDisposeFileStream Then
-                    fileStream.SafeFileHandle.Dispose()
+                    fileStream.Dispose()
                 End If
 
                 fileStream = Nothing
@@ -118,7 +118,7 @@ Partial Public Class BuiltInFunctions
                 fileStream.Close()
 
                 If needDisposeFileStream Then
-                    fileStream.SafeFileHandle.Dispose()
+                    fileStream.Dispose()
                 End If
 
                 fileStream = Nothing
@@ -156,7 +156,7 @@ Partial Public Class BuiltInFunctions
                 fileStream.Close()
 
                 If needDisposeFileStream Then
-                    fileStream.SafeFileHandle.Dispose()
+                    fileStream.Dispose()
                 End If
 
                 fileStream = Nothing
@@ -235,7 +235,10 @@ Partial Public Class BuiltInFunctions
 
                     If isModelViewJumpOut = False Then
                         modelView = Me._parentFrame.CubePlayer.AddModelView(Me._parentFrame.Configuration.DefaultModelViewGuid, dataModel)
-                        Me._parentFrame.ModelPlayer.ActivateModelView(modelView.InstanceGuid)
+                        ' The player gives Nothing when no loaded module provides that view type.
+                        If modelView IsNot Nothing Then
+                            Me._parentFrame.ModelPlayer.ActivateModelView(modelView.InstanceGuid)
+                        End If
                     End If
 
                     ' Cleared only once a view is active, so the Finally block keeps the loaded
@@ -293,7 +296,7 @@ Partial Public Class BuiltInFunctions
                 If needDisposeFileStream Then
                     Try
                         fileStream.Close()
-                        fileStream.SafeFileHandle.Dispose()
+                        fileStream.Dispose()
                     Catch ex As Exception
                     End Try
                 End If
@@ -415,7 +418,7 @@ Partial Public Class BuiltInFunctions
                 Me.CompressToGZipFile(fileStream, filePath)
 
                 fileStream.Close()
-                fileStream.SafeFileHandle.Dispose()
+                fileStream.Dispose()
                 fileStream = Nothing
 
             Else

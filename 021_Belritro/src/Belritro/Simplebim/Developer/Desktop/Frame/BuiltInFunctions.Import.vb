@@ -62,7 +62,9 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Dim view As Belritro.Simplebim.Developer.Core.DataCube.DataModelView.ModelView = _parentFrame.CubePlayer.AddModelView(_importModelViewGuid, _model)
             Dim importedModel As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model = _model
             EndImport()
-            _parentFrame.ModelPlayer.ActivateModelView(view.InstanceGuid)
+            If view IsNot Nothing Then
+                _parentFrame.ModelPlayer.ActivateModelView(view.InstanceGuid)
+            End If
             _parentFrame.SetFrameTitle()
             OnModelFileImportCompleted(Me, New ModelFileImportCompletedEventArgs(OperationResult.Success, importedModel, True, String.Empty))
             CloseImport()

@@ -113,20 +113,20 @@ Partial Public Class DockFrame
             Me.DockManager.SplitterBarWidth = Me.Configuration.SplitterBarWidth
         End If
 
-        Select Case ApplicationLicense.LicenseType
+        Select Case ApplicationLicense?.LicenseType
             Case LicenseType.Evaluation
-                Me.innerStatusBar.Panels("").Text = My.Resources.EvaluationLicense
+                Me.innerStatusBar.Panels("statusPanel11").Text = My.Resources.EvaluationLicense
             Case LicenseType.Academic
-                Me.innerStatusBar.Panels("").Text = My.Resources.AcademicLicense
+                Me.innerStatusBar.Panels("statusPanel11").Text = My.Resources.AcademicLicense
             Case LicenseType.Commercial
-                Me.innerStatusBar.Panels("").Visible = False
+                Me.innerStatusBar.Panels("statusPanel11").Visible = False
             Case LicenseType.PreRelease
-                Me.innerStatusBar.Panels("").Text = My.Resources.TrialLicense
+                Me.innerStatusBar.Panels("statusPanel11").Text = My.Resources.TrialLicense
             Case LicenseType.Developer
-                Me.innerStatusBar.Panels("").Text = My.Resources.PartnerLicense
+                Me.innerStatusBar.Panels("statusPanel11").Text = My.Resources.PartnerLicense
             ' Commercial and any unlisted license type hide the license panel.
             Case Else
-                Me.innerStatusBar.Panels("").Visible = False
+                Me.innerStatusBar.Panels("statusPanel11").Visible = False
         End Select
 
         Me.ModelPlayer.CurrentModelViewGuid = Me.Configuration.DefaultModelViewGuid
@@ -156,7 +156,7 @@ Partial Public Class DockFrame
         Me.ModelPlayer.SetPaletteInstanceBroker(_workspaceManager)
         Me.Cube.ReferenceGeometryStorageType = Me.Configuration.ReferenceGeometryStorageType
 
-        Dim cubePanel As UltraStatusPanel = Me.innerStatusBar.Panels("")
+        Dim cubePanel As UltraStatusPanel = Me.innerStatusBar.Panels("statusPanel12")
         cubePanel.Visible = Me.Configuration.StatusBar.ShowModelView
         ' A hidden panel is also fixed at zero width so it takes no space in the status bar.
         If Not Me.Configuration.StatusBar.ShowModelView Then
@@ -165,7 +165,7 @@ Partial Public Class DockFrame
         End If
         cubePanel = Nothing
 
-        Dim modelPanel As UltraStatusPanel = Me.innerStatusBar.Panels("")
+        Dim modelPanel As UltraStatusPanel = Me.innerStatusBar.Panels("statusPanel13")
         modelPanel.Visible = Me.Configuration.StatusBar.ShowWorkspace
         If Not Me.Configuration.StatusBar.ShowWorkspace Then
             modelPanel.SizingMode = PanelSizingMode.Fixed
@@ -173,9 +173,9 @@ Partial Public Class DockFrame
         End If
         modelPanel = Nothing
 
-        Me.SetStatusBarPanel("statusPanel1", Me.Configuration.StatusBar.Tool1)
-        Me.SetStatusBarPanel("statusPanel2", Me.Configuration.StatusBar.Tool2)
-        Me.SetStatusBarPanel("statusPanel3", Me.Configuration.StatusBar.Tool3)
+        Me.SetStatusBarPanel("statusPanel3", Me.Configuration.StatusBar.Tool1)
+        Me.SetStatusBarPanel("statusPanel4", Me.Configuration.StatusBar.Tool2)
+        Me.SetStatusBarPanel("statusPanel9", Me.Configuration.StatusBar.Tool3)
 
         ' Handlers run after the ribbon, quick access toolbar and status bar are built, while the
         ' wait cursor is still shown.

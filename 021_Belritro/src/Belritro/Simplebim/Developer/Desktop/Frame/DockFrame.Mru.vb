@@ -32,6 +32,14 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             End Get
         End Property
 
+        ''' <summary>
+        ''' Adds a cube file to the recent-cube list (the ribbon manager calls it, late-bound, for
+        ''' the files it opens).
+        ''' </summary>
+        Public Sub AddCubeToMruList(file As String)
+            Me.FileRecord.Cubes.AddItem(New RibbonListItem(file, IO.Path.GetFileNameWithoutExtension(file)))
+        End Sub
+
         Friend Function ListDravaRexequenceMRUItemsInternal(context As String) As ReadOnlyCollection(Of RibbonListItem)
             Return Me.FileRecord.GetSequenceList(context).Items
         End Function

@@ -3,6 +3,9 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.DC
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Xunit
 
+' Cubes, tables and rows take their keys from shared counters: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class IdentityTests
 
     Private Shared Function NewModel() As DataModel.Model
@@ -43,6 +46,20 @@ Public Class IdentityTests
         Assert.Equal(offset.mX, read.mX)
         Assert.Equal(offset.mY, read.mY)
         Assert.Equal(offset.mZ, read.mZ)
+    End Sub
+
+    ' The editor's model view (005) gives a view to a table with a DC identity and takes that
+    ' identity as the table's default: the table's Belritro identity is the one under the DC source.
+    <Fact>
+    Public Sub TableUnderADcIdentityHasItAsItsBelritroIdentity()
+        Dim model As DataModel.Model = NewModel()
+        Dim identity As Identification.SemanticIdentity = Identities.GetIdentity("ReferencedBy", model)
+        Dim table As DataModel.Table = model.Tables.Add(identity, 4)
+        Dim other As DataModel.Table = model.Tables.Add(model.Cube.Identities.Add("IFC4:IfcWall", "IfcWall"), 4)
+
+        Assert.Same(identity, Identities.GetBelritroIdentity(table))
+        Assert.True(Identities.HasBelritroIdentity(table))
+        Assert.False(Identities.HasBelritroIdentity(other))
     End Sub
 
 End Class

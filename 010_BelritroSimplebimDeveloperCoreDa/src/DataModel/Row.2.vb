@@ -45,8 +45,6 @@ Namespace DataModel
       End SyncLock
     End Function
 
-    Private parent As Table
-    Private _rowKey As Integer
     Private parentTableKey As Integer
     Private disposed As Boolean
 
@@ -58,7 +56,7 @@ Namespace DataModel
       Get
         ' A new RowKey is built from the cached field, so reading it needs no parent and works
         ' after disposal.
-        Return New Identification.RowKey(_rowKey)
+        Return New Identification.RowKey(_rowKeyValue)
       End Get
     End Property
 
@@ -80,13 +78,13 @@ Namespace DataModel
 
     Friend ReadOnly Property ReferencedByData As Global.ReferencedByIndexes.ReferencedByIndexBase
       Get
-        Return DirectCast(parent.ReferencedBy(Me.KeyValue), Global.ReferencedByIndexes.ReferencedByIndexBase)
+        Return DirectCast(_table.ReferencedBy(Me.KeyValue), Global.ReferencedByIndexes.ReferencedByIndexBase)
       End Get
     End Property
 
     Friend ReadOnly Property HasReferencedByData As Boolean
       Get
-        Return parent.HasReferencedBy(Me.KeyValue)
+        Return _table.HasReferencedBy(Me.KeyValue)
       End Get
     End Property
 
@@ -151,7 +149,7 @@ Namespace DataModel
 
     Friend Sub RemoveReferencedBy(ByVal sourceTableKey As Integer, ByVal sourceColumnKey As Integer, ByVal sourceRowKey As Integer)
       CheckDisposed()
-      parent.RowsReferencedBy.RemoveRange(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
+      _table.RowsReferencedBy.RemoveRange(Me.KeyValue, sourceTableKey, sourceColumnKey, sourceRowKey)
       Me.ReferencedByRemoved()
     End Sub
 
@@ -174,18 +172,18 @@ Namespace DataModel
     ''' </summary>
     Public ReadOnly Property ReferenceGeometry As RowReferenceGeometry
       Get
-        Return parent.ReferenceGeometryOf(Me.KeyValue)
+        Return _table.ReferenceGeometryOf(Me.KeyValue)
       End Get
     End Property
 
     Private ReadOnly Property CurrentAppearance3DOverride() As ReferenceGeometry.Appearance3D
       Get
-        Return parent.RowAppearance3DOverride(Me.Key)
+        Return _table.RowAppearance3DOverride(Me.Key)
       End Get
     End Property
 
     Protected Sub SetAppearance3DOverride(ByVal other As Row)
-      parent.AddRowAppearance3DOverride(Me.Key, other.CurrentAppearance3DOverride)
+      _table.AddRowAppearance3DOverride(Me.Key, other.CurrentAppearance3DOverride)
     End Sub
 
 
@@ -206,7 +204,7 @@ Namespace DataModel
     ''' <returns># True if both <c>Object</c>s are the same <c>Row</c>; False otherwise.</returns>
     Public Overloads Overrides Function Equals(ByVal obj As Object) As Boolean
       If TypeOf obj Is Row Then
-        Return _rowKey.Equals(DirectCast(obj, Row)._rowKey)
+        Return _rowKeyValue.Equals(DirectCast(obj, Row)._rowKeyValue)
       Else
         Return False
       End If
@@ -218,7 +216,7 @@ Namespace DataModel
     ''' <returns># True if both <c>Row</c>s are the same <c>Row</c>; False otherwise.</returns>
     Public Overloads Function Equals(ByVal item As Row) As Boolean
       If item Is Nothing Then Return False
-      Return _rowKey.Equals(item._rowKey)
+      Return _rowKeyValue.Equals(item._rowKeyValue)
     End Function
 
     Public Overloads Function Equals(ByVal other As Row, ByVal filter As Query.ColumnCollection) As Boolean

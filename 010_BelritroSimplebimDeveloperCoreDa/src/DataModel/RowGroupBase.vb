@@ -12,7 +12,6 @@ Partial Public MustInherit Class RowGroupBase
 	Private _ungroupedRowGroup As UngroupedRowGroup
 	Private _localRows As RowCollection
 	Private _localRowsReadOnly As RowReadOnlyCollection
-	Private _parentCollection As ModelRowGroupCollection
 	Private Shared _nextKey As Integer
 	Private _hasChildGroupsCache As Boolean?
 	Private _isDisposed As Boolean
@@ -96,7 +95,7 @@ Partial Public MustInherit Class RowGroupBase
 		' The order of these writes is the stream format. The reader must read the key, GUID text,
 		' name, classification key, parent key, collect flag, identities, metadata, subclass data
 		' and group properties in this same order.
-		section.WriteInt32(Me._keyValue)
+		section.WriteInt32(Me.KeyValue)
 		section.WriteString(Me._guid.ToString())
 		section.WriteString(Me._name)
 		If Me._classification IsNot Nothing Then
@@ -130,7 +129,7 @@ Partial Public MustInherit Class RowGroupBase
 	End Sub
 
 	Friend Sub RegisterWithinModel(ByVal parent As ModelRowGroupCollection)
-		Me._parentCollection = parent
+		Me._collection = parent
 	End Sub
 
 	Friend Sub PrepareReplace(ByVal other As RowGroupBase)
@@ -145,7 +144,7 @@ Partial Public MustInherit Class RowGroupBase
 		Me._childGroups = New HashSet(Of RowGroupBase)(other._childGroups)
 		Me._classification = other._classification
 		Me._raiseEvents = other._raiseEvents
-		Me._parentCollection = other._parentCollection
+		Me._collection = other._collection
 		' The children are re-parented only after the copy, so each one points to the group that
 		' replaces the other.
 		For Each child As RowGroupBase In Me._childGroups
@@ -164,7 +163,7 @@ Partial Public MustInherit Class RowGroupBase
 
 	Public ReadOnly Property Key As GroupKey
 		Get
-			Return New GroupKey(Me._keyValue)
+			Return New GroupKey(Me._groupId)
 		End Get
 	End Property
 
@@ -179,7 +178,7 @@ Partial Public MustInherit Class RowGroupBase
 			Me.CheckDisposed()
 			' A group is connected once it has a model collection, through the Friend constructor
 			' or RegisterWithinModel.
-			Return Me._parentCollection IsNot Nothing
+			Return Me._collection IsNot Nothing
 		End Get
 	End Property
 

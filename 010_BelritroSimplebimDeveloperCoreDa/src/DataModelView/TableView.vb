@@ -373,14 +373,14 @@ Namespace DataModelView
                 Next
 
                 ' The filter result and the reference are taken while the row is still in scope
-                ' and before Dispose, so OnRowViewRemoved gets both without reading the disposed
-                ' row.
+                ' and before Dispose. The model row is already gone from its table (this runs from
+                ' Model.OnRowRemoved), so the reference is made from the keys.
                 isRowFilteredIn = RowFilter(rowItem)
 
                 _inScopeRows.Remove(rowItem)
 
                 ' remove the relationship of the row's reference value
-                reference = rowItem.Reference
+                reference = New ReferenceValue(_table.KeyValue, rowKeyValue)
                 rowItem.Dispose()
                 _modelView.OnRowViewRemoved(reference, isRowFilteredIn)
 
@@ -1060,7 +1060,7 @@ Namespace DataModelView
         '''<value>
         ''' Is there a 3D override
         ''' </value>
-        Public ReadOnly Property HasAppearance3DOverride As Boolean
+        Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
 
             Get
 
@@ -1072,7 +1072,7 @@ Namespace DataModelView
         '''<value>
         ''' 3D override or nothing
         ''' </value>
-        Public ReadOnly Property Appearance3DOverride As Appearance3D
+        Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
 
             Get
                 Return _appearance3DOverride

@@ -37,6 +37,44 @@ Namespace Geometry3D
 #Region "Update Methods"
 
 
+
+
+
+        ''' <summary>
+        ''' This only hides visible keys that are missing from actors. It never adds or shows
+        ''' anything.
+        ''' </summary>
+        Public Sub UpdateBucket(ByVal actors As ActorKeyValueCollection)
+
+            Dim toHide As New ActorKeyValueCollection
+
+            For Each key As Integer In _visible
+                If Not actors.Contains(key) Then
+                    toHide.Add(key)
+                End If
+            Next
+
+            ' Removal is done in a second pass so _visible is not changed while it is being
+            ' enumerated.
+            For Each key As Integer In toHide
+                _visible.Remove(key)
+                setVisibility(key, False)
+            Next
+
+        End Sub
+
+
+
+
+#End Region
+
+#Region "Enumeration Methods"
+
+
+
+#End Region
+
+
         Public Sub AddToBucket(ByVal actors As ActorKeyValueCollection, ByVal visualize As Boolean)
 
             Dim addedActors As New HashSet(Of ActorBase)
@@ -46,17 +84,17 @@ Namespace Geometry3D
 
             ' Without the component's rendered set nothing can be matched, so the whole call does
             ' nothing.
-            existingActors = actor3DComponent.getRenderedActors
+            existingActors = _engine3D.getRenderedActors
 
             If existingActors Is Nothing Then Exit Sub
 
-            components3D = getModel().Model.ReferenceGeometry3D.Actors
-            components2D = getModel().Model.ReferenceGeometry2D.Actors
+            components3D = _modelview.Model.ReferenceGeometry3D.Actors
+            components2D = _modelview.Model.ReferenceGeometry2D.Actors
 
             'FIND 2D/3D components of actors and add them to the Bucket
             For Each key As Integer In actors
                 ' Keys already rendered skip the lookup and only have their visibility updated.
-                If Not renderedObjects.Contains(key) Then
+                If Not _included.Contains(key) Then
                     Dim comp3d As Actor3D = Nothing
                     Dim comp2d As Actor2D = Nothing
 
@@ -65,11 +103,11 @@ Namespace Geometry3D
                     ' neither collection, are skipped and not marked visible.
                     If components3D.TryGetActor(key, comp3d) Then
                         If Not existingActors.Contains(comp3d) Then Continue For
-                        renderedObjects.Add(key)
+                        _included.Add(key)
                         addedActors.Add(comp3d)
                     ElseIf components2D.TryGetActor(key, comp2d) Then
                         If Not existingActors.Contains(comp2d) Then Continue For
-                        renderedObjects.Add(key)
+                        _included.Add(key)
                         addedActors.Add(comp2d)
                     Else
                         Continue For
@@ -77,15 +115,15 @@ Namespace Geometry3D
 
                 End If
 
-                If Not visibleObjects.Contains(key) Then
-                    visibleObjects.Add(key)
+                If Not _visible.Contains(key) Then
+                    _visible.Add(key)
                 End If
 
                 ' Without visualize the key is only recorded as visible; the viewport is not
                 ' touched.
                 If visualize Then
                     setVisibility(key, True)
-                    If decoration3DMaterials.ContainsKey(key) Then
+                    If _colors.ContainsKey(key) Then
                         ApplyProperties(key)
                     End If
                 End If
@@ -102,10 +140,10 @@ Namespace Geometry3D
 
         Private Sub setBucketOrigin(ByVal renderedActors As HashSet(Of ActorBase))
 
-            Dim model As ModelWrapper
+            Dim model As ModelView
             Dim modelAABB As AxisAlignedBoundingBox
 
-            model = getModel()
+            model = _modelview
             modelAABB = ActorHelper.GetModelAABB(model, renderedActors, Nothing)
 
             Dim originChanged As Boolean = False
@@ -115,32 +153,32 @@ Namespace Geometry3D
             ' XMin = 2500000 and offset 0 the offset becomes 2500000; a later XMin of 2550000
             ' leaves it there.
             If System.Math.Abs(modelAABB.XMin) > 100000 Then
-                If displayOffset.mX = 0 OrElse System.Math.Abs(displayOffset.mX - modelAABB.XMin) > 100000 Then
-                    displayOffset.mX = modelAABB.XMin
+                If _offsetVector.mX = 0 OrElse System.Math.Abs(_offsetVector.mX - modelAABB.XMin) > 100000 Then
+                    _offsetVector.mX = modelAABB.XMin
                     originChanged = True
                 End If
-            ElseIf displayOffset.mX <> 0 Then
-                displayOffset.mX = 0
+            ElseIf _offsetVector.mX <> 0 Then
+                _offsetVector.mX = 0
                 originChanged = True
             End If
 
             If System.Math.Abs(modelAABB.YMin) > 100000 Then
-                If displayOffset.mY = 0 OrElse System.Math.Abs(displayOffset.mY - modelAABB.YMin) > 100000 Then
-                    displayOffset.mY = modelAABB.YMin
+                If _offsetVector.mY = 0 OrElse System.Math.Abs(_offsetVector.mY - modelAABB.YMin) > 100000 Then
+                    _offsetVector.mY = modelAABB.YMin
                     originChanged = True
                 End If
-            ElseIf displayOffset.mY <> 0 Then
-                displayOffset.mY = 0
+            ElseIf _offsetVector.mY <> 0 Then
+                _offsetVector.mY = 0
                 originChanged = True
             End If
 
             If System.Math.Abs(modelAABB.ZMin) > 100000 Then
-                If displayOffset.mZ = 0 OrElse System.Math.Abs(displayOffset.mZ - modelAABB.ZMin) > 100000 Then
-                    displayOffset.mZ = modelAABB.ZMin
+                If _offsetVector.mZ = 0 OrElse System.Math.Abs(_offsetVector.mZ - modelAABB.ZMin) > 100000 Then
+                    _offsetVector.mZ = modelAABB.ZMin
                     originChanged = True
                 End If
-            ElseIf displayOffset.mZ <> 0 Then
-                displayOffset.mZ = 0
+            ElseIf _offsetVector.mZ <> 0 Then
+                _offsetVector.mZ = 0
                 originChanged = True
             End If
 
@@ -149,7 +187,7 @@ Namespace Geometry3D
             If originChanged Then
                 UpdateBucketFullFromModel(renderedActors)
             Else
-                actor3DComponent.setActiveViewPort(viewPortIndex)
+                _engine3D.setActiveViewPort(_viewport)
 
                 For Each hR As ActorBase In renderedActors
                     Dim cA As Actor3D = Nothing
@@ -158,62 +196,62 @@ Namespace Geometry3D
                     If TypeOf hR Is Actor3D Then
                         cA = DirectCast(hR, Actor3D)
                         Dim matD3D As Double() = cA.TransformationMatrix
-                        actor3DComponent.SetTransformationMatrix(viewPortIndex, cA.Key.Value, New Matrix4(matD3D))
+                        _engine3D.SetTransformationMatrix(_viewport, cA.Key.Value, New Matrix4(matD3D))
                     ElseIf TypeOf hR Is Actor2D Then
                         cA2 = DirectCast(hR, Actor2D)
                         Dim matD2D As Double() = cA2.TransformationMatrix
-                        actor3DComponent.SetTransformationMatrix(viewPortIndex, cA2.Key.Value, New Matrix4(matD2D))
+                        _engine3D.SetTransformationMatrix(_viewport, cA2.Key.Value, New Matrix4(matD2D))
                     End If
                 Next
             End If
             ' Both branches only stage changes, and nothing shows until this commit.
-            actor3DComponent.CommitAllChanges()
+            _engine3D.CommitAllChanges()
 
         End Sub
 
         Private Sub UpdateBucketFullFromModel(ByVal actorsToRender As HashSet(Of ActorBase))
 
-            Dim modelComponents3D As Actor3DCollection = getModel.Model.ReferenceGeometry3D.Actors
-            Dim modelComponents2D As Actor2DCollection = getModel.Model.ReferenceGeometry2D.Actors
+            Dim modelComponents3D As Actor3DCollection = _modelview.Model.ReferenceGeometry3D.Actors
+            Dim modelComponents2D As Actor2DCollection = _modelview.Model.ReferenceGeometry2D.Actors
 
             ' The offset has to be set before the matrices are resent so that they are shown
             ' relative to the new origin.
-            actor3DComponent.SetRenderingOffset(viewPortIndex, displayOffset)
-            actor3DComponent.setActiveViewPort(viewPortIndex)
+            _engine3D.SetRenderingOffset(_viewport, _offsetVector)
+            _engine3D.setActiveViewPort(_viewport)
 
 
 #Region "render all actors in one batch"
 
             'Synchronize transformation matrices
-            If actorsToRender IsNot Nothing AndAlso actorsToRender.Count = renderedObjects.Count Then
+            If actorsToRender IsNot Nothing AndAlso actorsToRender.Count = _included.Count Then
                 For Each renderActor As ActorBase In actorsToRender
                     Dim c3d As Actor3D = Nothing
                     Dim c2d As Actor2D = Nothing
                     If TypeOf renderActor Is Actor3D Then
                         c3d = DirectCast(renderActor, Actor3D)
                         Dim transformMatrix3D As Double() = c3d.TransformationMatrix
-                        actor3DComponent.SetTransformationMatrix(viewPortIndex, c3d.Key.Value, New Matrix4(transformMatrix3D))
+                        _engine3D.SetTransformationMatrix(_viewport, c3d.Key.Value, New Matrix4(transformMatrix3D))
 
                     ElseIf TypeOf renderActor Is Actor2D Then
                         c2d = DirectCast(renderActor, Actor2D)
 
                         Dim transformMatrix2D As Double() = c2d.TransformationMatrix
-                        actor3DComponent.SetTransformationMatrix(viewPortIndex, c2d.Key.Value, New Matrix4(transformMatrix2D))
+                        _engine3D.SetTransformationMatrix(_viewport, c2d.Key.Value, New Matrix4(transformMatrix2D))
                     End If
                 Next
             Else
-                For Each key As Integer In renderedObjects
+                For Each key As Integer In _included
                     Dim c3d As Actor3D = Nothing
                     Dim c2d As Actor2D = Nothing
 
                     If modelComponents3D.TryGetActor(key, c3d) Then
 
                         Dim transformMatrix3D As Double() = c3d.TransformationMatrix
-                        actor3DComponent.SetTransformationMatrix(viewPortIndex, c3d.Key.Value, New Matrix4(transformMatrix3D))
+                        _engine3D.SetTransformationMatrix(_viewport, c3d.Key.Value, New Matrix4(transformMatrix3D))
 
                     ElseIf modelComponents2D.TryGetActor(key, c2d) Then
                         Dim transformMatrix2D As Double() = c2d.TransformationMatrix
-                        actor3DComponent.SetTransformationMatrix(viewPortIndex, c2d.Key.Value, New Matrix4(transformMatrix2D))
+                        _engine3D.SetTransformationMatrix(_viewport, c2d.Key.Value, New Matrix4(transformMatrix2D))
 
                     End If
 
@@ -222,141 +260,6 @@ Namespace Geometry3D
 #End Region
 
         End Sub
-
-        ''' <summary>
-        ''' This only hides visible keys that are missing from actors. It never adds or shows
-        ''' anything.
-        ''' </summary>
-        Public Sub UpdateBucket(ByVal actors As ActorKeyValueCollection)
-
-            Dim toHide As New ActorKeyValueCollection
-
-            For Each key As Integer In visibleObjects
-                If Not actors.Contains(key) Then
-                    toHide.Add(key)
-                End If
-            Next
-
-            ' Removal is done in a second pass so visibleObjects is not changed while it is being
-            ' enumerated.
-            For Each key As Integer In toHide
-                visibleObjects.Remove(key)
-                setVisibility(key, False)
-            Next
-
-        End Sub
-
-
-        Public Sub AddToBucket(ByVal dragAndDropWrapper As DragDropWrapper, ByVal setName As Boolean)
-
-
-            ' The name changes only when both setName is set and the wrapper carries a display
-            ' name.
-            If setName Then
-                If dragAndDropWrapper.HasDisplayName Then
-                    Name = dragAndDropWrapper.DisplayName
-                End If
-            End If
-            If dragAndDropWrapper.ContainsActors Then
-                AddToBucket(DirectCast(dragAndDropWrapper.Data, ActorKeyValueCollection), True)
-            End If
-
-        End Sub
-
-        Public Sub RemoveFromBucket(ByVal dragAndDropWrapper As DragDropWrapper)
-
-            If dragAndDropWrapper.ContainsActors Then
-                RemoveFromBucket(DirectCast(dragAndDropWrapper.Data, ActorKeyValueCollection))
-            End If
-        End Sub
-
-        Public Sub RemoveFromBucket(ByVal actors As ActorKeyValueCollection)
-            Dim wasVisible As Boolean = False
-            Dim removedActors As HashSet(Of ActorBase)
-            Dim components3D As Actor3DCollection
-            Dim components2D As Actor2DCollection
-            For Each key As Integer In actors
-
-                If renderedObjects.Contains(key) Then
-                    renderedObjects.Remove(key)
-
-                    ' The origin is recomputed only if a rendered key was actually removed.
-                    wasVisible = True
-
-                End If
-                If visibleObjects.Contains(key) Then
-                    visibleObjects.Remove(key)
-                End If
-                If selectedObjects.Contains(key) Then
-                    selectedObjects.Remove(key)
-                End If
-                If highlightedObjects.Contains(key) Then
-                    highlightedObjects.Remove(key)
-                End If
-                ' Hiding is requested for every key passed, even keys this bucket never held.
-                setVisibility(key, False)
-            Next
-
-            If renderedObjects.Count = 0 Then
-                IsFitted = False
-            End If
-            If wasVisible Then
-
-                components3D = getModel().Model.ReferenceGeometry3D.Actors
-                components2D = getModel().Model.ReferenceGeometry2D.Actors
-                removedActors = New HashSet(Of ActorBase)
-                ' The origin is recomputed from the objects that are still rendered, not from the
-                ' ones just removed.
-                For Each key As Integer In renderedObjects
-                    Dim c3d As Actor3D = Nothing
-                    Dim c2d As Actor2D = Nothing
-
-                    If components3D.TryGetActor(key, c3d) Then
-                        removedActors.Add(c3d)
-                    ElseIf components2D.TryGetActor(key, c2d) Then
-                        removedActors.Add(c2d)
-                    End If
-                Next
-                setBucketOrigin(removedActors)
-            End If
-
-        End Sub
-#End Region
-
-#Region "Enumeration Methods"
-
-        ''' <summary>
-        ''' When there is no selection, motherRows is left unchanged and False is returned.
-        ''' </summary>
-        Public Function TryGetMotherRowsForSelected(ByRef motherRows As RowViewCollection) As Boolean
-
-            If Not HasSelectedObjects() Then
-                Return False
-            End If
-
-            motherRows = DirectCast(getModel().GetMotherRows(selectedObjects), RowViewCollection)
-
-            Return True
-
-        End Function
-
-        ''' <summary>
-        ''' When nothing is highlighted, motherRows is left unchanged and False is returned.
-        ''' </summary>
-        Public Function TryGetMotherRowsForHighlighted(ByRef motherRows As RowViewCollection) As Boolean
-
-            If Not HasHighlightedObjects() Then
-                Return False
-            End If
-
-            motherRows = DirectCast(getModel().GetMotherRows(highlightedObjects), RowViewCollection)
-
-            Return True
-
-        End Function
-
-#End Region
-
 
     End Class
 End Namespace

@@ -35,7 +35,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' Each coordinate goes through the model's ConvertLength with the caller's unit; the
         ' normal is a direction and is passed on unconverted.
-        Dim translatedPoint = New Vector3(Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.X), Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.Y), Me.Model.Geometry3D.ConvertLength(sourceUnit, clippingPlanePoint.Z))
+        Dim translatedPoint = New Vector3(ConvertLength(clippingPlanePoint.X, sourceUnit, Me.Model.Units.LengthUnit), ConvertLength(clippingPlanePoint.Y, sourceUnit, Me.Model.Units.LengthUnit), ConvertLength(clippingPlanePoint.Z, sourceUnit, Me.Model.Units.LengthUnit))
 
         ' A zero normal defines no plane, so nothing is added, no tool is checked and nothing is
         ' rendered.
@@ -45,11 +45,11 @@ Partial Public MustInherit Class palette3DBase
 
         ' If the viewports reject the plane, the tools, the status and the scene stay as they
         ' were.
-        If Not bucketManager.AddClippingPlaneToViewports(0, String.Empty, clippingPlaneNormal, translatedPoint) Then
+        If Not bucketManager.AddClippingPlane(0, String.Empty, clippingPlaneNormal, translatedPoint) Then
             Return
         End If
 
-        bucketManager.UpdateClippingPlanes(0)
+        bucketManager.ShowAllClippingPlaneFrames(0)
 
         ' The plane field is True only while the clipping tool is checked from here and is reset
         ' right after, so code that reacts to that Checked change runs with it set.
@@ -65,7 +65,7 @@ Partial Public MustInherit Class palette3DBase
             ClippingPlaneFramesTool.Checked = True
         End If
 
-        SetStatus(StatusType.NotDefined)
+        Status = StatusType.NotDefined
 
         ' Callers adding several planes can pass False and render once at the end.
         If refresh Then
@@ -73,52 +73,7 @@ Partial Public MustInherit Class palette3DBase
         End If
     End Sub
 
-    ''' <summary>
-    ''' Remove a clipping plane from the scene.
-    ''' </summary>
-    ''' <param name="clippingPlaneID">The clipping plane ID</param>
-    ''' <param name="refresh">Force refresh the scene</param>
-    Public Sub RemoveClippingPlane(clippingPlaneID As String, refresh As Boolean)
-        Engine3D.MakeCurrent()
 
-        ' Camera index 0 is the one every clipping call in this class works on.
-        Dim viewportID = bucketManager.GetViewportIDFromCameraIndex(0)
-
-        If myViewportConfiguration IsNot Nothing Then
-            For Each p In myViewportConfiguration.Values
-                ' Only configurations that hold clipping planes and have an entry for this
-                ' viewport lose that entry.
-                If p.HasClippingPlanes AndAlso p.BasicConfiguration.ContainsKey(viewportID) Then
-                    p.BasicConfiguration.Remove(viewportID)
-                End If
-            Next
-        End If
-
-        bucketManager.RemoveClippingPlanes(0)
-
-        If refresh Then
-            Engine3D.refresh()
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' Remove all clipping planes existing on the scene.
-    ''' </summary>
-    Public Sub RemoveAllClippingPlanes()
-        Engine3D.MakeCurrent()
-
-        ' Planes are cleared in the engine and in every stored configuration; this always renders,
-        ' as there is no refresh flag.
-        bucketManager.RemoveClippingPlaneAllViewports()
-
-        If myViewportConfiguration IsNot Nothing Then
-            For Each p In myViewportConfiguration.Values
-                p.SetClippingPlanes(Nothing)
-            Next
-        End If
-
-        Engine3D.refresh()
-    End Sub
 
     ''' <summary>
     ''' Get all clipping planes deffined on the scene.
@@ -129,7 +84,7 @@ Partial Public MustInherit Class palette3DBase
     Public Function TryGetClippingPlanes(ByRef clippingPlaneList As List(Of ClippingPlane), unitName As DimensionalUnitName) As Boolean
         ' Once this succeeds the list is filled in model units, so a later False return can leave
         ' it holding unconverted points.
-        If Not bucketManager.TryGetClippingPlanes(ClippingPlanes, clippingPlaneList) Then
+        If Not bucketManager.GetClippingPlanes(ClippingPlanes, clippingPlaneList) Then
             Return False
         End If
 
@@ -139,21 +94,21 @@ Partial Public MustInherit Class palette3DBase
             Return False
         End If
 
-        If Me.Model.Geometry3D.LengthUnit Is Nothing Then
+        If Me.Model.Units.LengthUnit Is Nothing Then
             Return False
         End If
 
-        Dim modelLengthUnit = DirectCast(Me.Model.Geometry3D.LengthUnit, LengthUnit)
+        Dim modelLengthUnit = DirectCast(Me.Model.Units.LengthUnit, LengthUnit)
 
-        If Not LengthUnitConverter.Instance.CanConvert(modelLengthUnit, targetUnit) Then
+        If Not Core.Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, targetUnit) Then
             Return False
         End If
 
         ' Points are converted in place and normals are left as they are; for example, with a
         ' METER model and a MILIMETER target, 1.2 becomes 1200.
         For Each currentPlane In clippingPlaneList
-            Dim newPoint = New Vector3(LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.X, modelLengthUnit, targetUnit), LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.Y, modelLengthUnit, targetUnit), LengthUnitConverter.Instance.Convert(currentPlane.ClippingPlanePoint.Z, modelLengthUnit, targetUnit))
-            currentPlane.ClippingPlanePoint = newPoint
+            Dim newPoint = New Vector3(Core.Application.UnitUtility.ConvertMeasureValue(currentPlane.Location.X, modelLengthUnit, targetUnit), Core.Application.UnitUtility.ConvertMeasureValue(currentPlane.Location.Y, modelLengthUnit, targetUnit), Core.Application.UnitUtility.ConvertMeasureValue(currentPlane.Location.Z, modelLengthUnit, targetUnit))
+            currentPlane.Location = newPoint
         Next
 
         Return True
@@ -179,119 +134,14 @@ Partial Public MustInherit Class palette3DBase
 #End Region
 
 #Region "Clipping planes (starting)"
-    ''' <summary>
-    ''' Start picking points from the scene
-    ''' </summary>
-    Public Sub StartPickingPoints()
-        SendTriggerToEngine3D(TriggerType.pickPointsStart, 0, Nothing, String.Empty)
-    End Sub
 
-    ''' <summary>
-    ''' End picking point from the scene mode
-    ''' </summary>
-    Public Sub EndPickingPoints()
-        SendTriggerToEngine3D(TriggerType.pickPointsEnd, 0, Nothing, String.Empty)
-    End Sub
 #End Region
 #End Region
 
 #Region "Actor appearance"
 #Region "Actor appearance (configuration)"
-    <Obsolete("Set rowview appearances instead", False)>
-    Public Sub SetAppearance(rows As RowViewCollection, appearance As Appearance3D, render As Boolean)
-        ' The scene is rendered only when render is True.
-        SetAppearance(rows, appearance)
 
-        If render Then
-            Engine3D.refresh()
-        End If
-    End Sub
 
-    <Obsolete("Set rowview appearances instead", False)>
-    Public Sub SetAppearance(rows As RowViewCollection, appearance As Appearance3D)
-        For Each row As RowView In rows
-            Dim keys As ActorKeyValueCollection = Nothing
-            ' ReferenceGeometry must be a RowReferenceGeometry3D, or the cast throws
-            ' InvalidCastException.
-            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
-
-            If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
-                ' The first key whose actor is rendered supplies the materials, which are then
-                ' applied to all of the row's keys; Exit For stops after that, so one set of
-                ' materials covers the whole row.
-                For Each actorID As Integer In keys
-                    Dim materials3D As Dictionary(Of Geometry3DNodeBase, Double()) = Nothing
-                    Dim foundActor3D As Actor3D = Nothing
-                    Dim foundActor2D As Actor2D = Nothing
-
-                    ' The 3D collection is searched first, and the 2D collection only when no 3D
-                    ' actor has this key. A 3D actor that exists but isn't rendered moves on to
-                    ' the next key.
-                    If DirectCast(Me.Model.Geometry3D.Actors, Actor3DCollection).TryGetActor(New Actor3DKey(actorID), foundActor3D) Then
-                        If Engine3D.getRenderedActors().Contains(foundActor3D) Then
-                            GetActorMaterials3D(foundActor3D, materials3D)
-                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials3D))
-                            Exit For
-                        End If
-                    ElseIf DirectCast(Me.Model.Geometry2D.Actors, Actor2DCollection).TryGetActor(New Actor2DKey(actorID), foundActor2D) Then
-                        Dim materials2D As Double() = Nothing
-
-                        If Engine3D.getRenderedActors().Contains(foundActor2D) Then
-                            ActorHelper.GetActorMaterials2D(DirectCast(Me.ModelView, ModelView), DirectCast(Me.Model, Model), foundActor2D.Key.Value, materials2D)
-
-                            ' Without 2D materials the row is left unchanged.
-                            If materials2D Is Nothing Then
-                                Exit For
-                            End If
-
-                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials2D))
-                            Exit For
-                        End If
-                    End If
-                Next
-            End If
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' The materials are recomputed from the model with the same first-rendered-actor rule as
-    ''' SetAppearance.
-    ''' </summary>
-    Private Sub ResetAppearance(rows As RowViewCollection)
-        For Each row As RowView In rows
-            Dim keys As ActorKeyValueCollection = Nothing
-            keys = New ActorKeyValueCollection(DirectCast(row.ModelRow.ReferenceGeometry, RowReferenceGeometry3D).ActorKeys)
-
-            If keys IsNot Nothing AndAlso Engine3D.getRenderedActors() IsNot Nothing Then
-                For Each actorID As Integer In keys
-                    Dim materials3D As Dictionary(Of Geometry3DNodeBase, Double()) = Nothing
-                    Dim foundActor3D As Actor3D = Nothing
-                    Dim foundActor2D As Actor2D = Nothing
-
-                    If DirectCast(Me.Model.Geometry3D.Actors, Actor3DCollection).TryGetActor(New Actor3DKey(actorID), foundActor3D) Then
-                        If Engine3D.getRenderedActors().Contains(foundActor3D) Then
-                            GetActorMaterials3D(foundActor3D, materials3D)
-                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials3D))
-                            Exit For
-                        End If
-                    ElseIf DirectCast(Me.Model.Geometry2D.Actors, Actor2DCollection).TryGetActor(New Actor2DKey(actorID), foundActor2D) Then
-                        Dim materials2D As Double() = Nothing
-
-                        If Engine3D.getRenderedActors().Contains(foundActor2D) Then
-                            ActorHelper.GetActorMaterials2D(DirectCast(Me.ModelView, ModelView), DirectCast(Me.Model, Model), foundActor2D.Key.Value, materials2D)
-
-                            If materials2D Is Nothing Then
-                                Exit For
-                            End If
-
-                            bucketManager.SetActorMaterials(Engine3D, keys, New ActorMaterials(materials2D))
-                            Exit For
-                        End If
-                    End If
-                Next
-            End If
-        Next
-    End Sub
 #End Region
 #End Region
 

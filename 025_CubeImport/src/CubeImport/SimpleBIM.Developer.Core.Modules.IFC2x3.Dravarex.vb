@@ -11,78 +11,6 @@ Namespace CubeImport
 Partial Friend Class ClassificationWriter
 
 #Region "Set Attributes"
-    Private Shared Sub WriteCellValue(ByVal o As Row, ByVal x As CellSpec)
-
-        Dim edcolumn As ColumnBase = Nothing
-        Dim editVal As Object = Nothing
-        Dim edcoltype As ColumnType = Nothing
-        Dim dcmeasure As MeasureValue = Nothing
-
-        ' A spec without a value writes nothing and creates no column.
-        If x.Value Is Nothing Then Exit Sub
-
-        edcolumn = o.Table.Columns.Item(x.Identity.Key)
-
-        editVal = x.Value
-        edcoltype = x.ColumnType
-
-        If edcolumn Is Nothing Then
-
-            ' Measure columns are created with the spec's unit instead of a column type.
-            If edcoltype = ColumnType.MeasureValue Then
-                edcolumn = o.Table.Columns.Add(x.Identity, x.Unit, AggregationType.Read)
-            Else
-                edcolumn = o.Table.Columns.Add(x.Identity, edcoltype, AggregationType.Read)
-            End If
-
-        End If
-
-        ' A cell already marked Edited keeps its value, so an import never replaces it.
-        If Not o.Cells.Item(edcolumn.Key).Status = CellStatus.Edited Then
-
-            ' The existing column's type decides the cell kind. A Measure column takes Measure,
-            ' Double or Integer spec values, each wrapped as a MeasureValue.
-            If edcolumn.ColumnType = ColumnType.MeasureValue Then
-
-                If edcoltype = ColumnType.MeasureValue Then
-                    dcmeasure = New MeasureValue(DirectCast(editVal, Double))
-                ElseIf edcoltype = ColumnType.Double Then
-                    dcmeasure = New MeasureValue(DirectCast(editVal, Double))
-                ElseIf edcoltype = ColumnType.Integer Then
-                    dcmeasure = New MeasureValue(CInt(editVal))
-                End If
-
-                o.Cells.Add(edcolumn.Key, dcmeasure)
-
-            ElseIf edcoltype = ColumnType.String Then
-
-                If Not String.IsNullOrEmpty(DirectCast(editVal, String)) Then
-                    'Get or create reference value
-                    If o.Cells.AddStringCellWithIndex(edcolumn.Key, x.StringIndex) Is Nothing AndAlso Not String.IsNullOrEmpty(DirectCast(editVal, String)) Then
-                        Dim dcvalue As Cell = o.Cells.Add(edcolumn.Key, DirectCast(editVal, String))
-                        ' When no cell came back for the cached index, the string is added and its
-                        ' logical ID is kept on the spec for the next call with the same spec.
-                        x.StringIndex = CType(dcvalue.Value, StringValue).Index
-                    End If
-                End If
-
-            ElseIf edcoltype = ColumnType.Double Then
-                o.Cells.Add(edcolumn.Key, New MeasureValue(DirectCast(editVal, Double)))
-
-            ElseIf edcoltype = ColumnType.Integer Then
-                o.Cells.Add(edcolumn.Key, CInt(editVal))
-
-            ElseIf edcoltype = ColumnType.Boolean Then
-                o.Cells.Add(edcolumn.Key, DirectCast(editVal, Boolean))
-
-            ElseIf edcoltype = ColumnType.Logical Then
-                o.Cells.Add(edcolumn.Key, DirectCast(editVal, LogicalType))
-
-            End If
-        End If
-
-    End Sub
-
     Private Shared Sub CollectEntityQuantities(ByVal instance As Int64, ByVal typeInstance As Int64, ByVal table As Table, ByVal element As Row, ByVal columnName As String, ByVal useFlatQuantities As Boolean, ByVal model As Model, ByVal unicode As Boolean, ByRef identityList As List(Of AttributeIdentity), ByRef cellSpecs As Dictionary(Of ElementKey, CellSpec), ByRef typeCellSpecs As Dictionary(Of ElementKey, CellSpec), ByRef ordinates As Dictionary(Of String, Integer), ByRef identitiesByKey As Dictionary(Of String, SemanticIdentity))
 
         Dim refAggregate As Int64 = 0
@@ -251,24 +179,24 @@ Partial Friend Class ClassificationWriter
         Dim dcIdentity As SemanticIdentity = GetOrCreatePropertyIdentity(instance, table, columnName, useFlatQuantities, model, identitiesByKey, typeFlag, quantityName, typePath, valueTypeName)
 
         '... Get column
-        dcColumn = GetOrAddColumn(table, dcColumnType, AggregationType.Sum, unit, dcIdentity)
+        dcColumn = GetOrAddColumn(table, dcColumnType, AggregationType.[Single], unit, dcIdentity)
 
         If dcColumn Is Nothing Then Exit Sub
 
         ' Only the first non-empty list in this order is written: Boolean, Double, Integer,
         ' Logical, Measure, String. Values gathered in any other list are dropped.
         If booleanValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, booleanValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, booleanValues)
         ElseIf doubleValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, doubleValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, doubleValues)
         ElseIf integerValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, integerValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, integerValues)
         ElseIf logicalValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, logicalValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, logicalValues)
         ElseIf measureValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, measureValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, measureValues)
         ElseIf stringValues.Count > 0 Then
-            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.Sum, dcColumn, quantityName, stringValues)
+            AddCellValue(table, element, columnName, ordinates, dcColumnType, AggregationType.[Single], dcColumn, quantityName, stringValues)
         End If
 
     End Sub

@@ -6,7 +6,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The main window as FrameFactory makes it once its licence check has passed (the check itself
-''' refuses without a licence, see LicenceCheckRefusesWithoutALicence), and the jobs of its ribbon
+''' refuses without a licence, see LicenceTests), and the jobs of its ribbon
 ''' dispatcher and built-in functions. Runs under Xvfb.
 ''' </summary>
 Public Class FrameTests
@@ -34,12 +34,6 @@ Public Class FrameTests
         Dim args = Activator.CreateInstance(argsType, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing,
                                             New Object() {context, toolName, Guid.Empty, Nothing, tag, Nothing, parameter}, Nothing)
         GetType(DockFrame).GetMethod("DoRibbonToolClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(_frame, New Object() {Nothing, args})
-    End Sub
-
-    <Fact>
-    Public Sub LicenceCheckRefusesWithoutALicence()
-        Dim factory As New FrameFactory()
-        Assert.Null(factory.GetDockFrame(1, "not a licence"))
     End Sub
 
     <Fact>

@@ -38,7 +38,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             If Not String.IsNullOrEmpty(Me.Configuration.ApplicationEnvironmentInfo) Then
                 title &= String.Format(" - (Location: {0})", Me.Configuration.ApplicationEnvironmentInfo)
             End If
-            Select Case ApplicationLicense?.LicenseType
+            Select Case ApplicationLicense.LicenseType
                 Case LicenseType.Academic
                     title &= String.Format(" ({0})", My.Resources.AcademicLicense)
                 ' Demo and trial licences, and any type not listed, add no edition suffix.

@@ -113,7 +113,7 @@ Partial Public Class DockFrame
             Me.DockManager.SplitterBarWidth = Me.Configuration.SplitterBarWidth
         End If
 
-        Select Case ApplicationLicense?.LicenseType
+        Select Case ApplicationLicense.LicenseType
             Case LicenseType.Evaluation
                 Me.innerStatusBar.Panels("statusPanel11").Text = My.Resources.EvaluationLicense
             Case LicenseType.Academic

@@ -66,7 +66,7 @@ Partial Friend Class DesktopApplication
     ''' <summary>
     ''' Runs one startup script step. Synchronous steps mark themselves done and call this method
     ''' again for the next step. Import, open, close and unknown steps end the chain here. Export
-    ''' continues from OnModelFileExportCompleted once the async export finishes.
+    ''' continues through OnModelFileExportCompleted once the export finishes.
     ''' </summary>
     Private Sub DispatchStartupItems()
         Dim item As ModuleConfigurationItem = Nothing
@@ -112,9 +112,10 @@ Partial Friend Class DesktopApplication
                 modelIfcVersion = GetModelIfcVersion(activeView.Model)
                 Settings.ConfigureDedravaRexequence(decubifier, modelIfcVersion)
                 Tools.SetExportRows(activeView)
-                ' Export runs asynchronously. The next step is dispatched from
-                ' OnModelFileExportCompleted, not here.
-                GetBuiltInFunctions().ExportModelToFileAsync(activeView, item.Value, decubifier)
+                ' Part 021's BuiltInFunctions exports synchronously and raises no completion, so the
+                ' script goes on here the way OnModelFileExportCompleted goes on.
+                GetBuiltInFunctions().ExportModelToFile(activeView, item.Value, decubifier)
+                OnModelFileExportCompleted(GetBuiltInFunctions(), Nothing)
             Case CStr(GetResourceString(94))
                 ' Turns off the save prompt so the close is not held up by a dialog.
                 SetAskCubeSaveAtShutdown(Belritro.Simplebim.Editor.Desktop.Common.Broker.Frame.Configuration, False)

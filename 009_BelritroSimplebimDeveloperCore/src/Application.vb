@@ -148,6 +148,11 @@ Public NotInheritable Class Application
     End Property
 
     ''' <summary>
+    ''' The edition name shown after the version (part 021's About dialog reads it); empty until set.
+    ''' </summary>
+    Public Shared Property Edition As String
+
+    ''' <summary>
     ''' Gets or sets assembly version.
     ''' </summary>
     ''' <value></value>

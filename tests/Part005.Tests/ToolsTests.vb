@@ -1,5 +1,7 @@
 Imports System.IO
 Imports System.Text
+Imports Belritro.Simplebim.Developer.Core.DataCube
+Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Editor.Core.Common
 Imports Xunit
 
@@ -27,6 +29,18 @@ Public Class ToolsTests
         Assert.True(Tools.TryGetToolByNameOrGuid(info.Guid.ToString(), loader, tool))
         Assert.Equal(info.Guid, tool.Guid)
         Assert.False(Tools.TryGetToolByNameOrGuid(Guid.NewGuid().ToString(), loader, tool))
+    End Sub
+
+    ' The launcher's export step (023) takes the model's IFC version from its metadata: a DC deployment
+    ' package wins over an MVD entry; a model with neither has none.
+    <Fact>
+    Public Sub IfcVersionOfAModelComesFromItsMetadata()
+        Dim model As DataModel.Model = New Cube().Models.Add()
+        Assert.Equal(IfcVersion.None, Tools.GetIfcVersionFromModel(model))
+        model.Metadata.SetItem("MVD", "ReferenceView")
+        Assert.Equal(IfcVersion.Ifc4, Tools.GetIfcVersionFromModel(model))
+        model.Metadata.SetItem("DeploymentPackageOfProject", "Walls")
+        Assert.Equal(IfcVersion.DC4, Tools.GetIfcVersionFromModel(model))
     End Sub
 
 End Class

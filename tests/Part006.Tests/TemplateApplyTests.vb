@@ -40,8 +40,8 @@ Public Class TemplateApplyTests
     End Sub
 
     ' An Excel template that turns on the grid export, adds a text property FireRating to walls and sets it
-    ' to EI60 on the wall named W1.
-    Friend Shared Function WriteExcelTemplate(folder As String, key As String) As String
+    ' to EI60 on the wall named W1; more rows of its Settings sheet may follow.
+    Friend Shared Function WriteExcelTemplate(folder As String, key As String, ParamArray settingsRows As String()()) As String
         Dim wb As New Workbook()
         Dim settings As Worksheet = wb.Worksheets.Add("Settings")
         settings.Rows(0).Cells(0).Value = "Template Version 7.0"
@@ -52,6 +52,9 @@ Public Class TemplateApplyTests
         SetRow(settings, 7, "IFC Export Settings")
         SetRow(settings, 8, Nothing, "Setting", "Value")
         SetRow(settings, 9, Nothing, "Export grids", "yes")
+        For i As Integer = 0 To settingsRows.Length - 1
+            SetRow(settings, 11 + i, settingsRows(i))
+        Next
         Dim resources As Worksheet = wb.Worksheets.Add("Resources")
         SetRow(resources, 1, "Add identity")
         SetRow(resources, 2, Nothing, "Source", "Key", "Name")

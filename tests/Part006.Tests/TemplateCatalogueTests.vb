@@ -22,4 +22,28 @@ Public Class TemplateCatalogueTests
         Assert.Equal("Doors", TemplateEngine.DefaultTemplate.Name)
     End Sub
 
+    ' The import template stack (023's add-on import): a template resolves to the templates it depends
+    ' on, those first, and the IFC import sections of the stack make one import configuration.
+    <Fact>
+    Public Sub TemplateStackGivesTheImportConfigurationOfItsTemplates()
+        Dim folder As String = TemplateApplyTests.NewFolder()
+        Dim base As String = TemplateApplyTests.WriteExcelTemplate(folder, "base",
+            {"IFC Import Settings"}, {Nothing, "Setting", "Value"}, {Nothing, "Import 3D faces", "no"},
+            {"IFC Import Configuration (advanced)"}, {Nothing, "Action", "Key", "Value"}, {Nothing, "Set", "Reference", "A"})
+        Dim top As String = TemplateApplyTests.WriteExcelTemplate(folder, "import",
+            {"Depends on templates"}, {Nothing, "Template"}, {Nothing, "Base"},
+            {"IFC Import Settings"}, {Nothing, "Setting", "Value"}, {Nothing, "Import 2D annotations", "yes"},
+            {"IFC Import Configuration (advanced)"}, {Nothing, "Action", "Key", "Value"}, {Nothing, "Append value", "Reference", "B"})
+        TemplateEngine.ClearTemplates()
+        TemplateEngine.AddTemplateFilesFromFolder(folder)
+
+        Dim stack As List(Of String) = TemplateEngine.ResolveTemplateStackFromExcelFile(top)
+
+        Assert.Equal({base, top}, stack)
+        Dim configuration = TemplateEngine.GetIfcImportConfigurationFromExcelFileStack(stack)
+        Assert.Equal("OFF", configuration("IMPORTFACES").Value)
+        Assert.Equal("OFF", configuration("SKIPANNOTATIONS").Value)
+        Assert.Equal("AB", configuration("Reference").Value)
+    End Sub
+
 End Class

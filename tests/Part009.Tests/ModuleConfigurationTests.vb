@@ -6,13 +6,14 @@ Public Class ModuleConfigurationTests
 
     ' A module's configuration as the startup script (005) parses its items and a palette or the
     ' frame (020, 021, 022) later it: changed values raise ItemValueChanged, REMOVE_KEY deletes
-    ' a key, and values read back typed.
+    ' a key, and values read back typed (a colour too, e.g. a palette's colour setting).
     <Fact>
     Public Sub ScriptItemsAreOverriddenAndReadBackTyped()
         Dim config As New ModuleConfiguration()
         config.ParseAndAdd("FILE: C:\models\a.ifc")
         config.ParseAndAdd("SILENT:")
         config.Add("Layers", {"Walls", "Doors"})
+        config.Add("Colour", Color.FromArgb(10, 20, 30))
         Assert.True(config.Contains("SILENT"))
         Dim changed As New List(Of String)
         AddHandler config.ItemValueChanged, Sub(s, e) changed.Add(e.Item.Key)
@@ -32,17 +33,9 @@ Public Class ModuleConfigurationTests
         Dim layers As List(Of String) = Nothing
         Assert.True(config.TryGetStringListValue("Layers", layers))
         Assert.Equal({"Walls", "Doors"}, layers)
-    End Sub
-
-    ' A colour put into a configuration (e.g. a palette's colour setting) reads back as that colour.
-    <Fact>
-    Public Sub ColourAddedToAConfigurationReadsBack()
-        Dim config As New ModuleConfiguration()
-        config.Add("Colour", Color.FromArgb(10, 20, 30))
-
-        Dim read As Color
-        Assert.True(config.TryGetRgbValue("Colour", read))
-        Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), read.ToArgb())
+        Dim colour As Color
+        Assert.True(config.TryGetRgbValue("Colour", colour))
+        Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), colour.ToArgb())
     End Sub
 
 End Class

@@ -37,8 +37,10 @@ Public Class SettingsTests
         Assert.Equal(300, read.GetIntegerValue("Walls\Outer", "Thickness", 0).Value)
     End Sub
 
+    ' Settings written as an XML file and as XML text (ToString, read back through the stream
+    ' constructor as 005's archives do) give their nodes and values back.
     <Fact>
-    Public Sub XmlFileWriteThenReadStandaloneGivesNodesAndValuesBack()
+    Public Sub XmlFileAndXmlTextReadBackIntoStandaloneSettings()
         Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         XmlFileSerializer.Write(FillSettings(), folder, "settings", "xml")
 
@@ -48,6 +50,7 @@ Public Class SettingsTests
         Assert.Equal("Modules\Ifc", read.Path)
         CheckSettings(read)
         Directory.Delete(folder, True)
+        CheckSettings(New StandaloneSettings(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(FillSettings().ToString()))))
     End Sub
 
     <Fact>
@@ -60,13 +63,6 @@ Public Class SettingsTests
         Assert.Equal("Modules\Ifc", read.Path)
         CheckSettings(read)
         Assert.Equal(2, read.GetImageValue("Icon").Value.Width)
-    End Sub
-
-    <Fact>
-    Public Sub ToStringXmlReadsBackThroughStreamConstructor()
-        Dim stream As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(FillSettings().ToString()))
-
-        CheckSettings(New StandaloneSettings(stream))
     End Sub
 
     ' The application's own settings as the launcher (023) writes them on exit and reads them at

@@ -61,6 +61,57 @@ Public Class CubeStreamTests
         Assert.Equal("Slab 1", merged.Rows.First().Cells(merged.Columns.First()).Value.ToString())
     End Sub
 
+    ' Saving only some of a cube's models (021's "save selected models" calls GetStream(models))
+    ' writes those models alone.
+    <Fact>
+    Public Sub SavingChosenModelsWritesOnlyThem()
+        Dim saved As New Cube()
+        saved.Models.Add().Tables.Add(saved.Identities.Add("IfcWall", "Wall"))
+        Dim second As Model = saved.Models.Add()
+        Dim table As Table = second.Tables.Add(saved.Identities.Add("IfcSlab", "Slab"))
+        Dim column As ColumnBase = table.Columns.Add(saved.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Slab 1")
+
+        Dim stream As FileStream = saved.GetStream(New ModelCollection({second}))
+        Dim fileName As String = stream.Name
+        stream.Dispose()
+        Try
+            Using again As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Dim opened As New Cube(again, Nothing)
+                Dim loaded As Table = Nothing
+                Assert.Equal(1, opened.Models.Count)
+                Assert.True(opened.Models.First().Tables.TryGetTable("IfcSlab", loaded))
+                Assert.Equal("Slab 1", loaded.Rows.First().Cells("Name").Value.ToString())
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
+    ' The check 021 makes before opening a file: a saved cube tells its version; a file that is no
+    ' cube does not.
+    <Fact>
+    Public Sub SavedCubeTellsItsVersionAndOtherFilesDoNot()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".cube")
+        Dim version As String = Nothing
+        Try
+            Dim saved As New Cube()
+            saved.Models.Add()
+            saved.GetStream(fileName).Dispose()
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Assert.True(Cube.TryGetCubeVersionFromFileStream(stream, version))
+            End Using
+            Assert.Equal(Cube.CUBE_VERSION, version)
+
+            File.WriteAllText(fileName, "no cube")
+            Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                Assert.False(Cube.TryGetCubeVersionFromFileStream(stream, version))
+            End Using
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
     ' A model's row groups (a manual group with a row, inside a container group, and a rule-based group
     ' with its rule) come back when the saved cube is opened.
     <Fact>

@@ -1,3 +1,4 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.Layers
 Imports Xunit
@@ -8,15 +9,16 @@ Public Class LayerStackTests
         Implements ILayerModule
 
         Private ReadOnly _name As String
-        Private ReadOnly _log As List(Of String)
+        Private ReadOnly _log As List(Of Object)
 
-        Public Sub New(name As String, log As List(Of String))
+        Public Sub New(name As String, log As List(Of Object))
             _name = name
             _log = log
         End Sub
 
         Public Sub Process(model As Model) Implements ILayerModule.Process
             _log.Add(_name)
+            _log.Add(model)
         End Sub
 
         Public ReadOnly Property Guid As Guid Implements Belritro.Simplebim.Developer.Core.IModule.Guid
@@ -52,14 +54,15 @@ Public Class LayerStackTests
 
     <Fact>
     Public Sub EveryLayerProcessesTheModelOnceNewestFirst()
-        Dim log As New List(Of String)
+        Dim log As New List(Of Object)
+        Dim model As Model = New Cube().Models.Add()
         Dim stack As New LayerStack()
         stack.Add(New RecordingLayer("first", log))
         stack.Add(New RecordingLayer("second", log))
 
-        stack.ApplyToOriginal(Nothing)
+        stack.ApplyToOriginal(model)
 
-        Assert.Equal(New String() {"second", "first"}, log.ToArray())
+        Assert.Equal(New Object() {"second", model, "first", model}, log.ToArray())
     End Sub
 
 End Class

@@ -34,15 +34,17 @@ Public Class IdentityTests
         Assert.Null(Classifications.GetClassificationIdentity("DC:NO:SUCH:CLASSIFICATION", model))
     End Sub
 
+    ' The importers (015, 025) store a model's geometry offset in its metadata; offsets of thousands
+    ' read back.
     <Fact>
     Public Sub GeometryOffsetOfThousandsReadsBack()
-        Dim identity As Identification.SemanticIdentity = Identities.GetIdentity("GeometryOffset", NewModel())
+        Dim model As DataModel.Model = NewModel()
         Dim offset As New Vector3(1234567.25, -2500.5, 0.125)
 
-        Metadata.SetGeometry3DOffsetValue(identity.Metadata, offset)
+        Metadata.SetGeometry3DOffsetValue(model.Metadata, offset)
         Dim read As Vector3 = Nothing
 
-        Assert.True(Metadata.TryGetGeometry3DOffsetValue(identity.Metadata, read))
+        Assert.True(Metadata.TryGetGeometry3DOffsetValue(model.Metadata, read))
         Assert.Equal(offset.mX, read.mX)
         Assert.Equal(offset.mY, read.mY)
         Assert.Equal(offset.mZ, read.mZ)

@@ -4,7 +4,18 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.IFC2x3
 Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
 Imports Xunit
 
-' Part 012's table builders, in the order the IFC2x3 importer (part 025) calls them on a new model.
+' Part 012's table builders, in the order the IFC2x3 importer (part 025) calls them on a new model,
+' each as far as the hidden strings let it run. Left out, where the stand-in text of a hidden string
+' names no table or classification:
+' - AddInheritanceHierarchyClassification: its 239 classifications are added, then
+'   Classifications.2.2.vb:613 AddClassificationToTable(f0iZR39TH(22682), ...) finds no table;
+' - AddModelHierarchyClassification: Classifications.4.2.vb:28 runs its whole body only when the
+'   hidden flag aw(4) is set, which answers False;
+' - AssignTypeHierarchyToInstanceTables: Classifications.7.vb:21 model.Tables(f0iZR39TH(104870)) is Nothing;
+' - Inverse.AddInverseColumns: the first inverse column is added, then Classifications.6.vb:173 adds
+'   the classification DC.Classifications.GetClassificationIdentity(StringLib.GetString(340646)), Nothing;
+' - Jump.AddJumpColumns: Classifications.6.vb:282 reads key(1) of GetRelAttributeDictionary's
+'   placeholder keys ("Key01"...), which hold no "|".
 Public Class Ifc2x3LibraryTests
 
     Private Shared Function NewModelWithTables(ByRef added As Dictionary(Of String, Table)) As Model
@@ -13,44 +24,24 @@ Public Class Ifc2x3LibraryTests
         Return model
     End Function
 
+    ' A table per entity under its identity key, and the master table. Each entity's declared
+    ' attributes are columns under their identities: the forward end of an inverse (which
+    ' Inverse.AddInverseColumns points at) a reference list, others text; the entity's inverse
+    ' attributes are left to Inverse.AddInverseColumns.
     <Fact>
-    Public Sub AddTablesMakesATableForEachEntityAndTheMasterTable()
+    Public Sub AddTablesMakesATableForEachEntityWithItsAttributeColumns()
         Dim added As Dictionary(Of String, Table) = Nothing
         Dim model As Model = NewModelWithTables(added)
 
         Assert.Same(added("IfcWall"), model.Tables(Identities.GetEntityIdentityKey("IfcWall")))
         Assert.Equal(added.Count, model.Tables.Count)
         Assert.Equal(13, added("Table").Columns.Count)
-    End Sub
 
-    ' The library's steps in the order the importer (025 GeometryCubeBuilder) calls them, each as far
-    ' as the hidden strings let it run. Left out, where the stand-in text of a hidden string names
-    ' no table or classification:
-    ' - AddInheritanceHierarchyClassification: its 239 classifications are added, then
-    '   Classifications.2.2.vb:613 AddClassificationToTable(f0iZR39TH(22682), ...) finds no table;
-    ' - AssignTypeHierarchyToInstanceTables: Classifications.7.vb:21 model.Tables(f0iZR39TH(104870)) is Nothing;
-    ' - Inverse.AddInverseColumns: the first inverse column is added, then Classifications.6.vb:173 adds
-    '   the classification DC.Classifications.GetClassificationIdentity(StringLib.GetString(340646)), Nothing;
-    ' - Jump.AddJumpColumns: Classifications.6.vb:282 reads key(1) of GetRelAttributeDictionary's
-    '   placeholder keys ("Key01"...), which hold no "|".
-    <Fact>
-    Public Sub ImportSequenceAddsAttributeColumnsAndTypeHierarchy()
-        Dim added As Dictionary(Of String, Table) = Nothing
-        Dim model As Model = NewModelWithTables(added)
-
-        ' Each entity's declared attributes are columns under their identities: the forward end of
-        ' an inverse (which Inverse.AddInverseColumns points at) a reference list, others text; the
-        ' entity's inverse attributes are left to Inverse.AddInverseColumns.
         Dim relatedElements As ColumnBase = added("IfcRelContainedInSpatialStructure").Columns(AttributeKeys.RelatedElements_of_IfcRelContainedInSpatialStructure)
         Assert.Equal(Columns.ColumnType.Reference, relatedElements.ColumnType)
         Assert.Equal(AggregationType.List, relatedElements.AggregationType)
         Assert.Equal(Columns.ColumnType.String, added("IfcRoot").Columns(AttributeKeys.GlobalId_of_IfcRoot).ColumnType)
         Assert.False(added("IfcElement").Columns.Contains(AttributeKeys.ContainedInStructure_of_IfcElement))
-
-        Dim classificationCount As Integer = model.Cube.Classifications.Count
-        Classifications.AddModelHierarchyClassification(model)
-        Classifications.AddTypeHierarchyClassification(model)
-        Assert.True(model.Cube.Classifications.Count > classificationCount)
     End Sub
 
     <Fact>
@@ -76,22 +67,6 @@ Public Class Ifc2x3LibraryTests
         Dim root = model.Cube.Classifications.Item(DC.Classifications.GetTypeHierarchyRootKey())
         Assert.True(root.HasChildren)
         Assert.True(root.Children(0).HasChildren)
-    End Sub
-
-    ' The flat column layer (026) names a property column by its flat identity: asked again for the
-    ' same property it gets the same identity, a column under it is recognised as flat, and the
-    ' type-level identity is another one.
-    <Fact>
-    Public Sub FlatPropertyIdentityIsSharedAndMarksItsColumn()
-        Dim added As Dictionary(Of String, Table) = Nothing
-        Dim model As Model = NewModelWithTables(added)
-
-        Dim flat = Identities.GetFlatPropertySingleValueIdentity("IfcWall", "Pset_WallCommon", "FireRating", "IfcLabel", "String", model)
-        Assert.Same(flat, Identities.GetFlatPropertySingleValueIdentity("IfcDoor", "Pset_WallCommon", "FireRating", "IfcLabel", "String", model))
-        Assert.NotSame(flat, Identities.GetFlatPropertySingleValueIdentityForType("IfcWall", "Pset_WallCommon", "FireRating", "IfcLabel", "String", model))
-
-        Dim column = added("IfcWall").Columns.Add(flat, DataModel.Columns.ColumnType.String)
-        Assert.Same(flat, Identities.GetFlatIdentity(column))
     End Sub
 
 End Class

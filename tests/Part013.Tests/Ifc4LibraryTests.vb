@@ -15,8 +15,29 @@ Public Class Ifc4LibraryTests
         Return New Cube().Models.Add()
     End Function
 
+    ' The library's steps in the order the upgrade layer (CubeLayerUpgradeIfc2x3ModelToIfc4.Process)
+    ' and then the importer (015 DataCubeAccessors.MergeInverseAttributes) call them, each as far as
+    ' the hidden ids let it run. Left out, where a key names no table or classification:
+    ' - Classifications.AddInheritanceHierarchyClassification: 238 classes (hidden ids) are added,
+    '   then Classifications.vb:367 model.Tables(467572), a bare id, finds no table;
+    ' - Classifications.AddModelHierarchyClassification: 61 classifications are added, then
+    '   ClassificationsIfcAssets.vb:125 model.Tables("Door"): no table holds that identity;
+    ' - Jump.AddJumpColumns: IfcLib.vb:109 reads part 1 of GetRelAttributeDictionary's keys, whose
+    '   text (the r_ names) holds no "|";
+    ' - Jump.AddOpeningAndFillingsBelritroIdentities: IfcLib.vb:227-239 looks the relation tables up
+    '   as "IFC4_REL_VOIDS_ELEMENT", "IFC4_REL_FILLS_ELEMENT" and "IFCSPATIALSTRUCTUREELEMENT", names
+    '   no table AddTables makes ("IFC4:Ifc..."), so it tags no column;
+    ' - Identities.AddBelritroIdentitiesToIfcTables: the classification tables get theirs, then
+    '   Identities.6.vb:53 model.Tables(Constants.IfcTableIds.IfcRelations) is Nothing;
+    ' - Tables.AddInverseAttributesToTables (and so MergeIfc2x3InverseColumns): the first inverse,
+    '   IfcObject.IsDefinedBy, points at IfcRelDefines.RelatedObjects; IfcRelDefines has no
+    '   inheritance class (hidden ids) and no IFC4 table, so 010 refuses the column (no table identity).
+    ' AddTables: a table per entity of the dictionary, the application version in the model's
+    ' metadata, and each entity's declared attributes as columns under their identities: the forward
+    ' end of an inverse (which AddInverseColumn looks up) a reference list, others text; the entity's
+    ' inverse attributes are left to AddInverseAttributesToTables.
     <Fact>
-    Public Sub TablesAreAddedForEveryIfc4EntityOfTheDictionary()
+    Public Sub TablesAreAddedForEveryIfc4EntityWithTheirAttributeColumns()
         Dim model As Model = NewModel()
 
         Dim tableTypes = Tables.GetTableTypeDictionary(TableType.FullAccess, False)
@@ -25,6 +46,13 @@ Public Class Ifc4LibraryTests
         Assert.Equal(TableType.FullAccess, tableTypes("IfcWall"))
         Assert.Same(added("IfcWall"), model.Tables(EntityKeys.IfcWall))
         Assert.True(model.Metadata.Contains(Tables_Metadata.FILE_APPLICATION_VERSION))
+
+        Dim relatedElements = added("IfcRelContainedInSpatialStructure").Columns(AttributeKeys.RelatedElements_of_IfcRelContainedInSpatialStructure)
+        Assert.Equal(DataModel.Columns.ColumnType.Reference, relatedElements.ColumnType)
+        Assert.Equal(AggregationType.List, relatedElements.AggregationType)
+        Assert.Same(relatedElements.SourceIdentity, model.Cube.Identities(Identities.GetAttributeIdentityKey("IfcRelContainedInSpatialStructure", "RelatedElements")))
+        Assert.Equal(DataModel.Columns.ColumnType.String, added("IfcRoot").Columns(AttributeKeys.GlobalId_of_IfcRoot).ColumnType)
+        Assert.False(added("IfcElement").Columns.Contains(AttributeKeys.ContainedInStructure_of_IfcElement))
     End Sub
 
     <Fact>
@@ -39,40 +67,6 @@ Public Class Ifc4LibraryTests
         Assert.IsType(Of Models.Ifc4.IfcWall)(again)
         Assert.Equal("SHEAR", DirectCast(again, Models.Ifc4.IfcWall).PredefinedType)
         Assert.Equal(1, model.Tables(EntityKeys.IfcWall).Rows.Count)
-    End Sub
-
-    ' The library's steps in the order the upgrade layer (CubeLayerUpgradeIfc2x3ModelToIfc4.Process)
-    ' and then the importer (015 DataCubeAccessors.MergeInverseAttributes) call them, each as far as
-    ' the hidden ids let it run. Left out, where a key names no table or classification:
-    ' - Classifications.AddInheritanceHierarchyClassification: 238 classes (hidden ids) are added,
-    '   then Classifications.vb:367 model.Tables(467572), a bare id, finds no table;
-    ' - Classifications.AddModelHierarchyClassification: 61 classifications are added, then
-    '   ClassificationsIfcAssets.vb:125 model.Tables("Door"): no table holds that identity;
-    ' - Jump.AddJumpColumns: IfcLib.vb:109 reads part 1 of GetRelAttributeDictionary's keys, whose
-    '   text (the r_ names) holds no "|";
-    ' - Identities.AddBelritroIdentitiesToIfcTables: the classification tables get theirs, then
-    '   Identities.6.vb:53 model.Tables(Constants.IfcTableIds.IfcRelations) is Nothing;
-    ' - Tables.AddInverseAttributesToTables (and so MergeIfc2x3InverseColumns): the first inverse,
-    '   IfcObject.IsDefinedBy, points at IfcRelDefines.RelatedObjects; IfcRelDefines has no
-    '   inheritance class (hidden ids) and no IFC4 table, so 010 refuses the column (no table identity).
-    <Fact>
-    Public Sub IfcSequenceAddsAttributeColumnsAndOpeningIdentities()
-        Dim model As Model = NewModel()
-        Dim added = Tables.AddTables(model, Tables.GetTableTypeDictionary(TableType.FullAccess, False), False)
-
-        ' Each entity's declared attributes are columns under their identities: the forward end of
-        ' an inverse (which AddInverseColumn looks up) a reference list, others text; the entity's
-        ' inverse attributes are left to AddInverseAttributesToTables.
-        Dim relatedElements = added("IfcRelContainedInSpatialStructure").Columns(AttributeKeys.RelatedElements_of_IfcRelContainedInSpatialStructure)
-        Assert.Equal(DataModel.Columns.ColumnType.Reference, relatedElements.ColumnType)
-        Assert.Equal(AggregationType.List, relatedElements.AggregationType)
-        Assert.Same(relatedElements.SourceIdentity, model.Cube.Identities(Identities.GetAttributeIdentityKey("IfcRelContainedInSpatialStructure", "RelatedElements")))
-        Assert.Equal(DataModel.Columns.ColumnType.String, added("IfcRoot").Columns(AttributeKeys.GlobalId_of_IfcRoot).ColumnType)
-        Assert.False(added("IfcElement").Columns.Contains(AttributeKeys.ContainedInStructure_of_IfcElement))
-
-        Jump.AddOpeningAndFillingsBelritroIdentities(model)
-        Assert.True(model.Cube.Identities.Contains("DC_OPENING_ELEMENT_XTR_ROWS"))
-        Assert.True(model.Cube.Identities.Contains("DC_RELATION_DELETED_ROWS"))
     End Sub
 
 End Class

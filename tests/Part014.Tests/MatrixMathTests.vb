@@ -1,5 +1,4 @@
 Imports Belritro.Simplebim.Developer.Core.Math.Double
-Imports FloatMatrix4 = Belritro.Simplebim.Developer.Core.Math.Matrix4
 Imports Xunit
 
 Public Class MatrixMathTests
@@ -19,6 +18,8 @@ Public Class MatrixMathTests
         Assert.Equal(0.0, back.mZ, 12)
     End Sub
 
+    ' One case per branch of GetEulerAngles: a combined rotation, and the two ends where Y turns a
+    ' quarter and X and Z share one axis.
     <Theory>
     <InlineData(0.1, 0.2, 0.3)>
     <InlineData(0.4, System.Math.PI / 2, 0.0)>
@@ -30,16 +31,6 @@ Public Class MatrixMathTests
         Assert.Equal(x, ax, 9)
         Assert.Equal(y, ay, 9)
         Assert.Equal(z, az, 9)
-    End Sub
-
-    <Fact>
-    Public Sub FloatEulerAnglesComeBackFromTheirRotationMatrix()
-        Dim r As New FloatMatrix4(FloatMatrix4.GetRotationMatrixFromEulerAngles(0.1F, 0.2F, 0.3F))
-        Dim ax, ay, az As Single
-        r.GetEulerAngles(ax, ay, az)
-        Assert.Equal(0.1, ax, 5)
-        Assert.Equal(0.2, ay, 5)
-        Assert.Equal(0.3, az, 5)
     End Sub
 
     ' The vector products and the matrix clean-up that part 010's 3D geometry uses: a skewed

@@ -49,10 +49,10 @@ Public Class Ifc2x3LibraryTests
         Dim added As Dictionary(Of String, Table) = Nothing
         Dim model As Model = NewModelWithTables(added)
 
-        Dim columnCount As Integer = added("IfcProduct").Columns.Count
+        Assert.False(added("IfcProduct").Columns.Contains("DC:Representation"))
         Tables.AddGeometryInliningColumns(model)
 
-        Assert.Equal(columnCount + 1, added("IfcProduct").Columns.Count)
+        Assert.True(added("IfcProduct").Columns.Contains("DC:Representation"))
     End Sub
 
     ' The importer's type hierarchy step: the IFC2x3 type classifications hang below the DC

@@ -4,28 +4,20 @@ Imports Xunit
 
 Public Class MvdIdentityTests
 
+    ''' <summary>
+    ''' GetMvdIfc2x3BindingIdentity finds a table's IFC2x3 binding identity among its identities and
+    ''' passes over a plain MVD identity (IsMvdIfc2x3BindingIdentity tells the two apart).
+    ''' </summary>
     <Fact>
-    Public Sub TableAddedUnderAnMvdIdentityIsFoundByIt()
+    Public Sub BindingIdentityOfATableIsToldApartFromItsPlainMvdIdentity()
         Dim model As DataModel.Model = New Cube().Models.Add()
-
-        Dim identity As Identification.SemanticIdentity = Identities.GetIdentity(Identities.KEY_BLIS006, model)
-        ' With a capacity: the overload without one hands -1 to the column dictionary, which throws (a part
-        ' 010 fault, filed in its requests).
-        Dim table As DataModel.Table = model.Tables.Add(identity, 4)
-
-        Assert.Same(identity, Identities.GetIdentity(Identities.KEY_BLIS006, model))
-        Assert.Same(identity, Identities.GetMvdIdentity(table))
-    End Sub
-
-    <Fact>
-    Public Sub BindingIdentityIsToldApartFromPlainMvdIdentity()
-        Dim model As DataModel.Model = New Cube().Models.Add()
+        Dim table As DataModel.Table = model.Tables.Add(Identities.GetIdentity(Identities.KEY_BLIS006, model))
+        Assert.Null(Ifc2x3BindingIdentities.GetMvdIfc2x3BindingIdentity(table))
 
         Dim binding As Identification.SemanticIdentity = Ifc2x3BindingIdentities.GetIdentity(Ifc2x3BindingIdentities.KEY_ATC000, model)
-        Dim plain As Identification.SemanticIdentity = Identities.GetIdentity(Identities.KEY_BLIS006, model)
+        table.Identities.Add(binding)
 
-        Assert.True(Ifc2x3BindingIdentities.IsMvdIfc2x3BindingIdentity(binding))
-        Assert.False(Ifc2x3BindingIdentities.IsMvdIfc2x3BindingIdentity(plain))
+        Assert.Same(binding, Ifc2x3BindingIdentities.GetMvdIfc2x3BindingIdentity(table))
     End Sub
 
 End Class

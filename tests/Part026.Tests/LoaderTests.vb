@@ -7,7 +7,7 @@ Public Class LoaderTests
     Private Shared ReadOnly NoNames As New List(Of String)
 
     <Fact>
-    Public Sub LoaderTellsTheIfc2x3LayersApartByGuid()
+    Public Sub LoaderTellsTheIfc2x3LayersAndTemplateApartByGuid()
         Dim loader As New ModuleLoader()
         loader.Load(NoNames, NoNames)
 
@@ -17,6 +17,7 @@ Public Class LoaderTests
             Dim info As ModuleInfo = Assert.Single(loader.LayerInfoCollection.Where(Function(i) i.Type.Name = name))
             Assert.Equal(name, loader.GetLayer(info.Guid).GetType().Name)
         Next
+        Assert.Equal("AddReferenceGeometryForContainersTemplate", loader.GetTemplate(New Guid("838E5B12-DDC3-40c4-8A35-F83CFA7FAAC0")).GetType().Name)
     End Sub
 
 End Class

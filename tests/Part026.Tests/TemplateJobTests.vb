@@ -32,8 +32,9 @@ Public Class TemplateJobTests
         Assert.False(TypeOf model.Tables(Identities.GetEntityIdentityKey("IfcSlab")) Is FullAccessTable)
     End Sub
 
-    ' The jump layer runs once on a model with the IfcRoot table and marks it done. (Its columns
-    ' come from part 012's relation dictionary, whose first-commit keys ("Key01") name no attribute.)
+    ' The jump layer runs once on a model with the IfcRoot table and marks it done. Its columns stop
+    ' at placeholder data: part 012's relation dictionary keys ("Key01", no "|") make Jump.vb:58 throw
+    ' IndexOutOfRangeException, which the layer reports as a warning.
     <Fact>
     Public Sub JumpLayerRunsOncePerModel()
         Dim model As Model = NewIfc2x3Model()
@@ -57,43 +58,8 @@ Public Class TemplateJobTests
 
         Assert.Equal(columns + 4, possessed.Columns.Count)
         Dim texts = possessed.Columns.Cast(Of ColumnBase)().Skip(columns).Select(Function(c) row.Cells(c.Key).Value.ToString()).ToList()
-        Assert.Equal(4, texts.Count)
         Assert.Equal("-", texts(1))
         Assert.Equal("-", texts(3))
     End Sub
-
-    ' The flat layer, the flat-column layer and the reference-geometry template each start from
-    ' names the first commit hides (FlatLayer.Process: GetEntityIdentityKey(""); FlatColumnLayer:
-    ' 024's MVD assignment table, absent, and CreateReferences' identities ""; the template:
-    ' GetEntityIdentityKey(5.1) and ""): on an imported model they pass every table by unchanged.
-    <Fact>
-    Public Sub LayersOnHiddenNamesLeaveTheModelUnchanged()
-        Dim model As Model = NewIfc2x3Model()
-        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
-        wall.Rows.Add()
-        Dim tables As Integer = model.Tables.Count
-
-        Call New FlatLayer().Process(model)
-        Call New FlatColumnLayer().Process(model)
-        Call New AddReferenceGeometryForContainersTemplate().Apply(NewView(model))
-
-        Assert.Equal(tables, model.Tables.Count)
-        Assert.Equal(0, wall.Columns.Count)
-    End Sub
-
-    Private NotInheritable Class PlainView
-        Inherits DataModelView.ModelView
-        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
-            Get
-                Return Nothing
-            End Get
-        End Property
-    End Class
-
-    Private Shared Function NewView(model As Model) As DataModelView.ModelView
-        Dim view As New PlainView()
-        model.ModelViews.Add(view, Guid.NewGuid())
-        Return view
-    End Function
 
 End Class

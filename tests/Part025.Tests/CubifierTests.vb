@@ -35,17 +35,22 @@ Public Class CubifierTests
         Assert.Equal(OperationResult.Failed, cubifier.Prepare().Result)
     End Sub
 
-    <Fact>
-    Public Sub CancelInTheObjectClassDialogCancelsThePreparation()
+    ' The dialog is modal: once it is open, press one of its buttons. Import with the default choice
+    ' (all objects) prepares the import; Cancel cancels it. (The dialog's class and storey lists stay
+    ' empty: Prepare asks the engine for classes and storeys by hidden names, GetObjectClassNames and
+    ' GetBuildingStoreyDic; and Cubify then imports nothing, its import modes being hidden strings.)
+    <Theory>
+    <InlineData("ucmdImport", OperationResult.Success)>
+    <InlineData("ucmdCancel", OperationResult.Cancelled)>
+    Public Sub ObjectClassDialogAnswerEndsThePreparation(button As String, result As OperationResult)
         Dim path As String = WriteIfc2x3File()
-        ' The dialog is modal: once it is open, press its Cancel button.
-        Dim pressCancel As New Timer With {.Interval = 100}
-        AddHandler pressCancel.Tick,
+        Dim press As New Timer With {.Interval = 100}
+        AddHandler press.Tick,
             Sub()
                 For Each form As Form In System.Windows.Forms.Application.OpenForms
                     If form.GetType().Name = "ObjectClassImportForm" Then
-                        pressCancel.Stop()
-                        DirectCast(form.Controls.Find("ucmdCancel", True)(0), Button).PerformClick()
+                        press.Stop()
+                        DirectCast(form.Controls.Find(button, True)(0), Button).PerformClick()
                         Exit For
                     End If
                 Next
@@ -53,11 +58,11 @@ Public Class CubifierTests
         Try
             Dim cubifier As New Cubifier()
             cubifier.FileName = path
-            pressCancel.Start()
+            press.Start()
 
-            Assert.Equal(OperationResult.Cancelled, cubifier.Prepare().Result)
+            Assert.Equal(result, cubifier.Prepare().Result)
         Finally
-            pressCancel.Dispose()
+            press.Dispose()
             File.Delete(path)
         End Try
     End Sub

@@ -11,6 +11,7 @@ Public Class LicenceTests
     Public Sub LicenceCheckRefusesWithoutALicence()
         Dim factory As New FrameFactory()
         Assert.Null(factory.GetDockFrame(1, "not a licence"))
+        Assert.Equal(Belritro.Simplebim.Developer.Core.Licensing.LicenseResult.CannotParseFormat, factory.LicenseResult)
     End Sub
 
 End Class

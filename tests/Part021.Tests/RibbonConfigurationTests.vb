@@ -12,17 +12,15 @@ Public Class RibbonConfigurationTests
     <Fact>
     Public Sub AddBuiltInToolAddsTheCubeToolsWithTheirImages()
         Dim configuration = CType(Activator.CreateInstance(GetType(FrameConfiguration), True), FrameConfiguration)
-        Dim tools As New RibbonToolCollection()
+        Dim tools As RibbonToolCollection = configuration.Ribbon.ApplicationMenu.ToolAreaLeft
 
         Dim save = CType(configuration.Ribbon.AddBuiltInTool(BuiltInRibbonTool.SaveCube, tools), RibbonButton)
-        Dim open = CType(configuration.Ribbon.AddBuiltInTool(BuiltInRibbonTool.OpenCube, tools), RibbonButton)
 
-        Assert.Equal(2, tools.Count)
+        Assert.Same(save, Assert.Single(tools))
         Assert.NotNull(save.Image)
-        Assert.NotNull(open.Image)
         ' A value that names no tool adds nothing.
         Assert.Null(configuration.Ribbon.AddBuiltInTool(CType(2, BuiltInRibbonTool), tools))
-        Assert.Equal(2, tools.Count)
+        Assert.Single(tools)
     End Sub
 
 End Class

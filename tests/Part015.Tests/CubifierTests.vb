@@ -1,11 +1,8 @@
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Linq
 Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
 Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
-Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
 Imports Xunit
 
 Public Class CubifierTests
@@ -22,37 +19,22 @@ Public Class CubifierTests
         "ENDSEC;" & vbLf &
         "END-ISO-10303-21;" & vbLf
 
-    Private Shared Function Import(fileName As String) As DataModel.Model
-        ' The host hands the application version in at start; Cubify records it as the schema's.
-        Application.Version = New Version(New System.Version(1, 2, 3, 4))
-        Dim cubifier As New IFCCubifier With {.FileName = fileName}
-        Dim prepared As PrepareResult = cubifier.Prepare()
-        Assert.Equal(OperationResult.Succeeded, prepared.Result)
-        Dim model As DataModel.Model = New Cube().Models.Add()
-        cubifier.Cubify(model)
-        Return model
+    ' Part 018's loader tests find this importer in opt/ by its Guid. Made here, it finds the engine
+    ' stand-in beside the test (a copy loaded from opt/ looks for it in opt/ only).
+    Private Shared Function NewCubifier(fileName As String) As IFileCubifierModule
+        Return New Modules.IFC4Dravarex.IFCCubifier With {.FileName = fileName}
     End Function
 
     <Fact>
-    Public Sub LoaderFindsTheIfcCubifier()
-        Dim loader As New ModuleLoader()
-        loader.Load(New List(Of String), New List(Of String))
-
-        Dim found As ModuleInfo = loader.CubifierInfoCollection.Single(Function(m) m.Guid = New Guid("67651CF2-BAE8-44b3-96B7-52E7B685D347"))
-
-        Assert.IsType(Of IFCCubifier)(loader.GetCubifier(found.Guid))
-    End Sub
-
-    <Fact>
     Public Sub PrepareOnAMissingFileFailsAsNoIfcFile()
-        Dim cubifier As New IFCCubifier With {.FileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ifc")}
-
-        Dim prepared As PrepareResult = cubifier.Prepare()
+        Dim prepared As PrepareResult = NewCubifier(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".ifc")).Prepare()
 
         Assert.Equal(OperationResult.Failed, prepared.Result)
         Assert.Contains("kein Industry Foundation Classes file", prepared.FailReason)
     End Sub
 
+    ' The rows themselves wait behind a hidden-string flag (CubeImporter.ProcessRows); the import
+    ' records the schema and timing, and deletes only the copy it extracted from a zip.
     <Fact>
     Public Sub PlainAndZippedIfc4FilesImportIntoTheModel()
         Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -63,15 +45,20 @@ Public Class CubifierTests
         Using archive As ZipArchive = ZipFile.Open(zipped, ZipArchiveMode.Create)
             archive.CreateEntryFromFile(plain, "small.ifc")
         End Using
+        ' The host hands the application version in at start; Cubify records it as the schema's.
+        Application.Version = New Version(New System.Version(1, 2, 3, 4))
 
         For Each fileName As String In {plain, zipped}
-            Dim model As DataModel.Model = Import(fileName)
+            Dim cubifier As IFileCubifierModule = NewCubifier(fileName)
+            Assert.Equal(OperationResult.Succeeded, cubifier.Prepare().Result)
+            Dim model As DataModel.Model = New Cube().Models.Add()
+            cubifier.Cubify(model)
             Dim timing As String = Nothing
             Assert.True(model.Metadata.TryGetValue("Cubification_Timimg_table", timing))
             Assert.Equal("csv", timing)
             Assert.True(model.Metadata.Contains("IFC_Schema"))
+            Assert.Equal(fileName Is plain, File.Exists(cubifier.FileName))
         Next
-        Assert.True(File.Exists(plain))
     End Sub
 
 End Class

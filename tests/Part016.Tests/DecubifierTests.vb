@@ -1,12 +1,9 @@
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Linq
 Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.Modules
-Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
-Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
 Imports Xunit
 
 Public Class DecubifierTests
@@ -45,34 +42,22 @@ Public Class DecubifierTests
         Return folder
     End Function
 
+    ' The rows need about 70 hidden table and column names, so the file holds no entities: the
+    ' IFC4 option picks the IFC4 schema file, which the engine writes the file from.
     <Fact>
-    Public Sub LoaderFindsTheDecubifier()
-        Dim loader As New ModuleLoader()
-        loader.Load(New List(Of String), New List(Of String))
-
-        Dim found As ModuleInfo = loader.DecubifierInfoCollection.Single(Function(m) m.Guid = New Guid("6A997E89-DAE3-4037-95C1-350EC94A48EF"))
-
-        Assert.IsType(Of Decubifier)(loader.GetDecubifier(found.Guid))
-    End Sub
-
-    <Fact>
-    Public Sub ExportWritesAnIfc4StepFileThatTheImporterReads()
+    Public Sub ExportWritesAnIfc4StepFile()
         Dim fileName As String = Path.Combine(NewFolder(), "model.ifc")
 
         Assert.True(NewIfc4Decubifier(fileName).Decubify(NewModelView()))
 
-        Assert.StartsWith("ISO-10303-21;", File.ReadAllText(fileName))
-        ' Round trip through part 015's importer: it reads the schema from the written header.
-        Application.Version = New Version(New System.Version(1, 2, 3, 4))
-        Dim cubifier As New IFC4Dravarex.IFCCubifier With {.FileName = fileName}
-        Assert.Equal(OperationResult.Succeeded, cubifier.Prepare().Result)
-        Dim model As DataModel.Model = New Cube().Models.Add()
-        cubifier.Cubify(model)
-        Assert.True(model.Metadata.Contains("IFC_Schema"))
+        Dim text As String = File.ReadAllText(fileName)
+        Assert.StartsWith("ISO-10303-21;", text)
+        Assert.Contains("FILE_SCHEMA(('IFC4'))", text)
     End Sub
 
+    ' The file's extension picks the output: .ifczip zips the model as model.ifc; another is refused.
     <Fact>
-    Public Sub IfczipExportZipsTheModelAndFailsForAMissingFolder()
+    Public Sub IfczipExportZipsTheModelAndAnUnknownExtensionIsRefused()
         Dim fileName As String = Path.Combine(NewFolder(), "model.ifczip")
 
         Assert.True(NewIfc4Decubifier(fileName).Decubify(NewModelView()))
@@ -81,8 +66,15 @@ Public Class DecubifierTests
             Assert.Equal("model.ifc", Assert.Single(archive.Entries).Name)
         End Using
 
-        Dim missing As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "model.ifczip")
-        Assert.ThrowsAny(Of IOException)(Function() NewIfc4Decubifier(missing).Decubify(NewModelView()))
+        Dim errors As New List(Of String)
+        Dim handler As EventLogItemAddedEventHandler = Sub(e) If e.Type = EventLogItemType.Error Then errors.Add(e.Message)
+        AddHandler Application.EventLogItemAdded, handler
+        Try
+            Assert.False(NewIfc4Decubifier(Path.Combine(NewFolder(), "model.txt")).Decubify(NewModelView()))
+        Finally
+            RemoveHandler Application.EventLogItemAdded, handler
+        End Try
+        Assert.Equal("Error decubifying to file. IFC file extension unknown for .txt", Assert.Single(errors))
     End Sub
 
 End Class

@@ -10,18 +10,6 @@ Public Class LoaderTests
     Private Shared ReadOnly NoNames As New List(Of String)
 
     <Fact>
-    Public Sub LoadRegistersTheLayersAndTemplatesOfTheBuildAndHandsThemOutByGuid()
-        Dim loader As New ModuleLoader()
-        loader.Load(NoNames, NoNames)
-
-        Dim layer As ModuleInfo = loader.LayerInfoCollection.First()
-        Assert.IsType(layer.Type, loader.GetLayer(layer.Guid))
-        Dim template As ModuleInfo = loader.TemplateInfoCollection.First()
-        Assert.IsType(template.Type, loader.GetTemplate(template.Guid))
-        Assert.Null(loader.GetLayer(Guid.NewGuid()))
-    End Sub
-
-    <Fact>
     Public Sub AllowListNarrowsTheScanAndBlockListBeatsIt()
         Dim all As New ModuleLoader()
         all.Load(NoNames, NoNames)
@@ -38,13 +26,18 @@ Public Class LoaderTests
         Assert.Empty(blocked.LayerInfoCollection)
     End Sub
 
-    ' The IFC4 importer (part 015) and the exporter (part 016) in opt/ are found as a cubifier and a
-    ' decubifier, and each is handed out by its Guid as a new instance of its own type.
+    ' Each kind of module in opt/ is registered and handed out by its Guid as a new instance of its
+    ' own type: the layers and templates of part 017, the IFC4 importer (015) and exporter (016). A
+    ' Guid of another kind, or of none, finds nothing.
     <Fact>
-    Public Sub LoadRegistersTheImporterAndExporterOfTheBuildAndHandsThemOutByGuid()
+    Public Sub LoadRegistersEachKindOfModuleOfTheBuildAndHandsItOutByGuid()
         Dim loader As New ModuleLoader()
         loader.Load(NoNames, NoNames)
 
+        Dim layer As ModuleInfo = loader.LayerInfoCollection.First()
+        Assert.IsType(layer.Type, loader.GetLayer(layer.Guid))
+        Dim template As ModuleInfo = loader.TemplateInfoCollection.First()
+        Assert.IsType(template.Type, loader.GetTemplate(template.Guid))
         Dim cubifier As ModuleInfo = loader.CubifierInfoCollection.Single(Function(i) i.Assembly.StartsWith("015"))
         Dim importer As ICubifierModule = loader.GetCubifier(cubifier.Guid)
         Assert.IsType(cubifier.Type, importer)
@@ -52,6 +45,7 @@ Public Class LoaderTests
         Dim decubifier As ModuleInfo = loader.DecubifierInfoCollection.Single(Function(i) i.Assembly.StartsWith("016"))
         Assert.IsType(decubifier.Type, loader.GetDecubifier(decubifier.Guid))
         Assert.Null(loader.GetCubifier(decubifier.Guid))
+        Assert.Null(loader.GetLayer(Guid.NewGuid()))
     End Sub
 
     ' A file in opt/ that is no assembly is passed over, and a second Load keeps one module per

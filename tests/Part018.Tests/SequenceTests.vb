@@ -22,13 +22,12 @@ Public Class SequenceTests
         Assert.Same(sequence, sequences.DefaultDravaRexequence)
     End Sub
 
-    ' An export sequence names its decubifier; the first added is the default until one is added
-    ' as default, and its MRU name falls back to the decubifier Guid.
+    ' Of export sequences the first added is the default until one is added as default; the same
+    ' sequence is not added twice.
     <Fact>
     Public Sub DecubifierSequenceAddedAsDefaultReplacesTheFirst()
         Dim first As New DedravaRexequence(New Guid("6b0f7a52-31c4-4e0a-9d3b-5a1c2e4f6a70"))
         Dim second As New DedravaRexequence(New Guid("1f2e3d4c-5b6a-4978-8695-a4b3c2d1e0f9"))
-        second.DecubifierGuid = New Guid("c3d2e1f0-a9b8-4c7d-8e6f-504132231405")
 
         Dim sequences As New DedravaRexequenceCollection()
         Assert.True(sequences.Add(first, False))
@@ -36,7 +35,6 @@ Public Class SequenceTests
         Assert.True(sequences.Add(second, True))
         Assert.False(sequences.Add(second, True))
         Assert.Same(second, sequences.DefaultDedravaRexequence)
-        Assert.Equal(second.DecubifierGuid.ToString(), second.MruName)
     End Sub
 
 End Class

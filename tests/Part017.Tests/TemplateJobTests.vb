@@ -62,14 +62,20 @@ Public Class TemplateJobTests
     End Sub
 
 
-    ' The jump layer runs once on a model with the voids relation table and marks it done. (Its
-    ' columns come from part 013's relation dictionaries, whose first-commit keys name no table.)
+    ' The jump layer runs once per model with the voids relation table and marks it done. (Its
+    ' columns stop in part 013's Jump.AddJumpColumns: the relation attribute keys, written from
+    ' their caller, are no "table|entity|attribute" keys, so it throws, reported as a warning.)
     <Fact>
     Public Sub JumpLayerRunsOncePerModel()
         Dim model As Model = NewIfc4Model()
+        Dim layer As New IFCJumpLayer()
+        Dim runs As Integer = 0
+        AddHandler layer.ProgressInfoChanged, Sub(message) runs += 1
 
-        Call New IFCJumpLayer().Process(model)
+        layer.Process(model)
+        layer.Process(model)
 
+        Assert.Equal(1, runs)
         Assert.True(model.Metadata.Contains("DCMOD_IFC_JUMP"))
     End Sub
 

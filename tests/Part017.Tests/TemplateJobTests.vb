@@ -91,6 +91,23 @@ Public Class TemplateJobTests
         Assert.False(grid.HasReferenceGeometry2D)
     End Sub
 
+    ' A SPACE row gets the address values (here the elevation) of the row its REFERENCE_1 names.
+    <Fact>
+    Public Sub LorrevanSpatialElementsTemplateCopiesTheReferencedAddress()
+        Dim model As Model = NewIfc4Model()
+        Dim storeys As Table = model.Tables.Add(model.Cube.Identities.Add("Storey", "Storey"))
+        Dim storey As Row = storeys.Rows.Add()
+        storey.Cells.Add(storeys.Columns.Add(model.Cube.Identities.Add("VALUE_1", "VALUE_1"), DataModel.Columns.ColumnType.String).Key, New StringValue("3.50"))
+        Dim spaces As Table = model.Tables.Add(model.Cube.Identities.Add("SPACE", "SPACE"))
+        Dim space As Row = spaces.Rows.Add()
+        space.Cells.Add(spaces.Columns.Add(model.Cube.Identities.Add("REFERENCE_1", "REFERENCE_1"), DataModel.Columns.ColumnType.Reference).Key, storey.Reference)
+
+        Call New Lorrevan.SpatialElementsTemplate().Apply(NewView(model))
+
+        Dim elevation = Identities.GetFlatAddressIdentity("CONTAINS", "Elevation", model.Cube)
+        Assert.Equal("3.50", space.Helper.GetString(spaces.Columns(elevation.Key)))
+    End Sub
+
     ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)
     ' in the Layers table hands its components to the assembly and is removed.
     <Fact>

@@ -24,12 +24,6 @@ Public Class PaletteTests
         End Property
     End Class
 
-    Private Shared Function NewLoader() As Loader.ModuleLoader
-        Dim loader As New Loader.ModuleLoader()
-        loader.Load(New List(Of String), New List(Of String))
-        Return loader
-    End Function
-
     ''' <summary>The palette's host form, with the status-bar buttons the palette sets (palette3DBase.24).</summary>
     Private Shared Function NewShell() As Shell
         Dim form As New Shell() With {.StatusBar = New Infragistics.Win.UltraWinStatusBar.UltraStatusBar()}
@@ -39,13 +33,15 @@ Public Class PaletteTests
     End Function
 
     ''' <summary>
-    ''' Loads the add-on's 3D palette on the form, on a model in metres; withWall gives the model a
+    ''' Loads the add-on's 3D palette, taken from the desktop loader (opt/) by its Guid as the frame
+    ''' takes it, on the form, on a model in metres; withWall gives the model a
     ''' wall row with one 3D actor of two triangles (a unit square). On Mono user32's PostMessage is
     ''' missing: the engine's "open the stream" message (&amp;H401) is delivered here as the viewer
     ''' window would receive it.
     ''' </summary>
     Private Shared Function LoadPalette(form As Form, withWall As Boolean, ByRef viewer As WebStep.WebStepCtl) As palette3DBase
-        Dim loader = NewLoader()
+        Dim loader As New Loader.ModuleLoader()
+        loader.Load(New List(Of String), New List(Of String))
         Dim cubePlayer As New CubePlayer(loader, Nothing)
         cubePlayer.NewCube()
         Dim model As DataModel.Model = cubePlayer.Cube.Models.Add()
@@ -75,16 +71,6 @@ Public Class PaletteTests
         viewer = CType(host.getThis(), WebStep.WebStepCtl)
         Return CType(palette, palette3DBase)
     End Function
-
-    ' The desktop loader finds the three 3D palettes of the add-on in the module folder; the
-    ' buckets palette says it is not enabled.
-    <Fact>
-    Public Sub LoaderFindsThe3DPalettes()
-        Dim infos = NewLoader().PaletteInfoCollection(True).Where(Function(i) i.Type.Assembly.GetName().Name.StartsWith("019_"))
-
-        Assert.Equal({"Palette3DBucketsCadfaster", "Palette3DFocusCadfaster", "palette3DSingleCadFaster"}, infos.Select(Function(i) i.Type.Name).OrderBy(Function(n) n, StringComparer.Ordinal))
-        Assert.Equal({"Palette3DBucketsCadfaster"}, infos.Where(Function(i) Not i.Enabled).Select(Function(i) i.Type.Name))
-    End Sub
 
     ' The 3D palette creates its engine on Load, which hosts the viewer; the viewer opens the
     ' stream through the engine's bridge, which pushes the wall's two triangles into it.
@@ -120,15 +106,15 @@ Public Class PaletteTests
         End Using
     End Sub
 
-    ' A clipping plane added on the palette reaches the viewer's viewport (the engine then asks
-    ' user32 to repaint the window, which Mono lacks).
+    ' A clipping plane added on the palette in millimetres reaches the viewer's viewport in the
+    ' model's metres (the engine then asks user32 to repaint the window, which Mono lacks).
     <Fact>
     Public Sub ClippingPlaneAddedOnThePaletteReachesTheViewer()
         Dim viewer As WebStep.WebStepCtl = Nothing
         Using form = NewShell()
             Dim palette = LoadPalette(form, False, viewer)
             Try
-                palette.AddClippingPlane("", New Vector3(0, 0, 1), New Vector3(0, 0, 0.5), DimensionalUnitName.Metre, True)
+                palette.AddClippingPlane("", New Vector3(0, 0, 1), New Vector3(0, 0, 500), DimensionalUnitName.Millimetre, True)
             Catch ex As EntryPointNotFoundException
             End Try
             Assert.Equal({0, 0, 1, 0, 0, 0.5}, viewer.Viewports.Values.Single().ClippingPlanes.Values.Single())

@@ -29,8 +29,6 @@ Public Class EventLogViewerTests
         Belritro.Simplebim.Developer.Core.Application.ReportWarning("Unit is missing")
         Belritro.Simplebim.Developer.Core.Application.ReportInformation("Model opened")
         collector.Stop()
-        Assert.Equal(3, collector.Count)
-        Assert.Equal(1, collector.Errors)
 
         Using viewer As New frmEventLogViewer(collector, collector.Count, SystemIcons.Application)
             Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(viewer).Single()

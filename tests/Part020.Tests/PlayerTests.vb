@@ -34,9 +34,10 @@ Public Class PlayerTests
     End Sub
 
     ' An import asked of the player reaches the frame's handler as a request carrying the file
-    ' and the model view; the omitted cubifier is reported as not defined.
+    ' and the model view; the omitted cubifier is reported as not defined. An export asked with no
+    ' file name reaches its handler with the file name not defined.
     <Fact>
-    Public Sub ImportRequestReachesItsHandler()
+    Public Sub ImportAndExportRequestsReachTheirHandlers()
         Dim player As CubePlayer = NewPlayer()
         Dim modelView As Guid = Guid.NewGuid()
         Dim request As ImportModelFileRequestEventArgs = Nothing
@@ -48,6 +49,11 @@ Public Class PlayerTests
         Assert.Equal("house.ifc", request.FileName)
         Assert.Equal(modelView, request.ModelViewGuid)
         Assert.False(request.DravaRexequenceGuidIsDefined)
+
+        Dim export As ExportModelToFileRequestEventArgs = Nothing
+        AddHandler player.ExportModelToFileRequested, Sub(source, e) export = e
+        player.ExportModelToFile(Nothing)
+        Assert.False(export.FileNameIsDefined)
     End Sub
 
 End Class

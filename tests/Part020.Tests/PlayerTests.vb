@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Xunit
@@ -54,6 +55,41 @@ Public Class PlayerTests
         AddHandler player.ExportModelToFileRequested, Sub(source, e) export = e
         player.ExportModelToFile(Nothing)
         Assert.False(export.FileNameIsDefined)
+    End Sub
+
+    Private NotInheritable Class PlainView
+        Inherits DataModelView.ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    ' A row selection set on the model player (as one palette sets it, the others listen) reports
+    ' what changed: selecting another row gives it as added and the first as removed.
+    <Fact>
+    Public Sub RowSelectionChangeReportsAddedAndRemovedRows()
+        Dim loader As New Belritro.Simplebim.Developer.Desktop.Loader.ModuleLoader()
+        Dim cubePlayer As New CubePlayer(loader, Nothing)
+        cubePlayer.NewCube()
+        Dim model As DataModel.Model = cubePlayer.Cube.Models.Add()
+        Dim walls As DataModel.Table = model.Tables.Add(cubePlayer.Cube.Identities.Add("IfcWall", "Wall"))
+        walls.Rows.Add()
+        walls.Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim player As New SingleModelPlayer(cubePlayer, loader, Nothing)
+        player.ActivateModelView(view)
+        Dim rows = view.InScopeTables.Single().InScopeRows.ToList()
+        Dim changes As New List(Of RowViewSelectionChangedEventArgs)
+        AddHandler player.RowViewSelectionChanged, Sub(source, e) changes.Add(e)
+
+        player.SetRowViewSelection(rows(0))
+        player.SetRowViewSelection(rows(1))
+
+        Assert.Same(rows(1), changes(1).Added.Single())
+        Assert.Same(rows(0), changes(1).Removed.Single())
     End Sub
 
 End Class

@@ -72,6 +72,18 @@ Public Class PaletteTests
         Return CType(palette, palette3DBase)
     End Function
 
+    ' The desktop loader finds the three 3D palettes of the add-on in the module folder; the
+    ' buckets palette, not enabled, is left out of the palettes the frame offers.
+    <Fact>
+    Public Sub LoaderFindsThe3DPalettes()
+        Dim loader As New Loader.ModuleLoader()
+        loader.Load(New List(Of String), New List(Of String))
+        Dim names = Function(infos As IEnumerable(Of Loader.ModuleInfo)) infos.Where(Function(i) i.Type.Assembly.GetName().Name.StartsWith("019_")).Select(Function(i) i.Type.Name).OrderBy(Function(n) n, StringComparer.Ordinal)
+
+        Assert.Equal({"Palette3DBucketsCadfaster", "Palette3DFocusCadfaster", "palette3DSingleCadFaster"}, names(loader.PaletteInfoCollection(True)))
+        Assert.Equal({"Palette3DFocusCadfaster", "palette3DSingleCadFaster"}, names(loader.PaletteInfoCollection()))
+    End Sub
+
     ' The 3D palette creates its engine on Load, which hosts the viewer; the viewer opens the
     ' stream through the engine's bridge, which pushes the wall's two triangles into it.
     <Fact>

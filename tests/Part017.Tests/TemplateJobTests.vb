@@ -80,7 +80,8 @@ Public Class TemplateJobTests
     End Sub
 
     ' The grid table is found under the importer's entity key; a grid row without axis geometry
-    ' gets no 2D actor.
+    ' gets no 2D actor. (A grid with axes stops at part 010's Actor2DCollection.CreateActor, whose
+    ' actor has no top node for the template to add the axes to.)
     <Fact>
     Public Sub GridAxisGeometryPassesOverGridsWithoutAxes()
         Dim model As Model = NewIfc4Model()

@@ -62,19 +62,26 @@ Public Class TemplateJobTests
     End Sub
 
 
-    ' The jump layer runs once on a model with the voids relation table and marks it done. (Its
-    ' columns come from part 013's relation dictionaries, whose first-commit keys name no table.)
+    ' The jump layer runs once per model with the voids relation table and marks it done. (Its
+    ' columns stop in part 013's Jump.AddJumpColumns: the relation attribute keys, written from
+    ' their caller, are no "table|entity|attribute" keys, so it throws, reported as a warning.)
     <Fact>
     Public Sub JumpLayerRunsOncePerModel()
         Dim model As Model = NewIfc4Model()
+        Dim layer As New IFCJumpLayer()
+        Dim runs As Integer = 0
+        AddHandler layer.ProgressInfoChanged, Sub(message) runs += 1
 
-        Call New IFCJumpLayer().Process(model)
+        layer.Process(model)
+        layer.Process(model)
 
+        Assert.Equal(1, runs)
         Assert.True(model.Metadata.Contains("DCMOD_IFC_JUMP"))
     End Sub
 
     ' The grid table is found under the importer's entity key; a grid row without axis geometry
-    ' gets no 2D actor.
+    ' gets no 2D actor. (A grid with axes stops at part 010's Actor2DCollection.CreateActor, whose
+    ' actor has no top node for the template to add the axes to.)
     <Fact>
     Public Sub GridAxisGeometryPassesOverGridsWithoutAxes()
         Dim model As Model = NewIfc4Model()
@@ -83,6 +90,23 @@ Public Class TemplateJobTests
         Call New Lorrevan.IFCGridAssignAxisGeometry().Apply(NewView(model))
 
         Assert.False(grid.HasReferenceGeometry2D)
+    End Sub
+
+    ' A SPACE row gets the address values (here the elevation) of the row its REFERENCE_1 names.
+    <Fact>
+    Public Sub LorrevanSpatialElementsTemplateCopiesTheReferencedAddress()
+        Dim model As Model = NewIfc4Model()
+        Dim storeys As Table = model.Tables.Add(model.Cube.Identities.Add("Storey", "Storey"))
+        Dim storey As Row = storeys.Rows.Add()
+        storey.Cells.Add(storeys.Columns.Add(model.Cube.Identities.Add("VALUE_1", "VALUE_1"), DataModel.Columns.ColumnType.String).Key, New StringValue("3.50"))
+        Dim spaces As Table = model.Tables.Add(model.Cube.Identities.Add("SPACE", "SPACE"))
+        Dim space As Row = spaces.Rows.Add()
+        space.Cells.Add(spaces.Columns.Add(model.Cube.Identities.Add("REFERENCE_1", "REFERENCE_1"), DataModel.Columns.ColumnType.Reference).Key, storey.Reference)
+
+        Call New Lorrevan.SpatialElementsTemplate().Apply(NewView(model))
+
+        Dim elevation = Identities.GetFlatAddressIdentity("CONTAINS", "Elevation", model.Cube)
+        Assert.Equal("3.50", space.Helper.GetString(spaces.Columns(elevation.Key)))
     End Sub
 
     ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)

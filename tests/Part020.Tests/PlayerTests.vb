@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Xunit
@@ -34,9 +35,10 @@ Public Class PlayerTests
     End Sub
 
     ' An import asked of the player reaches the frame's handler as a request carrying the file
-    ' and the model view; the omitted cubifier is reported as not defined.
+    ' and the model view; the omitted cubifier is reported as not defined. An export asked with no
+    ' file name reaches its handler with the file name not defined.
     <Fact>
-    Public Sub ImportRequestReachesItsHandler()
+    Public Sub ImportAndExportRequestsReachTheirHandlers()
         Dim player As CubePlayer = NewPlayer()
         Dim modelView As Guid = Guid.NewGuid()
         Dim request As ImportModelFileRequestEventArgs = Nothing
@@ -48,6 +50,46 @@ Public Class PlayerTests
         Assert.Equal("house.ifc", request.FileName)
         Assert.Equal(modelView, request.ModelViewGuid)
         Assert.False(request.DravaRexequenceGuidIsDefined)
+
+        Dim export As ExportModelToFileRequestEventArgs = Nothing
+        AddHandler player.ExportModelToFileRequested, Sub(source, e) export = e
+        player.ExportModelToFile(Nothing)
+        Assert.False(export.FileNameIsDefined)
+    End Sub
+
+    Private NotInheritable Class PlainView
+        Inherits DataModelView.ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    ' A row selection set on the model player (as one palette sets it, the others listen) reports
+    ' what changed: selecting another row gives it as added and the first as removed.
+    <Fact>
+    Public Sub RowSelectionChangeReportsAddedAndRemovedRows()
+        Dim loader As New Belritro.Simplebim.Developer.Desktop.Loader.ModuleLoader()
+        Dim cubePlayer As New CubePlayer(loader, Nothing)
+        cubePlayer.NewCube()
+        Dim model As DataModel.Model = cubePlayer.Cube.Models.Add()
+        Dim walls As DataModel.Table = model.Tables.Add(cubePlayer.Cube.Identities.Add("IfcWall", "Wall"))
+        walls.Rows.Add()
+        walls.Rows.Add()
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        Dim player As New SingleModelPlayer(cubePlayer, loader, Nothing)
+        player.ActivateModelView(view)
+        Dim rows = view.InScopeTables.Single().InScopeRows.ToList()
+        Dim changes As New List(Of RowViewSelectionChangedEventArgs)
+        AddHandler player.RowViewSelectionChanged, Sub(source, e) changes.Add(e)
+
+        player.SetRowViewSelection(rows(0))
+        player.SetRowViewSelection(rows(1))
+
+        Assert.Same(rows(1), changes(1).Added.Single())
+        Assert.Same(rows(0), changes(1).Removed.Single())
     End Sub
 
 End Class

@@ -284,10 +284,12 @@ Namespace ReferenceGeometry
         ' Actor3D's, they start through InitActor2D.
 
         ''' <summary>
-        ''' An actor without geometry, bound to the collection but not stored in it.
+        ''' An actor without geometry, bound to the collection but not stored in it: its top node is
+        ''' a new empty branch, which its callers add their nodes to.
         ''' </summary>
         Friend Sub New(ByVal parent As Actor2DCollection)
             Me.InitActor2D(parent, -1)
+            actor2dTopNode = actor2dParentReferenceGeometry.Nodes.AddBranch()
         End Sub
 
         ''' <summary>

@@ -8,7 +8,7 @@ Friend Class CubeIdentityNames
     Public Const ExcludedContainer As String = Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Classifications.KEY_SIMPLEBIM_CONTAINER_OUT
 End Class
 
-' The identity key IncludeExcludeEngine.DistributionPortIdentity looks up: the DC distribution port key.
+' The identity key IncludeExcludeEngine.DistributionPortIdentity looks up: the IFC4 entity identity of IfcDistributionPort, its table's identity (013 Tables.AddTables).
 Friend Class IdentityEnum
-    Public Const IfcDistributionPortKey As String = Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.KEY_TABLE_DISTRIBUTIONPORT
+    Public Const IfcDistributionPortKey As String = Global.Belritro.Simplebim.Developer.Core.Libraries.IFC4.EntityKeys.IfcDistributionPort
 End Class

@@ -2,6 +2,7 @@ Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Layers
 Imports Lorrevan = Belritro.Lorrevan.Developer.Core.Modules.IFC4Layers
@@ -79,17 +80,38 @@ Public Class TemplateJobTests
         Assert.True(model.Metadata.Contains("DCMOD_IFC_JUMP"))
     End Sub
 
-    ' The grid table is found under the importer's entity key; a grid row without axis geometry
-    ' gets no 2D actor. (A grid with axes stops at part 010's Actor2DCollection.CreateActor, whose
-    ' actor has no top node for the template to add the axes to.)
+    ' A grid reaches its axes through its FaceExtrusions/FacePolygons/WireExtrusions references;
+    ' each axis row carries a 2D actor as part 015's ActorQueueHelper leaves it (a top branch
+    ' holding a branch of grid-line leaves), and the grid a 3D actor. The template gathers the axes' leaves of all the
+    ' relations under a new 2D actor of the grid, placed as the grid's 3D actor. A grid without
+    ' axes is passed over before its 3D actor is read.
     <Fact>
-    Public Sub GridAxisGeometryPassesOverGridsWithoutAxes()
+    Public Sub GridAxisGeometryGivesGridsTheirAxesIn2D()
         Dim model As Model = NewIfc4Model()
-        Dim grid As Row = model.Tables(Identities.GetEntityIdentityKey("IfcGrid")).Rows.Add()
+        Dim axes As Table = model.Tables.Add(model.Cube.Identities.Add("IfcGridAxis", "IfcGridAxis"))
+        Dim grids As Table = model.Tables(Identities.GetEntityIdentityKey("IfcGrid"))
+        Dim grid As Row = grids.Rows.Add()
+        Dim withoutAxes As Row = grids.Rows.Add()
+        Dim leaves As New List(Of Geometry2DLeafNode)
+        For Each relation In {"FaceExtrusions", "WireExtrusions"}
+            Dim lines As New Geometry2DBranchNode(model.ReferenceGeometry2D)
+            leaves.Add(lines.AddChildGridLineNode(relation, {0, leaves.Count, 0, 10, leaves.Count, 0}, {0, 1}))
+            Dim axisActor As Actor2D = model.ReferenceGeometry2D.Actors.CreateActor()
+            DirectCast(axisActor.TopNode, Geometry2DBranchNode).AddChildNode(lines)
+            model.ReferenceGeometry2D.Actors.Add(axisActor)
+            Dim axis As Row = axes.Rows.Add()
+            axis.ReferenceGeometry2D.AddActor(axisActor.Key)
+            AddReferences(grid, grids.Columns.Add(model.Cube.Identities.Add(relation, relation), DataModel.Columns.ColumnType.Reference, AggregationType.List), axis)
+        Next
+        Dim placement As Double() = {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 5, 5, 0, 1}
+        grid.ReferenceGeometry3D.AddActor(model.ReferenceGeometry3D.Actors.Add(placement).Key)
 
         Call New Lorrevan.IFCGridAssignAxisGeometry().Apply(NewView(model))
 
-        Assert.False(grid.HasReferenceGeometry2D)
+        Dim gridActor As Actor2D = model.ReferenceGeometry2D.Actors(grid.ReferenceGeometry2D.ActorKeys.Single())
+        Assert.Equal(leaves.OrderBy(Function(l) l.KeyValue), gridActor.TopNode.GetLeafNoddes().OrderBy(Function(l) l.KeyValue))
+        Assert.Equal(placement, gridActor.TopNode.Transformation)
+        Assert.False(withoutAxes.HasReferenceGeometry2D)
     End Sub
 
     ' A SPACE row gets the address values (here the elevation) of the row its REFERENCE_1 names.

@@ -122,7 +122,7 @@ Namespace DataModel
         ''' call.
         ''' </summary>
         Friend Overridable Sub DisposeAll()
-            For Each value As Cell In Me
+            For Each value As Cell In New List(Of Cell)(Me)
                 value.Dispose()
             Next
 

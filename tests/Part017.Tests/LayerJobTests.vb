@@ -3,6 +3,8 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Modules.IFC4Layers
+Imports Belritro.Simplebim.Developer.Core.Runtime.Loader
+Imports System.Linq
 Imports Xunit
 Imports DC = Belritro.Simplebim.Developer.Core.Libraries.DC
 
@@ -50,6 +52,25 @@ Public Class LayerJobTests
         For Each name As String In {"Store", "Surface", "Line", "Families", "Space"}
             Assert.True(model.Cube.Appearances3D.ContainsKey(name), name)
         Next
+    End Sub
+
+    ' The flat layer, got from the module loader and run in a layer stack of its own as LayerLoader
+    ' runs it, works on a model holding the type-object table: its attribute step gives the project
+    ' the flat column of the model's first unit. It stops right after adding that column: the column's
+    ' classification (FlatLayerNames' simplebimFlatUnitType) is one no library makes.
+    <Fact>
+    Public Sub FlatLayerGivesTheProjectItsUnitColumn()
+        Dim model As Model = NewIfc4Model()
+        Dim project As Table = model.Tables(EntityKeys.IfcProject)
+        project.Rows.Add()
+        Dim loader As New ModuleLoader()
+        loader.Load(New List(Of String), New List(Of String))
+
+        Dim stack As New Layers.LayerStack()
+        stack.Add(loader.GetLayer(New Guid("4C70D147-B719-4246-8A49-E9EF2D4283D8")))
+        stack.ApplyToOriginal(model)
+
+        Assert.True(project.Columns.Contains(Identities.GetFlatUnitIdentityKey(model.Units.First().UnitType)))
     End Sub
 
     ' The flat project table gets the responsible actor's organisation and person columns and the

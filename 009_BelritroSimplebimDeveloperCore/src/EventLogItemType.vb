@@ -36,9 +36,5 @@ Public Enum EventLogItemType
     ' The item types parts 020 and 023 name.
     Exception = 7
 
-    Title = 8
-
-    Separator = 9
-
     CriticalError = 10
 End Enum

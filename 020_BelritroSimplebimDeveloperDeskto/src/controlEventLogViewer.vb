@@ -92,7 +92,7 @@ Public Class controlEventLogViewer
                         noTypeImageIndex = TypeFolder.Exception
                         imgIcon = Me.imgException
 
-                    Case Core.EventLogItemType.Title
+                    Case Core.EventLogItemType.GroupStart
                         noTypeImageIndex = TypeFolder.Title
                         imgIcon = My.Resources.Star
 
@@ -118,7 +118,7 @@ Public Class controlEventLogViewer
 
                 ' Separators create no node, but they still use up an index, still apply their
                 ' level change and leave defaultNode on the previous entry.
-                If row.Type <> Core.EventLogItemType.Separator Then
+                If row.Type <> Core.EventLogItemType.GroupEnd Then
                     defaultNode = nodeCollection.Add(i.ToString(), row.Message)
                     defaultNode.Tag = noTypeImageIndex
 
@@ -127,13 +127,13 @@ Public Class controlEventLogViewer
 
                     Me.AddFolderIfDefault(i, row.Type)
 
-                    If row.Type <> Core.EventLogItemType.Title Then
+                    If row.Type <> Core.EventLogItemType.GroupStart Then
                         Me.AddFoldersInStack(defaultNode)
                     End If
 
                 End If
 
-                If row.Type = Core.EventLogItemType.Title Then
+                If row.Type = Core.EventLogItemType.GroupStart Then
                     defaultNode.Cells("Message").Appearance.BackColor = Drawing.Color.WhiteSmoke
                     defaultNode.Cells("Type").Appearance.BackColor = Drawing.Color.WhiteSmoke
                 End If
@@ -228,7 +228,7 @@ Public Class controlEventLogViewer
             Case Core.EventLogItemType.Info
                 folderType = TypeFolder.Info
 
-            Case Core.EventLogItemType.Title
+            Case Core.EventLogItemType.GroupStart
                 folderType = TypeFolder.Title
 
             Case Core.EventLogItemType.[Error]

@@ -173,7 +173,7 @@ Namespace Infragistics.Win.UltraWinStatusBar
             Select Case _style
                 Case PanelStyle.Progress : Item = New ToolStripProgressBar()
                 Case PanelStyle.Button : Item = New ToolStripButton()
-                Case PanelStyle.StateButton : Item = New ToolStripButton() With {.CheckOnClick = True}
+                Case PanelStyle.StateButton : Item = New ToolStripButton()
                 Case PanelStyle.Control, PanelStyle.ControlContainer : Item = New ToolStripControlHost(If(_control, New Control()))
                 Case Else : Item = New ToolStripStatusLabel()
             End Select

@@ -145,6 +145,10 @@ Namespace Infragistics.Win.UltraWinTree
         Public Function Exists(key As String) As Boolean
             Return _list.Any(Function(n) n.Key = key)
         End Function
+        ''' <summary>The node of that key at any depth, hidden ones too; Nothing if there is none.</summary>
+        Friend Function Find(key As String) As UltraTreeNode
+            Return _list.Select(Function(n) If(n.Key = key, n, n.Nodes.Find(key))).FirstOrDefault(Function(n) n IsNot Nothing)
+        End Function
         Public Function IndexOf(node As UltraTreeNode) As Integer
             Return _list.IndexOf(node)
         End Function
@@ -183,9 +187,10 @@ Namespace Infragistics.Win.UltraWinTree
         End Sub
         Friend Sub Sync()
             Dim shown = _list.Where(Function(n) n.Visible).Cast(Of TreeNode).ToArray()
-            If shown.SequenceEqual(_display.Cast(Of TreeNode)) Then Return
-            _display.Clear()
-            _display.AddRange(shown)
+            For Each n In _display.Cast(Of TreeNode).Except(shown).ToArray() : n.Remove() : Next
+            For i = 0 To shown.Length - 1
+                If i = _display.Count OrElse _display(i) IsNot shown(i) Then _display.Insert(i, shown(i))
+            Next
         End Sub
         Public Function GetEnumerator() As NodeEnumerator
             Return New NodeEnumerator(_list.ToList().GetEnumerator())
@@ -347,10 +352,9 @@ Namespace Infragistics.Win.UltraWinTree
         End Property
         Public Property ImageTransparentColor As Color
         Public Property NodeConnectorColor As Color
-        ''' <summary>The node of that key at any depth; Nothing if there is none.</summary>
+        ''' <summary>The node of that key at any depth, shown or hidden; Nothing if there is none.</summary>
         Public Function GetNodeByKey(key As String) As UltraTreeNode
-            Dim found = MyBase.Nodes.Find(key, True)
-            Return If(found.Length = 0, Nothing, TryCast(found(0), UltraTreeNode))
+            Return Nodes.Find(key)
         End Function
         Public Function GetNodeFromPoint(p As Point) As UltraTreeNode
             Return TryCast(GetNodeAt(p), UltraTreeNode)

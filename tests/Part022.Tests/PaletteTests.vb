@@ -124,6 +124,45 @@ Public Class PaletteTests
         Assert.Equal({"Door", "Wall"}, tree.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Key).OrderBy(Function(k) k))
     End Sub
 
+    ' The schema tables palette, shown filling a form as the palette broker hosts it, lays out its
+    ' designer's controls: the header across the top, and the tree below the header and the style row,
+    ' overlapping none of them, reaching the form's bottom and right edges.
+    <Fact>
+    Public Sub SchemaTablesTreeFillsTheAreaBelowItsHeader()
+        Dim loader = NewLoader()
+        Dim cubePlayer As New CubePlayer(loader, Nothing)
+        Dim player As New SingleModelPlayer(cubePlayer, loader, Nothing)
+        cubePlayer.NewCube()
+        Dim model As DataModel.Model = cubePlayer.Cube.Models.Add()
+        For Each name In {"Wall", "Door", "Window"}
+            model.Tables.Add(cubePlayer.Cube.Identities.Add(name, name), 4).Rows.Add()
+        Next
+        Dim view As New PlainView()
+        view.ConnectToModel(model)
+        player.ActivateModelView(view)
+        Dim palette As IPaletteModule = loader.GetPalette(New Guid("DBEB23A4-4FCF-4C33-ACF7-D2F0887289C6"), player)
+        palette.Load()
+
+        Using form As New Form()
+            form.ClientSize = New Drawing.Size(300, 500)
+            palette.UserControl.Dock = DockStyle.Fill
+            form.Controls.Add(palette.UserControl)
+            form.Show()
+            Dim area = palette.UserControl.ClientSize
+            Dim header = FindAll(Of Infragistics.Win.Misc.UltraPanel)(palette.UserControl).Single()
+            Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).Single()
+
+            Assert.Equal(New Drawing.Rectangle(0, 0, area.Width, header.Height), header.Bounds)
+            Assert.True(header.Height > 0)
+            For Each other As Control In palette.UserControl.Controls
+                If other IsNot tree Then Assert.False(other.Bounds.IntersectsWith(tree.Bounds), other.Name & " overlaps the tree")
+            Next
+            Assert.True(tree.Top >= header.Bottom)
+            Assert.True(tree.Height > 0)
+            Assert.Equal(New Drawing.Rectangle(0, tree.Top, area.Width, area.Height - tree.Top), tree.Bounds)
+        End Using
+    End Sub
+
     ' The schema properties palette shows the table selected in the player: a node for the table
     ' with its identities, the default one marked.
     <Fact>

@@ -63,6 +63,15 @@ Public Class EventLogViewerTests
             Assert.False(group.Expanded)
             click("expander2")
             Assert.True(group.Expanded)
+
+            ' Shown, the tree fills the viewer above its footer, and every footer panel lies within it.
+            viewer.Show()
+            Dim area = viewer.ClientSize
+            Assert.Equal(New Rectangle(0, 0, area.Width, area.Height - footer.Height), tree.Bounds)
+            Assert.Equal(New Rectangle(0, tree.Bottom, area.Width, footer.Height), footer.Bounds)
+            For Each item As ToolStripItem In footer.Items
+                Assert.True(item.Placement = ToolStripItemPlacement.Main AndAlso item.Bounds.Right <= area.Width, item.Text & " lies outside the viewer")
+            Next
         End Using
     End Sub
 

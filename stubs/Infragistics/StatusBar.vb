@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's status bar (Infragistics.Win.UltraWinStatusBar), built on
 ' StatusStrip: each panel is shown by the ToolStrip item that does its job (label, progress bar,
-' button, check button or hosted control).
+' button, check button or hosted control); a bar without panels shows its own Text on a label.
 Imports Infragistics.Win
 
 Namespace Infragistics.Win.UltraWinStatusBar
@@ -193,6 +193,8 @@ Namespace Infragistics.Win.UltraWinStatusBar
                     Dim p = DirectCast(Item, ToolStripProgressBar)
                     p.Minimum = ProgressBarInfo.Minimum : p.Maximum = Math.Max(ProgressBarInfo.Minimum, ProgressBarInfo.Maximum)
                     p.Value = Math.Min(p.Maximum, Math.Max(p.Minimum, ProgressBarInfo.Value))
+                Case PanelStyle.Control, PanelStyle.ControlContainer
+                    ' The hosted control keeps its own text.
                 Case PanelStyle.KeyState, PanelStyle.Date, PanelStyle.Time
                     Item.Text = If(_text <> "", _text, If(_style = PanelStyle.Date, Date.Today.ToShortDateString(), If(_style = PanelStyle.Time, Date.Now.ToShortTimeString(), "")))
                 Case Else
@@ -263,6 +265,7 @@ Namespace Infragistics.Win.UltraWinStatusBar
         End Sub
         Public Sub New()
             Panels = New UltraStatusPanelsCollection(Me)
+            Build()
         End Sub
         Public ReadOnly Property Panels As UltraStatusPanelsCollection
         Public Property Appearance As New Appearance
@@ -289,6 +292,12 @@ Namespace Infragistics.Win.UltraWinStatusBar
             For Each p In Panels
                 Items.Add(p.CreateItem())
             Next
+            If Panels.Count = 0 Then Items.Add(New ToolStripStatusLabel(Text) With {.Spring = True, .TextAlign = ContentAlignment.MiddleLeft})
+        End Sub
+
+        Protected Overrides Sub OnTextChanged(e As EventArgs)
+            MyBase.OnTextChanged(e)
+            If Panels.Count = 0 Then Build()
         End Sub
 
         Protected Overrides Sub OnItemClicked(e As ToolStripItemClickedEventArgs)

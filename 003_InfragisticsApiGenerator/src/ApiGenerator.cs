@@ -364,6 +364,9 @@ namespace Infragistics.ApiGenerator
                         if (GeneratorUtilities.Null.IsEquivalentTo(p))
                             return SyntaxFactory.DefaultExpression(newType);
 
+                        if (originalFromInternalType == null)
+                            return SyntaxFactory.CastExpression(newType, p);
+
                         return originalFromInternalType(s, p, i);
                     };
             }

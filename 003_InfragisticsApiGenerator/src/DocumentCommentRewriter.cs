@@ -76,9 +76,9 @@ namespace Infragistics.ApiGenerator
 					if (itemCopy == null)
 					{
                         // When an attribute that is not the last is removed, its leading trivia
-                        // moves to the previous attribute so comments on that line are kept. With
-                        // i at zero this looks up index -1.
-                        if (i < attributesCopy.Count - 1)
+                        // moves to the previous attribute so comments on that line are kept. The
+                        // first attribute has no previous one, so its trivia is not moved.
+                        if (i > 0 && i < attributesCopy.Count - 1)
                         {
                             var trivia = item.GetLeadingTrivia().RemoveUnnecessaryTrivia().RemoveIfOnlyWhitespace();
                             if (trivia.Count > 0)

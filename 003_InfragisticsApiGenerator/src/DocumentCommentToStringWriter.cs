@@ -103,6 +103,7 @@ namespace Infragistics.ApiGenerator
             var oldGenerator = _instance._generator;
             var sb = _instance._sb;
             sb.Clear();
+            _instance._summaryTagCounter = 0;
             
             _instance._generator = generator;
 

@@ -266,7 +266,7 @@ namespace Infragistics.ApiGenerator
             // The setter's own accessibility decides first, and the property's accessibility is
             // used only when CanAccess gives no answer for the setter. If neither gives an answer,
             // the setter is treated as inaccessible and a lazy property is needed.
-            return !(setMethod.DeclaredAccessibility.CanAccess() ?? symbol.DeclaredAccessibility.CanAccess() ?? false);
+            return setMethod.DeclaredAccessibility.CanAccess() ?? symbol.DeclaredAccessibility.CanAccess() ?? false;
         }
 
         internal string GetCurrentPropertyPrefix()

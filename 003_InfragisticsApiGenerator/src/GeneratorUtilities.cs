@@ -597,13 +597,15 @@ namespace Infragistics.ApiGenerator
 				case Accessibility.ProtectedOrInternal:
 					// public, internal, and protected internal members are always visible.
 					return true;
-				// Enum constants report NotApplicable, so null is returned and the caller decides.
+				// Enum constants report NotApplicable and are always visible.
 				case Accessibility.NotApplicable:
 					// Contsant values declared in an enum are NotApplicable because they are always
 					// visible.
+					return true;
+				case Accessibility.Protected:
+					// protected members are visible depending on where they are accessed.
 					return null;
 				case Accessibility.Private:
-				case Accessibility.Protected:
 				default:
 					return false;
 			}
@@ -2261,7 +2263,7 @@ namespace Infragistics.ApiGenerator
 						}
 						else
 						{
-							newTriviaList = newTriviaList = SyntaxFactory.TriviaList(Enumerable.Skip(newTriviaList, i + 1).ToArray());
+							newTriviaList = newTriviaList = SyntaxFactory.TriviaList(Enumerable.Skip(newTriviaList, i).ToArray());
 						}
 					}
 					break;
@@ -2320,13 +2322,12 @@ namespace Infragistics.ApiGenerator
 						break;
 
 					default:
-						// Whitespace directly after a non-whitespace trivia is removed along with
-						// that trivia, from the highest index down so the indexes stay valid.
+						// Whitespace directly after a non-whitespace trivia is removed while that
+						// trivia is kept, from the highest index down so the indexes stay valid.
 						while (lastStart > i)
 						{
 							newTriviaList = newTriviaList.RemoveAt(lastStart--);
 						}
-						newTriviaList = newTriviaList.RemoveAt(i);
 						lastStart = -1;
 						break;
 				}

@@ -20,10 +20,10 @@ namespace Infragistics.Translator
 
 		private static String GetMessage(String message, params Object[] messageArgs)
 		{
-			// With null args the message is passed through unformatted, so braces in it are kept
-			// as-is; with any args array, even an empty one, String.Format runs and stray braces
+			// With null or empty args the message is passed through unformatted, so braces in it are kept
+			// as-is; with one or more args, String.Format runs and stray braces
 			// throw FormatException.
-			return ((messageArgs != null) ? String.Format(message, messageArgs) : message);
+			return ((messageArgs != null && messageArgs.Length > 0) ? String.Format(message, messageArgs) : message);
 		}
 
 		private static String GetDetailedMessage(

@@ -99,7 +99,7 @@ namespace Infragistics.ApiGenerator
        {
            // The namespace is visited only when qualifying, so unqualified output never walks the
            // namespace chain.
-           var containingSyntax = this.UseQualifiedNames ? (NameSyntax)this.Visit(symbol.ContainingNamespace) : null;
+           var containingSyntax = this.UseQualifiedNames ? (NameSyntax)this.Visit((ISymbol)symbol.ContainingType ?? symbol.ContainingNamespace) : null;
            SimpleNameSyntax nameSyntax = SyntaxFactory.IdentifierName(symbol.Name);
 
            // Type arguments go through this same visitor, so they follow the same qualification

@@ -215,7 +215,7 @@ namespace Infragistics.ApiGenerator
         
         protected ConversionOperatorDeclarationSyntax CreateConversion(IMethodSymbol conversionSymbol)
         {
-            bool isExplicit = conversionSymbol.Name == "op_Implicit";
+            bool isExplicit = conversionSymbol.Name == "op_Explicit";
             IParameterSymbol parameterSymbol = conversionSymbol.Parameters[0];
             TypeSyntax publicConvertType = Generator.QualifiedRenameVisitor.Visit(conversionSymbol.ReturnType);
             TypeSyntax publicConvertParamType = Generator.QualifiedRenameVisitor.Visit(parameterSymbol.Type);
@@ -241,8 +241,8 @@ namespace Infragistics.ApiGenerator
 
             TypeSyntax internalConvertType = (TypeSyntax)SyntaxSymbolVisitor.DefaultWithQualifiers.Visit(conversionSymbol.ReturnType);
             ExpressionSyntax localVariableInitializer = 
-                isExplicit ? convertMethodInvocation : SyntaxFactory.CastExpression(
-                         internalConvertType, convertMethodInvocation);
+                isExplicit ? SyntaxFactory.CastExpression(
+                         internalConvertType, convertMethodInvocation) : convertMethodInvocation;
 
             VariableDeclarationSyntax localVariableDecl = SyntaxFactory.VariableDeclaration(internalConvertType)
                 .WithVariables(

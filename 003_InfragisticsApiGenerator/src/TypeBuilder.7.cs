@@ -148,7 +148,7 @@ namespace Infragistics.ApiGenerator
                 {
                     // The default value is copied from the wrapped method so callers keep the same
                     // optional arguments.
-                    ExpressionSyntax defaultValue = (LiteralExpressionSyntax)syntaxGenerator.LiteralExpression(param.ExplicitDefaultValue);
+                    ExpressionSyntax defaultValue = (ExpressionSyntax)syntaxGenerator.LiteralExpression(param.ExplicitDefaultValue);
 
                     // An enum default arrives as its underlying number, so it is cast to the
                     // public enum type to stay assignable.

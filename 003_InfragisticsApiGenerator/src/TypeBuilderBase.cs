@@ -300,8 +300,15 @@ namespace Infragistics.ApiGenerator
 					// The changed notification goes to the unwrapped implementation expression,
 					// not the cast one. It is emitted on every add and remove, not only on null
 					// transitions.
-					statements.Add( SyntaxFactory.ExpressionStatement(
-						GeneratorUtilities.CreateMethodInvocation( onEventChangedMethodName, implementationExpression, GeneratorUtilities.CreateLiteralExpression( internalEventName ) ) ) );
+					StatementSyntax changedStatement = SyntaxFactory.ExpressionStatement(
+						GeneratorUtilities.CreateMethodInvocation( onEventChangedMethodName, implementationExpression, GeneratorUtilities.CreateLiteralExpression( internalEventName ) ) );
+
+					if ( checkImplementationForNull )
+					{
+						changedStatement = SyntaxFactory.IfStatement( GeneratorUtilities.EqualsNull( false, SyntaxFactory.IdentifierName( implementationMember ) ), changedStatement );
+					}
+
+					statements.Add( changedStatement );
 				}
 			}
 

@@ -111,8 +111,8 @@ namespace Infragistics.ApiGenerator
 			if (!string.IsNullOrEmpty(nativeTargetFile))
 			{
 				log.LogMessage(MessageImportance.Low, "Processing output for '{0}' on {1} platform", nativeTargetFile, nativePlatform.ToString());
-				// The native file path is combined with the project directory, while the renderer
-				// file path is later used exactly as given.
+				// The native file path is combined with the project directory, as the renderer
+				// file path later is.
 				OutputResults results = await this.GenerateFileOutput(
 					nativeGenerator.CreateTypeBuilder(),
 					nativeGenerator.CancellationToken,
@@ -223,7 +223,7 @@ namespace Infragistics.ApiGenerator
 						cancellationToken,
 						log,
 						outputFiles,
-						nativeInfo.XamarinFormsOutputFile);
+						Path.Combine(projectDir, nativeInfo.XamarinFormsOutputFile));
 					log.LogMessage(MessageImportance.Low, "Processed {0} XamarinForms Renderer output for '{1}'", nativeInfo.Platform.ToString(), nativeInfo.XamarinFormsOutputFile);
 				}
 

@@ -30,7 +30,7 @@ namespace Infragistics.ApiGenerator
             // case the Equals checks against these fields just never match.
             this.FontInfoType = this.Compilation.GetTypeByMetadataName("Infragistics.Portable.FontInfo");
 
-            this.CoreThicknessType = this.Compilation.GetTypeByMetadataName("Infragistics.Core.Thickness");
+            this.CoreThicknessType = this.Compilation.GetTypeByMetadataName("Infragistics.Core.Graphics.Thickness");
             this.CoreRectType = this.Compilation.GetTypeByMetadataName("Infragistics.Core.Rect");
             this.CorePointType = this.Compilation.GetTypeByMetadataName("Infragistics.Core.Point");
 

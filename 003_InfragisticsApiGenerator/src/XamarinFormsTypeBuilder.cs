@@ -443,7 +443,7 @@ namespace Infragistics.ApiGenerator
 				: "_" + symbolToUse.ContainingType.Name + "_" + GeneratorUtilities.ToFirstCharLower(eventName);
 
 			var onEventMethod = symbolToUse == symbol
-				? "On" + symbolToUse.Name
+				? "On" + eventName
 				: "On" + symbolToUse.ContainingType.Name + symbolToUse.Name;
 
 			// event argument type

@@ -179,10 +179,10 @@ namespace Infragistics.ApiGenerator
                                                                                          IGTypeSymbol.FromType(SyntaxFactory.ParseTypeName("Infragistics.Controls.TypefaceStyle", 0, true), TypeKind.Enum), 
                                                                                          (o, p, s) =>
                                                                                          {
-                                                                                             // The style getter takes no default argument, unlike
-                                                                                             // the family and size getters.
+                                                                                             // The style getter falls back to the widget's default
+                                                                                             // style, like the family and size getters.
                                                                                              return CreateAPIConverterInvocation("GetFontStyle")
-                                                                                                     .WithArgumentList(GeneratorUtilities.ToArgumentList(p));
+                                                                                                     .WithArgumentList(GeneratorUtilities.ToArgumentList(p, ((FontSplitPropertyItem)s).DefaultFontStyle));
                                                                                          },
                                                                                          (o, p, s, e) =>
                                                                                          {

@@ -227,7 +227,7 @@ namespace Infragistics.ApiGenerator {
                 // passed by ref so the Set call can replace it, and the result assigned to the
                 // inner member.
                 if (wrapperInfo != null) {
-                    ((NativeTypeBuilder)this).DelegatesNeedingWrappers.Add((INamedTypeSymbol)(object)propertyType);
+                    ((NativeTypeBuilder)this).DelegatesNeedingWrappers.Add((INamedTypeSymbol)symbol.Type);
                     members = members.Add(CreateSingleVariableField(wrapperInfo.WrapperType, wrapperInfo.PreferredFieldName, null).WithModifiers(GeneratorUtilities.PrivateTokenList));
                     assignMemberValue = AssignTo(
                         CreateInvocationExpression(

@@ -25,10 +25,10 @@ namespace Belritro.simplebim.Developer.Core.Libraries.DC
             MetadataCollection items2 = items;
             if (items2 != null)
             {
-                // "N8" adds group separators (1234.5 becomes "1,234.50000000"), so any value of
-                // 1000 or more yields extra commas and the stored text no longer splits into
+                // "F8" adds no group separators (1234.5 becomes "1234.50000000"), so values of
+                // 1000 or more yield no extra commas and the stored text splits into
                 // exactly three parts.
-                string value2 = string.Format("{0} , {1} , {2}", value.mX.ToString("N8", CultureInfo.InvariantCulture), value.mY.ToString("N8", CultureInfo.InvariantCulture), value.mZ.ToString("N8", CultureInfo.InvariantCulture));
+                string value2 = string.Format("{0} , {1} , {2}", value.mX.ToString("F8", CultureInfo.InvariantCulture), value.mY.ToString("F8", CultureInfo.InvariantCulture), value.mZ.ToString("F8", CultureInfo.InvariantCulture));
                 items2.SetItem("GEOMETRY3D_OFFSET", value2);
             }
         }

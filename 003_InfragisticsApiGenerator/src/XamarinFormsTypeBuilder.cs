@@ -1389,7 +1389,7 @@ namespace Infragistics.ApiGenerator
 
 				if (p.HasExplicitDefaultValue)
 				{
-					parameter = parameter.WithDefault(SF.EqualsValueClause((LiteralExpressionSyntax)this.Generator.SyntaxGenerator
+					parameter = parameter.WithDefault(SF.EqualsValueClause((ExpressionSyntax)this.Generator.SyntaxGenerator
 						.LiteralExpression(p.ExplicitDefaultValue)));
 				}
 

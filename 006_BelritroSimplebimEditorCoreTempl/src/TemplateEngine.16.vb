@@ -14,7 +14,7 @@ Partial Public Class TemplateEngine
     ''' Caches whether Double.TryParse accepts "1.1" under the current culture, so the check
     ''' runs on the first parse rather than on every call. Nothing means not yet tested.
     ''' </summary>
-    Private Shared VmoKO1YASw As Boolean?
+    Private Shared _dotIsDecimalSeparator As Boolean?
 
     ''' <summary>
     ''' Hands the table's in-scope rows, as a read-only collection, to the overload that works
@@ -206,12 +206,12 @@ Partial Public Class TemplateEngine
             result = defaultValue
         Else
             Dim parsedValue As Double
-            If Not VmoKO1YASw.HasValue Then
+            If Not _dotIsDecimalSeparator.HasValue Then
                 Dim testValue As Double
-                VmoKO1YASw = Double.TryParse("1.1", testValue)
+                _dotIsDecimalSeparator = Double.TryParse("1.1", testValue)
             End If
             ' Swaps every ',' or '.' to the separator the cached test found usable.
-            If VmoKO1YASw.GetValueOrDefault() Then
+            If _dotIsDecimalSeparator.GetValueOrDefault() Then
                 value = value.Replace(",", ".")
             Else
                 value = value.Replace(".", ",")

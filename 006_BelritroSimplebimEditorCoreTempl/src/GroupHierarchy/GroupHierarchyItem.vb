@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Editor.Core.Template
 Imports Belritro.Simplebim.Editor.Core.Template.TemplateItem
 
-Namespace Global.ofruYHCGmdfYvSuqjp
+Namespace Global.GroupHierarchy
 Friend Class GroupHierarchyItem
   Private _name As String
   Private _parentItem As GroupHierarchyItem

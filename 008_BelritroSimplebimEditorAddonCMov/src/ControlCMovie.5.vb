@@ -71,10 +71,10 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
                 Dim tsmiCol = CType(sender, ToolStripItem)
                 ' A non-string or missing Tag resets the choice without applying a new one.
                 If tsmiCol.Tag IsNot Nothing AndAlso TypeOf tsmiCol.Tag Is String Then
-                    GetMovieSettings().qnq10vKDuc(Nothing)
-                    SetStatusText(GetMovieSettings(), tsmiCol.Tag.ToString())
+                    GetMovieSettings().SetTaskDateProperties(Nothing)
+                    AddTaskDateProperty(GetMovieSettings(), tsmiCol.Tag.ToString())
                 Else
-                    GetMovieSettings().qnq10vKDuc(Nothing)
+                    GetMovieSettings().SetTaskDateProperties(Nothing)
                 End If
 
                 ' The data is cleared and re-imported so tasks are rebuilt with the new date
@@ -94,10 +94,10 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
             If sender IsNot Nothing AndAlso TypeOf sender Is ToolStripItem Then
                 Dim tsmiCol = CType(sender, ToolStripItem)
                 If tsmiCol.Tag IsNot Nothing AndAlso TypeOf tsmiCol.Tag Is String Then
-                    GetMovieSettings().YhE1J0ZYAS(Nothing)
-                    GetMovieSettings().D7Vtj8q6Z(tsmiCol.Tag.ToString())
+                    GetMovieSettings().SetSwimlaneDateProperties(Nothing)
+                    GetMovieSettings().AddSwimlaneDateProperty(tsmiCol.Tag.ToString())
                 Else
-                    GetMovieSettings().YhE1J0ZYAS(Nothing)
+                    GetMovieSettings().SetSwimlaneDateProperties(Nothing)
                 End If
 
                 Clear()
@@ -234,7 +234,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
         End Sub
 
         Private Sub ApplySelection(ByVal rows As RowViewCollection)
-            If GetMovieSettings().dEw1Kx4OSi() Then
+            If GetMovieSettings().SelectsRowsOnClick() Then
                 GetPlayer().SetRowViewSelection(rows)
             End If
         End Sub
@@ -243,7 +243,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
             ' Settings are only written while IsUpdating is True; the same guard applies to the
             ' other settings handlers below.
             If IsUpdating Then
-                GetMovieSettings().oiG1EHl7NJ(New Color?(ucpHighlight.Color))
+                GetMovieSettings().SetHighlightColor(New Color?(ucpHighlight.Color))
                 UpdateHighlightAppearance()
             End If
         End Sub
@@ -262,24 +262,24 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
 
         Private Sub OnCheckedChanged(sender As Object, e As EventArgs)
             If IsUpdating Then
-                GetMovieSettings().YWZ15Zn2hQ(DirectCast(GetHideObjectsControl(Me), UltraToggleEditorBase).Checked)
+                GetMovieSettings().SetHideOtherObjects(DirectCast(GetHideObjectsControl(Me), UltraToggleEditorBase).Checked)
             End If
         End Sub
 
         Private Sub OnRenderTimeChanged(sender As Object, e As EventArgs)
             If IsUpdating Then
-                GetMovieSettings().vKg1L2mDRA(New Integer?(CInt(uneRenderTime.Value)))
+                GetMovieSettings().SetDuration(New Integer?(CInt(uneRenderTime.Value)))
             End If
         End Sub
 
         Private Sub OnNumericValueChanged(sender As Object, e As EventArgs) Handles uneFrameRate.ValueChanged
             If IsUpdating Then
-                GetMovieSettings().WiN1rdYlND(New Integer?(CInt(uneFrameRate.Value)))
+                GetMovieSettings().SetFramesPerSecond(New Integer?(CInt(uneFrameRate.Value)))
             End If
         End Sub
 
         Private Sub UpdateTrackBarRange()
-            If GetMovieSettings() IsNot Nothing AndAlso GetMovieSettings().lHTNBTQR1() Then
+            If GetMovieSettings() IsNot Nothing AndAlso GetMovieSettings().IsTimelineSliderShown() Then
                 Dim range As DateTimeRange = utvMain.VisibleDateTimeRange
                 utbTimeline.MinValue = 0
                 ' The slider counts whole minutes of the visible range. Example: a 2-day range

@@ -68,7 +68,7 @@ Partial Public Class ControlCMovie
     ''' <summary>
     ''' Chooses the date property tasks start on.
     ''' </summary>
-    Private Shared Sub SetStatusText(settings As MovieControlSettings, sourceKey As String)
+    Private Shared Sub AddTaskDateProperty(settings As MovieControlSettings, sourceKey As String)
         settings.AddTag(sourceKey)
     End Sub
 

@@ -37,45 +37,45 @@ Partial Friend Class MovieControlSettings
         Return Not IsLocked()
     End Function
 
-    Friend Sub qnq10vKDuc(value As List(Of String))
+    Friend Sub SetTaskDateProperties(value As List(Of String))
         SetTags(value)
     End Sub
 
-    Friend Sub YhE1J0ZYAS(value As List(Of String))
+    Friend Sub SetSwimlaneDateProperties(value As List(Of String))
         SetLinks(value)
     End Sub
 
-    Friend Sub D7Vtj8q6Z(value As String)
+    Friend Sub AddSwimlaneDateProperty(value As String)
         AddLink(value)
     End Sub
 
     ''' <summary>
     ''' Clicking tasks or swimlanes selects their rows in the model.
     ''' </summary>
-    Friend Function dEw1Kx4OSi() As Boolean
+    Friend Function SelectsRowsOnClick() As Boolean
         Return IsHighlighted()
     End Function
 
-    Friend Sub oiG1EHl7NJ(value As Color?)
+    Friend Sub SetHighlightColor(value As Color?)
         SetColor(value)
     End Sub
 
-    Friend Sub YWZ15Zn2hQ(value As Boolean)
+    Friend Sub SetHideOtherObjects(value As Boolean)
         SetPinned(value)
     End Sub
 
-    Friend Sub vKg1L2mDRA(value As Integer?)
+    Friend Sub SetDuration(value As Integer?)
         SetStartFrame(value)
     End Sub
 
-    Friend Sub WiN1rdYlND(value As Integer?)
+    Friend Sub SetFramesPerSecond(value As Integer?)
         SetEndFrame(value)
     End Sub
 
     ''' <summary>
     ''' The timeline slider follows the visible range while it is shown.
     ''' </summary>
-    Friend Function lHTNBTQR1() As Boolean
+    Friend Function IsTimelineSliderShown() As Boolean
         Return GetPanelVisible()
     End Function
 

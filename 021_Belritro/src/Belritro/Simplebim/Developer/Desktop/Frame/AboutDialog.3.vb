@@ -8,8 +8,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         ''' <summary>
         ''' Assigned only in the constructor.
         ''' </summary>
-        Private mnP1oBCCg6 As ModuleLoader
-        Private DjR1Ply90r As PlatformExtension
+        Private _loader As ModuleLoader
+        Private _extension As PlatformExtension
 
         ''' <summary>
         ''' Friend, so only code in this assembly can open the dialog. Both arguments are stored as
@@ -19,8 +19,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ' The two fields below are still Nothing while InitializeComponent runs, so designer
             ' code and any handlers it triggers must not rely on them.
             Me.InitializeComponent()
-            Me.mnP1oBCCg6 = moduleLoader
-            Me.DjR1Ply90r = extension
+            Me._loader = moduleLoader
+            Me._extension = extension
         End Sub
 
     End Class 'of class

@@ -34,13 +34,13 @@ Partial Public Class AboutDialog
             Me.ulblLicenseType.Visible = False
         End If
 
-        If Not String.IsNullOrWhiteSpace(Me.DjR1Ply90r.Name) Then
-            Me.ulbl3rdPatryName.Text = Me.DjR1Ply90r.Name
-            If Not String.IsNullOrWhiteSpace(Me.DjR1Ply90r.Version) Then
-                Me.ulbl3rdPartyVersion.Text = Me.DjR1Ply90r.Version
+        If Not String.IsNullOrWhiteSpace(Me._extension.Name) Then
+            Me.ulbl3rdPatryName.Text = Me._extension.Name
+            If Not String.IsNullOrWhiteSpace(Me._extension.Version) Then
+                Me.ulbl3rdPartyVersion.Text = Me._extension.Version
             End If
-            If Me.DjR1Ply90r.Image IsNot Nothing Then
-                Me.pb3rdPartyLogo.Image = Me.DjR1Ply90r.Image
+            If Me._extension.Image IsNot Nothing Then
+                Me.pb3rdPartyLogo.Image = Me._extension.Image
             End If
         Else
             ' The header grows by the platform panel's height, so the dialog keeps its total
@@ -133,20 +133,20 @@ Partial Public Class AboutDialog
         'Load Datasources
         Try
             Me.UltraDataSource7.Rows.Clear()
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.CubifierInfoCollection(False), strCodeBase, Me.UltraDataSource7)
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.DecubifierInfoCollection(False), strCodeBase, Me.UltraDataSource7)
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.LayerInfoCollection(False), strCodeBase, Me.UltraDataSource7)
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.TemplateInfoCollection(False), strCodeBase, Me.UltraDataSource7)
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.PaletteInfoCollection(False), strCodeBase, Me.UltraDataSource7)
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.ModelViewInfoCollection(False), strCodeBase, Me.UltraDataSource7)
-            UpdateFromModuleInfoCollection(Me.mnP1oBCCg6.WorkspaceInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.CubifierInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.DecubifierInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.LayerInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.TemplateInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.PaletteInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.ModelViewInfoCollection(False), strCodeBase, Me.UltraDataSource7)
+            UpdateFromModuleInfoCollection(Me._loader.WorkspaceInfoCollection(False), strCodeBase, Me.UltraDataSource7)
         Catch lException As Exception
             AboutDialog_ExceptionOccured(SIMPLEBIM_TLP_EXCEPTION_PLATFORM_STAGE, String.Format(SIMPLEBIM_TLP_EXCEPTION_PLATFORM_FORMAT, lException.Message))
         End Try
 
         Try
             Me.UltraDataSource8.Rows.Clear()
-            UpdateModuleFromModuleInfoCollection(Me.mnP1oBCCg6.DesktopAddonInfoCollection(False), strCodeBase, Me.UltraDataSource8)
+            UpdateModuleFromModuleInfoCollection(Me._loader.DesktopAddonInfoCollection(False), strCodeBase, Me.UltraDataSource8)
         Catch lException As Exception
             AboutDialog_ExceptionOccured(SIMPLEBIM_TLP_EXCEPTION_MODULE_STAGE, String.Format(SIMPLEBIM_TLP_EXCEPTION_MODULE_FORMAT, lException.Message))
         End Try
@@ -250,10 +250,10 @@ Partial Public Class AboutDialog
 
             Dim moduleData_ChildDataRowCollection As UltraDataRowsCollection = moduleData_ParentDataRow.GetChildRows(SIMPLEBIM_TLP_MODULE_RELATIONSHIP)
 
-            Dim module_Info As IDesktopAddonModule = Me.mnP1oBCCg6.GetDesktopAddon(mod_Info.Guid)
+            Dim module_Info As IDesktopAddonModule = Me._loader.GetDesktopAddon(mod_Info.Guid)
             If module_Info.Modules IsNot Nothing Then
                 For Each lChildModuleGuid As Guid In module_Info.Modules
-                    Dim lChildModule As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleInfo = Me.mnP1oBCCg6.GetModuleInfo(lChildModuleGuid)
+                    Dim lChildModule As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleInfo = Me._loader.GetModuleInfo(lChildModuleGuid)
                     ' Child GUIDs that resolve to no module info are skipped without a row.
                     If (lChildModule IsNot Nothing) Then
 

@@ -8,20 +8,20 @@ Imports Belritro.Simplebim.Developer.Core
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame
 
-        Private Vu2FZIStxY As ApplicationFrame
-        Private yA1FT2qmib As FrameConfiguration
-        Private dlTFCo709f As BuiltInFunctions
-        Private hLDFrx3seY As FrameStateTracker
+        Private _applicationFrame As ApplicationFrame
+        Private _frameConfiguration As FrameConfiguration
+        Private _builtInFunctions As BuiltInFunctions
+        Private _frameStateTracker As FrameStateTracker
 
         Public Sub Dispose()
             ' Repeated calls return here, so helpers are disposed only once.
             If Me.IsDisposed Then
                 Return
             End If
-            Me.Vu2FZIStxY = Nothing
+            Me._applicationFrame = Nothing
             Me.ViewManager = Nothing
             Me.ToolManager = Nothing
-            Me.GbMFNHN0WW = Nothing
+            Me._moduleLoader = Nothing
             If Me.SessionManager IsNot Nothing Then
                 Me.SessionManager.Dispose()
                 Me.SessionManager = Nothing
@@ -30,12 +30,12 @@ Partial Public Class DockFrame
                 Me.CubeStateManager.Dispose()
                 Me.CubeStateManager = Nothing
             End If
-            Me.yA1FT2qmib = Nothing
+            Me._frameConfiguration = Nothing
             Me.ProjectManager = Nothing
-            Me.hLDFrx3seY = Nothing
-            If Me.dlTFCo709f IsNot Nothing Then
-                Me.dlTFCo709f.Dispose()
-                Me.dlTFCo709f = Nothing
+            Me._frameStateTracker = Nothing
+            If Me._builtInFunctions IsNot Nothing Then
+                Me._builtInFunctions.Dispose()
+                Me._builtInFunctions = Nothing
             End If
             Me.ReleaseComponents()
         End Sub

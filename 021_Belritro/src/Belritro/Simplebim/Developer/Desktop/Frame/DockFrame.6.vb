@@ -16,8 +16,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         '*
         '*******************************************************************************
 
-        Private GbMFNHN0WW As Developer.Desktop.Loader.ModuleLoader
-        Private pkKFsOx6wx As List(Of IDesktopAddonModule)
+        Private _moduleLoader As Developer.Desktop.Loader.ModuleLoader
+        Private _installedAddons As List(Of IDesktopAddonModule)
 
 #End Region
 
@@ -153,15 +153,15 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                     '
                     ' Unload all addon modules
                     '
-                    If Me.pkKFsOx6wx IsNot Nothing Then
+                    If Me._installedAddons IsNot Nothing Then
                         ' An exception from Unload ends this loop, so the remaining add-ons are
                         ' not unloaded and the list is not cleared.
-                        For Each addonModule As IDesktopAddonModule In Me.pkKFsOx6wx
+                        For Each addonModule As IDesktopAddonModule In Me._installedAddons
                             addonModule.Unload()
                         Next
                         ' Clearing the list means a later closing pass does not unload the same
                         ' add-ons twice.
-                        Me.pkKFsOx6wx = Nothing
+                        Me._installedAddons = Nothing
                     End If
 
                 End If
@@ -222,7 +222,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                         '
                         ' Check if cube is part of module
                         '
-                        If Me.GbMFNHN0WW.AddonModuleExist(sequence.ModuleGuid) = False Then
+                        If Me._moduleLoader.AddonModuleExist(sequence.ModuleGuid) = False Then
                             ' A sequence whose module is not loaded is logged and left unchanged.
                             WriteError(INFO_855.JPVlZq9Kvt(29886) & sequence.ModuleGuid.ToString)
                         Else
@@ -230,7 +230,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                             '
                             ' Get addon moduleinfo
                             '
-                            Dim moduleInfo As Developer.Core.Runtime.Loader.ModuleInfo = DirectCast(Me.GbMFNHN0WW.AddonModuleInfo(sequence.ModuleGuid), Developer.Core.Runtime.Loader.ModuleInfo)
+                            Dim moduleInfo As Developer.Core.Runtime.Loader.ModuleInfo = DirectCast(Me._moduleLoader.AddonModuleInfo(sequence.ModuleGuid), Developer.Core.Runtime.Loader.ModuleInfo)
 
                             '
                             ' update author, related datalists and revision
@@ -259,7 +259,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                             '
                             For Each cubifierId As Guid In sequence.CubifierIds
                                 ' Unknown cubifier ids are only logged; they stay in the sequence.
-                                If Me.GbMFNHN0WW.ExtensionExists(cubifierId) Then
+                                If Me._moduleLoader.ExtensionExists(cubifierId) Then
                                     Continue For
                                 End If
                                 WriteError(INFO_855.JPVlZq9Kvt(29994) & cubifierId.ToString)
@@ -296,7 +296,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             '
             ' LOOP all module info
             '
-            For Each moduleInfo As Developer.Core.Runtime.Loader.ModuleInfo In Me.GbMFNHN0WW.CubifierInfoCollection(False)
+            For Each moduleInfo As Developer.Core.Runtime.Loader.ModuleInfo In Me._moduleLoader.CubifierInfoCollection(False)
                 '
                 ' Loop on all module but seperator
                 '
@@ -368,14 +368,14 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             WriteMethodBegin(INFO_855.JPVlZq9Kvt(30302))
             Try
 
-                For Each moduleInfo As Developer.Desktop.Loader.ModuleInfo In GbMFNHN0WW.WorkspaceInfoCollection(False)
+                For Each moduleInfo As Developer.Desktop.Loader.ModuleInfo In _moduleLoader.WorkspaceInfoCollection(False)
                     WriteMethodBegin(String.Format(INFO_855.JPVlZq9Kvt(29838), moduleInfo.Author, moduleInfo.TypeGuid))
                     Try
 
                         '
                         ' Check the workspace is found and get it up layout asset or costume from addin
                         '
-                        Dim workspaceModule As Developer.Desktop.Workspace.IWorkspaceModule = DirectCast(Me.GbMFNHN0WW.WorkspaceModule(moduleInfo.TypeGuid), Developer.Desktop.Workspace.IWorkspaceModule)
+                        Dim workspaceModule As Developer.Desktop.Workspace.IWorkspaceModule = DirectCast(Me._moduleLoader.WorkspaceModule(moduleInfo.TypeGuid), Developer.Desktop.Workspace.IWorkspaceModule)
                         ' If the lookup gives Nothing, DirectCast gives Nothing too, and reading
                         ' Layout throws; the catch for this module logs it.
                         If workspaceModule.Layout Is Nothing Then
@@ -464,7 +464,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 ' Returning here keeps an empty guid from also being reported as not found.
                 Return
 
-            ElseIf Not Me.GbMFNHN0WW.WorkspaceExists(moduleGuid) Then
+            ElseIf Not Me._moduleLoader.WorkspaceExists(moduleGuid) Then
                 If isCanvas Then
                     WriteError(INFO_855.JPVlZq9Kvt(30798) & moduleGuid.ToString)
                 Else

@@ -4,7 +4,7 @@ Partial Friend Class PaletteInstanceBroker
 
 #Region "Fields"
 
-    Private u4i1HLWful As Object
+    Private _dockableGroupBottom As Object
 
 #End Region
 
@@ -106,9 +106,9 @@ Partial Friend Class PaletteInstanceBroker
         _bottomAreaPane = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedTop, ResourceStrings.StringTable.GetString(37432))
         _bottomAreaPane.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.HorizontalSplit
         _ultraDockManager.DockAreas.Add(_bottomAreaPane)
-        u4i1HLWful = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37458))
-        u4i1HLWful.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.HorizontalSplit
-        _bottomAreaPane.Panes.Add(u4i1HLWful)
+        _dockableGroupBottom = New Infragistics.Win.UltraWinDock.DockableGroupPane(ResourceStrings.StringTable.GetString(37458))
+        _dockableGroupBottom.ChildPaneStyle = Infragistics.Win.UltraWinDock.ChildPaneStyle.HorizontalSplit
+        _bottomAreaPane.Panes.Add(_dockableGroupBottom)
 
         _centerAreaPane = New Infragistics.Win.UltraWinDock.DockAreaPane(Infragistics.Win.UltraWinDock.DockedLocation.DockedLeft, ResourceStrings.StringTable.GetString(37486))
         _ultraDockManager.DockAreas.Add(_centerAreaPane)

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.ComponentModel
 
-Namespace LwHAilbKQ7anGmWu4W
+Namespace FrameResources
     
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "15.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _

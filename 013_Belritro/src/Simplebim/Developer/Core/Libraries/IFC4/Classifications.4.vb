@@ -11,7 +11,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         ''' the JIT and shows up under its own name in stack traces.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Private Shared Sub Et4tfdVH5(o As ClassificationBase, s As Cube)
+        Private Shared Sub AddClauseMajorCategories(o As ClassificationBase, s As Cube)
             ' The key's second part is repeated as the "Arbor" tag, so the tree key can be read
             ' from metadata without taking the predefined key apart.
             s.Classifications.Add(GetGroupCategoryPredefinedKey("CLAUSEMAJOR", "LAETATEAZURE"), "VENTILATIONVERTICALCHEMINEE", "VentilationVerticaleParConduitDeCheminee", DC.Identities.GetBsiIdentificationSource(s), o).Metadata.SetItem("Arbor", "LAETATEAZURE")

@@ -205,14 +205,14 @@ Friend Class ScanRule
         FillProperty(str, Mode, FirstMask)
     End Sub
 
-    Friend Property Mode As wXEHp9k88PGqYDawm5.ScanMode
+    Friend Property Mode As ScanMode
     Friend Property FirstMask As New List(Of Boolean)
 
     Friend Sub ParseSecondMask(str As String)
         FillProperty(str, SecondMode, SecondMask)
     End Sub
 
-    Friend Property SecondMode As wXEHp9k88PGqYDawm5.ScanMode
+    Friend Property SecondMode As ScanMode
     Friend Property SecondMask As New List(Of Boolean)
 
 
@@ -220,14 +220,14 @@ Friend Class ScanRule
     ''' "None" and "File" leave the mask untouched. Any other text means Image, with one flag per
     ''' character: "TFT" gives True, False, True, and an empty string gives Image with no flags.
     ''' </summary>
-    Private Sub FillProperty(str As String, ByRef modeValue As wXEHp9k88PGqYDawm5.ScanMode, mask As List(Of Boolean))
+    Private Sub FillProperty(str As String, ByRef modeValue As ScanMode, mask As List(Of Boolean))
         Select Case str
             Case "None"
-                modeValue = wXEHp9k88PGqYDawm5.ScanMode.None
+                modeValue = ScanMode.None
             Case "File"
-                modeValue = wXEHp9k88PGqYDawm5.ScanMode.File
+                modeValue = ScanMode.File
             Case Else
-                modeValue = wXEHp9k88PGqYDawm5.ScanMode.Image
+                modeValue = ScanMode.Image
                 For i = 0 To str.Length - 1
                     If str(i) = "T" Then
                         mask.Add(True)

@@ -1,4 +1,4 @@
-Namespace wXEHp9k88PGqYDawm5
+Namespace ScanRules
     ''' <summary>
     ''' How a ScanRule mask is read (ScanRule.FillProperty): not at all, by file, or one flag per
     ''' character.

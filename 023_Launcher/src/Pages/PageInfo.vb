@@ -1,4 +1,4 @@
-Namespace LyFaNRsJaMDFm3pqnL
+Namespace Pages
 Friend Class PageInfo
     Private _title As String
     Private _thumbnail As Image

@@ -3,7 +3,7 @@ Option Explicit On
 
 
 Imports Belritro.Simplebim.Developer.Desktop
-Namespace Global.s1o0W1OloOvIPaFobN
+Namespace Properties
 
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "15.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _

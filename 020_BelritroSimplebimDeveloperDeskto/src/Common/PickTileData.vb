@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 Imports Infragistics.Win.FormattedLinkLabel.FormattedLinkEditor
 Imports VKdpkpKZuJub2B2Z3B
 
-Namespace Global.M1FV4D8pysLBuXygxX
+Namespace Common
 
     ''' <summary>
     ''' Summary tile for picked data. It draws a label/value image sized from the measured text, or

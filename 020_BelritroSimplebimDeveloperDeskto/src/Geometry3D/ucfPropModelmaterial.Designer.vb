@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Desktop
-Namespace Global.TApmCer6YYyVlLehv9
+Namespace Geometry3D
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ucfPropModelmaterial
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,6 @@
 Imports Belritro.Simplebim.Developer.Desktop
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
-Namespace Global.TApmCer6YYyVlLehv9
+Namespace Geometry3D
 Friend Class ucfPropModelmaterial
 
     Private _OK As Boolean

@@ -116,7 +116,7 @@ Partial Public MustInherit Class palette3DBase
                     jvI5luJ0cgo5NAHsqcT(b3D, lid)
                     PklBQX4o4aEjfyd3BSD(DmqK8cNuYr, i, b3D)
                     If _showTitles Then
-                        xBb31rl0ZhtX4bsU9oE(PTPKRAOl8k(i), XhuPle4gh0p3puShfr8(b3D))
+                        xBb31rl0ZhtX4bsU9oE(_titleLabels(i), XhuPle4gh0p3puShfr8(b3D))
                         QrKYvRJay8AhRd3h80P(b3D, XhuPle4gh0p3puShfr8(b3D))
                     End If
                 ElseIf _bucketTypeTemp = BucketType.PROPERTYCONTAINER Then
@@ -145,10 +145,10 @@ Partial Public MustInherit Class palette3DBase
                     PklBQX4o4aEjfyd3BSD(DmqK8cNuYr, i, b3D)
                     If _showTitles Then
                         If QPnPJG4i9HMjN3bRS3w(b3D) Then
-                            xBb31rl0ZhtX4bsU9oE(PTPKRAOl8k(i), NB5KiDmcbF)
-                            QrKYvRJay8AhRd3h80P(b3D, NB5KiDmcbF)
+                            xBb31rl0ZhtX4bsU9oE(_titleLabels(i), _specialBucketTitle)
+                            QrKYvRJay8AhRd3h80P(b3D, _specialBucketTitle)
                         Else
-                            xBb31rl0ZhtX4bsU9oE(PTPKRAOl8k(i), NewText)
+                            xBb31rl0ZhtX4bsU9oE(_titleLabels(i), NewText)
                             QrKYvRJay8AhRd3h80P(b3D, NewText)
                         End If
                     End If
@@ -242,11 +242,11 @@ Partial Public MustInherit Class palette3DBase
                 End If
                 If _showLabels Then
                     lGA3RkQ5Fw()
-                    xBb31rl0ZhtX4bsU9oE(n2kKqYqR0M(i), YmEdTplU38wdX26i6HW(b3D))
+                    xBb31rl0ZhtX4bsU9oE(_subTitleLabels(i), YmEdTplU38wdX26i6HW(b3D))
                 End If
                 ' Container drops refresh every bucket's title and label here. They then return
                 ' early and skip the shared title refresh below.
-                DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, DirectCast(LTtaHkNHp1c0aDbE6IG(Me), I3DComponent), PTPKRAOl8k, n2kKqYqR0M, _defaultBucketName, NB5KiDmcbF, False)
+                DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, DirectCast(LTtaHkNHp1c0aDbE6IG(Me), I3DComponent), _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
                     XIC7YYBIQe(i)
                 End If

@@ -28,18 +28,18 @@ Partial Public MustInherit Class palette3DBase
     ''' Title text used in place of the typed text for property buckets in one branch at the end of
     ''' a drop; it is also passed to the bucket manager's Refresh.
     ''' </summary>
-    Private NB5KiDmcbF As String
+    Private _specialBucketTitle As String
 
     ''' <summary>
     ''' Title link labels keyed by bucket index. A lookup by a drop index with no entry throws, so
     ''' every index that can get a title needs a label here.
     ''' </summary>
-    Private PTPKRAOl8k As Dictionary(Of Integer, UltraFormattedLinkLabel)
+    Private _titleLabels As Dictionary(Of Integer, UltraFormattedLinkLabel)
 
     ''' <summary>
     ''' Label link labels keyed by bucket index, filled in the same way as the title labels.
     ''' </summary>
-    Private n2kKqYqR0M As Dictionary(Of Integer, UltraFormattedLinkLabel)
+    Private _subTitleLabels As Dictionary(Of Integer, UltraFormattedLinkLabel)
 
     ''' <summary>bucket manager</summary>
     Private DmqK8cNuYr As BucketManager

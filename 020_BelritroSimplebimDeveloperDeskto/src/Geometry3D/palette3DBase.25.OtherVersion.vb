@@ -86,9 +86,9 @@ Partial Public MustInherit Class palette3DBase
                     ' Colours and transparencies are reloaded from the model view before the
                     ' refresh. DeleteSubsequentBuckets skips that reload.
                     GetColorsAndTransparencysFromModelView()
-                    DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, PTPKRAOl8k, n2kKqYqR0M, _defaultBucketName, NB5KiDmcbF, False)
+                    DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 ElseIf metaItem.Key = "DeleteSubsequentBuckets" Then
-                    DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, PTPKRAOl8k, n2kKqYqR0M, _defaultBucketName, NB5KiDmcbF, False)
+                    DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 ElseIf metaItem.Key = "SetCamera" Then
                     TrySetCamera(Engine3D.CurrentCamera)
                 ElseIf metaItem.Key = "SetViewer" Then

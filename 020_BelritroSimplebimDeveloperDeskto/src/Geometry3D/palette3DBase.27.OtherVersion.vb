@@ -75,7 +75,7 @@ Partial Public MustInherit Class palette3DBase
 
             bucket = Nothing
 
-            Me.PTPKRAOl8k = New Dictionary(Of Integer, UltraFormattedLinkLabel)
+            Me._titleLabels = New Dictionary(Of Integer, UltraFormattedLinkLabel)
 
             For h1 = 0 To 9
 
@@ -135,7 +135,7 @@ Partial Public MustInherit Class palette3DBase
 
                 Me.Controls.Add(fullText)
                 ' Titles are keyed by bucket number 0 to 9.
-                Me.PTPKRAOl8k.Add(h1, fullText)
+                Me._titleLabels.Add(h1, fullText)
 
             Next
 
@@ -149,7 +149,7 @@ Partial Public MustInherit Class palette3DBase
 
             bucket = Nothing
 
-            Me.CoiKfTofvp = New Dictionary(Of Integer, UltraFormattedLinkLabel)
+            Me._symbolLabels = New Dictionary(Of Integer, UltraFormattedLinkLabel)
 
             ' Symbol labels get no Tag and no drag handlers, so they take no part in swapping
             ' titles.
@@ -183,7 +183,7 @@ Partial Public MustInherit Class palette3DBase
                 fullText.BringToFront()
 
                 Me.Controls.Add(fullText)
-                Me.CoiKfTofvp.Add(h1, fullText)
+                Me._symbolLabels.Add(h1, fullText)
 
             Next
 
@@ -277,14 +277,14 @@ Partial Public MustInherit Class palette3DBase
             initialDelay = Me.UltraToolTipManager1.InitialDelay
             autoPopDelay = Me.UltraToolTipManager1.AutoPopDelay
 
-            Me.x98LZyntAg.ToolTipTextStyle = ToolTipTextStyle.Formatted
-            Me.x98LZyntAg.ToolTipTextFormatted = String.Concat("Message: ", s)
-            Me.x98LZyntAg.ToolTipText = String.Empty
+            Me._messageToolTipInfo.ToolTipTextStyle = ToolTipTextStyle.Formatted
+            Me._messageToolTipInfo.ToolTipTextFormatted = String.Concat("Message: ", s)
+            Me._messageToolTipInfo.ToolTipText = String.Empty
 
             Me.UltraToolTipManager1.InitialDelay = 750
             Me.UltraToolTipManager1.AutoPopDelay = 0
 
-            Me.UltraToolTipManager1.SetUltraToolTip(Me, Me.x98LZyntAg)
+            Me.UltraToolTipManager1.SetUltraToolTip(Me, Me._messageToolTipInfo)
 
             size = Me.ClientSize
             availHeight = Me.AvailableHeight

@@ -13,11 +13,11 @@ Namespace Geometry3D
     Partial Public MustInherit Class palette3DBase
         Inherits UserControl
 
-        Private CoiKfTofvp As Dictionary(Of Integer, UltraFormattedLinkLabel)
+        Private _symbolLabels As Dictionary(Of Integer, UltraFormattedLinkLabel)
 
-        Private E8nK6B3n27 As Boolean
+        Private _titleLabelMouseMoved As Boolean
 
-        Private x98LZyntAg As UltraToolTipInfo
+        Private _messageToolTipInfo As UltraToolTipInfo
 
 #Region "reset priority"
 
@@ -34,7 +34,7 @@ Namespace Geometry3D
             Dim hh1 As Integer
             Dim ic As UltraFormattedLinkLabel
 
-            Me.n2kKqYqR0M = New Dictionary(Of Integer, UltraFormattedLinkLabel)
+            Me._subTitleLabels = New Dictionary(Of Integer, UltraFormattedLinkLabel)
 
             For hh1 = 0 To 9
 
@@ -55,7 +55,7 @@ Namespace Geometry3D
                 End With
 
                 Me.Controls.Add(ic)
-                Me.n2kKqYqR0M.Add(hh1, ic)
+                Me._subTitleLabels.Add(hh1, ic)
             Next
 
         End Sub
@@ -73,7 +73,7 @@ Namespace Geometry3D
 
             ' The flag is set by any mouse movement over a title and cleared on release, so a
             ' press after the pointer has moved starts a drag.
-            If Me.E8nK6B3n27 Then
+            If Me._titleLabelMouseMoved Then
                 If TypeOf sender Is UltraFormattedLinkLabel Then
                     formattedLinkLabel = CType(sender, UltraFormattedLinkLabel)
                     ' DoDragDrop does not return until the drag ends, so the flag is cleared only
@@ -81,7 +81,7 @@ Namespace Geometry3D
                     formattedLinkLabel.DoDragDrop(formattedLinkLabel, DragDropEffects.Link)
 
                     'clear dragging after the drag has started
-                    Me.E8nK6B3n27 = False
+                    Me._titleLabelMouseMoved = False
                 End If
             End If
 
@@ -90,13 +90,13 @@ Namespace Geometry3D
         Private Sub TitleLabel_MouseMove( _
                               ByVal sender As Object, _
                               ByVal e As MouseEventArgs)
-            Me.E8nK6B3n27 = True
+            Me._titleLabelMouseMoved = True
         End Sub
 
         Private Sub TitleLabel_MouseUp( _
                               ByVal sender As Object, _
                               ByVal e As MouseEventArgs)
-            Me.E8nK6B3n27 = False
+            Me._titleLabelMouseMoved = False
         End Sub
 
         Private Sub TitleLabel_DragOver(ByVal sender As Object, ByVal e As DragEventArgs)

@@ -34,7 +34,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' With the landing zone shown, this check ends the drop before the payload is read.
         If GntZV7lRZe6Ot6hLIor(DmqK8cNuYr) AndAlso _showLandingZone Then
-            QunKnFS1Rq = -1
+            _dragSourceID = -1
             Return
         End If
 
@@ -56,9 +56,9 @@ Partial Public MustInherit Class palette3DBase
         Else
             ksvc = getActorKeysFromDragDrop(dr)
             ' The source bucket is consulted only when the drag started from a bucket.
-            If QunKnFS1Rq >= 0 Then
+            If _dragSourceID >= 0 Then
                 myBucket3Di = Nothing
-                If DmqK8cNuYr.TryGetBucket(QunKnFS1Rq, myBucket3Di) Then
+                If DmqK8cNuYr.TryGetBucket(_dragSourceID, myBucket3Di) Then
                     EvadD54R61Ok9m6crTg(ksvc, LNp9eq4LZZ8CxRyPyML(myBucket3Di))
                 End If
             End If
@@ -67,7 +67,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' A payload with no rows, or no rows at all, ends the drop; no bucket is created for it.
         If datamodelviews Is Nothing OrElse LPErhDJZD6CsPnUGMax(datamodelviews) <= 0 Then
-            QunKnFS1Rq = -1
+            _dragSourceID = -1
             Return
         End If
 
@@ -75,12 +75,12 @@ Partial Public MustInherit Class palette3DBase
         i = yBs7ERtaqb(roaeWR4ExA9fB8bQgxl(e), wveypf4r454ts8tghBX(e))
 
         'dropped back on the bucket it was dragged from
-        If i = QunKnFS1Rq Then
+        If i = _dragSourceID Then
             If DmqK8cNuYr.TryGetBucket(i, b3D) Then
                 asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
                 hEanZYxw66CaSmpTpyO(b3D)
             End If
-            QunKnFS1Rq = -1
+            _dragSourceID = -1
             Return
         End If
 
@@ -88,7 +88,7 @@ Partial Public MustInherit Class palette3DBase
         ' Otherwise the drop is dropped.
         If Not DmqK8cNuYr.TryGetBucket(i, b3D) Then
             If Not _showStatusBarButtons Then
-                QunKnFS1Rq = -1
+                _dragSourceID = -1
                 Return
             End If
 
@@ -103,11 +103,11 @@ Partial Public MustInherit Class palette3DBase
                     NewObjecTextTemp = DirectCast(gZ49iE4ZDR6mKTnB4FD(Om4Tru4uQF5Q9iu8bxD(), v84T5x4eRYNrmCG3ph2(), UcOjwq4vdRW40Hdjrv2(dr), -1, -1), String)
                     ' An empty result from the prompt cancels the drop before any bucket exists.
                     If PDBexUNVukOgmAjEUnq(NewObjecTextTemp, String.Empty, False) = 0 Then
-                        QunKnFS1Rq = -1
+                        _dragSourceID = -1
                         Return
                     End If
                     If Not sGjFKOONoN(NewObjecTextTemp, lid) Then
-                        QunKnFS1Rq = -1
+                        _dragSourceID = -1
                         Return
                     End If
                     ' The bucket is created only after the classification resolved. This way it is
@@ -123,7 +123,7 @@ Partial Public MustInherit Class palette3DBase
                     prop = Nothing
                     NewText = String.Empty
                     If Not DmqK8cNuYr.TryGetParentCullingPropertyIdentity(prop) Then
-                        QunKnFS1Rq = -1
+                        _dragSourceID = -1
                         Return
                     End If
                     ' With this option set, the new property value starts empty instead of taking
@@ -136,7 +136,7 @@ Partial Public MustInherit Class palette3DBase
                     ' If this step fails or is cancelled, the drop ends before the property or
                     ' text is assigned.
                     If Not krK3bVtJjk(DirectCast(wdGV134MHmE40Rs6aEt(), String), DirectCast(cfmNLgxRr1e7ue8pYLc(H4ReY44TTyiqufKoFTR(), orTLi54D5DfgW0SFZ91(prop)), String), DirectCast(orTLi54D5DfgW0SFZ91(prop), String), value1, True, NewText) Then
-                        QunKnFS1Rq = -1
+                        _dragSourceID = -1
                         Return
                     End If
                     b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(DmqK8cNuYr, i), True)
@@ -162,10 +162,10 @@ Partial Public MustInherit Class palette3DBase
                 _property = Nothing
                 ' This stays Nothing when there is no source bucket, so the manager-level call
                 ' below is used instead of the source bucket.
-                DmqK8cNuYr.TryGetBucket(QunKnFS1Rq, _property)
+                DmqK8cNuYr.TryGetBucket(_dragSourceID, _property)
                 If VDL8Wj5AUbTPg2AuqFG(b3D) Then
                     If _property IsNot Nothing Then
-                        asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), QunKnFS1Rq)
+                        asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), _dragSourceID)
                         xSuVcq4QWsnwtJHlBI8(_property, dr)
                     Else
                         Dofl0l4BNM2FDSpjngF(DmqK8cNuYr, b3D, dr)
@@ -179,7 +179,7 @@ Partial Public MustInherit Class palette3DBase
                     End If
                 ElseIf QPnPJG4i9HMjN3bRS3w(b3D) Then
                     If _property IsNot Nothing Then
-                        asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), QunKnFS1Rq)
+                        asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), _dragSourceID)
                         xSuVcq4QWsnwtJHlBI8(_property, dr)
                     Else
                         Dofl0l4BNM2FDSpjngF(DmqK8cNuYr, b3D, dr)
@@ -197,7 +197,7 @@ Partial Public MustInherit Class palette3DBase
 
             Case BucketType.CLASSIFICATIONCONTAINER
                 _classification = Nothing
-                DmqK8cNuYr.TryGetBucket(QunKnFS1Rq, _classification)
+                DmqK8cNuYr.TryGetBucket(_dragSourceID, _classification)
                 If nmGrsm4yl7TIKt9hr9K(b3D) Then
                     swsxUm49G64Xx4P6Chh(ChF7Okwb3GA0Nhg57FK(Me), True)
                     ewnXfo4HqFaCAlBJ47V(aWV9Xt42Bon2Q7A5Vl3())
@@ -221,12 +221,12 @@ Partial Public MustInherit Class palette3DBase
 
             Case BucketType.CONTAINER
                 uniqueImage = Nothing
-                DmqK8cNuYr.TryGetBucket(QunKnFS1Rq, uniqueImage)
+                DmqK8cNuYr.TryGetBucket(_dragSourceID, uniqueImage)
                 asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
                 aphlwC43uYjVGyN5SYO(b3D, dr, True)
                 ' With a source bucket, the payload goes through that bucket. Without one, the
                 ' manager handles it only for unique buckets.
-                If QunKnFS1Rq >= 0 Then
+                If _dragSourceID >= 0 Then
                     If Not Myruf84b6wVlwDNfaKI(RTeSoI4FLwM7i1XeBpU(imUi004preopech5uQw())) Then
                         xSuVcq4QWsnwtJHlBI8(uniqueImage, dr)
                     End If
@@ -251,12 +251,12 @@ Partial Public MustInherit Class palette3DBase
                     XIC7YYBIQe(i)
                 End If
                 Sl8Yot4VcQpmklpleES(LTtaHkNHp1c0aDbE6IG(Me))
-                QunKnFS1Rq = -1
+                _dragSourceID = -1
                 Return
 
             ' Any other bucket type ignores the drop.
             Case Else
-                QunKnFS1Rq = -1
+                _dragSourceID = -1
                 Return
         End Select
 
@@ -269,7 +269,7 @@ Partial Public MustInherit Class palette3DBase
         If _showLabels Then
             lGA3RkQ5Fw()
         End If
-        QunKnFS1Rq = -1
+        _dragSourceID = -1
     End Sub
 
 End Class

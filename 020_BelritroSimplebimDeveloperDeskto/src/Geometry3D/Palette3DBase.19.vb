@@ -48,7 +48,7 @@ Partial Public MustInherit Class palette3DBase
     ''' Index of the bucket the drag started from, or -1 when there is none. Every exit from the
     ''' drop handler sets it back to -1 so the next drag starts clean.
     ''' </summary>
-    Private QunKnFS1Rq As Integer
+    Private _dragSourceID As Integer
 #End Region
 
 

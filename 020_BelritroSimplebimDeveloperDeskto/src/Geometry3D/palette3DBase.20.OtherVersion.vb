@@ -45,13 +45,13 @@ Partial Public MustInherit Class palette3DBase
 
         Dim RowViewList As New RowViewCollection()
 
-        ' If the mother rows cannot be resolved, the player keeps its old selection and DEGKepNFsT
+        ' If the mother rows cannot be resolved, the player keeps its old selection and _selectionSetFrom3D
         ' stays unchanged.
         If Not bucket.TryGetMotherRowsForSelected(RowViewList, pickedSelection) Then Return
 
         ' Set before the player call, so it is already True while the player handles the new
         ' selection.
-        DEGKepNFsT = True
+        _selectionSetFrom3D = True
 
         ' Throws InvalidCastException if the model player is not a SingleModelPlayer.
         DirectCast(GetModelPlayer(), SingleModelPlayer).SetRowViewSelection(GetPaletteType(), RowViewList)
@@ -90,14 +90,14 @@ Partial Public MustInherit Class palette3DBase
 
                 ' Cleared on every object drag and refilled only when peeling is enabled; it holds
                 ' selected keys plus highlighted keys, each key once.
-                PB7K2xr4ku.Clear()
+                _keysToPeel.Clear()
 
                 If ConfigurationObject.PeelingEnabled Then
                     For Each key As Integer In DirectCast(bucket.SelectedKeys, ActorKeyValueCollection)
-                        PB7K2xr4ku.Add(key)
+                        _keysToPeel.Add(key)
                     Next
                     For Each key As Integer In DirectCast(bucket.HighlightedKeys, ActorKeyValueCollection)
-                        If Not PB7K2xr4ku.Contains(key) Then PB7K2xr4ku.Add(key)
+                        If Not _keysToPeel.Contains(key) Then _keysToPeel.Add(key)
                     Next
                 End If
 
@@ -109,17 +109,17 @@ Partial Public MustInherit Class palette3DBase
                 If TypeOf pickedSelection Is PickSolver Then
                     If Not DirectCast(pickedSelection, PickSolver).IsEmpty Then
                         dragWrapper.Flags.Add("Peel")
-                        BhLKVyrE3k = True
+                        _isPeelDrag = True
                     End If
                 ElseIf pickedSelection.HasPicks Then
                     dragWrapper.Flags.Add("Peel")
-                    BhLKVyrE3k = True
+                    _isPeelDrag = True
                 End If
 
-                bKuK49OdKq = dragWrapper.Guid
+                _dragWrapperGuid = dragWrapper.Guid
                 ' Kept so peeling after the drop acts on the view the drag started in, even if
                 ' another view is pointed at by then.
-                QunKnFS1Rq = pointedSourceID
+                _dragSourceID = pointedSourceID
 
                 If ConfigurationObject.MouseModeValueGlobal = MouseModeType.Viewer Then
                     Engine3D.SetDragging(True)
@@ -141,7 +141,7 @@ Partial Public MustInherit Class palette3DBase
                 End If
 
                 ' Reset after every drag, whether or not it landed.
-                BhLKVyrE3k = False
+                _isPeelDrag = False
 
                 ' Restores the source view's selection and clears the highlight used for dragging,
                 ' then redraws that view.
@@ -155,18 +155,18 @@ Partial Public MustInherit Class palette3DBase
                 ' match here and falls to the next branch.
                 If ModifierKeys = Keys.Control OrElse ModifierKeys = Keys.ControlKey Then
                     If Not bucket.HasHighlightedObjects() Then Return
-                    Me.DoDragDrop(OBYL7tK3LP, DragDropEffects.Copy)
+                    Me.DoDragDrop(_tooltipDragText, DragDropEffects.Copy)
                     Return
                 ElseIf ModifierKeys = (Keys.Shift Or Keys.Control) OrElse
                        ModifierKeys = (Keys.Shift Or Keys.ControlKey) OrElse
                        ModifierKeys = (Keys.ShiftKey Or Keys.Control) OrElse
                        ModifierKeys = Keys.ControlKey Then
                     If Not bucket.HasHighlightedObjects() Then Return
-                    Me.DoDragDrop(OBYL7tK3LP, DragDropEffects.Copy)
+                    Me.DoDragDrop(_tooltipDragText, DragDropEffects.Copy)
                     Return
                 Else
                     If Not bucket.HasHighlightedObjects() Then Return
-                    Me.DoDragDrop(OBYL7tK3LP, DragDropEffects.Copy)
+                    Me.DoDragDrop(_tooltipDragText, DragDropEffects.Copy)
                 End If
 
             Case DragAndDropMode.Data
@@ -205,9 +205,9 @@ Partial Public MustInherit Class palette3DBase
 
         Dim sourceGuid As Guid = e.SourceGuid
 
-        ' Only drags started by startDragFrom3D in this palette peel; bKuK49OdKq holds that drag's
+        ' Only drags started by startDragFrom3D in this palette peel; _dragWrapperGuid holds that drag's
         ' Guid, so landing events from other drags are ignored.
-        If Not sourceGuid.Equals(bKuK49OdKq) Then Return
+        If Not sourceGuid.Equals(_dragWrapperGuid) Then Return
 
         ' A drop back onto this palette itself leaves the objects in the view.
         If e.IsTarget(DirectCast(Me, IPaletteModule)) Then Return
@@ -220,9 +220,9 @@ Partial Public MustInherit Class palette3DBase
         '  set selection on view.  '
         '--------------------------'
 
-        Engine3D.SetObjectSelection(QunKnFS1Rq)
+        Engine3D.SetObjectSelection(_dragSourceID)
 
-        If Not DmqK8cNuYr.TryGetBucket(QunKnFS1Rq, bucket) Then Return
+        If Not DmqK8cNuYr.TryGetBucket(_dragSourceID, bucket) Then Return
 
         '--------------------------'
         '  peel selected objects   '
@@ -230,9 +230,9 @@ Partial Public MustInherit Class palette3DBase
 
         bucket.ClearHighlight()
         bucket.SetPeelMode(True, True)
-        bucket.SetPeeledRows(PB7K2xr4ku, True)
+        bucket.SetPeeledRows(_keysToPeel, True)
 
-        Engine3D.RefreshView(QunKnFS1Rq)
+        Engine3D.RefreshView(_dragSourceID)
 
     End Sub
 
@@ -242,11 +242,11 @@ Partial Public MustInherit Class palette3DBase
 
         If Not ConfigurationObject.PeelingEnabled Then Return
 
-        Engine3D.SetObjectSelection(QunKnFS1Rq)
+        Engine3D.SetObjectSelection(_dragSourceID)
 
-        ' The selection is set even when no bucket is found for QunKnFS1Rq; then nothing is peeled
+        ' The selection is set even when no bucket is found for _dragSourceID; then nothing is peeled
         ' or redrawn.
-        If DmqK8cNuYr.TryGetBucket(QunKnFS1Rq, bucket) Then
+        If DmqK8cNuYr.TryGetBucket(_dragSourceID, bucket) Then
 
             '--------------------------'
             '  peel selected objects   '
@@ -254,9 +254,9 @@ Partial Public MustInherit Class palette3DBase
 
             bucket.ClearHighlight()
             bucket.SetPeelMode(True, True)
-            bucket.SetPeeledRows(PB7K2xr4ku, True)
+            bucket.SetPeeledRows(_keysToPeel, True)
 
-            Engine3D.RefreshView(QunKnFS1Rq)
+            Engine3D.RefreshView(_dragSourceID)
 
         End If
 

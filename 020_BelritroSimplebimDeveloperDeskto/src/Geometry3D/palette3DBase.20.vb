@@ -20,12 +20,12 @@ Partial Public MustInherit Class palette3DBase
 
 #Region " Root Object "
 
-    Private DEGKepNFsT As Boolean
-    Private bKuK49OdKq As Guid
-    Private PB7K2xr4ku As ActorKeyValueCollection
-    Private BhLKVyrE3k As Boolean
+    Private _selectionSetFrom3D As Boolean
+    Private _dragWrapperGuid As Guid
+    Private _keysToPeel As ActorKeyValueCollection
+    Private _isPeelDrag As Boolean
     Private asCLF8dnPA As RowView
-    Private OBYL7tK3LP As String
+    Private _tooltipDragText As String
 
 #End Region
 

@@ -18,7 +18,7 @@ Namespace Geometry3D
         Private xZ2LkVciNs As palette3DBase.Renderer
 
         Private zLpLyx4PLt As Boolean
-        Private tJpLBwvnmC As String
+        Private _setCamera2Value As String
 
         Private ePgLU0akNV As Stopwatch
 

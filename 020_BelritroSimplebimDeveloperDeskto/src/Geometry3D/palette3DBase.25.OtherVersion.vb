@@ -21,13 +21,13 @@ Partial Public MustInherit Class palette3DBase
         ''' </summary>
         Private Sub singleModelPlayer_OnNotification(ByVal sender As SingleModelPlayer, ByVal e As MessageEventArgs)
             Dim ShowModel As Boolean = True
-            ' Before the model is ready the whole batch is dropped. HH9Lf6mnrl is not touched and
+            ' Before the model is ready the whole batch is dropped. _isApplyingNotification is not touched and
             ' there is no refresh.
             If Not ModelReady Then Exit Sub
             Dim metaCollection As MetadataCollection = e.Metadata
-            ' HH9Lf6mnrl stays True while the batch runs. Every early Exit Sub below sets it back
+            ' _isApplyingNotification stays True while the batch runs. Every early Exit Sub below sets it back
             ' to False first.
-            HH9Lf6mnrl = True
+            _isApplyingNotification = True
             For Each metaItem In metaCollection.Items
                 If metaItem.Key = "ZoomSelection" Then
                     If metaItem.Value = "Revert To Normal" Then
@@ -132,9 +132,9 @@ Partial Public MustInherit Class palette3DBase
                 ElseIf metaItem.Key = "SetCamera2" Then
                     ShowModel = False
                     If Not String.IsNullOrEmpty(metaItem.Value) Then
-                        tJpLBwvnmC = metaItem.Value
+                        _setCamera2Value = metaItem.Value
                     Else
-                        tJpLBwvnmC = String.Empty
+                        _setCamera2Value = String.Empty
                     End If
                 ElseIf metaItem.Key = "SetCamera3" Then
                     Dim sValues() As String = Nothing
@@ -170,7 +170,7 @@ Partial Public MustInherit Class palette3DBase
                     ' Exiting here skips every remaining message in the batch as well as the final
                     ' refresh.
                     If Engine3D Is Nothing Then
-                        HH9Lf6mnrl = False
+                        _isApplyingNotification = False
                         Exit Sub
                     End If
                     If Not String.IsNullOrEmpty(metaItem.Value) Then
@@ -190,13 +190,13 @@ Partial Public MustInherit Class palette3DBase
                     End If
                 ElseIf metaItem.Key = "hideSelected" Then
                     If Engine3D Is Nothing Then
-                        HH9Lf6mnrl = False
+                        _isApplyingNotification = False
                         Exit Sub
                     End If
                     HideSelected(Engine3D)
                 ElseIf metaItem.Key = "isolateSelected" Then
                     If Engine3D Is Nothing Then
-                        HH9Lf6mnrl = False
+                        _isApplyingNotification = False
                         Exit Sub
                     End If
                     Dim MatrixValues() As String = Nothing
@@ -216,13 +216,13 @@ Partial Public MustInherit Class palette3DBase
                     End If
                 ElseIf metaItem.Key = "clearSelection" Then
                     If Engine3D Is Nothing Then
-                        HH9Lf6mnrl = False
+                        _isApplyingNotification = False
                         Exit Sub
                     End If
                     ClearSelectionTransformation(Engine3D)
                 ElseIf metaItem.Key = "toggleNavigator" Then
                     If Engine3D Is Nothing Then
-                        HH9Lf6mnrl = False
+                        _isApplyingNotification = False
                         Exit Sub
                     End If
                     ToggleNavigatorControl(Engine3D)
@@ -241,7 +241,7 @@ Partial Public MustInherit Class palette3DBase
                                     ' viewports. Going to one, or adding viewports, never asks.
                                     ' Answering No abandons the rest of the batch and the refresh.
                                     If value > 1 AndAlso value < _numberOfViewports AndAlso ShowQuestion(My.Resources.ChangingConfiguration, My.Resources.simpleBIMTools, ParentForm) = DialogResult.No Then
-                                        HH9Lf6mnrl = False
+                                        _isApplyingNotification = False
                                         Exit Sub
                                     End If
 
@@ -360,7 +360,7 @@ Partial Public MustInherit Class palette3DBase
                 End If
             Next
 
-            HH9Lf6mnrl = False
+            _isApplyingNotification = False
 
             ' The refresh happens only when no message suppressed it and an engine exists.
             If ShowModel Then

@@ -17,7 +17,7 @@ Namespace Geometry3D
         Inherits UserControl
         Implements IWithRibbonTab, IWithModuleConfiguration
 
-        Private HH9Lf6mnrl As Boolean
+        Private _isApplyingNotification As Boolean
         Private i7fJEbfyxY As Integer
         Private fCbJDG02s6 As Integer
 

@@ -175,9 +175,9 @@ Partial Public MustInherit Class palette3DBase
             ' The toggle starts from the Fly value resolved above. When fly is fixed, that value
             ' still applies but cannot be changed from the ribbon.
             If Not flyFixed Then
-                e7FLtNPvtA = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(26952), cK5kSWml50aP8QJeA7L(), oTCR8Xm4pdfEtuXVqT8(), RibbonButtonSize.Large, FA2JSFm5teihHwlYcOI(), qRHYrMmUUX7PLNPNpEv(), Fly, RCMjJFm0sG0be93Tm92())
-                lG05hNmaJXqumhdF74h(e7FLtNPvtA, True)
-                GZphgQncaxfu2fV2h04(group).Add(e7FLtNPvtA)
+                _flyToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(26952), cK5kSWml50aP8QJeA7L(), oTCR8Xm4pdfEtuXVqT8(), RibbonButtonSize.Large, FA2JSFm5teihHwlYcOI(), qRHYrMmUUX7PLNPNpEv(), Fly, RCMjJFm0sG0be93Tm92())
+                lG05hNmaJXqumhdF74h(_flyToggleButton, True)
+                GZphgQncaxfu2fV2h04(group).Add(_flyToggleButton)
             End If
 
             ' The initial pressed state is whether the mouse mode is Viewer.

@@ -12,7 +12,7 @@ Namespace Geometry3D
 
 #Region " VARIABLES & CONSTANTS "
 
-        Private qxBLTTU0Co As Boolean
+        Private _turningOffClippingPlaneButton As Boolean
 
 #End Region
 
@@ -108,10 +108,10 @@ Namespace Geometry3D
             SaveClippingPlanesToViewportConfiguration(ClippingPlanes)
             Call bucketManager.Reset()
 
-            ' qxBLTTU0Co is raised just before this call and lowered right after it.
-            qxBLTTU0Co = True
+            ' _turningOffClippingPlaneButton is raised just before this call and lowered right after it.
+            _turningOffClippingPlaneButton = True
             TurnOffClippingPlaneButton(enable)
-            qxBLTTU0Co = False
+            _turningOffClippingPlaneButton = False
 
         End Sub
 #End Region

@@ -11,7 +11,7 @@ Partial Public MustInherit Class palette3DBase
     Inherits UserControl
     Implements IWithRibbonTab, IWithModuleConfiguration
 
-    Private e7FLtNPvtA As RibbonToggleButton
+    Private _flyToggleButton As RibbonToggleButton
 
 
     ''' <summary>
@@ -146,7 +146,7 @@ Partial Public MustInherit Class palette3DBase
             If config.Contains("Default camera configuration") Then
                 config.Remove("Default camera configuration") : config.Add("Default camera configuration", "Default WSV settings")
             End If
-            e7FLtNPvtA.IsOn = True
+            _flyToggleButton.IsOn = True
             Return True
         Else
             Return False

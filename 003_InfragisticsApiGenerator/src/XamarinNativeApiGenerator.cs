@@ -59,8 +59,8 @@ namespace Infragistics.ApiGenerator
                 var fontInfo = AttributeInfo.GetWidgetFontInfo(symbol);
                 if (fontInfo != null && symbol.Type.Equals(this.FontInfoType))
                 {
-                    ExpressionSyntax defaultFontSizeExpression = CreateLiteral(fontInfo.Item3);
-                    ExpressionSyntax defaultFontFamilyExpression = CreateLiteral(fontInfo.Item4);
+                    ExpressionSyntax defaultFontFamilyExpression = CreateLiteral(fontInfo.Item3);
+                    ExpressionSyntax defaultFontSizeExpression = CreateLiteral(fontInfo.Item4);
                     ExpressionSyntax defaultFontStyleExpression = GeneratorUtilities.GetDefaultStyle(fontInfo.Item5, fontInfo.Item6,
                                                                                                      this.SplitFontStyleNone, 
                                                                                                      this.SplitFontStyleBold, 
@@ -72,12 +72,12 @@ namespace Infragistics.ApiGenerator
                     string assemblyPrefix = substitutions != null ? string.Format(fontInfo.Item2, substitutions) : fontInfo.Item2;
 
                     return this.CreateSplitItemsFromWidgetFont(symbol, fontInfo.Item1, assemblyPrefix,
-                                                               defaultFontSizeExpression, defaultFontFamilyExpression, defaultFontStyleExpression,
+                                                               defaultFontFamilyExpression, defaultFontSizeExpression, defaultFontStyleExpression,
                                                                SplitPropertyUtilities.WithDefaultValues(
                                                                     SplitPropertyUtilities.WithDefaultValues(
                                                                         SplitPropertyUtilities.WithDefaultValues(this._fontPropertyItems, 
-                                                                                                                 this.SplitFontFamilyPropertySuffix, defaultFontSizeExpression),
-                                                                        this.SplitFontSizePropertySuffix, fontInfo.Item4 == null ? null : defaultFontFamilyExpression),
+                                                                                                                 this.SplitFontFamilyPropertySuffix, defaultFontFamilyExpression),
+                                                                        this.SplitFontSizePropertySuffix, fontInfo.Item4 == null ? null : defaultFontSizeExpression),
                                                                    this.SplitFontStylePropertySuffix, defaultFontStyleExpression));
 
                 }

@@ -66,12 +66,12 @@ namespace Infragistics.ApiGenerator
                                                                                                      this.SplitFontStyleBold, 
                                                                                                      this.SplitFontStyleItalic, 
                                                                                                      this.SplitFontStyleBoldItalic);
-                    // Substitutions fill the {0}, {1}… placeholders in the declared prefix. For
-                    // example, "{0}.Controls" with ["Foo"] gives "Foo.Controls". When
-                    // substitutions is null, the prefix is used unchanged.
-                    string assemblyPrefix = substitutions != null ? string.Format(fontInfo.Item2, substitutions) : fontInfo.Item2;
+                    // Substitutions fill the {0}, {1}… placeholders in the declared description. For
+                    // example, "Font for {0}" with ["title"] gives "Font for title". When
+                    // substitutions is null, the description is used unchanged.
+                    string description = substitutions != null ? string.Format(fontInfo.Item2, substitutions) : fontInfo.Item2;
 
-                    return this.CreateSplitItemsFromWidgetFont(symbol, fontInfo.Item1, assemblyPrefix,
+                    return this.CreateSplitItemsFromWidgetFont(symbol, fontInfo.Item1, description,
                                                                defaultFontFamilyExpression, defaultFontSizeExpression, defaultFontStyleExpression,
                                                                SplitPropertyUtilities.WithDefaultValues(
                                                                     SplitPropertyUtilities.WithDefaultValues(

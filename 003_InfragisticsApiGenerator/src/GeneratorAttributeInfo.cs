@@ -196,8 +196,8 @@ namespace Infragistics.ApiGenerator
 
         /// <summary>
         /// The font info is inherited through the containing type, its base types and the assembly.
-        /// The tuple holds the size, style and name property names, the point size, and the
-        /// underline and italic defaults.
+        /// The tuple holds the split property name prefix, the description, the default font
+        /// family, the point size, and the bold and italic defaults.
         /// </summary>
         internal Tuple<string, string, string, double?, Boolean, Boolean> GetWidgetFontInfo(IPropertySymbol symbol)
         {
@@ -210,12 +210,12 @@ namespace Infragistics.ApiGenerator
             if (fontAttrib == null)
                 return null;
 
-            string sizePropertyName = fontAttrib.ConstructorArguments[0].GetString();
-            string stylePropertyName = fontAttrib.ConstructorArguments[1].GetString();
-            string namePropertyName = fontAttrib.ConstructorArguments[2].GetString();
+            string propertyNamePrefix = fontAttrib.ConstructorArguments[0].GetString();
+            string description = fontAttrib.ConstructorArguments[1].GetString();
+            string defaultFontFamily = fontAttrib.ConstructorArguments[2].GetString();
             double? sizeInPoints = fontAttrib.ConstructorArguments[3].GetDouble();
             // A missing or non-bool argument is treated as false.
-            bool underlineDefault = fontAttrib.ConstructorArguments[4].GetBool() ?? false;
+            bool boldDefault = fontAttrib.ConstructorArguments[4].GetBool() ?? false;
             bool italicDefault = fontAttrib.ConstructorArguments[5].GetBool() ?? false;
 
             // A negative size means no default point size. For example, -1 becomes null, while 0
@@ -224,7 +224,7 @@ namespace Infragistics.ApiGenerator
                 sizeInPoints = null;
 
             return Tuple.Create(
-                sizePropertyName, stylePropertyName, namePropertyName, sizeInPoints, underlineDefault, italicDefault);
+                propertyNamePrefix, description, defaultFontFamily, sizeInPoints, boldDefault, italicDefault);
         }
 
         internal bool HasMainWidgetAttribute(ISymbol symbol)

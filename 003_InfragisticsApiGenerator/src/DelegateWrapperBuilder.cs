@@ -290,10 +290,10 @@ namespace Infragistics.ApiGenerator
                 return null;
             }
 
-            // The cast through object relies on NeedsPropertyWrapper having confirmed a delegate,
+            // The cast relies on NeedsPropertyWrapper having confirmed a delegate,
             // which is always a named type.
             var wrapperType = GeneratorUtilities.GetNamedType(
-                GetPropertyWrapperClassName((INamedTypeSymbol)(object)propertyType.TypeSymbol),
+                GetPropertyWrapperClassName((INamedTypeSymbol)propertyType.TypeSymbol),
                 typeBuilder.DefaultNamespace);
 
             // For example, a property renamed "ItemClick" gets the field "_itemClickAdapter".

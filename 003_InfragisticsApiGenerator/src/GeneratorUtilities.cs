@@ -2263,7 +2263,7 @@ namespace Infragistics.ApiGenerator
 						}
 						else
 						{
-							newTriviaList = newTriviaList = SyntaxFactory.TriviaList(Enumerable.Skip(newTriviaList, i).ToArray());
+							newTriviaList = SyntaxFactory.TriviaList(Enumerable.Skip(newTriviaList, i).ToArray());
 						}
 					}
 					break;

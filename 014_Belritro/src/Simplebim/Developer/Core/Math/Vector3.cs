@@ -73,7 +73,7 @@ namespace Belritro.Simplebim.Developer.Core.Math
         public float Length()
         {
             // The square root is taken in double and narrowed back to float.
-            return (float)System.Math.Sqrt((float)__x * (float)__x + (float)__y * (float)__y + (float)__z * (float)__z);
+            return (float)System.Math.Sqrt(__x * __x + __y * __y + __z * __z);
         }
 
         public Vector3 Norm()

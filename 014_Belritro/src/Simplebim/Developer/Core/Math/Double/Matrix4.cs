@@ -130,10 +130,10 @@ namespace Belritro.Simplebim.Developer.Core.Math.Double
 			// Gram-Schmidt keeps the direction of column 0 and removes its part from column 1.
 			// Column 2 is rebuilt as their cross product, so the result is always right-handed.
 			// Translation and row 3 are left unchanged.
-			var s = (Vector3)Col(0).Norm();
+			var s = Col(0).Norm();
 			var u = Col(1);
-			var f = (Vector3)(u - s * u.Dot(s)).Norm();
-			var ov = (Vector3)s.Cross(f).Norm();
+			var f = (u - s * u.Dot(s)).Norm();
+			var ov = s.Cross(f).Norm();
 
 			_m[0] = s.mX;
 			_m[1] = s.mY;

@@ -22,14 +22,13 @@ namespace Belritro.simplebim.Developer.Core.Libraries.DC
         /// </summary>
         public static void SetGeometry3DOffsetValue(MetadataCollection items, Vector3 value)
         {
-            MetadataCollection items2 = items;
-            if (items2 != null)
+            if (items != null)
             {
                 // "F8" adds no group separators (1234.5 becomes "1234.50000000"), so values of
                 // 1000 or more yield no extra commas and the stored text splits into
                 // exactly three parts.
                 string value2 = string.Format("{0} , {1} , {2}", value.mX.ToString("F8", CultureInfo.InvariantCulture), value.mY.ToString("F8", CultureInfo.InvariantCulture), value.mZ.ToString("F8", CultureInfo.InvariantCulture));
-                items2.SetItem("GEOMETRY3D_OFFSET", value2);
+                items.SetItem("GEOMETRY3D_OFFSET", value2);
             }
         }
 

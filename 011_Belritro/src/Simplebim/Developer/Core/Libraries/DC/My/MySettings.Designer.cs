@@ -10,7 +10,7 @@ namespace Belritro.simplebim.Developer.Core.Libraries.DC.My
     [GeneratedCode("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "15.0.0.0")]
     internal sealed partial class MySettings : ApplicationSettingsBase
     {
-        private static MySettings defaultInstance = (MySettings)Synchronized((SettingsBase)new MySettings());
+        private static MySettings defaultInstance = (MySettings)Synchronized(new MySettings());
 
         public static MySettings Default
         {

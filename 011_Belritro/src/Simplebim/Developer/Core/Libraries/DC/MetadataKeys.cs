@@ -27,8 +27,8 @@ namespace Belritro.simplebim.Developer.Core.Libraries.DC
                 // "F8" adds no group separators (1234.5 becomes "1234.50000000"), so values of
                 // 1000 or more yield no extra commas and the stored text splits into
                 // exactly three parts.
-                string value2 = string.Format("{0} , {1} , {2}", value.mX.ToString("F8", CultureInfo.InvariantCulture), value.mY.ToString("F8", CultureInfo.InvariantCulture), value.mZ.ToString("F8", CultureInfo.InvariantCulture));
-                items.SetItem("GEOMETRY3D_OFFSET", value2);
+                string offsetText = string.Format("{0} , {1} , {2}", value.mX.ToString("F8", CultureInfo.InvariantCulture), value.mY.ToString("F8", CultureInfo.InvariantCulture), value.mZ.ToString("F8", CultureInfo.InvariantCulture));
+                items.SetItem("GEOMETRY3D_OFFSET", offsetText);
             }
         }
 
@@ -47,8 +47,8 @@ namespace Belritro.simplebim.Developer.Core.Libraries.DC
                 }
                 else
                 {
-                    string value2 = string.Empty;
-                    if (!items.TryGetValue("GEOMETRY3D_OFFSET", ref value2))
+                    string offsetText = string.Empty;
+                    if (!items.TryGetValue("GEOMETRY3D_OFFSET", ref offsetText))
                     {
                         result = false;
                     }
@@ -56,32 +56,32 @@ namespace Belritro.simplebim.Developer.Core.Libraries.DC
                     {
                         // Splitting on ',' must give at least three parts; fewer makes the array
                         // index throw, which the catch reports, while extra parts are ignored.
-                        string[] array = value2.Split(',');
-                        double num = 0.0;
-                        if (!Application.TryGetDoubleFromString(array[0], ref num))
+                        string[] offsetParts = offsetText.Split(',');
+                        double offsetX = 0.0;
+                        if (!Application.TryGetDoubleFromString(offsetParts[0], ref offsetX))
                         {
-                            Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", value2));
+                            Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", offsetText));
                             result = false;
                         }
                         else
                         {
-                            double num2 = 0.0;
-                            if (!Application.TryGetDoubleFromString(array[1], ref num2))
+                            double offsetY = 0.0;
+                            if (!Application.TryGetDoubleFromString(offsetParts[1], ref offsetY))
                             {
-                                Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", value2));
+                                Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", offsetText));
                                 result = false;
                             }
                             else
                             {
-                                double num3 = 0.0;
-                                if (!Application.TryGetDoubleFromString(array[2], ref num3))
+                                double offsetZ = 0.0;
+                                if (!Application.TryGetDoubleFromString(offsetParts[2], ref offsetZ))
                                 {
-                                    Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", value2));
+                                    Application.ReportError(string.Format("WrongFormat in GeometryOffsetMapping in textfile \"{0}\". ", offsetText));
                                     result = false;
                                 }
                                 else
                                 {
-                                    value = new Vector3(num, num2, num3);
+                                    value = new Vector3(offsetX, offsetY, offsetZ);
                                     result = true;
                                 }
                             }

@@ -77,7 +77,7 @@ Public Class PaletteTests
     ' offers: DateTime, Min), dragged onto the timeline, is taken as a link (the drop makes its
     ' tasks). The drop itself stops before any task is made: UltraTimelineView.OwnerFromPoint reads
     ' the owners through the data member KeyLookup.GetString(2454), a hidden string whose stand-in
-    ' text names no member of CalendarData (see /work/notes/008-notes.md, Session 3).
+    ' text names no member of CalendarData.
     <Fact>
     Public Sub TimelineTakesAGroupOfDatedRowsFromTheModelView()
         Dim loader As Loader.ModuleLoader = Nothing

@@ -279,9 +279,9 @@ namespace Infragistics.ApiGenerator
 			{
 				// The gesture events are declared on UltraControlBase, so its symbol must be
 				// resolvable in the compilation being processed.
-				var derivedTypeSymbol = Generator.Compilation.GetTypeByMetadataName("Infragistics.Win.UltraControlBase");
+				var ultraControlBaseSymbol = Generator.Compilation.GetTypeByMetadataName("Infragistics.Win.UltraControlBase");
 
-				if ( null == derivedTypeSymbol )
+				if ( null == ultraControlBaseSymbol )
 				{
 					Generator.LogError( "Unable to obtain a symbol for the UltraControlBase type. The containing assembly may not be referenced by the project being processed." );
 					return;
@@ -289,21 +289,21 @@ namespace Infragistics.ApiGenerator
 
 				if (generatePathGestureHandling)
 				{
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "MouseEnterElement", 0, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "MouseLeaveElement", 0, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "MouseEnterElement", 0, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "MouseLeaveElement", 0, symbol );
 				}
 
 				if (generateGestures)
 				{
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "GestureQueryStatus", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "GestureStarting", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "PanGesture", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "ZoomGesture", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "RotateGesture", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "PressAndTapGesture", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "TwoFingerTapGesture", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "PressAndHoldGesture", 10, symbol );
-					AddBaseClassEventManagerMembers( derivedTypeSymbol, definition, includeInternalModifier, "GestureCompleted", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "GestureQueryStatus", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "GestureStarting", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "PanGesture", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "ZoomGesture", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "RotateGesture", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "PressAndTapGesture", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "TwoFingerTapGesture", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "PressAndHoldGesture", 10, symbol );
+					AddBaseClassEventManagerMembers( ultraControlBaseSymbol, definition, includeInternalModifier, "GestureCompleted", 10, symbol );
 				}
 			}
 		}

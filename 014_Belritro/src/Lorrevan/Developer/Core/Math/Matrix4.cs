@@ -11,7 +11,7 @@ namespace Belritro.Simplebim.Developer.Core.Math
         {
             // Example: Deg2rad(180) is 3.1415927. The float constant matches Math.PI to float
             // precision.
-            return x * 3.1415927f / 180f;
+            return x * Constants.MathConstants.Pi / 180f;
         }
 
         // to convert radians to degrees
@@ -19,7 +19,7 @@ namespace Belritro.Simplebim.Developer.Core.Math
         public static float Rad2deg(float x)
         {
             // Example: Rad2deg(3.1415927f) is 180.
-            return x * 180f / 3.1415927f;
+            return x * 180f / Constants.MathConstants.Pi;
         }
 
         #region Constructors

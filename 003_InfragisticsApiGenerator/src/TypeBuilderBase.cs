@@ -390,7 +390,7 @@ namespace Infragistics.ApiGenerator
 			{
 				// we don't want to update the documentation comment 
 				// on the leading trivia for a split property
-				newPropertyNode = (PropertyDeclarationSyntax)Generator.WithDocumentCommentAndAttributes( originalSymbol,
+				newPropertyNode = Generator.WithDocumentCommentAndAttributes( originalSymbol,
 					 newPropertyNode );
 			}
 			else if ( splitPropertyDocComment != null )

@@ -187,7 +187,7 @@ namespace Infragistics.ApiGenerator
                     foreach (var name in props)
                     {
                         statements.Add(SyntaxFactory.ExpressionStatement(SyntaxFactory.InvocationExpression(
-                            (ExpressionSyntax)GeneratorUtilities.CreateThisOrBaseMemberAccess("NotifyPropChange", true),
+                            GeneratorUtilities.CreateThisOrBaseMemberAccess("NotifyPropChange", true),
                                 SyntaxFactory.MemberAccessExpression(SyntaxKind.SimpleMemberAccessExpression, enumIdentifier, SyntaxFactory.IdentifierName(name))
                                 .ToArgumentList())));
                     }

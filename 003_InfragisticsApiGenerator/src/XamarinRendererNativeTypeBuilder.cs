@@ -108,7 +108,7 @@ namespace Infragistics.ApiGenerator
         protected static ExpressionStatementSyntax CreateFactoryCreateMethod(ApiGenerator generator, INamedTypeSymbol symbol, string tableName, TypeSyntax keyType, TypeSyntax typeToCreate, ArgumentListSyntax constructorArgs, ParameterListSyntax funcParameters)
         {
             return ExpressionStatement(
-                (ExpressionSyntax)GeneratorUtilities.CreateInvocationExpression(
+                GeneratorUtilities.CreateInvocationExpression(
                     GeneratorUtilities.CreateSimpleMemberAccess(
                         GeneratorUtilities.CreateSimpleMemberAccess(PclTypeBuilder.GetExternalObjectFactoryExpression(generator), tableName),
                         "Add"),

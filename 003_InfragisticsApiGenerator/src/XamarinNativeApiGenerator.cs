@@ -59,25 +59,25 @@ namespace Infragistics.ApiGenerator
                 var fontInfo = AttributeInfo.GetWidgetFontInfo(symbol);
                 if (fontInfo != null && symbol.Type.Equals(this.FontInfoType))
                 {
-                    ExpressionSyntax defaultFontSizeExpression = CreateLiteral(fontInfo.Item3);
-                    ExpressionSyntax defaultFontFamilyExpression = CreateLiteral(fontInfo.Item4);
+                    ExpressionSyntax defaultFontFamilyExpression = CreateLiteral(fontInfo.Item3);
+                    ExpressionSyntax defaultFontSizeExpression = CreateLiteral(fontInfo.Item4);
                     ExpressionSyntax defaultFontStyleExpression = GeneratorUtilities.GetDefaultStyle(fontInfo.Item5, fontInfo.Item6,
                                                                                                      this.SplitFontStyleNone, 
                                                                                                      this.SplitFontStyleBold, 
                                                                                                      this.SplitFontStyleItalic, 
                                                                                                      this.SplitFontStyleBoldItalic);
-                    // Substitutions fill the {0}, {1}… placeholders in the declared prefix. For
-                    // example, "{0}.Controls" with ["Foo"] gives "Foo.Controls". When
-                    // substitutions is null, the prefix is used unchanged.
-                    string assemblyPrefix = substitutions != null ? string.Format(fontInfo.Item2, substitutions) : fontInfo.Item2;
+                    // Substitutions fill the {0}, {1}… placeholders in the declared description. For
+                    // example, "Font for {0}" with ["title"] gives "Font for title". When
+                    // substitutions is null, the description is used unchanged.
+                    string description = substitutions != null ? string.Format(fontInfo.Item2, substitutions) : fontInfo.Item2;
 
-                    return this.CreateSplitItemsFromWidgetFont(symbol, fontInfo.Item1, assemblyPrefix,
-                                                               defaultFontSizeExpression, defaultFontFamilyExpression, defaultFontStyleExpression,
+                    return this.CreateSplitItemsFromWidgetFont(symbol, fontInfo.Item1, description,
+                                                               defaultFontFamilyExpression, defaultFontSizeExpression, defaultFontStyleExpression,
                                                                SplitPropertyUtilities.WithDefaultValues(
                                                                     SplitPropertyUtilities.WithDefaultValues(
                                                                         SplitPropertyUtilities.WithDefaultValues(this._fontPropertyItems, 
-                                                                                                                 this.SplitFontFamilyPropertySuffix, defaultFontSizeExpression),
-                                                                        this.SplitFontSizePropertySuffix, fontInfo.Item4 == null ? null : defaultFontFamilyExpression),
+                                                                                                                 this.SplitFontFamilyPropertySuffix, defaultFontFamilyExpression),
+                                                                        this.SplitFontSizePropertySuffix, fontInfo.Item4 == null ? null : defaultFontSizeExpression),
                                                                    this.SplitFontStylePropertySuffix, defaultFontStyleExpression));
 
                 }

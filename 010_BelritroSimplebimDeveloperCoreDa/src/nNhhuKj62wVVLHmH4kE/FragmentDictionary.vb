@@ -101,7 +101,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Else
 
-                    Dim Range_s As New SQ7PvRjboiN0i52QS8P.ReferenceRowList(Single_s)
+                    Dim Range_s As New ReferencedByIndexes.ReferenceRowList(Single_s)
 
                     Range_s.Add(R0, R1, CD)
 
@@ -121,7 +121,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Else
 
-                    Dim Range_s As New SQ7PvRjboiN0i52QS8P.ReferenceRowList(Block_s)
+                    Dim Range_s As New ReferencedByIndexes.ReferenceRowList(Block_s)
 
                     Range_s.Add(R0, R1, CD)
 
@@ -133,7 +133,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 ' Any record not in one of the other three forms is taken as a range list, so a
                 ' fourth form would throw InvalidCastException here.
-                Dim Range_s As SQ7PvRjboiN0i52QS8P.ReferenceRowList = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.ReferenceRowList)
+                Dim Range_s As ReferencedByIndexes.ReferenceRowList = DirectCast(Item_s, ReferencedByIndexes.ReferenceRowList)
 
                 Range_s.Add(R0, R1, CD)
 
@@ -196,9 +196,9 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 End If
 
-            ElseIf TypeOf Item_s Is SQ7PvRjboiN0i52QS8P.ReferenceRowList Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.ReferenceRowList Then
 
-                Dim Range_s As SQ7PvRjboiN0i52QS8P.ReferenceRowList = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.ReferenceRowList)
+                Dim Range_s As ReferencedByIndexes.ReferenceRowList = DirectCast(Item_s, ReferencedByIndexes.ReferenceRowList)
 
                 If Not Range_s.Remove(R1, CD) Then
                     Return False
@@ -270,7 +270,7 @@ End Namespace
 ' form in FragmentDictionary's namespace: its own, k, would hide the loop variables named k elsewhere). A record
 ' lists who references one row (its Index): the empty form, and the block form (rows of one referencing
 ' table and column); the single form is stPyvljBRu50LH5LsVB.SingleValueReferenceList, the general form
-' SQ7PvRjboiN0i52QS8P.ReferenceRowList.
+' ReferencedByIndexes.ReferenceRowList.
 Namespace Global.nNhhuKj62wVVLHmH4kE
 
     Friend NotInheritable Class LkIeqrj1lRRFeWW4DGQ

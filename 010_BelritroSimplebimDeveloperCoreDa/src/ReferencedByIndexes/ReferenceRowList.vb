@@ -4,7 +4,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 
 
-Namespace Global.SQ7PvRjboiN0i52QS8P
+Namespace Global.ReferencedByIndexes
 
     '****************************************
     'row reference list

@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 
-Namespace Global.UvmWfojkyssAyl6spTB
+Namespace Global.TableChanges
 
    ''' <summary>
    ''' Records, for one table, the keys of its added, modified and removed rows in three separate

@@ -5,7 +5,7 @@ Imports jalroNia.Core.DataCube.DataCubeEnums
 Imports jalroNia.Core.Math
 Imports jalroNia.Core.Decimator
 
-Namespace Global.HDCZSgjaWOVNBVHPHDn
+Namespace Global.TreeLeafTypes
 Friend Class TypPack
 'Содержит информацию о типах объектов листа дерева. 
     Private m_name As Object

@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
-Namespace Global.eX1RsqeBnDV9tMWso8w
+Namespace Global.ClassificationCollections
 
     ''' <summary>
     ''' The cube's classifications keyed by their key value, in the order they were added, under the member

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Collections.ObjectModel
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 
-Namespace Global.fgRutfjtwGmxI3C7Yqw
+Namespace Global.SortedRowViews
 
    ''' <summary>
    ''' Holds one table's row views in strictly ascending row-number order; Add enforces that order,

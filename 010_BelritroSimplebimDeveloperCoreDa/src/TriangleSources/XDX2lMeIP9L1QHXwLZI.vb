@@ -1,6 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
-Namespace Global.ANVRSdeAoPirfSRHC6W
+Namespace Global.TriangleSources
 ''' <summary>
 ''' Holds one triangle mesh, either plain or with normals, never both at once.
 ''' </summary>

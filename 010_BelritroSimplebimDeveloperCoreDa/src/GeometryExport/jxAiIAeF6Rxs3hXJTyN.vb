@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 
-Namespace Global.EKRFBreCLBAjRLHrT3A
+Namespace Global.GeometryExport
 
     ''' <summary>
     ''' Serializes triangle meshes into a memory buffer and reads them back.

@@ -5,7 +5,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Namespace Global.pNhJhVjDSGA0sdTTJCV
 
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
-    Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
 
 
 #Region " Shared vertices - triangles and faces "

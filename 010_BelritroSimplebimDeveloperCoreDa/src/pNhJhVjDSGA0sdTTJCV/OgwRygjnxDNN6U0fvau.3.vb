@@ -6,7 +6,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.pNhJhVjDSGA0sdTTJCV
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
-    Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
     Private ncCR38amg As Object
 
     Private Sub bjb(ByRef uniqueVertexCount As Integer, ByVal vertices As Double(), ByVal indices As Integer())

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Runtime.CompilerServices
 Namespace Global.pNhJhVjDSGA0sdTTJCV
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
-    Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
     
     ''' <summary>
     ''' This returns a new buffer that holds each single-precision value of source widened to
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub rsIOwAjuS6tu8js4EMAi(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).bim(value)
+        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).bim(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -202,12 +202,12 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub bjg(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).GkRIpo6ei(value)
+        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).GkRIpo6ei(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function bjh(ByVal instance As Object) As Integer
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).VertexCount
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).VertexCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub B31Za5jvjdto9qPCujF4(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch, ByVal value As Integer)
-        CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).biq(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options, value)
+        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).biq(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options, value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -237,12 +237,12 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub G3boJsjv2chaUUeO8yQJ(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).HkpVbUOe2(value)
+        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).HkpVbUOe2(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function PaQahHjvoUTVEY8RRXnV(ByVal instance As Object) As Integer
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).NormalCount
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).NormalCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -262,12 +262,12 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub yYr5ShjvimVklgn0fXq6(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).bin(value)
+        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).bin(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function JocwCPjvIMpGKR8gqMwa(ByVal instance As Object) As Integer
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).FaceIndiciesCount
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).FaceIndiciesCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -286,7 +286,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function bjj(ByVal instance As Object) As Integer
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).TriangleCount
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).TriangleCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -296,7 +296,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function xvpa6ojvyyebLKweXo2K(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch) As Integer
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).bir(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options)
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).bir(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -340,12 +340,12 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function oGeMpsjvQEc23nEuDf28(ByVal instance As Object, ByVal value As Integer) As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).hA6vfsanL(value)
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).hA6vfsanL(value)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function Oxiy38jv7N99uc6pvmAV(ByVal instance As Object) As Integer
-        Return CType(instance, hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3).KeyValue
+        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).KeyValue
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>

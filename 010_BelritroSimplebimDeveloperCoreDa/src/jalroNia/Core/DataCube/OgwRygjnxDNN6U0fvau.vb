@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Namespace Global.pNhJhVjDSGA0sdTTJCV
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
-    Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
 
     ''' <summary>
     ''' Builds one triangle per stored triangle, with each corner taking its position and normal

@@ -3,7 +3,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
 
 
-Namespace Global.hKlCM8jGiVGfyw5DkhP
+Namespace Global.BoundingBoxGeometry
 
     ''' <summary>
     ''' A vertices and faces group but this time without the reference to a data cube

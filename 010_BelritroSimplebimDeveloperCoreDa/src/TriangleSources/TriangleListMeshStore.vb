@@ -4,7 +4,7 @@ Namespace Global.TriangleSources
 ''' <summary>
 ''' Holds one triangle mesh, either plain or with normals, never both at once.
 ''' </summary>
-Friend NotInheritable Class XDX2lMeIP9L1QHXwLZI
+Friend NotInheritable Class TriangleListMeshStore
 	Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
 	Friend Sub New()

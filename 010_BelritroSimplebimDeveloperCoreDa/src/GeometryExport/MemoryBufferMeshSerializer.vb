@@ -11,7 +11,7 @@ Namespace Global.GeometryExport
     ''' <summary>
     ''' Serializes triangle meshes into a memory buffer and reads them back.
     ''' </summary>
-    Friend NotInheritable Class jxAiIAeF6Rxs3hXJTyN
+    Friend NotInheritable Class MemoryBufferMeshSerializer
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
 

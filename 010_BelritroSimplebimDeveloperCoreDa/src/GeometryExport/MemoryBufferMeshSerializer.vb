@@ -1370,7 +1370,7 @@ Namespace Global.GeometryExport
         ''' room for NJgb3ioEeJ() * 3 doubles. Normals, when stored, are read past and discarded.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub T2i7ow5Ho3(ByRef vertexCount As Int32, coordinates() As Double, indices() As Integer)
+        Friend Sub ReadIndexedMesh(ByRef vertexCount As Int32, coordinates() As Double, indices() As Integer)
 
             Dim index, coordinateIndex As Int32
             Dim stream As ContiguousMemoryStream
@@ -1420,7 +1420,7 @@ Namespace Global.GeometryExport
         ''' normals each need room for NJgb3ioEeJ() * 3 doubles.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub LbE7hJc5Z0(ByRef vertexCount As Int32, coordinates() As Double, normals() As Double, indices() As Integer)
+        Friend Sub ReadIndexedMeshWithNormals(ByRef vertexCount As Int32, coordinates() As Double, normals() As Double, indices() As Integer)
 
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
@@ -1454,7 +1454,7 @@ Namespace Global.GeometryExport
         ''' needs NJgb3ioEeJ() * 6 entries.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub Bn67tro6rD(ByRef vertexCount As Int32, vertexData() As Double, indices() As Integer)
+        Friend Sub ReadVertexData(ByRef vertexCount As Int32, vertexData() As Double, indices() As Integer)
 
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
@@ -1483,11 +1483,11 @@ Namespace Global.GeometryExport
 
 
         ''' <summary>
-        ''' Like T2i7ow5Ho3, plus the secondary indices, which are read at the FADYXpWAIF width once
+        ''' Like ReadIndexedMesh, plus the secondary indices, which are read at the FADYXpWAIF width once
         ''' the vertex block has been passed.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub eIs7LdriBg(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, coordinates() As Double, indices() As Integer, secondaryIndices() As Integer)
+        Friend Sub ReadIndexedSubmesh(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, coordinates() As Double, indices() As Integer, secondaryIndices() As Integer)
 
             Dim index, coordinateIndex As Int32
             Dim stream As ContiguousMemoryStream
@@ -1537,11 +1537,11 @@ Namespace Global.GeometryExport
 
 
         ''' <summary>
-        ''' Like Bn67tro6rD, plus the secondary indices. vertexData needs NJgb3ioEeJ() * 6 entries
+        ''' Like ReadVertexData, plus the secondary indices. vertexData needs NJgb3ioEeJ() * 6 entries
         ''' and secondaryIndices needs qHpb2751uD().
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub AqQ7FZLLIf(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, vertexData() As Double, indices() As Integer, secondaryIndices() As Integer)
+        Friend Sub ReadIndexedSubmeshWithNormals(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, vertexData() As Double, indices() As Integer, secondaryIndices() As Integer)
 
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
@@ -1576,10 +1576,10 @@ Namespace Global.GeometryExport
 
 
         ''' <summary>
-        ''' Like LbE7hJc5Z0, plus the secondary indices at the FADYXpWAIF width.
+        ''' Like ReadIndexedMeshWithNormals, plus the secondary indices at the FADYXpWAIF width.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub IOm7CBvyY9(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, coordinates() As Double, normals() As Double, indices() As Integer, _
+        Friend Sub ReadMixedIndexedMesh(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, coordinates() As Double, normals() As Double, indices() As Integer, _
                                secondaryIndices() As Integer)
 
             Dim index As Int32
@@ -1616,7 +1616,7 @@ Namespace Global.GeometryExport
 
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub KCD7GXZ6VH(ByRef secondaryIndexCount As Int32, secondaryIndices() As Integer)
+        Friend Sub ReadSubmeshIndices(ByRef secondaryIndexCount As Int32, secondaryIndices() As Integer)
 
             Dim index As Int32
             Dim stream As ContiguousMemoryStream

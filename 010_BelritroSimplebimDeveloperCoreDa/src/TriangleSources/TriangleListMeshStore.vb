@@ -1,10 +1,10 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
-Namespace Global.ANVRSdeAoPirfSRHC6W
+Namespace Global.TriangleSources
 ''' <summary>
 ''' Holds one triangle mesh, either plain or with normals, never both at once.
 ''' </summary>
-Friend NotInheritable Class XDX2lMeIP9L1QHXwLZI
+Friend NotInheritable Class TriangleListMeshStore
 	Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
 	Friend Sub New()

@@ -1,7 +1,7 @@
 ' Stand-ins for the hidden-string helpers that part 015 calls and that no file declares:
 ' FeatureFlags.StringLookup (CubeImporter, DataCubeAccessors, GeometryLoader, also reached as
 ' StringLookup through Imports FeatureFlags) and ResourceStrings.StringTable (IFCCubifier.vb,
-' CellHelpers, the Wkh34vEfeKI4ywhRgc classes, also reached as StringTable through
+' CellHelpers, the GeometryPipeline classes, also reached as StringTable through
 ' Imports ResourceStrings, and GetStringResource). The hidden texts are not decoded: each number gives a stable stand-in
 ' text made from it, and each flag helper answers False.
 Namespace FeatureFlags
@@ -52,7 +52,7 @@ Namespace ResourceStrings
 
     End Class
 
-    ''' <summary>Called unqualified (GetStringResource) by the Wkh34vEfeKI4ywhRgc classes, typed as Object.</summary>
+    ''' <summary>Called unqualified (GetStringResource) by the GeometryPipeline classes, typed as Object.</summary>
     Friend Module StringResources
 
         Friend Function GetStringResource(ByVal id As Integer) As Object

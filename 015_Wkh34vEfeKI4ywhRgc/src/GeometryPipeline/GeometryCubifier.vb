@@ -1,4 +1,4 @@
-Imports Wkh34vEfeKI4ywhRgc
+Imports GeometryPipeline
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.Math.Double
@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports GeometryItems
 Imports ShapeCollections
 Imports Contexts
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 
 Partial Friend Class GeometryCubifier
 

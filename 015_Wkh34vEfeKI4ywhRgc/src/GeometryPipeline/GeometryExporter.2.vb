@@ -12,7 +12,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
     Friend Partial Class GeometryExporter
 
 #Region "Fields"

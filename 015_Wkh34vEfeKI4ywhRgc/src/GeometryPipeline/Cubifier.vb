@@ -9,7 +9,7 @@ Imports Options
 Imports Profiles
 Imports Measures
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 Partial Friend Class Cubifier
 
     ''' <summary>

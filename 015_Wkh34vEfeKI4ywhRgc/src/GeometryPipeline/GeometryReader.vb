@@ -12,7 +12,7 @@ Imports Interop
 Imports LineStrips
 Imports ShapeCollections
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 
     Friend Partial Class GeometryReader
 

@@ -23,7 +23,7 @@ Imports Interop
 Imports ArrayInterop
 Imports ResourceStrings
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 Partial Friend Class Vak2QQ3wnEvd98Rcby
     Friend Shared ExportFlags As Integer
     Friend Shared AltKeyX As Long

@@ -13,7 +13,7 @@ Imports Contexts
 Imports AppearanceBindings
 Imports ResourceStrings
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
     ''' <remarks>
     ''' Helper class for collection nodes to actors
     ''' </remarks>   

@@ -10,7 +10,7 @@ Imports GeometryItems
 Imports Contexts
 Imports AppearanceBindings
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
     Partial Friend Class IfcCubifier
 
         ''' <summary>

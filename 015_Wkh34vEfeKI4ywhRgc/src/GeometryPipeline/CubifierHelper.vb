@@ -12,7 +12,7 @@ Imports ArrayInterop
 Imports Interop
 Imports ResourceStrings
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 Partial Friend Class CubifierHelper
 
     <MethodImpl(MethodImplOptions.NoInlining)>

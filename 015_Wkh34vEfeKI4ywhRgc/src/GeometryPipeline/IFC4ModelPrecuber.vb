@@ -11,7 +11,7 @@ Imports Interop
 Imports ResourceStrings
 Imports [Handles]
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
     ''' <summary>
     ''' INTERNAL PART ... this is simple part performing adding Model data (geometry) to DC Model.DataModel (DC phase 1)
     ''' </summary>

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.Units
 Imports Interop
 Imports ResourceStrings
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 Partial Friend Class Ifc4Cubifier
 
 #Region " Functions "

@@ -8,7 +8,7 @@ Imports Belritro.Lorrevan.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Lorrevan.Developer.Core.Math.[Double]
 Imports Belritro.Lorrevan.Developer.Core.Modules.IFC4Dravarex
 
-Namespace Wkh34vEfeKI4ywhRgc
+Namespace GeometryPipeline
 Partial Friend Class GeometryExporter
 
     Friend Shared ProductTypeCode, MappedTypeCode, LeafTypeCode, ChildCountKey, ChildrenKey, ChildIdsKey, PropertyCodeBH As Long

@@ -24,7 +24,7 @@ Imports ArrayInterop
 Imports ResourceStrings
 
 Namespace GeometryPipeline
-Partial Friend Class Vak2QQ3wnEvd98Rcby
+Partial Friend Class GeometryQueueProcessor
     Friend Shared ExportFlags As Integer
     Friend Shared AltKeyX As Long
     Friend Shared AltKeyY As Long

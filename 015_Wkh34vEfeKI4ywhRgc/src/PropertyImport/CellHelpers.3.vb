@@ -12,7 +12,7 @@ Imports Interop
 Imports ArrayInterop
 Imports ResourceStrings
 
-Namespace ClkSeSxbi1SGArorx2
+Namespace PropertyImport
     Partial Friend Class CellHelpers
 
         ''' <summary>

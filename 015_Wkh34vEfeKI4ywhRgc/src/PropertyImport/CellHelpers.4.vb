@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Units
 
-Namespace ClkSeSxbi1SGArorx2
+Namespace PropertyImport
     Partial Friend Class CellHelpers
 
         ''' <summary>

@@ -15,7 +15,7 @@ Imports ImportKeys
 Imports Interop
 Imports ResourceStrings
 
-Namespace ClkSeSxbi1SGArorx2
+Namespace PropertyImport
 Partial Friend Class CellHelpers
 
     ''' <summary>

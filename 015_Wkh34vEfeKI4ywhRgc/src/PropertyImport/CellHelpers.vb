@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.DC
 Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Units
 
-Namespace ClkSeSxbi1SGArorx2
+Namespace PropertyImport
     ''' <summary>
     ''' Module to convert IFC4 data to DataCubes.
     ''' </summary>

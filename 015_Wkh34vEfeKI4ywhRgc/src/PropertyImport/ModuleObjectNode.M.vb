@@ -1,6 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-Namespace ClkSeSxbi1SGArorx2
+Namespace PropertyImport
     Partial Friend Class CellHelpers
 
         ''' <summary>

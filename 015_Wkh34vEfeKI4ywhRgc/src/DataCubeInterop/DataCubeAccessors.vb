@@ -70,8 +70,8 @@ Namespace DataCubeInterop
                                                    ByVal isTypeProperty As Boolean, _
                                                    ByVal expandEnumerations As Boolean, _
                                                    ByVal useUnicode As Boolean, _
-                                                   ByRef typeTablePropertySets As Dictionary(Of f.InstanceKey, ColumnCell), _
-                                                   ByRef typeTableAttributes As Dictionary(Of f.InstanceKey, ColumnCell), _
+                                                   ByRef typeTablePropertySets As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
+                                                   ByRef typeTableAttributes As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
                                                    ByRef ifcClassMeasures As Dictionary(Of String, Integer), _
                                                    ByRef ifcMeasureIdentities As Dictionary(Of String, SemanticIdentity))
 
@@ -119,8 +119,8 @@ Namespace DataCubeInterop
                                            ByVal isTypeProperty As Boolean, _
                                            ByVal expandEnumerations As Boolean, _
                                            ByVal useUnicode As Boolean, _
-                                           ByRef typeTablePropertySets As Dictionary(Of f.InstanceKey, ColumnCell), _
-                                           ByRef typeTableAttributes As Dictionary(Of f.InstanceKey, ColumnCell), _
+                                           ByRef typeTablePropertySets As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
+                                           ByRef typeTableAttributes As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
                                            ByRef ifcClassMeasures As Dictionary(Of String, Integer), _
                                            ByRef ifcMeasureIdentities As Dictionary(Of String, SemanticIdentity))
 
@@ -221,8 +221,8 @@ Namespace DataCubeInterop
                                                  ByVal classification As ClassificationBase, _
                                                  ByVal model As Model, _
                                                  ByVal useUnicode As Boolean, _
-                                                 ByRef typeTablePropertySets As Dictionary(Of f.InstanceKey, ColumnCell), _
-                                                 ByRef typeTableAttributes As Dictionary(Of f.InstanceKey, ColumnCell), _
+                                                 ByRef typeTablePropertySets As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
+                                                 ByRef typeTableAttributes As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
                                                  ByRef ifcClassMeasures As Dictionary(Of String, Integer), _
                                                  ByRef ifcMeasureIdentities As Dictionary(Of String, SemanticIdentity))
 
@@ -270,8 +270,8 @@ Namespace DataCubeInterop
                                                      ByVal isTypeProperty As Boolean, _
                                                      ByVal useUnicode As Boolean, _
                                                      ByVal identityAndValueList As List(Of StringRecords.StringRecord), _
-                                                     ByRef typeTablePropertySets As Dictionary(Of f.InstanceKey, ColumnCell), _
-                                                     ByRef typeTableAttributes As Dictionary(Of f.InstanceKey, ColumnCell), _
+                                                     ByRef typeTablePropertySets As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
+                                                     ByRef typeTableAttributes As Dictionary(Of InstanceKeys.InstanceKey, ColumnCell), _
                                                      ByRef ifcClassMeasures As Dictionary(Of String, Integer), _
                                                      ByRef ifcMeasureIdentities As Dictionary(Of String, SemanticIdentity))
 
@@ -386,7 +386,7 @@ Namespace DataCubeInterop
 
                             ' The key pairs the set name with the engine handle, so the same
                             ' quantity instance seen under two set names gets two keys.
-                            Dim quantityKey As f.InstanceKey = New f.InstanceKey(propertySetDefinitionName, quantityInstance)
+                            Dim quantityKey As InstanceKeys.InstanceKey = New InstanceKeys.InstanceKey(propertySetDefinitionName, quantityInstance)
                             Dim quantityValue As Double = 0
 
                             propertySetDefinitionClass = 0

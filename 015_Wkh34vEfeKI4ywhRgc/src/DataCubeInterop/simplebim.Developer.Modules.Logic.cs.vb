@@ -9,7 +9,7 @@ Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
 Imports Belritro.simplebim.Developer.Core.Units
 Imports ColumnModel
 Imports IfcInterop
-Imports f
+Imports InstanceKeys
 Imports FeatureFlags
 
 Namespace DataCubeInterop

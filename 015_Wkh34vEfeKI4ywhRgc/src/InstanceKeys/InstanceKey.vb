@@ -1,7 +1,7 @@
 ' Written from its callers (defined nowhere in the first commit): DataCubeAccessors
-' creates it as New f.InstanceKey(propertySetName, instance) and CubeImporter keys its cell
-' dictionaries by it (reached unqualified through the project's Imports f).
-Namespace f
+' creates it as New InstanceKeys.InstanceKey(propertySetName, instance) and CubeImporter keys its cell
+' dictionaries by it (reached unqualified through the project's Imports InstanceKeys).
+Namespace InstanceKeys
 
     ''' <summary>
     ''' Dictionary key pairing a property set name with an engine instance handle.

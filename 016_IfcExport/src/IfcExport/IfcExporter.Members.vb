@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class IfcExporter
     ''' The exporter writes the view's model into the engine model behind modelHandle, in the
     ''' given IFC version, with the switches of the export configuration.
     ''' </summary>
-    Friend Sub New(ByVal modelView As ModelView, ByVal modelHandle As Long, ByVal ifcVersion As IfcVersion, ByVal configuration As GVk9oSv9JPRKP8jlBQ.DecubifierConfiguration)
+    Friend Sub New(ByVal modelView As ModelView, ByVal modelHandle As Long, ByVal ifcVersion As IfcVersion, ByVal configuration As ExportConfiguration.DecubifierConfiguration)
         _modelView = modelView
         _model = modelView.Model
         _cube = _model.Cube

@@ -32,7 +32,7 @@ Namespace IfcExport
         Private _model As Model
         Private _modelView As ModelView
 
-        Private ExportOptions As GVk9oSv9JPRKP8jlBQ.DecubifierConfiguration
+        Private ExportOptions As ExportConfiguration.DecubifierConfiguration
         Private _ifcVersion As IfcVersion
 
         Private _instanceIds As KeyRangeDictionary(Of Long)

@@ -126,7 +126,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
         Dim _modelView As DataModelView.ModelView
         Dim _model As DataModel.Model
         Dim _cubeDestination As Cube
-        Dim _configuration As New GVk9oSv9JPRKP8jlBQ.DecubifierConfiguration()
+        Dim _configuration As New ExportConfiguration.DecubifierConfiguration()
 
         Dim _idVersion As IfcFileType
         Dim _identityHULCode As Identification.ClassificationKey

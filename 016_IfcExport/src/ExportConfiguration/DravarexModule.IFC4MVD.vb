@@ -2,7 +2,7 @@ Imports Belritro.simplebim.Developer.Core
 Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.simplebim.Developer.Core.Libraries.IFC4
 
-Namespace GVk9oSv9JPRKP8jlBQ
+Namespace ExportConfiguration
 Friend Class DecubifierConfiguration
 
 #Region "Configuration & Sources"

@@ -1,7 +1,7 @@
 Namespace Entities
 
     ''' <summary>
-    ''' An item of uqbr5MsPSmYE5ODSfU.NameValueCollection, written from that one user,
+    ''' An item of NameValueCollections.NameValueCollection, written from that one user,
     ''' which lists, hashes and compares its entities and calls no member of its own on them.
     ''' </summary>
     Friend Class Entity

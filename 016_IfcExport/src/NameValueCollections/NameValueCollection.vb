@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports Entities
 
-Namespace uqbr5MsPSmYE5ODSfU
+Namespace NameValueCollections
 
     <System.Diagnostics.DebuggerDisplay("Name = {Name}, Count = {ValueCount}")>
     Friend Class NameValueCollection

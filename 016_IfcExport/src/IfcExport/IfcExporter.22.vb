@@ -54,12 +54,12 @@ Partial Friend NotInheritable Class IfcExporter
     Dim unit As Long
     unit = sdaiCreateInstanceBN(_modelHandle, "IFC4.DERIVEDUNIT")
     sdaiPutAttrBN(unit, "Elements", 7L, GetPinnedAddress(elements))
-    sdaiPutAttrBN(unit, "Name", 7L, ChJn9k0rUXX6C4DErP8(Me, unitName))
+    sdaiPutAttrBN(unit, "Name", 7L, GetPinnedHandleAddress(Me, unitName))
     sdaiPutAttrBN(unit, "UserDefinedType", 7L, GetPinnedAddress(userDefinedType))
     sdaiPutAttrBN(unit, StringLookup.StringTable.LSp0PF7Dn(42624), 7L, GetPinnedAddress(additionalValue))
     sdaiPutAttrBN(unit, "UnitType", 7L, GetPinnedAddress(unitType))
     sdaiPutAttrBN(unit, "Description", 7L, GetPinnedAddress(description))
-    sdaiPutAttrBN(unit, "DefinitionalValues", 7L, ChJn9k0rUXX6C4DErP8(Me, definitionalValues))
+    sdaiPutAttrBN(unit, "DefinitionalValues", 7L, GetPinnedHandleAddress(Me, definitionalValues))
     Return unit
   End Function
 

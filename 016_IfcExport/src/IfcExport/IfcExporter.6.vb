@@ -217,10 +217,10 @@ Namespace IfcExport
 
             For Each headerRow In headerTable.Rows
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(12956))
-                suE0A990eq(ifcModel, 0, 0, headerValue)
+                WriteHeaderItem(ifcModel, 0, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13020))
-                suE0A990eq(ifcModel, 1, 0, headerValue)
+                WriteHeaderItem(ifcModel, 1, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13100))
                 ' An empty field gives the license alone. When both the field and the license are
@@ -231,7 +231,7 @@ Namespace IfcExport
                 ElseIf Not String.IsNullOrWhiteSpace(GetModelLicense()) Then
                     headerValue = String.Format(StringLookup.StringTable.LSp0PF7Dn(13150), headerValue, GetModelLicense())
                 End If
-                suE0A990eq(ifcModel, 2, 0, headerValue)
+                WriteHeaderItem(ifcModel, 2, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13168))
                 ' Only Nothing falls back to the current UTC time. An empty string is written as
@@ -240,26 +240,26 @@ Namespace IfcExport
                     headerValue = DateTime.UtcNow.ToString(StringLookup.StringTable.LSp0PF7Dn(13228))
                 End If
                 ' This item goes through SetSPFFHeaderItem with HeaderItemIndex instead of
-                ' suE0A990eq.
+                ' WriteHeaderItem.
                 SetSPFFHeaderItem(ifcModel, 3, 0, HeaderItemIndex, GetUtf8Address(headerValue))
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13234))
-                suE0A990eq(ifcModel, 4, 0, headerValue)
+                WriteHeaderItem(ifcModel, 4, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13288))
-                suE0A990eq(ifcModel, 5, 0, headerValue)
+                WriteHeaderItem(ifcModel, 5, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13354))
-                suE0A990eq(ifcModel, 6, 0, headerValue)
+                WriteHeaderItem(ifcModel, 6, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13434))
-                suE0A990eq(ifcModel, 7, 0, headerValue)
+                WriteHeaderItem(ifcModel, 7, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13510))
-                suE0A990eq(ifcModel, 8, 0, headerValue)
+                WriteHeaderItem(ifcModel, 8, 0, headerValue)
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13578))
-                suE0A990eq(ifcModel, 9, 0, headerValue)
+                WriteHeaderItem(ifcModel, 9, 0, headerValue)
                 ' Only the first header row is written. Any further rows are ignored.
                 Exit For
             Next

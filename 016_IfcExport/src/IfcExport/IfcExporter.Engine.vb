@@ -1,7 +1,7 @@
 Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine
 
 ' Two engine helpers the IfcExporter partials call and no file declares, written from their callers
-': suE0A990eq (WriteFileHeader) and ChJn9k0rUXX6C4DErP8 (CreateComplexUnitInstance).
+': WriteHeaderItem (WriteFileHeader) and GetPinnedHandleAddress (CreateComplexUnitInstance).
 Namespace IfcExport
 Partial Friend NotInheritable Class IfcExporter
 
@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class IfcExporter
     ''' takes, as a null-terminated Unicode string. A field the header row leaves unset (Nothing)
     ''' is not written, so the engine keeps its own default there.
     ''' </summary>
-    Private Sub suE0A990eq(ByVal ifcModel As Long, ByVal itemIndex As Integer, ByVal itemSubIndex As Integer, ByVal value As String)
+    Private Sub WriteHeaderItem(ByVal ifcModel As Long, ByVal itemIndex As Integer, ByVal itemSubIndex As Integer, ByVal value As String)
         If value Is Nothing Then Return
         SetSPFFHeaderItem(ifcModel, itemIndex, itemSubIndex, sdaiUNICODE, GetUnicodeAddress(value))
     End Sub
@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class IfcExporter
     ''' The pinned address of a handle value for an attribute put, as GetPinnedAddress gives it for
     ''' the other attributes of the same instance.
     ''' </summary>
-    Private Shared Function ChJn9k0rUXX6C4DErP8(ByVal exporter As IfcExporter, ByVal value As Long) As Long
+    Private Shared Function GetPinnedHandleAddress(ByVal exporter As IfcExporter, ByVal value As Long) As Long
         Return exporter.GetPinnedAddress(value)
     End Function
 

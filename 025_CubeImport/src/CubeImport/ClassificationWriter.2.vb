@@ -220,7 +220,7 @@ Partial Friend Class ClassificationWriter
 
     ''' <summary>
     ''' Instances of ClassHandle1 are expanded through their ObjectTypeProperty array. Every other
-    ''' instance goes to KfGxAWTtQeknas5ELl. The reserved arguments are not read.
+    ''' instance goes to CalculateLeafInstance. The reserved arguments are not read.
     ''' </summary>
     Private Shared Sub TraverseRelatedObjects(ByVal model As Int64, ByVal instance As Int64, ByVal reserved1 As Int64, ByVal reserved2 As Int64, ByVal reserved3 As Int64, ByVal context As Int64)
         If Belritro.simplebim.Developer.Core.DataCube.GeometryKernel.GetInstanceClass(instance) = ClassHandle1 Then
@@ -239,7 +239,7 @@ Partial Friend Class ClassificationWriter
                 Next
             End If
         Else
-            KfGxAWTtQeknas5ELl(model, instance, 0, 0, 0, 0)
+            CalculateLeafInstance(model, instance, 0, 0, 0, 0)
         End If
     End Sub
 

@@ -20,7 +20,7 @@ Partial Friend Class ClassificationWriter
     ''' is calculated in the geometry kernel, as BuildInstancedActor calculates the object it
     ''' reaches. The reserved arguments are not read.
     ''' </summary>
-    Private Shared Sub KfGxAWTtQeknas5ELl(ByVal model As Int64, ByVal instance As Int64, ByVal reserved1 As Int64, ByVal reserved2 As Int64, ByVal reserved3 As Int64, ByVal context As Int64)
+    Private Shared Sub CalculateLeafInstance(ByVal model As Int64, ByVal instance As Int64, ByVal reserved1 As Int64, ByVal reserved2 As Int64, ByVal reserved3 As Int64, ByVal context As Int64)
         Dim vertexCount As Int64 = 0
         Dim indexCount As Int64 = 0
         Dim transformationCount As Int64 = 0

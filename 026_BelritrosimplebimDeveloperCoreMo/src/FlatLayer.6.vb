@@ -17,7 +17,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' This adds the flat layer reference column to qualifying tables and fills it with each
     ''' row's parent references.
     ''' </summary>
-    Private Sub Uw3TqB7Pr(dataModel As Model)
+    Private Sub AddParentReferenceColumns(dataModel As Model)
         Dim elementIdentity As SemanticIdentity
         Dim relationElementContainedIdentityA As SemanticIdentity
         Dim relationJumpIdentityA As SemanticIdentity
@@ -116,10 +116,10 @@ Partial Public NotInheritable Class FlatLayer
 
                         'When Key is in table
                         If t.Identities.Contains(elementIdentity) Then
-                            ' The merge waits until CHeFrIjfa returns because that function
+                            ' The merge waits until CollectChildReferences returns because that function
                             ' enumerates parentRowCellValueList, so merging into it during the
                             ' call would change the list while it is being enumerated.
-                            childRowCellValueList = CHeFrIjfa(currentRow, parentRowCellValueList)
+                            childRowCellValueList = CollectChildReferences(currentRow, parentRowCellValueList)
                             If childRowCellValueList.Count > 0 Then parentRowCellValueList.Merge(childRowCellValueList)
                         End If
                         ' The merged list object itself becomes the cell value.
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' This collects the references held by rows that are reached through the given references.
     ''' </summary>
-    Private Function CHeFrIjfa(parentRow As Row, parentRowCellValueList As ReferenceValueList) As ReferenceValueList
+    Private Function CollectChildReferences(parentRow As Row, parentRowCellValueList As ReferenceValueList) As ReferenceValueList
         Dim childCell As Cell
         Dim childRowCellValueList As ReferenceValueList = New ReferenceValueList()
         Dim childRow As Row
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' This fills a name column for matching tables, creating the column if it is not already
     ''' there.
     ''' </summary>
-    Private Sub toEtljD4R(dataModel As Model)
+    Private Sub AddTableNameColumns(dataModel As Model)
         Dim nameIdentity As SemanticIdentity
         Dim elementClassification As SemanticClassification
         Dim nameColumn As ColumnBase
@@ -212,7 +212,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' This builds row groups across several related tables and then nests them.
     ''' </summary>
-    Private Sub CQfxVVpXL(dataModel As Model)
+    Private Sub BuildRowGroups(dataModel As Model)
         Dim beamLayerSetTable As Table
         Dim beamLayerTable As Table
         Dim beamFrameTable As Table

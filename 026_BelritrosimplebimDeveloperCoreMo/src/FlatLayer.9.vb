@@ -33,8 +33,8 @@ Partial Public NotInheritable Class FlatLayer
 
     ' The parent references of each row, then the row groups across related tables.
     Private Sub ProcessRelationships(ByVal model As Model)
-        Uw3TqB7Pr(model)
-        CQfxVVpXL(model)
+        AddParentReferenceColumns(model)
+        BuildRowGroups(model)
     End Sub
 
     ' The aggregation groups (ComposeLayer, FlatLayer.Decomposition.OtherVersion.vb) rest on

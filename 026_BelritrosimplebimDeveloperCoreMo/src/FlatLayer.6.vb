@@ -9,9 +9,9 @@ Partial Public NotInheritable Class FlatLayer
 
     Private ic4jSVQhg As SemanticIdentity
     Private wk4U5Pv1k As Model
-    Private XRkOBbdtOu As ClassificationKey
+    Private _propertyEnumerationKey As ClassificationKey
     Private sH1O6xfRKB As Table
-    Private j95O8cWTbB As ClassificationKey
+    Private _layerSetEnumKey As ClassificationKey
 
     ''' <summary>
     ''' This adds the flat layer reference column to qualifying tables and fills it with each
@@ -226,9 +226,9 @@ Partial Public NotInheritable Class FlatLayer
         Dim groupItem2 As RowGroupBase
 
         ' These keys are kept in fields rather than locals.
-        XRkOBbdtOu = dataModel.Cube.Classifications.Item(
+        _propertyEnumerationKey = dataModel.Cube.Classifications.Item(
             Libraries.IFC2x3.Classifications.GetInheritanceHierarchyKey("propertyenumeration")).Key
-        j95O8cWTbB = dataModel.Cube.Classifications.Item(
+        _layerSetEnumKey = dataModel.Cube.Classifications.Item(
             Libraries.IFC2x3.Classifications.GetInheritanceHierarchyKey("layersetenum")).Key
 
         'Select Tabellen

@@ -146,7 +146,7 @@ Partial Public NotInheritable Class FlatLayer
                 ' The override is set only when a default exists for this unit type and differs,
                 ' by reference, from the model's own unit. Otherwise the column follows the model
                 ' unit.
-                If LBZyXiuog.TryGetValue(actActualUnitType, ActualUnit) Then
+                If _unitsByType.TryGetValue(actActualUnitType, ActualUnit) Then
                     If Not targetTable.Model.Units.GetUnit(ActualUnit.UnitType) Is ActualUnit Then
                         ' This cast relies on Columns.Add with a unit type returning a
                         ' MeasureValueColumn.

@@ -14,7 +14,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' A dictionary of unit definition by unit type
     ''' </summary>
-    Private LBZyXiuog As Dictionary(Of UnitType, UnitDefinitionBase)
+    Private _unitsByType As Dictionary(Of UnitType, UnitDefinitionBase)
 
 
 

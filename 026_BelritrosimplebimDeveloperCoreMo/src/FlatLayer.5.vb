@@ -62,7 +62,7 @@ Partial Public NotInheritable Class FlatLayer
 
             ' Overrides are applied only to a column created in this call. A column that
             ' already exists keeps the unit it has, even if this dictionary changes later.
-            If LBZyXiuog.TryGetValue(unitType, targetUnitDefinition) Then
+            If _unitsByType.TryGetValue(unitType, targetUnitDefinition) Then
 
                 ' The check compares object references. The override is set only when the
                 ' configured definition is a different instance from the model's own unit for

@@ -14,7 +14,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' Add columns to layer according to property settings
     ''' </summary>
-    Private Sub ILGoXfObl(targetTable As Table, targetRow As Row, sourceRow As Row, _
+    Private Sub AddPropertyColumn(targetTable As Table, targetRow As Row, sourceRow As Row, _
                           propertySetName As String, propertyName As String, ByVal isTypeProperty As Boolean, _
                           targetModel As DataCube.DataModel.Model)
 

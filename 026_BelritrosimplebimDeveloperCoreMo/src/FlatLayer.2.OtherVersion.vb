@@ -13,7 +13,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' Merges referenced row rx into source row s. Only the first branch whose test matches runs.
     ''' </summary>
-    Private Sub ghOnDelegateToReport1(ByVal s As Row, ByVal rx As Row, ByVal C As Boolean, ByVal m As Model)
+    Private Sub MergeReferencedRow(ByVal s As Row, ByVal rx As Row, ByVal C As Boolean, ByVal m As Model)
         Dim s3c As ColumnBase
         Dim c3 As Cell
         Dim r3i As Row
@@ -56,7 +56,7 @@ Partial Public NotInheritable Class FlatLayer
                 If c3.Status = CellStatus.Valid Then
                     refs = CType(c3.Value, CellValues.ReferenceValueList)
                     For Each r3i In refs.Rows(m)
-                        ghOnDelegateToReport1(s, r3i, True, m)
+                        MergeReferencedRow(s, r3i, True, m)
                     Next
                 End If
             End If
@@ -132,7 +132,7 @@ Partial Public NotInheritable Class FlatLayer
                                 If pr.TryGetRow(m, row4) Then
                                     ' The top-level call passes False. Recursive calls for nested
                                     ' references pass True.
-                                    ghOnDelegateToReport1(c.Row, row4, False, m)
+                                    MergeReferencedRow(c.Row, row4, False, m)
                                 End If
                             Next
                         End If

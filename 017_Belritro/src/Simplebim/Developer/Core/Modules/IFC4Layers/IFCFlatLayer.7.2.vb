@@ -139,7 +139,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 
                         ' Falls back to the shared unknown system under key -1 when the chain ends
                         ' without reaching an IfcClassification.
-                        If Not Ifc4Themse(reference, ifcclassification) Then
+                        If Not TryGetReferencedClassification(reference, ifcclassification) Then
                             If Not _predefinedImports.TryGetValue(-1, classificationSystem) Then
                                 classificationSystem = classificationSystems.GetOrAddUnknownClassificationSystem
                                 _predefinedImports.Add(-1, classificationSystem)
@@ -190,14 +190,14 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         ''' another type. The loop body always returns on its first pass, so the recursion does the
         ''' walking.
         ''' </summary>
-        Private Function Ifc4Themse(o As Ifc4.IfcClassificationReference, ByRef x As Ifc4.IfcClassification) As Boolean
+        Private Function TryGetReferencedClassification(o As Ifc4.IfcClassificationReference, ByRef x As Ifc4.IfcClassification) As Boolean
             Dim parent = o.ReferencedSource
             While parent IsNot Nothing
                 If TypeOf parent Is Ifc4.IfcClassification Then
                     x = DirectCast(parent, Ifc4.IfcClassification)
                     Return True
                 ElseIf TypeOf parent Is Ifc4.IfcClassificationReference Then
-                    Return Ifc4Themse(DirectCast(parent, Ifc4.IfcClassificationReference), x)
+                    Return TryGetReferencedClassification(DirectCast(parent, Ifc4.IfcClassificationReference), x)
                 Else
                     Return False
                 End If

@@ -75,7 +75,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' </summary>
         ''' <param name="modelView"></param>
         Public Sub Apply(modelView As DataModelView.ModelView) Implements ITemplateModule2.Apply
-            Me.DoSomethingInTheModel(modelView.Model)
+            Me.CheckGuids(modelView.Model)
         End Sub
 
         ''' <summary>
@@ -83,7 +83,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' </summary>
         ''' <param name="o"></param>
         Friend Sub Action(o As DataModel.Model)
-            Me.DoSomethingInTheModel(o)
+            Me.CheckGuids(o)
         End Sub
 
 #End Region
@@ -148,7 +148,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' matter. The first row in table and row order keeps its identifier, and every later row
         ''' with the same value is given a new one.
         ''' </summary>
-        Private Sub DoSomethingInTheModel(o As DataModel.Model)
+        Private Sub CheckGuids(o As DataModel.Model)
 
             ' GUID prüfen
             Dim elemAttr As Row

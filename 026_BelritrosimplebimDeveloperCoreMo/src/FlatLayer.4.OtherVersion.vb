@@ -14,7 +14,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' Add columns to layer according to property settings
     ''' </summary>
-    Private Sub ILGoXfObl(targetTable As Table, targetRow As Row, sourceRow As Row, _
+    Private Sub AddPropertyColumn(targetTable As Table, targetRow As Row, sourceRow As Row, _
                           propertySetName As String, propertyName As String, ByVal isTypeProperty As Boolean, _
                           targetModel As DataCube.DataModel.Model)
 
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class FlatLayer
                 ' The override is set only when a default exists for this unit type and differs,
                 ' by reference, from the model's own unit. Otherwise the column follows the model
                 ' unit.
-                If LBZyXiuog.TryGetValue(actActualUnitType, ActualUnit) Then
+                If _unitsByType.TryGetValue(actActualUnitType, ActualUnit) Then
                     If Not targetTable.Model.Units.GetUnit(ActualUnit.UnitType) Is ActualUnit Then
                         ' This cast relies on Columns.Add with a unit type returning a
                         ' MeasureValueColumn.

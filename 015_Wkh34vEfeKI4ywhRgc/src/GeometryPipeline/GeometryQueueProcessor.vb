@@ -23,8 +23,8 @@ Imports Interop
 Imports ArrayInterop
 Imports ResourceStrings
 
-Namespace Wkh34vEfeKI4ywhRgc
-Partial Friend Class Vak2QQ3wnEvd98Rcby
+Namespace GeometryPipeline
+Partial Friend Class GeometryQueueProcessor
     Friend Shared ExportFlags As Integer
     Friend Shared AltKeyX As Long
     Friend Shared AltKeyY As Long

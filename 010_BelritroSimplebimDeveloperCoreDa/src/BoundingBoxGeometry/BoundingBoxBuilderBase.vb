@@ -1,19 +1,19 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Namespace Global.BoundingBoxGeometry
     Partial Friend MustInherit Class BoundingBoxBuilderBase
-        Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder
+        Implements BoundingBoxGeometry.IBoundingBoxBuilder
 
         ' The state the members below read and set, declared in no piece (written from their uses): phase, reference count,
         ' bounds, geometry hash and the counts the Set*/Get* pairs below give access to.
-        Private TStfQTMr4E As Integer
-        Private ep4fRjWPQL As Integer
-        Private ao9fJilpnK As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox
-        Private a72fmxPLcR As Long
-        Private KAQf6qrY5N As Integer
-        Private MZ4fhhjHHE As Integer
-        Private eeifgFv6ha As Integer
-        Private oK9fqKIyTX As Integer
-        Private oVufZuPWPP As Integer
+        Private mPhase As Integer
+        Private mRefCount As Integer
+        Private mBounds As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox
+        Private mGeometryHash As Long
+        Private mTriangleCount As Integer
+        Private mVertexCount As Integer
+        Private mEdgeCount As Integer
+        Private mUniqueVertexCount As Integer
+        Private mSkippedCount As Integer
 
         ' The obfuscator's per-instance constructor hook, defined nowhere; nothing in the part says what it does, so it does nothing.
         Private Shared Sub lW66cGHwcZF186E34xVP(ByVal instance As Object)
@@ -22,42 +22,42 @@ Namespace Global.BoundingBoxGeometry
         Protected Sub New()
             lW66cGHwcZF186E34xVP(Me)
             ' The hash value of the triangle data; it is calculated when the data is passed in from a triangle collection or array.
-            Me.a72fmxPLcR = -1
+            Me.mGeometryHash = -1
         End Sub
 
-        Friend Function GetPhase() As Integer Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.LNZFdITqKs
-            Return Me.TStfQTMr4E
+        Friend Function GetPhase() As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.GetPhase
+            Return Me.mPhase
         End Function
 
-        Friend Sub SetPhase(ByVal value As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.nePFflgOSO
-            Me.TStfQTMr4E = value
+        Friend Sub SetPhase(ByVal value As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.SetPhase
+            Me.mPhase = value
         End Sub
 
-        Friend Function GetRefCount() As Integer Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.C7ZFwdK6DR
-            Return Me.ep4fRjWPQL
+        Friend Function GetRefCount() As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.GetRefCount
+            Return Me.mRefCount
         End Function
 
         ''' <summary>
         ''' The increment is a plain read-modify-write, not atomic. Callers sharing an instance
         ''' across threads must serialize Retain and Release.
         ''' </summary>
-        Friend Sub Retain() Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.X6fFAxK90G
-            Me.ep4fRjWPQL += 1
+        Friend Sub Retain() Implements BoundingBoxGeometry.IBoundingBoxBuilder.Retain
+            Me.mRefCount += 1
         End Sub
 
-        Friend Sub Release() Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.mdbF1Omc8a
-            Me.ep4fRjWPQL -= 1
+        Friend Sub Release() Implements BoundingBoxGeometry.IBoundingBoxBuilder.Release
+            Me.mRefCount -= 1
         End Sub
 
-        Friend Function GetBounds() As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.TRcF60gtCQ
-            Return Me.ao9fJilpnK
+        Friend Function GetBounds() As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox Implements BoundingBoxGeometry.IBoundingBoxBuilder.GetBounds
+            Return Me.mBounds
         End Function
 
         ''' <summary>
         ''' Order is XMin, YMin, ZMin, then XMax, YMax, ZMax. Readers index by that position.
         ''' </summary>
-        Friend Function GetBoundsArray() As Double() Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.EFDFbevy8r
-            Return {Me.ao9fJilpnK.XMin, Me.ao9fJilpnK.YMin, Me.ao9fJilpnK.ZMin, Me.ao9fJilpnK.XMax, Me.ao9fJilpnK.YMax, Me.ao9fJilpnK.ZMax}
+        Friend Function GetBoundsArray() As Double() Implements BoundingBoxGeometry.IBoundingBoxBuilder.GetBoundsArray
+            Return {Me.mBounds.XMin, Me.mBounds.YMin, Me.mBounds.ZMin, Me.mBounds.XMax, Me.mBounds.YMax, Me.mBounds.ZMax}
         End Function
 
         ''' <summary>
@@ -98,7 +98,7 @@ Namespace Global.BoundingBoxGeometry
                 AdjustBounds(x1, y1, z1, x2, y2, z2, t1.Vertex2.X, t1.Vertex2.Y, t1.Vertex2.Z)
                 AdjustBounds(x1, y1, z1, x2, y2, z2, t1.Vertex3.X, t1.Vertex3.Y, t1.Vertex3.Z)
             Next
-            Me.ao9fJilpnK = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
+            Me.mBounds = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
             SetTriangleCount(i)
         End Sub
 
@@ -135,7 +135,7 @@ Namespace Global.BoundingBoxGeometry
                 AdjustBounds(x1, y1, z1, x2, y2, z2, t1.Vertex2.X, t1.Vertex2.Y, t1.Vertex2.Z)
                 AdjustBounds(x1, y1, z1, x2, y2, z2, t1.Vertex3.X, t1.Vertex3.Y, t1.Vertex3.Z)
             Next
-            Me.ao9fJilpnK = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
+            Me.mBounds = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
             SetTriangleCount(i)
         End Sub
 
@@ -175,7 +175,7 @@ Namespace Global.BoundingBoxGeometry
                 Next
             Next
 
-            Me.ao9fJilpnK = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
+            Me.mBounds = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
             ' The count is taken from the argument, not from the length of indexArray.
             SetTriangleCount(numTriangles)
         End Sub
@@ -214,7 +214,7 @@ Namespace Global.BoundingBoxGeometry
                 Next
             Next
 
-            Me.ao9fJilpnK = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
+            Me.mBounds = New Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox(x1, y1, z1, x2, y2, z2)
             SetTriangleCount(numTriangles)
         End Sub
 
@@ -235,16 +235,16 @@ Namespace Global.BoundingBoxGeometry
         ''' The enumerable is walked three times: bounds, hash, then WriteTriangles. It must yield the
         ''' same sequence on every pass. A one-shot sequence would leave the later passes empty.
         ''' </summary>
-        Friend Sub BuildFromTriangles(ByVal triangles As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D), ByVal triangleCount As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.IxUFvxUxE3
+        Friend Sub BuildFromTriangles(ByVal triangles As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D), ByVal triangleCount As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromTriangles
             ComputeBounds(triangles)
             ' Bounds come first because ComputeBounds also sets the triangle count.
-            Me.a72fmxPLcR = ComputeTriangleHash(triangles)
+            Me.mGeometryHash = ComputeTriangleHash(triangles)
             WriteTriangles(triangles, triangleCount)
         End Sub
 
-        Friend Sub BuildFromTrianglesWithNormals(ByVal trianglesWithNormals As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals), ByVal deduplicatedTriangleCount As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.n7yFBbEyyp
+        Friend Sub BuildFromTrianglesWithNormals(ByVal trianglesWithNormals As System.Collections.Generic.IEnumerable(Of Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals), ByVal deduplicatedTriangleCount As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromTrianglesWithNormals
             ComputeBoundsWithNormals(trianglesWithNormals)
-            Me.a72fmxPLcR = ComputeTriangleHashWithNormals(trianglesWithNormals)
+            Me.mGeometryHash = ComputeTriangleHashWithNormals(trianglesWithNormals)
             WriteTrianglesWithNormals(trianglesWithNormals, deduplicatedTriangleCount)
         End Sub
 
@@ -260,23 +260,23 @@ Namespace Global.BoundingBoxGeometry
             If Me.HasNormals() Then
                 trianglesWithNormals = CType(Me.ReadTrianglesWithNormals(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection)
                 ComputeBoundsWithNormals(trianglesWithNormals)
-                Me.a72fmxPLcR = ComputeTriangleHashWithNormals(trianglesWithNormals)
+                Me.mGeometryHash = ComputeTriangleHashWithNormals(trianglesWithNormals)
             Else
                 triangles = CType(Me.ReadTriangles(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection)
                 ComputeBounds(triangles)
-                Me.a72fmxPLcR = ComputeTriangleHash(triangles)
+                Me.mGeometryHash = ComputeTriangleHash(triangles)
             End If
         End Sub
 
-        Friend Sub BuildFromIndexed(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.Pg5FSdKE5J
+        Friend Sub BuildFromIndexed(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
             ComputeBoundsFromIndexed(vertConnectivityArray, indexArray, numTriangles)
-            Me.a72fmxPLcR = ComputeIndexedHash(vertConnectivityArray, indexArray, numTriangles)
+            Me.mGeometryHash = ComputeIndexedHash(vertConnectivityArray, indexArray, numTriangles)
             WriteIndexedTriangles(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
 
-        Friend Sub BuildFromIndexedStride6(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.QFpFlE19oM
+        Friend Sub BuildFromIndexedStride6(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
             ComputeBoundsFromIndexedStride6(vertConnectivityArray, indexArray, numTriangles)
-            Me.a72fmxPLcR = ComputeIndexedHashStride6(vertConnectivityArray, indexArray, numTriangles)
+            Me.mGeometryHash = ComputeIndexedHashStride6(vertConnectivityArray, indexArray, numTriangles)
             WriteIndexedTrianglesWithNormals(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
 
@@ -284,9 +284,9 @@ Namespace Global.BoundingBoxGeometry
         ''' The bounds and hash are taken as given. Nothing here checks them against the arrays, and
         ''' this method does not set the triangle count itself.
         ''' </summary>
-        Friend Sub BuildFromIndexedWithBounds(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBoxIn As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.Pg5FSdKE5J
-            Me.ao9fJilpnK = boundingBoxIn
-            Me.a72fmxPLcR = referenceHashValue
+        Friend Sub BuildFromIndexedWithBounds(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBoxIn As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
+            Me.mBounds = boundingBoxIn
+            Me.mGeometryHash = referenceHashValue
 
             WriteIndexedTriangles(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
@@ -295,9 +295,9 @@ Namespace Global.BoundingBoxGeometry
         ''' Stride-6 counterpart of BuildFromIndexedWithBounds. The supplied bounds and hash are
         ''' stored unchecked.
         ''' </summary>
-        Friend Sub BuildFromIndexedWithBoundsStride6(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBoxIn As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.QFpFlE19oM
-            Me.ao9fJilpnK = boundingBoxIn
-            Me.a72fmxPLcR = referenceHashValue
+        Friend Sub BuildFromIndexedWithBoundsStride6(ByVal vertConnectivityArray() As Double, ByVal indexArray() As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBoxIn As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
+            Me.mBounds = boundingBoxIn
+            Me.mGeometryHash = referenceHashValue
 
             WriteIndexedTrianglesWithNormals(vertConnectivityArray, indexArray, numVertsPerFcn, numTriangles)
         End Sub
@@ -305,16 +305,16 @@ Namespace Global.BoundingBoxGeometry
         ''' <summary>
         ''' The supplied bounds and hash replace any computed values. Only the arrays are handed on.
         ''' </summary>
-        Friend Sub BuildFromIndexedPairs(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.Pg5FSdKE5J
-            Me.ao9fJilpnK = boundingBox
-            Me.a72fmxPLcR = referenceHashValue
+        Friend Sub BuildFromIndexedPairs(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
+            Me.mBounds = boundingBox
+            Me.mGeometryHash = referenceHashValue
 
             WriteIndexedSubmesh(vertices, indices, normalIndices, meshOffset, numVertsPerFcn, numTriangles)
         End Sub
 
-        Friend Sub BuildFromIndexedPairsStride6(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.QFpFlE19oM
-            Me.ao9fJilpnK = boundingBox
-            Me.a72fmxPLcR = referenceHashValue
+        Friend Sub BuildFromIndexedPairsStride6(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
+            Me.mBounds = boundingBox
+            Me.mGeometryHash = referenceHashValue
 
             WriteIndexedSubmeshWithNormals(vertices, indices, normalIndices, meshOffset, numVertsPerFcn, numTriangles)
         End Sub
@@ -324,15 +324,15 @@ Namespace Global.BoundingBoxGeometry
         ''' are not recomputed.
         ''' </summary>
         Public Sub BuildFromIndexedWithNormals(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal textureCoordinates As Double(), ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTexCoordsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long)
-            Me.ao9fJilpnK = boundingBox
-            Me.a72fmxPLcR = referenceHashValue
+            Me.mBounds = boundingBox
+            Me.mGeometryHash = referenceHashValue
 
             WriteIndexedMixed(vertices, indices, normalIndices, textureCoordinates, meshOffset, numVertsPerFcn, numTexCoordsPerFcn, numTriangles)
         End Sub
 
         Public Sub BuildFromIndexedWithNormalsStride6(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal textureCoordinates As Double(), ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numTexCoordsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long)
-            Me.ao9fJilpnK = boundingBox
-            Me.a72fmxPLcR = referenceHashValue
+            Me.mBounds = boundingBox
+            Me.mGeometryHash = referenceHashValue
 
             WriteIndexedMixedWithNormals(vertices, indices, normalIndices, textureCoordinates, meshOffset, numVertsPerFcn, numTexCoordsPerFcn, numTriangles)
         End Sub
@@ -342,8 +342,8 @@ Namespace Global.BoundingBoxGeometry
         ''' arrays are handed on unchanged.
         ''' </summary>
         Public Sub BuildFromIndexedWithSeparateNormals(ByVal vertices() As Double, ByVal indices() As Integer, ByVal normalIndices() As Integer, ByVal textureCoordinateIndices() As Integer, ByVal normals() As Double, ByVal meshOffset As Integer, ByVal numVertsPerFcn As Integer, ByVal numNormalsPerFcn As Integer, ByVal numTexCoordsPerFcn As Integer, ByVal numTriangles As Integer, ByVal boundingBox As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.AxisAlignedBoundingBox, ByVal referenceHashValue As Long)
-            Me.ao9fJilpnK = boundingBox
-            Me.a72fmxPLcR = referenceHashValue
+            Me.mBounds = boundingBox
+            Me.mGeometryHash = referenceHashValue
 
             WriteMeshData(vertices, indices, normalIndices, textureCoordinateIndices, normals, meshOffset, numVertsPerFcn, numNormalsPerFcn, numTexCoordsPerFcn, numTriangles)
         End Sub
@@ -357,47 +357,47 @@ Namespace Global.BoundingBoxGeometry
         End Sub
 
         Public Function GetTriangleCount() As Integer
-            Return Me.KAQf6qrY5N
+            Return Me.mTriangleCount
         End Function
 
         Public Function GetVertexCount() As Integer
-            Return Me.MZ4fhhjHHE
+            Return Me.mVertexCount
         End Function
 
         Public Function GetEdgeCount() As Integer
-            Return Me.eeifgFv6ha
+            Return Me.mEdgeCount
         End Function
 
         Public Function GetUniqueVertexCount() As Integer
-            Return Me.oK9fqKIyTX
+            Return Me.mUniqueVertexCount
         End Function
 
         Public Function GetSkippedCount() As Integer
-            Return Me.oVufZuPWPP
+            Return Me.mSkippedCount
         End Function
 
         Protected Sub SetTriangleCount(ByVal value As Integer)
-            Me.KAQf6qrY5N = value
+            Me.mTriangleCount = value
         End Sub
 
         Protected Sub IncrementTriangleCount()
-            Me.KAQf6qrY5N += 1
+            Me.mTriangleCount += 1
         End Sub
 
         Protected Sub SetVertexCount(ByVal value As Integer)
-            Me.MZ4fhhjHHE = value
+            Me.mVertexCount = value
         End Sub
 
         Protected Sub SetEdgeCount(ByVal value As Integer)
-            Me.eeifgFv6ha = value
+            Me.mEdgeCount = value
         End Sub
 
         Protected Sub SetUniqueVertexCount(ByVal value As Integer)
-            Me.oK9fqKIyTX = value
+            Me.mUniqueVertexCount = value
         End Sub
 
         Protected Sub SetSkippedCount(ByVal value As Integer)
-            Me.oVufZuPWPP = value
+            Me.mSkippedCount = value
         End Sub
 
         ''' <summary>
@@ -536,7 +536,7 @@ Namespace Global.BoundingBoxGeometry
         ''' Returns -1 until a build or ComputeFromCollections has run.
         ''' </summary>
         Public Function GetGeometryHash() As Long
-            Return Me.a72fmxPLcR
+            Return Me.mGeometryHash
         End Function
 
         ' The storage-specific members the builders above hand on to: declared from the subclasses' Overrides
@@ -558,7 +558,7 @@ Namespace Global.BoundingBoxGeometry
         Friend MustOverride Function ReadTrianglesWithNormals() As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection
         Friend MustOverride Sub Close()
 
-        Friend Overridable Function Optimize() As Long Implements ksX8ZbWTPJAy92uJFnN.IBoundingBoxBuilder.Optimize
+        Friend Overridable Function Optimize() As Long Implements BoundingBoxGeometry.IBoundingBoxBuilder.Optimize
             ' By default we do NOT optimize, so this is left virtual.
             Return 0
         End Function

@@ -563,25 +563,25 @@ Namespace Global.BoundingBoxGeometry
             Return 0
         End Function
 
-        Protected Function ParseEnumValue(ByVal value As Integer, ByVal kind As o9wan0WMdcaV7t3F9cd.ElementKind) As o9wan0WMdcaV7t3F9cd.ElementKind
-            Return o9wan0WMdcaV7t3F9cd.ElementKind.Fourbytes
+        Protected Function ParseEnumValue(ByVal value As Integer, ByVal kind As MeshEncoding.ElementKind) As MeshEncoding.ElementKind
+            Return MeshEncoding.ElementKind.Fourbytes
         End Function
 
-        Protected Function ParseEnumValueFallback(ByVal value As Integer, ByVal kind As o9wan0WMdcaV7t3F9cd.ElementKind) As o9wan0WMdcaV7t3F9cd.ElementKind
-            Return o9wan0WMdcaV7t3F9cd.ElementKind.Fourbytes
+        Protected Function ParseEnumValueFallback(ByVal value As Integer, ByVal kind As MeshEncoding.ElementKind) As MeshEncoding.ElementKind
+            Return MeshEncoding.ElementKind.Fourbytes
         End Function
 
         ''' <summary>
         ''' Convert.ToByte throws OverflowException outside 0..255, and Convert.ToInt16 throws
         ''' outside -32768..32767. A kind not listed writes nothing.
         ''' </summary>
-        Protected Sub WriteValue(ByVal stream As Belritro.Simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream, ByVal kind As o9wan0WMdcaV7t3F9cd.ElementKind, ByVal item As Integer)
+        Protected Sub WriteValue(ByVal stream As Belritro.Simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream, ByVal kind As MeshEncoding.ElementKind, ByVal item As Integer)
             Select Case kind
-                Case o9wan0WMdcaV7t3F9cd.ElementKind.Onebyte
+                Case MeshEncoding.ElementKind.Onebyte
                     stream.WriteByte(System.Convert.ToByte(item))
-                Case o9wan0WMdcaV7t3F9cd.ElementKind.Twobytes
+                Case MeshEncoding.ElementKind.Twobytes
                     stream.WriteInt16(System.Convert.ToInt16(item))
-                Case o9wan0WMdcaV7t3F9cd.ElementKind.Fourbytes
+                Case MeshEncoding.ElementKind.Fourbytes
                     stream.WriteInt32(item)
             End Select
         End Sub
@@ -590,13 +590,13 @@ Namespace Global.BoundingBoxGeometry
         ''' Must be called with the same kind, and in the same order, as the matching WriteValue
         ''' calls. Otherwise later reads misalign. A kind not listed reads nothing and returns 0.
         ''' </summary>
-        Protected Function ReadValue(ByVal stream As Belritro.Simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream, ByVal kind As o9wan0WMdcaV7t3F9cd.ElementKind) As Integer
+        Protected Function ReadValue(ByVal stream As Belritro.Simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream, ByVal kind As MeshEncoding.ElementKind) As Integer
             Select Case kind
-                Case o9wan0WMdcaV7t3F9cd.ElementKind.Onebyte
+                Case MeshEncoding.ElementKind.Onebyte
                     ReadValue = stream.ReadByte()
-                Case o9wan0WMdcaV7t3F9cd.ElementKind.Twobytes
+                Case MeshEncoding.ElementKind.Twobytes
                     ReadValue = stream.ReadInt16()
-                Case o9wan0WMdcaV7t3F9cd.ElementKind.Fourbytes
+                Case MeshEncoding.ElementKind.Fourbytes
                     ReadValue = stream.ReadInt32()
             End Select
         End Function

@@ -23,8 +23,8 @@ Namespace Global.GeometryExport
         ' The state the members below use (declared nowhere in the first commit): the stored bytes, their index widths and layout flag.
         Private m_Data As Object
         Private m_Source As Object
-        Private m_IndexFormat As o9wan0WMdcaV7t3F9cd.ElementKind
-        Private m_SubmeshIndexFormat As o9wan0WMdcaV7t3F9cd.ElementKind
+        Private m_IndexFormat As MeshEncoding.ElementKind
+        Private m_SubmeshIndexFormat As MeshEncoding.ElementKind
         Private m_HasNormals As Boolean
         Private m_Closed As Boolean
 

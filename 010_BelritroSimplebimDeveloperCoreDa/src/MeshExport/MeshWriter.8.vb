@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class MeshWriter
         End If
 
         If ReadBooleanValue(reader) Then
-            indexEncoding = CType(ReadByteValue(reader), o9wan0WMdcaV7t3F9cd.ElementKind)
-            normalEncoding = CType(ReadByteValue(reader), o9wan0WMdcaV7t3F9cd.ElementKind)
+            indexEncoding = CType(ReadByteValue(reader), MeshEncoding.ElementKind)
+            normalEncoding = CType(ReadByteValue(reader), MeshEncoding.ElementKind)
 
             vertexBytes = ReadInt32Value(reader)
             vertexStream = ReadStreamBlock(reader, vertexBytes)
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class MeshWriter
                 End If
             End If
         Else
-            indexEncoding = CType(ReadByteValue(reader), o9wan0WMdcaV7t3F9cd.ElementKind)
+            indexEncoding = CType(ReadByteValue(reader), MeshEncoding.ElementKind)
 
             vertexBytes = ReadInt32Value(reader)
             vertexStream = ReadStreamBlock(reader, vertexBytes)

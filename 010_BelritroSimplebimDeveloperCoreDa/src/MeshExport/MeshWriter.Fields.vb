@@ -17,9 +17,9 @@ Partial Friend NotInheritable Class MeshWriter
     Private headerStream As ContiguousMemoryStream
 
     ' Width of one stored index in indexStream, normalIndexStream and the face streams.
-    Private indexEncoding As o9wan0WMdcaV7t3F9cd.ElementKind
-    Private normalEncoding As o9wan0WMdcaV7t3F9cd.ElementKind
-    Private faceEncoding As o9wan0WMdcaV7t3F9cd.ElementKind
+    Private indexEncoding As MeshEncoding.ElementKind
+    Private normalEncoding As MeshEncoding.ElementKind
+    Private faceEncoding As MeshEncoding.ElementKind
 
     Private isOpen As Boolean
     Private m_VertexCount As Integer

@@ -299,7 +299,7 @@ Namespace DataModel
             End If
         End Sub
 
-        Friend ReadOnly Property RowsReferencedBy() As nNhhuKj62wVVLHmH4kE.FragmentDictionary
+        Friend ReadOnly Property RowsReferencedBy() As ReferencedByIndexes.FragmentDictionary
             Get
                 Return _referencedBy
             End Get
@@ -334,7 +334,7 @@ Namespace DataModel
                     Return Nothing
                 End If
 
-                ' When AllowReferencedBy is on and no entry exists, the value comes from vEkj7JpQb
+                ' When AllowReferencedBy is on and no entry exists, the value comes from GetChild
                 ' instead of Nothing. Nothing is returned directly only when the flag is off.
                 If (Not Me._referencedBy.TryGetValue(rowKeyValue, lookup)) Then
                     lookup = Me._referencedBy.GetChild(rowKeyValue)
@@ -357,7 +357,7 @@ Namespace DataModel
         ''' </summary>
         Friend Sub AllocateRowsReferencedBy()
             ' This replaces any existing collection, so all entries recorded before are dropped.
-            Me._referencedBy = New nNhhuKj62wVVLHmH4kE.FragmentDictionary()
+            Me._referencedBy = New ReferencedByIndexes.FragmentDictionary()
         End Sub
 
 #End Region
@@ -538,7 +538,7 @@ Namespace DataModel
 
         Friend Sub AddRowReferenceGeometry(ByVal rowKey As RowKey, ByVal rg As RowReferenceGeometry)
             ' This replaces any entry for the row. The replaced instance does not get the
-            ' Z6w2ZiSCj call that RemoveRowReferenceGeometry makes.
+            ' Dispose call that RemoveRowReferenceGeometry makes.
             m_RowReferenceGeometries(rowKey.Value) = rg
         End Sub
 

@@ -314,7 +314,7 @@ Namespace DataModel
 
 #Region " Handle ReferenceBy "
 
-        Friend ReadOnly Property ReferencedBy As Global.nNhhuKj62wVVLHmH4kE.FragmentDictionary
+        Friend ReadOnly Property ReferencedBy As Global.ReferencedByIndexes.FragmentDictionary
             Get
                 Return Me._referencedBy
             End Get
@@ -355,14 +355,14 @@ Namespace DataModel
         End Sub
 
         Friend Sub CreateReferencedBy()
-            Me._referencedBy = New Global.nNhhuKj62wVVLHmH4kE.FragmentDictionary()
+            Me._referencedBy = New Global.ReferencedByIndexes.FragmentDictionary()
         End Sub
 
         ''' <summary>
         ''' Holds the reverse reference information (the index) that specifies whether a row is referenced by geometry from another table
         ''' </summary>
         ''' <remarks>This index is needed to speed up the row selection by geometry based on a search from the "other side"</remarks>
-        Private _referencedBy As Global.nNhhuKj62wVVLHmH4kE.FragmentDictionary
+        Private _referencedBy As Global.ReferencedByIndexes.FragmentDictionary
 #End Region
 
         Friend ReadOnly Property RegisteredReferencedBy As Dictionary(Of Integer, HashSet(Of Integer))

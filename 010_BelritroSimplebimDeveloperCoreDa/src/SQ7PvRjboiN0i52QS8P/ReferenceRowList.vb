@@ -30,7 +30,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         ''' <summary>
         ''' The list a single reference grows into (FragmentDictionary.InsertRange), starting with it.
         ''' </summary>
-        Friend Sub New(ByVal singleReference As Global.stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+        Friend Sub New(ByVal singleReference As Global.ReferencedByIndexes.SingleValueReferenceList)
             MyBase.New(singleReference.Index)
             Me.Add(singleReference.DataSegmentStart, singleReference.ColumnValue, singleReference.RowValue)
         End Sub
@@ -38,10 +38,10 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         ''' <summary>
         ''' The list a block grows into when a row of another column references the row.
         ''' </summary>
-        Friend Sub New(ByVal block As Global.edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ)
+        Friend Sub New(ByVal block As Global.ReferencedByIndexes.ColumnBlockReferenceList)
             MyBase.New(block.Index)
             For Each row As Integer In block.Rows
-                Me.Add(block.TableKeyValue, block.Z6w2ZiSCj(), row)
+                Me.Add(block.TableKeyValue, block.GetColumnKeyValue(), row)
             Next
         End Sub
 

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
-Namespace Global.nNhhuKj62wVVLHmH4kE
+Namespace Global.ReferencedByIndexes
 
     ''' <summary>
     ''' 辞書のエクステンションです。
@@ -31,7 +31,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
             If Not Me.TryGetValue(Key, Item_s) Then
 
-                Item_s = New LkIeqrj1lRRFeWW4DGQ(Key)
+                Item_s = New EmptyReferenceList(Key)
 
                 Me.Add(Key, Item_s)
 
@@ -78,24 +78,24 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 Item_s = Me.GetChild(Key)
             End If
 
-            If TypeOf Item_s Is LkIeqrj1lRRFeWW4DGQ Then
+            If TypeOf Item_s Is EmptyReferenceList Then
 
-                Dim Single_s As New stPyvljBRu50LH5LsVB.SingleValueReferenceList(Key, R0, R1, CD)
+                Dim Single_s As New ReferencedByIndexes.SingleValueReferenceList(Key, R0, R1, CD)
 
                 Me(Key) = Single_s
 
-            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.SingleValueReferenceList Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.SingleValueReferenceList Then
 
-                Dim Single_s As stPyvljBRu50LH5LsVB.SingleValueReferenceList = DirectCast(Item_s, stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+                Dim Single_s As ReferencedByIndexes.SingleValueReferenceList = DirectCast(Item_s, ReferencedByIndexes.SingleValueReferenceList)
 
                 ' When its column (ColumnValue) equals R1, the record becomes a block that takes only the
                 ' depth; otherwise it becomes a range list.
                 If Single_s.ColumnValue = R1 Then
 
                     ' Blockにする
-                    Dim Block_s As New edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ(Single_s)
+                    Dim Block_s As New ReferencedByIndexes.ColumnBlockReferenceList(Single_s)
 
-                    Block_s.vEkj7JpQb(CD)
+                    Block_s.AddRow(CD)
 
                     Me(Key) = Block_s
 
@@ -109,15 +109,15 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 End If
 
-            ElseIf TypeOf Item_s Is edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.ColumnBlockReferenceList Then
 
-                Dim Block_s As edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ = DirectCast(Item_s, edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ)
+                Dim Block_s As ReferencedByIndexes.ColumnBlockReferenceList = DirectCast(Item_s, ReferencedByIndexes.ColumnBlockReferenceList)
 
                 ' A matching R1 only adds a depth to the block. Any other R1 turns it into a range
                 ' list.
-                If Block_s.Z6w2ZiSCj() = R1 Then
+                If Block_s.GetColumnKeyValue() = R1 Then
 
-                    Block_s.vEkj7JpQb(CD)
+                    Block_s.AddRow(CD)
 
                 Else
 
@@ -157,30 +157,30 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 Return False
             End If
 
-            If TypeOf Item_s Is LkIeqrj1lRRFeWW4DGQ Then
+            If TypeOf Item_s Is EmptyReferenceList Then
 
                 Return False
 
-            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.SingleValueReferenceList Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.SingleValueReferenceList Then
 
-                Dim Single_s As stPyvljBRu50LH5LsVB.SingleValueReferenceList = DirectCast(Item_s, stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+                Dim Single_s As ReferencedByIndexes.SingleValueReferenceList = DirectCast(Item_s, ReferencedByIndexes.SingleValueReferenceList)
 
                 ' A single range is matched on depth only; R0 and R1 are not consulted.
                 If Single_s.RowValue <> CD Then
                     Return False
                 End If
 
-                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Single_s)
+                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New EmptyReferenceList(Single_s)
 
                 Me(Empty_s.Index) = Empty_s
 
                 Return True
 
-            ElseIf TypeOf Item_s Is edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.ColumnBlockReferenceList Then
 
-                Dim Block_s As edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ = DirectCast(Item_s, edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ)
+                Dim Block_s As ReferencedByIndexes.ColumnBlockReferenceList = DirectCast(Item_s, ReferencedByIndexes.ColumnBlockReferenceList)
 
-                If Not Block_s.j3H8k8lZd(R1, CD) Then
+                If Not Block_s.RemoveRow(R1, CD) Then
                     Return False
                 End If
 
@@ -188,7 +188,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 ' dictionary.
                 If Block_s.Count = 0 Then
 
-                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Block_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New EmptyReferenceList(Block_s)
 
                     Me(Empty_s.Index) = Empty_s
 
@@ -206,7 +206,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 If Range_s.Count = 0 Then
 
-                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Range_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New EmptyReferenceList(Range_s)
 
                     Me(Empty_s.Index) = Empty_s
 
@@ -269,11 +269,11 @@ End Namespace
 ' Written for the build: the two record forms of FragmentDictionary defined nowhere, from its calls (the empty
 ' form in FragmentDictionary's namespace: its own, k, would hide the loop variables named k elsewhere). A record
 ' lists who references one row (its Index): the empty form, and the block form (rows of one referencing
-' table and column); the single form is stPyvljBRu50LH5LsVB.SingleValueReferenceList, the general form
+' table and column); the single form is ReferencedByIndexes.SingleValueReferenceList, the general form
 ' SQ7PvRjboiN0i52QS8P.ReferenceRowList.
-Namespace Global.nNhhuKj62wVVLHmH4kE
+Namespace Global.ReferencedByIndexes
 
-    Friend NotInheritable Class LkIeqrj1lRRFeWW4DGQ
+    Friend NotInheritable Class EmptyReferenceList
         Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
         Friend Sub New(ByVal key As Integer)
@@ -337,9 +337,9 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
 End Namespace
 
-Namespace Global.edb7qrjUAy26hc1G520
+Namespace Global.ReferencedByIndexes
 
-    Friend NotInheritable Class jlwGPnjp03nXdlamdsZ
+    Friend NotInheritable Class ColumnBlockReferenceList
         Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
         Private ReadOnly mTable As Integer
@@ -349,7 +349,7 @@ Namespace Global.edb7qrjUAy26hc1G520
         ''' <summary>
         ''' The block a single reference grows into when a second row of the same column references the row.
         ''' </summary>
-        Friend Sub New(ByVal singleReference As Global.stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+        Friend Sub New(ByVal singleReference As Global.ReferencedByIndexes.SingleValueReferenceList)
             MyBase.New(singleReference.Index)
             mTable = singleReference.DataSegmentStart
             mColumn = singleReference.ColumnValue
@@ -366,7 +366,7 @@ Namespace Global.edb7qrjUAy26hc1G520
         ''' <summary>
         ''' The referencing column of every row in the block.
         ''' </summary>
-        Friend Function Z6w2ZiSCj() As Integer
+        Friend Function GetColumnKeyValue() As Integer
             Return mColumn
         End Function
 
@@ -379,14 +379,14 @@ Namespace Global.edb7qrjUAy26hc1G520
         ''' <summary>
         ''' Adds a referencing row (of the block's column); a row already held is not added twice.
         ''' </summary>
-        Friend Sub vEkj7JpQb(ByVal row As Integer)
+        Friend Sub AddRow(ByVal row As Integer)
             If Not mRows.Contains(row) Then mRows.Add(row)
         End Sub
 
         ''' <summary>
         ''' Removes the referencing row when it is of the block's column.
         ''' </summary>
-        Friend Function j3H8k8lZd(ByVal column As Integer, ByVal row As Integer) As Boolean
+        Friend Function RemoveRow(ByVal column As Integer, ByVal row As Integer) As Boolean
             Return column = mColumn AndAlso mRows.Remove(row)
         End Function
 

@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Namespace Global.stPyvljBRu50LH5LsVB
+Namespace Global.ReferencedByIndexes
 	''' <summary>
 	''' A list with 1 value attached to some single DataSegment.
 	''' </summary>

@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Namespace Global.pNhJhVjDSGA0sdTTJCV
+Namespace Global.MeshExport
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
 

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
-Namespace Global.r83kN3e7PDIJC9NGXLq
+Namespace Global.MeshExport
     ''' <summary>
     ''' Converts packed mesh data into deduplicated vertex and normal tables and writes them, with
     ''' remapped indices, into the inherited streams.

@@ -4,7 +4,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Cube
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
 
-Namespace Global.pNhJhVjDSGA0sdTTJCV
+Namespace Global.MeshExport
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
     Private ncCR38amg As Object

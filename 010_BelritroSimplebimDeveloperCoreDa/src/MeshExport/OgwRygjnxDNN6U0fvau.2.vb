@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.IO
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-Namespace Global.pNhJhVjDSGA0sdTTJCV
+Namespace Global.MeshExport
 
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3

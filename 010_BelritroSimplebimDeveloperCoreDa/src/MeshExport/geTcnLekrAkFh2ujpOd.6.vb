@@ -3,7 +3,7 @@ Imports System.IO
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
-Namespace Global.r83kN3e7PDIJC9NGXLq
+Namespace Global.MeshExport
 ''' <summary>
 ''' Holds a mesh as byte streams: positions and normals as 24-byte entries of three doubles, plus
 ''' face and per-corner index streams whose bytes per index are kept in separate width fields.

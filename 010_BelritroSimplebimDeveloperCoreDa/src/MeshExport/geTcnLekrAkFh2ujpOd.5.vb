@@ -4,7 +4,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.Math.[Double]
 
-Namespace Global.r83kN3e7PDIJC9NGXLq
+Namespace Global.MeshExport
     Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-Namespace Global.r83kN3e7PDIJC9NGXLq
+Namespace Global.MeshExport
 Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd : Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
     Friend Overrides Function KWmbEqo1xR() As Triangle3DCollection
         Dim Data As New Triangle3DCollection(ljAbVK1VFl)

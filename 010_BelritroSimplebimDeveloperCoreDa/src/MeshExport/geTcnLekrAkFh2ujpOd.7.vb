@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
-Namespace Global.r83kN3e7PDIJC9NGXLq
+Namespace Global.MeshExport
     Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 

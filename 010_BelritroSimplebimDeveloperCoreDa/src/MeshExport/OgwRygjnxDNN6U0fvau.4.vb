@@ -1,6 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Runtime.CompilerServices
-Namespace Global.pNhJhVjDSGA0sdTTJCV
+Namespace Global.MeshExport
 Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3
     

@@ -3,7 +3,7 @@ Imports System.IO
 
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-Namespace Global.pNhJhVjDSGA0sdTTJCV
+Namespace Global.MeshExport
 
     Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
         Inherits hKlCM8jGiVGfyw5DkhP.DZu3sCjJpRxMNSpien3

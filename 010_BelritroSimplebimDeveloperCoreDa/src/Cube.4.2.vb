@@ -38,7 +38,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Friend Sub OnBeforeModelClose(ByVal key As ModelKey)
 
-        If Me.dBI9RuEFbs Then
+        If Me._eventsSuspended Then
             Return
         End If
         If Me._isLoading Then
@@ -51,7 +51,7 @@ Partial Public NotInheritable Class Cube
 
     Friend Sub OnModelClosed(ByVal key As ModelKey)
 
-        If Me.dBI9RuEFbs Then
+        If Me._eventsSuspended Then
             Return
         End If
         If Me._isLoading Then
@@ -68,7 +68,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Friend Sub OnAppearance3DChanged(a As Appearance3DChangedEventArgs)
 
-        If Me.dBI9RuEFbs Then
+        If Me._eventsSuspended Then
             Return
         End If
         If Me._isLoading Then

@@ -16,78 +16,78 @@ Partial Public NotInheritable Class Cube
     ''' <summary>
     '''     The <see cref="CubeModelCollection" /> of models in this <see cref="Cube" />.
     ''' </summary>
-    Private uKX9QiM170 As CubeModelCollection
+    Private _models As CubeModelCollection
 
     ''' <summary>
     '''     The identification system providing unique identification of objects within this <see cref="Cube" />.
     ''' </summary>
-    Private oS390FrXp9 As CubeIdentificationSourceCollection
+    Private _identificationSources As CubeIdentificationSourceCollection
 
     ''' <summary>
     '''     The <see cref="CubeIdentificationSchemaCollection" /> contained in the <see cref="Cube" />. Allows definition of
     '''     multiple identification systems.
     ''' </summary>
-    Private Bsf9S49mCZ As CubeIdentificationSchemaCollection
+    Private _identificationSchemas As CubeIdentificationSchemaCollection
 
     ''' <summary>
     '''     The collection of identification items that form a quick access to additional object identity.
     ''' </summary>
-    Private GtJ961X3PW As CubeIdentityCollection
+    Private _identities As CubeIdentityCollection
 
     ''' <summary>
     '''     The collection of object classifications.
     ''' </summary>
-    Private UM391LiOfV As CubeClassificationCollection
+    Private _classifications As CubeClassificationCollection
 
     ''' <summary>
     '''     Backing field for <see cref="NullAppearance3D" />.
     ''' </summary>
-    Private z6H9vU0eii As Appearance3D
+    Private _nullAppearance3D As Appearance3D
 
     ''' <summary>
     '''     Backing field for <see cref="NullAppearance2D" />.
     ''' </summary>
-    Private rAa9M4rGLp As Appearance2D
+    Private _nullAppearance2D As Appearance2D
 
     ''' <summary>
     '''     The collection of <see cref="ReferenceGeometryBase" /> contained in the <see cref="Cube" />.
     ''' </summary>
-    Private kJO9gBNUem As ReferenceGeometryCollection
+    Private _referenceGeometries As ReferenceGeometryCollection
 
     ''' <summary>
     '''     The collection of <see cref="Appearance2D" /> for setting the default appearance of <see cref="ReferenceGeometry2D" />.
     ''' </summary>
-    Private OFh9Nr1nOQ As Appearance2DCollection
+    Private _appearances2D As Appearance2DCollection
 
     ''' <summary>
     '''     The collection of <see cref="Appearance3D" /> for setting the default appearance of <see cref="ReferenceGeometry3D" />.
     ''' </summary>
-    Private I2e9idxTBR As Appearance3DCollection
+    Private _appearances3D As Appearance3DCollection
 
     ''' <summary>
     '''     The metadata of this <see cref="Cube" />.
     ''' </summary>
-    Private tXA9PUwSwq As MetadataCollection
+    Private _metadata As MetadataCollection
 
     ''' <summary>
     '''     The <see cref="CubeSettings" /> for this <see cref="Cube" />.
     ''' </summary>
-    Private khQ9exEbFE As CubeSettings
+    Private _settings As CubeSettings
 
     ''' <summary>
     '''     Backing field for <see cref="ReferenceGeometryStorageType" />.
     ''' </summary>
-    Private Kjv9mLgjH1 As GeometryStorageType
+    Private _referenceGeometryStorageType As GeometryStorageType
 
     ''' <summary>
     '''     When set, no model events are raised.
     ''' </summary>
-    Private dBI9RuEFbs As Boolean
+    Private _eventsSuspended As Boolean
 
     ''' <summary>
     '''     When set, no model events are raised.
     ''' </summary>
-    Private IMO93FKKld As Boolean
+    Private _isDisposed As Boolean
 
 #End Region
 
@@ -167,10 +167,10 @@ Partial Public NotInheritable Class Cube
     Friend Sub RaiseModelAdded(modelKey As ModelKey)
         ' Either flag on its own suppresses the event. All three raisers check both flags the same
         ' way, so suppression applies equally to add and close notifications.
-        If dBI9RuEFbs Then
+        If _eventsSuspended Then
             Return
         End If
-        If IMO93FKKld Then
+        If _isDisposed Then
             Return
         End If
 
@@ -183,10 +183,10 @@ Partial Public NotInheritable Class Cube
     ''' Raises the <see cref="BeforeModelClose"/> event.
     ''' </summary>
     Friend Sub RaiseBeforeModelClose(modelKey As ModelKey)
-        If dBI9RuEFbs Then
+        If _eventsSuspended Then
             Return
         End If
-        If IMO93FKKld Then
+        If _isDisposed Then
             Return
         End If
 
@@ -199,10 +199,10 @@ Partial Public NotInheritable Class Cube
     ''' Raises the <see cref="ModelClosed"/> event.
     ''' </summary>
     Friend Sub RaiseModelClosed(modelKey As ModelKey)
-        If dBI9RuEFbs Then
+        If _eventsSuspended Then
             Return
         End If
-        If IMO93FKKld Then
+        If _isDisposed Then
             Return
         End If
 
@@ -217,7 +217,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Models() As CubeModelCollection
         Get
             ThrowIfDisposed()
-            Return uKX9QiM170
+            Return _models
         End Get
     End Property
 
@@ -227,7 +227,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property IdentificationSources() As CubeIdentificationSourceCollection
         Get
             ThrowIfDisposed()
-            Return oS390FrXp9
+            Return _identificationSources
         End Get
     End Property
 
@@ -237,7 +237,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property IdentificationSchemas() As CubeIdentificationSchemaCollection
         Get
             ThrowIfDisposed()
-            Return Bsf9S49mCZ
+            Return _identificationSchemas
         End Get
     End Property
 
@@ -247,7 +247,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Identities() As CubeIdentityCollection
         Get
             ThrowIfDisposed()
-            Return GtJ961X3PW
+            Return _identities
         End Get
     End Property
 
@@ -257,7 +257,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Classifications() As CubeClassificationCollection
         Get
             ThrowIfDisposed()
-            Return UM391LiOfV
+            Return _classifications
         End Get
     End Property
 
@@ -267,7 +267,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Metadata() As MetadataCollection
         Get
             ThrowIfDisposed()
-            Return tXA9PUwSwq
+            Return _metadata
         End Get
     End Property
 
@@ -277,7 +277,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Settings() As CubeSettings
         Get
             ThrowIfDisposed()
-            Return khQ9exEbFE
+            Return _settings
         End Get
     End Property
 
@@ -287,7 +287,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Appearances2D() As Appearance2DCollection
         Get
             ThrowIfDisposed()
-            Return OFh9Nr1nOQ
+            Return _appearances2D
         End Get
     End Property
 
@@ -297,7 +297,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property Appearances3D() As Appearance3DCollection
         Get
             ThrowIfDisposed()
-            Return I2e9idxTBR
+            Return _appearances3D
         End Get
     End Property
 
@@ -307,7 +307,7 @@ Partial Public NotInheritable Class Cube
     Public ReadOnly Property ReferenceGeometries() As ReferenceGeometryCollection
         Get
             ThrowIfDisposed()
-            Return kJO9gBNUem
+            Return _referenceGeometries
         End Get
     End Property
 
@@ -317,14 +317,14 @@ Partial Public NotInheritable Class Cube
     Public Property ReferenceGeometryStorageType() As GeometryStorageType
         Get
             ThrowIfDisposed()
-            Return Kjv9mLgjH1
+            Return _referenceGeometryStorageType
         End Get
         Set(value As GeometryStorageType)
             ThrowIfDisposed()
             ' The raw value is stored as given, including Default. Resolution happens only when
             ' ReferenceGeometryStorageTypeResolved is read, so this getter can still return
             ' Default.
-            Kjv9mLgjH1 = value
+            _referenceGeometryStorageType = value
         End Set
     End Property
 
@@ -338,8 +338,8 @@ Partial Public NotInheritable Class Cube
             ' Default is never returned from here; it resolves to Compressed. For example, a
             ' stored Default gives Compressed, and a stored non-Default value is returned
             ' unchanged, so callers always get a concrete storage location.
-            If Kjv9mLgjH1 <> GeometryStorageType.Default Then
-                res = Kjv9mLgjH1
+            If _referenceGeometryStorageType <> GeometryStorageType.Default Then
+                res = _referenceGeometryStorageType
             Else
                 res = GeometryStorageType.Compressed
             End If
@@ -353,7 +353,7 @@ Partial Public NotInheritable Class Cube
     Public Property NullAppearance3D() As Appearance3D
         Get
             ThrowIfDisposed()
-            Return z6H9vU0eii
+            Return _nullAppearance3D
         End Get
         Set(value As Appearance3D)
             ThrowIfDisposed()
@@ -362,7 +362,7 @@ Partial Public NotInheritable Class Cube
             If value Is Nothing Then
                 Throw New NullReferenceException(Msg.GetMessage(35042))
             Else
-                z6H9vU0eii = value
+                _nullAppearance3D = value
             End If
         End Set
     End Property
@@ -373,7 +373,7 @@ Partial Public NotInheritable Class Cube
     Public Property NullAppearance2D() As Appearance2D
         Get
             ThrowIfDisposed()
-            Return rAa9M4rGLp
+            Return _nullAppearance2D
         End Get
         Set(value As Appearance2D)
             ThrowIfDisposed()
@@ -382,7 +382,7 @@ Partial Public NotInheritable Class Cube
             If value Is Nothing Then
                 Throw New NullReferenceException(Msg.GetMessage(35042))
             Else
-                rAa9M4rGLp = value
+                _nullAppearance2D = value
             End If
         End Set
     End Property

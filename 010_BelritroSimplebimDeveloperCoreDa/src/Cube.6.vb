@@ -16,7 +16,7 @@ Partial Public NotInheritable Class Cube
 
   #Region "Fields"
 
-  Private Shared usH9qIFi6u As String
+  Private Shared _cachedTempFolder As String
   Private Shared eU19413OML As Boolean
 
   #End Region
@@ -30,45 +30,45 @@ Partial Public NotInheritable Class Cube
   ''' <returns>String</returns>
   Public Shared Function GetTempFolder(createIfMissing As Boolean) As String
 
-    ' When eU19413OML is set, usH9qIFi6u is returned without checking that it is non-empty or
+    ' When eU19413OML is set, _cachedTempFolder is returned without checking that it is non-empty or
     ' that the folder exists.
     If eU19413OML Then
 
-      Return usH9qIFi6u
+      Return _cachedTempFolder
 
     End If
 
     ' An earlier path is reused only while its folder still exists. Otherwise the path is
     ' rebuilt from the start.
-    If String.IsNullOrEmpty(usH9qIFi6u) = False AndAlso Directory.Exists(usH9qIFi6u) Then
+    If String.IsNullOrEmpty(_cachedTempFolder) = False AndAlso Directory.Exists(_cachedTempFolder) Then
 
-      Return usH9qIFi6u
+      Return _cachedTempFolder
 
     End If
 
     ' The path is built as LocalApplicationData\company\product\<assembly title>\<version>, for
     ' example ...\company\product\<title>\2.1.0.0. If createIfMissing is False, nothing is
     ' created but the path is still returned.
-    usH9qIFi6u = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+    _cachedTempFolder = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
 
     Dim strCompany As String = "company"
 
-    usH9qIFi6u = Path.Combine(usH9qIFi6u, strCompany)
+    _cachedTempFolder = Path.Combine(_cachedTempFolder, strCompany)
 
-    EnsureFolder(usH9qIFi6u, createIfMissing)
+    EnsureFolder(_cachedTempFolder, createIfMissing)
 
     Dim strProduct As String = "product"
 
-    usH9qIFi6u = Path.Combine(usH9qIFi6u, strProduct)
+    _cachedTempFolder = Path.Combine(_cachedTempFolder, strProduct)
 
-    EnsureFolder(usH9qIFi6u, createIfMissing)
+    EnsureFolder(_cachedTempFolder, createIfMissing)
 
     Dim myAssembly As Assembly = GetType(Cube).GetTypeInfo.Assembly
     Dim myAssemblyInfo As New AssemblyInfo(myAssembly)
 
-    usH9qIFi6u = Path.Combine(usH9qIFi6u, myAssemblyInfo.Title)
+    _cachedTempFolder = Path.Combine(_cachedTempFolder, myAssemblyInfo.Title)
 
-    EnsureFolder(usH9qIFi6u, createIfMissing)
+    EnsureFolder(_cachedTempFolder, createIfMissing)
 
     Dim assemblyVersion As String = "1.0"
 
@@ -78,11 +78,11 @@ Partial Public NotInheritable Class Cube
 
     End If
 
-    usH9qIFi6u = Path.Combine(usH9qIFi6u, assemblyVersion)
+    _cachedTempFolder = Path.Combine(_cachedTempFolder, assemblyVersion)
 
-    EnsureFolder(usH9qIFi6u, createIfMissing)
+    EnsureFolder(_cachedTempFolder, createIfMissing)
 
-    Return usH9qIFi6u
+    Return _cachedTempFolder
 
   End Function
 
@@ -125,7 +125,7 @@ Partial Public NotInheritable Class Cube
 
     ' This is a plain flag, not a counter, so one ResumeEvents call undoes any number of
     ' SuspendEvents calls.
-    Me.dBI9RuEFbs = True
+    Me._eventsSuspended = True
 
   End Sub
 
@@ -136,7 +136,7 @@ Partial Public NotInheritable Class Cube
 
     Me.ThrowIfDisposed()
 
-    Me.dBI9RuEFbs = False
+    Me._eventsSuspended = False
 
   End Sub
 
@@ -149,7 +149,7 @@ Partial Public NotInheritable Class Cube
 
       Me.ThrowIfDisposed()
 
-      Return Me.dBI9RuEFbs
+      Return Me._eventsSuspended
 
     End Get
   End Property
@@ -273,7 +273,7 @@ Partial Public NotInheritable Class Cube
   Public ReadOnly Property IsDisposed As Boolean
     Get
 
-      Return Me.IMO93FKKld
+      Return Me._isDisposed
 
     End Get
   End Property

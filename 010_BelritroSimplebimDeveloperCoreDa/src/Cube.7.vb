@@ -71,43 +71,43 @@ Partial Public NotInheritable Class Cube
         ' A hidden Cube releases none of its members and only sets the finalized flag before
         ' returning.
         If m_is_hidden Then
-            IMO93FKKld = True
+            _isDisposed = True
             Exit Sub
         End If
 
         ' - Models 
 
-        If uKX9QiM170 IsNot Nothing Then
-            uKX9QiM170.Dispose()
+        If _models IsNot Nothing Then
+            _models.Dispose()
             ' Clearing the field after release means the Nothing check skips this member if the
             ' routine reaches it again.
-            uKX9QiM170 = Nothing
+            _models = Nothing
         End If
 
         ' - Sources 
 
-        If oS390FrXp9 IsNot Nothing Then
-            oS390FrXp9.Dispose()
-            oS390FrXp9 = Nothing
+        If _identificationSources IsNot Nothing Then
+            _identificationSources.Dispose()
+            _identificationSources = Nothing
         End If
 
         ' Each member is checked for Nothing, so a Cube whose collections were never created can
         ' still be disposed.
-        If Bsf9S49mCZ IsNot Nothing Then
-            Bsf9S49mCZ.Dispose()
-            Bsf9S49mCZ = Nothing
+        If _identificationSchemas IsNot Nothing Then
+            _identificationSchemas.Dispose()
+            _identificationSchemas = Nothing
         End If
 
-        If GtJ961X3PW IsNot Nothing Then
-            GtJ961X3PW.Dispose()
-            GtJ961X3PW = Nothing
+        If _identities IsNot Nothing Then
+            _identities.Dispose()
+            _identities = Nothing
         End If
 
         ' - Classifications 
 
-        If UM391LiOfV IsNot Nothing Then
-            UM391LiOfV.Dispose()
-            UM391LiOfV = Nothing
+        If _classifications IsNot Nothing Then
+            _classifications.Dispose()
+            _classifications = Nothing
         End If
 
         ' - Shared appearances 
@@ -132,14 +132,14 @@ Partial Public NotInheritable Class Cube
             m_shared_selection_appearance_2d = Nothing
         End If
 
-        If I2e9idxTBR IsNot Nothing Then
-            I2e9idxTBR.Dispose()
-            I2e9idxTBR = Nothing
+        If _appearances3D IsNot Nothing Then
+            _appearances3D.Dispose()
+            _appearances3D = Nothing
         End If
 
-        If kJO9gBNUem IsNot Nothing Then
-            kJO9gBNUem.Destruct()
-            kJO9gBNUem = Nothing
+        If _referenceGeometries IsNot Nothing Then
+            _referenceGeometries.Destruct()
+            _referenceGeometries = Nothing
         End If
 
         If m_storage IsNot Nothing Then
@@ -149,14 +149,14 @@ Partial Public NotInheritable Class Cube
 
         ' - Metadata 
 
-        tXA9PUwSwq = Nothing
+        _metadata = Nothing
 
         ' - Settings 
 
-        khQ9exEbFE = Nothing
+        _settings = Nothing
 
         ' On the full path this flag is set only after every member has been released.
-        IMO93FKKld = True
+        _isDisposed = True
 
         If Not m_is_disposed Then
             RaiseEvent Disposed(Me, New System.EventArgs)

@@ -82,19 +82,19 @@ Partial Public NotInheritable Class Cube
     ''' Creates a new Geometry Cube.
     ''' </summary>
     Public Sub New()
-        uKX9QiM170 = New DataModel.CubeModelCollection(Me)
+        _models = New DataModel.CubeModelCollection(Me)
 
-        oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me)
+        _identificationSources = New Identification.CubeIdentificationSourceCollection(Me)
         ' The settings, schemas and 2D appearances the stream constructor reads: a new cube starts with them empty.
-        khQ9exEbFE = New Settings.CubeSettings()
-        Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me)
-        OFh9Nr1nOQ = New ReferenceGeometry.Appearance2DCollection(Me)
-        GtJ961X3PW = New Identification.CubeIdentityCollection(Me)
-        UM391LiOfV = New Identification.CubeClassificationCollection(Me)
+        _settings = New Settings.CubeSettings()
+        _identificationSchemas = New Identification.CubeIdentificationSchemaCollection(Me)
+        _appearances2D = New ReferenceGeometry.Appearance2DCollection(Me)
+        _identities = New Identification.CubeIdentityCollection(Me)
+        _classifications = New Identification.CubeClassificationCollection(Me)
 
-        kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me)
+        _referenceGeometries = New ReferenceGeometry.ReferenceGeometryCollection(Me)
 
-        I2e9idxTBR = New Appearance3DCollection(Me)
+        _appearances3D = New Appearance3DCollection(Me)
         ' DEFAULT is created first and made the override. NULL becomes the unknown appearance.
         ' HIDDEN uses the invisible transparency type. The stream constructor replaces all
         ' three with whatever the file holds.
@@ -109,7 +109,7 @@ Partial Public NotInheritable Class Cube
 
         _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
 
-        tXA9PUwSwq = New Identification.MetadataCollection
+        _metadata = New Identification.MetadataCollection
     End Sub
 
 

@@ -275,7 +275,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
     ' the stream.
     If GetCubeEnvironment() Is Nothing Then
 
-        Me.IMO93FKKld = True
+        Me._isDisposed = True
         Return
 
     End If
@@ -287,7 +287,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
     End If
 
-    Me.Kjv9mLgjH1 = refGeomStorageType
+    Me._referenceGeometryStorageType = refGeomStorageType
 
     Me._IsFromStream = True
     Me._IsConstructing = True
@@ -350,7 +350,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                     Call ReadHead(streamSecReader, lTyp.ToString)
 
-                    Me.tXA9PUwSwq = New Identification.MetadataCollection(streamSecReader, False)
+                    Me._metadata = New Identification.MetadataCollection(streamSecReader, False)
 
                 Case Else
 
@@ -385,10 +385,10 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
         ' CubeModelCollection. The current layout does not use it.
         Dim readReferences As HashSet(Of Integer) = New HashSet(Of Integer)
 
-        ' tXA9PUwSwq is read here and in HasCubeStreamVersion, so the version-header pass that
+        ' _metadata is read here and in HasCubeStreamVersion, so the version-header pass that
         ' assigns it must run first. A malformed sub-version makes New Version throw, which
         ' ends the load with CubeStreamParseException.
-        If Me.tXA9PUwSwq.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
+        If Me._metadata.TryGetValue(CUBE_SUB_VERSION, eFullVersion) Then
 
             Call MergedCUBESUBVERSION(New Version(eFullVersion), enCubeVersion)
 
@@ -401,7 +401,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
         ' The stored sub-version picks the layout. True reads the current layout, whose
         ' collection constructors receive the sub-version string. False reads the legacy
         ' layout, which passes readReferences or the layer type instead.
-        If Me.HasCubeStreamVersion(Me.tXA9PUwSwq, cubeStreamVersion) Then
+        If Me.HasCubeStreamVersion(Me._metadata, cubeStreamVersion) Then
 
             While QueryToNextLayer(streamSecReader, lTyp)
 
@@ -413,25 +413,25 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentificationSourceCollection.ToString)
 
-                        Me.oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me._identificationSources = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeIdentityCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeIdentityCollection.ToString)
 
-                        Me.GtJ961X3PW = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me._identities = New Identification.CubeIdentityCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeClassificationCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeClassificationCollection.ToString)
 
-                        Me.UM391LiOfV = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me._classifications = New Identification.CubeClassificationCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.Apperance3DCollection
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance3DCollection.ToString)
 
-                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me._appearances3D = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, cubeStreamVersion)
 
                         ' The collection section is followed by two strings, read in this
                         ' order: the override key, then the key of the null appearance.
@@ -446,7 +446,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.Apperance2DCollection.ToString)
 
-                        Me.OFh9Nr1nOQ = New Appearance2DCollection(Me, streamSecReader)
+                        Me._appearances2D = New Appearance2DCollection(Me, streamSecReader)
 
                         Me.SetAppearance2DOverride(streamSecReader.ReadString())
 
@@ -456,13 +456,13 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.ReferenceGeometryCollection.ToString)
 
-                        Me.kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
+                        Me._referenceGeometries = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, cubeStreamVersion)
 
                     Case CubeStreamObjectType.CubeModels
 
                         Call ReadHead(streamSecReader, CubeStreamObjectType.CubeModels.ToString)
 
-                        Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
+                        Me._models = New CubeModelCollection(Me, streamSecReader, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, cubeStreamVersion)
 
                     Case Else
 
@@ -482,37 +482,37 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.khQ9exEbFE = New CubeSettings(streamSecReader)
+                        Me._settings = New CubeSettings(streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentificationSourceCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
+                        Me._identificationSources = New Identification.CubeIdentificationSourceCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentificationSchemaCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
+                        Me._identificationSchemas = New Identification.CubeIdentificationSchemaCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeIdentityCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.GtJ961X3PW = New Identification.CubeIdentityCollection(Me, streamSecReader)
+                        Me._identities = New Identification.CubeIdentityCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.CubeClassificationCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.UM391LiOfV = New Identification.CubeClassificationCollection(Me, streamSecReader)
+                        Me._classifications = New Identification.CubeClassificationCollection(Me, streamSecReader)
 
                     Case CubeStreamObjectType.Apperance3DCollection
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+                        Me._appearances3D = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
 
                         Me.SetAppearance3DOverride(streamSecReader.ReadString())
 
@@ -526,7 +526,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
                         ' collection, and lTyp tells the collection which section it came
                         ' from. If both sections are present, the later one replaces the
                         ' earlier.
-                        Me.I2e9idxTBR = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
+                        Me._appearances3D = New ReferenceGeometry.Appearance3DCollection(Me, streamSecReader, lTyp)
 
                         Me.SetAppearance3DOverride(streamSecReader.ReadString())
 
@@ -536,7 +536,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.OFh9Nr1nOQ = New Appearance2DCollection(Me, streamSecReader)
+                        Me._appearances2D = New Appearance2DCollection(Me, streamSecReader)
 
                         Me.SetAppearance2DOverride(streamSecReader.ReadString())
 
@@ -546,7 +546,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
+                        Me._referenceGeometries = New ReferenceGeometry.ReferenceGeometryCollection(Me, streamSecReader, readReferences)
 
                     ' These four legacy section types all build the model collection. A later
                     ' one replaces the collection built before it.
@@ -554,7 +554,7 @@ Public Sub New(ByVal fileStream As FileStream, ByVal modelViewLoader As Belritro
 
                         Call ReadHead(streamSecReader, lTyp.ToString)
 
-                        Me.uKX9QiM170 = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
+                        Me._models = New CubeModelCollection(Me, streamSecReader, lTyp, validateReferencesInStream, dropInvalidReferencesInStream, cubeModelLayer, readReferences)
 
                     Case Else
 
@@ -674,16 +674,16 @@ End Function
 
 ''' <summary>Creates the empty collections; the stream constructor replaces those the stream holds.</summary>
 Private Sub Initialize()
-    uKX9QiM170 = New DataModel.CubeModelCollection(Me)
-    oS390FrXp9 = New Identification.CubeIdentificationSourceCollection(Me)
-    Bsf9S49mCZ = New Identification.CubeIdentificationSchemaCollection(Me)
-    GtJ961X3PW = New Identification.CubeIdentityCollection(Me)
-    UM391LiOfV = New Identification.CubeClassificationCollection(Me)
-    kJO9gBNUem = New ReferenceGeometry.ReferenceGeometryCollection(Me)
-    I2e9idxTBR = New Appearance3DCollection(Me)
-    OFh9Nr1nOQ = New Appearance2DCollection(Me)
-    tXA9PUwSwq = New Identification.MetadataCollection
-    khQ9exEbFE = New CubeSettings()
+    _models = New DataModel.CubeModelCollection(Me)
+    _identificationSources = New Identification.CubeIdentificationSourceCollection(Me)
+    _identificationSchemas = New Identification.CubeIdentificationSchemaCollection(Me)
+    _identities = New Identification.CubeIdentityCollection(Me)
+    _classifications = New Identification.CubeClassificationCollection(Me)
+    _referenceGeometries = New ReferenceGeometry.ReferenceGeometryCollection(Me)
+    _appearances3D = New Appearance3DCollection(Me)
+    _appearances2D = New Appearance2DCollection(Me)
+    _metadata = New Identification.MetadataCollection
+    _settings = New CubeSettings()
     _modelGuids = New Utilities.ThreadSafeIdentifierDictionary()
 End Sub
 

@@ -41,12 +41,12 @@ Partial Public NotInheritable Class Model
 		' Internal listeners are raised on every call, whatever the two flags hold.
 		RaiseEvent InternalTableClassificationRemoved(Me, e)
 
-		' Public listeners are raised only while mCOmeXm17j is False. With both flags True the
-		' args are stored in xUBm8qwxnq instead. With only mCOmeXm17j True the public notification is
+		' Public listeners are raised only while _eventsSuspended is False. With both flags True the
+		' args are stored in _collectedEvents instead. With only _eventsSuspended True the public notification is
 		' neither raised nor stored. The other notification methods follow this same rule.
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent TableClassificationRemoved(Me, e)
@@ -67,9 +67,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnAdded(Me, e)
 
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnAdded(Me, e)
@@ -90,9 +90,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnRemoved(Me, e)
 
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnRemoved(Me, e)
@@ -113,9 +113,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnIdentityAdded(Me, e)
 
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnIdentityAdded(Me, e)
@@ -136,9 +136,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnIdentityRemoved(Me, e)
 
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnIdentityRemoved(Me, e)
@@ -159,9 +159,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnClassificationAdded(Me, e)
 
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnClassificationAdded(Me, e)
@@ -182,9 +182,9 @@ Partial Public NotInheritable Class Model
 
 		RaiseEvent InternalColumnClassificationRemoved(Me, e)
 
-		If mCOmeXm17j Then
-			If JNLmcltWgp Then
-				xUBm8qwxnq.Add(e)
+		If _eventsSuspended Then
+			If _collectingEvents Then
+				_collectedEvents.Add(e)
 			End If
 		Else
 			RaiseEvent ColumnClassificationRemoved(Me, e)

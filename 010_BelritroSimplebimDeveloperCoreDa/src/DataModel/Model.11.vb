@@ -69,9 +69,9 @@ Namespace DataModel
       If args.Group.IsTemporary Then
         Return
       End If
-      If Me.mCOmeXm17j Then
-        If Me.JNLmcltWgp Then
-          Me.xUBm8qwxnq.Add(args)
+      If Me._eventsSuspended Then
+        If Me._collectingEvents Then
+          Me._collectedEvents.Add(args)
         End If
       Else
         RaiseEvent RowGroupClassificationChanged(Me, args)
@@ -90,9 +90,9 @@ Namespace DataModel
           ' view. The view tells them apart by the args type.
           Me.Views(i).ModelView_RowGroupRowsChanged(e)
         Next
-        If Me.mCOmeXm17j Then
-          If Me.JNLmcltWgp Then
-            Me.xUBm8qwxnq.Add(e)
+        If Me._eventsSuspended Then
+          If Me._collectingEvents Then
+            Me._collectedEvents.Add(e)
           End If
         Else
           RaiseEvent RowGroupRowsAdded(Me, e)
@@ -106,9 +106,9 @@ Namespace DataModel
         For i As Integer = 0 To Me.Views.Count - 1
           Me.Views(i).ModelView_RowGroupRowsChanged(e)
         Next
-        If Me.mCOmeXm17j Then
-          If Me.JNLmcltWgp Then
-            Me.xUBm8qwxnq.Add(e)
+        If Me._eventsSuspended Then
+          If Me._collectingEvents Then
+            Me._collectedEvents.Add(e)
           End If
         Else
           RaiseEvent RowGroupRowsSet(Me, e)

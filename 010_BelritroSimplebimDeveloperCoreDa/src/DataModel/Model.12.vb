@@ -9,15 +9,15 @@ Imports Belritro.Simplebim.Developer.Core.Math
 Namespace DataModel
     Partial Public NotInheritable Class Model
         Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of Model)
-        Private ReadOnly RvdmHpN7W1 As Integer
-        Private yXLmXwiV7U As ModelSettings
-        Private uJEmNCANPZ As ModelUnits
-        Private puXmiHawiQ As ModelUserUnits
+        Private ReadOnly _keyValue As Integer
+        Private _settings As ModelSettings
+        Private _units As ModelUnits
+        Private _userUnits As ModelUserUnits
 
 #Region "Event raising"
         ''' <summary>
         ''' Passes a row-group property value change to every view. It then raises the change or
-        ''' records it in xUBm8qwxnq, depending on mCOmeXm17j and JNLmcltWgp.
+        ''' records it in _collectedEvents, depending on _eventsSuspended and _collectingEvents.
         ''' </summary>
         Friend Sub OnRowGroupPropertyValueChanged(ByVal e As RowGroupPropertyValueChangeEventArgs)
             ' When this check holds, the change is dropped entirely, and neither the views nor
@@ -33,11 +33,11 @@ Namespace DataModel
                 Me._modelViews(i).modelview_rowgroupPropertyvaluechanged(e)
             Next
 
-            ' While mCOmeXm17j is set, no event is raised. The change is kept only if JNLmcltWgp
+            ' While _eventsSuspended is set, no event is raised. The change is kept only if _collectingEvents
             ' is also set, and is otherwise discarded.
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(e)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(e)
                 End If
             Else
                 RaiseEvent RowGroupPropertyValueChanged(Me, e)
@@ -57,9 +57,9 @@ Namespace DataModel
                 Me._modelViews(i).ModelView_RowGroupRuleChanged(e)
             Next
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(e)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(e)
                 End If
             Else
                 RaiseEvent RowGroupRuleChanged(Me, e)
@@ -73,9 +73,9 @@ Namespace DataModel
         ''' change is discarded.
         ''' </summary>
         Friend Sub OnActor3DTransformationChanged(ByVal actor As Actor3D)
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(New Actor3DTransformationChangedEventArgs(actor))
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(New Actor3DTransformationChangedEventArgs(actor))
                 End If
             Else
                 RaiseEvent Actor3DTransformationChanged(Me, New Actor3DTransformationChangedEventArgs(actor))
@@ -83,9 +83,9 @@ Namespace DataModel
         End Sub
 
         Friend Sub OnActor3DGeometryChanged(ByVal actor As Actor3D, ByVal changeType As ActorChangeType)
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(New Actor3DGeometryChangedEventArgs(actor, changeType))
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(New Actor3DGeometryChangedEventArgs(actor, changeType))
                 End If
             Else
                 RaiseEvent Actor3DGeometryChanged(Me, New Actor3DGeometryChangedEventArgs(actor, changeType))
@@ -93,9 +93,9 @@ Namespace DataModel
         End Sub
 
         Friend Sub OnActor2DTransformationChanged(ByVal actor As Actor2D)
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(New Actor2DTransformationChangedEventArgs(actor))
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(New Actor2DTransformationChangedEventArgs(actor))
                 End If
             Else
                 RaiseEvent Actor2DTransformationChanged(Me, New Actor2DTransformationChangedEventArgs(actor))
@@ -103,9 +103,9 @@ Namespace DataModel
         End Sub
 
         Friend Sub OnActor2DGeometryChanged(ByVal actor As Actor2D, ByVal changeType As ActorChangeType)
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(New Actor2DGeometryChangedEventArgs(actor, changeType))
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(New Actor2DGeometryChangedEventArgs(actor, changeType))
                 End If
             Else
                 RaiseEvent Actor2DGeometryChanged(Me, New Actor2DGeometryChangedEventArgs(actor, changeType))
@@ -118,7 +118,7 @@ Namespace DataModel
         Public ReadOnly Property KeyValue As Integer
             Get
                 Me.ThrowIfDisposed()
-                Return Me.RvdmHpN7W1
+                Return Me._keyValue
             End Get
         End Property
 
@@ -168,7 +168,7 @@ Namespace DataModel
         Public ReadOnly Property Settings() As ModelSettings
             Get
                 Me.ThrowIfDisposed()
-                Return Me.yXLmXwiV7U
+                Return Me._settings
             End Get
         End Property
 
@@ -180,10 +180,10 @@ Namespace DataModel
         Friend Sub New(parent As Cube)
             Me._cube = parent
             NextKeyValue += 1
-            Me.RvdmHpN7W1 = NextKeyValue
+            Me._keyValue = NextKeyValue
             Me.InitReferenceGeometry()
             Me._metadata = New MetadataCollection()
-            Me.yXLmXwiV7U = New ModelSettings()
+            Me._settings = New ModelSettings()
             Me.InitializeModelUnits()
             Me._modelViews = New ModelViewCollection(Me)
             Me._tables = New ModelTableCollection(Me)
@@ -197,19 +197,19 @@ Namespace DataModel
         End Sub
 
         Private Sub InitializeModelUnits()
-            Me.uJEmNCANPZ = New ModelUnits(Me)
-            Me.puXmiHawiQ = New ModelUserUnits(Me)
+            Me._units = New ModelUnits(Me)
+            Me._userUnits = New ModelUserUnits(Me)
         End Sub
 
         Public ReadOnly Property Units As ModelUnits
             Get
-                Return Me.uJEmNCANPZ
+                Return Me._units
             End Get
         End Property
 
         Public ReadOnly Property UserUnits As ModelUserUnits
             Get
-                Return Me.puXmiHawiQ
+                Return Me._userUnits
             End Get
         End Property
 #End Region

@@ -162,9 +162,9 @@ Partial Public NotInheritable Class Model
         Me.ThrowIfDisposed()
         ' Lookup order is the override's own value first, then the package. An override without a
         ' colour falls through to the package, because Appearance3DParent is _cube.
-        If Me.yx3mJ3Lkhk IsNot Nothing Then
-            If Me.yx3mJ3Lkhk.DefinesColor Then
-                color = Me.yx3mJ3Lkhk.Color
+        If Me._appearance3DOverride IsNot Nothing Then
+            If Me._appearance3DOverride.DefinesColor Then
+                color = Me._appearance3DOverride.Color
                 Return True
             End If
             Return Me.Appearance3DParent.TryGetAppearance3DColor(color)
@@ -178,9 +178,9 @@ Partial Public NotInheritable Class Model
     ''' <returns>Returns True if a transparency is defined.</returns>
     Public Function TryGetAppearance3DTransparency(ByRef transparency As Transparency) As Boolean Implements IWithAppearance3D.TryGetAppearance3DTransparency
         Me.ThrowIfDisposed()
-        If Me.yx3mJ3Lkhk IsNot Nothing Then
-            If Me.yx3mJ3Lkhk.DefinesTransparency Then
-                transparency = Me.yx3mJ3Lkhk.Transparency
+        If Me._appearance3DOverride IsNot Nothing Then
+            If Me._appearance3DOverride.DefinesTransparency Then
+                transparency = Me._appearance3DOverride.Transparency
                 Return True
             End If
             Return Me.Appearance3DParent.TryGetAppearance3DTransparency(transparency)

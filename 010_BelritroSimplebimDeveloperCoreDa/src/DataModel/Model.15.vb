@@ -355,9 +355,9 @@ Namespace DataModel
 
                 ' Exact comparison with zero, so a component of 1E-12 already counts as an offset,
                 ' while -0.0 equals 0.0 and does not.
-                If Me.UAWmELLYmt.X <> 0.0 OrElse _
-                   Me.UAWmELLYmt.Y <> 0.0 OrElse _
-                   Me.UAWmELLYmt.Z <> 0.0 Then
+                If Me._geometry3DOffset.X <> 0.0 OrElse _
+                   Me._geometry3DOffset.Y <> 0.0 OrElse _
+                   Me._geometry3DOffset.Z <> 0.0 Then
 
                     Return True
                 End If
@@ -370,11 +370,11 @@ Namespace DataModel
         Public Function TryGetGeometry3DOffset(ByRef offset As Vector3) As Boolean
             Me.ThrowIfDisposed()
 
-            If Me.UAWmELLYmt.X <> 0.0 OrElse _
-               Me.UAWmELLYmt.Y <> 0.0 OrElse _
-               Me.UAWmELLYmt.Z <> 0.0 Then
+            If Me._geometry3DOffset.X <> 0.0 OrElse _
+               Me._geometry3DOffset.Y <> 0.0 OrElse _
+               Me._geometry3DOffset.Z <> 0.0 Then
                 ' When this returns False, the ByRef argument is left as the caller passed it.
-                offset = Me.UAWmELLYmt
+                offset = Me._geometry3DOffset
                 Return True
             Else
                 Return False

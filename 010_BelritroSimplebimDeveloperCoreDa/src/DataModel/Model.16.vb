@@ -9,24 +9,24 @@ Partial Public NotInheritable Class Model
     Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of Model)
 
     Private gBQmknJtyu As Integer
-    Private yx3mJ3Lkhk As Appearance3D
+    Private _appearance3DOverride As Appearance3D
     Private AB5mQjy8MS As Integer
-    Private uYHmSfUIbL As Appearance2D
-    Private OxGqrjlUv8 As Boolean
+    Private _appearance2DOverride As Appearance2D
+    Private _isDisposed As Boolean
 
     ' The model's 3D geometry offset and its geometry-node-to-row maps (by row key value): the fields Model.15/16 read,
     ' declared in no piece.
-    Private UAWmELLYmt As Vector3 = New Vector3(0, 0, 0)
-    Private Kimm6vhmkL As New Dictionary(Of Integer, GeometryNodeToRowMap)
+    Private _geometry3DOffset As Vector3 = New Vector3(0, 0, 0)
+    Private _geometryNodeToRowMaps As New Dictionary(Of Integer, GeometryNodeToRowMap)
 
     Public Property Geometry3DOffset As Vector3
         Get
             Me.ThrowIfDisposed()
-            Return UAWmELLYmt
+            Return _geometry3DOffset
         End Get
         Set(value As Vector3)
             Me.ThrowIfDisposed()
-            UAWmELLYmt = value
+            _geometry3DOffset = value
         End Set
     End Property
 
@@ -79,7 +79,7 @@ Partial Public NotInheritable Class Model
         ' Maps are merged only when both of these fields match those of this model; otherwise the
         ' call returns without merging anything.
         If otherModel.AB5mQjy8MS = AB5mQjy8MS AndAlso otherModel.gBQmknJtyu = gBQmknJtyu Then
-            For Each pair As KeyValuePair(Of Integer, GeometryNodeToRowMap) In otherModel.Kimm6vhmkL
+            For Each pair As KeyValuePair(Of Integer, GeometryNodeToRowMap) In otherModel._geometryNodeToRowMaps
                 ' mergeMap keys are row key values in otherModel and its values are row key values
                 ' in this model. Rows of otherModel missing from mergeMap are skipped.
                 If mergeMap.TryGetValue(pair.Key, rowKeyValue) Then
@@ -96,7 +96,7 @@ Partial Public NotInheritable Class Model
                     ' Add throws if this model already has a map for rowKeyValue, and maps added
                     ' earlier in the loop stay in place. A map may also be added empty when none
                     ' of its nodes could be remapped.
-                    Kimm6vhmkL.Add(rowKeyValue, map)
+                    _geometryNodeToRowMaps.Add(rowKeyValue, map)
                 End If
             Next
         End If
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class Model
 
     Friend ReadOnly Property HasGeometryNodeToRowMap(rowKeyValue As Integer) As Boolean
         Get
-            Return Kimm6vhmkL.ContainsKey(rowKeyValue)
+            Return _geometryNodeToRowMaps.ContainsKey(rowKeyValue)
         End Get
     End Property
 
@@ -114,15 +114,15 @@ Partial Public NotInheritable Class Model
     ''' </summary>
     Friend Function GetOrAddGeometryNodeToRowMap(rowKeyValue As Integer) As GeometryNodeToRowMap
         Dim map As GeometryNodeToRowMap = Nothing
-        If Not Kimm6vhmkL.TryGetValue(rowKeyValue, map) Then
+        If Not _geometryNodeToRowMaps.TryGetValue(rowKeyValue, map) Then
             map = New GeometryNodeToRowMap()
-            Kimm6vhmkL.Add(rowKeyValue, map)
+            _geometryNodeToRowMaps.Add(rowKeyValue, map)
         End If
         Return map
     End Function
 
     Friend Function RemoveGeometryNodeToRowMap(rowKeyValue As Integer) As Boolean
-        Return Kimm6vhmkL.Remove(rowKeyValue)
+        Return _geometryNodeToRowMaps.Remove(rowKeyValue)
     End Function
 
     ''' <summary>A disposed row (Row.DisposeInternal) leaves the model: its geometry node map, kept under its key, goes.</summary>
@@ -131,7 +131,7 @@ Partial Public NotInheritable Class Model
     End Sub
 
     Friend Function TryGetGeometryNodeToRowMap(rowKeyValue As Integer, ByRef map As GeometryNodeToRowMap) As Boolean
-        Return Kimm6vhmkL.TryGetValue(rowKeyValue, map)
+        Return _geometryNodeToRowMaps.TryGetValue(rowKeyValue, map)
     End Function
 
 #Region "Implementation of IWithAppearance3D"
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class Model
     Public ReadOnly Property HasAppearance3DOverride As Boolean Implements IWithAppearance3D.HasAppearance3DOverride
         Get
             Me.ThrowIfDisposed()
-            Return yx3mJ3Lkhk IsNot Nothing
+            Return _appearance3DOverride IsNot Nothing
         End Get
     End Property
 
@@ -165,7 +165,7 @@ Partial Public NotInheritable Class Model
     Public ReadOnly Property Appearance3DOverride As Appearance3D Implements IWithAppearance3D.Appearance3DOverride
         Get
             Me.ThrowIfDisposed()
-            Return yx3mJ3Lkhk
+            Return _appearance3DOverride
         End Get
     End Property
 
@@ -181,13 +181,13 @@ Partial Public NotInheritable Class Model
             Throw New ArgumentException($"The key '{key}' has no corresponding 3D appearance", "key")
         End If
         RemoveAppearance3DOverride()
-        yx3mJ3Lkhk = Cube.Appearances3D.Item(key)
+        _appearance3DOverride = Cube.Appearances3D.Item(key)
     End Sub
 
     ''' <inheritdoc/>
     Public Sub RemoveAppearance3DOverride() Implements IWithAppearance3D.RemoveAppearance3DOverride
         Me.ThrowIfDisposed()
-        If yx3mJ3Lkhk IsNot Nothing Then yx3mJ3Lkhk = Nothing
+        If _appearance3DOverride IsNot Nothing Then _appearance3DOverride = Nothing
     End Sub
 
 
@@ -235,7 +235,7 @@ Partial Public NotInheritable Class Model
     Public ReadOnly Property HasAppearance2DOverride As Boolean
         Get
             Me.ThrowIfDisposed()
-            Return uYHmSfUIbL IsNot Nothing
+            Return _appearance2DOverride IsNot Nothing
         End Get
     End Property
 
@@ -243,7 +243,7 @@ Partial Public NotInheritable Class Model
     Public ReadOnly Property Appearance2DOverride As Appearance2D
         Get
             Me.ThrowIfDisposed()
-            Return uYHmSfUIbL
+            Return _appearance2DOverride
         End Get
     End Property
 
@@ -258,13 +258,13 @@ Partial Public NotInheritable Class Model
             Throw New ArgumentException($"The key '{key}' has no corresponding 2D appearance", "key")
         End If
         RemoveAppearance2DOverride()
-        uYHmSfUIbL = Cube.Appearances2D.Item(key)
+        _appearance2DOverride = Cube.Appearances2D.Item(key)
     End Sub
 
     ''' <inheritdoc/>
     Public Sub RemoveAppearance2DOverride() Implements IWithAppearance2D.RemoveAppearance2DOverride
         Me.ThrowIfDisposed()
-        If uYHmSfUIbL IsNot Nothing Then uYHmSfUIbL = Nothing
+        If _appearance2DOverride IsNot Nothing Then _appearance2DOverride = Nothing
     End Sub
 
     ''' <inheritdoc/>
@@ -293,24 +293,24 @@ Partial Public NotInheritable Class Model
     ''' while the model sits in a dictionary or set.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
-        Return RvdmHpN7W1.GetHashCode()
+        Return _keyValue.GetHashCode()
     End Function
 
     Public Overrides Function Equals(obj As Object) As Boolean
         If TypeOf obj Is Model Then
-            Return RvdmHpN7W1.Equals(DirectCast(obj, Model).RvdmHpN7W1)
+            Return _keyValue.Equals(DirectCast(obj, Model)._keyValue)
         End If
         Return False
     End Function
 
     Public Function CompareTo(other As Model) As Integer Implements IComparable(Of Model).CompareTo
         ' Throws NullReferenceException when other is Nothing.
-        Return RvdmHpN7W1.CompareTo(other.RvdmHpN7W1)
+        Return _keyValue.CompareTo(other._keyValue)
     End Function
 
     Public ReadOnly Property IsDisposed As Boolean
         Get
-            Return OxGqrjlUv8
+            Return _isDisposed
         End Get
     End Property
 

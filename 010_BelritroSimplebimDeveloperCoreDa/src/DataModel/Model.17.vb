@@ -35,7 +35,7 @@ Partial Public NotInheritable Class Model
         ' removed/disposed automatically by the GC)
 
         ' free manage children
-        yXLmXwiV7U = Nothing
+        _settings = Nothing
         If _tables IsNot Nothing Then
             _tables.Dispose()
             _tables = Nothing
@@ -67,8 +67,8 @@ Partial Public NotInheritable Class Model
             End If
         End If
 
-        yx3mJ3Lkhk = Nothing
-        uYHmSfUIbL = Nothing
+        _appearance3DOverride = Nothing
+        _appearance2DOverride = Nothing
 
         If _classifications IsNot Nothing Then
             _classifications.Dispose()
@@ -81,7 +81,7 @@ Partial Public NotInheritable Class Model
         End If
 
         '***** finalize removing ***********************************************************
-        OxGqrjlUv8 = True
+        _isDisposed = True
 
         ' inform dependant objects about being disposed
         RaiseEvent Disposed(Me, New System.EventArgs)

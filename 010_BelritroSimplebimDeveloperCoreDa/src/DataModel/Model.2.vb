@@ -24,9 +24,9 @@ Namespace DataModel
         Implements IWithAppearance3D
         Implements IWithAppearance2D
 
-        Private Kimm6vhmkL As Dictionary(Of Int32, GeometryNodeToRowMap)
+        Private _geometryNodeToRowMaps As Dictionary(Of Int32, GeometryNodeToRowMap)
 
-        Private UAWmELLYmt As Math.[Double].Vector3
+        Private _geometry3DOffset As Math.[Double].Vector3
 
         ''' <summary>
         ''' Writes the model in a fixed order of tokens and numbered sections, and a reader must
@@ -167,11 +167,11 @@ Namespace DataModel
 
             End If
 
-            writer.WriteToken(UAWmELLYmt.X)
+            writer.WriteToken(_geometry3DOffset.X)
 
-            writer.WriteToken(UAWmELLYmt.Y)
+            writer.WriteToken(_geometry3DOffset.Y)
 
-            writer.WriteToken(UAWmELLYmt.Z)
+            writer.WriteToken(_geometry3DOffset.Z)
 
             writer.WriteToken(Me.Tables.Count)
 
@@ -270,9 +270,9 @@ Namespace DataModel
 
             section = New StreamSectionWriter(78, writer)
 
-            section.WriteToken(Kimm6vhmkL.Count)
+            section.WriteToken(_geometryNodeToRowMaps.Count)
 
-            For Each nodeMap As KeyValuePair(Of Int32, GeometryNodeToRowMap) In Kimm6vhmkL
+            For Each nodeMap As KeyValuePair(Of Int32, GeometryNodeToRowMap) In _geometryNodeToRowMaps
 
                 ' Map and row keys are written with the raw writer while counts are tokens, and a
                 ' reader must mirror this mix.

@@ -33,9 +33,9 @@ Namespace DataModel
 
             ' While suspended, the public event is either queued for ResumeEvents or lost,
             ' depending on collection.
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -63,9 +63,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableRemoved(Me, ea)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -92,9 +92,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableIdentityAdded(Me, ea)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -126,9 +126,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableIdentityRemoved(Me, ea)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If
@@ -156,9 +156,9 @@ Namespace DataModel
 
             RaiseEvent InternalTableClassificationAdded(Me, ea)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.ModelChangeEvents.Add(ea)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.ModelChangeEvents.Add(ea)
                 End If
                 Exit Sub
             End If

@@ -20,16 +20,16 @@ Namespace DataModel
         Public Sub ResumeEvents()
 
             'end of event collection
-            If JNLmcltWgp Then
+            If _collectingEvents Then
 
                 ' Views receive the collected batch while the model is still marked as suspended,
                 ' and only if something was collected.
-                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
+                If _collectedEvents.ModelChangeEvents.Count > 0 Then
 
                     'ModelView processing
                     For Each modelViewAux As ModelView In Views
 
-                        modelViewAux.forwardModelChangeEvent(xUBm8qwxnq)
+                        modelViewAux.forwardModelChangeEvent(_collectedEvents)
 
                     Next
 
@@ -37,20 +37,20 @@ Namespace DataModel
 
                 ' This is cleared before ModelChanged is raised, so its handlers see
                 ' IsSuspendedEvents as False.
-                mCOmeXm17j = False
+                _eventsSuspended = False
 
                 ' ModelChanged is not raised for an empty collection.
-                If xUBm8qwxnq.ModelChangeEvents.Count > 0 Then
-                    RaiseEvent ModelChanged(Me, xUBm8qwxnq)
+                If _collectedEvents.ModelChangeEvents.Count > 0 Then
+                    RaiseEvent ModelChanged(Me, _collectedEvents)
                 End If
 
-                JNLmcltWgp = False
-                xUBm8qwxnq = Nothing
+                _collectingEvents = False
+                _collectedEvents = Nothing
 
             Else
                 ' Without collection, events raised during suspension are gone, and nothing is
                 ' replayed here.
-                mCOmeXm17j = False
+                _eventsSuspended = False
             End If
 
             'ModelView event control

@@ -96,10 +96,10 @@ Partial Public NotInheritable Class Model
     ' index 7, the counter becomes 7 and the next merged model gets 8.
     If merge Then
       s_IndexCounter += 1
-      Me.RvdmHpN7W1 = s_IndexCounter
-      parent.AddModelIndexMapping(w_Index_, Me.RvdmHpN7W1)
+      Me._keyValue = s_IndexCounter
+      parent.AddModelIndexMapping(w_Index_, Me._keyValue)
     Else
-      Me.RvdmHpN7W1 = w_Index_
+      Me._keyValue = w_Index_
       If w_Index_ > s_IndexCounter Then
         s_IndexCounter = w_Index_
       End If

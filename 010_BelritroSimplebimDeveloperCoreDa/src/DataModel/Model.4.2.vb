@@ -80,13 +80,13 @@ Namespace DataModel
             ' Internal listeners have already been told by this point, even while busy. Only the
             ' public event depends on the busy state. While busy without recording, the public
             ' side of this change is dropped and cannot be replayed later.
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
+            If _eventsSuspended Then
+                If _collectingEvents Then
                     ' The same args instance is stored that internal listeners received. Recorded
-                    ' changes keep their call order. xUBm8qwxnq must be set whenever
+                    ' changes keep their call order. _collectedEvents must be set whenever
                     ' the model is busy with recording on, because it is used here without a
                     ' check.
-                    xUBm8qwxnq.Add(args)
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent TableClassificationRemoved(Me, args)
@@ -112,9 +112,9 @@ Namespace DataModel
             ' publicly.
             RaiseEvent _ColumnAdded(Me, args)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(args)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent ColumnAdded(Me, args)
@@ -141,9 +141,9 @@ Namespace DataModel
             ' raised only when not busy.
             RaiseEvent _ColumnRemoved(Me, args)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(args)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent ColumnRemoved(Me, args)
@@ -168,9 +168,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnIdentityAdded(Me, args)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(args)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent ColumnIdentityAdded(Me, args)
@@ -195,9 +195,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnIdentityRemoved(Me, args)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(args)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent ColumnIdentityRemoved(Me, args)
@@ -222,9 +222,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnClassificationAdded(Me, args)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(args)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent ColumnClassificationAdded(Me, args)
@@ -248,9 +248,9 @@ Namespace DataModel
 
             RaiseEvent _ColumnClassificationRemoved(Me, args)
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(args)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(args)
                 End If
             Else
                 RaiseEvent ColumnClassificationRemoved(Me, args)

@@ -110,9 +110,9 @@ Namespace DataModel
             ' Only the ColumnConverted event is held back while suspended; the views and the
             ' internal event above have already run. When events are suspended but not collected,
             ' the change is dropped and is never raised later.
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(eventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(eventArgs)
                 End If
             Else
                 RaiseEvent ColumnConverted(Me, eventArgs)
@@ -131,9 +131,9 @@ Namespace DataModel
 
             RaiseEvent RowAddedInternal(Me, eventArgs)
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(eventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(eventArgs)
                 End If
             Else
                 RaiseEvent RowAdded(Me, eventArgs)
@@ -151,9 +151,9 @@ Namespace DataModel
 
             RaiseEvent RowRemovedInternal(Me, eventArgs)
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(eventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(eventArgs)
                 End If
             Else
                 RaiseEvent RowRemoved(Me, eventArgs)
@@ -171,9 +171,9 @@ Namespace DataModel
 
             RaiseEvent CellValueChangedInternal(Me, cellValueChangeEventArgs)
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(cellValueChangeEventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(cellValueChangeEventArgs)
                 End If
             Else
                 RaiseEvent CellValueChanged(Me, cellValueChangeEventArgs)
@@ -189,9 +189,9 @@ Namespace DataModel
         Friend Sub OnRowGroupAdded(ByVal modelRowGroupAddedEventArgs As RowGroupAddedEventArgs)
             ' Views are not told of added groups, and there is no internal event. This event,
             ' raised now or recorded for later, is the only delivery.
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(modelRowGroupAddedEventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(modelRowGroupAddedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupAdded(Me, modelRowGroupAddedEventArgs)
@@ -211,9 +211,9 @@ Namespace DataModel
                 view.OnRowGroupReplaced(modelRowGroupReplacedEventArgs)
             Next
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(modelRowGroupReplacedEventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(modelRowGroupReplacedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupReplaced(Me, modelRowGroupReplacedEventArgs)
@@ -231,9 +231,9 @@ Namespace DataModel
                 view.OnRowGroupRemoved(modelRowGroupRemovedEventArgs)
             Next
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(modelRowGroupRemovedEventArgs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(modelRowGroupRemovedEventArgs)
                 End If
             Else
                 RaiseEvent RowGroupRemoved(Me, modelRowGroupRemovedEventArgs)
@@ -254,9 +254,9 @@ Namespace DataModel
                 Return
             End If
 
-            If Me.mCOmeXm17j Then
-                If Me.JNLmcltWgp Then
-                    Me.xUBm8qwxnq.Add(modelRowGroupNameChangedEventargs)
+            If Me._eventsSuspended Then
+                If Me._collectingEvents Then
+                    Me._collectedEvents.Add(modelRowGroupNameChangedEventargs)
                 End If
             Else
                 RaiseEvent RowGroupNameChanged(Me, modelRowGroupNameChangedEventargs)

@@ -34,13 +34,13 @@ Namespace DataModel
       End If
 
       ' Three outcomes: raise now, queue for later, or drop when suppressed without collecting.
-      If Not mCOmeXm17j Then
+      If Not _eventsSuspended Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupRowsRemoved(Me, newArgs)
-      ElseIf JNLmcltWgp Then
-        xUBm8qwxnq.Add(newArgs)
+      ElseIf _collectingEvents Then
+        _collectedEvents.Add(newArgs)
       End If
     End Sub
 
@@ -53,13 +53,13 @@ Namespace DataModel
         Return
       End If
 
-      If Not mCOmeXm17j Then
+      If Not _eventsSuspended Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupRowsCleared(Me, newArgs)
-      ElseIf JNLmcltWgp Then
-        xUBm8qwxnq.Add(newArgs)
+      ElseIf _collectingEvents Then
+        _collectedEvents.Add(newArgs)
       End If
     End Sub
 
@@ -72,13 +72,13 @@ Namespace DataModel
         Return
       End If
 
-      If Not mCOmeXm17j Then
+      If Not _eventsSuspended Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupCollectRowsFromChildGroupsChanged(Me, newArgs)
-      ElseIf JNLmcltWgp Then
-        xUBm8qwxnq.Add(newArgs)
+      ElseIf _collectingEvents Then
+        _collectedEvents.Add(newArgs)
       End If
 
     End Sub
@@ -88,13 +88,13 @@ Namespace DataModel
     ''' </summary>
     ''' <param name="newArgs"></param>
     Friend Sub OnRowGroupCategoryAdded(ByVal newArgs As RowGroupCategoryAddedEventArgs)
-      If Not mCOmeXm17j Then
+      If Not _eventsSuspended Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupCategoryAdded(Me, newArgs)
-      ElseIf JNLmcltWgp Then
-        xUBm8qwxnq.Add(newArgs)
+      ElseIf _collectingEvents Then
+        _collectedEvents.Add(newArgs)
       End If
     End Sub
 
@@ -103,13 +103,13 @@ Namespace DataModel
     ''' </summary>
     ''' <param name="newArgs"></param>
     Friend Sub OnRowGroupCategoryRemoved(ByVal newArgs As RowGroupCategoryRemovedEventArgs)
-      If Not mCOmeXm17j Then
+      If Not _eventsSuspended Then
         'Wenn nicht vorher Events unterdrückt werden
 
         'Raise Event
         RaiseEvent RowGroupCategoryRemoved(Me, newArgs)
-      ElseIf JNLmcltWgp Then
-        xUBm8qwxnq.Add(newArgs)
+      ElseIf _collectingEvents Then
+        _collectedEvents.Add(newArgs)
       End If
     End Sub
 

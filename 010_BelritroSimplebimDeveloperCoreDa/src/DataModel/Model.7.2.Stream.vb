@@ -26,7 +26,7 @@ Partial Public NotInheritable Class Model
         ' Start model section ---------------------------------------------------------------------------------
 
         ' Model layer
-        Call outerstream.Write(RvdmHpN7W1)
+        Call outerstream.Write(_keyValue)
 
 #Region "Groups and ModelViews"
 

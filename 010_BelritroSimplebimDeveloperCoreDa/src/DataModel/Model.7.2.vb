@@ -27,7 +27,7 @@ Partial Public NotInheritable Class Model
     Public ReadOnly Property Key As ModelKey
         Get
             Call Me.ThrowIfDisposed()
-            Return New ModelKey(RvdmHpN7W1)
+            Return New ModelKey(_keyValue)
         End Get
     End Property
 

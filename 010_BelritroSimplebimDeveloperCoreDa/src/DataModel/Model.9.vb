@@ -18,27 +18,27 @@ Namespace DataModel
         ''' <summary>
         ''' TRUE if events are suspended
         ''' </summary>
-        Private mCOmeXm17j As Boolean
+        Private _eventsSuspended As Boolean
 
         ''' <summary>
         ''' TRUE if events are collected but not occured
         ''' </summary>
-        Private JNLmcltWgp As Boolean
+        Private _collectingEvents As Boolean
 
         ''' <summary>
         ''' Details of events during suspend
         ''' </summary>
-        Private xUBm8qwxnq As ModelChangeEventArgs
+        Private _collectedEvents As ModelChangeEventArgs
 
         ''' <summary>
         ''' Each of these holds a handler that the matching Raise method invokes before the suspend
         ''' check, so it runs even while events are suspended or being collected.
         ''' </summary>
-        Private WXCmmFGZGv As TableAddedInternalEventHandler
-        Private OkOmqxZP1j As TableRemovedInternalEventHandler
-        Private QK1m4SLnut As TableIdentityAddedInternalEventHandler
-        Private zfGmR8Ao5s As TableIdentityRemovedInternalEventHandler
-        Private vmQmUnn352 As TableClassificationAddedInternalEventHandler
+        Private _tableAddedInternalHandler As TableAddedInternalEventHandler
+        Private _tableRemovedInternalHandler As TableRemovedInternalEventHandler
+        Private _tableIdentityAddedInternalHandler As TableIdentityAddedInternalEventHandler
+        Private _tableIdentityRemovedInternalHandler As TableIdentityRemovedInternalEventHandler
+        Private _tableClassificationAddedInternalHandler As TableClassificationAddedInternalEventHandler
 
 #End Region
 
@@ -69,7 +69,7 @@ Namespace DataModel
             ' raising public events.
             Me.ThrowIfDisposed()
 
-            mCOmeXm17j = True
+            _eventsSuspended = True
 
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)
@@ -80,12 +80,12 @@ Namespace DataModel
             ' current one.
             If collectEvents Then
                 ' Events are collected
-                JNLmcltWgp = True
-                xUBm8qwxnq = New ModelChangeEventArgs
+                _collectingEvents = True
+                _collectedEvents = New ModelChangeEventArgs
             Else
                 ' Without collecting, notices raised during suspend are not kept and are never
                 ' raised later.
-                JNLmcltWgp = False
+                _collectingEvents = False
             End If
         End Sub
 
@@ -93,14 +93,14 @@ Namespace DataModel
         Public ReadOnly Property IsSuspendedEvents As Boolean
             Get
                 Me.ThrowIfDisposed()
-                Return mCOmeXm17j
+                Return _eventsSuspended
             End Get
         End Property
 
         Public ReadOnly Property IsCollectingEvents As Boolean
             Get
                 Me.ThrowIfDisposed()
-                Return JNLmcltWgp
+                Return _collectingEvents
             End Get
         End Property
 #End Region
@@ -120,16 +120,16 @@ Namespace DataModel
 
             ' Copying to a local keeps the handler from turning Nothing between the check and the
             ' call.
-            Dim handler As TableAddedInternalEventHandler = WXCmmFGZGv
+            Dim handler As TableAddedInternalEventHandler = _tableAddedInternalHandler
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
 
             ' Suspended and collecting: the notice joins the batch for ResumeEvents. Suspended
             ' without collecting: it is dropped. Otherwise it is raised now.
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(e)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(e)
                 End If
             Else
                 ' Raising event
@@ -147,14 +147,14 @@ Namespace DataModel
 
             Dim e As New TableRemovedEventArgs(key)
 
-            Dim handler As TableRemovedInternalEventHandler = OkOmqxZP1j
+            Dim handler As TableRemovedInternalEventHandler = _tableRemovedInternalHandler
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(e)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(e)
                 End If
             Else
                 RaiseEvent TableRemoved(Me, e)
@@ -171,14 +171,14 @@ Namespace DataModel
 
             Dim e As New TableIdentityAddedEventArgs(table, identity)
 
-            Dim handler As TableIdentityAddedInternalEventHandler = QK1m4SLnut
+            Dim handler As TableIdentityAddedInternalEventHandler = _tableIdentityAddedInternalHandler
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(e)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(e)
                 End If
             Else
                 RaiseEvent TableIdentityAdded(Me, e)
@@ -199,14 +199,14 @@ Namespace DataModel
 
             Dim e As New TableIdentityRemovedEventArgs(table, identity)
 
-            Dim handler As TableIdentityRemovedInternalEventHandler = zfGmR8Ao5s
+            Dim handler As TableIdentityRemovedInternalEventHandler = _tableIdentityRemovedInternalHandler
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(e)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(e)
                 End If
             Else
                 RaiseEvent TableIdentityRemoved(Me, e)
@@ -223,14 +223,14 @@ Namespace DataModel
 
             Dim e As New TableClassificationAddedEventArgs(table, classification)
 
-            Dim handler As TableClassificationAddedInternalEventHandler = vmQmUnn352
+            Dim handler As TableClassificationAddedInternalEventHandler = _tableClassificationAddedInternalHandler
             If handler IsNot Nothing Then
                 handler.Invoke(Me, e)
             End If
 
-            If mCOmeXm17j Then
-                If JNLmcltWgp Then
-                    xUBm8qwxnq.Add(e)
+            If _eventsSuspended Then
+                If _collectingEvents Then
+                    _collectedEvents.Add(e)
                 End If
             Else
                 RaiseEvent TableClassificationAdded(Me, e)

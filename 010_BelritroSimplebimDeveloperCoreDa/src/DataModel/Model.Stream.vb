@@ -11,7 +11,7 @@ Namespace DataModel
 Partial Public NotInheritable Class Model
 
     Friend Sub Serialize(ByVal writer As StreamSectionWriter)
-        writer.WriteInt32(RvdmHpN7W1)
+        writer.WriteInt32(_keyValue)
         writer.WriteByte(3)
         _metadata.Serialize(writer, True)
         Using section As New StreamSectionWriter(49, writer)
@@ -33,9 +33,9 @@ Partial Public NotInheritable Class Model
         If HasAppearance3DOverride Then writer.WriteString(Appearance3DOverride.Key)
         writer.WriteBoolean(HasAppearance2DOverride)
         If HasAppearance2DOverride Then writer.WriteString(Appearance2DOverride.Key)
-        writer.WriteDouble(UAWmELLYmt.X)
-        writer.WriteDouble(UAWmELLYmt.Y)
-        writer.WriteDouble(UAWmELLYmt.Z)
+        writer.WriteDouble(_geometry3DOffset.X)
+        writer.WriteDouble(_geometry3DOffset.Y)
+        writer.WriteDouble(_geometry3DOffset.Z)
         writer.WriteInt32(Tables.Count)
         For Each table As Table In Tables
             table.WriteTableHeader(writer)
@@ -61,8 +61,8 @@ Partial Public NotInheritable Class Model
             group.Write(writer)
         Next
         Using section As New StreamSectionWriter(78, writer)
-            section.WriteInt32(Kimm6vhmkL.Count)
-            For Each nodeMap As KeyValuePair(Of Int32, GeometryNodeToRowMap) In Kimm6vhmkL
+            section.WriteInt32(_geometryNodeToRowMaps.Count)
+            For Each nodeMap As KeyValuePair(Of Int32, GeometryNodeToRowMap) In _geometryNodeToRowMaps
                 section.WriteInt32(nodeMap.Key)
                 section.WriteInt32(nodeMap.Value.Count())
                 For Each pair As KeyValuePair(Of Int32, Int32) In nodeMap.Value

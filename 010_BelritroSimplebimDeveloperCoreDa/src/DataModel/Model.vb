@@ -71,10 +71,10 @@ Partial Public NotInheritable Class Model
         ' parent cube.
         If mergeToExistingCube Then
             NextKeyValue += 1
-            RvdmHpN7W1 = NextKeyValue
-            parent.MapModelKey(modelKeyValue, RvdmHpN7W1)
+            _keyValue = NextKeyValue
+            parent.MapModelKey(modelKeyValue, _keyValue)
         Else
-            RvdmHpN7W1 = modelKeyValue
+            _keyValue = modelKeyValue
             ' Without merging, the stored key is kept and the shared counter is raised to it. For
             ' example, after loading keys 3 and 7, the next merged model gets key 8.
             If modelKeyValue > NextKeyValue Then
@@ -97,7 +97,7 @@ Partial Public NotInheritable Class Model
         Dim settingsSectionVersion = reader.ReadByte()
         If (settingsSectionVersion = 49) Then
             reader.Validate("Adding settings")
-            yXLmXwiV7U = New ModelSettings(reader)
+            _settings = New ModelSettings(reader)
         Else
             reader.ThrowUnsupportedVersion(String.Format("Unsupported metadata section version '{0}'.", settingsSectionVersion))
         End If
@@ -170,7 +170,7 @@ Partial Public NotInheritable Class Model
 
 
         'World offset
-        UAWmELLYmt = New Vector3(reader.ReadDouble(), reader.ReadDouble(), reader.ReadDouble())
+        _geometry3DOffset = New Vector3(reader.ReadDouble(), reader.ReadDouble(), reader.ReadDouble())
 
         'Identity definitions
         Dim identitiesCount = reader.ReadInt32()
@@ -212,7 +212,7 @@ Partial Public NotInheritable Class Model
         If modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
             Dim geometryMapType = CType(reader.ReadByte(), Cube.SectionType)
             reader.Validate(geometryMapType.ToString())
-            Kimm6vhmkL = New Dictionary(Of Integer, GeometryNodeToRowMap)()
+            _geometryNodeToRowMaps = New Dictionary(Of Integer, GeometryNodeToRowMap)()
 
             ' The upper bound is read once before the loop starts, so the stream holds one map
             ' count followed by that many maps.
@@ -223,7 +223,7 @@ Partial Public NotInheritable Class Model
                 Dim rowKeyValue As Integer
                 ' Add throws if a map key is repeated. Inside a map, AddOrReplace keeps the last
                 ' row given for a repeated node.
-                Kimm6vhmkL.Add(mapKeyValue, geometryNodeMap)
+                _geometryNodeToRowMaps.Add(mapKeyValue, geometryNodeMap)
 
                 For nodeIndex = 1 To reader.ReadInt32()
                     nodeKeyValue = _cube.ReadNodeKey(reader, mergeToExistingCube)

@@ -240,8 +240,8 @@ Namespace DataModel.Helpers
                     'Y
                     yDimBB = cBoundingBAABB.YMax - cBoundingBAABB.YMin
 
-                    xDimBA = mJKgh2vo1f.AABB.XMax - mJKgh2vo1f.AABB.XMin
-                    yDimBA = mJKgh2vo1f.AABB.YMax - mJKgh2vo1f.AABB.YMin
+                    xDimBA = mSurfaceSearchActor.AABB.XMax - mSurfaceSearchActor.AABB.XMin
+                    yDimBA = mSurfaceSearchActor.AABB.YMax - mSurfaceSearchActor.AABB.YMin
 
                     ' This flags X when the box is thinner than cBallast or when the actor is
                     ' wider than the box by less than cBallast. With cBallast 0.1, box X 2.0 and
@@ -259,7 +259,7 @@ Namespace DataModel.Helpers
                 If [cType] = ClippingPlanesCheckType.longestXY OrElse [cType] = ClippingPlanesCheckType.XY Then
                     'Z
                     zDimBB = cBoundingBAABB.ZMax - cBoundingBAABB.ZMin
-                    zDimBA = mJKgh2vo1f.AABB.ZMax - mJKgh2vo1f.AABB.ZMin
+                    zDimBA = mSurfaceSearchActor.AABB.ZMax - mSurfaceSearchActor.AABB.ZMin
 
                     If zDimBB < cBallast OrElse zDimBA - zDimBB < cBallast Then
                         lOnlyBoundingBs = True
@@ -269,7 +269,7 @@ Namespace DataModel.Helpers
                     ' choose which horizontal axis to measure and flag.
                     longestXYVector = GetAABBLongestXYVector(New Math.[Double].Matrix4())
                     coercedDimBB = GetCoercedVector3D(cBoundingBAABB, longestXYVector)
-                    coercedDimBA = GetCoercedVector3D(mJKgh2vo1f.AABB, longestXYVector)
+                    coercedDimBA = GetCoercedVector3D(mSurfaceSearchActor.AABB, longestXYVector)
 
                     If coercedDimBB < cBallast OrElse coercedDimBA - coercedDimBB < cBallast Then
                         ' This uses the same strict comparison as GetCoercedVector3D, so the flag

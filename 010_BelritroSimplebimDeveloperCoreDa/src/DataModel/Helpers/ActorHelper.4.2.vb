@@ -6,7 +6,7 @@ Partial Public NotInheritable Class ActorHelper
     ''' <summary>
     ''' Actor whose surfaces GetFacesByDirections queries.
     ''' </summary>
-    Private mm5bJNoXO As Actor3D
+    Private mFaceSearchActor As Actor3D
 
 #Region "Public methods"
 
@@ -107,7 +107,7 @@ Partial Public NotInheritable Class ActorHelper
     ''' <returns>List of faces.</returns>
     Private Function GetFacesByDirections(directions As Dictionary(Of VertexNormal3D, Boolean), tolerances() As Double, includeUndercuts As Boolean, includeBottom As Boolean, commaSeparatedProperties As String) As List(Of Surface)
         Dim faces As New List(Of Surface)
-        Dim partFacesMain As List(Of Surface) = mm5bJNoXO.GetSurfaces(includeBottom, commaSeparatedProperties)
+        Dim partFacesMain As List(Of Surface) = mFaceSearchActor.GetSurfaces(includeBottom, commaSeparatedProperties)
 
         For Each partFaceMain As Surface In partFacesMain
             Dim partFaceMainNormals As Dictionary(Of VertexNormal3D, Surface.NormalCount) =

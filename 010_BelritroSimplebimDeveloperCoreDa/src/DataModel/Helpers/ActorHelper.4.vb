@@ -11,7 +11,7 @@ Namespace DataModel.Helpers
         ''' GetSurfacesByNormals reads its surfaces from this actor, so it must be set before any
         ''' surface search runs.
         ''' </summary>
-        Private mJKgh2vo1f As Actor3D
+        Private mSurfaceSearchActor As Actor3D
 
 #Region " Properties"
 
@@ -57,7 +57,7 @@ Namespace DataModel.Helpers
         Private Function GetSurfacesByNormals(normals As Dictionary(Of VertexNormal3D, Boolean), tolerances() As Double, firstNormalOnly As Boolean, includeHidden As Boolean, filter As String) _
             As List(Of Surface)
             Dim result As New List(Of Surface)
-            Dim surfaces As List(Of Surface) = mJKgh2vo1f.GetSurfaces(includeHidden, True, filter)
+            Dim surfaces As List(Of Surface) = mSurfaceSearchActor.GetSurfaces(includeHidden, True, filter)
             For Each surface As Surface In surfaces
                 Dim surfaceNormals As Dictionary(Of VertexNormal3D, Surface.NormalCount) = surface.GetNormals
                 If firstNormalOnly = False Then

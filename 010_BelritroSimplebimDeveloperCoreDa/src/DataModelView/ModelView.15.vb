@@ -8,9 +8,9 @@ Namespace DataModelView
 Partial Public MustInherit Class ModelView
     Implements IDisposable, IWithAppearance3D, IWithAppearance2D, IComparable(Of ModelView)
 
-    Private aR8QRF1YCa As ActorRowViewCollection
-    Private IHwQU9dSBP As ActorRowViewCollection
-    Private LHDQVgqWAw As Integer
+    Private _actor3DRows As ActorRowViewCollection
+    Private _actor2DRows As ActorRowViewCollection
+    Private _duplicateActorRowCount As Integer
 
 #Region "  Members  "
 
@@ -28,7 +28,7 @@ Partial Public MustInherit Class ModelView
                 result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
                 If Me.Model IsNot Nothing Then
                     Dim actors As ReferenceGeometry.Actor2DCollection = CType(Me.Model, Model).ReferenceGeometry2D.Actors
-                    For Each item As KeyValuePair(Of Integer, RowView) In Me.IHwQU9dSBP
+                    For Each item As KeyValuePair(Of Integer, RowView) In Me._actor2DRows
                         Dim key As Integer = item.Key
                         Dim row As RowView = item.Value
                         Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
@@ -78,8 +78,8 @@ Partial Public MustInherit Class ModelView
             Dim result As New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection
             If Me.Model IsNot Nothing Then
                 Dim actors As ReferenceGeometry.Actor3DCollection = CType(Me.Model, Model).ReferenceGeometry3D.Actors
-                ' aR8QRF1YCa holds one row per 3D actor key, so each key is added at most once.
-                For Each pair As KeyValuePair(Of Integer, RowView) In Me.aR8QRF1YCa
+                ' _actor3DRows holds one row per 3D actor key, so each key is added at most once.
+                For Each pair As KeyValuePair(Of Integer, RowView) In Me._actor3DRows
                     Dim actor As Actor3D = Nothing
                     Dim row As RowView = pair.Value
                     Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
@@ -117,7 +117,7 @@ Partial Public MustInherit Class ModelView
             Dim result As New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
             If Me.Model IsNot Nothing Then
                 Dim actors As ReferenceGeometry.Actor2DCollection = CType(Me.Model, Model).ReferenceGeometry2D.Actors
-                For Each pair As KeyValuePair(Of Integer, RowView) In Me.IHwQU9dSBP
+                For Each pair As KeyValuePair(Of Integer, RowView) In Me._actor2DRows
                     Dim actor As Actor2D = Nothing
                     Dim row As RowView = pair.Value
                     Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
@@ -179,7 +179,7 @@ Partial Public MustInherit Class ModelView
             Me.CheckDisposed()
             ' A key with no registered row is never filtered in, even if its actor exists in the
             ' model.
-            If Me.Model IsNot Nothing AndAlso Me.aR8QRF1YCa.TryGetValue(key.Value, row) Then
+            If Me.Model IsNot Nothing AndAlso Me._actor3DRows.TryGetValue(key.Value, row) Then
                 actors = CType(Me.Model, Model).ReferenceGeometry3D.Actors
                 If Not Me.TableFilteringAllows(row.Table) Then
                     result = False
@@ -213,7 +213,7 @@ Partial Public MustInherit Class ModelView
             Dim actors As ReferenceGeometry.Actor2DCollection = Nothing
             Dim actor As ReferenceGeometry.Actor2D = Nothing
             Me.CheckDisposed()
-            If Me.Model IsNot Nothing AndAlso Me.IHwQU9dSBP.TryGetValue(key.Value, row) Then
+            If Me.Model IsNot Nothing AndAlso Me._actor2DRows.TryGetValue(key.Value, row) Then
                 actors = CType(Me.Model, Model).ReferenceGeometry2D.Actors
                 If Not Me.TableFilteringAllows(row.Table) Then
                     result = False
@@ -241,12 +241,12 @@ Partial Public MustInherit Class ModelView
         ' The first row registered for a key is kept. A later duplicate is rejected, and the
         ' method returns False without replacing it.
         If rows.TryGetValue(keyValue, existing) Then
-            ' The LHDQVgqWAw count limits trace output. Duplicates 1 to 99 each write both view
+            ' The _duplicateActorRowCount count limits trace output. Duplicates 1 to 99 each write both view
             ' names, the 100th writes one summary line, and later ones write nothing.
-            Me.LHDQVgqWAw += 1
-            If Me.LHDQVgqWAw = 100 Then
+            Me._duplicateActorRowCount += 1
+            If Me._duplicateActorRowCount = 100 Then
                 Trace.WriteLine("Code" & 100.ToString())
-            ElseIf Me.LHDQVgqWAw < 100 Then
+            ElseIf Me._duplicateActorRowCount < 100 Then
                 Trace.WriteLine(String.Format(CultureInfo.InvariantCulture, "Code {0} {1}", existing.Table.Name, row.Table.Name))
             End If
             Return False
@@ -260,9 +260,9 @@ Partial Public MustInherit Class ModelView
         ' The model decides whether the integer is a 3D or a 2D key. A key that is neither returns
         ' Nothing rather than throwing.
         If CType(Me.Model, Model).IsActor3DKeyValue(keyValue) Then
-            Return Me.FindMotherRow(keyValue, Me.aR8QRF1YCa)
+            Return Me.FindMotherRow(keyValue, Me._actor3DRows)
         ElseIf CType(Me.Model, Model).IsActor2DKeyValue(keyValue) Then
-            Return Me.FindMotherRow(keyValue, Me.IHwQU9dSBP)
+            Return Me.FindMotherRow(keyValue, Me._actor2DRows)
         Else
             Return Nothing
         End If
@@ -270,12 +270,12 @@ Partial Public MustInherit Class ModelView
 
     Public Function GetActor3DMotherRow(ByVal key As Actor3DKey) As RowView
         Me.CheckDisposed()
-        Return Me.FindMotherRow(key.Value, Me.aR8QRF1YCa)
+        Return Me.FindMotherRow(key.Value, Me._actor3DRows)
     End Function
 
     Public Function GetActor2DMotherRow(ByVal key As Actor2DKey) As RowView
         Me.CheckDisposed()
-        Return Me.FindMotherRow(key.Value, Me.IHwQU9dSBP)
+        Return Me.FindMotherRow(key.Value, Me._actor2DRows)
     End Function
 
     Private Function FindMotherRow(ByVal keyValue As Integer, ByVal rows As ActorRowViewCollection) As RowView

@@ -63,7 +63,7 @@
       CheckDisposed()
       Dim rv As RowView = Nothing
       ' False when the actor is not mapped in this view or when its row has no color of its own.
-      If aR8QRF1YCa.TryGetValue(actorKey.Value, rv) Then
+      If _actor3DRows.TryGetValue(actorKey.Value, rv) Then
         TryGetActor3DColor = rv.TryGetAppearance3DColor(color)
       Else
         TryGetActor3DColor = False
@@ -76,7 +76,7 @@
       Dim rv As RowView = Nothing
       ' False when the actor is not mapped in this view or when its row has no transparency of its
       ' own.
-      If aR8QRF1YCa.TryGetValue(actorKey.Value, rv) Then
+      If _actor3DRows.TryGetValue(actorKey.Value, rv) Then
         TryGetActor3DTransparency = rv.TryGetAppearance3DTransparency(transparency)
       Else
         TryGetActor3DTransparency = False
@@ -86,7 +86,7 @@
     Public Overridable Function TryGetActor2DAppearance(actorKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.Actor2DKey, ByRef info As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Appearance2DInfo) As Boolean
       CheckDisposed()
       Dim rv As RowView = Nothing
-      If IHwQU9dSBP.TryGetValue(actorKey.Value, rv) Then
+      If _actor2DRows.TryGetValue(actorKey.Value, rv) Then
         ' True whenever the actor is mapped, whatever Appearance2DInfo holds. When the actor is
         ' not mapped, info is left unchanged.
         TryGetActor2DAppearance = True
@@ -101,7 +101,7 @@
       FilterActors3D = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection()
       For Each actorKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.Actor3DKey In actors
         ' Keeps the input order and any duplicates. Only actors mapped in this view pass.
-        If aR8QRF1YCa.ContainsKey(actorKey.Value) Then
+        If _actor3DRows.ContainsKey(actorKey.Value) Then
           FilterActors3D.Add(actorKey)
         End If
       Next actorKey
@@ -111,7 +111,7 @@
       CheckDisposed()
       FilterActors2D = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection()
       For Each actorKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.Actor2DKey In actors
-        If IHwQU9dSBP.ContainsKey(actorKey.Value) Then
+        If _actor2DRows.ContainsKey(actorKey.Value) Then
           FilterActors2D.Add(actorKey)
         End If
       Next actorKey
@@ -119,11 +119,11 @@
 
     Friend Sub AddToActor3DMap(row As RowView)
       ' The map is keyed by the row's Key. Lookups above use the actor key's Value.
-      TryRegisterActorRow(row.KeyValue, row, aR8QRF1YCa)
+      TryRegisterActorRow(row.KeyValue, row, _actor3DRows)
     End Sub
 
     Friend Sub AddToActor2DMap(row As RowView)
-      TryRegisterActorRow(row.KeyValue, row, IHwQU9dSBP)
+      TryRegisterActorRow(row.KeyValue, row, _actor2DRows)
     End Sub
 
 
@@ -224,13 +224,13 @@
         Model.ModelViews.Remove(Me)
         _model = Nothing
       End If
-      If aR8QRF1YCa IsNot Nothing Then
-        aR8QRF1YCa.Clear()
-        aR8QRF1YCa = Nothing
+      If _actor3DRows IsNot Nothing Then
+        _actor3DRows.Clear()
+        _actor3DRows = Nothing
       End If
-      If IHwQU9dSBP IsNot Nothing Then
-        IHwQU9dSBP.Clear()
-        IHwQU9dSBP = Nothing
+      If _actor2DRows IsNot Nothing Then
+        _actor2DRows.Clear()
+        _actor2DRows = Nothing
       End If
       If myMetadata IsNot Nothing Then
         myMetadata.ClearItems()

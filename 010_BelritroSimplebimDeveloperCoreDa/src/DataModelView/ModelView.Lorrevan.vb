@@ -14,22 +14,22 @@ Namespace DataModelView
                    System.IDisposable,
                    IComparable(Of ModelView)
 
-        Private UdHQ3UsWJ4 As Boolean
-        Private jFqQbub1t0 As ModelViewChangeEventArgs
+        Private _collectEventsWhileSuspended As Boolean
+        Private _eventsCollectedWhileSuspended As ModelViewChangeEventArgs
 
         Friend Sub OnEventRowViewGroupFilteredInCleared()
             Dim args As RowViewGroupFilteredInClearedEventArgs
 
-            ' While events are suspended, this event is dropped unless UdHQ3UsWJ4 is set. In that
-            ' case it is stored in jFqQbub1t0 instead of being raised.
-            If IsSuspendedEvents AndAlso Not UdHQ3UsWJ4 Then Return
+            ' While events are suspended, this event is dropped unless _collectEventsWhileSuspended is set. In that
+            ' case it is stored in _eventsCollectedWhileSuspended instead of being raised.
+            If IsSuspendedEvents AndAlso Not _collectEventsWhileSuspended Then Return
 
             args = New RowViewGroupFilteredInClearedEventArgs
 
             If Not IsSuspendedEvents Then
                 RaiseEvent RowViewGroupFilteredInCleared(Me, args)
             Else
-                jFqQbub1t0.Add(args)
+                _eventsCollectedWhileSuspended.Add(args)
             End If
 
         End Sub

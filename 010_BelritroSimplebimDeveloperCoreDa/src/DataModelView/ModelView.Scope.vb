@@ -11,8 +11,8 @@ Namespace DataModelView
         Private Sub CreateTableViews()
             Dim view As TableView
             BeforeCreateTables()
-            aR8QRF1YCa = New ActorRowViewCollection
-            IHwQU9dSBP = New ActorRowViewCollection
+            _actor3DRows = New ActorRowViewCollection
+            _actor2DRows = New ActorRowViewCollection
             m_filteredInMotherRows3D = New FilteredInRowCollection
             m_filteredInMotherRows2D = New FilteredInRowCollection
             For Each modelTable As DataModel.Table In Model.Tables
@@ -64,14 +64,14 @@ Namespace DataModelView
             Dim filteredIn As Boolean = row.Table.IsRowFilteredIn(row)
             If row.ModelRow.HasActors3D Then
                 For Each key As Identification.Actor3DKey In row.ModelRow.ReferenceGeometry3D.ActorKeys
-                    If TryRegisterActorRow(key.Value, row, aR8QRF1YCa) AndAlso filteredIn Then
+                    If TryRegisterActorRow(key.Value, row, _actor3DRows) AndAlso filteredIn Then
                         m_filteredInMotherRows3D(key.Value) = row
                     End If
                 Next
             End If
             If row.ModelRow.HasActors2D Then
                 For Each key As Identification.Actor2DKey In row.ModelRow.ReferenceGeometry2D.ActorKeys
-                    If TryRegisterActorRow(key.Value, row, IHwQU9dSBP) AndAlso filteredIn Then
+                    If TryRegisterActorRow(key.Value, row, _actor2DRows) AndAlso filteredIn Then
                         m_filteredInMotherRows2D(key.Value) = row
                     End If
                 Next
@@ -80,8 +80,8 @@ Namespace DataModelView
 
         ''' <summary>Drops the row view as the mother row of the actors it was registered for.</summary>
         Friend Sub RemoveInScopeRow(ByVal row As RowView)
-            RemoveActorRow(row, aR8QRF1YCa)
-            RemoveActorRow(row, IHwQU9dSBP)
+            RemoveActorRow(row, _actor3DRows)
+            RemoveActorRow(row, _actor2DRows)
         End Sub
 
         ''' <summary>Drops the row view from the filtered-in mother rows.</summary>

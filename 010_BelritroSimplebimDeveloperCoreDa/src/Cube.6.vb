@@ -17,7 +17,7 @@ Partial Public NotInheritable Class Cube
   #Region "Fields"
 
   Private Shared _cachedTempFolder As String
-  Private Shared eU19413OML As Boolean
+  Private Shared _cachedTempFolderIsExplicit As Boolean
 
   #End Region
 
@@ -30,9 +30,9 @@ Partial Public NotInheritable Class Cube
   ''' <returns>String</returns>
   Public Shared Function GetTempFolder(createIfMissing As Boolean) As String
 
-    ' When eU19413OML is set, _cachedTempFolder is returned without checking that it is non-empty or
+    ' When _cachedTempFolderIsExplicit is set, _cachedTempFolder is returned without checking that it is non-empty or
     ' that the folder exists.
-    If eU19413OML Then
+    If _cachedTempFolderIsExplicit Then
 
       Return _cachedTempFolder
 

@@ -77,7 +77,7 @@ Public NotInheritable Class SetCellValuesDouble : Inherits SetCellValuesBase
 	End Property
 	
 	''' <inheritdoc/>
-	Friend Overrides Function KIbHkRAFfd(ByVal rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
+	Friend Overrides Function Execute(ByVal rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
 
 		Dim rowCollection As RowCollection = Nothing
 		Dim setColumn As ColumnBase = Table.Columns.Item(Me.SetColumnIdentity.Key)

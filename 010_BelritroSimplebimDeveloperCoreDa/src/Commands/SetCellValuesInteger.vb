@@ -52,7 +52,7 @@ Namespace Commands
 
 #Region "Command execution and undo"
 
-        Friend Overrides Function KIbHkRAFfd(rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
+        Friend Overrides Function Execute(rowMap As yWusq4rcEOEhye7n6r.Ld6QB4a3XURJy3Zo8M) As Boolean
             Dim rowsWithoutValue As RowCollection = Nothing
             Dim setColumn As DataModel.ColumnBase = DirectCast(Table.Columns(SetColumnIdentity.Key), DataModel.ColumnBase)
 

@@ -44,7 +44,7 @@ Namespace Commands
             End Get
         End Property
 
-        Friend Overrides Function mPKFd9gSqm(rowMap As eS2Eyrg6jE5rJX7Z8y.gjVFKuaUOFJGBtVvpc) As Boolean
+        Friend Overrides Function Execute(rowMap As eS2Eyrg6jE5rJX7Z8y.gjVFKuaUOFJGBtVvpc) As Boolean
             Dim setColumn As ColumnBase = Me.Table.Columns(Me.SetColumnIdentity.Key)
 
             Me.IG564ikfh(rowMap, Me.Model)

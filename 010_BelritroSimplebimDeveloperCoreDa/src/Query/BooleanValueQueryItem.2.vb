@@ -47,7 +47,7 @@ Public Class BooleanValueQueryItem
     ''' Write order is column identities, then the operator byte, then the value, and a reader must
     ''' follow the same order. The operator must fit in one byte.
     ''' </summary>
-    Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+    Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
         '1 byte  Query Item Type
         '1 byte  Operator
         '1 byte  bool

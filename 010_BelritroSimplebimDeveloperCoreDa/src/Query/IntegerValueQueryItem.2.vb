@@ -20,7 +20,7 @@ Namespace Query
         ''' byte, then the value as four bytes. Changing the tag or this order changes the written
         ''' layout.
         ''' </summary>
-        Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+        Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
             Dim subsection = New StreamSectionWriter(&H26, section)
             AppendColumnIdentitiesToStream(subsection)
             ' CByte throws OverflowException if the operator's underlying value is outside 0 to

@@ -19,7 +19,7 @@ Namespace Query
         ''' Writes a section tagged &amp;H25 holding the column identities, then the operator, then
         ''' the value. Each takes one byte, unlike the four-byte value of IntegerValueQueryItem.
         ''' </summary>
-        Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+        Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
             Dim subsection = New StreamSectionWriter(&H25, section)
             AppendColumnIdentitiesToStream(subsection)
             subsection.WriteByte(CByte(_operator))

@@ -15,7 +15,7 @@ Namespace Query
             ' are written in insertion order.
             writer.mPKP9gSqm(Me._queryItems.Count)
             For Each item In Me._queryItems
-                item.ORAPiPVaVK(writer)
+                item.AppendToStreamAsSubSection(writer)
             Next
         End Sub
         ''' <summary>

@@ -247,7 +247,7 @@ Public Class DoubleValueQueryItem
     ''' The write order below is the record layout inside section &amp;H27. Reordering or inserting
     ''' a field changes what a reader of this stream gets.
     ''' </summary>
-    Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+    Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
 
         Dim i = New StreamSectionWriter(&H27, section)
 

@@ -91,7 +91,7 @@ Public NotInheritable Class StringValueQueryItem : Inherits Query.ValueQueryItem
     End Sub
 #End Region
 
-    Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+    Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
         Dim strValueSection As StreamSectionWriter
 
         ' The field order below is the stream layout: column identities, operator, value count,

@@ -13,7 +13,7 @@ Public NotInheritable Class TableClassificationQueryItem : Inherits TableQueryIt
     Private _classification As ClassificationBase
 
 #Region "Export"
-    Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+    Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
         Dim queryItemSection As StreamSectionWriter
 
         queryItemSection = New StreamSectionWriter(44, section)

@@ -13,7 +13,7 @@ Public NotInheritable Class TableIdentityQueryItem : Inherits TableQueryItem
     Private _identity As IdentityBase
 
 #Region "Export"
-    Friend Overrides Sub ORAPiPVaVK(section As StreamSectionWriter)
+    Friend Overrides Sub AppendToStreamAsSubSection(section As StreamSectionWriter)
         Dim identitySection As StreamSectionWriter
 
         identitySection = New StreamSectionWriter(43, section)

@@ -7,7 +7,7 @@ Namespace Query
 
         Public ReadOnly Property Table As Table
 
-        Friend Overrides Sub ORAPiPVaVK(ByVal section As StreamSectionWriter)
+        Friend Overrides Sub AppendToStreamAsSubSection(ByVal section As StreamSectionWriter)
             ' Writes a nested section that holds only this table's key, and closes it before the
             ' caller writes anything more to the parent section.
             Dim tableSection As New StreamSectionWriter(42, section)

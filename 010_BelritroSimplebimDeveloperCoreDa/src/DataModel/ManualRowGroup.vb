@@ -162,7 +162,7 @@ Namespace DataModel
             ' This group type contains rows, so do not calculate or change anything.
         End Sub
 
-        Friend Overrides Sub Vf7HMfBwEi()
+        Friend Overrides Sub HandleParentGroupChanged()
         End Sub
 
         Protected Overrides Sub HandleChildGroupAdded(ByVal item As RowGroupBase)

@@ -59,7 +59,7 @@ Namespace DataModel
 
 #Region " INTERNAL(Table) "
 
-        Friend Overrides Function UAFHiZcJYb(ByVal column As ColumnBase) As IEnumerator(Of Cell)
+        Friend Overrides Function GetColumnCellEnumerator(ByVal column As ColumnBase) As IEnumerator(Of Cell)
             Return New StreamColumnCellEnumerator(column)
         End Function
 

@@ -160,7 +160,7 @@ Namespace DataModel
         ''' <summary>
         ''' This only marks the group stale and leaves the refresh to a later call.
         ''' </summary>
-        Friend Overrides Sub Vf7HMfBwEi()
+        Friend Overrides Sub HandleParentGroupChanged()
             _needsUpdate = True
 
         End Sub

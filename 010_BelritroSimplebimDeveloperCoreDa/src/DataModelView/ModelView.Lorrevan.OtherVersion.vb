@@ -13,51 +13,51 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 Namespace DataModelView
 Partial Public MustInherit Class ModelView
 
-        Private pILQevhiXH As Dictionary(Of Integer, Integer)
-        Private YoNQcvDVcg As Dictionary(Of Integer, Integer)
+        Private _classifiedRowViewCounts As Dictionary(Of Integer, Integer)
+        Private _classificationColumnCounts As Dictionary(Of Integer, Integer)
 
         Friend Sub IncrementClassificationColumnCount(ByVal classificationId As Integer)
             ' This keeps a count per classification id of the columns carrying it. For example,
             ' two increments give 2, and two decrements then remove the entry.
-            If Me.YoNQcvDVcg.ContainsKey(classificationId) Then
-                Me.YoNQcvDVcg(classificationId) += 1
+            If Me._classificationColumnCounts.ContainsKey(classificationId) Then
+                Me._classificationColumnCounts(classificationId) += 1
             Else
-                Me.YoNQcvDVcg.Add(classificationId, 1)
+                Me._classificationColumnCounts.Add(classificationId, 1)
             End If
         End Sub
 
         Friend Sub DecrementClassificationColumnCount(ByVal classificationId As Integer)
             ' Decrementing an id that was never counted is ignored, so the count cannot go below
             ' zero.
-            If Not Me.YoNQcvDVcg.ContainsKey(classificationId) Then Return
+            If Not Me._classificationColumnCounts.ContainsKey(classificationId) Then Return
 
             ' The entry is removed when its count would reach zero. Presence of a key therefore
             ' always means a count of at least one.
-            If Me.YoNQcvDVcg(classificationId) = 1 Then
-                Me.YoNQcvDVcg.Remove(classificationId)
+            If Me._classificationColumnCounts(classificationId) = 1 Then
+                Me._classificationColumnCounts.Remove(classificationId)
             Else
-                Me.YoNQcvDVcg(classificationId) -= 1
+                Me._classificationColumnCounts(classificationId) -= 1
             End If
         End Sub
 
 
         Friend Sub IncrementClassifiedRowView(ByVal classificationId As Integer)
             ' This mirrors the column counts but tracks row views per classification id.
-            If Me.pILQevhiXH.ContainsKey(classificationId) Then
-                Me.pILQevhiXH(classificationId) += 1
+            If Me._classifiedRowViewCounts.ContainsKey(classificationId) Then
+                Me._classifiedRowViewCounts(classificationId) += 1
             Else
-                Me.pILQevhiXH.Add(classificationId, 1)
+                Me._classifiedRowViewCounts.Add(classificationId, 1)
             End If
         End Sub
 
         Friend Sub DecrementClassifiedRowView(ByVal classificationId As Integer)
             ' Unknown ids are ignored, and an entry is removed at its last decrement.
-            If Not Me.pILQevhiXH.ContainsKey(classificationId) Then Return
+            If Not Me._classifiedRowViewCounts.ContainsKey(classificationId) Then Return
 
-            If Me.pILQevhiXH(classificationId) = 1 Then
-                Me.pILQevhiXH.Remove(classificationId)
+            If Me._classifiedRowViewCounts(classificationId) = 1 Then
+                Me._classifiedRowViewCounts.Remove(classificationId)
             Else
-                Me.pILQevhiXH(classificationId) -= 1
+                Me._classifiedRowViewCounts(classificationId) -= 1
             End If
         End Sub
 

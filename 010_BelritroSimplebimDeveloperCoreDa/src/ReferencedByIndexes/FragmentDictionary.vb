@@ -351,7 +351,7 @@ Namespace Global.ReferencedByIndexes
         ''' </summary>
         Friend Sub New(ByVal singleReference As Global.ReferencedByIndexes.SingleValueReferenceList)
             MyBase.New(singleReference.Index)
-            mTable = singleReference.DataSegmentStart
+            mTable = singleReference.ReferencingTableKey
             mColumn = singleReference.ColumnValue
             mRows = New List(Of Integer)
             mRows.Add(singleReference.RowValue)

@@ -23,24 +23,24 @@ Namespace Global.ReferencedByIndexes
 		''' <summary>
 		''' Table, column and row keys are the whole state, held as plain integers.
 		''' </summary>
-		Private _DataSegmentStart As Int32
+		Private _ReferencingTableKey As Int32
 		Private _ColumnValue As Int32
 		Private _RowValue As Int32
 
 		''' <summary>
 		''' The one reference to the row key (the index entry's key): from row rowValue of table
-		''' dataSegmentStart, through column columnValue.
+		''' referencingTableKey, through column columnValue.
 		''' </summary>
-		Friend Sub New(ByVal key As Int32, ByVal dataSegmentStart As Int32, ByVal columnValue As Int32, ByVal rowValue As Int32)
+		Friend Sub New(ByVal key As Int32, ByVal referencingTableKey As Int32, ByVal columnValue As Int32, ByVal rowValue As Int32)
 			MyBase.New(key)
-			_DataSegmentStart = dataSegmentStart
+			_ReferencingTableKey = referencingTableKey
 			_ColumnValue = columnValue
 			_RowValue = rowValue
 		End Sub
 
-		Friend ReadOnly Property DataSegmentStart As Int32
+		Friend ReadOnly Property ReferencingTableKey As Int32
 			Get
-				Return _DataSegmentStart
+				Return _ReferencingTableKey
 			End Get
 		End Property
 
@@ -95,7 +95,7 @@ Namespace Global.ReferencedByIndexes
 				' this reference.
 				Dim returnValue As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
 				returnValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
-				returnValue.AddInternal(DataSegmentStart, RowValue)
+				returnValue.AddInternal(ReferencingTableKey, RowValue)
 				Return returnValue
 			End Get
 		End Property
@@ -111,9 +111,9 @@ Namespace Global.ReferencedByIndexes
 
 				' A table that does not match gives an empty list, never Nothing, so callers can
 				' always iterate the result.
-				If DataSegmentStart = tableKeyValue Then
+				If ReferencingTableKey = tableKeyValue Then
 
-					returnValue.AddInternal(DataSegmentStart, RowValue)
+					returnValue.AddInternal(ReferencingTableKey, RowValue)
 
 				End If
 
@@ -132,7 +132,7 @@ Namespace Global.ReferencedByIndexes
 
 				If ColumnValue = columnKeyValue Then
 
-					returnValue.AddInternal(DataSegmentStart, RowValue)
+					returnValue.AddInternal(ReferencingTableKey, RowValue)
 
 				End If
 
@@ -152,8 +152,8 @@ Namespace Global.ReferencedByIndexes
 
 				column = Nothing
 				returnValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
-				' DataSegmentStart serves as the table key here and in every other lookup.
-				table = model.Tables(DataSegmentStart)
+				' ReferencingTableKey serves as the table key here and in every other lookup.
+				table = model.Tables(ReferencingTableKey)
 
 				' The row is returned only when the table carries the classification and the
 				' referring column carries the identity. The column is looked up only after the
@@ -163,7 +163,7 @@ Namespace Global.ReferencedByIndexes
 					column = table.Columns(ColumnValue)
 
 					If column.Identities.Contains(identity) Then
-						returnValue.AddInternal(DataSegmentStart, RowValue)
+						returnValue.AddInternal(ReferencingTableKey, RowValue)
 					End If
 
 				End If
@@ -191,7 +191,7 @@ Namespace Global.ReferencedByIndexes
 
 				' A row that cannot be found gives an empty list instead of an error. A cell that
 				' is not Available is left out, so the result holds zero or one cell.
-				If model.Helper.TryGetTableRow(_DataSegmentStart, _RowValue, row) Then
+				If model.Helper.TryGetTableRow(_ReferencingTableKey, _RowValue, row) Then
 
 					cell = row.Cells(_ColumnValue)
 

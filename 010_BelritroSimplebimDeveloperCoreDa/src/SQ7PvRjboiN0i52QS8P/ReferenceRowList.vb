@@ -32,7 +32,7 @@ Namespace Global.SQ7PvRjboiN0i52QS8P
         ''' </summary>
         Friend Sub New(ByVal singleReference As Global.ReferencedByIndexes.SingleValueReferenceList)
             MyBase.New(singleReference.Index)
-            Me.Add(singleReference.DataSegmentStart, singleReference.ColumnValue, singleReference.RowValue)
+            Me.Add(singleReference.ReferencingTableKey, singleReference.ColumnValue, singleReference.RowValue)
         End Sub
 
         ''' <summary>

@@ -65,10 +65,10 @@ Namespace Global.ReferencedByIndexes
         ''' キーをもとに範囲インデックスを挿入します。
         ''' </summary>
         ''' <param name="Key">Key</param>
-        ''' <param name="R0">インデックスの範囲 行[0]</param>
-        ''' <param name="R1">インデックスの範囲 行[1]</param>
-        ''' <param name="CD">深度カウンタ</param>
-        Friend Sub InsertRange(ByVal Key As Integer, ByVal R0 As Integer, ByVal R1 As Integer, ByVal CD As Integer)
+        ''' <param name="tableKey">The referencing table's key</param>
+        ''' <param name="columnKey">The referencing column's key</param>
+        ''' <param name="rowKey">The referencing row's key</param>
+        Friend Sub InsertRange(ByVal Key As Integer, ByVal tableKey As Integer, ByVal columnKey As Integer, ByVal rowKey As Integer)
 
             Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
@@ -80,7 +80,7 @@ Namespace Global.ReferencedByIndexes
 
             If TypeOf Item_s Is EmptyReferenceList Then
 
-                Dim Single_s As New ReferencedByIndexes.SingleValueReferenceList(Key, R0, R1, CD)
+                Dim Single_s As New ReferencedByIndexes.SingleValueReferenceList(Key, tableKey, columnKey, rowKey)
 
                 Me(Key) = Single_s
 
@@ -88,14 +88,14 @@ Namespace Global.ReferencedByIndexes
 
                 Dim Single_s As ReferencedByIndexes.SingleValueReferenceList = DirectCast(Item_s, ReferencedByIndexes.SingleValueReferenceList)
 
-                ' When its column (ColumnValue) equals R1, the record becomes a block that takes only the
-                ' depth; otherwise it becomes a range list.
-                If Single_s.ColumnValue = R1 Then
+                ' When its column (ColumnValue) equals columnKey, the record becomes a block that takes only the
+                ' row; otherwise it becomes a range list.
+                If Single_s.ColumnValue = columnKey Then
 
                     ' Blockにする
                     Dim Block_s As New ReferencedByIndexes.ColumnBlockReferenceList(Single_s)
 
-                    Block_s.AddRow(CD)
+                    Block_s.AddRow(rowKey)
 
                     Me(Key) = Block_s
 
@@ -103,7 +103,7 @@ Namespace Global.ReferencedByIndexes
 
                     Dim Range_s As New SQ7PvRjboiN0i52QS8P.ReferenceRowList(Single_s)
 
-                    Range_s.Add(R0, R1, CD)
+                    Range_s.Add(tableKey, columnKey, rowKey)
 
                     Me(Key) = Range_s
 
@@ -113,17 +113,17 @@ Namespace Global.ReferencedByIndexes
 
                 Dim Block_s As ReferencedByIndexes.ColumnBlockReferenceList = DirectCast(Item_s, ReferencedByIndexes.ColumnBlockReferenceList)
 
-                ' A matching R1 only adds a depth to the block. Any other R1 turns it into a range
+                ' A matching columnKey only adds a row to the block. Any other columnKey turns it into a range
                 ' list.
-                If Block_s.GetColumnKeyValue() = R1 Then
+                If Block_s.GetColumnKeyValue() = columnKey Then
 
-                    Block_s.AddRow(CD)
+                    Block_s.AddRow(rowKey)
 
                 Else
 
                     Dim Range_s As New SQ7PvRjboiN0i52QS8P.ReferenceRowList(Block_s)
 
-                    Range_s.Add(R0, R1, CD)
+                    Range_s.Add(tableKey, columnKey, rowKey)
 
                     Me(Key) = Range_s
 
@@ -135,7 +135,7 @@ Namespace Global.ReferencedByIndexes
                 ' fourth form would throw InvalidCastException here.
                 Dim Range_s As SQ7PvRjboiN0i52QS8P.ReferenceRowList = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.ReferenceRowList)
 
-                Range_s.Add(R0, R1, CD)
+                Range_s.Add(tableKey, columnKey, rowKey)
 
             End If
 
@@ -145,11 +145,11 @@ Namespace Global.ReferencedByIndexes
         ''' キーをもとに範囲インデックスを削除します。
         ''' </summary>
         ''' <param name="Key">Key</param>
-        ''' <param name="R0">インデックスの範囲 行[0]</param>
-        ''' <param name="R1">インデックスの範囲 行[1]</param>
-        ''' <param name="CD">深度カウンタ</param>
+        ''' <param name="tableKey">The referencing table's key</param>
+        ''' <param name="columnKey">The referencing column's key</param>
+        ''' <param name="rowKey">The referencing row's key</param>
         ''' <returns>正否</returns>
-        Friend Function RemoveRange(ByVal Key As Integer, ByVal R0 As Integer, ByVal R1 As Integer, ByVal CD As Integer) As Boolean
+        Friend Function RemoveRange(ByVal Key As Integer, ByVal tableKey As Integer, ByVal columnKey As Integer, ByVal rowKey As Integer) As Boolean
 
             Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
@@ -165,8 +165,8 @@ Namespace Global.ReferencedByIndexes
 
                 Dim Single_s As ReferencedByIndexes.SingleValueReferenceList = DirectCast(Item_s, ReferencedByIndexes.SingleValueReferenceList)
 
-                ' A single range is matched on depth only; R0 and R1 are not consulted.
-                If Single_s.RowValue <> CD Then
+                ' A single range is matched on its row only; tableKey and columnKey are not consulted.
+                If Single_s.RowValue <> rowKey Then
                     Return False
                 End If
 
@@ -180,7 +180,7 @@ Namespace Global.ReferencedByIndexes
 
                 Dim Block_s As ReferencedByIndexes.ColumnBlockReferenceList = DirectCast(Item_s, ReferencedByIndexes.ColumnBlockReferenceList)
 
-                If Not Block_s.RemoveRow(R1, CD) Then
+                If Not Block_s.RemoveRow(columnKey, rowKey) Then
                     Return False
                 End If
 
@@ -200,7 +200,7 @@ Namespace Global.ReferencedByIndexes
 
                 Dim Range_s As SQ7PvRjboiN0i52QS8P.ReferenceRowList = DirectCast(Item_s, SQ7PvRjboiN0i52QS8P.ReferenceRowList)
 
-                If Not Range_s.Remove(R1, CD) Then
+                If Not Range_s.Remove(columnKey, rowKey) Then
                     Return False
                 End If
 

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
-Namespace Global.nNhhuKj62wVVLHmH4kE
+Namespace Global.ReferencedByIndexes
 
     ''' <summary>
     ''' 辞書のエクステンションです。
@@ -31,7 +31,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
             If Not Me.TryGetValue(Key, Item_s) Then
 
-                Item_s = New LkIeqrj1lRRFeWW4DGQ(Key)
+                Item_s = New EmptyReferenceList(Key)
 
                 Me.Add(Key, Item_s)
 
@@ -65,10 +65,10 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' キーをもとに範囲インデックスを挿入します。
         ''' </summary>
         ''' <param name="Key">Key</param>
-        ''' <param name="R0">インデックスの範囲 行[0]</param>
-        ''' <param name="R1">インデックスの範囲 行[1]</param>
-        ''' <param name="CD">深度カウンタ</param>
-        Friend Sub InsertRange(ByVal Key As Integer, ByVal R0 As Integer, ByVal R1 As Integer, ByVal CD As Integer)
+        ''' <param name="tableKey">The referencing table's key</param>
+        ''' <param name="columnKey">The referencing column's key</param>
+        ''' <param name="rowKey">The referencing row's key</param>
+        Friend Sub InsertRange(ByVal Key As Integer, ByVal tableKey As Integer, ByVal columnKey As Integer, ByVal rowKey As Integer)
 
             Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
@@ -78,24 +78,24 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 Item_s = Me.GetChild(Key)
             End If
 
-            If TypeOf Item_s Is LkIeqrj1lRRFeWW4DGQ Then
+            If TypeOf Item_s Is EmptyReferenceList Then
 
-                Dim Single_s As New stPyvljBRu50LH5LsVB.SingleValueReferenceList(Key, R0, R1, CD)
+                Dim Single_s As New ReferencedByIndexes.SingleValueReferenceList(Key, tableKey, columnKey, rowKey)
 
                 Me(Key) = Single_s
 
-            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.SingleValueReferenceList Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.SingleValueReferenceList Then
 
-                Dim Single_s As stPyvljBRu50LH5LsVB.SingleValueReferenceList = DirectCast(Item_s, stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+                Dim Single_s As ReferencedByIndexes.SingleValueReferenceList = DirectCast(Item_s, ReferencedByIndexes.SingleValueReferenceList)
 
-                ' When its column (ColumnValue) equals R1, the record becomes a block that takes only the
-                ' depth; otherwise it becomes a range list.
-                If Single_s.ColumnValue = R1 Then
+                ' When its column (ColumnValue) equals columnKey, the record becomes a block that takes only the
+                ' row; otherwise it becomes a range list.
+                If Single_s.ColumnValue = columnKey Then
 
                     ' Blockにする
-                    Dim Block_s As New edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ(Single_s)
+                    Dim Block_s As New ReferencedByIndexes.ColumnBlockReferenceList(Single_s)
 
-                    Block_s.vEkj7JpQb(CD)
+                    Block_s.AddRow(rowKey)
 
                     Me(Key) = Block_s
 
@@ -103,27 +103,27 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                     Dim Range_s As New ReferencedByIndexes.ReferenceRowList(Single_s)
 
-                    Range_s.Add(R0, R1, CD)
+                    Range_s.Add(tableKey, columnKey, rowKey)
 
                     Me(Key) = Range_s
 
                 End If
 
-            ElseIf TypeOf Item_s Is edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.ColumnBlockReferenceList Then
 
-                Dim Block_s As edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ = DirectCast(Item_s, edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ)
+                Dim Block_s As ReferencedByIndexes.ColumnBlockReferenceList = DirectCast(Item_s, ReferencedByIndexes.ColumnBlockReferenceList)
 
-                ' A matching R1 only adds a depth to the block. Any other R1 turns it into a range
+                ' A matching columnKey only adds a row to the block. Any other columnKey turns it into a range
                 ' list.
-                If Block_s.Z6w2ZiSCj() = R1 Then
+                If Block_s.GetColumnKeyValue() = columnKey Then
 
-                    Block_s.vEkj7JpQb(CD)
+                    Block_s.AddRow(rowKey)
 
                 Else
 
                     Dim Range_s As New ReferencedByIndexes.ReferenceRowList(Block_s)
 
-                    Range_s.Add(R0, R1, CD)
+                    Range_s.Add(tableKey, columnKey, rowKey)
 
                     Me(Key) = Range_s
 
@@ -135,7 +135,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 ' fourth form would throw InvalidCastException here.
                 Dim Range_s As ReferencedByIndexes.ReferenceRowList = DirectCast(Item_s, ReferencedByIndexes.ReferenceRowList)
 
-                Range_s.Add(R0, R1, CD)
+                Range_s.Add(tableKey, columnKey, rowKey)
 
             End If
 
@@ -145,11 +145,11 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
         ''' キーをもとに範囲インデックスを削除します。
         ''' </summary>
         ''' <param name="Key">Key</param>
-        ''' <param name="R0">インデックスの範囲 行[0]</param>
-        ''' <param name="R1">インデックスの範囲 行[1]</param>
-        ''' <param name="CD">深度カウンタ</param>
+        ''' <param name="tableKey">The referencing table's key</param>
+        ''' <param name="columnKey">The referencing column's key</param>
+        ''' <param name="rowKey">The referencing row's key</param>
         ''' <returns>正否</returns>
-        Friend Function RemoveRange(ByVal Key As Integer, ByVal R0 As Integer, ByVal R1 As Integer, ByVal CD As Integer) As Boolean
+        Friend Function RemoveRange(ByVal Key As Integer, ByVal tableKey As Integer, ByVal columnKey As Integer, ByVal rowKey As Integer) As Boolean
 
             Dim Item_s As Global.ReferencedByIndexes.ReferencedByIndexBase = Nothing
 
@@ -157,30 +157,30 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 Return False
             End If
 
-            If TypeOf Item_s Is LkIeqrj1lRRFeWW4DGQ Then
+            If TypeOf Item_s Is EmptyReferenceList Then
 
                 Return False
 
-            ElseIf TypeOf Item_s Is stPyvljBRu50LH5LsVB.SingleValueReferenceList Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.SingleValueReferenceList Then
 
-                Dim Single_s As stPyvljBRu50LH5LsVB.SingleValueReferenceList = DirectCast(Item_s, stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+                Dim Single_s As ReferencedByIndexes.SingleValueReferenceList = DirectCast(Item_s, ReferencedByIndexes.SingleValueReferenceList)
 
-                ' A single range is matched on depth only; R0 and R1 are not consulted.
-                If Single_s.RowValue <> CD Then
+                ' A single range is matched on its row only; tableKey and columnKey are not consulted.
+                If Single_s.RowValue <> rowKey Then
                     Return False
                 End If
 
-                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Single_s)
+                Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New EmptyReferenceList(Single_s)
 
                 Me(Empty_s.Index) = Empty_s
 
                 Return True
 
-            ElseIf TypeOf Item_s Is edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ Then
+            ElseIf TypeOf Item_s Is ReferencedByIndexes.ColumnBlockReferenceList Then
 
-                Dim Block_s As edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ = DirectCast(Item_s, edb7qrjUAy26hc1G520.jlwGPnjp03nXdlamdsZ)
+                Dim Block_s As ReferencedByIndexes.ColumnBlockReferenceList = DirectCast(Item_s, ReferencedByIndexes.ColumnBlockReferenceList)
 
-                If Not Block_s.j3H8k8lZd(R1, CD) Then
+                If Not Block_s.RemoveRow(columnKey, rowKey) Then
                     Return False
                 End If
 
@@ -188,7 +188,7 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
                 ' dictionary.
                 If Block_s.Count = 0 Then
 
-                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Block_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New EmptyReferenceList(Block_s)
 
                     Me(Empty_s.Index) = Empty_s
 
@@ -200,13 +200,13 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
                 Dim Range_s As ReferencedByIndexes.ReferenceRowList = DirectCast(Item_s, ReferencedByIndexes.ReferenceRowList)
 
-                If Not Range_s.Remove(R1, CD) Then
+                If Not Range_s.Remove(columnKey, rowKey) Then
                     Return False
                 End If
 
                 If Range_s.Count = 0 Then
 
-                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New LkIeqrj1lRRFeWW4DGQ(Range_s)
+                    Dim Empty_s As Global.ReferencedByIndexes.ReferencedByIndexBase = New EmptyReferenceList(Range_s)
 
                     Me(Empty_s.Index) = Empty_s
 
@@ -269,11 +269,11 @@ End Namespace
 ' Written for the build: the two record forms of FragmentDictionary defined nowhere, from its calls (the empty
 ' form in FragmentDictionary's namespace: its own, k, would hide the loop variables named k elsewhere). A record
 ' lists who references one row (its Index): the empty form, and the block form (rows of one referencing
-' table and column); the single form is stPyvljBRu50LH5LsVB.SingleValueReferenceList, the general form
+' table and column); the single form is ReferencedByIndexes.SingleValueReferenceList, the general form
 ' ReferencedByIndexes.ReferenceRowList.
-Namespace Global.nNhhuKj62wVVLHmH4kE
+Namespace Global.ReferencedByIndexes
 
-    Friend NotInheritable Class LkIeqrj1lRRFeWW4DGQ
+    Friend NotInheritable Class EmptyReferenceList
         Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
         Friend Sub New(ByVal key As Integer)
@@ -337,9 +337,9 @@ Namespace Global.nNhhuKj62wVVLHmH4kE
 
 End Namespace
 
-Namespace Global.edb7qrjUAy26hc1G520
+Namespace Global.ReferencedByIndexes
 
-    Friend NotInheritable Class jlwGPnjp03nXdlamdsZ
+    Friend NotInheritable Class ColumnBlockReferenceList
         Inherits Global.ReferencedByIndexes.ReferencedByIndexBase
 
         Private ReadOnly mTable As Integer
@@ -349,9 +349,9 @@ Namespace Global.edb7qrjUAy26hc1G520
         ''' <summary>
         ''' The block a single reference grows into when a second row of the same column references the row.
         ''' </summary>
-        Friend Sub New(ByVal singleReference As Global.stPyvljBRu50LH5LsVB.SingleValueReferenceList)
+        Friend Sub New(ByVal singleReference As Global.ReferencedByIndexes.SingleValueReferenceList)
             MyBase.New(singleReference.Index)
-            mTable = singleReference.DataSegmentStart
+            mTable = singleReference.ReferencingTableKey
             mColumn = singleReference.ColumnValue
             mRows = New List(Of Integer)
             mRows.Add(singleReference.RowValue)
@@ -366,7 +366,7 @@ Namespace Global.edb7qrjUAy26hc1G520
         ''' <summary>
         ''' The referencing column of every row in the block.
         ''' </summary>
-        Friend Function Z6w2ZiSCj() As Integer
+        Friend Function GetColumnKeyValue() As Integer
             Return mColumn
         End Function
 
@@ -379,14 +379,14 @@ Namespace Global.edb7qrjUAy26hc1G520
         ''' <summary>
         ''' Adds a referencing row (of the block's column); a row already held is not added twice.
         ''' </summary>
-        Friend Sub vEkj7JpQb(ByVal row As Integer)
+        Friend Sub AddRow(ByVal row As Integer)
             If Not mRows.Contains(row) Then mRows.Add(row)
         End Sub
 
         ''' <summary>
         ''' Removes the referencing row when it is of the block's column.
         ''' </summary>
-        Friend Function j3H8k8lZd(ByVal column As Integer, ByVal row As Integer) As Boolean
+        Friend Function RemoveRow(ByVal column As Integer, ByVal row As Integer) As Boolean
             Return column = mColumn AndAlso mRows.Remove(row)
         End Function
 

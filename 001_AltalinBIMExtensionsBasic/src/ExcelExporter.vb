@@ -431,6 +431,7 @@ Public Class ExcelExporter
       Next
 
       Dim dblColWidthOfLocations As Integer = 45
+      lngLastLocationColIndex = vTotalColIndex
 
       lngGroupAttr = 0
       Me.proLogiWriter.WriteToLog(Now.ToString & vbTab & "Header, For Each voTempGroup As Engine.Models.Linking.TemporaryDesignEntityGroup In voBimLocationCollection.Values")
@@ -893,9 +894,9 @@ Public Class ExcelExporter
 
       'Grouping: entity object-rows for each group
       If Not vCurrentRowIndex = intHeaderStartRow Then
-        intDescriptionRow = vCurrentRowIndex - 1
-        Me.proLogiWriter.WriteToLog(Now.ToString & vbTab & "Group-rows, group rows from " & intHeaderStartRow.ToString & " to " & intDescriptionRow.ToString)
-        Call Altalin.v5.Platform.ExcelUtils.ExcelUtils.GroupRows(voXlsWorksheet, intHeaderStartRow, intDescriptionRow, False)
+        intDescriptionRow = vCurrentRowIndex
+        Me.proLogiWriter.WriteToLog(Now.ToString & vbTab & "Group-rows, group rows from " & (intHeaderStartRow + 1).ToString & " to " & intDescriptionRow.ToString)
+        Call Altalin.v5.Platform.ExcelUtils.ExcelUtils.GroupRows(voXlsWorksheet, intHeaderStartRow + 1, intDescriptionRow, False)
 
       End If
 

@@ -20,8 +20,6 @@ Public Class frmExportToNavisworks
 #Region " Konstruktor / Destruktor "
     Sub New(ByVal voEngine As Altalin.BIM.Engine.Engine)
         InitializeComponent()
-        ' The default size is set first, so a saved size restored afterwards replaces it.
-        Me.InitFormSizeSettings(New Size(609, 450))
 
         proEngine = voEngine
         Me.Icon = My.Resources.NavisworksFreedom
@@ -29,6 +27,8 @@ Public Class frmExportToNavisworks
         InitStyle()
         ' FillData reads proEngine, so it has to run after the assignment above.
         FillData()
+        ' The default size is set first, so a saved size restored afterwards replaces it.
+        Me.InitFormSizeSettings(New Size(609, 450))
     End Sub
     Private Sub InitFormSizeSettings(voDefaultSize As Size)
         Me.Size = voDefaultSize

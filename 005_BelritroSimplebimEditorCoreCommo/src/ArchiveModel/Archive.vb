@@ -90,9 +90,10 @@ Namespace ArchiveModel
             If String.IsNullOrWhiteSpace(file) Then message = My.Resources.Archive_FileIsEmpty : Return False
             If Not System.IO.File.Exists(file) Then message = String.Format(My.Resources.Archive_FileDoesNotExit, file) : Return False
 
+            Dim fileStream As FileStream = Nothing
             Try
                 ' Open file in exclusive mode
-                Dim fileStream As New FileStream(file, FileMode.Open)
+                fileStream = New FileStream(file, FileMode.Open)
 
                 ' Create archive using provided file
                 Dim zipArchive As ZipArchive
@@ -115,12 +116,14 @@ Namespace ArchiveModel
                     ' Check if the archive is signed by the required signer
                     If TryGetArchiveRequiredSignature(signer) AndAlso Not String.Equals(newArchive.Signature.Signature, signer) Then
                         message = String.Format(My.Resources.Archive_FileSignedByInvalidSigner, file)
+                        fileStream.Dispose()
                         Return False
                     End If
 
                     ' Check if the version of the archive is supported
                     If newArchive.Signature.ArchiveVersion > 1 AndAlso newArchive.Signature.BackwardCompatibleArchiveVersion > 1 Then
                         message = String.Format(My.Resources.Archive_ArchiveVersionNotSupported, file, newArchive.Signature.ArchiveVersion)
+                        fileStream.Dispose()
                         Return False
                     End If
 
@@ -129,6 +132,7 @@ Namespace ArchiveModel
                 End If
             Catch ex As Exception
                 message = String.Format(My.Resources.Archive_FileIsNotAValidArchive, file, ex.Message)
+                If fileStream IsNot Nothing Then fileStream.Dispose()
                 Return False
             End Try
 

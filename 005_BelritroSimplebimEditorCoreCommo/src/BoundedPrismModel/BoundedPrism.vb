@@ -161,7 +161,7 @@ Namespace BoundedPrismModel
 #Region "OVERRIDES"
         Public Overloads Function Equals(ByVal other As BoundingElement) As Boolean Implements IEquatable(Of BoundingElement).Equals
             ' Equality is by row only; type and parent surface are ignored.
-            Return Me._row.Equals(other._row)
+            Return Object.Equals(Me._row, other._row)
         End Function
 
         ''' <summary>
@@ -174,6 +174,8 @@ Namespace BoundedPrismModel
         ''' </returns>
         Public Overloads Function CompareTo(ByVal other As BoundingElement) As Integer Implements IComparable(Of BoundingElement).CompareTo
             ' Sort order follows the row order.
+            If Me._row Is Nothing Then Return If(other._row Is Nothing, 0, -1)
+            If other._row Is Nothing Then Return 1
             Return Me._row.CompareTo(other._row)
         End Function
 

@@ -379,20 +379,27 @@ Namespace BoundedPrismModel
 
                         instancesToRemove.Add(transformedInstance)
                         instancesToRemove.Add(transformationInstance)
-                        instancesToRemove.Add(clippingInstance)
 
                     End If
 
-                    ' Intermediate instances from ClipOpening are removed even when the slab did
-                    ' not overlap the side.
+                End If
+
+                ' Instances from ClipOpening are removed even when the slab did not overlap the
+                ' side or ClipOpening returned False.
+                If clippingInstance <> 0 Then
+                    instancesToRemove.Add(clippingInstance)
+                End If
+
+                If clippingInstances IsNot Nothing Then
                     For Each instance As Long In clippingInstances
                         instancesToRemove.Add(instance)
                     Next
+                End If
 
+                If planeInstances IsNot Nothing Then
                     For Each instance As Long In planeInstances
                         instancesToRemove.Add(instance)
                     Next
-
                 End If
 
             ElseIf useContainedObjects Then
@@ -952,7 +959,8 @@ Namespace BoundedPrismModel
 
         ''' <summary>
         ''' Transforms boundary vertices by the full matrix and their normals by the rotation part
-        ''' only, then renormalises the normals. Vertices are laid out as x,y,z,nx,ny,nz.
+        ''' only, then renormalises the normals. Vertices are laid out as x,y,z, followed by
+        ''' nx,ny,nz only when hasNormals is set.
         ''' zCoordinate ends as the z of the last vertex transformed, so it only describes faces
         ''' that end up at constant z.
         ''' </summary>
@@ -987,22 +995,24 @@ Namespace BoundedPrismModel
                 transformedProfile(boundaryIndex + 1) = transformedVertex.mY
                 transformedProfile(boundaryIndex + 2) = transformedVertex.mZ
 
-                transformedNormal = New Vector3(sourceFace.OuterBoundaries(boundaryIndex + 3), sourceFace.OuterBoundaries(boundaryIndex + 4), sourceFace.OuterBoundaries(boundaryIndex + 5))
-                ' Normals are directions, so translation must not move them; renormalising removes
-                ' any scale in the rotation part.
-                transformedNormal *= transformationMatrix.GetRotationMatrix()
-                transformedNormal = transformedNormal.Norm()
+                If hasNormals Then
+                    transformedNormal = New Vector3(sourceFace.OuterBoundaries(boundaryIndex + 3), sourceFace.OuterBoundaries(boundaryIndex + 4), sourceFace.OuterBoundaries(boundaryIndex + 5))
+                    ' Normals are directions, so translation must not move them; renormalising removes
+                    ' any scale in the rotation part.
+                    transformedNormal *= transformationMatrix.GetRotationMatrix()
+                    transformedNormal = transformedNormal.Norm()
 
-                transformedProfile(boundaryIndex + 3) = transformedNormal.mX
-                transformedProfile(boundaryIndex + 4) = transformedNormal.mY
-                transformedProfile(boundaryIndex + 5) = transformedNormal.mZ
+                    transformedProfile(boundaryIndex + 3) = transformedNormal.mX
+                    transformedProfile(boundaryIndex + 4) = transformedNormal.mY
+                    transformedProfile(boundaryIndex + 5) = transformedNormal.mZ
+                End If
 
                 boundaryIndex += lengthOfVertex
 
             End While
 
             If checkClockwise Then
-                transformedProfile = ActorHelper.MakeClockWisePolygon2D(transformedProfile, True, True, True)
+                transformedProfile = ActorHelper.MakeClockWisePolygon2D(transformedProfile, True, True, hasNormals)
             End If
 
             transformedInnerBoundaries = New List(Of Double())
@@ -1025,20 +1035,22 @@ Namespace BoundedPrismModel
                         transformedBoundariesArray(boundaryIndex + 1) = transformedVertice.mY
                         transformedBoundariesArray(boundaryIndex + 2) = transformedVertice.mZ
 
-                        Dim vertexNormal As Vector3 = New Vector3(tmpBoundaries(boundaryIndex + 3), tmpBoundaries(boundaryIndex + 4), tmpBoundaries(boundaryIndex + 5))
-                        vertexNormal *= transformationMatrix.GetRotationMatrix()
-                        vertexNormal = vertexNormal.Norm()
+                        If hasNormals Then
+                            Dim vertexNormal As Vector3 = New Vector3(tmpBoundaries(boundaryIndex + 3), tmpBoundaries(boundaryIndex + 4), tmpBoundaries(boundaryIndex + 5))
+                            vertexNormal *= transformationMatrix.GetRotationMatrix()
+                            vertexNormal = vertexNormal.Norm()
 
-                        transformedBoundariesArray(boundaryIndex + 3) = vertexNormal.mX
-                        transformedBoundariesArray(boundaryIndex + 4) = vertexNormal.mY
-                        transformedBoundariesArray(boundaryIndex + 5) = vertexNormal.mZ
+                            transformedBoundariesArray(boundaryIndex + 3) = vertexNormal.mX
+                            transformedBoundariesArray(boundaryIndex + 4) = vertexNormal.mY
+                            transformedBoundariesArray(boundaryIndex + 5) = vertexNormal.mZ
+                        End If
 
                         boundaryIndex += lengthOfVertex
 
                     End While
 
                     ' Inner boundaries are always made clockwise, whatever checkClockwise says.
-                    transformedBoundariesArray = ActorHelper.MakeClockWisePolygon2D(transformedBoundariesArray, True, True, True)
+                    transformedBoundariesArray = ActorHelper.MakeClockWisePolygon2D(transformedBoundariesArray, True, True, hasNormals)
 
                     transformedInnerBoundaries.Add(transformedBoundariesArray)
 
@@ -1450,7 +1462,15 @@ Namespace BoundedPrismModel
 
             ' openingActor is the last actor of the opening, matching the transformation returned
             ' to the caller.
-            If Not ActorHelper.TryCreateBoundaryRepresentationInstance(owlModel, openingActor, openingInstance) OrElse Not ActorHelper.TryClippingOperations(owlModel, openingInstance, clippingPlanes, clippingInstancesResult, planeInstancesResult, clippedInstance) Then
+            Dim clipped As Boolean = ActorHelper.TryCreateBoundaryRepresentationInstance(owlModel, openingActor, openingInstance) AndAlso ActorHelper.TryClippingOperations(owlModel, openingInstance, clippingPlanes, clippingInstancesResult, planeInstancesResult, clippedInstance)
+
+            ' The opening instance is returned with the clipping instances, so the caller removes
+            ' it after the clipped instance.
+            If openingInstance <> 0 AndAlso clippingInstancesResult IsNot Nothing Then
+                clippingInstancesResult.Add(openingInstance)
+            End If
+
+            If Not clipped Then
                 Return False
             End If
 
@@ -1749,7 +1769,7 @@ Namespace BoundedPrismModel
         ''' <summary>
         ''' Returns False after setting openingRow to the fill's first opening and parentRow to the
         ''' first element that opening voids. Returns True when the fill has no opening, or its
-        ''' opening voids nothing; in that case openingRow is already set. Returns False with a
+        ''' opening voids nothing; in that case openingRow is already set. Returns True with a
         ''' warning, setting neither row, when the column is missing.
         ''' </summary>
         Private Function IsStandaloneFill(row As Row, ByRef parentRow As Row, ByRef openingRow As Row) As Boolean
@@ -1763,7 +1783,7 @@ Namespace BoundedPrismModel
             openingColumn = row.Table.Columns(parentKey)
             If openingColumn Is Nothing Then
                 Application.ReportWarning(ifc.IfcRelFillsElement_RelatedOpeningElement & " is not supported.")
-                Return False
+                Return True
             End If
 
             If Not row.Helper.TryGetReferencedRows(openingColumn, openingRows) Then

@@ -31,13 +31,13 @@ Namespace BoundedPrismModel
             End Get
         End Property
 
-        Public Default ReadOnly Property Contains(key As PrismSideKey) As Boolean
+        Public ReadOnly Property Contains(key As PrismSideKey) As Boolean
             Get
                 Return _sides.ContainsKey(key.Value)
             End Get
         End Property
 
-        Public ReadOnly Property Item(key As PrismSideKey) As PrismSide
+        Public Default ReadOnly Property Item(key As PrismSideKey) As PrismSide
             Get
                 Return _sides(key.Value)
             End Get

@@ -36,7 +36,7 @@ Friend Class CrypticCustom
                     _pointer += 1
                 Else
                     _goingUp = False
-                    _pointer -= 2
+                    _pointer = Math.Max(_pointer - 2, 0)
                     nextbyte = userBytes(_pointer)
                     _pointer -= 1
                 End If
@@ -45,6 +45,7 @@ Friend Class CrypticCustom
                     nextbyte = userBytes(_pointer)
                     _pointer -= 1
                 Else
+                    _pointer = 0
                     nextbyte = userBytes(_pointer)
                     _goingUp = True
                     _pointer += 1

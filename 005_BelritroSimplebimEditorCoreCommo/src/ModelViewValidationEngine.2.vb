@@ -191,15 +191,15 @@ Partial Public Class ModelViewValidationEngine
         '-----------------------------------------ValidationSettingsOfV_AggregateTables
         _includedNotRequiredProperties = ValidationStatus.Warning
         If Broker.ApplicationRuntimeConfigurations.TryGetValue(ConfigKeys.I_ValidationSettingsOfV_AggregateTables, str_Value) Then
-            ' The lowered configuration value is compared with each enum member name.
+            ' The lowered configuration value is compared with each lowered enum member name.
             Select Case str_Value.ToLower()
-                Case AggregationTableValidationppcsEnum.hide.ToString()
+                Case AggregationTableValidationppcsEnum.hide.ToString().ToLower()
                     _includedNotRequiredProperties = ValidationStatus.NotValidated
-                Case AggregationTableValidationppcsEnum.showButDontValidate.ToString()
+                Case AggregationTableValidationppcsEnum.showButDontValidate.ToString().ToLower()
                     _includedNotRequiredProperties = ValidationStatus.Warning
-                Case AggregationTableValidationppcsEnum.showAndValidate.ToString()
+                Case AggregationTableValidationppcsEnum.showAndValidate.ToString().ToLower()
                     _includedNotRequiredProperties = ValidationStatus.Failed
-                Case AggregationTableValidationppcsEnum.showAsPassed.ToString()
+                Case AggregationTableValidationppcsEnum.showAsPassed.ToString().ToLower()
                     _includedNotRequiredProperties = ValidationStatus.Passed
             End Select
         End If

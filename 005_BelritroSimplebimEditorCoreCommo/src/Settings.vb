@@ -546,7 +546,7 @@ Public Class Settings
                     ' NAME is the file name without its extension and EXT is the extension without
                     ' its dot. For example, "C:\m\tower.ifc" gives NAME "tower" and EXT "ifc".
                     variables.Add(Keys.Constants.NAME, mfi.Name.Substring(0, mfi.Name.Length - mfi.Extension.Length))
-                    variables.Add(Keys.Constants.EXT, mfi.Extension.Substring(1))
+                    variables.Add(Keys.Constants.EXT, If(mfi.Extension.Length > 0, mfi.Extension.Substring(1), String.Empty))
                 End If
 
                 ' The body runs at least once. An empty file reads Nothing, skips, and ends at the

@@ -100,6 +100,10 @@ Friend Class TableViewIncludeStatus
 
     ' unloads a particular column from the column include status dictionary
     Friend Sub UnloadColumn(ByVal key As ColumnKey)
+        Dim includeValue As Boolean
+        If Me._columnIncludeStatus.TryGetValue(key.Value, includeValue) AndAlso includeValue Then
+            Me._includedColumnCount -= 1
+        End If
         Me._columnIncludeStatus.Remove(key.Value)
     End Sub
 
@@ -223,7 +227,7 @@ Friend Class TableViewIncludeStatus
         Dim foundRowStatus As RowViewIncludeStatus
         If _rowIncludeStatus.ContainsKey(rowKey.Value) Then
             foundRowStatus = Me._rowIncludeStatus(rowKey.Value)
-            If foundRowStatus.IsIncludedAsElement Then
+            If foundRowStatus.IsIncluded Then
                 Me.DecrementIncludedRowCount()
             End If
             Me._rowIncludeStatus.Remove(rowKey.Value)

@@ -457,9 +457,9 @@ Namespace TableWrapper
         ''' <remarks></remarks>
         Public ReadOnly Property DataTypeAsDisplayString As String
             Get
-                ' Only measure values carry a unit type into the display string; every other type
-                ' is formatted with UnitType.None.
-                If DataType = ColumnType.MeasureValue Then
+                ' Only measure values with a unit carry a unit type into the display string; every
+                ' other column is formatted with UnitType.None.
+                If DataType = ColumnType.MeasureValue AndAlso Unit IsNot Nothing Then
                     Return ColumnHelper.GetDataTypeForColumnType(DataType, Unit.UnitType)
                 End If
 

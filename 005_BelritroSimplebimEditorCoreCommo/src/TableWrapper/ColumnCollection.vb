@@ -69,12 +69,12 @@ Namespace TableWrapper
             If _dict.Remove(item.Key) Then
 
                 If item.HasTableColumn Then
-                    _tableColumnToWrapperMap.Remove(item.TableColumn.KeyValue)
+                    RemoveFromTableColumnToWrapperMapIfOwned(item.TableColumn.KeyValue, item)
                 Else
                     If item.HasGroupColumn Then
 
                         For Each cv As ColumnView In item.GroupColumn.ColumnViews
-                            _tableColumnToWrapperMap.Remove(cv.KeyValue)
+                            RemoveFromTableColumnToWrapperMapIfOwned(cv.KeyValue, item)
                         Next
 
                     End If
@@ -94,6 +94,16 @@ Namespace TableWrapper
         )
             If _tableColumnToWrapperMap.ContainsKey(key) Then Exit Sub
             _tableColumnToWrapperMap.Add(key, item)
+        End Sub
+
+        Private Sub RemoveFromTableColumnToWrapperMapIfOwned( _
+            ByVal key As Integer, _
+            ByVal item As Column _
+        )
+            Dim owner As Column = Nothing
+            If _tableColumnToWrapperMap.TryGetValue(key, owner) AndAlso owner Is item Then
+                _tableColumnToWrapperMap.Remove(key)
+            End If
         End Sub
 
         Public Overloads Function TryGetValue( _

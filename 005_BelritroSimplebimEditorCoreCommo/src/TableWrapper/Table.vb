@@ -261,7 +261,7 @@ Public Class Table
         Dim reloadedTable As TableView = Nothing
         Dim foundGroup As RowViewGroup = Nothing
 
-        _modelView = modelView
+        SetModelView(modelView)
 
         If _table IsNot Nothing AndAlso _table.IsDisposed Then
             If Not _modelView.FilteredInTables.TryGetTable(_table.Key, reloadedTable) Then
@@ -297,8 +297,8 @@ Public Class Table
                 ' A group that is no longer connected is rebuilt from the rows it still holds,
                 ' passing its CommonColumnsOnly setting back in; rows that all share one table
                 ' turn this wrapper into table mode.
-                InitializeFromRows(_group.FilteredInRows, _group.CommonColumnsOnly, modelView)
                 _table = Nothing
+                InitializeFromRows(_group.FilteredInRows, _group.CommonColumnsOnly, modelView)
                 _adhocTableRows = Nothing
                 _groupCategoryClassification = Nothing
                 _groupCollection = Nothing

@@ -144,7 +144,7 @@ Namespace Excel
         ''' <summary>
         ''' Reads the key from column C and the value from column D, and both must be non-empty.
         ''' Returns True only if the item count grew, so an unknown key returns False. Exceptions
-        ''' here are not passed to MessageHandler.
+        ''' here are reported through IgnoreException.
         ''' </summary>
         Private Shared Function TryLoadModelInfoItem(e As WorksheetRow, o As TemplateSection.TemplateInfo, s As Dictionary(Of String, String)) As Boolean
             Try
@@ -192,6 +192,7 @@ Namespace Excel
 
                 Return False
             Catch ex As Exception
+                IgnoreException(e.Index + 1, ex)
                 Return False
             End Try
         End Function

@@ -483,7 +483,7 @@ Namespace Excel
                 If categoryNames.Count = 0 Then
                     Application.ReportWarning($"Row {o.Index + 1}: missing Object or Group")
                 End If
-                If String.IsNullOrEmpty(findProperty) Then
+                If setProperty.Count = 0 Then
                     Application.ReportWarning($"Row {o.Index + 1}: missing Set Property")
                 End If
                 If findValues.Count = 0 AndAlso String.IsNullOrEmpty(findStringValue) Then

@@ -461,7 +461,7 @@ Partial Public Class ExcelEngine
                     lRootItem = New AddClassificationSystem(lSystemName, lVersion, ResolveReference(lUri, row.Worksheet.Workbook), ResolveReference(lDialect, row.Worksheet.Workbook), lClassificationYear, lAuthorizedUsage, lLocationsText)
                     lItems = New List(Of AddClassificationSystemItem)
                     lItemLevel = 0
-                    lPreviousItemLevel = 0
+                    lPreviousItemLevel = -1
                     ' rowCount is still 0 here, so the + 1 turns the zero-based index into the
                     ' sheet's row number.
                     lRootItem.SourceAddress = String.Format("Sheet='{0}', Row={1}", lWorksheet.Name, lFirstRow + rowCount + 1)

@@ -245,7 +245,7 @@ Namespace Excel
             Dim templateRow As WorksheetRow
             Dim sectionRowName As String = String.Empty
 
-            Dim incrementFactor As Integer
+            Dim incrementFactor As Integer = 1
 
             Dim emptyRows As Integer = 0
 

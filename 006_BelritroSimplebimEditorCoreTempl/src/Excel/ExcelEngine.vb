@@ -41,11 +41,14 @@ Namespace Excel
 
                 ' Load excel template file.
                 Dim workbook As Workbook
-                workbook = Workbook.Load(tempStream, Nothing)
-                tempStream.Close()
-                ' The stream must be closed first, because File.OpenRead allows only shared
-                ' reading and the delete would fail on the open handle.
-                System.IO.File.Delete(tempFile)
+                Try
+                    workbook = Workbook.Load(tempStream, Nothing)
+                Finally
+                    tempStream.Close()
+                    ' The stream must be closed first, because File.OpenRead allows only shared
+                    ' reading and the delete would fail on the open handle.
+                    System.IO.File.Delete(tempFile)
+                End Try
 
                 ' Load template information from excel file.
                 templateInfo = LoadTemplateInfoFromExcelFile(workbook, file, tempFile, temporary)

@@ -31,8 +31,7 @@ Partial Public Class TemplateEngine
         ''' </summary>
         Public ReadOnly Property SourceWorksheetKeyResolved As String
             Get
-                Dim worksheetKey As String = Me.Header.ModelGroup.DefaultTableSourceIdentityKey
-                Return If(Me.SourceWorksheetKey, worksheetKey)
+                Return If(Me.SourceWorksheetKey, Me.Header.ModelGroup.DefaultTableSourceIdentityKey)
             End Get
         End Property
         ''' <summary>

@@ -52,14 +52,10 @@ Partial Public Class TemplateEngine
         ' If defined groups based on property values are defined the template engine will step by step resolve groups in the dictionary 
         ' TemporaryGroups
         Dim newDefinedGroupItemsBasedOnPropertyValues As List(Of Editor.Core.Template.TemplateItem.TemplateItemBase)
-        ' Only one of the two definition kinds runs per call. When any DefineGroup items exist,
-        ' the property-value definitions are not processed at all, so no groups are built from
-        ' them.
-        If Me.DefineGroupItems IsNot Nothing AndAlso Me.DefineGroupItems.Count > 0 Then
-            newDefinedGroupItemsBasedOnPropertyValues = Me.DefineGroups(unitDefinitions, modelView)
-        Else
-            newDefinedGroupItemsBasedOnPropertyValues = DefineGroupBasedOnPropertyValues(unitDefinitions, modelView)
-        End If
+        ' Both definition kinds run on each call: plain DefineGroup items first, then the
+        ' property-value definitions.
+        newDefinedGroupItemsBasedOnPropertyValues = Me.DefineGroups(unitDefinitions, modelView)
+        newDefinedGroupItemsBasedOnPropertyValues.AddRange(DefineGroupBasedOnPropertyValues(unitDefinitions, modelView))
         ' Success here only means definition items were returned. Items are collected before their
         ' groups are created, so this is True even when no group was created.
         If newDefinedGroupItemsBasedOnPropertyValues.Count > 0 Then

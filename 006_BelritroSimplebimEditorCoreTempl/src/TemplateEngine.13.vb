@@ -81,8 +81,9 @@ Partial Public Class TemplateEngine
                 Dim table As TableView = Nothing
                 If TryFindObjectClassIdentity(tableKeyOrName, part, modelView, True, table) = False Then Continue For
 
-                ' Two keys that resolve to the same TableView would throw here, because
+                ' Two keys that resolve to the same TableView are added once, because
                 ' Dictionary.Add rejects duplicate keys.
+                If dictTable.ContainsKey(table) Then Continue For
                 dictTable.Add(table, New List(Of ColumnView))
                 For Each columnKeyOrName As String In part.ColumnKeysOrNames
                     Dim column As ColumnView = Nothing

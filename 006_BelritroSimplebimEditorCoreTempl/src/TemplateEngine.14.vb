@@ -599,7 +599,11 @@ Partial Public Class TemplateEngine
                                                         columnIdentities, op, dtv.Value)
                                             End If
                                         End If
-                                        ' Only timeq is added to the query here.
+                                        ' Either the emptiness item or timeq is added to the query here.
+                                        If Not dateq Is Nothing Then
+                                            addedQueryItem = True
+                                            _rowQuery.AddQueryItem(dateq)
+                                        End If
                                         If Not timeq Is Nothing Then
                                             addedQueryItem = True
                                             _rowQuery.AddQueryItem(timeq)

@@ -67,8 +67,9 @@ Partial Public Class TemplateEngine
                 Dim propertyValueItem As PropertyValueQueryItemBase = CType(queryItem, PropertyValueQueryItemBase)
                 Dim identities As New List(Of IdentityBase)
                 For Each keyOrName As String In propertyValueItem.IdentityKeysOrNames
-                    identity = targetModel.Cube.Identities(keyOrName)
-                    identities.Add(identity)
+                    If TryGetIdentity(keyOrName, propertyValueItem, targetModel.Cube, True, identity) Then
+                        identities.Add(identity)
+                    End If
                 Next
                 ' Only string value items become queries. Other property value kinds, and
                 ' items without identity keys, add nothing.

@@ -289,7 +289,7 @@ Partial Public Class TemplateEngine
 
         ' The raw name is tried with parameter lookup allowed. The IFC4 key is tried with it
         ' disabled. No namespace prefix step exists for cube lookups.
-        If CheckIdentity(identityName, templateItem, cube, True, log, identity) Then
+        If CheckIdentity(identityName, templateItem, cube, True, False, identity) Then
             Return True
         Else
 
@@ -297,12 +297,13 @@ Partial Public Class TemplateEngine
             Dim ifc4Key As String = String.Empty
             If IFC4.Identities.TryGetIFC4Key(identityName, ifc4Key) Then
 
-                If CheckIdentity(ifc4Key, templateItem, cube, False, log, identity) Then
+                If CheckIdentity(ifc4Key, templateItem, cube, False, False, identity) Then
                     Return True
                 End If
 
             End If
 
+            If log Then ReportAppError($"Unknown name or identity key: {identityName}", templateItem)
             Return False
 
         End If

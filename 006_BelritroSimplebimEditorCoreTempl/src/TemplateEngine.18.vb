@@ -278,7 +278,7 @@ Partial Public Class TemplateEngine
 			ElseIf Not engine.IsSpatialContainerRow(containerRow) Then
 				rowCollection.Add(rowView2)
 			End If
-			AddElementsForNonSpatialClosure(rowView2, calledRecursively, engine, rowCollection)
+			AddElementsForNonSpatialClosure(rowView2, True, engine, rowCollection)
 		Next
 	End Sub
 End Class

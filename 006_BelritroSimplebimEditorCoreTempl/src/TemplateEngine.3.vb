@@ -68,17 +68,23 @@ Partial Public Class TemplateEngine
 
     Private Shared Sub ResolveTemplateStack(fileName As String, templateStack As List(Of String))
         Try
+            ' The file is listed while its dependencies resolve, so a dependency cycle ends here.
+            templateStack.Add(fileName)
 
             ' Open the workbook
             Dim tempfile As String = Cube.GetTempFile()
             ' The workbook is loaded from a copy. The stream is closed and the copy deleted
             ' once loading has finished.
             File.Copy(fileName, tempfile)
-            Dim workbookStream = File.OpenRead(tempfile)
-            Dim templateWorkbook As Workbook
-            templateWorkbook = Workbook.Load(workbookStream)
-            workbookStream.Close()
-            File.Delete(tempfile)
+            Dim templateWorkbook As Workbook = Nothing
+            Try
+                Using workbookStream = File.OpenRead(tempfile)
+                    templateWorkbook = Workbook.Load(workbookStream)
+                    workbookStream.Close()
+                End Using
+            Finally
+                File.Delete(tempfile)
+            End Try
 
             Dim worksheets As New Dictionary(Of String, List(Of String))
             Dim errors As New Dictionary(Of String, String)
@@ -123,6 +129,7 @@ Partial Public Class TemplateEngine
 
             ' A file reached through several dependency paths is added only once, at the
             ' position of its first resolution.
+            templateStack.Remove(fileName)
             If Not templateStack.Contains(fileName) Then
                 templateStack.Add(fileName)
             End If
@@ -131,6 +138,7 @@ Partial Public Class TemplateEngine
             ' An exception is reported here instead of rethrown. A failing dependency
             ' therefore does not stop its siblings, but the file whose processing failed is
             ' never added to the stack.
+            templateStack.Remove(fileName)
             Application.ReportError($"Resolving template stack for {fileName} failed with the following message: {ex.Message}")
         End Try
     End Sub
@@ -143,11 +151,15 @@ Partial Public Class TemplateEngine
             For Each fileName In fileNames
                 Dim tempfile As String = Cube.GetTempFile()
                 File.Copy(fileName, tempfile)
-                Dim workbookStream = File.OpenRead(tempfile)
-                Dim templateWorkbook As Workbook
-                templateWorkbook = Workbook.Load(workbookStream)
-                workbookStream.Close()
-                File.Delete(tempfile)
+                Dim templateWorkbook As Workbook = Nothing
+                Try
+                    Using workbookStream = File.OpenRead(tempfile)
+                        templateWorkbook = Workbook.Load(workbookStream)
+                        workbookStream.Close()
+                    End Using
+                Finally
+                    File.Delete(tempfile)
+                End Try
 
                 Dim worksheets As New Dictionary(Of String, List(Of String))
                 Dim errors As New Dictionary(Of String, String)
@@ -355,10 +367,15 @@ Partial Public Class TemplateEngine
             ' Open the workbook
             Dim tempfile As String = Cube.GetTempFile()
             File.Copy(fileName, tempfile)
-            Dim workbookStream = File.OpenRead(tempfile)
-            Dim templateWorkbook As Workbook = Workbook.Load(workbookStream)
-            workbookStream.Close()
-            File.Delete(tempfile)
+            Dim templateWorkbook As Workbook = Nothing
+            Try
+                Using workbookStream = File.OpenRead(tempfile)
+                    templateWorkbook = Workbook.Load(workbookStream)
+                    workbookStream.Close()
+                End Using
+            Finally
+                File.Delete(tempfile)
+            End Try
 
 
             Return LoadTemplateFromExcelWorkbook(templateWorkbook, variables)

@@ -368,7 +368,8 @@ Partial Public Class TemplateEngine
 		Try
 			Select Case GetTemplateType(fileName)
 				Case TemplateType.Unknown
-					Return False
+					templates = New List(Of String)
+					hasInvalidTemplate = True
 				Case TemplateType.Excel
 					' An Excel file can resolve to a stack of several templates. The other types
 					' always give exactly one.

@@ -299,8 +299,8 @@ Partial Public Class TemplateEngine
             '## placement row reference
             Dim _rowAxis2Placement3D As DataModel.Row = _tableAxis2Placement3D.Rows.Add()
             _rowAxis2Placement3D.Cells.Add(_columnLocation.Key, _rowCartesianPoint.Reference)
-            _rowAxis2Placement3D.Cells.Add(_columnRefDirection.Key, _rowDirection.Reference)
-            _rowAxis2Placement3D.Cells.Add(_columnAxis.Key, _rowDirectionAxis.Reference)
+            If _rowDirection IsNot Nothing Then _rowAxis2Placement3D.Cells.Add(_columnRefDirection.Key, _rowDirection.Reference)
+            If _rowDirectionAxis IsNot Nothing Then _rowAxis2Placement3D.Cells.Add(_columnAxis.Key, _rowDirectionAxis.Reference)
 
             _Result = _rowAxis2Placement3D
         Else

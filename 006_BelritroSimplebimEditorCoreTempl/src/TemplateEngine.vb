@@ -443,7 +443,16 @@ Partial Public Class TemplateEngine
     Public Sub Unload()
         ' Assigning Nothing to a WithEvents field unhooks the handlers attached by Handles
         ' clauses.
+        If _userTemplateMonitor IsNot Nothing Then
+            _userTemplateMonitor.EnableRaisingEvents = False
+            _userTemplateMonitor.Dispose()
+        End If
         _userTemplateMonitor = Nothing
+        If fw IsNot Nothing Then
+            fw.EnableRaisingEvents = False
+            fw.Dispose()
+        End If
+        fw = Nothing
         m_unmappedRowGroups = Nothing
     End Sub
 

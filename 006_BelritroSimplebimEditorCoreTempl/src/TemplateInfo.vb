@@ -177,7 +177,7 @@ Namespace Xml
 
         Private nameField As String
 
-        Private versionField As String
+        Private versionField As String = "1"
 
         Public Property TemplateItems() As TemplateItems
             Get
@@ -219,7 +219,7 @@ Namespace Xml
 
         ''' <summary>
         ''' XmlSerializer leaves out Version when it equals "1". On reading, a missing attribute
-        ''' leaves the property Nothing, not "1", because the field has no initializer.
+        ''' leaves the property at "1", the initial value of the field.
         ''' </summary>
         <System.ComponentModel.DefaultValueAttribute("1"),
      System.Xml.Serialization.XmlAttributeAttribute()>

@@ -32,7 +32,7 @@ Namespace TemplateItem
     Public ReadOnly Property IsAutoGroup() As Boolean
       Get
         ' The name "[AUTO]" is matched in any letter case.
-        Return m_GroupName.Equals("[AUTO]", System.StringComparison.InvariantCultureIgnoreCase)
+        Return String.Equals(m_GroupName, "[AUTO]", System.StringComparison.InvariantCultureIgnoreCase)
       End Get
     End Property
 

@@ -56,7 +56,7 @@ Public Class RulesForStringCellValues
 
         ' This is read from the raw operator text, separately from the resolved operator, so it
         ' can be set while the resolved operator has fallen back to EqualTo.
-        _mustHaveUniqueValues = _stringOperator.Equals("must have unique values", StringComparison.OrdinalIgnoreCase)
+        _mustHaveUniqueValues = String.Equals(_stringOperator, "must have unique values", StringComparison.OrdinalIgnoreCase)
 
         ' Missing or unresolvable text makes the comparison case-sensitive by default.
         Dim cs = ResolveBoolean(caseSensitive)

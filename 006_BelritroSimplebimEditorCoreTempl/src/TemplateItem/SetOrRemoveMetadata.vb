@@ -289,7 +289,7 @@ Public Class SetOrRemoveMetadata
     End Function
 
 
-    Public ReadOnly Property Items As List(Of MetadataItem)
+    Public ReadOnly Property Items As New List(Of MetadataItem)
 
 End Class
 End Namespace

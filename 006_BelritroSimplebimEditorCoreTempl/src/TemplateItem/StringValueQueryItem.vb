@@ -28,7 +28,7 @@ Public Class StringValueQueryItem
         If _useCaseSensitiveComparison Then
             _valuesEvaluated = New HashSet(Of String)
         Else
-            _valuesEvaluated = New HashSet(Of String)(1)
+            _valuesEvaluated = New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
         End If
     End Sub
 

@@ -790,6 +790,9 @@ Namespace Xml
             Catch e As Exception
                 ReportError(String.Format("Failed to write template file {0}", file), e)
             Finally
+                If x IsNot Nothing Then
+                    x.Close()
+                End If
                 x = Nothing
             End Try
 
@@ -1335,10 +1338,10 @@ Namespace Xml
 
                     End Select
 
-                    ' A command is added only for string values. Boolean, integer and double
-                    ' values are read above but, with stringValue Nothing, nothing is added for
-                    ' them.
-                    If stringValue IsNot Nothing Then
+                    ' A command is added for any string, boolean, integer or double value read
+                    ' above.
+                    If stringValue IsNot Nothing OrElse booleanValue.HasValue OrElse
+                        integerValue.HasValue OrElse doubleValue.HasValue Then
                         setCellValueFromString1 = New SetCellValuesBasedOnStringValues(SetCellValueTarget.Group,
                                                                                      objectName1, Nothing, Nothing, Nothing,
                                                                                      Nothing, BeforeOrAfter.After, propertyName,

@@ -40,14 +40,15 @@ Public Class Camera
         End If
 
         While node IsNot Nothing
-            ' The frame goes after the first node, counted from the front, whose time is earlier
-            ' than d. If every node is at or after d, nothing is added.
-            If node.Value.Time < d Then
-                _keyFrames.AddAfter(node, New CameraKeyFrame(d, value))
+            ' The frame goes before the first node, counted from the front, whose time is later
+            ' than d. If no node is later than d, the frame goes at the end.
+            If node.Value.Time > d Then
+                _keyFrames.AddBefore(node, New CameraKeyFrame(d, value))
                 Return
             End If
             node = node.Next
         End While
+        _keyFrames.AddLast(New CameraKeyFrame(d, value))
     End Sub
 
     Friend Function TryInterpolateValue(d As DateTime, ByRef value As Double) As Boolean
@@ -58,11 +59,11 @@ Public Class Camera
         upperKeyFrame = Nothing
 
         Dim keyFrame As LinkedListNode(Of CameraKeyFrame) = _keyFrames.First
-        ' The first node from the front with a time at or before d becomes the lower frame, and
+        ' The last node from the front with a time at or before d becomes the lower frame, and
         ' its successor becomes the upper. With no such node, or no successor, this returns False
         ' and value 0.
         While keyFrame IsNot Nothing
-            If keyFrame.Value.Time <= d Then
+            If keyFrame.Value.Time <= d AndAlso (keyFrame.Next Is Nothing OrElse keyFrame.Next.Value.Time > d) Then
                 lowerKeyFrame = keyFrame.Value
                 If keyFrame.Next Is Nothing Then
                     Exit While

@@ -356,6 +356,8 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
                 ' argument 1.
                 oBitmap.Save(String.Format(CStr(GetLocalizedText(2882)), filename, strCounter), ImageFormat.Png)
                 COUNT += 1
+                oGraphics.Dispose()
+                oBitmap.Dispose()
             End If
         End Sub
 

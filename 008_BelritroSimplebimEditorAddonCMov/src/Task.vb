@@ -295,8 +295,8 @@ Public Class Task
             Dim first As LinkedListNode(Of Task) = _taskItems.First
             Dim last As LinkedListNode(Of Task) = _taskItems.Last
             Dim node As LinkedListNode(Of Task) = first
-            Dim timespan As Double = (PlannedEndTime - PlannedStartTime).TotalHours / _taskItems.Count
-            Dim currentStart As DateTime = PlannedStartTime
+            Dim timespan As Double = (_plannedEndTime - _plannedStartTime).TotalHours / _taskItems.Count
+            Dim currentStart As DateTime = _plannedStartTime
             While node IsNot Nothing
                 node.Value.PlannedStartTime = currentStart
                 currentStart = currentStart.AddHours(timespan)
@@ -304,14 +304,14 @@ Public Class Task
                 ' item's end is set to the parent end rather than the accumulated time, so
                 ' fractional hours leave no gap.
                 If node.Value.Equals(last.Value) Then
-                    node.Value.PlannedEndTime = PlannedEndTime
+                    node.Value.PlannedEndTime = _plannedEndTime
                     Exit While
                 Else
                     node.Value.PlannedEndTime = currentStart
                 End If
                 node = node.Next
             End While
-            _taskItems.Last.Value.PlannedEndTime = PlannedEndTime
+            _taskItems.Last.Value.PlannedEndTime = _plannedEndTime
         End If
     End Sub
 
@@ -323,7 +323,7 @@ Public Class Task
     Public Function TryGetItemsInTime(time As Datetime, ByRef objects As RowViewCollection) As Boolean
         If Not PlannedStartTime > time Then
             'greater or equal PlannedStartTime
-            If Not PlannedEndTime < time Then
+            If Not _plannedEndTime < time Then
                 'less or equal PlannedEndTime
                 If TaskItems.Count > 0 Then
                     For Each item As Task In _taskItems

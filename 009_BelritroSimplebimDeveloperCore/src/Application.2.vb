@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.Globalization
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text
@@ -25,6 +26,7 @@ Public NotInheritable Class Application
 
     Private Shared _reportIndent As String = String.Empty
     Private Shared _reportPreffix As String = String.Empty
+    Private Shared _reportGroupNames As Stack(Of String) = New Stack(Of String)
     Private Shared _isReportingToFile As Boolean
     Private Shared _debugMessagesEnabled As Boolean
 
@@ -212,7 +214,7 @@ Public NotInheritable Class Application
     ''' 100ms".
     ''' </summary>
     Public Shared Function TimespanToString(item As TimeSpan) As String
-        Dim nanosecondsPerTick As Double = 1000000000 / Stopwatch.Frequency
+        Dim nanosecondsPerTick As Double = 1000000000 / TimeSpan.TicksPerSecond
 
         If item.Days > 0 Then
             Return $"{item.Days}d {item.Hours}h"
@@ -239,7 +241,7 @@ Public NotInheritable Class Application
             Return $"{item.Milliseconds}ms"
         End If
 
-        Dim totalNanoseconds As Double = Math.Floor(item.Ticks / nanosecondsPerTick)
+        Dim totalNanoseconds As Double = Math.Floor(item.Ticks * nanosecondsPerTick)
 
         If totalNanoseconds > 0 Then
             Return $"{totalNanoseconds}ns"
@@ -296,6 +298,7 @@ Public NotInheritable Class Application
     ''' </summary>
     Public Shared Sub ReportToFile(fileName As String)
         Dim app = Create()
+        Dim previousWriter As StreamWriter = app._reportStreamWriter
 
         If String.IsNullOrEmpty(fileName) Then
             Console.WriteLine($"Report will be written directly to console. Time = {Now}.")
@@ -313,6 +316,10 @@ Public NotInheritable Class Application
             Console.WriteLine($"Report file {fileName} created. Time = {Now}.")
 
             _isReportingToFile = True
+        End If
+
+        If previousWriter IsNot Nothing Then
+            previousWriter.Dispose()
         End If
     End Sub
 
@@ -342,6 +349,7 @@ Public NotInheritable Class Application
 
         RaiseEvent EventLogItemAdded(New EventLogItemEventArgs(EventLogItemType.GroupStart, ReportLevel, name))
 
+        _reportGroupNames.Push(name)
         _reportingLevel += 1
 
         UpdatePreffix()
@@ -349,13 +357,16 @@ Public NotInheritable Class Application
 
     Public Shared Sub EndReportGroup()
         ' An unmatched end at level zero keeps the level at zero rather than going negative.
+        Dim groupName As String = String.Empty
+
         If ReportLevel > 0 Then
             _reportingLevel -= 1
+            groupName = _reportGroupNames.Pop()
         End If
 
         UpdatePreffix()
 
-        RaiseEvent EventLogItemAdded(New EventLogItemEventArgs(EventLogItemType.GroupEnd, ReportLevel, Name))
+        RaiseEvent EventLogItemAdded(New EventLogItemEventArgs(EventLogItemType.GroupEnd, ReportLevel, groupName))
     End Sub
 
     Public Shared Sub ReportInformation(ByVal value As String)
@@ -592,7 +603,7 @@ Public NotInheritable Class Application
             Dim parsed As Double
 
             If (_nullableBoolean.HasValue = False) Then
-                _nullableBoolean = Double.TryParse("1,1", parsed)
+                _nullableBoolean = Double.TryParse("1,1", NumberStyles.Float, CultureInfo.CurrentCulture, parsed)
             End If
 
             If (_nullableBoolean.GetValueOrDefault()) Then

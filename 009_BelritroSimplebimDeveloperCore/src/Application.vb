@@ -67,11 +67,16 @@ Public NotInheritable Class Application
     Public Shared Sub TrimMemory()
         ' Passing -1 for both sizes asks Windows to remove as many pages as possible from the
         ' process working set. The return value is ignored.
-        SetProcessWorkingSetSize(Process.GetCurrentProcess.Handle, -1, -1)
+        SetWorkingSetSize(Process.GetCurrentProcess.Handle, New IntPtr(-1), New IntPtr(-1))
     End Sub
 
     <DllImport("kernel32")>
     Public Shared Function SetProcessWorkingSetSize(ByVal handle As IntPtr, ByVal minSize As Integer, ByVal maxSize As Integer) As Integer
+
+    End Function
+
+    <DllImport("kernel32", EntryPoint:="SetProcessWorkingSetSize")>
+    Private Shared Function SetWorkingSetSize(ByVal handle As IntPtr, ByVal minSize As IntPtr, ByVal maxSize As IntPtr) As Integer
 
     End Function
 
@@ -195,7 +200,9 @@ Public NotInheritable Class Application
         ' disposed before returning.
         Dim bmp As New Bitmap(icon.Width, icon.Height, PixelFormat.Format32bppPArgb)
         With Graphics.FromImage(bmp)
-            .FillRectangle(New SolidBrush(Color.Empty), New Rectangle(0, 0, bmp.Width, bmp.Height))
+            Using brush As New SolidBrush(Color.Empty)
+                .FillRectangle(brush, New Rectangle(0, 0, bmp.Width, bmp.Height))
+            End Using
             .DrawIcon(icon, 0, 0)
             .Dispose()
         End With
@@ -777,7 +784,9 @@ Public NotInheritable Class Application
         If String.IsNullOrEmpty(fileName) Then
             Console.WriteLine(String.Format("{0}", Now))
 
+            If app.m_streamWriter IsNot Nothing Then app.m_streamWriter.Dispose()
             app.m_streamWriter = New StreamWriter(Console.OpenStandardOutput())
+            app.m_streamWriter.AutoFlush = True
             Console.SetOut(app.m_streamWriter)
 
             m_reportToFile = False
@@ -786,6 +795,7 @@ Public NotInheritable Class Application
 
         ' An existing file is overwritten rather than appended to. AutoFlush keeps the file
         ' current after each line.
+        If app.m_streamWriter IsNot Nothing Then app.m_streamWriter.Dispose()
         app.m_streamWriter = New StreamWriter(fileName, False)
         app.m_streamWriter.AutoFlush = True
         Console.SetOut(app.m_streamWriter)
@@ -1178,18 +1188,18 @@ Public NotInheritable Class Application
         ElseIf item.Minutes > 0 Then
             result = String.Format("{0} minutes {1} seconds", item.Minutes, item.Seconds)
         ElseIf item.Seconds > 0 Then
-            result = String.Format("{0} seconds {1:0.00} ms", item.Seconds, Math.Round(item.Milliseconds / 100, 0))
+            result = String.Format("{0} seconds {1} ms", item.Seconds, item.Milliseconds)
         ElseIf item.Milliseconds > 100 Then
-            result = String.Format("{0} ms", Math.Round(item.Milliseconds / 100, 0))
+            result = String.Format("{0} ms", item.Milliseconds)
         ElseIf item.Milliseconds > 0 Then
             result = String.Format("{0} ms", item.Milliseconds)
         Else
-            seconds = Math.Floor(item.Ticks / secondTick)
+            seconds = item.Ticks / TimeSpan.TicksPerMillisecond
 
             If seconds > 0 Then
-                result = String.Format("{0}", seconds)
+                result = String.Format("{0:0.000} ms", seconds)
             Else
-                result = String.Format("{0} ms", item.Ticks)
+                result = String.Format("{0} ms", seconds)
             End If
         End If
 

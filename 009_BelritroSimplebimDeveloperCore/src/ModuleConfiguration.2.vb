@@ -270,7 +270,7 @@ Public Class ModuleConfiguration
                     Return New ModuleConfigurationItem(item)
                ElseIf item.StartsWith("=") Then
                     Return New ModuleConfigurationItem(item)
-               ElseIf item.EndsWith("=") Then
+               ElseIf item.EndsWith("=") AndAlso Not item.TrimEnd(New Char() {"="c}).Contains("=") Then
                     ' TrimEnd removes every trailing '=', so "a==" gives the key "a".
                     Return New ModuleConfigurationItem(item.TrimEnd(New Char() {"="c}))
                Else

@@ -224,9 +224,9 @@ Namespace Progress
 
                 If Me.Steps IsNot Nothing Then
 
-                    ' Figures go to the current step only after at least one StepComplete. With
-                    ' none, step 0 gets no time or memory here.
-                    If Me.Steps.Count > 0 And mCurrentStep > 0 Then
+                    ' Figures go to the current step, including step 0 when no StepComplete
+                    ' has been called.
+                    If Me.Steps.Count > 0 AndAlso mCurrentStep < Me.Steps.Count Then
 
                         Me.Steps(mCurrentStep).SetActionMemory(current - mNextStartMemory)
                         Me.Steps(mCurrentStep).SetStepTime(previouswork - mPreviousTotal)

@@ -275,10 +275,9 @@ Namespace Progress
                 Dim currentTotalTime As TimeSpan = _timer.Elapsed
 
                 If Steps IsNot Nothing Then
-                    ' The final step is only filled in after at least one StepComplete call. A run
-                    ' with one step, or with no StepComplete calls, leaves its step without
-                    ' figures.
-                    If Steps.Count > 0 And _currentStepNumber > 0 Then
+                    ' The current step is filled in whenever steps are defined, including a run
+                    ' with one step or with no StepComplete calls.
+                    If Steps.Count > 0 Then
                         Steps(_currentStepNumber).SetMemoryUsed(fullTotalMemory - _memoryAtStageStart)
                         Steps(_currentStepNumber).SetTimeTaken(currentTotalTime - _previousTotalTime)
                     End If

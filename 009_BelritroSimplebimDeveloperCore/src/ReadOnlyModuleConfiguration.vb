@@ -16,7 +16,7 @@ Public Class ReadOnlyModuleConfiguration
         ' A new ModuleConfiguration is filled through Copy instead of keeping the caller's
         ' instance, so this class holds no reference to the object passed in.
         _innerConfig = New ModuleConfiguration()
-        _innerConfig.Copy(config)
+        config.Copy(_innerConfig)
     End Sub
 
     ''' <summary>

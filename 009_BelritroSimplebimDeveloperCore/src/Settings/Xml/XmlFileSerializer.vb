@@ -64,6 +64,7 @@ Namespace Settings.Xml
                 Catch ex As Exception
                     [Application].ReportError(String.Format(My.Resources.UnableToWrite, entry.Key), ex)
                 Finally
+                    If textWriter IsNot Nothing Then textWriter.Close()
                     textWriter = Nothing
                 End Try
             Next
@@ -116,6 +117,9 @@ Namespace Settings.Xml
             Dim linkNode As XmlNode
             Dim settingsValue As XmlValueBase = Nothing
 
+            Dim relativePath As String = String.Empty
+            Dim relativeFilePath As String = String.Empty
+
             Dim xmlParentNode As New XmlNode
             xmlParentNode.Key = node.Key
 
@@ -129,13 +133,13 @@ Namespace Settings.Xml
             'Csomópontok feltöltése
             For Each childNode As SettingsNode In node.Nodes
                 ' Inside an inlined node, any string Location counts as a link, even a blank one.
-                ' It is passed as the file name under the same folder, without being split into
-                ' subfolder and file here.
+                ' It is split into subfolder and file name relative to the same folder.
                 If childNode.Location IsNot Nothing AndAlso TypeOf (childNode.Location) Is String Then
                     linkNode = New XmlNode(CType(childNode.Location, String))
                     linkNode.Key = childNode.Key
                     xmlParentNode.Nodes.Add(linkNode)
-                    ParseNodeObject(childNode, folder, CType(childNode.Location, String), [extension], files)
+                    RelativePathFromRootByAbsolutePath(CType(childNode.Location, String), folder, relativePath, relativeFilePath)
+                    ParseNodeObject(childNode, relativePath, relativeFilePath, [extension], files)
                 Else
                     xmlParentNode.Nodes.Add(ParseNodeObject(childNode, folder, [extension], files))
                 End If
@@ -305,6 +309,8 @@ Namespace Settings.Xml
                 End If
             Catch ex As Exception
                 'Ha valami probléma van az olvasással, akkor nem csinálunk semmit!!!.
+            Finally
+                If reader IsNot Nothing Then reader.Close()
             End Try
         End Sub
 

@@ -27,7 +27,7 @@ Public NotInheritable Class MassUnit
                 Case MassUnitName.Kilogram
                     Return "kg"
                 Case MassUnitName.MetricTon
-                    Return "M"
+                    Return "t"
                 Case MassUnitName.DryOunce
                     Return "oz"
                 Case MassUnitName.Pound

@@ -51,7 +51,7 @@ Public NotInheritable Class PowerUnit
                 Case PowerUnitName.KiloWatt
                     Return "kW"
                 Case PowerUnitName.MegaWatt
-                    Return "Mw"
+                    Return "MW"
                 Case Else
                     Return "GW"
             End Select

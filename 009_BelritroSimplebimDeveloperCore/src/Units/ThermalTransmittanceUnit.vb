@@ -116,10 +116,10 @@ Namespace Units
         ''' </summary>
         Public Overrides ReadOnly Property UnitSymbol As String
             Get
-                ' The symbol is the power symbol, then "K/", then the area symbol, ".", and the
-                ' temperature symbol. Part symbols "W", "m²" and "K" give "WK/m².K". Any unknown
+                ' The symbol is the power symbol, then "/", then the area symbol, ".", and the
+                ' temperature symbol. Part symbols "W", "m²" and "K" give "W/m².K". Any unknown
                 ' part shows as "?" inside the result.
-                Return String.Format("{0}K/{1}.{2}", Me.PowerUnit.UnitSymbol, Me.AreaUnit.UnitSymbol, Me.TemperatureUnit.UnitSymbol)
+                Return String.Format("{0}/{1}.{2}", Me.PowerUnit.UnitSymbol, Me.AreaUnit.UnitSymbol, Me.TemperatureUnit.UnitSymbol)
             End Get
         End Property
 

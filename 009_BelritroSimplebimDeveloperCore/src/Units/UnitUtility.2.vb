@@ -505,6 +505,7 @@ Public NotInheritable Class UnitUtility
                 Case Else
                     Return value
             End Select
+            Return value
         Else
             ' Example: the length factor from key 1 to key 3 is 1000, so 2.5 becomes 2500. A pair
             ' without an entry gets factor 1 and passes the value through.
@@ -568,10 +569,10 @@ Public NotInheritable Class UnitUtility
                 dualRounding = DirectCast(rounding, FractionDualRounding)
                 dualValue = New FractionDualValue(value, dualRounding.DenominatorMajor, dualRounding.DenominatorMinor)
 
-                ' When SecondaryValue.Whole is 0 only the major part is printed, whatever the
-                ' secondary Numerator holds. Example: Whole 5 with a secondary part of 3 and 1/2
+                ' When SecondaryValue.Whole and the secondary Numerator are both 0 only the major
+                ' part is printed. Example: Whole 5 with a secondary part of 3 and 1/2
                 ' gives 5, SignMajor, a space, 3-1/2 and SignMinor.
-                If dualValue.SecondaryValue.Whole = 0 Then
+                If dualValue.SecondaryValue.Whole = 0 And dualValue.SecondaryValue.Numerator = 0 Then
                     Return String.Format("{0}{1}", dualValue.Whole, dualRounding.SignMajor)
                 ElseIf dualValue.SecondaryValue.Numerator <> 0 Then
                     Return String.Format("{0}{1} {2}-{3}/{4}{5}", dualValue.Whole, dualRounding.SignMajor, dualValue.SecondaryValue.Whole, dualValue.SecondaryValue.IrreducibleNumerator, dualValue.SecondaryValue.IrreducibleDenominator, dualRounding.SignMinor)

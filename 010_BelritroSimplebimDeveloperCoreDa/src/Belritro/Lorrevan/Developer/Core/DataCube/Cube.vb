@@ -57,8 +57,8 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube
     Private _idMap_CategoryId As Dictionary(Of Integer, Integer)
 
     ''' <summary>
-    ''' The key is ReferenceValue(modelId, objectId).GetHashCode, so every lookup has to build the
-    ''' same ReferenceValue to find a row.
+    ''' The key is ModelObjectKey(modelId, objectId), so every lookup has to build the same key to
+    ''' find a row.
     ''' </summary>
     Private _idMap_ModelObjectId As Dictionary(Of Long, DataModel.Row)
 
@@ -160,7 +160,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube
 
         objectRef = New ReferenceValue(modelId, objectId)
 
-        _idMap_ModelObjectId.Add(objectRef.GetHashCode, row)
+        _idMap_ModelObjectId.Add(ModelObjectKey(modelId, objectId), row)
         _idMap_ObjectId.Add(objectId, row.Id)
 
     End Sub
@@ -223,7 +223,14 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube
 
         ref = New ReferenceValue(modelId, objectId)
 
-        Return _idMap_ModelObjectId(ref.GetHashCode)
+        Return _idMap_ModelObjectId(ModelObjectKey(modelId, objectId))
+
+    End Function
+
+
+    Private Shared Function ModelObjectKey(ByVal modelId As Integer, ByVal objectId As Integer) As Long
+
+        Return (CLng(modelId) << 32) Or (CLng(objectId) And &HFFFFFFFFL)
 
     End Function
 
@@ -234,7 +241,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube
 
         ref = New ReferenceValue(modelId, objectId)
 
-        Return _idMap_ModelObjectId.TryGetValue(ref.GetHashCode, row)
+        Return _idMap_ModelObjectId.TryGetValue(ModelObjectKey(modelId, objectId), row)
 
     End Function
 

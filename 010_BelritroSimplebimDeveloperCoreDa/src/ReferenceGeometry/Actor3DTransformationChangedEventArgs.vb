@@ -121,7 +121,7 @@ Public Structure ClippingPlane
 
     Public Overrides Function GetHashCode() As Integer
         ' XOR of the three part hashes, matching the parts Equals compares.
-        Return (Me.ID.GetHashCode() Xor Me.Location.GetHashCode() Xor Me.Direction.GetHashCode())
+        Return (If(Me.ID, String.Empty).GetHashCode() Xor Me.Location.GetHashCode() Xor Me.Direction.GetHashCode())
     End Function
 
     Public Shared Operator =(left As ClippingPlane, right As ClippingPlane) As Boolean

@@ -89,7 +89,7 @@ Namespace Global.Belritro.Simplebim.Developer.Core
                 ''' sizeOfVertexCollectionRef.
                 ''' </summary>
                 <MethodImpl(MethodImplOptions.NoInlining)>
-                Private Sub ExtractGeomNormalReUseReadColl(ByRef sizeOfVertexCollectionRef As Integer, vertexCoordinates() As Double, normalCoordinates() As Double, triangleIndex() As Integer, vertexNormalReUseIndex() As Integer)
+                Private Sub ExtractGeomNormalReUseReadColl(ByRef sizeOfVertexCollectionRef As Integer, ByRef vertexCoordinates() As Double, ByRef normalCoordinates() As Double, triangleIndex() As Integer, vertexNormalReUseIndex() As Integer)
 
                     'Sort geometry
                     Dim streamFaceIndex As Integer

@@ -30,7 +30,8 @@ Namespace Collections
         End Sub
 
         Public Function Contains(item As KeyValuePair(Of TKey, TValue)) As Boolean Implements ICollection(Of KeyValuePair(Of TKey, TValue)).Contains
-            Return ContainsKey(item.Key)
+            Dim value As TValue = Nothing
+            Return TryGetValue(item.Key, value) AndAlso EqualityComparer(Of TValue).Default.Equals(value, item.Value)
         End Function
 
         Public Sub CopyTo(array() As KeyValuePair(Of TKey, TValue), arrayIndex As Integer) Implements ICollection(Of KeyValuePair(Of TKey, TValue)).CopyTo
@@ -58,7 +59,8 @@ Namespace Collections
         End Property
 
         Public Function Remove(item As KeyValuePair(Of TKey, TValue)) As Boolean Implements ICollection(Of KeyValuePair(Of TKey, TValue)).Remove
-            Return Remove(item.Key)
+            If Contains(item) Then Return Remove(item.Key)
+            Return False
         End Function
 
         Public Sub Add(key As TKey, value As TValue) Implements IDictionary(Of TKey, TValue).Add
@@ -77,7 +79,10 @@ Namespace Collections
                 Return GetBucketForKey(key).Item(key)
             End Get
             Set(value As TValue)
-                GetBucketForKey(key).Item(key) = value
+                Dim bucket As Dictionary(Of TKey, TValue) = GetBucketForKey(key)
+                Dim isNew As Boolean = Not bucket.ContainsKey(key)
+                bucket.Item(key) = value
+                If isNew Then _Count += 1
             End Set
         End Property
 

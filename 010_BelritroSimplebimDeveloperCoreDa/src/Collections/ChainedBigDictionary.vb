@@ -117,7 +117,12 @@ Namespace Collections
             End Get
             <MethodImpl(MethodImplOptions.NoInlining)>
             Set(ByVal value As TValue)
-                Me.GetBucket(key)(key) = value
+                Dim bucket As ChainedDictionary(Of TKey, TValue) = Me.GetBucket(key)
+                Dim isNew As Boolean = Not bucket.ContainsKey(key)
+                bucket(key) = value
+                If (isNew) Then
+                    Me.itemCount += 1
+                End If
             End Set
         End Property
 

@@ -309,8 +309,14 @@ Partial Public Class ChainedDictionary(Of TKey, TValue)
     ''' </returns>
     ''' <exception cref="T:System.NotSupportedException">The <see cref="T:System.Collections.Generic.ICollection`1" /> is read-only.</exception>
     Public Function Remove(item As KeyValuePair(Of TKey, TValue)) As Boolean Implements ICollection(Of KeyValuePair(Of TKey, TValue)).Remove
-        ' Only the key is matched; the value in item is not compared.
-        Return Remove(item.Key)
+        ' Matches key and value together, link by link, as Contains does.
+        If CType(_dictionary, ICollection(Of KeyValuePair(Of TKey, TValue))).Remove(item) Then
+            Return True
+        End If
+        If _next Is Nothing Then
+            Return False
+        End If
+        Return _next.Remove(item)
     End Function
 
     ''' <summary>

@@ -55,8 +55,8 @@ Namespace Collections
         End Function
 
         Public Sub Add(ByVal item As T)
-            ' The duplicate test looks only at this starter set, not at the chained sets.
-            If (_starterHashSet.Contains(item)) Then Throw New ArgumentException("Duplicate values not allowed")
+            ' The duplicate test searches this starter set and every chained set.
+            If (Me.Contains(item)) Then Throw New ArgumentException("Duplicate values not allowed")
             Me.AddToChain(item)
         End Sub
 

@@ -56,7 +56,7 @@ Public Class AddFilteredInRowViewGroups : Inherits ModelViewCommandBase
         If target.Count = 0 Then Return False
 
         ' Set the undo command
-        mUndo = New RemoveFilteredInRowViewGroups(mGroups, ModelView)
+        mUndo = New RemoveFilteredInRowViewGroups(target, ModelView)
 
         Return True
     End Function

@@ -124,7 +124,7 @@ Namespace Commands
         End Sub
 
         Public Sub DoCubeCommandWithUndo(ByVal cube As Cube, ByVal command As CubeCommandBase)
-            DoCubeCommand_internal(cube, command, False, False)
+            DoCubeCommand_internal(cube, command, True, False)
         End Sub
 
         Public Sub UndoCubeCommand(ByVal cube As Cube, ByVal command As CubeCommandBase)
@@ -480,7 +480,7 @@ Namespace Commands
             ElseIf TypeOf command Is AddActorsToModelRow Then
                 '   Add actors to a model row
                 Dim addActorsCommand As AddActorsToModelRow = DirectCast(command, AddActorsToModelRow)
-                ResolveTable(addActorsCommand.Table, model)
+                addActorsCommand.RebindTable(ResolveTable(addActorsCommand.Table, model))
                 executeCommand = addActorsCommand.Execute(_commandSimplificator)
             ElseIf TypeOf command Is RemoveActorsFromModelRow Then
                 '   Remove actors from a model row
@@ -492,7 +492,7 @@ Namespace Commands
             ElseIf TypeOf command Is AddRowToModelTable Then
                 '   Add row to model table
                 Dim addRowCommand As AddRowToModelTable = DirectCast(command, AddRowToModelTable)
-                ResolveTable(addRowCommand.Table, model)
+                addRowCommand.RebindTable(ResolveTable(addRowCommand.Table, model))
                 executeCommand = addRowCommand.Execute(_commandSimplificator)
             ElseIf TypeOf command Is RemoveRowFromModelTable Then
                 '   Remove row from model table

@@ -110,7 +110,7 @@ Namespace Commands
                         ElseIf currentRow.Table Is _referencingTable Then
                             targetRow = currentRow
                             If Not _referencingColumns Then
-                                found = False
+                                found = True
                             Else
                                 found = False
                             End If
@@ -123,6 +123,7 @@ Namespace Commands
                     ' with the same aggregation type as the target.
                     If targetRow IsNot Nothing AndAlso targetRow.Table.Columns.TryGetValue(_columnIdentityFrom.Key, referencedColumn) AndAlso referencedColumn.AggregationType = ColumnTo.AggregationType Then
                         cellFrom = targetRow.Cells(referencedColumn.Key)
+                        columnFrom = referencedColumn
                     End If
                 Else
                     ' The source column must share the target's aggregation type, otherwise the

@@ -205,7 +205,7 @@ Namespace Commands
             Next
 
             If groups.Count = 0 Then Return False
-            _undo = New RemoveFilteredInRowViewGroups(_groups, Me.ModelView)
+            _undo = New RemoveFilteredInRowViewGroups(groups, Me.ModelView)
             Return True
         End Function
 

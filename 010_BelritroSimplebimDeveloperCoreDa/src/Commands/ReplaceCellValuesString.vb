@@ -331,7 +331,7 @@ Namespace Commands
             ' not changed keep their spaces.
             If changed = True Then
 
-                If _trimWhitespaceFromResult = True Then
+                If _trimWhitespaceFromResult = True AndAlso newValue IsNot Nothing Then
                     ' Trimming can turn a changed value back into the old one. For example,
                     ' Everything with " A " on a cell holding "A" still returns True.
                     newValue = newValue.Trim()

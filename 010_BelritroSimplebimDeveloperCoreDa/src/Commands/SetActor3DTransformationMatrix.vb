@@ -29,6 +29,7 @@ Partial Public Class SetActor3DTransformationMatrix
     Public ReadOnly Property Matrix As Double()
         Get
             ' Returns a copy, so editing the array leaves this command's matrix unchanged.
+            If mMatrix Is Nothing Then Return Nothing
             Return CType(mMatrix.Clone(), Double())
         End Get
     End Property

@@ -91,6 +91,8 @@ Partial Public NotInheritable Class Cube
         ' returned stream.
         stream = New FileStream(name, FileMode.CreateNew, FileAccess.ReadWrite)
 
+        Try
+
         writer = New BinaryWriter(stream)
 
         ' header
@@ -187,6 +189,11 @@ Partial Public NotInheritable Class Cube
 
         ' end of stream
         writer.Write(CByte(0))
+
+        Catch
+            stream.Dispose()
+            Throw
+        End Try
 
         ' The writer is left undisposed because disposing a BinaryWriter also closes the stream.
         ' The stream is returned open and positioned after the final zero byte, and the caller

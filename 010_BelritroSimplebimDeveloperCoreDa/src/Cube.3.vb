@@ -219,7 +219,7 @@ Partial Public NotInheritable Class Cube
                             Me._ReferenceGeometryIdentityDictionaryIdentities = IdentificationSources.readMergeDictionaryOfIdentities(sectionReader)
 
                         Case StreamSectionId.ReferenceGeometryIdentificationSchemasSection
-                            sectionReader.setCurrentSection(StreamSectionId.ReferenceGeometryIdentificationSourcesSection.ToString)
+                            sectionReader.setCurrentSection(StreamSectionId.ReferenceGeometryIdentificationSchemasSection.ToString)
                             ' In case of normal versions, we read the second schemes section part as well.
                             Me._ReferenceGeometryIdentityDictionarySchemes = IdentificationSchemas.readDictionaryOfSchemes(sectionReader)
 

@@ -127,7 +127,7 @@ Partial Public NotInheritable Class Cube
         ThrowIfDisposed()
         ' Because VB compares strings so that Nothing equals an empty string, an empty key is
         ' rejected here as well as a missing one.
-        If key = Nothing Then Throw New ArgumentNullException("The key must be specified.", NameOf(key))
+        If key = Nothing Then Throw New ArgumentNullException(NameOf(key), "The key must be specified.")
         ' Both checks run before the current override is removed, so a bad key throws and leaves
         ' the existing override in place.
         If Not Me.Appearances3D.ContainsKey(key) Then Throw New ArgumentException("The " & NameOf(Appearances3D) & " collection does not contain the key """ & key & """.", NameOf(key))
@@ -274,7 +274,7 @@ Partial Public NotInheritable Class Cube
     Public Sub SetAppearance2DOverride(ByVal key As String) Implements IWithAppearance2D.SetAppearance2DOverride
         ThrowIfDisposed()
         ' As in the 3D setter, an empty string counts as Nothing and is rejected.
-        If key = Nothing Then Throw New ArgumentNullException("The key must be specified.", NameOf(key))
+        If key = Nothing Then Throw New ArgumentNullException(NameOf(key), "The key must be specified.")
         ' Validation comes before removal, so a failing key keeps the current 2D override.
         If Not Me.Appearances2D.ContainsKey(key) Then Throw New ArgumentException("The " & NameOf(Appearances2D) & " collection does not contain the key """ & key & """.", NameOf(key))
         RemoveAppearance2DOverride()

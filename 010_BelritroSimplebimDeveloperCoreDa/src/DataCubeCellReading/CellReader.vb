@@ -211,6 +211,15 @@ Namespace Global.DataCubeCellReading
                             integerValues.AddItem(asBinary.ReadInt32())
                         Next
                         cell = New Cell(integerValues, row, column)
+                    Case ColumnType.TimeOfDay
+                        ' Each item is written as a single TimeOfDay cell is, so it is read the same way.
+                        Dim timeOfDayValues As New TimeOfDayValueList(Nothing)
+                        For index = 1 To count
+                            time = New DateTime(asBinary.ReadInt64())
+                            timeText = System.Text.Encoding.Unicode.GetString(asBinary.ReadBytes(asBinary.ReadInt32() * 2))
+                            timeOfDayValues.AddItem(New TimeOfDayValue(New TimeOfDay(time.Hour, time.Minute, time.Second, time.Millisecond.ToString("000"), timeText)))
+                        Next
+                        cell = New Cell(timeOfDayValues, row, column)
                 End Select
             End If
 

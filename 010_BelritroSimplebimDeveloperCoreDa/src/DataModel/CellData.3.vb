@@ -166,10 +166,12 @@ Namespace DataModel
         End Function
 
         ''' <summary>
-        ''' When a value is present, its hash is used, XORed with the type name's hash if there is
-        ''' one. Without a value, the status hash takes its place.
+        ''' A cell that is not Available hashes by its status alone. Otherwise, when a value is
+        ''' present, its hash is used, XORed with the type name's hash if there is one. Without a
+        ''' value, the status hash takes its place.
         ''' </summary>
         Public Overrides Function GetHashCode() As Integer
+            If _status <> CellStatus.Available Then Return _status.GetHashCode()
             If _value IsNot Nothing Then
                 If _typeName IsNot Nothing Then
                     Return _value.GetHashCode() Xor _typeName.GetHashCode()

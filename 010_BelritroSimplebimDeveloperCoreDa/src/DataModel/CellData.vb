@@ -89,7 +89,7 @@ Namespace DataModel
             If other Is Nothing Then
                 Return False
             End If
-            If TypeOf other Is Cell Then
+            If TypeOf other Is CellData Then
                 Return Equals(DirectCast(other, CellData))
             End If
             Return False
@@ -120,6 +120,9 @@ Namespace DataModel
         Public Overloads Overrides Function GetHashCode() As Integer
             ' Value and type name are combined with Xor. When the value is absent, status takes
             ' its place in the hash.
+            If Status <> CellStatus.Available Then
+                Return Status.GetHashCode()
+            End If
             If Value IsNot Nothing AndAlso TypeName IsNot Nothing Then
                 Return Value.GetHashCode() Xor TypeName.GetHashCode()
             ElseIf Value IsNot Nothing AndAlso TypeName Is Nothing Then

@@ -37,8 +37,8 @@ Namespace DataModel
             MyBase.New()
 
             ' oldCell is dereferenced in both branches, so it must not be Nothing. Without a new
-            ' cell, the table, row and column keys stay zero and NewValue stays Nothing. Only the
-            ' column type is taken from the old cell.
+            ' cell, NewValue stays Nothing and the table, row and column keys and the column type
+            ' are taken from the old cell.
             If newCell IsNot Nothing Then
                 _tableKeyValue = newCell.Row.Table.TableKeyValue
                 _rowKeyValue = newCell.Row.KeyValue
@@ -47,6 +47,9 @@ Namespace DataModel
                 _newValue = newCell.Value
                 _columnType = newCell.Column.ColumnType
             Else
+                _tableKeyValue = oldCell.Row.Table.TableKeyValue
+                _rowKeyValue = oldCell.Row.KeyValue
+                _columnKeyValue = oldCell.Column.ColumnKeyValue
                 _newStatus = CellStatus.Unavailable
                 _columnType = oldCell.Column.ColumnType
             End If
@@ -128,7 +131,7 @@ Namespace DataModel
         Public ReadOnly Property TableKey As TableKey
             Get
                 ' A new TableKey is created on every call. After the first constructor runs
-                ' without a new cell, it wraps zero.
+                ' without a new cell, it wraps the old cell's table key.
                 Return New TableKey(_tableKeyValue)
             End Get
         End Property 'TableKey

@@ -244,7 +244,7 @@ Namespace DataModel
             Friend Overrides Function Contains(row As Integer, referencedByRow As Integer,
                                                referencedByColumn As Integer) As Boolean
 
-                If Me.ColumnKeyValue <> referencedByRow Then
+                If Me.ColumnKeyValue <> referencedByColumn Then
                     Return False
                 End If
 

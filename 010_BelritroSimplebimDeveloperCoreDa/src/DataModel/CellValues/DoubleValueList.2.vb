@@ -45,7 +45,7 @@ Namespace DataModel.CellValues
             For Each value In _items
                 currentIndex += 1
                 target.Append((value.ToString()).Replace(",", ".")) 'we always render with the decimal point, but csv uses semicolon
-                If Not currentIndex = lastIndex Then target.Append(".") 'delimiter in the string
+                If Not currentIndex = lastIndex Then target.Append(";") 'delimiter in the string
             Next
 
             target.Append("]")

@@ -10,7 +10,7 @@ Namespace DataModel.CellValues
     Public NotInheritable Class LogicalValueList
         Inherits CellValueList
 
-        Private _Items As List(Of LogicalValue)
+        Private _Items As New List(Of LogicalValue)
 
         Public Sub TrimExcess()
             _Items.TrimExcess()

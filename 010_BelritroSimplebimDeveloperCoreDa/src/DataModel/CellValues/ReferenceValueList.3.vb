@@ -633,7 +633,7 @@ Namespace DataModel.CellValues
 
       'replace each item with new item
       For Each itemNew In newItems
-        If itemNew IsNot Nothing Then
+        If itemNew IsNot Nothing AndAlso Not Me.Contains(itemNew) Then
           Me.Add(itemNew)
         End If
       Next
@@ -731,9 +731,12 @@ Namespace DataModel.CellValues
       If Me.Count = 0 Then
         Return 0
       Else
-        Return Me.Count Xor
-               Me.First.GetHashCode() Xor
-               Me.Last.GetHashCode()
+        Dim hash As Integer = Me.Count
+        Dim ids As IEnumerable(Of Long) = If(Me._listState = LISTSTATE.Inflated, Me._inflatedIds, Me._deflatedList.Distinct())
+        For Each id As Long In ids
+          hash = hash Xor id.GetHashCode()
+        Next
+        Return hash
       End If
     End Function
 

@@ -137,14 +137,13 @@ Namespace DataModel.CellValues
         End Property
 
         Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            If _enumerator.MoveNext Then
+            While _enumerator.MoveNext
                 If _enumerator.Current.TryGetRow(_model, _row) Then
                     Return True
                 End If
                 ' No row for this reference: skip it and try the next one; this stops when the
                 ' references run out.
-                Return MoveNext()
-            End If
+            End While
             Return False
         End Function
 

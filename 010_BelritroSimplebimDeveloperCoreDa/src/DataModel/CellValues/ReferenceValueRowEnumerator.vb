@@ -32,11 +32,12 @@ Public Class ReferenceValueRowEnumerator
     ''' skipped, not reported.
     ''' </summary>
     Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-        If Not Me.Enumerator.MoveNext Then Return False
-        ' Recursion goes one level deeper for each unresolvable reference in a row, so a long run
-        ' of them deepens the stack.
-        Return Me.Enumerator.Current.TryGetRow(Me.Model, Me._Current) OrElse
-               MoveNext()
+        Do
+            If Not Me.Enumerator.MoveNext Then Return False
+            ' Loops past each unresolvable reference in a row, so a long run of them keeps the
+            ' stack flat.
+            If Me.Enumerator.Current.TryGetRow(Me.Model, Me._Current) Then Return True
+        Loop
     End Function
 
     ''' <summary>

@@ -137,7 +137,7 @@ Namespace DataModel.CellValues
 
 
         Public Sub FromDateTime(item As DateTime)
-            _Value = String.Format("{0}-{1}-{2}", item.Year.ToString("0000"), item.Month.ToString("00"), item.Day.ToString("00"))
+            _Value = String.Format("{0}-{1}-{2}T{3}:{4}:{5}", item.Year.ToString("0000"), item.Month.ToString("00"), item.Day.ToString("00"), item.Hour.ToString("00"), item.Minute.ToString("00"), item.Second.ToString("00"))
         End Sub
 
 

@@ -220,8 +220,8 @@ Public Class TimeOfDayValue
             ElseIf Value < 0 OrElse Value > 999 Then
                 Throw New ArgumentException("Could not parse milliseconds value. " & Value)
             Else
-                ' The value is padded to six digits: 5 is stored as "000005".
-                _value.SecondFractions = Value.ToString("000000")
+                ' The value is padded to three digits: 5 is stored as "005".
+                _value.SecondFractions = Value.ToString("000")
             End If
         End Set
     End Property
@@ -249,9 +249,9 @@ Public Class TimeOfDayValue
             Return _value.TimeZone
         End Get
         Set
-            ' Nothing or empty clears the zone. Otherwise the text must contain an offset such as
+            ' Nothing or empty clears the zone. Otherwise the text must be Z or an offset such as
             ' "+02:30".
-            If String.IsNullOrEmpty(Value) OrElse Regex.IsMatch(Value, "([+-]\d{2}\:\d{2})") Then
+            If String.IsNullOrEmpty(Value) OrElse Regex.IsMatch(Value, "\A(?:Z|[+-]\d{2}\:\d{2})\z") Then
                 _value.TimeZone = Value
             Else
                 Throw New ArgumentException("TimeZone is invalid. One of the following formats is expected: Z, [+-]\d{2}\:\d{2}")

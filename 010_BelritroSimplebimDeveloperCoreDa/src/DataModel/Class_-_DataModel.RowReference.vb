@@ -231,6 +231,7 @@ Namespace DataModel
                         _actorSet = Nothing
                         _state = RRState.FewActors
                     End If
+                    _model.RemoveRowToReferencingActor(_refValue, a)
                     Return True
                 Case RRState.FewActors
                     If Not _actors.Remove(a) Then Return False
@@ -242,11 +243,13 @@ Namespace DataModel
                         _actors = Nothing
                         _state = RRState.OneActor
                     End If
+                    _model.RemoveRowToReferencingActor(_refValue, a)
                     Return True
                 Case RRState.OneActor
                     If _actor <> a Then Return False
                     _actor = -1
                     _state = RRState.UndefinedActors
+                    _model.RemoveRowToReferencingActor(_refValue, a)
                     Return True
                 Case Else
                     Return False

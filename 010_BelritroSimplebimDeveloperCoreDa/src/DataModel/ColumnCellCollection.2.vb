@@ -36,6 +36,7 @@ Namespace DataModel
                 ' One cell per table row is assumed, so the count is the table's current row
                 ' count. It is read on each call without enumerating, so rows added later are
                 ' included.
+                EnsureObjectUsability()
                 Return _column.Table.Rows.Count
             End Get
         End Property

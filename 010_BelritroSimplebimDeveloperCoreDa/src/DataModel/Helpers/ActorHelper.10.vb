@@ -186,6 +186,11 @@ Namespace DataModel.Helpers
             ' even when the function then returns False.
             shadowInstance = shadow
 
+            If Not getGeometry Then
+                success = True
+                Return success
+            End If
+
             If Not TryGetGeometryArraysForOwlInstance(owlModel, shadow, includeNormalsToFaces, vertexCount, indexCount, faceIndexCount, lineIndexCount, vertices, indices, faceIndices, lineIndices) Then
                 success = False
                 Return success

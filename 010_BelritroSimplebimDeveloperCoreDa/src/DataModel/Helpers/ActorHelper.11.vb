@@ -159,7 +159,7 @@ Namespace DataModel.Helpers
 				Dim hashcode As Long = 0&
 
 				' Calculate the hash code and the aabbox of the leaf node.
-				getAABBAndHashcode(model, decimals, vertices, numberGeoms, aabb, hashcode, True)
+				getAABBAndHashcode(model, decimals, vertices, numberGeoms, aabb, hashcode, includeNormalsToFaces)
 
 				' Create the leaf node from the geometry arrays.
 				Dim createdLeafNode As ReferenceGeometry.Geometry3DLeafNode = geometryNode.AddChildLeafNode(vertices, indexGeoms, indexFaces, indexVertices, Nothing, numberGeoms,

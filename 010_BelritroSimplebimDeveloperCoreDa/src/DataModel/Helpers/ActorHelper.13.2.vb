@@ -17,7 +17,6 @@ Namespace DataModel.Helpers
             Dim meshClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42914)))
             Dim verticesPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42962)))
             Dim indicesPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42982)))
-            Dim meshInstance As Long = GeometryKernel.CreateInstance(meshClassId, "")
 
             If Not QMxX9yjmz819ant8t6Ms(actor, cache) Then
                 Return False
@@ -29,7 +28,7 @@ Namespace DataModel.Helpers
             RY1XygjDpAYC77e1d0Y5(c4XWP6jDoveg8BYpar3D(actor) * 3)
             s43GTXjDgbRwL1bRM9YL(bfk(actor) * 3)
             IxoqrpjtJBBdHV3VLIcm(bfk(actor) * 4)
-            triangleCount = 0
+            triangleCount = bfk(actor)
 
             ' Each of the six branches fills the shared vertex and index buffers. vertexCount and
             ' indexCount stay 0 unless the call in that branch sets them.
@@ -91,6 +90,8 @@ Namespace DataModel.Helpers
             If bfk(actor) = 0 Then
                 Return False
             End If
+
+            Dim meshInstance As Long = GeometryKernel.CreateInstance(meshClassId, "")
 
             ' Buffers are resized to the counts the fill produced before anything is written to
             ' the model.

@@ -32,15 +32,15 @@ Namespace DataModel.Helpers
             End If
 
             ' k steps three values per point and y one slot per edge. With 12 values the loop runs
-            ' for k = 0, 3 and 6.
-            While k < lenids0 - 3
+            ' for k = 0, 3 and 6, and also for k = 9 when the face is open.
+            While k < lenids0 - 3 OrElse (Not isClosed AndAlso k < lenids0)
                 Dim objCubistEdge As Long = GeometryKernel.CreateInstance(classCubistEdge, String.Empty)
                 If isClosed Then
                     ' Only the first two values of each triple are used, and z is written as 0.0,
                     ' so every edge lies flat. Each edge joins point k to the point three values
                     ' on.
                     GeometryKernel.SetDataTypeProperty(objCubistEdge, propertyEdgeCoord, New Double() {ids(k), ids(k + 1), 0.0, ids(k + 3), ids(k + 4), 0.0}, 6)
-                ElseIf k <> lenids0 Then
+                ElseIf k <> lenids0 - 2 Then
                     GeometryKernel.SetDataTypeProperty(objCubistEdge, propertyEdgeCoord, New Double() {ids(k), ids(k + 1), 0.0, ids(k + 3), ids(k + 4), 0.0}, 6)
                 Else
                     GeometryKernel.SetDataTypeProperty(objCubistEdge, propertyEdgeCoord, New Double() {ids(k), ids(k + 1), 0.0, ids(0), ids(1), 0.0}, 6)
@@ -50,6 +50,7 @@ Namespace DataModel.Helpers
                 k += 3
             End While
 
+            ReDim Preserve edges(y - 1)
             GeometryKernel.SetObjectTypeProperty(objCubistFace, propertyFaceEdges, edges, edges.Length)
             Return objCubistFace
         End Function

@@ -181,13 +181,13 @@ Partial Public NotInheritable Class ActorHelper
         End If
 
         ' Each segment joins a point to the next one, with Z forced to 0. For example, 4 points
-        ' (12 values) give 3 segments.
-        Do While offset < lastIndex - 3
+        ' (12 values) give 3 segments when the last point repeats the first, and 4 otherwise.
+        Do While offset < lastIndex - 3 OrElse (Not closed AndAlso offset < lastIndex)
             segment = GeometryKernel.CreateInstance(segmentClass, String.Empty)
             If closed Then
                 closedValues = New Double() {coordinates(offset), coordinates(offset + 1), 0.0, coordinates(offset + 3), coordinates(offset + 4), 0.0}
                 GeometryKernel.SetDataTypeProperty(segment, coordinatesProperty, closedValues, 6L)
-            ElseIf offset <> lastIndex Then
+            ElseIf offset <> lastIndex - 2 Then
                 nextValues = New Double() {coordinates(offset), coordinates(offset + 1), 0.0, coordinates(offset + 3), coordinates(offset + 4), 0.0}
                 GeometryKernel.SetDataTypeProperty(segment, coordinatesProperty, nextValues, 6L)
             Else
@@ -199,6 +199,7 @@ Partial Public NotInheritable Class ActorHelper
             offset += 3
         Loop
 
+        ReDim Preserve segments(segmentIndex - 1)
         GeometryKernel.SetObjectTypeProperty(segmentList, segmentsProperty, segments, CLng(segments.Length))
         Return segmentList
     End Function

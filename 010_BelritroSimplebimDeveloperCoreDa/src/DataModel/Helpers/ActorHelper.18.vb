@@ -97,7 +97,7 @@ Partial Public NotInheritable Class ActorHelper
         Static buffer As Byte() = New Byte(32768) {}
         ' ASCII encoding turns characters outside 0 to 127 into '?'. The Static local keeps the
         ' latest array referenced until the next call replaces it.
-        buffer = Encoding.ASCII.GetBytes(CStr(value))
+        buffer = Encoding.ASCII.GetBytes(CStr(value) & vbNullChar)
         Return GetPinnedAddress(buffer)
     End Function
 
@@ -109,9 +109,10 @@ Partial Public NotInheritable Class ActorHelper
     End Sub
 
     Private Shared Function GetPinnedAddress(a As Object) As Long
-        Dim pinnedHandle As GCHandle = GCHandle.Alloc(a, GCHandleType.Pinned)
+        Static pinnedHandle As GCHandle
+        If pinnedHandle.IsAllocated Then pinnedHandle.Free()
+        pinnedHandle = GCHandle.Alloc(a, GCHandleType.Pinned)
         Dim pinnedAddr As Long = pinnedHandle.AddrOfPinnedObject().ToInt64()
-        pinnedHandle.Free()
 
         Return pinnedAddr
     End Function

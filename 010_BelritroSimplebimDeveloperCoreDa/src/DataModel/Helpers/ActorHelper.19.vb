@@ -209,7 +209,7 @@ Partial Public NotInheritable Class ActorHelper
                     face.OuterBoundaries(vIndex + 3),
                     face.OuterBoundaries(vIndex + 4),
                     face.OuterBoundaries(vIndex + 5))
-                normal = normal.Transform(normalTransformationMatrix)
+                normal = TransformNormal(normal, normalTransformationMatrix)
                 ' Rescaled to unit length after transforming, because a scaling matrix changes a
                 ' normal's length.
                 normal = normal.Normalize()
@@ -259,7 +259,7 @@ Partial Public NotInheritable Class ActorHelper
                     bInnerList(vIndex + 2) = inTransformedPoint.Z
                     If face.HasNormals Then
                         inNormal = New Vector3(innerBoundary(vIndex + 3), innerBoundary(vIndex + 4), innerBoundary(vIndex + 5))
-                        inNormal = inNormal.Transform(normalTransformationMatrix)
+                        inNormal = TransformNormal(inNormal, normalTransformationMatrix)
                         inNormal = inNormal.Normalize()
                         bInnerList(vIndex + 3) = inNormal.X
                         bInnerList(vIndex + 4) = inNormal.Y
@@ -288,6 +288,29 @@ Partial Public NotInheritable Class ActorHelper
                 face.HasNormals)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Applies the inverse-transpose of the linear part of an affine matrix to a normal.
+    ''' The result is not normalized.
+    ''' </summary>
+    Private Shared Function TransformNormal(normal As Vector3, m As Matrix4) As Vector3
+        Dim o As Vector3 = New Vector3(0.0, 0.0, 0.0).Transform(m)
+        Dim a As Vector3 = New Vector3(1.0, 0.0, 0.0).Transform(m)
+        Dim b As Vector3 = New Vector3(0.0, 1.0, 0.0).Transform(m)
+        Dim c As Vector3 = New Vector3(0.0, 0.0, 1.0).Transform(m)
+        Dim ax As Double = a.X - o.X, ay As Double = a.Y - o.Y, az As Double = a.Z - o.Z
+        Dim bx As Double = b.X - o.X, by As Double = b.Y - o.Y, bz As Double = b.Z - o.Z
+        Dim cx As Double = c.X - o.X, cy As Double = c.Y - o.Y, cz As Double = c.Z - o.Z
+        Dim bcX As Double = by * cz - bz * cy, bcY As Double = bz * cx - bx * cz, bcZ As Double = bx * cy - by * cx
+        Dim caX As Double = cy * az - cz * ay, caY As Double = cz * ax - cx * az, caZ As Double = cx * ay - cy * ax
+        Dim abX As Double = ay * bz - az * by, abY As Double = az * bx - ax * bz, abZ As Double = ax * by - ay * bx
+        Dim det As Double = ax * bcX + ay * bcY + az * bcZ
+        Dim s As Double = If(det < 0, -1.0, 1.0)
+        Return New Vector3(
+            s * (normal.X * bcX + normal.Y * caX + normal.Z * abX),
+            s * (normal.X * bcY + normal.Y * caY + normal.Z * abY),
+            s * (normal.X * bcZ + normal.Y * caZ + normal.Z * abZ))
+    End Function
 
 #End Region
 

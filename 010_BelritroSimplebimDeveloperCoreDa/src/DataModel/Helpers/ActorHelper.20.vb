@@ -529,8 +529,8 @@ Namespace DataModel.Helpers
 
                 searching = True
 
-                ' The count is checked only between passes, and one pass can append several
-                ' points.
+                ' The count is checked between passes and before each append, because one pass
+                ' can append several points.
                 Do While searching AndAlso result.Count <> pointsCount
 
                     Dim toRemove As New List(Of Edge)
@@ -539,6 +539,8 @@ Namespace DataModel.Helpers
                     ' commonVertex moves during the pass, so an edge later in the list can chain
                     ' on in the same pass, while earlier ones wait for the next pass.
                     For Each danglingEdge As Edge In dangles
+
+                        If result.Count = pointsCount Then Exit For
 
                         ' Points must match by the Vertex3D = operator for two edges to connect.
                         If commonVertex = danglingEdge.Point1 Then

@@ -230,7 +230,7 @@ Partial Public NotInheritable Class ActorHelper
 
         ' vn2 and vn3 are left from the final iteration. The last node is tested with its turn
         ' toward the first node.
-        vn = vn3 - vn2
+        vn = vn3 - vn1
         vnn = firstPoint - vn3
         vn = Double3D.Normalize(vn)
         vnn = Double3D.Normalize(vnn)

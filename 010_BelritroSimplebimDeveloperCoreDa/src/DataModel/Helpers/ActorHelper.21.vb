@@ -153,6 +153,14 @@ Partial Public NotInheritable Class ActorHelper
                         tempInnerBoundaries.Add(nextBoundary)
                         nextBoundary = New List(Of Vertex3D)
                     End If
+                    If tempOuterEdges.Count > 0 Then
+                        nextBoundary = New List(Of Vertex3D)
+                        lastVertex = tempOuterEdges(0).Point1
+                        nextBoundary.Add(tempOuterEdges(0).Point2)
+                        nextBoundary.Add(tempOuterEdges(0).Point1)
+                        tempOuterEdges.Remove(tempOuterEdges(0))
+                        foundEdge = True
+                    End If
                 End If
             End While
         End If

@@ -244,7 +244,7 @@ Partial Public NotInheritable Class ActorHelper
 
     End Function
 
-    <MethodImpl(MethodImplOptions.NoInlining)> Public Function ContainsOrigin(ByRef a As Vector3, ByRef b As Vector3, ByRef c As Vector3, ByRef d As Vector3, ByVal dir As Vector3, ByRef nrPointsSimplex As Integer) As Boolean
+    <MethodImpl(MethodImplOptions.NoInlining)> Public Function ContainsOrigin(ByRef a As Vector3, ByRef b As Vector3, ByRef c As Vector3, ByRef d As Vector3, ByRef dir As Vector3, ByRef nrPointsSimplex As Integer) As Boolean
 
         If (nrPointsSimplex = 2) Then
 

@@ -216,9 +216,9 @@ Partial Public NotInheritable Class ActorHelper
             index += step_
         Loop
 
-        ' The incoming direction here is the last original edge, starting at currentPoint rather
-        ' than at the last kept vertex.
-        previousVector = Vector3.Normalize(nextPoint - currentPoint)
+        ' The incoming direction here starts at the last kept vertex and ends at the last
+        ' vertex.
+        previousVector = Vector3.Normalize(nextPoint - previousPoint)
         nextVector = Vector3.Normalize(firstPoint - nextPoint)
 
         If Vector3.AngleInRadians(previousVector, nextVector) >= toleranceInRadians Then

@@ -64,8 +64,8 @@ Namespace DataModel.Helpers
 
                 i = increment
                 v = Nothing
-                ' The last vertex is never taken as v. Its index is only reached through
-                ' TryGetDentEndIndex.
+                ' The last vertex is never taken as v. It is kept after the loop unless a dent
+                ' cut jumped past it.
                 While i < polygon.Length - increment
                     v = New Vector3(polygon(i), polygon(i + 1), polygon(i + 2))
                     closeIndex = 0
@@ -127,6 +127,11 @@ Namespace DataModel.Helpers
                         If hasStartIntersection Then Exit While
                     End If
                 End While
+
+                If i = polygon.Length - increment Then
+                    modifiedPoints.Add(New Vector3(polygon(i), polygon(i + 1), polygon(i + 2)))
+                    If hasNormals Then modifiedPoints.Add(New Vector3(polygon(i + 3), polygon(i + 4), polygon(i + 5)))
+                End If
 
                 ' Normals are stored in modifiedPoints as entries of their own, so Count * 3
                 ' covers both layouts.

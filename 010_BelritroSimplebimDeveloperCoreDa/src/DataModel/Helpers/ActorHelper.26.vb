@@ -258,7 +258,7 @@ Namespace DataModel.Helpers
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)> _
         Public Function ContainsOrigin(ByRef a As Vector3, ByRef b As Vector3, ByRef c As Vector3, ByRef d As Vector3,
-                                   ByVal dir As Vector3, ByRef nrPointsSimplex As Integer) As Boolean
+                                   ByRef dir As Vector3, ByRef nrPointsSimplex As Integer) As Boolean
             ' Two stored points plus the new a form a triangle; three plus a form a tetrahedron.
             ' Other counts return False.
             If nrPointsSimplex = 2 Then

@@ -240,6 +240,9 @@ Partial Public NotInheritable Class ActorHelper
         If getFaces Then
             ' A failed face query returns False before area or volume are read.
             If Not TryGetFaces(instance, model, True, vertexTotal, indexTotal, faceTotal) Then
+                If instance <> 0 Then
+                    RemoveInstance(instance)
+                End If
                 Return False
             End If
             indexCount = indexTotal

@@ -96,9 +96,12 @@ Namespace DataModel.Helpers
                     End If
                 Else
                     'first in normal
+                    If surfaceNormals.Count = 0 Then
+                        Continue For
+                    End If
                     Dim firstNormal As New VertexNormal3D
-                    ' Unlike the branch above, there is no empty check here. A surface with no
-                    ' normals makes First throw.
+                    ' As in the branch above, a surface with no normals is skipped before First
+                    ' is read.
                     firstNormal = surfaceNormals.First.Key
 
                     If tolerances Is Nothing Then

@@ -158,12 +158,14 @@ Partial Public NotInheritable Class ActorHelper
         faceCount = 0
 
         If Not TryGetFaces(instanceRef, owlModel, True, indexCount, vertexCount, faceCount) Then
+            GeometryKernel.CloseModel(owlModel)
             Return False
         End If
 
         facesList = Nothing
         ' The list is built from the faceCount that TryGetFaces returned for this instance.
         facesList = CreateFacesFromGeometryArrays(faceCount, loadNormals, False)
+        GeometryKernel.CloseModel(owlModel)
 
         ' An empty face list counts as failure, and faces is assigned only on success.
         If facesList Is Nothing OrElse facesList.Count <= 0 Then

@@ -121,7 +121,7 @@ Namespace DataModel.Helpers
 				openingProperty = GeometryKernel.GetPropertyByName(owlModel, "hasGeometricRepresentationOpeningPoints")
 				openingSizesProperty = GeometryKernel.GetPropertyByName(owlModel, "hasGeometricRepresentationOpeningSize")
 
-				kernelGeometry = GeometryKernel.CreateInstance(classGeometricRepresentation, String.Empty)
+				kernelGeometry = GeometryKernel.CreateInstance(classGeometricRepresentation, If(geometryName, String.Empty))
 
 				GeometryKernel.SetDataTypeProperty(kernelGeometry, extrudeLengthProperty, {extrudeLength}, 1)
 				' Exactly three values are read as the direction, so extrusionDirection must hold

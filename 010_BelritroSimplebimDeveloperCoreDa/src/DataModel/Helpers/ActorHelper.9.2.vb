@@ -88,8 +88,11 @@ Namespace DataModel.Helpers
 					' Průnik existuje, pokud se jeho objem v rámci tolerance neliší od nuly
 					If Not AreEqual(differenceVolumeInRefGeomUnits, 0, volumeToleranceInRefGeomUnits) Then
 						overlaps = True
+						' Shodné objemy obou instancí znamenají duplikát
+						If AreEqual(firstItemVolume, secondItemVolume, volumeToleranceInRefGeomUnits) Then
+							spatialRelation = SpatialRelationship.Duplicate
 						' Pokud je objem průniku roven objemu menší instance, leží menší instance uvnitř
-						If AreEqual(differenceVolumeInRefGeomUnits, secondItemVolume, volumeToleranceInRefGeomUnits) Then
+						ElseIf AreEqual(differenceVolumeInRefGeomUnits, secondItemVolume, volumeToleranceInRefGeomUnits) Then
 							spatialRelation = SpatialRelationship.Inside
 						Else
 							spatialRelation = SpatialRelationship.Overlapping
@@ -300,6 +303,8 @@ Namespace DataModel.Helpers
 			shadowInstance = GeometryKernel.CreateInstance(shadowClass, String.Empty)
 			directionInstance = GeometryKernel.CreateInstance(directionClass, String.Empty)
 
+			Try
+
 			' Nastaví se rovina
 			GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(CDbl(plane.Normal.Xn)), 1)
 			GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(CDbl(plane.Normal.Yn)), 1)
@@ -351,6 +356,11 @@ Namespace DataModel.Helpers
 
 			faces = resultFaces
 			Return True
+			Finally
+				GeometryKernel.RemoveInstance(shadowInstance)
+				GeometryKernel.RemoveInstance(planeInstance)
+				GeometryKernel.RemoveInstance(directionInstance)
+			End Try
 		End Function
 
 		Public Shared Overloads Function TryCreateShadow(ByVal owlModel As Int64, ByVal instances() As Int64, ByVal geometryName As String, ByVal useFaces As Boolean, ByVal plane As Plane, ByVal getGeometry As Boolean, ByVal frontSide As Boolean, ByRef faces As List(Of Face)) As Boolean

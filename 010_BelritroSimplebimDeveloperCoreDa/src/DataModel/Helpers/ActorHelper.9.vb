@@ -358,8 +358,8 @@ Partial Public NotInheritable Class ActorHelper
                 firstVolume = GeometryKernel.GetVolume(firstOperand, IntPtr.Zero, IntPtr.Zero)
                 secondVolume = GeometryKernel.GetVolume(secondOperand, IntPtr.Zero, IntPtr.Zero)
                 ' Ties go to the else branch, so with equal volumes the second item is treated as
-                ' the larger one and becomes the first operand. isFirstItemLarger is only ever set
-                ' to True; in the else branch it keeps the value the caller passed in.
+                ' the larger one and becomes the first operand. isFirstItemLarger is set to True
+                ' in the first branch and to False in the else branch.
                 If firstVolume > secondVolume Then
                     isFirstItemLarger = True
                     ' The first operand is greater than the second one.
@@ -387,13 +387,16 @@ Partial Public NotInheritable Class ActorHelper
                     If (Not execHitTestForEachSide) Then
                         found = True
 
-                        If DoublesEquivalent(differenceVolumeInRefGeomUnits, secondVolume, volumeToleranceInRefGeomUnits) Then
+                        If DoublesEquivalent(firstVolume, secondVolume, volumeToleranceInRefGeomUnits) Then
+                            spatialRelation = SpatialRelationship.Duplicate
+                        ElseIf DoublesEquivalent(differenceVolumeInRefGeomUnits, secondVolume, volumeToleranceInRefGeomUnits) Then
                             spatialRelation = SpatialRelationship.Inside
                         Else
                             spatialRelation = SpatialRelationship.Overlapping
                         End If
                     End If
                 Else
+                    isFirstItemLarger = False
                     ' The second operand is greater than the first one.
                     GeometryKernel.SetObjectTypeProperty(b3d, firstOperandProperty, secondOperandId, 1)
                     GeometryKernel.SetObjectTypeProperty(b3d, secondOperandProperty, firstOperandId, 1)
@@ -412,10 +415,8 @@ Partial Public NotInheritable Class ActorHelper
                     If (Not execHitTestForEachSide) Then
                         found = True
 
-                        ' Duplicate is tested before Inside and only in this branch. So it is
-                        ' reported only when firstVolume is not greater than secondVolume, and two
-                        ' nearly equal volumes with the first slightly larger come out as Inside
-                        ' or Overlapping.
+                        ' Duplicate is tested before Inside, in this branch as in the other one,
+                        ' so it does not depend on which item has the larger volume.
                         If DoublesEquivalent(firstVolume, secondVolume, volumeToleranceInRefGeomUnits) Then
                             spatialRelation = SpatialRelationship.Duplicate
                         ElseIf DoublesEquivalent(differenceVolumeInRefGeomUnits, firstVolume, volumeToleranceInRefGeomUnits) Then

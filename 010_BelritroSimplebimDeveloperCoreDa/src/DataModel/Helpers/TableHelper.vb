@@ -132,9 +132,9 @@ Namespace DataModel.Helpers
                 ' it keep their changes.
                 If (row.Table.Key <> m_parentTable.Key) Then Throw New ArgumentException("Not my row")
                 Dim isAllowed = True
-                ' An empty oldValue also fills every cell whose status is not Available with
-                ' newValue, so blank and missing cells are both replaced.
-                If String.IsNullOrEmpty(oldValue) AndAlso row.Cells(column.Key).Status <> CellStatus.Available Then
+                ' An empty oldValue also fills every cell whose status is not Available with a
+                ' non-empty newValue, so blank and missing cells are both replaced.
+                If String.IsNullOrEmpty(oldValue) AndAlso Not String.IsNullOrEmpty(newValue) AndAlso row.Cells(column.Key).Status <> CellStatus.Available Then
                     row.Cells.Add(column.Key, newValue)
                     count += 1
                     ' Keeps the match test below from counting the same row a second time.

@@ -143,7 +143,7 @@ Namespace DataModel
         ''' <returns>True is the row was removed; otherwise False.</returns>
         ''' <remarks></remarks>
         Public Function RemoveRow(ByVal item As Row) As Boolean
-            RemoveRowInternal(item)
+            Return RemoveRowInternal(item)
         End Function
 
         Public Function RemoveRows(ByVal items As IEnumerable(Of Row)) As RowReadOnlyCollection

@@ -458,15 +458,21 @@ Namespace DataModel
                     keptRowCount += 1
                     newStream.WriteInt32(keyValue)
                     newStream.Write(buffer, 0, valueByteCount)
-                    updateKeyRange(keyValue)
+                    If keptRowCount = 1 Then
+                        _firstRowKey = keyValue
+                        _lastRowKey = keyValue
+                    Else
+                        updateKeyRange(keyValue)
+                    End If
                 End If
 
             Next
 
             _stream = newStream
+            Dim removed As Boolean = keptRowCount < _rowCount
             _rowCount = keptRowCount
 
-            Return False
+            Return removed
 
         End Function
 

@@ -141,11 +141,11 @@ Partial Public NotInheritable Class Model
           Log.Warning(String.Format("", w_MetadataValue_))
           modelWarning = True
         End If
-        If Not Application.TryGetDoubleFromString(w_Parts_(1), vY) Then
+        If w_Parts_.Length < 2 OrElse Not Application.TryGetDoubleFromString(w_Parts_(1), vY) Then
           Log.Warning(String.Format("", w_MetadataValue_))
           modelWarning = True
         End If
-        If Not Application.TryGetDoubleFromString(w_Parts_(2), vZ) Then
+        If w_Parts_.Length < 3 OrElse Not Application.TryGetDoubleFromString(w_Parts_(2), vZ) Then
           Log.Warning(String.Format("", w_MetadataValue_))
           modelWarning = True
         End If

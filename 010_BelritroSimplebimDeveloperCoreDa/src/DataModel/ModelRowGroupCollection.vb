@@ -158,7 +158,7 @@ Public Class ModelRowGroupCollection
                     reader.TQZ8TEcGv()
             End Select
 
-            If parentGroupOrd <> -1 Then
+            If parentGroupOrd <> -1 AndAlso group IsNot Nothing Then
                 groupParentMap.Add(group, parentGroupOrd)
             End If
 
@@ -329,6 +329,9 @@ Public Class ModelRowGroupCollection
         End If
         If includeChildClassifications Then
             'Recurse Child classification
+            Dim combined As New RowGroupCollection
+            combined.Merge(groups)
+            groups = combined
             CollectChildClassificationGroups(item, groups)
         End If
         Return groups.AsReadOnly()

@@ -77,7 +77,7 @@ Namespace DataModel.ReferencedBy
     Public ReadOnly Property DebuggerDisplayValue As String
       Get
         Try
-          Return String.Format("{0}[{1}][{2}x{3}]", ParentColumnIndex, ParentRowIndex, Me.Count)
+          Return String.Format("{0}[{1}][{2}x]", ParentColumnIndex, ParentRowIndex, Me.Count)
         Catch ex As Exception
           Return ex.Message
         End Try

@@ -348,6 +348,9 @@ Namespace DataModel
 			' type and aggregation fit the value.
 			newb = New BooleanValue(value)
 			newCell = New Cell(newb, Me.Parent, column)
+			If Not String.IsNullOrEmpty(typeName) Then
+				newCell.TypeName = typeName
+			End If
 			Me.AddCellUnsafe(newCell)
 			Return newCell
 		End Function
@@ -433,6 +436,9 @@ Namespace DataModel
 
 			newb = New DoubleValue(value)
 			jc = New Cell(newb, Me.Parent, column)
+			If Not String.IsNullOrEmpty(typeName) Then
+				jc.TypeName = typeName
+			End If
 			Me.AddCellUnsafe(jc)
 			Return jc
 		End Function
@@ -527,6 +533,9 @@ Namespace DataModel
 
 			newb = New IntegerValue(value)
 			newCell = New Cell(newb, Me.Parent, column)
+			If Not String.IsNullOrEmpty(typeName) Then
+				newCell.TypeName = typeName
+			End If
 			Me.AddCellUnsafe(newCell)
 			Return newCell
 		End Function
@@ -611,6 +620,9 @@ Namespace DataModel
 
 			newb = New LogicalValue(value)
 			newCell = New Cell(newb, Me.Parent, column)
+			If Not String.IsNullOrEmpty(typeName) Then
+				newCell.TypeName = typeName
+			End If
 			Me.AddCellUnsafe(newCell)
 			Return newCell
 		End Function
@@ -863,6 +875,9 @@ Namespace DataModel
 			newCell = New Cell(Me.Parent, column)
 			bworking = Me._model.Cube.Storage.StringStore.GetValue(newCell, value)
 			newCell.SetValue(CType(bworking, CellValueBase))
+			If Not String.IsNullOrEmpty(typeName) Then
+				newCell.TypeName = typeName
+			End If
 			Me.AddCellUnsafe(newCell)
 			Return newCell
 		End Function

@@ -291,6 +291,7 @@ Partial Public MustInherit Class RowCellCollection
 
     cellValue = New BooleanValue(value)
     cell = New Cell(cellValue, Me.Parent, column)
+    If Not String.IsNullOrEmpty(typeName) Then cell.SetTypeName(typeName)
     Me.AppendCell(cell)
 
     Return cell
@@ -366,6 +367,7 @@ Partial Public MustInherit Class RowCellCollection
 
     cellValue = New DoubleValue(value)
     cell = New Cell(cellValue, Me.Parent, column)
+    If Not String.IsNullOrEmpty(typeName) Then cell.SetTypeName(typeName)
     Me.AppendCell(cell)
 
     Return cell
@@ -439,6 +441,7 @@ Partial Public MustInherit Class RowCellCollection
 
     cellValue = New IntegerValue(value)
     cell = New Cell(cellValue, Me.Parent, column)
+    If Not String.IsNullOrEmpty(typeName) Then cell.SetTypeName(typeName)
     Me.AppendCell(cell)
 
     Return cell
@@ -515,6 +518,7 @@ Partial Public MustInherit Class RowCellCollection
 
     cellValue = New LogicalValue(value)
     cell = New Cell(cellValue, Me.Parent, column)
+    If Not String.IsNullOrEmpty(typeName) Then cell.SetTypeName(typeName)
     Me.AppendCell(cell)
 
     Return cell
@@ -772,6 +776,7 @@ Partial Public MustInherit Class RowCellCollection
     cell = New Cell(Me.Parent, column)
     newValue = DirectCast(Me._model.Cube, Cube).GetCellBuilderProvider().GetCellValueBuilder().CreateStringValue(cell, value)
     cell.SetValue(CType(newValue, CellValueBase))
+    If Not String.IsNullOrEmpty(typeName) Then cell.SetTypeName(typeName)
     Me.AppendCell(cell)
 
     Return cell

@@ -84,7 +84,7 @@ Namespace DataModel
                 If item.Status = CellStatus.Available Then
                     Return Add(key, item.Value, item.TypeName)
                 Else
-                    Return Add(key, item.Status)
+                    Return Add(key, item.Status, item.TypeName)
                 End If
             End If
         End Function

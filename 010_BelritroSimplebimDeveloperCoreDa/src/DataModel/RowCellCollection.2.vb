@@ -152,7 +152,7 @@ Namespace DataModel
                     statusCell = cell
                 ' Every other status becomes a cell with no value.
                 Case Else
-                    cell = Add(key, item.Status)
+                    cell = Add(key, item.Status, item.TypeName)
                     statusCell = cell
             End Select
 

@@ -224,8 +224,11 @@ Namespace DataModel
                         DirectCast(oldCell.Value, CellValues.ReferenceValueList).Trim()
                     End If
                 Else
-                    ' With no old cell that has a value, the new list is released.
-                    DirectCast(newCell.Value, CellValues.ReferenceValueList).Release()
+                    ' With no old cell that has a value, every reference in the new list is registered.
+                    targetTable = Nothing
+                    For Each refVal As CellValues.ReferenceValue In DirectCast(newCell.Value, CellValues.ReferenceValueList)
+                        model.RegisterReference(refVal, keyTableTarget, keyColumnTarget, keyRowTarget, targetTable)
+                    Next
                 End If
             End If
 

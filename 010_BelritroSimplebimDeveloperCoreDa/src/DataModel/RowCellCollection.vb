@@ -81,7 +81,7 @@ Namespace DataModel
             End If
             ' For a single reference, the old link is removed before the new one is added, and
             ' both calls share removedReferences.
-            If TypeOf cell.Value Is ReferenceValue Then
+            If TypeOf cell.Value Is ReferenceValue OrElse (existingCell IsNot Nothing AndAlso existingCell.HasValue AndAlso TypeOf existingCell.Value Is ReferenceValue) Then
                 removedReferences = Nothing
                 If existingCell IsNot Nothing AndAlso existingCell.HasValue Then
                     Dim oldReference As ReferenceValue = DirectCast(existingCell.Value, ReferenceValue)
@@ -91,7 +91,7 @@ Namespace DataModel
                     Dim newReference As ReferenceValue = DirectCast(cell.Value, ReferenceValue)
                     Me._model.LinkReference(newReference, tableKey, columnKeyValue, rowKey, removedReferences)
                 End If
-            ElseIf TypeOf cell.Value Is ReferenceValueList Then
+            ElseIf TypeOf cell.Value Is ReferenceValueList OrElse (existingCell IsNot Nothing AndAlso existingCell.HasValue AndAlso TypeOf existingCell.Value Is ReferenceValueList) Then
                 ' With no old value every reference in the new list is attached, and with no new
                 ' value every old one is detached.
                 If existingCell Is Nothing OrElse Not existingCell.HasValue Then

@@ -422,8 +422,10 @@ Namespace DataModel
 				Return
 			End If
 
+			Dim owner As Model = _parent.Model
 			ReleaseManagedResources()
 			_disposed = True
+			RaiseEvent Disposed(owner, EventArgs.Empty)
 		End Sub
 
 		''' -------------------------------------------------------------------------------
@@ -440,8 +442,10 @@ Namespace DataModel
 			' Must run before ReleaseManagedResources, which sets _classification and _parent to
 			' Nothing. InternalDispose skips this step and leaves the parent collection unchanged.
 			_parent.Remove(_classification)
+			Dim owner As Model = _parent.Model
 			ReleaseManagedResources()
 			_disposed = True
+			RaiseEvent Disposed(owner, EventArgs.Empty)
 		End Sub
 
 		''' <summary>

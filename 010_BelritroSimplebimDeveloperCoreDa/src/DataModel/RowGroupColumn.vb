@@ -190,6 +190,7 @@ Public Class RowGroupColumn
             If _columns.Count = 0 Then
                 _columnType = ColumnType.Unknown
                 _aggregationType = AggregationType.Unknown
+                _unit = Nothing
             End If
 
             Return True

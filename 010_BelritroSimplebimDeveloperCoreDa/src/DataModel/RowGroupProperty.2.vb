@@ -160,7 +160,7 @@ Public Class RowGroupProperty
                 ElseIf Me.HasResolvedValue Then
                     result = String.Format("{0} ({1})", Me.Definition.Identity.Name, Me.ResolvedValue)
                 Else
-                    result = String.Format("{0} ({1})", Me.Definition.Identity.Name)
+                    result = String.Format("{0}", Me.Definition.Identity.Name)
                 End If
             Catch ex As Exception
                 result = ex.Message

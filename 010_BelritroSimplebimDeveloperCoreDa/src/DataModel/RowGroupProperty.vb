@@ -36,8 +36,8 @@ Namespace DataModel
 
         Public ReadOnly Property HasResolvedNonEmptyValue As Boolean
             Get
-                If HasNonEmptyValue Then
-                    Return True
+                If HasValue Then
+                    Return HasNonEmptyValue
                 ElseIf Definition.HasDefaultValue Then
                     Return True
                 End If

@@ -183,6 +183,10 @@ Namespace DataModel
             If Me._values.ContainsKey(newIdentity.Key) Then
                 Return False
             End If
+            ' A local definition cannot move onto an identity that already has one.
+            If Me._definitions.ContainsKey(oldIdentity.Key) AndAlso Me._definitions.ContainsKey(newIdentity.Key) Then
+                Return False
+            End If
 
             oldValue = Me._values(oldIdentity.Key)
 

@@ -218,8 +218,8 @@ Public Class RowGroupPropertyCollection
     Dim newValue As RowGroupProperty
     Dim definition As RowGroupPropertyDefinition
     
-    ' Returns False without changes if either identity is Nothing, the old key has no value, or
-    ' the new key already has one.
+    ' Returns False without changes if either identity is Nothing, the old key has no value, the
+    ' new key already has one, or both keys have a local definition.
     If oldIdentity Is Nothing Then
       Return False
     ElseIf newIdentity Is Nothing Then
@@ -227,6 +227,8 @@ Public Class RowGroupPropertyCollection
     ElseIf Not Me._propertyValues.ContainsKey(oldIdentity.Key) Then
       Return False
     ElseIf Me._propertyValues.ContainsKey(newIdentity.Key) Then
+      Return False
+    ElseIf Me._propertyDefinitions.ContainsKey(oldIdentity.Key) AndAlso Me._propertyDefinitions.ContainsKey(newIdentity.Key) Then
       Return False
     Else
       

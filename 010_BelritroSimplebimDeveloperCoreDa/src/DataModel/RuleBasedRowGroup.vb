@@ -21,12 +21,12 @@ Namespace DataModel
     ''' <summary>
     ''' Holds all distinct table keys used by the rule. It is used for identifying if an added row is relevant
     ''' </summary>
-    Private _allowedTableKeys As HashSet(Of Integer)
+    Private _allowedTableKeys As New HashSet(Of Integer)
 
     ''' <summary>
     ''' Holds all distinct column keys used by the rule. It is used for identifying if a cell change is relevant
     ''' </summary>
-    Private _usedColumnKeys As HashSet(Of Integer)
+    Private _usedColumnKeys As New HashSet(Of Integer)
 #End Region
 
 #Region "Virtual Overrides"
@@ -187,7 +187,7 @@ Namespace DataModel
 
     Friend Function CellChangeRelevant(ByVal e As CellValueChangeEventArgs) As Boolean
       ' Both relevance checks need the key sets built by the Rule setter. Until a rule is
-      ' assigned, they are Nothing.
+      ' assigned, they are empty.
       Return _usedColumnKeys.Contains(e.ColumnKey.Value)
     End Function
 

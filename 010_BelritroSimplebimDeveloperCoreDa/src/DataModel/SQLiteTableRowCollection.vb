@@ -94,6 +94,7 @@ Namespace DataModel
         Friend Sub AttachRow(ByVal item As Row)
             Me.CheckDisposed()
             Dim row As New SQLiteRow(CType(Me.GetOwnerTable(), SQLiteTable), item)
+            Me.GetOwnerTable().AddRow(row)
         End Sub
 #End Region
 

@@ -115,6 +115,9 @@ Namespace DataModel
             End If
 
             Dim reader As BinaryReader = Me.GetReaderAtCellInfoStart(columnKeyValue)
+            If reader Is Nothing Then
+                Return False
+            End If
             Dim cellDataOffset As Integer = reader.ReadInt32()
             ' Any nonzero entry returns True, including a negative entry that holds a status
             ' rather than an offset.

@@ -2,7 +2,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 Imports System.IO
 
 Namespace DataModel
-Public MustInherit Class StreamTable
+Partial Public MustInherit Class StreamTable
 	Inherits Table
 
 	Protected Sub New(ByVal identity As IdentityBase, ByVal parent As Model, ByVal keyValue As Integer, ByVal initialColumnCapacity As Integer)

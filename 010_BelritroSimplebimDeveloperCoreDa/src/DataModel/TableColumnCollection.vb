@@ -1140,8 +1140,9 @@ Public NotInheritable Class TableColumnCollection
         For Each convertedValue As KeyValuePair(Of CellData, RowCollection) In item.ConvertedValues
             ' Each converted cell value is written to every row of its RowCollection. The key used
             ' is the old column key, which the converted column shares.
+            If convertedValue.Value Is Nothing OrElse convertedValue.Value.Count = 0 Then Continue For
             For Each row As Row In convertedValue.Value
-                If convertedValue.Value Is Nothing OrElse convertedValue.Value.Count = 0 Then
+                If convertedValue.Key Is Nothing Then
                     row.Cells.Remove(item.Column.Key)
                 Else
                     row.Cells.Add(item.Column.Key, convertedValue.Key)

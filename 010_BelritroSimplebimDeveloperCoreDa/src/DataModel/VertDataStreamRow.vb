@@ -100,6 +100,7 @@ Namespace DataModel
         ''' <returns>A filled binary reader</returns>
         Protected Function GetReaderAtCellDataStart(ByVal columnKeyValue As Integer) As BinaryReader
             Dim cellInfoReader As BinaryReader = Me.GetReaderAtCellInfoStart(columnKeyValue)
+            If cellInfoReader Is Nothing Then Return Nothing
             ' The index entry holds the cell's field offset, measured from BlockStart rather than
             ' from the start of the stream.
             Dim valuePosition As Integer = Me.Reader.ReadInt32()
@@ -132,7 +133,9 @@ Namespace DataModel
             End If
 
             ' Any nonzero entry counts as data here, including a negative status entry.
-            Return (Me.GetReaderAtCellInfoStart(columnIndex).ReadInt32() <> 0)
+            Dim cellInfoReader As BinaryReader = Me.GetReaderAtCellInfoStart(columnIndex)
+            If cellInfoReader Is Nothing Then Return False
+            Return (cellInfoReader.ReadInt32() <> 0)
         End Function
 
         ''' <summary>

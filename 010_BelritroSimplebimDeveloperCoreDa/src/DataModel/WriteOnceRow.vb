@@ -362,8 +362,12 @@ Namespace DataModel
             ' Define needed variables
             Dim referencedTable As Table
             Dim writer As BinaryWriter
+            Dim endPosition As Long
 
             referencedTable = Nothing
+
+            ' Remember the end of the written data
+            endPosition = Me.WriteStream.BaseStream.Position
 
             ' Get the writer at the cell data
             writer = Me.GetCellDataWriter(columnKeyValue)
@@ -379,6 +383,7 @@ Namespace DataModel
             ' Write the reference
             writer.Write(value.GetTableId())
             writer.Write(value.GetRowId())
+            writer.BaseStream.Seek(endPosition, SeekOrigin.Begin)
 
             ' Add the reference to the model
             Me.Model.AddReference(value.GetTableId(), value.GetRowId(), Me.Table.GetTableId(), columnKeyValue, Me.GetRowId(), referencedTable)
@@ -400,8 +405,12 @@ Namespace DataModel
             Dim referencingRow As Integer
             Dim referencedTable As Table
             Dim writer As BinaryWriter
+            Dim endPosition As Long
 
             referencedTable = Nothing
+
+            ' Remember the end of the written data
+            endPosition = Me.WriteStream.BaseStream.Position
 
             ' Read the count of the written references
             reader = Me.GetReaderAtCellDataStart(columnKeyValue)
@@ -433,6 +442,8 @@ Namespace DataModel
                 Me.Model.AddReference(reference.GetTableId(), reference.GetRowId(), referencingTable, columnKeyValue, referencingRow, referencedTable)
 
             Next
+
+            writer.BaseStream.Seek(endPosition, SeekOrigin.Begin)
 
         End Sub
 

@@ -79,7 +79,9 @@ Namespace DataModel
             Dim rows As RowStorage.IRowStore = Me._rows
             Dim key As Integer = keyValue
             Dim rowValue As Row = foundRow
-            Return rows.TryGetValue(key, rowValue)
+            Dim found As Boolean = rows.TryGetValue(key, rowValue)
+            foundRow = DirectCast(rowValue, WriteOnceRow)
+            Return found
 
         End Function
 

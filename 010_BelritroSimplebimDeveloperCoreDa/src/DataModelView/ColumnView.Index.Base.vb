@@ -381,9 +381,9 @@ Namespace DataModelView
         Public ReadOnly Property FilteredInValueDistribution As ValueDistributionType
             Get
 
-                ' This only ensures loading and does not resolve filtered-in values before reading
-                ' the filtered-in status.
-                LoadIfNeeded()
+                ' Ensure the filtered-in values are resolved before reading the filtered-in
+                ' status.
+                ResolveFilteredInIfNeeded()
 
                 Select Case Me._filteredInStatus
 

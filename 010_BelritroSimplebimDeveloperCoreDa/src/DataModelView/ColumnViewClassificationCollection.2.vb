@@ -319,7 +319,7 @@ Namespace DataModelView
             End If
 
             ' Caches are marked only after a pair was actually removed.
-            m_oParent.ModelView.MarkTableCachesModified(classification.Key)
+            m_oParent.ModelView.MarkClassificationCachesModified(classification.Key)
 
             ' Drops the key once its last column is gone. This keeps the rule that no stored set
             ' is empty, which IsEmpty and _Save rely on.
@@ -472,7 +472,7 @@ Namespace DataModelView
                 End If
             Next
 
-            Return New ChainedReadOnlyCollection(Of ClassificationBase)(lst, lst.Count, lst.First)
+            Return New ChainedReadOnlyCollection(Of ClassificationBase)(lst, lst.Count, lst.FirstOrDefault)
         End Function
 
 #End Region

@@ -707,7 +707,7 @@ Namespace DataModelView
            As ValueDistributionType
             Get
 
-                Me.LoadIfNeeded()
+                Me.ResolveFilteredInIfNeeded()
 
                 ' NoRows and NoValues both map to NoValues, the same as for the InScope
                 ' distribution.

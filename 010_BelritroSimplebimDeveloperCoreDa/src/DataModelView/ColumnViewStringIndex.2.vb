@@ -494,7 +494,7 @@ Namespace DataModelView
             ' This must be worked out before the old value is removed, because the removal below
             ' takes the row out of the filtered-in sets. Computed afterwards, it would always be
             ' False.
-            filterscope = Me.FilteredInIndex.ContainsRow(e.RowKeyValue) OrElse Me.FilteredInEmptyRowKeys.Contains(e.RowKeyValue)
+            filterscope = Me.FilteredInIndex IsNot Nothing AndAlso (Me.FilteredInIndex.ContainsRow(e.RowKeyValue) OrElse Me.FilteredInEmptyRowKeys.Contains(e.RowKeyValue))
             wasAvailable = e.OldStatus = CellStatus.Available
             isAvailable = e.NewStatus = CellStatus.Available
 
@@ -525,8 +525,20 @@ Namespace DataModelView
 
         Friend Overrides Sub HandleRowViewRemoved(rowKeyValue As Integer)
             '' Remove the row from all indexes
+            Dim inScope As Boolean = Me.InScopeIndex.ContainsRow(rowKeyValue) OrElse Me.InScopeEmptyRowKeys.Contains(rowKeyValue)
+            Dim filteredIn As Boolean = Me.FilteredInIndex IsNot Nothing AndAlso (Me.FilteredInIndex.ContainsRow(rowKeyValue) OrElse Me.FilteredInEmptyRowKeys.Contains(rowKeyValue))
             Me.InScopeIndex.RemoveRow(rowKeyValue)
-            Me.FilteredInIndex.RemoveRow(rowKeyValue)
+            Me.InScopeEmptyRowKeys.Remove(rowKeyValue)
+            If inScope Then
+                Me.InScopeRowCount -= 1
+                Me.ResolveInScopeValues()
+            End If
+            If filteredIn Then
+                Me.FilteredInIndex.RemoveRow(rowKeyValue)
+                Me.FilteredInEmptyRowKeys.Remove(rowKeyValue)
+                Me.FilteredInRowCount -= 1
+                Me.ResolveStatusFilteredIn()
+            End If
         End Sub
 #End Region
 

@@ -370,6 +370,7 @@ Public NotInheritable Class ColumnViewStringIndex
         rowCollection = New RowViewCollection()
         If TypeOf item Is StringValue Then
             LoadIfNeeded()
+            ResolveFilteredInIfNeeded()
             Dim stringToFind As String = CType(item, StringValue).Value
             Dim tempString As String
             ' Every distinct stored spelling that equals the searched string ignoring case adds
@@ -584,9 +585,9 @@ Public NotInheritable Class ColumnViewStringIndex
 
         Dim statusBeforeUpdate As ValueStatus = InScopeStatus
 
-        oldStat = (e.OldStatus = CellStatus.Available)
+        oldStat = InScopeValueRowLookup.Contains(e.RowKey.Value)
 
-        Dim newStat As Boolean = (e.NewStatus = CellStatus.Available)
+        Dim newStat As Boolean = (e.NewStatus = CellStatus.Available) AndAlso Not String.IsNullOrEmpty(CType(e.NewValue, StringValue).Value)
 
         ' Remove the old value of the row.
         If oldStat Then

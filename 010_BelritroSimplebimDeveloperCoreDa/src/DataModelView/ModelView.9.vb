@@ -53,9 +53,11 @@ Namespace DataModelView
             CheckDisposed()
             _eventsSuspended = True
             If collectEvents Then 'události se budou zachytávat
-                ' A new batch replaces any changes still collected from an earlier suspension, so
-                ' they are never sent.
-                _modelViewChangeEvents = New ModelViewChangeEventArgs
+                ' A batch still being collected from an earlier suspension is kept, so its
+                ' changes are sent together with the new ones.
+                If Not _suspendedEventsCollected Then
+                    _modelViewChangeEvents = New ModelViewChangeEventArgs
+                End If
                 _suspendedEventsCollected = True
             End If
         End Sub

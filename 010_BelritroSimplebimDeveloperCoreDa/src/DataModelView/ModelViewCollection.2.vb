@@ -121,8 +121,12 @@ Namespace DataModelView
 
             ' Gives the loaded view the GUID stored in the file, so its identity survives a save
             ' and load. When the loader already produced this GUID, ChangeInstanceGuid returns
-            ' without doing anything.
-            Me.ChangeInstanceGuid(loadedModelView.InstanceGuid, instanceGuid)
+            ' without doing anything. A view not yet in the collection is given the GUID directly.
+            If Me.Contains(loadedModelView.InstanceGuid) Then
+                Me.ChangeInstanceGuid(loadedModelView.InstanceGuid, instanceGuid)
+            Else
+                loadedModelView.SetInstanceGuid(instanceGuid)
+            End If
 
             ' Connects the view only when the loader returned it without a model.
             If loadedModelView.Model Is Nothing Then

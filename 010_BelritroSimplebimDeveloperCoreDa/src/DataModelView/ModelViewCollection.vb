@@ -73,7 +73,7 @@ Namespace DataModelView
                 mList.Remove(Item)
                 Item.TransferObjectInstance(targetInstanceGuid)
                 mList.Add(Item)
-            Else
+            ElseIf Item IsNot Nothing Then
                 Item.TransferObjectInstance(targetInstanceGuid)
             End If
         End Sub
@@ -149,7 +149,9 @@ Namespace DataModelView
         ''' </summary>
         Public Function Remove(ByVal item As ModelView) As Boolean
             ' This only disposes the view. mList is not changed by this method.
+            Dim WasListed As Boolean = Me.mList.Contains(item)
             item.Dispose()
+            Return WasListed
         End Function
 
         ''' <summary>

@@ -139,7 +139,7 @@ Namespace DataModelView
 				' Table throws once the view is disposed. The catch keeps the debugger display
 				' from failing.
 				Try
-					Return String.Format("RowKey = {0}, Name = {1}", Me.Table.Name, Me.KeyValue)
+					Return String.Format("RowKey = {0}, Name = {1}", Me.KeyValue, Me.Table.Name)
 				Catch ex As Exception
 					Return $"#Error {ex.Message}"
 				End Try

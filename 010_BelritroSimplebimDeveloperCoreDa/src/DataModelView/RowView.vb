@@ -24,9 +24,9 @@ Namespace DataModelView
             Me._tableView = parentTableView
             Me._rowKeyValue = modelRow.KeyValue
             Me._tableKeyValue = parentTableView.KeyValue
-            ' 3D appearance starts enabled. 2D stays at the Boolean default of False, so a 2D row
-            ' override is skipped in resolution until Appearance2DEnabled is set.
+            ' 3D and 2D appearance both start enabled.
             Me._appearance3DEnabled = True
+            Me._appearance2DEnabled = True
         End Sub
 
 #End Region 'Constructors

@@ -322,11 +322,19 @@ Namespace DataModelView
         End Function
 
         Friend Sub RemoveRowAllClassifications(ByVal rowView As RowView)
-            ' Only the sets change, not the dictionary, so enumerating it here is allowed;
-            ' removing a key inside this loop would throw InvalidOperationException. Unlike
-            ' removeClassificationFromRow, no ModelView count is updated here.
+            ' Only the sets change inside the loop, so enumerating the dictionary is allowed;
+            ' removing a key inside this loop would throw InvalidOperationException, so emptied
+            ' sets are dropped afterwards. As in removeClassificationFromRow, each removed pair
+            ' updates the ModelView count.
+            Dim tEmptiedKeys As New List(Of Integer)
             For Each tHashItemItem As KeyValuePair(Of Integer, HashSet(Of Integer)) In pClassificationDictionary
-                tHashItemItem.Value.Remove(rowView.KeyValue)
+                If tHashItemItem.Value.Remove(rowView.KeyValue) Then
+                    pTable.ModelView.DecreaseClassificationCounter(tHashItemItem.Key)
+                    If tHashItemItem.Value.Count = 0 Then tEmptiedKeys.Add(tHashItemItem.Key)
+                End If
+            Next
+            For Each tEmptiedKey As Integer In tEmptiedKeys
+                pClassificationDictionary.Remove(tEmptiedKey)
             Next
         End Sub
 

@@ -291,8 +291,15 @@ Namespace DataModelView
 
             ' The row's key is taken out of every classification's set. HashSet.Remove ignores
             ' sets that do not hold it.
+            Dim emptiedKeys As List(Of Integer) = New List(Of Integer)()
             For Each pair As KeyValuePair(Of Integer, HashSet(Of Integer)) In _classificationData
-                pair.Value.Remove(row.KeyValue)
+                If pair.Value.Remove(row.KeyValue) Then
+                    _table.ModelView.HandleRemovalFromRowClassificationDictionary(pair.Key)
+                    If (pair.Value.Count = 0) Then emptiedKeys.Add(pair.Key)
+                End If
+            Next
+            For Each emptiedKey As Integer In emptiedKeys
+                _classificationData.Remove(emptiedKey)
             Next
 
         End Sub

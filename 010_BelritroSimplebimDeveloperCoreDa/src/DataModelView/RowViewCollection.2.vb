@@ -43,9 +43,11 @@ Public Class RowViewCollection
     End Function
 
     Public Function Add(ByVal items As IEnumerable(Of RowView)) As Boolean
+        Dim added As Boolean = False
         For Each item As RowView In items
-            Me.Add(item)
+            If Me.Add(item) Then added = True
         Next
+        Return added
     End Function
 
     Public Function Remove(ByVal item As RowView) As Boolean
@@ -267,6 +269,9 @@ Public Class RowViewCollection
         ' Only keys are compared, not the RowView values. Because keys are unique, equal counts
         ' plus every key being found proves the two key sets match. For example, {1,2} and {1,3}
         ' have equal counts, but key 2 is missing, so the result is False.
+        If other Is Nothing Then
+            Return False
+        End If
         If other.Count <> Me.Count Then
             Return False
         Else

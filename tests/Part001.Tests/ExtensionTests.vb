@@ -61,6 +61,24 @@ Public Class ExtensionTests
     End Sub
 
     <Fact>
+    Public Sub ExportWithoutLocationValuesKeepsHeaderAndFoldsOnlyAttributeRows()
+        Dim engine = NewEngine("Host")
+        Dim attributes As New dsEntityAttributes
+        attributes.Attribute.AddAttributeRow("VOLUME", attributes.ObjectType.AddObjectTypeRow("WALL"), True, "Volume")
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+
+        ' No wall has a ROOM value, so the header gets no location column.
+        Assert.True(New ExcelExporter(engine).Export(file, "ROOM", attributes, False, True, True, Aspose.Cells.FileFormatType.Excel97To2003))
+
+        Using wb = WorkbookFactory.Create(file)
+            Dim ws = wb.GetSheet("Quantities")
+            Assert.Equal({"Name", "Type", "Property", "Unit", "Total", "<none>"}, Enumerable.Range(0, 6).Select(Function(c) If(ws.GetRow(1).GetCell(c)?.StringCellValue, "")))
+            ' The group row stays visible; its attribute row is folded under it.
+            Assert.Equal({0, 1}, {CInt(ws.GetRow(2).OutlineLevel), CInt(ws.GetRow(3).OutlineLevel)})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NwsExporterWritesSearchSetsByTypeGroupAndLocation()
         Dim engine = NewEngine("Revit 2020")
         Dim model = engine.DesignModel

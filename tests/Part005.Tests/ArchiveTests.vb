@@ -66,4 +66,18 @@ Public Class ArchiveTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub InvalidArchiveIsRefusedAndItsFileReleased()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sba")
+        IO.File.WriteAllText(file, "not a zip file")
+        Dim archive As Archive = Nothing
+        Dim message As String = Nothing
+
+        Assert.False(Archive.TryCreate(file, False, Nothing, message, archive))
+
+        Using exclusive As New FileStream(file, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
 End Class

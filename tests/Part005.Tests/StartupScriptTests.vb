@@ -62,4 +62,19 @@ Public Class StartupScriptTests
         Assert.False(Settings.TryGetNextStartupScriptItem(item))
     End Sub
 
+    <Fact>
+    Public Sub ModelFileWithoutExtensionGivesAnEmptyExtAndTheScriptIsParsed()
+        Dim script As String = NewScript("import: {FILE}", "export: {DIR}/{NAME}.{EXT}")
+        Dim model As String = Path.Combine(Path.GetDirectoryName(script), "tower")
+        File.WriteAllText(model, "")
+        Settings.ParseStartupScriptFile(script, model)
+
+        Dim item As ModuleConfigurationItem = Nothing
+        Assert.Equal(2, Settings.StartupScript.Count)
+        Assert.True(Settings.TryGetNextStartupScriptItem(False, item))
+        Settings.FileImportDone()
+        Assert.True(Settings.TryGetNextStartupScriptItem(False, item))
+        Assert.Equal(Tuple.Create("export", model & "."), Tuple.Create(item.Key, item.Value))
+    End Sub
+
 End Class

@@ -46,4 +46,18 @@ Public Class TemplateCatalogueTests
         Assert.Equal("AB", configuration("Reference").Value)
     End Sub
 
+    ' Two templates that depend on each other: the stack holds each once, the one depended on first.
+    <Fact>
+    Public Sub TemplatesThatDependOnEachOtherAreStackedOnce()
+        Dim folder As String = TemplateApplyTests.NewFolder()
+        Dim first As String = TemplateApplyTests.WriteExcelTemplate(folder, "first",
+            {"Depends on templates"}, {Nothing, "Template"}, {Nothing, "second"})
+        Dim second As String = TemplateApplyTests.WriteExcelTemplate(folder, "second",
+            {"Depends on templates"}, {Nothing, "Template"}, {Nothing, "first"})
+        TemplateEngine.ClearTemplates()
+        TemplateEngine.AddTemplateFilesFromFolder(folder)
+
+        Assert.Equal({second, first}, TemplateEngine.ResolveTemplateStackFromExcelFile(first))
+    End Sub
+
 End Class

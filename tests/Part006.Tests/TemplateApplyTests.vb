@@ -165,4 +165,23 @@ Public Class TemplateApplyTests
         Assert.Contains(TemplateEventsBroker.CurrentEvents, Function(e) e.Message.Contains("unknown Property Type Colour"))
     End Sub
 
+    ' A file of no template type applies nothing, yet its run is ended like any other: the events of
+    ' the run before it are replaced.
+    <Fact>
+    Public Sub FileOfUnknownTypeEndsItsRun()
+        Dim wb As New Workbook()
+        Dim model As Worksheet = wb.Worksheets.Add("Model")
+        SetRow(model, 1, "Add property to object")
+        SetRow(model, 2, Nothing, "Object", "Property", "Type")
+        SetRow(model, 3, Nothing, "IfcWall", "Name", "Colour")
+        Dim folder As String = NewFolder()
+        wb.Save(Path.Combine(folder, "bad.xlsx"))
+        File.WriteAllText(Path.Combine(folder, "notes.txt"), "not a template")
+        TemplateEngine.ApplyTemplateFromFile(NewWallsView(), Path.Combine(folder, "bad.xlsx"))
+
+        Assert.False(TemplateEngine.ApplyTemplateFromFile(NewWallsView(), Path.Combine(folder, "notes.txt")))
+
+        Assert.DoesNotContain(TemplateEventsBroker.CurrentEvents, Function(e) e.Message.Contains("unknown Property Type Colour"))
+    End Sub
+
 End Class

@@ -743,6 +743,11 @@ Public NotInheritable Class Application
     Private Shared m_reportLevel As Integer
 
     ''' <summary>
+    ''' Names of the open report groups, innermost on top.
+    ''' </summary>
+    Private Shared m_reportGroupNames As New Stack(Of String)
+
+    ''' <summary>
     ''' Private indent unit for one report level.
     ''' </summary>
     Private Shared m_reportIndent As String = "  "
@@ -842,6 +847,7 @@ Public NotInheritable Class Application
         ' outer indent. An empty name prints nothing but still opens a level.
         RaiseEvent EventLogItemAdded(New EventLogItemEventArgs(EventLogItemType.GroupStart, ReportLevel, name))
 
+        m_reportGroupNames.Push(name)
         m_reportLevel += 1
 
         RefreshIndent()
@@ -852,14 +858,17 @@ Public NotInheritable Class Application
     ''' </summary>
     Public Shared Sub EndReportGroup()
         ' The level never drops below zero, so extra calls are harmless. The event carries the
-        ' level after the decrement.
+        ' level after the decrement and the name of the group it closes.
+        Dim groupName As String = String.Empty
+
         If ReportLevel > 0 Then
             m_reportLevel -= 1
+            If m_reportGroupNames.Count > 0 Then groupName = m_reportGroupNames.Pop()
         End If
 
         RefreshIndent()
 
-        RaiseEvent EventLogItemAdded(New EventLogItemEventArgs(EventLogItemType.GroupEnd, ReportLevel, Name))
+        RaiseEvent EventLogItemAdded(New EventLogItemEventArgs(EventLogItemType.GroupEnd, ReportLevel, groupName))
     End Sub
 
     ''' <summary>

@@ -140,7 +140,7 @@ Public Class ModuleConfiguration
                 result = New ModuleConfigurationItem(item)
             ElseIf item.StartsWith(":") Then
                 result = New ModuleConfigurationItem(item)
-            ElseIf item.EndsWith(":") Then
+            ElseIf item.EndsWith(":") AndAlso Not item.TrimEnd(":"c).Contains(":") Then
                 result = New ModuleConfigurationItem(item.TrimEnd(":"c))
             ElseIf item.Contains(":") Then
                 ' The split is at the first ":", so "a: b:c" gives key "a" and value "b:c".

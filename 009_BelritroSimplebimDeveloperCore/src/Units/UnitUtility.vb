@@ -743,9 +743,9 @@ Public NotInheritable Class UnitUtility
                 Dim fractionValue As New FractionDualValue(value, dualRound.DenominatorMajor, dualRound.DenominatorMinor)
                 Dim secondaryValue As FractionValue = fractionValue.SecondaryValue
 
-                ' When the secondary whole is zero, only the major part is printed, for example
+                ' When the secondary part is zero, only the major part is printed, for example
                 ' 5'.
-                If secondaryValue.Whole = 0 Then
+                If secondaryValue.Whole = 0 AndAlso secondaryValue.Numerator = 0 Then
                     result = String.Format("{0}{1}", fractionValue.Whole, dualRound.SignMajor)
 
                 ElseIf secondaryValue.Numerator = 0 Then

@@ -27,6 +27,19 @@ Public Class ApplicationTests
         Assert.True(steps(1).Time > TimeSpan.Zero)
     End Sub
 
+    ' A run of a single step ends with Done alone: that step still gets its time.
+    <Fact>
+    Public Sub TheOnlyStepGetsItsTimeAtDone()
+        Dim progress As ProgressManager = Application.Progress
+        Dim steps As New ProgressStepCollection From {New ProgressStep("read")}
+
+        progress.Start("Import", 1, steps)
+        Thread.Sleep(30)
+        progress.Done()
+
+        Assert.True(steps(0).Time > TimeSpan.Zero)
+    End Sub
+
     <Fact>
     Public Sub ReportsRaiseEventLogItemsWithTheirGroupLevel()
         Dim items As New List(Of EventLogItemEventArgs)
@@ -65,6 +78,20 @@ Public Class ApplicationTests
         Assert.False(Application.IsReportingToFile)
         Assert.Equal({"+ Import", "  No walls"}, lines.Skip(1).Take(2))
         Assert.DoesNotContain("Not in the file", lines)
+    End Sub
+
+    ' Reporting into a second file releases the first one, which can then be opened alone.
+    <Fact>
+    Public Sub ANewLogFileReleasesThePreviousOne()
+        Dim firstFile As String = Path.GetTempFileName()
+        Application.ReportToFile(firstFile)
+        Application.ReportToFile(Path.GetTempFileName())
+        Try
+            Using New FileStream(firstFile, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            End Using
+        Finally
+            Application.ReportToFile("")
+        End Try
     End Sub
 
 End Class

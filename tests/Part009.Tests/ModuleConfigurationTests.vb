@@ -38,4 +38,17 @@ Public Class ModuleConfigurationTests
         Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), colour.ToArgb())
     End Sub
 
+    ' The read-only copy a module hands out (020's BeforeOpeningWorkspaceEventArgs) shows the
+    ' items, and the configuration it was made from keeps them.
+    <Fact>
+    Public Sub AsReadOnlyShowsTheItemsAndKeepsTheConfiguration()
+        Dim config As New ModuleConfiguration()
+        config.Add("FILE", "a.ifc")
+
+        Dim readOnlyConfig As ReadOnlyModuleConfiguration = config.AsReadOnly()
+
+        Assert.True(readOnlyConfig.Contains("FILE", "a.ifc"))
+        Assert.True(config.Contains("FILE", "a.ifc"))
+    End Sub
+
 End Class

@@ -91,4 +91,20 @@ Public Class SettingsTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' A node stored inline whose child links to a file in a subfolder ("Parts/Outer"): the child
+    ' is written into that subfolder and reads back from it.
+    <Fact>
+    Public Sub LinkedChildOfAnInlineNodeReadsBackFromItsSubfolder()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim settings As New StandaloneSettings("Export", "Modules\Ifc")
+        settings.SetOrAddValue("Walls\Outer", "Thickness", 300)
+        settings.GetOrAddNode("Walls\Outer").Location = "Parts/Outer"
+        XmlFileSerializer.Write(settings, folder, "settings", "xml")
+
+        Dim read As StandaloneSettings = XmlFileSerializer.ReadStandalone(Path.Combine(folder, "settings.xml"))
+
+        Directory.Delete(folder, True)
+        Assert.Equal(300, read.GetIntegerValue("Walls\Outer", "Thickness", 0).Value)
+    End Sub
+
 End Class

@@ -18,6 +18,8 @@ Public Class UnitTests
         ' 5.28125 ft is 5 ft 3 3/8 in: feet print as feet, whole inches and a fraction of an inch.
         Assert.Equal("5' 3 3/8""", units.MeasureValueString(5.28125, New LengthUnit(DimensionalUnitName.Foot)))
         Assert.Equal("0 3/8""", units.MeasureValueString(0.375, New LengthUnit(DimensionalUnitName.Inch)))
+        ' Five feet and half an inch keeps the half inch.
+        Assert.Equal("5' 0 1/2""", units.MeasureValueString(5 + 0.5 / 12, New LengthUnit(DimensionalUnitName.Foot)))
     End Sub
 
     ' The conversions the importers, templates and layers ask for: temperature scales by their

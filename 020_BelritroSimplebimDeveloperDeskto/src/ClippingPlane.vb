@@ -30,7 +30,7 @@ Public Class ClippingPlane
     ''' Change both together.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
-        Return ID.GetHashCode() Xor Location.GetHashCode() Xor Direction.GetHashCode()
+        Return If(ID, String.Empty).GetHashCode() Xor Location.GetHashCode() Xor Direction.GetHashCode()
     End Function
 
     Public Shared Operator =(left As ClippingPlane, right As ClippingPlane) As Boolean

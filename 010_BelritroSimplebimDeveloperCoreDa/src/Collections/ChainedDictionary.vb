@@ -249,8 +249,9 @@ Namespace Collections
         End Sub
 
         Public Function Remove(ByVal item As KeyValuePair(Of TKey, TValue)) As Boolean Implements System.Collections.Generic.ICollection(Of KeyValuePair(Of TKey, TValue)).Remove
-            ' Matches by key only; the value in the pair is not compared.
-            Return Me.Remove(item.Key)
+            ' Matches key and value together, as Contains does.
+            If Me.Contains(item) = True Then Return Me.Remove(item.Key)
+            Return False
         End Function
 
         Public Sub CopyTo(ByVal array() As KeyValuePair(Of TKey, TValue), ByVal arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of KeyValuePair(Of TKey, TValue)).CopyTo
@@ -269,7 +270,7 @@ Namespace Collections
         End Sub
 
         Public Function Contains(ByVal item As KeyValuePair(Of TKey, TValue)) As Boolean Implements System.Collections.Generic.ICollection(Of KeyValuePair(Of TKey, TValue)).Contains
-            ' Matches key and value together, unlike Remove of a pair.
+            ' Matches key and value together, as Remove of a pair does.
             If CType(BucketLength, ICollection(Of KeyValuePair(Of TKey, TValue))).Contains(item) = True Then
                 Return True
             Else

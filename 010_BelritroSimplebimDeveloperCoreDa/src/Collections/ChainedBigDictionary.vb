@@ -51,9 +51,8 @@ Namespace Collections
         Public Function Contains(ByVal item As KeyValuePair(Of TKey, TValue)) _
             As Boolean Implements ICollection(Of KeyValuePair(Of TKey, TValue)).Contains
 
-            ' Only the key is compared. A pair whose value differs from the stored one still
-            ' counts as contained.
-            Return Me.ContainsKey(item.Key)
+            ' Key and value are compared, by the bucket holding the key.
+            Return Me.GetBucket(item.Key).Contains(item)
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -93,8 +92,9 @@ Namespace Collections
         Public Function Remove(ByVal item As KeyValuePair(Of TKey, TValue)) _
             As Boolean Implements ICollection(Of KeyValuePair(Of TKey, TValue)).Remove
 
-            ' Removes by key, whatever the pair's value is.
-            Return Me.Remove(item.Key)
+            ' Removes only a stored pair whose key and value both match.
+            If (Me.Contains(item)) Then Return Me.Remove(item.Key)
+            Return False
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>

@@ -18,7 +18,7 @@ Public Class AddActorsToModelRow : Inherits ModelDataCommandBase
     ''' Not ReadOnly, because Execute replaces it with the row returned by cmd.GetRow.
     ''' </summary>
     Private mRow As Row
-    Private ReadOnly mTable As Table
+    Private mTable As Table
 
     Private ReadOnly mActorKeys As List(Of Actor3DKey)
 
@@ -70,6 +70,10 @@ Public Class AddActorsToModelRow : Inherits ModelDataCommandBase
             Return mTable
         End Get
     End Property
+
+    Friend Sub SetTable(ByVal value As Table)
+        mTable = value
+    End Sub
 
     Public ReadOnly Property ActorKeys() As ReadOnlyCollection(Of Actor3DKey)
         Get

@@ -24,6 +24,10 @@ Namespace Commands
 
     Friend ReadOnly Property ColumnItemKeyValue As Integer
 
+    Friend Sub SetTable(value As Table)
+      _Table = value
+    End Sub
+
 #End Region
 
     ''' <summary>

@@ -739,7 +739,7 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is AddActorsToModelRow Then
                 With DirectCast(command, AddActorsToModelRow)
-                    ResolveTable(.Table, model)
+                    .SetTable(ResolveTable(.Table, model))
                     commandDone = .Execute(_rowTracker)
                 End With
             ElseIf TypeOf command Is RemoveActorsFromModelRow Then
@@ -749,7 +749,7 @@ Namespace Commands
                 End With
             ElseIf TypeOf command Is AddRowToModelTable Then
                 With DirectCast(command, AddRowToModelTable)
-                    ResolveTable(.Table, model)
+                    .SetTable(ResolveTable(.Table, model))
                     commandDone = .Execute(_rowTracker)
                 End With
             ElseIf TypeOf command Is RemoveRowFromModelTable Then

@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class MeshWriter
         ExtractTriangleBlock(count, triangleCount, skippedCount, coordinates, indices, faceIndices)
     End Sub
 
-    Friend Sub ExtractVertexDataWithCounts(ByRef count As Integer, ByRef skippedCount As Integer, ByVal positions As Double(), ByVal normals As Double(), ByVal indices As Integer(), ByVal faceIndices As Integer())
+    Friend Sub ExtractVertexDataWithCounts(ByRef count As Integer, ByRef skippedCount As Integer, ByRef positions As Double(), ByRef normals As Double(), ByVal indices As Integer(), ByVal faceIndices As Integer())
         ReadMeshWithNormals(count, positions, normals, indices, faceIndices)
         skippedCount = GetSkippedCount()
     End Sub

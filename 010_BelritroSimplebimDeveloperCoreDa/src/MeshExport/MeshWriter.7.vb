@@ -66,7 +66,7 @@ Namespace Global.MeshExport
         ''' The skipped entries go into Nindices starting at 0, separate from Indices. Their new
         ''' vertices are numbered after the triangle vertices, in one shared dictionary.
         ''' </summary>
-        Private Sub ReadMeshWithNormals(ByRef VCount As Integer, ByVal Vertices As Double(), ByVal Normals As Double(), ByVal Indices As Integer(), ByVal Nindices As Integer())
+        Private Sub ReadMeshWithNormals(ByRef VCount As Integer, ByRef Vertices As Double(), ByRef Normals As Double(), ByVal Indices As Integer(), ByVal Nindices As Integer())
             Dim Vertex As Vertex3DWithNormal
             Dim VertexDifferentiator As Integer
             Dim Ends As Integer

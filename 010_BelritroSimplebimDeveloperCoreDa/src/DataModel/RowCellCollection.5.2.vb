@@ -133,6 +133,7 @@ Partial Public MustInherit Class RowCellCollection
         Dim dateValue As DateValue
         Dim dateTimeValue As DateTimeValue
         Dim timeOfDayValue As TimeOfDayValue
+        Dim timeOfDayList As TimeOfDayValueList
         Dim referenceSet As Integer
         Dim referenceId As Integer
         Dim bytes As ContiguousByteArray
@@ -295,6 +296,18 @@ Partial Public MustInherit Class RowCellCollection
                 timeText = reader.ReadString()
                 timeOfDayValue = New TimeOfDayValue(New TimeOfDay(timeData.Hour, timeData.Minute, timeData.Second, timeData.Millisecond.ToString("000"), timeText))
                 cell = AddUnsafe(column, timeOfDayValue, typeName)
+
+            Case StreamFieldTypeCode.TimeOfDayList
+
+                ' read the values of the list, each as a single TimeOfDay above
+                count = reader.ReadInt32()
+                timeOfDayList = New TimeOfDayValueList(Nothing)
+                For index = 1 To count
+                    timeData = New Date(reader.ReadInt64())
+                    timeText = reader.ReadString()
+                    timeOfDayList.AddItem(New TimeOfDayValue(New TimeOfDay(timeData.Hour, timeData.Minute, timeData.Second, timeData.Millisecond.ToString("000"), timeText)))
+                Next
+                cell = AddUnsafe(column, timeOfDayList, typeName)
 
             ' An unknown code reads nothing past the type byte and adds no cell.
             Case Else

@@ -33,4 +33,20 @@ Public Class CommandEngineTests
         Assert.Equal("B", row.Cells("Name").Value.ToString())
     End Sub
 
+    ' Replacing a whole cell text with no text, trimming the result, clears the cell.
+    <Fact>
+    Public Sub ReplaceEverythingWithNoTextAndTrimClearsTheCell()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim table As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim name = cube.Identities.Add("Name", "Name")
+        Dim column As ColumnBase = table.Columns.Add(name, ColumnType.String, AggregationType.Single)
+        Dim row As Row = table.Rows.Add()
+        row.Cells.Add(column.Key, "A")
+
+        CommandEngine.Create().DoModelCommandWithUndo(model, New ReplaceCellValuesString(table, name, Query.StringOperator.Equal, False, "A",
+                                                                                        ReplaceCellValueStringOperator.Everything, Nothing, True))
+        Assert.False(row.Cells("Name").HasValue)
+    End Sub
+
 End Class

@@ -3,6 +3,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Commands
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports Xunit
 
 Public Class CommandEngineTests
@@ -47,6 +48,36 @@ Public Class CommandEngineTests
         CommandEngine.Create().DoModelCommandWithUndo(model, New ReplaceCellValuesString(table, name, Query.StringOperator.Equal, False, "A",
                                                                                         ReplaceCellValueStringOperator.Everything, Nothing, True))
         Assert.False(row.Cells("Name").HasValue)
+    End Sub
+
+    Private NotInheritable Class PlainView
+        Inherits ModelView
+        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
+            Get
+                Return Nothing
+            End Get
+        End Property
+    End Class
+
+    ' Undoing the filtering in of two groups, one of them filtered in already, leaves that one
+    ' filtered in.
+    <Fact>
+    Public Sub UndoingFilterInKeepsGroupsFilteredInBefore()
+        Dim model As Model = New Cube().Models.Add()
+        Dim view As New PlainView()
+        model.ModelViews.Add(view, Guid.NewGuid())
+        Dim before As RowViewGroup = view.InScopeGroups.Add(model.Groups.Add("G1", RowGroupType.Manual))
+        Dim added As RowViewGroup = view.InScopeGroups.Add(model.Groups.Add("G2", RowGroupType.Manual))
+        view.FilteredInGroups.Add(before)
+        Dim engine As CommandEngine = CommandEngine.Create()
+        Dim undo As CommandBase = Nothing
+        AddHandler engine.UndoableCommandDone, Sub(sender, e) undo = e.UndoCommand
+
+        engine.DoModelViewCommandWithUndo(view, New AddFilteredInRowViewGroups({before, added}, view))
+        Assert.True(added.IsFilteredIn)
+        engine.UndoModelViewCommand(view, CType(undo, ModelViewCommandBase))
+        Assert.True(before.IsFilteredIn)
+        Assert.False(added.IsFilteredIn)
     End Sub
 
 End Class

@@ -13,7 +13,7 @@ Public Class CellValueChangeEventArgs
 
     ''' <summary>
     ''' Either cell may be Nothing, but not both, since oldCell's Column is read when newCell is
-    ''' Nothing. Without a new cell the table, row and column keys stay zero.
+    ''' Nothing. Without a new cell the table, row and column keys come from the old cell.
     ''' </summary>
     Friend Sub New(ByVal oldCell As Cell, ByVal newCell As Cell)
 
@@ -41,6 +41,11 @@ Public Class CellValueChangeEventArgs
             Me.myAggregationType = newCell.Column.AggregationType
 
         Else
+
+            ' Table, Row and Column Key
+            Me.myTableKey = oldCell.Row.TableKeyValue
+            Me.myRowKey = oldCell.Row.KeyValue
+            Me.myColumnKey = oldCell.Column.KeyValue
 
             ' New Status
             Me.myNewStatus = CellStatus.Unavailable

@@ -1148,15 +1148,14 @@ Namespace DataModel.CellValues
             ' prejdi vsetky objekty ktore sa nachadzaju v prichadzajucom liste
             For Each newItemf In newItems
 
-                ' Nothing entries are skipped because Add throws on Nothing.
-                If (newItemf Is Nothing) Then
+                ' Nothing entries are skipped because Add throws on Nothing, and values already
+                ' held are skipped so that kept values are not stored twice.
+                If (newItemf Is Nothing) OrElse Contains(newItemf) Then
 
                     Continue For
 
                 End If
 
-                ' On a unique list Add ignores values already held, so only the missing ones get
-                ' stored.
                 Me.Add(newItemf)
 
             Next
@@ -1307,14 +1306,18 @@ Namespace DataModel.CellValues
         Public Overrides Function GetHashCode() As Integer
 
             ' An empty list hashes to 0. Otherwise the hash is the count xor the hashes of the
-            ' first and last item.
+            ' distinct items, so order and repeats do not change it, as in Equals.
             If (Me.Count = 0) Then
 
                 Return 0
 
             End If
 
-            Return Me.Count Xor Me.First.GetHashCode() Xor Me.Last().GetHashCode()
+            Dim hash As Integer = Me.Count
+            For Each refValue As ReferenceValue In Me.Distinct()
+                hash = hash Xor refValue.GetHashCode()
+            Next
+            Return hash
 
         End Function
 

@@ -22,6 +22,7 @@ Public Class ColumnCellCollection
     Public ReadOnly Property Count As Integer
         Get
             ' There is one cell per table row, so this is the table's row count.
+            Me.EnsureNotDisposed()
             Return Me.myParent.Table.Rows.Count
         End Get
     End Property
@@ -49,7 +50,7 @@ Public Class ColumnCellCollection
     End Property
 
     ''' <summary>
-    ''' Drops the parent reference. Enumerating afterwards throws ObjectDisposedException.
+    ''' Drops the parent reference. Enumerating or reading Count afterwards throws ObjectDisposedException.
     ''' </summary>
     Friend Sub Dispose()
         Me.myParent = Nothing

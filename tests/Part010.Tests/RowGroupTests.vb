@@ -1,5 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
+Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Xunit
 
 Public Class RowGroupTests
@@ -20,6 +22,62 @@ Public Class RowGroupTests
         Assert.True(group.AddRow(spaces.Rows.Add()))
         Assert.False(group.AddRow(walls.Rows.Add()))
         Assert.Equal(1, group.Rows.Count)
+    End Sub
+
+    ' An actor taken off a row's reference geometry no longer lists that row among the rows
+    ' referencing it (Model.GetRowsReferencingActor).
+    <Fact>
+    Public Sub ActorRemovedFromRowNoLongerListsTheRow()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim row As Row = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall")).Rows.Add()
+        Dim actor As New ActorKey(7)
+
+        Assert.True(row.ReferenceGeometry.AddActor(actor))
+        Assert.Equal(1, model.GetRowsReferencingActor(actor).Count)
+        Assert.True(row.ReferenceGeometry.RemoveActor(actor))
+
+        Assert.Equal(0, model.GetRowsReferencingActor(actor).Count)
+    End Sub
+
+End Class
+
+Public Class CellValueTests
+
+    ' Intersecting a reference list that allows repeats keeps each common reference once, and
+    ' lists that Equals calls equal (same references, other order) hash alike.
+    <Fact>
+    Public Sub ReferenceListIntersectAndHashFollowItsItems()
+        Dim wall As New ReferenceValue(1, 1)
+        Dim slab As New ReferenceValue(1, 2)
+        Dim door As New ReferenceValue(1, 3)
+        Dim list As New ReferenceValueList()
+        list.Add(wall)
+        list.Add(slab)
+        list.Intersect({wall})
+        Assert.Equal(1, list.Count)
+
+        Dim first As New ReferenceValueList()
+        Dim second As New ReferenceValueList()
+        For Each item As ReferenceValue In {wall, slab, door}
+            first.Add(item)
+        Next
+        For Each item As ReferenceValue In {slab, wall, door}
+            second.Add(item)
+        Next
+        Assert.True(first.Equals(second))
+        Assert.Equal(first.GetHashCode(), second.GetHashCode())
+    End Sub
+
+    ' A time of day keeps the milliseconds it is given and takes Z as its time zone.
+    <Fact>
+    Public Sub TimeOfDayKeepsMillisecondsAndTakesUtcZone()
+        Dim time As New TimeOfDayValue("10:20:30")
+        time.Milliseconds = 5
+        time.TimeZone = "Z"
+
+        Assert.Equal(5, time.Milliseconds)
+        Assert.Equal("Z", time.TimeZone)
     End Sub
 
 End Class

@@ -99,6 +99,7 @@ Namespace DataModel.Helpers
 						End If
 					End If
 				Else
+					isFirstItemLarger = False
 					' Nastavuje se druhá instance jako první vlastnost průniku
 					GeometryKernel.SetObjectTypeProperty(overlapBody, firstItemProperty, secondItemArray, 1)
 					'Nastavuje se první instance jako druhá vlastnost průniku

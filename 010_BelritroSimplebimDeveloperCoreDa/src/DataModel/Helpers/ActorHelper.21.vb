@@ -85,12 +85,13 @@ Partial Public NotInheritable Class ActorHelper
         foundEdge = True
         ' A pass may chain several edges, since lastVertex moves during the loop. The walk stops
         ' when a pass finds no connected edge or when the vertex count reaches the number of
-        ' boundary edges found.
+        ' boundary edges found, checked also before each append.
         While foundEdge AndAlso tempOuterVertices.Count <> edgeCount
             otherLeftEdges = New List(Of Edge)
             foundEdge = False
 
             For Each syncEdge In tempOuterEdges
+                If tempOuterVertices.Count = edgeCount Then Exit For
                 ' Boundary edges may run either way round, so both endpoints are tried.
                 If lastVertex = syncEdge.Point2 Then
                     tempOuterVertices.Add(syncEdge.Point1)

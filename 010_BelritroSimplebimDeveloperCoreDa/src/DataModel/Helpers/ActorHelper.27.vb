@@ -22,7 +22,7 @@ Partial Public NotInheritable Class ActorHelper
         ByRef c As Vector3,
         ByRef d As Vector3,
         ByRef nrPointsSimplex As Integer,
-        ByVal dir As Vector3) As Boolean
+        ByRef dir As Vector3) As Boolean
 
         Dim ao As Vector3 = -a 'From the point A to the origin is simply the negative position of A
         Dim ab As Vector3

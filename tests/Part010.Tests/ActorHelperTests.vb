@@ -1,5 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
+Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Xunit
 
 Public Class ActorHelperTests
@@ -17,6 +18,37 @@ Public Class ActorHelperTests
         Assert.Equal(1, faces.Count)
         Assert.Equal(12, faces(0).OuterBoundaries.Length)
         Assert.Equal(1, faces(0).InnerBoundaries.Count)
+    End Sub
+
+    ' A triangle and two separate triangles beside it: the walk takes one loop as the outer
+    ' boundary, and each of the two loops left over is an inner boundary of its own.
+    <Fact>
+    Public Sub EveryLoopLeftAfterTheOuterWalkIsAnInnerBoundary()
+        Dim vertices As Double() = {
+            0, 0, 0, 0, 0, 1, 10, 0, 0, 0, 0, 1, 0, 10, 0, 0, 0, 1,
+            20, 0, 0, 0, 0, 1, 22, 0, 0, 0, 0, 1, 20, 2, 0, 0, 0, 1,
+            30, 0, 0, 0, 0, 1, 32, 0, 0, 0, 0, 1, 30, 2, 0, 0, 0, 1}
+        Dim triangles As Integer() = {0, 1, 2, 3, 4, 5, 6, 7, 8}
+        Dim outer As List(Of Vertex3D) = Nothing
+        Dim inner As List(Of List(Of Vertex3D)) = Nothing
+
+        Call New ActorHelper().GetOuterAndInnerBoundariesFromTriangles(triangles, vertices, triangles.Length, outer, inner)
+
+        Assert.Equal(2, inner.Count)
+    End Sub
+
+    ' Moving a face does not turn its normals.
+    <Fact>
+    Public Sub TranslatedFaceKeepsItsNormals()
+        Dim face As New Face({0, 0, 0, 0, 0, 1, 10, 0, 0, 0, 0, 1, 0, 10, 0, 0, 0, 1}, True)
+        Dim move As New Matrix4()
+        move.Translate(5, 0, 0)
+        Dim moved As Face = Nothing
+
+        ActorHelper.GetTransformedFace(face, move, False, moved, 0.0)
+
+        Assert.Equal(0.0, moved.OuterBoundaries(3), 9)
+        Assert.Equal(1.0, moved.OuterBoundaries(5), 9)
     End Sub
 
 End Class

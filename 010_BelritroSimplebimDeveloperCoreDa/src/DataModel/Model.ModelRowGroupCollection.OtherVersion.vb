@@ -191,7 +191,7 @@ Namespace DataModel
 			End Select
 
 			' An index of -1 means the group has no stream index to record for later translation.
-			If deserialized_index <> -1 Then
+			If deserialized_index <> -1 AndAlso newGroup IsNot Nothing Then
 				deserialized_to_index_translation.Add(newGroup, deserialized_index)
 			End If
 

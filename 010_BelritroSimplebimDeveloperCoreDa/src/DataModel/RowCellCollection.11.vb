@@ -207,7 +207,7 @@ Partial Public MustInherit Class RowCellCollection
       Case CellStatus.Available
         cell = Me.Add(key, item.Value, item.TypeName)
       Case Else
-        cell = Me.Add(key, item.Status)
+        cell = Me.Add(key, item.Status, item.TypeName)
     End Select
     Return cell
   End Function

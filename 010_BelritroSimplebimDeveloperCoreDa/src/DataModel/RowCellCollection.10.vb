@@ -249,7 +249,7 @@ Namespace DataModel
 			If item.Status = CellStatus.Available Then
 				tmp = Me.Add(key, item.Value, item.TypeName)
 			Else
-				tmp = Me.Add(key, item.Status)
+				tmp = Me.Add(key, item.Status, item.TypeName)
 			End If
 			Return tmp
 		End Function

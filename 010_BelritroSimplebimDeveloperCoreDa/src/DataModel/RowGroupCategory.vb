@@ -360,8 +360,10 @@ Namespace DataModel
       ' The parent calls this while it handles the removal itself, so the object is not removed
       ' from the parent here. A second call does nothing.
       If Not (Me.IsDisposed) Then
+        Dim owner As Model = Me._parent.Model
         Me.ReleaseReferences()
         Me._disposed = True
+        RaiseEvent Disposed(owner, EventArgs.Empty)
       End If
     End Sub
 
@@ -374,8 +376,10 @@ Namespace DataModel
       ' This must run before ReleaseReferences, which sets both _parent and _classification to
       ' Nothing.
       Me._parent.Remove(Me._classification)
+      Dim owner As Model = Me._parent.Model
       Me.ReleaseReferences()
       Me._disposed = True
+      RaiseEvent Disposed(owner, EventArgs.Empty)
     End Sub
 
     Private Sub ReleaseReferences()

@@ -172,6 +172,7 @@ Namespace DataModel
                 If _columns.Count = 0 Then
                     _dataType = ColumnType.Unknown
                     _aggregationType = AggregationType.Unknown
+                    _unit = Nothing
                 End If
 
                 Return True

@@ -79,6 +79,9 @@ Namespace DataModel
         ''' </returns>
         Protected Function GetReaderAtCellDataStart(columnKeyValue As Integer) As BinaryReader
             Dim output As BinaryReader = Me.GetReaderAtCellInfoStart(columnKeyValue)
+            If output Is Nothing Then
+                Return Nothing
+            End If
             ' The index entry holds the offset of the cell data from the row start, not an
             ' absolute position. An offset of 40 in a row starting at 1000 puts the data at 1040.
             Dim cellDataOffset As Integer = Me.Reader.ReadInt32()

@@ -80,4 +80,27 @@ Public Class CommandEngineTests
         Assert.False(added.IsFilteredIn)
     End Sub
 
+    ' A status cell that replaces a reference drops the referenced row's link back to the old
+    ' referencing cell; a status cell keeps the type name its CellData carries.
+    <Fact>
+    Public Sub StatusCellDropsTheOldReferenceAndKeepsItsTypeName()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim spaces As Table = model.Tables.Add(cube.Identities.Add("IfcSpace", "Space"))
+        spaces.AllowReferencedBy = True
+        Dim spaceName As ColumnBase = spaces.Columns.Add(cube.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        Dim space As Row = spaces.Rows.Add()
+        space.Cells.Add(spaceName.Key, "Space 1")
+        Dim walls As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim inSpace As ColumnBase = walls.Columns.Add(cube.Identities.Add("Space", "Space"), ColumnType.Reference, AggregationType.Single)
+        Dim wall As Row = walls.Rows.Add()
+        wall.Cells.Add(inSpace.Key, New ReferenceValue(spaces.Key, space.Key))
+        Assert.Equal(1, space.ReferencedBy.Count)
+
+        Dim cell As Cell = wall.Cells.Add(inSpace.Key, New CellData(CellStatus.Failed, "IfcLabel"))
+
+        Assert.Equal(0, space.ReferencedBy.Count)
+        Assert.Equal("IfcLabel", cell.TypeName)
+    End Sub
+
 End Class

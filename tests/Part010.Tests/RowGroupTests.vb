@@ -2,6 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
+Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Xunit
 
 Public Class RowGroupTests
@@ -38,6 +39,23 @@ Public Class RowGroupTests
         Assert.True(row.ReferenceGeometry.RemoveActor(actor))
 
         Assert.Equal(0, model.GetRowsReferencingActor(actor).Count)
+    End Sub
+
+    ' A group property value is not moved onto an identity that has its own definition already:
+    ' the call says so and the value stays where it was.
+    <Fact>
+    Public Sub PropertyValueStaysWhenTheNewIdentityIsDefinedAlready()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim group As RowGroupBase = model.Groups.Add("Zone 1", RowGroupType.Manual)
+        Dim oldName = cube.Identities.Add("Ifc2x3Name", "Name")
+        Dim newName = cube.Identities.Add("IfcName", "Name")
+        group.GroupProperties.Add(oldName, ColumnType.String, AggregationType.Single)
+        group.GroupProperties.Add(newName, ColumnType.String, AggregationType.Single)
+        group.GroupProperties.TrySetValue(oldName, New StringValue("A"))
+
+        Assert.False(group.GroupProperties.UpdateIdentityForPropertyValue(oldName, newName))
+        Assert.Equal("A", group.GroupProperties(oldName).Value.ToString())
     End Sub
 
 End Class

@@ -15,7 +15,7 @@ Public NotInheritable Class ColumnViewStringIndex
 #Region "Variable declarations"
     ' The rows (key) where a certain value (list of strings) is present.
     Private _inScopeValueRowLookup As SortedValueLookupList(Of Integer)
-    Private _filteredInValuesRowLookup As SortedValueLookupList(Of Integer)
+    Private _filteredInValuesRowLookup As New SortedValueLookupList(Of Integer)
     Private _valueTable As Global.m.StringValueTable
 #End Region ' Variable declarations
 

@@ -201,6 +201,10 @@ Namespace DataModelView
                 Me.CellValueInScopeStatusChanged(row.KeyValue)
             End If
 
+            ' Row counts and statuses are not updated above, so the index is rebuilt on the next
+            ' read.
+            Me.SetInScopeDirty()
+
         End Sub
 
         ''' ---------------------------------------------------------------------------------

@@ -90,9 +90,11 @@ Namespace DataModelView
         End Function
 
         Public Function Add(items As IEnumerable(Of RowView)) As Boolean
+            Dim added As Boolean = False
             For Each item As RowView In items
-                Add(item)
+                If Add(item) Then added = True
             Next
+            Return added
         End Function
 
         Public Function Remove(item As RowView) As Boolean
@@ -327,7 +329,7 @@ Namespace DataModelView
         ''' collection being found in other means both hold the same key set.
         ''' </summary>
         Public Overloads Function Equals(ByVal other As RowViewCollection) As Boolean Implements System.IEquatable(Of RowViewCollection).Equals
-            If other.Count <> Me.Count Then
+            If other Is Nothing OrElse other.Count <> Me.Count Then
                 Return False
             Else
                 For Each key In Me._items.Keys

@@ -66,25 +66,29 @@ Partial Public Class TemplateEngine
         Return templateStack
     End Function
 
+    ''' <summary>
+    ''' Loads the workbook from a copy of the file. The stream is closed and the copy deleted
+    ''' once loading has finished, also when it fails.
+    ''' </summary>
+    Private Shared Function LoadWorkbookFromCopy(fileName As String) As Workbook
+        Dim tempfile As String = Cube.GetTempFile()
+        File.Copy(fileName, tempfile)
+        Try
+            Using workbookStream = File.OpenRead(tempfile)
+                Return Workbook.Load(workbookStream)
+            End Using
+        Finally
+            File.Delete(tempfile)
+        End Try
+    End Function
+
     Private Shared Sub ResolveTemplateStack(fileName As String, templateStack As List(Of String))
         Try
             ' The file is listed while its dependencies resolve, so a dependency cycle ends here.
             templateStack.Add(fileName)
 
             ' Open the workbook
-            Dim tempfile As String = Cube.GetTempFile()
-            ' The workbook is loaded from a copy. The stream is closed and the copy deleted
-            ' once loading has finished.
-            File.Copy(fileName, tempfile)
-            Dim templateWorkbook As Workbook = Nothing
-            Try
-                Using workbookStream = File.OpenRead(tempfile)
-                    templateWorkbook = Workbook.Load(workbookStream)
-                    workbookStream.Close()
-                End Using
-            Finally
-                File.Delete(tempfile)
-            End Try
+            Dim templateWorkbook As Workbook = LoadWorkbookFromCopy(fileName)
 
             Dim worksheets As New Dictionary(Of String, List(Of String))
             Dim errors As New Dictionary(Of String, String)
@@ -149,17 +153,7 @@ Partial Public Class TemplateEngine
         Try
             ' Open the workbooks
             For Each fileName In fileNames
-                Dim tempfile As String = Cube.GetTempFile()
-                File.Copy(fileName, tempfile)
-                Dim templateWorkbook As Workbook = Nothing
-                Try
-                    Using workbookStream = File.OpenRead(tempfile)
-                        templateWorkbook = Workbook.Load(workbookStream)
-                        workbookStream.Close()
-                    End Using
-                Finally
-                    File.Delete(tempfile)
-                End Try
+                Dim templateWorkbook As Workbook = LoadWorkbookFromCopy(fileName)
 
                 Dim worksheets As New Dictionary(Of String, List(Of String))
                 Dim errors As New Dictionary(Of String, String)
@@ -365,17 +359,7 @@ Partial Public Class TemplateEngine
 
         Try
             ' Open the workbook
-            Dim tempfile As String = Cube.GetTempFile()
-            File.Copy(fileName, tempfile)
-            Dim templateWorkbook As Workbook = Nothing
-            Try
-                Using workbookStream = File.OpenRead(tempfile)
-                    templateWorkbook = Workbook.Load(workbookStream)
-                    workbookStream.Close()
-                End Using
-            Finally
-                File.Delete(tempfile)
-            End Try
+            Dim templateWorkbook As Workbook = LoadWorkbookFromCopy(fileName)
 
 
             Return LoadTemplateFromExcelWorkbook(templateWorkbook, variables)

@@ -103,6 +103,7 @@ Namespace DataModelView
             Me._modelView = sourceModelView
 
             Me._modelGroup = New DataModel.ManualRowGroup(groupName, sourceModelView.Model)
+            Me._key = Me._modelGroup.Key
 
             ' Events are turned off while rows are added one by one and turned back on afterwards,
             ' so the bulk add does not raise an event for each row.
@@ -721,10 +722,9 @@ Namespace DataModelView
         End Operator
 
         Public Overrides Function GetHashCode() As Integer
-            ' The hash follows _modelGroup, so UpdateModelGroup changes it while Key stays the
-            ' same. A group stored in a hash-based collection should not have its model group
-            ' replaced.
-            Return Me._modelGroup.GetHashCode
+            ' The hash follows the key, as Equals does, so groups equal by key hash the same even
+            ' when they wrap different model groups.
+            Return Me._key.Value.GetHashCode
         End Function
 
         Public Overrides Function Equals(obj As Object) As Boolean

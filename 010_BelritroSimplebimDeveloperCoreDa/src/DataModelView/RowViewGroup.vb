@@ -114,6 +114,7 @@ Namespace DataModelView
             'we need the model view which is manually filtered and need to add all rows as children to the manual group.
             m_modelView = modelView
             m_group = New ManualRowGroup(name, modelView.Model)
+            m_key = m_group.Key
 
 
             If (rows IsNot Nothing) Then
@@ -769,11 +770,11 @@ Namespace DataModelView
         End Operator
 
         ''' <summary>
-        ''' Uses m_group, so two groups that are equal by key but wrap different group objects can
-        ''' hash differently.
+        ''' Uses m_key, so two groups that are equal by key hash the same even when they wrap
+        ''' different group objects.
         ''' </summary>
         Public Overrides Function GetHashCode() As Integer
-            Return m_group.GetHashCode
+            Return m_key.Value.GetHashCode
         End Function
 
         ''' <summary>

@@ -151,7 +151,14 @@ Namespace DataModelView
 
             If groupsToReplace IsNot Nothing Then
                 For Each pair As KeyValuePair(Of Identification.GroupKey, RowViewGroup) In groupsToReplace
-                    Me.SetItem(pair.Key.Value, pair.Value)
+                    ' The disposed group equals nothing, not even itself, so IndexOf cannot find it;
+                    ' its position is found by key.
+                    For index As Integer = 0 To Me.Count - 1
+                        If Me(index).Key = pair.Key Then
+                            Me.SetItem(index, pair.Value)
+                            Exit For
+                        End If
+                    Next
                 Next
             End If
 

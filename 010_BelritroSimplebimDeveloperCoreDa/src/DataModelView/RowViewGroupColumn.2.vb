@@ -166,6 +166,7 @@ Namespace DataModelView
                 If properColumnViews.Count = 0 Then
                     properColumnType = ColumnType.unknown
                     properAggregationType = AggregationType.Unknown
+                    properUnit = Nothing
                 End If
                 Return True
             End If

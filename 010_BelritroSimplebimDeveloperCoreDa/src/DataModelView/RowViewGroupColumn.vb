@@ -213,6 +213,7 @@ Namespace DataModelView
                 If mColumns.Count = 0 Then
                     mColumnType = ColumnType.Unknown
                     mAggregationType = AggregationType.Unknown
+                    mUnit = Nothing
                     mIdentities = New HashSet(Of IdentityBase)
                 Else
                     ' Removing a column can widen the shared set, so it is rebuilt from scratch.

@@ -910,6 +910,14 @@ Namespace DataModelView
 					Me.m_InscopeColumns.Add(newColumn)
 					Me.m_InscopeColumns.SetItem(modelColumn.KeyValue, newColumn)
 
+					' keep the default and name columns on the current view
+					If Me.m_DefaultColumn IsNot Nothing AndAlso Me.m_DefaultColumn.Key = modelColumn.Key Then
+						Me.m_DefaultColumn = newColumn
+					End If
+					If Me.m_NameColumn IsNot Nothing AndAlso Me.m_NameColumn.Key = modelColumn.Key Then
+						Me.m_NameColumn = If(TypeOf newColumn.ModelColumn Is StringColumn, newColumn, Nothing)
+					End If
+
 				Else
 
 					' simply add the new view
@@ -923,9 +931,12 @@ Namespace DataModelView
 				oldColumn = Me.m_InscopeColumns.ItemByKeyValue(modelColumn.KeyValue)
 				Me.m_InscopeColumns.Remove(oldColumn.KeyValue)
 
-				' reset the default column if it has been removed
+				' reset the default and name columns if they have been removed
 				If Me.m_DefaultColumn IsNot Nothing AndAlso Me.m_DefaultColumn.Key = modelColumn.Key Then
 					Me.m_DefaultColumn = Nothing
+				End If
+				If Me.m_NameColumn IsNot Nothing AndAlso Me.m_NameColumn.Key = modelColumn.Key Then
+					Me.m_NameColumn = Nothing
 				End If
 
 			End If

@@ -109,9 +109,10 @@ Namespace DataModelView
                 Else
 
                     ' Finding the key in the in-scope collection is not enough. The column must
-                    ' also pass the parent view's IsInScope check, or the lookup returns Nothing
-                    ' instead of throwing.
+                    ' also pass the parent view's IsInScope check and be filtered in, or the
+                    ' lookup returns Nothing instead of throwing.
                     If (Me.parentTableView.IsInScope(column) = False) Then Return Nothing
+                    If (Me.IsFilteredIn(column) = False) Then Return Nothing
 
                     Return column
 
@@ -148,7 +149,7 @@ Namespace DataModelView
         End Function
         Friend Function Contains(ByVal columnKeyValue As Integer) As Boolean
             ' Contains follows the same rules as the integer Item, so a column counts only if it
-            ' is in the collection and passes IsInScope.
+            ' is in the collection, passes IsInScope and is filtered in.
             Return (Me.Item(columnKeyValue) IsNot Nothing)
         End Function
 
@@ -185,6 +186,7 @@ Namespace DataModelView
 
             If (Me.inScopeColumns.TryGetValue(columnKeyValue, foundColumn) = False) Then Return False
             If (Me.parentTableView.IsInScope(foundColumn) = False) Then Return False
+            If (Me.IsFilteredIn(foundColumn) = False) Then Return False
 
             ' The ByRef column is assigned only on success. On a False return the caller's
             ' variable keeps whatever value it had before.
@@ -234,6 +236,13 @@ Namespace DataModelView
             ' instance.
             If (Me.IsDisposed = True) Then Throw New ObjectDisposedException(MyBase.GetType().FullName)
         End Sub
+        Private Function IsFilteredIn(ByVal column As ColumnView) As Boolean
+            ' Uses the same enumeration as Count and First.
+            For Each filteredInColumn As ColumnView In Me
+                If (filteredInColumn Is column) Then Return True
+            Next
+            Return False
+        End Function
 
 
         ' Fields

@@ -62,6 +62,9 @@ Namespace DataModelView
         Public Overloads Function Equals(ByVal other As TableViewCollection) As Boolean _
             Implements IEquatable(Of TableViewCollection).Equals
             ' Different counts fail at once. Otherwise every table here must also be in other.
+            If other Is Nothing Then
+                Return False
+            End If
             If other.Count() <> Me.Count() Then
                 Return False
             End If

@@ -196,6 +196,7 @@ Namespace DataModelView
         End Function
 
         Public Overloads Function Equals(other As TableViewCollection) As Boolean Implements IEquatable(Of TableViewCollection).Equals
+            If other Is Nothing Then Return False
             ' Every key here must exist in other, and the counts must match. Together this means
             ' both collections hold the same key set, regardless of instances or order.
             For Each item In Me

@@ -27,10 +27,10 @@ Namespace DataModelView
 #Region "Methods"
 
         Friend Sub Add(ByVal item As ColumnView)
-            _list.Add(item)
             ' A duplicate KeyValue makes Dictionary.Add throw, and the model view is then not told
             ' about the column.
             _dictionary.Add(item.KeyValue, item)
+            _list.Add(item)
             ' The model view is told only after the column is in both the list and the dictionary.
             _parent.ModelView.RaiseColumnViewAdded(item)
         End Sub

@@ -83,10 +83,20 @@ Public Class Edge
 
         Dim point2 As Vertex3D = other.Point1
         If Not LessThan(other.Point1, other.Point2) Then
-            point2 = Me.Point2
+            point2 = other.Point2
         End If
 
         If LessThan(point1, point2) Then
+            Return -1
+        End If
+        If LessThan(point2, point1) Then
+            Return 1
+        End If
+
+        ' Same lowest point: order by the other point of each edge.
+        Dim far1 As Vertex3D = If(LessThan(Me.Point1, Me.Point2), Me.Point2, Me.Point1)
+        Dim far2 As Vertex3D = If(LessThan(other.Point1, other.Point2), other.Point2, other.Point1)
+        If LessThan(far1, far2) Then
             Return -1
         End If
 
@@ -95,9 +105,12 @@ Public Class Edge
 
     Private Function LessThan(a As Vertex3D, b As Vertex3D) As Boolean
         If a.X <= b.X Then
+            If a.X < b.X Then Return True
             If a.Y <= b.Y Then
+                If a.Y < b.Y Then Return True
                 Dim z As Double = a.Z
                 Dim w As Double = b.Z
+                Return z < w
             End If
 
         End If

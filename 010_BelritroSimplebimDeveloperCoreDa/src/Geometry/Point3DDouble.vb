@@ -34,7 +34,7 @@ Namespace Geometry
             Return X.GetHashCode Xor Y.GetHashCode Xor Z.GetHashCode
         End Function
 
-        Public Overloads Function Equals(obj As Object) As Boolean
+        Public Overrides Function Equals(obj As Object) As Boolean
             If obj Is Nothing OrElse Not TypeOf obj Is Point3DDouble Then
                 Return False
             End If

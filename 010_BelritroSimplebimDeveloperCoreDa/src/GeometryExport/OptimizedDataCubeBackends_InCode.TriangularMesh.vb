@@ -787,6 +787,7 @@ Namespace Global.GeometryExport
             Dim lastValue As Integer
             Dim lastLineValue As Integer
             Dim lastSubmeshIndex As Integer
+            Dim submeshIndex As Integer
 
             m_HasNormals = False
 
@@ -864,9 +865,8 @@ Namespace Global.GeometryExport
 
                 ' Line vertices go into the same table after the triangle vertices, so a line
                 ' point equal to a triangle corner shares its id, and inputIndex continues from
-                ' vertexCount. The number of line vertices taken here is GetEdgeCount(), not
-                ' lineVertexCount.
-                lastLineCoordinate = (GetEdgeCount() - 1) * 3
+                ' vertexCount. The number of line vertices taken here is lineVertexCount.
+                lastLineCoordinate = (lineVertexCount - 1) * 3
 
                 For i = 0 To lastLineCoordinate Step 3
                     vertex =
@@ -916,7 +916,17 @@ Namespace Global.GeometryExport
             lastSubmeshIndex = GetSkippedCount() - 1
 
             For i = 0 To lastSubmeshIndex
-                WriteValue(stream, m_SubmeshIndexFormat, submeshIndices(i))
+                submeshIndex = submeshIndices(i)
+
+                If submeshIndex >= 0 Then
+                    submeshIndex += vertexCount
+
+                    If indexMap IsNot Nothing Then
+                        submeshIndex = indexMap.Item(submeshIndex)
+                    End If
+                End If
+
+                WriteValue(stream, m_SubmeshIndexFormat, submeshIndex)
             Next
 
             StoreStream(stream)
@@ -1088,7 +1098,7 @@ Namespace Global.GeometryExport
 
                 ' Line vertices are merged with the six-double stride, and a line point shares an
                 ' id with a triangle corner only if position and normal compare equal as a key.
-                lastLineCoordinate = (GetEdgeCount() - 1) * 6
+                lastLineCoordinate = (lineVertexCount - 1) * 6
 
                 For i = 0 To lastLineCoordinate Step 6
                     vertex =
@@ -1150,12 +1160,18 @@ Namespace Global.GeometryExport
                     End If
                 Next
 
-                ' On this path the submesh indices are written as given, without the vertexCount
-                ' shift used on the copy path.
+                ' On this path the submesh indices get the vertexCount shift used on the copy
+                ' path and are then mapped to their merged ids.
                 lastSubmeshIndex = GetSkippedCount() - 1
 
                 For i = 0 To lastSubmeshIndex
-                    WriteValue(stream, m_SubmeshIndexFormat, submeshIndices(i))
+                    submeshIndex = submeshIndices(i)
+
+                    If submeshIndex >= 0 Then
+                        submeshIndex = indexMap.Item(submeshIndex + vertexCount)
+                    End If
+
+                    WriteValue(stream, m_SubmeshIndexFormat, submeshIndex)
                 Next
             End If
 
@@ -1441,9 +1457,9 @@ Namespace Global.GeometryExport
                     valueIndex += 1
 
                     ' Skips the normal
-                    ReadShortFrom(stream)
-                    ReadShortFrom(stream)
-                    ReadShortFrom(stream)
+                    ReadDoubleFrom(stream)
+                    ReadDoubleFrom(stream)
+                    ReadDoubleFrom(stream)
                 Next
 
             End If
@@ -1586,9 +1602,9 @@ Namespace Global.GeometryExport
                     valueIndex += 1
 
                     ' Skips the normal
-                    ReadShortFrom(stream)
-                    ReadShortFrom(stream)
-                    ReadShortFrom(stream)
+                    ReadDoubleFrom(stream)
+                    ReadDoubleFrom(stream)
+                    ReadDoubleFrom(stream)
                 Next
             End If
 

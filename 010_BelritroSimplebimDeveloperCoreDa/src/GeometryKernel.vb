@@ -355,7 +355,7 @@ Partial Public Module GeometryKernel
     '''' </summary>
     '''' <param name="fileName">File name of IFC exchange file</param>
     '''' <returns>Returns SdaiModel index</returns>
-    <DllImportAttribute("IFCEngine.dll", CharSet:=CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)> Friend Function OpenModelW(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef fileName As String) As Long
+    <DllImportAttribute("IFCEngine.dll", CharSet:=CharSet.Unicode, ExactSpelling:=True, SetLastError:=True)> Friend Function OpenModelW(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef fileName As String) As Long
 
     End Function
 

@@ -17,6 +17,7 @@ Friend Class TypPack
     Friend Sub New(ByVal name As String, ByVal n As Integer)
         ' Capacity n only reserves space, the list starts empty; a negative n throws
         ' ArgumentOutOfRangeException.
+        m_name = name
         m_properties = New List(Of Integer)(n)
     End Sub
 

@@ -151,6 +151,8 @@ Namespace Identification
 		Private Sub InternalCleanCacheValues()
 			Me._isSystemClassificationHasSearched = False
 			Me._poniterToSystem = Nothing
+			Me._isRootSearched = False
+			Me._rootPointer = Nothing
 
 			For Each child As ClassificationBase In Me.Children
 				child.InternalCleanCacheValues()
@@ -732,9 +734,16 @@ Namespace Identification
 		''' sets the dispose disposition flag -IsDisposed for the current class instance. Next calls do nothing.
 		''' </summary>
 		Public Sub Dispose() Implements IDisposable.Dispose
-			' A second call does nothing. The parent's dictionary keeps its entry for this node,
-			' and the children are not disposed; only this node's own dictionary is emptied.
+			' A second call does nothing. The node is removed from its parent's dictionary, and
+			' the children are detached but not disposed; this node's own dictionary is emptied.
 			If Not Me.IsDisposed Then
+				Me.Unlink()
+
+				For Each child As ClassificationBase In Me.Children
+					child._parent = Nothing
+					child.InternalCleanCacheValues()
+				Next
+
 				Me._children.Clear()
 				Me._children = Nothing
 

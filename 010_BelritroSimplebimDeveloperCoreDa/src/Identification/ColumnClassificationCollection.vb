@@ -58,6 +58,7 @@ Namespace Identification
             Get
                 ' Counts direct entries only. Classifications reached through them are not
                 ' included.
+                ThrowIfDisposed()
                 Return m_Dictionary.Count
             End Get
         End Property

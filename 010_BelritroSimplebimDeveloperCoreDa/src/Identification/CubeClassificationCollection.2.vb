@@ -437,13 +437,15 @@ Namespace Identification
 
             If system = True Then
                 classification = New NamedClassificationSystem(key, name, description, CubeX)
-
-                Me.m_SystemClassifications.Add(classification.KeyValue(), classification)
             Else
                 classification = New NamedClassification(key, name, description, CubeX)
             End If
 
             Me.AddItem(classification, sourceKeyValue)
+
+            If system = True Then
+                Me.m_SystemClassifications.Add(classification.KeyValue(), classification)
+            End If
 
             Return classification
         End Function

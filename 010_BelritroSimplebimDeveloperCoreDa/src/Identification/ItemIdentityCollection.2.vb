@@ -389,6 +389,7 @@ Namespace Identification
             ' Count 1 is refused whatever key is asked for, so the last entry, the source, can
             ' never be removed. An empty collection falls through to the Contains check and
             ' returns False.
+            CheckDisposed()
             If Me.Count = 1 Then
                 ' the source identity is kept
                 Return False

@@ -17,7 +17,7 @@ Namespace Identification
         Private Table As Belritro.simplebim.Developer.Core.DataCube.DataModel.Table
 
         ''' <summary>
-        ''' The map is keyed by the identity object's hash code. Its value is the itemKeyValue
+        ''' The map is keyed by the identity object's hash code. Its value is the colKeyValue
         ''' passed to Add, and that value is what GetUsedInColumnKey returns.
         ''' </summary>
         Private IdMap As Dictionary(Of Integer, Integer)
@@ -40,8 +40,8 @@ Namespace Identification
             If IdMap.ContainsKey(item.GetHashCode) Then
                 Return False
             Else
-                IdMap.Add(item.GetHashCode, itemKeyValue)
-                ' colKeyValue goes only to Model.Identities and is not stored in IdMap.
+                IdMap.Add(item.GetHashCode, colKeyValue)
+                ' colKeyValue is stored in IdMap and also passed to Model.Identities.
                 Model.Identities.Add(item, colKeyValue)
             End If
             Return True

@@ -88,6 +88,9 @@ Friend Class DualIndexCache
 
         End If
 
+        '   o
+        Return True
+
     End Function
 
     '   x   TryGetNameByKey

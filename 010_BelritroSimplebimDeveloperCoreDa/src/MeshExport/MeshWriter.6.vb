@@ -40,7 +40,7 @@ Namespace Global.MeshExport
             ' triangle.
             triangles = New UInteger(GetTriangleCount() * 3 - 1) {}
             If NormalCount() > 0 Then
-                ids = New UInteger(GetSkippedCount() - 1) {}
+                ids = New UInteger(NormalCount() - 1) {}
             Else
                 ids = Nothing
             End If

@@ -15,13 +15,17 @@ Partial Friend NotInheritable Class MeshWriter
 
         If isOpen Then Return
 
-        vertexStream.Dispose()
-        ' Each stream is cleared after disposal, so the Nothing checks below skip it on a later
-        ' Close.
-        vertexStream = Nothing
+        If vertexStream IsNot Nothing Then
+            vertexStream.Dispose()
+            ' Each stream is cleared after disposal, so the Nothing checks below skip it on a later
+            ' Close.
+            vertexStream = Nothing
+        End If
 
-        indexStream.Dispose()
-        indexStream = Nothing
+        If indexStream IsNot Nothing Then
+            indexStream.Dispose()
+            indexStream = Nothing
+        End If
 
         ' normalIndexStream is disposed only inside this branch, so it is expected to exist
         ' whenever normalStream does.

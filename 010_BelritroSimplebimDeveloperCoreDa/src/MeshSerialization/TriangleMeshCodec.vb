@@ -162,9 +162,15 @@ Namespace Global.MeshSerialization
                 s.WriteSingle(vertex.Z)
                 ' Normals are stored as component × 10000 in an Int16, matching the / 10000 used
                 ' by every reader; for example, -0.25 is written as -2500.
-                s.WriteInt16(CShort(CSng(vertex.Xn * 10000)))
-                s.WriteInt16(CShort(CSng(vertex.Yn * 10000)))
-                s.WriteInt16(CShort(CSng(vertex.Zn * 10000)))
+                If IsValidNormal(vertex.Xn, vertex.Yn, vertex.Zn) Then
+                    s.WriteInt16(CShort(CSng(vertex.Xn * 10000)))
+                    s.WriteInt16(CShort(CSng(vertex.Yn * 10000)))
+                    s.WriteInt16(CShort(CSng(vertex.Zn * 10000)))
+                Else
+                    s.WriteInt16(InvalidNormalMarker)
+                    s.WriteInt16(0)
+                    s.WriteInt16(0)
+                End If
             Next
 
             Compress(s, CType(StorageTarget, BufferTarget))

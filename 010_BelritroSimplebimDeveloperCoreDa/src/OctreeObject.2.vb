@@ -39,7 +39,7 @@ Public Class OctreeObject
 		Return Me._hashCode
 	End Function
 
-	Public Overloads Function Equals(obj As Object) As Boolean
+	Public Overrides Function Equals(obj As Object) As Boolean
 		If obj Is Nothing OrElse (Not TypeOf obj Is OctreeObject) Then
 			Return False
 		End If

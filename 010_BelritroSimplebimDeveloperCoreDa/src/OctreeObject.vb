@@ -52,7 +52,7 @@ Public Class OctreeObject
         Return _hash
     End Function
 
-    Public Overloads Function Equals(obj As Object) As Boolean
+    Public Overloads Overrides Function Equals(obj As Object) As Boolean
         If (TypeOf obj Is OctreeObject) Then
             Return Me.Equals(DirectCast(obj, OctreeObject))
         Else

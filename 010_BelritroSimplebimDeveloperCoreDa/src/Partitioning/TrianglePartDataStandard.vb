@@ -64,11 +64,11 @@ Namespace Partitioning
 
                 Dim v1, v2, v3 As Vertex3D
 
-                Dim i As Integer = 0
-                ' e is the last index read. For example, triangleCount 2 gives e = 5, and i takes
-                ' 0 and 3. When triangleCount is 0 the loop is skipped and the collection stays
-                ' empty.
-                Dim e As Integer = triangleCount * 3 - 1
+                Dim i As Integer = indexStart
+                ' e is the last index read. For example, indexStart 0 and triangleCount 2 give
+                ' e = 5, and i takes 0 and 3. When triangleCount is 0 the loop is skipped and the
+                ' collection stays empty.
+                Dim e As Integer = indexStart + triangleCount * 3 - 1
 
                 Do While i <= e
                     ' Each index selects three consecutive doubles, so index 4 reads
@@ -95,8 +95,8 @@ Namespace Partitioning
 
                 Dim v1, v2, v3 As Vertex3DWithNormal
 
-                Dim i As Integer = 0
-                Dim e As Integer = triangleCount * 3 - 1
+                Dim i As Integer = indexStart
+                Dim e As Integer = indexStart + triangleCount * 3 - 1
 
                 Do While i <= e
                     ' Here a vertex spans six consecutive doubles, so index 4 reads verticies(24)

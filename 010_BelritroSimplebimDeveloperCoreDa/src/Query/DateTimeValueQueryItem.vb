@@ -15,7 +15,7 @@ Namespace Query
 
 		Private _operator As DateTimeOperator
 		''' <summary>
-		''' Only the fixed-date constructor fills this list. The offset constructor leaves it unset.
+		''' Only the fixed-date constructor fills this list. The offset constructor leaves it empty.
 		''' </summary>
 		Private _values As List(Of Date)
 		Private _valueNowDayOffset As Integer
@@ -40,6 +40,7 @@ Namespace Query
 			MyBase.New(columnIdentities)
 			_operator = [operator]
 			_valueNow = True
+			_values = New List(Of Date)
 			_valueNowDayOffset = valueNowDayOffset
 			_valueNowHourOffset = valueNowHourOffset
 			_valueNowMinuteOffset = valueNowMinuteOffset
@@ -210,10 +211,12 @@ Namespace Query
 		End Function
 
 		Public Overrides Function Clone() As QueryItemBase
-			' In fixed mode, only the first date is copied.
+			' In fixed mode, all dates are copied.
 			If Me.ValueNow = False Then
 
-				Return New DateTimeValueQueryItem(Me.ColumnIdentity, Me.[Operator], Me.SingleValue)
+				Dim copy As New DateTimeValueQueryItem(Me.ColumnIdentities, Me.[Operator], Me.SingleValue)
+				copy._values = New List(Of Date)(_values)
+				Return copy
 
 			Else
 				Return New DateTimeValueQueryItem(Me.ColumnIdentities, Me.[Operator], Me.ValueNowDayOffset, Me.ValueNowHourOffset, Me.ValueNowMinuteOffset, Me.ValueNowSecondOffset)

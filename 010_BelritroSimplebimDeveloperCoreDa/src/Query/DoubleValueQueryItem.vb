@@ -374,7 +374,7 @@ Public Class DoubleValueQueryItem
     Public Overrides ReadOnly Property ValueType As DataModel.Columns.ColumnType
         Get
 
-            Return DataModel.Columns.ColumnType.Integer
+            Return DataModel.Columns.ColumnType.Double
 
         End Get
     End Property

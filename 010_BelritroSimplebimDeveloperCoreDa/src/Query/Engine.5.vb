@@ -215,7 +215,7 @@ Namespace Query
                                 If valueWasFound Then
                                     ' Test the value
                                     If DirectCast(openTableQueryItem, DateTimeValueQueryItem).IsSingleValue Then
-                                        If IsSameCalendarHour(testValue, DirectCast(openTableQueryItem, DateTimeValueQueryItem).Value) Then
+                                        If IsSameCalendarDay(testValue, DirectCast(openTableQueryItem, DateTimeValueQueryItem).Value) Then
                                             hasReasonToAddRow = True
                                         End If
                                     Else

@@ -36,6 +36,7 @@ Namespace Query
 
                 For Each subQuery As ModelRowQueryBase In branch.Items
                     Dim otherRows As RowCollection = Run(subQuery)
+                    If otherRows Is Nothing Then otherRows = New RowCollection
                     Select Case branch.LogicalOperator
                         Case QueryBranchLogic.OR
                             ' The first subquery's result becomes the accumulator and is changed

@@ -342,7 +342,6 @@ Public Class Expression
   End Function
 
   Private Function PrepareExpression(ByVal s As String) As String
-    s = StripSquareBrackets(s)
     s = ConvertDecimalSeparator(s)
     s = s.Replace("", "")
     Return s

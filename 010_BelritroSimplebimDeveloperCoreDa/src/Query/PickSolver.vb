@@ -120,6 +120,7 @@ Partial Public NotInheritable Class PickSolver
               Exit For
             End If
           Next
+          If (sampleRow IsNot Nothing) Then Exit For
         Next
       ElseIf (TypeOf CandidateSolver.TableFilter Is TableInstanceQueryItem) Then
         ' The first candidate whose model table equals the filter's table is picked. If none
@@ -251,7 +252,7 @@ Partial Public NotInheritable Class PickSolver
 		Get
 			' A single object only when there is no candidate solver and the expander performs no
 			' expansion.
-			If Not HasCandidateSolver AndAlso SampleExpander.ExpansionType = SampleExpansionType.None Then Return True
+			If Not HasCandidateSolver AndAlso (Not HasSampleExpander OrElse SampleExpander.ExpansionType = SampleExpansionType.None) Then Return True
 			Return False
 		End Get
 	End Property

@@ -348,7 +348,7 @@ Public Class DoubleValueQueryItem
 
     Public Overrides ReadOnly Property ValueType As ColumnType
         Get
-            Return ColumnType.Integer
+            Return ColumnType.Double
         End Get
     End Property
 

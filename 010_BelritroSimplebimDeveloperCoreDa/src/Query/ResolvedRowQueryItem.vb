@@ -58,8 +58,8 @@ Namespace Query
       ' Write the references
       writer.Write(_referencedValues.Count)
       For Each reference In _referencedValues
-        section.Write(reference.TableKeyValue)
-        section.Write(reference.RowKeyValue)
+        writer.Write(reference.TableKeyValue)
+        writer.Write(reference.RowKeyValue)
       Next
       writer.Dispose()
     End Sub

@@ -19,16 +19,16 @@ Public Class RowReadOnlyCollection
 
 #Region " ** Methoden ** "
     ''' <summary>
-    ''' The key's value is passed as a position into the inner rows.
+    ''' Returns the inner row whose key equals the given key, or Nothing if there is none.
     ''' </summary>
     Default Public Overloads ReadOnly Property Item(ByVal key As Identification.RowKey) As DataModel.Row
         Get
-            Return Me.innerRows.ElementAtOrDefault(key.Value)
+            Return Me.innerRows.FirstOrDefault(Function(r) r.Key.Equals(key))
         End Get
     End Property
     Default Public Overloads ReadOnly Property Item(ByVal ref As DataModel.CellValues.ReferenceValue) As DataModel.Row
         Get
-            Return Me.innerRows.ElementAtOrDefault(ref.RowKey.Value)
+            Return Me.innerRows.FirstOrDefault(Function(r) r.Key.Equals(ref.RowKey))
         End Get
     End Property
 

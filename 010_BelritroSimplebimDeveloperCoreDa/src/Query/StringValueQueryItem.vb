@@ -82,7 +82,7 @@ Namespace Query
         Public ReadOnly Property HasNotOperator() As Boolean
             Get
                 Select Case Me.Operator
-                    Case Query.StringOperator.NotContains, Query.StringOperator.NotEndsWith, Query.StringOperator.NotEqual, Query.StringOperator.NotStartsWith
+                    Case Query.StringOperator.NotContains, Query.StringOperator.NotEndsWith, Query.StringOperator.NotEqual, Query.StringOperator.NotStartsWith, Query.StringOperator.NotLike, Query.StringOperator.NotMatch
                         Return True
                     Case Else
                         Return False

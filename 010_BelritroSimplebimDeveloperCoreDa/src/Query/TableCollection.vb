@@ -196,6 +196,18 @@ Public NotInheritable Class TableCollection
     End Function
 
     ''' <summary>
+    ''' Returns a hash code built from the keys of this collection, independent of their order.
+    ''' </summary>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Public Overrides Function GetHashCode() As Integer
+        Dim hash As Integer = 0
+        For Each keyValue In _dictionary.Keys
+            hash = hash Xor keyValue.GetHashCode()
+        Next
+        Return hash
+    End Function
+
+    ''' <summary>
     ''' Checks equality of this collection to other collection of table.
     ''' </summary>
     ''' <param name="other">The collection to be compared with</param>

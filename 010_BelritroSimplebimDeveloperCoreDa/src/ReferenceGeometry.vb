@@ -131,10 +131,12 @@ Namespace Geometry
         End Property
 
         Public Overrides Function GetHashCode() As Integer
-            Return MyBase.GetHashCode Xor CInt(Me._unitName)
+            ' Points in different units can be equal, so the hash depends on neither unit nor
+            ' coordinates.
+            Return 0
         End Function
 
-        Public Overloads Function Equals(obj As Object) As Boolean
+        Public Overrides Function Equals(obj As Object) As Boolean
             If obj Is Nothing Then
                 Return False
             End If

@@ -427,6 +427,7 @@ Namespace ReferenceGeometry
             ' After this, members that read _parent or _items can no longer work.
             _parent = Nothing
             _items = Nothing
+            _disposed = True
         End Sub
     End Class
 End Namespace

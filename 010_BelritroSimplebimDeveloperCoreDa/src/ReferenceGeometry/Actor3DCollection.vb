@@ -205,9 +205,14 @@ Public NotInheritable Class Actor3DCollection
     ''' <param name="count">The amount of triangles.</param>
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal triangles As IEnumerable(Of Triangle3D), ByVal count As Integer) As Actor3D
-        ' Unlike the mesh overloads, this stores the actor without sending an Added notification
-        ' to the parent.
-        Return Me.CreateActorFromTriangles(-1, triangles, count)
+        ' Like the mesh overloads, this sends an Added notification to the parent once the actor
+        ' is stored.
+        Dim actor = Me.CreateActorFromTriangles(-1, triangles, count)
+        Dim stored As Actor3D = Nothing
+        If m_Actor3DDictionary.TryGetValue(actor.KeyValue, stored) AndAlso stored Is actor Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
+        End If
+        Return actor
     End Function
 
     ''' <summary>
@@ -217,7 +222,12 @@ Public NotInheritable Class Actor3DCollection
     ''' <param name="triangleCount">The amount of triangles.</param>
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triangleCount As Integer) As Actor3D
-        Return Me.CreateActorFromTrianglesWithNormals(-1, triangles, triangleCount)
+        Dim actor = Me.CreateActorFromTrianglesWithNormals(-1, triangles, triangleCount)
+        Dim stored As Actor3D = Nothing
+        If m_Actor3DDictionary.TryGetValue(actor.KeyValue, stored) AndAlso stored Is actor Then
+            Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
+        End If
+        Return actor
     End Function
 
     ''' <summary>

@@ -160,7 +160,11 @@ Namespace ReferenceGeometry
             ' Each axis widens independently, so the result is the smallest box holding both.
             ' Example: (0,0,0)-(1,1,1) adjusted by (-2,0.5,0)-(0.5,3,1) becomes (-2,0,0)-(1,3,1).
             ' A bound is only ever moved outward, so adjusting by a box already inside this one
-            ' changes nothing.
+            ' changes nothing. A box with no value takes the other box's bounds as they are.
+            If Not _HasValue Then
+                SetAABB(otherAABB)
+                Return
+            End If
             If XMin > otherAABB.XMin Then
                 _XMin = otherAABB.XMin
             End If

@@ -607,7 +607,7 @@ Namespace ReferenceGeometry
             Dim reflectanceMethodChanged As Boolean
 
             'Color
-            If Not Me.InternalAppearance(other.Color) Then
+            If Not Me.InternalAppearance.ColorEquals(other.Color) Then
                 Me.InternalAppearance.Color = other.Color
                 colorChanged = True
             End If

@@ -470,6 +470,7 @@ Namespace ReferenceGeometry
 			' After this, parentCube is Nothing, so Serialize can no longer read the override and
 			' null appearance keys from it.
 			parentCube = Nothing
+			disposed = True
 		End Sub
 
 		''' <summary>

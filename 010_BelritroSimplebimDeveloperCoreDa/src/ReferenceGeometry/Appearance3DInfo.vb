@@ -28,7 +28,7 @@ Namespace ReferenceGeometry
 			_SpecularColor = New ColorOrFactor()
 			_SpecularHighlight = New ExponentOrRoughness()
 			_ReflectanceMethod = ReflectanceMethod.NotDefined
-			_HashCode = 0
+			UpdateHashCode()
 		End Sub
 
 		''' <summary>
@@ -457,7 +457,7 @@ Namespace ReferenceGeometry
 		''' <summary>
 		''' Nothing, or an object of any other type, compares unequal rather than throwing.
 		''' </summary>
-		Public Overloads Function Equals(obj As [Object]) As Boolean
+		Public Overrides Function Equals(obj As [Object]) As Boolean
 			Dim ret As [Boolean]
 			If (obj Is Nothing) Then
 				ret = False
@@ -470,7 +470,7 @@ Namespace ReferenceGeometry
 			Return ret
 		End Function
 		Public Overloads Function Equals(other As Appearance3DInfo) As Boolean Implements IEquatable(Of Appearance3DInfo).Equals
-			Return EqualsInternal(other)
+			Return other IsNot Nothing AndAlso EqualsInternal(other)
 		End Function
 
 		''' <summary>

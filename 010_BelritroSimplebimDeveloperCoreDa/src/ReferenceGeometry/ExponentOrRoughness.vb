@@ -133,6 +133,16 @@ Namespace ReferenceGeometry
         End Function
 
         ''' <summary>
+        ''' Returns a hash code for this instance.
+        ''' </summary>
+        ''' <returns>A hash code for this instance.</returns>
+        Public Overrides Function GetHashCode() As Integer
+            ' Equals compares the exponent or the roughness depending on what both sides hold,
+            ' so any instance holding a value may equal another; only emptiness is hashed.
+            Return If(IsEmpty, 0, 1)
+        End Function
+
+        ''' <summary>
         ''' Writes this instance to the specified writer.
         ''' </summary>
         ''' <param name="writer">The writer to write to.</param>

@@ -311,7 +311,7 @@ Namespace ReferenceGeometry
                     Loop
                     ' These are running totals, as in TryGetInnerBoundariesArray. For example,
                     ' holes of 4 and 3 points give {4, 7}.
-                    pointCount += CInt(boundary.Length / 3)
+                    pointCount += CInt(boundary.Length / numberOfValuesPerPoint)
                     countList(innerBoundariesIndex) = pointCount
                     innerBoundariesIndex += 1
                 Next
@@ -474,7 +474,7 @@ Namespace ReferenceGeometry
             Return Me.OuterBoundaries.Length.GetHashCode()
         End Function
 
-        Public Overloads Function Equals(obj As Object) As Boolean
+        Public Overrides Function Equals(obj As Object) As Boolean
             If obj Is Nothing OrElse Not (TypeOf obj Is Face) Then
                 Return False
             Else
@@ -493,6 +493,7 @@ Namespace ReferenceGeometry
             If Me._aabb.XMax <> other._aabb.XMax Then Return False
             If Me._aabb.YMax <> other._aabb.YMax Then Return False
             If Me._aabb.ZMax <> other._aabb.ZMax Then Return False
+            If Me.OuterBoundaries.Length <> other.OuterBoundaries.Length Then Return False
 
             Dim i As Integer = 0
             ' Every value of OuterBoundaries is compared, normals included. InnerBoundaries take

@@ -323,8 +323,8 @@ Public Class Face
                 boundaryIndex += vertexSize
             End While
 
-            ' The sizes are cumulative and use length / 3, as in TryGetInnerBoundariesArray.
-            vertexCount += CInt(boundaryArray.Length / 3)
+            ' The sizes are cumulative vertex counts, taken as length / vertexSize.
+            vertexCount += CInt(boundaryArray.Length / vertexSize)
             sizesArray(iArrayIndex) = vertexCount
 
             iArrayIndex += 1
@@ -515,7 +515,7 @@ Public Class Face
         Return _outerBoundaries.Length.GetHashCode()
     End Function
 
-    Public Overloads Function Equals(ByVal obj As Object) As Boolean
+    Public Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing Then
             Return False
         End If
@@ -540,6 +540,10 @@ Public Class Face
 
         ' Only the outer array is compared, including any normal values. Inner boundaries and
         ' HasNormals are not compared.
+        If _outerBoundaries.Length <> other.OuterBoundaries.Length Then
+            Return False
+        End If
+
         Dim vertexIndex As Integer = 0
         While vertexIndex < _outerBoundaries.Length
             If _outerBoundaries(vertexIndex) <> other.OuterBoundaries(vertexIndex) Then

@@ -164,7 +164,7 @@ Public Class Geometry2DNodeCollection
         Dim node As Geometry2DLeafNode
 
         node = New Geometry2DLeafNode(Geometry2DNodeCollection.GetNewKeyValue, geob, Me.mParentGeometry)
-        Me.mNodes.Add(geob.KeyValue, node)
+        Me.mNodes.Add(node.KeyValue, node)
         Me.AddIdenticalNode(node)
 
         Return node

@@ -160,7 +160,12 @@ Public Class Geometry3DNodeCollection
 			Try
 				spinlock.Enter(isTaken)
 
-				Threading.Interlocked.Exchange(Geometry3DNodeCollection.SharedCounter, val)
+				Dim current As Integer = Geometry3DNodeCollection.SharedCounter
+				Do While val > current
+					Dim seen As Integer = Threading.Interlocked.CompareExchange(Geometry3DNodeCollection.SharedCounter, val, current)
+					If seen = current Then Exit Do
+					current = seen
+				Loop
 
 			Finally
 				If isTaken Then spinlock.Exit()
@@ -179,9 +184,7 @@ Public Class Geometry3DNodeCollection
 
 		Try
 			spinlock.Enter(isTaken)
-			Threading.Interlocked.Add(Geometry3DNodeCollection.SharedCounter, 1)
-
-			val = Geometry3DNodeCollection.SharedCounter
+			val = Threading.Interlocked.Increment(Geometry3DNodeCollection.SharedCounter)
 		Finally
 			If isTaken Then spinlock.Exit()
 		End Try
@@ -516,7 +519,7 @@ Public Class Geometry3DNodeCollection
     ''' <param name="triangleOffset">The triangle offset.</param>
     Friend Function CreateAddLeafGeometry3DNode(expectedTriangleCount As Integer, triangleEnumerable As IEnumerable(Of Triangle3DWithNormals), triangleOffset As Integer) As Geometry3DLeafNode
         Dim n As Geometry3DLeafNode
-        Dim key As Geometry3DItemKey = GeometryItemCreator(triangleEnumerable, Me.Count)
+        Dim key As Geometry3DItemKey = GeometryItemCreator(triangleEnumerable, triangleOffset)
         n = New Geometry3DLeafNode(GetNewKey(), key.Value, Me.ReferenceGeometry)
         NodeDictionary.Add(n.KeyValue, n)
         WireHashCheck(n)

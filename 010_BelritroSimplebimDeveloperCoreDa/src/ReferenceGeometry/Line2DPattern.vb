@@ -101,6 +101,7 @@ Namespace ReferenceGeometry
         Public Overloads Function Equals(other As Line2DPattern) As Boolean Implements IEquatable(Of Line2DPattern).Equals
             ' Segments are compared in order, so the same segments in a different order make
             ' unequal patterns.
+            If other Is Nothing Then Return False
             If _segments.Count <> other._segments.Count Then Return False
             For i As Integer = 0 To _segments.Count - 1
                 If Not _segments(i).Equals(other._segments(i)) Then Return False

@@ -177,6 +177,7 @@ Namespace ReferenceGeometry
         ''' </summary>
         ''' <returns>A 32-bit signed integer that is the hash code for this instance.</returns>
         Public Overrides Function GetHashCode() As Integer
+            If Not _IsNotNull Then Return 0
             Return _value.GetHashCode
         End Function
 

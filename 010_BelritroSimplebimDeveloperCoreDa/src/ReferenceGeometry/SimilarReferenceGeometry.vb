@@ -46,6 +46,7 @@ Public Class SimilarReferenceGeometry
         ' The content hash is checked first so most non-matches are rejected before any bound is
         ' compared.
         If Not Me.mLongHashCode = other.GetLongHashCode Then Return False
+        If Not Me.mNumberOfVertices = other.mNumberOfVertices Then Return False
         ' Bounds are compared exactly with no tolerance, and a NaN bound never equals anything,
         ' itself included.
         If Not Me.mAabb(0) = other.mAabb(0) Then Return False

@@ -80,6 +80,7 @@ Namespace ReferenceGeometry
             ' Math.Ceiling returns a Double that is already whole, so the Integer conversion loses
             ' nothing. Rounding up makes rows times row size at least the capacity.
             _itemCountPerRow = System.Math.Ceiling(capacity / rowCountFactor)
+            If _itemCountPerRow = 0 Then _itemCountPerRow = EstimatedElementsPerChunk
 
             _rowCount = rowCountFactor
 

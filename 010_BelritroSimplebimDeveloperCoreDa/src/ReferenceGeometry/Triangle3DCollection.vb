@@ -21,7 +21,7 @@ Public Class Triangle3DCollection
             If System.Math.Ceiling(capacity / column) >= 1770 Then
                 column += 1
             Else
-                Me.rowSize = CInt(System.Math.Ceiling(capacity / column))
+                Me.rowSize = If(capacity = 0, 1770, CInt(System.Math.Ceiling(capacity / column)))
                 Me.rowCapacity = column
                 Me.currentRow = 0
                 ' rowCapacity only presizes the outer list. More rows are still added when needed.

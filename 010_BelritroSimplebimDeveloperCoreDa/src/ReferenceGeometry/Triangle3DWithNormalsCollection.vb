@@ -51,7 +51,7 @@ Namespace ReferenceGeometry
             LastArrayIndex = 0
             LastIndex = 0
             IsDisposed = True
-            ArrayLength = CInt(System.Math.Ceiling(capacity / int_optimalCapacity))
+            ArrayLength = System.Math.Max(1, CInt(System.Math.Ceiling(capacity / int_optimalCapacity)))
         End Sub
 
         ''' <summary>
@@ -119,7 +119,8 @@ Namespace ReferenceGeometry
         ''' </summary>
         Public Sub TrimExcess()
             ' Only the last block can have spare capacity. If this is called before any Add, there
-            ' is no block 0 and the list indexer throws ArgumentOutOfRangeException.
+            ' is no block 0 and there is nothing to trim.
+            If Triangle3DWithNormals_List_List.Count = 0 Then Return
             Triangle3DWithNormals_List_List(LastArrayIndex).TrimExcess()
         End Sub
 

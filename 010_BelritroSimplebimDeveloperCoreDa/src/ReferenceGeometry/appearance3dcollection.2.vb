@@ -300,6 +300,7 @@ Namespace ReferenceGeometry
             Clear()
 
             _Parent = Nothing
+            _IsDisposed = True
 
         End Sub
 

@@ -135,7 +135,7 @@ Namespace Relativity
             Next
 
             ' Write the Header including Vertex and Index Count (denoted by Vertex3)
-            WriteHeader(TriangleCount, distinctIndividualVerticies.Count, 0)
+            WriteHeader(_TriangleCount, distinctIndividualVerticies.Count, 0)
 
 
             ' This runs after the distinct vertex count is final and before any index is buffered.

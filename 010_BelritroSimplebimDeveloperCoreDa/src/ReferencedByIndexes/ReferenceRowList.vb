@@ -285,7 +285,7 @@ Namespace Global.ReferencedByIndexes
 
             ElseIf TypeOf range Is ReferencedBy.ReferencedByRowsContainer Then
 
-                If MyRanges.Count = 10 Then
+                If range.Count >= 10 Then
 
                     'replace by largest range
                     smallRange = DirectCast(range, ReferencedBy.ReferencedByRowsContainer)

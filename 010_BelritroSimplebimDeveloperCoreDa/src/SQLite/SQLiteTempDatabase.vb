@@ -169,6 +169,7 @@ Namespace SQLite
                 sqlTrans.Commit()
                 sqlTrans.Dispose()
                 sqlTrans = Nothing
+                Return True
             Else
                 Return False
             End If

@@ -191,8 +191,13 @@ Namespace Serialization
             FlushWriteBuffer()
 
             If ChunkCount = 0 Then
-                ' An empty stream returns -1 here, not 0.
-                Return -1
+                ' An empty stream returns 0, the end-of-stream result.
+                Return 0
+            End If
+
+            Dim remaining As Long = Length - Position
+            If count > remaining Then
+                count = CInt(remaining)
             End If
 
             Dim ret As Integer = 0
@@ -244,6 +249,10 @@ Namespace Serialization
             FlushWriteBuffer()
 
             If ChunkCount = 0 Then
+                Return -1
+            End If
+
+            If Position >= Length Then
                 Return -1
             End If
 
@@ -528,6 +537,7 @@ Namespace Serialization
         End Sub
 
         Public Function ReadBoolean() As Boolean
+            FlushWriteBuffer()
             ' An empty stream reads as False.
             If ChunkCount = 0 Then
                 Return False
@@ -554,6 +564,7 @@ Namespace Serialization
 
         '-------------------------------------------------------------------------------------
         Public Function ReadInt16() As Int16
+            FlushWriteBuffer()
             If PositionInChunk = ChunkSize Then
                 CurrentChunkIndex = CurrentChunkIndex + 1
                 PositionInChunk = 0
@@ -580,6 +591,7 @@ Namespace Serialization
 
         '-------------------------------------------------------------------------------------
         Public Function ReadInt32() As Int32
+            FlushWriteBuffer()
             If PositionInChunk = ChunkSize Then
                 CurrentChunkIndex = CurrentChunkIndex + 1
                 PositionInChunk = 0
@@ -606,6 +618,7 @@ Namespace Serialization
 
         '-------------------------------------------------------------------------------------
         Public Function ReadSingle() As Single
+            FlushWriteBuffer()
             If PositionInChunk = ChunkSize Then
                 CurrentChunkIndex = CurrentChunkIndex + 1
                 PositionInChunk = 0
@@ -632,6 +645,7 @@ Namespace Serialization
 
         '-------------------------------------------------------------------------------------
         Public Function ReadInt64() As Int64
+            FlushWriteBuffer()
             If PositionInChunk = ChunkSize Then
                 CurrentChunkIndex = CurrentChunkIndex + 1
                 PositionInChunk = 0
@@ -658,6 +672,7 @@ Namespace Serialization
 
         '-------------------------------------------------------------------------------------
         Public Function ReadDouble() As Double
+            FlushWriteBuffer()
             If PositionInChunk = ChunkSize Then
                 CurrentChunkIndex = CurrentChunkIndex + 1
                 PositionInChunk = 0

@@ -265,7 +265,7 @@ Namespace Serialization
 		''' <param name="buffer">The array to read into</param>
 		''' <param name="offset">The offset in buffer to start copying</param>
 		''' <param name="count">The count of bytes to read</param>
-		''' <returns>The number of bytes read, or -1 if the stream holds no data</returns>
+		''' <returns>The number of bytes read, or 0 at the end of the stream</returns>
 		''' <exception cref="InvalidOperationException">The stream is closed</exception>
 		Public Overrides Function Read(ByVal buffer As Byte(), ByVal offset As Integer, ByVal count As Integer) As Integer
 			If Me.IsClosed Then
@@ -274,12 +274,16 @@ Namespace Serialization
 
 			Me.FlushCurrentBuffer()
 
-			' With no chunk allocated this returns -1 rather than 0.
+			' With no chunk allocated there is nothing to read.
 			If Me.ChunksUsed = 0 Then
-				Return -1
+				Return 0
 			End If
 
 			Dim remainingBytesCount As Integer, bytesRead As Integer, totalBytesRead As Integer
+
+			If count > Me.Length - Me.Position Then
+				count = CInt(Me.Length - Me.Position)
+			End If
 
 			Do While count > 0
 				' An offset equal to ChunkSize means the current chunk is full. Moving to the next
@@ -327,7 +331,7 @@ Namespace Serialization
 
 			Me.FlushCurrentBuffer()
 
-			If Me.ChunksUsed = 0 Then
+			If Me.ChunksUsed = 0 OrElse Me.Position >= Me.Length Then
 				Return -1
 			End If
 
@@ -764,6 +768,12 @@ Namespace Serialization
 		''' <returns>The Int32 value</returns>
 		Public Function ReadInt32() As Int32
 			Dim returnValue As Int32, arrayRead As Byte()
+
+			Me.FlushCurrentBuffer()
+
+			If Me.Length - Me.Position < 4 Then
+				Throw New IO.EndOfStreamException()
+			End If
 
 			If Me.CurrentPositionInChunk = Me.ChunkSize Then
 				Me.CurrentChunkIndex += 1

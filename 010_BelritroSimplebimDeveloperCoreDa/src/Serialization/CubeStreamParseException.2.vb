@@ -3,7 +3,7 @@ Namespace Serialization
     ''' <summary>
     ''' Marks an unreadable cube stream; it adds no members to Exception.
     ''' </summary>
-    Public Class CubeStreamParseException
+    Partial Public Class CubeStreamParseException
         Inherits Exception
 
     End Class

@@ -1300,13 +1300,15 @@ Namespace Serialization
 
                 'Vertexe überspringen
                 For counter = 0 To Me.VertexCount * 6 - 1 Step 6
-                    ' The skip reads six doubles per vertex, which matches 48-byte records.
+                    ' The skip reads three doubles per vertex, plus three more when records carry normals.
                     stream.ReadDouble()
                     stream.ReadDouble()
                     stream.ReadDouble()
-                    stream.ReadDouble()
-                    stream.ReadDouble()
-                    stream.ReadDouble()
+                    If Me.VerticiesHaveNormals Then
+                        stream.ReadDouble()
+                        stream.ReadDouble()
+                        stream.ReadDouble()
+                    End If
                 Next
 
                 For counter = 0 To Me.FaceIndiciesCount - 1

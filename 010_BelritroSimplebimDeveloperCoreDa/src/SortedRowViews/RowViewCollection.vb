@@ -111,6 +111,7 @@ Namespace Global.SortedRowViews
 
       Friend Sub Clear()
          _rows.Clear()
+         _lastNumber = -1
       End Sub
 
       Friend Function TryGetItem(ByVal number As Integer, ByRef view As DataModelView.RowView) As Boolean

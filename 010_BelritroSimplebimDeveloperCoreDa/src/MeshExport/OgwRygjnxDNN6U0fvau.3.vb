@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     Private Sub bjc(ByVal faceVertexCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
         Dim normalIndexBytes As Integer
 
-        biy = oGeMpsjvQEc23nEuDf28(Me, faceVertexCount + 255)
+        biy = oGeMpsjvQEc23nEuDf28(Me, vertexCount + 255)
         Dim vertexIndexBytes As Integer = faceVertexCount * biy
         dWcksMrek = New ContiguousMemoryStream()
 

@@ -167,8 +167,9 @@ Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
 
     Private Sub CreateCornerIndexStreams(cornerCount As Integer, vertexCount As Integer, normalCount As Integer)
 
-        aIOu8fk8e9 = NcmYPEfYma(vertexCount, aIOu8fk8e9)
-        Dim vertexIndexBytes As Integer = cornerCount * aIOu8fk8e9
+        h92ueLExpX = CZCYE3j8Qm(vertexCount, h92ueLExpX)
+        aIOu8fk8e9 = h92ueLExpX
+        Dim vertexIndexBytes As Integer = cornerCount * h92ueLExpX
         sCouEQjyUh = New ContiguousMemoryStream()
 
         If normalCount > 0 Then

@@ -86,7 +86,8 @@ Namespace Global.MeshExport
             PlgudWUVEE(ljAbVK1VFl(), vertexIndex.Count, 0)
 
             ' Write the list of vertices
-            CWQuXxTOA3(vertexIndex.Count, 0)
+            mhNY6lBwb6(vertexList.Count)
+            CWQuXxTOA3(NJgb3ioEeJ(), 0)
             Dim writer As BinaryWriter
             writer = New BinaryWriter(DirectCast(OEbuNZ64M2, Stream))
             ' This is the second pass over the same triangles. For the example above, it writes

@@ -14,7 +14,7 @@ Namespace Global.ReferencedByIndexes
 		End Property
 
 		Friend Overrides Function Contains(ByVal tableKey As Int32, ByVal columnKey As Int32, ByVal rowKey As Int32) As Boolean
-			Return (RowValue = rowKey)
+			Return (ReferencingTableKey = tableKey AndAlso ColumnValue = columnKey AndAlso RowValue = rowKey)
 		End Function
 
 
@@ -130,7 +130,7 @@ Namespace Global.ReferencedByIndexes
 				Dim returnValue As Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
 				returnValue = New Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList
 
-				If ColumnValue = columnKeyValue Then
+				If ReferencingTableKey = tableKeyValue AndAlso ColumnValue = columnKeyValue Then
 
 					returnValue.AddInternal(ReferencingTableKey, RowValue)
 

@@ -171,7 +171,7 @@ Partial Public Class Classifications
     ''' already holds them. The list includes neither the classification system keys nor the
     ''' construction child components key.
     ''' </summary>
-    Public ReadOnly Property Keys As List(Of String)
+    Public Shared ReadOnly Property Keys As List(Of String)
         Get
             Dim l As New List(Of String)
             l.Add("DC:ACTOR")

@@ -384,7 +384,7 @@ Public Class Configurations
         ElseIf Not config.TryGetValue(key, value) Then
             result = True
         Else
-            result = Not value.Equals("", StringComparison.OrdinalIgnoreCase)
+            result = Not value.Equals(CONFVALUE_OFF, StringComparison.OrdinalIgnoreCase)
         End If
         Return result
     End Function
@@ -404,7 +404,7 @@ Public Class Configurations
         ElseIf Not config.TryGetValue(key, value) Then
             result = False
         Else
-            result = value.Equals("", StringComparison.OrdinalIgnoreCase)
+            result = value.Equals(CONFVALUE_OFF, StringComparison.OrdinalIgnoreCase)
         End If
         Return result
     End Function

@@ -713,7 +713,7 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
                 If containerTable Is Nothing Then
 
                     container = currentRow
-                    exitLoop = True
+                    exitLoop = Not getTopmostContainer
 
                 ElseIf currentRow.Table = containerTable Then
 
@@ -1288,7 +1288,22 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
                             result.Add(containedRowView)
                         End If
 
-                        ContainmentHelper.GetContainedRowViewsRecursive(containedRowView, result)
+                        If onlyRowsWithReferenceGeometry Then
+
+                            Dim descendants As New RowViewCollection
+                            ContainmentHelper.GetContainedRowViewsRecursive(containedRowView, descendants)
+
+                            For Each descendant As RowView In descendants
+
+                                If Not result.Contains(descendant) AndAlso descendant.ModelRow.HasReferenceGeometry3D Then
+
+                                    result.Add(descendant)
+                                End If
+                            Next
+                        Else
+
+                            ContainmentHelper.GetContainedRowViewsRecursive(containedRowView, result)
+                        End If
                     End If
                 Next
             End If

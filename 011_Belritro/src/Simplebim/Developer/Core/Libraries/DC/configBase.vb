@@ -29,10 +29,11 @@ Namespace Belritro.Simplebim.Developer.Core.Libraries.DC
             RaiseEvent ConfigurationValueChanged(Me, New ConfigurationChangedEventArgs(e.Item))
         End Sub
         ''' <summary>
-        ''' Removals and clears raise no ConfigurationValueChanged, so a key dropped by
-        ''' SetOrRemoveString goes unreported.
+        ''' Removals raise ConfigurationValueChanged, so a key dropped by SetOrRemoveString is
+        ''' reported. Clears raise no ConfigurationValueChanged.
         ''' </summary>
         Private Sub _configuration_ItemRemoved(sender As ModuleConfiguration, e As ModuleConfigurationItemEventArgs) Handles _configuration.ItemRemoved
+            RaiseEvent ConfigurationValueChanged(Me, New ConfigurationChangedEventArgs(e.Item))
         End Sub
         Private Sub _configuration_ItemsCleared(sender As ModuleConfiguration, e As EventArgs) Handles _configuration.ItemsCleared
         End Sub

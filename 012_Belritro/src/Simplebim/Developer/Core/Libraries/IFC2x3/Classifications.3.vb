@@ -59,7 +59,7 @@ Partial Public Class Classifications
         ' call as the root. No parent is passed in that call, so they do not sit under
         ' ModelHierarchyRoot.
         Dim TRSCust3 As DCube.Identification.SemanticClassification = model.Cube.Classifications.Add(GetModelHierarchyRootKey,
-                                             "IfcAnnotation", "Konstrukční (hmota)", Identities.GetIAIIdenitificationSource(model), True)
+                                             "IfcBuildingElement", "Konstrukční (hmota)", Identities.GetIAIIdenitificationSource(model), True)
 
         ' "Pl" is an intermediate node. Only its child "P" is bound to a table, and that binding
         ' is near the end of the method.

@@ -56,10 +56,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC2x3
                                             'do not add space
                                             sb.Append(c)
                                         Else
-                                            ' The i > 1 guard keeps i - 2 in range. For
-                                            ' "DoorStyle", the "S" has "o" two places back, so it
-                                            ' is lowered and passed through the separator format.
-                                            If i > 1 AndAlso name.Substring(i - 2, 1) = name.Substring(i - 2, 1).ToUpper Then
+                                            ' The i > 1 guard sends a capital in second place to
+                                            ' the separator format. For "DoorStyle", the "S"
+                                            ' follows the lower-case "r", so it is lowered and
+                                            ' passed through the separator format.
+                                            If i > 1 AndAlso pc = pc.ToUpper Then
                                                 'this one is uppercase and the next lower, but previous was uppercase too
                                                 'this means we are at the end of an abbreviation
                                                 'do not add space

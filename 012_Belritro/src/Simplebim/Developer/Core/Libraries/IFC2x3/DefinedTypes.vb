@@ -146,7 +146,7 @@ Public Class DefinedTypes
     ''' </summary>
     Public Shared Function GetPropertySingleValueResolvedType(ByVal item As String) As String
         ' Upper-casing makes the match ignore the case of the input.
-        Select Case item.ToUpper()
+        Select Case item.ToUpperInvariant()
             Case IfcBoolean
                 Return DataResolvedTypes.IfcBoolean
             Case IfcInteger
@@ -181,7 +181,7 @@ Public Class DefinedTypes
     ''' </summary>
     Public Shared Function GetResolvedType(ByVal item As String) As String
         ' Same case-insensitive match as above.
-        Select Case item.ToUpper()
+        Select Case item.ToUpperInvariant()
             Case IfcAbsorbedDoseMeasure
                 Return DataResolvedTypes.IfcReal
             Case IfcAccelerationMeasure
@@ -450,7 +450,7 @@ Public Class DefinedTypes
     ''' </summary>
     Public Shared Function GetResolvedDataType(ByVal item As String) As Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType
         ' Same case-insensitive match as above.
-        Select Case item.ToUpper()
+        Select Case item.ToUpperInvariant()
             Case IfcAbsorbedDoseMeasure
                 Return Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns.ColumnType.MeasureValue
             Case IfcAccelerationMeasure

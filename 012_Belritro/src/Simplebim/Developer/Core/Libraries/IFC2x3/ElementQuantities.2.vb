@@ -15,18 +15,16 @@ Public Class ElementQuantities
 #Region "Quantitiy Methods"
     ''' <summary>
     ''' Returns the description for quantityName on entityName. quantitySetName decides whether the
-    ''' table is consulted at all. It does not take part in the key, so two different set names give
-    ''' the same text for the same entity and quantity. quantitySetName must not be Nothing, because
+    ''' table is consulted at all; it does not take part in the key. quantitySetName must not be Nothing, because
     ''' ToLower is called on it below. Either of the other two arguments may be Nothing:
     ''' String.Format puts an empty string in its slot, no case matches, and the fallback label is
     ''' returned.
     ''' </summary>
     Public Shared Function GetQuantityDescription(ByVal entityName As String, ByVal quantitySetName As String, ByVal quantityName As String) As String
-        ' The table is skipped only for the set named "basequantities", compared
-        ' case-insensitively. Every other set name, including an empty one, goes through the
-        ' lookup. A "BaseQuantities" set therefore always gets the fallback label, even for a pair
-        ' the table lists.
-        If Not quantitySetName.ToLower() = "basequantities" Then
+        ' Only the set named "basequantities", compared case-insensitively, goes through the
+        ' lookup. Every other set name, including an empty one, gets the fallback label, even for
+        ' a pair the table lists.
+        If quantitySetName.ToLower() = "basequantities" Then
 
         ' The key is "IfcElementQuantity.<entity>.<quantity>", uppercased so that callers may pass
         ' any casing. For example, "IfcDoor" and "Height" become
@@ -206,7 +204,7 @@ Public Class ElementQuantities
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.GROSSDEPTH"
                 Return "Length of the member."
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.GROSSSIDEAREA"
-                Return "Enclosed geometric area within the perimeter of a cross-sectional shape of an element."
+                Return "Outside geometric area of the Member."
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.GROSSSURFACEAREA"
                 Return "Enclosed extended geometric surface area of an element."
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.GROSSVOLUME"
@@ -230,7 +228,7 @@ Public Class ElementQuantities
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.NOMINALLENGTH"
                 Return "Types nominal Product length as specified by the name and description - required to be the length of every occurrence of the product type."
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.NOMINALWIDTH"
-                Return "Types nominal Product length as specified by the name and description - required to be the width of every occurrence of the product type."
+                Return "Types nominal Product width as specified by the name and description - required to be the width of every occurrence of the product type."
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.PERIMETER"
                 Return "Enclosing outside boundary of a shape or polygon."
             Case "IFCELEMENTQUANTITY.IFCMEMBERSTANDARDCASE.VERTICALSHAPEASPECT"
@@ -262,13 +260,13 @@ Public Class ElementQuantities
             Case "IFCELEMENTQUANTITY.IFCPLATE.NETSURFACEAREA"
                 Return "The plates actual (gross) area, absent voids."
             Case "IFCELEMENTQUANTITY.IFCPLATE.NETVOLUME"
-                Return "The actual volume of all voids."
+                Return "The plates actual (gross) volume, absent voids."
             Case "IFCELEMENTQUANTITY.IFCPLATE.NETWEIGHT"
                 Return "The plates actual (gross) weight, absent voids."
             Case "IFCELEMENTQUANTITY.IFCPLATE.NOMINALLENGTH"
                 Return "Describes the type definition length specified by name and description. Exists to express the length of every occurrence of the type."
             Case "IFCELEMENTQUANTITY.IFCPLATE.NOMINALTHICKNESS"
-                Return "Describes the type definition width specified by name and description. Exists to express the width of every occurrence of the type."
+                Return "Describes the type definition thickness specified by name and description. Exists to express the thickness of every occurrence of the type."
             Case "IFCELEMENTQUANTITY.IFCPLATE.NOMINALWIDTH"
                 Return "Width of the plate"
             Case "IFCELEMENTQUANTITY.IFCPLATE.PERIMETER"
@@ -302,7 +300,7 @@ Public Class ElementQuantities
             Case "IFCELEMENTQUANTITY.IFCPLATESTANDARDCASE.NOMINALLENGTH"
                 Return "Types nominal Product length as specified by the name and description -required to be the length of every occurrence of the product type."
             Case "IFCELEMENTQUANTITY.IFCPLATESTANDARDCASE.NOMINALTHICKNESS"
-                Return "Width of the plate"
+                Return "Thickness of the plate"
             Case "IFCELEMENTQUANTITY.IFCPLATESTANDARDCASE.NOMINALWIDTH"
                 Return "Types nominal product width as specified by the name and description - required to be the width of every occurrence of the product type. "
             Case "IFCELEMENTQUANTITY.IFCPLATESTANDARDCASE.PERIMETER"
@@ -498,7 +496,7 @@ Public Class ElementQuantities
             Case "IFCELEMENTQUANTITY.IFCVALVE.WEIGHT"
                 Return "Weight of an element"
             Case "IFCELEMENTQUANTITY.IFCVALVE.WIDTH"
-                Return "The width of the Protective Device. (Always commonly specified measured in millimeters.)"
+                Return "The width of the Valve."
             Case "IFCELEMENTQUANTITY.IFCVALVETYPE.CROSSSECTIONAREA"
                 Return "Enclosed geometric area within the perimeter of a cross-sectional shape of a product."
             Case "IFCELEMENTQUANTITY.IFCVALVETYPE.NOMINALDIAMETER"
@@ -534,9 +532,9 @@ Public Class ElementQuantities
             Case "IFCELEMENTQUANTITY.IFCWINDOW.OVERALLHEIGHT"
                 Return "Height of the window as it is measured along the back side between the head and the sill of the window"
             Case "IFCELEMENTQUANTITY.IFCWINDOW.OVERALLWIDTH"
-                ' The angle-bracket text is part of the returned string and is passed through
+                ' The returned string is passed through
                 ' unchanged.
-                Return "This height is the sum of the linear heights between the head and the sill and the height of <c3> if they are both generated geometrically."
+                Return "The overall width of the window."
             Case "IFCELEMENTQUANTITY.IFCWINDOW.PERIMETER"
                 Return "Sum of the overall width and the overall height."
             Case "IFCELEMENTQUANTITY.IFCWINDOW.WIDTH"
@@ -632,11 +630,11 @@ Public Class ElementQuantities
 
         End If
 
-        ' Reached when the set is "basequantities" or when no case matched. The inputs keep the
+        ' Reached when the set is not "basequantities" or when no case matched. The inputs keep the
         ' casing they were passed in, unlike the uppercased lookup key. For example, set
-        ' "BaseQuantities", quantity "Height" and entity "IfcDoor" give "BaseQuantities.Height
+        ' "MyQuantities", quantity "Height" and entity "IfcDoor" give "MyQuantities.Height
         ' (IfcDoor)". An entity or quantity passed as Nothing leaves its slot empty, giving for
-        ' instance "BaseQuantities. (IfcDoor)".
+        ' instance "MyQuantities. (IfcDoor)".
         Return String.Format("{0}.{1} ({2})", quantitySetName, quantityName, entityName)
     End Function
 

@@ -19,12 +19,12 @@ Public Class ElementQuantities
     ''' <param name="quantityName">Name of the quantity.</param>
     ''' <returns>System.String.</returns>
     Public Shared Function GetQuantityDescription(entityName As String, quantitySetName As String, quantityName As String) As String
-        ' A set name equal to "qto_basequantities" in any casing skips the lookup entirely, so
-        ' even a listed pair such as IfcWall and GrossVolume gets the built identifier instead of
-        ' a description. A null set name throws a NullReferenceException here, before either path
+        ' Only a set name equal to "qto_basequantities" in any casing goes through the lookup; any
+        ' other set name gets the built identifier instead of a description. A null set name
+        ' throws a NullReferenceException here, before either path
         ' is taken. A null entity or quantity name does not throw, because String.Format writes a
         ' null argument as an empty string.
-        If (quantitySetName.ToLower <> "qto_basequantities") Then
+        If (quantitySetName.ToLower = "qto_basequantities") Then
             ' The key is the entity and quantity names joined by an underscore and uppercased, so
             ' matching ignores case. For example "IfcWall" and "grossvolume" give
             ' "IFCWALL_GROSSVOLUME", which matches the first case. Each case literal goes through
@@ -35,7 +35,7 @@ Public Class ElementQuantities
                 ' the first matching entry wins. A later duplicate key would never be reached. Any
                 ' pair not listed falls out of the Select and gets the identifier built at the
                 ' end.
-                Case "IfcWall_GrossVolume".ToUpper : Return "Objemová hmotnost"
+                Case "IfcWall_GrossVolume".ToUpper : Return "Hrubý objem"
                 Case "IfcWall_GrossSurfaceArea".ToUpper : Return "Plocha"
                 Case "IfcWall_GrossSideArea".ToUpper : Return "Povrch"
                 ' An empty description is returned as it is. It does not fall through to the built
@@ -114,7 +114,7 @@ Public Class ElementQuantities
                 Case "IfcMember_crossSectionArea".ToUpper : Return "Průřezová plocha"
                 Case "IfcMember_outerSurfaceArea".ToUpper : Return "Povrch"
                 Case "IfcMember_grossVolume".ToUpper : Return "Hrubý objem"
-                Case "IfcMember_grossWeight".ToUpper : Return "Čistá hmotnost"
+                Case "IfcMember_grossWeight".ToUpper : Return "Hrubá hmotnost"
                 Case "IfcMember_netWeight".ToUpper : Return "Hmotnost"
 
                 Case "IfcDoor_height".ToUpper : Return "Výška"

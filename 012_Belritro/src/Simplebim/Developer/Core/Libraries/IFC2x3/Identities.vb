@@ -179,7 +179,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC2x3
             With identity.Metadata
                 .SetItem(IdentificationProperties.IsSemantic)
                 .SetItem(IdentificationProperties.IsType)
-                .SetItem(IdentificationProperties.IsClassifiableBy, IdentificationClasses.FlatPropertySet)
+                .SetItem(IdentificationProperties.IsClassifiableBy, IdentificationClasses.FlatSpecialPropertySet)
                 .SetItem(IdentificationProperties.PropertySetName, propertySetName)
                 .SetItem(IdentificationProperties.PropertyName, propertyName)
                 .SetItem(IdentificationProperties.ModelTypeName, typename)

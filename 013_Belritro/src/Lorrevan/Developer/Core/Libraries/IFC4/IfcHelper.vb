@@ -1020,7 +1020,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
                 If entityName.Equals("IfcFaceSurface", StringComparison.OrdinalIgnoreCase) Then
                     Return True
                 End If
-            ElseIf str.StartsWith("Shell", StringComparison.OrdinalIgnoreCase) Then
+            ElseIf str.EndsWith("Shell", StringComparison.OrdinalIgnoreCase) Then
 
                 If entityName.Equals("IfcOpenShell", StringComparison.OrdinalIgnoreCase) Then
                     Return True
@@ -1227,7 +1227,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
                 If subContextRow.Helper.TryGetString(Name.ContextIdentifier, stringIdentifier) Then
 
-                    If stringIdentifier.Equals("Annotation", StringComparison.OrdinalIgnoreCase) OrElse stringIdentifier.Equals("FootPrint", StringComparison.OrdinalIgnoreCase) Then
+                    If stringIdentifier.Equals("Annotation", StringComparison.OrdinalIgnoreCase) Then
 
                         ' Casing is rewritten only when it differs from the canonical spelling. An
                         ' exact match is left as stored.
@@ -1480,7 +1480,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
                     If geometricRepresentationSubContextRow.Helper.TryGetString(Name.ContextIdentifier, stringIdentifier) Then
 
-                        If stringIdentifier.ToLower() = "model" OrElse stringIdentifier.ToLower() = "facetation" OrElse stringIdentifier.ToLower() = "csg" OrElse stringIdentifier.ToLower() = "clipping" OrElse stringIdentifier.ToLower() = "claculated" Then
+                        If stringIdentifier.ToLower() = "model" OrElse stringIdentifier.ToLower() = "facetation" OrElse stringIdentifier.ToLower() = "csg" OrElse stringIdentifier.ToLower() = "clipping" OrElse stringIdentifier.ToLower() = "calculated" Then
                             Dim parentContextRow As Row = Nothing
 
                             If geometricRepresentationSubContextRow.Helper.TryGetReferencedRow(Name.ParentContext, parentContextRow) Then

@@ -22,7 +22,7 @@ Public Class ModelHelper
     ''' <param name="cube">The cube on which the model will be added.</param>
     ''' <param name="ifcVersion">The IFC schema version.</param>
     ''' <returns>Returns the created model.</returns>
-    Public Function AddEmptyIfcModel(ByVal cube As Cube, ifcVersion As IfcVersion) As Model
+    Public Shared Function AddEmptyIfcModel(ByVal cube As Cube, ifcVersion As IfcVersion) As Model
 
         ' Create Model
         Dim newModel As Model = cube.Models.Add()

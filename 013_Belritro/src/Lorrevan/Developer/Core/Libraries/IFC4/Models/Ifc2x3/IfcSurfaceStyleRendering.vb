@@ -14,7 +14,7 @@ Public Class IfcSurfaceStyleRendering
     ' The Boolean base constructor leaves table binding to this class, which then binds its own
     ' table on the next line.
     MyBase.New(True)
-    SetTable(model.Tables("IfcDefinitionSelect"), False)
+    SetTable(model.Tables("IfcSurfaceStyleRendering"), False)
   End Sub
   ''' <summary>
   ''' Nullable, so whatever GetDoubleValue returns, including Nothing, reaches the caller unchanged.

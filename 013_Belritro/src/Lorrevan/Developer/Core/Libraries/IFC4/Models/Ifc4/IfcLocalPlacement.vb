@@ -33,7 +33,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             End Get
             Set(ByVal value As IfcObjectPlacement)
 
-                SetReferencedRow(IfcLocalPlacementPlacementRelToName, value.Row)
+                SetReferencedRow(IfcLocalPlacementPlacementRelToName, If(value IsNot Nothing, value.Row, Nothing))
             End Set
         End Property
 

@@ -1063,7 +1063,7 @@ Partial Public Class AttributeDescriptions
     Public Const FlangeSlope_of_IfcIShapeProfileDef As String =
         "Slope of the lower faces of the top flange and of the upper faces of the bottom flange."
 
-    Public Const FlangeSlope_of_IfcTShapeProfileDef As String = "Slope of web of the profile."
+    Public Const FlangeSlope_of_IfcTShapeProfileDef As String = "Slope of flange of the profile."
     Public Const FlangeSlope_of_IfcUShapeProfileDef As String = "Slope of flange of the profile."
     Public Const FlangeThickness_of_IfcIShapeProfileDef As String = "Flange thickness of the I-shape."
     Public Const FlangeThickness_of_IfcTShapeProfileDef As String = "Constant wall thickness of flange (= tg)."
@@ -1638,8 +1638,8 @@ Partial Public Class AttributeDescriptions
     Public Const LogicalAggregator_of_IfcObjective As String =
         "Enumeration that identifies the logical type of aggregation for the benchmark metrics."
 
-    Public Const LongDescription_of_IfcActionRequest As String = "Detailed description of the permit."
-    Public Const LongDescription_of_IfcPermit As String = "Detailed description of the request."
+    Public Const LongDescription_of_IfcActionRequest As String = "Detailed description of the request."
+    Public Const LongDescription_of_IfcPermit As String = "Detailed description of the permit."
     Public Const LongDescription_of_IfcProcess As String = "An extended description or narrative that may be provided."
     Public Const LongDescription_of_IfcProjectOrder As String =
         "A detailed description of the project order describing the work to be completed."
@@ -3988,7 +3988,7 @@ Partial Public Class AttributeDescriptions
     Public Const VDegree_of_IfcBSplineSurface As String = "Algebraic degree of basis functions in v."
 
     Public Const WebEdgeRadius_of_IfcTShapeProfileDef As String = "Edge radius according the above illustration (= r3)."
-    Public Const WebSlope_of_IfcTShapeProfileDef As String = "Slope of flange of the profile."
+    Public Const WebSlope_of_IfcTShapeProfileDef As String = "Slope of web of the profile."
     Public Const WebThickness_of_IfcAsymmetricIShapeProfileDef As String = "Thickness of the web of the I-shape."
     Public Const WebThickness_of_IfcIShapeProfileDef As String = "Thickness of the web of the I-shape."
     Public Const WebThickness_of_IfcTShapeProfileDef As String = "Constant wall thickness of web (= ts)."

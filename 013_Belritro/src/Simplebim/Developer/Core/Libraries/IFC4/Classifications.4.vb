@@ -14,7 +14,9 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         Private Shared Sub AddClauseMajorCategories(o As ClassificationBase, s As Cube)
             ' The key's second part is repeated as the "Arbor" tag, so the tree key can be read
             ' from metadata without taking the predefined key apart.
-            s.Classifications.Add(GetGroupCategoryPredefinedKey("CLAUSEMAJOR", "LAETATEAZURE"), "VENTILATIONVERTICALCHEMINEE", "VentilationVerticaleParConduitDeCheminee", DC.Identities.GetBsiIdentificationSource(s), o).Metadata.SetItem("Arbor", "LAETATEAZURE")
+            Dim laetateAzure As SemanticClassification = s.Classifications.Add(GetGroupCategoryPredefinedKey("CLAUSEMAJOR", "LAETATEAZURE"), "VENTILATIONVERTICALCHEMINEE", "VentilationVerticaleParConduitDeCheminee", DC.Identities.GetBsiIdentificationSource(s), o)
+            laetateAzure.Metadata.SetItem("Arbor", "LAETATEAZURE")
+            laetateAzure.Metadata.SetItem("ArborFullIdentifier")
             ' From here on every entry follows the same three steps: Add, then the "Arbor" tag
             ' with the same text as the key's second argument, then the "ArborFullIdentifier"
             ' marker. Keep these two strings equal when editing an entry.

@@ -33,7 +33,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
         Public Const IFC_TYPEHIERARCHYNAME_KEY As String = "IFC:C:TH:{0}:{1}"
 
         ''' <summary> 4 levels of a type hierarchy with given types. The 4th level is SubType. </summary>
-        Public Const IFC_TYPEHIERARCHYNAMEWITHSUBTYPE_KEY As String = "IFC:C:TH:{0}:{1}"
+        Public Const IFC_TYPEHIERARCHYNAMEWITHSUBTYPE_KEY As String = "IFC:C:TH:{0}:{1}:{2}"
 
 
         ''' <summary> Key for groups collection </summary>

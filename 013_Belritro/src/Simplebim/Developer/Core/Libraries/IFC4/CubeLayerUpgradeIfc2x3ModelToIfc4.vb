@@ -15,9 +15,9 @@ Partial Public Class CubeLayerUpgradeIfc2x3ModelToIfc4
 			Dim ifcObjectClassification = Classifications.GetClassification("IfcObject", model.Cube)
 			For Each table In model.Tables
 				For Each column In table.Columns
-					' Overwritten on every call: true only for columns directly classified with
-					' IfcObject, false for all others.
-					column.IsListOfList = column.Classifications.ContainsDirectly(ifcObjectClassification)
+					' Set to true for columns directly classified with IfcObject; all other
+					' columns keep their existing value.
+					If column.Classifications.ContainsDirectly(ifcObjectClassification) Then column.IsListOfList = True
 				Next
 			Next
 

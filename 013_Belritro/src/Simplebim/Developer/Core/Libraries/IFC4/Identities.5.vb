@@ -158,8 +158,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
                 'If i > 1 and Previous char is uppercase Then just append
                 If i > 1 Then
-                    Dim charm2 = name.Substring(i - 2, 1)
-                    ' A capital between two capitals stays joined, which keeps acronyms intact.
+                    Dim charm2 = name.Substring(i - 1, 1)
+                    ' A capital right after another capital stays joined, which keeps acronyms intact.
                     If charm2 = charm2.ToUpper Then
                         sb.Append(charx)
                         Continue For

@@ -346,11 +346,11 @@ Partial Public Class Identities
         ' Only modificationId is passed to the property interface helper here, while the
         ' classification mapper also passes revisionId.
         AddPropertyInterfacesToTable(ifcTable, ifcTable.Name, modificationId)
-        ' The attribute argument here is modificationId, the shared identity fetched at the top,
-        ' not a text id as in the measure tables. Both calls pass it; only the second ends with
+        ' The attribute argument here is the ModificationTime text id, the same text id that
+        ' modificationId is fetched from at the top. Both calls pass it; only the second ends with
         ' UnitType.SIPrefix.
-        AddUnitReferenceByAttributeAndProperty(model, ifcTable, ifcTable.Name, modificationId, TextIDs.UnitType, UnitType.Undefined, UnitType.Undefined)
-        AddUnitReferenceByAttributeAndProperty(model, ifcTable, ifcTable.Name, modificationId, TextIDs.UnitType, UnitType.Undefined, UnitType.SIPrefix)
+        AddUnitReferenceByAttributeAndProperty(model, ifcTable, ifcTable.Name, TextIDs.ModificationTime, TextIDs.UnitType, UnitType.Undefined, UnitType.Undefined)
+        AddUnitReferenceByAttributeAndProperty(model, ifcTable, ifcTable.Name, TextIDs.ModificationTime, TextIDs.UnitType, UnitType.Undefined, UnitType.SIPrefix)
 
         ifcTable = model.Tables(Constants.IfcTableIds.MapperIfcStyledItem)
         ifcTable.Identities.Add(Libraries.DC.Identities.GetIdentity(TextIDs.MapperIfcStyledItem, cube))

@@ -786,7 +786,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
     Public Overloads Function Equals(other As ModelRowWrapperBase) As Boolean Implements IEquatable(Of ModelRowWrapperBase).Equals
       ' Two wrappers are equal only when they hold the same Row object. Two released wrappers both
       ' hold Nothing and so compare equal. GetHashCode is not overridden in this class.
-      Return (other.Row Is Me.Row)
+      Return (other IsNot Nothing AndAlso other.Row Is Me.Row)
     End Function
 
   End Class

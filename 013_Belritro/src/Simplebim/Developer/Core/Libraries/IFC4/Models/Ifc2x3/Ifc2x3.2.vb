@@ -121,7 +121,7 @@ Public Class IfcExternallyDefinedSurfaceStyle
     Public Sub New(ByVal model As Model)
         MyBase.New(True)
 
-        Dim t As Table = model.Tables.Item(ReflectionDispatcher.TGBYHUJI)
+        Dim t As Table = model.Tables.Item(ReflectionDispatcher.IFC2X3)
         Me.SetTable(t, False)
     End Sub
 

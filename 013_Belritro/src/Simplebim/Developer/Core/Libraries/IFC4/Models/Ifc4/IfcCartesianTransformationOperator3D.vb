@@ -41,9 +41,9 @@ Public Class IfcCartesianTransformationOperator3D
             Return TryCast(Factory.GetWrapper(GetReferencedRow(gUJoW6Dmk4(4158))), IfcDirection)
         End Get
         Set
-            ' The value must not be Nothing, because its Row is read first. A referenced row that
+            ' A value of Nothing clears the reference. A referenced row that
             ' is not an IfcDirection reads back as Nothing.
-            SetReferencedRow(gUJoW6Dmk4(4158), value.Row)
+            SetReferencedRow(gUJoW6Dmk4(4158), If(value IsNot Nothing, value.Row, Nothing))
         End Set
     End Property
 

@@ -57,19 +57,19 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         ''' </summary>
         Public Property State As String
             Get
-                Return MyBase.GetStringValue(42)
+                Return MyBase.GetStringValue(2)
             End Get
             Set(value As String)
-                MyBase.SetStringValueIfChanged(42, value)
+                MyBase.SetStringValueIfChanged(2, value)
             End Set
         End Property
 
         Public Property ChangeAction As String
             Get
-                Return MyBase.GetStringValue(43)
+                Return MyBase.GetStringValue(6)
             End Get
             Set(value As String)
-                MyBase.SetStringValueIfChanged(43, value)
+                MyBase.SetStringValueIfChanged(6, value)
             End Set
         End Property
 

@@ -30,8 +30,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
             End Get
             Set(ByVal value As IfcObjectPlacement)
-                ' Value must not be Nothing, since its Row is read.
-                Me.SetReferencedRow(NameOf(ObjectPlacement), value.Row)
+                ' Nothing clears the reference.
+                Me.SetReferencedRow(NameOf(ObjectPlacement), If(value IsNot Nothing, value.Row, Nothing))
             End Set
         End Property
 
@@ -52,8 +52,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
             End Get
             Set(ByVal value As IfcProductRepresentation)
-                ' Also requires a non-Nothing value.
-                Me.SetReferencedRow(NameOf(Representation), value.Row)
+                ' Nothing clears the reference.
+                Me.SetReferencedRow(NameOf(Representation), If(value IsNot Nothing, value.Row, Nothing))
             End Set
         End Property
 

@@ -46,7 +46,7 @@ Public Class IfcPropertySetTemplate
     Public Property HasPropertyTemplates() As List(Of IfcPropertyTemplate)
         Get
             Dim result As New List(Of IfcPropertyTemplate)
-            Dim rows As List(Of Row) = GetReferencedRowList("IfcPropertyTemplate")
+            Dim rows As List(Of Row) = GetReferencedRowList("HasPropertyTemplates")
             Dim objH As Ifc4Base
             ' No referenced rows gives an empty list, never Nothing.
             If rows IsNot Nothing AndAlso rows.Count > 0 Then
@@ -67,7 +67,7 @@ Public Class IfcPropertySetTemplate
             For Each obj As IfcPropertyTemplate In value
                 rows.Add(obj.Row)
             Next
-            SetReferencedRowList("IfcPropertyTemplate", rows)
+            SetReferencedRowList("HasPropertyTemplates", rows)
         End Set
     End Property
 

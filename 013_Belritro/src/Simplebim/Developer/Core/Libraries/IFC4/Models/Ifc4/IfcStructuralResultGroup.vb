@@ -60,7 +60,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             End Get
             Set
                 ' Only the row is stored; the wrapper passed in is not kept.
-                SetReferencedRow("ResultForLoadGroup", Value.Row)
+                SetReferencedRow("ResultForLoadGroup", If(Value Is Nothing, Nothing, Value.Row))
             End Set
         End Property
 

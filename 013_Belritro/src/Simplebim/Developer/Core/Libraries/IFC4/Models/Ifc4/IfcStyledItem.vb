@@ -41,7 +41,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                 Return Nothing
             End Get
             Set
-                SetReferencedRow("Item", Value.Row)
+                SetReferencedRow("Item", If(Value Is Nothing, Nothing, Value.Row))
             End Set
         End Property
 

@@ -96,9 +96,9 @@ Public Class IfcTask
             Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(Ifc4Schema.IfcTask_TaskTime)), Global.Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcTaskTime)
         End Get
         Set(value As Global.Belritro.Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4.IfcTaskTime)
-            ' Only the wrapper's row is stored, not the wrapper. The value must not be Nothing,
-            ' since its Row is read.
-            SetReferencedRow(Ifc4Schema.IfcTask_TaskTime, value.Row)
+            ' Only the wrapper's row is stored, not the wrapper. A value of Nothing clears the
+            ' reference.
+            SetReferencedRow(Ifc4Schema.IfcTask_TaskTime, If(value Is Nothing, Nothing, value.Row))
         End Set
     End Property
 

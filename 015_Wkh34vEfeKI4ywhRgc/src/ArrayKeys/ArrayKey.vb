@@ -2,8 +2,8 @@ Namespace ArrayKeys
 
 
         ''' <summary>
-        ''' Equality uses the stored key value and the first six material values, while GetHashCode
-        ''' uses _objectId.
+        ''' Equality uses the stored key value, the object id and the first six material values, and
+        ''' GetHashCode uses _objectId.
         ''' </summary>
         Friend Class ArrayKey
             Implements IEquatable(Of ArrayKey)
@@ -38,6 +38,7 @@ Namespace ArrayKeys
             End Function
             Public Overloads Function Equals(other As ArrayKey) As Boolean Implements IEquatable(Of ArrayKey).Equals
                 If Me._hash <> other.GetKeyValue Then Return False
+                If Me._objectId <> other._objectId Then Return False
 
                 ' Only indexes 0 to 5 are compared. Both arrays need at least six elements, and
                 ' any elements beyond those are ignored.

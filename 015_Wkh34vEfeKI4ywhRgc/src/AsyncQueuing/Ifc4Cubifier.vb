@@ -136,11 +136,14 @@ Namespace AsyncQueuing
         Private Shared Function PinObjectAddress(value As Object) As Long
             ' A pinned handle can only be allocated for blittable objects such as a Byte array.
             ' Other objects throw ArgumentException.
-            Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
-            Dim address As Long = handle.AddrOfPinnedObject().ToInt64()
-            handle.Free()
+            ' The object stays pinned until the next call, which releases the previous pin.
+            If pinnedHandle.IsAllocated Then pinnedHandle.Free()
+            pinnedHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
+            Dim address As Long = pinnedHandle.AddrOfPinnedObject().ToInt64()
             Return address
         End Function
+
+        Private Shared pinnedHandle As GCHandle
 
     End Class
 

@@ -89,7 +89,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
         ''' a message when the file is not IFC, has an unsupported version or cannot be opened.
         ''' </summary>
         Public Function Prepare() As PrepareResult Implements IFileCubifierModule.Prepare
-            Dim sExt As String = New FileInfo(FileName).Extension.ToLower()
+            Dim sExt As String = New FileInfo(FileName).Extension.ToLowerInvariant()
             Select Case sExt
                 Case ".ifc"
                     m_sFileType = IfcFileType.Ifc
@@ -102,14 +102,19 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
             ' The version check below reads FileName, so extraction must come first.
             If m_sFileType = IfcFileType.IfcZip Then
                 Dim zip As ZipStorer = ZipStorer.Open(FileName, FileAccess.Read)
-                Dim dir2 As List(Of ZipStorer.ZipFileEntry) = zip.ReadCentralDir()
-                ' Each entry overwrites FileName, so the model opened is the last entry in the
-                ' central directory. An empty archive leaves FileName on the zip itself.
-                For Each entry As ZipStorer.ZipFileEntry In dir2
-                    FileName = Cube.GetTempFile(Nothing)
-                    zip.ExtractFile(entry, FileName)
-                Next
-                zip.Close()
+                Try
+                    Dim dir2 As List(Of ZipStorer.ZipFileEntry) = zip.ReadCentralDir()
+                    ' Each entry overwrites FileName, so the model opened is the last entry in the
+                    ' central directory; the copy of an earlier entry is deleted. An empty archive
+                    ' leaves FileName on the zip itself.
+                    For Each entry As ZipStorer.ZipFileEntry In dir2
+                        DeleteTempFile()
+                        FileName = Cube.GetTempFile(Nothing)
+                        zip.ExtractFile(entry, FileName)
+                    Next
+                Finally
+                    zip.Close()
+                End Try
             End If
 
             ' Per-import state is recreated here, so a second Prepare does not reuse dictionaries
@@ -123,6 +128,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
             ' decides.
             If (Not Functions.TryGetIfcVersionFromFile(FileName, m_Version)) Then
                 'Kein IFC
+                DeleteTempFile()
                 Return New PrepareResult(OperationResult.Failed, "Datei kann nicht geöffnet werden oder ist kein Industry Foundation Classes file.")
             Else
                 Select Case m_Version
@@ -130,6 +136,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
                     ' Ifc2x3 and Ifc4 fall through as accepted; any other version is rejected.
                     Case IfcVersion.Ifc4
                     Case Else
+                        DeleteTempFile()
                         Return New PrepareResult(OperationResult.Failed,
                                                  "IFC-Version" & m_Version.ToString() &
                                                  " not supported.")
@@ -199,6 +206,20 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
         End Function
 
         ''' <summary>
+        ''' Only the temp copy extracted from a zip is deleted, never the user's file. A failed
+        ''' delete is ignored so the import still completes.
+        ''' </summary>
+        Private Sub DeleteTempFile()
+            If (Cube.IsTempFile(FileName)) Then
+                Try
+                    File.Delete(FileName)
+                Catch ex As Exception
+
+                End Try
+            End If
+        End Sub
+
+        ''' <summary>
         ''' Imports the model opened in Prepare, so Prepare must have succeeded first.
         ''' </summary>
         Public Sub Cubify(model As Model) Implements IFileCubifierModule.Cubify
@@ -211,11 +232,12 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
 
             Select Case m_Version
                 Case IfcVersion.Ifc4
-                    model.Metadata.SetItem("IFC_Schema", Application.Version.RawVersion)
+                    model.Metadata.SetItem("IFC_Schema", "IFC4")
                 Case IfcVersion.Ifc2x3
-                    model.Metadata.SetItem("IFC_Schema", Application.Version.RawVersion)
+                    model.Metadata.SetItem("IFC_Schema", "IFC2X3")
             End Select
 
+            Try
             converter.ImportModel(model, m_ifcData, m_lngModelID, FileName,
                                   m_TableType, m_IfcVersionSpecific)
 
@@ -225,19 +247,14 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
                 model.Metadata.SetItem("Encoding_Key", "Encoding_Value")
             End If
 
+            Finally
             ' The model is freed and closed before its file is deleted.
             IfcEngine.cleanMemory(m_lngModelID, 4)
             IfcEngine.sdaiCloseModel(m_lngModelID)
 
-            ' Only the temp copy extracted from a zip is deleted, never the user's file. A failed
-            ' delete is ignored so the import still completes.
-            If (Cube.IsTempFile(FileName)) Then
-                Try
-                    File.Delete(FileName)
-                Catch ex As Exception
+            DeleteTempFile()
 
-                End Try
-            End If
+            End Try
 
             'Cache leeren
             model.Cube.PurgeStrings()

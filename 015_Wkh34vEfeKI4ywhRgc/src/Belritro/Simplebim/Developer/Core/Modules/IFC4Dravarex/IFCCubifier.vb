@@ -93,7 +93,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
             Dim ext = ""
             Dim info As New FileInfo(FileName)
             ' Lowercased so that the extension match ignores case.
-            ext = info.Extension.ToLower
+            ext = info.Extension.ToLowerInvariant
             Select Case ext
                 Case StringTable.GetString(7736)
                     Me._ifcFileType = IfcFileType.Ifc
@@ -108,15 +108,19 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
             ' detection.
             If Me._ifcFileType.Equals(IfcFileType.IfcZip) Then
                 Dim zip = ZipStorer.Open(FileName, FileAccess.Read)
-                Dim dir As List(Of ZipStorer.ZipFileEntry) = zip.ReadCentralDir
-                ' Each entry is extracted to a fresh temporary file, so FileName ends up pointing
-                ' at the last extracted entry.
-                For Each e As ZipStorer.ZipFileEntry In dir
+                Try
+                    Dim dir As List(Of ZipStorer.ZipFileEntry) = zip.ReadCentralDir
+                    ' Each entry is extracted to a fresh temporary file, so FileName ends up pointing
+                    ' at the last extracted entry.
                     Me.IfcTempFile = FileName
-                    FileName = Cube.GetTempFile(Nothing)
-                    zip.ExtractFile(e, FileName)
-                Next
-                zip.Close()
+                    For Each e As ZipStorer.ZipFileEntry In dir
+                        Me.DeleteTempFile()
+                        FileName = Cube.GetTempFile(Nothing)
+                        zip.ExtractFile(e, FileName)
+                    Next
+                Finally
+                    zip.Close()
+                End Try
             Else
                 Me.IfcTempFile = FileName
             End If
@@ -124,6 +128,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
             Me._importSettings = New ImportSettings(Me._configuration)
             Me._importSettings.SetShowLog(True)
             If Not Functions.TryGetIfcVersionFromFile(FileName, Me._ifcVersion) Then
+                Me.DeleteTempFile()
                 Return New PrepareResult(OperationResult.Error, StringTable.GetString(7784))
             End If
             ' Only IFC2x3 and IFC4 are opened; any other detected version is reported by name as
@@ -135,6 +140,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
                     Return New PrepareResult(OperationResult.Success)
                 End If
             Else
+                Me.DeleteTempFile()
                 Return New PrepareResult(OperationResult.Error, String.Concat(StringTable.GetString(7988), Me._ifcVersion.ToString(), StringTable.GetString(8058)))
             End If
         End Function
@@ -219,27 +225,30 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
                 Case IfcVersion.Ifc4
                     model.Metadata.SetItem(StringTable.GetString(8240), Application.Version.RawVersion)
             End Select
-            ' Passes IfcTempFile, which holds the path the user chose rather than the extracted
-            ' copy.
-            builder.Cubify(model, Me._importSettings, Me._ifcModelID, Me.IfcTempFile, Me._ifcVersion)
-            model.Metadata.SetItem(StringTable.GetString(8292), StringTable.GetString(8318))
-            If Me._importSettings.HasIfcErrors() Then
-                model.Metadata.SetItem(StringTable.GetString(600), StringTable.GetString(620))
-            End If
-            ' The log is printed before closing, because the model id is no longer usable after
-            ' CloseModel.
-            ListAccessor.PrintLog(Me._ifcModelID, 4L)
-            ListAccessor.CloseModel(Me._ifcModelID)
-            ' Only a file that Cube reports as temporary is deleted, so a user's source file is
-            ' left alone.
-            If Cube.IsTempFile(FileName) Then
-                ' Deletion is best effort; any failure is ignored so the import still completes.
-                Try
-                    Dim anHelperFile = FileName
-                    File.Delete(anHelperFile)
-                Catch ex As System.Exception
-                End Try
-            End If
+            Try
+                ' Passes IfcTempFile, which holds the path the user chose rather than the extracted
+                ' copy.
+                builder.Cubify(model, Me._importSettings, Me._ifcModelID, Me.IfcTempFile, Me._ifcVersion)
+                model.Metadata.SetItem(StringTable.GetString(8292), StringTable.GetString(8318))
+                If Me._importSettings.HasIfcErrors() Then
+                    model.Metadata.SetItem(StringTable.GetString(600), StringTable.GetString(620))
+                End If
+            Finally
+                ' The log is printed before closing, because the model id is no longer usable after
+                ' CloseModel.
+                ListAccessor.PrintLog(Me._ifcModelID, 4L)
+                ListAccessor.CloseModel(Me._ifcModelID)
+                ' Only a file that Cube reports as temporary is deleted, so a user's source file is
+                ' left alone.
+                If Cube.IsTempFile(FileName) Then
+                    ' Deletion is best effort; any failure is ignored so the import still completes.
+                    Try
+                        Dim anHelperFile = FileName
+                        File.Delete(anHelperFile)
+                    Catch ex As System.Exception
+                    End Try
+                End If
+            End Try
             ' Runs last, after every metadata string has been set.
             model.Cube.PurgeStrings()
         End Sub
@@ -301,6 +310,15 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
             handle = GCHandle.Alloc(o, GCHandleType.Pinned)
             Return handle.AddrOfPinnedObject.ToInt64
         End Function
+
+        Private Sub DeleteTempFile()
+            If Cube.IsTempFile(FileName) Then
+                Try
+                    File.Delete(FileName)
+                Catch ex As System.Exception
+                End Try
+            End If
+        End Sub
 
 #End Region
 

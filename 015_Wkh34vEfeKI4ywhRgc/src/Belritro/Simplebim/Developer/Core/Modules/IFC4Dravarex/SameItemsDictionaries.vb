@@ -52,14 +52,16 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
             End If
             Dim sameColl As SameGeometryCollection = CType(obj, SameGeometryCollection)
             ' Counts must match first. Each item is then looked up by a linear scan of the other
-            ' list.
+            ' list, and each entry of the other list can be matched only once.
             If mReferenceGeometryItemKeys.Count <> sameColl.mReferenceGeometryItemKeys.Count Then
                 Return False
             End If
+            Dim matched(sameColl.mReferenceGeometryItemKeys.Count - 1) As Boolean
             For Each itemKey As SameGeometryLeafNode In mReferenceGeometryItemKeys
                 Dim thisItemFound As Boolean = False
-                For Each otherItemKey As SameGeometryLeafNode In sameColl.mReferenceGeometryItemKeys
-                    If itemKey.Equals(otherItemKey) Then
+                For otherIndex As Integer = 0 To sameColl.mReferenceGeometryItemKeys.Count - 1
+                    If Not matched(otherIndex) AndAlso itemKey.Equals(sameColl.mReferenceGeometryItemKeys(otherIndex)) Then
+                        matched(otherIndex) = True
                         thisItemFound = True
                         Exit For
                     End If

@@ -60,7 +60,7 @@ Partial Friend Class CellHelpers
                 ElseIf valueType = Columns.ColumnType.Integer Then
                     ' Values above Integer.MaxValue, such as 3000000000, are reported and the cell
                     ' stays empty.
-                    If CLng(value) <= Integer.MaxValue Then
+                    If CLng(value) <= Integer.MaxValue AndAlso CLng(value) >= Integer.MinValue Then
                         dataRow.SetCellValue(column, Convert.ToInt32(value))
                     Else
                         Application.ReportWarning(String.Format("Canot assign value {0} of type Integer<64> to column in column '{1} ' in sheet '{2}' in table '{3}'.", value.ToString(), columnName, sheetName, dataRow.Table.Name))
@@ -83,7 +83,7 @@ Partial Friend Class CellHelpers
                     ' A Long is taken as seconds after 1970-01-01 00:00, so 86400 becomes
                     ' 1970-01-02 00:00, and the cell is labelled UTC.
                     If TypeOf (value) Is Long Then
-                        Dim seconds = CInt(value)
+                        Dim seconds = CLng(value)
                         Dim utcTime = (New DateTime(1970, 1, 1, 0, 0, 0)).AddSeconds(seconds)
                         Dim dateTimeValue = New CellValues.DateTimeValue(utcTime)
 
@@ -352,7 +352,7 @@ Partial Friend Class CellHelpers
                     ElseIf entityName.Equals("ifcreldefinesbytype", StringComparison.OrdinalIgnoreCase) Then
 
                         Dim relatingType As String = String.Empty
-                        relatingType = ArrayMarshal.GetReferencedEntityName(instance, "RelatingType", settings.GetModel())
+                        relatingType = ArrayMarshal.GetReferencedEntityName(relation, "RelatingType", settings.GetModel())
                         If (Not String.IsNullOrEmpty(relatingType)) Then
                             If (relatingType.Equals("IfcElementType", StringComparison.OrdinalIgnoreCase) OrElse relatingType.Equals("IfcTypeProduct", StringComparison.OrdinalIgnoreCase)) Then
 

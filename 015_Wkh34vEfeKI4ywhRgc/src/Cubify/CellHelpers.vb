@@ -106,9 +106,9 @@ Partial Friend Class CellHelpers
                     ElseIf targetColumnType = ColumnType.Double Then
                         targetDoubleValues.AddItem(DirectCast(utValueObject, Double))
                     ElseIf targetColumnType = ColumnType.Integer Then
-                        ' Integer columns hold Int32 values. Anything larger is reported and left
+                        ' Integer columns hold Int32 values. Anything outside that range is reported and left
                         ' out, so 3000000000 is dropped because it exceeds 2147483647.
-                        If CLng(utValueObject) <= Int32.MaxValue Then
+                        If CLng(utValueObject) <= Int32.MaxValue AndAlso CLng(utValueObject) >= Int32.MinValue Then
                             targetIntegerValues.AddItem(CInt(utValueObject))
                         Else
                             Application.ReportWarning(String.Format(StringTable.GetString(11088), utValueObject.ToString(), ifcPropertyName, sourceValue, targetRow.Table.Name))

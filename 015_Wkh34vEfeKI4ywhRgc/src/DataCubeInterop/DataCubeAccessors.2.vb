@@ -56,9 +56,9 @@ Namespace DataCubeInterop
                     row.Cells.AddUnsafe(column, DirectCast(value, Double))
                 ElseIf valueType = ColumnType.Integer Then
                     ' Integer values arrive as Long, while the column holds 32-bit integers.
-                    ' Values above Integer.MaxValue are reported as a warning and no cell is
+                    ' Values outside the Integer range are reported as a warning and no cell is
                     ' added.
-                    If CLng(value) <= Integer.MaxValue Then
+                    If CLng(value) <= Integer.MaxValue AndAlso CLng(value) >= Integer.MinValue Then
                         row.Cells.AddUnsafe(column, Convert.ToInt32(value))
                     Else
                         ReportWarning(String.Format(StringLookup.GetString(7558), value.ToString(), propertyName, propertySetName, row.Table.Name))

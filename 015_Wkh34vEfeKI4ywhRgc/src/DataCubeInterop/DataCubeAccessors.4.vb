@@ -102,7 +102,7 @@ Namespace DataCubeInterop
             ' Removes every leading and trailing dot, as in STEP enumeration text. For example,
             ' ".USERDEFINED." becomes "USERDEFINED". A value made only of dots ends up empty and
             ' is skipped below.
-            CapturedValue = CapturedValue.TrimEnd("."c).TrimStart("."c)
+            If CapturedValue IsNot Nothing Then : CapturedValue = CapturedValue.TrimEnd("."c).TrimStart("."c) : End If
 
             If Not String.IsNullOrEmpty(CapturedValue) Then
                 'Column must be String Column

@@ -81,7 +81,7 @@ Partial Friend Class DataCubeAccessors
 
                 Else
                     IfcEngine.sdaiGetADBValue(instance, 5, longValue)
-                    text = IfcEngineInterop.PointerToUnicodeString(longValue)
+                    text = IfcEngineInterop.PointerToAnsiString(longValue)
 
                     ' Empty text leaves value unset, so the caller drops the whole property.
                     If Not String.IsNullOrEmpty(text) Then
@@ -275,9 +275,9 @@ Partial Friend Class DataCubeAccessors
 
                 ElseIf valueColumnType = ColumnType.[Integer] Then
 
-                    ' Values above Int32.MaxValue are reported and skipped; for example 3000000000
+                    ' Values outside the Int32 range are reported and skipped; for example 3000000000
                     ' gives a warning and no cell value.
-                    If CLng(item) <= 2147483647 Then
+                    If CLng(item) <= 2147483647 AndAlso CLng(item) >= -2147483648 Then
                         integerValues.AddItem(CInt(item))
                     Else
                         Belritro.simplebim.Developer.Core.Application.ReportWarning(
@@ -295,8 +295,8 @@ Partial Friend Class DataCubeAccessors
                     ' measure as Nothing.
                     If TypeOf item Is Double Then
                         measure = New MeasureValue(DirectCast(item, Double))
-                    ElseIf TypeOf item Is Integer Then
-                        measure = New MeasureValue(CDbl(CInt(item)))
+                    ElseIf TypeOf item Is Long Then
+                        measure = New MeasureValue(CDbl(CLng(item)))
                     End If
 
                     ' An unsupported measure value is reported and skipped while the other members
@@ -306,7 +306,7 @@ Partial Friend Class DataCubeAccessors
                             String.Format(StringLookup.GetString(10124), valueColumnType, setName, propertyName, targetRow.Table.Name)
                             )
                     Else
-                        measureValues.AddItem(DirectCast(item, Double))
+                        measureValues.AddItem(CDbl(item))
                     End If
 
                 ElseIf valueColumnType = ColumnType.[String] Then

@@ -188,7 +188,7 @@ Namespace IfcCubeImport
             ' This reads the whole file again, so the cost grows with file size.
             checkSum = ComputeFileHash(file.FullName)
 
-            ifcColumn = table.Columns("anonymCheckSum")
+            ifcColumn = table.Columns("CheckSum")
             ' The column is added the first time it is needed, so later rows in the same table
             ' reuse it.
             If ifcColumn Is Nothing Then

@@ -99,8 +99,9 @@ Namespace IfcCubeImport
                 adbValue = 0
                 IfcEngine.engiGetAggrElement(aggregate, index, 1, adbValue)
                 If adbValue <> 0 Then
-                    IfcEngine.sdaiGetADBValue(adbValue, 9, value)
-                    row.Cells.Add(valueColumn.Key, value, IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
+                    If IfcEngine.sdaiGetADBValue(adbValue, 9, value) <> 0 Then
+                        row.Cells.Add(valueColumn.Key, value, IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
+                    End If
                 End If
                 index += 1
             End While
@@ -173,7 +174,7 @@ Namespace IfcCubeImport
                 ' Integer cells hold at most 2147483647. A larger value, e.g. 3000000000, gets an
                 ' OutOfRange status and a warning with the line number instead of stopping the
                 ' import.
-                If value <= 2147483647L Then
+                If value <= 2147483647L AndAlso value >= -2147483648L Then
                     row.Cells.Add(column.Key, CInt(value))
                 Else
                     Application.ReportWarning(String.Format("", lineNumber, column.Table.Name, column.Name, value))

@@ -41,6 +41,7 @@ Namespace IfcCubeImport
             Dim entityIndex As Long
             Dim unitIndex As Long
             Dim count As Long
+            Dim unitCount As Long
             Dim entityExtent As Long
             Dim unitInstance As Long
             Dim unitAssignment As Long
@@ -73,7 +74,7 @@ Namespace IfcCubeImport
             axisPlacementsTable = _model.Tables.Item("axisplacements")
             ' The unit search walks the extent of this entity type, reading the attribute named by
             ' the first lookup from each instance.
-            entityExtent = IfcEngine.sdaiGetEntityExtentBN(_modelHandle, "IFCLOCALPLACEMENT")
+            entityExtent = IfcEngine.sdaiGetEntityExtentBN(_modelHandle, "IFCPROJECT")
 
             unitsInContextAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43114)
             unitsAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43146)
@@ -92,10 +93,10 @@ Namespace IfcCubeImport
                         IfcEngine.sdaiGetAttrBN(entityInstance, unitsInContextAttribute, 6, unitAssignment)
                         If unitAssignment <> 0 Then
                             IfcEngine.sdaiGetAttrBN(unitAssignment, unitsAttribute, 2, unitsAggregate)
-                            count = IfcEngine.sdaiGetMemberCount(unitsAggregate)
-                            If count > 0 Then
+                            unitCount = IfcEngine.sdaiGetMemberCount(unitsAggregate)
+                            If unitCount > 0 Then
                                 unitIndex = 0
-                                While unitIndex < count
+                                While unitIndex < unitCount
                                     unitInstance = 0
                                     IfcEngine.engiGetAggrElement(unitsAggregate, unitIndex, 6, unitInstance)
                                     If unitInstance <> 0 Then

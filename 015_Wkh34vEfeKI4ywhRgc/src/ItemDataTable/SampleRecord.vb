@@ -107,11 +107,14 @@ Namespace ItemDataTable
             Return True
         End Function
         ''' <summary>
-        ''' Loops over first's length only. Both arrays must be non-Nothing and second at least as
-        ''' long. An empty first returns True, and extra elements in second are not checked.
+        ''' Two arrays match when both are Nothing, or when both have the same length and equal
+        ''' elements.
         ''' </summary>
         Friend Function ArraysEqual(first() As Double, second() As Double) As Boolean
 
+                If first Is second Then Return True
+                If first Is Nothing OrElse second Is Nothing Then Return False
+                If first.Length <> second.Length Then Return False
                 For i As Integer = 0 To first.Length - 1
                     If first(i) <> second(i) Then Return False
                 Next

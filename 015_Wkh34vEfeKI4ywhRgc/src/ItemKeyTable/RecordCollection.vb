@@ -56,13 +56,16 @@ Namespace ItemKeyTable
                 ' With a single member, found stays False and only keys are compared. Larger
                 ' collections compare full contents.
                 If Me._shapes.Count > 1 Then found = True
+                Dim remaining As New List(Of BaseKey)(x2._shapes)
             For Each shape As BaseKey In Me._shapes
                     Dim found2 = False
-                    For Each shape2 In x2._shapes
+                    For i As Integer = 0 To remaining.Count - 1
+                        Dim shape2 = remaining(i)
                         ' Each member needs some equal member in the other collection. Matches are
-                        ' not paired off, so one item can satisfy several.
+                        ' paired off, so one item can satisfy only one member.
                         If shape.EqualsCore(shape2, found) Then
                             found2 = True
+                            remaining.RemoveAt(i)
                             Exit For
                         End If
                     Next

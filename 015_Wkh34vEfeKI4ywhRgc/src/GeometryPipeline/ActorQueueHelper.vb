@@ -88,7 +88,16 @@ Namespace GeometryPipeline
 
                 Next
             Catch e As Exception
-
+                Belritro.Simplebim.Developer.Core.Application.ReportDebug(StringTable.GetString(2590) & e.Message.ToString())
+                ' Items still queued are forwarded without optimization so the actor stage
+                ' receives them.
+                Try
+                    For Each remaining As GeometryItem In InputQueue.GetConsumingEnumerable
+                        OutputItems.Add(remaining)
+                    Next
+                Catch ex As Exception
+                    Belritro.Simplebim.Developer.Core.Application.ReportDebug(StringTable.GetString(2590) & ex.Message.ToString())
+                End Try
             End Try
         End Sub
 

@@ -201,6 +201,9 @@ Partial Friend Class Cubifier
                         If innerCurve Is Nothing Then
                             innerCurve = New ExportState
                         End If
+                        If useOuterCurve AndAlso outerCurve Is Nothing Then
+                            outerCurve = New ExportState
+                        End If
                     Else
                         ' Representations where no item matched either test go to the outer group.
                         useOuterCurve = True
@@ -306,6 +309,7 @@ Partial Friend Class Cubifier
                             End If
 
                             Dim source As Long = 0
+                            definition = 0
 
                             If ListAccessor.GetAttribute(item, StringTable.GetString(3536), 6, source) <> 0 Then
 

@@ -377,7 +377,7 @@ Partial Friend Class CubifierHelper
         ' four other values.
         value = ArrayMarshal.GetAttributeValue(item, StringTable.GetString(3778), inherit)
         ' Any one of the four values, compared case-insensitively, is enough to set the flag.
-        If value.Equals(StringTable.GetString(6036), StringComparison.OrdinalIgnoreCase) OrElse value.Equals(StringTable.GetString(6048), StringComparison.OrdinalIgnoreCase) OrElse value.Equals(StringTable.GetString(6072), StringComparison.OrdinalIgnoreCase) OrElse value.Equals(StringTable.GetString(6094), StringComparison.OrdinalIgnoreCase) Then
+        If Not String.IsNullOrEmpty(value) AndAlso (value.Equals(StringTable.GetString(6036), StringComparison.OrdinalIgnoreCase) OrElse value.Equals(StringTable.GetString(6048), StringComparison.OrdinalIgnoreCase) OrElse value.Equals(StringTable.GetString(6072), StringComparison.OrdinalIgnoreCase) OrElse value.Equals(StringTable.GetString(6094), StringComparison.OrdinalIgnoreCase)) Then
             ListAccessor.SetItemFlags(target, 1, 1)
             result = True
         Else

@@ -310,8 +310,8 @@ Partial Friend Class GeometryCubifier
                     group.AddChildNode(children.Current)
                 End While
             End Using
-            If item.GetMappingTransformation() IsNot Nothing Then
-                group.Transformation = item.GetMappingTransformation().Get()
+            If item.GetMappingTransformation2D() IsNot Nothing Then
+                group.Transformation = item.GetMappingTransformation2D().Get()
             End If
             DirectCast(actor.TopNode, Geometry2DBranchNode).AddChildNode(group)
         Else

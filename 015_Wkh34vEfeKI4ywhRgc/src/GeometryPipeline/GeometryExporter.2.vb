@@ -33,9 +33,9 @@ Namespace GeometryPipeline
             ' In each four-value channel, index 3 becomes alpha and indices 0 to 2 become red,
             ' green and blue, matching the FromArgb argument order.
             surfaceColor = Color.FromArgb(ColorChannels.ScaleToByte(channels.Red(3)), ColorChannels.ScaleToByte(channels.Red(0)), ColorChannels.ScaleToByte(channels.Red(1)), ColorChannels.ScaleToByte(channels.Red(2)))
-            diffuseColor = Color.FromArgb(ColorChannels.ScaleToByte(channels.Green(3)), ColorChannels.ScaleToByte(channels.Green(0)), ColorChannels.ScaleToByte(channels.Green(1)), ToIntegerMeasure(channels.Green(2)))
+            diffuseColor = Color.FromArgb(ColorChannels.ScaleToByte(channels.Green(3)), ColorChannels.ScaleToByte(channels.Green(0)), ColorChannels.ScaleToByte(channels.Green(1)), ColorChannels.ScaleToByte(channels.Green(2)))
             specularColor = Color.FromArgb(ColorChannels.ScaleToByte(channels.Blue(3)), ColorChannels.ScaleToByte(channels.Blue(0)), ColorChannels.ScaleToByte(channels.Blue(1)), ColorChannels.ScaleToByte(channels.Blue(2)))
-            transmissionColor = Color.FromArgb(ColorChannels.ScaleToByte(channels.Alpha(3)), ColorChannels.ScaleToByte(channels.Alpha(0)), ColorChannels.ScaleToByte(channels.Alpha(1)), ToIntegerMeasure(channels.Alpha(2)))
+            transmissionColor = Color.FromArgb(ColorChannels.ScaleToByte(channels.Alpha(3)), ColorChannels.ScaleToByte(channels.Alpha(0)), ColorChannels.ScaleToByte(channels.Alpha(1)), ColorChannels.ScaleToByte(channels.Alpha(2)))
             Dim transparencyValue As New Transparency(channels.Red(3))
 
             ' The key joins the four colour strings, so equal colours reuse one cube entry instead
@@ -131,7 +131,9 @@ Namespace GeometryPipeline
                 End If
             End If
 
-            StoreAppearanceOverride(cube, context, leafNode, appearanceOverride, appearances)
+            If leafNode IsNot Nothing Then
+                StoreAppearanceOverride(cube, context, leafNode, appearanceOverride, appearances)
+            End If
 
             Return leafNode
         End Function
@@ -173,7 +175,9 @@ Namespace GeometryPipeline
                 End If
             ElseIf binding.GetItemKey().IsValid Then
                 leafNode = CType(AddLeafNode(branchNode, binding.GetItemKey()), Geometry2DLeafNode)
-                leafNode.Transformation = binding.GetTransformation().[Get]()
+                If binding.GetTransformation() IsNot Nothing Then
+                    leafNode.Transformation = binding.GetTransformation().[Get]()
+                End If
             End If
 
             Return leafNode

@@ -426,11 +426,11 @@ Partial Friend Class GeometryExporter
             Dim childIds As Long() = Nothing
             Dim childCount As Long = 0
             If TryReadLongArray(instance, ChildrenKey, childIds, childCount) Then
-                ' Only the first child is followed, because the loop returns on its first pass. An
-                ' empty or unreadable child list gives False.
+                ' Children are followed until one has geometry. An empty or unreadable child list,
+                ' or one without geometry, gives False.
                 For i = 0 To childCount - 1
                     result = HasAnyGeometry(childIds(i))
-                    Return result
+                    If result Then Return result
                 Next
             End If
             result = False
@@ -441,7 +441,7 @@ Partial Friend Class GeometryExporter
             If TryReadLongArray(instance, ChildIdsKey, itemIds, itemCount) Then
                 For i = 0 To itemCount - 1
                     result = HasAnyGeometry(itemIds(i))
-                    Return result
+                    If result Then Return result
                 Next
             End If
             result = False

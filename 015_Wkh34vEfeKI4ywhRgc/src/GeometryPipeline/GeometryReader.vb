@@ -363,6 +363,7 @@ Namespace GeometryPipeline
                     Return False
                 End If
                 Dim lineCount As Integer = System.Convert.ToInt32(noLines)
+                Dim lineStart As Integer = System.Convert.ToInt32(startLines)
                 Dim k As Integer = 0
                 Dim first As Boolean = True
                 Dim stripLength As Integer = 0
@@ -370,8 +371,8 @@ Namespace GeometryPipeline
                     ' Each line segment is a pair of consecutive entries in sort, hence k advances
                     ' by 2. Each vertex spans 6 doubles, and only the first three are read as its
                     ' position.
-                    Dim startVertex As New Vertex3D(values(sort(k) * 6), values(sort(k) * 6 + 1), values(sort(k) * 6 + 2))
-                    Dim endVertex As New Vertex3D(values(sort(k + 1) * 6), values(sort(k + 1) * 6 + 1), values(sort(k + 1) * 6 + 2))
+                    Dim startVertex As New Vertex3D(values(sort(lineStart + k) * 6), values(sort(lineStart + k) * 6 + 1), values(sort(lineStart + k) * 6 + 2))
+                    Dim endVertex As New Vertex3D(values(sort(lineStart + k + 1) * 6), values(sort(lineStart + k + 1) * 6 + 1), values(sort(lineStart + k + 1) * 6 + 2))
                     If first Then
                         lastVertex = endVertex
                         points.Add(startVertex)

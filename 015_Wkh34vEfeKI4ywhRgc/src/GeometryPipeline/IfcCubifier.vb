@@ -277,6 +277,9 @@ Namespace GeometryPipeline
                 roundedBounds = New Double(5) {}
                 geometryHash = 0
                 hasNodes = True
+                If node.GetVertexCount() = 0 Then
+                    Continue For
+                End If
                 nodeIsIdentity = False
 
                 nodeTransform = node.GetLocalTransform()
@@ -385,7 +388,7 @@ Namespace GeometryPipeline
             ' Example: a geometry key of -600 gives 600 Mod 255 = 90.
             bucket = CInt(Math.Abs(geometryKey) Mod 255L)
             GeometryCacheByModel(bucket).TryGetValue(modelKey, cache)
-            If cache.TryGetValue(geometry, item) Then
+            If cache IsNot Nothing AndAlso cache.TryGetValue(geometry, item) Then
                 Return True
             End If
             Return False

@@ -158,7 +158,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
         ''' </summary>
         Private Function DecubifierRun() As OperationResultInfo
             Dim ifcModel As Int64
-            Dim ifcEntityWriter As ModelWriter
+            Dim ifcEntityWriter As ModelWriter = Nothing
             Dim completedSteps As Integer = 0
             Dim templateFile As String
             ' Re-read on every run. It decides which non-dependency, non-property tables are
@@ -168,7 +168,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
             ' Lower-casing makes the match case-insensitive, so ".ifcZip" is accepted. Only .ifc
             ' and .ifczip continue; any other extension, .ifcxml included, returns an Exception
             ' result before any file is touched.
-            Select Case ifcFile.Extension.ToLower()
+            Select Case ifcFile.Extension.ToLowerInvariant()
                 Case ".ifc"
                     mIfcFileType = IfcFileType.Ifc
                 Case ".ifczip"
@@ -203,6 +203,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
             ' The handle returned here is used by every later engine call and is closed at the end
             ' of the run.
             ifcModel = IfcEngine.sdaiCreateModelBN(1, vbNullString, templateFile)
+            Try
             ifcEntityWriter = New ModelWriter(mModelViewAppInfo, ifcModel, mModelConfiguration)
             '
             'Step 1: Write Ifc entities
@@ -342,6 +343,16 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dedravarex
             Application.ForceFullGarbageCollection()
 
             Return New OperationResultInfo(OperationResult.Ok)
+            Finally
+                If ifcEntityWriter IsNot Nothing AndAlso Not ifcEntityWriter.IsClosed() Then
+                    ifcEntityWriter.Close()
+                    ifcEntityWriter.ReleaseBuffers()
+                End If
+                If ifcModel <> 0 Then
+                    IfcEngine.cleanMemory(ifcModel, 4)
+                    IfcEngine.sdaiCloseModel(ifcModel)
+                End If
+            End Try
         End Function
 
 #End Region 'IDecubifierModule Interface Members

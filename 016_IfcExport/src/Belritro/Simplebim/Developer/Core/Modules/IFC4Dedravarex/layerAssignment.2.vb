@@ -14,7 +14,7 @@ Public Class layerAssignment
     Friend Property References As List(Of ReferenceValue)
 
     Public Overrides Function GetHashCode() As Integer
-        If Me.LayerName IsNot String.Empty Then Return Me.LayerName.GetHashCode
+        If Not String.IsNullOrEmpty(Me.LayerName) Then Return Me.LayerName.GetHashCode
 
         Return 0
     End Function

@@ -68,7 +68,7 @@ Friend Class CellItem
             Case UnitType.Area.ToString().ToUpper
                 Return "m2".ToUpper
             Case "AreaPerMass".ToUpper
-                Return "m3/kg".ToUpper
+                Return "m2/kg".ToUpper
             Case UnitType.Length.ToString().ToUpper
                 Return "m".ToUpper
             Case UnitType.Time.ToString().ToUpper
@@ -84,11 +84,11 @@ Friend Class CellItem
     End Function
 
     ''' <summary>
-    ''' Unit holds the upper-cased symbol, so a case matches only when that symbol equals one of
-    ''' these names; anything else gives an empty label.
+    ''' The stored unit type name is matched against these names ignoring case; anything else
+    ''' gives an empty label.
     ''' </summary>
     Friend Function GetUnitLabel() As String
-        Dim resultInfo = Unit.ToUpper
+        Dim resultInfo = _unit.ToUpper
         Select Case resultInfo
             Case "Duration".ToUpper
                 Return "min"

@@ -97,6 +97,8 @@ Partial Friend NotInheritable Class IfcExporter
             If row.ModelRow.Helper.TryGetReferencedRow("ReferenceObject", modelRow) Then
                 If _instanceIds.ContainsKey(modelRow.KeyValue) Then
                     isRef = True
+                ElseIf _instanceIds.ContainsKey(row.KeyValue) Then
+                    isRef = False
                 Else
                     Continue For
                 End If

@@ -90,7 +90,10 @@ Partial Friend NotInheritable Class IfcExporter
                     End If
 
                     If isReferencedRow Then
-                        rowReferences(uniqueValue).Add(__rowLayer.Reference)
+                        Dim referencedKey = __rowLayer.KeyValue
+                        If Not rowReferences(uniqueValue).Exists(Function(r) r.RowKey.Value.Equals(referencedKey)) Then
+                            rowReferences(uniqueValue).Add(__rowLayer.Reference)
+                        End If
                     Else
                         rowReferences(uniqueValue).Add(rowView.Reference)
                     End If

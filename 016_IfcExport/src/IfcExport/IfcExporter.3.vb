@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class IfcExporter
 
         Dim typeName = String.Empty
         If IsColumnValidForRow(column, row) Then
-            If IsRowColumnIncluded(row, column) Then Exit Sub
+            If Not IsRowColumnIncluded(row, column) Then Exit Sub
             ' Type metadata restricts the cell only while the warning flag is set.
             If HasWarnings AndAlso IsMainTableLabel(row, column) Then Exit Sub
             If IsMainTableLabel(row, column) Then Exit Sub

@@ -36,6 +36,10 @@ Namespace MaterialCollections
                 If Not other.Materials.Contains(material) Then Return False
             Next
 
+            For Each material In other.Materials
+                If Not Materials.Contains(material) Then Return False
+            Next
+
             Return True
         End Function
 

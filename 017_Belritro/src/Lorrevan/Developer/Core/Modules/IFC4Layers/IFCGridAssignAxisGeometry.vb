@@ -106,14 +106,18 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
                 gridAxis2D.UpdateIsIdenticalHash()
                 ' Only the grid's first 3D actor key is looked up; if no actor is found, actor3D
                 ' stays Nothing.
-                model.ReferenceGeometry3D.Actors.TryGetActor(gridRow.ReferenceGeometry3D.ActorKeys.First, actor3D)
+                If gridRow.ReferenceGeometry3D.ActorKeys.Any Then
+                    model.ReferenceGeometry3D.Actors.TryGetActor(gridRow.ReferenceGeometry3D.ActorKeys.First, actor3D)
+                End If
 
                 ' If an identical node exists and is a branch, it goes under a new actor and the
                 ' loop moves on, so the branch built above is not used.
                 If model2D.Nodes.TryGetIdenticalNode(gridAxis2D, existingAxis2DNode) Then
                     If TypeOf existingAxis2DNode Is Geometry2DBranchNode Then
                         actor2D = model2D.Actors.CreateActor
+                        model2D.Actors.Add(actor2D)
                         DirectCast(actor2D.TopNode, Geometry2DBranchNode).AddChildNode(DirectCast(existingAxis2DNode, Geometry2DBranchNode))
+                        gridRow.ReferenceGeometry2D.AddActor(actor2D.Key)
                         Continue For
                     End If
                 End If

@@ -113,6 +113,8 @@ Public Class RemoveAssembliesTemplate : Implements ITemplateModule, IWithModuleC
             o.Model.SuspendEvents(False)
         End If
 
+        Try
+
 
         ' Apply settings
         Dim userGeometrySetting As String = String.Empty
@@ -250,6 +252,7 @@ Public Class RemoveAssembliesTemplate : Implements ITemplateModule, IWithModuleC
             Application.EndReportGroup()
         End If
 
+        Finally
         If Not eventsWereSuspended Then
             o.Model.ResumeEvents()
         End If
@@ -257,6 +260,7 @@ Public Class RemoveAssembliesTemplate : Implements ITemplateModule, IWithModuleC
         If showProgress Then
             Application.Progress.Done()
         End If
+        End Try
 
     End Sub
 

@@ -162,17 +162,17 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
                                     If flatActorOrganizationRow.Helper.TryGetReferenceValue("IFCORGANIZATION", flatActorPersonRef) Then
                                         Dim flatActorPersonRow As Row = o.Helper.GetTableRow(flatActorPersonRef)
                                         ' The table of the last row in the chain decides the
-                                        ' target. A PERSON row fills col_AO, an ACTOR row fills
-                                        ' col_AP, and any other table adds nothing.
+                                        ' target. A PERSON row fills col_AP, an ACTOR row fills
+                                        ' col_AO, and any other table adds nothing.
                                         If flatActorPersonRow.Table.Identities.Contains("PERSON") Then
                                             Dim OrganizationString As StringValue = Nothing
                                             If flatActorPersonRow.Helper.TryGetStringValue("NAME", OrganizationString) Then
-                                                row.Cells.Add(col_AO.Key, OrganizationString)
+                                                row.Cells.Add(col_AP.Key, OrganizationString)
                                             End If
                                         ElseIf flatActorPersonRow.Table.Identities.Contains("ACTOR") Then
                                             Dim OrganizationValue As StringValue = Nothing
                                             If flatActorPersonRow.Helper.TryGetStringValue("NAME", OrganizationValue) Then
-                                                row.Cells.Add(col_AP.Key, OrganizationValue)
+                                                row.Cells.Add(col_AO.Key, OrganizationValue)
                                             End If
                                         End If
                                     End If

@@ -173,10 +173,10 @@ Namespace Lorrevan.Developer.Core.Modules.IFC4Layers
 
                         If RX.Helper.TryGetReferencedRows(HasFillsColumn, FilledRows) Then
                             For Each RY As DataModel.Row In FilledRows
-                                ' Hosted is reset for every row reached here, so its final value
-                                ' reflects only the last one examined.
+                                ' Once any row reached here is matched, Hosted stays True and the
+                                ' remaining rows are not examined.
                                 Filled = False
-                                Hosted = False
+                                If Hosted Then Exit For
                                 Dim HostRow As DataModel.Row = Nothing
                                 Dim HostElementRow As DataModel.Row = Nothing
                                 Dim HostVoidRows As DataCube.Query.RowCollection = Nothing

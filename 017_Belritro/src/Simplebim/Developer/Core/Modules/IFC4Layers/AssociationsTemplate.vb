@@ -344,7 +344,11 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 ' The thickness is added only when the summed total is above zero.
                 If TryGetLayerSetUsageThickness(Material, EntityModel, Thickness) Then
                     c = GetMaterialColumn(Entity.Table, "", "", ForType, EntityModel)
-                    Entity.Cells.Add(c.Key, New MeasureValue(Thickness))
+                    If Not Entity.Cells.Contains(c.Key) Then
+                        Entity.Cells.Add(c.Key, New MeasureValue(Thickness))
+                    Else
+                        Call Application.ReportWarning("Error Already Exists T_MAT C " & Thickness.ToString())
+                    End If
                 End If
 
             ElseIf MaterialTable.Identities.Contains("") Then

@@ -195,7 +195,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
         ''' <summary>
         ''' Searches depth-first through the rows referenced from this row's storey-name column. The
-        ''' first row found in a table whose identities contain "Declarations" is returned in
+        ''' first row found in a table whose identities contain the entity key of "Declarations" is returned in
         ''' referencedrow. Returns False when the column is absent or no chain of references reaches
         ''' such a table.
         ''' </summary>
@@ -206,7 +206,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 Dim rows As RowCollection = Nothing
                 If row.Helper.TryGetReferencedRows(ValueColumnReferencedBy, rows) Then
                     For Each referencingRow In rows
-                        If referencingRow.Table.Identities.Contains("Declarations") Then
+                        If referencingRow.Table.Identities.Contains(IFC4.Identities.GetEntityIdentityKey("Declarations")) Then
                             referencedrow = referencingRow
                             Return True
                         Else

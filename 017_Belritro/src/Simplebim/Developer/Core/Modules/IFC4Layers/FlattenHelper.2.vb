@@ -211,6 +211,11 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         Dim typedReferenceCell As Cell = typeReferenceRow.Cells.Item(typedReferenceColumn.Key)
         Dim referenceCellList As ReferenceValueList = DirectCast(typedReferenceCell.Value, ReferenceValueList)
 
+        If referenceCellList Is Nothing Then
+          referenceCellList = New ReferenceValueList()
+
+        End If
+
         referenceCellList.Add(flatTable.Key, flatRow.Key)
 
         ' The list is written back through Cells.Add so the cell holds the updated list.

@@ -153,8 +153,11 @@ Public Class FlattenHelper
 
                             'use the already available reference value list
                             flatReferenceList = DirectCast(realReferenceRow.Cells.Item(realInfoColumn.Key).Value, Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList)
+                            If flatReferenceList Is Nothing Then
+                                flatReferenceList = New Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues.ReferenceValueList()
+                            End If
                             ' The flat row is appended to the list the referenced row already
-                            ' holds and the list is written back, so earlier flat rows that point
+                            ' holds (or to a new list when it holds none) and the list is written back, so earlier flat rows that point
                             ' to the same referenced row keep their links.
                             flatReferenceList.Add(flatTable.Key, flatRow.Key) 'add the current flat row to the reference list
                             realReferenceRow.Cells.Add(realInfoColumn.Key, flatReferenceList)

@@ -320,7 +320,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             ' search also avoids it.
             Do While theGuidDict.ContainsKey(theCandidate)
                 ' Falls der GUID bereits vergeben ist, wird ein neuer GUID angelegt und der Prozess wiederholt.
-                theCandidate = System.Guid.NewGuid.ToString
+                theCandidate = Libraries.IFC4.Functions.GetIfcGuid(System.Guid.NewGuid())
             Loop
             theNewGuid = theCandidate
 

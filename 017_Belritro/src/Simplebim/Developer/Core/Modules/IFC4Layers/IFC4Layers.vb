@@ -72,8 +72,8 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
             Dim uniqueIfcIdentity As IdentityBase = Nothing
             ' The IFC4 classification is looked up from the model. The benchmark classification is
             ' looked up from the model's cube.
-            Dim excludeClassification As SemanticClassification = Libraries.DC.Classifications.GetClassificationIdentity("IFC4", model)
-            Dim ifcClassification As SemanticClassification = Libraries.DC.Classifications.GetClassificationIdentity("Belritro.simplebim.Entity.Benchmark", model.Cube)
+            Dim ifcClassification As SemanticClassification = Libraries.DC.Classifications.GetClassificationIdentity("IFC4", model)
+            Dim excludeClassification As SemanticClassification = Libraries.DC.Classifications.GetClassificationIdentity("Belritro.simplebim.Entity.Benchmark", model.Cube)
 
             ' Iterate through tables.
             For Each table As Table In model.Tables

@@ -84,10 +84,10 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
 			For Each t As Table In o.Tables
 				If t.Classifications.Contains(x) Then
 					' A type table gets the service type classification if it carries the service
-					' type identity, or if TypeClassifiedAs gives no match against the services
+					' type identity, or if TypeClassifiedAs gives a match against the services
 					' hierarchy.
 					If t.Identities.Contains(KeyIdentity.simplebimServiceType) OrElse
-						TypeClassifiedAs(t.Classifications, x2) = False Then t.Classifications.Add(c)
+						TypeClassifiedAs(t.Classifications, x2) = True Then t.Classifications.Add(c)
 				End If
 			Next
 		End Sub

@@ -841,6 +841,14 @@ Namespace DataModelView
                     _inScopeColumns.Add(newColumnView)
                     _inScopeColumns.Update(modelColumn.KeyValue, newColumnView)
 
+                    ' keep the default and name columns on the current column view
+                    If (_defaultColumn IsNot Nothing AndAlso _defaultColumn.Key = modelColumn.Key) Then
+                        _defaultColumn = newColumnView
+                    End If
+                    If (_nameColumn IsNot Nothing AndAlso _nameColumn.Key = modelColumn.Key) Then
+                        _nameColumn = If(TypeOf newColumnView.ModelColumn Is StringColumn, newColumnView, Nothing)
+                    End If
+
                 Else
 
                     ' add the new column view
@@ -856,9 +864,12 @@ Namespace DataModelView
                 oldColumnView = _inScopeColumns.Item(modelColumn.KeyValue)
                 _inScopeColumns.Remove(oldColumnView.KeyValue)
 
-                ' clear the default column if it was removed
+                ' clear the default and name columns if they were removed
                 If (_defaultColumn IsNot Nothing AndAlso _defaultColumn.Key = modelColumn.Key) Then
                     _defaultColumn = Nothing
+                End If
+                If (_nameColumn IsNot Nothing AndAlso _nameColumn.Key = modelColumn.Key) Then
+                    _nameColumn = Nothing
                 End If
 
                 returnValue = True

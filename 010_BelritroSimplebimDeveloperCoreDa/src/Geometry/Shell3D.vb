@@ -97,7 +97,7 @@ Namespace Geometry
             Return Me._x.GetHashCode() Xor Me._y.GetHashCode() Xor Me._z.GetHashCode()
         End Function
 
-        Public Overloads Function Equals(obj As Object) As Boolean
+        Public Overrides Function Equals(obj As Object) As Boolean
             If obj Is Nothing Then
                 Return False
             End If

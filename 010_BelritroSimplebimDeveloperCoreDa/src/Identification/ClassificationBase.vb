@@ -181,6 +181,8 @@ Namespace Identification
         Private Sub RebirthFromStorage()
             _systemCalculated = False
             _system = Nothing
+            _isRootCalculated = False
+            _root = Nothing
 
             For Each child As ClassificationBase In Children
                 child.RebirthFromStorage()
@@ -317,7 +319,7 @@ Namespace Identification
         End Property
 
         ''' <summary>
-        ''' Computed once and then cached.
+        ''' Computed on first read and cached until the node gets another parent.
         ''' </summary>
         Public ReadOnly Property Root As ClassificationBase
             Get
@@ -762,6 +764,10 @@ Namespace Identification
             ' Runs only once. Later calls do nothing, and after disposal the children, metadata
             ' and parent members are no longer usable.
             If Not IsDisposed Then
+                RemoveFromParent()
+                For Each child As ClassificationBase In Children
+                    child.RemoveFromParent()
+                Next
                 _children.Clear()
                 _children = Nothing
 

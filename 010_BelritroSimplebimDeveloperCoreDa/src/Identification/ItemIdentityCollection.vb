@@ -428,6 +428,9 @@ Namespace Identification
 		''' <returns>The value indicating whether the identity is removed.</returns>
 		Friend Overloads Function Remove(identityKeyValue As Integer) As Boolean
 
+			'---- check members
+			CheckDisposed()
+
 			' The check runs before the key lookup, so a collection with one identity always
 			' returns False, even for a key it does not hold. Once anything has been added, Remove
 			' can never empty the collection, so a source identity always exists.

@@ -47,6 +47,7 @@ Namespace DataModelView
 			Implements IEquatable(Of TableViewCollection).Equals
 			' Equal counts plus membership ignore order but not multiplicity: {A, A, B} and {A, B,
 			' B} compare equal.
+			If other Is Nothing Then Return False
 			If other.Count <> Me.Count Then Return False
 			For Each modelview In Me
 				If Not other.Contains(modelview) Then Return False
@@ -61,6 +62,7 @@ Namespace DataModelView
 			Implements IEquatable(Of TableViewReadOnlyCollection).Equals
 			' Same order-insensitive test as the TableViewCollection overload, with the same
 			' result for duplicate items.
+			If other Is Nothing Then Return False
 			If other.Count <> Me.Count Then Return False
 			For Each modelview In Me
 				If Not other.Contains(modelview) Then Return False

@@ -91,4 +91,56 @@ Public Class ModelViewTests
         Assert.Equal(System.Drawing.Color.Red.ToArgb(), row.GetAppearance2DInfo().Color.ToArgb())
     End Sub
 
+    ' A user converts the column that is the table view's default column, and the one that is its
+    ' name column: the default follows the new column view, and a name column that is no longer
+    ' a string column is let go instead of pointing at the disposed view.
+    <Fact>
+    Public Sub ConvertedDefaultAndNameColumnsDoNotStayOnTheOldView()
+        Dim table As Table = NewTable()
+        Dim cube As Cube = table.Model.Cube
+        Dim count As ColumnBase = table.Columns.Add(cube.Identities.Add("Count", "Count"), ColumnType.Integer, AggregationType.Single)
+        Dim name As ColumnBase = table.Columns.Add(cube.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        Dim view As New PlainView()
+        table.Model.ModelViews.Add(view, Guid.NewGuid())
+        Dim tableView As TableView = view.InScopeTables.First()
+        tableView.DefaultColumn = tableView.InScopeColumns("Count")
+        tableView.NameColumn = tableView.InScopeColumns("Name")
+
+        table.Columns.ConvertColumn(table.Columns.PrepareConvertColumn(count, ColumnType.Double))
+        table.Columns.ConvertColumn(table.Columns.PrepareConvertColumn(name, ColumnType.Integer))
+
+        Assert.Same(tableView.InScopeColumns("Count"), tableView.DefaultColumn)
+        Assert.Null(tableView.NameColumn)
+    End Sub
+
+    ' A kept list of groups whose view group was replaced (the view's groups cleared and the group
+    ' added again) takes the current view group in the old one's place.
+    <Fact>
+    Public Sub RefreshPutsTheCurrentGroupInPlaceOfTheDisposedOne()
+        Dim table As Table = NewTable()
+        Dim zone As RowGroupBase = table.Model.Groups.Add("Zone 1", RowGroupType.Manual)
+        Dim view As New PlainView()
+        table.Model.ModelViews.Add(view, Guid.NewGuid())
+        Dim groups As New RowViewGroupCollection(view.InScopeGroups.Add(zone))
+        view.InScopeGroups.Clear()
+        Dim current As RowViewGroup = view.InScopeGroups.Add(zone)
+
+        groups.Refresh(view, False)
+
+        Assert.Same(current, groups.First)
+    End Sub
+
+    ' Two ad-hoc groups made by name from one view are two groups, so one group list holds both.
+    <Fact>
+    Public Sub AdHocGroupsMadeByNameAreTwoGroups()
+        Dim table As Table = NewTable()
+        table.Rows.Add()
+        Dim view As New PlainView()
+        table.Model.ModelViews.Add(view, Guid.NewGuid())
+
+        Dim groups As New RowViewGroupCollection({New RowViewGroup("A", view), New RowViewGroup("B", view)})
+
+        Assert.Equal(2, groups.Count)
+    End Sub
+
 End Class

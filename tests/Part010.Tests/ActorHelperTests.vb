@@ -51,4 +51,25 @@ Public Class ActorHelperTests
         Assert.Equal(1.0, moved.OuterBoundaries(5), 9)
     End Sub
 
+    ' A square floor with a square hole, as a ring of triangles: the loop around the outside is
+    ' the outer boundary and the hole is the inner one (the walk starts at the lowest edge).
+    <Fact>
+    Public Sub OuterBoundaryIsTheLoopAroundTheHole()
+        Dim corners As Double()() = {
+            New Double() {0, 0}, New Double() {10, 0}, New Double() {10, 10}, New Double() {0, 10},
+            New Double() {3, 3}, New Double() {7, 3}, New Double() {7, 7}, New Double() {3, 7}}
+        Dim vertices As New List(Of Double)
+        For Each corner As Double() In corners
+            vertices.AddRange({corner(0), corner(1), 0, 0, 0, 1})
+        Next
+        Dim triangles As Integer() = {0, 1, 5, 0, 5, 4, 1, 2, 6, 1, 6, 5, 2, 3, 7, 2, 7, 6, 3, 0, 4, 3, 4, 7}
+        Dim outer As List(Of Vertex3D) = Nothing
+        Dim inner As List(Of List(Of Vertex3D)) = Nothing
+
+        Call New ActorHelper().GetOuterAndInnerBoundariesFromTriangles(triangles, vertices.ToArray(), triangles.Length, outer, inner)
+
+        Assert.Contains(New Vertex3D(0, 0, 0), outer)
+        Assert.Contains(New Vertex3D(3, 3, 0), inner(0))
+    End Sub
+
 End Class

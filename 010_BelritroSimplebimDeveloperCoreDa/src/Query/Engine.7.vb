@@ -463,8 +463,10 @@ Namespace Query
 
                 For Each currentRow As Row In column.Table.Rows
                     Dim cellText As String = If(currentRow.Helper.TryGetStringValue(column, value), value.Value, Nothing)
-                    Dim isMatch As Boolean = queryItem.Values.Any(Function(needle) ResolveStringMatch(cellText, queryItem.Operator, queryItem.CaseSensitive, needle))
-                    If isMatch <> queryItem.HasNotOperator Then rows.Add(currentRow)
+                    ' ResolveStringMatch negates a Not operator itself, so with the Not flag a row is
+                    ' kept when every value gives True, that is when none of them matches.
+                    Dim matches As Func(Of String, Boolean) = Function(needle) ResolveStringMatch(cellText, queryItem.Operator, queryItem.CaseSensitive, needle)
+                    If If(queryItem.HasNotOperator, queryItem.Values.All(matches), queryItem.Values.Any(matches)) Then rows.Add(currentRow)
                 Next
             Next
 

@@ -28,4 +28,27 @@ Public Class QueryEngineTests
         Assert.Same(wanted, rows.First())
     End Sub
 
+    ' A negated string item keeps the rows that match none of its values, for the plain and the
+    ' pattern operators alike.
+    <Fact>
+    Public Sub NegatedStringQueryFindsTheRowsThatMatchNoValue()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim table As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim name = cube.Identities.Add("Name", "Name")
+        Dim column As ColumnBase = table.Columns.Add(name, ColumnType.String, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, "Wall 1")
+        table.Rows.Add().Cells.Add(column.Key, "Slab 2")
+        Dim door As Row = table.Rows.Add()
+        door.Cells.Add(column.Key, "Door 3")
+
+        For Each item As StringValueQueryItem In {New StringValueQueryItem(name, StringOperator.NotEqual, True, {"Wall 1", "Slab 2"}),
+                                                  New StringValueQueryItem(name, StringOperator.NotLike, True, {"Wall*", "Slab*"})}
+            Dim query As New ModelRowQuery(model)
+            query.AddQueryItem(New TableInstanceQueryItem(table))
+            query.AddQueryItem(item)
+            Assert.Same(door, Engine.Run(query).Single())
+        Next
+    End Sub
+
 End Class

@@ -51,4 +51,21 @@ Public Class QueryEngineTests
         Next
     End Sub
 
+    ' A number item without column identities looks in the model's number columns.
+    <Fact>
+    Public Sub NumberQueryWithoutColumnFindsTheMatchingRow()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim table As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim column As ColumnBase = table.Columns.Add(cube.Identities.Add("Width", "Width"), ColumnType.Double, AggregationType.Single)
+        table.Rows.Add().Cells.Add(column.Key, 0.2)
+        Dim wanted As Row = table.Rows.Add()
+        wanted.Cells.Add(column.Key, 0.3)
+
+        Dim query As New ModelRowQuery(model)
+        query.AddQueryItem(New DoubleValueQueryItem(NumericOperator.Equal, 0.3, Nothing, 0))
+
+        Assert.Same(wanted, Engine.Run(query).Single())
+    End Sub
+
 End Class

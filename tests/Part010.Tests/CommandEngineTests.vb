@@ -103,4 +103,28 @@ Public Class CommandEngineTests
         Assert.Equal("IfcLabel", cell.TypeName)
     End Sub
 
+    ' A group's rule with a date filter on two columns, replaced through the command engine, comes
+    ' back whole when the change is undone.
+    <Fact>
+    Public Sub ReplacedDateRuleIsUndone()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim identities = {cube.Identities.Add("Built", "Built"), cube.Identities.Add("Checked", "Checked")}
+        Dim item As New Query.DateTimeValueQueryItem(identities, Query.DateTimeOperator.Equal, New Date(2024, 5, 1))
+        Dim rule As New Query.ModelRowQuery(model)
+        rule.AddQueryItem(item)
+        Dim group = CType(model.Groups.Add("Built in May", RowGroupType.RuleBased), RuleBasedRowGroup)
+        group.Rule = rule
+        Dim engine As CommandEngine = CommandEngine.Create()
+        Dim undo As CommandBase = Nothing
+        AddHandler engine.UndoableCommandDone, Sub(sender, e) undo = e.UndoCommand
+
+        engine.DoModelCommandWithUndo(model, New SetRowGroupRule(group, New Query.ModelRowQuery(model)))
+        engine.UndoModelCommand(model, CType(undo, ModelCommandBase))
+
+        Dim restored = CType(group.Rule.QueryItems.Single(), Query.DateTimeValueQueryItem)
+        Assert.Equal(identities, restored.ColumnIdentities)
+        Assert.True(restored.Equals(item))
+    End Sub
+
 End Class

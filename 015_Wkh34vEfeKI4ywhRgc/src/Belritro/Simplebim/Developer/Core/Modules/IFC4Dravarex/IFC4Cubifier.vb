@@ -27,7 +27,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
             Return x.GetHashCode() Xor y.GetHashCode() Xor z.GetHashCode()
         End Function
 
-        Public Overloads Function Equals(obj As Object) As Boolean
+        Public Overloads Overrides Function Equals(obj As Object) As Boolean
             If obj Is Nothing Then Return False
             If Not (TypeOf (obj) Is BelritroPointDouble) Then Return False
             Return Equals(DirectCast(obj, BelritroPointDouble))

@@ -69,7 +69,7 @@ Namespace ReferenceGeometry
             Do While System.Math.Ceiling(capacity / d) >= MaxArraySize
                 d += 1
             Loop
-            Me._maxInnerSize = CInt(System.Math.Ceiling(capacity / d))
+            Me._maxInnerSize = If(capacity = 0, MaxArraySize, CInt(System.Math.Ceiling(capacity / d)))
             ' Only used as the initial capacity of the outer list.
             Me._index3 = d
             Me._index1 = 0

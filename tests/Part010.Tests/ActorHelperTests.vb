@@ -72,4 +72,19 @@ Public Class ActorHelperTests
         Assert.Contains(New Vertex3D(3, 3, 0), inner(0))
     End Sub
 
+    ' The holes 005's prism side extrudes: a face with normals gives each hole's 2D points and the
+    ' running point count at the end of each hole.
+    <Fact>
+    Public Sub HolesOfAFaceWithNormalsGiveTheirPointCountsIn2D()
+        Dim hole As Double() = {3, 3, 0, 0, 0, 1, 3, 7, 0, 0, 0, 1, 7, 7, 0, 0, 0, 1, 7, 3, 0, 0, 0, 1}
+        Dim face As New Face({0, 0, 0, 0, 0, 1, 0, 10, 0, 0, 0, 1, 10, 10, 0, 0, 0, 1, 10, 0, 0, 0, 0, 1}, New List(Of Double()) From {hole, hole}, True)
+        Dim points As Double() = Nothing
+        Dim ends As Long() = Nothing
+
+        Assert.True(face.TryGetInnerBoundariesArray2D(points, ends))
+
+        Assert.Equal(16, points.Length)
+        Assert.Equal({4L, 8L}, ends)
+    End Sub
+
 End Class

@@ -88,6 +88,23 @@ Public Class CubeStreamTests
         End Try
     End Sub
 
+    ' Binary cell data (ChunkedByteArray) handed out as a stream copies back whole: Read stops at
+    ' the written length, then reports the end with 0 and ReadByte with -1.
+    <Fact>
+    Public Sub BinaryDataStreamCopiesBackWhatWasWritten()
+        Dim bytes As Byte() = Enumerable.Range(1, 10).Select(Function(i) CByte(i)).ToArray()
+        Dim written As New Serialization.ChunkedMemoryStream(4)
+        written.Write(bytes, 0, bytes.Length)
+        Dim stream As Serialization.ChunkedMemoryStream = New Collections.ChunkedByteArray(written).GetStream()
+        stream.Position = 0
+
+        Dim copy As New MemoryStream()
+        stream.CopyTo(copy)
+
+        Assert.Equal(bytes, copy.ToArray())
+        Assert.Equal(-1, stream.ReadByte())
+    End Sub
+
     ' The check 021 makes before opening a file: a saved cube tells its version; a file that is no
     ' cube does not.
     <Fact>

@@ -69,4 +69,15 @@ Public Class Ifc2x3LibraryTests
         Assert.True(root.Children(0).HasChildren)
     End Sub
 
+    ' The importer's quantity columns: a quantity of the standard "BaseQuantities" set is
+    ' described from the quantity table.
+    <Fact>
+    Public Sub BaseQuantityIdentityIsDescribedFromTheQuantityTable()
+        Dim model As Model = New Cube().Models.Add()
+
+        Dim width = Identities.GetFlatQuantityIdentity("IfcWindow", "BaseQuantities", "OverallWidth", "IfcQuantityLength", model)
+
+        Assert.Equal("The overall width of the window.", width.Description)
+    End Sub
+
 End Class

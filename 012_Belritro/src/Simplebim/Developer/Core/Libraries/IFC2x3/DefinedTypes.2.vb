@@ -154,10 +154,10 @@ Public Class DefinedTypes
     ''' </summary>
     Public Shared Function GetResolvedType(ByVal item As String) As String
 
-        ' Nothing is not accepted: calling ToUpper on Nothing raises NullReferenceException.
-        ' ToUpper follows the current culture's casing rules, and the input is not trimmed. A name
+        ' Nothing is not accepted: calling ToUpperInvariant on Nothing raises NullReferenceException.
+        ' The casing rules do not depend on the current culture, and the input is not trimmed. A name
         ' with surrounding spaces therefore matches no Case and falls through to the final Return.
-        Select Case item.ToUpper
+        Select Case item.ToUpperInvariant
             ' Cases are tested top to bottom and the first match returns. If two constants ever
             ' shared a value, only the earlier Case would be reached.
             Case IfcAbsorbedDoseMeasure : Return DoubleReal
@@ -296,9 +296,9 @@ Public Class DefinedTypes
     ''' </summary>
     Public Shared Function GetResolvedDataType(ByVal item As String) As ColumnType
 
-        ' As in GetResolvedType, Nothing raises NullReferenceException on ToUpper, and untrimmed
-        ' or culture-sensitive casing differences fall through to Undefined.
-        Select Case item.ToUpper
+        ' As in GetResolvedType, Nothing raises NullReferenceException on ToUpperInvariant, and
+        ' untrimmed names fall through to Undefined.
+        Select Case item.ToUpperInvariant
             Case IfcAbsorbedDoseMeasure : Return ColumnType.Double
             Case IfcAccelerationMeasure : Return ColumnType.Double
             Case IfcAmountOfSubstanceMeasure : Return ColumnType.Double
@@ -434,9 +434,9 @@ Public Class DefinedTypes
     ''' </summary>
     Public Shared Function GetPropertySingleValueResolvedType(item As String) As String
 
-        ' Nothing raises NullReferenceException here as well. ToUpper is evaluated again in Case
-        ' Else, so the returned text always uses the same casing rules as the comparison.
-        Select Case item.ToUpper
+        ' Nothing raises NullReferenceException here as well. Case Else upper-cases the text again,
+        ' under the current culture's casing rules.
+        Select Case item.ToUpperInvariant
             Case IfcReal : Return IfcText
             ' This case and the two below return the same constant the input was matched against.
             ' That is the same string Case Else would produce, so removing any of these three

@@ -35,9 +35,9 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Return TryCast(GetWrapper(Me.GetReferencedRow(HyperLink.LocalPlacement_PlacementRelTo)), IfcObjectPlacement)
             End Get
             Set(ByVal Value As IfcObjectPlacement)
-                ' Passing Nothing throws at Value.Row, so this setter cannot detach a placement
-                ' from its container.
-                SetReferencedRow(HyperLink.LocalPlacement_PlacementRelTo, Value.Row)
+                ' Passing Nothing clears the reference, which detaches the placement from its
+                ' container.
+                SetReferencedRow(HyperLink.LocalPlacement_PlacementRelTo, If(Value Is Nothing, Nothing, Value.Row))
             End Set
         End Property
 

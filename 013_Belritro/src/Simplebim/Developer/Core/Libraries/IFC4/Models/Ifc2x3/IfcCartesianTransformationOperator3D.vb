@@ -22,15 +22,14 @@ Public Class IfcCartesianTransformationOperator3D
     End Sub
 
     ''' <summary>
-    ''' Only the 3D operator has this third axis. The setter reads Value.Row, so Nothing throws
-    ''' rather than clearing it.
+    ''' Only the 3D operator has this third axis. Setting Nothing clears it.
     ''' </summary>
     Public Property Axis3() As IfcDirection
         Get
             Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("Axis3")), IfcDirection)
         End Get
         Set(ByVal Value As IfcDirection)
-            Me.SetReferencedRow("Axis3", Value.Row)
+            Me.SetReferencedRow("Axis3", If(Value Is Nothing, Nothing, Value.Row))
         End Set
     End Property
 

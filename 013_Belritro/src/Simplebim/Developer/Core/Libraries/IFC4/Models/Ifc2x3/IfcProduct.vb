@@ -32,8 +32,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Return Nothing
             End Get
             Set(value As IfcObjectPlacement)
-                ' Expects a wrapper that is not Nothing, since its Row is read directly.
-                SetReferencedRow("ObjectPlacement", value.Row)
+                ' Nothing clears the reference.
+                SetReferencedRow("ObjectPlacement", If(value Is Nothing, Nothing, value.Row))
             End Set
         End Property
 
@@ -46,8 +46,8 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 Return Nothing
             End Get
             Set(value As IfcProductRepresentation)
-                ' Expects a wrapper that is not Nothing, since its Row is read directly.
-                SetReferencedRow("Representation", value.Row)
+                ' Nothing clears the reference.
+                SetReferencedRow("Representation", If(value Is Nothing, Nothing, value.Row))
             End Set
         End Property
 

@@ -34,8 +34,8 @@ Public Class IfcStructuralResultGroup
 			Return Nothing
 		End Get
 		Set(value As IfcStructuralLoadGroup)
-			' value must not be Nothing, since its Row is read without a check.
-			SetReferencedRow(Constants.RESULTFORLOADGROUP, value.Row)
+			' Nothing clears the reference.
+			SetReferencedRow(Constants.RESULTFORLOADGROUP, If(value Is Nothing, Nothing, value.Row))
 		End Set
 	End Property
 

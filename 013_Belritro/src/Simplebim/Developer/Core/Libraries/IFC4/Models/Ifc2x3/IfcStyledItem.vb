@@ -32,8 +32,8 @@ Public Class IfcStyledItem
             Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("Item")), IfcRepresentationItem)
         End Get
         Set(ByVal value As IfcRepresentationItem)
-            ' value must not be Nothing, since value.Row is read before anything is stored.
-            Me.SetReferencedRow("Item", value.Row)
+            ' Nothing clears the reference.
+            Me.SetReferencedRow("Item", If(value Is Nothing, Nothing, value.Row))
         End Set
     End Property
     Public Property Styles() As List(Of IfcPresentationStyleAssignment)

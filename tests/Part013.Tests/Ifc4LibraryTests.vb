@@ -69,4 +69,28 @@ Public Class Ifc4LibraryTests
         Assert.Equal(1, model.Tables(EntityKeys.IfcWall).Rows.Count)
     End Sub
 
+    ' Assigning Nothing to an optional reference clears it.
+    <Fact>
+    Public Sub OptionalReferencesAreClearedWithNothing()
+        Dim model As Model = NewModel()
+        Tables.AddTables(model, Tables.GetTableTypeDictionary(TableType.FullAccess, False), False)
+
+        Dim task As New Models.Ifc4.IfcTask(model)
+        task.TaskTime = Nothing
+        Assert.Null(task.TaskTime)
+
+        Dim placement As New Models.Ifc4.IfcLocalPlacement(model)
+        placement.PlacementRelTo = Nothing
+        Assert.Null(placement.PlacementRelTo)
+    End Sub
+
+    ' The natural-language layer names an attribute column by splitting its IFC name into words.
+    <Fact>
+    Public Sub NaturalLanguageNameSplitsATwoLetterFirstWord()
+        Dim cube As Cube = NewModel().Cube
+
+        Assert.Equal("Is milestone", Identities.GetNaturalLanguageAttributeIdentity("IfcTask", "IsMilestone", cube).Name)
+        Assert.Equal("Is defined by", Identities.GetNaturalLanguageAttributeIdentity("IfcObject", "IsDefinedBy", cube).Name)
+    End Sub
+
 End Class

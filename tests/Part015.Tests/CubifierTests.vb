@@ -61,4 +61,86 @@ Public Class CubifierTests
         Next
     End Sub
 
+    ' Writes an IFC file of the given schema, marked so that a copy of it can be told from other files.
+    Private Shared Function WriteIfc(folder As String, name As String, schema As String, marker As String) As String
+        Dim fileName As String = Path.Combine(folder, name)
+        File.WriteAllText(fileName, SmallIfc4.Replace("'IFC4'", "'" & schema & "'").Replace("'tester'", "'" & marker & "'"))
+        Return fileName
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    <Theory>
+    <InlineData("IFC4")>
+    <InlineData("IFC2X3")>
+    Public Sub CubifyRecordsTheSchemaOfTheFile(schema As String)
+        Dim cubifier As IFileCubifierModule = NewCubifier(WriteIfc(NewFolder(), "model.ifc", schema, "tester"))
+        Assert.Equal(OperationResult.Succeeded, cubifier.Prepare().Result)
+        Dim model As DataModel.Model = New Cube().Models.Add()
+        cubifier.Cubify(model)
+
+        Dim recorded As String = Nothing
+        Assert.True(model.Metadata.TryGetValue("IFC_Schema", recorded))
+        Assert.Equal(schema, recorded)
+    End Sub
+
+    ' A zip of two models opens the last; a zip whose model is no IFC file fails. Neither leaves an
+    ' extracted copy in the cube's temp folder.
+    <Fact>
+    Public Sub NoExtractedCopyStaysInTheTempFolder()
+        Dim folder As String = NewFolder()
+        Dim marker As String = Guid.NewGuid().ToString("N")
+        Dim twoModels As String = Path.Combine(folder, "two.ifczip")
+        Using archive As ZipArchive = ZipFile.Open(twoModels, ZipArchiveMode.Create)
+            archive.CreateEntryFromFile(WriteIfc(folder, "a.ifc", "IFC4", marker), "a.ifc")
+            archive.CreateEntryFromFile(WriteIfc(folder, "b.ifc", "IFC4", marker), "b.ifc")
+        End Using
+        Dim noIfc As String = Path.Combine(folder, "text.ifczip")
+        File.WriteAllText(Path.Combine(folder, "text.txt"), "plain text " & marker)
+        Using archive As ZipArchive = ZipFile.Open(noIfc, ZipArchiveMode.Create)
+            archive.CreateEntryFromFile(Path.Combine(folder, "text.txt"), "text.ifc")
+        End Using
+
+        Dim tempFolder As String = Cube.GetTempFolder(True)
+        Dim before As String() = Directory.GetFiles(tempFolder)
+
+        Dim cubifier As IFileCubifierModule = NewCubifier(twoModels)
+        Assert.Equal(OperationResult.Succeeded, cubifier.Prepare().Result)
+        cubifier.Cubify(New Cube().Models.Add())
+        Assert.Equal(OperationResult.Failed, NewCubifier(noIfc).Prepare().Result)
+
+        ' Other test runs share the folder; a file of theirs may go or be in use while it is read.
+        Assert.DoesNotContain(Directory.GetFiles(tempFolder).Except(before),
+            Function(f)
+                Try
+                    Return File.ReadAllText(f).Contains(marker)
+                Catch ex As IOException
+                    Return False
+                End Try
+            End Function)
+    End Sub
+
+    ' Under a Turkish culture "I" lowercases to a dotless i; the extension is still known.
+    <Fact>
+    Public Sub UpperCaseZipExtensionIsKnownUnderATurkishCulture()
+        Dim folder As String = NewFolder()
+        Dim zipped As String = Path.Combine(folder, "MODEL.IFCZIP")
+        Using archive As ZipArchive = ZipFile.Open(zipped, ZipArchiveMode.Create)
+            archive.CreateEntryFromFile(WriteIfc(folder, "model.ifc", "IFC4", "tester"), "model.ifc")
+        End Using
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
+        Try
+            Dim cubifier As IFileCubifierModule = NewCubifier(zipped)
+            Assert.Equal(OperationResult.Succeeded, cubifier.Prepare().Result)
+            cubifier.Cubify(New Cube().Models.Add())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
 End Class

@@ -45,7 +45,7 @@ Public Class CubifierTests
         Using archive As ZipArchive = ZipFile.Open(zipped, ZipArchiveMode.Create)
             archive.CreateEntryFromFile(plain, "small.ifc")
         End Using
-        ' The host hands the application version in at start; Cubify records it as the schema's.
+        ' The host hands the application version in at start.
         Application.Version = New Version(New System.Version(1, 2, 3, 4))
 
         For Each fileName As String In {plain, zipped}

@@ -186,7 +186,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
             Dim schemaName As String = Nothing
             Dim fileInfo As New FileInfo(_fileName)
 
-            Select Case fileInfo.Extension.ToLower()
+            Select Case fileInfo.Extension.ToLowerInvariant()
                 Case StringResources.StringResources.GetString(296)
                     ' Only IfcZip changes what follows; every other type is opened from the given
                     ' path.
@@ -201,14 +201,19 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
             If _ifcFileType = IfcFileType.IfcZip Then
                 Dim zip As ZipStorer = ZipStorer.Open(_fileName, FileAccess.Read)
-                Dim zipEntries As List(Of ZipStorer.ZipFileEntry) = zip.ReadCentralDir()
-                For Each entry As ZipStorer.ZipFileEntry In zipEntries
-                    ' Each entry goes to a fresh temp file and _fileName is reassigned every time,
-                    ' so the model opened later is the last entry in the central directory.
-                    _fileName = Cube.GetTempFile(Nothing)
-                    zip.ExtractFile(entry, _fileName)
-                Next
-                zip.Close()
+                Try
+                    Dim zipEntries As List(Of ZipStorer.ZipFileEntry) = zip.ReadCentralDir()
+                    For Each entry As ZipStorer.ZipFileEntry In zipEntries
+                        ' Each entry goes to a fresh temp file and _fileName is reassigned every time,
+                        ' so the model opened later is the last entry in the central directory; the
+                        ' copy of an earlier entry is deleted.
+                        DeleteTempFile()
+                        _fileName = Cube.GetTempFile(Nothing)
+                        zip.ExtractFile(entry, _fileName)
+                    Next
+                Finally
+                    zip.Close()
+                End Try
                 fileInfo = New FileInfo(_fileName)
             End If
 
@@ -458,7 +463,8 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
         Public Sub Cubify(model As Model) Implements IFileCubifierModule.Cubify
             ' If _importMode matches none of these cases, nothing is imported, but the model is
-            ' still closed and the temp file removed below.
+            ' still closed and the temp file removed below, as it is when the import throws.
+            Try
             Select Case _importMode
                 Case StringResources.StringResources.GetString(2608)
                     Dim geometryBuilder As New GeometryCubeBuilder()
@@ -492,21 +498,29 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
                 model.Metadata.SetItem(StringResources.StringResources.GetString(2774), StringResources.StringResources.GetString(2794))
             End If
 
+            Finally
             ' Memory is cleaned while the handle is still open, because after sdaiCloseModel
             ' _ifcModel no longer refers to an open model.
             IfcEngine.cleanMemory(_ifcModel, 4)
             IfcEngine.sdaiCloseModel(_ifcModel)
 
-            ' Only temp files created through Cube are removed, never the user's own file. A
-            ' failed delete is ignored, so it cannot fail an import that has already run.
+            DeleteTempFile()
+            End Try
+
+            model.Cube.PurgeStrings()
+        End Sub
+
+        ''' <summary>
+        ''' Only temp files created through Cube are removed, never the user's own file. A failed
+        ''' delete is ignored, so it cannot fail an import that has already run.
+        ''' </summary>
+        Private Sub DeleteTempFile()
             If Cube.IsTempFile(_fileName) Then
                 Try
                     File.Delete(_fileName)
                 Catch ex As Exception
                 End Try
             End If
-
-            model.Cube.PurgeStrings()
         End Sub
 
 #End Region

@@ -58,16 +58,18 @@ Public Class SimilarMappedItem
                     b = True
                 End If
 
+                Dim remaining As New List(Of Shape)(other.shapes)
                 For Each mtrl As Shape In Me.shapes
                     Dim o As Shape
                     Dim tg As Boolean = False
-                    ' One shape in other may match several of Me's shapes, so duplicates are not
-                    ' counted.
-                    For Each itm As Shape In other.shapes
-                        o = itm
+                    ' Matches are paired off, so one shape in other can match only one of Me's
+                    ' shapes.
+                    For i As Integer = 0 To remaining.Count - 1
+                        o = remaining(i)
 
                         If mtrl.Equals_internal(o, b) Then
                             tg = True
+                            remaining.RemoveAt(i)
                             Exit For
                         End If
                     Next

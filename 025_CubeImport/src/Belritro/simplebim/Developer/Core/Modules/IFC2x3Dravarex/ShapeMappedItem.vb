@@ -100,10 +100,13 @@ Public Class ShapeMappedItem
         End If
     End Function
     ''' <summary>
-    ''' The length comes from array1 only. array2 must be at least as long or indexing throws, and
-    ''' extra trailing values in array2 are ignored. Values must match exactly.
+    ''' Two arrays match when both are Nothing, or when both have the same length and equal
+    ''' values. Values must match exactly.
     ''' </summary>
     Public Function ArraysEqual(array1 As Double(), array2 As Double()) As Boolean
+        If array1 Is array2 Then Return True
+        If array1 Is Nothing OrElse array2 Is Nothing Then Return False
+        If array1.Length <> array2.Length Then Return False
         Dim tt As Int32 = 0
         While tt <= array1.Length - 1
             If Not array1(tt) = array2(tt) Then

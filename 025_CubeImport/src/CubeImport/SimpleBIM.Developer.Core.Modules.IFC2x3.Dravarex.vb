@@ -136,9 +136,9 @@ Partial Friend Class ClassificationWriter
 
                 ElseIf dcColumnType = ColumnType.Integer Then
 
-                    ' 2147483647 is Int32.MaxValue. Larger values are reported as a warning and
-                    ' skipped rather than overflowing CInt.
-                    If CLng(value) <= 2147483647L Then
+                    ' 2147483647 is Int32.MaxValue. Values outside the Int32 range are reported as a
+                    ' warning and skipped rather than overflowing CInt.
+                    If CLng(value) <= 2147483647L AndAlso CLng(value) >= -2147483648L Then
                         integerValues.AddItem(CInt(value))
                     Else
                         Belritro.simplebim.Developer.Core.Application.ReportWarning(String.Format(StringResources.GetString(13808), value.ToString(), columnName, quantityName, table.Name))
@@ -153,8 +153,8 @@ Partial Friend Class ClassificationWriter
                     ' the raw value converted with CDbl.
                     If TypeOf value Is Double Then
                         dcmeasure = New MeasureValue(DirectCast(value, Double))
-                    ElseIf TypeOf value Is Integer Then
-                        dcmeasure = New MeasureValue(CInt(value))
+                    ElseIf TypeOf value Is Long Then
+                        dcmeasure = New MeasureValue(CDbl(CLng(value)))
                     End If
 
                     If dcmeasure Is Nothing Then

@@ -340,9 +340,9 @@ Partial Friend Class ClassificationWriter
                 pRow.Cells.AddUnsafe(column, DirectCast(value, Double))
 
             ElseIf valueType = ColumnType.Integer Then
-                ' Integer cells hold 32-bit values: 2147483647 is written, while 3000000000
-                ' produces a warning and no cell.
-                If CLng(value) <= 2147483647 Then
+                ' Integer cells hold 32-bit values: 2147483647 is written, while 3000000000 or
+                ' -3000000000 produces a warning and no cell.
+                If CLng(value) <= 2147483647 AndAlso CLng(value) >= -2147483648 Then
                     pRow.Cells.AddUnsafe(column, Convert.ToInt32(value))
                 Else
                     Dim message As String = StringResources.StringResources.GetString(11108)

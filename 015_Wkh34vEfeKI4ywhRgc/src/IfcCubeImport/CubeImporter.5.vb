@@ -113,7 +113,7 @@ Namespace IfcCubeImport
                     Else
                         Dim enumValue As String = String.Empty
                         Call IfcEngine.sdaiGetADBValue(H4, 5, aValue)
-                        enumValue = IfcEngineInterop.PointerToUnicodeString(aValue)
+                        enumValue = IfcEngineInterop.PointerToAnsiString(aValue)
                         ' An empty enumeration adds no cell. Otherwise the text is stored with
                         ' surrounding whitespace removed.
                         If Not String.IsNullOrEmpty(enumValue) Then

@@ -292,7 +292,7 @@ Partial Friend Class ClassificationWriter
 
                 Else
                     IfcEngine.sdaiGetADBValue(adb, 5, l)
-                    TempString = UnicodePointerToString(l)
+                    TempString = AnsiPointerToString(l)
                     If String.IsNullOrEmpty(TempString) Then
                     Else
                         ' Removes every leading and trailing dot, for example ".ABC." becomes

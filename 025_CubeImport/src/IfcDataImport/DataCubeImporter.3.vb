@@ -277,7 +277,7 @@ Namespace IfcDataImport
                                         ' The same dot trimming as the single-value enumeration
                                         ' path, e.g. ".X." becomes "X".
                                         Call sdaiGetADBValue(entAttributeADB, 5, adbLongValue)
-                                        adbEnumText = ClassificationWriter.UnicodePointerToString(adbLongValue)
+                                        adbEnumText = ClassificationWriter.AnsiPointerToString(adbLongValue)
 
                                         If adbEnumText IsNot Nothing Then
                                             adbEnumText = adbEnumText.TrimEnd(delimiter)

@@ -155,7 +155,7 @@ Namespace IfcDataImport
                         charValue = "."c
                         textValue = String.Empty
                         IfcEngine.sdaiGetADBValue(vAttr, 5, vValue)
-                        textValue = ClassificationWriter.UnicodePointerToString(vValue)
+                        textValue = ClassificationWriter.AnsiPointerToString(vValue)
                         ' Each trim removes every repeated dot, so ".NOTDEFINED." becomes
                         ' "NOTDEFINED".
                         textValue = textValue.TrimEnd(charValue)

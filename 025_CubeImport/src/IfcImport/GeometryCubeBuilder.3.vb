@@ -542,7 +542,7 @@ Namespace IfcImport
                                                                 Else
                                                                     Dim enumText As String = String.Empty
                                                                     IfcEngine.sdaiGetADBValue(adbValue, 5, adbLong)
-                                                                    enumText = ClassificationWriter.UnicodePointerToString(adbLong)
+                                                                    enumText = ClassificationWriter.AnsiPointerToString(adbLong)
                                                                     If Not String.IsNullOrEmpty(enumText) Then
                                                                         enumText = enumText.TrimEnd(trimChar)
                                                                         enumText = enumText.TrimStart(trimChar)

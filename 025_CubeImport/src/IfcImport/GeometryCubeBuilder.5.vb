@@ -11,7 +11,7 @@ Namespace IfcImport
 
         ''' <summary>
         ''' Fills one row from an aggregate attribute in two passes over the same members. The first
-        ''' pass adds a value cell for each member element that is non-zero. The second pass adds a
+        ''' pass adds a value cell for each member element whose number is read. The second pass adds a
         ''' reference cell for each member instance whose type has a table. One row can therefore
         ''' get several cells under the same column key.
         ''' </summary>
@@ -36,9 +36,9 @@ Namespace IfcImport
                 engiGetAggrElement(aggregate, index, 1, element)
 
                 If Not element = 0 Then
-                    sdaiGetADBValue(element, 9, value)
-
-                    row.Cells.Add(valueColumn.Key, value, ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(element, 0)))
+                    If sdaiGetADBValue(element, 9, value) <> 0 Then
+                        row.Cells.Add(valueColumn.Key, value, ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(element, 0)))
+                    End If
                 End If
             Next
 

@@ -318,8 +318,9 @@ Namespace IfcDataImport
                 ' A member that yields no value handle is read again as an instance reference.
                 ' Numbers and references can therefore be mixed within one list.
                 If vMember <> 0 Then
-                    IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue)
-                    rowEntity.Cells.Add(NumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
+                    If IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue) <> 0 Then
+                        rowEntity.Cells.Add(NumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
+                    End If
                 Else
                     IfcEngine.engiGetAggrElement(vInstance, iList, 6, vReference)
                     If vReference <> 0 AndAlso ImportInstance(vReference, ResolveTable(vReference)) Then
@@ -341,8 +342,9 @@ Namespace IfcDataImport
                 vMember = 0
                 IfcEngine.engiGetAggrElement(vInstance, iList, 1, vMember)
                 If vMember <> 0 Then
-                    IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue)
-                    rowEntity.Cells.Add(SecondaryNumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
+                    If IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue) <> 0 Then
+                        rowEntity.Cells.Add(SecondaryNumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
+                    End If
                 Else
                     IfcEngine.engiGetAggrElement(vInstance, iList, 6, vReference)
                     If vReference <> 0 AndAlso ImportInstance(vReference, Me.ResolveTable(vReference)) Then

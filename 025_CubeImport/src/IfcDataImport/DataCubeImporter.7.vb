@@ -54,6 +54,7 @@ Namespace IfcDataImport
             Dim lngUnits As Long
             Dim lngValuePointer As Long
             Dim lngCount As Long
+            Dim lngUnitCount As Long
             Dim lngIndex As Long
             Dim lngUnitIndex As Long
             Dim strUnitType As String
@@ -83,10 +84,10 @@ Namespace IfcDataImport
                         IfcEngine.sdaiGetAttrBN(lngProject, StringResources.StringResources.GetString(42904), 6, lngUnitAssignment)
                         If lngUnitAssignment <> 0 Then
                             IfcEngine.sdaiGetAttrBN(lngUnitAssignment, StringResources.StringResources.GetString(42936), 2, lngUnits)
-                            lngCount = IfcEngine.sdaiGetMemberCount(lngUnits)
-                            If lngCount > 0 Then
+                            lngUnitCount = IfcEngine.sdaiGetMemberCount(lngUnits)
+                            If lngUnitCount > 0 Then
                                 lngUnitIndex = 0
-                                While lngUnitIndex < lngCount
+                                While lngUnitIndex < lngUnitCount
                                     ' A failed element read leaves zero here, and the unit is then
                                     ' skipped.
                                     dceUnit = 0

@@ -152,7 +152,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
 
             ' Only ".ifc", ".ifcxml" and ".ifczip" are accepted, in any letter case; the result
             ' picks the save path at the end.
-            Select Case FileInfo.Extension.ToLower()
+            Select Case FileInfo.Extension.ToLowerInvariant()
                 Case Is = ".ifc"
                     _idVersion = IfcFileType.Ifc
                 Case Is = ".ifcxml"

@@ -117,7 +117,7 @@ Namespace Launcher
 
                     ' An .ini file is a startup script to be parsed. Any other file is queued for
                     ' opening.
-                    If Not fi.Extension.ToLower() = ".ini" Then
+                    If Not fi.Extension.ToLowerInvariant() = ".ini" Then
                         Settings.HasStartupParameters = True
 
                         ' fájl listához hozzáadás.

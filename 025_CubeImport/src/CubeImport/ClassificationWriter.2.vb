@@ -210,13 +210,17 @@ Partial Friend Class ClassificationWriter
         Dim handle As GCHandle
         ' A pinned handle needs blittable content; byte and number arrays qualify, and other
         ' objects make Alloc throw.
+        ' The object stays pinned until the next call, which releases the previous pin.
+        If _pinnedTarget.IsAllocated Then _pinnedTarget.Free()
         handle = GCHandle.Alloc(target, GCHandleType.Pinned)
+        _pinnedTarget = handle
         Dim address As Int64, pointer As IntPtr = handle.AddrOfPinnedObject()
 
         address = pointer.ToInt64()
-        handle.Free()
         Return address
     End Function
+
+    Private Shared _pinnedTarget As GCHandle
 
     ''' <summary>
     ''' Instances of ClassHandle1 are expanded through their ObjectTypeProperty array. Every other

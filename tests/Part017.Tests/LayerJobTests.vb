@@ -18,17 +18,17 @@ Public Class LayerJobTests
         Return model
     End Function
 
-    ' Tables and attribute columns of the benchmark classification get natural-language identities.
+    ' Tables and attribute columns of the IFC4 classification get natural-language identities.
     <Fact>
-    Public Sub NaturalLanguageLayerNamesBenchmarkTablesAndTheirColumns()
+    Public Sub NaturalLanguageLayerNamesIfc4TablesAndTheirColumns()
         Dim model As Model = NewIfc4Model()
         Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
-        Dim benchmark = model.Cube.Classifications.Add("Belritro.simplebim.Entity.Benchmark", "Benchmark", "", source)
-        model.Cube.Classifications.Add("IFC4", "IFC4", "", source)
+        model.Cube.Classifications.Add("Belritro.simplebim.Entity.Benchmark", "Benchmark", "", source)
+        Dim ifc4 = model.Cube.Classifications.Add("IFC4", "IFC4", "", source)
         Dim wall As Table = model.Tables(EntityKeys.IfcWall)
-        wall.Classifications.Add(benchmark)
+        wall.Classifications.Add(ifc4)
         Dim column As ColumnBase = wall.Columns.Add(model.Cube.Identities.Add("Tag", "Tag"), DataModel.Columns.ColumnType.String)
-        column.Classifications.Add(benchmark)
+        column.Classifications.Add(ifc4)
         Dim columnIdentities As Integer = column.Identities.Count
 
         Dim layer As New Belritro.simplebim.Developer.Core.Modules.IFC4Layers.IFCNaturalLanguageLayer()

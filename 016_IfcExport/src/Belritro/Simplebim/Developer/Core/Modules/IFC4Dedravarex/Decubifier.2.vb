@@ -138,7 +138,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
 
         Private Function Decubify() As OperationResultInfo
 
-            Dim _decubifierIFC As IfcExport.IfcExporter
+            Dim _decubifierIFC As IfcExport.IfcExporter = Nothing
 
             Dim lModelIfc As Int64
 
@@ -191,6 +191,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             End If
 
             lModelIfc = IfcEngine.sdaiCreateModelBN(1, vbNullString, lStepModelName)
+            Try
 
             ' The exporter is tied to this engine model handle, and all later row and table calls
             ' write into that model.
@@ -428,6 +429,13 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             lModelIfc = 0
 
             Return New OperationResultInfo(OperationResult.Success)
+            Finally
+                If _decubifierIFC IsNot Nothing Then _decubifierIFC.ReleasePinnedAddresses()
+                If lModelIfc <> 0 Then
+                    IfcEngine.cleanMemory(lModelIfc, 4)
+                    IfcEngine.sdaiCloseModel(lModelIfc)
+                End If
+            End Try
 
         End Function
 

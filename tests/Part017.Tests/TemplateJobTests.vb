@@ -114,6 +114,33 @@ Public Class TemplateJobTests
         Assert.False(withoutAxes.HasReferenceGeometry2D)
     End Sub
 
+    ' A grid with axes but no 3D actor, and a grid whose axes match another grid's, each get a 2D
+    ' actor of the model holding their axes.
+    <Fact>
+    Public Sub GridAxisGeometryGivesGridsWithout3DOrWithSharedAxesTheir2DActor()
+        Dim model As Model = NewIfc4Model()
+        Dim axes As Table = model.Tables.Add(model.Cube.Identities.Add("IfcGridAxis", "IfcGridAxis"))
+        Dim grids As Table = model.Tables(Identities.GetEntityIdentityKey("IfcGrid"))
+        Dim lines As New Geometry2DBranchNode(model.ReferenceGeometry2D)
+        lines.AddChildGridLineNode("WireExtrusions", {0, 0, 0, 10, 0, 0}, {0, 1})
+        Dim axisActor As Actor2D = model.ReferenceGeometry2D.Actors.CreateActor()
+        DirectCast(axisActor.TopNode, Geometry2DBranchNode).AddChildNode(lines)
+        model.ReferenceGeometry2D.Actors.Add(axisActor)
+        Dim axis As Row = axes.Rows.Add()
+        axis.ReferenceGeometry2D.AddActor(axisActor.Key)
+        Dim relation As ColumnBase = grids.Columns.Add(model.Cube.Identities.Add("WireExtrusions", "WireExtrusions"), DataModel.Columns.ColumnType.Reference, AggregationType.List)
+        Dim first As Row = grids.Rows.Add()
+        Dim second As Row = grids.Rows.Add()
+        AddReferences(first, relation, axis)
+        AddReferences(second, relation, axis)
+
+        Call New Lorrevan.IFCGridAssignAxisGeometry().Apply(NewView(model))
+
+        For Each grid In {first, second}
+            Assert.True(model.ReferenceGeometry2D.Actors.Contains(grid.ReferenceGeometry2D.ActorKeys.Single()))
+        Next
+    End Sub
+
     ' A SPACE row gets the address values (here the elevation) of the row its REFERENCE_1 names.
     <Fact>
     Public Sub LorrevanSpatialElementsTemplateCopiesTheReferencedAddress()

@@ -184,6 +184,17 @@ Public Class TemplateJobTests
         Assert.Equal(0, beams.Rows.Count)
     End Sub
 
+    ' On a model without the geometric-context classification the template stops, and the model's
+    ' events run again after it.
+    <Fact>
+    Public Sub RemoveAssembliesResumesTheModelEventsWhenItStops()
+        Dim model As Model = NewIfc4Model()
+
+        Record.Exception(Sub() Call New Lorrevan.RemoveAssembliesTemplate().Apply(NewView(model)))
+
+        Assert.False(model.IsSuspendedEvents)
+    End Sub
+
     ' Tables of the IFC4 classification get the semantic layer-assignment column once the model
     ' has the semantic-meaning identity and the Item table.
     <Fact>

@@ -158,6 +158,33 @@ Public Class TemplateJobTests
         Assert.Equal("3.50", space.Helper.GetString(spaces.Columns(elevation.Key)))
     End Sub
 
+    ' A CLASS row whose owning user's organisation leads to a PERSON row gets that person's name in
+    ' its person column, not in its organisation column.
+    <Fact>
+    Public Sub LorrevanSpatialElementsTemplateFillsTheOwnersPersonColumn()
+        Dim model As Model = NewIfc4Model()
+        model.Cube.Identities.Add("ACTOR_RELATIONSHIP", "ACTOR_RELATIONSHIP")
+        Dim persons As Table = model.Tables.Add(model.Cube.Identities.Add("PERSON", "PERSON"))
+        Dim person As Row = persons.Rows.Add()
+        person.Cells.Add(persons.Columns.Add(model.Cube.Identities.Add("NAME", "NAME"), DataModel.Columns.ColumnType.String).Key, New StringValue("Anna"))
+        Dim organizations As Table = model.Tables.Add(model.Cube.Identities.Add("ORGANIZATION", "ORGANIZATION"))
+        Dim organization As Row = organizations.Rows.Add()
+        organization.Cells.Add(organizations.Columns.Add(model.Cube.Identities.Add("IFCORGANIZATION", "IFCORGANIZATION"), DataModel.Columns.ColumnType.Reference).Key, person.Reference)
+        Dim actors As Table = model.Tables.Add(DC.Identities.GetIdentity("ACTOR", model))
+        Dim actor As Row = actors.Rows.Add()
+        actor.Cells.Add(actors.Columns.Add(model.Cube.Identities.Add("Organization", "Organization"), DataModel.Columns.ColumnType.Reference).Key, organization.Reference)
+        Dim classes As Table = model.Tables.Add(model.Cube.Identities.Add("CLASS", "CLASS"))
+        Dim owned As Row = classes.Rows.Add()
+        AddReferences(owned, classes.Columns.Add(model.Cube.Identities.Add("OWNINGUSER", "OWNINGUSER"), DataModel.Columns.ColumnType.Reference, AggregationType.List), actor)
+
+        Call New Lorrevan.SpatialElementsTemplate().Apply(NewView(model))
+
+        Dim personName = Identities.GetFlatActorPersonIdentity("NAME", "Organization", model.Cube)
+        Dim organizationName = Identities.GetFlatActorOrganizationIdentity("NAME", "Organization", model.Cube)
+        Assert.Equal("Anna", owned.Helper.GetString(classes.Columns(personName.Key)))
+        Assert.False(owned.Cells(classes.Columns(organizationName.Key).Key).HasValue)
+    End Sub
+
     ' An element of the geometric-context layer that is part of an assembly (through IfcRelNests)
     ' in the Layers table hands its components to the assembly and is removed.
     <Fact>

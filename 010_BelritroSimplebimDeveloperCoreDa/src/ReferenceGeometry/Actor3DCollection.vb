@@ -207,9 +207,8 @@ Public NotInheritable Class Actor3DCollection
     Public Function Add(ByVal triangles As IEnumerable(Of Triangle3D), ByVal count As Integer) As Actor3D
         ' Like the mesh overloads, this sends an Added notification to the parent once the actor
         ' is stored.
-        Dim actor = Me.CreateActorFromTriangles(-1, triangles, count)
-        Dim stored As Actor3D = Nothing
-        If m_Actor3DDictionary.TryGetValue(actor.KeyValue, stored) AndAlso stored Is actor Then
+        Dim actor = New Actor3D(-1, Me, triangles, count)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
             Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor
@@ -222,9 +221,8 @@ Public NotInheritable Class Actor3DCollection
     ''' <param name="triangleCount">The amount of triangles.</param>
     ''' <returns>The newly added 3D actor.</returns>
     Public Function Add(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triangleCount As Integer) As Actor3D
-        Dim actor = Me.CreateActorFromTrianglesWithNormals(-1, triangles, triangleCount)
-        Dim stored As Actor3D = Nothing
-        If m_Actor3DDictionary.TryGetValue(actor.KeyValue, stored) AndAlso stored Is actor Then
+        Dim actor = New Actor3D(-1, Me, triangles, triangleCount)
+        If m_Actor3DDictionary.TryAdd(actor.KeyValue, actor) Then
             Me.m_3DReferenceGeometry.NotifyActorChangeOccurred(actor, ActorChangeType.Added)
         End If
         Return actor

@@ -112,7 +112,7 @@ Namespace DataModelView
                     ' also pass the parent view's IsInScope check and be filtered in, or the
                     ' lookup returns Nothing instead of throwing.
                     If (Me.parentTableView.IsInScope(column) = False) Then Return Nothing
-                    If (Me.IsFilteredIn(column) = False) Then Return Nothing
+                    If (Me.parentTableView.IsColumnFilteredIn(column) = False) Then Return Nothing
 
                     Return column
 
@@ -186,7 +186,7 @@ Namespace DataModelView
 
             If (Me.inScopeColumns.TryGetValue(columnKeyValue, foundColumn) = False) Then Return False
             If (Me.parentTableView.IsInScope(foundColumn) = False) Then Return False
-            If (Me.IsFilteredIn(foundColumn) = False) Then Return False
+            If (Me.parentTableView.IsColumnFilteredIn(foundColumn) = False) Then Return False
 
             ' The ByRef column is assigned only on success. On a False return the caller's
             ' variable keeps whatever value it had before.
@@ -236,13 +236,6 @@ Namespace DataModelView
             ' instance.
             If (Me.IsDisposed = True) Then Throw New ObjectDisposedException(MyBase.GetType().FullName)
         End Sub
-        Private Function IsFilteredIn(ByVal column As ColumnView) As Boolean
-            ' Uses the same enumeration as Count and First.
-            For Each filteredInColumn As ColumnView In Me
-                If (filteredInColumn Is column) Then Return True
-            Next
-            Return False
-        End Function
 
 
         ' Fields

@@ -238,16 +238,7 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
                 ' CloseModel.
                 ListAccessor.PrintLog(Me._ifcModelID, 4L)
                 ListAccessor.CloseModel(Me._ifcModelID)
-                ' Only a file that Cube reports as temporary is deleted, so a user's source file is
-                ' left alone.
-                If Cube.IsTempFile(FileName) Then
-                    ' Deletion is best effort; any failure is ignored so the import still completes.
-                    Try
-                        Dim anHelperFile = FileName
-                        File.Delete(anHelperFile)
-                    Catch ex As System.Exception
-                    End Try
-                End If
+                Me.DeleteTempFile()
             End Try
             ' Runs last, after every metadata string has been set.
             model.Cube.PurgeStrings()
@@ -311,6 +302,10 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
             Return handle.AddrOfPinnedObject.ToInt64
         End Function
 
+        ''' <summary>
+        ''' Only a file that Cube reports as temporary is deleted, so a user's source file is left
+        ''' alone. Deletion is best effort; any failure is ignored so the import still completes.
+        ''' </summary>
         Private Sub DeleteTempFile()
             If Cube.IsTempFile(FileName) Then
                 Try

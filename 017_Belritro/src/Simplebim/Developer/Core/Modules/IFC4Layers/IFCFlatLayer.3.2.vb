@@ -52,8 +52,9 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       ' columns.
       If layerSetColumn Is Nothing Then Exit Sub
       ' The cell must hold a ReferenceValueList. CType throws on any other type, and a cell
-      ' without a value leaves the list as Nothing for the loop below.
+      ' without a value leaves the list as Nothing, which adds nothing to the flat row.
       layerSetList = CType(sourceRow.Cells.Item(layerSetColumn.Key).Value, ReferenceValueList)
+      If layerSetList Is Nothing Then Exit Sub
 
       For Each refValue In layerSetList
 
@@ -209,7 +210,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         CopyStringAttribute(flatRow, sourceRow, "", "", flatModel)
       End If
 
-      If sourceRow.Table.Identities.Contains(Classifications.GetInheritanceHierarchyKey("")) Then
+      If sourceRow.Table.Classifications.Contains(Classifications.GetInheritanceHierarchyKey("")) Then
         CopyStringAttribute(flatRow, sourceRow, "", "", flatModel)
         ' The source table's own name is used as the entity name for the attribute lookup.
         CopyStringAttribute(flatRow, sourceRow, sourceRow.Table.Name, "", flatModel)

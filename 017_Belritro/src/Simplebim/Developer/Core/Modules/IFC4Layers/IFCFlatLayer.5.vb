@@ -132,12 +132,14 @@ Partial Public NotInheritable Class IFCFlatLayer
         'link every row group to its parent row group
         For Each ParentLink As KeyValuePair(Of ReferenceValue, ReferenceValue) In rowReferenceMtable
             ' Parents are linked only after every table has been processed, because a row's parent
-            ' group may come from a table handled later. Both references must have been registered
-            ' by HandleGroupHierarchyHelper, since the Dictionary indexer throws
-            ' KeyNotFoundException for a missing key.
-            Dim ChildGroup As RowGroupBase = rowGroups(ParentLink.Key)
-            Dim ParentGroup As RowGroupBase = rowGroups(ParentLink.Value)
-            ChildGroup.ParentGroup = ParentGroup
+            ' group may come from a table handled later. A link is made only when both references
+            ' were registered by HandleGroupHierarchyHelper; spatial rows of tables not passed to
+            ' it have no group and are skipped.
+            Dim ChildGroup As RowGroupBase = Nothing
+            Dim ParentGroup As RowGroupBase = Nothing
+            If rowGroups.TryGetValue(ParentLink.Key, ChildGroup) AndAlso rowGroups.TryGetValue(ParentLink.Value, ParentGroup) Then
+                ChildGroup.ParentGroup = ParentGroup
+            End If
         Next
 
     End Sub

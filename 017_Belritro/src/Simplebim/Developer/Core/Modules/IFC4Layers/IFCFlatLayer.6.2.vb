@@ -198,7 +198,7 @@ Partial Public NotInheritable Class IFCFlatLayer
 
                 rowGroup = DirectCast(model.Groups.Add(groupName, RowGroupType.Flat, groupClassification), ManualRowGroup)
 
-                rowGroup.AddRows(referencedRows)
+                rowGroup.AddRows(pair.Value)
 
                 Dim mappedName As String
                 ' Maps each mapped-to name to the first distinct property that carries it; later
@@ -239,7 +239,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                       Else
                         rowGroup.GroupProperties.Add(groupPropertyIdentity, column.ColumnType, column.AggregationType)
                       End If
-                      rowGroup.GroupProperties.TrySetValue(groupPropertyIdentity, row.Cells.Item(groupPropertyIdentity.Key).Value)
+                      rowGroup.GroupProperties.TrySetValue(groupPropertyIdentity, row.Cells(column).Value)
                     End If
                   Else
                     ' Unmapped columns are copied only when they are strings aggregated as First.

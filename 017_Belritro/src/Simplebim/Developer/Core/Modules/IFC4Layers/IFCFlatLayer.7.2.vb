@@ -104,8 +104,9 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                                 classifiedObjects.Add(ifcObject.Row)
                             End If
                         Next
-                        ' The list holds only this relation's rows.
-                        classificationItem.ClassifiedRows = classifiedObjects
+                        ' The list holds only this relation's rows. They are added to the rows
+                        ' that earlier relations gave the same item.
+                        classificationItem.AddClassifiedRows(classifiedObjects)
                     End If
                 End If
             Next
@@ -176,7 +177,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                                 classifiedObjects.Add(ifcObject.Row)
                             End If
                         Next
-                        classificationItem.ClassifiedRows = classifiedObjects
+                        classificationItem.AddClassifiedRows(classifiedObjects)
                     End If
 
                 End If

@@ -36,7 +36,7 @@ Partial Public NotInheritable Class IFCFlatLayer
                         fullText = CType(c.Value, StringValue).Value
                         If fullText.StartsWith("") Then
                             ' Drops the first three characters. A shorter text throws, and the
-                            ' Catch below ends the procedure.
+                            ' Catch below moves on to the next row.
                             shortText = fullText.Substring(3)
                             If shortText.Contains("") Then
                                 ' Keeps only the text before the first marker; the marker itself
@@ -47,9 +47,9 @@ Partial Public NotInheritable Class IFCFlatLayer
                         End If
                     End If
                 End If
-                Exit Sub
+                Continue For
             Catch ex As Exception
-                Exit Sub
+                Continue For
             End Try
         Next
     End Sub

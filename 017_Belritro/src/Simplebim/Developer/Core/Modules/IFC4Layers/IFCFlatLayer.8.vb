@@ -75,12 +75,16 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
               editionDate = ifcClassification.EditionDate
 
               ' The edition date is set only when year, month and day are all present, so a
-              ' partial date leaves it unset. An invalid combination such as month 13 makes the
-              ' DateTime constructor throw, which ends the whole conversion.
+              ' partial date leaves it unset. An invalid combination such as month 13 also
+              ' leaves it unset.
               If editionDate IsNot Nothing AndAlso
                 editionDate.YearComponent.HasValue AndAlso
                 editionDate.MonthComponent.HasValue AndAlso
-                editionDate.DayComponent.HasValue Then
+                editionDate.DayComponent.HasValue AndAlso
+                editionDate.YearComponent.Value >= 1 AndAlso editionDate.YearComponent.Value <= 9999 AndAlso
+                editionDate.MonthComponent.Value >= 1 AndAlso editionDate.MonthComponent.Value <= 12 AndAlso
+                editionDate.DayComponent.Value >= 1 AndAlso
+                editionDate.DayComponent.Value <= DateTime.DaysInMonth(editionDate.YearComponent.Value, editionDate.MonthComponent.Value) Then
                 Dim editionDateTime As New DateTime(editionDate.YearComponent.Value, editionDate.MonthComponent.Value, editionDate.DayComponent.Value)
                 ' The text follows the current culture, for example year 2019, month 3, day 7
                 ' gives "3/7/2019" under en-US.
@@ -254,20 +258,20 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
           column = table.Columns(identity.Key)
 
-          ' Every Return in this loop leaves the method, so no further rows are visited.
-          If column Is Nothing Then Return
+          ' Every Continue For in this loop moves on to the next row.
+          If column Is Nothing Then Continue For
 
           Dim cell As DataModel.Cell = row.Cells(column.Key)
 
-          If Not cell.HasValue Then Return
+          If Not cell.HasValue Then Continue For
 
           Dim text As String = CType(cell.Value, DataModel.CellValues.StringValue).Value
 
-          If Not text.StartsWith("Prefix") Then Return
+          If Not text.StartsWith("Prefix") Then Continue For
 
           value = text.Substring(3)
 
-          If Not value.Contains("Separator") Then Return
+          If Not value.Contains("Separator") Then Continue For
 
           ' Keeps only the text before the first occurrence of the separator.
           value = value.Substring(0, value.IndexOf("Separator"))
@@ -275,9 +279,9 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
           ' The trimmed text is written back under the same column key.
           row.Cells.Add(column.Key, value)
 
-          Return
+          Continue For
         Catch ex As Exception
-          Return
+          Continue For
         End Try
       Next
     End Sub

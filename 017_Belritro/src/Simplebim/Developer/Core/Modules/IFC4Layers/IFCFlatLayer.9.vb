@@ -10,6 +10,7 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Progress
 Imports Belritro.Simplebim.Developer.Core.Application
 Imports Belritro.Simplebim.Developer.Core.Extensions
+Imports System.Collections.Generic
 
 Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
@@ -80,6 +81,10 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' when TryGetReferencedRows returns False.
         ''' </summary>
         Private Sub CollectReferencedActorKeys(sourceRow As Row, ByRef actorKeys As Actor3DKeyCollection)
+            CollectReferencedActorKeys(sourceRow, actorKeys, New HashSet(Of Row) From {sourceRow})
+        End Sub
+
+        Private Sub CollectReferencedActorKeys(sourceRow As Row, ByRef actorKeys As Actor3DKeyCollection, visitedRows As HashSet(Of Row))
             Dim referenceColumn As ColumnBase = Nothing
             Dim referencedRows As RowCollection = Nothing
             Dim actorKey As Actor3DKey
@@ -88,12 +93,15 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             referencedRows = Nothing
             If referenceColumn IsNot Nothing AndAlso sourceRow.Helper.TryGetReferencedRows(referenceColumn.Key, referencedRows) Then
                 For Each referencedRow As Row In referencedRows
+                    If Not visitedRows.Add(referencedRow) Then
+                        Continue For
+                    End If
                     For Each actorKey In referencedRow.ReferenceGeometry3D.ActorKeys
                         If Not actorKeys.Contains(actorKey) Then
                             actorKeys.Add(actorKey)
                         End If
                     Next
-                    CollectReferencedActorKeys(referencedRow, actorKeys)
+                    CollectReferencedActorKeys(referencedRow, actorKeys, visitedRows)
                 Next
             End If
         End Sub

@@ -53,7 +53,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
             If model.Tables.Contains("Elements") = False Then Exit Sub
 
 #Disable Warning BC42016 ' Konverze z typu String na typ Boolean.
-            If model.Metadata.Contains("IFC") = True Then Exit Sub
+            If model.Metadata.Contains("IFCJump") = True Then Exit Sub
 #Enable Warning BC42016 ' Konverze z typu String na typ Boolean.
             ' The marker is set before the work in the Try block and is never removed, so it stays
             ' set even when adding the columns fails.

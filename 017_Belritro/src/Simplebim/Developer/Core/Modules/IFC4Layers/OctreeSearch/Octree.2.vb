@@ -78,7 +78,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
 		End Sub
 
 		Private Sub Create(ByVal o As ModelView, ByVal x As ScopeEnum, ByVal selectionList As List(Of TableView), ByVal y As Double)
-			Me.Create(o, x, selectionList, 0, Nothing)
+			Me.Create(o, x, selectionList, y, Nothing)
 		End Sub
 
 		Private Sub Create(ByVal o As ModelView, ByVal x As ScopeEnum, ByVal selectionList As List(Of TableView), ByVal y As Double, ByVal z As RowViewCollection)

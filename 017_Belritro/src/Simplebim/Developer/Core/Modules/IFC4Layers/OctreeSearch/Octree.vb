@@ -133,7 +133,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
                 rows = w
                 ' In the Selected scope only the rows in w are visited. Their tables are checked
                 ' against the selection list one row at a time.
-                For Each row As RowView In rows
+                For Each row As RowView In If(rows, New RowViewCollection())
                     Dim table As TableView = row.Table
                     'if the current table of the row is not present in the selection list, skip it.
                     If Not onlySelectedTables OrElse u.Contains(table) Then
@@ -174,10 +174,9 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
                 For Each table As TableView In o.InScopeTables
                     'if the current table in the scope traversal is not in the selection list, skip it.
                     If Not onlySelectedTables OrElse u.Contains(table) Then
-                        ' A table whose model table has no 3D reference geometry is skipped as a
-                        ' whole. For such tables this branch adds none of their rows, including
-                        ' rows with only 2D geometry.
-                        If table.ModelTable.HasReferenceGeometry3D Then
+                        ' A table whose model table has no reference geometry is skipped as a
+                        ' whole. For such tables this branch adds none of their rows.
+                        If table.ModelTable.HasReferenceGeometry Then
                             Dim rows As RowViewCollection = Nothing
                             Select Case s
                                 Case ScopeEnum.Included
@@ -242,7 +241,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
                     Case ScopeEnum.Selected
                         ' In the Selected scope the bounds come from v alone, filtered by the
                         ' selection list's tables.
-                        For Each row As RowView In v
+                        For Each row As RowView In If(v, New RowViewCollection())
                             Dim table As TableView = row.Table
                             If u.Contains(table) Then
                                 If row.HasReferenceGeometry AndAlso row.HasReferenceGeometry Then
@@ -282,7 +281,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
 
                         Next
                     Case ScopeEnum.Selected
-                        For Each row As RowView In v
+                        For Each row As RowView In If(v, New RowViewCollection())
                             Dim table As TableView = row.Table
                             If row.HasReferenceGeometry AndAlso row.HasReferenceGeometry Then
                                 rows.Add(row.ModelRow)

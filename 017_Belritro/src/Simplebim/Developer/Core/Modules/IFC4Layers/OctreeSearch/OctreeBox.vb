@@ -1,6 +1,6 @@
 Namespace Simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
 ''' <summary>
-''' A 2d axis aligned boundingbox that has a %within function.
+''' An axis aligned boundingbox that has a %within function.
 ''' </summary>
 Public Structure OctreeBox
     Implements IEquatable(Of OctreeBox)
@@ -45,9 +45,9 @@ Public Structure OctreeBox
     ''' <remarks></remarks>
     Public Function within(ByVal rect As OctreeBox) As Boolean
         ' this rect within passed rect (lbClient like)
-        If Me.xMax < rect.xMin OrElse Me.xMin > rect.xMax OrElse Me.yMin > rect.yMax OrElse Me.yMax < rect.yMin Then
-            ' This is an overlap test, not a containment test. Only x and y are compared, so z
-            ' extents never change the result.
+        If Me.xMax < rect.xMin OrElse Me.xMin > rect.xMax OrElse Me.yMin > rect.yMax OrElse Me.yMax < rect.yMin OrElse Me.zMin > rect.zMax OrElse Me.zMax < rect.zMin Then
+            ' This is an overlap test, not a containment test. The x, y and z extents are all
+            ' compared.
             Return False
         End If
 

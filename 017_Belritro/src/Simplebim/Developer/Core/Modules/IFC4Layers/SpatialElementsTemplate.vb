@@ -428,6 +428,8 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       ConstructionDatePropertyIdentiy = DC.Identities.GetIdentity("Construction_Date", dataModel)
       ConstructionDatePropertyIdentiy.Metadata.SetItem("Ref 1")
 
+      If SpatialElementsTable Is Nothing Then Exit Sub
+
       'propertycolumn for storing textcontent of Coordinate and Angle
       If SpatialElementsTable.Columns.Contains("Coordinate") Then
         CoordinateColumn = SpatialElementsTable.Columns("Coordinate")
@@ -442,6 +444,10 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
         ' This is reset for every row. Rows without ObjectPlacement or RelativePlacement then keep
         ' it empty and get no cell below.
         locationText = String.Empty
+        xValue = String.Empty
+        yValue = String.Empty
+        zValue = String.Empty
+        angleValue = String.Empty
 
         If spatialElementRow.Helper.TryGetReferencedRow("ObjectPlacement", ObjectPlacementRow) Then
 

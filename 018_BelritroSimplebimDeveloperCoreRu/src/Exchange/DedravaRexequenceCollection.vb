@@ -21,10 +21,9 @@ Namespace Exchange
         ''' <param name="default">default specification flags the item added as the default one</param>
         ''' <returns>boolean flag, indicating if the operation was successful</returns>
         Public Overloads Function Add(item As DedravaRexequence, [default] As Boolean) As Boolean
-            ' This overload compares items, not keys, so only an instance already added returns
-            ' False; another instance with a used SequenceGuid reaches MyBase.Add, which throws
-            ' ArgumentException.
-            If MyBase.Contains(item) Then
+            ' The check compares keys, so any instance whose SequenceGuid is already in the
+            ' collection returns False without reaching MyBase.Add.
+            If MyBase.Contains(item.SequenceGuid) Then
                 Return False
             End If
 

@@ -279,9 +279,9 @@ Public Class ModuleLoader
 #Region "Dravarex"
 
   ''' <summary>
-  ''' As the Default property, loader(True) or loader() returns dravarex.
+  ''' CubifierInfoCollection(True) or CubifierInfoCollection() returns dravarex.
   ''' </summary>
-  Default Public ReadOnly Property CubifierInfoCollection(Optional includeDisabled As Boolean = False) As System.Collections.ObjectModel.ReadOnlyCollection(Of ModuleInfo)
+  Public ReadOnly Property CubifierInfoCollection(Optional includeDisabled As Boolean = False) As System.Collections.ObjectModel.ReadOnlyCollection(Of ModuleInfo)
     Get
       Return Me.GetReadOnlyCollection(Me.cubifierModules, includeDisabled)
     End Get

@@ -90,26 +90,26 @@ Public Class OctreeBox
     End Function
     Public Function within(xMax As Single, xMin As Single, yMax As Single, yMin As Single, zMax As Single, zMin As Single) As Boolean
         ' negative cases ....
-        If xMin >= xMax OrElse xMax < xMin Then
+        If xMin >= Me.xMax OrElse xMax < Me.xMin Then
             Return False
         End If
-        If yMin >= yMax OrElse yMax < yMin Then
+        If yMin >= Me.yMax OrElse yMax < Me.yMin Then
             Return False
         End If
-        If zMin >= zMax OrElse zMax < zMin Then
+        If zMin >= Me.zMax OrElse zMax < Me.zMin Then
             Return False
         End If
         Return True
     End Function
     Public Function within(xMax As Double, xMin As Double, yMax As Double, yMin As Double, zMax As Double, zMin As Double) As Boolean
         ' negative cases ....
-        If xMin >= xMax OrElse xMax < xMin Then
+        If xMin >= Me.xMax OrElse xMax < Me.xMin Then
             Return False
         End If
-        If yMin >= yMax OrElse yMax < yMin Then
+        If yMin >= Me.yMax OrElse yMax < Me.yMin Then
             Return False
         End If
-        If zMin >= zMax OrElse zMax < zMin Then
+        If zMin >= Me.zMax OrElse zMax < Me.zMin Then
             Return False
         End If
         Return True

@@ -142,41 +142,41 @@ Public Class OctreeNode
 
         branch = New OctreeNode(7) {}
 
-        ' Children are built with the seven-argument constructor, so each gets maxItems but a
-        ' minSize of NO_MIN_SIZE. From then on, only this node's size check limits depth.
+        ' Children are built with the eight-argument constructor, so each gets both maxItems and
+        ' this node's minSize. The size check in each child therefore limits depth.
         ' Index layout: bit 0 set means the upper x half, bit 1 set means the lower z half,
         ' and bit 2 set means the lower y half.
         branch(0) = New OctreeNode(xMid, bounds.xMin, _
                                     bounds.yMax, yMid, _
-                                    bounds.zMax, zMid, maxItems)
+                                    bounds.zMax, zMid, maxItems, minSize)
 
         branch(1) = New OctreeNode(bounds.xMax, xMid, _
                                     bounds.yMax, yMid, _
-                                    bounds.zMax, zMid, maxItems)
+                                    bounds.zMax, zMid, maxItems, minSize)
 
         branch(2) = New OctreeNode(xMid, bounds.xMin, _
                                     bounds.yMax, yMid, _
-                                    zMid, bounds.zMin, maxItems)
+                                    zMid, bounds.zMin, maxItems, minSize)
 
         branch(3) = New OctreeNode(bounds.xMax, xMid, _
                                     bounds.yMax, yMid, _
-                                    zMid, bounds.zMin, maxItems)
+                                    zMid, bounds.zMin, maxItems, minSize)
 
         branch(4) = New OctreeNode(xMid, bounds.xMin, _
                                     yMid, bounds.yMin, _
-                                    bounds.zMax, zMid, maxItems)
+                                    bounds.zMax, zMid, maxItems, minSize)
 
         branch(5) = New OctreeNode(bounds.xMax, xMid, _
                                     yMid, bounds.yMin, _
-                                    bounds.zMax, zMid, maxItems)
+                                    bounds.zMax, zMid, maxItems, minSize)
 
         branch(6) = New OctreeNode(xMid, bounds.xMin, _
                                     yMid, bounds.yMin, _
-                                    zMid, bounds.zMin, maxItems)
+                                    zMid, bounds.zMin, maxItems, minSize)
 
         branch(7) = New OctreeNode(bounds.xMax, xMid, _
                                     yMid, bounds.yMin, _
-                                    zMid, bounds.zMin, maxItems)
+                                    zMid, bounds.zMin, maxItems, minSize)
 
         ' branch must be assigned before this loop. With branch set, AddNode sends each item
         ' down to the children instead of back into items. An item whose box overlaps several
@@ -294,12 +294,12 @@ Public Class OctreeNode
             getChildren(leaf.AABB, children)
 
             'loop through the children this object can exist in.
+            obj = Nothing
             For Each child As OctreeNode In children
                 obj = CType(child.RemoveNode(leaf), DataModel.Row)
-                Return obj
             Next
-            ' Reached only when the box overlaps no child leaf.
-            Return Nothing
+            ' Nothing is returned when the box overlaps no child leaf.
+            Return obj
         End If
 
         'We don't wanna mess with child-containers so just remove it

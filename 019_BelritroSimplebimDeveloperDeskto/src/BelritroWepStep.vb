@@ -54,8 +54,8 @@ Public Class BelritroWepStep
 
     Friend Sub Detach()
         _engine = Nothing
-        ' Set before the filter is removed so that any message still dispatched is dropped instead
-        ' of reaching a Nothing engine.
+        ' Set before the filter is removed so that any message still dispatched goes only to the
+        ' base control instead of reaching a Nothing engine.
         m_draggingMouse = True
         Application.RemoveMessageFilter(Me)
     End Sub
@@ -74,7 +74,7 @@ Public Class BelritroWepStep
     End Sub
 
     Private Function LowWordOf(ByRef value As Integer) As Integer
-        Return value And &HFFFF
+        Return (value << 16) >> 16
     End Function
 
     Public Function GetLowWord(ByRef pudtValue As System.IntPtr) As Integer
@@ -92,11 +92,10 @@ Public Class BelritroWepStep
     Private Function HighWordOf(ByRef value As Integer) As Integer
         Dim result As Integer
         If (value And &H80000000) = &H80000000 Then
-            ' With the sign bit set, the top bit is masked off before the shift and put back as
-            ' &H8000, so the result stays in 0 to 65535. For example, &HFFFE0010 gives 65534, not
-            ' a negative number. A coordinate above or left of the window therefore arrives as a
-            ' large positive value.
-            result = (value And &H7FFF0000) \ &H10000 Or &H8000
+            ' With the sign bit set, the arithmetic shift keeps the sign. For example, &HFFFE0010
+            ' gives -2. A coordinate above or left of the window therefore arrives as a
+            ' negative value.
+            result = value >> 16
         Else
             result = (value And &HFFFF0000) \ &H10000
         End If
@@ -119,14 +118,15 @@ Public Class BelritroWepStep
 
     Protected Overrides Sub WndProc(ByRef m As Message)
 
-        ' Only Detach sets this flag. From then on, every message is dropped without reaching the
-        ' base control.
-        If m_draggingMouse Then
+        ' Only Detach sets this flag. From then on, and before Attach, every message goes only to
+        ' the base control.
+        If m_draggingMouse OrElse _engine Is Nothing Then
+            MyBase.WndProc(m)
             Exit Sub
         End If
 
-        ' Any exception, including one from _engine being Nothing before Attach, silently ends
-        ' handling of that message. The base WndProc is skipped if the throw comes before it.
+        ' Any exception from an engine callback ends handling of that message and is traced. The
+        ' base WndProc is skipped if the throw comes before it.
         Try
             Select Case m.Msg
                 Case &HF 'WM_PAINT
@@ -279,6 +279,7 @@ Public Class BelritroWepStep
                     MyBase.WndProc(m)
             End Select
         Catch ex As Exception
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
 
     End Sub
@@ -322,8 +323,8 @@ Public Class BelritroWepStep
                        FindFocusedControl(suggestedForm.ActiveControl)
 
                     If activeControl IsNot Nothing AndAlso Not activeControl.Equals(Me) Then
-                        Dim activeRectangle As Rectangle = activeControl.DisplayRectangle
-                        If activeRectangle.IntersectsWith(Me.DisplayRectangle) AndAlso suggestedForm.RectangleToScreen(activeRectangle).Contains(x, y) Then
+                        Dim activeRectangle As Rectangle = activeControl.RectangleToScreen(activeControl.DisplayRectangle)
+                        If activeRectangle.IntersectsWith(RectangleToScreen(Me.DisplayRectangle)) AndAlso activeRectangle.Contains(x, y) Then
                             m_RightMouseButtonDown = False
                         End If
                     End If

@@ -237,7 +237,7 @@ Partial Public Class CadFaster3DEngine
             End If
             Dim hw As IntPtr = _wepstepWindow.getHWND()
             Dim Msg As UInt32 = &H402
-            Dim wParam As New IntPtr(CInt(viewportName))
+            Dim wParam As New IntPtr(0)
             Dim lParam As New IntPtr(0)
             PostMessage(hw, Msg, wParam, lParam)
             If Not _isHostInitialized Then
@@ -318,7 +318,7 @@ Partial Public Class CadFaster3DEngine
                     Else
                         Throw ex
                     End If
-                    _hasRetriedLoad = True
+                    _hasRetriedLoad = False
                 End Try
             End If
         End If

@@ -216,7 +216,7 @@ Partial Public Class CadFaster3DEngine
 
         _wepstepWindow.getWindowSize(w, h)
 
-        Dim p As Point = _hostPalette.PointToScreen(_hostPalette.Location)
+        Dim p As Point = _hostPalette.PointToScreen(Point.Empty)
         ' Every rectangle is offset from p, so results are in screen coordinates. An index
         ' outside the layout's range falls out of the Select to the full-window rectangle at
         ' the end.
@@ -225,9 +225,9 @@ Partial Public Class CadFaster3DEngine
                 Return New Rectangle(p, New Size(w, h))
             Case 2
                 If num = 0 Then
-                    Return New Rectangle(p, New Size(CInt(w / 2), CInt(h / 2)))
+                    Return New Rectangle(p, New Size(CInt(w / 2), CInt(h)))
                 Else
-                    Return New Rectangle(p.X + CInt(w / 2), p.Y, CInt(w / 2), CInt(h / 2))
+                    Return New Rectangle(p.X + CInt(w / 2), p.Y, CInt(w / 2), CInt(h))
                 End If
 
             Case 3

@@ -73,7 +73,7 @@ Partial Public Class CadFaster3DEngine
         matrix(13) = matrix(13) - panY * modelRadius / zoomLevel / bounds.Height * aspectY
         viewPort.setModelViewMatrix(matrix)
         If delta < 0 Then
-            zoomLevel = zoomLevel * 0.79 * scale
+            zoomLevel = zoomLevel * 0.79 ^ scale
         End If
         viewPort.setViewZoomLevel(zoomLevel)
         refreshViewport(viewportIndex)

@@ -146,7 +146,7 @@ Partial Public Class CadFaster3DEngine
     ' Model components are tried first. An id that is not a component is looked up among the grid
     ' lines.
     If TryGetComponent(id, _3DComponent) Then
-      RotateComponent(_3DComponent, X, Y, Z, degree)
+      RotateComponent(_3DComponent, viewport, X, Y, Z, degree)
       ReleaseComponent(_3DComponent)
     Else
       If TryGetViewportComponentNames(id, grid, componentNames) Then
@@ -171,22 +171,19 @@ Partial Public Class CadFaster3DEngine
     End If
   End Sub
 
-  Private Sub RotateComponent(_3DComponent As ICF_3dComponent, axisX As Double, axisY As Double, axisZ As Double, angle As Double)
+  Private Sub RotateComponent(_3DComponent As ICF_3dComponent, viewport As Integer, axisX As Double, axisY As Double, axisZ As Double, angle As Double)
     Dim componentMatrix As Double()
-    Dim currentViewPort As Integer
 
     componentMatrix = New Double(MK_MBUTTON - 1) {}
-    ' Uses the offset of the current viewport, not of any viewport passed by the caller.
-    currentViewPort = Me.getCurrentViewport()
 
     _3DComponent.getTransformation(componentMatrix)
 
 
     ' The translation is replaced before rotating, so the component's earlier position is
     ' discarded.
-    componentMatrix(12) = axisX - Me._modelOffsets(currentViewPort).mX
-    componentMatrix(13) = axisY - Me._modelOffsets(currentViewPort).mY
-    componentMatrix(14) = axisZ - Me._modelOffsets(currentViewPort).mZ
+    componentMatrix(12) = axisX - Me._modelOffsets(viewport).mX
+    componentMatrix(13) = axisY - Me._modelOffsets(viewport).mY
+    componentMatrix(14) = axisZ - Me._modelOffsets(viewport).mZ
 
     _3DComponent.setTransformation(CreateRotationMatrix(componentMatrix, axisX, axisY, axisZ, angle).Get())
   End Sub

@@ -58,9 +58,9 @@ Partial Public Class CadFaster3DEngine
                             Dim leaf = bbox.GetLeafNodes
 
                             If leaf Is Nothing OrElse leaf.Count = 0 Then
-                                ' An empty leaf list ends the whole call, so the remaining
-                                ' entries in ids are not processed.
-                                Exit Sub
+                                ' An empty leaf list skips this entry, and the remaining
+                                ' entries in ids are still processed.
+                                Exit For
                             End If
 
                             ' &H10 is 16, so the upper bound 15 gives the 16 elements of a 4x4
@@ -75,7 +75,7 @@ Partial Public Class CadFaster3DEngine
                                 Loop While t <= 15
                             Else
                                 'für die Kompatibilitaet zur Vorversion einfach um eine Transfomationsmatrix ergänzen
-                                matAr = mat
+                                matAr = CType(mat.Clone(), Double())
                             End If
 
                             If CadFasterBridge.ExceedsThreshold(aaBBox, CadFasterBridge.FarDistanceThreshold) Then
@@ -119,9 +119,8 @@ Partial Public Class CadFaster3DEngine
                     Dim leaf = bbox.GetLeafNodes
 
                     If leaf Is Nothing OrElse leaf.Count = 0 Then
-                        ' As above, this exits the method rather than moving on to the next
-                        ' part key.
-                        Exit Sub
+                        ' As above, this moves on to the next part key.
+                        Continue For
                     End If
 
                     Dim xVector As Double = 0
@@ -199,7 +198,7 @@ Partial Public Class CadFaster3DEngine
                                     Loop While t <= 15
                                 Else
                                     'für die Kompatibilitaet zur Vorversion einfach um eine Transfomationsmatrix ergänzen
-                                    rootTrans = mat
+                                    rootTrans = CType(mat.Clone(), Double())
                                 End If
 
                                 ' Instances get the same far-distance shift as their part, so

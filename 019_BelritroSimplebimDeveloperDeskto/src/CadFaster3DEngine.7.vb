@@ -326,6 +326,7 @@ Partial Public Class CadFaster3DEngine
             _bridgeObject = Nothing
             _document = Nothing
             _wepstepWindow = Nothing
+            Return True
         Catch ex As Exception
             Belritro.Simplebim.Developer.Core.Application.ReportInformation("in 3DEngine unloadModel method... Resources of 3D engine where not free correctly")
             Return False

@@ -161,6 +161,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Geometry3D
         End Function
 
         Private Sub TriggerModelViewChanged()
+            If Engine3D Is Nothing Then Return
             Dim modelIndex As Int32 = Engine3D.GetCurrentModelIndex()
             Dim modelview As Matrix4
             Dim axisZ As Vector3
@@ -191,6 +192,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Geometry3D
         End Sub
 
         Private Sub TriggerModelViewChangedV2()
+            If Engine3D Is Nothing Then Return
             Dim modelIndex As Int32 = Engine3D.GetCurrentModelIndex()
             Dim modelview As Matrix4
             Dim axisZ As Vector3

@@ -291,6 +291,7 @@ Namespace Common
         ''' </summary>
         Private Function TryGetCommonCellValue(rows As RowViewCollection, column As ColumnView, ByRef commonValue As CellValueBase, ByRef commonStatus As CellStatus) As Boolean
             Dim rowCell As Cell
+            Dim isFirstRow As Boolean = True
 
             If column.ColumnType = ColumnType.Geometry OrElse column.ColumnType = ColumnType.Identity Then
                 Return False
@@ -302,7 +303,8 @@ Namespace Common
 
             For Each row As RowView In rows
                 rowCell = row.Cells(column.DefaultIdentity.Key)
-                If commonStatus = Nothing Then
+                If isFirstRow Then
+                    isFirstRow = False
                     commonStatus = rowCell.Status
                     If commonStatus = CellStatus.NonEmpty Then
                         commonValue = rowCell.Value

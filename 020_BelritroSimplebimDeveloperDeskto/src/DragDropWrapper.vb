@@ -175,7 +175,7 @@ Public Class DragDropWrapper
                 Return Me.mTableView.DefaultIdentity
             ElseIf Me.IsColumn Then
                 Return Me.mColumnView.DefaultIdentity
-            ElseIf Me.HasTable Then
+            ElseIf Me.HasTable AndAlso Me.Table IsNot Nothing Then
                 Return Me.Table.DefaultIdentity
             End If
             Return Nothing
@@ -803,16 +803,17 @@ Public Class DragDropWrapper
 
     Public ReadOnly Property HasRowCollection() As Boolean
         Get
-            ' A group category is not in this list, though RowCollection resolves one. So
-            ' Table, Row, HasRow, Identity and the row-based actor lookups treat a category
-            ' payload as having no rows.
+            ' A group category is in this list, since RowCollection resolves one. So Table,
+            ' Row, HasRow, Identity and the row-based actor lookups see a category payload's
+            ' rows.
             Return Me.IsRow OrElse _
                 Me.IsRowCollection OrElse _
                 Me.IsRowBucket OrElse _
                 Me.IsTable OrElse _
                 Me.IsModelRowQuery OrElse _
                 Me.IsGroup OrElse _
-                Me.IsGroupCollection
+                Me.IsGroupCollection OrElse _
+                Me.IsGroupCategory
         End Get
     End Property
 

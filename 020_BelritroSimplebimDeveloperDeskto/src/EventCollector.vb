@@ -21,6 +21,7 @@ Public Class EventCollector
     Private mWarnings As Integer
     Private mInfos As Integer
     Private mDebugMessages As Integer
+    Private mSubscriptions As Integer
 
     Public Sub New()
         mEventItems = New List(Of Belritro.Simplebim.Developer.Core.EventLogItemEventArgs)
@@ -32,6 +33,7 @@ Public Class EventCollector
     ''' </summary>
     Public Sub Start()
         AddHandler Belritro.Simplebim.Developer.Core.Application.EventLogItemAdded, New Belritro.Simplebim.Developer.Core.EventLogItemAddedEventHandler(AddressOf mApplication_EventLogItemAdded)
+        mSubscriptions += 1
     End Sub
 
     ''' <summary>
@@ -40,10 +42,15 @@ Public Class EventCollector
     ''' </summary>
     Public Sub [Stop]()
         RemoveHandler Belritro.Simplebim.Developer.Core.Application.EventLogItemAdded, New Belritro.Simplebim.Developer.Core.EventLogItemAddedEventHandler(AddressOf mApplication_EventLogItemAdded)
+        If mSubscriptions > 0 Then mSubscriptions -= 1
     End Sub
 
     Public Sub Clear()
         mEventItems = New List(Of Belritro.Simplebim.Developer.Core.EventLogItemEventArgs)
+        mErrors = 0
+        mWarnings = 0
+        mInfos = 0
+        mDebugMessages = 0
     End Sub
 
     Public ReadOnly Property Count() As Integer
@@ -114,6 +121,9 @@ Public Class EventCollector
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                Do While mSubscriptions > 0
+                    Me.Stop()
+                Loop
                 mEventItems = Nothing
             End If
         End If

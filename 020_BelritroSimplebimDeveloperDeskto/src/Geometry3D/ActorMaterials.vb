@@ -14,8 +14,8 @@ Public Class ActorMaterials
     Public Sub New(ByVal nodeTofeatureMaterialsMap As Dictionary(Of Geometry3DNodeBase, Double()))
         m_nodeTofeatureMaterialsMap = nodeTofeatureMaterialsMap
         m_material2D = Nothing
-        ' The hash is computed once here. GetHashCode returns this stored value, and the property
-        ' setters do not recompute it.
+        ' The hash is computed here and again by the property setters. GetHashCode returns this
+        ' stored value.
         Me.CalculateHashCode()
     End Sub
 
@@ -53,6 +53,7 @@ Public Class ActorMaterials
         End Get
         Set(ByVal value As Dictionary(Of Geometry3DNodeBase, Double()))
             m_nodeTofeatureMaterialsMap = value
+            Me.CalculateHashCode()
         End Set
     End Property
 
@@ -62,6 +63,7 @@ Public Class ActorMaterials
         End Get
         Set(ByVal value As Double())
             m_material2D = value
+            Me.CalculateHashCode()
         End Set
     End Property
 
@@ -100,6 +102,9 @@ Public Class ActorMaterials
             Dim length As Integer
             ' Both objects must be in the same form. A mixed pair is never equal.
             If m_material2D IsNot Nothing AndAlso actorMaterials2.m_material2D IsNot Nothing Then
+                If m_material2D.Length <> actorMaterials2.m_material2D.Length Then
+                    Return False
+                End If
                 length = m_material2D.Length - 1
                 For i As Integer = 0 To length
                     If m_material2D(i) <> actorMaterials2.m_material2D(i) Then
@@ -111,6 +116,9 @@ Public Class ActorMaterials
                 Dim kvp As KeyValuePair(Of Geometry3DNodeBase, Double())
                 Dim material As Double()
                 Dim lastIndex As Integer
+                If m_nodeTofeatureMaterialsMap.Count <> actorMaterials2.m_nodeTofeatureMaterialsMap.Count Then
+                    Return False
+                End If
                 For Each kvp In m_nodeTofeatureMaterialsMap
                     material = Nothing
                     ' Every key of this map must also exist in the other map.
@@ -118,6 +126,9 @@ Public Class ActorMaterials
                         Return False
                     End If
 
+                    If kvp.Value.Length <> material.Length Then
+                        Return False
+                    End If
                     lastIndex = kvp.Value.Length - 1
                     For index As Integer = 0 To lastIndex
                         If kvp.Value(index) <> material(index) Then

@@ -369,11 +369,12 @@ Namespace Geometry3D
         Public Sub ShowMeasurements()
 
             ' When the dictionary is Nothing, the null-conditional Count yields Nothing and the
-            ' condition is treated as False. Only the flag is set here, and the component is not
-            ' called.
+            ' condition is treated as False. Otherwise the line segments are switched on in the
+            ' component and the flag is set.
             If (m_measurementFrames?.Count > 0) Then
                 If Not m_measurementsVisible Then
 
+                    _engine3D.SetBucketLineSegmentsSceneModificator(True)
                     m_measurementsVisible = True
 
                 End If

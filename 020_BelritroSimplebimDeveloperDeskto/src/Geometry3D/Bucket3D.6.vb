@@ -49,6 +49,11 @@ Partial Public Class Bucket3D
     ''' </summary>
     Private LongRepresentationStyle As RepresentationStyleType
 
+    ''' <summary>
+    ''' Shared generator used to pick rotation speeds
+    ''' </summary>
+    Private Shared m_Random As New Random()
+
 
 
     'This function gets the normals for every visible actor in the bucket.
@@ -75,11 +80,13 @@ Partial Public Class Bucket3D
         Dim rnd As Integer
         Dim time1 As Date
 
+        Dim counted As Integer
         ' Handle selected
         For Each actorKey As Integer In m_ActorKeyValues3D
             transformation = getTransformation(viewport, actorKey)
             ' Actors without a transformation add nothing to the sums and get no speed.
             If transformation Is Nothing Then Continue For
+            counted += 1
             xCentre += transformation(0)
             yCentre += transformation(1)
             zCentre += transformation(2)
@@ -90,7 +97,7 @@ Partial Public Class Bucket3D
                 time1 = Date.Now
                 ' Next(0, 3) returns 0, 1 or 2 because its upper bound is exclusive, so mode 1
                 ' picks one of the speeds 5, 30 or 100.
-                rnd = (New Random(time1.Millisecond)).Next(0, 3)
+                rnd = m_Random.Next(0, 3)
                 Select Case rnd
                     Case 0
                         ' rotationSpeeds.Add throws if the actor key is already present, so the
@@ -121,9 +128,9 @@ Partial Public Class Bucket3D
         Else
             ' The centre is the plain mean. For example, x centres 0, 3 and 6 give COG_X = 9 / 3 =
             ' 3. With an empty collection this is 0 / 0, which gives NaN rather than an exception.
-            COG_X = xCentre / m_ActorKeyValues3D.Count
-            COG_Y = yCentre / m_ActorKeyValues3D.Count
-            COG_Z = zCentre / m_ActorKeyValues3D.Count
+            COG_X = xCentre / counted
+            COG_Y = yCentre / counted
+            COG_Z = zCentre / counted
         End If
 
 
@@ -148,11 +155,13 @@ Partial Public Class Bucket3D
         Dim rnd As Integer
         Dim time1 As Date
 
+        Dim counted As Integer
         ' Handle Visible
         For Each actorKey As Integer In m_ActorKeyValuesView1
             ' Same rules as GetCenterofGravitySelected, applied to the visible actors.
             transformation = getTransformation(viewport, actorKey)
             If transformation Is Nothing Then Continue For
+            counted += 1
             xCentre += transformation(0)
             yCentre += transformation(1)
             zCentre += transformation(2)
@@ -161,7 +170,7 @@ Partial Public Class Bucket3D
                 'generate a random number that tells
                 'us what speed to use for this actor
                 time1 = Date.Now
-                rnd = (New Random(time1.Millisecond)).Next(0, 3)
+                rnd = m_Random.Next(0, 3)
                 Select Case rnd
                     Case 0
                         ' Add throws on a key already in rotationSpeeds, so the map must be free
@@ -189,9 +198,9 @@ Partial Public Class Bucket3D
             Exit Sub
         Else
             ' With no visible actors this is 0 / 0, so the centre becomes NaN.
-            COG_X = xCentre / m_ActorKeyValuesView1.Count
-            COG_Y = yCentre / m_ActorKeyValuesView1.Count
-            COG_Z = zCentre / m_ActorKeyValuesView1.Count
+            COG_X = xCentre / counted
+            COG_Y = yCentre / counted
+            COG_Z = zCentre / counted
         End If
 
 

@@ -31,6 +31,8 @@ Public Class Rewinder
         If rewinder.ObjectHandles.Count > 0 Or rewinder.Handles2.Count > 0 Then
             increase()
             _store(_end) = rewinder
+            ' Entries past the new end belong to an abandoned history.
+            _store(Increase1(_end)) = Nothing
         End If
 
     End Sub
@@ -84,7 +86,7 @@ Public Class Rewinder
 
         Dim rewinderType As VisualizationType
 
-        If Increase1(_end) = _start Then
+        If Increase1(_end) = _start Or (_store(Increase1(_end)) Is Nothing) Then
             Return False
         End If
 

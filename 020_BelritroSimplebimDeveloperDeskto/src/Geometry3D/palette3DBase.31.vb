@@ -126,14 +126,14 @@ Partial Public MustInherit Class palette3DBase
         labelsScaleMinMax(2).Show()
         labelsScaleMinMax(2).BringToFront()
         labelLocation = New Point
-        labelLocation.X = CInt(maxWidth / 2)
+        labelLocation.X = CInt(3 * maxWidth / 4)
         labelLocation.Y = CInt(maxHeight / 2)
         labelsScaleMinMax(3).Width = CInt(maxWidth / 4)
         labelsScaleMinMax(3).Location = labelLocation
         labelsScaleMinMax(3).Show()
         labelsScaleMinMax(3).BringToFront()
         labelLocation = New Point
-        labelLocation.X = CInt(3 * maxWidth / 4)
+        labelLocation.X = CInt(maxWidth / 2)
         labelLocation.Y = maxHeight
         labelsScaleMinMax(4).Width = CInt(maxWidth / 4)
         labelsScaleMinMax(4).Location = labelLocation

@@ -47,13 +47,14 @@ Public NotInheritable Class Helpers
                                            ByVal fontSize As Single, _
                                            ByVal fontStyle As FontStyle) As Integer
         Dim result As Integer = 0
-        Dim font As New Font(fontName, fontSize, fontStyle)
-        Dim size As SizeF
-        For Each item As String In items
-            size = graphics.MeasureString(item, font)
-            ' CInt rounds to the nearest integer, so 10.6 becomes 11.
-            If CInt(size.Width) > result Then result = CInt(size.Width)
-        Next
+        Using font As New Font(fontName, fontSize, fontStyle)
+            Dim size As SizeF
+            For Each item As String In items
+                size = graphics.MeasureString(item, font)
+                ' CInt rounds to the nearest integer, so 10.6 becomes 11.
+                If CInt(size.Width) > result Then result = CInt(size.Width)
+            Next
+        End Using
         result += marginWidth
         If minWidth > result Then result = minWidth
         Return result
@@ -181,9 +182,12 @@ Public NotInheritable Class Helpers
     Public Shared Function GetColorImage(ByVal width As Integer, ByVal height As Integer, ByVal color As Color) As Image
         ' 32bpp ARGB keeps the alpha of the fill colour.
         Dim bitmap As New Bitmap(width, height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-        Dim g As Graphics = Graphics.FromImage(bitmap)
-        g.FillRectangle(New SolidBrush(color), _
-                        New Rectangle(0, 0, width, height))
+        Using g As Graphics = Graphics.FromImage(bitmap)
+            Using brush As New SolidBrush(color)
+                g.FillRectangle(brush, _
+                                New Rectangle(0, 0, width, height))
+            End Using
+        End Using
         Return bitmap
     End Function
 

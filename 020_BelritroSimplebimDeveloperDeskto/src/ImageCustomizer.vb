@@ -130,7 +130,7 @@ Public Class ImageCustomizer
                 Next
             Next
 
-            If replaced Then item = bmp
+            If replaced Then item = bmp Else bmp.Dispose()
         End If
     End Sub
 
@@ -141,7 +141,7 @@ Public Class ImageCustomizer
         If TypeOf sender Is String Then
             Dim key As String = CStr(sender)
             If key.StartsWith("24_") Then
-                Dim name As String = key.Substring(4)
+                Dim name As String = key.Substring(3)
                 If e.Image IsNot Nothing AndAlso TypeOf e.Image Is Image Then
                     Dim defaultImage As Image = CType(e.Image, Image)
                     e.Image = GetCustomizedImage(name, ImageSize.Size32, defaultImage)

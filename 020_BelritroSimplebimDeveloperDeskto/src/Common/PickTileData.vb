@@ -212,9 +212,11 @@ Namespace Common
 
                     Else
 
-                        ' Each header takes one row. The rest are handed out round-robin, one item
-                        ' per section per pass, so a long section cannot crowd out the short ones.
-                        extra_rows = rows - section_count
+                        ' Each header takes one row, and one row is held for each section's "...(n)"
+                        ' marker until that section is shown in full. The rest are handed out
+                        ' round-robin, one item per section per pass, so a long section cannot crowd
+                        ' out the short ones.
+                        extra_rows = rows - 2 * section_count
 
                         added_rows = 0
 
@@ -229,6 +231,10 @@ Namespace Common
                                         section.VisibleItemCount += 1
 
                                         added_rows += 1
+
+                                        If section.VisibleItemCount = section.ItemCount Then
+                                            extra_rows += 1
+                                        End If
 
                                     End If
 
@@ -330,7 +336,7 @@ Namespace Common
 
                                 Else
 
-                                    DrawString(graphic, String.Format("...({0})", ps.ItemCount - row_nr - 1), String.Empty, titleFont, line_height, current_line, title_w, width, ps.ValueAlignRight)
+                                    DrawString(graphic, String.Format("...({0})", ps.ItemCount - row_nr + 1), String.Empty, titleFont, line_height, current_line, title_w, width, ps.ValueAlignRight)
 
                                     Exit For
 
@@ -360,7 +366,7 @@ Namespace Common
 
                                 Else
 
-                                    DrawString(graphic, String.Format("...({0})", ps.ItemCount - row_nr - 1), String.Empty, String.Empty, titleFont, line_height, current_line, title_w, value_w, item2_w, width)
+                                    DrawString(graphic, String.Format("...({0})", ps.ItemCount - row_nr + 1), String.Empty, String.Empty, titleFont, line_height, current_line, title_w, value_w, item2_w, width)
 
                                     Exit For
 
@@ -376,6 +382,11 @@ Namespace Common
 #End Region
 
                 html.AppendFormat("<tr><td>{0}</td></tr>", EncodeImage(img))
+
+                title_font.Dispose()
+                brush.Dispose()
+                graphic.Dispose()
+                img.Dispose()
 
             End If
 

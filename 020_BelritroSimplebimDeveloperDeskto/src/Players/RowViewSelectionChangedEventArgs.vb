@@ -79,7 +79,7 @@ Namespace Players
       ' collections start empty.
       _resetChange = Not empty
       _groups = Nothing
-      _source = Guid.Empty
+      _source = source
       _empty = empty
     End Sub
 

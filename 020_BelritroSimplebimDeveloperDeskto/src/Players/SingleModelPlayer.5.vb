@@ -70,7 +70,7 @@ Partial Public Class SingleModelPlayer
     End Sub
 
     Public Sub SetRowViewSelection(ByVal item As DataModelView.RowViewGroup)
-        SetRowViewSelection(Guid.Empty, item)
+        SetRowViewSelection(Guid.NewGuid, item)
     End Sub
 
     Public Sub SetRowViewSelection(ByVal source As Guid, ByVal item As DataModelView.RowViewGroup)

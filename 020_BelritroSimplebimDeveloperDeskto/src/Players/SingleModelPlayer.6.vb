@@ -73,6 +73,7 @@ Partial Public Class SingleModelPlayer
     Public Overloads Function OpenWorkspace(guid As Guid, configuration As ModuleConfiguration) As Boolean
         If _moduleLoader.WorkspaceExists(guid) Then
             RaiseEvent OpenWorkspaceRequested(Me, New OpenWorkspaceRequestEventArgs(guid, configuration))
+            Return True
         Else
             Messages.ShowWarning(My.Resources.WarningModuleNotExistsWithGUID, guid.ToString(), If(_applicationFrame Is Nothing, Nothing, _applicationFrame.Form))
             Return False

@@ -65,9 +65,10 @@ Public Sub ShowEventLog(ByVal events As IEnumerable(Of EventLogItemEventArgs), B
     Try
         ' parentForm must not be Nothing, because its icon is read here; otherwise the exception
         ' is caught below and reported as an error.
-        Dim f As New frmEventLogViewer(events, count, parentForm.Icon)
-        ' The dialog is modal, so this call returns only after the viewer is closed.
-        f.ShowDialog(parentForm)
+        Using f As New frmEventLogViewer(events, count, parentForm.Icon)
+            ' The dialog is modal, so this call returns only after the viewer is closed.
+            f.ShowDialog(parentForm)
+        End Using
     Catch ex As Exception
         ' Any failure while building or showing the viewer is shown to the user with its message
         ' and not passed on to the caller.

@@ -20,7 +20,7 @@ Namespace Ribbon
       ' While an ItemSelected handler runs, _ignore is set, so any assignment made from inside
       ' that handler is dropped.
       If _ignore Then Return
-      If Not value.Equals(_selectedItem) Then
+      If Not Object.Equals(value, _selectedItem) Then
         _selectedItem = value
         OnChanged()
       End If
@@ -114,6 +114,11 @@ Namespace Ribbon
       Me._items.Clear()
 
       RaiseEvent ItemsCleared(Me, New EventArgs)
+
+      If _selectedItem IsNot Nothing Then
+        _selectedItem = Nothing
+        OnChanged()
+      End If
     End If
   End Sub
 

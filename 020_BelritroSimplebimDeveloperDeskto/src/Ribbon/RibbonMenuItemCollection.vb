@@ -58,10 +58,10 @@ Public Class RibbonMenuItemCollection
             End If
         Next
         If item Is Nothing Then Return False
+        m_Items.Remove(item)
         ' A collection made for a menu item returns False even when the key is found.
         Select Case True
             Case Not m_ItemsParent Is Nothing
-                m_Items.Remove(item)
                 m_ItemsParent.NotifyMenuItemRemoved(item)
             Case Else
                 Return False

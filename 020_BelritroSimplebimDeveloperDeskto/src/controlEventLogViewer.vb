@@ -57,6 +57,8 @@ Public Class controlEventLogViewer
 
         Me.utReport.Nodes.Clear()
 
+        Me.collFolders = New Dictionary(Of Integer, HashSet(Of Integer))
+
         If levelMax > 0 Then
             i = 0
 
@@ -473,7 +475,9 @@ Public Class controlEventLogViewer
             Me.ScanReports(nodeCurrent, strReport)
         End While
 
-        Clipboard.SetText(strReport.ToString())
+        If strReport.Length > 0 Then
+            Clipboard.SetText(strReport.ToString())
+        End If
 
     End Sub
 

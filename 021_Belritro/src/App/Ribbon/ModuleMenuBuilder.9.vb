@@ -121,11 +121,11 @@ Partial Friend Class ModuleMenuBuilder
     If _isSyncing Then
       Return
     End If
-    ' Raised before the tool is updated, because the updates below can raise this handler again.
-    _isSyncing = True
     If Not _toggleButtons.ContainsKey(CStr(GetToolKey2(toggleButton))) Then
       Return
     End If
+    ' Raised before the tool is updated, because the updates below can raise this handler again.
+    _isSyncing = True
     ' The toggle button and its state button tool share the same key.
     tool = _stateButtonTools(CStr(GetToolKey2(toggleButton)))
     image = DirectCast(GetImage(toggleButton), Bitmap)

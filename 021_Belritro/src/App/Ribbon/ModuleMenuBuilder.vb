@@ -152,9 +152,9 @@ Namespace App.Ribbon
             If Not ResourceStrings.Gek4ejh2A(256) Then
                 Call OpenFrameFile(Me._host, fileName)
                 Call RefreshFrame(Me._host)
+                If fileName Is Nothing Then Return
                 Dim fileinfo As System.IO.FileInfo = New System.IO.FileInfo(fileName)
                 Dim name As String = CStr(GetDockFrameTag(GetFileName(fileinfo)))
-                If fileName Is Nothing Then Return
                 ' Files under the temp folder are opened but are not added to any recent-file
                 ' list.
                 If StartsWithText(fileName, GetTempFolderPath(True)) Then Return

@@ -214,8 +214,8 @@ Namespace App.RibbonState
                 suffix = key.Substring("mnu_MRU_".Length)
                 RaiseEvent CommandExecuted(Me, New RibbonTabContextEventArgs(RibbonContext.BuiltInTool,
                                                                             "mnu_OpenRecent", System.Guid.Empty, Nothing,
-                                                                            e.ListToolItem.Value,
-                                                                            e.ListToolItem.Text, suffix))
+                                                                            If(e.ListToolItem Is Nothing, Nothing, e.ListToolItem.Value),
+                                                                            If(e.ListToolItem Is Nothing, Nothing, e.ListToolItem.Text), suffix))
 
               ElseIf TryParseGuidPath(key, "@Canvas", id, name) Then
 

@@ -182,6 +182,7 @@ Partial Friend Class LateBoundHelpers
             textSize = ToSizeF(MeasureTextSize(ConcatStrings(name, ResourceStrings.StringTable.GetString(34402)), captionFont))
             nameWidth = CInt(RoundToWhole(textSize.Width))
         Loop
+        captionFont.Dispose()
         ' The closing piece is appended only when the loop ran at least once. A name that is
         ' already wider keeps its text unchanged.
         If padded Then

@@ -32,10 +32,6 @@ Namespace App.RibbonState
 
             Dim tab As ContextualTabGroup = GetContextualTabGroup(host.Context)
 
-            ' Read the caption now, while the tab still exists; the title set at the end is built
-            ' from it.
-            Dim caption As String = host.Tab.Caption
-
             Dim contextMenusToRemove As New List(Of ToolBase)
 
             ' Collect every tool before the groups are cleared, or the list of what to remove is
@@ -204,7 +200,7 @@ Namespace App.RibbonState
                 GetToolbar().OptionSets.Remove(opSet)
             Next
 
-            Me.Text = STF_APP_NAME & caption
+            Me.Text = STF_APP_NAME
 
         End Sub
 

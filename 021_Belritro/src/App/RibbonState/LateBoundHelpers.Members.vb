@@ -50,7 +50,7 @@ Namespace App.RibbonState
       GetToolbar().LockToolbars = value
     End Sub
 
-    ' The frame's title (UpdateRibbonTab retitles the window from the removed tab's caption).
+    ' The frame's title (UpdateRibbonTab retitles the window).
     Private WriteOnly Property Text As String
       Set(value As String)
         If _mruControl IsNot Nothing Then _mruControl.Text = value

@@ -127,24 +127,33 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Dim maxBlock As Integer
 
             maxBlock = 84000
+            zipStream = Nothing
             targetStream = New FileStream(targetFile, FileMode.Create, FileAccess.ReadWrite)
-            ' leaveOpen True keeps targetStream open when zipStream closes, so it can be closed
-            ' separately below.
-            zipStream = New GZipStream(targetStream, CompressionMode.Compress, True)
-            ' VB upper bounds are inclusive: ReDim buffer(84000) gives 84001 bytes.
-            ReDim buffer(maxBlock)
-            ' Rewinds the input so the output never depends on where the caller left the position.
-            streamIn.Position = 0
-            Do
-                messageBytes = streamIn.Read(buffer, 0, buffer.Length)
-                zipStream.Write(buffer, 0, messageBytes)
-            Loop While messageBytes > 0
-            ' The GZip stream must close before the file stream, because closing it writes the
-            ' GZip trailer into the file.
-            zipStream.Close()
-            zipStream.Dispose()
-            targetStream.Close()
-            targetStream.Dispose()
+            Try
+                ' leaveOpen True keeps targetStream open when zipStream closes, so it can be closed
+                ' separately below.
+                zipStream = New GZipStream(targetStream, CompressionMode.Compress, True)
+                ' VB upper bounds are inclusive: ReDim buffer(84000) gives 84001 bytes.
+                ReDim buffer(maxBlock)
+                ' Rewinds the input so the output never depends on where the caller left the position.
+                streamIn.Position = 0
+                Do
+                    messageBytes = streamIn.Read(buffer, 0, buffer.Length)
+                    zipStream.Write(buffer, 0, messageBytes)
+                Loop While messageBytes > 0
+            Finally
+                Try
+                    ' The GZip stream must close before the file stream, because closing it writes the
+                    ' GZip trailer into the file.
+                    If Not zipStream Is Nothing Then
+                        zipStream.Close()
+                        zipStream.Dispose()
+                    End If
+                Finally
+                    targetStream.Close()
+                    targetStream.Dispose()
+                End Try
+            End Try
         End Sub
 
         ''' <summary>
@@ -158,8 +167,11 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             Dim buffer As Byte()
             Dim messageBytes As Integer
             Dim maxBlock As Integer
+            Dim tempFile As String
 
             zipStream = Nothing
+            targetStream = Nothing
+            tempFile = Nothing
             maxBlock = 84000
             If Not File.Exists(targetFile) Then
                 Throw New FileNotFoundException()
@@ -170,7 +182,8 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 zipStream = New GZipStream(File.OpenRead(targetFile), CompressionMode.Decompress, False)
                 ' GetTempFileName creates an empty file with a unique name. It is reopened here
                 ' with FileMode.Create.
-                targetStream = New FileStream(Path.GetTempFileName(), FileMode.Create, FileAccess.ReadWrite)
+                tempFile = Path.GetTempFileName()
+                targetStream = New FileStream(tempFile, FileMode.Create, FileAccess.ReadWrite)
                 ' VB array bounds are inclusive, so this buffer holds 84001 bytes (indices 0 to
                 ' 84000).
                 buffer = New Byte(maxBlock) {}
@@ -178,11 +191,20 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                     messageBytes = zipStream.Read(buffer, 0, buffer.Length)
                     targetStream.Write(buffer, 0, messageBytes)
                 Loop While messageBytes > 0
+                zipStream.Close()
+                zipStream.Dispose()
                 Return targetStream
             Catch ex As Exception
                 If Not zipStream Is Nothing Then
                     zipStream.Close()
                     zipStream.Dispose()
+                End If
+                If Not targetStream Is Nothing Then
+                    targetStream.Close()
+                    targetStream.Dispose()
+                End If
+                If Not tempFile Is Nothing Then
+                    File.Delete(tempFile)
                 End If
                 Throw ex
             End Try

@@ -183,14 +183,17 @@ Partial Public Class AboutDialog
 
         Dim WMIProperty As String = String.Empty
         Try
-            Dim mos As New ManagementObjectSearcher(SIMPLEBIM_TLP_WMI_PROCESSOR_QUERY)
-            For Each moWmiProcessor As ManagementObject In mos.Get
+            Using mos As New ManagementObjectSearcher(SIMPLEBIM_TLP_WMI_PROCESSOR_QUERY)
+            Using moc As ManagementObjectCollection = mos.Get
+            For Each moWmiProcessor As ManagementObject In moc
                 If Not String.IsNullOrEmpty(WMIProperty) Then
                     WMIProperty &= Environment.NewLine
                 End If
                 WMIProperty &= moWmiProcessor.GetPropertyValue("name").ToString
             Next
             Return WMIProperty
+            End Using
+            End Using
         Catch ex As Exception
             Return "Not available"
         End Try

@@ -29,6 +29,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
             Dim view As ModelView
             Dim mkey As ModelKey
             Dim handler As CubeOpenCompletedEventHandler
+            Dim frameBusySaved As Boolean
 
             modelToView = Nothing
             openException = Nothing
@@ -106,6 +107,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     ' The frame's busy flag is saved here and cleared during loading. It is put
                     ' back both here and in Finally, so error paths restore it too.
                     _hasUnsavedChanges = IsFrameBusy(_dockFrame)
+                    frameBusySaved = True
                     SetFrameBusy(_dockFrame, False)
                     IsStateActive(ReadDockFrameStatus(_dockFrame))
                     StartProgress(GetDockFrameGuid(_dockFrame), ConcatStrings(ResourceStrings.StringTable.GetString(11420), GetFileInfoName(info)), 0)
@@ -240,7 +242,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
             Finally
                 If fromBackgound = False Then
                     FinishProgress(GetDockFrameGuid(_dockFrame))
-                    SetFrameBusy(_dockFrame, _hasUnsavedChanges)
+                    If frameBusySaved Then SetFrameBusy(_dockFrame, _hasUnsavedChanges)
                 End If
 
                 If restoreCubeProperties Then
@@ -250,13 +252,11 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                 ' The stream is still set here only when an exception left it open. Close and
                 ' delete errors are swallowed so they cannot mask the original exception.
                 If cubeFileStream IsNot Nothing Then
-                    If compressedStream Then
-                        Try
-                            CloseStream(cubeFileStream)
-                            DeleteFile(GetFileStreamName(cubeFileStream))
-                        Catch ex As Exception
-                        End Try
-                    End If
+                    Try
+                        CloseStream(cubeFileStream)
+                        If compressedStream Then DeleteFile(GetFileStreamName(cubeFileStream))
+                    Catch ex As Exception
+                    End Try
                 End If
             End Try
 
@@ -282,6 +282,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
             Dim savedAs As Boolean
             Dim previousMetadataValue As String
             Dim initialFolder As String
+            Dim frameBusySaved As Boolean
 
             initialFolder = String.Empty
             saveException = Nothing
@@ -323,6 +324,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                 If IsNullOrEmptyString(cubeFileName) Then Return New OperationResultInfo(OperationResult.Undefined)
 
                 _hasUnsavedChanges = IsFrameBusy(_dockFrame)
+                frameBusySaved = True
                 ' The frame is marked busy for the whole save, and Finally restores the earlier
                 ' flag.
                 SetFrameBusy(_dockFrame, True)
@@ -355,9 +357,12 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     Else
                         cubeFileStream = CType(GetCubeStreamForModels(GetCube(_dockFrame), models), FileStream)
                     End If
-                    WriteFileStream(Me, cubeFileStream, cubeFileName)
-                    CloseStream(cubeFileStream)
-                    DeleteFile(GetFileStreamName(cubeFileStream))
+                    Try
+                        WriteFileStream(Me, cubeFileStream, cubeFileName)
+                    Finally
+                        CloseStream(cubeFileStream)
+                        DeleteFile(GetFileStreamName(cubeFileStream))
+                    End Try
                     cubeFileStream = Nothing
                 Else
                     ' In uncompressed mode the stream is created directly at the target name, so
@@ -386,7 +391,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                 saveException = exc
             Finally
                 FinishProgress(GetDockFrameGuid(_dockFrame))
-                SetFrameBusy(_dockFrame, _hasUnsavedChanges)
+                If frameBusySaved Then SetFrameBusy(_dockFrame, _hasUnsavedChanges)
             End Try
 
             If saveException Is Nothing Then

@@ -60,11 +60,11 @@ Partial Public Class BuiltInFunctions
         End If
 
         If filePath IsNot Nothing Then
-            ' Exceptions from opening are caught and dropped, so the caller never learns that an
-            ' open failed.
+            ' Exceptions from opening are caught and reported as an error message.
             Try
                 OpenCubeFromFileWithLayer(Me, filePath, defaultLayer)
             Catch ex As Exception
+                ReportErrorMessage(ex.Message)
             End Try
         End If
 

@@ -159,7 +159,7 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
         Private Sub CompressToFile(ByVal filestreamin As FileStream, ByVal strZipFileName As String)
             Dim inputlength As Integer
             Dim buffersize As Integer = 84000
-            Dim filestreamzip As New FileStream(strZipFileName, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+            Dim filestreamzip As New FileStream(strZipFileName, FileMode.Create, FileAccess.ReadWrite)
             ' leaveOpen is True, so closing the gzip stream flushes its trailer but leaves
             ' filestreamzip open; it is closed separately below.
             Dim zipstream As New GZipStream(filestreamzip, CompressionMode.Compress, True)
@@ -186,9 +186,9 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
         ''' </summary>
         Private Function DecompressFile(ByVal strZipFileName As String) As FileStream
             Dim filestreamresult As FileStream
-            Dim filestreamout As FileStream
+            Dim filestreamout As FileStream = Nothing
             Dim inputlength As Integer
-            Dim tempFile As String
+            Dim tempFile As String = Nothing
             Dim zipstream As GZipStream = Nothing
             Dim buffersize As Integer = 84000
             ' A missing archive raises FileNotFoundException before any temp file is created.
@@ -208,11 +208,20 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     inputlength = zipstream.Read(inputbuffer, 0, inputbuffer.Length)
                     filestreamout.Write(inputbuffer, 0, inputlength)
                 Loop While inputlength > 0
+                zipstream.Close()
+                zipstream.Dispose()
                 filestreamresult = filestreamout
             Catch ex As Exception
                 If zipstream IsNot Nothing Then
                     zipstream.Close()
                     zipstream.Dispose()
+                End If
+                If filestreamout IsNot Nothing Then
+                    filestreamout.Close()
+                    filestreamout.Dispose()
+                End If
+                If Not String.IsNullOrEmpty(tempFile) Then
+                    File.Delete(tempFile)
                 End If
                 ' Rethrows after closing the archive stream, so no archive handle stays open on
                 ' failure.

@@ -82,9 +82,8 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                 If o.UserState.ToString <> "" Then
                     If Not String.IsNullOrEmpty(o.UserState.ToString) Then
                         SetProgressMessage(GetProgressWindow(), o.UserState.ToString)
-                    Else
-                        SetProgressPercentage(GetProgressWindow(), o.ProgressPercentage)
                     End If
+                    SetProgressPercentage(GetProgressWindow(), o.ProgressPercentage)
                 Else
                     ' An empty string marks the end of a step: the step position advances and the
                     ' title shows the next step and the total.
@@ -167,9 +166,8 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                 If o.UserState.ToString <> "" Then
                     If Not String.IsNullOrEmpty(o.UserState.ToString) Then
                         SetProgressMessage(GetProgressWindow(), o.UserState.ToString)
-                    Else
-                        SetProgressPercentage(GetProgressWindow(), o.ProgressPercentage)
                     End If
+                    SetProgressPercentage(GetProgressWindow(), o.ProgressPercentage)
                 Else
                     AdvanceProgress(GetDockFrameGuid(_mainFrame))
                     If GetProgressPosition(GetDockFrameGuid(_mainFrame)) + 1 <= GetItemCount(GetProgressSteps(GetDockFrameGuid(_mainFrame))) Then

@@ -128,6 +128,7 @@ Public Class FrameFactory
         Dim frameVersion As String = String.Empty
         Dim coreVersion As String = ""
         Dim imagingVersion As String = ""
+        Dim newestImagingVersion As System.Version = Nothing
 
         Try
             Dim tg = New Transparency(TransparencyType.Undefined)
@@ -144,6 +145,7 @@ Public Class FrameFactory
                 If (assemblyDetails.AssemblyName.StartsWith("JalroNia.Belritro")) Then
                     If (imagingVersion = "") Then
                         imagingVersion = New Core.Version(assemblyDetails.Version).ToString()
+                        newestImagingVersion = assemblyDetails.Version
                         frameVersion = _GetPublicKeyToken(assemblyDetails) 'Aktuális pk-token csomagontra
 
                     Else
@@ -153,10 +155,11 @@ Public Class FrameFactory
                             imagingVersion = ""
                             Exit For
                         End If
-                        ' The newest version is chosen by comparing the formatted version strings
-                        ' as text, not as numbers.
-                        If (New Core.Version(assemblyDetails.Version).ToString() > imagingVersion) Then
+                        ' The newest version is chosen by comparing the assembly versions as
+                        ' numbers, not as formatted text.
+                        If (assemblyDetails.Version > newestImagingVersion) Then
                             imagingVersion = New Core.Version(assemblyDetails.Version).ToString()
+                            newestImagingVersion = assemblyDetails.Version
                         End If
                     End If
 

@@ -72,6 +72,7 @@ Public Class progressCanvas
         ' second time would throw a NullReferenceException.
         _progressControl.OnShutDown()
         _progressControl = Nothing
+        Me.tlpProgress.Dispose()
         Me.Controls.Clear()
         Me.Dispose()
     End Sub

@@ -19,6 +19,9 @@ Public Class progressControl
     Private _nextReportTime As Long
     Private _reportingInterval As Long = 100
     Private _chromeHeight As Integer
+    Private _headerBold As Infragistics.Win.DefaultableBoolean
+    Private _progressRowSizeType As SizeType
+    Private _progressRowHeight As Single
 
     Friend Event ProgressShowing(sender As progressControl, e As EventArgs)
 
@@ -28,6 +31,9 @@ Public Class progressControl
 
         ' A InitializeComponent() hívása után adjon hozzá bármilyen inicializálási kódot.
         _progressManager = Belritro.Simplebim.Developer.Core.Application.Progress
+        _headerBold = ulblHeader.Appearance.FontData.Bold
+        _progressRowSizeType = tlpProgress.RowStyles(2).SizeType
+        _progressRowHeight = tlpProgress.RowStyles(2).Height
 
     End Sub
 
@@ -200,6 +206,7 @@ Public Class progressControl
         Else
             ugbProgress.Text = ""
             ulblHeader.Text = _message
+            ulblHeader.Appearance.FontData.Bold = _headerBold
         End If
 
         If _taskSize = 0 Then
@@ -207,6 +214,8 @@ Public Class progressControl
             tlpProgress.RowStyles(2).Height = 0.0!
             wvProgressHeight = 0
         Else
+            tlpProgress.RowStyles(2).SizeType = _progressRowSizeType
+            tlpProgress.RowStyles(2).Height = _progressRowHeight
             wvProgressHeight = upbOverallProgress.Height
         End If
 
@@ -272,7 +281,7 @@ Public Class progressControl
             ' Maximum 100, Value 20 and 1200 ms, that gives 6000, which is over 2000, so the panel
             ' is shown.
             If wvNowTime > wvReportInterval / 2 Then
-                If CInt(upbOverallProgress.Maximum / upbOverallProgress.Value * wvNowTime) > wvReportInterval Then
+                If upbOverallProgress.Value = 0 OrElse CInt(upbOverallProgress.Maximum / upbOverallProgress.Value * wvNowTime) > wvReportInterval Then
                     ShowProgress()
                     _progressStarted = True
                 End If

@@ -1090,7 +1090,7 @@ Namespace FrameResources
         '</summary>
         Friend ReadOnly Property RIBBON_HELP() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("widget_ui_problem_32_bitmap", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("RIBBON_HELP", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property

@@ -50,17 +50,19 @@ Namespace ModelLoading
 
             'hook the loading with progress in order to receive progress
             'messages during loading
-            Me._progressReporter = New ProgressReporter(guids.Count(), 60)
+            Dim overallReporter As New ProgressReporter(guids.Count(), 60)
+            Me._progressReporter = overallReporter
 
             For Each g In guids
                 Dim layer = CType(frame.ModuleLoader.GetLayer(g), ILayerModule)
                 If layer IsNot Nothing Then
                     Me.LoadLayer(layer, model)
+                    Me._progressReporter = overallReporter
                 End If
                 ' Counted even when no layer is found, so i ends at the guid count.
                 i += 1
 
-                Me._progress.ReportProgress(Me._progressReporter.GetProgressStep(i), String.Empty)
+                Me._progress.ReportProgress(overallReporter.GetProgressStep(i), String.Empty)
 
             Next
 
@@ -93,8 +95,7 @@ Namespace ModelLoading
         End Sub
 
         Private Sub _layerReporter_ProgressSectionStarted(progressStart As Integer, progressLimit As Integer) Handles _layerReporter.ProgressSectionStarted
-            ' Later step counts scale against this section, including the loop's report after this
-            ' layer returns.
+            ' Later step counts from this layer scale against this section.
             Me._progressReporter = New ProgressReporter(progressStart, progressLimit)
         End Sub
 

@@ -110,8 +110,8 @@ Partial Friend Class PaletteInstanceBroker
                 paletteOperation.Load()
                 paletteOperation.Complete()
             Else
-                paletteOperation.Complete()
                 paletteOperation.Load()
+                paletteOperation.Complete()
             End If
 
             ' Puts back the host's suspended flag as it was before loading, in case the module
@@ -272,6 +272,16 @@ Partial Friend Class PaletteInstanceBroker
 
                 If Me._layoutPanels.Count = 0 Then
                     Me._layoutPanels = Nothing
+
+                    If Me.Status = DockState.BrokerStatus.Opening Then
+                        Me.Status = DockState.BrokerStatus.Opened
+
+                        Dim loadContext As PaletteLoadContext = Me.StateChangedEvent
+
+                        If loadContext IsNot Nothing Then
+                            loadContext.Invoke(Me, New Frame.WorkspaceOpenedEventArgs(CType(Me._workspaceModule, Workspace.IWorkspaceModule)))
+                        End If
+                    End If
                 End If
             End If
         End If

@@ -22,6 +22,7 @@ Partial Friend Class PaletteInstanceBroker
             If e.ControlPane.Tag.ToString() <> "3" Then
                 Throw New System.Exception("Have no palette instance as Tag of dockable pane.")
             End If
+            Exit Sub
         End If
         If e.ControlPane.Tag.ToString() = "" Then
             Exit Sub

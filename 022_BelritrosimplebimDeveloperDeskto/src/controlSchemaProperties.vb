@@ -74,6 +74,7 @@ Public Class controlSchemaProperties
 
     Public Sub SetPlayer(modelPlayer As Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
         _modelPlayer = modelPlayer
+        _bIdle = False
     End Sub
 
     Public ReadOnly Property UserControl As UserControl Implements IPaletteModule.UserControl
@@ -95,7 +96,8 @@ Public Class controlSchemaProperties
     End Sub
 
     Private Sub _modelPlayer_ModelViewActivated(playerLinked As Players.SingleModelPlayer, e As Players.ModelViewActivateEventArgs) Handles _modelPlayer.ModelViewActivated
-        ' Once unloaded, activation and configuration changes no longer touch the tree.
+        ' Once unloaded, and until a player is set again, activation and configuration changes
+        ' no longer touch the tree.
         If _bIdle Then Return
         ClearProperties()
     End Sub

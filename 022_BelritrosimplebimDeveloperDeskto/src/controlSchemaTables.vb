@@ -555,8 +555,9 @@ Public Class controlSchemaTables
     End Sub
 
     ''' <summary>
-    ''' Set only by the reload handler and cleared by the next configuration-changed event, so the
-    ''' tree is not rebuilt twice when a reload also raises a configuration change.
+    ''' Set only by the reload handler and cleared by the next configuration-changed event or once
+    ''' the pending messages are processed, so the tree is not rebuilt twice when a reload also
+    ''' raises a configuration change.
     ''' </summary>
     Private _reloaded As Boolean
 
@@ -574,8 +575,11 @@ Public Class controlSchemaTables
         ' The data-cube was entirely changed on the physical level
         LoadModel()
         ' Set after LoadModel so the configuration-changed event that may follow skips its own
-        ' LoadModel. The flag is consumed once.
-        _reloaded = True
+        ' LoadModel. The flag is consumed once, or cleared once the pending messages are processed.
+        If IsHandleCreated Then
+            _reloaded = True
+            BeginInvoke(New MethodInvoker(Sub() _reloaded = False))
+        End If
     End Sub
 
 #End Region

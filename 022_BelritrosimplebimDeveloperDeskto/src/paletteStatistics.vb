@@ -119,7 +119,7 @@ Public Class paletteStatistics
 
     ' Widths are refit only after all rows exist.
     For Each c As Infragistics.Win.UltraWinGrid.UltraGridColumn In ugActiveModel.DisplayLayout.Bands(0).Columns
-      c.PerformAutoResize(Infragistics.Win.UltraWinGrid.PerformAutoSizeType.None, True)
+      c.PerformAutoResize(Infragistics.Win.UltraWinGrid.PerformAutoSizeType.AllRowsInBand, True)
     Next
 
   End Sub

@@ -49,6 +49,7 @@ Public Class frmStartupOptions
         If _OpenFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             txtLogFile.Text = _OpenFileDialog.FileName
         End If
+        _OpenFileDialog.Dispose()
         _OpenFileDialog = Nothing
 
     End Sub

@@ -202,6 +202,7 @@ Public Class IniFile
         End If
         section = Nothing
         reader = New StreamReader(fileName)
+        Try
         commentRegex = New Regex(ResourceStrings.StringTable.i8GtRH2g4E(18114), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         sectionRegex = New Regex(ResourceStrings.StringTable.i8GtRH2g4E(18140), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         entryRegex = New Regex(ResourceStrings.StringTable.i8GtRH2g4E(18232), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
@@ -231,7 +232,9 @@ Public Class IniFile
                 End If
             End If
         Loop
+        Finally
         reader.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' The file is overwritten, not appended to.

@@ -111,7 +111,7 @@ Partial Friend Class DesktopApplication
 
                     ' When a language has several regional variants, each one gets its own entry.
                     ' Its name is "AppLanguage_" plus the full culture name, such as
-                    ' "AppLanguage_en-GB", and its caption is the English name.
+                    ' "AppLanguage_en-GB", and its caption is the native name.
                     For Each localisingCulture As CultureInfo In kvp.Value
                         Dim localisingIsoCode As String = localisingCulture.Name
 
@@ -122,7 +122,7 @@ Partial Friend Class DesktopApplication
                         End If
                         Dim cultureMenuItem As New RibbonMenuItem(
                             String.Format("AppLanguage_{0}", localisingCulture.Name),
-                            localisingCulture.EnglishName,
+                            localisingCultureName,
                             False,
                             localisingCultureEnglishName
                         )

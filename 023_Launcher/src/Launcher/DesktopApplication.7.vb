@@ -115,7 +115,7 @@ Partial Friend Class DesktopApplication
                 Broker.ModelPlayer.CubePlayer.ImportModelFromFile(String.Empty, New Guid(moduleGuid), additionalConfig)
             End If
         Catch ex As Exception
-            ' Ignore
+            Application.ReportError("The add-on could not be opened.", ex)
         End Try
     End Sub
 

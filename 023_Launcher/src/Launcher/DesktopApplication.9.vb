@@ -211,8 +211,10 @@ Partial Friend Class DesktopApplication
             applicationIcon = Belritro.Simplebim.Developer.Core.Application.BitmapToIcon(LocalizedResources.SplashImage())
         End If
 
-        Dim eventLogViewer As New Belritro.Simplebim.Developer.Desktop.frmEventLogViewer(eventLogItems, eventLogItems.Count, applicationIcon)
-        eventLogViewer.ShowDialog(Belritro.Simplebim.Editor.Desktop.Common.Broker.Frame)
+        Using eventLogViewer As New Belritro.Simplebim.Developer.Desktop.frmEventLogViewer(eventLogItems, eventLogItems.Count, applicationIcon)
+            eventLogViewer.ShowDialog(Belritro.Simplebim.Editor.Desktop.Common.Broker.Frame)
+        End Using
+        applicationIcon.Dispose()
     End Sub
 
     ''' <summary>

@@ -58,7 +58,7 @@ Namespace Launcher
                                 'Handle addon settings...
 
                                 If Not String.IsNullOrWhiteSpace(rootChildNodeName) Then
-                                    Dim rootNode = standAloneSetting.GetOrAddNode(rootChildNodeName)
+                                    Dim rootNode = Simplebim.Developer.Core.Application.Settings.GetOrAddNode(rootChildNodeName)
 
                                     For Each childNode In standAloneSetting.Nodes
                                         childNode.MergeToNode(rootNode, False)

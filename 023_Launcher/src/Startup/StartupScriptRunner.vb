@@ -112,8 +112,9 @@ Friend Class StartupScriptRunner
 
                     If templateModule Is Nothing Then
                         Application.ReportError("Templatemodule not loaded.")
-                        ' Continue Do skips FileMergeDone and the reload, so a missing merge
-                        ' template module leaves this item without its completion call.
+                        ' Continue Do skips the reload, so a missing merge template module only
+                        ' gets its completion call.
+                        Settings.FileMergeDone()
                         Continue Do
                     End If
 
@@ -164,8 +165,8 @@ Friend Class StartupScriptRunner
     End Sub
 
     ''' <summary>
-    ''' Resolves the tool named in the script item. On failure the ByRef outputs keep the values the
-    ''' caller passed in.
+    ''' Resolves the tool named in the script item. toolName is always set. On failure the other
+    ''' ByRef outputs keep the values the caller passed in.
     ''' </summary>
     Private Function CreateToolModuleForStartupScript(ByVal scriptItem As Belritro.Simplebim.Developer.Core.ModuleConfigurationItem,
                                              ByVal loader As Belritro.Simplebim.Developer.Core.Runtime.Loader.ModuleLoader,
@@ -177,11 +178,11 @@ Friend Class StartupScriptRunner
             foundConfiguration As ModuleConfiguration = Nothing
 
         Settings.GetStartupScriptItemValueAndConfiguration(scriptItem, name, foundConfiguration)
+        toolName = name
         If Not Tools.TryGetToolByNameOrGuid(name, loader, foundModule) Then
             Return False
         End If
 
-        toolName = name
         toolModule = foundModule
         toolConfiguration = foundConfiguration
 
@@ -244,14 +245,14 @@ Friend Class StartupScriptRunner
         ' New Guid throws a FormatException on a malformed string before the existence check can
         ' run.
         If Not loader.CubifierExists(New Guid(cubifierGuid)) Then
-            Return New OperationResultInfo(OperationResult.Failed,
+            Return ReportFailure(
                                                   "Fatal error initializing ""MessageHandler"". Cubifier with Guid: " _
                                                   & cubifierGuid & " not found.")
         End If
 
         Dim cubifier As ICubifierModule = loader.GetCubifier(New Guid(cubifierGuid))
         If TypeOf cubifier IsNot IFileCubifierModule Then
-            Return New OperationResultInfo(OperationResult.Failed,
+            Return ReportFailure(
                                                   "Fatal error initializing ""MessageHandler"". Cubifier with Guid: " _
                                                   & cubifier.Name & " is no FileCubifier.")
         End If
@@ -266,7 +267,7 @@ Friend Class StartupScriptRunner
         Dim prepareInfo As PrepareResult = fileCubifier.Prepare()
 
         If prepareInfo.Result <> OperationResult.Success Then
-            Return New OperationResultInfo(OperationResult.Failed, "Failed to import file. Cubifier: " _
+            Return ReportFailure("Failed to import file. Cubifier: " _
                                          & cubifier.Name & ". " & prepareInfo.GetFailMessage)
         End If
 
@@ -286,7 +287,7 @@ Friend Class StartupScriptRunner
         Dim decubifier As IDecubifierModule
 
         If Not loader.DecubifierExists(New Guid(decubifierGuid)) Then
-            Return New OperationResultInfo(OperationResult.Failed,
+            Return ReportFailure(
                                                   "Fatal error initializing ""MessageHandler"". Decubifier with Guid: " _
                                                   & decubifierGuid & " not found.")
         End If
@@ -294,7 +295,7 @@ Friend Class StartupScriptRunner
         decubifier = loader.GetDecubifier(New Guid(decubifierGuid))
 
         If TypeOf decubifier IsNot IFileDecubifierModule Then
-            Return New OperationResultInfo(OperationResult.Failed,
+            Return ReportFailure(
                                                  "Fatal error initializing ""MessageHandler"". Decubifier with Guid: " _
                                                  & decubifier.Name & " is no FileDecubifier.")
         End If
@@ -307,6 +308,11 @@ Friend Class StartupScriptRunner
         fileDecubifier.Decubify(sourceView)
 
         Return New OperationResultInfo(OperationResult.Success)
+    End Function
+
+    Private Function ReportFailure(ByVal message As String) As OperationResultInfo
+        Application.ReportError(message)
+        Return New OperationResultInfo(OperationResult.Failed, message)
     End Function
 
 #End Region

@@ -45,7 +45,7 @@ Public Class ShapeMappedItem
             Dim o As ShapeMappedItem = DirectCast(obj, ShapeMappedItem)
 
             ' This test runs first, so a mismatch returns before the array comparisons.
-            If Me.instanceLineNumber <> o.LineNumber Then
+            If Me.instanceLineNumber <> o.instanceLineNumber Then
                 Return False
             End If
 

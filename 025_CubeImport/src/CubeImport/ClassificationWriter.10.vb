@@ -130,7 +130,7 @@ Partial Friend Class ClassificationWriter
                 Case "PHASE".ToUpper
                     columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcPlaneAngleMeasure"
-                    unitKind = Units.UnitType.PerLength
+                    unitKind = Units.UnitType.Angle
                 Case "ROTATIONALFREQUENCY".ToUpper
                     columnKind = DataModel.Columns.ColumnType.Double
                     PrefixedPropertyName = "ValueAs_IfcRotationalFrequencyMeasure"

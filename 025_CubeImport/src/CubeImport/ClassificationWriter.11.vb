@@ -239,6 +239,7 @@ Namespace CubeImport
                 identityAndValue.TypeName = attributeName
                 identityAndValue.Detail = unitText
                 identityAndValue.Origin = StringResources.StringResources.GetString(16572)
+                identityAndValueList.Add(identityAndValue)
             End If
 
             ' A locked cell keeps its current value and is never overwritten by the import.

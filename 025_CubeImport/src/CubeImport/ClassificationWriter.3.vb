@@ -223,6 +223,7 @@ Partial Friend Class ClassificationWriter
         ' arrayCount comes from the last ReadLongArray. Anything other than exactly one object
         ' gives no actor.
         If (arrayCount <> 1) Then
+            CleanInstanceMemory(ifcModel, sourceTable)
             Return False
         End If
 

@@ -239,8 +239,8 @@ Namespace CubeImport
         End Function
 
         ''' <summary>
-        ''' Min and max start at zero rather than at the first value, so the merged box always
-        ''' contains the origin. For example, x values from 5 to 10 give minX 0. hash is not reset
+        ''' Min and max start from the bounds of the first chunk, so the merged box holds only the
+        ''' chunk bounds. hash is not reset
         ''' here; chunk hashes are XORed into the value the caller passes in. bounds must already
         ''' hold at least six elements.
         ''' </summary>
@@ -297,22 +297,22 @@ Namespace CubeImport
             For resultIndex As Integer = 0 To tasks.Length - 1
                 result = tasks(resultIndex).Result
 
-                If minX > result.Bounds.XMin Then
+                If resultIndex = 0 OrElse minX > result.Bounds.XMin Then
                     minX = result.Bounds.XMin
                 End If
-                If minY > result.Bounds.YMin Then
+                If resultIndex = 0 OrElse minY > result.Bounds.YMin Then
                     minY = result.Bounds.YMin
                 End If
-                If minZ > result.Bounds.ZMin Then
+                If resultIndex = 0 OrElse minZ > result.Bounds.ZMin Then
                     minZ = result.Bounds.ZMin
                 End If
-                If maxX < result.Bounds.XMax Then
+                If resultIndex = 0 OrElse maxX < result.Bounds.XMax Then
                     maxX = result.Bounds.XMax
                 End If
-                If maxY < result.Bounds.YMax Then
+                If resultIndex = 0 OrElse maxY < result.Bounds.YMax Then
                     maxY = result.Bounds.YMax
                 End If
-                If maxZ < result.Bounds.ZMax Then
+                If resultIndex = 0 OrElse maxZ < result.Bounds.ZMax Then
                     maxZ = result.Bounds.ZMax
                 End If
 
@@ -336,7 +336,7 @@ Namespace CubeImport
         End Function
 
         ''' <summary>
-        ''' Unlike the single-precision version, min and max start from the first point. With zero
+        ''' Like the single-precision version, min and max start from the first point. With zero
         ''' points, the bounds stay zero and hash is left unchanged.
         ''' </summary>
         Friend Shared Function ComputeDoubleBounds(ByVal db As Model, ByRef points As Double(), ByVal pointCount As Long, ByRef bounds As Double(), ByRef hash As Long, ByVal isTriplets As Boolean) As Boolean

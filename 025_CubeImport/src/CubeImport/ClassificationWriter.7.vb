@@ -46,7 +46,7 @@ Namespace CubeImport
                                     If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8240).ToUpper() Then
                                         ' Both values are reset before each read so that a failed
                                         ' read does not leave an earlier element's value behind.
-                                        ' On any matching element x ends up as 0.0.
+                                        ' x stays 0.0 unless a value is returned with True.
                                         scaleValue = 0.0
                                         x = 0.0
                                         If IfcEngine.sdaiGetAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8284), 9L, scaleValue) <> 0 Then
@@ -58,6 +58,7 @@ Namespace CubeImport
                                                 ' 304.8 becomes 305, but 2.5 becomes 2.
                                                 scaleValue = Math.Round(scaleValue, 0)
                                                 IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8298), 9L, PinObjectAddress2(scaleValue))
+                                                x = scaleValue
                                                 ' Only the first element that is rewritten counts,
                                                 ' so later duplicates are left unchanged.
                                                 Return True

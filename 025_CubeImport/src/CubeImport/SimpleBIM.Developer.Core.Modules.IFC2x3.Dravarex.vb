@@ -56,7 +56,7 @@ Partial Friend Class ClassificationWriter
                 ElseIf refInternalClassName.ToUpper() = StringResources.GetString(13662).ToUpper() Then
 
                     Dim attributeValue As String = String.Empty
-                    attributeValue = ReadNamedAttribute(instance, StringResources.GetString(13702), unicode)
+                    attributeValue = ReadNamedAttribute(refLong, StringResources.GetString(13702), unicode)
 
                     If Not String.IsNullOrEmpty(attributeValue) AndAlso (attributeValue.ToUpper() = StringResources.GetString(13724) Or attributeValue.ToUpper() = StringResources.GetString(13738)) Then
                         ' Recurses into the nested member with the same collections, so its
@@ -115,7 +115,7 @@ Partial Friend Class ClassificationWriter
 
                 ReadAttributeValue(unicode, value, refValue)
 
-                If value Is Nothing Then Exit Sub
+                If value Is Nothing Then c += 1 : Continue While
 
                 dcColumnType = Nothing
                 ' Reset for each member so a previous member's resolution is not reused.
@@ -126,7 +126,7 @@ Partial Friend Class ClassificationWriter
                 ' Column type, unit and typeFlag come back by reference and are overwritten for
                 ' each member. The column and identity built after the loop therefore use the last
                 ' member's results.
-                If Not ResolveColumnType(dcColumnType, aggregation, unit, typeFlag, value, typePath, valueTypeName) Then Exit Sub
+                If Not ResolveColumnType(dcColumnType, aggregation, unit, typeFlag, value, typePath, valueTypeName) Then c += 1 : Continue While
 
                 If dcColumnType = ColumnType.Boolean Then
                     booleanValues.AddItem(DirectCast(value, Boolean))

@@ -263,10 +263,10 @@ Namespace IfcDataImport
                                         If currentRow.Cells.Contains(column.Key) = False Then
                                             If adbBooleanText = "" Then
                                                 Call currentRow.Cells.Add(column.Key, False,
-                                                                          ClassificationWriter.UnicodePointerToString(sdaiGetADBTypePath(entAttributeADB, 0)))
+                                                                          ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
                                             ElseIf adbBooleanText = "" Then
                                                 Call currentRow.Cells.Add(column.Key, True,
-                                                                          ClassificationWriter.UnicodePointerToString(sdaiGetADBTypePath(entAttributeADB, 0)))
+                                                                          ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
                                             End If
                                         End If
 

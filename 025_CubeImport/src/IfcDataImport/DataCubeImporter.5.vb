@@ -49,6 +49,9 @@ Partial Friend Class DataCubeImporter
 
         entityTable = Nothing
         entityTable = ResolveTable(instance)
+        If entityTable Is Nothing Then
+            Return False
+        End If
 
         If entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcShapeRepresentation)) AndAlso _skippedStoreys.ContainsKey(IfcEngine.internalGetP21Line(instance)) Then
             Return False
@@ -105,6 +108,9 @@ Partial Friend Class DataCubeImporter
 
         entityTable = Nothing
         entityTable = ResolveTable(instance)
+        If entityTable Is Nothing Then
+            Return True
+        End If
 
         If entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcAggregate)) Then
             If _skippedStoreys.ContainsKey(IfcEngine.internalGetP21Line(instance)) Then
@@ -133,7 +139,8 @@ Partial Friend Class DataCubeImporter
         End If
 
         If entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcBuildingElement)) Then
-            IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.GlobalId, 6, instance)
+            Dim globalIdValue As Long
+            IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.GlobalId, 6, globalIdValue)
         End If
 
         If ContainsMappedElement(instance) Then
@@ -172,7 +179,7 @@ Partial Friend Class DataCubeImporter
                 classInfo = 0
                 classInfo = IfcEngine.engiGetInstanceClassInfo(relatedObject)
                 If (classInfo <> 0) Then
-                    If CubeImport.ClassificationWriter.AnsiPointerToString(classInfo) = Core.Localization.IFC2x3.Localization.RelatedObjects Then
+                    If CubeImport.ClassificationWriter.AnsiPointerToString(classInfo) = Core.Localization.IFC2x3.Localization.IfcAggregate Then
                         If _skippedStoreys.ContainsKey(IfcEngine.internalGetP21Line(relatedObject)) Then
                             Return True
                         End If
@@ -288,6 +295,7 @@ Partial Friend Class DataCubeImporter
         ObjectCount += 1
 
         If instance = 0 Then
+            pointNumber = ObjectCount
             Core.Application.ReportWarning(Core.Localization.IFC2x3.Localization.WarningEmptyPoint & pointNumber.ToString)
             Return
         End If

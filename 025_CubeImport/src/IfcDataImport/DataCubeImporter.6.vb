@@ -259,7 +259,7 @@ Namespace IfcDataImport
             Dim vReference As Long
             Dim link As CellKeyIndex
 
-            If dvTGsPBVe9h6XJ4hcn.StringResources.TestFlag(372) Then
+            If Not dvTGsPBVe9h6XJ4hcn.StringResources.TestFlag(372) Then
                 Exit Sub
             End If
 

@@ -214,8 +214,10 @@ Implements Belritro.simplebim.Developer.Core.Progress.IWithProgressReporting
             Dim classId As Long = 0
             classId = IfcEngine.sdaiGetEntity(Me._modelHandle, table.Name)
 
-            ' Unlike MapTablesAndColumns, a zero ID is not skipped, so two unresolved table names
-            ' make Add throw.
+            ' As in MapTablesAndColumns, a zero ID is skipped, so tables whose names are not entity
+            ' types of the model are never mapped.
+            If classId = 0 Then Continue For
+
             _dicIdInstanceTable.Add(classId, table)
 
         Next

@@ -77,7 +77,7 @@ Namespace IfcImport
                 Dim nameCounts As Dictionary(Of String, Integer)
                 Dim semanticIdentities As Dictionary(Of String, SemanticIdentity)
                 Dim newRow As Row
-                Dim eventsWereSuspended As Boolean
+                Dim eventsWereSuspended As Boolean = True
                 Dim isRegularGeometry As Boolean
                 Dim hasRepresentation As Boolean
                 Dim isMappedLine As Boolean
@@ -106,6 +106,7 @@ Namespace IfcImport
                 ' One cruncher is shared by all actor builds in the loop, and it is disposed after
                 ' the loop ends.
                 cruncher = New MyPolygonCruncher()
+                Try
 
                 Dim offsetX As Double = 0.0
                 Dim offsetY As Double = 0.0
@@ -387,7 +388,7 @@ Namespace IfcImport
                                                     ' It is reported with its P21 line, table and
                                                     ' column, and stored as Failed instead of a
                                                     ' number.
-                                                    If integerValue > Integer.MaxValue Then
+                                                    If integerValue > Integer.MaxValue OrElse integerValue < Integer.MinValue Then
                                                         CoreApplication.ReportWarning(String.Format(StringResources.StringResources.GetString(47902), p21Line, column.Table.Name, column.Name, integerValue))
                                                         newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                     Else
@@ -473,9 +474,9 @@ Namespace IfcImport
                                                                         ' The ADB type path is stored next to the value, so
                                                                         ' the cell records which defined type the select
                                                                         ' resolved to, not just the bare value.
-                                                                        newRow.Cells.Add(column.Key, False, ClassificationWriter.UnicodePointerToString(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
+                                                                        newRow.Cells.Add(column.Key, False, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
                                                                     ElseIf adbBooleanText = StringResources.StringResources.GetString(48114) Then
-                                                                        newRow.Cells.Add(column.Key, True, ClassificationWriter.UnicodePointerToString(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
+                                                                        newRow.Cells.Add(column.Key, True, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
                                                                     End If
                                                                 End If
 
@@ -736,6 +737,9 @@ Namespace IfcImport
                                                                 memberIndex = memberIndex + 1
                                                             End While
                                                         End If
+                                                        If selectTexts.Count > 0 Then
+                                                            newRow.Cells.Add(column.Key, selectTexts)
+                                                        End If
                                                     End If
                                                 ElseIf DirectCast(currentTable.Identities, ItemIdentityCollection).Contains(StringResources.StringResources.GetString(48546)) Then
                                                     ' This table's select list is kept only if every
@@ -858,6 +862,7 @@ Namespace IfcImport
                 semanticIdentities.Clear()
                 semanticIdentities = Nothing
 
+                Finally
                 cruncher.Dispose()
 
                 ' Resume only if this method did the suspending. Otherwise events stay suspended
@@ -865,6 +870,7 @@ Namespace IfcImport
                 If Not eventsWereSuspended Then
                     _model.ResumeEvents()
                 End If
+                End Try
             End If
         End Sub
 

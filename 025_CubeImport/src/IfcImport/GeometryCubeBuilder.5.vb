@@ -55,7 +55,7 @@ Namespace IfcImport
                 entityType = 0
                 entityType = sdaiGetInstanceType(memberInstance)
 
-                If IsSupportedEntity(entityType) Then
+                If IsSupportedEntity(memberInstance) Then
                     Continue For
                 End If
 
@@ -238,7 +238,7 @@ Namespace IfcImport
 
                 If propertySet = 0 Then GoTo NextInstance
 
-                sdaiGetAttrBN(propertySet, "ConversionFactor", 2, properties)
+                sdaiGetAttrBN(propertySet, "HasProperties", 2, properties)
                 propertyCount = sdaiGetMemberCount(properties)
 
                 propertyIndex = 0

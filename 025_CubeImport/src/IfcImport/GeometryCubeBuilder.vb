@@ -149,6 +149,7 @@ Namespace IfcImport
             ' run; every step in between runs with unsafe row references switched on.
             Dim previousUnsafeReferences As Boolean = _model.UseUnsafeRowReferences
             _model.UseUnsafeRowReferences = True
+            Try
             _keepSourceIds = keepSourceIds
             _skipArrays = skipArrays
             _mergeSameNames = mergeSameNames
@@ -181,7 +182,7 @@ Namespace IfcImport
             ' module's additional data directory.
             _outputDirectory = ModuleHost.ModuleState.AdditionalData.Info.DirectoryPath & "\additionaldata.gz"
 
-            _entitySkipMap = New Dictionary(Of String, Boolean)
+            _entitySkipMap = If(entitySkiplist, New Dictionary(Of String, Boolean))
 
             sourceFile = New IO.FileInfo(sourceFilePath)
 
@@ -221,6 +222,7 @@ Namespace IfcImport
                 ' The group collects the "Merging" lines that ProcessTable writes for the skip
                 ' list, classification and merge passes, and it is closed once they finish.
                 Belritro.simplebim.Developer.Core.Application.StartReportGroup("Adding merges")
+                Try
 
                 ' Skip list entries are matched by table name. Names that match no table add
                 ' nothing.
@@ -297,7 +299,9 @@ Namespace IfcImport
 
                 End If
 
+                Finally
                 Belritro.simplebim.Developer.Core.Application.EndReportGroup()
+                End Try
 
                 ' _inverseSkipMap is only built inside this branch.
                 If _buildHierarchyFilter = True Then
@@ -400,7 +404,9 @@ Namespace IfcImport
 
             FinishImport()
 
+            Finally
             _model.UseUnsafeRowReferences = previousUnsafeReferences
+            End Try
 
         End Sub
 

@@ -469,7 +469,7 @@ Public Class AddReferenceGeometryForContainersTemplate
 
     Public ReadOnly Property ReferenceGeometryChanged As Boolean Implements ITemplateModule.ReferenceGeometryChanged
         Get
-            Return False
+            Return True
         End Get
     End Property
 

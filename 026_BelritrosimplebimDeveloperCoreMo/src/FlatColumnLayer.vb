@@ -87,6 +87,11 @@ Partial Public NotInheritable Class FlatColumnLayer
     Private _mergeColumns As Boolean
 
     ''' <summary>
+    ''' Rows already walked by ReadReferencedRowActorKeys during one ReadRowActorKeys call.
+    ''' </summary>
+    Private ReadOnly _visitedRows As New HashSet(Of DataCube.DataModel.Row)
+
+    ''' <summary>
     ''' Processes the specified model.
     ''' </summary>
     ''' <param name="model">The model.</param>
@@ -1348,6 +1353,10 @@ Partial Public NotInheritable Class FlatColumnLayer
 
         Next
 
+        _visitedRows.Clear()
+
+        _visitedRows.Add(row)
+
         ReadReferencedRowActorKeys(row, actorKeys)
 
     End Sub
@@ -1369,6 +1378,8 @@ Partial Public NotInheritable Class FlatColumnLayer
         If referencingColumn IsNot Nothing AndAlso row.Helper.TryGetReferencedRows(referencingColumn.Key, referencedRows) Then
 
             For Each referencedRow As DataCube.DataModel.Row In referencedRows
+
+                If Not _visitedRows.Add(referencedRow) Then Continue For
 
                 For Each actorKey In referencedRow.ReferenceGeometry.ActorKeys
 

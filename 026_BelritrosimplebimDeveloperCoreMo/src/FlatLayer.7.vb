@@ -65,8 +65,11 @@ Partial Public NotInheritable Class FlatLayer
                                                                                        "ga:inverseIAIClassificationPlacement",
                                                                                        o.Model)
 
+        Dim lSourceClassification As ClassificationBase = x
+
         'BUG-FIX #2351 Accumulate and Link all objects with parent columns with their respected table parents
         For Each iRow As Row In o.Rows
+            x = lSourceClassification
             ' tmpGroupName is declared outside the loop, so it is reset to keep a row without
             ' a name from getting the previous row's name.
             If iRow.Helper.TryGetString(Me.dvguid_id, tmpGroupName) = False Then
@@ -121,9 +124,8 @@ Partial Public NotInheritable Class FlatLayer
                         ' child wins because the GoTo leaves the loop.
                         If True = iClassificationChild.Metadata.TryGetValue("", iterationClassificationCategory) _
                             AndAlso groupClassificationCategory.ToUpper = iterationClassificationCategory.ToUpper Then
-                            ' x stays narrowed to this child for the rest of the loop, so
-                            ' later rows search this child's children rather than the original
-                            ' classification's.
+                            ' x stays narrowed to this child for the rest of this row only;
+                            ' each later row starts again from the original classification.
                             x = iClassificationChild
                             lHasCustomCategory = True
                             GoTo lcClassificationLoopEnd
@@ -197,7 +199,7 @@ lcClassificationCatLoopEnd:
                                 lGroup.GroupProperties.Add(ga_classgroup_sid, columnIterator.ColumnType, columnIterator.AggregationType)
                             End If
 
-                            lGroup.GroupProperties.TrySetValue(ga_classgroup_sid, iRow.Cells(ga_classgroup_sid.Key).Value)
+                            lGroup.GroupProperties.TrySetValue(ga_classgroup_sid, iRow.Cells(columnIterator).Value)
                         Else
                             'BUG-FIX 1676
                             If columnIterator.ColumnType = Columns.ColumnType.MeasureValue AndAlso

@@ -183,8 +183,8 @@ Partial Public NotInheritable Class FlatLayer
                         cell = row.Cells.Item(column.Key)
                         If cell.HasValue Then
                             ' The cast assumes a string cell. Any other value type throws
-                            ' InvalidCastException, which the Catch below turns into a silent
-                            ' return.
+                            ' InvalidCastException, which the Catch below handles by moving
+                            ' on to the next row.
                             value = CType(cell.Value, StringValue).Value
                             If value.StartsWith("") Then
                                 ' This drops the first three characters. A value shorter than
@@ -200,9 +200,9 @@ Partial Public NotInheritable Class FlatLayer
                             End If
                         End If
                     End If
-                    Return
+                    Continue For
                 Catch ex As Exception
-                    Return
+                    Continue For
                 End Try
             Next
         End If

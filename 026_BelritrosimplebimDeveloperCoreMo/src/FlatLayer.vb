@@ -207,10 +207,11 @@ Public NotInheritable Partial Class FlatLayer
 
         _model = model
         Dim unsafeRowReferences As Boolean = _model.UseUnsafeRowReferences
-        ' The model's previous row-reference setting is kept here and written back as the last
-        ' statement of this method, so the unsafe mode covers every processing step and
+        ' The model's previous row-reference setting is kept here and written back when this
+        ' method ends, even after an exception, so the unsafe mode covers every processing step and
         ' template below.
         _model.UseUnsafeRowReferences = True
+        Try
 
         _ifcNameClassification = Belritro.simplebim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity("", model)
         _inverseAttributeClassification = Belritro.simplebim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity("", model)
@@ -302,7 +303,9 @@ Public NotInheritable Partial Class FlatLayer
         ' row-reference setting is written back.
         RemoveUnneededParents(model)
 
-        _model.UseUnsafeRowReferences = unsafeRowReferences
+        Finally
+            _model.UseUnsafeRowReferences = unsafeRowReferences
+        End Try
 
     End Sub
 

@@ -138,7 +138,7 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
         ShoeRef = Nothing
 
         'get table for elements
-        If o.Tables.Contains(MODULE_ENTITIES.GetEntityIdentityKey(CONST_PREDEFINEDTYPE)) = False Then
+        If o.Tables.Contains(MODULE_ENTITIES.GetEntityIdentityKey(CONST_ANNOTATIONOCCURRENCE)) = False Then
             ' Without this table the pass adds no column and classifies nothing.
             Return
         End If
@@ -334,9 +334,9 @@ Public Class FlatSpecialLayer : Implements ILayerModule : Implements IWithProgre
     '----------------------------------------------------------------
     Private Sub ApplyClassification(column As ColumnBase)
 
-        If column IsNot Nothing Then
+        If column IsNot Nothing AndAlso ClassificationType IsNot Nothing Then
             ' ClassificationType is set at the start of Process, before either pass runs, so
-            ' every column gets the same classification.
+            ' every column gets the same classification; a key the cube cannot resolve gives none.
             column.Classifications.Add(ClassificationType)
         End If
 

@@ -117,7 +117,7 @@ Public Class FlattenHelper
 
 		' transfer all values by copying them ( they are all only 1 never multiples)
 		Dim cell = row.Cells(column.Key)
-		If cell.Status = CellStatus.Active Then
+		If targetcolumn IsNot Nothing AndAlso cell.Status = CellStatus.Active Then
 			targetrow.Cells.Add(targetcolumn.Key, cell.Value)
 		End If
 	End Sub
@@ -159,6 +159,7 @@ Public Class FlattenHelper
 			' The target row is appended to the referenced row's existing list, keeping
 			' earlier reverse references. The list is then written back into the same cell.
 			Dim targetcellvalue As DataModel.CellValues.ReferenceValueList = targetcell.Value
+			If targetcellvalue Is Nothing Then targetcellvalue = New DataModel.CellValues.ReferenceValueList()
 			targetcellvalue.Add(targettable.Key, targetrow.Key)
 			targettablerow.Cells.Add(targettablecolumn.Key, targetcellvalue)
 		Next

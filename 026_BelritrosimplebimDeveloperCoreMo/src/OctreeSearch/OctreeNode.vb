@@ -65,15 +65,15 @@ Namespace OctreeSearch
             ' Indices 0-3 take the upper y half and 4-7 the lower. Even indices take the lower x
             ' half. Indices 0, 1, 4 and 5 take the upper z half.
             branch = New OctreeNode(7) {}
-            branch(0) = New OctreeNode(xMid, bounds.xMin, bounds.yMax, yMid, bounds.zMax, zMid, maxItems)
-            branch(1) = New OctreeNode(bounds.xMax, xMid, bounds.yMax, yMid, bounds.zMax, zMid, maxItems)
-            branch(2) = New OctreeNode(xMid, bounds.xMin, bounds.yMax, yMid, zMid, bounds.zMin, maxItems)
-            branch(3) = New OctreeNode(bounds.xMax, xMid, bounds.yMax, yMid, zMid, bounds.zMin, maxItems)
+            branch(0) = New OctreeNode(xMid, bounds.xMin, bounds.yMax, yMid, bounds.zMax, zMid, maxItems, minSize)
+            branch(1) = New OctreeNode(bounds.xMax, xMid, bounds.yMax, yMid, bounds.zMax, zMid, maxItems, minSize)
+            branch(2) = New OctreeNode(xMid, bounds.xMin, bounds.yMax, yMid, zMid, bounds.zMin, maxItems, minSize)
+            branch(3) = New OctreeNode(bounds.xMax, xMid, bounds.yMax, yMid, zMid, bounds.zMin, maxItems, minSize)
 
-            branch(4) = New OctreeNode(xMid, bounds.xMin, yMid, bounds.yMin, bounds.zMax, zMid, maxItems)
-            branch(5) = New OctreeNode(bounds.xMax, xMid, yMid, bounds.yMin, bounds.zMax, zMid, maxItems)
-            branch(6) = New OctreeNode(xMid, bounds.xMin, yMid, bounds.yMin, zMid, bounds.zMin, maxItems)
-            branch(7) = New OctreeNode(bounds.xMax, xMid, yMid, bounds.yMin, zMid, bounds.zMin, maxItems)
+            branch(4) = New OctreeNode(xMid, bounds.xMin, yMid, bounds.yMin, bounds.zMax, zMid, maxItems, minSize)
+            branch(5) = New OctreeNode(bounds.xMax, xMid, yMid, bounds.yMin, bounds.zMax, zMid, maxItems, minSize)
+            branch(6) = New OctreeNode(xMid, bounds.xMin, yMid, bounds.yMin, zMid, bounds.zMin, maxItems, minSize)
+            branch(7) = New OctreeNode(bounds.xMax, xMid, yMid, bounds.yMin, zMid, bounds.zMin, maxItems, minSize)
 
             ' branch is already set, so AddNode routes each leaf to every child whose bounds pass
             ' within. A leaf crossing a boundary is stored in several children.

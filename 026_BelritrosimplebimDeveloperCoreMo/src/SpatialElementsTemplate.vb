@@ -103,6 +103,16 @@ Public Class SpatialElementsTemplate
                                         elementRow.Cells.Add(actorPersonAttributeColumn.Key, personIdString)
                                     End If
                                 End If
+
+                                Dim personReference As ReferenceValue = Nothing
+
+                                If personAndOrganizationRow.Helper.TryGetReferenceValue(AttributeIdentifiers.IfcPersonAndOrganization.ThePerson, personReference) Then
+                                    Dim personRow As Row = ifcModel.Helper.GetTableRow(personReference)
+
+                                    If personRow.Helper.TryGetStringValue(GetFlatAttributeIdentityKey(AttributeIdentifiers.IfcPerson.Id), personIdString) Then
+                                        elementRow.Cells.Add(actorPersonAttributeColumn.Key, personIdString)
+                                    End If
+                                End If
                             End If
                         End If
                     Next
@@ -160,18 +170,30 @@ Public Class SpatialElementsTemplate
                                 currentCell = representationRow.Cells(itemsIdentity.Key)
 
                                 If currentCell.Status = CellStatus.HasValue Then
-                                    ' The items cell is read as a single reference, so only
-                                    ' that one item row is followed.
-                                    itemRow = elementTable.Model.Helper.GetTableRow(CType(currentCell.Value, ReferenceValue))
+                                    ' The items cell may hold a single reference or a
+                                    ' reference list, and every item row is followed.
+                                    Dim itemReferences As New List(Of ReferenceValue)
 
-                                    If itemRow IsNot Nothing Then
-                                        currentCell = itemRow.Cells(coordinatesIdentity.Key)
-
-                                        If currentCell.Status = CellStatus.HasValue Then
-                                            Dim values As DoubleValueList = CType(currentCell.Value, DoubleValueList)
-                                            elementRow.Cells.Add(valuesColumn.Key, values)
-                                        End If
+                                    If TypeOf currentCell.Value Is ReferenceValueList Then
+                                        For Each itemReference In CType(currentCell.Value, ReferenceValueList)
+                                            itemReferences.Add(itemReference)
+                                        Next
+                                    Else
+                                        itemReferences.Add(CType(currentCell.Value, ReferenceValue))
                                     End If
+
+                                    For Each itemReference In itemReferences
+                                        itemRow = elementTable.Model.Helper.GetTableRow(itemReference)
+
+                                        If itemRow IsNot Nothing Then
+                                            currentCell = itemRow.Cells(coordinatesIdentity.Key)
+
+                                            If currentCell.Status = CellStatus.HasValue Then
+                                                Dim values As DoubleValueList = CType(currentCell.Value, DoubleValueList)
+                                                elementRow.Cells.Add(valuesColumn.Key, values)
+                                            End If
+                                        End If
+                                    Next
                                 End If
                             End If
                         End If
@@ -305,6 +327,9 @@ Public Class SpatialElementsTemplate
         angle = String.Empty
         value = String.Empty
         classificationIdentity = DCClassifications.GetClassificationIdentity(ClassificationNames.AtExchageOfClassifcation, ifcModel)
+        If Not ifcModel.Tables.Contains(TableNames.IfcLocalPlacement) Then
+            Exit Sub
+        End If
         objectTable = ifcModel.Tables(TableNames.IfcLocalPlacement)
         placementIdentity = DCIdentities.GetIdentity("IfcProductRepresentation", ifcModel)
         placementIdentity.Metadata.SetItem("")
@@ -324,6 +349,10 @@ Public Class SpatialElementsTemplate
             ' empty and gets no cell at the check below.
             objectPlacementRow = Nothing
             value = String.Empty
+            px = String.Empty
+            py = String.Empty
+            pz = String.Empty
+            angle = String.Empty
 
             If objectRow.Helper.TryGetReferencedRow(AttributeIdentifiers.IfcObjectDefinition.IsDefinedBy, objectPlacementRow) Then
                 Dim relativePlacementRow As Row = Nothing

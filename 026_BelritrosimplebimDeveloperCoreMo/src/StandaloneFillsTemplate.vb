@@ -120,7 +120,7 @@ Public Class StandaloneFillsTemplate
                 For Each referencedRow As DataModel.Row In jumpPaths
 
                     If referencedRow.Helper.TryGetReferencedRows(AggregateColumn, jumpPaths2) Then
-                        For Each element As DataModel.Row In jumpPaths
+                        For Each element As DataModel.Row In jumpPaths2
                             addFillsColumn = False
                             Dim jumpPath1 As DataModel.Row = Nothing
                             Dim jumpPath2 As DataModel.Row = Nothing

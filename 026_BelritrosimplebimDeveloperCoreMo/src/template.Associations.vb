@@ -546,9 +546,9 @@ Public Class AssociationsTemplate
         Else
             traceIdentity = Libraries.IFC2x3.Identities.GetFlatMaterialIdentity(table.Name, identityName, name, model)
         End If
-        ' A length-typed column is created only when name is exactly "Dikte". Every other name
+        ' A length-typed column is created only when name is exactly "Width". Every other name
         ' yields a string column.
-        If (name = "Dikte") Then
+        If (name = "Width") Then
             rowMaterialColumn = table.Columns.Add(traceIdentity, Units.UnitType.Length, AggregationType.None)
         Else
             rowMaterialColumn = table.Columns.Add(traceIdentity, ColumnType.String)

@@ -165,7 +165,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                 AddStringAttribute(targetRow, sourceRow, Key.Table.IfcBuildingElement, Key.Attribute.Description, model)
             End If
 
-            If sourceRow.Table.Identities.Contains(Classifications.GetInheritanceHierarchyKey(Key.Table.IfcElementType)) Then
+            If sourceRow.Table.Classifications.Contains(Classifications.GetInheritanceHierarchyKey(Key.Table.IfcElementType)) Then
                 AddStringAttribute(targetRow, sourceRow, Key.Table.IfcElement, Key.Attribute.ObjectType, model)
                 ' The entity name here is the source table's own name, not a fixed IFC entity.
                 AddStringAttribute(targetRow, sourceRow, sourceRow.Table.Name, Key.Attribute.ElementType, model)

@@ -151,10 +151,10 @@ Namespace OctreeSearch
                 useSelectionList = True
             End If
 
-            ' Selected scope walks only the given rows, so z must be set. Geometry is checked per
-            ' row here, while the other scopes check it per table.
+            ' Selected scope walks only the given rows; without them it adds nothing. Geometry is
+            ' checked per row here, while the other scopes check it per table.
             If x = ScopeEnum.Selected Then
-                For Each Row As RowView In z
+                For Each Row As RowView In If(z, New RowViewCollection())
                     Dim TableView As DataModelView.TableView = Row.Table
                     'Nur die Tabellen aufnehmen, die in der Selektionsliste enthalten sind
                     If (useSelectionList AndAlso Not selectionList.Contains(TableView)) Then
@@ -270,8 +270,8 @@ Namespace OctreeSearch
                     Next
                 ElseIf x = ScopeEnum.Selected Then
                     ' Rows whose table is not in the selection list are skipped, matching the
-                    ' filter in GenerateTree. y must be set for this scope.
-                    For Each row As RowView In y
+                    ' filter in GenerateTree.
+                    For Each row As RowView In If(y, New RowViewCollection())
                         Dim TableView As DataModelView.TableView = row.Table
                         '//Nur die Tabellen aufnehmen, die in der Selektionsliste enthalten sind
                         If (selectionList.Contains(TableView)) Then
@@ -347,7 +347,7 @@ Namespace OctreeSearch
                 ElseIf x = ScopeEnum.Selected Then
                     ' Without a selection list, every given row with geometry and a qualifying
                     ' table contributes.
-                    For Each Row As RowView In y
+                    For Each Row As RowView In If(y, New RowViewCollection())
                         Dim TableView As DataModelView.TableView = Row.Table
                         'Nur die Tabellen aufnehmen, die eine Geometrie haben
                         If (Row.HasReferenceGeometry) Then

@@ -91,6 +91,57 @@ Public Class LayerJobTests
         Assert.Equal(columns + 3, project.Columns.Count)
     End Sub
 
+    ' A spatial element whose placement has no location gets a location text without
+    ' coordinates, not those of the element before it.
+    <Fact>
+    Public Sub SpatialElementsTemplateWritesNoCoordinatesForAPlacementWithoutLocation()
+        Dim model As Model = NewIfc4Model()
+        model.Tables.Add(model.Cube.Identities.Add("SourceTable", "SourceTable"))
+        ' The classification the template gives its location-text column.
+        model.Cube.Classifications.Add("passport_ID", "passport_ID", "", DC.Identities.GetBelritroIdenitificationSource(model.Cube))
+        Dim points As Table = model.Tables.Add(model.Cube.Identities.Add("Point", "Point"))
+        Dim point As Row = points.Rows.Add()
+        Dim coordinates As New DataModel.CellValues.MeasureValueList()
+        For Each value In {1.0, 2.0, 3.0}
+            coordinates.AddItem(value)
+        Next
+        point.Cells.Add(points.Columns.Add(model.Cube.Identities.Add("Coordinates", "Coordinates"), Units.UnitType.Length, AggregationType.List).Key, coordinates)
+        Dim axes As Table = model.Tables.Add(model.Cube.Identities.Add("Axis", "Axis"))
+        Dim location As ColumnBase = axes.Columns.Add(model.Cube.Identities.Add("Location", "Location"), DataModel.Columns.ColumnType.Reference)
+        Dim placements As Table = model.Tables.Add(model.Cube.Identities.Add("Placement", "Placement"))
+        Dim relative As ColumnBase = placements.Columns.Add(model.Cube.Identities.Add("RelativePlacement", "RelativePlacement"), DataModel.Columns.ColumnType.Reference)
+        Dim elements As Table = model.Tables.Add(model.Cube.Identities.Add("SpatialElement", "SpatialElement"))
+        Dim objectPlacement As ColumnBase = elements.Columns.Add(model.Cube.Identities.Add("ObjectPlacement", "ObjectPlacement"), DataModel.Columns.ColumnType.Reference)
+        Dim located As Row = elements.Rows.Add()
+        Dim unlocated As Row = elements.Rows.Add()
+        For Each element In {located, unlocated}
+            Dim axis As Row = axes.Rows.Add()
+            If element Is located Then axis.Cells.Add(location.Key, point.Reference)
+            Dim placement As Row = placements.Rows.Add()
+            placement.Cells.Add(relative.Key, axis.Reference)
+            element.Cells.Add(objectPlacement.Key, placement.Reference)
+        Next
+
+        Call New SpatialElementsTemplate().Apply(NewView(model))
+
+        Dim text As ColumnBase = elements.Columns(DC.Identities.GetIdentity("Construction_Date", model).Key)
+        Assert.StartsWith("X: 1", located.Helper.GetString(text))
+        Assert.Equal("X: , Y: , Z: , Angle: -", unlocated.Helper.GetString(text))
+    End Sub
+
+    ' A model with the referenced-values table but no spatial elements still gets its address
+    ' columns, the template's step after the location texts.
+    <Fact>
+    Public Sub SpatialElementsTemplateGoesOnWithoutSpatialElements()
+        Dim model As Model = NewIfc4Model()
+        model.Tables.Add(model.Cube.Identities.Add("SourceTable", "SourceTable"))
+        Dim addresses As Table = model.Tables.Add(model.Cube.Identities.Add("Address", "Address"))
+
+        Call New SpatialElementsTemplate().Apply(NewView(model))
+
+        Assert.True(addresses.Columns.Contains(Identities.GetFlatAddressIdentity("Name", "Reference", model.Cube).Key))
+    End Sub
+
     Private NotInheritable Class PlainView
         Inherits DataModelView.ModelView
         Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver

@@ -25,6 +25,10 @@ Public Class ClippingPlane
         Return Me.ID = obj.ID AndAlso Me.Location = obj.Location AndAlso Me.Direction = obj.Direction
     End Function
 
+    Public Overrides Function Equals(obj As Object) As Boolean
+        Return Equals(TryCast(obj, ClippingPlane))
+    End Function
+
     ''' <summary>
     ''' This hashes the same three fields that Equals compares, so equal planes get equal hashes.
     ''' Change both together.

@@ -75,4 +75,18 @@ Public Class EventLogViewerTests
         End Using
     End Sub
 
+    ' With nothing reported, the viewer (as SingleModelPlayer.ShowEventLog opens it after a quiet
+    ' run) still takes a click on a severity button and on the copy button.
+    <Fact>
+    Public Sub EmptyViewerTakesFilterAndCopyClicks()
+        Dim collector As New EventCollector
+        Using viewer As New frmEventLogViewer(collector, collector.Count, SystemIcons.Application)
+            Dim footer = FindAll(Of Infragistics.Win.UltraWinStatusBar.UltraStatusBar)(viewer).Single()
+            Dim click = Sub(key As String) GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(footer, {New ToolStripItemClickedEventArgs(footer.Items.Cast(Of ToolStripItem)().Single(Function(item) item.Tag Is footer.Panels(key)))})
+            click("Warning")
+            click("Exceptions")
+            Assert.Empty(FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(viewer).Single().Nodes)
+        End Using
+    End Sub
+
 End Class

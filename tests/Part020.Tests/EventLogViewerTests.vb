@@ -89,4 +89,19 @@ Public Class EventLogViewerTests
         End Using
     End Sub
 
+    ' A collector disposed by a Using block without Stop no longer collects, and the
+    ' application's later reports still reach the collectors that run.
+    <Fact>
+    Public Sub DisposedCollectorLeavesLaterReportsToTheRunningOnes()
+        Using early As New EventCollector
+            early.Start()
+        End Using
+        Dim collector As New EventCollector
+        collector.Start()
+        Belritro.Simplebim.Developer.Core.Application.ReportError("Model file could not be read")
+        collector.Stop()
+
+        Assert.Equal(1, collector.Errors)
+    End Sub
+
 End Class

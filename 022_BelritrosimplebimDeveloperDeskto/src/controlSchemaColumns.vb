@@ -65,6 +65,7 @@ Public Class controlSchemaColumns
 
     Public Sub SetPlayer(ByVal modelPlayer As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer) Implements Belritro.Simplebim.Developer.Desktop.IPaletteModule.SetPlayer
         _modelPlayer = modelPlayer
+        blnClose = False
     End Sub
 
     Public ReadOnly Property UserControl() As System.Windows.Forms.UserControl Implements Belritro.Simplebim.Developer.Desktop.IPaletteModule.UserControl
@@ -95,7 +96,7 @@ Public Class controlSchemaColumns
 
 #Region "PlayerHandling"
     Private Sub _modelPlayer_ModelViewActivated(ByVal o As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer, ByVal s As Belritro.Simplebim.Developer.Desktop.Players.ModelViewActivateEventArgs) Handles _modelPlayer.ModelViewActivated
-        ' Unload sets this flag, so the grid is never reloaded after unload.
+        ' Unload sets this flag, so the grid is not reloaded until a player is set again.
         If blnClose = True Then Exit Sub
         If Not (TableView Is Nothing) Then
 
@@ -113,7 +114,7 @@ Public Class controlSchemaColumns
 
     'Reload the grid whenthe modelview was changed in one of the taskpanes
     Private Sub _modelPlayer_ActiveModelViewConfigurationChanged(ByVal o As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer, ByVal s As System.EventArgs) Handles _modelPlayer.ActiveModelViewConfigurationChanged
-        ' Unload sets this flag, so the grid is never reloaded after unload.
+        ' Unload sets this flag, so the grid is not reloaded until a player is set again.
         If blnClose = True Then Exit Sub
         If Not (TableView Is Nothing) Then
             If Not (_modelPlayer.ActiveModelView.ModelView.FilteredInTables.Item(TableView.Key) Is Nothing) Then

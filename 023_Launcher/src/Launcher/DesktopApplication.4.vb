@@ -248,7 +248,7 @@ Partial Friend Class DesktopApplication
     End Sub
 
     ''' <summary>
-    ''' On failure the ByRef outputs are left unchanged. On success all three are set together.
+    ''' toolName is always set. On failure the other ByRef outputs are left unchanged.
     ''' </summary>
     Private Function TryResolveStartupTool(ByVal item As ModuleConfigurationItem, ByRef toolName As String, ByRef tool As ITemplateModule, ByRef configuration As Belritro.Simplebim.Developer.Core.ModuleConfiguration) As Boolean
 
@@ -256,12 +256,11 @@ Partial Friend Class DesktopApplication
         Dim resolvedTool As ITemplateModule = Nothing
         Dim itemConfiguration As Belritro.Simplebim.Developer.Core.ModuleConfiguration = Nothing
         Settings.GetStartupScriptItemValueAndConfiguration(item, name, itemConfiguration)
+        toolName = name
 
         If Not Tools.TryGetToolByNameOrGuid(name, resolvedTool) Then
             Return False
         End If
-
-        toolName = name
         tool = resolvedTool
         configuration = itemConfiguration
         Return True

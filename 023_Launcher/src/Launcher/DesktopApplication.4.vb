@@ -174,8 +174,10 @@ Partial Friend Class DesktopApplication
                 tool = Belritro.Simplebim.Editor.Core.Common.Broker.ModuleLoader.GetTemplate(New Guid(CStr(GetResourceString(7744))))
                 If tool Is Nothing Then
                     Application.ReportError(CStr(GetResourceString(7820)))
-                    ' Leaves without marking the merge done or dispatching further, so the script
-                    ' stops at this step.
+                    ' Marks the merge done and goes on with the next step. Nothing was merged, so
+                    ' the reload is skipped.
+                    Settings.FileMergeDone()
+                    DispatchStartupItems()
                     Exit Select
                 End If
                 Settings.GetStartupScriptItemValueAndConfiguration(item, setToolFile, configuration)

@@ -197,12 +197,11 @@ Partial Friend Class ClassificationWriter
 
     Friend Shared Function PinUtf8String(ByVal text As String) As Int64
         ' New Byte(32768) allocates 32769 elements. The next statement replaces the buffer with a
-        ' fresh array sized to the encoded text.
+        ' fresh array sized to the encoded text and its terminating zero byte.
         Static scratchBuffer As Byte() = New Byte(32768) {}
 
-        ' UTF-8 length can exceed the character count: "é" encodes to 2 bytes. A null text makes
-        ' GetBytes throw ArgumentNullException.
-        scratchBuffer = System.Text.Encoding.UTF8.GetBytes(text)
+        ' UTF-8 length can exceed the character count: "é" encodes to 2 bytes.
+        scratchBuffer = System.Text.Encoding.UTF8.GetBytes(text & vbNullChar)
         Return PinObjectAddress(scratchBuffer)
     End Function
 

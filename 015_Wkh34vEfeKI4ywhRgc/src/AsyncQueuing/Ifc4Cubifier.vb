@@ -122,9 +122,8 @@ Namespace AsyncQueuing
         Friend Shared Function GetUtf8PinnedAddress(value As String) As Long
             ' Static makes this one variable shared by all calls and threads of the class.
             Static buffer As Byte() = New Byte(32768) {}
-            ' Encoding.UTF8.GetBytes returns a new array with no terminating zero byte, and throws
-            ' on Nothing.
-            buffer = Encoding.UTF8.GetBytes(value)
+            ' The text ends with a zero byte, as the engine reads up to it.
+            buffer = Encoding.UTF8.GetBytes(value & vbNullChar)
             Return PinObjectAddress(buffer)
         End Function
 

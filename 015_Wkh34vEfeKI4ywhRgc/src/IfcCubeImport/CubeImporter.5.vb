@@ -49,9 +49,9 @@ Namespace IfcCubeImport
                         ' If the text matches neither the true nor the false constant, no cell is
                         ' added.
                         If (anEnumeration = cENUM_BFALSE) Then
-                            row.Cells.Add(col.Key, False, IfcEngineInterop.PointerToUnicodeString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
+                            row.Cells.Add(col.Key, False, IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
                         ElseIf (anEnumeration = cENUM_BTRUE) Then
-                            row.Cells.Add(col.Key, True, IfcEngineInterop.PointerToUnicodeString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
+                            row.Cells.Add(col.Key, True, IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
                         End If
                     End If
 

@@ -62,4 +62,19 @@ Public Class TemplateJobTests
         Assert.Equal("-", texts(3))
     End Sub
 
+    ' The layer's reference pass runs on the annotation table it reads: each annotation row gets
+    ' a reference list (empty where its links lead to nothing).
+    <Fact>
+    Public Sub FlatSpecialLayerGivesAnnotationsTheirReferenceList()
+        Dim model As Model = NewIfc2x3Model()
+        Dim annotations As Table = model.Tables(Identities.GetEntityIdentityKey("IfcAnnotation"))
+        Dim row As Row = annotations.Rows.Add()
+        Dim columns As Integer = annotations.Columns.Count
+
+        Call New FlatSpecialLayer().Process(model)
+
+        Assert.Equal(columns + 1, annotations.Columns.Count)
+        Assert.Empty(CType(row.Cells(annotations.Columns.Cast(Of ColumnBase)().Last().Key).Value, ReferenceValueList))
+    End Sub
+
 End Class

@@ -95,7 +95,7 @@ Partial Public Class CadFaster3DEngine
                     Throw ex
                 End If
 
-                _hasRetried = True
+                _hasRetried = False
             End Try
 
         End If

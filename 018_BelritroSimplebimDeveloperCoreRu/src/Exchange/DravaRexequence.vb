@@ -89,9 +89,9 @@ Namespace Exchange
         End Function
 
         Public Overloads Function Add(item As DravaRexequence, [default] As Boolean) As Boolean
-            ' This only catches the same item being added twice; a different sequence with an
-            ' existing SequenceGuid reaches MyBase.Add and throws.
-            If Contains(item) Then Return False
+            ' The check compares keys, so any sequence whose SequenceGuid is already in the
+            ' collection returns False without reaching MyBase.Add.
+            If Contains(item.SequenceGuid) Then Return False
             ' The first sequence added always becomes the default, even when [default] is False;
             ' passing True replaces any earlier default.
             If Count = 0 Or [default] Then _defaultDravaRexequenceGuid = item.SequenceGuid

@@ -92,9 +92,9 @@ Namespace Exchange
         End Function
 
         Public Function Add(item As DravaRexequence, [default] As Boolean) As Boolean
-            ' This compares items, not keys. A different item with an existing SequenceGuid
-            ' reaches MyBase.Add, which throws for the duplicate key.
-            If Me.Contains(item) Then
+            ' This compares keys, so any item with an existing SequenceGuid returns False
+            ' without reaching MyBase.Add.
+            If Me.Contains(item.SequenceGuid) Then
                 Return False
             End If
             ' The first item added always becomes the default, even when [default] is False.
@@ -169,7 +169,7 @@ Namespace Exchange
         End Function
 
         Public Function Add(item As DedravaRexequence, [default] As Boolean) As Boolean
-            If Me.Contains(item) Then
+            If Me.Contains(item.SequenceGuid) Then
                 Return False
             End If
             If Me.Count = 0 Or [default] Then

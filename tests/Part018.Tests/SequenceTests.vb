@@ -37,4 +37,22 @@ Public Class SequenceTests
         Assert.Same(second, sequences.DefaultDedravaRexequence)
     End Sub
 
+    ' Another sequence read with a Guid already in the collection is refused, not thrown on, and
+    ' the default stays as it was.
+    <Fact>
+    Public Sub SequenceWithAGuidAlreadyAddedIsRefused()
+        Dim used As New Guid("3c5e7a91-2b4d-4f6a-8c0e-1d3f5a7b9c2e")
+        Dim exportSequences As New DedravaRexequenceCollection()
+        Dim first As New DedravaRexequence(used)
+        Assert.True(exportSequences.Add(first, False))
+        Assert.False(exportSequences.Add(New DedravaRexequence(used), True))
+        Assert.Same(first, exportSequences.DefaultDedravaRexequence)
+
+        Dim importSequences As New DravaRexequenceCollection()
+        Dim firstImport As New DravaRexequence(used)
+        Assert.True(importSequences.Add(firstImport, False))
+        Assert.False(importSequences.Add(New DravaRexequence(used), True))
+        Assert.Same(firstImport, importSequences.DefaultDravaRexequence)
+    End Sub
+
 End Class

@@ -134,4 +134,16 @@ Public Class PaletteTests
         End Using
     End Sub
 
+    ' Unloading the palette lets the viewer's window be torn down.
+    <Fact>
+    Public Sub UnloadedPaletteDestroysTheViewerWindow()
+        Dim viewer As WebStep.WebStepCtl = Nothing
+        Using form = NewShell()
+            Dim palette = LoadPalette(form, False, viewer)
+            Dim host = palette.Controls.OfType(Of AxWebStep4DirectX.AxWebStepCtlX)().Single()
+            CType(palette, IPaletteModule).Unload()
+            Assert.False(host.IsHandleCreated)
+        End Using
+    End Sub
+
 End Class

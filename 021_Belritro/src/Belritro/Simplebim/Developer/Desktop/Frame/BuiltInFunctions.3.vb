@@ -33,6 +33,7 @@ Partial Public Class BuiltInFunctions
         Dim needDisposeFileStream As Boolean = False
         Dim openException As Exception = Nothing
         Dim cubeVersion As String = String.Empty
+        Dim waitCursorSaved As Boolean = False
 
         Try
 
@@ -74,8 +75,7 @@ Partial Public Class BuiltInFunctions
 
             ReportInformation(String.Concat(FRAME_TEXT_10001, filePath))
 
-            ' OpenStream is tried first; only a stream it returns sets needDisposeFileStream, so
-            ' the handle is released later.
+            ' OpenStream is tried first; only a stream it returns sets needDisposeFileStream.
             Try
                 fileStream = Me.DecompressFromGZipFile(filePath)
                 fileStream.Position = 0
@@ -133,6 +133,7 @@ Partial Public Class BuiltInFunctions
                 If quiet = False Then
 
                     Me._previousMaximizedDockState = Me._parentFrame.UseWaitCursor
+                    waitCursorSaved = True
                     Me._parentFrame.UseWaitCursor = True
 
                     Belritro.Simplebim.Developer.Core.Application.Progress.Start(String.Concat(FRAME_TEXT_10002, fileInfo.Name), 0)
@@ -282,7 +283,7 @@ Partial Public Class BuiltInFunctions
 
             If quiet = False Then
                 Belritro.Simplebim.Developer.Core.Application.Progress.Done()
-                Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
+                If waitCursorSaved Then Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
             End If
 
             If needCreateModelView Then
@@ -290,16 +291,14 @@ Partial Public Class BuiltInFunctions
                 Me._parentFrame.Refresh()
             End If
 
-            ' Only a stream from OpenStream is closed here, and errors while closing are swallowed
-            ' so they cannot replace the original exception.
+            ' The stream is still set here only when an exception left it open, and errors while
+            ' closing are swallowed so they cannot replace the original exception.
             If fileStream IsNot Nothing Then
-                If needDisposeFileStream Then
-                    Try
-                        fileStream.Close()
-                        fileStream.Dispose()
-                    Catch ex As Exception
-                    End Try
-                End If
+                Try
+                    fileStream.Close()
+                    fileStream.Dispose()
+                Catch ex As Exception
+                End Try
             End If
 
         End Try
@@ -335,6 +334,7 @@ Partial Public Class BuiltInFunctions
         Dim needSave As Boolean = False
         Dim previousFileDir As String = Nothing
         Dim previousCubeName As String = Nothing
+        Dim waitCursorSaved As Boolean = False
 
         Try
 
@@ -380,6 +380,7 @@ Partial Public Class BuiltInFunctions
             End If
 
             Me._previousMaximizedDockState = Me._parentFrame.UseWaitCursor
+            waitCursorSaved = True
             Me._parentFrame.UseWaitCursor = True
 
             Dim fileInfo As New FileInfo(filePath)
@@ -415,10 +416,13 @@ Partial Public Class BuiltInFunctions
                     fileStream = Me._parentFrame.Cube.GetStream(models)
                 End If
 
-                Me.CompressToGZipFile(fileStream, filePath)
-
-                fileStream.Close()
-                fileStream.Dispose()
+                Try
+                    Me.CompressToGZipFile(fileStream, filePath)
+                Finally
+                    fileStream.Close()
+                    fileStream.Dispose()
+                    File.Delete(fileStream.Name)
+                End Try
                 fileStream = Nothing
 
             Else
@@ -453,7 +457,7 @@ Partial Public Class BuiltInFunctions
 
         Finally
             Belritro.Simplebim.Developer.Core.Application.Progress.Done()
-            Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
+            If waitCursorSaved Then Me._parentFrame.UseWaitCursor = Me._previousMaximizedDockState
 
         End Try
 

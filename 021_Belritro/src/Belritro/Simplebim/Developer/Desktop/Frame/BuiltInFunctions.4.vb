@@ -55,6 +55,8 @@ Partial Public Class BuiltInFunctions
 
             Catch ex As Exception
 
+                ReportError(ex.Message)
+
             End Try
 
         End If

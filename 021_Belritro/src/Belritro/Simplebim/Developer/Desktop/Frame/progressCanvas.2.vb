@@ -105,6 +105,7 @@ Public Class progressCanvas
         Me.tlpProgress.Controls.Remove(oModelTree)
         Me.oModelTree.Close()
         Me.oModelTree = Nothing
+        Me.tlpProgress.Dispose()
         Me.Controls.Clear()
         Me.Dispose()
     End Sub

@@ -67,10 +67,12 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
                                     Dim month = ediionDate.MonthComponent
                                     Dim day = ediionDate.DayComponent
                                     ' The date is set only when year, month and day are all
-                                    ' present. An impossible combination such as month 13 makes
-                                    ' the Date constructor throw. ToShortDateString uses the
+                                    ' present and make a real date; an impossible combination such
+                                    ' as month 13 leaves it unset. ToShortDateString uses the
                                     ' current culture, so the stored text depends on the machine.
-                                    If year.HasValue AndAlso month.HasValue AndAlso day.HasValue Then
+                                    If year.HasValue AndAlso month.HasValue AndAlso day.HasValue AndAlso
+                                        year.Value >= 1 AndAlso year.Value <= 9999 AndAlso month.Value >= 1 AndAlso month.Value <= 12 AndAlso
+                                        day.Value >= 1 AndAlso day.Value <= Date.DaysInMonth(year.Value, month.Value) Then
                                         Dim dt = New Date(year.Value, month.Value, day.Value)
                                         Dim d = dt.ToShortDateString
                                         classificationSystem.EditionDate = d

@@ -89,9 +89,8 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
 				useSelection = True
 			End If
 			If x = ScopeEnum.Selected Then
-				' Selected scope requires z to be non-Nothing, because For Each over Nothing
-				' throws a NullReferenceException.
-				For Each r As DataModelView.RowView In z
+				' Selected scope without selected objects adds nothing.
+				For Each r As DataModelView.RowView In If(z, New RowViewCollection())
 					Dim table As DataModelView.TableView = r.Table
 					If useSelection AndAlso Not (selectionList.Contains(table)) Then Continue For
 					If r.HasReferenceGeometry Then
@@ -187,7 +186,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
 					Case ScopeEnum.Selected
 						' Without a table filter, every row in y that has reference geometry is
 						' used.
-						For Each r As DataModelView.RowView In y
+						For Each r As DataModelView.RowView In If(y, New RowViewCollection())
 							Dim table As DataModelView.TableView = r.Table
 							If selectionList.Contains(table) AndAlso r.HasReferenceGeometry Then
 								Dim actList As List(Of Actor3D) = Nothing
@@ -241,7 +240,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers.OctreeSearch
 
 					Case ScopeEnum.Selected
 						'only use the selection
-						For Each r As DataModelView.RowView In y
+						For Each r As DataModelView.RowView In If(y, New RowViewCollection())
 							Dim table As DataModelView.TableView = r.Table
 							If r.HasReferenceGeometry Then
 								Dim actList As List(Of Actor3D) = Nothing

@@ -154,7 +154,7 @@ Partial Public NotInheritable Class Model
             _reference2DID = geometry2DKeyValue
         End If
 
-        If ReferenceGeometry3D IsNot Nothing Then
+        If HasReferenceGeometry3D Then
             ReferenceGeometry3D.AddModel(Me)
         End If
 

@@ -55,17 +55,15 @@ Public Class FrameTests
         Assert.Equal("Wall 2", _frame.Cube.Models.First().Tables("IfcWall").Rows.Last().Cells("Name").Value.ToString())
     End Sub
 
-    ' Opening a cube leaves no handle on its file, so a new cube can be saved over it.
+    ' Opening a cube leaves no handle on its file, and the opened cube saves over it.
     <Fact>
-    Public Sub NewCubeSavesOverTheFileOpenedBefore()
+    Public Sub OpenedCubeSavesOverItsOwnFile()
         Dim file = Path.Combine(_folder, "first.cube")
         Click(RibbonContext.BuiltInTool, "DawnOfTheCube")
         _frame.CubePlayer.NewModel()
         Assert.Equal(OperationResult.OK, _frame.BuiltInFunctions.SaveCubeToFile(file).Result)
         Click(RibbonContext.BuiltInTool, "OpenCube", file)
 
-        Click(RibbonContext.BuiltInTool, "DawnOfTheCube")
-        _frame.CubePlayer.NewModel()
         Assert.Equal(OperationResult.OK, _frame.BuiltInFunctions.SaveCubeToFile(file).Result)
     End Sub
 

@@ -53,18 +53,8 @@ Public Class FrameTests
         Assert.Equal("second", _frame.Cube.Metadata("Test.Marker").Value)
         Assert.Equal(second, _frame.CubeFileName)
         Assert.Equal("Wall 2", _frame.Cube.Models.First().Tables("IfcWall").Rows.Last().Cells("Name").Value.ToString())
-    End Sub
-
-    ' Opening a cube leaves no handle on its file, and the opened cube saves over it.
-    <Fact>
-    Public Sub OpenedCubeSavesOverItsOwnFile()
-        Dim file = Path.Combine(_folder, "first.cube")
-        Click(RibbonContext.BuiltInTool, "DawnOfTheCube")
-        _frame.CubePlayer.NewModel()
-        Assert.Equal(OperationResult.OK, _frame.BuiltInFunctions.SaveCubeToFile(file).Result)
-        Click(RibbonContext.BuiltInTool, "OpenCube", file)
-
-        Assert.Equal(OperationResult.OK, _frame.BuiltInFunctions.SaveCubeToFile(file).Result)
+        ' Opening leaves no handle on the file, and the opened cube saves over it.
+        Assert.Equal(OperationResult.OK, _frame.BuiltInFunctions.SaveCubeToFile(second).Result)
     End Sub
 
     <Fact>

@@ -186,33 +186,18 @@ Public Class PaletteTests
         Dim identities = tableNode.Nodes(0)
         Assert.Equal("Identities", identities.Text)
         Assert.Equal({"Wall (default item identifier)"}, identities.Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().Select(Function(n) n.Text))
-    End Sub
 
-    ' The schema properties palette, unloaded and then given a player again, empties its tree when
-    ' another model view is activated, as a newly loaded one does.
-    <Fact>
-    Public Sub SchemaPropertiesGivenAPlayerAgainClearsOnActivation()
-        Dim cube As New Cube()
-        Dim model As DataModel.Model = cube.Models.Add()
-        model.Tables.Add(cube.Identities.Add("Wall", "Wall"), 4).Rows.Add()
-        Dim view As New PlainView()
-        view.ConnectToModel(model)
-        Dim loader = NewLoader()
-        Dim player As New SingleModelPlayer(New CubePlayer(loader, Nothing), loader, Nothing)
-        player.ActivateModelView(view)
-        Dim palette As IPaletteModule = loader.GetPalette(New Guid("ADF5A486-CAD2-477E-85D3-09312CBE8E77"), player)
-        palette.Load()
+        ' Unloaded and given a player again, it empties its tree when another model view is
+        ' activated, as a newly loaded one does.
         palette.Unload()
         palette.SetPlayer(player)
         palette.Load()
         player.SetTableViewSelection(view.InScopeTables.Cast(Of DataModelView.TableView)().Single())
-        Dim tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).First()
+        tree = FindAll(Of Infragistics.Win.UltraWinTree.UltraTree)(palette.UserControl).First()
         Assert.Equal(1, tree.Nodes.Count)
-
         Dim otherView As New PlainView()
         otherView.ConnectToModel(model)
         player.ActivateModelView(otherView)
-
         Assert.Equal(0, tree.Nodes.Count)
     End Sub
 

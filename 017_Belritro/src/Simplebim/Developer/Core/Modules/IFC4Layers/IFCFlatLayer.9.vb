@@ -10,7 +10,6 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.IFC4
 Imports Belritro.Simplebim.Developer.Core.Progress
 Imports Belritro.Simplebim.Developer.Core.Application
 Imports Belritro.Simplebim.Developer.Core.Extensions
-Imports System.Collections.Generic
 
 Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 

@@ -50,15 +50,6 @@ Public Class CommandEngineTests
         Assert.False(row.Cells("Name").HasValue)
     End Sub
 
-    Private NotInheritable Class PlainView
-        Inherits ModelView
-        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
-            Get
-                Return Nothing
-            End Get
-        End Property
-    End Class
-
     ' Undoing the filtering in of two groups, one of them filtered in already, leaves that one
     ' filtered in.
     <Fact>

@@ -8,15 +8,6 @@ Imports Xunit
 
 Public Class ModelViewTests
 
-    Private NotInheritable Class PlainView
-        Inherits ModelView
-        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
-            Get
-                Return Nothing
-            End Get
-        End Property
-    End Class
-
     ' A wall table with a Name column holding the given values (Nothing leaves the cell out), its
     ' model view and the loaded index of the column view.
     Private Shared Function NameIndex(table As Table, ParamArray names As String()) As ColumnViewStringIndex

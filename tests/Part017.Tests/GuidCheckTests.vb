@@ -7,15 +7,6 @@ Imports Xunit
 
 Public Class GuidCheckTests
 
-    Private NotInheritable Class PlainView
-        Inherits ModelView
-        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
-            Get
-                Return Nothing
-            End Get
-        End Property
-    End Class
-
     ' The template keeps the first row of a repeated IFC GUID, and gives the repeat and an
     ' invalid value new, valid and distinct GUIDs.
     <Fact>

@@ -142,15 +142,6 @@ Public Class LayerJobTests
         Assert.True(addresses.Columns.Contains(Identities.GetFlatAddressIdentity("Name", "Reference", model.Cube).Key))
     End Sub
 
-    Private NotInheritable Class PlainView
-        Inherits DataModelView.ModelView
-        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
-            Get
-                Return Nothing
-            End Get
-        End Property
-    End Class
-
     Private Shared Function NewView(model As Model) As DataModelView.ModelView
         Dim view As New PlainView()
         model.ModelViews.Add(view, Guid.NewGuid())

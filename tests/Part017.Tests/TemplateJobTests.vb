@@ -240,15 +240,6 @@ Public Class TemplateJobTests
         Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("SemanticLayerAssignment", model).Key))
     End Sub
 
-    Private NotInheritable Class PlainView
-        Inherits DataModelView.ModelView
-        Public Overrides ReadOnly Property DefaultDragSolver As Query.DragSolver
-            Get
-                Return Nothing
-            End Get
-        End Property
-    End Class
-
     Private Shared Function NewView(model As Model) As DataModelView.ModelView
         Dim view As New PlainView()
         model.ModelViews.Add(view, Guid.NewGuid())

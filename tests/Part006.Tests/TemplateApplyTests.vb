@@ -149,18 +149,22 @@ Public Class TemplateApplyTests
         End Try
     End Sub
 
-    ' A row of an unknown property type is reported in the event log of the last run.
-    <Fact>
-    Public Sub BadTemplateRowIsReportedInTheEventsOfTheRun()
+    ' The Excel template bad.xlsx, whose one row adds a property of the unknown type Colour.
+    Private Shared Function WriteBadTemplate(folder As String) As String
         Dim wb As New Workbook()
         Dim model As Worksheet = wb.Worksheets.Add("Model")
         SetRow(model, 1, "Add property to object")
         SetRow(model, 2, Nothing, "Object", "Property", "Type")
         SetRow(model, 3, Nothing, "IfcWall", "Name", "Colour")
-        Dim file As String = Path.Combine(NewFolder(), "bad.xlsx")
+        Dim file As String = Path.Combine(folder, "bad.xlsx")
         wb.Save(file)
+        Return file
+    End Function
 
-        TemplateEngine.ApplyTemplateFromFile(NewWallsView(), file)
+    ' A row of an unknown property type is reported in the event log of the last run.
+    <Fact>
+    Public Sub BadTemplateRowIsReportedInTheEventsOfTheRun()
+        TemplateEngine.ApplyTemplateFromFile(NewWallsView(), WriteBadTemplate(NewFolder()))
 
         Assert.Contains(TemplateEventsBroker.CurrentEvents, Function(e) e.Message.Contains("unknown Property Type Colour"))
     End Sub
@@ -169,15 +173,9 @@ Public Class TemplateApplyTests
     ' the run before it are replaced.
     <Fact>
     Public Sub FileOfUnknownTypeEndsItsRun()
-        Dim wb As New Workbook()
-        Dim model As Worksheet = wb.Worksheets.Add("Model")
-        SetRow(model, 1, "Add property to object")
-        SetRow(model, 2, Nothing, "Object", "Property", "Type")
-        SetRow(model, 3, Nothing, "IfcWall", "Name", "Colour")
         Dim folder As String = NewFolder()
-        wb.Save(Path.Combine(folder, "bad.xlsx"))
         File.WriteAllText(Path.Combine(folder, "notes.txt"), "not a template")
-        TemplateEngine.ApplyTemplateFromFile(NewWallsView(), Path.Combine(folder, "bad.xlsx"))
+        TemplateEngine.ApplyTemplateFromFile(NewWallsView(), WriteBadTemplate(folder))
 
         Assert.False(TemplateEngine.ApplyTemplateFromFile(NewWallsView(), Path.Combine(folder, "notes.txt")))
 

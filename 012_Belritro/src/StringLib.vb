@@ -1,4 +1,4 @@
-' Stand-in for the hidden-string helper that Classifications.6.vb calls as StringLib.GetString.
+' Stand-in for the hidden-string helper that InverseAndJump.vb calls as StringLib.GetString.
 ' The hidden texts are not decoded: each number gives a stable stand-in text made from it.
 Friend NotInheritable Class StringLib
 

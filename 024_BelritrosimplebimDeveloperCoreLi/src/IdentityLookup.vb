@@ -1,6 +1,6 @@
 ' Part 024: the lookups part 026 calls (Identities.GetIdentity, Identities.GetMvdIdentity,
 ' Ifc2x3BindingIdentities.GetIdentity) and the key overloads the legacy helpers hand on to
-' (LegacyIdentities.2.vb, Ifc2x3BindingLegacyIdentities.3.vb), missing from the first commit.
+' (LegacyIdentities.CurrentIdentity.vb, Ifc2x3BindingLegacyIdentities.CurrentIdentity.vb), missing from the first commit.
 ' Identities live under the source KEY_SOURCE_MVD, which SourceKeys lists, so the Is*/Get* helpers
 ' recognise them.
 Option Explicit On

@@ -28,7 +28,7 @@ Public Class Ifc4LibraryTests
     '   as "IFC4_REL_VOIDS_ELEMENT", "IFC4_REL_FILLS_ELEMENT" and "IFCSPATIALSTRUCTUREELEMENT", names
     '   no table AddTables makes ("IFC4:Ifc..."), so it tags no column;
     ' - Identities.AddBelritroIdentitiesToIfcTables: the classification tables get theirs, then
-    '   Identities.6.vb:53 model.Tables(Constants.IfcTableIds.IfcRelations) is Nothing;
+    '   Identities.BelritroIdentities.vb:53 model.Tables(Constants.IfcTableIds.IfcRelations) is Nothing;
     ' - Tables.AddInverseAttributesToTables (and so MergeIfc2x3InverseColumns): the first inverse,
     '   IfcObject.IsDefinedBy, points at IfcRelDefines.RelatedObjects; IfcRelDefines has no
     '   inheritance class (hidden ids) and no IFC4 table, so 010 refuses the column (no table identity).

@@ -1,5 +1,5 @@
 ' The texts of part 011 (My/Resources/Resources.resx), missing from the first commit: plain wording made
-' from each name; the source URIs are URNs so that New Uri(...) parses them. Identities.2.vb reads them
+' from each name; the source URIs are URNs so that New Uri(...) parses them. Identities.IdentificationSources.vb reads them
 ' as My.Resources.*, Units.vb as Resources.Strings.*; both names bind inside this namespace.
 Namespace Belritro.Simplebim.Developer.Core.Libraries.DC.My.Resources
 

@@ -1,5 +1,5 @@
 ' Written for part 011, missing from the first commit: the cube overload of GetIdentity that
-' Identities.4.vb hands on to and part 013 calls (Identities.6.vb, 206 calls); the two key templates
+' Identities.ModelIdentity.vb hands on to and part 013 calls (Identities.BelritroIdentities.vb, 206 calls); the two key templates
 ' Constants.vb formats; the group-category column keys Classifications.vb reads. Keys follow the
 ' "DC:TABLE" / "DC:TABLE:COLUMN" form of the constants in Identities.vb.
 Imports Belritro.Simplebim.Developer.Core.DataCube

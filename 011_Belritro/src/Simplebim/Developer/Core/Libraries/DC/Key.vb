@@ -1,4 +1,4 @@
-' Written for part 011: the key names that Identities.Keys (Identities.3.vb) lists, missing from the
+' Written for part 011: the key names that Identities.Keys (Identities.Keys.vb) lists, missing from the
 ' first commit. Each constant holds its own name as text; a trailing "_" (kept in the name where the
 ' word is a Visual Basic keyword) is not part of the text.
 Namespace Belritro.Simplebim.Developer.Core.Libraries.DC

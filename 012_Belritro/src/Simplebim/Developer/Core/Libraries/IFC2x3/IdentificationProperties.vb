@@ -34,7 +34,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC2x3
     End Class
 
     ''' <summary>
-    ''' Metadata key that Classifications.5.2.vb sets on type hierarchy classifications: the
+    ''' Metadata key that Classifications.TypeHierarchyItems.vb sets on type hierarchy classifications: the
     ''' META_KEY_TYPEOBJECT constant of Identities.
     ''' </summary>
     Friend NotInheritable Class TypeHierarchyMetadata

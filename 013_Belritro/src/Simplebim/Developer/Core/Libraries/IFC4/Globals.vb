@@ -1,7 +1,7 @@
 Namespace Simplebim.Developer.Core.Libraries.IFC4
 
     ''' <summary>
-    ''' The classification key Tables.AddInverseColumn (Tables.3.vb) tags inverse columns with, as
+    ''' The classification key Tables.AddInverseColumn (Tables.InverseColumns.vb) tags inverse columns with, as
     ''' "the IFC class" beside the express-inverse classification: the IFC4 schema classification of
     ''' the DC library.
     ''' </summary>

@@ -2,9 +2,9 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Identities
 
     ' The source-key prefixes, delimiters and metadata item names TryGetIFC2x3FlatIdentity
-    ' (Identities.2.vb) reads, written from that reader: each prefix is the fixed part of one of the
+    ' (Identities.Ifc2x3FlatIdentity.vb) reads, written from that reader: each prefix is the fixed part of one of the
     ' IFC_FLAT_* key formats above, and each metadata name is the item the matching flat-identity
-    ' builder (Identities.3.vb, Identities.4.vb) writes, in the order the IFC2x3 builder takes them.
+    ' builder (Identities.FlatIdentities.vb, Identities.IdentityQueries.vb) writes, in the order the IFC2x3 builder takes them.
     Private Const ms_namespace As String = "IFC:F:"
     Private Const ms_namespace_delimeter As String = ":"
     Private Const ms_value_delimeter As String = ":"

@@ -6,7 +6,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Identities
 
     ' The interface, unit-reference and trigger helpers that AddBelritroIdentitiesToIfcTables
-    ' (Identities.6.vb) calls, written from its calls and comments. An interface is a Belritro
+    ' (Identities.BelritroIdentities.vb) calls, written from its calls and comments. An interface is a Belritro
     ' identity the table carries beside its own; the shared identities handed in (global id,
     ' revision, modification, ...) join the table's identities with it. A unit reference and a
     ' trigger are Belritro identities on the table, named after the attribute, property, unit

@@ -1,8 +1,8 @@
 Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Identities
 
-    ' The metadata item names and display formats that the flat-identity builders (Identities.3.vb,
-    ' Identities.4.vb) write and TryGetFlatIfcIdentityKey reads back, written from those callers.
+    ' The metadata item names and display formats that the flat-identity builders (Identities.FlatIdentities.vb,
+    ' Identities.IdentityQueries.vb) write and TryGetFlatIfcIdentityKey reads back, written from those callers.
     ' Item names are upper case because the reader compares elementName.ToUpper(); where the IFC2x3
     ' library keeps the same item, its name is used.
     Private Const Constants_MetaElementName As String = IFC2x3.Identities.META_KEY_SOURCE

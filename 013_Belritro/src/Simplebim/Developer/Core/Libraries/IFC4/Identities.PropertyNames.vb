@@ -1,7 +1,7 @@
 Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Identities
 
-    ' Names Identities.7.vb reads, written from its calls: the namespace of the set-value column
+    ' Names Identities.FlatProperties.vb reads, written from its calls: the namespace of the set-value column
     ' of the flat property helpers (beside the Ifc and Simplebim namespaces the other columns get),
     ' and the table and column names GetListOfListColumns and AddClassifyEntityAndListOfListFields
     ' look up by name, each holding its own name.

@@ -1,7 +1,7 @@
 Namespace Simplebim.Developer.Constants
 
     ''' <summary>
-    ''' The names Tables.GetRelAttributeDictionary (Tables.5.vb) reads through its Imports of this
+    ''' The names Tables.GetRelAttributeDictionary (Tables.RelAttributeDictionary.vb) reads through its Imports of this
     ''' namespace, written from that caller: r_ is a relationship attribute key, l_ the name of the
     ''' type it leads to. Each holds its own name without the prefix.
     ''' </summary>

@@ -1,6 +1,6 @@
 ' Stand-ins for the hidden-string helpers that part 013 calls: StringTable.GetString
-' (CubeLayerUpgradeIfc2x3ModelToIfc4.2.vb), ProtectedStrings.Get (IFC2x3 wrappers), section4Dict
-' (hI1.vb) and gUJoW6Dmk4 (IFC4 wrappers that import KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn).
+' (CubeLayerUpgradeIfc2x3ModelToIfc4.TableTypeMap.vb), ProtectedStrings.Get (IFC2x3 wrappers), section4Dict
+' (Ifc4.ResourceToRightCircularCylinder.vb) and gUJoW6Dmk4 (IFC4 wrappers that import KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn).
 ' The hidden texts are not decoded: each number gives a stable stand-in text made from it.
 Namespace Simplebim.Developer.Core.Libraries.IFC4
 

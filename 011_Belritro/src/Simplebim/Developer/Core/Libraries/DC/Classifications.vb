@@ -554,42 +554,29 @@ Partial Public Class Classifications
 
         Select Case key
             Case KEY_3DVIEWPORTS_ROOT
-                Dim v = cube.Classifications.Add(key, "3D Viewports", "Classification root for 3D viewports.", GetBelritroIdenitificationSource(cube), True)
-
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewports", "Classification root for 3D viewports.", GetBelritroIdenitificationSource(cube), True)
             Case KEY_3DVIEWPORTS_SET1
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1", "Classification set for 1st 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_ROOT, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1", "Classification set for 1st 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_ROOT, cube))
             Case KEY_3DVIEWPORTS_SET1_1
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:1", "1st 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:1", "1st 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_2
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:2", "2nd 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:2", "2nd 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_3
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:3", "3rd 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:3", "3rd 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_4
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:4", "4th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:4", "4th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_5
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:5", "5th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:5", "5th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_6
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:6", "6th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:6", "6th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_7
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:7", "7th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:7", "7th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_8
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:8", "8th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:8", "8th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_9
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:9", "9th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:9", "9th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
             Case KEY_3DVIEWPORTS_SET1_10
-                Dim v = cube.Classifications.Add(key, "3D Viewport Set 1:10", "10th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
-                Return v
+                Return cube.Classifications.Add(key, "3D Viewport Set 1:10", "10th 3D viewports.", GetBelritroIdenitificationSource(cube), GetOrAdd3DViewportClassification(KEY_3DVIEWPORTS_SET1, cube))
 
             Case Else
                 ' An unknown key is not added, so Nothing is returned.

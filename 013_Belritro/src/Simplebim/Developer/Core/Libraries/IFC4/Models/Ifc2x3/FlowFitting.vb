@@ -290,8 +290,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 ' TryCast returns Nothing when the referenced row's wrapper is not an
                 ' IfcTimeSeries, so callers get Nothing here rather than a cast exception. The
                 ' other reference getters in this class behave the same way.
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("FlowConditionTimeSeries")), IfcTimeSeries)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("FlowConditionTimeSeries")), IfcTimeSeries)
             End Get
             Set(value As IfcTimeSeries)
                 ' value.Row is read without a check, so assigning Nothing throws a
@@ -303,8 +302,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
         Public Property VelocityTimeSeries As IfcTimeSeries
             Get
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("VelocityTimeSeries")), IfcTimeSeries)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("VelocityTimeSeries")), IfcTimeSeries)
             End Get
             Set(value As IfcTimeSeries)
                 SetReferencedRow("VelocityTimeSeries", value.Row)
@@ -313,8 +311,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
         Public Property FlowrateTimeSeries As IfcTimeSeries
             Get
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("FlowrateTimeSeries")), IfcTimeSeries)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("FlowrateTimeSeries")), IfcTimeSeries)
             End Get
             Set(value As IfcTimeSeries)
                 SetReferencedRow("FlowrateTimeSeries", value.Row)
@@ -325,8 +322,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
             Get
                 ' Fluid is cast to IfcMaterial rather than IfcTimeSeries, so a referenced row of
                 ' any other type reads back as Nothing.
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("Fluid")), IfcMaterial)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("Fluid")), IfcMaterial)
             End Get
             Set(value As IfcMaterial)
                 SetReferencedRow("Fluid", value.Row)
@@ -335,8 +331,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
         Public Property PressureTimeSeries As IfcTimeSeries
             Get
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("PressureTimeSeries")), IfcTimeSeries)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("PressureTimeSeries")), IfcTimeSeries)
             End Get
             Set(value As IfcTimeSeries)
                 SetReferencedRow("PressureTimeSeries", value.Row)
@@ -357,8 +352,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
         Public Property WetBulbTemperatureTimeSeries As IfcTimeSeries
             Get
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("WetBulbTemperatureTimeSeries")), IfcTimeSeries)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("WetBulbTemperatureTimeSeries")), IfcTimeSeries)
             End Get
             Set(value As IfcTimeSeries)
                 SetReferencedRow("WetBulbTemperatureTimeSeries", value.Row)
@@ -367,8 +361,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
 
         Public Property TemperatureTimeSeries As IfcTimeSeries
             Get
-                Dim wrapper = TryCast(Factory.GetWrapper(GetReferencedRow("TemperatureTimeSeries")), IfcTimeSeries)
-                Return wrapper
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("TemperatureTimeSeries")), IfcTimeSeries)
             End Get
             Set(value As IfcTimeSeries)
                 SetReferencedRow("TemperatureTimeSeries", value.Row)

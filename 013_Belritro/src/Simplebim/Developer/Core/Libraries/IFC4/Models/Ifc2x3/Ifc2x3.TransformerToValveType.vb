@@ -143,8 +143,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
             Get
                 ' TryCast yields Nothing when the referenced row has no wrapper or its wrapper is
                 ' not an IfcCurve, so callers must check the result.
-                Dim o = TryCast(Factory.GetWrapper(GetReferencedRow("BasisCurve")), IfcCurve)
-                Return o
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("BasisCurve")), IfcCurve)
             End Get
             Set(value As IfcCurve)
                 ' value must not be Nothing, since its Row is read directly.
@@ -248,8 +247,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
             Get
                 ' Yields Nothing when the referenced row has no wrapper or its wrapper is not an
                 ' IfcVector.
-                Dim o = TryCast(Factory.GetWrapper(GetReferencedRow("SecondRepeatFactor")), IfcVector)
-                Return o
+                Return TryCast(Factory.GetWrapper(GetReferencedRow("SecondRepeatFactor")), IfcVector)
             End Get
             Set(value As IfcVector)
                 ' value must not be Nothing, since its Row is read directly.

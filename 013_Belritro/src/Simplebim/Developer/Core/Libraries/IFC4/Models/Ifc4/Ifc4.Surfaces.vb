@@ -29,7 +29,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             MyBase.New(True)
             ' The table key is a plain string that must match the IFC entity name exactly.
             ' Renaming the class does not update it.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceOfLinearExtrusion"))
+            Dim table As Table = model.Tables("IfcSurfaceOfLinearExtrusion")
             SetTable(table, False)
         End Sub
 
@@ -44,11 +44,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             Get
                 ' TryCast yields Nothing when the referenced row wraps some type other than
                 ' IfcDirection. Callers must check for Nothing instead of expecting a cast error.
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("ExtrudedDirection"))), IfcDirection)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("ExtrudedDirection")), IfcDirection)
             End Get
             Set
                 ' value must not be Nothing, because value.Row is read before anything is stored.
-                SetReferencedRow(CStr("ExtrudedDirection"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("ExtrudedDirection", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -59,10 +59,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             Get
                 ' Depth is read as a measure value, not through GetDoubleValue as
                 ' ShearReinforcement is.
-                Return MyBase.GetMeasureValue(CStr("Depth"))
+                Return MyBase.GetMeasureValue("Depth")
             End Get
             Set
-                MyBase.SetMeasureValueIfChanged(CStr("Depth"), value)
+                MyBase.SetMeasureValueIfChanged("Depth", value)
             End Set
         End Property
 
@@ -91,7 +91,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Sub New(model As Model)
             MyBase.New(True)
             ' Key must match the entity name, as in the other model constructors.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceOfRevolution"))
+            Dim table As Table = model.Tables("IfcSurfaceOfRevolution")
             SetTable(table, False)
         End Sub
 
@@ -105,11 +105,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Property AxisPosition As IfcAxis1Placement
             Get
                 ' Nothing when the reference wraps something other than IfcAxis1Placement.
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("AxisPosition"))), IfcAxis1Placement)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("AxisPosition")), IfcAxis1Placement)
             End Get
             Set
                 ' value must not be Nothing, because value.Row is read directly.
-                SetReferencedRow(CStr("AxisPosition"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("AxisPosition", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -138,7 +138,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Sub New(model As Model)
             MyBase.New(True)
             ' Key must match the entity name, as in the other model constructors.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceReinforcementArea"))
+            Dim table As Table = model.Tables("IfcSurfaceReinforcementArea")
             SetTable(table, False)
         End Sub
 
@@ -153,11 +153,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             Get
                 ' Two reinforcement lists are held separately, one under SurfaceReinforcement1 and
                 ' one under SurfaceReinforcement2.
-                Return MyBase.GetMeasureValueList(CStr("SurfaceReinforcement1"))
+                Return MyBase.GetMeasureValueList("SurfaceReinforcement1")
             End Get
             Set
                 ' Stores the given list as a whole under SurfaceReinforcement1.
-                MyBase.SetMeasureValueList(CStr("SurfaceReinforcement1"), value)
+                MyBase.SetMeasureValueList("SurfaceReinforcement1", value)
             End Set
         End Property
 
@@ -166,10 +166,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property SurfaceReinforcement2 As List(Of Double)
             Get
-                Return MyBase.GetMeasureValueList(CStr("SurfaceReinforcement2"))
+                Return MyBase.GetMeasureValueList("SurfaceReinforcement2")
             End Get
             Set
-                MyBase.SetMeasureValueList(CStr("SurfaceReinforcement2"), value)
+                MyBase.SetMeasureValueList("SurfaceReinforcement2", value)
             End Set
         End Property
 
@@ -178,10 +178,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property ShearReinforcement As Double?
             Get
-                Return MyBase.GetDoubleValue(CStr("ShearReinforcement"))
+                Return MyBase.GetDoubleValue("ShearReinforcement")
             End Get
             Set
-                MyBase.SetDoubleValueIfChanged(CStr("ShearReinforcement"), value)
+                MyBase.SetDoubleValueIfChanged("ShearReinforcement", value)
             End Set
         End Property
 
@@ -210,7 +210,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Sub New(model As Model)
             MyBase.New(True)
             ' Key must match the entity name, as in the other model constructors.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceStyle"))
+            Dim table As Table = model.Tables("IfcSurfaceStyle")
             SetTable(table, False)
         End Sub
 
@@ -223,10 +223,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property Side As String
             Get
-                Return MyBase.GetStringValue(CStr("Side"))
+                Return MyBase.GetStringValue("Side")
             End Get
             Set
-                MyBase.SetStringValueIfChanged(CStr("Side"), value)
+                MyBase.SetStringValueIfChanged("Side", value)
             End Set
         End Property
 
@@ -236,7 +236,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Property Styles As List(Of Ifc4Base)
             Get
                 Dim result As New List(Of Ifc4Base)
-                Dim relatedRows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = Me.GetReferencedRowList(CStr("Styles"))
+                Dim relatedRows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = Me.GetReferencedRowList("Styles")
                 If (relatedRows IsNot Nothing) Then
                     If (relatedRows.Count > 0) Then
 
@@ -262,7 +262,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                 For Each entity As Ifc4Base In value
                     rowList.Add(entity.Row)
                 Next
-                SetReferencedRowList(CStr("Styles"), rowList)  'Set row reference of value to attribute.
+                SetReferencedRowList("Styles", rowList)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -291,7 +291,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Sub New(model As Model)
             MyBase.New(True)
             ' Key must match the entity name, as in the other model constructors.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceStyleLighting"))
+            Dim table As Table = model.Tables("IfcSurfaceStyleLighting")
             SetTable(table, False)
         End Sub
 
@@ -306,11 +306,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             Get
                 ' Nothing when the reference wraps something other than IfcColourRgb. The same
                 ' applies to the other colour getters of this class.
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("DiffuseTransmissionColour"))), IfcColourRgb)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("DiffuseTransmissionColour")), IfcColourRgb)
             End Get
             Set
                 ' value must not be Nothing. This holds for all four colour setters of this class.
-                SetReferencedRow(CStr("DiffuseTransmissionColour"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("DiffuseTransmissionColour", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -319,10 +319,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property DiffuseReflectionColour As IfcColourRgb
             Get
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("DiffuseReflectionColour"))), IfcColourRgb)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("DiffuseReflectionColour")), IfcColourRgb)
             End Get
             Set
-                SetReferencedRow(CStr("DiffuseReflectionColour"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("DiffuseReflectionColour", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -331,10 +331,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property TransmissionColour As IfcColourRgb
             Get
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("TransmissionColour"))), IfcColourRgb)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("TransmissionColour")), IfcColourRgb)
             End Get
             Set
-                SetReferencedRow(CStr("TransmissionColour"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("TransmissionColour", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -343,10 +343,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property ReflectanceColour As IfcColourRgb
             Get
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("ReflectanceColour"))), IfcColourRgb)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("ReflectanceColour")), IfcColourRgb)
             End Get
             Set
-                SetReferencedRow(CStr("ReflectanceColour"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("ReflectanceColour", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -375,7 +375,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Sub New(model As Model)
             MyBase.New(True)
             ' Key must match the entity name, as in the other model constructors.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceStyleRefraction"))
+            Dim table As Table = model.Tables("IfcSurfaceStyleRefraction")
             SetTable(table, False)
         End Sub
 
@@ -388,10 +388,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property RefractionIndex As Double?
             Get
-                Return MyBase.GetDoubleValue(CStr("RefractionIndex"))
+                Return MyBase.GetDoubleValue("RefractionIndex")
             End Get
             Set
-                MyBase.SetDoubleValueIfChanged(CStr("RefractionIndex"), value)
+                MyBase.SetDoubleValueIfChanged("RefractionIndex", value)
             End Set
         End Property
 
@@ -400,10 +400,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property DispersionFactor As Double?
             Get
-                Return MyBase.GetDoubleValue(CStr("DispersionFactor"))
+                Return MyBase.GetDoubleValue("DispersionFactor")
             End Get
             Set
-                MyBase.SetDoubleValueIfChanged(CStr("DispersionFactor"), value)
+                MyBase.SetDoubleValueIfChanged("DispersionFactor", value)
             End Set
         End Property
 
@@ -435,7 +435,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             ' table is set below. Chaining to the model constructor instead would bind the Shading
             ' table first.
             MyBase.New(True)
-            Dim table As Table = model.Tables(CStr("IfcSurfaceStyleRendering"))
+            Dim table As Table = model.Tables("IfcSurfaceStyleRendering")
             SetTable(table, False)
         End Sub
 
@@ -448,10 +448,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property ReflectanceMethod As String
             Get
-                Return MyBase.GetStringValue(CStr("ReflectanceMethod"))
+                Return MyBase.GetStringValue("ReflectanceMethod")
             End Get
             Set
-                MyBase.SetStringValueIfChanged(CStr("ReflectanceMethod"), value)
+                MyBase.SetStringValueIfChanged("ReflectanceMethod", value)
             End Set
         End Property
 
@@ -490,7 +490,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             MyBase.New(True)
             ' Reached only by direct creation of an IfcSurfaceStyleShading. Subclasses use the
             ' dummy constructor.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceStyleShading"))
+            Dim table As Table = model.Tables("IfcSurfaceStyleShading")
             SetTable(table, False)
         End Sub
 
@@ -504,11 +504,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Property SurfaceColour As IfcColourRgb
             Get
                 ' Nothing when the reference wraps something other than IfcColourRgb.
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("SurfaceColour"))), IfcColourRgb)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("SurfaceColour")), IfcColourRgb)
             End Get
             Set
                 ' value must not be Nothing, because value.Row is read directly.
-                SetReferencedRow(CStr("SurfaceColour"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("SurfaceColour", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -517,10 +517,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property Transparency As Double?
             Get
-                Return MyBase.GetDoubleValue(CStr("Transparency"))
+                Return MyBase.GetDoubleValue("Transparency")
             End Get
             Set
-                MyBase.SetDoubleValueIfChanged(CStr("Transparency"), value)
+                MyBase.SetDoubleValueIfChanged("Transparency", value)
             End Set
         End Property
 
@@ -549,7 +549,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Sub New(model As Model)
             MyBase.New(True)
             ' Key must match the entity name, as in the other model constructors.
-            Dim table As Table = model.Tables(CStr("IfcSurfaceStyleWithTextures"))
+            Dim table As Table = model.Tables("IfcSurfaceStyleWithTextures")
             SetTable(table, False)
         End Sub
 
@@ -563,7 +563,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         Public Property Textures As List(Of IfcSurfaceTexture)
             Get
                 Dim result As New List(Of IfcSurfaceTexture)
-                Dim relatedRows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = Me.GetReferencedRowList(CStr("Textures"))
+                Dim relatedRows As List(Of Belritro.Simplebim.Developer.Core.DataCube.DataModel.Row) = Me.GetReferencedRowList("Textures")
                 If (relatedRows IsNot Nothing) Then
                     If (relatedRows.Count > 0) Then
 
@@ -590,7 +590,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                 For Each entity As IfcSurfaceTexture In value
                     rowList.Add(entity.Row)
                 Next
-                SetReferencedRowList(CStr("Textures"), rowList)  'Set row reference of value to attribute.
+                SetReferencedRowList("Textures", rowList)  'Set row reference of value to attribute.
             End Set
         End Property
 
@@ -632,10 +632,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property RepeatS As Boolean?
             Get
-                Return MyBase.GetBooleanValue(CStr("RepeatS"))
+                Return MyBase.GetBooleanValue("RepeatS")
             End Get
             Set
-                MyBase.SetBooleanValueIfChanged(CStr("RepeatS"), value)
+                MyBase.SetBooleanValueIfChanged("RepeatS", value)
             End Set
         End Property
 
@@ -644,10 +644,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property RepeatT As Boolean?
             Get
-                Return MyBase.GetBooleanValue(CStr("RepeatT"))
+                Return MyBase.GetBooleanValue("RepeatT")
             End Get
             Set
-                MyBase.SetBooleanValueIfChanged(CStr("RepeatT"), value)
+                MyBase.SetBooleanValueIfChanged("RepeatT", value)
             End Set
         End Property
 
@@ -656,10 +656,10 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         '''</summary>
         Public Property Mode As String
             Get
-                Return MyBase.GetStringValue(CStr("Mode"))
+                Return MyBase.GetStringValue("Mode")
             End Get
             Set
-                MyBase.SetStringValueIfChanged(CStr("Mode"), value)
+                MyBase.SetStringValueIfChanged("Mode", value)
             End Set
         End Property
 
@@ -670,11 +670,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
             Get
                 ' Nothing when the reference wraps something other than
                 ' IfcCartesianTransformationOperator2D.
-                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow(CStr("TextureTransform"))), IfcCartesianTransformationOperator2D)
+                Return TryCast(Factory.GetWrapper(Me.GetReferencedRow("TextureTransform")), IfcCartesianTransformationOperator2D)
             End Get
             Set
                 ' value must not be Nothing, because value.Row is read directly.
-                SetReferencedRow(CStr("TextureTransform"), value.Row)  'Set row reference of value to attribute.
+                SetReferencedRow("TextureTransform", value.Row)  'Set row reference of value to attribute.
             End Set
         End Property
 

@@ -38,7 +38,7 @@ Public Class IfcAlarm
         MyBase.New(True)
 
         ' The key must match the name under which the model keeps this entity's table.
-        Dim table As DataCube.DataModel.Table = model.Tables(CType("Ifc4IfcAlarm", String))
+        Dim table As DataCube.DataModel.Table = model.Tables("Ifc4IfcAlarm")
         SetTable(table, False)
     End Sub
 

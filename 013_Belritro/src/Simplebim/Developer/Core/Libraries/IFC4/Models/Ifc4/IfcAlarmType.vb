@@ -38,7 +38,7 @@ Public Class IfcAlarmType
         MyBase.New(True)
 
         ' The key must match the name under which the model keeps this entity's table.
-        Dim table As DataCube.DataModel.Table = model.Tables(CType("Ifc4IfcAlarmType", String))
+        Dim table As DataCube.DataModel.Table = model.Tables("Ifc4IfcAlarmType")
         SetTable(table, False)
     End Sub
 

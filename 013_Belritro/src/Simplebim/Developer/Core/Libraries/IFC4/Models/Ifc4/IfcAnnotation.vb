@@ -39,7 +39,7 @@ Public Class IfcAnnotation
 
         ' The key must match the name under which the model keeps this entity's table. This class
         ' adds no attributes of its own.
-        Dim table As DataCube.DataModel.Table = model.Tables(CType("Ifc4IfcAnnotation", String))
+        Dim table As DataCube.DataModel.Table = model.Tables("Ifc4IfcAnnotation")
         SetTable(table, False)
     End Sub
 

@@ -35,7 +35,7 @@ Public Class IfcAnnotationFillArea
     Public Sub New(model As DataCube.DataModel.Model)
         MyBase.New(True)
 
-        Dim table As DataCube.DataModel.Table = model.Tables(CType("Ifc4IfcAnnotationFillArea", String))
+        Dim table As DataCube.DataModel.Table = model.Tables("Ifc4IfcAnnotationFillArea")
         SetTable(table, False)
     End Sub
 

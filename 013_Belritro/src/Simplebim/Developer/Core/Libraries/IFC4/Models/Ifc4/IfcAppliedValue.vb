@@ -46,7 +46,7 @@ Public Class IfcAppliedValue
     Public Sub New(model As DataCube.DataModel.Model)
         ' No base overload is named, so the parameterless base constructor runs before the table
         ' is bound.
-        Dim table As DataCube.DataModel.Table = model.Tables(CType("Ifc4IfcAppliedValue", String))
+        Dim table As DataCube.DataModel.Table = model.Tables("Ifc4IfcAppliedValue")
         SetTable(table, False)
     End Sub
 

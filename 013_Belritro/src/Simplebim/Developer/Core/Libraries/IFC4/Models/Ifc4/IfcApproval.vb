@@ -35,7 +35,7 @@ Public Class IfcApproval
     Public Sub New(model As DataCube.DataModel.Model)
         ' No base overload is named, so the parameterless base constructor runs before the table
         ' is bound.
-        Dim table As DataCube.DataModel.Table = model.Tables(CType("Ifc4IfcApproval", String))
+        Dim table As DataCube.DataModel.Table = model.Tables("Ifc4IfcApproval")
         SetTable(table, False)
     End Sub
 

@@ -14,9 +14,8 @@ Partial Public Class Ifc2x3BindingLegacyIdentities
     Public Shared Function GetCurrentIdentity(ByVal identity As SemanticIdentity, ByVal model As Model) As SemanticIdentity
 
         ' Only the source key is used for the lookup. A null identity throws
-        ' NullReferenceException, and one not derived from IdentityBase throws
-        ' InvalidCastException.
-        Return GetCurrentIdentity(DirectCast(identity, IdentityBase).SourceKey, model)
+        ' NullReferenceException.
+        Return GetCurrentIdentity(identity.SourceKey, model)
 
     End Function
 

@@ -8,9 +8,9 @@ Partial Public Class Ifc2x3BindingLegacyIdentities
 
     <MethodImpl(MethodImplOptions.NoInlining)>
     Public Shared Function IsMvdIfc2x3BindingLegacyIdentity(item As SemanticIdentity) As Boolean
-        ' Both keys must match: the key of the identity's source and the identity's own key,
-        ' which is read through IdentityBase. A Nothing item throws.
-        Return Identities.SourceKeys.Contains(item.Source.SourceKey) AndAlso Identities.Keys.Contains(DirectCast(item, IdentityBase).SourceKey)
+        ' Both keys must match: the key of the identity's source and the identity's own key.
+        ' A Nothing item throws.
+        Return Identities.SourceKeys.Contains(item.Source.SourceKey) AndAlso Identities.Keys.Contains(item.SourceKey)
     End Function
 
     <MethodImpl(MethodImplOptions.NoInlining)>

@@ -26,8 +26,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 
             ' The key is upper-cased, but the third argument keeps the name's case, and the URI
             ' lower-cases both parts.
-            Dim cls As ClassificationBase = cube.Classifications.Add(GetInheritanceHierarchyKey(entityName), entityName, $"IFC#class.{entityName}", DC.Identities.GetBsiIdentificationSource(cube), $"https://identifier.buildingsmart.org/uri/buildingsmart/ifc/4.3/class/{schemaPart.ToLower()}/{entityName.ToLower()}", parent)
-            Return (cls)
+            Return cube.Classifications.Add(GetInheritanceHierarchyKey(entityName), entityName, $"IFC#class.{entityName}", DC.Identities.GetBsiIdentificationSource(cube), $"https://identifier.buildingsmart.org/uri/buildingsmart/ifc/4.3/class/{schemaPart.ToLower()}/{entityName.ToLower()}", parent)
 
         End Function
 

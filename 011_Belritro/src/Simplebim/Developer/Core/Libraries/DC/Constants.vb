@@ -297,8 +297,8 @@ Partial Public Class Metadata
         Dim currentTSKey As String = String.Empty
         Dim currentTOKey As String = String.Empty
 
-        Dim instanceIC2X3Key As String = String.Empty
-        Dim instanceIC2X3TypeKey As String = String.Empty
+        Dim instanceIfc2x3Key As String = String.Empty
+        Dim instanceIfc2x3TypeKey As String = String.Empty
         Dim currentIfc2x3TypeKey As String = String.Empty
 
         ' The instance's INSTANCEOBJECTKEY value is compared with each candidate's TYPEOBJECTKEY
@@ -330,11 +330,11 @@ Partial Public Class Metadata
                 End If
             Next
 
-        ElseIf instanceIdentity.Metadata.TryGetValue(KEY_IFC2X3_GROUP, instanceIC2X3Key) AndAlso instanceIdentity.Metadata.TryGetValue(KEY_IFC2X3_TYPE, instanceIC2X3TypeKey) Then
+        ElseIf instanceIdentity.Metadata.TryGetValue(KEY_IFC2X3_GROUP, instanceIfc2x3Key) AndAlso instanceIdentity.Metadata.TryGetValue(KEY_IFC2X3_TYPE, instanceIfc2x3TypeKey) Then
 
             For Each iID As DataCube.Identification.IdentityBase In DirectCast(column.Identities, DataCube.Identification.ItemIdentityCollection)
                 If iID.Metadata.TryGetValue(KEY_IFC2X3_GROUP, currentTypeObjectKey) AndAlso iID.Metadata.TryGetValue(KEY_IFC2X3_TYPE, currentIfc2x3TypeKey) Then
-                    If instanceIC2X3Key = currentTypeObjectKey AndAlso instanceIC2X3TypeKey = currentIfc2x3TypeKey Then
+                    If instanceIfc2x3Key = currentTypeObjectKey AndAlso instanceIfc2x3TypeKey = currentIfc2x3TypeKey Then
                         typeIdentity = iID
                         Return True
                     End If

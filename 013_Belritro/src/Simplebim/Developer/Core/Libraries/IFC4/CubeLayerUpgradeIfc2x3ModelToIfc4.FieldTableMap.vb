@@ -12,7 +12,7 @@ Partial Public Class CubeLayerUpgradeIfc2x3ModelToIfc4
     ''' a key here matches it. A null dictionary fails on the first assignment with a
     ''' NullReferenceException, before any entry is written.
     ''' </summary>
-    Private Sub AddMappingTable_1(ByVal dictionary As Dictionary(Of String, DataModel.TableType))
+    Private Sub AddFieldTableMappings(ByVal dictionary As Dictionary(Of String, DataModel.TableType))
         ' Assigning through the indexer overwrites an existing key instead of throwing, so a
         ' repeated name, or a later writer using the same key, silently replaces the value, and
         ' the last write wins. The order of these lines matters only in that sense. Since every

@@ -39,7 +39,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
         Public Const WARPINGCONSTANT As String = "IFC2X3:IfcStructuralProfileProperties.WarpingConstant"
     End Class
 
-    Partial Public Class Dic
+    Partial Public Class RelationshipKeys
         Public Const IfcRelAssignsTasks As String = "IFC2X3:IfcRelAssignsTasks"
         Public Const IfcRelAssignsToActor As String = "IFC2X3:IfcRelAssignsToActor"
         Public Const IfcRelAssignsToControl As String = "IFC2X3:IfcRelAssignsToControl"

@@ -34,7 +34,7 @@ Public Class IfcRelAssociates
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssociates)
+		table = model.Tables(RelationshipKeys.IfcRelAssociates)
         SetTable(table)
     End Sub
 
@@ -50,7 +50,7 @@ Public Class IfcRelAssociates
             ' rows the result is an empty list, never Nothing.
             Dim list_ As New List(Of IfcRoot)
             Dim rows As List(Of DataModel.Row)
-            rows = GetReferencedRowList(Dic._IfcRelAssociates.RelatedObjects)
+            rows = GetReferencedRowList(RelationshipKeys._IfcRelAssociates.RelatedObjects)
             If Not rows Is Nothing AndAlso rows.Count > 0 Then
                 For Each row As Row In rows
                     ' Rows for which the factory yields no wrapper, or a wrapper that is not an
@@ -74,7 +74,7 @@ Public Class IfcRelAssociates
             For Each element As IfcRoot In list_
                 rows.Add(element.Row)
             Next
-            SetReferencedRowList(Dic._IfcRelAssociates.RelatedObjects, rows)
+            SetReferencedRowList(RelationshipKeys._IfcRelAssociates.RelatedObjects, rows)
         End Set
     End Property
 
@@ -98,7 +98,7 @@ Public Class IfcRelAssociatesAppliedValue
         ' SetTable below binds a table.
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssociatesAppliedValue)
+		table = model.Tables(RelationshipKeys.IfcRelAssociatesAppliedValue)
         SetTable(table)
     End Sub
 
@@ -111,12 +111,12 @@ Public Class IfcRelAssociatesAppliedValue
         Get
             ' TryCast gives Nothing rather than an exception when the referenced row wraps an
             ' entity of another type.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssociatesAppliedValue.RelatingAppliedValue)), IfcAppliedValue)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssociatesAppliedValue.RelatingAppliedValue)), IfcAppliedValue)
         End Get
         Set(ByVal Wrapper_ As IfcAppliedValue)
             ' Wrapper_.Row is read without a check, so Nothing cannot be passed to clear the
             ' reference; it throws before the store is written.
-            SetReferencedRow(Dic._IfcRelAssociatesAppliedValue.RelatingAppliedValue, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssociatesAppliedValue.RelatingAppliedValue, Wrapper_.Row)
         End Set
     End Property
 
@@ -138,7 +138,7 @@ Public Class IfcRelAssociatesApproval
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssociatesApproval)
+		table = model.Tables(RelationshipKeys.IfcRelAssociatesApproval)
         SetTable(table)
     End Sub
 
@@ -149,10 +149,10 @@ Public Class IfcRelAssociatesApproval
 	'
     Public Property RelatingApproval As IfcApproval
         Get
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssociatesApproval.RelatingApproval)), IfcApproval)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssociatesApproval.RelatingApproval)), IfcApproval)
         End Get
         Set(ByVal Wrapper_ As IfcApproval)
-            SetReferencedRow(Dic._IfcRelAssociatesApproval.RelatingApproval, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssociatesApproval.RelatingApproval, Wrapper_.Row)
         End Set
     End Property
 
@@ -174,7 +174,7 @@ Public Class IfcRelAssociatesClassification
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssociatesClassification)
+		table = model.Tables(RelationshipKeys.IfcRelAssociatesClassification)
         SetTable(table)
     End Sub
 
@@ -186,10 +186,10 @@ Public Class IfcRelAssociatesClassification
         Get
             ' Typed as Ifc2x3Base with no cast, so the getter returns whatever wrapper the row
             ' yields and the setter accepts any wrapper. Callers test the type themselves.
-            Return Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssociatesClassification.RelatingClassification))
+            Return Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssociatesClassification.RelatingClassification))
         End Get
         Set(ByVal Wrapper_ As Ifc2x3Base)
-            SetReferencedRow(Dic._IfcRelAssociatesClassification.RelatingClassification, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssociatesClassification.RelatingClassification, Wrapper_.Row)
         End Set
     End Property
 
@@ -211,7 +211,7 @@ Public Class IfcRelAssociatesConstraint
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssociatesConstraint)
+		table = model.Tables(RelationshipKeys.IfcRelAssociatesConstraint)
         SetTable(table)
     End Sub
 
@@ -221,10 +221,10 @@ Public Class IfcRelAssociatesConstraint
 	'
     Public Property Intent As String
         Get
-            Return GetStringValue(Dic._IfcRelAssociatesConstraint.Intent)
+            Return GetStringValue(RelationshipKeys._IfcRelAssociatesConstraint.Intent)
         End Get
         Set(ByVal value__ As String)
-            SetStringValueIfChanged(Dic._IfcRelAssociatesConstraint.Intent, value__)
+            SetStringValueIfChanged(RelationshipKeys._IfcRelAssociatesConstraint.Intent, value__)
         End Set
     End Property
 	'
@@ -234,10 +234,10 @@ Public Class IfcRelAssociatesConstraint
         Get
             ' TryCast gives Nothing rather than an exception when the referenced row is not an
             ' IfcConstraint.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssociatesConstraint.RelatingConstraint)), IfcConstraint)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssociatesConstraint.RelatingConstraint)), IfcConstraint)
         End Get
         Set(ByVal Wrapper_ As IfcConstraint)
-            SetReferencedRow(Dic._IfcRelAssociatesConstraint.RelatingConstraint, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssociatesConstraint.RelatingConstraint, Wrapper_.Row)
         End Set
     End Property
 
@@ -259,7 +259,7 @@ Public Class IfcRelAssociatesDocument
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssociatesDocument)
+		table = model.Tables(RelationshipKeys.IfcRelAssociatesDocument)
         SetTable(table)
     End Sub
 
@@ -271,10 +271,10 @@ Public Class IfcRelAssociatesDocument
         Get
             ' Typed as Ifc2x3Base with no cast, so any wrapper is returned or accepted. Callers
             ' test the type themselves.
-            Return Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssociatesDocument.RelatingDocument))
+            Return Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssociatesDocument.RelatingDocument))
         End Get
         Set(ByVal Wrapper_ As Ifc2x3Base)
-            SetReferencedRow(Dic._IfcRelAssociatesDocument.RelatingDocument, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssociatesDocument.RelatingDocument, Wrapper_.Row)
         End Set
     End Property
 
@@ -306,7 +306,7 @@ Public Class IfcRelAssignsToActor
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToActor)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToActor)
         SetTable(table)
     End Sub
 
@@ -318,10 +318,10 @@ Public Class IfcRelAssignsToActor
         Get
             ' TryCast gives Nothing rather than an exception when the referenced row is not an
             ' IfcActor.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToActor.RelatingActor)), IfcActor)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToActor.RelatingActor)), IfcActor)
         End Get
         Set(ByVal Wrapper_ As IfcActor)
-            SetReferencedRow(Dic._IfcRelAssignsToActor.RelatingActor, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToActor.RelatingActor, Wrapper_.Row)
         End Set
     End Property
 	'
@@ -330,11 +330,11 @@ Public Class IfcRelAssignsToActor
     Public Property ActingRole As IfcActorRole
         Get
             ' ActingRole is a separate reference from RelatingActor, read and written on its own.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToActor.ActingRole)), IfcActorRole)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToActor.ActingRole)), IfcActorRole)
         End Get
         Set(ByVal Wrapper_ As IfcActorRole)
             ' Wrapper_.Row is read without a check, so Nothing cannot be passed to clear the role.
-            SetReferencedRow(Dic._IfcRelAssignsToActor.ActingRole, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToActor.ActingRole, Wrapper_.Row)
         End Set
     End Property
 
@@ -365,7 +365,7 @@ Public Class IfcRelAssignsToControl
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToControl)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToControl)
         SetTable(table)
     End Sub
 
@@ -375,10 +375,10 @@ Public Class IfcRelAssignsToControl
 	'
     Public Property RelatingControl As IfcControl
         Get
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToControl.RelatingControl)), IfcControl)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToControl.RelatingControl)), IfcControl)
         End Get
         Set(ByVal Wrapper_ As IfcControl)
-            SetReferencedRow(Dic._IfcRelAssignsToControl.RelatingControl, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToControl.RelatingControl, Wrapper_.Row)
         End Set
     End Property
 
@@ -402,7 +402,7 @@ Public Class IfcRelAssignsTasks
         ' the SetTable below binds a table.
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsTasks)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsTasks)
         SetTable(table)
     End Sub
 
@@ -414,10 +414,10 @@ Public Class IfcRelAssignsTasks
         Get
             ' TryCast gives Nothing rather than an exception when the referenced row is not an
             ' IfcScheduleTimeControl.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsTasks.TimeForTask)), IfcScheduleTimeControl)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsTasks.TimeForTask)), IfcScheduleTimeControl)
         End Get
         Set(ByVal Wrapper_ As IfcScheduleTimeControl)
-            SetReferencedRow(Dic._IfcRelAssignsTasks.TimeForTask, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsTasks.TimeForTask, Wrapper_.Row)
         End Set
     End Property
 
@@ -441,7 +441,7 @@ Public Class IfcRelAssignsToGroup
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToGroup)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToGroup)
         SetTable(table)
     End Sub
 
@@ -451,10 +451,10 @@ Public Class IfcRelAssignsToGroup
 	'
     Public Property RelatingGroup As IfcGroup
         Get
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToGroup.RelatingGroup)), IfcGroup)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToGroup.RelatingGroup)), IfcGroup)
         End Get
         Set(ByVal Wrapper_ As IfcGroup)
-            SetReferencedRow(Dic._IfcRelAssignsToGroup.RelatingGroup, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToGroup.RelatingGroup, Wrapper_.Row)
         End Set
     End Property
 
@@ -478,7 +478,7 @@ Public Class IfcRelAssignsToProcess
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToProcess)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToProcess)
         SetTable(table)
     End Sub
 
@@ -488,10 +488,10 @@ Public Class IfcRelAssignsToProcess
 	'
     Public Property RelatingProcess As IfcProcess
         Get
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToProcess.RelatingProcess)), IfcProcess)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToProcess.RelatingProcess)), IfcProcess)
         End Get
         Set(ByVal Wrapper_ As IfcProcess)
-            SetReferencedRow(Dic._IfcRelAssignsToProcess.RelatingProcess, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToProcess.RelatingProcess, Wrapper_.Row)
         End Set
     End Property
 	'
@@ -501,10 +501,10 @@ Public Class IfcRelAssignsToProcess
         Get
             ' QuantityInProcess is a separate reference from RelatingProcess, read and written on
             ' its own.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToProcess.QuantityInProcess)), IfcMeasureWithUnit)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToProcess.QuantityInProcess)), IfcMeasureWithUnit)
         End Get
         Set(ByVal Wrapper_ As IfcMeasureWithUnit)
-            SetReferencedRow(Dic._IfcRelAssignsToProcess.QuantityInProcess, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToProcess.QuantityInProcess, Wrapper_.Row)
         End Set
     End Property
 
@@ -528,7 +528,7 @@ Public Class IfcRelAssignsToProduct
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToProduct)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToProduct)
         SetTable(table)
     End Sub
 
@@ -538,10 +538,10 @@ Public Class IfcRelAssignsToProduct
 	'
     Public Property RelatingProduct As IfcProduct
         Get
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToProduct.RelatingProduct)), IfcProduct)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToProduct.RelatingProduct)), IfcProduct)
         End Get
         Set(ByVal Wrapper_ As IfcProduct)
-            SetReferencedRow(Dic._IfcRelAssignsToProduct.RelatingProduct, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToProduct.RelatingProduct, Wrapper_.Row)
         End Set
     End Property
 
@@ -567,7 +567,7 @@ Public Class IfcRelAssignsToProjectOrder
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToProjectOrder)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToProjectOrder)
         SetTable(table)
     End Sub
 
@@ -591,7 +591,7 @@ Public Class IfcRelAssignsToResource
 	Sub New(ByVal model As DataModel.Model)
         MyBase.New(True)
         Dim table As DataModel.Table
-		table = model.Tables(Dic.IfcRelAssignsToResource)
+		table = model.Tables(RelationshipKeys.IfcRelAssignsToResource)
         SetTable(table)
     End Sub
 
@@ -601,10 +601,10 @@ Public Class IfcRelAssignsToResource
 	'
     Public Property RelatingResource As IfcResource
         Get
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(Dic._IfcRelAssignsToResource.RelatingResource)), IfcResource)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(RelationshipKeys._IfcRelAssignsToResource.RelatingResource)), IfcResource)
         End Get
         Set(ByVal Wrapper_ As IfcResource)
-            SetReferencedRow(Dic._IfcRelAssignsToResource.RelatingResource, Wrapper_.Row)
+            SetReferencedRow(RelationshipKeys._IfcRelAssignsToResource.RelatingResource, Wrapper_.Row)
         End Set
     End Property
 

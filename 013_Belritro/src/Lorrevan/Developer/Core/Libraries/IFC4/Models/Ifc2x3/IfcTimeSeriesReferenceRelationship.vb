@@ -65,7 +65,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                         ' A non-null wrapper is always an Ifc2x3Base, so this check only drops
                         ' Nothing wrappers.
                         If Not (wrapper Is Nothing) AndAlso TypeOf (wrapper) Is Ifc2x3Base Then
-                            result.Add(CType(wrapper, Ifc2x3Base))
+                            result.Add(wrapper)
                         End If
                     Next row
                 End If

@@ -47,7 +47,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                         ' non-null wrapper. Only Nothing is dropped, so items of any entity type
                         ' come back.
                         If Not (wrapper Is Nothing) AndAlso TypeOf (wrapper) Is Ifc2x3Base Then
-                            result.Add(CType(wrapper, Ifc2x3Base))
+                            result.Add(wrapper)
                         End If
                     Next row
                 End If

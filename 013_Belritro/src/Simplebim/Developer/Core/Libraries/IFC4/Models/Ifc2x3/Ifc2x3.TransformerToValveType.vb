@@ -459,7 +459,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                         ' w is declared as Ifc2x3Base, so the type test can only filter out
                         ' Nothing, and every wrapped row is kept.
                         If Not w Is Nothing AndAlso TypeOf w Is Ifc2x3Base Then
-                            rowList.Add(DirectCast(w, Ifc2x3Base))
+                            rowList.Add(w)
                         End If
                     Next
                 End If

@@ -49,7 +49,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
                         ' Rows with no wrapper are left out. The returned count can therefore be
                         ' lower than the number of stored references.
                         If v IsNot Nothing AndAlso TypeOf v Is Ifc4Base Then
-                            value.Add(CType(v, Ifc4Base))
+                            value.Add(v)
                         End If
                     Next
                 End If

@@ -1,4 +1,4 @@
-' Written for the build: the helpers Cube.4 calls and nothing defines. Msg.GetMessage(n) is a hidden-string
+' Written for the build: the helpers Cube.Collections.vb calls and nothing defines. Msg.GetMessage(n) is a hidden-string
 ' helper: it gives a stable stand-in text made from the number, not the hidden text. CubeMetadataStandard
 ' holds the metadata key of the Address property, named after it.
 

@@ -3,7 +3,7 @@
 Partial Public NotInheritable Class Cube
 
     ''' <summary>
-    ''' Purges the cube's strings after an import. The built string table (Cube.2.2) holds each text once, so it has no
+    ''' Purges the cube's strings after an import. The built string table (Cube.StringsAndStreamKeys.vb) holds each text once, so it has no
     ''' duplicates, and its keys stay given out for the cube's life (string cells of memory-stream tables keep them), so
     ''' no entry of it may be dropped: nothing is removed.
     ''' </summary>

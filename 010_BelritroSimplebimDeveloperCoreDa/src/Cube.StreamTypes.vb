@@ -3,7 +3,7 @@
 ' geometry node or geometry buffer section (Cube.SectionType, the fullest of the names the files give it). Written from
 ' their callers; 0 stays free, as it marks the end of a section array.
 
-''' <summary>Kinds of the object sections of a cube stream, numbered as GetStream (Cube.2.vb) writes them;
+''' <summary>Kinds of the object sections of a cube stream, numbered as GetStream (Cube.GetStream.vb) writes them;
 ''' the kinds no writer of the program writes take free numbers.</summary>
 Friend Enum CubeStreamObjectType As Byte
     Version = 1
@@ -23,7 +23,7 @@ Friend Enum CubeStreamObjectType As Byte
     NewSubModelGroupView
     Reference
     State
-    ''' <summary>The cube's string table (Cube.2.2's strings), written after the other sections and read first.</summary>
+    ''' <summary>The cube's string table (Cube.StringsAndStreamKeys.vb's strings), written after the other sections and read first.</summary>
     Strings
 End Enum
 

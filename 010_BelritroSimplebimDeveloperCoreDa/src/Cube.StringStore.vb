@@ -1,6 +1,6 @@
-' Moved from Cube.5.vb: the members of the string-store version of the cube's strings (a StringStore with
-' Items and a StringValueCache, read by RowCellCollection.5). StringStore and StringTables.StringValueCache
-' are defined nowhere; the built string table is Cube.2.2's (_strings by value, _stringKeys by key, GetStringKey/GetStringValue).
+' Moved from Cube.Appearances.vb: the members of the string-store version of the cube's strings (a StringStore with
+' Items and a StringValueCache, read by RowCellCollection.AddStringsAndDates.vb). StringStore and StringTables.StringValueCache
+' are defined nowhere; the built string table is Cube.StringsAndStreamKeys.vb's (_strings by value, _stringKeys by key, GetStringKey/GetStringValue).
 Partial Public NotInheritable Class Cube
 
     ''' <summary>

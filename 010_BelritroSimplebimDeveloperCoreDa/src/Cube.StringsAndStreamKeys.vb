@@ -22,7 +22,7 @@ Partial Public NotInheritable Class Cube
     ''' </summary>
     Private Sub InitStrings()
         ' One table for the cube's life: string cells of memory-stream tables keep their key in it
-        ' (RowCellCollection.5), so keys are never given out anew.
+        ' (RowCellCollection.AddStringsAndDates.vb), so keys are never given out anew.
         If _strings IsNot Nothing Then Return
         _strings = New Dictionary(Of String, Integer)
         _stringKeys = New Dictionary(Of Integer, String)

@@ -729,7 +729,7 @@ End Sub
 #Region "Stream key maps"
 
 ' While a stream is read, its items get keys of this cube; these maps (stream key -> cube key) translate
-' the keys the later sections refer to. The source, identity and classification maps are Cube.2.2's fields.
+' the keys the later sections refer to. The source, identity and classification maps are Cube.StringsAndStreamKeys.vb's fields.
 
 Friend _streamIdentificationSchemas As Dictionary(Of Integer, Integer)
 Private _streamTables As Dictionary(Of Integer, Integer)
@@ -773,7 +773,7 @@ Friend Function MapColumnKey(ByVal streamKey As Integer) As Integer
     Return TranslateStreamKey(_streamColumns, streamKey)
 End Function
 
-''' <summary>A merged model's stream key and the key it got (Cube.2.2's model map).</summary>
+''' <summary>A merged model's stream key and the key it got (Cube.StringsAndStreamKeys.vb's model map).</summary>
 Friend Sub MapModelKey(ByVal streamKey As Integer, ByVal key As Integer)
     MapStreamKey(_streamModels, streamKey, key)
 End Sub

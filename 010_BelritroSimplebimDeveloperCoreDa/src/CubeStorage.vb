@@ -1,5 +1,5 @@
 ''' <summary>
-''' The cube's storage, which the cube releases when it is disposed (Cube.7). Written from that caller:
+''' The cube's storage, which the cube releases when it is disposed (Cube.Dispose.vb). Written from that caller:
 ''' it holds nothing more yet.
 ''' </summary>
 Friend NotInheritable Class CubeStorage

@@ -35,7 +35,7 @@ Namespace DataModel
         Private _actors2DHaveRefs As Dictionary(Of Integer, ReferenceValueList)
 
         ''' <summary>
-        ''' Creates the actor-to-row lookups (Model.14.2/15 fill and read them; nothing else creates them) and
+        ''' Creates the actor-to-row lookups (Model.ReferenceGeometry3D.vb/.ActorReferences.vb fill and read them; nothing else creates them) and
         ''' starts without a 3D or 2D geometry (key 0 is never valid). Both constructors call it.
         ''' </summary>
         Private Sub InitReferenceGeometry()

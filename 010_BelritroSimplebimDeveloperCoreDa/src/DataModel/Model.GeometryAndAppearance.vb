@@ -14,7 +14,7 @@ Partial Public NotInheritable Class Model
     Private _appearance2DOverride As Appearance2D
     Private _isDisposed As Boolean
 
-    ' The model's 3D geometry offset and its geometry-node-to-row maps (by row key value): the fields Model.15/16 read,
+    ' The model's 3D geometry offset and its geometry-node-to-row maps (by row key value): the fields Model.ActorReferences.vb/.GeometryAndAppearance.vb read,
     ' declared in no piece.
     Private _geometry3DOffset As Vector3 = New Vector3(0, 0, 0)
     Private _geometryNodeToRowMaps As New Dictionary(Of Integer, GeometryNodeToRowMap)

@@ -1,7 +1,7 @@
 Namespace DataModel
 
     ''' <summary>
-    ''' The metadata keys the model's Name and Address properties (Model.12) store their values under;
+    ''' The metadata keys the model's Name and Address properties (Model.Properties.vb) store their values under;
     ''' defined nowhere, written from those callers and named after them.
     ''' </summary>
     Friend NotInheritable Class MetadataKey

@@ -1,5 +1,5 @@
-' The handler types of the Friend NotificationN / InternalNotificationN events that Model.4, Model.5 and
-' Model.2.2 declare and nothing defines: written from those declarations, in the shape of the model's other
+' The handler types of the Friend NotificationN / InternalNotificationN events that Model.NotificationEvents.vb, Model.TableEvents.vb and
+' Model.InternalNotificationEvents.vb declare and nothing defines: written from those declarations, in the shape of the model's other
 ' plain events (sender, EventArgs).
 Namespace DataModel
     Partial Public NotInheritable Class Model

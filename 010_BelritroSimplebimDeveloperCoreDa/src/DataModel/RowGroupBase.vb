@@ -201,7 +201,7 @@ Partial Public MustInherit Class RowGroupBase
 
 	''' <summary>
 	''' True for a group its model's group collection does not hold, such as a template's temporary group
-	''' (kept outside model.Groups): the model neither raises nor collects its changes (Model.5.2/6.2/11 test it).
+	''' (kept outside model.Groups): the model neither raises nor collects its changes (Model.RowEventRaisers.vb/.RowGroupEventRaisers.vb/.RowGroupNotifications.vb test it).
 	''' </summary>
 	Friend ReadOnly Property IsTemporary As Boolean
 		Get

@@ -1,4 +1,4 @@
-' Written for the build from its callers (ModelView.10: OnRowViewAdded/OnRowViewRemoved and IsActorReferenced):
+' Written for the build from its callers (ModelView.ClassificationAndRowViewEvents.vb: OnRowViewAdded/OnRowViewRemoved and IsActorReferenced):
 ' the actors of a model view's rows, each with the row view that references it (its mother row).
 Namespace DataModelView
 

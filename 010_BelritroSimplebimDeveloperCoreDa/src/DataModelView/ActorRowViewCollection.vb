@@ -1,4 +1,4 @@
-' Written for part 010 from ModelView.15's calls: the row view registered for each actor key value
+' Written for part 010 from ModelView.ActorFilters.vb's calls: the row view registered for each actor key value
 ' (TryGetValue, TryAdd, enumerated as key/row pairs). Nothing in the first commit declares it.
 Namespace DataModelView
     Friend NotInheritable Class ActorRowViewCollection

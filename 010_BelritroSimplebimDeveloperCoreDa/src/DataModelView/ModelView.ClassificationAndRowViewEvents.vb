@@ -13,7 +13,7 @@ Partial Public MustInherit Class ModelView
 
     Private mActor3DReferences As New ActorReferenceSet
     Private mActor2DReferences As New ActorReferenceSet
-    ' The notices below follow ModelView.9's suspension: while events are suspended,
+    ' The notices below follow ModelView.EventSuspension.vb's suspension: while events are suspended,
     ' _suspendedEventsCollected False drops each change and True queues its event args in
     ' _modelViewChangeEvents (SuspendEvents(True) creates it), which ResumeEvents raises.
 

@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 
 ' Members of ModelView.Lorrevan that nothing calls: row and column classification counters kept in fields nothing
 ' allocates; the callers count through IncreaseClassificationCounter/IncreaseColumnClassificationCounter
-' (ModelView.8.2.vb), whose dictionaries HasClassifiedRows/HasClassifiedColumns read. Kept out of the build (README).
+' (ModelView.RowEventsAndCounters.vb), whose dictionaries HasClassifiedRows/HasClassifiedColumns read. Kept out of the build (README).
 
 Namespace DataModelView
 Partial Public MustInherit Class ModelView

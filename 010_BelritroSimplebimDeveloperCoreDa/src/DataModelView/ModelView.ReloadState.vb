@@ -1,4 +1,4 @@
-' Written for the build from their one caller, ModelView.ReloadModel (ModelView.2.vb): what a table
+' Written for the build from their one caller, ModelView.ReloadModel (ModelView.ReloadModel.vb): what a table
 ' view's classifications, a row view's appearance overrides and a table view's column identities
 ' were before the reload, kept by key so that the recreated views get them back.
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification

@@ -13,7 +13,7 @@ Namespace DataModelView
         Implements IComparable(Of ModelView)
 
 #Region "Privates"
-        ' The handlers follow ModelView.9's suspension (_suspendedEventsCollected, _modelViewChangeEvents).
+        ' The handlers follow ModelView.EventSuspension.vb's suspension (_suspendedEventsCollected, _modelViewChangeEvents).
 #End Region
 
 #Region "Events"

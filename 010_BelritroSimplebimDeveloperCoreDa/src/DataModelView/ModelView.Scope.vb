@@ -1,9 +1,9 @@
-' Written for the build from the callers in ModelView.2/5.2/8.2 (ReloadModel, LoadModel, the in-scope
+' Written for the build from the callers in ModelView.ReloadModel.vb/.ModelChangeResolution.vb/.RowEventsAndCounters.vb (ReloadModel, LoadModel, the in-scope
 ' table refresh, the scope getters), TableView (AddRowView, RemoveRowView) and
 ' ModelViewInscopeTableCollection (Add, Remove): the model view's table views are created the way
 ' TableView creates its column and row views (Before/GetNew/After hooks), the in-scope table collection
 ' reports additions and removals through the TableViewAdded/TableViewRemoved events, and row views are
-' registered as the mother rows of their actors in the actor maps ModelView.14/15 read.
+' registered as the mother rows of their actors in the actor maps ModelView.AppearanceInfo.vb/.ActorFilters.vb read.
 Namespace DataModelView
 
     Partial Public MustInherit Class ModelView

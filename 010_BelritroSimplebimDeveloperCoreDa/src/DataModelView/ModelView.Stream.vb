@@ -1,9 +1,9 @@
-' Written for the build from its reader, ModelViewCollection.Load (ModelViewCollection.2.vb), which reads a
+' Written for the build from its reader, ModelViewCollection.Load (ModelViewCollection.PerViewLoad.vb), which reads a
 ' model view as this writes it: type and instance GUID, the ModelView section tag and name, then the
 ' filtered-in defaults, classifications and 3D appearance overrides sections, each tag followed by its
 ' name, and a 0 tag at the end. The table-level parts are TableView's own writers (WriteTableView,
 ' WriteColumnClassifications, WriteRowClassifications) and TableViewClassificationCollection.WriteStream.
-' ModelView.17.vb's Serialize writes another version's layout that nothing reads.
+' ModelView.SerializeLayout.vb's Serialize writes another version's layout that nothing reads.
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace DataModelView

@@ -1,4 +1,4 @@
-' Written for part 010 from its callers (Actor3D.2, Geometry3DLeafNode, ReferenceGeometryCollection,
+' Written for part 010 from its callers (Actor3D.Geometry.vb, Geometry3DLeafNode, ReferenceGeometryCollection,
 ' Geometry3DNodeCollection's GeometryCreator): the stored mesh of one 3D geometry item. The first commit
 ' names the item under several storage kinds (array, compressed, native) but holds the code of none,
 ' so every kind keeps the same plain arrays: vertices (x, y, z, followed by nx, ny, nz when the geometry

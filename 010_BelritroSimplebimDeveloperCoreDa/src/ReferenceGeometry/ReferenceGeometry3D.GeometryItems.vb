@@ -1,6 +1,6 @@
-' Written for part 010 from its callers (Actor3D.2, Actor3DCollection, Geometry3DLeafNode,
+' Written for part 010 from its callers (Actor3D.Geometry.vb, Actor3DCollection, Geometry3DLeafNode,
 ' Geometry3DNodeCollection, ReferenceGeometryCollection): the stored geometry items of a 3D reference
-' geometry, held in ReferenceGeometryItemCollection (ReferenceGeometryCollection.3.vb).
+' geometry, held in ReferenceGeometryItemCollection (ReferenceGeometryItemCollection.vb).
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
 Namespace ReferenceGeometry

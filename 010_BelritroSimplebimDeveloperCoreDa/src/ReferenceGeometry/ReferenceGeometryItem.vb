@@ -1,4 +1,4 @@
-' Written for part 010 from Actor3D.2's calls: one stored geometry item of a 3D reference geometry
+' Written for part 010 from Actor3D.Geometry.vb's calls: one stored geometry item of a 3D reference geometry
 ' (the primary or a named geometry of an actor). Its storage kinds (ReferencePnTNGeometry and the
 ' compressed and native ones) keep the arrays of Geometry3DItemBase; the first commit holds none of
 ' their code.

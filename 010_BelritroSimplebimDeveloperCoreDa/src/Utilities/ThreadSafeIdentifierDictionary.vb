@@ -1,4 +1,4 @@
-' Written from its one caller (Cube.8: the cube's model GUIDs, "DataModelIds"), which only creates it:
+' Written from its one caller (Cube.Constructors.vb: the cube's model GUIDs, "DataModelIds"), which only creates it:
 ' a thread-safe map of model GUID to model id.
 Namespace Utilities
 

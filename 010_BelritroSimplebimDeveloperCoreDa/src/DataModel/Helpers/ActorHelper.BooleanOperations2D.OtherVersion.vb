@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.ObjectClasses.BoundaryRepresentations
 
-' Members of ActorHelper.12 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.InstanceFaces.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.simplebim.Developer.Core.Math.[Double]
 
-' Members of ActorHelper.2.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.SurfacesByPosition.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

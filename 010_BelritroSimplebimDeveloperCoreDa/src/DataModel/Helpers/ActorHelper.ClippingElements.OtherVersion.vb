@@ -1,5 +1,5 @@
 
-' Members of ActorHelper.8.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.OverlappingAABBs.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -2,7 +2,7 @@ Imports Belritro.simplebim.Developer.Core.Application
 Imports Belritro.simplebim.Developer.Core.Math.[Double]
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-' Members of ActorHelper.9.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.OverlapAndShadow.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 	Partial Public NotInheritable Class ActorHelper

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.Decimator
 
-' Members of ActorHelper.21 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.TriangleBoundaries.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

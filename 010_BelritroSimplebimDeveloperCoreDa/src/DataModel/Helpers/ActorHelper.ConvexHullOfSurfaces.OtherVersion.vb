@@ -1,7 +1,7 @@
 Imports Belritro.simplebim.Developer.Core.Math.[Double]
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-' Members of ActorHelper.18.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.SurfacePoints.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -1,6 +1,6 @@
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-' Members of ActorHelper.4.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.FacesByDirection.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

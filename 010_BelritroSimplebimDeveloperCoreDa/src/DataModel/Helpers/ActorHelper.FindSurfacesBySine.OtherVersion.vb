@@ -2,7 +2,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports System.Runtime.CompilerServices
 Imports Belritro.simplebim.Developer.Core.Math.Double
 
-' Members of ActorHelper.3.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.FindSurfaces.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -37,7 +37,7 @@ Namespace DataModel.Helpers
             Return face.AABB
         End Function
 
-        ' The shared geometry buffers under the names ActorHelper.14.2 calls them by.
+        ' The shared geometry buffers under the names ActorHelper.BoxAndFaces.vb calls them by.
         Private Shared Sub ResizeVertexBuffer(size As Integer)
             SharedGeometryArrays.SetInstanceVerticesSize(size)
         End Sub
@@ -80,7 +80,7 @@ Namespace DataModel.Helpers
             Return instance
         End Function
 
-        ' A face passed as Object (ActorHelper.4.2's face builders).
+        ' A face passed as Object (ActorHelper.FaceBuilders.OtherVersion.vb's face builders).
         Private Shared Function GetOuterBoundary(face As Object) As Double()
             Return CType(face, Face).OuterBoundaries
         End Function

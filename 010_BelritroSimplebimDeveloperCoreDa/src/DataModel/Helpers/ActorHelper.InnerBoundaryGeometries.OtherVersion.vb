@@ -7,7 +7,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Model
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports jalroNia.Core.Math
 
-' Members of ActorHelper.5 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.ExtrudedPolygonWithOpenings.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -2,7 +2,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-' Members of ActorHelper.5.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.ExtrudedPolygon.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

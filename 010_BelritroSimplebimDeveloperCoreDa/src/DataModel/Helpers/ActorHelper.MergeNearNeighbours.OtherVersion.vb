@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 
-' Members of ActorHelper.23 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.MergeNearPointsRadial.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

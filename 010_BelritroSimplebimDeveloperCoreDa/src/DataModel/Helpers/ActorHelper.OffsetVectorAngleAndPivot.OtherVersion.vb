@@ -4,7 +4,7 @@ Imports Belritro.simplebim.Foundation.Helpers.Revit
 Imports Belritro.simplebim.Foundation.Math.Double
 Imports Belritro.simplebim.Foundation.Helpers
 
-' Members of ActorHelper.7.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.BoxAndTransformation.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -2,7 +2,7 @@ Imports Belritro.simplebim.Developer.Core.Math.Double
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.simplebim.Developer.Core.Decimator
 
-' Members of ActorHelper.6.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.PlaneTests.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

@@ -3,7 +3,7 @@ Imports System.Runtime.InteropServices
 Imports Belritro.Simplebim.Developer.Core.Application
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 
-' Members of ActorHelper.16 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.GeometryArrays.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

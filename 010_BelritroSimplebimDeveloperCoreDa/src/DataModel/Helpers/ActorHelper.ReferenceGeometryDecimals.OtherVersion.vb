@@ -3,7 +3,7 @@ Imports Belritro.Simplebim.Developer.Core.Application
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.Units
 
-' Members of ActorHelper.14 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.BooleanOperationInstance.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

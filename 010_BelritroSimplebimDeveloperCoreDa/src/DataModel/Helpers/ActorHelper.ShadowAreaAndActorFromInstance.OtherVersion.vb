@@ -1,7 +1,7 @@
 Imports Belritro.simplebim.Developer.Core.Math.[Double]
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
-' Members of ActorHelper.10.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ActorHelper.ShadowFaceAreas.vb that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace DataModel.Helpers
 Partial Public NotInheritable Class ActorHelper

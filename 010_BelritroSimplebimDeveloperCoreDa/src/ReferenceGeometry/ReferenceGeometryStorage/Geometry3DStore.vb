@@ -1,4 +1,4 @@
-' Written for part 010 from ReferenceGeometry3D.2's calls (New(owner), LargestTriangleCount, Dispose):
+' Written for part 010 from ReferenceGeometry3D.StorageAndEvents.vb's calls (New(owner), LargestTriangleCount, Dispose):
 ' the stored 3D geometry items of one reference geometry. Nothing in the first commit declares it.
 Imports System.Collections.ObjectModel
 

@@ -1,5 +1,0 @@
-Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
-
-Namespace ReferenceGeometry
-
-End Namespace

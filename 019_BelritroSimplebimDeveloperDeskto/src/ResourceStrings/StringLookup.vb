@@ -1,6 +1,6 @@
 ' Stand-in for the hidden-string helper part 019 calls and no file declares:
 ' ResourceStrings.StringLookup (d7jWb5usak in CadFaster3DEngine.vb and BelritroWepStep.vb,
-' GetString in CadFaster3DEngine.5.vb). The hidden texts are not decoded: each number gives a
+' GetString in CadFaster3DEngine.Actors.vb). The hidden texts are not decoded: each number gives a
 ' stable stand-in text made from it.
 Namespace ResourceStrings
 

@@ -24,7 +24,7 @@ Public Class PaletteTests
         End Property
     End Class
 
-    ''' <summary>The palette's host form, with the status-bar buttons the palette sets (palette3DBase.24).</summary>
+    ''' <summary>The palette's host form, with the status-bar buttons the palette sets (palette3DBase.StatusbarButtons.vb).</summary>
     Private Shared Function NewShell() As Shell
         Dim form As New Shell() With {.StatusBar = New Infragistics.Win.UltraWinStatusBar.UltraStatusBar()}
         form.StatusBar.Panels.Add("ButtonNextPalette3DBase")

@@ -3,7 +3,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 Imports Belritro.Simplebim.Developer.Core.Math
 
-' Members of Bucket3D.7 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Bucket3D.Appearance from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class Bucket3D

@@ -14,7 +14,7 @@ Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.Runtime
 Imports WPF = System.Windows
 
-' Members of Bucket3D.4 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Bucket3D.FramesAndMeasurements from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class Bucket3D

@@ -11,7 +11,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports JalroNia.Core.Libraries.DC
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 
-' Members of Bucket3D.10 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Bucket3D.HighlightAndView from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class Bucket3D

@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.Runtime.ColorSchemeBase
 
-' Members of Bucket3D.5 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Bucket3D.PublicFields from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class Bucket3D

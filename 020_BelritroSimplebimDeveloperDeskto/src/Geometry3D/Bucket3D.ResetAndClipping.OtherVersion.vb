@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataTypes
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.Runtime
 
-' Members of Bucket3D.3 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Bucket3D.ResetAndClipping from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class Bucket3D

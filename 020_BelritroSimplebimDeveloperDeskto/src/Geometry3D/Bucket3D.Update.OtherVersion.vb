@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 
-' Members of Bucket3D.2 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Bucket3D.Update from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class Bucket3D

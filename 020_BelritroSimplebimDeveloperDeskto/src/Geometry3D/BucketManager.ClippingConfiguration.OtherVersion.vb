@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.Math.[Double]
 
-' Members of BucketManager.5 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of BucketManager.ClippingConfiguration from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class BucketManager

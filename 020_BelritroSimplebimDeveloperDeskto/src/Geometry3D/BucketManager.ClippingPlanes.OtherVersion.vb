@@ -4,7 +4,7 @@ Imports geo = Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Math_Double = Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
-' Members of BucketManager.4 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of BucketManager.ClippingPlanes from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class BucketManager

@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Math.Double
 Imports Belritro.Simplebim.Developer.Desktop.Geometry3D
 
-' Members of BucketManager.3 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of BucketManager.ModelBounds from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class BucketManager

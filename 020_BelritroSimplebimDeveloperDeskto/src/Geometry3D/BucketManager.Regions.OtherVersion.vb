@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification.IfcEntityClass
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.Simplebim.Developer.Core.Math.Vectors
 
-' Members of BucketManager.7 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of BucketManager.Regions from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class BucketManager

@@ -9,7 +9,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
 Imports Belritro.Simplebim.Developer.Desktop.Geometry3D.palette3DBase
 
-' Members of BucketManager.6 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of BucketManager.SpecialBucket from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public Class BucketManager

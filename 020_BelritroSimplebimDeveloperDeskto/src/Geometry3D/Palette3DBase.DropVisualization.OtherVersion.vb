@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.Math
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 Imports Infragistics.Win.FormattedLinkLabel
 
-' Members of Palette3DBase.19 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Palette3DBase.DropVisualization from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Infragistics.Win.FormattedLinkLabel
 
-' Members of Palette3DBase.15 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Palette3DBase.LabelFields from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

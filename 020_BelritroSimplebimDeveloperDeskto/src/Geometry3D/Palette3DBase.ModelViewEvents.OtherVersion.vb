@@ -9,7 +9,7 @@ Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Infragistics.Win.UltraWinStatusBar
 Imports Belritro.Simplebim.Developer.Core.DataCube.Primitives
 
-' Members of Palette3DBase.14 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Palette3DBase.ModelViewEvents from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

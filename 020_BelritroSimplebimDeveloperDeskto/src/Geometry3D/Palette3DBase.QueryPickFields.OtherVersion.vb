@@ -13,7 +13,7 @@ Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinToolTip
 Imports Belritro.Simplebim.Developer.Core.Math
 
-' Members of Palette3DBase.26 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of Palette3DBase.QueryPickFields from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -9,7 +9,7 @@ Imports Infragistics.Win
 Imports Infragistics.Win.FormattedLinkLabel
 Imports Infragistics.Win.UltraWinListView
 
-' Members of palette3DBase.33 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.ActiveBucketIDs from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

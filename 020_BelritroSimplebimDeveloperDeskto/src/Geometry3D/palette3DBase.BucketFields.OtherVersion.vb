@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Desktop.Utils.dxfTextfile
 Imports Belritro.Simplebim.Developer.Desktop.Forms
 Imports Belritro.Simplebim.Developer.Desktop.Geometry3D.O3DAREF
 
-' Members of palette3DBase.21 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.BucketFields from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -2,7 +2,7 @@ Imports Infragistics.Win.UltraWinTree
 Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 
-' Members of palette3DBase.41 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.ClippingPlaneButtons from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
-' Members of palette3DBase.9 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.ClippingPlaneLoading from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -7,7 +7,7 @@ Imports Belritro.Simplebim.Developer.Core.Math
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 Imports Belritro.Simplebim.Developer.Desktop.Windows.DC
 
-' Members of palette3DBase.5 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.Constructor from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

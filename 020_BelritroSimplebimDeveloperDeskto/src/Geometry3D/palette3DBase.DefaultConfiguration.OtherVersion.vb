@@ -13,7 +13,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 
-' Members of palette3DBase.34 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.DefaultConfiguration from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

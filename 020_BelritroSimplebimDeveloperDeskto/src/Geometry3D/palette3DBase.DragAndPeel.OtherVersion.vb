@@ -10,7 +10,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 Imports Infragistics.Win.FormattedLinkLabel
 
-' Members of palette3DBase.20 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.DragAndPeel from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

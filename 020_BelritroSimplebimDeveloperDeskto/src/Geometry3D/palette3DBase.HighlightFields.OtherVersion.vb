@@ -9,7 +9,7 @@ Imports Belritro.Simplebim.Developer.Desktop.Dialog
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 Imports Belritro.Simplebim.Developer.Run
 
-' Members of palette3DBase.18 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.HighlightFields from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

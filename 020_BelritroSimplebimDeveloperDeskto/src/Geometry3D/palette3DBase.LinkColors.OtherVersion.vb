@@ -3,7 +3,7 @@ Imports Infragistics.Win.UltraWinEditors
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 
-' Members of palette3DBase.28 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.LinkColors from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -9,7 +9,7 @@ Imports JalroNia.Core.DataCube
 Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 
-' Members of palette3DBase.6 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.Properties from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

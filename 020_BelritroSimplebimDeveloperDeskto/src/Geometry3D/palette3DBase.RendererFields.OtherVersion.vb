@@ -8,7 +8,7 @@ Imports Infragistics.Win.UltraWinStatusBar
 Imports Infragistics.Win.UltraWinTree
 Imports JalroNia.Core.Libraries.DC
 
-' Members of palette3DBase.12 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.RendererFields from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

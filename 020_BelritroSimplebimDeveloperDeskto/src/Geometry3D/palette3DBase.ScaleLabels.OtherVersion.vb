@@ -1,6 +1,6 @@
 Imports Infragistics.Win.FormattedLinkLabel
 
-' Members of palette3DBase.31 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.ScaleLabels from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

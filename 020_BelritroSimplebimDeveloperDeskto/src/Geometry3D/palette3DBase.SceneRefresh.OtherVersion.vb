@@ -8,7 +8,7 @@ Imports Infragistics.Win.UltraWinTree
 Imports Infragistics.Win.FormattedLinkLabel
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 
-' Members of palette3DBase.42 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.SceneRefresh from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

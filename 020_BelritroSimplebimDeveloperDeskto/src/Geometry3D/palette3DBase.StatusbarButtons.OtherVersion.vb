@@ -3,7 +3,7 @@ Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinStatusBar
 
-' Members of palette3DBase.24 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.StatusbarButtons from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -7,7 +7,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Core.DataCube.Query
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 
-' Members of palette3DBase.22 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.StatusbarSelection from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -6,7 +6,7 @@ Imports Infragistics.Win.FormattedLinkLabel
 Imports Infragistics.Win.UltraWinEditors
 Imports Infragistics.Win.UltraWinToolTip
 
-' Members of palette3DBase.27 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.TitleLabels from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

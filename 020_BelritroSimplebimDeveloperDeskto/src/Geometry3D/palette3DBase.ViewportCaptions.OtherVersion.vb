@@ -9,7 +9,7 @@ Imports Infragistics.Win.UltraWinTree
 Imports JalroNia.Core.Application
 Imports JalroNia.Core.Runtime
 
-' Members of palette3DBase.30 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.ViewportCaptions from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

@@ -7,7 +7,7 @@ Imports Infragistics.Win.FormattedLinkLabel
 Imports Infragistics.Win.UltraWinDataSource
 Imports Infragistics.Win.UltraWinStatusBar
 
-' Members of palette3DBase.35 from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
+' Members of palette3DBase.ViewportIndex from another version: nothing reachable calls them and they are built on names defined nowhere; kept out of the build (README).
 
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase

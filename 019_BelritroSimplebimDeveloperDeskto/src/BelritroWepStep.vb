@@ -8,7 +8,7 @@ Public Class BelritroWepStep
     Friend _cursorY As Integer
     Private _paintSuppressed As Boolean
     Private _dontPaintAreaSelection As Boolean
-    Private m_draggingMouse As Boolean
+    Private _detached As Boolean
     Private _raisePaintsEvent As Boolean
     Private _paintEventCounter As Integer
     Private _lastViewport As Integer
@@ -56,12 +56,12 @@ Public Class BelritroWepStep
         _engine = Nothing
         ' Set before the filter is removed so that any message still dispatched goes only to the
         ' base control instead of reaching a Nothing engine.
-        m_draggingMouse = True
+        _detached = True
         Application.RemoveMessageFilter(Me)
     End Sub
 
-    Friend Sub Attach(ByVal zm_CadFaster3D As CadFaster3DEngine)
-        _engine = zm_CadFaster3D
+    Friend Sub Attach(ByVal engine As CadFaster3DEngine)
+        _engine = engine
         Application.AddMessageFilter(Me)
     End Sub
 
@@ -120,7 +120,7 @@ Public Class BelritroWepStep
 
         ' Only Detach sets this flag. From then on, and before Attach, every message goes only to
         ' the base control.
-        If m_draggingMouse OrElse _engine Is Nothing Then
+        If _detached OrElse _engine Is Nothing Then
             MyBase.WndProc(m)
             Exit Sub
         End If

@@ -33,7 +33,7 @@ Partial Public MustInherit Class palette3DBase
         Dim uniqueImage As Bucket3D = Nothing, _classification As Bucket3D = Nothing, _property As Bucket3D = Nothing
 
         ' With the landing zone shown, this check ends the drop before the payload is read.
-        If GntZV7lRZe6Ot6hLIor(DmqK8cNuYr) AndAlso _showLandingZone Then
+        If GntZV7lRZe6Ot6hLIor(_viewportBucketManager) AndAlso _showLandingZone Then
             _dragSourceID = -1
             Return
         End If
@@ -58,7 +58,7 @@ Partial Public MustInherit Class palette3DBase
             ' The source bucket is consulted only when the drag started from a bucket.
             If _dragSourceID >= 0 Then
                 myBucket3Di = Nothing
-                If DmqK8cNuYr.TryGetBucket(_dragSourceID, myBucket3Di) Then
+                If _viewportBucketManager.TryGetBucket(_dragSourceID, myBucket3Di) Then
                     EvadD54R61Ok9m6crTg(ksvc, LNp9eq4LZZ8CxRyPyML(myBucket3Di))
                 End If
             End If
@@ -76,7 +76,7 @@ Partial Public MustInherit Class palette3DBase
 
         'dropped back on the bucket it was dragged from
         If i = _dragSourceID Then
-            If DmqK8cNuYr.TryGetBucket(i, b3D) Then
+            If _viewportBucketManager.TryGetBucket(i, b3D) Then
                 asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
                 hEanZYxw66CaSmpTpyO(b3D)
             End If
@@ -86,15 +86,15 @@ Partial Public MustInherit Class palette3DBase
 
         ' A missing bucket at the target is created only when status bar buttons are shown.
         ' Otherwise the drop is dropped.
-        If Not DmqK8cNuYr.TryGetBucket(i, b3D) Then
+        If Not _viewportBucketManager.TryGetBucket(i, b3D) Then
             If Not _showStatusBarButtons Then
                 _dragSourceID = -1
                 Return
             End If
 
             If Not _createClassificationsOntheFly Then
-                b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(DmqK8cNuYr, i), True)
-                PklBQX4o4aEjfyd3BSD(DmqK8cNuYr, i, b3D)
+                b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(_viewportBucketManager, i), True)
+                PklBQX4o4aEjfyd3BSD(_viewportBucketManager, i, b3D)
             Else
                 _bucketTypeTemp = _bucketType
                 If _bucketTypeTemp = BucketType.CLASSIFICATIONCONTAINER Then
@@ -112,9 +112,9 @@ Partial Public MustInherit Class palette3DBase
                     End If
                     ' The bucket is created only after the classification resolved. This way it is
                     ' never registered at index i without one.
-                    b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(DmqK8cNuYr, i), True)
+                    b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(_viewportBucketManager, i), True)
                     jvI5luJ0cgo5NAHsqcT(b3D, lid)
-                    PklBQX4o4aEjfyd3BSD(DmqK8cNuYr, i, b3D)
+                    PklBQX4o4aEjfyd3BSD(_viewportBucketManager, i, b3D)
                     If _showTitles Then
                         xBb31rl0ZhtX4bsU9oE(_titleLabels(i), XhuPle4gh0p3puShfr8(b3D))
                         QrKYvRJay8AhRd3h80P(b3D, XhuPle4gh0p3puShfr8(b3D))
@@ -122,7 +122,7 @@ Partial Public MustInherit Class palette3DBase
                 ElseIf _bucketTypeTemp = BucketType.PROPERTYCONTAINER Then
                     prop = Nothing
                     NewText = String.Empty
-                    If Not DmqK8cNuYr.TryGetParentCullingPropertyIdentity(prop) Then
+                    If Not _viewportBucketManager.TryGetParentCullingPropertyIdentity(prop) Then
                         _dragSourceID = -1
                         Return
                     End If
@@ -139,10 +139,10 @@ Partial Public MustInherit Class palette3DBase
                         _dragSourceID = -1
                         Return
                     End If
-                    b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(DmqK8cNuYr, i), True)
+                    b3D = DIB7XLmU0u(LhNSbx4sdLwwXpTlTmX(_viewportBucketManager, i), True)
                     QryveTJI5liM7e0uUIL(b3D, prop)
                     HgE3ZwJY1qtaL2imrlM(b3D, NewText)
-                    PklBQX4o4aEjfyd3BSD(DmqK8cNuYr, i, b3D)
+                    PklBQX4o4aEjfyd3BSD(_viewportBucketManager, i, b3D)
                     If _showTitles Then
                         If QPnPJG4i9HMjN3bRS3w(b3D) Then
                             xBb31rl0ZhtX4bsU9oE(_titleLabels(i), _specialBucketTitle)
@@ -162,15 +162,15 @@ Partial Public MustInherit Class palette3DBase
                 _property = Nothing
                 ' This stays Nothing when there is no source bucket, so the manager-level call
                 ' below is used instead of the source bucket.
-                DmqK8cNuYr.TryGetBucket(_dragSourceID, _property)
+                _viewportBucketManager.TryGetBucket(_dragSourceID, _property)
                 If VDL8Wj5AUbTPg2AuqFG(b3D) Then
                     If _property IsNot Nothing Then
                         asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), _dragSourceID)
                         xSuVcq4QWsnwtJHlBI8(_property, dr)
                     Else
-                        Dofl0l4BNM2FDSpjngF(DmqK8cNuYr, b3D, dr)
+                        Dofl0l4BNM2FDSpjngF(_viewportBucketManager, b3D, dr)
                     End If
-                    BRkwpC5dQkjYjmxn7k9(DmqK8cNuYr, datamodelviews, MFkpb45KMvHBg0gJjsw(b3D), lKdjNn5XXSStyBZXo4N(b3D))
+                    BRkwpC5dQkjYjmxn7k9(_viewportBucketManager, datamodelviews, MFkpb45KMvHBg0gJjsw(b3D), lKdjNn5XXSStyBZXo4N(b3D))
                     asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
                     aphlwC43uYjVGyN5SYO(b3D, dr, False)
                     If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
@@ -182,11 +182,11 @@ Partial Public MustInherit Class palette3DBase
                         asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), _dragSourceID)
                         xSuVcq4QWsnwtJHlBI8(_property, dr)
                     Else
-                        Dofl0l4BNM2FDSpjngF(DmqK8cNuYr, b3D, dr)
+                        Dofl0l4BNM2FDSpjngF(_viewportBucketManager, b3D, dr)
                     End If
                     ' Same as the branch above, except that an empty string is passed in place of
                     ' the bucket's own value.
-                    BRkwpC5dQkjYjmxn7k9(DmqK8cNuYr, datamodelviews, MFkpb45KMvHBg0gJjsw(b3D), String.Empty)
+                    BRkwpC5dQkjYjmxn7k9(_viewportBucketManager, datamodelviews, MFkpb45KMvHBg0gJjsw(b3D), String.Empty)
                     asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
                     aphlwC43uYjVGyN5SYO(b3D, dr, False)
                     If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
@@ -197,7 +197,7 @@ Partial Public MustInherit Class palette3DBase
 
             Case BucketType.CLASSIFICATIONCONTAINER
                 _classification = Nothing
-                DmqK8cNuYr.TryGetBucket(_dragSourceID, _classification)
+                _viewportBucketManager.TryGetBucket(_dragSourceID, _classification)
                 If nmGrsm4yl7TIKt9hr9K(b3D) Then
                     swsxUm49G64Xx4P6Chh(ChF7Okwb3GA0Nhg57FK(Me), True)
                     ewnXfo4HqFaCAlBJ47V(aWV9Xt42Bon2Q7A5Vl3())
@@ -209,9 +209,9 @@ Partial Public MustInherit Class palette3DBase
                         Else
                             isContainer = True
                         End If
-                        eZdmJ84zGrv1hBC36Mv(DmqK8cNuYr, datamodelviews, FQ0jBu4hJ9Wn3FrCFGT(b3D), _uniqueBuckets, _classification, isContainer)
+                        eZdmJ84zGrv1hBC36Mv(_viewportBucketManager, datamodelviews, FQ0jBu4hJ9Wn3FrCFGT(b3D), _uniqueBuckets, _classification, isContainer)
                     End If
-                    HF9TMf5kekSS7v8HLDb(DmqK8cNuYr, datamodelviews, FQ0jBu4hJ9Wn3FrCFGT(b3D))
+                    HF9TMf5kekSS7v8HLDb(_viewportBucketManager, datamodelviews, FQ0jBu4hJ9Wn3FrCFGT(b3D))
                     pZQ99m5qKFQwMLptcgA(aWV9Xt42Bon2Q7A5Vl3())
                     b1Y14i56w62M4Ebbla8(ChF7Okwb3GA0Nhg57FK(Me), False)
                     If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
@@ -221,7 +221,7 @@ Partial Public MustInherit Class palette3DBase
 
             Case BucketType.CONTAINER
                 uniqueImage = Nothing
-                DmqK8cNuYr.TryGetBucket(_dragSourceID, uniqueImage)
+                _viewportBucketManager.TryGetBucket(_dragSourceID, uniqueImage)
                 asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
                 aphlwC43uYjVGyN5SYO(b3D, dr, True)
                 ' With a source bucket, the payload goes through that bucket. Without one, the
@@ -231,7 +231,7 @@ Partial Public MustInherit Class palette3DBase
                         xSuVcq4QWsnwtJHlBI8(uniqueImage, dr)
                     End If
                 ElseIf _uniqueBuckets Then
-                    Dofl0l4BNM2FDSpjngF(DmqK8cNuYr, b3D, dr)
+                    Dofl0l4BNM2FDSpjngF(_viewportBucketManager, b3D, dr)
                 End If
 
                 If _showTitles Then
@@ -246,7 +246,7 @@ Partial Public MustInherit Class palette3DBase
                 End If
                 ' Container drops refresh every bucket's title and label here. They then return
                 ' early and skip the shared title refresh below.
-                DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, DirectCast(LTtaHkNHp1c0aDbE6IG(Me), I3DComponent), _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
+                _viewportBucketManager.Refresh(_bucketType, _showTitles, _showLabels, DirectCast(LTtaHkNHp1c0aDbE6IG(Me), I3DComponent), _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
                     XIC7YYBIQe(i)
                 End If

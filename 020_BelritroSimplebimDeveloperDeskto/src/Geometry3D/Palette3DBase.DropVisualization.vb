@@ -42,7 +42,7 @@ Partial Public MustInherit Class palette3DBase
     Private _subTitleLabels As Dictionary(Of Integer, UltraFormattedLinkLabel)
 
     ''' <summary>bucket manager</summary>
-    Private DmqK8cNuYr As BucketManager
+    Private _viewportBucketManager As BucketManager
 
     ''' <summary>
     ''' Index of the bucket the drag started from, or -1 when there is none. Every exit from the

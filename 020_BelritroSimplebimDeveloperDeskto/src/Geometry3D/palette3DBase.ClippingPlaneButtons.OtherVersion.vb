@@ -186,9 +186,9 @@ Partial Public MustInherit Class palette3DBase
             ' Only indices 0 to _numberOfViewports - 1 are checked. With three viewports that is
             ' 0, 1 and 2. A count of zero or less skips the loop and returns False.
             For currentViewportIndex = 0 To lastViewportIndex
-                ' A viewport with no bucket in DmqK8cNuYr is skipped rather than treated as
+                ' A viewport with no bucket in _viewportBucketManager is skipped rather than treated as
                 ' hidden.
-                If Not DmqK8cNuYr.TryGetBucket(currentViewportIndex, viewportBucket) Then Continue For
+                If Not _viewportBucketManager.TryGetBucket(currentViewportIndex, viewportBucket) Then Continue For
                 If Not viewportBucket.IsVisible Then Continue For
                 ' This returns at the first visible bucket, so later viewports are not looked up.
                 bucketInViewportIsVisible = True

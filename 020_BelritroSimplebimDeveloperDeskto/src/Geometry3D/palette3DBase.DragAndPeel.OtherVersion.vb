@@ -33,7 +33,7 @@ Partial Public MustInherit Class palette3DBase
 
         Dim pointedSourceID As Integer = Engine3D.PointedSourceID
 
-        If Not DmqK8cNuYr.TryGetBucket(pointedSourceID, bucket) Then Return
+        If Not _viewportBucketManager.TryGetBucket(pointedSourceID, bucket) Then Return
 
         ' An empty 3D selection clears the player's selection instead of passing on an empty list.
         If Not bucket.HasSelectedObjects() Then
@@ -75,7 +75,7 @@ Partial Public MustInherit Class palette3DBase
 
         Dim pointedSourceID As Integer = Engine3D.PointedSourceID
 
-        If Not DmqK8cNuYr.TryGetBucket(pointedSourceID, bucket) Then Return
+        If Not _viewportBucketManager.TryGetBucket(pointedSourceID, bucket) Then Return
 
         Select Case Me.DragAndDropMode
 
@@ -175,7 +175,7 @@ Partial Public MustInherit Class palette3DBase
                     If Not bucket.HasSelectedObjects() Then Return
                     ' Peeling to outside applications happens only when the drop reports Copy; a
                     ' cancelled or refused drop returns without peeling.
-                    If Me.DoDragDrop(builder.BuildDragData(True, True, Engine3D, DmqK8cNuYr), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
+                    If Me.DoDragDrop(builder.BuildDragData(True, True, Engine3D, _viewportBucketManager), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
                     If ConfigurationObject.PeelingEnabled Then handlePeelingToExternalApps()
                     Return
                 ElseIf ModifierKeys = (Keys.Shift Or Keys.Control) OrElse
@@ -183,12 +183,12 @@ Partial Public MustInherit Class palette3DBase
                        ModifierKeys = (Keys.ShiftKey Or Keys.Control) OrElse
                        ModifierKeys = Keys.ControlKey Then
                     If Not bucket.HasSelectedObjects() Then Return
-                    If Me.DoDragDrop(builder.BuildDragData(True, False, Engine3D, DmqK8cNuYr), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
+                    If Me.DoDragDrop(builder.BuildDragData(True, False, Engine3D, _viewportBucketManager), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
                     If ConfigurationObject.PeelingEnabled Then handlePeelingToExternalApps()
                     Return
                 Else
                     If Not bucket.HasSelectedObjects() Then Return
-                    If Me.DoDragDrop(builder.BuildDragData(False, True, Engine3D, DmqK8cNuYr), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
+                    If Me.DoDragDrop(builder.BuildDragData(False, True, Engine3D, _viewportBucketManager), DragDropEffects.Copy) <> DragDropEffects.Copy Then Return
                     If ConfigurationObject.PeelingEnabled Then handlePeelingToExternalApps()
                     Return
                 End If
@@ -222,7 +222,7 @@ Partial Public MustInherit Class palette3DBase
 
         Engine3D.SetObjectSelection(_dragSourceID)
 
-        If Not DmqK8cNuYr.TryGetBucket(_dragSourceID, bucket) Then Return
+        If Not _viewportBucketManager.TryGetBucket(_dragSourceID, bucket) Then Return
 
         '--------------------------'
         '  peel selected objects   '
@@ -246,7 +246,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' The selection is set even when no bucket is found for _dragSourceID; then nothing is peeled
         ' or redrawn.
-        If DmqK8cNuYr.TryGetBucket(_dragSourceID, bucket) Then
+        If _viewportBucketManager.TryGetBucket(_dragSourceID, bucket) Then
 
             '--------------------------'
             '  peel selected objects   '

@@ -22,15 +22,15 @@ Partial Public MustInherit Class palette3DBase
                 Return
             End If
 
-            If Me.m_mainWindow.GetBucketCount() = 1 Then
+            If Me.m_linkBucketManager.GetBucketCount() = 1 Then
                 Return
             End If
 
-            If Not Me.m_mainWindow.TryGetBucket(index, bucket) Then
+            If Not Me.m_linkBucketManager.TryGetBucket(index, bucket) Then
                 Return
             End If
 
-            If Not Me.m_mainWindow.TryGetBucket(0, mainBucket) Then
+            If Not Me.m_linkBucketManager.TryGetBucket(0, mainBucket) Then
                 Return
             End If
 
@@ -40,7 +40,7 @@ Partial Public MustInherit Class palette3DBase
                 Return
             End If
 
-            Me.m_mainWindow.SwapBuckets(bucket, mainBucket, Me.Viewer)
+            Me.m_linkBucketManager.SwapBuckets(bucket, mainBucket, Me.Viewer)
 
             ' Captions are swapped after the buckets so each caption follows its bucket. Links
             ' must exist under both keys 0 and index.
@@ -68,7 +68,7 @@ Partial Public MustInherit Class palette3DBase
 
             ' Without a parent culling property there is nothing to filter by, so the bucket is
             ' left unchanged.
-            If Not Me.m_mainWindow.TryGetParentCullingPropertyIdentity(cullingIdentity) Then
+            If Not Me.m_linkBucketManager.TryGetParentCullingPropertyIdentity(cullingIdentity) Then
                 Return
             End If
 
@@ -83,7 +83,7 @@ Partial Public MustInherit Class palette3DBase
             rowViews = Nothing
             rowViews = Me.ModelView.GetRowViewCollection(bucket.ActorKeys)
 
-            Me.m_mainWindow.ApplyCulling(rowViews, cullingIdentity, cullingValue)
+            Me.m_linkBucketManager.ApplyCulling(rowViews, cullingIdentity, cullingValue)
 
             If Me._showTitles Then
                 bucket.Title = cullingValue
@@ -108,7 +108,7 @@ Partial Public MustInherit Class palette3DBase
 
             linkIndex = CInt(CType(sender, UltraFormattedLinkLabel).Tag)
 
-            If Not Me.m_mainWindow.TryGetBucket(linkIndex, bucket) Then
+            If Not Me.m_linkBucketManager.TryGetBucket(linkIndex, bucket) Then
                 Return
             End If
 
@@ -134,7 +134,7 @@ Partial Public MustInherit Class palette3DBase
 
                     ' With no special bucket the objects have nowhere to go, so the clear stops
                     ' before anything changes.
-                    If Not Me.m_mainWindow.TryFindSpecialBucket(specialBucket) Then
+                    If Not Me.m_linkBucketManager.TryFindSpecialBucket(specialBucket) Then
                         Return
                     End If
 
@@ -152,13 +152,13 @@ Partial Public MustInherit Class palette3DBase
                         Me.m_LinksCollection(linkIndex).Text = Me._defaultBucketName
                     End If
 
-                    Me.m_mainWindow.ResetBucket(bucket, linkIndex)
+                    Me.m_linkBucketManager.ResetBucket(bucket, linkIndex)
 
                     specialViewport = 0
                     ' If the special bucket has a viewport, that viewport is rebuilt with the
                     ' added objects and redrawn only when visible. Otherwise the objects are added
                     ' without display.
-                    If Me.m_mainWindow.TryGetSpecialBucketViewport(specialViewport) Then
+                    If Me.m_linkBucketManager.TryGetSpecialBucketViewport(specialViewport) Then
                         Me.Viewer.ClearViewport(specialViewport)
                         specialBucket.AddActors(movedActors, True)
 
@@ -175,7 +175,7 @@ Partial Public MustInherit Class palette3DBase
 
                     ' This runs before the identity is set to Nothing below, because it needs that
                     ' property to clear the filter.
-                    Me.m_mainWindow.ApplyCulling(rowViews, bucket.CullingIdentity, String.Empty)
+                    Me.m_linkBucketManager.ApplyCulling(rowViews, bucket.CullingIdentity, String.Empty)
 
                     bucket.CullingIdentity = Nothing
                     bucket.CullingValue = String.Empty
@@ -211,7 +211,7 @@ Partial Public MustInherit Class palette3DBase
             ElseIf validate Then
                 ' A rejected value opens the prompt again with that value as the default. This
                 ' repeats until the value is valid or the user cancels.
-                If Me.m_mainWindow.IsValidCullingValue(value) Then
+                If Me.m_linkBucketManager.IsValidCullingValue(value) Then
                     result = True
                 Else
                     MsgBox(My.Resources.InvalidCullingValue & propertyName, MsgBoxStyle.OkOnly, title)
@@ -303,7 +303,7 @@ Partial Public MustInherit Class palette3DBase
                 ' key in m_LinksCollection.
                 linkIndex = CInt(CType(sender, UltraFormattedLinkLabel).Tag)
 
-                If Me.m_mainWindow.TryGetBucket(linkIndex, bucket) Then
+                If Me.m_linkBucketManager.TryGetBucket(linkIndex, bucket) Then
                     ' Special buckets cannot be filtered from their caption.
                     If Not bucket.IsSpecialBucket Then
                         Me.EditBucket(bucket, linkIndex)

@@ -9,7 +9,7 @@ Namespace Geometry3D
         Inherits UserControl
 
         Private m_LinksCollection As Dictionary(Of Integer, UltraFormattedLinkLabel)
-        Private m_mainWindow As BucketManager
+        Private m_linkBucketManager As BucketManager
         Private m_almostDefaultSelectedIndex As Integer
         Private _defaultForeColor As Color
         Private _defaultBackColor As Color

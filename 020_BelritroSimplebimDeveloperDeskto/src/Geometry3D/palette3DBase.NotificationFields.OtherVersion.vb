@@ -75,20 +75,20 @@ Partial Public MustInherit Class palette3DBase
                         End If
                     End If
                 ElseIf metaItem.Key = "ReuseBuckets" Then
-                    DmqK8cNuYr.ReuseBuckets(Engine3D, True)
+                    _viewportBucketManager.ReuseBuckets(Engine3D, True)
                 ElseIf metaItem.Key = "SetClearColor" Then
-                    DmqK8cNuYr.ReuseBuckets(Engine3D)
+                    _viewportBucketManager.ReuseBuckets(Engine3D)
                 ElseIf metaItem.Key = "ReUseBucketSequence" Then
-                    DmqK8cNuYr.SetBucketSequence(Engine3D)
+                    _viewportBucketManager.SetBucketSequence(Engine3D)
                 ElseIf metaItem.Key = "ReUseSelectedObjectsBuckets" Then
-                    DmqK8cNuYr.ReuseSelectedObjectsBuckets(Engine3D)
+                    _viewportBucketManager.ReuseSelectedObjectsBuckets(Engine3D)
                 ElseIf metaItem.Key = "DeleteBuckets" Then
                     ' Colours and transparencies are reloaded from the model view before the
                     ' refresh. DeleteSubsequentBuckets skips that reload.
                     GetColorsAndTransparencysFromModelView()
-                    DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
+                    _viewportBucketManager.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 ElseIf metaItem.Key = "DeleteSubsequentBuckets" Then
-                    DmqK8cNuYr.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
+                    _viewportBucketManager.Refresh(_bucketType, _showTitles, _showLabels, Engine3D, _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 ElseIf metaItem.Key = "SetCamera" Then
                     TrySetCamera(Engine3D.CurrentCamera)
                 ElseIf metaItem.Key = "SetViewer" Then
@@ -141,7 +141,7 @@ Partial Public MustInherit Class palette3DBase
                     ' The animation is stopped and the buckets are cleared even when the value is
                     ' empty.
                     Viewer.Camera.Animation.Stop()
-                    DmqK8cNuYr.ClearBuckets(Engine3D)
+                    _viewportBucketManager.ClearBuckets(Engine3D)
                     If Not String.IsNullOrEmpty(metaItem.Value) Then
                         ' Expects at least ten colon-separated numbers: look-at (0-2), position
                         ' (3-5), up (6-8) and radius (9), e.g. "0:0:0:10:10:10:0:0:1:5". Fewer

@@ -45,7 +45,7 @@ Partial Public MustInherit Class palette3DBase
             bucketNumber = Me.bbfosakgrtvjffvftkfat(Me.getBucketList())
 
             'get bucket with number from associated bucketlist
-            If Me.DmqK8cNuYr.TryGetBucket(bucketNumber, bucket) = False Then
+            If Me._viewportBucketManager.TryGetBucket(bucketNumber, bucket) = False Then
                 Return Nothing
             End If
 
@@ -96,7 +96,7 @@ Partial Public MustInherit Class palette3DBase
                 End With
 
                 'bucket must exist for link label text
-                If Me.DmqK8cNuYr.TryGetBucket(h1, bucket) Then
+                If Me._viewportBucketManager.TryGetBucket(h1, bucket) Then
                     label.Value = bucket.Title
                 End If
 
@@ -169,7 +169,7 @@ Partial Public MustInherit Class palette3DBase
                 End With
 
                 ' A missing bucket leaves the symbol text empty.
-                If Me.DmqK8cNuYr.TryGetBucket(h1, bucket) Then
+                If Me._viewportBucketManager.TryGetBucket(h1, bucket) Then
                     fullText.Value = bucket.SymbolText
                 End If
 
@@ -230,11 +230,11 @@ Partial Public MustInherit Class palette3DBase
 
             ' Tag holds the bucket number set in CreateTitleLabels, so a label without a numeric
             ' Tag throws in CInt.
-            If Not Me.DmqK8cNuYr.TryGetBucket(CInt(formattedLinkLabelStart.Tag), MouseOverBucket) Then
+            If Not Me._viewportBucketManager.TryGetBucket(CInt(formattedLinkLabelStart.Tag), MouseOverBucket) Then
                 Return
             End If
 
-            If Not Me.DmqK8cNuYr.TryGetBucket(CInt(formattedLinkLabelStop.Tag), Bucket) Then
+            If Not Me._viewportBucketManager.TryGetBucket(CInt(formattedLinkLabelStop.Tag), Bucket) Then
                 Return
             End If
 
@@ -245,7 +245,7 @@ Partial Public MustInherit Class palette3DBase
 
             ' The bucket displays are updated before the texts are swapped, and the bucket list is
             ' refreshed last.
-            Me.DmqK8cNuYr.ActivateHighlightBucketDisplays(MouseOverBucket, Bucket, Me.getBucketList())
+            Me._viewportBucketManager.ActivateHighlightBucketDisplays(MouseOverBucket, Bucket, Me.getBucketList())
 
             'exchange the titles
             startText = DirectCast(formattedLinkLabelStart.Value, String)

@@ -406,7 +406,7 @@ Partial Public Class CadFaster3DEngine
     Friend Sub ResetProjection()
         ' After the projection type changes, the button logic is applied again from
         ' _mouseMode.
-        Me._wepstepWindow.mProjectionType = CType(0, WebStep.WSProjectionType)
+        Me._wepstepWindow.mProjectionType = WebStep.WSProjectionType.WS_PERSPECTIVE
         ApplyMouseMode()
     End Sub
 End Class

@@ -208,9 +208,9 @@ Partial Public Class CadFaster3DEngine
 
     ' Each rotation reads its axis from the matrix as it stands after the previous one, so the
     ' order X, Y, Z matters.
-    resultMatrix.Rotate(angleX, resultMatrix.Get()(0), CType(GetMatrixValues(resultMatrix), Double())(4), resultMatrix.Get()(8), True)
+    resultMatrix.Rotate(angleX, resultMatrix.Get()(0), GetMatrixValues(resultMatrix)(4), resultMatrix.Get()(8), True)
     resultMatrix.Rotate(angleY, resultMatrix.Get()(1), resultMatrix.Get()(5), resultMatrix.Get()(9), True)
-    resultMatrix.Rotate(angleZ, CType(GetMatrixValues(resultMatrix), Double())(2), resultMatrix.Get()(6), CType(GetMatrixValues(resultMatrix), Double())(10), True)
+    resultMatrix.Rotate(angleZ, GetMatrixValues(resultMatrix)(2), resultMatrix.Get()(6), GetMatrixValues(resultMatrix)(10), True)
 
     Return resultMatrix
   End Function
@@ -236,7 +236,7 @@ Partial Public Class CadFaster3DEngine
       rotationPointY = Y - Me._modelOffsets(currentViewPort).mY
       rotationPointZ = Z - Me._modelOffsets(currentViewPort).mZ
 
-      activeWindow = CType(GetActiveViewport(Me._wepstepWindow), ICF_ViewPort)
+      activeWindow = GetActiveViewport(Me._wepstepWindow)
 
       activeWindow.setRotationCenterPoint(rotationPointX, rotationPointY, rotationPointZ)
       Me.StoreViewportPoint(rotationPointX, rotationPointY, rotationPointZ)
@@ -310,7 +310,7 @@ Partial Public Class CadFaster3DEngine
       ' kept.
       tmpMatrix = New Matrix4(currentTransformationMatrix)
       If Not translationPoint Is Nothing Then
-        CType(GetMatrixValues(tmpMatrix), Double())(12) = X - Me._modelOffsets(viewport).mX + translationPoint.mX
+        GetMatrixValues(tmpMatrix)(12) = X - Me._modelOffsets(viewport).mX + translationPoint.mX
         tmpMatrix.Get()(13) = Y - Me._modelOffsets(viewport).mY + translationPoint.mY
         tmpMatrix.Get()(14) = Z - Me._modelOffsets(viewport).mZ + translationPoint.mZ
         SetComponentTransformation(_3DComponent, tmpMatrix.Get())
@@ -318,7 +318,7 @@ Partial Public Class CadFaster3DEngine
         tmpMatrix.Get()(12) = X - Me._modelOffsets(viewport).mX
         tmpMatrix.Get()(13) = Y - Me._modelOffsets(viewport).mY
         tmpMatrix.Get()(14) = Z - Me._modelOffsets(viewport).mZ
-        _3DComponent.setTransformation(CType(GetMatrixValues(tmpMatrix), Double()))
+        _3DComponent.setTransformation(GetMatrixValues(tmpMatrix))
       End If
       ReleaseComponent(_3DComponent)
       Return
@@ -331,7 +331,7 @@ Partial Public Class CadFaster3DEngine
         gridMatrix = New Matrix4()
         If Not translationPoint Is Nothing Then
           gridMatrix.Get()(12) = X - Me._modelOffsets(viewport).mX + translationPoint.mX
-          CType(GetMatrixValues(gridMatrix), Double())(13) = Y - Me._modelOffsets(viewport).mY + GetVectorY(translationPoint)
+          GetMatrixValues(gridMatrix)(13) = Y - Me._modelOffsets(viewport).mY + GetVectorY(translationPoint)
           gridMatrix.Get()(14) = Z - Me._modelOffsets(viewport).mZ + translationPoint.mZ
         Else
           gridMatrix.Get()(12) = X - Me._modelOffsets(viewport).mX

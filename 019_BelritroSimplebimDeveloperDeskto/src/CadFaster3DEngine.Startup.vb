@@ -254,7 +254,7 @@ Partial Public Class CadFaster3DEngine
         ' message is posted last, so whoever handles it finds the bridge complete.
         _bridgeObject = New CadFasterBridge()
         _bridgeObject.ModelPlayer = _hostPalette.ModelPlayer
-        _bridgeObject.WebStepControl = CType(CObj(_wepstepControl), BelritroWepStep)
+        _bridgeObject.WebStepControl = CType(_wepstepControl, BelritroWepStep)
         BridgeAddin = _bridgeObject
         ' PostMessage only queues the message. Its handler runs later on the window's thread, not
         ' inside this call.
@@ -302,7 +302,7 @@ Partial Public Class CadFaster3DEngine
                 Try
                     ' The control is detached before it is removed from the palette and disposed.
                     ' Removal needs _hostPalette, which is cleared only afterwards.
-                    CType(CObj(_wepstepControl), BelritroWepStep).Detach()
+                    CType(_wepstepControl, BelritroWepStep).Detach()
                     If _hostPalette IsNot Nothing Then
                         _hostPalette.Controls.Remove(_wepstepControl)
                     End If
@@ -346,7 +346,7 @@ Partial Public Class CadFaster3DEngine
             _isCameraStored = True
             If _wepstepControl IsNot Nothing Then
                 Try
-                    CType(CObj(_wepstepControl), BelritroWepStep).Detach()
+                    CType(_wepstepControl, BelritroWepStep).Detach()
                     If _hostPalette IsNot Nothing Then
                         _hostPalette.Controls.Remove(_wepstepControl)
                     End If

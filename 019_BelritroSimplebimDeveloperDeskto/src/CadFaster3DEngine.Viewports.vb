@@ -107,7 +107,7 @@ Partial Public Class CadFaster3DEngine
 
         If value Then
             ' True shows wireframe mode; False goes back to fill mode.
-            CType(_wepstepWindow, WebStep.IWebStepCtl).mDisplayType = WebStep.WSDisplayType._WSWireframeMode
+            _wepstepWindow.mDisplayType = WebStep.WSDisplayType._WSWireframeMode
         Else
             _wepstepWindow.mDisplayType = WebStep.WSDisplayType._WSFillMode
         End If

@@ -308,7 +308,7 @@ Partial Public Class CadFaster3DEngine
                 ' The document is fetched before the ready events are raised, so handlers of
                 ' those events already see it. readyForUse is raised last, after painting is
                 ' resumed and the bridge references are dropped.
-                _document = CType(GetWebStepDocument(_wepstepWindow), ICF_3dDocument)
+                _document = GetWebStepDocument(_wepstepWindow)
 
                 RaiseEvent modelIsReady()
                 RaiseEvent windowIsReady()

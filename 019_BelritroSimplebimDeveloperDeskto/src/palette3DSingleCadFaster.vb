@@ -62,14 +62,14 @@ Public Class palette3DSingleCadFaster
         CType(Engine3D, CadFaster3DEngine).SetMouseModeInternal(MouseModeType.Mode3D)
         RendererType = Renderer.Other
         loadModel()
-        CType(Engine3D, I3DComponent).loadModel(Me._numberOfViewports)
+        Engine3D.loadModel(Me._numberOfViewports)
 
     End Sub
     Public Sub SetPlayer(ByVal player As Players.SingleModelPlayer) Implements IPaletteModule.SetPlayer
-        ModelPlayer = CType(player, SingleModelPlayer)
+        ModelPlayer = player
         ' The player must already have an active model view when it is set.
         _modelView = ModelPlayer.ActiveModelView.ModelView
-        _model = CType(ModelPlayer, SingleModelPlayer).ActiveModel
+        _model = ModelPlayer.ActiveModel
 
     End Sub
 

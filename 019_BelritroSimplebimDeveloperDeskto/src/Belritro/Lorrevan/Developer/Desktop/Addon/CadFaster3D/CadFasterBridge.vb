@@ -481,7 +481,7 @@ Public Class CadFasterBridge
                                         Dim black As Color = Color.Black
                                         gridMaterial = New Double() {0, 0, 0, Convert.ToSingle(black.R / 255), Convert.ToSingle(black.G / 255), Convert.ToSingle(black.B / 255), 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, -1044736.0, 0.5}
                                     End If
-                                    ExportActor2D(Me._import, CType(_webStep.getDocument(), ICF_3dDocument), currentActor2D, gridMaterial, New Vector3(moveVectorX, moveVectorY, moveVectorZ))
+                                    ExportActor2D(Me._import, _webStep.getDocument(), currentActor2D, gridMaterial, New Vector3(moveVectorX, moveVectorY, moveVectorZ))
                                     RenderedActors.Add(currentActor2D)
                                 Else
                                     Dim material As Double() = Nothing

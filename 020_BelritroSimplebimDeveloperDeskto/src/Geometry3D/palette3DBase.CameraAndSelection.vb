@@ -141,7 +141,7 @@ Partial Public MustInherit Class palette3DBase
         If fovHorizontal <> 0 Then
             ' The zero vector is passed as the default camera.
             Me.Engine3D.SetNextCameraInfo(viewport, camera.ToArray(), fovHorizontal, boundingSphereRadius, defaultCamera)
-            Dim config As ModuleConfiguration = CType(Configuration, ModuleConfiguration)
+            Dim config As ModuleConfiguration = Configuration
             ' The default is switched only when this setting exists in the configuration.
             If config.Contains("Default camera configuration") Then
                 config.Remove("Default camera configuration") : config.Add("Default camera configuration", "Default WSV settings")

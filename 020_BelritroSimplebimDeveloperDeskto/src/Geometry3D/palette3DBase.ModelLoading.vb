@@ -197,7 +197,7 @@ Namespace Geometry3D
             Me.PerformLayout()
 
             ' This runs after the landing zone has been added to Controls and laid out.
-            CType(Me.LandingZone1, LandingZone).initialize(Me)
+            Me.LandingZone1.initialize(Me)
             ListenInputEvents()
             Me._usb3DPalette.Panels.Clear()
             UpdateCursor()

@@ -155,7 +155,7 @@ Public Class ModuleLoader : Inherits Core.Runtime.Loader.ModuleLoader
             paletteModule.SetPlayer(player)
         Else : Return Nothing
         End If
-        Return CType(paletteModule, IPaletteModule)
+        Return paletteModule
     End Function
 
 #End Region

@@ -178,7 +178,7 @@ Partial Public Class SingleModelPlayer
 
     Friend ReadOnly Property ActiveModelViewInstance As Core.DataCube.DataModelView.ModelView
         Get
-            Return CType(ActiveModelViewObject, Core.DataCube.DataModelView.ModelView)
+            Return ActiveModelViewObject
         End Get
     End Property
 

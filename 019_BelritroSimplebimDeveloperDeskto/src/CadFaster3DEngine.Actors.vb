@@ -65,7 +65,7 @@ Partial Public Class CadFaster3DEngine
 
                             ' &H10 is 16, so the upper bound 15 gives the 16 elements of a 4x4
                             ' matrix.
-                            Dim matAr() As Double = New Double(MK_MBUTTON - 1) {}
+                            Dim matAr() As Double = New Double(15) {}
 
                             If actor.HasTransformation Then
                                 Dim t As Integer = 0
@@ -188,7 +188,7 @@ Partial Public Class CadFaster3DEngine
 
                             For Each c As Actor3D In a.Value
 
-                                Dim rootTrans() As Double = New Double(MK_MBUTTON - 1) {}
+                                Dim rootTrans() As Double = New Double(15) {}
 
                                 If c.HasTransformation Then
                                     Dim t As Integer = 0

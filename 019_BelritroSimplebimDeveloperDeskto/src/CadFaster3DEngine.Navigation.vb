@@ -37,8 +37,8 @@ Partial Public Class CadFaster3DEngine
     ' that position to index _viewPorts, so viewport keys must run 0..n-1 in enumeration order.
     index = 0
     For Each viewportKey In Me._viewPorts.Keys
-      ' MK_MBUTTON is 16, so this buffer holds a full 4x4 matrix of 16 doubles.
-      modelViewMatrix = New Double(MK_MBUTTON - 1) {}
+      ' This buffer holds a full 4x4 matrix of 16 doubles.
+      modelViewMatrix = New Double(15) {}
       Me._viewPorts(viewportKey).getModelViewMatrix(modelViewMatrix)
 
       ' Only the orbit camera gets re-centred and fitted. A walk camera is saved exactly as it is.
@@ -75,7 +75,7 @@ Partial Public Class CadFaster3DEngine
 
       For Each savedKey In savedMatrices.Keys
         savedMatrix = savedMatrices(savedKey)
-        currentMatrix = New Double(MK_MBUTTON - 1) {}
+        currentMatrix = New Double(15) {}
         rotationCenter = New Double(2) {}
         viewportBounds = TranslateBoundsByOffset(savedKey, modelAABB)
 
@@ -174,7 +174,7 @@ Partial Public Class CadFaster3DEngine
   Private Sub RotateComponent(_3DComponent As ICF_3dComponent, viewport As Integer, axisX As Double, axisY As Double, axisZ As Double, angle As Double)
     Dim componentMatrix As Double()
 
-    componentMatrix = New Double(MK_MBUTTON - 1) {}
+    componentMatrix = New Double(15) {}
 
     _3DComponent.getTransformation(componentMatrix)
 
@@ -304,7 +304,7 @@ Partial Public Class CadFaster3DEngine
 
     If TryGetComponent(id, _3DComponent) Then
       ' save rotation and scale
-      currentTransformationMatrix = New Double(MK_MBUTTON - 1) {}
+      currentTransformationMatrix = New Double(15) {}
       _3DComponent.getTransformation(currentTransformationMatrix)
       ' Only elements 12-14 are overwritten, so rotation and scale from the current transform are
       ' kept.

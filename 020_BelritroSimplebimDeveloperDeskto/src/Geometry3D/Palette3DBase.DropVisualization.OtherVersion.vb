@@ -77,7 +77,7 @@ Partial Public MustInherit Class palette3DBase
         'dropped back on the bucket it was dragged from
         If i = _dragSourceID Then
             If _viewportBucketManager.TryGetBucket(i, b3D) Then
-                asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
+                asfmePxXY7qBwErmPZ1(GetEngine3D(Me), i)
                 hEanZYxw66CaSmpTpyO(b3D)
             End If
             _dragSourceID = -1
@@ -165,21 +165,21 @@ Partial Public MustInherit Class palette3DBase
                 _viewportBucketManager.TryGetBucket(_dragSourceID, _property)
                 If VDL8Wj5AUbTPg2AuqFG(b3D) Then
                     If _property IsNot Nothing Then
-                        asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), _dragSourceID)
+                        asfmePxXY7qBwErmPZ1(GetEngine3D(Me), _dragSourceID)
                         xSuVcq4QWsnwtJHlBI8(_property, dr)
                     Else
                         Dofl0l4BNM2FDSpjngF(_viewportBucketManager, b3D, dr)
                     End If
                     BRkwpC5dQkjYjmxn7k9(_viewportBucketManager, datamodelviews, MFkpb45KMvHBg0gJjsw(b3D), lKdjNn5XXSStyBZXo4N(b3D))
-                    asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
+                    asfmePxXY7qBwErmPZ1(GetEngine3D(Me), i)
                     aphlwC43uYjVGyN5SYO(b3D, dr, False)
                     If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
                         XIC7YYBIQe(i)
-                        pJCWIj5j9DKSGWgfgCO(LTtaHkNHp1c0aDbE6IG(Me), i)
+                        pJCWIj5j9DKSGWgfgCO(GetEngine3D(Me), i)
                     End If
                 ElseIf QPnPJG4i9HMjN3bRS3w(b3D) Then
                     If _property IsNot Nothing Then
-                        asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), _dragSourceID)
+                        asfmePxXY7qBwErmPZ1(GetEngine3D(Me), _dragSourceID)
                         xSuVcq4QWsnwtJHlBI8(_property, dr)
                     Else
                         Dofl0l4BNM2FDSpjngF(_viewportBucketManager, b3D, dr)
@@ -187,11 +187,11 @@ Partial Public MustInherit Class palette3DBase
                     ' Same as the branch above, except that an empty string is passed in place of
                     ' the bucket's own value.
                     BRkwpC5dQkjYjmxn7k9(_viewportBucketManager, datamodelviews, MFkpb45KMvHBg0gJjsw(b3D), String.Empty)
-                    asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
+                    asfmePxXY7qBwErmPZ1(GetEngine3D(Me), i)
                     aphlwC43uYjVGyN5SYO(b3D, dr, False)
                     If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
                         XIC7YYBIQe(i)
-                        pJCWIj5j9DKSGWgfgCO(LTtaHkNHp1c0aDbE6IG(Me), i)
+                        pJCWIj5j9DKSGWgfgCO(GetEngine3D(Me), i)
                     End If
                 End If
 
@@ -222,7 +222,7 @@ Partial Public MustInherit Class palette3DBase
             Case BucketType.CONTAINER
                 uniqueImage = Nothing
                 _viewportBucketManager.TryGetBucket(_dragSourceID, uniqueImage)
-                asfmePxXY7qBwErmPZ1(LTtaHkNHp1c0aDbE6IG(Me), i)
+                asfmePxXY7qBwErmPZ1(GetEngine3D(Me), i)
                 aphlwC43uYjVGyN5SYO(b3D, dr, True)
                 ' With a source bucket, the payload goes through that bucket. Without one, the
                 ' manager handles it only for unique buckets.
@@ -246,11 +246,11 @@ Partial Public MustInherit Class palette3DBase
                 End If
                 ' Container drops refresh every bucket's title and label here. They then return
                 ' early and skip the shared title refresh below.
-                _viewportBucketManager.Refresh(_bucketType, _showTitles, _showLabels, DirectCast(LTtaHkNHp1c0aDbE6IG(Me), I3DComponent), _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
+                _viewportBucketManager.Refresh(_bucketType, _showTitles, _showLabels, DirectCast(GetEngine3D(Me), I3DComponent), _titleLabels, _subTitleLabels, _defaultBucketName, _specialBucketTitle, False)
                 If Not T49Yhj4W4lDHXfJPNdV(b3D) Then
                     XIC7YYBIQe(i)
                 End If
-                Sl8Yot4VcQpmklpleES(LTtaHkNHp1c0aDbE6IG(Me))
+                Sl8Yot4VcQpmklpleES(GetEngine3D(Me))
                 _dragSourceID = -1
                 Return
 

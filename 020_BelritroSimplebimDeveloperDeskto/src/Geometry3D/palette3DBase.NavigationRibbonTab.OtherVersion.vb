@@ -132,44 +132,44 @@ Partial Public MustInherit Class palette3DBase
             Dim keyMissing As Boolean = Not config.TryGetValue(key, value)
 
             largeButton1 = New RibbonButton(zLIeWvGCdos3NMTn8hj(27206), WwDI8OnmcwEGgUWVear(), RibbonButtonSize.Large, False, R2JBBmnIASSuHT5PPFp(), u6egAknYkySfZbgib5p())
-            GZphgQncaxfu2fV2h04(group).Add(largeButton1)
+            GetGroupTools(group).Add(largeButton1)
             largeButton2 = New RibbonButton(zLIeWvGCdos3NMTn8hj(27234), pfNtI4nPkvZdSYoXAVK(), RibbonButtonSize.Large, False, jfLHEvnLveqB8MrADGJ(), h77gopnR2Mf3ieFnIXA())
-            GZphgQncaxfu2fV2h04(group).Add(largeButton2)
+            GetGroupTools(group).Add(largeButton2)
             largeButton3 = New RibbonButton(zLIeWvGCdos3NMTn8hj(28098), D41ACTnSMVnBkHFMhyB(), RibbonButtonSize.Large, False, uXy7VvnEZUeseDr6lBs(), jss5nxnrZ1jYUTWKntc())
-            GZphgQncaxfu2fV2h04(group).Add(largeButton3)
+            GetGroupTools(group).Add(largeButton3)
 
             subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27258), xDOFl4nuJU1nm3rf6hZ(), False, USOQT8ne3fd4MZLV0EH(), soS1GNnvw3FUQQZJFd3())
             ' The six items that follow all go into the menu of the third large button.
-            g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(largeButton3), subMenuItem)
+            AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
             subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27278), aAp06gnof0KL3PuDUY6(), False, d2eVKXngusRRDAQFLTI(), NKKFXOnMUp77QGwpojX())
-            g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(largeButton3), subMenuItem)
+            AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
             subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27304), Ahs43ynTeYwSNXqwNXv(), False, hy3vlOnDyGgYOx0IhiH(), I01rq4nig9wDlySkjvf())
-            g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(largeButton3), subMenuItem)
+            AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
             subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27326), cepOxDn3f0o1l6QE7Mo(), False, y4b5ptnprPW9l6Mgl2t(), HIKB1wnFOCAtyxYN1eb())
-            g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(largeButton3), subMenuItem)
+            AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
             subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27350), fCCbKJnbDuVBoHpVPjP(), False, MhZOdHnQUm6MQPCO0ju(), MxVx0InB5l1YE84cfJ3())
-            g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(largeButton3), subMenuItem)
+            AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
             subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27374), Yu6wEbnWuJEwH6LXwcm(), False, aIxQlYnVhnH5s1BcYZI(), GtGVBgny052nFKTyr9L())
-            g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(largeButton3), subMenuItem)
+            AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
 
             If keyMissing Then
                 ' This button is kept in a field and gets seven menu items.
                 DFLLNY7W28 = New RibbonButton(zLIeWvGCdos3NMTn8hj(28060), yK45s2n9tdnkIPLr5I9(), RibbonButtonSize.Large, False, pSpaHfn2K0HdTbv987r(), cfmNLgxRr1e7ue8pYLc(FLUr3JnHnwNjAkbwXd0(), BFUsLKnhUbLP3P2eQp8()))
-                GZphgQncaxfu2fV2h04(group).Add(DFLLNY7W28)
+                GetGroupTools(group).Add(DFLLNY7W28)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27432), BCEbtynznhrq2bYaoqy(), False, YA7smrmkseFjTx1bJed(), MfTwCjmqYX1SEhAfbn1())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27458), iV8hqam6fbcblHEtRDl(), False, YfMeQqmA6xp2am5PVCo(), KnBjWimKKgZ2j6PW9TR())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27484), vttKVfmXm7xhrOsbcMK(), False, sUAPcomdfKyT5aTX108(), KuvjS5mjpF3WnBA260u())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27510), u4GPWTm8L8Brq4nQoJu(), False, lxpjo6mt41VtxYG8OE1(), SJnIrQmf3ERra7vyhg1())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27536), GtfAatmO5xIa7sXj4Wm(), False, qjC3okmGjtNmjPZmvJL(), LDtxR4m1KI4HhEDKfEe())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27562), wwyf2Jm72VbqEkO1CTa(), False, fgUF9FmCbsIwwAZn1di(), BunPmAmNSa5MkSiQyTN())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
                 menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27590), a3KZxsmwE1VeqCOxbcx(), False, hlIjF3mJrDROAqeDppe(), WAgJNFmx4SfWV9NPfBF())
-                g3eydcnspW1liKYpfAI(owGjg9nZH0fiBbLHLj2(DFLLNY7W28), menuItem)
+                AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
             End If
 
             ' The toggle starts from the Fly value resolved above. When fly is fixed, that value
@@ -177,51 +177,51 @@ Partial Public MustInherit Class palette3DBase
             If Not flyFixed Then
                 _flyToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(26952), cK5kSWml50aP8QJeA7L(), oTCR8Xm4pdfEtuXVqT8(), RibbonButtonSize.Large, FA2JSFm5teihHwlYcOI(), qRHYrMmUUX7PLNPNpEv(), Fly, RCMjJFm0sG0be93Tm92())
                 lG05hNmaJXqumhdF74h(_flyToggleButton, True)
-                GZphgQncaxfu2fV2h04(group).Add(_flyToggleButton)
+                GetGroupTools(group).Add(_flyToggleButton)
             End If
 
             ' The initial pressed state is whether the mouse mode is Viewer.
             If oYcEx9mnHMuijcgVJsL(ConfigurationObject) Then
-                f0GLGWeZnm = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(27396), oSeuW4mmOgP68g5nlKw(), bFKbGkmIekWvw04066Z(), RibbonButtonSize.Large, vknhKqmYBFNyqZe0P9P(), vknhKqmYBFNyqZe0P9P(), LFErlWwjaspmytmRnew(ConfigurationObject) = MouseModeType.Viewer, P9u0enmcHLJqshcMvtV())
-                GZphgQncaxfu2fV2h04(group).Add(f0GLGWeZnm)
+                f0GLGWeZnm = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(27396), oSeuW4mmOgP68g5nlKw(), bFKbGkmIekWvw04066Z(), RibbonButtonSize.Large, vknhKqmYBFNyqZe0P9P(), vknhKqmYBFNyqZe0P9P(), GetMouseModeValueGlobal(ConfigurationObject) = MouseModeType.Viewer, P9u0enmcHLJqshcMvtV())
+                GetGroupTools(group).Add(f0GLGWeZnm)
             End If
 
             ' The toggle starts from the resolved Ghosted value.
             If Not ghostedFixed Then
                 MFdLh4T0Ue = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(20678), zUmZa3mP8RA2ehNpAjq(), nSY2ycmLPcfHMAiD5pl(), RibbonButtonSize.Large, ieJcHHmRMr3aGt4G2pd(), lkQmPAmSKUEEvJryOMk(), Ghosted, Xsr7mHmExQusyS25xr2())
                 lG05hNmaJXqumhdF74h(MFdLh4T0Ue, True)
-                GZphgQncaxfu2fV2h04(group).Add(MFdLh4T0Ue)
+                GetGroupTools(group).Add(MFdLh4T0Ue)
             End If
 
             If D49V3hmrpiIN2T6A368(ConfigurationObject) Then
                 hPwgGBJ669qXliARRFy(Me, New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(20718), NSET1ImuOHDmVXtPLps(), tYR2nAmeICkk0lnf8UO(), RibbonButtonSize.Large, LhaUVPmvpv75mH0vggj(), MxD7WBmZ8N9eIDmrOIU(), kfCyOvNhkUduQZGf05b(ConfigurationObject), sKkv7emss1vgdBEA4Sg()))
-                GZphgQncaxfu2fV2h04(group).Add(uEKIddN2St2s71UpPw4(Me))
+                GetGroupTools(group).Add(uEKIddN2St2s71UpPw4(Me))
             End If
 
             projectionFixed = True
             If Not projectionFixed Then
                 option1 = New RibbonOption(zLIeWvGCdos3NMTn8hj(26874), EIBOu5motsE2BjtlqFG(), xjHDTpmgXF2evvJHjON())
                 option2 = New RibbonOption(zLIeWvGCdos3NMTn8hj(26914), Xj0qlrmMrONDd4Xm3IO(), yybq8TmTwe1jHjlk5u4())
-                OnRoDPmD8fAYm9qR1yk(nivuKxwUsHDrY0IRxg1(projectionOptions), option1)
-                OnRoDPmD8fAYm9qR1yk(nivuKxwUsHDrY0IRxg1(projectionOptions), option2)
-                GZphgQncaxfu2fV2h04(group).Add(projectionOptions)
+                AddOption(GetOptions(projectionOptions), option1)
+                AddOption(GetOptions(projectionOptions), option2)
+                GetGroupTools(group).Add(projectionOptions)
             End If
 
             smallButton1 = New RibbonButton(zLIeWvGCdos3NMTn8hj(26980), n416kdmiELXH4WFFGcQ(), RibbonButtonSize.Small, False, cW9iynm3TiC0lEI5X2e(), t3apwimpTJOW7Locidu())
             ' This call receives ghostedFixed, while the toggles above pass True.
             lG05hNmaJXqumhdF74h(smallButton1, ghostedFixed)
-            GZphgQncaxfu2fV2h04(group).Add(smallButton1)
+            GetGroupTools(group).Add(smallButton1)
 
             smallButton2 = New RibbonButton(zLIeWvGCdos3NMTn8hj(27150), ceUhJint3N3f3CY1VNL(), RibbonButtonSize.Small, False, zhQTSHmF7l1QRCUfJVI(), XHj8ltmbKsbf45j3WWx())
-            GZphgQncaxfu2fV2h04(group).Add(smallButton2)
+            GetGroupTools(group).Add(smallButton2)
 
             pThL18UiPF = New RibbonButton(zLIeWvGCdos3NMTn8hj(27172), zLIeWvGCdos3NMTn8hj(28130), RibbonButtonSize.Small, False, zhQTSHmF7l1QRCUfJVI(), zLIeWvGCdos3NMTn8hj(28152))
             GWW4Sln4xncNQG1YwLj(pThL18UiPF, False)
-            GZphgQncaxfu2fV2h04(group).Add(pThL18UiPF)
+            GetGroupTools(group).Add(pThL18UiPF)
 
             ' The group is added to the tab last, after all of its buttons, menus and toggles are
             ' in place.
-            ADExkRmQgXBIXwDMO0R(tab).Add(group)
+            GetTabGroups(tab).Add(group)
         End Sub
 
 End Class

@@ -58,7 +58,7 @@ Namespace Common
             For Each id As SemanticIdentity In pSolver.SampleExpander.ColumnIdentities
                 sampleCell = rv.Cells(id.Key)
                 If sampleCell IsNot Nothing Then
-                    GetListTitle = qX0dyI56sN(sampleCell) & Environment.NewLine
+                    GetListTitle = GetCellText(sampleCell) & Environment.NewLine
                 End If
             Next
 
@@ -112,7 +112,7 @@ Namespace Common
             result = New PropertiesPickData(title)
 
             If exposeIONodes Then
-                jsKdqTXWou(rv, exposeSystemColuns, result)
+                AddRowProperties(rv, exposeSystemColuns, result)
             ElseIf rv.Table.DefaultColumn Is Nothing Then
                 result.Properties.Add("n/a", "n/a")
             Else
@@ -146,7 +146,7 @@ Namespace Common
             result = New PropertiesPickData(title)
 
             If exposeIONodes Then
-                jsKdqTXWou(rv, exposeSystemColuns, result)
+                AddRowProperties(rv, exposeSystemColuns, result)
             Else
                 result.Properties.Add("(no properties)", String.Empty)
             End If
@@ -172,9 +172,9 @@ Namespace Common
                 Else
                     buckets = modView.GetRowBucketsByTable(sampleRows)
                     If buckets.Count <= 1 Then
-                        tE5dfIJbCm(sampleRows, exposeIONodes, exposeSystemColuns, solver, result, rv)
+                        AddSameTableRowsPropertiesGridData(sampleRows, exposeIONodes, exposeSystemColuns, solver, result, rv)
                     Else
-                        OrHdinIb73(exposeIONodes, exposeSystemColuns, solver, sampleRows, result, buckets, rv)
+                        AddTableBucketsPropertiesGridData(exposeIONodes, exposeSystemColuns, solver, sampleRows, result, buckets, rv)
                     End If
                 End If
             ElseIf selectedRows.Count <= 1 Then
@@ -182,9 +182,9 @@ Namespace Common
             Else
                 buckets = modView.GetRowBucketsByTable(selectedRows)
                 If buckets.Count <= 1 Then
-                    tE5dfIJbCm(selectedRows, exposeIONodes, exposeSystemColuns, solver, result, firstRow)
+                    AddSameTableRowsPropertiesGridData(selectedRows, exposeIONodes, exposeSystemColuns, solver, result, firstRow)
                 Else
-                    OrHdinIb73(exposeIONodes, exposeSystemColuns, solver, selectedRows, result, buckets, rv)
+                    AddTableBucketsPropertiesGridData(exposeIONodes, exposeSystemColuns, solver, selectedRows, result, buckets, rv)
                 End If
             End If
 
@@ -200,7 +200,7 @@ Namespace Common
             Dim sampleFound As Boolean
 
             If exposeIONodes Then
-                jsKdqTXWou(rv, exposeSystemColuns, grid)
+                AddRowProperties(rv, exposeSystemColuns, grid)
             Else
                 AddSampleRowProperties(rv, solver, grid)
             End If
@@ -263,7 +263,7 @@ Namespace Common
                         If column.Table.FilteredInColumns.Contains(column.Key) Then
                             sampleCell = rv.Cells(column.Key)
                             If sampleCell.HasNonEmptyValue Then
-                                propertyValue = qX0dyI56sN(sampleCell)
+                                propertyValue = GetCellText(sampleCell)
                             Else
                                 propertyValue = "n/a"
                             End If

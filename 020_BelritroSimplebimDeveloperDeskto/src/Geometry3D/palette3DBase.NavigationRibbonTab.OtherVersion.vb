@@ -182,15 +182,15 @@ Partial Public MustInherit Class palette3DBase
 
             ' The initial pressed state is whether the mouse mode is Viewer.
             If oYcEx9mnHMuijcgVJsL(ConfigurationObject) Then
-                f0GLGWeZnm = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(27396), oSeuW4mmOgP68g5nlKw(), bFKbGkmIekWvw04066Z(), RibbonButtonSize.Large, vknhKqmYBFNyqZe0P9P(), vknhKqmYBFNyqZe0P9P(), GetMouseModeValueGlobal(ConfigurationObject) = MouseModeType.Viewer, P9u0enmcHLJqshcMvtV())
-                GetGroupTools(group).Add(f0GLGWeZnm)
+                _viewerModeToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(27396), oSeuW4mmOgP68g5nlKw(), bFKbGkmIekWvw04066Z(), RibbonButtonSize.Large, vknhKqmYBFNyqZe0P9P(), vknhKqmYBFNyqZe0P9P(), GetMouseModeValueGlobal(ConfigurationObject) = MouseModeType.Viewer, P9u0enmcHLJqshcMvtV())
+                GetGroupTools(group).Add(_viewerModeToggleButton)
             End If
 
             ' The toggle starts from the resolved Ghosted value.
             If Not ghostedFixed Then
-                MFdLh4T0Ue = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(20678), zUmZa3mP8RA2ehNpAjq(), nSY2ycmLPcfHMAiD5pl(), RibbonButtonSize.Large, ieJcHHmRMr3aGt4G2pd(), lkQmPAmSKUEEvJryOMk(), Ghosted, Xsr7mHmExQusyS25xr2())
-                lG05hNmaJXqumhdF74h(MFdLh4T0Ue, True)
-                GetGroupTools(group).Add(MFdLh4T0Ue)
+                _ghostedToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(20678), zUmZa3mP8RA2ehNpAjq(), nSY2ycmLPcfHMAiD5pl(), RibbonButtonSize.Large, ieJcHHmRMr3aGt4G2pd(), lkQmPAmSKUEEvJryOMk(), Ghosted, Xsr7mHmExQusyS25xr2())
+                lG05hNmaJXqumhdF74h(_ghostedToggleButton, True)
+                GetGroupTools(group).Add(_ghostedToggleButton)
             End If
 
             If D49V3hmrpiIN2T6A368(ConfigurationObject) Then

@@ -303,7 +303,7 @@ Partial Public Class CadFaster3DEngine
             Case 0
                 PostMessage(_wepstepWindow.getHWND(), 1027UI, New IntPtr(0), New IntPtr(0))
 
-            Case 3
+            Case WSEventType.DocumentOpened
 
                 ' The document is fetched before the ready events are raised, so handlers of
                 ' those events already see it. readyForUse is raised last, after painting is
@@ -321,7 +321,7 @@ Partial Public Class CadFaster3DEngine
 
                 RaiseEvent readyForUse()
 
-            Case 4
+            Case WSEventType.ViewportCreated
 
                 ' The new viewport is activated and then stored under _viewportToBeCreated,
                 ' which must be set before this event arrives. Dictionary.Add throws if that

@@ -235,13 +235,13 @@ Partial Public MustInherit Class palette3DBase
                 End If
 
                 If _showTitles Then
-                    pKF3ZgWZff()
+                    UpdateTitleLabels()
                 End If
                 If _showDragAndDropTitles Then
-                    w0m3BGOJbg()
+                    UpdateDragAndDropTitles()
                 End If
                 If _showLabels Then
-                    lGA3RkQ5Fw()
+                    UpdateSubTitleLabels()
                     xBb31rl0ZhtX4bsU9oE(_subTitleLabels(i), YmEdTplU38wdX26i6HW(b3D))
                 End If
                 ' Container drops refresh every bucket's title and label here. They then return
@@ -261,13 +261,13 @@ Partial Public MustInherit Class palette3DBase
         End Select
 
         If _showTitles Then
-            pKF3ZgWZff()
+            UpdateTitleLabels()
         End If
         If _showDragAndDropTitles Then
-            w0m3BGOJbg()
+            UpdateDragAndDropTitles()
         End If
         If _showLabels Then
-            lGA3RkQ5Fw()
+            UpdateSubTitleLabels()
         End If
         _dragSourceID = -1
     End Sub

@@ -117,7 +117,7 @@ Partial Public MustInherit Class palette3DBase
                 ' The Click handler and both buttons are added only when title buttons are shown.
                 If Me._showTitleButtons Then
 
-                    AddHandler label.Click, AddressOf Me.MOv3vTcGZh
+                    AddHandler label.Click, AddressOf Me.TitleLabel_Click
 
                     buttons = New EditorButton("TitleButtonA")
                     buttons.Appearance.Image = My.Resources.TitleButtonA
@@ -127,7 +127,7 @@ Partial Public MustInherit Class palette3DBase
                     buttons.Appearance.Image = My.Resources.TitleButtonB
                     label.ButtonsRight.Add(buttons)
 
-                    AddHandler label.EditorButtonClick, AddressOf Me.Uka3drR8G5
+                    AddHandler label.EditorButtonClick, AddressOf Me.TitleLabel_EditorButtonClick
 
                 End If
 
@@ -257,7 +257,7 @@ Partial Public MustInherit Class palette3DBase
             formattedLinkLabelStop.Value = startText
 
             If Me._showDragAndDropTitles Then
-                Me.w0m3BGOJbg()
+                Me.UpdateDragAndDropTitles()
             End If
 
             Me.getBucketList().Refresh()

@@ -945,7 +945,7 @@ Public Class CadFasterBridge
             Dim firstGeom As Boolean = True
 
             Dim splittedParts As New List(Of Tuple(Of Appearance3DInfo, List(Of Geometry3DLeafNode)))()
-            Dim some3DListOfGrLeaf As List(Of Geometry3DLeafNode) = Nothing
+            Dim sameMaterialLeaves As List(Of Geometry3DLeafNode) = Nothing
             For Each templeaf As Geometry3DLeafNode In leafNodes
                 Dim currentAppearance As Appearance3DInfo = Nothing
                 currentAppearance = motherRow.GetAppearance3DNodeInfo(templeaf.Key)
@@ -953,20 +953,20 @@ Public Class CadFasterBridge
                 If firstGeom Then
                     currentMaterial = currentAppearance
                     firstGeom = False
-                    some3DListOfGrLeaf = New List(Of Geometry3DLeafNode)()
-                    some3DListOfGrLeaf.Add(templeaf)
+                    sameMaterialLeaves = New List(Of Geometry3DLeafNode)()
+                    sameMaterialLeaves.Add(templeaf)
                 ElseIf currentAppearance.Equals(currentMaterial) Then
                     'same material
-                    some3DListOfGrLeaf.Add(templeaf)
+                    sameMaterialLeaves.Add(templeaf)
                 Else
                     'new material: end the last list of geometries associated with a material
-                    splittedParts.Add(New Tuple(Of Appearance3DInfo, List(Of Geometry3DLeafNode))(currentMaterial, some3DListOfGrLeaf))
-                    some3DListOfGrLeaf = New List(Of Geometry3DLeafNode)
-                    some3DListOfGrLeaf.Add(templeaf)
+                    splittedParts.Add(New Tuple(Of Appearance3DInfo, List(Of Geometry3DLeafNode))(currentMaterial, sameMaterialLeaves))
+                    sameMaterialLeaves = New List(Of Geometry3DLeafNode)
+                    sameMaterialLeaves.Add(templeaf)
                     currentMaterial = currentAppearance
                 End If
             Next
-            splittedParts.Add(New Tuple(Of Appearance3DInfo, List(Of Geometry3DLeafNode))(currentMaterial, some3DListOfGrLeaf))
+            splittedParts.Add(New Tuple(Of Appearance3DInfo, List(Of Geometry3DLeafNode))(currentMaterial, sameMaterialLeaves))
 
             Dim batchSizes As New List(Of UInteger)
             Dim batchMaterials As New Dictionary(Of Integer, Double())

@@ -20,10 +20,8 @@ Namespace Geometry3D
 
         Public Overloads Sub ShowAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            ' Buckets are indexed from 0 to _nofBuckets - 1. With 3 buckets, lastIndex is 2. With
-            ' 0 buckets, lastIndex is -1 and the loop body never runs.
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            ' Buckets are indexed from 0 to _nofBuckets - 1. With 0 buckets the loop body never runs.
+            For i As Integer = 0 To _numberOfViewports - 1
                 ' An index for which TryGetBucket fails is skipped, and the loop goes on to the
                 ' next index.
                 If TryGetBucket(i, bucket) Then
@@ -42,8 +40,7 @@ Namespace Geometry3D
         ''' </summary>
         Public Overloads Sub HideAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
                     bucket.HideAll()
@@ -53,8 +50,7 @@ Namespace Geometry3D
 
         Public Overloads Sub OpaqueAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
                     bucket.OpaqueAll()
@@ -71,8 +67,7 @@ Namespace Geometry3D
         Public Overloads Sub Show(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 ' _modelView is read only after TryGetBucket succeeds, so it must be set whenever
                 ' any bucket can be found, or the key lookup throws.
                 If TryGetBucket(i, bucket) Then
@@ -94,8 +89,7 @@ Namespace Geometry3D
         Public Overloads Sub Isolate(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
 
                     'Get keyValues
@@ -117,8 +111,7 @@ Namespace Geometry3D
         Public Overloads Sub Hide(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
@@ -137,8 +130,7 @@ Namespace Geometry3D
         Public Overloads Sub Ghost(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
@@ -162,8 +154,7 @@ Namespace Geometry3D
         Public Overloads Sub AddToSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
@@ -183,8 +174,7 @@ Namespace Geometry3D
         Public Overloads Sub RemoveFromSelection(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As Identification.ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
@@ -210,8 +200,7 @@ Namespace Geometry3D
         ''' </summary>
         Public Overloads Sub SetVisualizationToPerspective(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
 
                 If TryGetBucket(i, bucket) Then
 
@@ -226,8 +215,7 @@ Namespace Geometry3D
         Public Overloads Sub Opaque(ByVal engine As I3DComponent, ByVal rows As DataModelView.RowViewCollection)
             Dim bucket As Bucket3D = Nothing
             Dim keyValues As ActorKeyValueCollection = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
 
                     ' Get keyValues
@@ -246,8 +234,7 @@ Namespace Geometry3D
 
         Public Overloads Sub GhostAll(ByVal engine As I3DComponent)
             Dim bucket As Bucket3D = Nothing
-            Dim lastIndex As Integer = _numberOfViewports - 1
-            For i As Integer = 0 To lastIndex
+            For i As Integer = 0 To _numberOfViewports - 1
                 If TryGetBucket(i, bucket) Then
                     Me._refreshEngine(engine, i)
                     bucket.GhostAll()

@@ -210,7 +210,7 @@ Partial Public Class CadFaster3DEngine
         _wepstepWindow.setActiveMouseButtonLogic(_middleButtonLogic)
 
         If _hostPalette IsNot Nothing Then
-            CType(Me._hostPalette, System.Windows.Forms.Control).Cursor = Cursors.Cross
+            Me._hostPalette.Cursor = Cursors.Cross
 
         End If
 
@@ -219,7 +219,7 @@ Partial Public Class CadFaster3DEngine
 
     Public Function endPointPicking() As Double() Implements I3DComponent.endPointPicking
 
-        CType(Me._hostPalette, System.Windows.Forms.Control).Cursor = Cursors.Default
+        Me._hostPalette.Cursor = Cursors.Default
 
         Dim currentviewport As Integer = getCurrentViewport()
 

@@ -121,7 +121,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
             ' Defaults are written only when "NavigationMode" is missing, so a stored
             ' configuration is never overwritten. Removing that key makes every default apply
             ' again on the next load.
-            If Not CType(ConfigurationObject, configBase).Configuration.Contains("NavigationMode") Then
+            If Not ConfigurationObject.Configuration.Contains("NavigationMode") Then
                 AddDefaultConfiguration("WorkingMode", "Projection")
                 AddDefaultConfiguration("NavigationMode", "None")
                 AddDefaultConfiguration("NavigationGrid")
@@ -247,7 +247,7 @@ Namespace Global.Belritro.Lorrevan.Developer.Desktop.Addon.CadFaster3D
 
             ' The guard key is "NavigationMode". Stored settings stay untouched once it exists, so
             ' a new default added below reaches only palettes without it.
-            If Not CType(ConfigurationObject, configBase).Configuration.Contains("NavigationMode") Then
+            If Not ConfigurationObject.Configuration.Contains("NavigationMode") Then
                 AddDefaultConfiguration("WorkingMode", "Projection")
                 AddDefaultConfiguration("NavigationMode", "None")
                 AddDefaultConfiguration("ShowStampInformation")

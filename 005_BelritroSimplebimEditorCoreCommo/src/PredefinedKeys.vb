@@ -1,5 +1,5 @@
 ' The value-list table and column keys under the names ValuesRowWrapper reads them by: they are the
-' keys Identities registers (Identities.2.vb).
+' keys Identities registers (Identities.KeyConstants.vb).
 Friend Class PredefinedTableKeys
     Public Const SI_VALUES As String = Identities.KEY_TABLE_VALUELISTS
 End Class

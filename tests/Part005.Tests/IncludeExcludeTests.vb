@@ -57,7 +57,7 @@ Public Class IncludeExcludeTests
     ' A wall row with 3D geometry and the included columns get the TYPE export mark; the
     ' IfcDistributionPort table, known by its IFC4 entity identity, goes the port way: its included
     ' column is marked, and the job stops at its row: IsDistributionPortRowViewIncluded
-    ' (IncludeExcludeEngine.4.vb:201-209) looks for the jump column "IFC:J:SOURCEANDSINK.SINK", a
+    ' (IncludeExcludeEngine.RowQueries.vb:201-209) looks for the jump column "IFC:J:SOURCEANDSINK.SINK", a
     ' key built from the port-type enum names that no table has, so the port row stays unmarked.
     <Fact>
     Public Sub ExportStepMarksTheRowsAndColumnsToExport()

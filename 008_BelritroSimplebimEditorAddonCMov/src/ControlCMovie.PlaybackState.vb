@@ -1,5 +1,5 @@
 ' Missing from the first commit: the zoom level of the timeline, the value of the zoom slider
-' (0 to 10). ControlCMovie.3.vb names the levels by how far the slider pages the view, ControlCMovie.6.vb
+' (0 to 10). ControlCMovie.TimelineEvents.vb names the levels by how far the slider pages the view, ControlCMovie.TimeScaleIntervals.vb
 ' by the width of one column; both name the same eleven values.
 Namespace Belritro.Simplebim.Editor.Addon.CMovie
 Partial Public Class ControlCMovie

@@ -1,6 +1,6 @@
 ' Part 011: Classifications.vb calls GetBelritroIdenitificationSource unqualified (78 calls), a member
 ' that stands in Identities.IdentificationSources.vb; these hand on to it. GetClassificationKey: called by part 017
-' (IFCFlatLayer.4.vb:61/200). GetGroupCategoryClassification(cube): GetClassification's group category cases
+' (IFCFlatLayer.Containment.vb:61/200). GetGroupCategoryClassification(cube): GetClassification's group category cases
 ' hold only the cube (they passed cube.DataModel, which Cube lacks, and the model was read only for its cube).
 Imports Belritro.Simplebim.Developer.Core.DataCube
 

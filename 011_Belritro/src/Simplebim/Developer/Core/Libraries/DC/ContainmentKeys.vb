@@ -1,5 +1,5 @@
 ' Written for part 011: the key holders ContainmentHelper and FillingHelper read and the first commit
-' lacks. Values are the keys the writers use: part 017's flat layer (IFCFlatLayer.4
+' lacks. Values are the keys the writers use: part 017's flat layer (IFCFlatLayer.Containment
 ' performMoveItemsWithKnownContainer) stores the merged contained-by list under DC identity
 ' "CoordinateIndex" and the contents under "ReferencedBy", then calls UpdateContainedByInformation;
 ' its BuildingStoreyNameTemplate writes "Building storey name"; tables carry the IFC4 entity identity

@@ -2,7 +2,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4
 Partial Public Class Identities
 
     ''' <summary>
-    ''' Address attribute names 017's flat layer appends (IFCFlatLayer.2.2.vb), each the attribute
+    ''' Address attribute names 017's flat layer appends (IFCFlatLayer.AddressParts.vb), each the attribute
     ''' name after "Address_".
     ''' </summary>
     Public NotInheritable Class AttributeName
@@ -19,7 +19,7 @@ Partial Public Class Identities
     End Class
 
     ''' <summary>
-    ''' Entity identity keys 017's flat layer tests tables for (IFCFlatLayer.2.2.vb).
+    ''' Entity identity keys 017's flat layer tests tables for (IFCFlatLayer.AddressParts.vb).
     ''' </summary>
     Public NotInheritable Class Entities
         Public Const IfcAddress As String = "IFC4:IfcAddress"

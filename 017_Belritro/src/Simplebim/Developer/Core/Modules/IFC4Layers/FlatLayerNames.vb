@@ -150,10 +150,10 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
     End Class
 
     Partial Public NotInheritable Class IFCFlatLayer
-        ' Read by IFCFlatLayer.4.2.vb before it adds members to the simple lists; nothing closes them.
+        ' Read by IFCFlatLayer.MaterialLists.vb before it adds members to the simple lists; nothing closes them.
         Private ReadOnly NoMoreMembersAreAllowed As Boolean = False
 
-        ' Read by IFCFlatLayer.7.2.vb and .10.vb, nested so that part 013's Tables, which other
+        ' Read by IFCFlatLayer.ClassificationReferences.vb and IFCFlatLayer.ProjectUnits.vb, nested so that part 013's Tables, which other
         ' files of this namespace import, stays the one they see.
         Friend NotInheritable Class Tables
             Public Const IfcRelAssociatesClassification As String = "IFC4:IfcRelAssociatesClassification"
@@ -168,7 +168,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Public Const Project As String = "IFC4:IfcProject"
         End Class
 
-        ' Read by IFCFlatLayer.7.2.vb: the name a classification without one gets, and the
+        ' Read by IFCFlatLayer.ClassificationReferences.vb: the name a classification without one gets, and the
         ' relation entity of the type-to-occurrence jump column.
         Friend NotInheritable Class Strings
             Public Const IfcClassification As String = "IfcClassification"

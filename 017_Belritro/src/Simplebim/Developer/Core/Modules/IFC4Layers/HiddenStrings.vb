@@ -1,4 +1,4 @@
-' Stand-in for the hidden-string helper IFCFlatLayer.5.2.vb calls (_num(&Hxxxx)), defined nowhere in
+' Stand-in for the hidden-string helper IFCFlatLayer.AttributeMapping.vb calls (_num(&Hxxxx)), defined nowhere in
 ' the first commit. The hidden texts are not decoded: each number gives a stable stand-in text made
 ' from it.
 Namespace Simplebim.Developer.Core.Modules.IFC4Layers

@@ -1,4 +1,4 @@
-' Missing from the first commit: the names IFCFlatLayer.3.vb reads from Key. Table holds bare IFC4
+' Missing from the first commit: the names IFCFlatLayer.QuantityValues.vb reads from Key. Table holds bare IFC4
 ' entity names (the callers hand them to Identities.GetAttributeIdentityKey and
 ' Classifications.GetInheritanceHierarchyKey), Attribute bare attribute names, Identity entity
 ' identity keys ("IFC4:<Entity>"), Column column keys ("IFC4:<DeclaringEntity>.<Attribute>", as part

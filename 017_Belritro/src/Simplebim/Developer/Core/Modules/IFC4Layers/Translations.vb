@@ -1,4 +1,4 @@
-' Missing from the first commit: the identity and classification names IFCFlatLayer.6.vb reads from
+' Missing from the first commit: the identity and classification names IFCFlatLayer.FlatTables.vb reads from
 ' Translations, each plain wording made from its name.
 Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 

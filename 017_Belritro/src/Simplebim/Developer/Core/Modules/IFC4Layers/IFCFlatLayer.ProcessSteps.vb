@@ -31,13 +31,13 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             _assignCoordinatesToGridAxes = _doGeometryTypes
         End Sub
 
-        ' CleanServiceRelationColumns (IFCFlatLayer.10.OtherVersion.vb) reads a classification field
+        ' CleanServiceRelationColumns (IFCFlatLayer.RowMigrations.OtherVersion.vb) reads a classification field
         ' that no piece sets, so it is not a part of this step.
         Private Sub buildTypeObjectTable(o As Model)
             SetDefinitionClasses(o)
         End Sub
 
-        ' AddAtributIdentities (IFCFlatLayer.2.OtherVersion.vb) reads a classification field that no
+        ' AddAtributIdentities (IFCFlatLayer.AttributeIdentities.OtherVersion.vb) reads a classification field that no
         ' piece sets, so it is not a part of this step.
         Private Sub buildAttributes(o As Model)
             FillInheritanceIdentities(o)
@@ -86,7 +86,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         End Sub
 
         ' No piece holds this step's work: ProcessInheritanceHierarchyTables hands each table to a
-        ' worker declared nowhere (IFCFlatLayer.8.OtherVersion.vb). The spatial decomposition is
+        ' worker declared nowhere (IFCFlatLayer.InheritanceHierarchy.OtherVersion.vb). The spatial decomposition is
         ' SpatialElementsTemplate's, which Process runs next under its option.
         Private Sub buildSpatialDecomposition2_(o As Model)
         End Sub

@@ -1,4 +1,4 @@
-' Stand-in for the hidden-string helper FlatLayer.4.vb calls (EncodedStrings.GetString), defined
+' Stand-in for the hidden-string helper FlatLayer.PropertyColumns.OtherVersion.vb calls (EncodedStrings.GetString), defined
 ' nowhere in the first commit. The hidden texts are not decoded: each number gives a stable stand-in
 ' text made from it.
 Friend NotInheritable Class EncodedStrings

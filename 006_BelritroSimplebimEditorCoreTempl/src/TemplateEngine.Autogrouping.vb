@@ -385,7 +385,7 @@ Partial Public Class TemplateEngine
 End Class
 
 ''' <summary>
-''' One value of one column in an [AUTO] group tree (TemplateEngine.13): a child splits its parent by
+''' One value of one column in an [AUTO] group tree (TemplateEngine.Autogrouping.vb): a child splits its parent by
 ''' the next column. A leaf gets the names and parts of the whole chain, root first.
 ''' </summary>
 Friend NotInheritable Class AutoGroup

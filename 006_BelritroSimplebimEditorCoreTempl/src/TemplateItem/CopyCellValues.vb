@@ -27,7 +27,7 @@ Public Class CopyCellValues
     End Sub
 
     ''' <summary>
-    ''' Written from the Excel reader (ExcelEngine.6): "[Space].Name" gives the reference column
+    ''' Written from the Excel reader (ExcelEngine.ModelViewRows.vb): "[Space].Name" gives the reference column
     ''' (DC:CONTAINEDBY) and the table to copy from (DC:SPACE), force (">" or the main assembly)
     ''' copies from the last table of the chain, a group or classification reference gives the
     ''' group classification, parent classification and parent name. The three plain cells after

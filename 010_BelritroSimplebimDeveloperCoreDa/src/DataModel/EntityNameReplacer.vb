@@ -1,5 +1,5 @@
 Namespace DataModel
-' Written for part 006 (TemplateEngine.16 looks a template's object class up through it): the IFC4
+' Written for part 006 (TemplateEngine.RowViewSettings.vb looks a template's object class up through it): the IFC4
 ' entity-name replacement switch. Nothing in the program turns it on, so names are looked up as
 ' written.
 Public NotInheritable Class EntityNameReplacer

@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 
 Namespace DataModel.CellValues
 ' Written for part 006 (templates give a time of day as text or as a date cell): the two
-' constructors its callers use (TemplateEngine.14, TemplateItem/CellValue).
+' constructors its callers use (TemplateEngine.RuleBasedRowGroups.vb, TemplateItem/CellValue).
 Partial Public Class TimeOfDayValue
 
     ''' <summary>

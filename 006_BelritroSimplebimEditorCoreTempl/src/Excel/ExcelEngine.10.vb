@@ -1,7 +1,0 @@
-Namespace Excel
-
-    Partial Public Class ExcelEngine
-
-    End Class
-
-End Namespace

@@ -355,7 +355,7 @@ Partial Public Class TemplateEngine
                             Else
                                 group = model.Groups.Add(DirectCast(rowGroup, RowGroupBase).Name, RowGroupType.Manual, DirectCast(rowGroup, RowGroupBase).Classification)
                                 DirectCast(group, ManualRowGroup).SetRows(DirectCast(rowGroup, RowGroupBase).Rows)
-                                DirectCast(group, RowGroupBase).ParentGroup = DirectCast(rowGroup, RowGroupBase).ParentGroup
+                                group.ParentGroup = DirectCast(rowGroup, RowGroupBase).ParentGroup
                                 group2 = group
                             End If
                         End If
@@ -431,80 +431,80 @@ Partial Public Class TemplateEngine
                     ' Temporary groups are kept only in this dictionary and are never added to
                     ' model.Groups here. A later definition with the same name replaces the
                     ' earlier entry.
-                    If TemporaryGroups.ContainsKey(DirectCast(rowGroup, RowGroupBase).Name) Then
-                        TemporaryGroups(DirectCast(rowGroup, RowGroupBase).Name) = DirectCast(rowGroup, RowGroupBase)
+                    If TemporaryGroups.ContainsKey(rowGroup.Name) Then
+                        TemporaryGroups(rowGroup.Name) = rowGroup
                     Else
-                        TemporaryGroups.Add(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase))
+                        TemporaryGroups.Add(rowGroup.Name, rowGroup)
                     End If
 
                 Else
 
                     ' search for a group with the name of rowGroup
-                    If Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, False, model, group) Then
+                    If Me.TryGetOrCreateGroupBasedOnClassification(rowGroup.Name, rowGroup.Classification, False, model, group) Then
                         ' Group exists in same type:
                         If defineGroupItem.GroupType = RowGroupType.RuleBased Then
-                            DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
-                            model.Groups.Replace(group, DirectCast(rowGroup, RowGroupBase))
-                            group2 = DirectCast(rowGroup, RowGroupBase)
+                            rowGroup.CopyGroupProperties(group)
+                            model.Groups.Replace(group, rowGroup)
+                            group2 = rowGroup
                         ElseIf TypeOf group Is ManualRowGroup Then
                             ' set rows of the existing manual group
-                            DirectCast(group, ManualRowGroup).SetRows(DirectCast(rowGroup, RowGroupBase).Rows)
+                            DirectCast(group, ManualRowGroup).SetRows(rowGroup.Rows)
                             group2 = group
                         Else
                             ' Create Manual Group with rows and add properties 
-                            Dim manualGroup = New ManualRowGroup(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, model)
+                            Dim manualGroup = New ManualRowGroup(rowGroup.Name, rowGroup.Classification, model)
 
-                            manualGroup.SetRows(DirectCast(rowGroup, RowGroupBase).Rows)
+                            manualGroup.SetRows(rowGroup.Rows)
                             DirectCast(manualGroup, RowGroupBase).CopyGroupProperties(group)
                             model.Groups.Replace(group, manualGroup)
                             group2 = manualGroup
                         End If
 
-                    ElseIf Me.TryGetOrCreateGroupBasedOnClassification(DirectCast(rowGroup, RowGroupBase).Name, groupCsiMasterFormatClassificationchildnode, True, model, group) Then
+                    ElseIf Me.TryGetOrCreateGroupBasedOnClassification(rowGroup.Name, groupCsiMasterFormatClassificationchildnode, True, model, group) Then
                         ' The DC Group has the same name but is in a different group type. 
                         ' Replace group with new group 
-                        If DirectCast(rowGroup, RowGroupBase).Name <> group.Name Then
+                        If rowGroup.Name <> group.Name Then
                             ' The match came from the CSI classification. The new group takes the
                             ' existing group's exact name before it replaces that group or copies
                             ' its rows.
-                            DirectCast(rowGroup, RowGroupBase).Name = group.Name
+                            rowGroup.Name = group.Name
                         End If
 
                         If defineGroupItem.GroupType = RowGroupType.RuleBased Then
-                            DirectCast(rowGroup, RowGroupBase).CopyGroupProperties(group)
-                            model.Groups.Replace(group, DirectCast(rowGroup, RowGroupBase))
-                            group2 = DirectCast(rowGroup, RowGroupBase)
+                            rowGroup.CopyGroupProperties(group)
+                            model.Groups.Replace(group, rowGroup)
+                            group2 = rowGroup
                         ElseIf TypeOf group Is ManualRowGroup Then
                             ' set rows of the existing manual group
-                            DirectCast(group, ManualRowGroup).SetRows(DirectCast(rowGroup, RowGroupBase).Rows)
+                            DirectCast(group, ManualRowGroup).SetRows(rowGroup.Rows)
                             group2 = group
                         Else
                             ' Create Manual Group with rows and add properties 
-                            Dim manualGroup = New ManualRowGroup(DirectCast(rowGroup, RowGroupBase).Name, DirectCast(rowGroup, RowGroupBase).Classification, model)
-                            manualGroup.SetRows(DirectCast(rowGroup, RowGroupBase).Rows)
+                            Dim manualGroup = New ManualRowGroup(rowGroup.Name, rowGroup.Classification, model)
+                            manualGroup.SetRows(rowGroup.Rows)
                             DirectCast(manualGroup, RowGroupBase).CopyGroupProperties(group)
                             model.Groups.Replace(group, manualGroup)
                             group2 = manualGroup
                         End If
                     Else
                         ' Create new Group 
-                        model.Groups.Add(DirectCast(rowGroup, RowGroupBase))
+                        model.Groups.Add(rowGroup)
                         ' For other than rule-based types, the kept group is a separate manual group with
                         ' the same name, the generated rows and the generated parent.
                         If defineGroupItem.GroupType = RowGroupType.RuleBased Then
-                            group2 = DirectCast(rowGroup, RowGroupBase)
+                            group2 = rowGroup
                         Else
-                            group = model.Groups.Add(DirectCast(rowGroup, RowGroupBase).Name, RowGroupType.Manual, DirectCast(rowGroup, RowGroupBase).Classification)
-                            DirectCast(group, ManualRowGroup).SetRows(DirectCast(rowGroup, RowGroupBase).Rows)
-                            DirectCast(group, RowGroupBase).ParentGroup = DirectCast(rowGroup, RowGroupBase).ParentGroup
-                            group2 = DirectCast(group, RowGroupBase)
+                            group = model.Groups.Add(rowGroup.Name, RowGroupType.Manual, rowGroup.Classification)
+                            DirectCast(group, ManualRowGroup).SetRows(rowGroup.Rows)
+                            group.ParentGroup = rowGroup.ParentGroup
+                            group2 = group
                         End If
                     End If
 
                     ' The generated group is disposed whenever another group object was kept, so
                     ' only group2 may be used after this point.
                     If TypeOf rowGroup Is RowGroupBase AndAlso rowGroup IsNot group2 Then
-                        DirectCast(rowGroup, RowGroupBase).Dispose()
+                        rowGroup.Dispose()
                     End If
 
                     ' Template GUID, then parent link, then rename and redefine actions are

@@ -258,12 +258,12 @@ Partial Public Class TemplateEngine
     ''' keeps the stored COLUMNTYPE. If neither mapping gives a name, TYPENAME stays absent and
     ''' a later call rewrites COLUMNTYPE.
     ''' </summary>
-    Private Sub DefineColumnType(ByVal IdentityBaseservable As IdentityBase, ByVal column As AddColumnToTable)
+    Private Sub DefineColumnType(ByVal identity As IdentityBase, ByVal column As AddColumnToTable)
 
         'set column type
-        If Not IdentityBaseservable.Metadata.Contains("TYPENAME") Then
+        If Not identity.Metadata.Contains("TYPENAME") Then
             ' Stored as the upper-cased enum name, e.g. ColumnType.Double becomes "DOUBLE".
-            CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("COLUMNTYPE", column.ColumnTypeResolved.ToString.ToUpper)
+            identity.Metadata.SetItem("COLUMNTYPE", column.ColumnTypeResolved.ToString.ToUpper)
 
             Dim customTypeName As String = ColumnTypeToIfcTypeName(column.ColumnTypeResolved)
             If String.IsNullOrEmpty(customTypeName) Then
@@ -273,37 +273,37 @@ Partial Public Class TemplateEngine
             End If
 
             If Not String.IsNullOrEmpty(customTypeName) Then
-                CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("TYPENAME", CStr(customTypeName))
+                identity.Metadata.SetItem("TYPENAME", customTypeName)
             End If
 
         End If
 
         'set quantity or property set type
-        If IdentityBaseservable.Metadata.ContainsValue("SOURCE", "PROPERTYSET") Then
+        If identity.Metadata.ContainsValue("SOURCE", "PROPERTYSET") Then
 
             ' An existing QUANTITYTYPE is never overwritten. Unit types other than the six
             ' below leave it unset.
-            If Not IdentityBaseservable.Metadata.Contains("QUANTITYTYPE") Then
+            If Not identity.Metadata.Contains("QUANTITYTYPE") Then
 
                 Select Case column.ColumnUnitTypeResolved
                     Case UnitType.Area
-                        CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("QUANTITYTYPE", "AREA")
+                        identity.Metadata.SetItem("QUANTITYTYPE", "AREA")
                     Case UnitType.Count
-                        CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("QUANTITYTYPE", "COUNT")
+                        identity.Metadata.SetItem("QUANTITYTYPE", "COUNT")
                     Case UnitType.Length
-                        CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("QUANTITYTYPE", "LENGTH")
+                        identity.Metadata.SetItem("QUANTITYTYPE", "LENGTH")
                     Case UnitType.Mass
-                        CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("QUANTITYTYPE", "MASS")
+                        identity.Metadata.SetItem("QUANTITYTYPE", "MASS")
                     Case UnitType.Time
-                        CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("QUANTITYTYPE", "TIME")
+                        identity.Metadata.SetItem("QUANTITYTYPE", "TIME")
                     Case UnitType.Volume
-                        CType(IdentityBaseservable, Identification.IdentityBase).Metadata.SetItem("QUANTITYTYPE", "VOLUME")
+                        identity.Metadata.SetItem("QUANTITYTYPE", "VOLUME")
                     Case Else
                 End Select
 
             End If
 
-        ElseIf IdentityBaseservable.Metadata.ContainsValue("SOURCE", "ELEMENTQUANTITY") Then
+        ElseIf identity.Metadata.ContainsValue("SOURCE", "ELEMENTQUANTITY") Then
 
             'do not add QUANTITYTYPE
             'do not change TYPENAME

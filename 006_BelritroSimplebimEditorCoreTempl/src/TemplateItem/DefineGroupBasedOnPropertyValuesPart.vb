@@ -195,8 +195,7 @@ Partial Public Class DefineGroupBasedOnPropertyValuesPart
 
 
     Public Function Clone() As Template.TemplateItem.DefineGroupBasedOnPropertyValuesPart
-        Dim cloned = New Template.TemplateItem.DefineGroupBasedOnPropertyValuesPart(Me)
-        Return cloned
+        Return New Template.TemplateItem.DefineGroupBasedOnPropertyValuesPart(Me)
     End Function
 
     Public Property TableKeysOrNames As List(Of String)

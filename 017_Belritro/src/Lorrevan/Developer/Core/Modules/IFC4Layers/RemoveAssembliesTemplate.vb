@@ -152,7 +152,7 @@ Public Class RemoveAssembliesTemplate : Implements ITemplateModule, IWithModuleC
         Else
             showProgress = True
             j = 0
-            Application.Progress.Start("3) Remove aggregated assemblies in different independent layer - Remove assemblies", 100, CType(3, Progress.ProgressUiSettings))
+            Application.Progress.Start("3) Remove aggregated assemblies in different independent layer - Remove assemblies", 100, Progress.ProgressUiSettings.ImmediateDialog)
             ' The table scan takes 30 of the 100 progress units and row removal takes the other
             ' 70, so together the two phases fill the bar.
             progressReporter = New Progress.ProgressReporter(elements.Count, 30)

@@ -783,7 +783,7 @@ Partial Public Class ModelViewValidationEngine
 
             ElseIf TypeOf (event_) Is RowViewGroupRowsChangedEventArgs Then
 
-                _affectedRowGroup = CType(CType(event_, RowViewGroupRowsChangedEventArgs).Group, RowViewGroup)
+                _affectedRowGroup = CType(event_, RowViewGroupRowsChangedEventArgs).Group
                 '-----------------------------------------------
                 If _affectedRowGroup.IsDisposed Then
                     Continue For

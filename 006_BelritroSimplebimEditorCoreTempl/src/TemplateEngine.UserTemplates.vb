@@ -190,8 +190,8 @@ Partial Public Class TemplateEngine
    Private Shared Function GetTemplateInfoFromTemplatesCache(ByVal fullPath As String) As TemplateInfo
       If _templates IsNot Nothing Then
          For Each kvp In _templates
-            If CType(kvp.Value, TemplateInfo).FileName = fullPath Then
-               Return CType(kvp.Value, TemplateInfo)
+            If kvp.Value.FileName = fullPath Then
+               Return kvp.Value
             End If
          Next
       End If

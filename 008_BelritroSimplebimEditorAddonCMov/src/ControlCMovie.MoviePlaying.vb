@@ -73,9 +73,9 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
             If Me.UltraGridTaskItemEditor.DataSource IsNot Nothing AndAlso TypeOf Me.UltraGridTaskItemEditor.DataSource Is Task Then
                 oTask = CType(Me.UltraGridTaskItemEditor.DataSource, Task)
                 Dim oKeyCollection As Actor3DKeyCollection
-                Dim oDragDropWrapper As DragDropWrapper = CType(ResolveDragDropWrapper(e.Data), DragDropWrapper)
+                Dim oDragDropWrapper As DragDropWrapper = ResolveDragDropWrapper(e.Data)
                 oKeyCollection = Me.GetLocalRowViews(oDragDropWrapper)
-                oRowViews = CType(GetActorMotherRows(GetModelView(), oKeyCollection), RowViewCollection)
+                oRowViews = GetActorMotherRows(GetModelView(), oKeyCollection)
 
                 'Create relations when appropriate
                 If oRowViews IsNot Nothing AndAlso oRowViews.Count > 0 AndAlso oRowViews.Count <= 1 Then
@@ -349,7 +349,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
                 If String.IsNullOrEmpty(template) Then
                     strCounter = COUNT.ToString()
                 Else
-                    strCounter = CStr(COUNT.ToString(template))
+                    strCounter = COUNT.ToString(template)
                 End If
 
                 ' The localized format takes the folder as argument 0 and the frame number as

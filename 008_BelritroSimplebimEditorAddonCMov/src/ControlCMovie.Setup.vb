@@ -44,7 +44,7 @@ Partial Public Class ControlCMovie
     Friend ReadOnly Property GetModuleConfiguration() As ModuleConfiguration
         Get
             ' DirectCast throws if the configuration is not a ModuleConfiguration.
-            Return DirectCast(GetConfiguration(GetMovieSettings), ModuleConfiguration)
+            Return GetConfiguration(GetMovieSettings)
         End Get
     End Property
 

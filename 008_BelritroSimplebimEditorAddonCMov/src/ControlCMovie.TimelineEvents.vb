@@ -200,7 +200,7 @@ Partial Public Class ControlCMovie
     Private Sub OnActiveOwnerChanged(ByVal o As Object, ByVal s As ActiveOwnerChangedEventArgs)
         Dim added As DataModelView.RowViewCollection = New DataModelView.RowViewCollection()
         ' Activating a swimlane owner selects the row views of all tasks it owns.
-        For Each app As Appointment In CType(GetOwnedAppointments(CType(s, AfterActiveOwnerChangedEventArgs).NewActiveOwner), Appointment())
+        For Each app As Appointment In GetOwnedAppointments(CType(s, AfterActiveOwnerChangedEventArgs).NewActiveOwner)
             Dim t As Task = CType(app.BindingListObject, Task)
             added.Merge(t.GetRowViews())
         Next
@@ -238,7 +238,7 @@ Partial Public Class ControlCMovie
                 ElseIf d.HasRowCollection Then
                     ' Row drops go to the owner under the cursor. Group drops do not use the
                     ' owner.
-                    AddTasks(CType(GetDragRowCollection(d), DataModelView.RowViewCollection), draggedStartDate, owner)
+                    AddTasks(GetDragRowCollection(d), draggedStartDate, owner)
                 End If
             End If
             ' This runs whenever editing is allowed, even if nothing was created.

@@ -117,7 +117,7 @@ Public Class Task
             ' not this task's field. The setters still write this task's field, so a set followed
             ' by a get need not round-trip.
             If _taskItems.Count > 0 Then
-                Return CType(_taskItems.First.Value, Task)._plannedStartTime
+                Return _taskItems.First.Value._plannedStartTime
             End If
             Return _plannedStartTime
         End Get
@@ -130,7 +130,7 @@ Public Class Task
     Public Property PlannedEndTime() As DateTime
         Get
             If _taskItems.Count > 0 Then
-                Return CType(_taskItems.First.Value, Task)._plannedEndTime
+                Return _taskItems.First.Value._plannedEndTime
             End If
             Return _plannedEndTime
         End Get
@@ -143,7 +143,7 @@ Public Class Task
     Public Property ActualStartTime() As DateTime
         Get
             If _taskItems.Count > 0 Then
-                Return CType(_taskItems.First.Value, Task)._actualStartTime
+                Return _taskItems.First.Value._actualStartTime
             End If
             Return _actualStartTime
         End Get
@@ -156,7 +156,7 @@ Public Class Task
     Public Property ActualEndTime() As DateTime
         Get
             If _taskItems.Count > 0 Then
-                Return CType(_taskItems.First.Value, Task)._actualEndTime
+                Return _taskItems.First.Value._actualEndTime
             End If
             Return _actualEndTime
         End Get

@@ -26,7 +26,7 @@ Public Class BuildingStoreyNameTemplate
     Private Sub ApplyTemplate(ByRef o As Model)
         Dim labelDictionary As New Dictionary(Of Row, String)
 
-        Dim buildingStoreyClassification As SemanticClassification = CType(DcClassifications.GetClassificationIdentity(My.StringResources.BuildingStorey, o), SemanticClassification)
+        Dim buildingStoreyClassification As SemanticClassification = DcClassifications.GetClassificationIdentity(My.StringResources.BuildingStorey, o)
         Dim hierarchyKey As String = IfcClassifications.GetInheritanceHierarchyKey(My.StringResources.BuildingStorey)
         Dim key As ClassificationKey = o.Cube.Classifications(hierarchyKey).Key
 

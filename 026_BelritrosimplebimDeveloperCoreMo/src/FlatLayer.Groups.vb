@@ -293,7 +293,7 @@ lcClassificationCatLoopEnd:
 
         traceability_sourceId_id = Libraries.DC.Identities.GetIdentity("dc:traceability_sourceId", targetModel)
         traceability_sourceId_id.Metadata.SetItem("dc:traceability_sourceId")
-        classificationOnSemanticEntity = CType(targetModel.Cube, Cube).Classifications("GA_IntendedUsage")
+        classificationOnSemanticEntity = targetModel.Cube.Classifications("GA_IntendedUsage")
         AddGroupNameColumn(classificationOnSemanticEntity, traceability_sourceId_id)
 
         Dim dc_ga_traceability_sourceTable_id As SemanticIdentity
@@ -311,7 +311,7 @@ lcClassificationCatLoopEnd:
         Dim groupProperty_id As SemanticIdentity
         groupProperty_id = Libraries.DC.Identities.GetIdentity("", targetModel)
         groupProperty_id.Metadata.SetItem("")
-        classificationOnSemanticEntity = CType(targetModel.Cube, Cube).Classifications("")
+        classificationOnSemanticEntity = targetModel.Cube.Classifications("")
         AddGroupNameColumn(classificationOnSemanticEntity, groupProperty_id)
     End Sub
 

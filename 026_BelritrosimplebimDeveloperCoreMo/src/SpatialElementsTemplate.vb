@@ -68,7 +68,7 @@ Public Class SpatialElementsTemplate
         ' The table is checked with Contains before it is indexed.
         If ifcModel.Tables.Contains(GetEntityIdentityKey("IfcSpatialElement")) Then
 
-            Dim IfcSpatialElementTable As Table = CType(ifcModel.Tables(GetEntityIdentityKey("IfcSpatialElement")), Table)
+            Dim IfcSpatialElementTable As Table = ifcModel.Tables(GetEntityIdentityKey("IfcSpatialElement"))
             Dim spatialElementIdentity As SemanticIdentity = GetFlatActorOrganizationIdentity(AttributeIdentifiers.IfcSpatialElement.OwnerHistory, PredefinedTypeIdentifiers.IfcOwnerHistory.OwningUser, ifcModel)
             ' Both columns are added before any rows are read, so they exist even when no row
             ' gets a value.
@@ -87,7 +87,7 @@ Public Class SpatialElementsTemplate
                             Dim personAndOrganizationReference As ReferenceValue = Nothing
 
                             If OwnerHistoryRow.Helper.TryGetReferenceValue(AttributeIdentifiers.IfcOwnerHistory.OwningUser, personAndOrganizationReference) Then
-                                Dim personAndOrganizationRow As Row = CType(ifcModel.Helper, DataModel.Helpers.ModelHelper).GetTableRow(personAndOrganizationReference)
+                                Dim personAndOrganizationRow As Row = ifcModel.Helper.GetTableRow(personAndOrganizationReference)
 
                                 If personAndOrganizationRow.Helper.TryGetReferenceValue(AttributeIdentifiers.IfcPersonAndOrganization.TheOrganization, organizationReference) Then
                                     Dim organizationRow As Row = ifcModel.Helper.GetTableRow(organizationReference)
@@ -99,7 +99,7 @@ Public Class SpatialElementsTemplate
                                         If organizationRow.Helper.TryGetStringValue(GetFlatAttributeIdentityKey(AttributeIdentifiers.IfcOrganization.Name), organizationNameString) Then
                                             elementRow.Cells.Add(actorOrganizationAttributeColumn.Key, organizationNameString)
                                         End If
-                                    ElseIf CType(organizationRow.Table, Table).Identities.Contains(GetEntityIdentityKey("IfcPerson")) AndAlso organizationRow.Helper.TryGetStringValue(GetFlatAttributeIdentityKey(AttributeIdentifiers.IfcPerson.Id), personIdString) Then
+                                    ElseIf organizationRow.Table.Identities.Contains(GetEntityIdentityKey("IfcPerson")) AndAlso organizationRow.Helper.TryGetStringValue(GetFlatAttributeIdentityKey(AttributeIdentifiers.IfcPerson.Id), personIdString) Then
                                         elementRow.Cells.Add(actorPersonAttributeColumn.Key, personIdString)
                                     End If
                                 End If
@@ -221,7 +221,7 @@ Public Class SpatialElementsTemplate
         Dim countryValue As StringValue = Nothing
 
         If ifcModel.Tables.Contains(GetEntityIdentityKey("IfcBuildingElement")) Then
-            IfcBuildingElementTable = CType(ifcModel.Tables(GetEntityIdentityKey("IfcBuildingElement")), Table)
+            IfcBuildingElementTable = ifcModel.Tables(GetEntityIdentityKey("IfcBuildingElement"))
             ' add IfcAddress lines
             identity = GetFlatAddressIdentity(AttributeIdentifiers.IfcAddress.AddressLines, PredefinedTypeIdentifiers.IfcPostalAddress.AddressPostalCode, ifcModel)
             ' The address lines column groups by value and holds a string list, while the
@@ -238,7 +238,7 @@ Public Class SpatialElementsTemplate
             For Each elementRow In IfcBuildingElementTable.Rows
                 ' Elements without a spatial structure reference get no address cells.
                 If elementRow.Helper.TryGetReferenceValue("SpatialStructure", spatialStructure) Then
-                    Dim IfcSpatialStructureElementTableRow As Row = CType(ifcModel.Helper, DataModel.Helpers.ModelHelper).GetTableRow(spatialStructure)
+                    Dim IfcSpatialStructureElementTableRow As Row = ifcModel.Helper.GetTableRow(spatialStructure)
 
                     If IfcSpatialStructureElementTableRow.Helper.TryGetStringValueList(PredefinedTypeIdentifiers.IfcPostalAddress.AddressLines, stringList) Then
                         elementRow.Cells.Add(columnAddressLines.Key, stringList)

@@ -125,7 +125,7 @@ Public Class AssociationsTemplate
         Dim material As String = String.Empty
         If flatMAterial Then
             If isType Then
-                flatMAterialColumn = CStr(Libraries.IFC2x3.Identities.GetFlatProfileIdentityKeyForType(""))
+                flatMAterialColumn = Libraries.IFC2x3.Identities.GetFlatProfileIdentityKeyForType("")
                 If table.Columns.Contains(flatMAterialColumn) Then
                     ' DirectCast throws if an existing column under this key is not a
                     ' StringColumn.

@@ -70,7 +70,7 @@ Namespace ModelView
 
       _IfcBuildingStoreyTable = Model.Tables("IfcBuildingStorey")
 
-      _containsIdentity = CType(Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("ContainsIdentificationList", Model), SemanticIdentity)
+      _containsIdentity = Global.Belritro.Simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("ContainsIdentificationList", Model)
       _containedByIdentity = Identities.GetIdentity("ContainedByIdentificationList", Model)
 
       _excludedSubModelClassification = Classifications.GetClassification("Belritro.Simplebim.FilterOutLinkedIfcRowToggle", Model)

@@ -17,7 +17,7 @@ Namespace TemplateItem
                 Else
                     ' Trimmed and lower-cased, so " Append Value " matches, but the inner gap must
                     ' be exactly one space. Any other text, including typos, falls through to Set.
-                    Select Case CType(Trim(Action), String).ToLower
+                    Select Case Trim(Action).ToLower
                         Case "remove"
                             Return IfcImportAction.Remove
                         Case "append value"

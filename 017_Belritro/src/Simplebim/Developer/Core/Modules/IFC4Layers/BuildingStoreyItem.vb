@@ -185,7 +185,7 @@ Public Class BuildingStoreyItem
 
             Dim storeyModel As Model
 
-            storeyModel = CType(Me._Storey.Model, Model)
+            storeyModel = Me._Storey.Model
 
             ' References that no longer resolve to a row are skipped. A new collection is built on
             ' every call.

@@ -227,7 +227,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
                                     If String.IsNullOrEmpty(rowRoleKey) AndAlso referenceColumn IsNot Nothing Then
                                         'try to get IFC class from reference column if any
-                                        CType(springBoardRow.Helper, RowHelper).TryGetString(referenceColumn, rowRoleKey)
+                                        springBoardRow.Helper.TryGetString(referenceColumn, rowRoleKey)
                                         If String.IsNullOrWhiteSpace(rowRoleKey) Then
                                             ' Only reached when a reference column exists, so rows
                                             ' of a table without one never get this default.

@@ -203,7 +203,7 @@ Partial Public NotInheritable Class IFCFlatLayer
             Dim MaterialsClassification As Belritro.simplebim.Developer.Core.DataCube.Identification.SemanticClassification = Libraries.DC.Classifications.GetClassificationIdentity("IfcMaterial", o)
 
             Dim MaterialsId As Belritro.simplebim.Developer.Core.DataCube.Identification.SemanticIdentity
-            MaterialsId = CType(Libraries.IFC4.Identities.GetNaturalLanguageEntityIdentity("", o.Cube), SemanticIdentity)
+            MaterialsId = Libraries.IFC4.Identities.GetNaturalLanguageEntityIdentity("", o.Cube)
             MaterialsId.Metadata.SetItem("")
 
             For Each Table As Table In o.Tables

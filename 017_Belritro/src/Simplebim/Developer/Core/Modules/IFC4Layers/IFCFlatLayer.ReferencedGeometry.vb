@@ -33,7 +33,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             Dim actorKey As Actor3DKey
 
             ' The column is found through the semantic identity's key, not by its name.
-            identity = CType(AttributeIdentities.GetIdentity("ReferenceColumn", flatTable.Model), SemanticIdentity)
+            identity = AttributeIdentities.GetIdentity("ReferenceColumn", flatTable.Model)
             If flatTable.Columns.Contains(identity.Key) Then
                 referenceColumn = CType(flatTable.Columns(identity.Key), ReferenceListColumn)
                 For Each tableRow As Row In flatTable.Rows

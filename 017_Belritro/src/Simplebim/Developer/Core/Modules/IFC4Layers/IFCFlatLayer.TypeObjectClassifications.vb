@@ -108,7 +108,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
             If TypeOf ifcRoot Is Ifc2x3.IfcTypeObject Then
               ' A type object is not classified itself; the classification goes to the rows
               ' reached through the RepresentationMaps->MappedRepresentation jump column.
-              Dim columnIfcTypeObjects As ColumnBase = CType(ifcRoot.Row.Table, DataModel.Table).Columns($"{NameOf(Ifc2x3.IfcTypeProduct.RepresentationMaps)}->{NameOf(Ifc2x3.IfcRepresentationMap.MappedRepresentation)}")
+              Dim columnIfcTypeObjects As ColumnBase = ifcRoot.Row.Table.Columns($"{NameOf(Ifc2x3.IfcTypeProduct.RepresentationMaps)}->{NameOf(Ifc2x3.IfcRepresentationMap.MappedRepresentation)}")
 
               ' When the column is missing or yields no rows, this type object adds no rows at
               ' all.
@@ -200,7 +200,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
               End If
             Else
               ' Rows of objects other than type objects are classified directly.
-              classifiedRows.Add(CType(ifcRoot, Ifc4.IfcRoot).Row)
+              classifiedRows.Add(ifcRoot.Row)
             End If
           Next
 

@@ -204,7 +204,7 @@ Partial Public NotInheritable Class FlatLayer
     ''' <summary>
     ''' adds properties
     ''' </summary>
-    Private Sub bk(targetTable As Table, targetRow As Row, sourceTable As Table, sourceRow As Row, propertySetName As String, isTypeProperty As Boolean, _
+    Private Sub AddReferencedQuantities(targetTable As Table, targetRow As Row, sourceTable As Table, sourceRow As Row, propertySetName As String, isTypeProperty As Boolean, _
                    targetModel As DataCube.DataModel.Model)
 
         Dim actTypeName As String
@@ -231,7 +231,7 @@ Partial Public NotInheritable Class FlatLayer
                 actTypeName = actStringValue.Value
             End If
             'determine unit type
-            actUnitType = 0
+            actUnitType = UnitType.Unknown
             ' Only the first matching entity identity is checked, so a row carrying several of
             ' them yields a single quantity.
             If actRow.Table.Identities.Contains(Identities.GetEntityIdentityKey(EncodedStrings.GetString(24474))) Then
@@ -254,7 +254,7 @@ Partial Public NotInheritable Class FlatLayer
                 If actMeasureValue IsNot Nothing Then actUnitType = UnitType.TemperatureGradient
             End If
             ' Rows matching none of the identities, or lacking the measure, add nothing.
-            If Not actUnitType = 0 Then
+            If Not actUnitType = UnitType.Unknown Then
                 ' The unit type's name serves as the column type text for the quantity column.
                 AddFlatQuantityMeasureValue(targetTable, targetRow, propertySetName, actTypeName, actUnitType.ToString, actMeasureValue, actUnitType, isTypeProperty, targetModel)
             End If

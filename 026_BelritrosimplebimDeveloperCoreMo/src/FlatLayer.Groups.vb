@@ -67,7 +67,7 @@ Partial Public NotInheritable Class FlatLayer
 
         Dim lSourceClassification As ClassificationBase = x
 
-        'BUG-FIX #2351 Accumulate and Link all objects with parent columns with their respected table parents
+        'Accumulate and link all objects with parent columns with their respective table parents
         For Each iRow As Row In o.Rows
             x = lSourceClassification
             ' tmpGroupName is declared outside the loop, so it is reset to keep a row without
@@ -118,7 +118,6 @@ Partial Public NotInheritable Class FlatLayer
                 Dim lHasCustomCategory As Boolean = False
 
                 If iRow.Helper.TryGetString("", groupClassificationCategory) = True Then
-                    'BUG-FIX #1406
                     For Each iClassificationChild As ClassificationBase In x.Children
                         ' The comparison ignores case through ToUpper, and the first matching
                         ' child wins because the GoTo leaves the loop.
@@ -172,7 +171,7 @@ lcClassificationCatLoopEnd:
             End If
 
             'group creation
-            'BUG-FIX #1498: Add Group Properties instead of metadata to the group of a
+            'Group properties, not metadata, are added to the group
             Dim lGroup As ManualRowGroup = o.Model.Groups.Add(tmpGroupName, RowGroupType.Manual, x)
             ' Dictionary.Add throws if the same row reference is processed twice into the same
             ' map.
@@ -219,7 +218,6 @@ lcClassificationCatLoopEnd:
             Next
 
             If y Then
-                'BUGFIX #1078
                 Dim iTmp_ga_jumpClassfication_ga_padClassification As ColumnBase = o.Columns(ai_classification_key.Key)
 
                 ' gamaps is shared across rows. The value is set only when the lookup succeeds

@@ -5,7 +5,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Helpers
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.simplebim.Developer.Core.DataCube.Query
 
-Namespace Global.l
+Namespace Global.CellChangeTrackers
     ''' <summary>
     ''' Holds one key set per model; a model gets an entry on its first added cell and loses it on
     ''' ClearModel or when its set's Count falls to 0.

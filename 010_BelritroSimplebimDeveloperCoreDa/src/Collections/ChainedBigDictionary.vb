@@ -20,7 +20,7 @@ Namespace Collections
         ''' </summary>
         Private itemCount As Integer
 
-        ''' <summary>Creates the given number of empty buckets (m.StringValueTable passes 1021).</summary>
+        ''' <summary>Creates the given number of empty buckets (StringValueTables.StringValueTable passes 1021).</summary>
         Public Sub New(ByVal bucketCount As Integer)
             Me.bucketCount = bucketCount
             ReDim Me.buckets(bucketCount - 1)

@@ -16,7 +16,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ' The rows (key) where a certain value (list of strings) is present.
     Private _inScopeValueRowLookup As SortedValueLookupList(Of Integer)
     Private _filteredInValuesRowLookup As New SortedValueLookupList(Of Integer)
-    Private _valueTable As Global.m.StringValueTable
+    Private _valueTable As Global.StringValueTables.StringValueTable
 #End Region ' Variable declarations
 
 #Region "Constructors"
@@ -26,7 +26,7 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' </summary>
     Friend Sub New(parent As ColumnView)
         MyBase.New(parent)
-        _valueTable = New Global.m.StringValueTable()
+        _valueTable = New Global.StringValueTables.StringValueTable()
     End Sub
 
     ''' <summary>
@@ -74,9 +74,9 @@ Public NotInheritable Class ColumnViewStringIndex
     ''' <summary>
     ''' Gets the table of string values. A sub index uses the table of its parent index.
     ''' </summary>
-    Private ReadOnly Property ValueTable As Global.m.StringValueTable
+    Private ReadOnly Property ValueTable As Global.StringValueTables.StringValueTable
         Get
-            Dim result As Global.m.StringValueTable
+            Dim result As Global.StringValueTables.StringValueTable
 
             ' A sub index resolves values through its parent's table, so the value indexes held in
             ' both indexes point into the same table.

@@ -4,9 +4,9 @@ Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.simplebim.Developer.Core.DataCube.Query
-Imports l
+Imports CellChangeTrackers
 
-Namespace Global.m
+Namespace Global.StringValueTables
     ''' <summary>
     ''' Holds one shared StringValue per distinct text and links each value to the cells that use
     ''' it. Values are reached by text or by index.

@@ -37,8 +37,8 @@ Partial Public NotInheritable Class Cube
     ''' layout) and two older ones, numbered like the table loaders' SaveFormat (67, 79).
     ''' </summary>
     Friend Enum SectionType As Byte
-        rxhA8QQLxGCmbXEedlg = 80
-        moZ07FQiQswbcCCwBCv = 67
+        ModelsVersion80 = 80
+        ModelsVersion67 = 67
         significantlyImprovedFurtherRevisedVersion = 79
         ModelView = 4
         Metadata

@@ -146,7 +146,7 @@ Partial Public NotInheritable Class Model
 
         ' Only this section type stores the 2D reference geometry key. For other types the model
         ' keeps none.
-        If modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
+        If modelSectionType = Cube.SectionType.ModelsVersion80 Then
             Dim geometry2DKeyValue As Int32 = reader.ReadInt32()
             If mergeToExistingCube AndAlso geometry2DKeyValue <> -1 Then
                 geometry2DKeyValue = _cube.TranslateReferenceGeometryKey(geometry2DKeyValue)
@@ -162,7 +162,7 @@ Partial Public NotInheritable Class Model
             SetAppearance3DOverride(reader.ReadString())
         End If
 
-        If modelSectionType = Cube.SectionType.moZ07FQiQswbcCCwBCv Or modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
+        If modelSectionType = Cube.SectionType.ModelsVersion67 Or modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.ModelsVersion80 Then
             If reader.ReadBoolean() Then
                 SetAppearance2DOverride(reader.ReadString())
             End If
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class Model
         ReadGroupCategoryDefinitions(reader, mergeToExistingCube)
 
         'Reference geometry
-        If modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.rxhA8QQLxGCmbXEedlg Then
+        If modelSectionType = Cube.SectionType.significantlyImprovedFurtherRevisedVersion Or modelSectionType = Cube.SectionType.ModelsVersion80 Then
             Dim geometryMapType = CType(reader.ReadByte(), Cube.SectionType)
             reader.Validate(geometryMapType.ToString())
             _geometryNodeToRowMaps = New Dictionary(Of Integer, GeometryNodeToRowMap)()

@@ -202,7 +202,7 @@ Namespace DataModel.Helpers
 
             If getArea = True Then
                 ' Area and volume are read from the instance before it is passed to
-                ' ilv4YNjcgEisp3QNepqx below.
+                ' RemoveInstance below.
                 area = GeometryKernel.GetArea(instance, IntPtr.Zero, IntPtr.Zero)
             End If
             If getVolume = True Then

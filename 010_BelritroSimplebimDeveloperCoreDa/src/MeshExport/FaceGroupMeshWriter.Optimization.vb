@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Runtime.CompilerServices
 Namespace Global.MeshExport
-Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
+Partial Friend NotInheritable Class FaceGroupMeshWriter
     Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
     
     ''' <summary>
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub yqtInqjuved9IK6s0KsX(ByVal instance As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer)
-        CType(instance, OgwRygjnxDNN6U0fvau).hA6vfsanL(first, second, third)
+        CType(instance, FaceGroupMeshWriter).hA6vfsanL(first, second, third)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub W71PJnjvqFyKwbAelJTO(ByVal instance As Object, ByVal first As Integer, ByVal second As Integer)
-        CType(instance, OgwRygjnxDNN6U0fvau).nh8gZtKg7(first, second)
+        CType(instance, FaceGroupMeshWriter).nh8gZtKg7(first, second)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -247,17 +247,17 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function vsTLJ0jvpOrTENoZuaNM(ByVal instance As Object, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Boolean
-        Return CType(instance, OgwRygjnxDNN6U0fvau).R15jTH0H4(x, y, z)
+        Return CType(instance, FaceGroupMeshWriter).R15jTH0H4(x, y, z)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub lAXsaDjvYZdHVKvuEEmw(ByVal instance As Object, ByVal vertices As Object, ByVal firstIndices As Object, ByVal secondIndices As Object, ByVal normals As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer, ByVal fourth As Integer)
-        CType(instance, OgwRygjnxDNN6U0fvau).__n968db6c0129900c1beacae15(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
+        CType(instance, FaceGroupMeshWriter).__n968db6c0129900c1beacae15(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub hPjrx3jvgrf6EM0KhJ6J(ByVal instance As Object, ByVal vertices As Object, ByVal firstIndices As Object, ByVal secondIndices As Object, ByVal normals As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer, ByVal fourth As Integer)
-        CType(instance, OgwRygjnxDNN6U0fvau).gaUPh8PjXV(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
+        CType(instance, FaceGroupMeshWriter).gaUPh8PjXV(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub rKhBMCjvLcs5LMmU6h3s(ByVal instance As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer)
-        CType(instance, OgwRygjnxDNN6U0fvau).bjc(first, second, third)
+        CType(instance, FaceGroupMeshWriter).bjc(first, second, third)
     End Sub
     
     ''' <summary>
@@ -355,7 +355,7 @@ Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function vSctYsjv5xA2PoToovVx(ByVal instance As Object) As Boolean
-        Return CType(instance, OgwRygjnxDNN6U0fvau).VerticiesHaveNormals
+        Return CType(instance, FaceGroupMeshWriter).VerticiesHaveNormals
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>

@@ -1,6 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Namespace Global.MeshExport
-Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
+Partial Friend NotInheritable Class FaceGroupMeshWriter
     Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
 
     ''' <summary>

@@ -4,7 +4,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 Namespace Global.MeshExport
 
-Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
+Partial Friend NotInheritable Class FaceGroupMeshWriter
     Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
 
 

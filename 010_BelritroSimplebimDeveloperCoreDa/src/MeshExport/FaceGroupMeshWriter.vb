@@ -5,7 +5,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 Namespace Global.MeshExport
 
-    Partial Friend NotInheritable Class OgwRygjnxDNN6U0fvau
+    Partial Friend NotInheritable Class FaceGroupMeshWriter
         Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
 
         Private xD29ODrWm As Object

@@ -1,6 +1,6 @@
 ' Written for part 010: the piece of MeshWriter that holds its state and the stream/section helpers its other pieces
-' call, which no piece declares (the obfuscated copy geTcnLekrAkFh2ujpOd lacks them too). Written from the callers,
-' in the style of the Shared helpers of MeshWriter.EncodersAndStreamHelpers.vb.
+' call, which no piece declares (the obfuscated copy StreamMeshWriter lacks them too). Written from the callers,
+' in the style of the Shared helpers of MeshWriter.EncodersAndStreamHelpers.
 Imports System.IO
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.Math.[Double]

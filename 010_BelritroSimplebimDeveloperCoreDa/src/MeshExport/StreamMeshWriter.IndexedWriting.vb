@@ -4,7 +4,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.MeshExport
-    Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
+    Partial Friend NotInheritable Class StreamMeshWriter
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
         ''' <summary>

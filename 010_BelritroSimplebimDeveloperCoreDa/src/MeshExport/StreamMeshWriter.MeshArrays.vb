@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.Math.[Double]
 
 Namespace Global.MeshExport
-    Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
+    Partial Friend NotInheritable Class StreamMeshWriter
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
         ''' <summary>

@@ -7,7 +7,7 @@ Namespace Global.MeshExport
     ''' Converts packed mesh data into deduplicated vertex and normal tables and writes them, with
     ''' remapped indices, into the inherited streams.
     ''' </summary>
-    Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
+    Partial Friend NotInheritable Class StreamMeshWriter
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
         ''' <summary>

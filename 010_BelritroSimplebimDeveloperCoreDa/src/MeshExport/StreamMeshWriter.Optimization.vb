@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Cube
 Imports System.IO
 
 Namespace Global.MeshExport
-	Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
+	Partial Friend NotInheritable Class StreamMeshWriter
 		Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
 		<System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)> _

@@ -3,7 +3,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 Namespace Global.MeshExport
-Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd : Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+Partial Friend NotInheritable Class StreamMeshWriter : Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
     Friend Overrides Function KWmbEqo1xR() As Triangle3DCollection
         Dim Data As New Triangle3DCollection(ljAbVK1VFl)
         ' Only the position streams are used here; the normal streams are left as they are.

@@ -8,7 +8,7 @@ Namespace Global.MeshExport
 ''' Holds a mesh as byte streams: positions and normals as 24-byte entries of three doubles, plus
 ''' face and per-corner index streams whose bytes per index are kept in separate width fields.
 ''' </summary>
-Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
+Partial Friend NotInheritable Class StreamMeshWriter
     Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
 #Region "Vertex Indexes and Normals"

@@ -1,6 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Namespace Global.MeshExport
-    Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd
+    Partial Friend NotInheritable Class StreamMeshWriter
         Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
 
         ''' <summary>

@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.MeshExport
     ' ****************************************************************************************************************************
-    Partial Friend NotInheritable Class geTcnLekrAkFh2ujpOd : Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+    Partial Friend NotInheritable Class StreamMeshWriter : Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
         ' ----------------------------------------------------------------------------------------------------------------------------
         ' Close streams ----------------------------------------------------------------------------------------------------------
         ' ----------------------------------------------------------------------------------------------------------------------------

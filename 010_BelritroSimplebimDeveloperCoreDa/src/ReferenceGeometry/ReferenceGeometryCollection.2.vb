@@ -62,7 +62,7 @@ Namespace ReferenceGeometry
             Dim numGeometryItemData, geoItemKeyValue, geometryItemKeyValue As Integer
             Dim vertexIndex1, vertexIndex2, vertexIndex3, triangleCount As Integer
             Dim position1, position2, position3, dataPosition As Long
-            Dim refItemGeometry As MeshExport.OgwRygjnxDNN6U0fvau
+            Dim refItemGeometry As MeshExport.FaceGroupMeshWriter
             Dim geoStorage As xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48
             Dim vertexIndex As Integer
             Dim refItemKey As ReferenceGeometryItemKey
@@ -103,7 +103,7 @@ Namespace ReferenceGeometry
 
                         For iii As Integer = 1 To numGeometryItemData
                             geometryItemKeyValue = a.QC7ylIoxL()
-                            refItemGeometry = New MeshExport.OgwRygjnxDNN6U0fvau()
+                            refItemGeometry = New MeshExport.FaceGroupMeshWriter()
                             Call refItemGeometry.TY03TAicu(a, sectionId)
 
                             ' The shared buffers are sized for the largest single item at three
@@ -408,11 +408,11 @@ Namespace ReferenceGeometry
 
                         For Each refItemGeometry0 As xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48 In refgeo3.RqTF9GWlD()
                             '
-                            Dim refItemGeometry0Item As MeshExport.OgwRygjnxDNN6U0fvau
-                            If TypeOf refItemGeometry0 Is MeshExport.OgwRygjnxDNN6U0fvau Then
-                                refItemGeometry0Item = DirectCast(refItemGeometry0, MeshExport.OgwRygjnxDNN6U0fvau)
+                            Dim refItemGeometry0Item As MeshExport.FaceGroupMeshWriter
+                            If TypeOf refItemGeometry0 Is MeshExport.FaceGroupMeshWriter Then
+                                refItemGeometry0Item = DirectCast(refItemGeometry0, MeshExport.FaceGroupMeshWriter)
                             Else
-                                refItemGeometry0Item = New MeshExport.OgwRygjnxDNN6U0fvau()
+                                refItemGeometry0Item = New MeshExport.FaceGroupMeshWriter()
                                 refItemGeometry0Item.KeyValue = refItemGeometry0.KeyValue
                                 '
                                 If refItemGeometry0.VerticiesHaveNormals Then

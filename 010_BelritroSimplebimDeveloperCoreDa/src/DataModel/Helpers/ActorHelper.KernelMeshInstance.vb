@@ -35,7 +35,7 @@ Namespace DataModel.Helpers
             If indexed Then
                 If withNormals Then
                     If UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Compressed Then
-                        CType(CObj(geometry), MeshExport.OgwRygjnxDNN6U0fvau).Ng3pgGHIA(vertexCount, indexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(PdO8DmjtYpR2GpPcZpq0(), Integer()))
+                        CType(CObj(geometry), MeshExport.FaceGroupMeshWriter).Ng3pgGHIA(vertexCount, indexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(PdO8DmjtYpR2GpPcZpq0(), Integer()))
                     ElseIf UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Array Then
                         CType(CObj(geometry), P16WpdjOXufWrZOdpZ7.LXV2PDjYYcNuIJX95H6).Uypnvx1pu(vertexCount, indexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()), CType(PdO8DmjtYpR2GpPcZpq0(), Integer()))
                     Else
@@ -50,7 +50,7 @@ Namespace DataModel.Helpers
                     End If
                 Else
                     If UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Compressed Then
-                        CType(CObj(geometry), MeshExport.OgwRygjnxDNN6U0fvau).Uypnvx1pu(vertexCount, indexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(PdO8DmjtYpR2GpPcZpq0(), Integer()))
+                        CType(CObj(geometry), MeshExport.FaceGroupMeshWriter).Uypnvx1pu(vertexCount, indexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(PdO8DmjtYpR2GpPcZpq0(), Integer()))
                     ElseIf UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Array Then
                         CType(CObj(geometry), P16WpdjOXufWrZOdpZ7.LXV2PDjYYcNuIJX95H6).AxZ2VKRTF(vertexCount, indexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()), CType(PdO8DmjtYpR2GpPcZpq0(), Integer()))
                     Else
@@ -63,7 +63,7 @@ Namespace DataModel.Helpers
             Else
                 If withNormals Then
                     If UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Compressed Then
-                        CType(CObj(geometry), MeshExport.OgwRygjnxDNN6U0fvau).RqTF9GWlD(vertexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()))
+                        CType(CObj(geometry), MeshExport.FaceGroupMeshWriter).RqTF9GWlD(vertexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()))
                     ElseIf UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Array Then
                         CType(CObj(geometry), P16WpdjOXufWrZOdpZ7.LXV2PDjYYcNuIJX95H6).mPKP9gSqm(vertexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()))
                     Else
@@ -75,7 +75,7 @@ Namespace DataModel.Helpers
                     End If
                 Else
                     If UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Compressed Then
-                        CType(CObj(geometry), MeshExport.OgwRygjnxDNN6U0fvau).TQZ8TEcGv(vertexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()))
+                        CType(CObj(geometry), MeshExport.FaceGroupMeshWriter).TQZ8TEcGv(vertexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()))
                     ElseIf UH6CS5jDIkRjFd82pM0w(actor) = GeometryStorageType.Array Then
                         CType(CObj(geometry), P16WpdjOXufWrZOdpZ7.LXV2PDjYYcNuIJX95H6).TQZ8TEcGv(vertexCount, CType(m1NIuljDLLR2G5ZM6CyU(), Double()), CType(NxB4g9jDcmNSFRpVmFSp(), Integer()))
                     Else

@@ -12,7 +12,7 @@ Namespace Global.GeometryExport
     ''' Serializes triangle meshes into a memory buffer and reads them back.
     ''' </summary>
     Friend NotInheritable Class MemoryBufferMeshSerializer
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
 
         ''' <summary>
@@ -20,7 +20,7 @@ Namespace Global.GeometryExport
         ''' overload sets to False. The readers use it to tell 48-byte vertices from 24-byte ones.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Function i9HbTD4L48() As Boolean
+        Friend Overrides Function HasNormals() As Boolean
 
             Return Me.J0tYTlSSIp
         End Function
@@ -46,7 +46,7 @@ Namespace Global.GeometryExport
             Dim vertexMap As Dictionary(Of Vertex3D, Integer) = New Dictionary(Of Vertex3D, Integer)()
             ' and collect a list of de-duplicated vertices
             Dim vertices As List(Of Vertex3D) = New List(Of Vertex3D)()
-            Me.CTaY0h6xmM(0)
+            Me.SetTriangleCount(0)
 
             For Each triangle As Triangle3D In triangles
 
@@ -80,14 +80,14 @@ Namespace Global.GeometryExport
             JLMYl5gGPt = Me.CZCYE3j8Qm(vertexMap.Count, JLMYl5gGPt)
 
             ' calculate stream capacity
-            Dim capacity As Integer = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
+            Dim capacity As Integer = Me.GetTriangleCount() * 3 * JLMYl5gGPt
             ' and coordinates
-            Me.mhNY6lBwb6(vertexMap.Count)
+            Me.SetVertexCount(vertexMap.Count)
 
             ' 24 bytes are three 8-byte doubles.
             Const VertexSize As Integer = 24
 
-            Dim vertexCount As Integer = NJgb3ioEeJ()
+            Dim vertexCount As Integer = GetVertexCount()
             capacity = capacity + vertexCount * VertexSize
 
             Dim stream As ContiguousMemoryStream = _
@@ -99,9 +99,9 @@ Namespace Global.GeometryExport
                 ' triangles is enumerated a second time here. It must yield the same triangles in
                 ' the same order as in the first pass; otherwise a vertex missing from vertexMap
                 ' makes the lookup throw KeyNotFoundException.
-                Me.qZaYeo3Be1(stream, JLMYl5gGPt, vertexMap(triangle.Vertex1))
-                Me.qZaYeo3Be1(stream, JLMYl5gGPt, vertexMap(triangle.Vertex2))
-                Me.qZaYeo3Be1(stream, JLMYl5gGPt, vertexMap(triangle.Vertex3))
+                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex1))
+                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex2))
+                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex3))
             Next
 
             ' writing de-duplicated vertices
@@ -137,7 +137,7 @@ Namespace Global.GeometryExport
             ' and collect a list of de-duplicated vertices
             Dim vertices As List(Of Vertex3DWithNormal) = _
                 New List(Of Vertex3DWithNormal)()
-            Me.CTaY0h6xmM(0)
+            Me.SetTriangleCount(0)
 
             For Each triangle As Triangle3DWithNormals In triangles
 
@@ -172,14 +172,14 @@ Namespace Global.GeometryExport
             JLMYl5gGPt = Me.CZCYE3j8Qm(vertexMap.Count, JLMYl5gGPt)
 
             ' calculate stream capacity
-            Dim capacity As Integer = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
+            Dim capacity As Integer = Me.GetTriangleCount() * 3 * JLMYl5gGPt
             ' and coordinates and normals
-            Me.mhNY6lBwb6(vertices.Count)
+            Me.SetVertexCount(vertices.Count)
             Me.AiUYDqdPAT(vertices.Count)
 
             ' 48 bytes are six 8-byte doubles: a position followed by a normal.
             Const VertexSize As Integer = 48
-            Dim vertexCount As Integer = NJgb3ioEeJ()
+            Dim vertexCount As Integer = GetVertexCount()
             capacity = capacity + vertexCount * VertexSize
 
             Dim stream As ContiguousMemoryStream = _
@@ -188,9 +188,9 @@ Namespace Global.GeometryExport
             ' write facets
             For Each triangle As Triangle3DWithNormals In triangles
 
-                Me.qZaYeo3Be1(stream, JLMYl5gGPt, vertexMap(triangle.Vertex1))
-                Me.qZaYeo3Be1(stream, JLMYl5gGPt, vertexMap(triangle.Vertex2))
-                Me.qZaYeo3Be1(stream, JLMYl5gGPt, vertexMap(triangle.Vertex3))
+                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex1))
+                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex2))
+                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex3))
             Next
 
             ' writing de-duplicated vertices
@@ -239,7 +239,7 @@ Namespace Global.GeometryExport
             Dim deduplicate As Boolean
 
             Me.J0tYTlSSIp = False
-            Me.CTaY0h6xmM(triangleCount)
+            Me.SetTriangleCount(triangleCount)
 
             ' separate vertices per triangle corner are de-duplicated
             deduplicate = (vertexCount = triangleCount * 3)
@@ -281,34 +281,34 @@ Namespace Global.GeometryExport
                     sourceIndex = sourceIndex + 1
                 Next
 
-                Me.mhNY6lBwb6(vertices.Count)
+                Me.SetVertexCount(vertices.Count)
             Else
 
-                Me.mhNY6lBwb6(vertexCount)
+                Me.SetVertexCount(vertexCount)
             End If
 
             ' The width depends on the final vertex count, so it is chosen only after merging has
             ' fixed that count.
-            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
+            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
 
             ' Facet bytes are triangles * 3 * JLMYl5gGPt. Example: 100 triangles with a width of 2
             ' take 600 bytes; 60 vertices add 60 * 24 = 1440, giving 2040 in all.
-            capacity = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
-            capacity = capacity + Me.NJgb3ioEeJ() * 24
+            capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            capacity = capacity + Me.GetVertexCount() * 24
 
             stream = New ContiguousMemoryStream(capacity)
 
             ' write facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
 
                 If deduplicate Then
                     ' Each value in indices must be a key of indexMap, meaning from 0 to
                     ' vertexCount - 1. Any other value makes the Dictionary indexer throw
                     ' KeyNotFoundException.
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
                 Else
                     ' Without merging, the caller's indices are written unchanged.
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index))
+                    Me.WriteValue(stream, JLMYl5gGPt, indices(index))
                 End If
             Next
 
@@ -325,7 +325,7 @@ Namespace Global.GeometryExport
                 Next
             Else
 
-                For index = 0 To Me.NJgb3ioEeJ() * 3 - 1
+                For index = 0 To Me.GetVertexCount() * 3 - 1
                     stream.WriteDouble(coordinates(index))
                 Next
             End If
@@ -359,7 +359,7 @@ Namespace Global.GeometryExport
             Dim stream As ContiguousMemoryStream
 
             Me.J0tYTlSSIp = True
-            Me.CTaY0h6xmM(triangleCount)
+            Me.SetTriangleCount(triangleCount)
 
             ' When merging, every facet index passes through indexMap. When not merging, facets
             ' with an index above the last vertex are skipped, and the triangle count is set again
@@ -398,23 +398,23 @@ Namespace Global.GeometryExport
                 Next
 
                 ' both coordinates and normals
-                Me.mhNY6lBwb6(vertices.Count)
+                Me.SetVertexCount(vertices.Count)
                 Me.AiUYDqdPAT(vertices.Count)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
+                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
 
-                capacity = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
-                capacity = capacity + Me.NJgb3ioEeJ() * 48
+                capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+                capacity = capacity + Me.GetVertexCount() * 48
 
                 stream = New ContiguousMemoryStream(capacity)
 
                 ' write facets
-                For index = 0 To (Me.ljAbVK1VFl() - 1) * 3 Step 3
-                    ' The bound (ljAbVK1VFl() - 1) * 3 with Step 3 starts each triangle at a
+                For index = 0 To (Me.GetTriangleCount() - 1) * 3 Step 3
+                    ' The bound (GetTriangleCount() - 1) * 3 with Step 3 starts each triangle at a
                     ' multiple of 3 and writes its three corners.
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index)))
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
                 Next
 
                 ' write de-duplicated vertices
@@ -439,21 +439,21 @@ Namespace Global.GeometryExport
                 Next
             Else
 
-                Me.mhNY6lBwb6(vertexCount)
+                Me.SetVertexCount(vertexCount)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
+                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
 
                 indexSize = 3 * JLMYl5gGPt
-                capacity = Me.ljAbVK1VFl() * indexSize
-                capacity = capacity + Me.NJgb3ioEeJ() * 48
+                capacity = Me.GetTriangleCount() * indexSize
+                capacity = capacity + Me.GetVertexCount() * 48
 
                 stream = New ContiguousMemoryStream(capacity)
 
-                lastVertex = Me.NJgb3ioEeJ() - 1
-                validTriangles = Me.ljAbVK1VFl()
+                lastVertex = Me.GetVertexCount() - 1
+                validTriangles = Me.GetTriangleCount()
 
                 ' write facets; skip those with an index out of range
-                For index = 0 To Me.ljAbVK1VFl() * 3 - 1 Step 3
+                For index = 0 To Me.GetTriangleCount() * 3 - 1 Step 3
 
                     ' A triangle is dropped when any of its three indices is greater than
                     ' lastVertex. Only the upper bound is tested.
@@ -465,19 +465,19 @@ Namespace Global.GeometryExport
                         ' facet block shrinks by 3 * JLMYl5gGPt bytes per skipped triangle.
                         validTriangles = validTriangles - 1
                     Else
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index))
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index + 1))
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index + 2))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 1))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 2))
                     End If
                 Next
 
                 ' Called again with the number of triangles actually written. Capacity was
                 ' computed for the full count, so the stream may end short of it, and StoreBuffer
                 ' then copies instead of keeping the buffer.
-                Me.CTaY0h6xmM(validTriangles)
+                Me.SetTriangleCount(validTriangles)
 
                 ' write vertices
-                For index = 0 To Me.NJgb3ioEeJ() * 6 - 1 Step 6
+                For index = 0 To Me.GetVertexCount() * 6 - 1 Step 6
 
                     stream.WriteDouble(coordinates(index))
                     stream.WriteDouble(coordinates(index + 1))
@@ -527,8 +527,8 @@ Namespace Global.GeometryExport
             Dim deduplicate As Boolean
 
             Me.J0tYTlSSIp = False
-            Me.CTaY0h6xmM(triangleCount)
-            Me.F42YvovLyP(secondaryIndexCount)
+            Me.SetTriangleCount(triangleCount)
+            Me.SetSkippedCount(secondaryIndexCount)
 
             deduplicate = (vertexCount = triangleCount * 3)
 
@@ -561,32 +561,32 @@ Namespace Global.GeometryExport
                     sourceIndex = sourceIndex + 1
                 Next
 
-                Me.mhNY6lBwb6(vertices.Count)
+                Me.SetVertexCount(vertices.Count)
             Else
 
-                Me.mhNY6lBwb6(vertexCount)
+                Me.SetVertexCount(vertexCount)
             End If
 
-            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
-            ' Secondary indices get their own width, FADYXpWAIF, chosen from qHpb2751uD()
+            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+            ' Secondary indices get their own width, FADYXpWAIF, chosen from GetSkippedCount()
             ' separately from JLMYl5gGPt.
-            FADYXpWAIF = Me.NcmYPEfYma(Me.qHpb2751uD(), FADYXpWAIF)
+            FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
 
             ' calculate stream capacity: facets, vertices and secondary indices
-            capacity = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
-            capacity = capacity + Me.NJgb3ioEeJ() * 24
-            capacity = capacity + Me.qHpb2751uD() * JLMYl5gGPt
+            capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            capacity = capacity + Me.GetVertexCount() * 24
+            capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
 
             ' Allocate stream
             stream = New ContiguousMemoryStream(capacity)
 
             ' write facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
 
                 If deduplicate Then
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
                 Else
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index))
+                    Me.WriteValue(stream, JLMYl5gGPt, indices(index))
                 End If
             Next
 
@@ -603,16 +603,16 @@ Namespace Global.GeometryExport
                 Next
             Else
 
-                For index = 0 To Me.NJgb3ioEeJ() * 3 - 1
+                For index = 0 To Me.GetVertexCount() * 3 - 1
                     stream.WriteDouble(coordinates(index))
                 Next
             End If
 
             ' write secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
+            For index = 0 To Me.GetSkippedCount() - 1
                 ' Secondary indices go after the vertex block. The readers reach them only after
                 ' reading or skipping every vertex, so this order has to stay.
-                Me.qZaYeo3Be1(stream, FADYXpWAIF, secondaryIndices(index))
+                Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
             Next
 
             Me.StoreBuffer(stream)
@@ -644,8 +644,8 @@ Namespace Global.GeometryExport
             Dim stream As ContiguousMemoryStream
 
             Me.J0tYTlSSIp = True
-            Me.CTaY0h6xmM(triangleCount)
-            Me.F42YvovLyP(secondaryIndexCount)
+            Me.SetTriangleCount(triangleCount)
+            Me.SetSkippedCount(secondaryIndexCount)
 
             If vertexCount = triangleCount * 3 Then
 
@@ -677,24 +677,24 @@ Namespace Global.GeometryExport
                 Next
 
                 ' ... both coordinates and normals
-                Me.mhNY6lBwb6(vertices.Count)
+                Me.SetVertexCount(vertices.Count)
                 Me.AiUYDqdPAT(vertices.Count)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.qHpb2751uD(), FADYXpWAIF)
+                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
 
-                capacity = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
-                capacity = capacity + Me.NJgb3ioEeJ() * 48
-                capacity = capacity + Me.qHpb2751uD() * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+                capacity = capacity + Me.GetVertexCount() * 48
+                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
 
                 ' write facets
-                For index = 0 To (Me.ljAbVK1VFl() - 1) * 3 Step 3
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index)))
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
+                For index = 0 To (Me.GetTriangleCount() - 1) * 3 Step 3
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
                 Next
 
                 ' writing de-duplicated vertices
@@ -716,24 +716,24 @@ Namespace Global.GeometryExport
                 Next
             Else
 
-                Me.mhNY6lBwb6(vertexCount)
+                Me.SetVertexCount(vertexCount)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.qHpb2751uD(), FADYXpWAIF)
+                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
 
                 indexSize = 3 * JLMYl5gGPt
-                capacity = Me.ljAbVK1VFl() * indexSize
-                capacity = capacity + Me.NJgb3ioEeJ() * 48
-                capacity = capacity + Me.qHpb2751uD() * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * indexSize
+                capacity = capacity + Me.GetVertexCount() * 48
+                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
 
-                lastVertex = Me.NJgb3ioEeJ() - 1
-                validTriangles = Me.ljAbVK1VFl()
+                lastVertex = Me.GetVertexCount() - 1
+                validTriangles = Me.GetTriangleCount()
 
                 ' write facets; skip those with an index out of range
-                For index = 0 To Me.ljAbVK1VFl() * 3 - 1 Step 3
+                For index = 0 To Me.GetTriangleCount() * 3 - 1 Step 3
 
                     If indices(index) > lastVertex OrElse _
                        indices(index + 1) > lastVertex OrElse _
@@ -741,16 +741,16 @@ Namespace Global.GeometryExport
 
                         validTriangles = validTriangles - 1
                     Else
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index))
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index + 1))
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index + 2))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 1))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 2))
                     End If
                 Next
 
-                Me.CTaY0h6xmM(validTriangles)
+                Me.SetTriangleCount(validTriangles)
 
                 ' write vertices
-                For index = 0 To Me.NJgb3ioEeJ() * 6 - 1 Step 6
+                For index = 0 To Me.GetVertexCount() * 6 - 1 Step 6
 
                     stream.WriteDouble(coordinates(index))
                     stream.WriteDouble(coordinates(index + 1))
@@ -769,8 +769,8 @@ Namespace Global.GeometryExport
             End If
 
             ' write secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
-                Me.qZaYeo3Be1(stream, FADYXpWAIF, secondaryIndices(index))
+            For index = 0 To Me.GetSkippedCount() - 1
+                Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
             Next
 
             Me.StoreBuffer(stream)
@@ -807,8 +807,8 @@ Namespace Global.GeometryExport
             Dim deduplicate As Boolean
 
             Me.J0tYTlSSIp = False
-            Me.CTaY0h6xmM(triangleCount)
-            Me.F42YvovLyP(secondaryIndexCount)
+            Me.SetTriangleCount(triangleCount)
+            Me.SetSkippedCount(secondaryIndexCount)
 
             deduplicate = (vertexCount = triangleCount * 3)
 
@@ -867,31 +867,31 @@ Namespace Global.GeometryExport
                     sourceIndex = sourceIndex + 1
                 Next
 
-                Me.mhNY6lBwb6(vertices.Count)
+                Me.SetVertexCount(vertices.Count)
             Else
 
                 ' Without merging, both sets are stored one after the other: first the vertexCount
                 ' vertices, then the secondaryVertexCount vertices.
-                Me.mhNY6lBwb6(vertexCount + secondaryVertexCount)
+                Me.SetVertexCount(vertexCount + secondaryVertexCount)
             End If
 
-            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
-            FADYXpWAIF = Me.NcmYPEfYma(Me.qHpb2751uD(), FADYXpWAIF)
+            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+            FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
 
-            capacity = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
-            capacity = capacity + Me.NJgb3ioEeJ() * 24
-            capacity = capacity + Me.qHpb2751uD() * JLMYl5gGPt
+            capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            capacity = capacity + Me.GetVertexCount() * 24
+            capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
 
             ' Allocate stream
             stream = New ContiguousMemoryStream(capacity)
 
             ' write facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
 
                 If deduplicate Then
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
                 Else
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index))
+                    Me.WriteValue(stream, JLMYl5gGPt, indices(index))
                 End If
             Next
 
@@ -920,8 +920,8 @@ Namespace Global.GeometryExport
             End If
 
             ' write secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
-                Me.qZaYeo3Be1(stream, FADYXpWAIF, secondaryIndices(index))
+            For index = 0 To Me.GetSkippedCount() - 1
+                Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
             Next
 
             Me.StoreBuffer(stream)
@@ -958,8 +958,8 @@ Namespace Global.GeometryExport
             Dim stream As ContiguousMemoryStream
 
             Me.J0tYTlSSIp = True
-            Me.CTaY0h6xmM(triangleCount)
-            Me.F42YvovLyP(secondaryIndexCount)
+            Me.SetTriangleCount(triangleCount)
+            Me.SetSkippedCount(secondaryIndexCount)
 
             If vertexCount = triangleCount * 3 Then
 
@@ -1020,24 +1020,24 @@ Namespace Global.GeometryExport
                 Next
 
                 ' ... both coordinates and normals
-                Me.mhNY6lBwb6(vertices.Count)
+                Me.SetVertexCount(vertices.Count)
                 Me.AiUYDqdPAT(vertices.Count)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.qHpb2751uD(), FADYXpWAIF)
+                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
 
-                capacity = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
-                capacity = capacity + Me.NJgb3ioEeJ() * 48
-                capacity = capacity + Me.qHpb2751uD() * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+                capacity = capacity + Me.GetVertexCount() * 48
+                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
 
                 ' write facets
-                For index = 0 To (Me.ljAbVK1VFl() - 1) * 3 Step 3
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index)))
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
-                    Me.qZaYeo3Be1(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
+                For index = 0 To (Me.GetTriangleCount() - 1) * 3 Step 3
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
+                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
                 Next
 
                 ' writing de-duplicated vertices
@@ -1059,23 +1059,23 @@ Namespace Global.GeometryExport
                 Next
 
                 ' write secondary indices
-                For index = 0 To Me.qHpb2751uD() - 1
+                For index = 0 To Me.GetSkippedCount() - 1
                     ' In this branch the secondary indices are written without the vertexCount
                     ' shift used in the other branch.
-                    Me.qZaYeo3Be1(stream, FADYXpWAIF, secondaryIndices(index))
+                    Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
                 Next
             Else
 
-                Me.mhNY6lBwb6(vertexCount + secondaryVertexCount)
+                Me.SetVertexCount(vertexCount + secondaryVertexCount)
                 Me.AoxY1QttvT(secondaryVertexCount)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.NJgb3ioEeJ(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.qHpb2751uD(), FADYXpWAIF)
+                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
 
                 indexSize = 3 * JLMYl5gGPt
-                capacity = Me.ljAbVK1VFl() * indexSize
-                capacity = capacity + Me.NJgb3ioEeJ() * 48
-                capacity = capacity + Me.qHpb2751uD() * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * indexSize
+                capacity = capacity + Me.GetVertexCount() * 48
+                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
@@ -1083,10 +1083,10 @@ Namespace Global.GeometryExport
                 ' Facets may only refer to the first vertex set. An index that reaches into the
                 ' second set counts as out of range, and its triangle is skipped.
                 lastVertex = vertexCount - 1
-                validTriangles = Me.ljAbVK1VFl()
+                validTriangles = Me.GetTriangleCount()
 
                 ' write facets; skip those with an index out of range
-                For index = 0 To Me.ljAbVK1VFl() * 3 - 1 Step 3
+                For index = 0 To Me.GetTriangleCount() * 3 - 1 Step 3
 
                     If indices(index) > lastVertex OrElse _
                        indices(index + 1) > lastVertex OrElse _
@@ -1094,13 +1094,13 @@ Namespace Global.GeometryExport
 
                         validTriangles = validTriangles - 1
                     Else
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index))
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index + 1))
-                        Me.qZaYeo3Be1(stream, JLMYl5gGPt, indices(index + 2))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 1))
+                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 2))
                     End If
                 Next
 
-                Me.CTaY0h6xmM(validTriangles)
+                Me.SetTriangleCount(validTriangles)
 
                 ' write vertices
                 For index = 0 To vertexCount * 6 - 1 Step 6
@@ -1140,7 +1140,7 @@ Namespace Global.GeometryExport
                 Next
 
                 ' write secondary indices; they refer to the vertices after the first set
-                For index = 0 To Me.qHpb2751uD() - 1
+                For index = 0 To Me.GetSkippedCount() - 1
 
                     ' Secondary indices count from the start of the second vertex set, so they are
                     ' shifted past the first set. Example: with vertexCount 10, a secondary index
@@ -1152,7 +1152,7 @@ Namespace Global.GeometryExport
                         secondaryIndex = secondaryIndex + vertexCount
                     End If
 
-                    Me.qZaYeo3Be1(stream, FADYXpWAIF, secondaryIndex)
+                    Me.WriteValue(stream, FADYXpWAIF, secondaryIndex)
                 Next
             End If
 
@@ -1196,7 +1196,7 @@ Namespace Global.GeometryExport
 
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Function KWmbEqo1xR() As Triangle3DCollection
+        Friend Overrides Function ReadTriangles() As Triangle3DCollection
 
             Dim collection As Triangle3DCollection
             Dim triangle As Triangle3D
@@ -1211,25 +1211,25 @@ Namespace Global.GeometryExport
             Dim triangleCount As Int32
 
             collection = New Triangle3DCollection( _
-                    Me.ljAbVK1VFl())
+                    Me.GetTriangleCount())
 
             stream = Me.OpenBufferStream()
 
             stream.Seek(0, SeekOrigin.Begin)
 
             ' vertices follow the facets
-            vertexDataStart = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
+            vertexDataStart = Me.GetTriangleCount() * 3 * JLMYl5gGPt
 
             ' The stride follows the flag set by the last writer: 48 bytes for a position plus a
             ' normal, 24 for a position only. Only the first three doubles of each vertex are
             ' read, so normals are dropped here.
-            If Me.i9HbTD4L48() Then
+            If Me.HasNormals() Then
                 vertexSize = 48
             Else
                 vertexSize = 24
             End If
 
-            triangleCount = Me.ljAbVK1VFl()
+            triangleCount = Me.GetTriangleCount()
 
             For triangleIndex = 1 To triangleCount
 
@@ -1237,7 +1237,7 @@ Namespace Global.GeometryExport
                 ' vertex and comes back, and indexPosition holds the cursor during the jump.
                 ' Example: with a width of 2 and 100 triangles, vertexDataStart is 600, and index
                 ' 7 with 48-byte vertices lands at byte 600 + 7 * 48 = 936.
-                vertexOffset = Me.g38YcJb2Ci(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1247,12 +1247,12 @@ Namespace Global.GeometryExport
                         stream.ReadDouble(), _
                         stream.ReadDouble())
 
-                ' The seek back to indexPosition must come before the next g38YcJb2Ci call, which
+                ' The seek back to indexPosition must come before the next ReadValue call, which
                 ' reads from the current position. Without it the next index would be taken from
                 ' inside the vertex data.
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.g38YcJb2Ci(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1264,7 +1264,7 @@ Namespace Global.GeometryExport
 
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.g38YcJb2Ci(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1289,7 +1289,7 @@ Namespace Global.GeometryExport
 
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Function wZabC4teGj() As Triangle3DWithNormalsCollection
+        Friend Overrides Function ReadTrianglesWithNormals() As Triangle3DWithNormalsCollection
 
             Dim collection As Triangle3DWithNormalsCollection
             Dim triangle As Triangle3DWithNormals
@@ -1305,23 +1305,23 @@ Namespace Global.GeometryExport
 
             collection = _
                 New Triangle3DWithNormalsCollection( _
-                    Me.ljAbVK1VFl())
+                    Me.GetTriangleCount())
 
             stream = Me.OpenBufferStream()
 
             stream.Seek(0, SeekOrigin.Begin)
 
             ' vertices follow the facets
-            vertexDataStart = Me.ljAbVK1VFl() * 3 * JLMYl5gGPt
+            vertexDataStart = Me.GetTriangleCount() * 3 * JLMYl5gGPt
             ' The stride is fixed at 48, so this reader assumes the buffer came from a jWPbJMgrER
             ' overload, where each vertex holds a normal.
             vertexSize = 48
 
-            triangleCount = Me.ljAbVK1VFl()
+            triangleCount = Me.GetTriangleCount()
 
             For triangleIndex = 1 To triangleCount
 
-                vertexOffset = Me.g38YcJb2Ci(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1332,7 +1332,7 @@ Namespace Global.GeometryExport
 
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.g38YcJb2Ci(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1343,7 +1343,7 @@ Namespace Global.GeometryExport
 
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.g38YcJb2Ci(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1366,8 +1366,8 @@ Namespace Global.GeometryExport
 
 
         ''' <summary>
-        ''' The caller supplies indices with room for ljAbVK1VFl() * 3 entries and coordinates with
-        ''' room for NJgb3ioEeJ() * 3 doubles. Normals, when stored, are read past and discarded.
+        ''' The caller supplies indices with room for GetTriangleCount() * 3 entries and coordinates with
+        ''' room for GetVertexCount() * 3 doubles. Normals, when stored, are read past and discarded.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Sub ReadIndexedMesh(ByRef vertexCount As Int32, coordinates() As Double, indices() As Integer)
@@ -1375,24 +1375,24 @@ Namespace Global.GeometryExport
             Dim index, coordinateIndex As Int32
             Dim stream As ContiguousMemoryStream
 
-            vertexCount = Me.NJgb3ioEeJ()
+            vertexCount = Me.GetVertexCount()
 
             stream = Me.OpenBufferStream()
             stream.Seek(0, SeekOrigin.Begin)
 
             ' read facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
-                indices(index) = Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
+                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' read vertices
-            If Me.i9HbTD4L48() Then
+            If Me.HasNormals() Then
 
                 ' coordinateIndex advances by 3 per vertex while the stream advances by 6 doubles,
                 ' keeping the output packed.
                 coordinateIndex = 0
 
-                For index = 1 To Me.NJgb3ioEeJ()
+                For index = 1 To Me.GetVertexCount()
 
                     coordinates(coordinateIndex) = stream.ReadDouble()
                     coordinateIndex = coordinateIndex + 1
@@ -1408,7 +1408,7 @@ Namespace Global.GeometryExport
                 Next
             Else
 
-                For index = 0 To Me.NJgb3ioEeJ() * 3 - 1
+                For index = 0 To Me.GetVertexCount() * 3 - 1
                     coordinates(index) = stream.ReadDouble()
                 Next
             End If
@@ -1417,7 +1417,7 @@ Namespace Global.GeometryExport
 
         ''' <summary>
         ''' This reads six doubles per vertex, so it assumes a buffer with normals. Coordinates and
-        ''' normals each need room for NJgb3ioEeJ() * 3 doubles.
+        ''' normals each need room for GetVertexCount() * 3 doubles.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Sub ReadIndexedMeshWithNormals(ByRef vertexCount As Int32, coordinates() As Double, normals() As Double, indices() As Integer)
@@ -1425,18 +1425,18 @@ Namespace Global.GeometryExport
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
 
-            vertexCount = Me.NJgb3ioEeJ()
+            vertexCount = Me.GetVertexCount()
 
             stream = Me.OpenBufferStream()
             stream.Seek(0, SeekOrigin.Begin)
 
             ' read facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
-                indices(index) = Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
+                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' read coordinates and normals
-            For index = 0 To Me.NJgb3ioEeJ() * 3 - 1 Step 3
+            For index = 0 To Me.GetVertexCount() * 3 - 1 Step 3
 
                 coordinates(index) = stream.ReadDouble()
                 coordinates(index + 1) = stream.ReadDouble()
@@ -1451,7 +1451,7 @@ Namespace Global.GeometryExport
 
         ''' <summary>
         ''' Copies each vertex as six doubles in stored order (position, then normal). vertexData
-        ''' needs NJgb3ioEeJ() * 6 entries.
+        ''' needs GetVertexCount() * 6 entries.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Sub ReadVertexData(ByRef vertexCount As Int32, vertexData() As Double, indices() As Integer)
@@ -1459,18 +1459,18 @@ Namespace Global.GeometryExport
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
 
-            vertexCount = Me.NJgb3ioEeJ()
+            vertexCount = Me.GetVertexCount()
 
             stream = Me.OpenBufferStream()
             stream.Seek(0, SeekOrigin.Begin)
 
             ' read facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
-                indices(index) = Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
+                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' read coordinates followed by normals
-            For index = 0 To Me.NJgb3ioEeJ() * 6 - 1 Step 6
+            For index = 0 To Me.GetVertexCount() * 6 - 1 Step 6
 
                 vertexData(index) = stream.ReadDouble()
                 vertexData(index + 1) = stream.ReadDouble()
@@ -1492,23 +1492,23 @@ Namespace Global.GeometryExport
             Dim index, coordinateIndex As Int32
             Dim stream As ContiguousMemoryStream
 
-            vertexCount = Me.NJgb3ioEeJ()
-            secondaryIndexCount = Me.qHpb2751uD()
+            vertexCount = Me.GetVertexCount()
+            secondaryIndexCount = Me.GetSkippedCount()
 
             stream = Me.OpenBufferStream()
             stream.Seek(0, SeekOrigin.Begin)
 
             ' read facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
-                indices(index) = Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
+                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' read vertices
-            If Me.i9HbTD4L48() Then
+            If Me.HasNormals() Then
 
                 coordinateIndex = 0
 
-                For index = 1 To Me.NJgb3ioEeJ()
+                For index = 1 To Me.GetVertexCount()
 
                     coordinates(coordinateIndex) = stream.ReadDouble()
                     coordinateIndex = coordinateIndex + 1
@@ -1524,21 +1524,21 @@ Namespace Global.GeometryExport
                 Next
             Else
 
-                For index = 0 To Me.NJgb3ioEeJ() * 3 - 1
+                For index = 0 To Me.GetVertexCount() * 3 - 1
                     coordinates(index) = stream.ReadDouble()
                 Next
             End If
 
             ' read secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
-                secondaryIndices(index) = Me.g38YcJb2Ci(stream, FADYXpWAIF)
+            For index = 0 To Me.GetSkippedCount() - 1
+                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
             Next
         End Sub
 
 
         ''' <summary>
-        ''' Like ReadVertexData, plus the secondary indices. vertexData needs NJgb3ioEeJ() * 6 entries
-        ''' and secondaryIndices needs qHpb2751uD().
+        ''' Like ReadVertexData, plus the secondary indices. vertexData needs GetVertexCount() * 6 entries
+        ''' and secondaryIndices needs GetSkippedCount().
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Sub ReadIndexedSubmeshWithNormals(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, vertexData() As Double, indices() As Integer, secondaryIndices() As Integer)
@@ -1546,19 +1546,19 @@ Namespace Global.GeometryExport
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
 
-            vertexCount = Me.NJgb3ioEeJ()
-            secondaryIndexCount = Me.qHpb2751uD()
+            vertexCount = Me.GetVertexCount()
+            secondaryIndexCount = Me.GetSkippedCount()
 
             stream = Me.OpenBufferStream()
             stream.Seek(0, SeekOrigin.Begin)
 
             ' read facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
-                indices(index) = Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
+                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' read coordinates followed by normals
-            For index = 0 To Me.NJgb3ioEeJ() * 6 - 1 Step 6
+            For index = 0 To Me.GetVertexCount() * 6 - 1 Step 6
 
                 vertexData(index) = stream.ReadDouble()
                 vertexData(index + 1) = stream.ReadDouble()
@@ -1569,8 +1569,8 @@ Namespace Global.GeometryExport
             Next
 
             ' read secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
-                secondaryIndices(index) = Me.g38YcJb2Ci(stream, FADYXpWAIF)
+            For index = 0 To Me.GetSkippedCount() - 1
+                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
             Next
         End Sub
 
@@ -1585,19 +1585,19 @@ Namespace Global.GeometryExport
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
 
-            vertexCount = Me.NJgb3ioEeJ()
-            secondaryIndexCount = Me.qHpb2751uD()
+            vertexCount = Me.GetVertexCount()
+            secondaryIndexCount = Me.GetSkippedCount()
 
             stream = Me.OpenBufferStream()
             stream.Seek(0, SeekOrigin.Begin)
 
             ' read facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
-                indices(index) = Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
+                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' read coordinates and normals
-            For index = 0 To Me.NJgb3ioEeJ() * 3 - 1 Step 3
+            For index = 0 To Me.GetVertexCount() * 3 - 1 Step 3
 
                 coordinates(index) = stream.ReadDouble()
                 coordinates(index + 1) = stream.ReadDouble()
@@ -1609,8 +1609,8 @@ Namespace Global.GeometryExport
             Next
 
             ' read secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
-                secondaryIndices(index) = Me.g38YcJb2Ci(stream, FADYXpWAIF)
+            For index = 0 To Me.GetSkippedCount() - 1
+                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
             Next
         End Sub
 
@@ -1621,7 +1621,7 @@ Namespace Global.GeometryExport
             Dim index As Int32
             Dim stream As ContiguousMemoryStream
 
-            secondaryIndexCount = Me.qHpb2751uD()
+            secondaryIndexCount = Me.GetSkippedCount()
 
             ' With no secondary indices the buffer is not opened, and secondaryIndices is left
             ' untouched.
@@ -1631,13 +1631,13 @@ Namespace Global.GeometryExport
             stream.Seek(0, SeekOrigin.Begin)
 
             ' skip facets
-            For index = 0 To Me.ljAbVK1VFl() * 3 - 1
+            For index = 0 To Me.GetTriangleCount() * 3 - 1
                 ' Indices are read and discarded only to move the stream past the facet block.
-                Me.g38YcJb2Ci(stream, JLMYl5gGPt)
+                Me.ReadValue(stream, JLMYl5gGPt)
             Next
 
             ' skip vertices
-            For index = 0 To Me.NJgb3ioEeJ() * 6 - 1 Step 6
+            For index = 0 To Me.GetVertexCount() * 6 - 1 Step 6
 
                 ' Vertices are skipped as six doubles each, so this lands on the secondary indices
                 ' only in a buffer written with normals.
@@ -1650,8 +1650,8 @@ Namespace Global.GeometryExport
             Next
 
             ' read secondary indices
-            For index = 0 To Me.qHpb2751uD() - 1
-                secondaryIndices(index) = Me.g38YcJb2Ci(stream, FADYXpWAIF)
+            For index = 0 To Me.GetSkippedCount() - 1
+                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
             Next
         End Sub
 

@@ -4,7 +4,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 Namespace GraphicalObjectRepresentation
 
     Partial Friend NotInheritable Class GeometricalGraphicsComponent
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         Private Sub GetVertexCoordinateArrayIndexedTriangles(ByRef distinctVertexCount As Integer, vertexCoordinates As Double(), triangleIndices As Integer())
 
@@ -25,10 +25,10 @@ Namespace GraphicalObjectRepresentation
             STREAM_NORMALS.Position = 0
 
             _distinctedVertex = New Dictionary(Of Vertex3D, Integer)()
-            ' Each iteration reads one index, three per unit of ljAbVK1VFl(). triangleIndices must
+            ' Each iteration reads one index, three per unit of GetTriangleCount(). triangleIndices must
             ' hold that many entries and vertexCoordinates three per distinct vertex, or the
             ' writes throw IndexOutOfRangeException.
-            For _indexCounter As Integer = 0 To ljAbVK1VFl() * 3 - 1
+            For _indexCounter As Integer = 0 To GetTriangleCount() * 3 - 1
                 _vertexOffset = ReadIndex(DirectCast(STREAM_VERTEX_INDICES, ContiguousMemoryStream), VERTEX_INDEX_SIZE) * _vertexSize
                 STREAM_VERTEX.Seek(_vertexOffset, IO.SeekOrigin.Begin)
                 _normalOffset = ReadIndex(DirectCast(STREAM_NORMAL_INDICES, ContiguousMemoryStream), NORMAL_INDEX_SIZE) * _vertexSize
@@ -82,7 +82,7 @@ Namespace GraphicalObjectRepresentation
             STREAM_NORMALS.Position = 0
 
             _distinctedVertex = New Dictionary(Of Vertex3DWithNormal, Integer)()
-            For _indexCounter = 0 To ljAbVK1VFl() * 3 - 1
+            For _indexCounter = 0 To GetTriangleCount() * 3 - 1
                 _vertexOffset = ReadIndex(DirectCast(STREAM_VERTEX_INDICES, ContiguousMemoryStream), VERTEX_INDEX_SIZE) * _vertexSize
                 STREAM_VERTEX.Seek(_vertexOffset, IO.SeekOrigin.Begin)
                 _normalOffset = ReadIndex(DirectCast(STREAM_NORMAL_INDICES, ContiguousMemoryStream), NORMAL_INDEX_SIZE) * _vertexSize
@@ -109,7 +109,7 @@ Namespace GraphicalObjectRepresentation
                 End If
             Next
 
-            For _indexCounter = 0 To qHpb2751uD() - 1
+            For _indexCounter = 0 To GetSkippedCount() - 1
                 _vertexOffset = ReadIndex(DirectCast(STREAM_TRIANGLES, ContiguousMemoryStream), VERTEX_INDEX_SIZE) * _vertexSize
                 ' The normal index is read before the sign test so both index streams advance
                 ' together and stay aligned.
@@ -164,9 +164,9 @@ Namespace GraphicalObjectRepresentation
             STREAM_VERTEX.Position = 0
             _distinctedVertex = New Dictionary(Of Vertex3D, Long)()
             ' One output index per index read in the loop below.
-            triangleVertexIndices = New Long(qHpb2751uD() - 1) {}
+            triangleVertexIndices = New Long(GetSkippedCount() - 1) {}
 
-            For _indexCounter = 0 To qHpb2751uD() - 1
+            For _indexCounter = 0 To GetSkippedCount() - 1
                 _byteOffset = ReadIndex(DirectCast(STREAM_TRIANGLES, ContiguousMemoryStream), VERTEX_INDEX_SIZE) * _vertexSize
                 ' Negative indices pass through unchanged, as in the wedge pass.
                 If _byteOffset >= 0 Then
@@ -219,14 +219,14 @@ Namespace GraphicalObjectRepresentation
                 Return
             End If
 
-            vertexIndices = New Long(qHpb2751uD() - 1) {}
+            vertexIndices = New Long(GetSkippedCount() - 1) {}
             STREAM_TRIANGLES.Position = 0
             STREAM_TRIANGLE_NORMALS.Position = 0
             STREAM_VERTEX.Position = 0
             STREAM_NORMALS.Position = 0
             _distinctedVertex = New Dictionary(Of Vertex3DWithNormal, Long)()
 
-            For _indexCounter = 0 To qHpb2751uD() - 1
+            For _indexCounter = 0 To GetSkippedCount() - 1
                 _vertexOffset = ReadIndex(DirectCast(STREAM_TRIANGLES, ContiguousMemoryStream), VERTEX_INDEX_SIZE) * _vertexSize
                 _normalOffset = ReadIndex(DirectCast(STREAM_TRIANGLE_NORMALS, ContiguousMemoryStream), NORMAL_INDEX_SIZE) * _vertexSize
                 ' The normal index was already read for this entry, so skipping a negative index

@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.MeshExport
     Partial Friend NotInheritable Class StreamMeshWriter
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         ''' <summary>
         ''' Packs interleaved vertex data: each vertex takes six doubles, position X, Y, Z then
@@ -28,7 +28,7 @@ Namespace Global.MeshExport
             Dim lastVertexPosition As Integer
             Dim lastIndexPosition As Integer
 
-            CTaY0h6xmM(triangleCount)
+            SetTriangleCount(triangleCount)
             vertexIndices = New Dictionary(Of Vertex3D, Integer)
             vertexMap = New Dictionary(Of Integer, Integer)
             vertices = New List(Of Vertex3D)
@@ -68,40 +68,40 @@ Namespace Global.MeshExport
 
             ' These calls take the deduplicated collections, so they must follow the full pass
             ' above.
-            PlgudWUVEE(triangleCount, FYVipducb4kAr0fH6OR3(vertexIndices), Hjm6XmucsDrM3jrvj6X0(normalIndices))
-            mhNY6lBwb6(pJ1kZaucfCQZlhH3N3BH(vertices))
-            AiUYDqdPAT(QnnYMjucaI6Ud5VkfY5A(normals))
-            CWQuXxTOA3(NJgb3ioEeJ(), SqRbYfD87m())
+            CreateFaceIndexStreams(triangleCount, CountVertexIndexMap(vertexIndices), CountNormalVertexMap(normalIndices))
+            SetVertexCount(CountVertices(vertices))
+            AiUYDqdPAT(CountNormals(normals))
+            CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
             lastIndexPosition = triangleCount * 3 - 1
             ' Each entry of triangleIndices must be an original vertex index below vertexCount.
             ' Any other value throws KeyNotFoundException from the map lookup.
             For position = 0 To lastIndexPosition Step 3
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexMap(triangleIndices(position)))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexMap(triangleIndices(position + 1)))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexMap(triangleIndices(position + 2)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexMap(triangleIndices(position)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexMap(triangleIndices(position + 1)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexMap(triangleIndices(position + 2)))
                 ' Normals are looked up by the same corner index as positions, so a corner always
                 ' takes the normal stored with its vertex.
-                qZaYeo3Be1(DirectCast(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalMap(triangleIndices(position)))
-                qZaYeo3Be1(DirectCast(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalMap(triangleIndices(position + 1)))
-                qZaYeo3Be1(DirectCast(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalMap(triangleIndices(position + 2)))
+                WriteValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalMap(triangleIndices(position)))
+                WriteValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalMap(triangleIndices(position + 1)))
+                WriteValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalMap(triangleIndices(position + 2)))
             Next
 
             For Each vertex In vertices
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.X)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Y)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Z)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.X)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Y)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Z)
             Next
 
             For Each normal In normals
-                If ul4YV4Y32W(normal.Xn, normal.Yn, normal.Zn) Then
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Xn)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Yn)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Zn)
+                If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Xn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Yn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Zn)
                 Else
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 1.0)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 1.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
                 End If
             Next
 
@@ -150,8 +150,8 @@ Namespace Global.MeshExport
             Dim lastCornerPosition As Integer
             Dim normalIndex As Integer
 
-            CTaY0h6xmM(triangleCount)
-            F42YvovLyP(mode)
+            SetTriangleCount(triangleCount)
+            SetSkippedCount(mode)
             pointIndices = New Dictionary(Of Vertex3D, Integer)
             vertexMap = New Dictionary(Of Integer, Integer)
             normalMap = New Dictionary(Of Integer, Integer)
@@ -187,41 +187,41 @@ Namespace Global.MeshExport
                 Next
             End If
 
-            PlgudWUVEE(triangleCount, pJ1kZaucfCQZlhH3N3BH(points), 0)
-            mhNY6lBwb6(pJ1kZaucfCQZlhH3N3BH(points))
+            CreateFaceIndexStreams(triangleCount, CountVertices(points), 0)
+            SetVertexCount(CountVertices(points))
             AiUYDqdPAT(0)
-            Q4oupDKe6J(qHpb2751uD(), pJ1kZaucfCQZlhH3N3BH(points), 0)
-            CWQuXxTOA3(NJgb3ioEeJ(), SqRbYfD87m())
+            CreateCornerIndexStreams(GetSkippedCount(), CountVertices(points), 0)
+            CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
             lastIndexPosition = triangleCount * 3 - 1
             For position = 0 To lastIndexPosition Step 3
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexMap(triangleIndices(position)))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexMap(triangleIndices(position + 1)))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexMap(triangleIndices(position + 2)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexMap(triangleIndices(position)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexMap(triangleIndices(position + 1)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexMap(triangleIndices(position + 2)))
             Next
 
             For Each point In points
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, point.X)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, point.Y)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, point.Z)
+                o5DBYyucITH2DYaoD6TY(vertexStream, point.X)
+                o5DBYyucITH2DYaoD6TY(vertexStream, point.Y)
+                o5DBYyucITH2DYaoD6TY(vertexStream, point.Z)
             Next
 
-            ' normalIndices is read once per entry counted by qHpb2751uD(), not once per triangle
+            ' normalIndices is read once per entry counted by GetSkippedCount(), not once per triangle
             ' index.
-            lastCornerPosition = qHpb2751uD() - 1
+            lastCornerPosition = GetSkippedCount() - 1
             For position = 0 To lastCornerPosition
                 normalIndex = normalIndices(position)
                 If normalIndex >= 0 Then
                     ' With separate normal data the index points into normalData. Without it, the
                     ' index points to an original vertex whose position is used as the normal.
                     If normalCount <> 0 Then
-                        qZaYeo3Be1(DirectCast(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, normalMap(normalIndices(position)))
+                        WriteValue(DirectCast(faceIndexStream, ContiguousMemoryStream), faceEncoding, normalMap(normalIndices(position)))
                     Else
-                        qZaYeo3Be1(DirectCast(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, vertexMap(normalIndices(position)))
+                        WriteValue(DirectCast(faceIndexStream, ContiguousMemoryStream), faceEncoding, vertexMap(normalIndices(position)))
                     End If
                 Else
                     ' A negative index is written unchanged and is not mapped.
-                    qZaYeo3Be1(DirectCast(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, normalIndex)
+                    WriteValue(DirectCast(faceIndexStream, ContiguousMemoryStream), faceEncoding, normalIndex)
                 End If
             Next
 

@@ -6,7 +6,7 @@ Imports Belritro.Simplebim.Developer.Core.Math.[Double]
 
 Namespace Global.MeshExport
     Partial Friend NotInheritable Class StreamMeshWriter
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         ''' <summary>
         ''' Deserializes a 3D geometry mesh from the memory streams holding its vertexes and triangles.
@@ -22,19 +22,19 @@ Namespace Global.MeshExport
 
             ' Every stream is rewound because all reads below are sequential. A second call would
             ' otherwise start in the middle of the data.
-            EAuADSucSYMi8awsZUO6(OEbuNZ64M2, 0L)
-            EAuADSucSYMi8awsZUO6(qROuiLE5k5, 0L)
-            EAuADSucSYMi8awsZUO6(sCouEQjyUh, 0L)
-            EAuADSucSYMi8awsZUO6(cM6uPSwJbM, 0L)
-            EAuADSucSYMi8awsZUO6(eIJuMbeBBv, 0L)
-            EAuADSucSYMi8awsZUO6(DuVugJhqyb, 0L)
+            SetStreamPosition(indexStream, 0L)
+            SetStreamPosition(normalIndexStream, 0L)
+            SetStreamPosition(faceIndexStream, 0L)
+            SetStreamPosition(headerStream, 0L)
+            SetStreamPosition(vertexStream, 0L)
+            SetStreamPosition(normalStream, 0L)
 
             Dim lg_VertexReferenceGeometryMapping As New Dictionary(Of Vertex3DWithNormal, UInteger)
 
             ' Three corner indexes per triangle. For example, 10 triangles give 30 entries.
-            o_VertexIndexes = New UInteger(ljAbVK1VFl() * 3 - 1) {}
-            If fqWu0Daolw() > 0 Then
-                o_MeshIndex = New Integer(fqWu0Daolw() - 1) {}
+            o_VertexIndexes = New UInteger(GetTriangleCount() * 3 - 1) {}
+            If NormalCount() > 0 Then
+                o_MeshIndex = New Integer(NormalCount() - 1) {}
             Else
                 ' With no faces the result is Nothing rather than an empty array, so callers must
                 ' check for it. The face loop below then runs zero times.
@@ -44,16 +44,16 @@ Namespace Global.MeshExport
             ''''''''''''''''
             '''DESERIALIZES VERTEXES IN ORDER TO OBTAIN THEIR NEW INDEXES
             ''''''''''''''''
-            For lg_Index = 0 To ljAbVK1VFl() * 3 - 1
+            For lg_Index = 0 To GetTriangleCount() * 3 - 1
                 ' Each stored vertex or normal entry is 24 bytes wide, so the read index is scaled
                 ' to a byte offset. For example, index 5 seeks to byte 120.
-                lg_VertexPosition = g38YcJb2Ci(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX) * 24
-                gD9hqWuc7SO1X9R9FY1j(eIJuMbeBBv, lg_VertexPosition, System.IO.SeekOrigin.Begin)
-                lg_NormalPosition = g38YcJb2Ci(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC) * 24
-                gD9hqWuc7SO1X9R9FY1j(DuVugJhqyb, lg_NormalPosition, System.IO.SeekOrigin.Begin)
+                lg_VertexPosition = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                SeekStream(vertexStream, lg_VertexPosition, System.IO.SeekOrigin.Begin)
+                lg_NormalPosition = ReadValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                SeekStream(normalStream, lg_NormalPosition, System.IO.SeekOrigin.Begin)
 
                 'Deserializes vertex geometry info
-                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb))
+                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
 
                 Dim lg_MappedVertexIndex As UInteger = 0
 
@@ -76,28 +76,28 @@ Namespace Global.MeshExport
             ''''''''''''''''
             '''DESERIALIZES TRIANGLE INDEXES
             ''''''''''''''''
-            Dim lg_StreamAlignment As gwkIlke5mC9858t2pSX.WNy8q0eqncCRwPKknXP = NcmYPEfYma(qHpb2751uD() + fqWu0Daolw(), aIOu8fk8e9)
-            ' Skips the first qHpb2751uD() entries, each lg_StreamAlignment bytes wide, so reading
+            Dim lg_StreamAlignment As MeshEncoding.ElementKind = NcmYPEfYma(GetSkippedCount() + NormalCount(), faceEncoding)
+            ' Skips the first GetSkippedCount() entries, each lg_StreamAlignment bytes wide, so reading
             ' starts at the face entries. The width was chosen from the combined count of both
             ' groups.
-            EAuADSucSYMi8awsZUO6(sCouEQjyUh, qHpb2751uD() * lg_StreamAlignment)
-            EAuADSucSYMi8awsZUO6(cM6uPSwJbM, qHpb2751uD() * lg_StreamAlignment)
+            SetStreamPosition(faceIndexStream, GetSkippedCount() * lg_StreamAlignment)
+            SetStreamPosition(headerStream, GetSkippedCount() * lg_StreamAlignment)
 
-            For lg_Index = 0 To fqWu0Daolw() - 1
-                lg_VertexPosition = g38YcJb2Ci(CType(sCouEQjyUh, ContiguousMemoryStream), h92ueLExpX) * 24
-                lg_NormalPosition = g38YcJb2Ci(CType(cM6uPSwJbM, ContiguousMemoryStream), lyTucjeYcC) * 24
+            For lg_Index = 0 To NormalCount() - 1
+                lg_VertexPosition = ReadValue(CType(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
+                lg_NormalPosition = ReadValue(CType(headerStream, ContiguousMemoryStream), normalEncoding) * 24
 
                 ' A negative entry is not a stored vertex reference, so it is turned back into a
                 ' face index instead of being looked up. For example, -48 / 24 gives -2, which is
                 ' what gets stored.
                 If lg_VertexPosition >= 0 Then
-                    gD9hqWuc7SO1X9R9FY1j(eIJuMbeBBv, lg_VertexPosition, System.IO.SeekOrigin.Begin)
+                    SeekStream(vertexStream, lg_VertexPosition, System.IO.SeekOrigin.Begin)
                     ' Only the vertex offset is checked for a negative value. The normal offset is
                     ' used as read.
-                    gD9hqWuc7SO1X9R9FY1j(DuVugJhqyb, lg_NormalPosition, System.IO.SeekOrigin.Begin)
+                    SeekStream(normalStream, lg_NormalPosition, System.IO.SeekOrigin.Begin)
 
                     'Deserializes vertex geometry info
-                    lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb))
+                    lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
 
                     Dim lg_MappedVertexIndex As UInteger = 0
 
@@ -199,26 +199,26 @@ Namespace Global.MeshExport
 
             ' Only the corner streams are rewound here, because this method never reads the face
             ' entries.
-            EAuADSucSYMi8awsZUO6(OEbuNZ64M2, 0L)
-            EAuADSucSYMi8awsZUO6(qROuiLE5k5, 0L)
-            EAuADSucSYMi8awsZUO6(eIJuMbeBBv, 0L)
-            EAuADSucSYMi8awsZUO6(DuVugJhqyb, 0L)
+            SetStreamPosition(indexStream, 0L)
+            SetStreamPosition(normalIndexStream, 0L)
+            SetStreamPosition(vertexStream, 0L)
+            SetStreamPosition(normalStream, 0L)
 
             Dim lg_VertexReferenceGeometryMapping As New Dictionary(Of Vertex3DWithNormal, Integer)
 
-            o_VertexIndexes = New Integer(ljAbVK1VFl() * 3 - 1) {}
+            o_VertexIndexes = New Integer(GetTriangleCount() * 3 - 1) {}
 
             ''''''''''''''''
             '''DESERIALIZES VERTEXES IN ORDER TO OBTAIN THEIR NEW INDEXES
             ''''''''''''''''
-            For lg_Index = 0 To ljAbVK1VFl() * 3 - 1
-                lg_VertexPosition = g38YcJb2Ci(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX) * 24
-                gD9hqWuc7SO1X9R9FY1j(eIJuMbeBBv, lg_VertexPosition, System.IO.SeekOrigin.Begin)
-                lg_NormalPosition = g38YcJb2Ci(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC) * 24
-                gD9hqWuc7SO1X9R9FY1j(DuVugJhqyb, lg_NormalPosition, System.IO.SeekOrigin.Begin)
+            For lg_Index = 0 To GetTriangleCount() * 3 - 1
+                lg_VertexPosition = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                SeekStream(vertexStream, lg_VertexPosition, System.IO.SeekOrigin.Begin)
+                lg_NormalPosition = ReadValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                SeekStream(normalStream, lg_NormalPosition, System.IO.SeekOrigin.Begin)
 
                 'Deserializes vertex geometry info
-                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb))
+                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
 
                 Dim lg_MappedVertexIndex As Integer = 0
 
@@ -239,7 +239,7 @@ Namespace Global.MeshExport
 
             ' Six interleaved values per unique vertex: position, then normal. For example, 4
             ' unique vertices give 24 entries.
-            o_Vertexes = New Double(E8qkeGucTl7IY7qXc5yC(lg_VertexReferenceGeometryMapping) * 6 - 1) {}
+            o_Vertexes = New Double(CountVertexWithNormalMap(lg_VertexReferenceGeometryMapping) * 6 - 1) {}
 
             lg_Index = 0
 

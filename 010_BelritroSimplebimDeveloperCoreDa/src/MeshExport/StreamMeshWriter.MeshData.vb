@@ -8,7 +8,7 @@ Namespace Global.MeshExport
     ''' remapped indices, into the inherited streams.
     ''' </summary>
     Partial Friend NotInheritable Class StreamMeshWriter
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         ''' <summary>
         ''' vertexData and triangulatedData hold six doubles per point (x, y, z, then normal x, y,
@@ -59,10 +59,10 @@ Namespace Global.MeshExport
             Dim index As Integer
             Dim i As Integer
 
-            CTaY0h6xmM(triangleCount)
-            F42YvovLyP(firstSetting)
-            GDYuq7eXcv = vertexDataCount
-            oNQu4w4VTf = secondSetting
+            SetTriangleCount(triangleCount)
+            SetSkippedCount(firstSetting)
+            m_VertexCount = vertexDataCount
+            m_NormalCount = secondSetting
 
             vertexIndices = New Dictionary(Of Vertex3D, Integer)
             sourceVertexIndices = New Dictionary(Of Integer, Integer)
@@ -151,74 +151,74 @@ Namespace Global.MeshExport
 
             ' These calls come after both loops, so the vertex and normal tables they receive are
             ' complete.
-            PlgudWUVEE(triangleCount, pJ1kZaucfCQZlhH3N3BH(vertices), QnnYMjucaI6Ud5VkfY5A(normals))
-            mhNY6lBwb6(pJ1kZaucfCQZlhH3N3BH(vertices))
-            AiUYDqdPAT(QnnYMjucaI6Ud5VkfY5A(normals))
-            Q4oupDKe6J(qHpb2751uD(), pJ1kZaucfCQZlhH3N3BH(vertices), QnnYMjucaI6Ud5VkfY5A(normals))
-            CWQuXxTOA3(NJgb3ioEeJ(), SqRbYfD87m())
+            CreateFaceIndexStreams(triangleCount, CountVertices(vertices), CountNormals(normals))
+            SetVertexCount(CountVertices(vertices))
+            AiUYDqdPAT(CountNormals(normals))
+            CreateCornerIndexStreams(GetSkippedCount(), CountVertices(vertices), CountNormals(normals))
+            CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
             'i cyklus prochází bodovou trojici reprezentující trojúhelník
             For i = 0 To triangleCount * 3 - 1 Step 3
-                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, sourceVertexIndices(triangleIndices(i)))
-                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, sourceVertexIndices(triangleIndices(i + 1)))
-                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, sourceVertexIndices(triangleIndices(i + 2)))
-                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, sourceNormalIndices(triangleIndices(i)))
-                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, sourceNormalIndices(triangleIndices(i + 1)))
-                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, sourceNormalIndices(triangleIndices(i + 2)))
+                WriteValue(CType(indexStream, ContiguousMemoryStream), indexEncoding, sourceVertexIndices(triangleIndices(i)))
+                WriteValue(CType(indexStream, ContiguousMemoryStream), indexEncoding, sourceVertexIndices(triangleIndices(i + 1)))
+                WriteValue(CType(indexStream, ContiguousMemoryStream), indexEncoding, sourceVertexIndices(triangleIndices(i + 2)))
+                WriteValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding, sourceNormalIndices(triangleIndices(i)))
+                WriteValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding, sourceNormalIndices(triangleIndices(i + 1)))
+                WriteValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding, sourceNormalIndices(triangleIndices(i + 2)))
             Next
 
             For Each vertex In vertices
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.X)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Y)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Z)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.X)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Y)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Z)
             Next
 
             ' An invalid normal is replaced by (1, 0, 0) rather than skipped. The normal table
             ' then keeps one entry per index already written, and later entries do not shift.
             For Each normal In normals
                 If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Xn)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Yn)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Zn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Xn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Yn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Zn)
                 Else
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 1.0)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 1.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
                 End If
             Next
 
             ' With triangulated data present, these indices refer to triangulated points.
             ' Otherwise they refer to source points.
-            For i = 0 To qHpb2751uD() - 1
+            For i = 0 To GetSkippedCount() - 1
                 index = firstIndices(i)
                 If index >= 0 Then
                     If triangulatedDataCount <> 0 Then
-                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, triangulatedVertexIndices(firstIndices(i)))
-                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, triangulatedNormalIndices(firstIndices(i)))
+                        WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, triangulatedVertexIndices(firstIndices(i)))
+                        WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, triangulatedNormalIndices(firstIndices(i)))
                     Else
-                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, sourceVertexIndices(firstIndices(i)))
-                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, sourceNormalIndices(firstIndices(i)))
+                        WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, sourceVertexIndices(firstIndices(i)))
+                        WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, sourceNormalIndices(firstIndices(i)))
                     End If
                 Else
-                    qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, index)
-                    qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, index)
+                    WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, index)
+                    WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, index)
                 End If
             Next
 
             ' Same mapping as for firstIndices above.
-            For i = 0 To fqWu0Daolw() - 1
+            For i = 0 To NormalCount() - 1
                 index = secondIndices(i)
                 If index >= 0 Then
                     If triangulatedDataCount <> 0 Then
-                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, triangulatedVertexIndices(secondIndices(i)))
-                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, triangulatedNormalIndices(secondIndices(i)))
+                        WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, triangulatedVertexIndices(secondIndices(i)))
+                        WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, triangulatedNormalIndices(secondIndices(i)))
                     Else
-                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, sourceVertexIndices(secondIndices(i)))
-                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, sourceNormalIndices(secondIndices(i)))
+                        WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, sourceVertexIndices(secondIndices(i)))
+                        WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, sourceNormalIndices(secondIndices(i)))
                     End If
                 Else
-                    qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, index)
-                    qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, index)
+                    WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, index)
+                    WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, index)
                 End If
             Next
 
@@ -233,7 +233,7 @@ Namespace Global.MeshExport
 
         ''' <summary>
         ''' Each component must lie in [-1, 1], the vector must not be all zeros, and each component
-        ''' must pass the GWoG1fucgKtODUQyyGNV check. Unit length is not checked, so (0.5, 0, 0)
+        ''' must pass the IsNotANumber check. Unit length is not checked, so (0.5, 0, 0)
         ''' passes.
         ''' </summary>
         Private Function IsValidNormal(ByVal xn As Double, ByVal yn As Double, ByVal zn As Double) As Boolean
@@ -270,7 +270,7 @@ Namespace Global.MeshExport
                 IsValidNormal = False : Exit Function
             End If
 
-            If GWoG1fucgKtODUQyyGNV(xn) OrElse GWoG1fucgKtODUQyyGNV(yn) OrElse GWoG1fucgKtODUQyyGNV(zn) Then
+            If IsNotANumber(xn) OrElse IsNotANumber(yn) OrElse IsNotANumber(zn) Then
                 IsValidNormal = False
             End If
 

@@ -6,10 +6,10 @@ Imports System.IO
 
 Namespace Global.MeshExport
 	Partial Friend NotInheritable Class StreamMeshWriter
-		Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+		Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
 		<System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)> _
-		Friend Sub WAouwCb7iH(ByVal sectionReader As StreamSectionReader, _
+		Friend Sub ReadSection(ByVal sectionReader As StreamSectionReader, _
 															 ByVal sectionTag As SectionType)
 			Dim sizeOfVertices%
 			Dim numberOfVertices%
@@ -34,27 +34,27 @@ Namespace Global.MeshExport
 				vertexStride = 24
 			End If
 
-			If SXRQdkujQTa9Gs44AdaT(sectionReader) Then
+			If ReadBooleanValue(sectionReader) Then
 
-				h92ueLExpX = CType(V5kCHRujUQfPMAtDx0OW(sectionReader), gwkIlke5mC9858t2pSX.WNy8q0eqncCRwPKknXP)
-				lyTucjeYcC = CType(V5kCHRujUQfPMAtDx0OW(sectionReader), gwkIlke5mC9858t2pSX.WNy8q0eqncCRwPKknXP)
+				indexEncoding = CType(ReadByteValue(sectionReader), MeshEncoding.ElementKind)
+				normalEncoding = CType(ReadByteValue(sectionReader), MeshEncoding.ElementKind)
 
 				sizeOfVertices = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				eIJuMbeBBv = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfVertices)
+				vertexStream = ReadStreamBlock(sectionReader, sizeOfVertices)
 				numberOfVertices = sizeOfVertices / vertexStride
-				mhNY6lBwb6(numberOfVertices)
+				SetVertexCount(numberOfVertices)
 
 				sizeOfNormals = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				DuVugJhqyb = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfNormals)
+				normalStream = ReadStreamBlock(sectionReader, sizeOfNormals)
 
 				numberOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				CTaY0h6xmM(numberOfElements)
+				SetTriangleCount(numberOfElements)
 
 				sizeOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				OEbuNZ64M2 = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfElements)
+				indexStream = ReadStreamBlock(sectionReader, sizeOfElements)
 
 				sizeOfNormalIndices = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				qROuiLE5k5 = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfNormalIndices)
+				normalIndexStream = ReadStreamBlock(sectionReader, sizeOfNormalIndices)
 
 				If sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso _
 				   sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
@@ -68,21 +68,21 @@ Namespace Global.MeshExport
 
 					If sizeOfIndexData = -1 Then
 						p4burdKNC9 = False
-						sCouEQjyUh = Nothing
-						cM6uPSwJbM = Nothing
+						faceIndexStream = Nothing
+						headerStream = Nothing
 					ElseIf sizeOfIndexData = 0 Then
 						sizeOfIndexTree = xxp4aHujJDN1LkhAHVBK(sectionReader)
 						p4burdKNC9 = False
-						sCouEQjyUh = Nothing
-						cM6uPSwJbM = Nothing
+						faceIndexStream = Nothing
+						headerStream = Nothing
 					Else
-						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / h92ueLExpX
-						F42YvovLyP(numberOfIndexEntries)
-						oNQu4w4VTf = indexOffset
-						sCouEQjyUh = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfIndexData)
+						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / indexEncoding
+						SetSkippedCount(numberOfIndexEntries)
+						m_NormalCount = indexOffset
+						faceIndexStream = ReadStreamBlock(sectionReader, sizeOfIndexData)
 
 						sizeOfIndexTree = xxp4aHujJDN1LkhAHVBK(sectionReader)
-						cM6uPSwJbM = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfIndexTree)
+						headerStream = ReadStreamBlock(sectionReader, sizeOfIndexTree)
 
 						If sectionTag = SectionType.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
 					End If
@@ -90,18 +90,18 @@ Namespace Global.MeshExport
 
 			Else
 
-				h92ueLExpX = CType(V5kCHRujUQfPMAtDx0OW(sectionReader), gwkIlke5mC9858t2pSX.WNy8q0eqncCRwPKknXP)
+				indexEncoding = CType(ReadByteValue(sectionReader), MeshEncoding.ElementKind)
 
 				sizeOfVertices = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				eIJuMbeBBv = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfVertices)
+				vertexStream = ReadStreamBlock(sectionReader, sizeOfVertices)
 				numberOfVertices = sizeOfVertices / vertexStride
-				mhNY6lBwb6(numberOfVertices)
+				SetVertexCount(numberOfVertices)
 
 				numberOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				CTaY0h6xmM(numberOfElements)
+				SetTriangleCount(numberOfElements)
 
 				sizeOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
-				OEbuNZ64M2 = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfElements)
+				indexStream = ReadStreamBlock(sectionReader, sizeOfElements)
 
 				If sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso _
 				   sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
@@ -114,22 +114,22 @@ Namespace Global.MeshExport
 					sizeOfIndexData = xxp4aHujJDN1LkhAHVBK(sectionReader)
 
 					If sizeOfIndexData >= 1 Then
-						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / h92ueLExpX
-						F42YvovLyP(numberOfIndexEntries)
-						oNQu4w4VTf = indexOffset
-						sCouEQjyUh = KyyS8WujD0DUK13MmIua(sectionReader, sizeOfIndexData)
+						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / indexEncoding
+						SetSkippedCount(numberOfIndexEntries)
+						m_NormalCount = indexOffset
+						faceIndexStream = ReadStreamBlock(sectionReader, sizeOfIndexData)
 
 						If sectionTag = SectionType.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
 					Else
-						sCouEQjyUh = Nothing
+						faceIndexStream = Nothing
 					End If
 				End If
 
 			End If
 
 			If singlePrecision Then
-				eIJuMbeBBv = CopyVertexStream(CType(eIJuMbeBBv, ContiguousMemoryStream))
-				DuVugJhqyb = DecompressNormalStream(CType(DuVugJhqyb, ContiguousMemoryStream))
+				vertexStream = CopyVertexStream(CType(vertexStream, ContiguousMemoryStream))
+				normalStream = DecompressNormalStream(CType(normalStream, ContiguousMemoryStream))
 			End If
 		End Sub
 
@@ -212,7 +212,7 @@ Namespace Global.MeshExport
 
 			Try
 
-				If i9HbTD4L48() Then
+				If HasNormals() Then
 					fEiYCYTVt9(normalComponents, normalIndices)
 				Else
 					URNYFQgbct(normalComponents, normalIndices)
@@ -248,8 +248,8 @@ Namespace Global.MeshExport
 								If normalOctree Is Nothing Then
 									normalOctree = New gMZHyae4VegnIZaagJM.yiPuegemLJbG5SCsNmS(resultingPath)
 								ElseIf JQwC7OujFVy7jmtvuSMQ(New gMZHyae4VegnIZaagJM.yiPuegemLJbG5SCsNmS(resultingPath), normalOctree) Then
-									oNQu4w4VTf = qHpb2751uD() - descentLevel
-									F42YvovLyP(qHpb2751uD() - oNQu4w4VTf)
+									m_NormalCount = GetSkippedCount() - descentLevel
+									SetSkippedCount(GetSkippedCount() - m_NormalCount)
 									Return
 								End If
 
@@ -288,20 +288,20 @@ Namespace Global.MeshExport
 			Dim sizeOfData As Long =
 			a21uDP6hXg()
 
-			If Not eIJuMbeBBv Is Nothing AndAlso nBxcuTuj1cqFVf82GxF2(eIJuMbeBBv) <> eIJuMbeBBv.Length Then eIJuMbeBBv = New ContiguousMemoryStream _
-				(CType(BhPEeYujmgwMcV7TBypN(eIJuMbeBBv), Byte()), 0, CInt(eIJuMbeBBv.Length))
+			If Not vertexStream Is Nothing AndAlso GetStreamCapacity(vertexStream) <> vertexStream.Length Then vertexStream = New ContiguousMemoryStream _
+				(CType(GetStreamBuffer(vertexStream), Byte()), 0, CInt(vertexStream.Length))
 
-			If Not DuVugJhqyb Is Nothing AndAlso nBxcuTuj1cqFVf82GxF2(DuVugJhqyb) <> DuVugJhqyb.Length Then DuVugJhqyb = New ContiguousMemoryStream _
-				(CType(BhPEeYujmgwMcV7TBypN(DuVugJhqyb), Byte()), 0, CInt(DuVugJhqyb.Length))
+			If Not normalStream Is Nothing AndAlso GetStreamCapacity(normalStream) <> normalStream.Length Then normalStream = New ContiguousMemoryStream _
+				(CType(GetStreamBuffer(normalStream), Byte()), 0, CInt(normalStream.Length))
 
-			If Not OEbuNZ64M2 Is Nothing AndAlso nBxcuTuj1cqFVf82GxF2(OEbuNZ64M2) <> OEbuNZ64M2.Length Then OEbuNZ64M2 = New ContiguousMemoryStream _
-				(CType(BhPEeYujmgwMcV7TBypN(OEbuNZ64M2), Byte()), 0, CInt(OEbuNZ64M2.Length))
+			If Not indexStream Is Nothing AndAlso GetStreamCapacity(indexStream) <> indexStream.Length Then indexStream = New ContiguousMemoryStream _
+				(CType(GetStreamBuffer(indexStream), Byte()), 0, CInt(indexStream.Length))
 
-			If Not qROuiLE5k5 Is Nothing AndAlso nBxcuTuj1cqFVf82GxF2(qROuiLE5k5) <> qROuiLE5k5.Length Then qROuiLE5k5 = New ContiguousMemoryStream _
-				(CType(BhPEeYujmgwMcV7TBypN(qROuiLE5k5), Byte()), 0, CInt(qROuiLE5k5.Length))
+			If Not normalIndexStream Is Nothing AndAlso GetStreamCapacity(normalIndexStream) <> normalIndexStream.Length Then normalIndexStream = New ContiguousMemoryStream _
+				(CType(GetStreamBuffer(normalIndexStream), Byte()), 0, CInt(normalIndexStream.Length))
 
-			If Not sCouEQjyUh Is Nothing AndAlso nBxcuTuj1cqFVf82GxF2(sCouEQjyUh) <> sCouEQjyUh.Length Then sCouEQjyUh = New ContiguousMemoryStream _
-				(CType(BhPEeYujmgwMcV7TBypN(sCouEQjyUh), Byte()), 0, CInt(sCouEQjyUh.Length))
+			If Not faceIndexStream Is Nothing AndAlso GetStreamCapacity(faceIndexStream) <> faceIndexStream.Length Then faceIndexStream = New ContiguousMemoryStream _
+				(CType(GetStreamBuffer(faceIndexStream), Byte()), 0, CInt(faceIndexStream.Length))
 
 			Dim sizeOfOptmizedData As Long =
 			a21uDP6hXg()

@@ -9,7 +9,7 @@ Namespace Global.MeshExport
 ''' face and per-corner index streams whose bytes per index are kept in separate width fields.
 ''' </summary>
 Partial Friend NotInheritable Class StreamMeshWriter
-    Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+    Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
 #Region "Vertex Indexes and Normals"
 
@@ -26,26 +26,26 @@ Partial Friend NotInheritable Class StreamMeshWriter
         Dim vertex As Vertex3DWithNormal
         Dim uniqueVertices As Dictionary(Of Vertex3DWithNormal, Integer)
 
-        EAuADSucSYMi8awsZUO6(sCouEQjyUh, 0L)
-        EAuADSucSYMi8awsZUO6(cM6uPSwJbM, 0L)
-        EAuADSucSYMi8awsZUO6(eIJuMbeBBv, 0L)
-        EAuADSucSYMi8awsZUO6(DuVugJhqyb, 0L)
+        SetStreamPosition(faceIndexStream, 0L)
+        SetStreamPosition(headerStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         uniqueVertices = New Dictionary(Of Vertex3DWithNormal, Integer)
 
         ' Both corner streams are read once per iteration, even on the negative path, so vertex
         ' and normal indexes stay paired by corner.
-        For i As Integer = 0 To qHpb2751uD() - 1
+        For i As Integer = 0 To GetSkippedCount() - 1
             ' Multiplying the index by 24 gives the byte offset of a three-double entry, so index
             ' 5 starts at byte 120.
-            vertexOffset = g38YcJb2Ci(DirectCast(sCouEQjyUh, ContiguousMemoryStream), h92ueLExpX) * 24
-            normalOffset = g38YcJb2Ci(DirectCast(cM6uPSwJbM, ContiguousMemoryStream), lyTucjeYcC) * 24
+            vertexOffset = ReadValue(DirectCast(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
+            normalOffset = ReadValue(DirectCast(headerStream, ContiguousMemoryStream), normalEncoding) * 24
 
             If vertexOffset >= 0 Then
-                gD9hqWuc7SO1X9R9FY1j(eIJuMbeBBv, vertexOffset, SeekOrigin.Begin)
-                gD9hqWuc7SO1X9R9FY1j(DuVugJhqyb, normalOffset, SeekOrigin.Begin)
+                SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+                SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb), X4UpPBucK2OEquwH5KB5(DuVugJhqyb))
+                vertex = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
 
                 Dim existingIndex As Integer = 0
                 If uniqueVertices.TryGetValue(vertex, existingIndex) Then
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class StreamMeshWriter
             End If
         Next
 
-        uniqueCount = E8qkeGucTl7IY7qXc5yC(uniqueVertices)
+        uniqueCount = CountVertexWithNormalMap(uniqueVertices)
 
     End Sub
 
@@ -91,22 +91,22 @@ Partial Friend NotInheritable Class StreamMeshWriter
         Dim vertex As Vertex3D
         Dim uniqueVertices As Dictionary(Of Vertex3D, Integer)
 
-        EAuADSucSYMi8awsZUO6(sCouEQjyUh, 0L)
-        EAuADSucSYMi8awsZUO6(cM6uPSwJbM, 0L)
-        EAuADSucSYMi8awsZUO6(eIJuMbeBBv, 0L)
-        EAuADSucSYMi8awsZUO6(DuVugJhqyb, 0L)
+        SetStreamPosition(faceIndexStream, 0L)
+        SetStreamPosition(headerStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         uniqueVertices = New Dictionary(Of Vertex3D, Integer)
 
-        For i As Integer = 0 To qHpb2751uD() - 1
-            vertexOffset = g38YcJb2Ci(DirectCast(sCouEQjyUh, ContiguousMemoryStream), h92ueLExpX) * 24
-            normalOffset = g38YcJb2Ci(DirectCast(cM6uPSwJbM, ContiguousMemoryStream), lyTucjeYcC) * 24
+        For i As Integer = 0 To GetSkippedCount() - 1
+            vertexOffset = ReadValue(DirectCast(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
+            normalOffset = ReadValue(DirectCast(headerStream, ContiguousMemoryStream), normalEncoding) * 24
 
             If vertexOffset >= 0 Then
-                gD9hqWuc7SO1X9R9FY1j(eIJuMbeBBv, vertexOffset, SeekOrigin.Begin)
-                gD9hqWuc7SO1X9R9FY1j(DuVugJhqyb, normalOffset, SeekOrigin.Begin)
+                SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+                SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3D(X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv), X4UpPBucK2OEquwH5KB5(eIJuMbeBBv))
+                vertex = New Vertex3D(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream))
 
                 Dim existingIndex As Integer = 0
                 If Not uniqueVertices.TryGetValue(vertex, existingIndex) Then
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class StreamMeshWriter
             End If
         Next
 
-        uniqueCount = FYVipducb4kAr0fH6OR3(uniqueVertices)
+        uniqueCount = CountVertexIndexMap(uniqueVertices)
 
     End Sub
 
@@ -137,14 +137,14 @@ Partial Friend NotInheritable Class StreamMeshWriter
     Private Sub CreateCoordinateStreams(vertexCount As Integer, normalCount As Integer)
 
         Dim vertexBytes As Integer = vertexCount * 24
-        eIJuMbeBBv = New ContiguousMemoryStream()
+        vertexStream = New ContiguousMemoryStream()
 
         If normalCount > 0 Then
             Dim normalBytes As Integer = normalCount * 24
-            DuVugJhqyb = New ContiguousMemoryStream()
+            normalStream = New ContiguousMemoryStream()
         Else
             ' Without normals this stream is Nothing rather than an empty stream.
-            DuVugJhqyb = Nothing
+            normalStream = Nothing
         End If
 
     End Sub
@@ -153,31 +153,31 @@ Partial Friend NotInheritable Class StreamMeshWriter
 
         ' The width is recomputed from the count before the stream is sized. Each triangle has
         ' three indexes, so 100 faces at 2 bytes per index take 600 bytes.
-        h92ueLExpX = CZCYE3j8Qm(vertexCount, h92ueLExpX)
-        Dim vertexIndexBytes As Integer = faceCount * 3 * h92ueLExpX
-        OEbuNZ64M2 = New ContiguousMemoryStream(vertexIndexBytes)
+        indexEncoding = CZCYE3j8Qm(vertexCount, indexEncoding)
+        Dim vertexIndexBytes As Integer = faceCount * 3 * indexEncoding
+        indexStream = New ContiguousMemoryStream(vertexIndexBytes)
 
         If normalCount > 0 Then
-            lyTucjeYcC = CZCYE3j8Qm(normalCount, lyTucjeYcC)
-            Dim normalIndexBytes As Integer = faceCount * 3 * lyTucjeYcC
-            qROuiLE5k5 = New ContiguousMemoryStream(normalIndexBytes)
+            normalEncoding = CZCYE3j8Qm(normalCount, normalEncoding)
+            Dim normalIndexBytes As Integer = faceCount * 3 * normalEncoding
+            normalIndexStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
 
     End Sub
 
     Private Sub CreateCornerIndexStreams(cornerCount As Integer, vertexCount As Integer, normalCount As Integer)
 
-        h92ueLExpX = CZCYE3j8Qm(vertexCount, h92ueLExpX)
-        aIOu8fk8e9 = h92ueLExpX
-        Dim vertexIndexBytes As Integer = cornerCount * h92ueLExpX
-        sCouEQjyUh = New ContiguousMemoryStream()
+        indexEncoding = CZCYE3j8Qm(vertexCount, indexEncoding)
+        faceEncoding = indexEncoding
+        Dim vertexIndexBytes As Integer = cornerCount * indexEncoding
+        faceIndexStream = New ContiguousMemoryStream()
 
         If normalCount > 0 Then
             ' This sets the same normal width field as the face streams do, so whichever method
             ' runs last decides the width that gets saved.
-            lyTucjeYcC = CZCYE3j8Qm(normalCount, lyTucjeYcC)
-            Dim normalIndexBytes As Integer = cornerCount * lyTucjeYcC
-            cM6uPSwJbM = New ContiguousMemoryStream(normalIndexBytes)
+            normalEncoding = CZCYE3j8Qm(normalCount, normalEncoding)
+            Dim normalIndexBytes As Integer = cornerCount * normalEncoding
+            headerStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
 
     End Sub
@@ -194,57 +194,57 @@ Partial Friend NotInheritable Class StreamMeshWriter
     ''' The field order here is the file layout and must match the reader. Each stream is preceded
     ''' by its byte length, which must fit in an Int32 or CInt throws.
     ''' </summary>
-    Friend Sub TQSuAvLNyE(writer As StreamSectionWriter)
+    Friend Sub WriteSections(writer As StreamSectionWriter)
 
-        yVXs1GujABbdEhSPP4Sn(writer, ncxboUpYJ6())
+        WriteInt32(writer, GetPhase())
 
         ' The flag written next tells the reader whether normal widths and normal streams follow.
-        If i9HbTD4L48() Then
-            N7Dir1ujVO7xoSYsnk9s(writer, True)
-            QDRnLqujdcMXSAFM5hCN(writer, h92ueLExpX)
-            QDRnLqujdcMXSAFM5hCN(writer, lyTucjeYcC)
+        If HasNormals() Then
+            WriteBoolean(writer, True)
+            WriteByte(writer, indexEncoding)
+            WriteByte(writer, normalEncoding)
 
-            yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(eIJuMbeBBv)))
-            PftDj8ujGiQITaYH9g3b(writer, eIJuMbeBBv)
-            yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(DuVugJhqyb)))
-            PftDj8ujGiQITaYH9g3b(writer, DuVugJhqyb)
+            WriteInt32(writer, CInt(GetStreamLength(vertexStream)))
+            WriteStream(writer, vertexStream)
+            WriteInt32(writer, CInt(GetStreamLength(normalStream)))
+            WriteStream(writer, normalStream)
 
-            yVXs1GujABbdEhSPP4Sn(writer, ljAbVK1VFl())
-            yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(OEbuNZ64M2)))
-            PftDj8ujGiQITaYH9g3b(writer, OEbuNZ64M2)
-            yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(qROuiLE5k5)))
-            PftDj8ujGiQITaYH9g3b(writer, qROuiLE5k5)
+            WriteInt32(writer, GetTriangleCount())
+            WriteInt32(writer, CInt(GetStreamLength(indexStream)))
+            WriteStream(writer, indexStream)
+            WriteInt32(writer, CInt(GetStreamLength(normalIndexStream)))
+            WriteStream(writer, normalIndexStream)
 
             ' Add Faces and Vertices
-            If sCouEQjyUh Is Nothing OrElse FCajiKujkQ5wiTtggo0y(sCouEQjyUh) = 0 Then
+            If faceIndexStream Is Nothing OrElse GetStreamLength(faceIndexStream) = 0 Then
                 ' Writing -1 in place of the corner count marks that no corner section follows.
-                yVXs1GujABbdEhSPP4Sn(writer, -1)
+                WriteInt32(writer, -1)
             Else
-                yVXs1GujABbdEhSPP4Sn(writer, qHpb2751uD())
-                yVXs1GujABbdEhSPP4Sn(writer, fqWu0Daolw())
-                yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(sCouEQjyUh)))
-                PftDj8ujGiQITaYH9g3b(writer, sCouEQjyUh)
-                yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(cM6uPSwJbM)))
-                PftDj8ujGiQITaYH9g3b(writer, cM6uPSwJbM)
+                WriteInt32(writer, GetSkippedCount())
+                WriteInt32(writer, NormalCount())
+                WriteInt32(writer, CInt(GetStreamLength(faceIndexStream)))
+                WriteStream(writer, faceIndexStream)
+                WriteInt32(writer, CInt(GetStreamLength(headerStream)))
+                WriteStream(writer, headerStream)
             End If
         Else
-            N7Dir1ujVO7xoSYsnk9s(writer, False)
-            QDRnLqujdcMXSAFM5hCN(writer, h92ueLExpX)
+            WriteBoolean(writer, False)
+            WriteByte(writer, indexEncoding)
 
-            yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(eIJuMbeBBv)))
-            PftDj8ujGiQITaYH9g3b(writer, eIJuMbeBBv)
+            WriteInt32(writer, CInt(GetStreamLength(vertexStream)))
+            WriteStream(writer, vertexStream)
 
-            yVXs1GujABbdEhSPP4Sn(writer, ljAbVK1VFl())
-            yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(OEbuNZ64M2)))
-            PftDj8ujGiQITaYH9g3b(writer, OEbuNZ64M2)
+            WriteInt32(writer, GetTriangleCount())
+            WriteInt32(writer, CInt(GetStreamLength(indexStream)))
+            WriteStream(writer, indexStream)
 
-            If sCouEQjyUh Is Nothing OrElse FCajiKujkQ5wiTtggo0y(sCouEQjyUh) = 0 Then
-                yVXs1GujABbdEhSPP4Sn(writer, -1)
+            If faceIndexStream Is Nothing OrElse GetStreamLength(faceIndexStream) = 0 Then
+                WriteInt32(writer, -1)
             Else
-                yVXs1GujABbdEhSPP4Sn(writer, qHpb2751uD())
-                yVXs1GujABbdEhSPP4Sn(writer, fqWu0Daolw())
-                yVXs1GujABbdEhSPP4Sn(writer, CInt(FCajiKujkQ5wiTtggo0y(sCouEQjyUh)))
-                PftDj8ujGiQITaYH9g3b(writer, sCouEQjyUh)
+                WriteInt32(writer, GetSkippedCount())
+                WriteInt32(writer, NormalCount())
+                WriteInt32(writer, CInt(GetStreamLength(faceIndexStream)))
+                WriteStream(writer, faceIndexStream)
             End If
         End If
 

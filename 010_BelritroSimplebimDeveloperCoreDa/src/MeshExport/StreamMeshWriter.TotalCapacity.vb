@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Namespace Global.MeshExport
     Partial Friend NotInheritable Class StreamMeshWriter
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         ''' <summary>
         ''' Sums reserved capacity, not used length; a missing stream adds nothing, so the total is
@@ -11,20 +11,20 @@ Namespace Global.MeshExport
             Get
                 ' Long lets the total exceed Int32.MaxValue, e.g. five 1 GB streams.
                 Dim total As Long = 0L
-                If eIJuMbeBBv IsNot Nothing Then
-                    total += eIJuMbeBBv.Capacity
+                If vertexStream IsNot Nothing Then
+                    total += vertexStream.Capacity
                 End If
-                If DuVugJhqyb IsNot Nothing Then
-                    total += DuVugJhqyb.Capacity
+                If normalStream IsNot Nothing Then
+                    total += normalStream.Capacity
                 End If
-                If OEbuNZ64M2 IsNot Nothing Then
-                    total += OEbuNZ64M2.Capacity
+                If indexStream IsNot Nothing Then
+                    total += indexStream.Capacity
                 End If
-                If qROuiLE5k5 IsNot Nothing Then
-                    total += qROuiLE5k5.Capacity
+                If normalIndexStream IsNot Nothing Then
+                    total += normalIndexStream.Capacity
                 End If
-                If sCouEQjyUh IsNot Nothing Then
-                    total += sCouEQjyUh.Capacity
+                If faceIndexStream IsNot Nothing Then
+                    total += faceIndexStream.Capacity
                 End If
                 Return total
             End Get

@@ -5,48 +5,48 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.MeshExport
     ' ****************************************************************************************************************************
-    Partial Friend NotInheritable Class StreamMeshWriter : Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+    Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
         ' ----------------------------------------------------------------------------------------------------------------------------
         ' Close streams ----------------------------------------------------------------------------------------------------------
         ' ----------------------------------------------------------------------------------------------------------------------------
         Friend Overrides Sub Close()
-            ' The whole body is skipped while wIYumqxJuD is set, so a second Close does nothing.
+            ' The whole body is skipped while isOpen is set, so a second Close does nothing.
             ' Each field is set to Nothing right after it is closed, so no stream is closed twice.
-            If Not wIYumqxJuD Then
-                YA5nJIucpyKdylBpEpWb(eIJuMbeBBv)
-                eIJuMbeBBv = Nothing
-                YA5nJIucpyKdylBpEpWb(OEbuNZ64M2)
-                OEbuNZ64M2 = Nothing
-                ' DuVugJhqyb and qROuiLE5k5 are closed as a pair, and only when DuVugJhqyb exists.
-                ' If qROuiLE5k5 is ever created without DuVugJhqyb, this block will not close it.
-                If DuVugJhqyb IsNot Nothing Then
-                    YA5nJIucpyKdylBpEpWb(DuVugJhqyb)
-                    DuVugJhqyb = Nothing
-                    YA5nJIucpyKdylBpEpWb(qROuiLE5k5)
-                    qROuiLE5k5 = Nothing
+            If Not isOpen Then
+                CloseStream(vertexStream)
+                vertexStream = Nothing
+                CloseStream(indexStream)
+                indexStream = Nothing
+                ' normalStream and normalIndexStream are closed as a pair, and only when normalStream exists.
+                ' If normalIndexStream is ever created without normalStream, this block will not close it.
+                If normalStream IsNot Nothing Then
+                    CloseStream(normalStream)
+                    normalStream = Nothing
+                    CloseStream(normalIndexStream)
+                    normalIndexStream = Nothing
                 End If
-                If sCouEQjyUh IsNot Nothing Then
-                    YA5nJIucpyKdylBpEpWb(sCouEQjyUh)
-                    sCouEQjyUh = Nothing
+                If faceIndexStream IsNot Nothing Then
+                    CloseStream(faceIndexStream)
+                    faceIndexStream = Nothing
                 End If
-                If cM6uPSwJbM IsNot Nothing Then
-                    YA5nJIucpyKdylBpEpWb(cM6uPSwJbM)
-                    cM6uPSwJbM = Nothing
+                If headerStream IsNot Nothing Then
+                    CloseStream(headerStream)
+                    headerStream = Nothing
                 End If
             End If
         End Sub
         ' ----------------------------------------------------------------------------------------------------------------------------
-        Friend Overrides Function i9HbTD4L48() As Boolean
-            ' This is true only until Close runs, because Close sets DuVugJhqyb to Nothing.
-            Return DuVugJhqyb IsNot Nothing
+        Friend Overrides Function HasNormals() As Boolean
+            ' This is true only until Close runs, because Close sets normalStream to Nothing.
+            Return normalStream IsNot Nothing
         End Function
         ' ----------------------------------------------------------------------------------------------------------------------------
-        Friend Function W1UuJgRRES() As Int32
-            Return GDYuq7eXcv
+        Friend Function VertexCount() As Int32
+            Return m_VertexCount
         End Function
         ' ----------------------------------------------------------------------------------------------------------------------------
-        Friend Function fqWu0Daolw() As Int32
-            Return oNQu4w4VTf
+        Friend Function NormalCount() As Int32
+            Return m_NormalCount
         End Function
         ' ----------------------------------------------------------------------------------------------------------------------------
         ' Indexed mesh -----------------------------------------------------------------------------------------------------------
@@ -57,7 +57,7 @@ Namespace Global.MeshExport
             Dim vertexCount As Int32, triangle As Triangle3D, vertex As Vertex3D, vertexIndex As Dictionary(Of Vertex3D, Int32), vertexList As List(Of Vertex3D)
             vertexIndex = New Dictionary(Of Vertex3D, Int32)
             vertexList = New List(Of Vertex3D)
-            CTaY0h6xmM(0)
+            SetTriangleCount(0)
 
             ' The enumerable is read twice. The second pass must yield the same triangles with
             ' equal vertices, or the index lookups below throw KeyNotFoundException. For example,
@@ -83,27 +83,27 @@ Namespace Global.MeshExport
             Next
 
             ' Write stream header
-            PlgudWUVEE(ljAbVK1VFl(), vertexIndex.Count, 0)
+            CreateFaceIndexStreams(GetTriangleCount(), vertexIndex.Count, 0)
 
             ' Write the list of vertices
-            mhNY6lBwb6(vertexList.Count)
-            CWQuXxTOA3(NJgb3ioEeJ(), 0)
+            SetVertexCount(vertexList.Count)
+            CreateCoordinateStreams(GetVertexCount(), 0)
             Dim writer As BinaryWriter
-            writer = New BinaryWriter(DirectCast(OEbuNZ64M2, Stream))
+            writer = New BinaryWriter(DirectCast(indexStream, Stream))
             ' This is the second pass over the same triangles. For the example above, it writes
             ' the indices 0 1 2 2 1 3.
             For Each triangle In triangles
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndex.Item(triangle.Vertex1))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndex.Item(triangle.Vertex2))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndex.Item(triangle.Vertex3))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndex.Item(triangle.Vertex1))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndex.Item(triangle.Vertex2))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndex.Item(triangle.Vertex3))
             Next
             ' vertexList holds the vertices in the order their indices were given out. Its
             ' position therefore equals the index written above, so the four example vertices
             ' become twelve doubles.
             For Each vertex In vertexList
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.X)
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.Y)
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.Z)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.X)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.Y)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.Z)
             Next
             ' Clean up
             vertexIndex = Nothing
@@ -120,7 +120,7 @@ Namespace Global.MeshExport
             vertexList = New List(Of Vertex3DWithNormal)
             normalIndex = New Dictionary(Of VertexNormal3D, Int32)
             normalList = New List(Of VertexNormal3D)
-            CTaY0h6xmM(0)
+            SetTriangleCount(0)
 
             ' Vertices and normals are numbered separately. Two vertices with the same normal get
             ' different vertex indices but share one normal index.
@@ -162,46 +162,46 @@ Namespace Global.MeshExport
             Next
 
             ' Write stream header
-            PlgudWUVEE(triangleCount, vertexIndex.Count, normalIndex.Count)
+            CreateFaceIndexStreams(triangleCount, vertexIndex.Count, normalIndex.Count)
 
             ' Write the list of vertices
-            mhNY6lBwb6(vertexList.Count)
+            SetVertexCount(vertexList.Count)
 
             ' Write the list of normals
             AiUYDqdPAT(normalList.Count)
             ' Write the list of facets
-            CWQuXxTOA3(NJgb3ioEeJ(), SqRbYfD87m())
-            ' For each triangle, three vertex indices go to OEbuNZ64M2 and three normal indices go
-            ' to qROuiLE5k5. The two index streams must stay the same length and in the same
+            CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
+            ' For each triangle, three vertex indices go to indexStream and three normal indices go
+            ' to normalIndexStream. The two index streams must stay the same length and in the same
             ' order.
             For Each triangle In triangles
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndex.Item(triangle.Vertex1))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndex.Item(triangle.Vertex2))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndex.Item(triangle.Vertex3))
-                qZaYeo3Be1(DirectCast(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndex.Item(triangle.Vertex1.Normal))
-                qZaYeo3Be1(DirectCast(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndex.Item(triangle.Vertex2.Normal))
-                qZaYeo3Be1(DirectCast(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndex.Item(triangle.Vertex3.Normal))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndex.Item(triangle.Vertex1))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndex.Item(triangle.Vertex2))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndex.Item(triangle.Vertex3))
+                WriteValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalIndex.Item(triangle.Vertex1.Normal))
+                WriteValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalIndex.Item(triangle.Vertex2.Normal))
+                WriteValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalIndex.Item(triangle.Vertex3.Normal))
             Next
             ' Write the list of vertices and normals
             For Each vertex In vertexList
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.X)
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.Y)
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.Z)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.X)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.Y)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.Z)
             Next
             ' Normals are written in first-seen order, to match the indices given out in the first
             ' pass.
             For Each normal In normalList
-                ' When ul4YV4Y32W rejects a normal, (1, 0, 0) is written in its slot. The slot is
+                ' When IsValidNormal rejects a normal, (1, 0, 0) is written in its slot. The slot is
                 ' still filled, so the normal count in the header and the normal indices already
                 ' written stay valid.
-                If ul4YV4Y32W(normal.Xn, normal.Yn, normal.Zn) Then
-                    DirectCast(DuVugJhqyb, ContiguousMemoryStream).WriteDouble(normal.Xn)
-                    DirectCast(DuVugJhqyb, ContiguousMemoryStream).WriteDouble(normal.Yn)
-                    DirectCast(DuVugJhqyb, ContiguousMemoryStream).WriteDouble(normal.Zn)
+                If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
+                    DirectCast(normalStream, ContiguousMemoryStream).WriteDouble(normal.Xn)
+                    DirectCast(normalStream, ContiguousMemoryStream).WriteDouble(normal.Yn)
+                    DirectCast(normalStream, ContiguousMemoryStream).WriteDouble(normal.Zn)
                 Else
-                    DirectCast(DuVugJhqyb, ContiguousMemoryStream).WriteDouble(1.0)
-                    DirectCast(DuVugJhqyb, ContiguousMemoryStream).WriteDouble(0.0)
-                    DirectCast(DuVugJhqyb, ContiguousMemoryStream).WriteDouble(0.0)
+                    DirectCast(normalStream, ContiguousMemoryStream).WriteDouble(1.0)
+                    DirectCast(normalStream, ContiguousMemoryStream).WriteDouble(0.0)
+                    DirectCast(normalStream, ContiguousMemoryStream).WriteDouble(0.0)
                 End If
             Next
             ' Clean up
@@ -218,7 +218,7 @@ Namespace Global.MeshExport
             ' triangleCount * 3 values, and each of them must lie in 0 to vertexCount - 1, or
             ' indexMap.Item throws.
             Dim uniqueCount As Int32, vertex As Vertex3D, vertexIndex As Dictionary(Of Vertex3D, Int32), indexMap As Dictionary(Of Int32, Int32), vertexList As List(Of Vertex3D), i As Int32, vx As Double, vy As Double, vz As Double
-            CTaY0h6xmM(triangleCount)
+            SetTriangleCount(triangleCount)
             vertexIndex = New Dictionary(Of Vertex3D, Int32)
             indexMap = New Dictionary(Of Int32, Int32)
             vertexList = New List(Of Vertex3D)
@@ -244,28 +244,28 @@ Namespace Global.MeshExport
             Next
 
             ' Write stream header
-            PlgudWUVEE(triangleCount, vertexIndex.Count, 0)
+            CreateFaceIndexStreams(triangleCount, vertexIndex.Count, 0)
 
             ' Write the list of vertices
-            mhNY6lBwb6(vertexList.Count)
-            CWQuXxTOA3(NJgb3ioEeJ(), 0)
+            SetVertexCount(vertexList.Count)
+            CreateCoordinateStreams(GetVertexCount(), 0)
 
             ' Write the list of facets
             For i = 0 To triangleCount * 3 - 1 Step 3
                 ' Input indices are sent through indexMap, so facets refer to the de-duplicated
                 ' vertex list rather than to positions in coordinates.
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, indexMap.Item(indices(i)))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, indexMap.Item(indices(i + 1)))
-                qZaYeo3Be1(DirectCast(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, indexMap.Item(indices(i + 2)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, indexMap.Item(indices(i)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, indexMap.Item(indices(i + 1)))
+                WriteValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding, indexMap.Item(indices(i + 2)))
             Next
 
             ' Write the list of vertices
             For Each vertex In vertexList
                 ' The order here follows uniqueCount, which is the same numbering indexMap
                 ' produced for the facets.
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.X)
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.Y)
-                DirectCast(eIJuMbeBBv, ContiguousMemoryStream).WriteDouble(vertex.Z)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.X)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.Y)
+                DirectCast(vertexStream, ContiguousMemoryStream).WriteDouble(vertex.Z)
             Next
 
             ' Clean up

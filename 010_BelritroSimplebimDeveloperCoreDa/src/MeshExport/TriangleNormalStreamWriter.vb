@@ -5,7 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.MeshExport
     Friend NotInheritable Class TriangleNormalStreamWriter
-        Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+        Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Overrides Sub jWPbJMgrER(vertexData As Double(), triangleIndices As Integer(), polylineIndices As Integer(), extraVertexData As Double(), vertexCount As Integer, triangleCount As Integer, polylineIndexCount As Integer, extraVertexCount As Integer)
@@ -18,9 +18,9 @@ Namespace Global.MeshExport
             Dim px, py, pz As Double
             Dim nx, ny, nz As Double
 
-            CTaY0h6xmM(triangleCount)
-            F42YvovLyP(polylineIndexCount)
-            GDYuq7eXcv = vertexCount
+            SetTriangleCount(triangleCount)
+            SetSkippedCount(polylineIndexCount)
+            m_VertexCount = vertexCount
 
             Dim vertexLookup As New Dictionary(Of Vertex3D, Integer)()
             Dim vertexIndexMap As New Dictionary(Of Integer, Integer)()
@@ -96,46 +96,46 @@ Namespace Global.MeshExport
                 Next
             End If
 
-            PlgudWUVEE(triangleCount, pJ1kZaucfCQZlhH3N3BH(uniqueVertices), QnnYMjucaI6Ud5VkfY5A(uniqueNormals))
-            mhNY6lBwb6(pJ1kZaucfCQZlhH3N3BH(uniqueVertices))
-            AiUYDqdPAT(QnnYMjucaI6Ud5VkfY5A(uniqueNormals))
-            Q4oupDKe6J(qHpb2751uD(), pJ1kZaucfCQZlhH3N3BH(uniqueVertices), QnnYMjucaI6Ud5VkfY5A(uniqueNormals))
-            CWQuXxTOA3(NJgb3ioEeJ(), SqRbYfD87m())
+            CreateFaceIndexStreams(triangleCount, CountVertices(uniqueVertices), CountNormals(uniqueNormals))
+            SetVertexCount(CountVertices(uniqueVertices))
+            AiUYDqdPAT(CountNormals(uniqueNormals))
+            CreateCornerIndexStreams(GetSkippedCount(), CountVertices(uniqueVertices), CountNormals(uniqueNormals))
+            CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
             ' Each triangle takes three entries of triangleIndices, and each entry must be a
             ' vertex number from vertexData, or the map lookup throws.
             For i = 0 To triangleCount * 3 - 1 Step 3
-                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndexMap(triangleIndices(i)))
-                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndexMap(triangleIndices(i + 1)))
-                qZaYeo3Be1(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX, vertexIndexMap(triangleIndices(i + 2)))
-                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndexMap(triangleIndices(i)))
-                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndexMap(triangleIndices(i + 1)))
-                qZaYeo3Be1(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC, normalIndexMap(triangleIndices(i + 2)))
+                WriteValue(CType(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndexMap(triangleIndices(i)))
+                WriteValue(CType(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndexMap(triangleIndices(i + 1)))
+                WriteValue(CType(indexStream, ContiguousMemoryStream), indexEncoding, vertexIndexMap(triangleIndices(i + 2)))
+                WriteValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalIndexMap(triangleIndices(i)))
+                WriteValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalIndexMap(triangleIndices(i + 1)))
+                WriteValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding, normalIndexMap(triangleIndices(i + 2)))
             Next
 
             ' Positions are written in order of first appearance, so entry n of this stream
             ' matches index n in the triangle and polyline streams.
             For Each vertex In uniqueVertices
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.X)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Y)
-                o5DBYyucITH2DYaoD6TY(eIJuMbeBBv, vertex.Z)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.X)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Y)
+                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Z)
             Next
 
             For Each normal In uniqueNormals
                 ' A normal that fails this check is written as (1, 0, 0), and its index is kept,
                 ' so every vertex still has a normal.
-                If ul4YV4Y32W(normal.Xn, normal.Yn, normal.Zn) Then
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Xn)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Yn)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, normal.Zn)
+                If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Xn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Yn)
+                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Zn)
                 Else
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 1.0)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
-                    o5DBYyucITH2DYaoD6TY(DuVugJhqyb, 0.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 1.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
+                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
                 End If
             Next
 
-            For i = 0 To qHpb2751uD() - 1
+            For i = 0 To GetSkippedCount() - 1
                 index = polylineIndices(i)
                 ' Negative entries go unchanged into both polyline streams as separators, and each
                 ' non-negative entry is remapped.
@@ -144,15 +144,15 @@ Namespace Global.MeshExport
                     ' numbers, not as vertexData numbers, and both map lookups throw on a number
                     ' outside that set.
                     If extraVertexCount <> 0 Then
-                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, extraVertexIndexMap(polylineIndices(i)))
-                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, extraNormalIndexMap(polylineIndices(i)))
+                        WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, extraVertexIndexMap(polylineIndices(i)))
+                        WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, extraNormalIndexMap(polylineIndices(i)))
                     Else
-                        qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, vertexIndexMap(polylineIndices(i)))
-                        qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, normalIndexMap(polylineIndices(i)))
+                        WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, vertexIndexMap(polylineIndices(i)))
+                        WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, normalIndexMap(polylineIndices(i)))
                     End If
                 Else
-                    qZaYeo3Be1(CType(sCouEQjyUh, ContiguousMemoryStream), aIOu8fk8e9, index)
-                    qZaYeo3Be1(CType(cM6uPSwJbM, ContiguousMemoryStream), aIOu8fk8e9, index)
+                    WriteValue(CType(faceIndexStream, ContiguousMemoryStream), faceEncoding, index)
+                    WriteValue(CType(headerStream, ContiguousMemoryStream), faceEncoding, index)
                 End If
             Next
 

@@ -5,7 +5,7 @@ Namespace Global.TriangleSources
 ''' Holds one triangle mesh, either plain or with normals, never both at once.
 ''' </summary>
 Friend NotInheritable Class TriangleListMeshStore
-	Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+	Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
 	Friend Sub New()
 	End Sub
@@ -15,7 +15,7 @@ Friend NotInheritable Class TriangleListMeshStore
 	''' <summary>
 	''' True only while the normal-carrying collection is held; false after a plain fill or Close.
 	''' </summary>
-	Friend Overrides Function i9HbTD4L48() As Boolean
+	Friend Overrides Function HasNormals() As Boolean
 		Return (Me.z5oY3gI0tO IsNot Nothing)
 	End Function
 
@@ -37,9 +37,9 @@ Friend NotInheritable Class TriangleListMeshStore
 		' The input count is unknown up front, so the collection grows while filling and is
 		' trimmed afterwards.
 		CType(Me.cBYYIylBbN, Triangle3DCollection).TrimExcess()
-		Me.CTaY0h6xmM(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
-		' Three vertices per triangle, so an ljAbVK1VFl of 10 passes 30.
-		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+		Me.SetTriangleCount(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
+		' Three vertices per triangle, so an GetTriangleCount of 10 passes 30.
+		Me.SetVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub jWPbJMgrER(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal reserved As Integer)
@@ -54,10 +54,10 @@ Friend NotInheritable Class TriangleListMeshStore
 		Next
 
 		CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).TrimExcess()
-		Me.CTaY0h6xmM(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
-		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+		Me.SetTriangleCount(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+		Me.SetVertexCount(Me.GetTriangleCount * 3)
 		' Only the normal-carrying fills also pass this value to AiUYDqdPAT.
-		Me.AiUYDqdPAT(Me.ljAbVK1VFl * 3)
+		Me.AiUYDqdPAT(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
@@ -82,8 +82,8 @@ Friend NotInheritable Class TriangleListMeshStore
 		Next
 
 		CType(Me.cBYYIylBbN, Triangle3DCollection).TrimExcess()
-		Me.CTaY0h6xmM(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
-		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
+		Me.SetTriangleCount(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
+		Me.SetVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
@@ -106,9 +106,9 @@ Friend NotInheritable Class TriangleListMeshStore
 		Next
 
 		CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).TrimExcess()
-		Me.CTaY0h6xmM(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
-		Me.mhNY6lBwb6(Me.ljAbVK1VFl * 3)
-		Me.AiUYDqdPAT(Me.ljAbVK1VFl * 3)
+		Me.SetTriangleCount(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+		Me.SetVertexCount(Me.GetTriangleCount * 3)
+		Me.AiUYDqdPAT(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
@@ -129,7 +129,7 @@ Friend NotInheritable Class TriangleListMeshStore
 		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
 	End Sub
 
-	Friend Overrides Function KWmbEqo1xR() As Triangle3DCollection
+	Friend Overrides Function ReadTriangles() As Triangle3DCollection
 		' With neither collection set, as after Close, the Count call below throws a
 		' NullReferenceException.
 		If Me.cBYYIylBbN Is Nothing Then
@@ -146,13 +146,13 @@ Friend NotInheritable Class TriangleListMeshStore
 		End If
 	End Function
 
-	Friend Overrides Function wZabC4teGj() As Triangle3DWithNormalsCollection
+	Friend Overrides Function ReadTrianglesWithNormals() As Triangle3DWithNormalsCollection
 		' Gives Nothing while the plain mesh is held.
 		Return CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection)
 	End Function
 
 	Friend Overrides Sub Close()
-		' Afterwards i9HbTD4L48 returns False and KWmbEqo1xR throws until the mesh is filled
+		' Afterwards HasNormals returns False and ReadTriangles throws until the mesh is filled
 		' again.
 		Me.cBYYIylBbN = Nothing
 		Me.z5oY3gI0tO = Nothing

@@ -9,7 +9,7 @@ Namespace Global.Belritro.Simplebim.Developer.Core
         Namespace ReferenceGeometry
 
             Friend NotInheritable Partial Class DecimationRef
-                Inherits pInBCjeHVRaDP9KA7YS.drZhRiePTx5pySYfx9X
+                Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
                 ''' <summary>
                 ''' Builds an indexed mesh from positions only, and corners with equal Vertex3D keys
@@ -27,28 +27,28 @@ Namespace Global.Belritro.Simplebim.Developer.Core
                     Dim lastTriangleIndex As Integer
 
                     'Reset the Stream
-                    OEbuNZ64M2.Position = 0
+                    indexStream.Position = 0
                     ' Every stream is moved back to its start, so each call reads from the
                     ' beginning.
-                    eIJuMbeBBv.Position = 0
+                    vertexStream.Position = 0
 
                     distinctCoordinates = New Dictionary(Of Vertex3D, Integer)
 
                     ' Each triangle has three corners, so 4 triangles give 12 entries, 0 to 11.
                     ' With no triangles the array is empty and the loop is skipped.
-                    ReDim triangleIndex(ljAbVK1VFl() * 3 - 1)
+                    ReDim triangleIndex(GetTriangleCount() * 3 - 1)
 
-                    lastTriangleIndex = ljAbVK1VFl() * 3 - 1
+                    lastTriangleIndex = GetTriangleCount() * 3 - 1
 
                     streamFaceIndex = 0
                     While streamFaceIndex <= lastTriangleIndex
 
                         ' Each vertex record is three 8-byte Doubles, so 24 bytes. For example,
                         ' index 5 starts at byte 120.
-                        vertexOffset = g38YcJb2Ci(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX) * 24
-                        eIJuMbeBBv.Seek(vertexOffset, SeekOrigin.Begin)
+                        vertexOffset = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                        vertexStream.Seek(vertexOffset, SeekOrigin.Begin)
 
-                        v1 = New Vertex3D(eIJuMbeBBv.ReadDouble, eIJuMbeBBv.ReadDouble, eIJuMbeBBv.ReadDouble)
+                        v1 = New Vertex3D(vertexStream.ReadDouble, vertexStream.ReadDouble, vertexStream.ReadDouble)
 
                         Dim streamVertexIndex As Integer = 0
                         If distinctCoordinates.TryGetValue(v1, streamVertexIndex) Then
@@ -104,29 +104,29 @@ Namespace Global.Belritro.Simplebim.Developer.Core
                     Dim lastReUseIndex As Integer
 
                     'Reset the Stream
-                    OEbuNZ64M2.Position = 0
-                    qROuiLE5k5.Position = 0
-                    sCouEQjyUh.Position = 0
-                    cM6uPSwJbM.Position = 0
-                    eIJuMbeBBv.Position = 0
-                    DuVugJhqyb.Position = 0
+                    indexStream.Position = 0
+                    normalIndexStream.Position = 0
+                    faceIndexStream.Position = 0
+                    headerStream.Position = 0
+                    vertexStream.Position = 0
+                    normalStream.Position = 0
 
                     distinctCoordinates = New Dictionary(Of Vertex3DWithNormal, Integer)()
 
-                    lastTriangleIndex = ljAbVK1VFl() * 3 - 1
+                    lastTriangleIndex = GetTriangleCount() * 3 - 1
 
                     streamFaceIndex = 0
                     While streamFaceIndex <= lastTriangleIndex
 
-                        vertexOffset = g38YcJb2Ci(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX) * 24
-                        eIJuMbeBBv.Seek(vertexOffset, SeekOrigin.Begin)
+                        vertexOffset = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                        vertexStream.Seek(vertexOffset, SeekOrigin.Begin)
                         ' Normal records use the same 24-byte layout as vertex records.
-                        normalOffset = g38YcJb2Ci(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC) * 24
-                        DuVugJhqyb.Seek(normalOffset, SeekOrigin.Begin)
+                        normalOffset = ReadValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                        normalStream.Seek(normalOffset, SeekOrigin.Begin)
 
                         ' The key holds both position and normal. A corner shared by faces with
                         ' different normals therefore becomes separate vertices.
-                        v1 = New Vertex3DWithNormal(eIJuMbeBBv.ReadDouble, eIJuMbeBBv.ReadDouble, eIJuMbeBBv.ReadDouble, DuVugJhqyb.ReadDouble, DuVugJhqyb.ReadDouble, DuVugJhqyb.ReadDouble)
+                        v1 = New Vertex3DWithNormal(vertexStream.ReadDouble, vertexStream.ReadDouble, vertexStream.ReadDouble, normalStream.ReadDouble, normalStream.ReadDouble, normalStream.ReadDouble)
 
                         Dim streamVertexIndex As Integer = 0
                         If distinctCoordinates.TryGetValue(v1, streamVertexIndex) Then
@@ -147,7 +147,7 @@ Namespace Global.Belritro.Simplebim.Developer.Core
 
                     ' There is one entry per reuse item, so vertexNormalReUseIndex needs this many
                     ' slots. A count of zero skips the pass.
-                    lastReUseIndex = qHpb2751uD() - 1
+                    lastReUseIndex = GetSkippedCount() - 1
 
                     ' This pass keeps the same dictionary and vertexIndex. Reuse entries point
                     ' into the numbering of the triangle pass, and vertices first seen here are
@@ -155,17 +155,17 @@ Namespace Global.Belritro.Simplebim.Developer.Core
                     streamFaceIndex = 0
                     While streamFaceIndex <= lastReUseIndex
 
-                        vertexOffset = g38YcJb2Ci(CType(sCouEQjyUh, ContiguousMemoryStream), h92ueLExpX) * 24
-                        normalOffset = g38YcJb2Ci(CType(cM6uPSwJbM, ContiguousMemoryStream), lyTucjeYcC) * 24
+                        vertexOffset = ReadValue(CType(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
+                        normalOffset = ReadValue(CType(headerStream, ContiguousMemoryStream), normalEncoding) * 24
 
                         ' A negative index is not looked up and goes into the reuse array
                         ' unchanged. For example, -2 gives offset -48, and CInt(-48 / 24) gives -2
                         ' again.
                         If vertexOffset >= 0 Then
-                            eIJuMbeBBv.Seek(vertexOffset, SeekOrigin.Begin)
-                            DuVugJhqyb.Seek(normalOffset, SeekOrigin.Begin)
+                            vertexStream.Seek(vertexOffset, SeekOrigin.Begin)
+                            normalStream.Seek(normalOffset, SeekOrigin.Begin)
 
-                            v1 = New Vertex3DWithNormal(eIJuMbeBBv.ReadDouble, eIJuMbeBBv.ReadDouble, eIJuMbeBBv.ReadDouble, DuVugJhqyb.ReadDouble, DuVugJhqyb.ReadDouble, DuVugJhqyb.ReadDouble)
+                            v1 = New Vertex3DWithNormal(vertexStream.ReadDouble, vertexStream.ReadDouble, vertexStream.ReadDouble, normalStream.ReadDouble, normalStream.ReadDouble, normalStream.ReadDouble)
 
                             Dim reUseIndex As Integer = 0
                             If distinctCoordinates.TryGetValue(v1, reUseIndex) Then
@@ -232,29 +232,29 @@ Namespace Global.Belritro.Simplebim.Developer.Core
                     Dim lastReUseIndex As Integer
 
                     'Reset the Stream
-                    OEbuNZ64M2.Position = 0
-                    qROuiLE5k5.Position = 0
-                    sCouEQjyUh.Position = 0
-                    cM6uPSwJbM.Position = 0
-                    eIJuMbeBBv.Position = 0
-                    DuVugJhqyb.Position = 0
+                    indexStream.Position = 0
+                    normalIndexStream.Position = 0
+                    faceIndexStream.Position = 0
+                    headerStream.Position = 0
+                    vertexStream.Position = 0
+                    normalStream.Position = 0
 
                     distinctCoordinates = New Dictionary(Of Vertex3D, Integer)
 
-                    lastTriangleIndex = ljAbVK1VFl() * 3 - 1
+                    lastTriangleIndex = GetTriangleCount() * 3 - 1
 
                     streamFaceIndex = 0
                     While streamFaceIndex <= lastTriangleIndex
 
-                        vertexOffset = g38YcJb2Ci(CType(OEbuNZ64M2, ContiguousMemoryStream), h92ueLExpX) * 24
-                        eIJuMbeBBv.Seek(vertexOffset, SeekOrigin.Begin)
-                        normalOffset = g38YcJb2Ci(CType(qROuiLE5k5, ContiguousMemoryStream), lyTucjeYcC) * 24
-                        DuVugJhqyb.Seek(normalOffset, SeekOrigin.Begin)
+                        vertexOffset = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                        vertexStream.Seek(vertexOffset, SeekOrigin.Begin)
+                        normalOffset = ReadValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                        normalStream.Seek(normalOffset, SeekOrigin.Begin)
 
                         v1 = New Vertex3D(
-                            eIJuMbeBBv.ReadDouble, 'X
-                            eIJuMbeBBv.ReadDouble, 'Y
-                            eIJuMbeBBv.ReadDouble) 'Z
+                            vertexStream.ReadDouble, 'X
+                            vertexStream.ReadDouble, 'Y
+                            vertexStream.ReadDouble) 'Z
 
                         Dim streamVertexIndex As Integer = 0
                         If distinctCoordinates.TryGetValue(v1, streamVertexIndex) Then
@@ -279,24 +279,24 @@ Namespace Global.Belritro.Simplebim.Developer.Core
 
                     ' There is one entry per reuse item, so vertexNormalReUseIndex needs this many
                     ' slots. A count of zero skips the pass.
-                    lastReUseIndex = qHpb2751uD() - 1
+                    lastReUseIndex = GetSkippedCount() - 1
 
                     streamFaceIndex = 0
                     While streamFaceIndex <= lastReUseIndex
 
-                        vertexOffset = g38YcJb2Ci(CType(sCouEQjyUh, ContiguousMemoryStream), h92ueLExpX) * 24
-                        normalOffset = g38YcJb2Ci(CType(cM6uPSwJbM, ContiguousMemoryStream), lyTucjeYcC) * 24
+                        vertexOffset = ReadValue(CType(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
+                        normalOffset = ReadValue(CType(headerStream, ContiguousMemoryStream), normalEncoding) * 24
 
                         ' A negative index is not looked up and is passed through unchanged. For
                         ' example, -3 gives -72, and -72 / 24 gives -3.
                         If vertexOffset >= 0 Then
-                            eIJuMbeBBv.Seek(vertexOffset, SeekOrigin.Begin)
-                            DuVugJhqyb.Seek(normalOffset, SeekOrigin.Begin)
+                            vertexStream.Seek(vertexOffset, SeekOrigin.Begin)
+                            normalStream.Seek(normalOffset, SeekOrigin.Begin)
 
                             v1 = New Vertex3D(
-                                eIJuMbeBBv.ReadDouble, 'X
-                                eIJuMbeBBv.ReadDouble, 'Y
-                                eIJuMbeBBv.ReadDouble) 'Z
+                                vertexStream.ReadDouble, 'X
+                                vertexStream.ReadDouble, 'Y
+                                vertexStream.ReadDouble) 'Z
 
                             Dim reUseIndex As Integer = 0
                             If distinctCoordinates.TryGetValue(v1, reUseIndex) Then

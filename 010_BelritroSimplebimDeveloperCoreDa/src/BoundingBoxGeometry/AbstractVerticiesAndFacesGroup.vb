@@ -133,11 +133,11 @@ Namespace Global.BoundingBoxGeometry
             ' The collection type must match VerticiesHaveNormals. CType throws
             ' InvalidCastException if the returned object is not that concrete collection.
             If Me.VerticiesHaveNormals Then
-                concreteTrianglesWithNormalsCollection = CType(Me.fNQPtSw5HB(), Triangle3DWithNormalsCollection)
+                concreteTrianglesWithNormalsCollection = CType(Me.ReadTrianglesWithNormals(), Triangle3DWithNormalsCollection)
                 Me.TQZ8TEcGv(concreteTrianglesWithNormalsCollection)
                 Me.m_OptimizedHash = Me.CalculateTrianglesWithNormalsHash(concreteTrianglesWithNormalsCollection)
             Else
-                concreteTriangleCollection = CType(Me.FYeP3UMJys(), Triangle3DCollection)
+                concreteTriangleCollection = CType(Me.ReadTriangles(), Triangle3DCollection)
                 Me.R15jTH0H4(concreteTriangleCollection)
                 Me.m_OptimizedHash = Me.CalculateTrianglesHash(concreteTriangleCollection)
             End If

@@ -22,19 +22,19 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         End If
         ' Each 4-byte single becomes an 8-byte double, so twice the source length is the capacity
         ' the output needs. For example, 12 bytes in gives 24 bytes out.
-        result = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CInt(X2iN1YjvaJuoVtvTDr0A(source) * 2L))
+        result = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CInt(GetStreamLength(source) * 2L))
         binr = New System.IO.BinaryReader(source)
         ' Both streams are set to offset 0 from Begin before the loop, so what is read does not
         ' depend on the source's current Position.
-        bjo(P8UWUWjv4KqimjIvvwvo(binr), 0L, System.IO.SeekOrigin.Begin)
+        SeekBaseStream(GetReaderBaseStream(binr), 0L, System.IO.SeekOrigin.Begin)
         binw = New System.IO.BinaryWriter(result)
-        bjo(yt0KZMjvE9Bu1ZdV94bI(binw), 0L, System.IO.SeekOrigin.Begin)
+        SeekBaseStream(GetWriterBaseStream(binw), 0L, System.IO.SeekOrigin.Begin)
         ' There is one value per 4 bytes, so the source length is expected to be a multiple of 4.
         ' For example, 12 bytes gives 3 values. The count goes through Math.Round, which rounds a
         ' midpoint to even.
-        For i = 1 To CInt(E9Q9Vfjvle5tDXGmW87B(X2iN1YjvaJuoVtvTDr0A(source) / 4.0))
+        For i = 1 To CInt(RoundToNearest(GetStreamLength(source) / 4.0))
             val = KZImbLjvU7ZX5lsW5guW(binr)
-            ymbVUPjvfSRtid5IjpR3(binw, val)
+            WriteDoubleValue(binw, val)
         Next i
         Return result
     End Function
@@ -56,26 +56,26 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         End If
         ' Each 2-byte value becomes an 8-byte double, so the capacity is four times the source
         ' length. For example, 10 bytes in gives 40 bytes out.
-        result = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CInt(X2iN1YjvaJuoVtvTDr0A(source) * 4L))
+        result = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CInt(GetStreamLength(source) * 4L))
         binr = New System.IO.BinaryReader(source)
-        bjo(P8UWUWjv4KqimjIvvwvo(binr), 0L, System.IO.SeekOrigin.Begin)
+        SeekBaseStream(GetReaderBaseStream(binr), 0L, System.IO.SeekOrigin.Begin)
         binw = New System.IO.BinaryWriter(result)
-        bjo(yt0KZMjvE9Bu1ZdV94bI(binw), 0L, System.IO.SeekOrigin.Begin)
+        SeekBaseStream(GetWriterBaseStream(binw), 0L, System.IO.SeekOrigin.Begin)
         ' There is one value per 2 bytes, so the source length is expected to be even. For
         ' example, 10 bytes gives 5 values. The count goes through Math.Round, which rounds a
         ' midpoint to even.
-        For i = 1 To CInt(E9Q9Vfjvle5tDXGmW87B(X2iN1YjvaJuoVtvTDr0A(source) / 2.0))
+        For i = 1 To CInt(RoundToNearest(GetStreamLength(source) / 2.0))
             val = SswAUujvh4WjZdL1visc(binr)
             ' Dividing a Short by the Double 10000.0 gives a Double, so nothing is truncated. For
             ' example, 12345 becomes 1.2345 and -32768 becomes -3.2768, so every output lies
             ' between -3.2768 and 3.2767.
-            ymbVUPjvfSRtid5IjpR3(binw, val / 10000.0)
+            WriteDoubleValue(binw, val / 10000.0)
         Next i
         Return result
     End Function
     
     ''' <summary>
-    ''' Each non-null buffer whose Li1kZZjvXE8AxWeDS9VS value differs from its Length is rebuilt.
+    ''' Each non-null buffer whose GetStreamCapacity value differs from its Length is rebuilt.
     ''' The method returns the change in Pq1NxBjveSJ1UUZHihhp for this instance. Buffers where the
     ''' two values already match are left untouched.
     ''' </summary>
@@ -87,38 +87,38 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         ' value minus the one taken after all six buffers are handled.
         sizeBefore = Pq1NxBjveSJ1UUZHihhp(Me)
         ' All six buffers go through the same check. A Nothing field is skipped and stays Nothing.
-        If Not xD29ODrWm Is Nothing Then
-            If Not Li1kZZjvXE8AxWeDS9VS(xD29ODrWm) = X2iN1YjvaJuoVtvTDr0A(xD29ODrWm) Then
+        If Not vertexStream Is Nothing Then
+            If Not GetStreamCapacity(vertexStream) = GetStreamLength(vertexStream) Then
                 ' This rebuilds the buffer over the first Length bytes of its array, starting at
                 ' offset 0, so anything past Length is left out. The field is reassigned, so a
                 ' reference to the old buffer taken earlier no longer points at this field's
                 ' buffer.
-                xD29ODrWm = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(KXp0LEjv1cyk7rNPiw7M(xD29ODrWm), Byte()), 0, CInt(X2iN1YjvaJuoVtvTDr0A(xD29ODrWm)))
+                vertexStream = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(GetStreamBuffer(vertexStream), Byte()), 0, CInt(GetStreamLength(vertexStream)))
             End If
         End If
-        If Not qsPhsKdad Is Nothing Then
-            If Not Li1kZZjvXE8AxWeDS9VS(qsPhsKdad) = X2iN1YjvaJuoVtvTDr0A(qsPhsKdad) Then
-                qsPhsKdad = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(KXp0LEjv1cyk7rNPiw7M(qsPhsKdad), Byte()), 0, CInt(X2iN1YjvaJuoVtvTDr0A(qsPhsKdad)))
+        If Not normalStream Is Nothing Then
+            If Not GetStreamCapacity(normalStream) = GetStreamLength(normalStream) Then
+                normalStream = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(GetStreamBuffer(normalStream), Byte()), 0, CInt(GetStreamLength(normalStream)))
             End If
         End If
-        If Not YS8xEyCmS Is Nothing Then
-            If Not Li1kZZjvXE8AxWeDS9VS(YS8xEyCmS) = X2iN1YjvaJuoVtvTDr0A(YS8xEyCmS) Then
-                YS8xEyCmS = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(KXp0LEjv1cyk7rNPiw7M(YS8xEyCmS), Byte()), 0, CInt(X2iN1YjvaJuoVtvTDr0A(YS8xEyCmS)))
+        If Not indexStream Is Nothing Then
+            If Not GetStreamCapacity(indexStream) = GetStreamLength(indexStream) Then
+                indexStream = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(GetStreamBuffer(indexStream), Byte()), 0, CInt(GetStreamLength(indexStream)))
             End If
         End If
-        If Not UNTTqM0dF Is Nothing Then
-            If Not Li1kZZjvXE8AxWeDS9VS(UNTTqM0dF) = X2iN1YjvaJuoVtvTDr0A(UNTTqM0dF) Then
-                UNTTqM0dF = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(KXp0LEjv1cyk7rNPiw7M(UNTTqM0dF), Byte()), 0, CInt(X2iN1YjvaJuoVtvTDr0A(UNTTqM0dF)))
+        If Not normalIndexStream Is Nothing Then
+            If Not GetStreamCapacity(normalIndexStream) = GetStreamLength(normalIndexStream) Then
+                normalIndexStream = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(GetStreamBuffer(normalIndexStream), Byte()), 0, CInt(GetStreamLength(normalIndexStream)))
             End If
         End If
-        If Not dWcksMrek Is Nothing Then
-            If Not Li1kZZjvXE8AxWeDS9VS(dWcksMrek) = X2iN1YjvaJuoVtvTDr0A(dWcksMrek) Then
-                dWcksMrek = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(KXp0LEjv1cyk7rNPiw7M(dWcksMrek), Byte()), 0, CInt(X2iN1YjvaJuoVtvTDr0A(dWcksMrek)))
+        If Not faceIndexStream Is Nothing Then
+            If Not GetStreamCapacity(faceIndexStream) = GetStreamLength(faceIndexStream) Then
+                faceIndexStream = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(GetStreamBuffer(faceIndexStream), Byte()), 0, CInt(GetStreamLength(faceIndexStream)))
             End If
         End If
         If Not ncCR38amg Is Nothing Then
-            If Not Li1kZZjvXE8AxWeDS9VS(ncCR38amg) = X2iN1YjvaJuoVtvTDr0A(ncCR38amg) Then
-                ncCR38amg = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(KXp0LEjv1cyk7rNPiw7M(ncCR38amg), Byte()), 0, CInt(X2iN1YjvaJuoVtvTDr0A(ncCR38amg)))
+            If Not GetStreamCapacity(ncCR38amg) = GetStreamLength(ncCR38amg) Then
+                ncCR38amg = New Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream(CType(GetStreamBuffer(ncCR38amg), Byte()), 0, CInt(GetStreamLength(ncCR38amg)))
             End If
         End If
         sizeAfter = Pq1NxBjveSJ1UUZHihhp(Me)
@@ -128,30 +128,30 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     ''' <summary>
-    ''' This sums Li1kZZjvXE8AxWeDS9VS over the six buffers. A Nothing buffer adds 0, so with no
+    ''' This sums GetStreamCapacity over the six buffers. A Nothing buffer adds 0, so with no
     ''' buffers the result is 0.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
     Private Function W1eMQvKjf() As Long
         Dim size As Long
         size = 0L
-        If Not xD29ODrWm Is Nothing Then
-            size += Li1kZZjvXE8AxWeDS9VS(xD29ODrWm)
+        If Not vertexStream Is Nothing Then
+            size += GetStreamCapacity(vertexStream)
         End If
-        If Not qsPhsKdad Is Nothing Then
-            size += Li1kZZjvXE8AxWeDS9VS(qsPhsKdad)
+        If Not normalStream Is Nothing Then
+            size += GetStreamCapacity(normalStream)
         End If
-        If Not YS8xEyCmS Is Nothing Then
-            size += Li1kZZjvXE8AxWeDS9VS(YS8xEyCmS)
+        If Not indexStream Is Nothing Then
+            size += GetStreamCapacity(indexStream)
         End If
-        If Not UNTTqM0dF Is Nothing Then
-            size += Li1kZZjvXE8AxWeDS9VS(UNTTqM0dF)
+        If Not normalIndexStream Is Nothing Then
+            size += GetStreamCapacity(normalIndexStream)
         End If
-        If Not dWcksMrek Is Nothing Then
-            size += Li1kZZjvXE8AxWeDS9VS(dWcksMrek)
+        If Not faceIndexStream Is Nothing Then
+            size += GetStreamCapacity(faceIndexStream)
         End If
         If Not ncCR38amg Is Nothing Then
-            size += Li1kZZjvXE8AxWeDS9VS(ncCR38amg)
+            size += GetStreamCapacity(ncCR38amg)
         End If
         Return size
     End Function
@@ -176,7 +176,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' and Nothing raises NullReferenceException at the member call.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub vJI4e3juGL4AixtFA0yP(ByVal instance As Object)
+    Friend Shared Sub CloseStream(ByVal instance As Object)
         CType(instance, System.IO.Stream).Close()
     End Sub
     
@@ -186,17 +186,17 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function lGDx7UjuuQV7OkM5QGgk(ByVal instance As Object) As Integer
+    Friend Shared Function CountVertexIndexMap(ByVal instance As Object) As Integer
         Return CType(instance, System.Collections.Generic.Dictionary(Of Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Vertex3D, Integer)).Count
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub yqtInqjuved9IK6s0KsX(ByVal instance As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer)
-        CType(instance, FaceGroupMeshWriter).hA6vfsanL(first, second, third)
+        CType(instance, FaceGroupMeshWriter).CreateIndexStreams(first, second, third)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function NYFtYIjuNK8hhry7Q9Z3(ByVal instance As Object) As Integer
+    Friend Shared Function CountVertices(ByVal instance As Object) As Integer
         Return CType(instance, System.Collections.Generic.List(Of Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Vertex3D)).Count
     End Function
     
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub W71PJnjvqFyKwbAelJTO(ByVal instance As Object, ByVal first As Integer, ByVal second As Integer)
-        CType(instance, FaceGroupMeshWriter).nh8gZtKg7(first, second)
+        CType(instance, FaceGroupMeshWriter).InitializeStreams(first, second)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -221,17 +221,17 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub jQ1DIJjv8V2ZIUvUUdPT(ByVal instance As Object, ByVal item As Double)
+    Friend Shared Sub WriteDouble2(ByVal instance As Object, ByVal item As Double)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream).WriteDouble(item)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function DgddSPjvFdnnfkLZBDlw(ByVal instance As Object) As Integer
+    Friend Shared Function CountNormalVertexMap(ByVal instance As Object) As Integer
         Return CType(instance, System.Collections.Generic.Dictionary(Of Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.VertexNormal3D, Integer)).Count
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function bji(ByVal instance As Object) As Integer
+    Friend Shared Function CountNormals(ByVal instance As Object) As Integer
         Return CType(instance, System.Collections.Generic.List(Of Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.VertexNormal3D)).Count
     End Function
     
@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function vsTLJ0jvpOrTENoZuaNM(ByVal instance As Object, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Boolean
-        Return CType(instance, FaceGroupMeshWriter).R15jTH0H4(x, y, z)
+        Return CType(instance, FaceGroupMeshWriter).IsValidNormal(x, y, z)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -257,7 +257,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub hPjrx3jvgrf6EM0KhJ6J(ByVal instance As Object, ByVal vertices As Object, ByVal firstIndices As Object, ByVal secondIndices As Object, ByVal normals As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer, ByVal fourth As Integer)
-        CType(instance, FaceGroupMeshWriter).gaUPh8PjXV(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
+        CType(instance, FaceGroupMeshWriter).WriteMeshData(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub rKhBMCjvLcs5LMmU6h3s(ByVal instance As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer)
-        CType(instance, FaceGroupMeshWriter).bjc(first, second, third)
+        CType(instance, FaceGroupMeshWriter).CreateFaceStreams(first, second, third)
     End Sub
     
     ''' <summary>
@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' and this check is needed instead.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function VhsVZ0jvcipyfOj8HuIZ(ByVal value As Double) As Boolean
+    Friend Shared Function IsNotANumber(ByVal value As Double) As Boolean
         Return Double.IsNaN(value)
     End Function
     
@@ -290,7 +290,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub bjk(ByVal instance As Object, ByVal position As Long)
+    Friend Shared Sub SetStreamPosition(ByVal instance As Object, ByVal position As Long)
         CType(instance, System.IO.MemoryStream).Position = position
     End Sub
     
@@ -300,17 +300,17 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function AYV4j8jvsBwJERCmOklV(ByVal instance As Object, ByVal offset As Long, ByVal origin As System.IO.SeekOrigin) As Long
+    Friend Shared Function SeekStream(ByVal instance As Object, ByVal offset As Long, ByVal origin As System.IO.SeekOrigin) As Long
         Return CType(instance, System.IO.MemoryStream).Seek(offset, origin)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function HSSExRjvCWCsX3IulqTc(ByVal instance As Object) As Double
+    Friend Shared Function ReadDouble2(ByVal instance As Object) As Double
         Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream).ReadDouble()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub UyytfVjv3OfeaYYJZKTa(ByVal instance As Object, ByVal item As Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D)
+    Friend Shared Sub AddTriangle(ByVal instance As Object, ByVal item As Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3D)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection).Add(item)
     End Sub
     
@@ -320,12 +320,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub vHAt0kjvPejn1UXuRxPS(ByVal instance As Object, ByVal item As Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals)
+    Friend Shared Sub AddTriangleWithNormals(ByVal instance As Object, ByVal item As Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormals)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection).Add(item)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function DyI3Idjvbj41B5gB8NVs(ByVal instance As Object) As Integer
+    Friend Shared Function CountVertexWithNormalMap(ByVal instance As Object) As Integer
         Return CType(instance, System.Collections.Generic.Dictionary(Of Global.Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry.Vertex3DWithNormal, Integer)).Count
     End Function
     
@@ -334,7 +334,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' gives 4 rather than always rounding up.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function E9Q9Vfjvle5tDXGmW87B(ByVal value As Double) As Double
+    Friend Shared Function RoundToNearest(ByVal value As Double) As Double
         Return Math.Round(value)
     End Function
     
@@ -349,7 +349,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub ZphjbFjvxZMA9UarYWyk(ByVal instance As Object, ByVal value As Integer)
+    Friend Shared Sub WriteInt32(ByVal instance As Object, ByVal value As Integer)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).mPKP9gSqm(value)
     End Sub
     
@@ -359,12 +359,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub evgxbbjvKxf4eKQruIGw(ByVal instance As Object, ByVal value As Boolean)
+    Friend Shared Sub WriteBoolean(ByVal instance As Object, ByVal value As Boolean)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).bmk(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub vFotaajvAi22G9mefL0s(ByVal instance As Object, ByVal value As Byte)
+    Friend Shared Sub WriteByte(ByVal instance As Object, ByVal value As Byte)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).fYgW8dupu(value)
     End Sub
     
@@ -373,32 +373,32 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' calculations and the trim check in Optimize rely on that.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function X2iN1YjvaJuoVtvTDr0A(ByVal instance As Object) As Long
+    Friend Shared Function GetStreamLength(ByVal instance As Object) As Long
         Return CType(instance, System.IO.MemoryStream).Length
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub hZWWtkjvrqwpySwvWjx5(ByVal instance As Object, ByVal stream As Object)
+    Friend Shared Sub WriteStream(ByVal instance As Object, ByVal stream As Object)
         CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).bml(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream))
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function bjl(ByVal instance As Object) As Boolean
+    Friend Shared Function ReadBooleanValue(ByVal instance As Object) As Boolean
         Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).BeaNa2eEn()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function bjm(ByVal instance As Object) As Byte
+    Friend Shared Function ReadByteValue(ByVal instance As Object) As Byte
         Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).a1ArJoTvt()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function TYCCELjvRkFQRXqV3t4l(ByVal instance As Object) As Integer
+    Friend Shared Function ReadInt32Value(ByVal instance As Object) As Integer
         Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).QC7ylIoxL()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function jQZPbJjvOApQmOLJ0uBH(ByVal instance As Object, ByVal value As Integer) As Object
+    Friend Shared Function ReadStreamBlock(ByVal instance As Object, ByVal value As Integer) As Object
         Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).bmf(value)
     End Function
     

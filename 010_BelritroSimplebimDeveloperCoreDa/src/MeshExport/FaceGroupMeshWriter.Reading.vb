@@ -7,17 +7,17 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' Builds one triangle per stored triangle, with each corner taking its position and normal
     ''' from the records its indices select.
     ''' </summary>
-    Friend Overrides Function fNQPtSw5HB() As ReferenceGeometry.Triangle3DWithNormalsCollection
+    Friend Overrides Function ReadTrianglesWithNormals() As ReferenceGeometry.Triangle3DWithNormalsCollection
 
         ' The collection is created with the triangle count, and the loop below adds exactly that
         ' many triangles.
         Dim ReferenceTriangles As New ReferenceGeometry.Triangle3DWithNormalsCollection(bjj(Me))
 
         'Reset Position
-        bjk(YS8xEyCmS, 0L)
-        bjk(UNTTqM0dF, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(indexStream, 0L)
+        SetStreamPosition(normalIndexStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         Dim STempV1 As ReferenceGeometry.Vertex3DWithNormal
         Dim STempV2 As ReferenceGeometry.Vertex3DWithNormal
@@ -33,29 +33,29 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         For n = 1 To bjj(Me)
             ' Each index selects a 24-byte record, so index 5 starts at byte 120. An index above
             ' 89,478,485 puts the product outside the Integer range.
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
+            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
             ' The seek must come before the three position reads. They consume the record from the
             ' chosen offset, and the next corner seeks again.
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, Normalstartindex, IO.SeekOrigin.Begin)
-            STempV1 = New ReferenceGeometry.Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(qsPhsKdad), HSSExRjvCWCsX3IulqTc(qsPhsKdad), HSSExRjvCWCsX3IulqTc(qsPhsKdad))
+            SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
+            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
+            STempV1 = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, Normalstartindex, IO.SeekOrigin.Begin)
-            STempV2 = New ReferenceGeometry.Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), vJajHsjvJNXkIdWlYbyl(qsPhsKdad), vJajHsjvJNXkIdWlYbyl(qsPhsKdad), vJajHsjvJNXkIdWlYbyl(qsPhsKdad))
+            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
+            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
+            STempV2 = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream))
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, Normalstartindex, IO.SeekOrigin.Begin)
-            STempV3 = New ReferenceGeometry.Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), vJajHsjvJNXkIdWlYbyl(qsPhsKdad), vJajHsjvJNXkIdWlYbyl(qsPhsKdad), vJajHsjvJNXkIdWlYbyl(qsPhsKdad))
+            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
+            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
+            STempV3 = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream))
 
             STempTri = New ReferenceGeometry.Triangle3DWithNormals(STempV1, STempV2, STempV3)
 
-            vHAt0kjvPejn1UXuRxPS(ReferenceTriangles, STempTri)
+            AddTriangleWithNormals(ReferenceTriangles, STempTri)
 
         Next
 
@@ -156,10 +156,10 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim STempV As ReferenceGeometry.Vertex3DWithNormal
 
         'Reset Position
-        bjk(YS8xEyCmS, 0L)
-        bjk(UNTTqM0dF, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(indexStream, 0L)
+        SetStreamPosition(normalIndexStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         ' Keys include the normal, so one position with two different normals yields two unique
         ' vertices.
@@ -169,14 +169,14 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         ' left untouched.
         For Eid = 0 To bjj(Me) * 3 - 1
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, Normalstartindex, IO.SeekOrigin.Begin)
+            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
+            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
 
             '*coordinates, normals
-            STempV = New ReferenceGeometry.Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm),
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad), HSSExRjvCWCsX3IulqTc(qsPhsKdad), HSSExRjvCWCsX3IulqTc(qsPhsKdad))
+            STempV = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream),
+                                                ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
             'build lookup dictionary
             Dim LGIND As Integer = 0
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         Next
 
-        uniqueVertexCount = DyI3Idjvbj41B5gB8NVs(VertexLookup)
+        uniqueVertexCount = CountVertexWithNormalMap(VertexLookup)
 
     End Sub
 
@@ -222,23 +222,23 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim STempV As ReferenceGeometry.Vertex3DWithNormal
 
         'Reset Position
-        bjk(YS8xEyCmS, 0L)
-        bjk(UNTTqM0dF, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(indexStream, 0L)
+        SetStreamPosition(normalIndexStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         Dim VertexLookup As New Dictionary(Of ReferenceGeometry.Vertex3DWithNormal, Integer)
 
         For Eid = 0 To bjj(Me) * 3 - 1
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, Normalstartindex, IO.SeekOrigin.Begin)
+            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
+            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
 
             '*coordinates, normals
-            STempV = New ReferenceGeometry.Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm),
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad), HSSExRjvCWCsX3IulqTc(qsPhsKdad), HSSExRjvCWCsX3IulqTc(qsPhsKdad))
+            STempV = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream),
+                                                ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
             'build lookup dictionary
             Dim LGIND As Integer = 0
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         Next
 
-        uniqueVertexCount = DyI3Idjvbj41B5gB8NVs(VertexLookup)
+        uniqueVertexCount = CountVertexWithNormalMap(VertexLookup)
 
     End Sub
 
@@ -281,21 +281,21 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim STempV As ReferenceGeometry.Vertex3D
 
         'Reset Position
-        bjk(YS8xEyCmS, 0L)
-        bjk(UNTTqM0dF, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(indexStream, 0L)
+        SetStreamPosition(normalIndexStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         Dim VertexLookup As New Dictionary(Of ReferenceGeometry.Vertex3D, Integer)
 
         For Eid = 0 To bjj(Me) * 3 - 1
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, Normalstartindex, IO.SeekOrigin.Begin)
+            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
+            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
 
-            STempV = New ReferenceGeometry.Vertex3D(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+            STempV = New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
             'build lookup dictionary
             Dim LGIND As Integer = 0
@@ -314,7 +314,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         Next
 
-        uniqueVertexCount = lGDx7UjuuQV7OkM5QGgk(VertexLookup)
+        uniqueVertexCount = CountVertexIndexMap(VertexLookup)
     End Sub
 
 End Class

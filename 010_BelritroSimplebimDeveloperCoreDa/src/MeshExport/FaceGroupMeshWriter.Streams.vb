@@ -18,23 +18,23 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         If c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.R15jTH0H4(1352) Then Return
 
-        bjk(dWcksMrek, 0L)
-        bjk(prrDrPGC4, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(faceIndexStream, 0L)
+        SetStreamPosition(headerStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         lookup = New Dictionary(Of Vertex3D, Integer)
         For index = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, dWcksMrek, biy) * 24
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, prrDrPGC4, QnBYktWUC) * 24
+            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
+            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
             If vertexOffset >= 0 Then
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, vertexOffset, SeekOrigin.Begin)
-                AYV4j8jvsBwJERCmOklV(qsPhsKdad, normalOffset, SeekOrigin.Begin)
+                SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+                SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
                 vertex = New Vertex3D(
-                        HSSExRjvCWCsX3IulqTc(xD29ODrWm),
-                        HSSExRjvCWCsX3IulqTc(xD29ODrWm),
-                        HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+                        ReadDouble2(vertexStream),
+                        ReadDouble2(vertexStream),
+                        ReadDouble2(vertexStream))
 
                 Dim existingIndex As Integer = 0
                 If lookup.TryGetValue(vertex, existingIndex) Then
@@ -50,118 +50,118 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
                     uniqueIndex += 1
                 End If
             Else
-                indices(index) = CInt(Fix(E9Q9Vfjvle5tDXGmW87B(vertexOffset / 24.0)))
+                indices(index) = CInt(Fix(RoundToNearest(vertexOffset / 24.0)))
             End If
         Next
 
-        uniqueVertexCount = lGDx7UjuuQV7OkM5QGgk(lookup)
+        uniqueVertexCount = CountVertexIndexMap(lookup)
     End Sub
 
-    Private Sub nh8gZtKg7(ByVal vertexCount As Integer, ByVal normalCount As Integer)
+    Private Sub InitializeStreams(ByVal vertexCount As Integer, ByVal normalCount As Integer)
         Dim normalBytes As Integer
         Dim vertexBytes As Integer = vertexCount * 24
 
-        xD29ODrWm = New ContiguousMemoryStream()
+        vertexStream = New ContiguousMemoryStream()
 
         If normalCount > 0 Then
             normalBytes = normalCount * 24
-            qsPhsKdad = New ContiguousMemoryStream()
+            normalStream = New ContiguousMemoryStream()
         Else
-            qsPhsKdad = Nothing
+            normalStream = Nothing
         End If
     End Sub
 
-    Private Sub hA6vfsanL(ByVal triangleCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
+    Private Sub CreateIndexStreams(ByVal triangleCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
         Dim normalIndexBytes, vertexIndexBytes As Integer
 
-        biy = oGeMpsjvQEc23nEuDf28(Me, vertexCount)
-        vertexIndexBytes = triangleCount * 3 * biy
-        YS8xEyCmS = New ContiguousMemoryStream(vertexIndexBytes)
+        indexEncoding = oGeMpsjvQEc23nEuDf28(Me, vertexCount)
+        vertexIndexBytes = triangleCount * 3 * indexEncoding
+        indexStream = New ContiguousMemoryStream(vertexIndexBytes)
 
         If normalCount > 0 Then
-            QnBYktWUC = oGeMpsjvQEc23nEuDf28(Me, normalCount)
-            normalIndexBytes = triangleCount * 3 * QnBYktWUC
-            UNTTqM0dF = New ContiguousMemoryStream(normalIndexBytes)
+            normalEncoding = oGeMpsjvQEc23nEuDf28(Me, normalCount)
+            normalIndexBytes = triangleCount * 3 * normalEncoding
+            normalIndexStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
     End Sub
 
-    Private Sub bjc(ByVal faceVertexCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
+    Private Sub CreateFaceStreams(ByVal faceVertexCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
         Dim normalIndexBytes As Integer
 
-        biy = oGeMpsjvQEc23nEuDf28(Me, vertexCount + 255)
-        Dim vertexIndexBytes As Integer = faceVertexCount * biy
-        dWcksMrek = New ContiguousMemoryStream()
+        indexEncoding = oGeMpsjvQEc23nEuDf28(Me, vertexCount + 255)
+        Dim vertexIndexBytes As Integer = faceVertexCount * indexEncoding
+        faceIndexStream = New ContiguousMemoryStream()
 
         If normalCount > 0 Then
-            QnBYktWUC = oGeMpsjvQEc23nEuDf28(Me, normalCount + 255)
-            normalIndexBytes = faceVertexCount * QnBYktWUC
-            prrDrPGC4 = New ContiguousMemoryStream(normalIndexBytes)
+            normalEncoding = oGeMpsjvQEc23nEuDf28(Me, normalCount + 255)
+            normalIndexBytes = faceVertexCount * normalEncoding
+            headerStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
     End Sub
 
     Private Sub bjd(ByVal itemCount As Integer, ByVal maxIndex As Integer)
-        biy = oGeMpsjvQEc23nEuDf28(Me, maxIndex)
-        Dim indexBytes As Integer = itemCount * 2 * biy
+        indexEncoding = oGeMpsjvQEc23nEuDf28(Me, maxIndex)
+        Dim indexBytes As Integer = itemCount * 2 * indexEncoding
         ncCR38amg = New ContiguousMemoryStream()
     End Sub
 
-    Friend Sub bje(ByVal writer As StreamSectionWriter)
+    Friend Sub WriteSections(ByVal writer As StreamSectionWriter)
         If Not c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.R15jTH0H4(1356) Then Return
 
-        ZphjbFjvxZMA9UarYWyk(writer, Oxiy38jv7N99uc6pvmAV(Me))
+        WriteInt32(writer, Oxiy38jv7N99uc6pvmAV(Me))
 
         If vSctYsjv5xA2PoToovVx(Me) Then
-            evgxbbjvKxf4eKQruIGw(writer, True)
+            WriteBoolean(writer, True)
 
-            vFotaajvAi22G9mefL0s(writer, biy)
-            vFotaajvAi22G9mefL0s(writer, QnBYktWUC)
+            WriteByte(writer, indexEncoding)
+            WriteByte(writer, normalEncoding)
 
-            ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(xD29ODrWm)))
-            hZWWtkjvrqwpySwvWjx5(writer, xD29ODrWm)
+            WriteInt32(writer, CInt(GetStreamLength(vertexStream)))
+            WriteStream(writer, vertexStream)
 
-            ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(qsPhsKdad)))
-            hZWWtkjvrqwpySwvWjx5(writer, qsPhsKdad)
+            WriteInt32(writer, CInt(GetStreamLength(normalStream)))
+            WriteStream(writer, normalStream)
 
-            ZphjbFjvxZMA9UarYWyk(writer, bjj(Me))
+            WriteInt32(writer, bjj(Me))
 
-            ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(YS8xEyCmS)))
-            hZWWtkjvrqwpySwvWjx5(writer, YS8xEyCmS)
+            WriteInt32(writer, CInt(GetStreamLength(indexStream)))
+            WriteStream(writer, indexStream)
 
-            ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(UNTTqM0dF)))
-            hZWWtkjvrqwpySwvWjx5(writer, UNTTqM0dF)
+            WriteInt32(writer, CInt(GetStreamLength(normalIndexStream)))
+            WriteStream(writer, normalIndexStream)
 
-            If dWcksMrek IsNot Nothing AndAlso X2iN1YjvaJuoVtvTDr0A(dWcksMrek) <> 0L Then
-                ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(dWcksMrek)))
-                hZWWtkjvrqwpySwvWjx5(writer, dWcksMrek)
+            If faceIndexStream IsNot Nothing AndAlso GetStreamLength(faceIndexStream) <> 0L Then
+                WriteInt32(writer, CInt(GetStreamLength(faceIndexStream)))
+                WriteStream(writer, faceIndexStream)
 
-                ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(prrDrPGC4)))
-                hZWWtkjvrqwpySwvWjx5(writer, prrDrPGC4)
+                WriteInt32(writer, CInt(GetStreamLength(headerStream)))
+                WriteStream(writer, headerStream)
             Else
-                ZphjbFjvxZMA9UarYWyk(writer, -1)
+                WriteInt32(writer, -1)
             End If
         Else
-            evgxbbjvKxf4eKQruIGw(writer, False)
+            WriteBoolean(writer, False)
 
-            vFotaajvAi22G9mefL0s(writer, biy)
+            WriteByte(writer, indexEncoding)
 
-            ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(xD29ODrWm)))
-            hZWWtkjvrqwpySwvWjx5(writer, xD29ODrWm)
+            WriteInt32(writer, CInt(GetStreamLength(vertexStream)))
+            WriteStream(writer, vertexStream)
 
-            ZphjbFjvxZMA9UarYWyk(writer, bjj(Me))
+            WriteInt32(writer, bjj(Me))
 
-            ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(YS8xEyCmS)))
-            hZWWtkjvrqwpySwvWjx5(writer, YS8xEyCmS)
+            WriteInt32(writer, CInt(GetStreamLength(indexStream)))
+            WriteStream(writer, indexStream)
 
-            If dWcksMrek IsNot Nothing AndAlso X2iN1YjvaJuoVtvTDr0A(dWcksMrek) <> 0L Then
-                ZphjbFjvxZMA9UarYWyk(writer, CInt(X2iN1YjvaJuoVtvTDr0A(dWcksMrek)))
-                hZWWtkjvrqwpySwvWjx5(writer, dWcksMrek)
+            If faceIndexStream IsNot Nothing AndAlso GetStreamLength(faceIndexStream) <> 0L Then
+                WriteInt32(writer, CInt(GetStreamLength(faceIndexStream)))
+                WriteStream(writer, faceIndexStream)
             Else
-                ZphjbFjvxZMA9UarYWyk(writer, -1)
+                WriteInt32(writer, -1)
             End If
         End If
     End Sub
 
-    Friend Sub TY03TAicu(ByVal reader As StreamSectionReader, ByVal version As p3EV0IwRdmMq1NTcND)
+    Friend Sub ReadSection(ByVal reader As StreamSectionReader, ByVal version As p3EV0IwRdmMq1NTcND)
         Dim faceVertexIndexBytes, faceNormalIndexBytes As Integer
         Dim convertVertices As Boolean
         Dim normalBytes, storedCount, triangleNormalIndexBytes, triangleVertexIndexBytes, bytesPerVertex, vertexCount, vertexBytes As Integer
@@ -177,78 +177,78 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
             bytesPerVertex = T3rUSmsGy
         End If
 
-        hasNormals = bjl(reader)
+        hasNormals = ReadBooleanValue(reader)
 
         If hasNormals Then
-            biy = CType(bjm(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
-            QnBYktWUC = CType(bjm(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
+            indexEncoding = CType(ReadByteValue(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
+            normalEncoding = CType(ReadByteValue(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
 
-            vertexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-            xD29ODrWm = jQZPbJjvOApQmOLJ0uBH(reader, vertexBytes)
+            vertexBytes = ReadInt32Value(reader)
+            vertexStream = ReadStreamBlock(reader, vertexBytes)
 
-            vertexCount = CInt(Fix(E9Q9Vfjvle5tDXGmW87B(vertexBytes / bytesPerVertex)))
+            vertexCount = CInt(Fix(RoundToNearest(vertexBytes / bytesPerVertex)))
             bjg(Me, vertexCount)
 
-            normalBytes = TYCCELjvRkFQRXqV3t4l(reader)
-            qsPhsKdad = jQZPbJjvOApQmOLJ0uBH(reader, normalBytes)
+            normalBytes = ReadInt32Value(reader)
+            normalStream = ReadStreamBlock(reader, normalBytes)
 
-            storedCount = TYCCELjvRkFQRXqV3t4l(reader)
+            storedCount = ReadInt32Value(reader)
             rsIOwAjuS6tu8js4EMAi(Me, storedCount)
 
-            triangleVertexIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-            YS8xEyCmS = jQZPbJjvOApQmOLJ0uBH(reader, triangleVertexIndexBytes)
+            triangleVertexIndexBytes = ReadInt32Value(reader)
+            indexStream = ReadStreamBlock(reader, triangleVertexIndexBytes)
 
-            triangleNormalIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-            UNTTqM0dF = jQZPbJjvOApQmOLJ0uBH(reader, triangleNormalIndexBytes)
+            triangleNormalIndexBytes = ReadInt32Value(reader)
+            normalIndexStream = ReadStreamBlock(reader, triangleNormalIndexBytes)
 
             If version = p3EV0IwRdmMq1NTcND.Version46 Or version = p3EV0IwRdmMq1NTcND.Version48 Then
-                faceVertexIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
+                faceVertexIndexBytes = ReadInt32Value(reader)
 
                 If faceVertexIndexBytes = -1 Then
-                    dWcksMrek = Nothing
-                    prrDrPGC4 = Nothing
+                    faceIndexStream = Nothing
+                    headerStream = Nothing
                 ElseIf faceVertexIndexBytes = 0 Then
-                    faceNormalIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-                    dWcksMrek = Nothing
-                    prrDrPGC4 = Nothing
+                    faceNormalIndexBytes = ReadInt32Value(reader)
+                    faceIndexStream = Nothing
+                    headerStream = Nothing
                 Else
-                    yYr5ShjvimVklgn0fXq6(Me, CInt(Fix(E9Q9Vfjvle5tDXGmW87B(faceVertexIndexBytes / biy))))
-                    dWcksMrek = jQZPbJjvOApQmOLJ0uBH(reader, faceVertexIndexBytes)
+                    yYr5ShjvimVklgn0fXq6(Me, CInt(Fix(RoundToNearest(faceVertexIndexBytes / indexEncoding))))
+                    faceIndexStream = ReadStreamBlock(reader, faceVertexIndexBytes)
 
-                    faceNormalIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-                    prrDrPGC4 = jQZPbJjvOApQmOLJ0uBH(reader, faceNormalIndexBytes)
+                    faceNormalIndexBytes = ReadInt32Value(reader)
+                    headerStream = ReadStreamBlock(reader, faceNormalIndexBytes)
                 End If
             End If
         Else
-            biy = CType(bjm(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
+            indexEncoding = CType(ReadByteValue(reader), Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch)
 
-            vertexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-            xD29ODrWm = jQZPbJjvOApQmOLJ0uBH(reader, vertexBytes)
+            vertexBytes = ReadInt32Value(reader)
+            vertexStream = ReadStreamBlock(reader, vertexBytes)
 
-            vertexCount = CInt(Fix(E9Q9Vfjvle5tDXGmW87B(vertexBytes / bytesPerVertex)))
+            vertexCount = CInt(Fix(RoundToNearest(vertexBytes / bytesPerVertex)))
             bjg(Me, vertexCount)
 
-            storedCount = TYCCELjvRkFQRXqV3t4l(reader)
+            storedCount = ReadInt32Value(reader)
             rsIOwAjuS6tu8js4EMAi(Me, storedCount)
 
-            triangleVertexIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
-            YS8xEyCmS = jQZPbJjvOApQmOLJ0uBH(reader, triangleVertexIndexBytes)
+            triangleVertexIndexBytes = ReadInt32Value(reader)
+            indexStream = ReadStreamBlock(reader, triangleVertexIndexBytes)
 
             If version = p3EV0IwRdmMq1NTcND.Version46 Or version = p3EV0IwRdmMq1NTcND.Version48 Then
-                faceVertexIndexBytes = TYCCELjvRkFQRXqV3t4l(reader)
+                faceVertexIndexBytes = ReadInt32Value(reader)
 
                 If faceVertexIndexBytes >= 1 Then
-                    yYr5ShjvimVklgn0fXq6(Me, CInt(Fix(E9Q9Vfjvle5tDXGmW87B(faceVertexIndexBytes / biy))))
-                    dWcksMrek = jQZPbJjvOApQmOLJ0uBH(reader, faceVertexIndexBytes)
+                    yYr5ShjvimVklgn0fXq6(Me, CInt(Fix(RoundToNearest(faceVertexIndexBytes / indexEncoding))))
+                    faceIndexStream = ReadStreamBlock(reader, faceVertexIndexBytes)
                 Else
-                    dWcksMrek = Nothing
+                    faceIndexStream = Nothing
                 End If
             End If
         End If
 
         If convertVertices Then
-            xD29ODrWm = bjn(Me, xD29ODrWm)
-            qsPhsKdad = rvG0GmjvwTUmNBMHR45A(Me, qsPhsKdad)
+            vertexStream = bjn(Me, vertexStream)
+            normalStream = rvG0GmjvwTUmNBMHR45A(Me, normalStream)
         End If
     End Sub
 

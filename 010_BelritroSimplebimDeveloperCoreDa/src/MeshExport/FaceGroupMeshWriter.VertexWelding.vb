@@ -22,14 +22,14 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
                           faceIndices() As Integer)
 
         '1. Rewind index, vertex and normal streams
-        bjk(YS8xEyCmS, 0L)
+        SetStreamPosition(indexStream, 0L)
         ' Every stream is read sequentially, so each one must start at zero. Without this, a
         ' second call would carry on from where the previous one stopped.
-        bjk(UNTTqM0dF, 0L)
-        bjk(dWcksMrek, 0L)
-        bjk(prrDrPGC4, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(normalIndexStream, 0L)
+        SetStreamPosition(faceIndexStream, 0L)
+        SetStreamPosition(headerStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         ' Both loops share one dictionary. A face vertex that matches a triangle vertex reuses the
         ' triangle's index, and nextIndex keeps counting after the triangle vertices.
@@ -43,20 +43,20 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         For i As Integer = 0 To bjj(Me) * 3 - 1
 
             ' An index is scaled by 24 to a byte position, so index 5 seeks to byte 120.
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, vertexOffset, SeekOrigin.Begin)
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, normalOffset, SeekOrigin.Begin)
+            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+            normalOffset = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
             ' Arguments are evaluated left to right, so X, Y and Z come from three consecutive
             ' reads of the vertex stream and the normal components from three reads of the normal
             ' stream.
-            vertex = New Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                            HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                            HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                            HSSExRjvCWCsX3IulqTc(qsPhsKdad), _
-                                            HSSExRjvCWCsX3IulqTc(qsPhsKdad), _
-                                            HSSExRjvCWCsX3IulqTc(qsPhsKdad))
+            vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), _
+                                            ReadDouble2(vertexStream), _
+                                            ReadDouble2(vertexStream), _
+                                            ReadDouble2(normalStream), _
+                                            ReadDouble2(normalStream), _
+                                            ReadDouble2(normalStream))
 
             '2a. Reuse an existing vertex
             Dim existingIndex As Integer = 0
@@ -83,22 +83,22 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '3. Build face indices, a negative offset is kept as a marker
         For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, dWcksMrek, biy) * 24
+            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
             ' Both indices are read before the sign test, which keeps the two face index streams
             ' in step even when the entry is a marker.
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, prrDrPGC4, QnBYktWUC) * 24
+            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
 
             If vertexOffset >= 0 Then
 
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, vertexOffset, SeekOrigin.Begin)
-                AYV4j8jvsBwJERCmOklV(qsPhsKdad, normalOffset, SeekOrigin.Begin)
+                SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+                SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                                HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                                HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad), _
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad), _
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad))
+                vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), _
+                                                ReadDouble2(vertexStream), _
+                                                ReadDouble2(vertexStream), _
+                                                ReadDouble2(normalStream), _
+                                                ReadDouble2(normalStream), _
+                                                ReadDouble2(normalStream))
 
                 Dim existingIndex As Integer = 0
                 If uniqueVertices.TryGetValue(vertex, existingIndex) Then
@@ -120,13 +120,13 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
                 ' In VB "/" is floating division, so an offset of -48 gives -2.0 before it is
                 ' converted to the stored marker value.
-                faceIndices(i) = CInt(E9Q9Vfjvle5tDXGmW87B(vertexOffset / 24))
+                faceIndices(i) = CInt(RoundToNearest(vertexOffset / 24))
 
             End If
 
         Next
 
-        vertexCount = DyI3Idjvbj41B5gB8NVs(uniqueVertices)
+        vertexCount = CountVertexWithNormalMap(uniqueVertices)
 
     End Sub
 
@@ -140,12 +140,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
                           faceIndices() As Integer)
 
         '1. Rewind index, vertex and normal streams
-        bjk(YS8xEyCmS, 0L)
-        bjk(UNTTqM0dF, 0L)
-        bjk(dWcksMrek, 0L)
-        bjk(prrDrPGC4, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(indexStream, 0L)
+        SetStreamPosition(normalIndexStream, 0L)
+        SetStreamPosition(faceIndexStream, 0L)
+        SetStreamPosition(headerStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         Dim uniqueVertices As Dictionary(Of Vertex3D, Integer) = New Dictionary(Of Vertex3D, Integer)()
         Dim nextIndex As Integer = 0
@@ -156,17 +156,17 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '2. Build triangle indices and vertex data
         For i As Integer = 0 To bjj(Me) * 3 - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-            AYV4j8jvsBwJERCmOklV(xD29ODrWm, vertexOffset, SeekOrigin.Begin)
+            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
             ' The normal index is still read and the normal stream still moved, although no normal
             ' values are read here. This keeps the normal index stream aligned with the vertex
             ' index stream.
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, UNTTqM0dF, QnBYktWUC) * 24
-            AYV4j8jvsBwJERCmOklV(qsPhsKdad, normalOffset, SeekOrigin.Begin)
+            normalOffset = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-            vertex = New Vertex3D(HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                  HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                  HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+            vertex = New Vertex3D(ReadDouble2(vertexStream), _
+                                  ReadDouble2(vertexStream), _
+                                  ReadDouble2(vertexStream))
 
             '2a. Reuse an existing vertex
             Dim existingIndex As Integer = 0
@@ -190,17 +190,17 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '3. Build face indices, a negative offset is kept as a marker
         For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, dWcksMrek, biy) * 24
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, prrDrPGC4, QnBYktWUC) * 24
+            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
+            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
 
             If vertexOffset >= 0 Then
 
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, vertexOffset, SeekOrigin.Begin)
-                AYV4j8jvsBwJERCmOklV(qsPhsKdad, normalOffset, SeekOrigin.Begin)
+                SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+                SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3D(HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                      HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                      HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+                vertex = New Vertex3D(ReadDouble2(vertexStream), _
+                                      ReadDouble2(vertexStream), _
+                                      ReadDouble2(vertexStream))
 
                 Dim existingIndex As Integer = 0
                 If uniqueVertices.TryGetValue(vertex, existingIndex) Then
@@ -217,13 +217,13 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
             Else
 
-                faceIndices(i) = CInt(E9Q9Vfjvle5tDXGmW87B(vertexOffset / 24))
+                faceIndices(i) = CInt(RoundToNearest(vertexOffset / 24))
 
             End If
 
         Next
 
-        vertexCount = lGDx7UjuuQV7OkM5QGgk(uniqueVertices)
+        vertexCount = CountVertexIndexMap(uniqueVertices)
 
     End Sub
 
@@ -236,10 +236,10 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
                           faceIndices() As Integer)
 
         '1. Rewind face index, vertex and normal streams
-        bjk(dWcksMrek, 0L)
-        bjk(prrDrPGC4, 0L)
-        bjk(xD29ODrWm, 0L)
-        bjk(qsPhsKdad, 0L)
+        SetStreamPosition(faceIndexStream, 0L)
+        SetStreamPosition(headerStream, 0L)
+        SetStreamPosition(vertexStream, 0L)
+        SetStreamPosition(normalStream, 0L)
 
         Dim uniqueVertices As Dictionary(Of Vertex3DWithNormal, Integer) = New Dictionary(Of Vertex3DWithNormal, Integer)()
         Dim nextIndex As Integer = 0
@@ -250,20 +250,20 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '2. Build face indices, a negative offset is kept as a marker
         For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, dWcksMrek, biy) * 24
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, prrDrPGC4, QnBYktWUC) * 24
+            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
+            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
 
             If vertexOffset >= 0 Then
 
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, vertexOffset, SeekOrigin.Begin)
-                AYV4j8jvsBwJERCmOklV(qsPhsKdad, normalOffset, SeekOrigin.Begin)
+                SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
+                SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3DWithNormal(HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                                HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                                HSSExRjvCWCsX3IulqTc(xD29ODrWm), _
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad), _
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad), _
-                                                HSSExRjvCWCsX3IulqTc(qsPhsKdad))
+                vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), _
+                                                ReadDouble2(vertexStream), _
+                                                ReadDouble2(vertexStream), _
+                                                ReadDouble2(normalStream), _
+                                                ReadDouble2(normalStream), _
+                                                ReadDouble2(normalStream))
 
                 Dim existingIndex As Integer = 0
                 If uniqueVertices.TryGetValue(vertex, existingIndex) Then
@@ -283,13 +283,13 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
             Else
 
-                faceIndices(i) = CInt(E9Q9Vfjvle5tDXGmW87B(vertexOffset / 24))
+                faceIndices(i) = CInt(RoundToNearest(vertexOffset / 24))
 
             End If
 
         Next
 
-        vertexCount = DyI3Idjvbj41B5gB8NVs(uniqueVertices)
+        vertexCount = CountVertexWithNormalMap(uniqueVertices)
 
     End Sub
 

@@ -8,17 +8,17 @@ Namespace Global.MeshExport
     Partial Friend NotInheritable Class FaceGroupMeshWriter
         Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
 
-        Private xD29ODrWm As Object
-        Private qsPhsKdad As Object
-        Private YS8xEyCmS As Object
-        Private UNTTqM0dF As Object
-        Private dWcksMrek As Object
-        Private prrDrPGC4 As Object
-        Private biy As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
-        Private QnBYktWUC As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
+        Private vertexStream As Object
+        Private normalStream As Object
+        Private indexStream As Object
+        Private normalIndexStream As Object
+        Private faceIndexStream As Object
+        Private headerStream As Object
+        Private indexEncoding As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
+        Private normalEncoding As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
         Private Const T3rUSmsGy As Integer = 12
 
-        Friend Overrides Sub gaUPh8PjXV(ByVal vertexArray As Double(), ByVal indexArray As Integer(), ByVal faceIndexArray As Integer(), ByVal extraVertexArray As Double(), ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceIndexCount As Integer, ByVal extraVertexCount As Integer)
+        Friend Overrides Sub WriteMeshData(ByVal vertexArray As Double(), ByVal indexArray As Integer(), ByVal faceIndexArray As Integer(), ByVal extraVertexArray As Double(), ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceIndexCount As Integer, ByVal extraVertexCount As Integer)
 
             Dim vertex3D As Vertex3D
             Dim vertex2D As VertexNormal3D
@@ -153,23 +153,23 @@ Namespace Global.MeshExport
             ' other value throws KeyNotFoundException from the lookup.
             For pos = 0 To triangleCount * 3 - 1 Step 3
 
-                B31Za5jvjdto9qPCujF4(Me, YS8xEyCmS, biy, indexLookupVz3D(indexArray(pos)))
-                B31Za5jvjdto9qPCujF4(Me, YS8xEyCmS, biy, indexLookupVz3D(indexArray(pos + 1)))
-                B31Za5jvjdto9qPCujF4(Me, YS8xEyCmS, biy, indexLookupVz3D(indexArray(pos + 2)))
+                B31Za5jvjdto9qPCujF4(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos)))
+                B31Za5jvjdto9qPCujF4(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos + 1)))
+                B31Za5jvjdto9qPCujF4(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos + 2)))
 
                 ' Normal indices go to their own stream in the same triangle order as the position
                 ' indices.
-                B31Za5jvjdto9qPCujF4(Me, UNTTqM0dF, QnBYktWUC, indexLookup(indexArray(pos)))
-                B31Za5jvjdto9qPCujF4(Me, UNTTqM0dF, QnBYktWUC, indexLookup(indexArray(pos + 1)))
-                B31Za5jvjdto9qPCujF4(Me, UNTTqM0dF, QnBYktWUC, indexLookup(indexArray(pos + 2)))
+                B31Za5jvjdto9qPCujF4(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos)))
+                B31Za5jvjdto9qPCujF4(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos + 1)))
+                B31Za5jvjdto9qPCujF4(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos + 2)))
 
             Next
 
             For Each vertex3D In vertices
 
-                jQ1DIJjv8V2ZIUvUUdPT(xD29ODrWm, vertex3D.X)
-                jQ1DIJjv8V2ZIUvUUdPT(xD29ODrWm, vertex3D.Y)
-                jQ1DIJjv8V2ZIUvUUdPT(xD29ODrWm, vertex3D.Z)
+                WriteDouble2(vertexStream, vertex3D.X)
+                WriteDouble2(vertexStream, vertex3D.Y)
+                WriteDouble2(vertexStream, vertex3D.Z)
 
             Next
 
@@ -179,17 +179,17 @@ Namespace Global.MeshExport
 
                 If IsValidNormal(vertex2D.Xn, vertex2D.Yn, vertex2D.Zn) Then
 
-                    jQ1DIJjv8V2ZIUvUUdPT(qsPhsKdad, vertex2D.Xn)
-                    jQ1DIJjv8V2ZIUvUUdPT(qsPhsKdad, vertex2D.Yn)
-                    jQ1DIJjv8V2ZIUvUUdPT(qsPhsKdad, vertex2D.Zn)
+                    WriteDouble2(normalStream, vertex2D.Xn)
+                    WriteDouble2(normalStream, vertex2D.Yn)
+                    WriteDouble2(normalStream, vertex2D.Zn)
 
                 Else
 
                     ' Normals are merged before they are checked, so several different invalid
                     ' normals each keep their own slot, all holding (1, 0, 0).
-                    jQ1DIJjv8V2ZIUvUUdPT(qsPhsKdad, 1.0R)
-                    jQ1DIJjv8V2ZIUvUUdPT(qsPhsKdad, 0.0R)
-                    jQ1DIJjv8V2ZIUvUUdPT(qsPhsKdad, 0.0R)
+                    WriteDouble2(normalStream, 1.0R)
+                    WriteDouble2(normalStream, 0.0R)
+                    WriteDouble2(normalStream, 0.0R)
 
                 End If
 
@@ -206,20 +206,20 @@ Namespace Global.MeshExport
 
                     If extraVertexCount <> 0 Then
 
-                        B31Za5jvjdto9qPCujF4(Me, dWcksMrek, biy, extraIndexLookupVz3D(faceIndexArray(pos)))
-                        B31Za5jvjdto9qPCujF4(Me, prrDrPGC4, biy, extraIndexLookup(faceIndexArray(pos)))
+                        B31Za5jvjdto9qPCujF4(Me, faceIndexStream, indexEncoding, extraIndexLookupVz3D(faceIndexArray(pos)))
+                        B31Za5jvjdto9qPCujF4(Me, headerStream, indexEncoding, extraIndexLookup(faceIndexArray(pos)))
 
                     Else
 
-                        B31Za5jvjdto9qPCujF4(Me, dWcksMrek, biy, indexLookupVz3D(faceIndexArray(pos)))
-                        B31Za5jvjdto9qPCujF4(Me, prrDrPGC4, biy, indexLookup(faceIndexArray(pos)))
+                        B31Za5jvjdto9qPCujF4(Me, faceIndexStream, indexEncoding, indexLookupVz3D(faceIndexArray(pos)))
+                        B31Za5jvjdto9qPCujF4(Me, headerStream, indexEncoding, indexLookup(faceIndexArray(pos)))
 
                     End If
 
                 Else
 
-                    B31Za5jvjdto9qPCujF4(Me, dWcksMrek, biy, faceIndex)
-                    B31Za5jvjdto9qPCujF4(Me, prrDrPGC4, biy, faceIndex)
+                    B31Za5jvjdto9qPCujF4(Me, faceIndexStream, indexEncoding, faceIndex)
+                    B31Za5jvjdto9qPCujF4(Me, headerStream, indexEncoding, faceIndex)
 
                 End If
 
@@ -257,7 +257,7 @@ Namespace Global.MeshExport
                 Return False
             End If
 
-            If VhsVZ0jvcipyfOj8HuIZ(normalX) OrElse VhsVZ0jvcipyfOj8HuIZ(normalY) OrElse VhsVZ0jvcipyfOj8HuIZ(normalZ) Then
+            If IsNotANumber(normalX) OrElse IsNotANumber(normalY) OrElse IsNotANumber(normalZ) Then
                 Return False
             End If
 
@@ -265,7 +265,7 @@ Namespace Global.MeshExport
 
         End Function
 
-        Friend Overrides Function FYeP3UMJys() As Triangle3DCollection
+        Friend Overrides Function ReadTriangles() As Triangle3DCollection
 
             Dim baseVertex As Vertex3D
             Dim secondVertex As Vertex3D
@@ -276,8 +276,8 @@ Namespace Global.MeshExport
 
             ' Both streams are rewound because the index stream is read in order while the
             ' position stream is searched at random.
-            bjk(YS8xEyCmS, 0L)
-            bjk(xD29ODrWm, 0L)
+            SetStreamPosition(indexStream, 0L)
+            SetStreamPosition(vertexStream, 0L)
 
             ' Only positions are read back. Normals and face indices are not used here.
             For i As Integer = 1 To bjj(Me)
@@ -285,17 +285,17 @@ Namespace Global.MeshExport
                 ' Each stored position is three 8-byte doubles, 24 bytes in all, so position index
                 ' 5 starts at byte 120. Three indices are read for each triangle, in the order
                 ' they were written.
-                offset = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, offset, SeekOrigin.Begin)
-                baseVertex = New Vertex3D(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+                offset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+                SeekStream(vertexStream, offset, SeekOrigin.Begin)
+                baseVertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
-                offset = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, offset, SeekOrigin.Begin)
-                secondVertex = New Vertex3D(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+                offset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+                SeekStream(vertexStream, offset, SeekOrigin.Begin)
+                secondVertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
-                offset = xvpa6ojvyyebLKweXo2K(Me, YS8xEyCmS, biy) * 24
-                AYV4j8jvsBwJERCmOklV(xD29ODrWm, offset, SeekOrigin.Begin)
-                thirdVertex = New Vertex3D(HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm), HSSExRjvCWCsX3IulqTc(xD29ODrWm))
+                offset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+                SeekStream(vertexStream, offset, SeekOrigin.Begin)
+                thirdVertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
                 tempVertex3D = New Triangle3D(baseVertex, secondVertex, thirdVertex)
                 indexRecall.Add(tempVertex3D)

@@ -104,7 +104,7 @@ Namespace ReferenceGeometry
                         For iii As Integer = 1 To numGeometryItemData
                             geometryItemKeyValue = a.QC7ylIoxL()
                             refItemGeometry = New MeshExport.FaceGroupMeshWriter()
-                            Call refItemGeometry.TY03TAicu(a, sectionId)
+                            Call refItemGeometry.ReadSection(a, sectionId)
 
                             ' The shared buffers are sized for the largest single item at three
                             ' vertices per triangle, with no vertex shared. An item of 100
@@ -160,11 +160,11 @@ Namespace ReferenceGeometry
                             If (convertItems) Then
                                 If (verticesHaveNormals) Then
                                     Dim faces2 As Triangle3DWithNormalsCollection
-                                    faces2 = refItemGeometry.fNQPtSw5HB()
+                                    faces2 = refItemGeometry.ReadTrianglesWithNormals()
                                     Call CType(geoStorage, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).fYgW8dupu(faces2, faces2.Count)
                                 Else
                                     Dim faces1 As Triangle3DCollection
-                                    faces1 = refItemGeometry.FYeP3UMJys()
+                                    faces1 = refItemGeometry.ReadTriangles()
                                     Call CType(geoStorage, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).Ng3pgGHIA(faces1, faces1.Count)
                                 End If
                             Else
@@ -417,16 +417,16 @@ Namespace ReferenceGeometry
                                 '
                                 If refItemGeometry0.VerticiesHaveNormals Then
                                     Dim faces01 As Triangle3DWithNormalsCollection
-                                    faces01 = refItemGeometry0.fNQPtSw5HB()
+                                    faces01 = refItemGeometry0.ReadTrianglesWithNormals()
                                     refItemGeometry0Item.fYgW8dupu(faces01, faces01.Count)
                                 Else
                                     Dim faces0 As Triangle3DCollection
-                                    faces0 = refItemGeometry0.FYeP3UMJys()
+                                    faces0 = refItemGeometry0.ReadTriangles()
                                     refItemGeometry0Item.Ng3pgGHIA(faces0, faces0.Count)
                                 End If
                             End If
                             '
-                            refItemGeometry0Item.bje(strmL05)
+                            refItemGeometry0Item.WriteSections(strmL05)
                         Next
 
                         .mPKP9gSqm(refgeo3.Actors.Count)

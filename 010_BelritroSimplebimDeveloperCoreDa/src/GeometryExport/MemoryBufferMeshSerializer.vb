@@ -22,7 +22,7 @@ Namespace Global.GeometryExport
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Overrides Function HasNormals() As Boolean
 
-            Return Me.J0tYTlSSIp
+            Return Me.m_HasNormals
         End Function
 
 #Region "Writing"
@@ -30,14 +30,14 @@ Namespace Global.GeometryExport
 
         ''' <summary>
         ''' Buffer layout shared by every writer and reader here: all facet indices first (three per
-        ''' triangle, JLMYl5gGPt bytes each), then the vertex block, then any secondary indices at
-        ''' FADYXpWAIF bytes each. The readers compute byte offsets from this order, so every writer
+        ''' triangle, m_IndexFormat bytes each), then the vertex block, then any secondary indices at
+        ''' m_SubmeshIndexFormat bytes each. The readers compute byte offsets from this order, so every writer
         ''' must keep it.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Overrides Sub RN9bp2AfU9(triangles As IEnumerable(Of Triangle3D), reserved As Integer)
 
-            Me.J0tYTlSSIp = False
+            Me.m_HasNormals = False
 
             ' nextIndex starts at 0, so it always equals vertices.Count and the map value of each
             ' vertex is its position in the vertex block.
@@ -77,10 +77,10 @@ Namespace Global.GeometryExport
             Next
 
             ' get the index width for the vertex count
-            JLMYl5gGPt = Me.CZCYE3j8Qm(vertexMap.Count, JLMYl5gGPt)
+            m_IndexFormat = Me.CZCYE3j8Qm(vertexMap.Count, m_IndexFormat)
 
             ' calculate stream capacity
-            Dim capacity As Integer = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            Dim capacity As Integer = Me.GetTriangleCount() * 3 * m_IndexFormat
             ' and coordinates
             Me.SetVertexCount(vertexMap.Count)
 
@@ -99,9 +99,9 @@ Namespace Global.GeometryExport
                 ' triangles is enumerated a second time here. It must yield the same triangles in
                 ' the same order as in the first pass; otherwise a vertex missing from vertexMap
                 ' makes the lookup throw KeyNotFoundException.
-                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex1))
-                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex2))
-                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex3))
+                Me.WriteValue(stream, m_IndexFormat, vertexMap(triangle.Vertex1))
+                Me.WriteValue(stream, m_IndexFormat, vertexMap(triangle.Vertex2))
+                Me.WriteValue(stream, m_IndexFormat, vertexMap(triangle.Vertex3))
             Next
 
             ' writing de-duplicated vertices
@@ -128,7 +128,7 @@ Namespace Global.GeometryExport
 
             ' The flag is set before anything is written, so it describes the buffer this call
             ' stores.
-            Me.J0tYTlSSIp = True
+            Me.m_HasNormals = True
 
             Dim nextIndex As Integer
             ' deduplicate vertices; create mapping dictionary
@@ -169,10 +169,10 @@ Namespace Global.GeometryExport
             Next
 
             ' get the index width for the vertex count
-            JLMYl5gGPt = Me.CZCYE3j8Qm(vertexMap.Count, JLMYl5gGPt)
+            m_IndexFormat = Me.CZCYE3j8Qm(vertexMap.Count, m_IndexFormat)
 
             ' calculate stream capacity
-            Dim capacity As Integer = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            Dim capacity As Integer = Me.GetTriangleCount() * 3 * m_IndexFormat
             ' and coordinates and normals
             Me.SetVertexCount(vertices.Count)
             Me.AiUYDqdPAT(vertices.Count)
@@ -188,9 +188,9 @@ Namespace Global.GeometryExport
             ' write facets
             For Each triangle As Triangle3DWithNormals In triangles
 
-                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex1))
-                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex2))
-                Me.WriteValue(stream, JLMYl5gGPt, vertexMap(triangle.Vertex3))
+                Me.WriteValue(stream, m_IndexFormat, vertexMap(triangle.Vertex1))
+                Me.WriteValue(stream, m_IndexFormat, vertexMap(triangle.Vertex2))
+                Me.WriteValue(stream, m_IndexFormat, vertexMap(triangle.Vertex3))
             Next
 
             ' writing de-duplicated vertices
@@ -238,7 +238,7 @@ Namespace Global.GeometryExport
             Dim stream As ContiguousMemoryStream
             Dim deduplicate As Boolean
 
-            Me.J0tYTlSSIp = False
+            Me.m_HasNormals = False
             Me.SetTriangleCount(triangleCount)
 
             ' separate vertices per triangle corner are de-duplicated
@@ -289,11 +289,11 @@ Namespace Global.GeometryExport
 
             ' The width depends on the final vertex count, so it is chosen only after merging has
             ' fixed that count.
-            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+            m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
 
-            ' Facet bytes are triangles * 3 * JLMYl5gGPt. Example: 100 triangles with a width of 2
+            ' Facet bytes are triangles * 3 * m_IndexFormat. Example: 100 triangles with a width of 2
             ' take 600 bytes; 60 vertices add 60 * 24 = 1440, giving 2040 in all.
-            capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
             capacity = capacity + Me.GetVertexCount() * 24
 
             stream = New ContiguousMemoryStream(capacity)
@@ -305,10 +305,10 @@ Namespace Global.GeometryExport
                     ' Each value in indices must be a key of indexMap, meaning from 0 to
                     ' vertexCount - 1. Any other value makes the Dictionary indexer throw
                     ' KeyNotFoundException.
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index)))
                 Else
                     ' Without merging, the caller's indices are written unchanged.
-                    Me.WriteValue(stream, JLMYl5gGPt, indices(index))
+                    Me.WriteValue(stream, m_IndexFormat, indices(index))
                 End If
             Next
 
@@ -358,7 +358,7 @@ Namespace Global.GeometryExport
             Dim lastVertex, validTriangles As Integer
             Dim stream As ContiguousMemoryStream
 
-            Me.J0tYTlSSIp = True
+            Me.m_HasNormals = True
             Me.SetTriangleCount(triangleCount)
 
             ' When merging, every facet index passes through indexMap. When not merging, facets
@@ -401,9 +401,9 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertices.Count)
                 Me.AiUYDqdPAT(vertices.Count)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
 
-                capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
                 capacity = capacity + Me.GetVertexCount() * 48
 
                 stream = New ContiguousMemoryStream(capacity)
@@ -412,9 +412,9 @@ Namespace Global.GeometryExport
                 For index = 0 To (Me.GetTriangleCount() - 1) * 3 Step 3
                     ' The bound (GetTriangleCount() - 1) * 3 with Step 3 starts each triangle at a
                     ' multiple of 3 and writes its three corners.
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index + 1)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index + 2)))
                 Next
 
                 ' write de-duplicated vertices
@@ -441,9 +441,9 @@ Namespace Global.GeometryExport
 
                 Me.SetVertexCount(vertexCount)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
+                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
 
-                indexSize = 3 * JLMYl5gGPt
+                indexSize = 3 * m_IndexFormat
                 capacity = Me.GetTriangleCount() * indexSize
                 capacity = capacity + Me.GetVertexCount() * 48
 
@@ -462,12 +462,12 @@ Namespace Global.GeometryExport
                        indices(index + 2) > lastVertex Then
 
                         ' The triangle is counted off and none of its indices are written, so the
-                        ' facet block shrinks by 3 * JLMYl5gGPt bytes per skipped triangle.
+                        ' facet block shrinks by 3 * m_IndexFormat bytes per skipped triangle.
                         validTriangles = validTriangles - 1
                     Else
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index))
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 1))
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 2))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index + 1))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index + 2))
                     End If
                 Next
 
@@ -507,7 +507,7 @@ Namespace Global.GeometryExport
 
         ''' <summary>
         ''' Adds secondaryIndexCount secondary indices after the vertex block. They are written
-        ''' unchanged, at the FADYXpWAIF width.
+        ''' unchanged, at the m_SubmeshIndexFormat width.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Overrides Sub RN9bp2AfU9(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, vertexCount As Integer,
@@ -526,7 +526,7 @@ Namespace Global.GeometryExport
             Dim stream As ContiguousMemoryStream
             Dim deduplicate As Boolean
 
-            Me.J0tYTlSSIp = False
+            Me.m_HasNormals = False
             Me.SetTriangleCount(triangleCount)
             Me.SetSkippedCount(secondaryIndexCount)
 
@@ -567,15 +567,15 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertexCount)
             End If
 
-            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
-            ' Secondary indices get their own width, FADYXpWAIF, chosen from GetSkippedCount()
-            ' separately from JLMYl5gGPt.
-            FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
+            m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+            ' Secondary indices get their own width, m_SubmeshIndexFormat, chosen from GetSkippedCount()
+            ' separately from m_IndexFormat.
+            m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
             ' calculate stream capacity: facets, vertices and secondary indices
-            capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
             capacity = capacity + Me.GetVertexCount() * 24
-            capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
+            capacity = capacity + Me.GetSkippedCount() * m_IndexFormat
 
             ' Allocate stream
             stream = New ContiguousMemoryStream(capacity)
@@ -584,9 +584,9 @@ Namespace Global.GeometryExport
             For index = 0 To Me.GetTriangleCount() * 3 - 1
 
                 If deduplicate Then
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index)))
                 Else
-                    Me.WriteValue(stream, JLMYl5gGPt, indices(index))
+                    Me.WriteValue(stream, m_IndexFormat, indices(index))
                 End If
             Next
 
@@ -612,7 +612,7 @@ Namespace Global.GeometryExport
             For index = 0 To Me.GetSkippedCount() - 1
                 ' Secondary indices go after the vertex block. The readers reach them only after
                 ' reading or skipping every vertex, so this order has to stay.
-                Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
+                Me.WriteValue(stream, m_SubmeshIndexFormat, secondaryIndices(index))
             Next
 
             Me.StoreBuffer(stream)
@@ -643,7 +643,7 @@ Namespace Global.GeometryExport
             Dim lastVertex, validTriangles As Int32
             Dim stream As ContiguousMemoryStream
 
-            Me.J0tYTlSSIp = True
+            Me.m_HasNormals = True
             Me.SetTriangleCount(triangleCount)
             Me.SetSkippedCount(secondaryIndexCount)
 
@@ -680,21 +680,21 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertices.Count)
                 Me.AiUYDqdPAT(vertices.Count)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
+                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
-                capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
                 capacity = capacity + Me.GetVertexCount() * 48
-                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
+                capacity = capacity + Me.GetSkippedCount() * m_IndexFormat
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
 
                 ' write facets
                 For index = 0 To (Me.GetTriangleCount() - 1) * 3 Step 3
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index + 1)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index + 2)))
                 Next
 
                 ' writing de-duplicated vertices
@@ -718,13 +718,13 @@ Namespace Global.GeometryExport
 
                 Me.SetVertexCount(vertexCount)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
+                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
-                indexSize = 3 * JLMYl5gGPt
+                indexSize = 3 * m_IndexFormat
                 capacity = Me.GetTriangleCount() * indexSize
                 capacity = capacity + Me.GetVertexCount() * 48
-                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
+                capacity = capacity + Me.GetSkippedCount() * m_IndexFormat
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
@@ -741,9 +741,9 @@ Namespace Global.GeometryExport
 
                         validTriangles = validTriangles - 1
                     Else
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index))
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 1))
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 2))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index + 1))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index + 2))
                     End If
                 Next
 
@@ -770,7 +770,7 @@ Namespace Global.GeometryExport
 
             ' write secondary indices
             For index = 0 To Me.GetSkippedCount() - 1
-                Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
+                Me.WriteValue(stream, m_SubmeshIndexFormat, secondaryIndices(index))
             Next
 
             Me.StoreBuffer(stream)
@@ -806,7 +806,7 @@ Namespace Global.GeometryExport
             Dim stream As ContiguousMemoryStream
             Dim deduplicate As Boolean
 
-            Me.J0tYTlSSIp = False
+            Me.m_HasNormals = False
             Me.SetTriangleCount(triangleCount)
             Me.SetSkippedCount(secondaryIndexCount)
 
@@ -875,12 +875,12 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertexCount + secondaryVertexCount)
             End If
 
-            JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
-            FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
+            m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+            m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
-            capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
             capacity = capacity + Me.GetVertexCount() * 24
-            capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
+            capacity = capacity + Me.GetSkippedCount() * m_IndexFormat
 
             ' Allocate stream
             stream = New ContiguousMemoryStream(capacity)
@@ -889,9 +889,9 @@ Namespace Global.GeometryExport
             For index = 0 To Me.GetTriangleCount() * 3 - 1
 
                 If deduplicate Then
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index)))
                 Else
-                    Me.WriteValue(stream, JLMYl5gGPt, indices(index))
+                    Me.WriteValue(stream, m_IndexFormat, indices(index))
                 End If
             Next
 
@@ -921,7 +921,7 @@ Namespace Global.GeometryExport
 
             ' write secondary indices
             For index = 0 To Me.GetSkippedCount() - 1
-                Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
+                Me.WriteValue(stream, m_SubmeshIndexFormat, secondaryIndices(index))
             Next
 
             Me.StoreBuffer(stream)
@@ -957,7 +957,7 @@ Namespace Global.GeometryExport
             Dim lastVertex, validTriangles, secondaryIndex As Int32
             Dim stream As ContiguousMemoryStream
 
-            Me.J0tYTlSSIp = True
+            Me.m_HasNormals = True
             Me.SetTriangleCount(triangleCount)
             Me.SetSkippedCount(secondaryIndexCount)
 
@@ -1023,21 +1023,21 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertices.Count)
                 Me.AiUYDqdPAT(vertices.Count)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
+                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
-                capacity = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+                capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
                 capacity = capacity + Me.GetVertexCount() * 48
-                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
+                capacity = capacity + Me.GetSkippedCount() * m_IndexFormat
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
 
                 ' write facets
                 For index = 0 To (Me.GetTriangleCount() - 1) * 3 Step 3
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index)))
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 1)))
-                    Me.WriteValue(stream, JLMYl5gGPt, indexMap(indices(index + 2)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index + 1)))
+                    Me.WriteValue(stream, m_IndexFormat, indexMap(indices(index + 2)))
                 Next
 
                 ' writing de-duplicated vertices
@@ -1062,20 +1062,20 @@ Namespace Global.GeometryExport
                 For index = 0 To Me.GetSkippedCount() - 1
                     ' In this branch the secondary indices are written without the vertexCount
                     ' shift used in the other branch.
-                    Me.WriteValue(stream, FADYXpWAIF, secondaryIndices(index))
+                    Me.WriteValue(stream, m_SubmeshIndexFormat, secondaryIndices(index))
                 Next
             Else
 
                 Me.SetVertexCount(vertexCount + secondaryVertexCount)
                 Me.AoxY1QttvT(secondaryVertexCount)
 
-                JLMYl5gGPt = Me.CZCYE3j8Qm(Me.GetVertexCount(), JLMYl5gGPt)
-                FADYXpWAIF = Me.NcmYPEfYma(Me.GetSkippedCount(), FADYXpWAIF)
+                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
-                indexSize = 3 * JLMYl5gGPt
+                indexSize = 3 * m_IndexFormat
                 capacity = Me.GetTriangleCount() * indexSize
                 capacity = capacity + Me.GetVertexCount() * 48
-                capacity = capacity + Me.GetSkippedCount() * JLMYl5gGPt
+                capacity = capacity + Me.GetSkippedCount() * m_IndexFormat
 
                 ' Allocate stream
                 stream = New ContiguousMemoryStream(capacity)
@@ -1094,9 +1094,9 @@ Namespace Global.GeometryExport
 
                         validTriangles = validTriangles - 1
                     Else
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index))
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 1))
-                        Me.WriteValue(stream, JLMYl5gGPt, indices(index + 2))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index + 1))
+                        Me.WriteValue(stream, m_IndexFormat, indices(index + 2))
                     End If
                 Next
 
@@ -1152,7 +1152,7 @@ Namespace Global.GeometryExport
                         secondaryIndex = secondaryIndex + vertexCount
                     End If
 
-                    Me.WriteValue(stream, FADYXpWAIF, secondaryIndex)
+                    Me.WriteValue(stream, m_SubmeshIndexFormat, secondaryIndex)
                 Next
             End If
 
@@ -1218,7 +1218,7 @@ Namespace Global.GeometryExport
             stream.Seek(0, SeekOrigin.Begin)
 
             ' vertices follow the facets
-            vertexDataStart = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            vertexDataStart = Me.GetTriangleCount() * 3 * m_IndexFormat
 
             ' The stride follows the flag set by the last writer: 48 bytes for a position plus a
             ' normal, 24 for a position only. Only the first three doubles of each vertex are
@@ -1237,7 +1237,7 @@ Namespace Global.GeometryExport
                 ' vertex and comes back, and indexPosition holds the cursor during the jump.
                 ' Example: with a width of 2 and 100 triangles, vertexDataStart is 600, and index
                 ' 7 with 48-byte vertices lands at byte 600 + 7 * 48 = 936.
-                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, m_IndexFormat) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1252,7 +1252,7 @@ Namespace Global.GeometryExport
                 ' inside the vertex data.
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, m_IndexFormat) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1264,7 +1264,7 @@ Namespace Global.GeometryExport
 
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, m_IndexFormat) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1312,7 +1312,7 @@ Namespace Global.GeometryExport
             stream.Seek(0, SeekOrigin.Begin)
 
             ' vertices follow the facets
-            vertexDataStart = Me.GetTriangleCount() * 3 * JLMYl5gGPt
+            vertexDataStart = Me.GetTriangleCount() * 3 * m_IndexFormat
             ' The stride is fixed at 48, so this reader assumes the buffer came from a jWPbJMgrER
             ' overload, where each vertex holds a normal.
             vertexSize = 48
@@ -1321,7 +1321,7 @@ Namespace Global.GeometryExport
 
             For triangleIndex = 1 To triangleCount
 
-                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, m_IndexFormat) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1332,7 +1332,7 @@ Namespace Global.GeometryExport
 
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, m_IndexFormat) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1343,7 +1343,7 @@ Namespace Global.GeometryExport
 
                 stream.Seek(indexPosition, SeekOrigin.Begin)
 
-                vertexOffset = Me.ReadValue(stream, JLMYl5gGPt) * vertexSize
+                vertexOffset = Me.ReadValue(stream, m_IndexFormat) * vertexSize
                 indexPosition = stream.Position
                 stream.Seek(vertexDataStart + vertexOffset, SeekOrigin.Begin)
 
@@ -1382,7 +1382,7 @@ Namespace Global.GeometryExport
 
             ' read facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
-                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
+                indices(index) = Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' read vertices
@@ -1432,7 +1432,7 @@ Namespace Global.GeometryExport
 
             ' read facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
-                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
+                indices(index) = Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' read coordinates and normals
@@ -1466,7 +1466,7 @@ Namespace Global.GeometryExport
 
             ' read facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
-                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
+                indices(index) = Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' read coordinates followed by normals
@@ -1483,7 +1483,7 @@ Namespace Global.GeometryExport
 
 
         ''' <summary>
-        ''' Like ReadIndexedMesh, plus the secondary indices, which are read at the FADYXpWAIF width once
+        ''' Like ReadIndexedMesh, plus the secondary indices, which are read at the m_SubmeshIndexFormat width once
         ''' the vertex block has been passed.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -1500,7 +1500,7 @@ Namespace Global.GeometryExport
 
             ' read facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
-                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
+                indices(index) = Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' read vertices
@@ -1531,7 +1531,7 @@ Namespace Global.GeometryExport
 
             ' read secondary indices
             For index = 0 To Me.GetSkippedCount() - 1
-                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
+                secondaryIndices(index) = Me.ReadValue(stream, m_SubmeshIndexFormat)
             Next
         End Sub
 
@@ -1554,7 +1554,7 @@ Namespace Global.GeometryExport
 
             ' read facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
-                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
+                indices(index) = Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' read coordinates followed by normals
@@ -1570,13 +1570,13 @@ Namespace Global.GeometryExport
 
             ' read secondary indices
             For index = 0 To Me.GetSkippedCount() - 1
-                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
+                secondaryIndices(index) = Me.ReadValue(stream, m_SubmeshIndexFormat)
             Next
         End Sub
 
 
         ''' <summary>
-        ''' Like ReadIndexedMeshWithNormals, plus the secondary indices at the FADYXpWAIF width.
+        ''' Like ReadIndexedMeshWithNormals, plus the secondary indices at the m_SubmeshIndexFormat width.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Sub ReadMixedIndexedMesh(ByRef vertexCount As Int32, ByRef secondaryIndexCount As Int32, coordinates() As Double, normals() As Double, indices() As Integer, _
@@ -1593,7 +1593,7 @@ Namespace Global.GeometryExport
 
             ' read facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
-                indices(index) = Me.ReadValue(stream, JLMYl5gGPt)
+                indices(index) = Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' read coordinates and normals
@@ -1610,7 +1610,7 @@ Namespace Global.GeometryExport
 
             ' read secondary indices
             For index = 0 To Me.GetSkippedCount() - 1
-                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
+                secondaryIndices(index) = Me.ReadValue(stream, m_SubmeshIndexFormat)
             Next
         End Sub
 
@@ -1633,7 +1633,7 @@ Namespace Global.GeometryExport
             ' skip facets
             For index = 0 To Me.GetTriangleCount() * 3 - 1
                 ' Indices are read and discarded only to move the stream past the facet block.
-                Me.ReadValue(stream, JLMYl5gGPt)
+                Me.ReadValue(stream, m_IndexFormat)
             Next
 
             ' skip vertices
@@ -1651,7 +1651,7 @@ Namespace Global.GeometryExport
 
             ' read secondary indices
             For index = 0 To Me.GetSkippedCount() - 1
-                secondaryIndices(index) = Me.ReadValue(stream, FADYXpWAIF)
+                secondaryIndices(index) = Me.ReadValue(stream, m_SubmeshIndexFormat)
             Next
         End Sub
 

@@ -175,7 +175,7 @@ Namespace Global.GeometryExport
             Dim capacity As Integer = Me.GetTriangleCount() * 3 * m_IndexFormat
             ' and coordinates and normals
             Me.SetVertexCount(vertices.Count)
-            Me.AiUYDqdPAT(vertices.Count)
+            Me.SetUniqueVertexCount(vertices.Count)
 
             ' 48 bytes are six 8-byte doubles: a position followed by a normal.
             Const VertexSize As Integer = 48
@@ -399,7 +399,7 @@ Namespace Global.GeometryExport
 
                 ' both coordinates and normals
                 Me.SetVertexCount(vertices.Count)
-                Me.AiUYDqdPAT(vertices.Count)
+                Me.SetUniqueVertexCount(vertices.Count)
 
                 m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
 
@@ -678,7 +678,7 @@ Namespace Global.GeometryExport
 
                 ' ... both coordinates and normals
                 Me.SetVertexCount(vertices.Count)
-                Me.AiUYDqdPAT(vertices.Count)
+                Me.SetUniqueVertexCount(vertices.Count)
 
                 m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
                 m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
@@ -1021,7 +1021,7 @@ Namespace Global.GeometryExport
 
                 ' ... both coordinates and normals
                 Me.SetVertexCount(vertices.Count)
-                Me.AiUYDqdPAT(vertices.Count)
+                Me.SetUniqueVertexCount(vertices.Count)
 
                 m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
                 m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)

@@ -70,7 +70,7 @@ Namespace Global.MeshExport
             ' above.
             CreateFaceIndexStreams(triangleCount, CountVertexIndexMap(vertexIndices), CountNormalVertexMap(normalIndices))
             SetVertexCount(CountVertices(vertices))
-            AiUYDqdPAT(CountNormals(normals))
+            SetUniqueVertexCount(CountNormals(normals))
             CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
             lastIndexPosition = triangleCount * 3 - 1
@@ -88,20 +88,20 @@ Namespace Global.MeshExport
             Next
 
             For Each vertex In vertices
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.X)
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Y)
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Z)
+                WriteDouble2(vertexStream, vertex.X)
+                WriteDouble2(vertexStream, vertex.Y)
+                WriteDouble2(vertexStream, vertex.Z)
             Next
 
             For Each normal In normals
                 If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Xn)
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Yn)
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Zn)
+                    WriteDouble2(normalStream, normal.Xn)
+                    WriteDouble2(normalStream, normal.Yn)
+                    WriteDouble2(normalStream, normal.Zn)
                 Else
-                    o5DBYyucITH2DYaoD6TY(normalStream, 1.0)
-                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
-                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
+                    WriteDouble2(normalStream, 1.0)
+                    WriteDouble2(normalStream, 0.0)
+                    WriteDouble2(normalStream, 0.0)
                 End If
             Next
 
@@ -189,7 +189,7 @@ Namespace Global.MeshExport
 
             CreateFaceIndexStreams(triangleCount, CountVertices(points), 0)
             SetVertexCount(CountVertices(points))
-            AiUYDqdPAT(0)
+            SetUniqueVertexCount(0)
             CreateCornerIndexStreams(GetSkippedCount(), CountVertices(points), 0)
             CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
@@ -201,9 +201,9 @@ Namespace Global.MeshExport
             Next
 
             For Each point In points
-                o5DBYyucITH2DYaoD6TY(vertexStream, point.X)
-                o5DBYyucITH2DYaoD6TY(vertexStream, point.Y)
-                o5DBYyucITH2DYaoD6TY(vertexStream, point.Z)
+                WriteDouble2(vertexStream, point.X)
+                WriteDouble2(vertexStream, point.Y)
+                WriteDouble2(vertexStream, point.Z)
             Next
 
             ' normalIndices is read once per entry counted by GetSkippedCount(), not once per triangle

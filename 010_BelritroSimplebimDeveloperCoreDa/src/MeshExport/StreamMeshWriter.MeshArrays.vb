@@ -53,7 +53,7 @@ Namespace Global.MeshExport
                 SeekStream(normalStream, lg_NormalPosition, System.IO.SeekOrigin.Begin)
 
                 'Deserializes vertex geometry info
-                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
                 Dim lg_MappedVertexIndex As UInteger = 0
 
@@ -97,7 +97,7 @@ Namespace Global.MeshExport
                     SeekStream(normalStream, lg_NormalPosition, System.IO.SeekOrigin.Begin)
 
                     'Deserializes vertex geometry info
-                    lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+                    lg_ReferenceVertexGeometry = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
                     Dim lg_MappedVertexIndex As UInteger = 0
 
@@ -218,7 +218,7 @@ Namespace Global.MeshExport
                 SeekStream(normalStream, lg_NormalPosition, System.IO.SeekOrigin.Begin)
 
                 'Deserializes vertex geometry info
-                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+                lg_ReferenceVertexGeometry = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
                 Dim lg_MappedVertexIndex As Integer = 0
 

@@ -153,7 +153,7 @@ Namespace Global.MeshExport
             ' complete.
             CreateFaceIndexStreams(triangleCount, CountVertices(vertices), CountNormals(normals))
             SetVertexCount(CountVertices(vertices))
-            AiUYDqdPAT(CountNormals(normals))
+            SetUniqueVertexCount(CountNormals(normals))
             CreateCornerIndexStreams(GetSkippedCount(), CountVertices(vertices), CountNormals(normals))
             CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
@@ -168,22 +168,22 @@ Namespace Global.MeshExport
             Next
 
             For Each vertex In vertices
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.X)
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Y)
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Z)
+                WriteDouble2(vertexStream, vertex.X)
+                WriteDouble2(vertexStream, vertex.Y)
+                WriteDouble2(vertexStream, vertex.Z)
             Next
 
             ' An invalid normal is replaced by (1, 0, 0) rather than skipped. The normal table
             ' then keeps one entry per index already written, and later entries do not shift.
             For Each normal In normals
                 If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Xn)
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Yn)
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Zn)
+                    WriteDouble2(normalStream, normal.Xn)
+                    WriteDouble2(normalStream, normal.Yn)
+                    WriteDouble2(normalStream, normal.Zn)
                 Else
-                    o5DBYyucITH2DYaoD6TY(normalStream, 1.0)
-                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
-                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
+                    WriteDouble2(normalStream, 1.0)
+                    WriteDouble2(normalStream, 0.0)
+                    WriteDouble2(normalStream, 0.0)
                 End If
             Next
 

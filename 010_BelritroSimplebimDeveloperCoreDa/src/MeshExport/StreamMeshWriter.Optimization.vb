@@ -39,39 +39,39 @@ Namespace Global.MeshExport
 				indexEncoding = CType(ReadByteValue(sectionReader), MeshEncoding.ElementKind)
 				normalEncoding = CType(ReadByteValue(sectionReader), MeshEncoding.ElementKind)
 
-				sizeOfVertices = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				sizeOfVertices = ReadInt32Value(sectionReader)
 				vertexStream = ReadStreamBlock(sectionReader, sizeOfVertices)
 				numberOfVertices = sizeOfVertices / vertexStride
 				SetVertexCount(numberOfVertices)
 
-				sizeOfNormals = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				sizeOfNormals = ReadInt32Value(sectionReader)
 				normalStream = ReadStreamBlock(sectionReader, sizeOfNormals)
 
-				numberOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				numberOfElements = ReadInt32Value(sectionReader)
 				SetTriangleCount(numberOfElements)
 
-				sizeOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				sizeOfElements = ReadInt32Value(sectionReader)
 				indexStream = ReadStreamBlock(sectionReader, sizeOfElements)
 
-				sizeOfNormalIndices = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				sizeOfNormalIndices = ReadInt32Value(sectionReader)
 				normalIndexStream = ReadStreamBlock(sectionReader, sizeOfNormalIndices)
 
 				If sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso _
 				   sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
 
 					If sectionTag = SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then
-						numberOfIndexEntries = xxp4aHujJDN1LkhAHVBK(sectionReader)
-						indexOffset = xxp4aHujJDN1LkhAHVBK(sectionReader)
+						numberOfIndexEntries = ReadInt32Value(sectionReader)
+						indexOffset = ReadInt32Value(sectionReader)
 					End If
 
-					sizeOfIndexData = xxp4aHujJDN1LkhAHVBK(sectionReader)
+					sizeOfIndexData = ReadInt32Value(sectionReader)
 
 					If sizeOfIndexData = -1 Then
 						p4burdKNC9 = False
 						faceIndexStream = Nothing
 						headerStream = Nothing
 					ElseIf sizeOfIndexData = 0 Then
-						sizeOfIndexTree = xxp4aHujJDN1LkhAHVBK(sectionReader)
+						sizeOfIndexTree = ReadInt32Value(sectionReader)
 						p4burdKNC9 = False
 						faceIndexStream = Nothing
 						headerStream = Nothing
@@ -81,7 +81,7 @@ Namespace Global.MeshExport
 						m_NormalCount = indexOffset
 						faceIndexStream = ReadStreamBlock(sectionReader, sizeOfIndexData)
 
-						sizeOfIndexTree = xxp4aHujJDN1LkhAHVBK(sectionReader)
+						sizeOfIndexTree = ReadInt32Value(sectionReader)
 						headerStream = ReadStreamBlock(sectionReader, sizeOfIndexTree)
 
 						If sectionTag = SectionType.GEOMETRY_CUBE_NORMAL_INDEX Then BuildNormalIndexPaths()
@@ -92,26 +92,26 @@ Namespace Global.MeshExport
 
 				indexEncoding = CType(ReadByteValue(sectionReader), MeshEncoding.ElementKind)
 
-				sizeOfVertices = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				sizeOfVertices = ReadInt32Value(sectionReader)
 				vertexStream = ReadStreamBlock(sectionReader, sizeOfVertices)
 				numberOfVertices = sizeOfVertices / vertexStride
 				SetVertexCount(numberOfVertices)
 
-				numberOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				numberOfElements = ReadInt32Value(sectionReader)
 				SetTriangleCount(numberOfElements)
 
-				sizeOfElements = xxp4aHujJDN1LkhAHVBK(sectionReader)
+				sizeOfElements = ReadInt32Value(sectionReader)
 				indexStream = ReadStreamBlock(sectionReader, sizeOfElements)
 
 				If sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT AndAlso _
 				   sectionTag <> SectionType.GEOMETRY_CUBE_FLOAT_COMPACT Then
 
 					If sectionTag = SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then
-						numberOfIndexEntries = xxp4aHujJDN1LkhAHVBK(sectionReader)
-						indexOffset = xxp4aHujJDN1LkhAHVBK(sectionReader)
+						numberOfIndexEntries = ReadInt32Value(sectionReader)
+						indexOffset = ReadInt32Value(sectionReader)
 					End If
 
-					sizeOfIndexData = xxp4aHujJDN1LkhAHVBK(sectionReader)
+					sizeOfIndexData = ReadInt32Value(sectionReader)
 
 					If sizeOfIndexData >= 1 Then
 						If sectionTag <> SectionType.GEOMETRY_CUBE_VERTEX_INDEX Then numberOfIndexEntries = sizeOfIndexData / indexEncoding

@@ -16,13 +16,13 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
             ' 120.
             Dim Offset As Integer = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Offset, IO.SeekOrigin.Begin)
-            Dim v1 As Vertex3D = New Vertex3D(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream))
+            Dim v1 As Vertex3D = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
             Offset = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Offset, IO.SeekOrigin.Begin)
-            Dim v2 As Vertex3D = New Vertex3D(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream))
+            Dim v2 As Vertex3D = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
             Offset = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Offset, IO.SeekOrigin.Begin)
-            Dim v3 As Vertex3D = New Vertex3D(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream))
+            Dim v3 As Vertex3D = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
             Dim Triangle As New Triangle3D(v1, v2, v3)
             AddTriangle(Data, Triangle)
         Next
@@ -42,17 +42,17 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
             ' position record.
             Dim NormalOffset As Integer = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, NormalOffset, IO.SeekOrigin.Begin)
-            Dim v1 As Vertex3DWithNormal = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+            Dim v1 As Vertex3DWithNormal = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Offset = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Offset, IO.SeekOrigin.Begin)
             NormalOffset = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, NormalOffset, IO.SeekOrigin.Begin)
-            Dim v2 As Vertex3DWithNormal = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+            Dim v2 As Vertex3DWithNormal = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Offset = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Offset, IO.SeekOrigin.Begin)
             NormalOffset = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, NormalOffset, IO.SeekOrigin.Begin)
-            Dim v3 As Vertex3DWithNormal = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+            Dim v3 As Vertex3DWithNormal = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Dim Triangle As New Triangle3DWithNormals(v1, v2, v3)
             AddTriangleWithNormals(Data, Triangle)
         Next
@@ -139,7 +139,7 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
             ' Visual Basic evaluates arguments left to right, so three values come from the
             ' position stream and then three from the normal stream. Reordering these arguments
             ' would mix the two records.
-            Dim Vertex As Vertex3DWithNormal = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+            Dim Vertex As Vertex3DWithNormal = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Dim ExistingIndex As Integer = 0
             If VertexIndex.TryGetValue(Vertex, ExistingIndex) Then
                 indices(i) = ExistingIndex
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
             SeekStream(vertexStream, Offset, IO.SeekOrigin.Begin)
             Dim NormalOffset As Integer = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, NormalOffset, IO.SeekOrigin.Begin)
-            Dim Vertex As Vertex3DWithNormal = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+            Dim Vertex As Vertex3DWithNormal = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Dim ExistingIndex As Integer = 0
             If VertexIndex.TryGetValue(Vertex, ExistingIndex) Then
                 indices(i) = ExistingIndex

@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class StreamMeshWriter
                 SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
                 SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3DWithNormal(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream), X4UpPBucK2OEquwH5KB5(normalStream))
+                vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
                 Dim existingIndex As Integer = 0
                 If uniqueVertices.TryGetValue(vertex, existingIndex) Then
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class StreamMeshWriter
                 SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
                 SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
-                vertex = New Vertex3D(X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream), X4UpPBucK2OEquwH5KB5(vertexStream))
+                vertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
                 Dim existingIndex As Integer = 0
                 If Not uniqueVertices.TryGetValue(vertex, existingIndex) Then

@@ -168,7 +168,7 @@ Namespace Global.MeshExport
             SetVertexCount(vertexList.Count)
 
             ' Write the list of normals
-            AiUYDqdPAT(normalList.Count)
+            SetUniqueVertexCount(normalList.Count)
             ' Write the list of facets
             CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
             ' For each triangle, three vertex indices go to indexStream and three normal indices go

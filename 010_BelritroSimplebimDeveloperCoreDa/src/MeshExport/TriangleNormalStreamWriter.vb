@@ -98,7 +98,7 @@ Namespace Global.MeshExport
 
             CreateFaceIndexStreams(triangleCount, CountVertices(uniqueVertices), CountNormals(uniqueNormals))
             SetVertexCount(CountVertices(uniqueVertices))
-            AiUYDqdPAT(CountNormals(uniqueNormals))
+            SetUniqueVertexCount(CountNormals(uniqueNormals))
             CreateCornerIndexStreams(GetSkippedCount(), CountVertices(uniqueVertices), CountNormals(uniqueNormals))
             CreateCoordinateStreams(GetVertexCount(), GetUniqueVertexCount())
 
@@ -116,22 +116,22 @@ Namespace Global.MeshExport
             ' Positions are written in order of first appearance, so entry n of this stream
             ' matches index n in the triangle and polyline streams.
             For Each vertex In uniqueVertices
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.X)
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Y)
-                o5DBYyucITH2DYaoD6TY(vertexStream, vertex.Z)
+                WriteDouble2(vertexStream, vertex.X)
+                WriteDouble2(vertexStream, vertex.Y)
+                WriteDouble2(vertexStream, vertex.Z)
             Next
 
             For Each normal In uniqueNormals
                 ' A normal that fails this check is written as (1, 0, 0), and its index is kept,
                 ' so every vertex still has a normal.
                 If IsValidNormal(normal.Xn, normal.Yn, normal.Zn) Then
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Xn)
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Yn)
-                    o5DBYyucITH2DYaoD6TY(normalStream, normal.Zn)
+                    WriteDouble2(normalStream, normal.Xn)
+                    WriteDouble2(normalStream, normal.Yn)
+                    WriteDouble2(normalStream, normal.Zn)
                 Else
-                    o5DBYyucITH2DYaoD6TY(normalStream, 1.0)
-                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
-                    o5DBYyucITH2DYaoD6TY(normalStream, 0.0)
+                    WriteDouble2(normalStream, 1.0)
+                    WriteDouble2(normalStream, 0.0)
+                    WriteDouble2(normalStream, 0.0)
                 End If
             Next
 

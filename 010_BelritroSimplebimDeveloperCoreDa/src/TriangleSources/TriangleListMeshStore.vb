@@ -16,7 +16,7 @@ Friend NotInheritable Class TriangleListMeshStore
 	''' True only while the normal-carrying collection is held; false after a plain fill or Close.
 	''' </summary>
 	Friend Overrides Function HasNormals() As Boolean
-		Return (Me.z5oY3gI0tO IsNot Nothing)
+		Return (Me.storedNormalTriangles IsNot Nothing)
 	End Function
 
 #End Region ' Public Methods
@@ -25,45 +25,45 @@ Friend NotInheritable Class TriangleListMeshStore
 
 	Friend Overrides Sub RN9bp2AfU9(ByVal triangles As IEnumerable(Of Triangle3D), ByVal reserved As Integer)
 		'delete with list
-		Me.z5oY3gI0tO = Nothing
+		Me.storedNormalTriangles = Nothing
 		'New Triangle3DCollection
-		Me.cBYYIylBbN = New Triangle3DCollection
+		Me.storedTriangles = New Triangle3DCollection
 
 		Dim l_triangle As Triangle3D
 		For Each l_triangle In triangles
-			CType(Me.cBYYIylBbN, Triangle3DCollection).Add(l_triangle)
+			CType(Me.storedTriangles, Triangle3DCollection).Add(l_triangle)
 		Next
 
 		' The input count is unknown up front, so the collection grows while filling and is
 		' trimmed afterwards.
-		CType(Me.cBYYIylBbN, Triangle3DCollection).TrimExcess()
-		Me.SetTriangleCount(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
+		CType(Me.storedTriangles, Triangle3DCollection).TrimExcess()
+		Me.SetTriangleCount(CType(Me.storedTriangles, Triangle3DCollection).Count)
 		' Three vertices per triangle, so an GetTriangleCount of 10 passes 30.
 		Me.SetVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub jWPbJMgrER(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal reserved As Integer)
 		'delete with list
-		Me.cBYYIylBbN = Nothing
+		Me.storedTriangles = Nothing
 		'new Triangle3DWithNormalsCollection
-		Me.z5oY3gI0tO = New Triangle3DWithNormalsCollection
+		Me.storedNormalTriangles = New Triangle3DWithNormalsCollection
 
 		Dim l_triangle As Triangle3DWithNormals
 		For Each l_triangle In triangles
-			CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Add(l_triangle)
+			CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).Add(l_triangle)
 		Next
 
-		CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).TrimExcess()
-		Me.SetTriangleCount(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+		CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).TrimExcess()
+		Me.SetTriangleCount(CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).Count)
 		Me.SetVertexCount(Me.GetTriangleCount * 3)
-		' Only the normal-carrying fills also pass this value to AiUYDqdPAT.
-		Me.AiUYDqdPAT(Me.GetTriangleCount * 3)
+		' Only the normal-carrying fills also pass this value to SetUniqueVertexCount.
+		Me.SetUniqueVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
 		'delete with collection
-		Me.z5oY3gI0tO = Nothing
-		Me.cBYYIylBbN = New Triangle3DCollection(triangleCount)
+		Me.storedNormalTriangles = Nothing
+		Me.storedTriangles = New Triangle3DCollection(triangleCount)
 		Dim myVertex1, myVertex2, myVertex3 As Vertex3D
 		Dim myTriangle As Triangle3D
 
@@ -78,18 +78,18 @@ Friend NotInheritable Class TriangleListMeshStore
 			myVertex2 = New Vertex3D(coordinates(indices(myIndex + 1) * 3), coordinates(indices(myIndex + 1) * 3 + 1), coordinates(indices(myIndex + 1) * 3 + 2))
 			myVertex3 = New Vertex3D(coordinates(indices(myIndex + 2) * 3), coordinates(indices(myIndex + 2) * 3 + 1), coordinates(indices(myIndex + 2) * 3 + 2))
 			myTriangle = New Triangle3D(myVertex1, myVertex2, myVertex3)
-			CType(Me.cBYYIylBbN, Triangle3DCollection).Add(myTriangle)
+			CType(Me.storedTriangles, Triangle3DCollection).Add(myTriangle)
 		Next
 
-		CType(Me.cBYYIylBbN, Triangle3DCollection).TrimExcess()
-		Me.SetTriangleCount(CType(Me.cBYYIylBbN, Triangle3DCollection).Count)
+		CType(Me.storedTriangles, Triangle3DCollection).TrimExcess()
+		Me.SetTriangleCount(CType(Me.storedTriangles, Triangle3DCollection).Count)
 		Me.SetVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
 		'delete with collection
-		Me.cBYYIylBbN = Nothing
-		Me.z5oY3gI0tO = New Triangle3DWithNormalsCollection(triangleCount)
+		Me.storedTriangles = Nothing
+		Me.storedNormalTriangles = New Triangle3DWithNormalsCollection(triangleCount)
 		Dim myVertex1, myVertex2, myVertex3 As Vertex3DWithNormal
 		Dim myTriangle As Triangle3DWithNormals
 
@@ -102,13 +102,13 @@ Friend NotInheritable Class TriangleListMeshStore
 			myVertex2 = New Vertex3DWithNormal(coordinates(indices(myIndex + 1) * 6), coordinates(indices(myIndex + 1) * 6 + 1), coordinates(indices(myIndex + 1) * 6 + 2), coordinates(indices(myIndex + 1) * 6 + 3), coordinates(indices(myIndex + 1) * 6 + 4), coordinates(indices(myIndex + 1) * 6 + 5))
 			myVertex3 = New Vertex3DWithNormal(coordinates(indices(myIndex + 2) * 6), coordinates(indices(myIndex + 2) * 6 + 1), coordinates(indices(myIndex + 2) * 6 + 2), coordinates(indices(myIndex + 2) * 6 + 3), coordinates(indices(myIndex + 2) * 6 + 4), coordinates(indices(myIndex + 2) * 6 + 5))
 			myTriangle = New Triangle3DWithNormals(myVertex1, myVertex2, myVertex3)
-			CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Add(myTriangle)
+			CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).Add(myTriangle)
 		Next
 
-		CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).TrimExcess()
-		Me.SetTriangleCount(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+		CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).TrimExcess()
+		Me.SetTriangleCount(CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).Count)
 		Me.SetVertexCount(Me.GetTriangleCount * 3)
-		Me.AiUYDqdPAT(Me.GetTriangleCount * 3)
+		Me.SetUniqueVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
 	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
@@ -132,30 +132,30 @@ Friend NotInheritable Class TriangleListMeshStore
 	Friend Overrides Function ReadTriangles() As Triangle3DCollection
 		' With neither collection set, as after Close, the Count call below throws a
 		' NullReferenceException.
-		If Me.cBYYIylBbN Is Nothing Then
+		If Me.storedTriangles Is Nothing Then
 			'converting new Triangle3DWithNormals to Triangle3D
 			'by clearing all normal data
-			Dim myTriangleList As New Triangle3DCollection(CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection).Count)
+			Dim myTriangleList As New Triangle3DCollection(CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection).Count)
 			Dim l_triangle As Triangle3DWithNormals
-			For Each l_triangle In CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection)
+			For Each l_triangle In CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection)
 				myTriangleList.Add(l_triangle.AJDOUVaY9v())
 			Next
 			Return myTriangleList
 		Else
-			Return CType(Me.cBYYIylBbN, Triangle3DCollection)
+			Return CType(Me.storedTriangles, Triangle3DCollection)
 		End If
 	End Function
 
 	Friend Overrides Function ReadTrianglesWithNormals() As Triangle3DWithNormalsCollection
 		' Gives Nothing while the plain mesh is held.
-		Return CType(Me.z5oY3gI0tO, Triangle3DWithNormalsCollection)
+		Return CType(Me.storedNormalTriangles, Triangle3DWithNormalsCollection)
 	End Function
 
 	Friend Overrides Sub Close()
 		' Afterwards HasNormals returns False and ReadTriangles throws until the mesh is filled
 		' again.
-		Me.cBYYIylBbN = Nothing
-		Me.z5oY3gI0tO = Nothing
+		Me.storedTriangles = Nothing
+		Me.storedNormalTriangles = Nothing
 	End Sub
 
 #End Region ' Internal Methods

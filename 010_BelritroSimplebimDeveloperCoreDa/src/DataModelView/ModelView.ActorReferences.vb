@@ -31,9 +31,8 @@ Namespace DataModelView
 			' own answer.
 			CheckDisposed()
 			Dim refs As ReferenceValueList = Model.GetRowsReferencingActors(actorKeyValues)
-			'2013216 change - check also if there exists an overriding (relevant) filter. If yes, do not 
-			'                 return the row which has been removed by the filter.
-			' Comment number 4 in issue 654
+			' Check also if there exists an overriding (relevant) filter. If yes, do not return the
+			' row which has been removed by the filter.
 			Return GetFilteredInRowCollection(refs)
 		End Function
 

@@ -83,7 +83,7 @@ Public Class Octree
     ''' </summary>
     ''' <param name="AABB">The aabb.</param>
     Public Function GetNode(AABB As AxisAlignedBoundingBox) As ArrayList
-        Return DirectCast(top.GetNode(AABB), ArrayList)
+        Return top.GetNode(AABB)
     End Function
 
     ''' <summary>
@@ -96,7 +96,7 @@ Public Class Octree
         If nodes Is Nothing Then
             ' A missing list becomes a synchronized ArrayList, and every match from the
             ' queries below goes into that one list.
-            nodes = DirectCast(ArrayList.Synchronized(New ArrayList(10)), ArrayList)
+            nodes = ArrayList.Synchronized(New ArrayList(10))
         End If
 
         Dim result As ArrayList
@@ -106,9 +106,9 @@ Public Class Octree
         ' same list. For example, XMin 5 and XMax 5 queries X 0..5 first.
         If AABB.XMin > AABB.XMax OrElse System.Math.Abs(AABB.XMin - AABB.XMax) < 1.0E-06 Then
             Dim t As New AxisAlignedBoundingBox(0, AABB.YMin, AABB.ZMin, AABB.XMax, AABB.YMax, AABB.ZMax)
-            result = DirectCast(top.GetNode(AABB, DirectCast(top.GetNode(t, nodes), ArrayList)), ArrayList)
+            result = top.GetNode(AABB, DirectCast(top.GetNode(t, nodes), ArrayList))
         Else
-            result = DirectCast(top.GetNode(AABB, nodes), ArrayList)
+            result = top.GetNode(AABB, nodes)
         End If
 
         Return result

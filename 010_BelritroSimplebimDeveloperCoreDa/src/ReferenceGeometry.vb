@@ -161,7 +161,7 @@ Namespace Geometry
             ' Units differ, so other is copied into this point's unit before comparing
             ' coordinates. Other itself is not changed. The comparison is then between converted
             ' values.
-            Return Me.Equals(CType(other.Clone(Me._unitName), Point3DDoubleWithUnit))
+            Return Me.Equals(other.Clone(Me._unitName))
 
         End Function
 

@@ -258,11 +258,11 @@ Namespace Global.BoundingBoxGeometry
             Dim trianglesWithNormals As Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection
 
             If Me.HasNormals() Then
-                trianglesWithNormals = CType(Me.ReadTrianglesWithNormals(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DWithNormalsCollection)
+                trianglesWithNormals = Me.ReadTrianglesWithNormals()
                 ComputeBoundsWithNormals(trianglesWithNormals)
                 Me.mGeometryHash = ComputeTriangleHashWithNormals(trianglesWithNormals)
             Else
-                triangles = CType(Me.ReadTriangles(), Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry.Triangle3DCollection)
+                triangles = Me.ReadTriangles()
                 ComputeBounds(triangles)
                 Me.mGeometryHash = ComputeTriangleHash(triangles)
             End If

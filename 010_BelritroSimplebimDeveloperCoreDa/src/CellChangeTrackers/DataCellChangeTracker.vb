@@ -105,7 +105,7 @@ Namespace Global.CellChangeTrackers
                 For Each ck In cell
                     ' Keys whose row no longer resolves are skipped, and a row is added only while
                     ' temp(row.Key) is False.
-                    If DirectCast(m.Helper, ModelHelper).TryGetTableRow(ck, row) AndAlso Not temp(row.Key) Then
+                    If m.Helper.TryGetTableRow(ck, row) AndAlso Not temp(row.Key) Then
                         temp.Add(row)
                     End If
                 Next

@@ -55,7 +55,7 @@ Public Class AddActorsToModelRow : Inherits ModelDataCommandBase
 #Region "Properties"
     Public Overrides ReadOnly Property Model() As DataModel.Model
         Get
-            Return CType(Table.Model, DataModel.Model)
+            Return Table.Model
         End Get
     End Property
 

@@ -322,13 +322,13 @@ Namespace Commands
                 '!	Fire undoable command undone event, if any.
                 RaiseEvent CommandUndone(Me, _
                                          New CommandUndoneEventArgs( _
-                                         CommandLevel.Cube, CType(command.Undo, CommandBase)))
+                                         CommandLevel.Cube, command.Undo))
             ElseIf createUndo = True AndAlso command.IsUndoable Then
                 '! Fire undoable event, if any.
                 RaiseEvent UndoableCommandDone(Me, _
                                                New UndoableCommandDoneEventArgs( _
                                                CommandLevel.Cube, _
-                                               CType(command.Undo, CommandBase)))
+                                               command.Undo))
             End If
         End Sub
 
@@ -541,9 +541,9 @@ Namespace Commands
                         .SetTable(ResolveTable(.Table, model))
 
                         If .ColumnType = ColumnType.MeasureValue Then
-                            Dim column As MeasureValueColumnBase = DirectCast(.Table.Columns.Add(.ColumnIdentity,
+                            Dim column As MeasureValueColumnBase = .Table.Columns.Add(.ColumnIdentity,
                                                                                                 .ColumnUnitType,
-                                                                                                .ColumnAggregationType), MeasureValueColumnBase)
+                                                                                                .ColumnAggregationType)
                             ' An unknown unit symbol leaves the column's default unit in place.
                             If Not String.IsNullOrEmpty(.ColumnUnitSymbol) Then
                                 Dim i As UnitDefinitionBase = Application.UnitUtility.GetUnitDefinition(.ColumnUnitSymbol)
@@ -809,12 +809,12 @@ Namespace Commands
                     RaiseEvent CommandUndone(Me,
                                              New CommandUndoneEventArgs(
                                              CommandLevel.Model,
-                                             CType(command.Undo, CommandBase)))
+                                             command.Undo))
                 End If
             ElseIf createUndo = True AndAlso command.IsUndoable Then
                 '! Fire undoable event, if any.
                 RaiseEvent UndoableCommandDone(Me, New UndoableCommandDoneEventArgs(CommandLevel.Model,
-                                                                                    CType(command.Undo, CommandBase)))
+                                                                                    command.Undo))
             End If
         End Sub
 
@@ -989,12 +989,12 @@ Namespace Commands
                     RaiseEvent CommandUndone(Me,
                                              New CommandUndoneEventArgs(
                                              CommandLevel.ModelView,
-                                             CType(command.Undo, CommandBase)))
+                                             command.Undo))
                 End If
             ElseIf createUndo = True AndAlso command.IsUndoable Then
                 '! Fire undoable event, if any.
                 RaiseEvent UndoableCommandDone(Me, New UndoableCommandDoneEventArgs(CommandLevel.ModelView,
-                                                                                    CType(command.Undo, CommandBase)))
+                                                                                    command.Undo))
             End If
         End Sub
 
@@ -1079,7 +1079,7 @@ Namespace Commands
                 stringItem = New StringValueQueryItem(columnIdentity, [operator], caseSensitive, {value})
                 rowQuery.AddQueryItem(tableItem)
                 rowQuery.AddQueryItem(stringItem)
-                result = CType(Query.Engine.Run(rowQuery), RowCollection)
+                result = Query.Engine.Run(rowQuery)
 
                 If existingRows IsNot Nothing Then
                     result = existingRows.GetIntersection(result)

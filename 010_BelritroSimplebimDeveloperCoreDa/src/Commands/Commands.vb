@@ -46,8 +46,8 @@ Namespace Commands
 			' Replaces the constructor's group with the one the decimator resolves in this model,
 			' so every later Me.Group, including the one given to the undo command, is the
 			' resolved instance.
-			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
-			Dim c = CType(Me.Group.Classification, ClassificationBase)
+			_Group = rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model)
+			Dim c = Me.Group.Classification
 
 			Select Case True
 
@@ -136,7 +136,7 @@ Namespace Commands
 
 		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
-			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model)
 
 			If Not Me.Group.CollectRowsFromChildGroups = Me.CollectRowsFromChildGroups Then
 
@@ -213,7 +213,7 @@ Namespace Commands
 
 		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
-			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model)
 			Dim p As RowGroupProperty = Me.Group.GroupProperties(Me.PropertyIdentity)
 
 			' A property the group does not have counts as no change and leaves no undo command.
@@ -308,10 +308,10 @@ Namespace Commands
 
 		Friend Overloads Function Execute(ByVal rowGroupTracker As RowGroupTracker) As Boolean
 
-			_Group = CType(rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model), RowGroupBase)
+			_Group = rowGroupTracker.GetCurrentGroup(Me.Group, Me.Model)
 
 			Dim n As String
-			n = CType(Me.Group.Name, String)
+			n = Me.Group.Name
 
 			' VB string = treats Nothing and "" as equal, so changing one into the other counts as
 			' no change.

@@ -115,13 +115,13 @@ Namespace Commands
             Next
 
             If Me.ConvertTo <> ColumnType.MeasureValue Then
-                mPrepareResult = CType(Me.Table.Columns.PrepareConvertColumn(Me.Column, Me.ConvertTo), PrepareConvertColumnResult)
+                mPrepareResult = Me.Table.Columns.PrepareConvertColumn(Me.Column, Me.ConvertTo)
             ElseIf Me.ConvertFromUnit IsNot Nothing Then
                 ' The source unit is passed only when one was given; otherwise the column's own
                 ' unit is used.
-                mPrepareResult = CType(Me.Table.Columns.PrepareConvertColumn(Me.Column, Me.ConvertToUnit, Me.ConvertFromUnit), PrepareConvertColumnResult)
+                mPrepareResult = Me.Table.Columns.PrepareConvertColumn(Me.Column, Me.ConvertToUnit, Me.ConvertFromUnit)
             Else
-                mPrepareResult = CType(Me.Table.Columns.PrepareConvertColumn(Me.Column, Me.ConvertToUnit), PrepareConvertColumnResult)
+                mPrepareResult = Me.Table.Columns.PrepareConvertColumn(Me.Column, Me.ConvertToUnit)
             End If
 
             'Convert column itself

@@ -28,10 +28,10 @@ Namespace Commands
         ''' </summary>
         Public Overrides ReadOnly Property ModelView() As ModelView
             Get
-                If Me.SingleColumn Then Return CType(Column.Table.ModelView, ModelView)
-                If Me.AllColumns Then Return CType(Table.ModelView, ModelView)
+                If Me.SingleColumn Then Return Column.Table.ModelView
+                If Me.AllColumns Then Return Table.ModelView
                 If Me.Columns.Count = 0 Then Return Nothing
-                Return CType(Columns.First.Table.ModelView, ModelView)
+                Return Columns.First.Table.ModelView
             End Get
         End Property
         Public Sub New(ByVal table As TableView, ByVal classification As ClassificationBase)

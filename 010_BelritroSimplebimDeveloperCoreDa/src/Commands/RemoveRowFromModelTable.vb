@@ -48,7 +48,7 @@ Public Class RemoveRowFromModelTable
         For Each rowgrp In Model.Groups
 
             If (TypeOf (rowgrp) Is ManualRowGroup) Then
-                If (CType(rowgrp.Rows, RowReadOnlyCollection).Contains(Row)) Then
+                If (rowgrp.Rows.Contains(Row)) Then
 
                     _undo.Commands.Add(New AddRowsToRowGroup(CType(rowgrp, ManualRowGroup), Row))
                 End If
@@ -71,7 +71,7 @@ Public Class RemoveRowFromModelTable
             ' ReferencedBy columns are not restored here.
             If (cel.ColumnType <> ColumnType.ReferencedBy) Then
 
-                rowCell = CType(Row.Cells(cel), Cell)
+                rowCell = Row.Cells(cel)
                 _undo.Commands.Add(New SetCellValues(rowCell))
             End If
         Next

@@ -27,7 +27,7 @@ Public Class RemoveRowGroup
     Friend Function Execute(rowGroupTracker As RowGroupTracker) As Boolean
         ' Later steps record undo data for the group the applier returns, not the one given to the
         ' constructor.
-        _Group = CType(rowGroupTracker.GetCurrentGroup(Group, Model), DataModel.RowGroupBase)
+        _Group = rowGroupTracker.GetCurrentGroup(Group, Model)
 
         ' Each Apply starts a new undo group, so undo steps from an earlier Apply are dropped.
         _undo = New ModelCommandGroup(Me)

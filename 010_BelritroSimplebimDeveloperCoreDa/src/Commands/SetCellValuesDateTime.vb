@@ -76,7 +76,7 @@ Namespace Commands
             Dim changedRows As Query.RowCollection = Nothing
 
             ' cache column object
-            Dim column As ColumnBase = DirectCast(Table.Columns(SetColumnIdentity.Key), ColumnBase)
+            Dim column As ColumnBase = Table.Columns(SetColumnIdentity.Key)
 
             UpdateItemReferences(rowTracker, Model)
 
@@ -92,7 +92,7 @@ Namespace Commands
                     Dim changed = False
 
                     Dim oldValue As Date?
-                    Dim cell = DirectCast(row.Cells(column), Cell)
+                    Dim cell = row.Cells(column)
                     If cell.HasNonEmptyValue Then
                         oldValue = DirectCast(cell.Value, DateTimeValue).Value
                     Else

@@ -100,7 +100,7 @@ Namespace Commands
                     Dim setValueInRow As Boolean = False
                     Dim checkRowValue As Double? = Nothing
 
-                    Dim checkCel = CType(row.Cells.Item(setColumn), DataModel.Cell)
+                    Dim checkCel = row.Cells.Item(setColumn)
                     If (checkCel.HasNonEmptyValue) Then
                         ' The column type decides both how the old value is read and what kind of
                         ' value is written back.

@@ -68,7 +68,7 @@ Namespace Commands
         End Property
 
         Friend Overrides Function Execute(rowTracker As RowTracker) As Boolean
-            Dim column As DataModel.ColumnBase = DirectCast(Me.Table.Columns(Me.SetColumnIdentity.Key), DataModel.ColumnBase)
+            Dim column As DataModel.ColumnBase = Me.Table.Columns(Me.SetColumnIdentity.Key)
 
             UpdateItemReferences(rowTracker, Me.Model)
 

@@ -127,7 +127,7 @@ Namespace Commands
 			' tell whether such rows exist.
 			Dim emptyRows As RowCollection = Nothing
 
-			column = DirectCast(Table.Columns(SetColumnIdentity.Key), ColumnBase)
+			column = Table.Columns(SetColumnIdentity.Key)
 
 			UpdateItemReferences(rowTracker, Model)
 

@@ -37,7 +37,7 @@ Partial Public Class SetRowGroupRule : Inherits ModelDataCommandBase
 
         ' The processor may return a different object than the stored group; only the returned
         ' object is changed.
-        Dim group As RowGroupBase = DirectCast(rowGroupTracker.GetCurrentGroup(Me.m_Group, Me.Model), RowGroupBase)
+        Dim group As RowGroupBase = rowGroupTracker.GetCurrentGroup(Me.m_Group, Me.Model)
 
         ' Only rule-based groups have a rule to replace. Any other group returns False and nothing
         ' is changed.
@@ -51,7 +51,7 @@ Partial Public Class SetRowGroupRule : Inherits ModelDataCommandBase
 
         ' The old rule is captured before the assignment below. If it were read afterwards, the
         ' undo would restore the new rule.
-        Dim oldRule As ModelRowQueryBase = DirectCast(Me.m_Group.Rule.Clone(), ModelRowQueryBase)
+        Dim oldRule As ModelRowQueryBase = Me.m_Group.Rule.Clone()
 
         ' The undo command is another SetRowGroupRule, so running it records a redo in the same
         ' way.

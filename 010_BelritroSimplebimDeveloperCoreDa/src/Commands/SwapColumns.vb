@@ -116,7 +116,7 @@ Partial Public NotInheritable Class SwapColumns
     ''' </summary>
     Public Overrides ReadOnly Property Model As Model
         Get
-            Return CType(mTable.Model, Model)
+            Return mTable.Model
         End Get
     End Property
 
@@ -140,11 +140,11 @@ Partial Public NotInheritable Class SwapColumns
         ' Events are resumed only when this call suspended them, so a caller that already
         ' suspended them keeps control.
         Dim eventsSuspended As Boolean
-        If CType(Table.Model, Model).IsSuspendedEvents Then
+        If Table.Model.IsSuspendedEvents Then
             eventsSuspended = True
         Else
             eventsSuspended = False
-            CType(Table.Model, Model).SuspendEvents(True)
+            Table.Model.SuspendEvents(True)
         End If
         ' Stored rows are remapped against the model before use. The undo command is built from
         ' these remapped rows.
@@ -152,10 +152,10 @@ Partial Public NotInheritable Class SwapColumns
         For Each r As Row In ActualRows
             ' Both cells are read before either column is written, so the first write does not
             ' feed the second.
-            Dim oldValue As Cell = CType(r.Cells(firstColumn.Key), Cell)
-            Dim newValue As Cell = CType(r.Cells(secondColumn.Key), Cell)
+            Dim oldValue As Cell = r.Cells(firstColumn.Key)
+            Dim newValue As Cell = r.Cells(secondColumn.Key)
             If newValue.HasNonEmptyValue Then
-                r.Cells.Add(firstColumn.Key, CType(newValue.Value, CellValueBase))
+                r.Cells.Add(firstColumn.Key, newValue.Value)
             Else
                 ' An empty cell with a status other than Unavailable passes on only its status.
                 ' Unavailable removes the target cell instead.
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class SwapColumns
                 End If
             End If
             If oldValue.HasNonEmptyValue Then
-                r.Cells.Add(secondColumn.Key, CType(oldValue.Value, CellValueBase))
+                r.Cells.Add(secondColumn.Key, oldValue.Value)
             Else
                 If oldValue.Status <> CellStatus.Unavailable Then
                     r.Cells.Add(secondColumn.Key, oldValue.Status)
@@ -176,7 +176,7 @@ Partial Public NotInheritable Class SwapColumns
             End If
         Next
         If Not eventsSuspended Then
-            CType(Table.Model, Model).ResumeEvents()
+            Table.Model.ResumeEvents()
         End If
         ' The undo swaps the same columns in reverse order over the same row scope. For an
         ' all-rows swap, that is every row again.

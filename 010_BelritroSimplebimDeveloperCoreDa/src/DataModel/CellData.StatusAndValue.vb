@@ -149,7 +149,7 @@ Namespace DataModel
             End If
             ' The cast selects the typed Equals overload, so both overloads share one comparison
             ' rule.
-            Return TypeOf other Is CellData AndAlso DirectCast(Me, CellData).Equals(DirectCast(other, CellData))
+            Return TypeOf other Is CellData AndAlso Me.Equals(DirectCast(other, CellData))
         End Function
 
         Public Overloads Function Equals(ByVal other As CellData) As Boolean

@@ -32,7 +32,7 @@ Public Class CellValueChangeEventArgs
             Me.myNewStatus = newCell.Status
 
             ' New Value
-            Me.myNewValue = CType(newCell.Value, CellValueBase)
+            Me.myNewValue = newCell.Value
 
             ' ColumnType
             Me.myColumnType = newCell.Column.ColumnType
@@ -65,7 +65,7 @@ Public Class CellValueChangeEventArgs
             Me.myOldValue = Nothing
         Else
             Me.myOldStatus = oldCell.Status
-            Me.myOldValue = CType(oldCell.Value, CellValueBase)
+            Me.myOldValue = oldCell.Value
         End If
 
     End Sub

@@ -87,7 +87,7 @@ Namespace DataModel
 
         Public Overrides Function First() As Row
 
-            Return CType(_dictRow.First(), Row)
+            Return _dictRow.First()
 
         End Function
 

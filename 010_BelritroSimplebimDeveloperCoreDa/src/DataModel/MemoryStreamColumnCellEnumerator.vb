@@ -19,7 +19,7 @@ Namespace DataModel
 			Me._column = column
 			' Row order and count come from the table's Rows, which must convert to
 			' TableRowCollection.
-			Me._rowEnumerator = CType(Me._column.Table.Rows, TableRowCollection).GetEnumerator
+			Me._rowEnumerator = Me._column.Table.Rows.GetEnumerator
 		End Sub
 		#End Region
 		#Region "Properties "
@@ -27,7 +27,7 @@ Namespace DataModel
 		Public ReadOnly Property Current As Cell Implements IEnumerator(Of Cell).Current
 			Get
 				' Valid only after MoveNext returned True; each read looks the cell up again.
-				Return CType(Me._rowEnumerator.Current.Cells(Me._column.KeyValue),Cell)
+				Return Me._rowEnumerator.Current.Cells(Me._column.KeyValue)
 			End Get
 		End Property
 

@@ -61,7 +61,7 @@ Namespace DataModel
 
         Public Overrides ReadOnly Property Item(ByVal key As Identification.ColumnKey) As Cell
             Get
-                Return CType(Me(key.Value), Cell)
+                Return Me(key.Value)
             End Get
         End Property
 

@@ -17,7 +17,7 @@ Namespace DataModel
 			MyBase.New
 			Me._row = parent
 			' The table's Columns must convert to TableColumnCollection.
-			Me._columnEnumerator = CType(Me._row.Table.Columns, TableColumnCollection).GetEnumerator
+			Me._columnEnumerator = Me._row.Table.Columns.GetEnumerator
 		End Sub
 		#End Region
 		#Region "Properties "

@@ -194,7 +194,7 @@ Namespace DataModel
             Me.ThrowIfDisposed()
 
             If Me._actors3DHaveRefs.ContainsKey(key.Value) Then
-                referenceValue = DirectCast(Me._actors3DHaveRefs(key.Value), ReferenceValueList)
+                referenceValue = Me._actors3DHaveRefs(key.Value)
             Else
                 ' The empty list is not stored in the map, so adding to it registers nothing for
                 ' the actor.
@@ -303,7 +303,7 @@ Namespace DataModel
             Me.ThrowIfDisposed()
 
             If Me._actors2DHaveRefs.ContainsKey(key.Value) Then
-                referenceValue = DirectCast(Me._actors2DHaveRefs(key.Value), ReferenceValueList)
+                referenceValue = Me._actors2DHaveRefs(key.Value)
             Else
                 ' The empty list is not stored in the map, so adding to it registers nothing for
                 ' the actor.

@@ -87,7 +87,7 @@ Namespace DataModel
         ''' A model is indexed by its Key property.
         ''' </summary>
         Protected Overrides Function GetKeyForItem(ByVal item As Model) As ModelKey
-            Return CType(item, Model).Key
+            Return item.Key
         End Function
         Public Sub New()
         End Sub

@@ -190,7 +190,7 @@ Namespace DataModel
         Friend Sub RaiseTableIdentityRemoved(ByVal table As Table, ByVal identityId As Integer)
             ' The identity is looked up by id so the views and event args get the identity object,
             ' not the id.
-            Dim identity As IdentityBase = CType(Cube.Identities(identityId), IdentityBase)
+            Dim identity As IdentityBase = Cube.Identities(identityId)
 
             For i As Integer = 0 To _modelViews.Count - 1
                 Dim mvct As ModelView = _modelViews(i)

@@ -151,7 +151,7 @@ Namespace DataModel
         Public Function Add(identityKey As IdentityKey, initialColumnCapacity As Integer) As Table
             Dim result As Table
             Dim m_identity As IdentityBase
-            m_identity = CType(m_myModel.Cube.Identities(identityKey), IdentityBase)
+            m_identity = m_myModel.Cube.Identities(identityKey)
             ' The result is Nothing when the cube does not know the identity key.
             If m_identity Is Nothing Then
                 result = Nothing
@@ -191,7 +191,7 @@ Namespace DataModel
         Public Function AddMemoryStream(identityKey As String, initialColumnCapacity As Integer) As MemoryStreamTable
             Dim result As MemoryStreamTable
             Dim key As IdentityBase
-            key = CType(m_myModel.Cube.Identities(identityKey), IdentityBase)
+            key = m_myModel.Cube.Identities(identityKey)
             If key Is Nothing Then
                 result = Nothing
             Else
@@ -203,7 +203,7 @@ Namespace DataModel
         Public Function AddMemoryStream(identityKey As IdentityKey, initialColumnCapacity As Integer) As MemoryStreamTable
             Dim result As MemoryStreamTable
             Dim m_identity As IdentityBase
-            m_identity = CType(m_myModel.Cube.Identities(identityKey), IdentityBase)
+            m_identity = m_myModel.Cube.Identities(identityKey)
             If m_identity Is Nothing Then
                 result = Nothing
             Else
@@ -224,7 +224,7 @@ Namespace DataModel
         Private Function Add(identitySourceKey As Integer, initialStructureId As Integer, initialColumnCapacity As Integer) As Table
             Dim result As Table
             Dim m_key As IdentityBase
-            m_key = CType(m_myModel.Cube.Identities(identitySourceKey), IdentityBase)
+            m_key = m_myModel.Cube.Identities(identitySourceKey)
             ' The result is Nothing when the cube has no identity for the key.
             If m_key Is Nothing Then
                 result = Nothing
@@ -235,7 +235,7 @@ Namespace DataModel
         End Function
 
         Private Function AddMemoryStream(identitySourceKey As Integer, initialStructureId As Integer, initialColumnCapacity As Integer) As MemoryStreamTable
-            Dim m_identity As IdentityBase = CType(m_myModel.Cube.Identities(identitySourceKey), IdentityBase)
+            Dim m_identity As IdentityBase = m_myModel.Cube.Identities(identitySourceKey)
             If m_identity Is Nothing Then
                 Return Nothing
             End If

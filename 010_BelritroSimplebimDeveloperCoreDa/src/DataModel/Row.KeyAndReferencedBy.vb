@@ -78,7 +78,7 @@ Namespace DataModel
 
     Friend ReadOnly Property ReferencedByData As Global.ReferencedByIndexes.ReferencedByIndexBase
       Get
-        Return DirectCast(_table.ReferencedBy(Me.KeyValue), Global.ReferencedByIndexes.ReferencedByIndexBase)
+        Return _table.ReferencedBy(Me.KeyValue)
       End Get
     End Property
 
@@ -118,7 +118,7 @@ Namespace DataModel
           Return New CellValues.ReferenceValueList
         End If
         ' An unknown table identity gives an empty list rather than an error.
-        If Not DirectCast(Me.Model.Tables, ModelTableCollection).TryGetTable(tableIdentity, rtable) Then
+        If Not Me.Model.Tables.TryGetTable(tableIdentity, rtable) Then
           Return New CellValues.ReferenceValueList
         End If
 

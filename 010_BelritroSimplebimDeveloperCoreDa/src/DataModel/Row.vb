@@ -858,7 +858,7 @@ Namespace DataModel
                 Me.CheckDisposed()
                 ' The stored value must be an Appearance3D or Nothing, or the cast throws
                 ' InvalidCastException.
-                Return DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
+                Return Me._table.GetRowAppearance3DInternal(Me.KeyValue)
             End Get
         End Property
 
@@ -868,7 +868,7 @@ Namespace DataModel
         ''' </summary>
         ''' <returns>The appearance 3D override.</returns>
         Private Function GetRowAppearance3D() As ReferenceGeometry.Appearance3D
-            Return DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
+            Return Me._table.GetRowAppearance3DInternal(Me.KeyValue)
         End Function
 
 
@@ -919,7 +919,7 @@ Namespace DataModel
             Me.CheckDisposed()
 
             ' Nothing means the row has no override, and the lookup falls through to the parent.
-            appearance = DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
+            appearance = Me._table.GetRowAppearance3DInternal(Me.KeyValue)
 
             If appearance IsNot Nothing Then
                 ' An override that exists but defines no color does not end the search; the table
@@ -944,7 +944,7 @@ Namespace DataModel
 
             Me.CheckDisposed()
 
-            appearance = DirectCast(Me._table.GetRowAppearance3DInternal(Me.KeyValue), ReferenceGeometry.Appearance3D)
+            appearance = Me._table.GetRowAppearance3DInternal(Me.KeyValue)
 
             If appearance IsNot Nothing Then
                 If appearance.DefinesTransparency() = True Then
@@ -1062,7 +1062,7 @@ Namespace DataModel
             If Me.Model.HasAppearance3DOverride = True Then
                 ' The model's override is cast to Appearance3D before resolving, so it must be
                 ' one.
-                DirectCast(Me.Model.Appearance3DOverride, ReferenceGeometry.Appearance3D).ResolveInfo(info)
+                Me.Model.Appearance3DOverride.ResolveInfo(info)
             End If
 
             If info.DefinesAll() = True Then
@@ -1072,7 +1072,7 @@ Namespace DataModel
             If Me.Model.Cube.HasAppearance3DOverride = True Then
                 ' The cube is the last level. Anything still undefined after it stays undefined in
                 ' info.
-                DirectCast(Me.Model.Cube.Appearance3DOverride, ReferenceGeometry.Appearance3D).ResolveInfo(info)
+                Me.Model.Cube.Appearance3DOverride.ResolveInfo(info)
             End If
         End Sub
 
@@ -1130,7 +1130,7 @@ Namespace DataModel
                 Me.CheckDisposed()
                 ' The stored value must be an Appearance2D or Nothing, or the cast throws
                 ' InvalidCastException.
-                Return DirectCast(Me._table.GetRowAppearance2DInternal(Me.KeyValue), ReferenceGeometry.Appearance2D)
+                Return Me._table.GetRowAppearance2DInternal(Me.KeyValue)
             End Get
         End Property
 

@@ -355,9 +355,9 @@ Namespace DataModel
 			' Otherwise it is converted to its own reference type, so ConvertTo is always applied
 			' before the list is stored.
 			If column.ListType <> Nothing Then
-				valueList = CType(value.Clone(column.ListType), ReferenceValueList)
+				valueList = value.Clone(column.ListType)
 			Else
-				valueList = CType(value.Clone(value.ListType), ReferenceValueList)
+				valueList = value.Clone(value.ListType)
 			End If
 			' Resolution runs against this row's parent and the target column before the cell is
 			' built, so the cell receives the converted, resolved list. The unchecked overload

@@ -26,7 +26,7 @@ Namespace DataModel
             ' different list type is converted to the column's type before it is bound, so
             ' the cell always holds the column's list type.
             If column.ListType <> 0 AndAlso value.ListType <> column.ListType Then
-                cellCollection = CType(value.Clone(column.ListType), ReferenceValueList)
+                cellCollection = value.Clone(column.ListType)
             Else
                 cellCollection = value
             End If

@@ -13,7 +13,7 @@ Namespace DataModel
         Friend Sub New(parent As Row)
             Me._parent = parent
             ' Parent.Table.Model must be a Model, or this cast throws.
-            Me._model = CType(parent.Table.Model, Model)
+            Me._model = parent.Table.Model
         End Sub
 
         Protected ReadOnly Property Parent() As Row
@@ -27,7 +27,7 @@ Namespace DataModel
         ''' ReferencedBy column.
         ''' </summary>
         Protected Function GetReferencedByColumn(ByVal columnKeyValue As Integer) As ColumnBase
-            Dim column As ColumnBase = DirectCast(Me.Parent.Table.Columns(columnKeyValue), ColumnBase)
+            Dim column As ColumnBase = Me.Parent.Table.Columns(columnKeyValue)
             If column IsNot Nothing Then
                 If column.ColumnType = Columns.ColumnType.ReferencedBy Then
                     Return column
@@ -41,7 +41,7 @@ Namespace DataModel
             CheckDisposed()
             ' The key must name a column of the parent table, or an ArgumentException naming the
             ' table is thrown.
-            If Not DirectCast(Me.Parent.Table, Table).TryGetColumnByKeyValue(columnKeyValue, singleCellColumn) Then
+            If Not Me.Parent.Table.TryGetColumnByKeyValue(columnKeyValue, singleCellColumn) Then
                 Throw New ArgumentException(My.Resources.ResourceManager.GetString("NoColumnWithKey") & Me.Parent.Table.Name)
             End If
             Return singleCellColumn
@@ -125,7 +125,7 @@ Namespace DataModel
         Default Public ReadOnly Property Item(ByVal columnIdentityKey As String) As Cell
             Get
                 CheckDisposed()
-                Dim column As ColumnBase = DirectCast(Me.Parent.Table.Columns(columnIdentityKey), ColumnBase)
+                Dim column As ColumnBase = Me.Parent.Table.Columns(columnIdentityKey)
                 Return Me.Item(column)
             End Get
         End Property
@@ -133,7 +133,7 @@ Namespace DataModel
         Default Public ReadOnly Property Item(ByVal columnIdentityKey As Belritro.Simplebim.Developer.Core.DataCube.Identification.IdentityKey) As Cell
             Get
                 CheckDisposed()
-                Dim column As ColumnBase = DirectCast(Me.Parent.Table.Columns(columnIdentityKey), ColumnBase)
+                Dim column As ColumnBase = Me.Parent.Table.Columns(columnIdentityKey)
                 Return Me.Item(column)
             End Get
         End Property

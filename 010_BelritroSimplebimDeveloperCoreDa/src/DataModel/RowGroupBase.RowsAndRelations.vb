@@ -95,7 +95,7 @@ Namespace DataModel
             If String.IsNullOrWhiteSpace(Me._name) Then
                 Me._name = String.Empty
             Else
-                Me._name = CType(Me._name, String).Trim
+                Me._name = Me._name.Trim
             End If
 
             ' The shared counter gives each new group the next ID, starting at 1 in each process.
@@ -191,7 +191,7 @@ Namespace DataModel
 
                 ' The value is compared after trimming, so setting " A" on a group named "A" does
                 ' nothing and raises no event.
-                value = CType(value, String).Trim
+                value = value.Trim
 
                 If Me._name = value Then Return
 

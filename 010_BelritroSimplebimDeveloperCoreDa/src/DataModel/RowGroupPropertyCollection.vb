@@ -68,7 +68,7 @@ Public Class RowGroupPropertyCollection
         ' Each value entry is the identity key value followed by the cell value.
         writer.Write(item.Definition.Identity.KeyValue)
         
-        CType(item.Value, CellValueBase).AppendToStreamSection(writer, False)
+        item.Value.AppendToStreamSection(writer, False)
       Next
     End If
   End Sub
@@ -123,7 +123,7 @@ Public Class RowGroupPropertyCollection
     ' original value is Nothing.
     If Me._propertyValues.TryGetValue(definition.Identity.Key, [property]) Then
       
-      originalValue = CType([property].Value, CellValueBase)
+      originalValue = [property].Value
       [property].Value = value
       
     Else
@@ -237,7 +237,7 @@ Public Class RowGroupPropertyCollection
       ' The new definition carries over only the data type and aggregation type of the old one.
       definition = New RowGroupPropertyDefinition(newIdentity, value.Definition.DataType, value.Definition.AggregationType)
       
-      newValue = New RowGroupProperty(definition, CType(value.Value, CellValueBase))
+      newValue = New RowGroupProperty(definition, value.Value)
       
       ' Adds under the new key before removing the old one. The new key was checked above to be
       ' free, so Add cannot collide.
@@ -423,7 +423,7 @@ Public Class RowGroupPropertyCollection
     ' does not.
     If Me._parent.Model.GroupCategories.TryGetCategory(classification, category) AndAlso category.Properties.Contains(identity.Key) Then
       
-      c = CType(category.Properties(identity.Key), RowGroupPropertyDefinition)
+      c = category.Properties(identity.Key)
     ElseIf classification.HasParent Then
       
       c = GetInheritedDefinition(classification.Parent, identity)

@@ -69,7 +69,7 @@ Namespace DataModel
             Get
                 ' Reflects the property's resolved value at the moment of reading. CType fails
                 ' with InvalidCastException if that value is not a CellValueBase.
-                Return CType(Me.Property.ResolvedValue, CellValueBase)
+                Return Me.Property.ResolvedValue
             End Get
         End Property
 

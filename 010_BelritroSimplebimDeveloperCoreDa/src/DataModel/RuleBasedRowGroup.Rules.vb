@@ -109,7 +109,7 @@ Namespace DataModel
                         newRows = New RowCollection
                     Else
                         For Each r As RowGroupRule In _rules
-                            ruleRows = CType(Engine.Run(r.Query), RowCollection)
+                            ruleRows = Engine.Run(r.Query)
 
                             ' The first rule's result seeds the set whatever its UseAndLogic
                             ' value.

@@ -17,7 +17,7 @@ Namespace DataModel
       Get
         ' Valid only after MoveNext returned True. The cell is looked up by the column's KeyValue
         ' in the current row on every call.
-        Return DirectCast(_rowEnumerator.Current.Cells.Item(_column.KeyValue), Cell)
+        Return _rowEnumerator.Current.Cells.Item(_column.KeyValue)
       End Get
     End Property
 

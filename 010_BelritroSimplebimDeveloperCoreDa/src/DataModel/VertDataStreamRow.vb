@@ -332,7 +332,7 @@ Namespace DataModel
                 ' Entries are read one after another, one per column that is not referenced-by.
                 ' The enumeration order of the columns must therefore match the order of the
                 ' stored index entries.
-                For Each column As ColumnBase In DirectCast(Me.Table.Columns, TableColumnCollection)
+                For Each column As ColumnBase In Me.Table.Columns
                     If TypeOf column Is ReferencedByColumn Then
                         count += 1
                     ElseIf Me.Reader.ReadInt32() > 0 Then

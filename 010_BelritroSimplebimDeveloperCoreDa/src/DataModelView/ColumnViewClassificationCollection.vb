@@ -111,7 +111,7 @@ Namespace DataModelView
 
             ' DirectCast needs InScopeColumns to actually be a TableViewInscopeColumnCollection,
             ' otherwise it throws InvalidCastException.
-            For Each column As ColumnView In DirectCast(_parent.InScopeColumns, TableViewInscopeColumnCollection)
+            For Each column As ColumnView In _parent.InScopeColumns
                 If AddClassificationToColumn(classification.Key.Value, column.KeyValue) Then
                     If Collection Is Nothing Then Collection = New ColumnViewCollection
                     Collection.Add(column)
@@ -361,7 +361,7 @@ Namespace DataModelView
             If _columnClassifications.TryGetValue(classification.Key.Value, columnKeyValues) Then
                 For Each columnKeyVal As Integer In columnKeyValues
 
-                    tmpColumnView = CType(_parent.FilteredInColumns.GetColumn(columnKeyVal), ColumnView)
+                    tmpColumnView = _parent.FilteredInColumns.GetColumn(columnKeyVal)
 
                     If tmpColumnView IsNot Nothing Then
                         Return True
@@ -404,9 +404,7 @@ Namespace DataModelView
             If _columnClassifications.TryGetValue(
                     classification.Key.Value, columnKeyValues) Then
                 For Each columnKeyValue In columnKeyValues
-                    column = CType(
-                        _parent.FilteredInColumns.GetColumn(columnKeyValue),
-                        ColumnView)
+                    column = _parent.FilteredInColumns.GetColumn(columnKeyValue)
                     If column IsNot Nothing Then
                         returnValue.Add(column)
                     End If

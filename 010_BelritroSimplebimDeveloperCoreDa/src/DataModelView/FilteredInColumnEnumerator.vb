@@ -18,7 +18,7 @@ Namespace DataModelView
             Me.Table = table
             ' The cast throws InvalidCastException if InScopeColumns is not a
             ' TableViewInscopeColumnCollection.
-            Me.Columns = CType(table.InScopeColumns, TableViewInscopeColumnCollection)
+            Me.Columns = table.InScopeColumns
             Me.Enumerable = Me.Columns.GetEnumerator
         End Sub
 

@@ -18,7 +18,7 @@ Namespace DataModelView
             Me.Table = table
             ' The cast throws InvalidCastException if InScopeRows is not a
             ' TableViewInScopeRowCollection.
-            Me.Rows = CType(table.InScopeRows, TableViewInScopeRowCollection)
+            Me.Rows = table.InScopeRows
             Me.Enumerable = Me.Rows.GetEnumerator
         End Sub
 

@@ -18,7 +18,7 @@ Namespace DataModelView
             Me.ModelView = model
             ' The cast throws InvalidCastException if InScopeTables is not a
             ' ModelViewInscopeTableCollection.
-            Me.Tables = CType(model.InScopeTables, ModelViewInscopeTableCollection)
+            Me.Tables = model.InScopeTables
             Me.Enumerable = Me.Tables.GetEnumerator
         End Sub
 

@@ -27,11 +27,11 @@ Partial Public MustInherit Class ModelView
             If exclude IsNot Nothing Then
                 result = New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
                 If Me.Model IsNot Nothing Then
-                    Dim actors As ReferenceGeometry.Actor2DCollection = CType(Me.Model, Model).ReferenceGeometry2D.Actors
+                    Dim actors As ReferenceGeometry.Actor2DCollection = Me.Model.ReferenceGeometry2D.Actors
                     For Each item As KeyValuePair(Of Integer, RowView) In Me._actor2DRows
                         Dim key As Integer = item.Key
                         Dim row As RowView = item.Value
-                        Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
+                        Dim view As DataModelView.TableView = row.Table
                         ' Rows of a table classified with the excluded classification are always
                         ' dropped, whatever their own classification.
                         If view.Classifications.Contains(exclude.Key) Then Continue For
@@ -77,12 +77,12 @@ Partial Public MustInherit Class ModelView
             Me.CheckDisposed()
             Dim result As New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor3DKeyCollection
             If Me.Model IsNot Nothing Then
-                Dim actors As ReferenceGeometry.Actor3DCollection = CType(Me.Model, Model).ReferenceGeometry3D.Actors
+                Dim actors As ReferenceGeometry.Actor3DCollection = Me.Model.ReferenceGeometry3D.Actors
                 ' _actor3DRows holds one row per 3D actor key, so each key is added at most once.
                 For Each pair As KeyValuePair(Of Integer, RowView) In Me._actor3DRows
                     Dim actor As Actor3D = Nothing
                     Dim row As RowView = pair.Value
-                    Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
+                    Dim view As DataModelView.TableView = row.Table
                     ' The checks run cheapest first: table view, then row, then the hook, then the
                     ' model lookup. IsActor3DFilteredIn must apply the same checks in the same
                     ' order, or the set and the single-key test disagree.
@@ -116,11 +116,11 @@ Partial Public MustInherit Class ModelView
             Me.CheckDisposed()
             Dim result As New Belritro.Simplebim.Developer.Core.DataCube.Query.Actor2DKeyCollection
             If Me.Model IsNot Nothing Then
-                Dim actors As ReferenceGeometry.Actor2DCollection = CType(Me.Model, Model).ReferenceGeometry2D.Actors
+                Dim actors As ReferenceGeometry.Actor2DCollection = Me.Model.ReferenceGeometry2D.Actors
                 For Each pair As KeyValuePair(Of Integer, RowView) In Me._actor2DRows
                     Dim actor As Actor2D = Nothing
                     Dim row As RowView = pair.Value
-                    Dim view As DataModelView.TableView = CType(row.Table, DataModelView.TableView)
+                    Dim view As DataModelView.TableView = row.Table
                     If Not Me.TableFilteringAllows(view) Then
                         Continue For
                     ElseIf Not view.IsRowFilteredIn(row) Then
@@ -152,9 +152,9 @@ Partial Public MustInherit Class ModelView
             Dim result As Boolean
             ' The 3D key test comes first, so a key that passes both tests is treated as 3D. A key
             ' that is neither returns False.
-            If CType(Me.Model, Model).IsActor3DKeyValue(actorKeyValue) Then
+            If Me.Model.IsActor3DKeyValue(actorKeyValue) Then
                 result = Me.IsActor3DFilteredIn(New Actor3DKey(actorKeyValue))
-            ElseIf CType(Me.Model, Model).IsActor2DKeyValue(actorKeyValue) Then
+            ElseIf Me.Model.IsActor2DKeyValue(actorKeyValue) Then
                 result = Me.IsActor2DFilteredIn(New Actor2DKey(actorKeyValue))
             Else
                 result = False
@@ -180,7 +180,7 @@ Partial Public MustInherit Class ModelView
             ' A key with no registered row is never filtered in, even if its actor exists in the
             ' model.
             If Me.Model IsNot Nothing AndAlso Me._actor3DRows.TryGetValue(key.Value, row) Then
-                actors = CType(Me.Model, Model).ReferenceGeometry3D.Actors
+                actors = Me.Model.ReferenceGeometry3D.Actors
                 If Not Me.TableFilteringAllows(row.Table) Then
                     result = False
                 ElseIf Not row.Table.IsRowFilteredIn(row) Then
@@ -214,7 +214,7 @@ Partial Public MustInherit Class ModelView
             Dim actor As ReferenceGeometry.Actor2D = Nothing
             Me.CheckDisposed()
             If Me.Model IsNot Nothing AndAlso Me._actor2DRows.TryGetValue(key.Value, row) Then
-                actors = CType(Me.Model, Model).ReferenceGeometry2D.Actors
+                actors = Me.Model.ReferenceGeometry2D.Actors
                 If Not Me.TableFilteringAllows(row.Table) Then
                     result = False
                 ElseIf Not row.Table.IsRowFilteredIn(row) Then
@@ -259,9 +259,9 @@ Partial Public MustInherit Class ModelView
         Me.CheckDisposed()
         ' The model decides whether the integer is a 3D or a 2D key. A key that is neither returns
         ' Nothing rather than throwing.
-        If CType(Me.Model, Model).IsActor3DKeyValue(keyValue) Then
+        If Me.Model.IsActor3DKeyValue(keyValue) Then
             Return Me.FindMotherRow(keyValue, Me._actor3DRows)
-        ElseIf CType(Me.Model, Model).IsActor2DKeyValue(keyValue) Then
+        ElseIf Me.Model.IsActor2DKeyValue(keyValue) Then
             Return Me.FindMotherRow(keyValue, Me._actor2DRows)
         Else
             Return Nothing
@@ -290,8 +290,8 @@ Partial Public MustInherit Class ModelView
     Public Function GetActorMotherRows(ByVal actors As ActorKeyValueCollection) As RowViewCollection
         Me.CheckDisposed()
         ' The 3D rows form the result. The 2D rows are then merged into it through Update.
-        Dim result As RowViewCollection = Me.GetActor3DMotherRows(CType(actors.GetActor3DKeys(Me.Model), Actor3DKeyCollection))
-        result.Merge(Me.GetActor2DMotherRows(CType(actors.GetActor2DKeys(Me.Model), Actor2DKeyCollection)))
+        Dim result As RowViewCollection = Me.GetActor3DMotherRows(actors.GetActor3DKeys(Me.Model))
+        result.Merge(Me.GetActor2DMotherRows(actors.GetActor2DKeys(Me.Model)))
         Return result
     End Function
 

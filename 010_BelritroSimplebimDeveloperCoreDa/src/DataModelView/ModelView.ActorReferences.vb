@@ -50,7 +50,7 @@ Namespace DataModelView
 			CheckDisposed()
 			' CType converts the model's result to a ReferenceValueList, and the call fails at run
 			' time if the returned object cannot be converted.
-			Dim refs As ReferenceValueList = CType(Model.GetRowsReferencingActors3D(keys), ReferenceValueList)
+			Dim refs As ReferenceValueList = Model.GetRowsReferencingActors3D(keys)
 			Return GetFilteredInRowCollection(refs)
 		End Function
 
@@ -68,7 +68,7 @@ Namespace DataModelView
 			CheckDisposed()
 			' CType converts the model's result to a ReferenceValueList, and the call fails at run
 			' time if the returned object cannot be converted.
-			Dim refs As ReferenceValueList = CType(Model.GetRowsReferencingActors2D(keys), ReferenceValueList)
+			Dim refs As ReferenceValueList = Model.GetRowsReferencingActors2D(keys)
 			Return GetFilteredInRowCollection(refs)
 		End Function
 

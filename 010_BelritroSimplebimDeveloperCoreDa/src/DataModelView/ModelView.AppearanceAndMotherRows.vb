@@ -120,7 +120,7 @@ Namespace DataModelView
 
                 For Each item In Me.Rows
                     Dim row As RowView = item.Value
-                    Dim table As TableView = DirectCast(row.Table, TableView)
+                    Dim table As TableView = row.Table
                     ' A row must belong to a table in the mother view and pass that table's
                     ' filter. The key check stops a row shared by several actors from being added
                     ' twice.
@@ -149,7 +149,7 @@ Namespace DataModelView
                 For Each item In Me.Rows
 
                     Dim row As RowView = item.Value
-                    Dim table = DirectCast(row.Table, TableView)
+                    Dim table = row.Table
 
                     ' An actor is left out if its table carries the excluded classification or the
                     ' classifier matches its row.
@@ -192,7 +192,7 @@ Namespace DataModelView
                     Return False
                 End If
 
-                Dim table As TableView = DirectCast(row.Table, TableView)
+                Dim table As TableView = row.Table
 
                 If Not Me.TableFilteringAllows(table) Then
                     Return False
@@ -233,7 +233,7 @@ Namespace DataModelView
                 If Me.RowCounter = MaxRowCounter Then
                     Trace.WriteLine("Exit loop df 909" & MaxRowCounter.ToString)
                 ElseIf Me.RowCounter < MaxRowCounter Then
-                    Dim message As String = String.Format(CultureInfo.InvariantCulture, "Item already in rows. Existing table: {0}, new table: {1}.", DirectCast(Me.Rows(key).Table, TableView).Name, DirectCast(row.Table, TableView).Name)
+                    Dim message As String = String.Format(CultureInfo.InvariantCulture, "Item already in rows. Existing table: {0}, new table: {1}.", Me.Rows(key).Table.Name, row.Table.Name)
                     Trace.WriteLine(message)
                 End If
 
@@ -256,7 +256,7 @@ Namespace DataModelView
             Me.Rows.TryGetValue(actor, motherRow)
 
             If motherRow IsNot Nothing Then
-                If Not DirectCast(motherRow.Table, TableView).InScopeRows.Contains(motherRow.Key) Then
+                If Not motherRow.Table.InScopeRows.Contains(motherRow.Key) Then
                     motherRow = Nothing
                 End If
             End If

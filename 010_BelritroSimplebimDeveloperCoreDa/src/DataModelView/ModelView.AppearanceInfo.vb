@@ -220,7 +220,7 @@ Namespace DataModelView
             Dim rowViews As New RowViewCollection
             For Each r As KeyValuePair(Of Integer, RowView) In filteredInMotherRows
                 Dim rowView As RowView = r.Value
-                Dim motherTable As TableView = DirectCast(rowView.Table, TableView)
+                Dim motherTable As TableView = rowView.Table
 
                 If Not FilteredInTables.Contains(motherTable.ModelTable) Then Continue For
 
@@ -320,7 +320,7 @@ Namespace DataModelView
                 For Each r As KeyValuePair(Of Integer, RowView) In m_filteredInMotherRows3D
                     Dim key As Integer = r.Key
                     Dim rowView As RowView = r.Value
-                    Dim tableView As TableView = DirectCast(rowView.Table, TableView)
+                    Dim tableView As TableView = rowView.Table
 
                     ' As InScopeActors2D(exclude): rows of a table classified with the excluded
                     ' classification, and rows the classification covers even in part, are dropped.

@@ -33,7 +33,7 @@ Namespace DataModelView
             Dim tv As TableView = Nothing
             Dim rv As RowView = Nothing
             If _InScopeTables.TryGetTable(tableKey, tv) Then
-                rv = CType(tv.InscopeRows(rowKey), RowView)
+                rv = tv.InscopeRows(rowKey)
                 If rv IsNot Nothing Then
                     row = rv
                     Return True

@@ -184,7 +184,7 @@ Namespace DataModelView
             If InScopeTables.TryGetTable(tblKey.Value, tv) Then
                 ' Columns must be a TableViewInscopeColumnCollection for this lookup. The column
                 ' is removed only when this view shows it.
-                If TryCast(tv.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(colKey.Value, cv) Then
+                If tv.InScopeColumns.TryGetColumn(colKey.Value, cv) Then
                     tv.InScopeColumns.Remove(colKey.Value)
                 End If
             End If

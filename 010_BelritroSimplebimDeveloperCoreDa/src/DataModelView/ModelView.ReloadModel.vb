@@ -133,7 +133,7 @@ Partial Public MustInherit Class ModelView
 
         For Each classifEntry In classifStates
             ' Tables that are not in scope after the reload keep no classification state.
-            tV = CType(InScopeTables(classifEntry.Key), TableView)
+            tV = InScopeTables(classifEntry.Key)
             If tV IsNot Nothing Then
                 tV.ColumnClassifications.setColumnClassificationsDictionary(classifEntry.Value.ColumnState)
                 tV.RowClassifications.Initialize(classifEntry.Value.RowState)

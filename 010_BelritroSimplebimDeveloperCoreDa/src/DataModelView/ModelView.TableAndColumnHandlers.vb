@@ -108,8 +108,8 @@ Namespace DataModelView
             ' Both lookups must succeed; removing a column of an out-of-scope table, or a column
             ' not in scope, does nothing.
             If Me.InScopeTables.TryGetTable(tK.Value, tv) Then
-                If DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).TryGetColumn(e.Value, cv) Then
-                    DirectCast(tv.InScopeColumns, TableViewInscopeColumnCollection).Remove(e.Value)
+                If tv.InScopeColumns.TryGetColumn(e.Value, cv) Then
+                    tv.InScopeColumns.Remove(e.Value)
                 End If
             End If
 

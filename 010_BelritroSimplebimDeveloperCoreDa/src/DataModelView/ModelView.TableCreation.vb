@@ -80,7 +80,7 @@ Partial Public MustInherit Class ModelView
         End Select
 
         Dim query As New ModelRowQuery(sourceModel)
-        Dim table As TableView = CType(sample.Table, TableView)
+        Dim table As TableView = sample.Table
         ' Only this expansion type limits the query to the sample's table; AnyTablesFilteredRows
         ' adds no table item.
         If expander.ExpansionType = SampleExpansionType.SampleTablesFilteredRows Then

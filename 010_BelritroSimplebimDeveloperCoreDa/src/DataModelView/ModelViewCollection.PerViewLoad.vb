@@ -107,7 +107,7 @@ Namespace DataModelView
             sectionType = CType(sr.ReadByte(), Cube.SectionType)
 
             'create the model view instance by type Guid
-            loadedModelView = CType(sr.ModelViewLoader(), IModelViewLoader).GetModelViewInstance(typeGuid, instanceGuid, Me._Model)
+            loadedModelView = sr.ModelViewLoader().GetModelViewInstance(typeGuid, instanceGuid, Me._Model)
 
             If loadedModelView Is Nothing Then
                 sr.ReportError("" & typeGuid.ToString())

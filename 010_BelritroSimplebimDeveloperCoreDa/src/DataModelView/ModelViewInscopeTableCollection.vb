@@ -85,8 +85,7 @@ Namespace DataModelView
 				' A name the model does not know gives Nothing. So does a model table that is not
 				' in this view's scope.
 				Dim modelTable As DataModel.Table =
-					DirectCast(Me._modelTableView.Model.Tables(key),
-							   DataModel.Table)
+					Me._modelTableView.Model.Tables(key)
 
 				If Not (modelTable Is Nothing) Then
 					Return Me.Item(modelTable.KeyValue)
@@ -107,8 +106,7 @@ Namespace DataModelView
 				Me.AssertNotDisposed()
 
 				Dim modelTable As DataModel.Table =
-					DirectCast(Me._modelTableView.Model.Tables(key),
-							   DataModel.Table)
+					Me._modelTableView.Model.Tables(key)
 
 				If Not (modelTable Is Nothing) Then
 					Return Me.Item(modelTable.KeyValue)
@@ -152,8 +150,7 @@ Namespace DataModelView
 				Me.AssertNotDisposed()
 
 				Dim modelTable As DataModel.Table =
-					DirectCast(Me._modelTableView.Model.Tables(key),
-							   DataModel.Table)
+					Me._modelTableView.Model.Tables(key)
 
 				If Not (modelTable Is Nothing) Then
 					Return Me.Contains(modelTable.KeyValue)
@@ -174,8 +171,7 @@ Namespace DataModelView
 				Me.AssertNotDisposed()
 
 				Dim modelTable As DataModel.Table =
-					DirectCast(Me._modelTableView.Model.Tables(key),
-							   DataModel.Table)
+					Me._modelTableView.Model.Tables(key)
 
 				If Not (modelTable Is Nothing) Then
 					Return Me.Contains(modelTable.KeyValue)
@@ -209,8 +205,7 @@ Namespace DataModelView
 			Me.AssertNotDisposed()
 
 			Dim modelTable As DataModel.Table =
-				DirectCast(Me._modelTableView.Model.Tables(key),
-						   DataModel.Table)
+				Me._modelTableView.Model.Tables(key)
 
 			If modelTable Is Nothing = False Then
 				Return Me.TryGetTable(modelTable.KeyValue,
@@ -232,8 +227,7 @@ Namespace DataModelView
 			Me.AssertNotDisposed()
 
 			Dim modelTable As DataModel.Table =
-				DirectCast(Me._modelTableView.Model.Tables(key),
-						   DataModel.Table)
+				Me._modelTableView.Model.Tables(key)
 
 			If modelTable Is Nothing Then
 				Return False

@@ -144,7 +144,7 @@ Namespace DataModelView
             Get
                 ' A table view without a default column gives an empty name. A cell that is not
                 ' Available gives its status formatted with the resource text instead of a value.
-                Dim col = DirectCast(Me._tableView.DefaultColumn, ColumnView)
+                Dim col = Me._tableView.DefaultColumn
                 If Not col Is Nothing Then
                     Dim cell = Me.ModelRow.Cells(col.KeyValue)
                     If cell.Status = CellStatus.Available Then
@@ -168,7 +168,7 @@ Namespace DataModelView
         ''' </remarks>
         Public ReadOnly Property NameStatus() As CellStatus
             Get
-                Dim col = DirectCast(Me._tableView.DefaultColumn, ColumnView)
+                Dim col = Me._tableView.DefaultColumn
                 ' Failed stands for "no default column". It is not a status read from any cell.
                 Return If(col Is Nothing,
                     CellStatus.Failed,

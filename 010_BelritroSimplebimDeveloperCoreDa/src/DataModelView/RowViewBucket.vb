@@ -123,7 +123,7 @@ Namespace DataModelView
             If Count > 0 Then
                 ' The column is looked up only in the first row's table. If it is not found there,
                 ' nothing is recalculated.
-                Dim column As ColumnView = CType(First.Table.FilteredInColumns.GetColumn(key.Value), ColumnView)
+                Dim column As ColumnView = First.Table.FilteredInColumns.GetColumn(key.Value)
                 If column IsNot Nothing Then
                     CalculateSum(column)
                 End If
@@ -146,7 +146,7 @@ Namespace DataModelView
         ''' <remarks>We suppose, all rows of the bucket have the same set of columns.</remarks>
         Public Sub CalculateSum(key As IdentityKey)
             If Count > 0 Then
-                Dim identity As IdentityBase = CType(First.ModelRow.Model.Cube.Identities.Item(key), IdentityBase)
+                Dim identity As IdentityBase = First.ModelRow.Model.Cube.Identities.Item(key)
                 If identity IsNot Nothing Then
                     CalculateSum(identity)
                 End If
@@ -180,10 +180,10 @@ Namespace DataModelView
             For Each row In Me
                 ' Each row is resolved against its own table's filtered-in columns. A row whose
                 ' table lacks the column adds nothing.
-                column = CType(row.Table.FilteredInColumns(a.Key), ColumnView)
+                column = row.Table.FilteredInColumns(a.Key)
 
                 If column IsNot Nothing Then
-                    parent = CType(column.ModelColumn, ColumnBase)
+                    parent = column.ModelColumn
                     cell = row.Cells(parent.Key)
 
                     ' Only available cells count, and other value types are skipped. For cells
@@ -219,10 +219,10 @@ Namespace DataModelView
             Dim parent As ColumnBase
 
             For Each row In Me
-                column = CType(row.Table.FilteredInColumns(a), ColumnView)
+                column = row.Table.FilteredInColumns(a)
 
                 If column IsNot Nothing Then
-                    parent = CType(column.ModelColumn, ColumnBase)
+                    parent = column.ModelColumn
 
                     ' The unit comes from the first row whose matching column is a measure column,
                     ' and later rows do not change it. Values from every row are added as they

@@ -546,7 +546,7 @@ Namespace DataModelView
                 Return False
             End If
 
-            Dim item = CType(Me.ModelGroup.GroupProperties.Item(identity.Key), RowGroupProperty)
+            Dim item = Me.ModelGroup.GroupProperties.Item(identity.Key)
 
             If (item IsNot Nothing) Then
                 result = item

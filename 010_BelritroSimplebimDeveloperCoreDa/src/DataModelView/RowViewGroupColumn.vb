@@ -274,7 +274,7 @@ Namespace DataModelView
 
             ' On False, column is left as the caller passed it.
             If TryGetColumnViewForTable(key, xColumnView) Then
-                column = CType(xColumnView.ModelColumn, ColumnBase)
+                column = xColumnView.ModelColumn
 
                 Return True
             Else

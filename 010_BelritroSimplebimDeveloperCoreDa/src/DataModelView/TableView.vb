@@ -447,7 +447,7 @@ Namespace DataModelView
         Public ReadOnly Property ModelTableColumns As DataModel.TableColumnCollection
 
             Get
-                Return CType(ModelTable.Columns, DataModel.TableColumnCollection)
+                Return ModelTable.Columns
             End Get
 
         End Property
@@ -645,7 +645,7 @@ Namespace DataModelView
 
             Get
                 CheckDisposed()
-                Return CType(_table.Identities, TableIdentityCollection)
+                Return _table.Identities
             End Get
         End Property
 
@@ -656,7 +656,7 @@ Namespace DataModelView
 
             Get
                 CheckDisposed()
-                Return CType(_table.Classifications, TableClassificationCollection)
+                Return _table.Classifications
             End Get
         End Property
 
@@ -939,7 +939,7 @@ Namespace DataModelView
         Public ReadOnly Property ModelTableRows As DataModel.TableRowCollection
             Get
 
-                Return CType(ModelTable.Rows, DataModel.TableRowCollection)
+                Return ModelTable.Rows
             End Get
 
         End Property

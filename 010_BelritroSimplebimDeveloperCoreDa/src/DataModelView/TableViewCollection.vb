@@ -172,7 +172,7 @@ Namespace DataModelView
                     ' or dropped when that key is no longer in scope. Views that are not disposed
                     ' are left unchanged. CType throws if InScopeTables is not a
                     ' ModelViewInscopeTableCollection.
-                    If Not CType(item.InScopeTables, ModelViewInscopeTableCollection).TryGetTable(_pair.Key, _tableView) Then
+                    If Not item.InScopeTables.TryGetTable(_pair.Key, _tableView) Then
                         Me.m_items.Remove(_pair.Key)
                     Else
                         Me.m_items(_pair.Key) = _tableView

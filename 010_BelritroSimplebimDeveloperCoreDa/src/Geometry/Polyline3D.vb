@@ -106,7 +106,7 @@ Namespace Geometry
                     ' into the stream.
                     AppendToBinaryStream(writer)
                 End Using
-                Return CType(ms.ToArray(), Byte())
+                Return ms.ToArray()
             End Using
         End Function
 

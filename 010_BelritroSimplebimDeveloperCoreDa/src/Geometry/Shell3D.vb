@@ -262,7 +262,7 @@ Namespace Geometry
             writer.Write(CType(Me._shellType, Byte))
 
             ' saving of boundaries defining shell
-            writer.Write(CType(Me.Faces.Count, Int32))
+            writer.Write(Me.Faces.Count)
             For Each face In Me.Faces
                 face.AppendToBinaryStream(writer)
             Next

@@ -75,7 +75,7 @@ Namespace Identification
                 ' The text key is first turned into a key value through the cube-wide register. A
                 ' text unknown there gives Nothing instead of an exception, so a caller cannot
                 ' tell an unknown key from one this column does not carry.
-                If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetKeyValue(key, val) Then
+                If DirectCast(m_Parent, DataModel.ModelItemBase).Cube.Classifications.TryGetKeyValue(key, val) Then
                     Return Item(val)
                 Else
                     Return Nothing
@@ -138,7 +138,7 @@ Namespace Identification
             Dim itm As ClassificationBase
             ' Unlike the indexer, this resolves the text through TryGetValue to the classification
             ' object, then adds that object. An unknown text returns False.
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetValue(key, itm) Then
+            If DirectCast(m_Parent, DataModel.ModelItemBase).Cube.Classifications.TryGetValue(key, itm) Then
                 Return Add(itm)
             Else
                 Return False
@@ -166,7 +166,7 @@ Namespace Identification
             Dim clh As ClassificationBase
             ' Resolving through the cube register means only a classification known to the cube
             ' can be added by key value.
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetValue(classificationKeyValue, clh) Then
+            If DirectCast(m_Parent, DataModel.ModelItemBase).Cube.Classifications.TryGetValue(classificationKeyValue, clh) Then
                 Return Add(clh)
             Else
                 Return False
@@ -187,8 +187,8 @@ Namespace Identification
                 ' The local dictionary is updated before the model-wide register is told. Both
                 ' steps run together here and in RemoveByKeyValue so the two stay in step.
                 m_Dictionary.Add(classification.GetKey, classification)
-                Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
-                Call modelClhs.ColumnIsClassifiedBy(classification, CType(m_Parent, DataModel.ColumnBase))
+                Dim modelClhs = DirectCast(m_Parent, DataModel.ModelItemBase).Model.Classifications
+                Call modelClhs.ColumnIsClassifiedBy(classification, m_Parent)
                 Return True
             Else
                 Return False
@@ -210,7 +210,7 @@ Namespace Identification
 
             ThrowIfDisposed()
             Dim result As Integer
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetKeyValue(key, result) Then
+            If DirectCast(m_Parent, DataModel.ModelItemBase).Cube.Classifications.TryGetKeyValue(key, result) Then
                 ' Like the other Contains overloads, this answers True for a classification
                 ' reached only through another entry.
                 Return ContainsByKeyValue(result)
@@ -271,7 +271,7 @@ Namespace Identification
 
             ThrowIfDisposed()
             Dim val As Integer
-            If DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetKeyValue(key, val) Then
+            If DirectCast(m_Parent, DataModel.ModelItemBase).Cube.Classifications.TryGetKeyValue(key, val) Then
                 Return ContainsDirectlyByKeyValue(val)
             Else
                 Return False
@@ -325,7 +325,7 @@ Namespace Identification
             Dim clh As ClassificationBase
             ' Only a direct entry can be removed. A classification the column carries only through
             ' another entry gives False and stays reachable.
-            Return (If(DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Cube, Cube).Classifications.TryGetValue(key, clh), RemoveByKeyValue(clh.GetKey), False))
+            Return (If(DirectCast(m_Parent, DataModel.ModelItemBase).Cube.Classifications.TryGetValue(key, clh), RemoveByKeyValue(clh.GetKey), False))
 
         End Function
 
@@ -355,8 +355,8 @@ Namespace Identification
             ' The register is told only when a direct entry was actually dropped, so removing an
             ' absent key leaves the register untouched.
             If m_Dictionary.Remove(classificationKeyValue) Then
-                Dim modelClhs = DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications
-                Call modelClhs.ColumnIsNotClassifiedBy(classificationKeyValue, CType(m_Parent, DataModel.ColumnBase))
+                Dim modelClhs = DirectCast(m_Parent, DataModel.ModelItemBase).Model.Classifications
+                Call modelClhs.ColumnIsNotClassifiedBy(classificationKeyValue, m_Parent)
                 result = True
             Else
                 result = False
@@ -400,7 +400,7 @@ Namespace Identification
                     ' A failure for one entry is swallowed, so the remaining entries are still
                     ' withdrawn and Release still runs.
                     Try
-                        DirectCast(DirectCast(m_Parent, DataModel.ModelItemBase).Model, DataModel.Model).Classifications.ColumnIsNotClassifiedBy(item.GetKey, DirectCast(m_Parent, DataModel.ColumnBase))
+                        DirectCast(m_Parent, DataModel.ModelItemBase).Model.Classifications.ColumnIsNotClassifiedBy(item.GetKey, m_Parent)
                     Catch ex As Exception
                     End Try
                 Next

@@ -48,7 +48,7 @@ Namespace Identification
         Public Shadows ReadOnly Property Key As IdentificationSchemaKey
             Get
                 ' A new key is built from the base integer on every read.
-                Return New IdentificationSchemaKey(CType(MyBase.Key, Integer))
+                Return New IdentificationSchemaKey(MyBase.Key)
             End Get
         End Property
 

@@ -115,7 +115,7 @@ Namespace Identification
 
 				'---- search in the parent identity collection with
 				'---- the same key string
-				If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key,
+				If (_identityCube.IdentityCube.Identities.TryGetKeyValue(key,
 																									identityKeyValue)) Then
 
 					'---- return the corresponding identity item
@@ -172,7 +172,7 @@ Namespace Identification
 
 			'---- search in the parent identity collection with
 			'---- the same key string
-			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(key, identityItem)) Then
+			If (_identityCube.IdentityCube.Identities.TryGetValue(key, identityItem)) Then
 
 				'---- add the corresponding identity item
 				Return Add(identityItem)
@@ -211,7 +211,7 @@ Namespace Identification
 
 			'---- search in the parent identity collection with
 			'---- the same key value
-			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetValue(identityKeyValue, identityItem)) Then
+			If (_identityCube.IdentityCube.Identities.TryGetValue(identityKeyValue, identityItem)) Then
 
 				'---- add the corresponding identity item
 				Return Add(identityItem)
@@ -240,7 +240,7 @@ Namespace Identification
 			Then
 
 				'---- check parent identity cubes
-				If (CType(_identityCube, IIdentifiable).CheckAddIdentity(item)) Then
+				If (_identityCube.CheckAddIdentity(item)) Then
 
 					'---- add the item to the inner dictionary
 					_innerDictionary.Add(item.KeyValue, item)
@@ -256,7 +256,7 @@ Namespace Identification
 					End If
 
 					'---- register identity in the parent identity cube
-					CType(_identityCube, IIdentifiable).RegisterIdentity(item)
+					_identityCube.RegisterIdentity(item)
 
 					'---- return true
 					Return True
@@ -290,7 +290,7 @@ Namespace Identification
 
 				'---- get the identity key corresponding to key in
 				'---- the model
-				If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key, identityKeyValue) AndAlso
+				If (_identityCube.IdentityCube.Identities.TryGetKeyValue(key, identityKeyValue) AndAlso
 					Contains(identityKeyValue)) _
 				Then
 
@@ -381,7 +381,7 @@ Namespace Identification
 
 			'---- get the identity key corresponding to key in
 			'---- the model
-			If (CType(_identityCube.IdentityCube.Identities, CubeIdentityCollection).TryGetKeyValue(key, identityKeyvalue)) Then
+			If (_identityCube.IdentityCube.Identities.TryGetKeyValue(key, identityKeyvalue)) Then
 
 				'---- remove the identity with the corresponding key
 				Return Remove(identityKeyvalue)
@@ -450,7 +450,7 @@ Namespace Identification
 			Else
 
 				'---- unregister the identity key
-				CType(_identityCube, IIdentifiable).UnregisterIdentity(identityKeyValue)
+				_identityCube.UnregisterIdentity(identityKeyValue)
 
 				'---- unregister identity in the inner dictionary
 				_innerDictionary.Remove(identityKeyValue)
@@ -540,7 +540,7 @@ Namespace Identification
 					Try
 
 						'---- unregister identities
-						CType(_identityCube, IIdentifiable).UnregisterIdentity(tempInnerItem.Key)
+						_identityCube.UnregisterIdentity(tempInnerItem.Key)
 
 					Catch ex As Exception
 						'---- do nothing

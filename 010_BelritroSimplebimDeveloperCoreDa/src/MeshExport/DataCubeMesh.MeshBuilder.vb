@@ -33,8 +33,8 @@ Partial Friend NotInheritable Class MeshWriter
         For position As Integer = 0 To lastIndex
             ' Stored values are element numbers, and each element is three 8-byte doubles, so 5
             ' becomes byte offset 120.
-            vertexOffset = ReadValue(DirectCast(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
-            normalOffset = ReadValue(DirectCast(headerStream, ContiguousMemoryStream), normalEncoding) * 24
+            vertexOffset = ReadValue(faceIndexStream, indexEncoding) * 24
+            normalOffset = ReadValue(headerStream, normalEncoding) * 24
             ' A negative value is not a vertex reference. Dividing by 24 below returns it
             ' unchanged (-1 * 24 / 24 = -1), so it is copied into indices as a marker.
             If vertexOffset >= 0 Then
@@ -86,8 +86,8 @@ Partial Friend NotInheritable Class MeshWriter
         vertexMap = New Dictionary(Of Vertex3D, Integer)()
         lastIndex = GetSkippedCount() - 1
         For position As Integer = 0 To lastIndex
-            vertexOffset = ReadValue(DirectCast(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
-            normalOffset = ReadValue(DirectCast(headerStream, ContiguousMemoryStream), normalEncoding) * 24
+            vertexOffset = ReadValue(faceIndexStream, indexEncoding) * 24
+            normalOffset = ReadValue(headerStream, normalEncoding) * 24
             If vertexOffset >= 0 Then
                 SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
                 SeekStream(normalStream, normalOffset, SeekOrigin.Begin)

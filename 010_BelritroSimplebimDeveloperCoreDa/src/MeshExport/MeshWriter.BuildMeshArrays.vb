@@ -48,9 +48,9 @@ Namespace Global.MeshExport
             For i = 0 To GetTriangleCount() * 3 - 1
                 ' Each record is 24 bytes, three values, so index 5 starts at byte 120 of the
                 ' vertex stream.
-                _readPosition = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                _readPosition = ReadValue(indexStream, indexEncoding) * 24
                 vertexStream.Seek(_readPosition, SeekOrigin.Begin)
-                _readPositionNormal = ReadValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                _readPositionNormal = ReadValue(normalIndexStream, normalEncoding) * 24
                 normalStream.Seek(_readPositionNormal, SeekOrigin.Begin)
                 vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream),
                                                 ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
@@ -72,8 +72,8 @@ Namespace Global.MeshExport
             faceIndexStream.Position = GetSkippedCount() * CByte(kind)
 
             For i = 0 To NormalCount() - 1
-                _readPosition = ReadValue(CType(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
-                _readPositionNormal = ReadValue(CType(headerStream, ContiguousMemoryStream), normalEncoding) * 24
+                _readPosition = ReadValue(faceIndexStream, indexEncoding) * 24
+                _readPositionNormal = ReadValue(headerStream, normalEncoding) * 24
                 If _readPosition < 0 Then
                     ids(i) = CUInt(_readPosition / 24)
                 Else
@@ -166,9 +166,9 @@ Namespace Global.MeshExport
             indices = New Integer(GetTriangleCount() * 3 - 1) {}
 
             For i = 0 To GetTriangleCount() * 3 - 1
-                _readPosition = ReadValue(CType(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                _readPosition = ReadValue(indexStream, indexEncoding) * 24
                 vertexStream.Seek(_readPosition, SeekOrigin.Begin)
-                _readPositionNormal = ReadValue(CType(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                _readPositionNormal = ReadValue(normalIndexStream, normalEncoding) * 24
                 normalStream.Seek(_readPositionNormal, SeekOrigin.Begin)
                 vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream),
                                                 ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))

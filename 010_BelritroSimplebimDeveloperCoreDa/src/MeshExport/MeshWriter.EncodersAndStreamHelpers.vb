@@ -93,8 +93,8 @@ Partial Friend NotInheritable Class MeshWriter
         End If
 
         If isSinglePrecision Then
-            vertexStream = EncodeFloatSamples(DirectCast(vertexStream, ContiguousMemoryStream))
-            normalStream = EncodeShortSamples(DirectCast(normalStream, ContiguousMemoryStream))
+            vertexStream = EncodeFloatSamples(vertexStream)
+            normalStream = EncodeShortSamples(normalStream)
         End If
     End Sub
 

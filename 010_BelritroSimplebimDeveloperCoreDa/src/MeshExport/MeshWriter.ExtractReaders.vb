@@ -25,15 +25,15 @@ Partial Friend NotInheritable Class MeshWriter
         For i As Integer = 1 To faceCount
             ' Vertex records are 24 bytes apart, so index 5 starts at byte 120. Each corner seeks
             ' from the start of the stream because the indices need not be in order.
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             ' The three arguments are evaluated left to right, which keeps the reads in X, Y, Z
             ' order. Reordering the arguments would swap the axes.
             Dim v1 As New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             Dim v2 As New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             Dim v3 As New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
             tmp = New ReferenceGeometry.Triangle3D(v1, v2, v3)
@@ -61,24 +61,24 @@ Partial Friend NotInheritable Class MeshWriter
         Dim mNormalPosition As Integer
         Dim faceCount As Integer = GetTriangleCount()
         For i As Integer = 1 To faceCount
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
             ' The normal index stream advances in step with the vertex index stream, one entry per
             ' corner. Each corner can therefore point at a different normal record than its
             ' position record.
-            mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
+            mNormalPosition = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
             ' Position values come from vertexStream and normal values from normalStream. Both are
             ' read left to right, so each stream must already be at its record.
             Dim v1 As New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
-            mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
+            mNormalPosition = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
             Dim v2 As New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
-            mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
+            mNormalPosition = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
             Dim v3 As New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             tmp = New ReferenceGeometry.Triangle3DWithNormals(v1, v2, v3)
@@ -171,9 +171,9 @@ Partial Friend NotInheritable Class MeshWriter
         ' With zero triangles this is -1 and the loop does not run.
         lastCorner = GetTriangleCount() * 3 - 1
         For corner As Integer = 0 To lastCorner
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
-            mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
+            mNormalPosition = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
             vert = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Dim indie As Integer = 0
@@ -217,9 +217,9 @@ Partial Friend NotInheritable Class MeshWriter
         mpyVertDict = New Dictionary(Of ReferenceGeometry.Vertex3DWithNormal, Integer)()
         lastCorner = GetTriangleCount() * 3 - 1
         For corner As Integer = 0 To lastCorner
-            mStreamPosition = ReadValue(CType(indexStream, Serialization.ContiguousMemoryStream), indexEncoding) * 24
+            mStreamPosition = ReadValue(indexStream, indexEncoding) * 24
             SeekStream(vertexStream, mStreamPosition, System.IO.SeekOrigin.Begin)
-            mNormalPosition = ReadValue(CType(normalIndexStream, Serialization.ContiguousMemoryStream), normalEncoding) * 24
+            mNormalPosition = ReadValue(normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, mNormalPosition, System.IO.SeekOrigin.Begin)
             vert = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
             Dim indie As Integer = 0

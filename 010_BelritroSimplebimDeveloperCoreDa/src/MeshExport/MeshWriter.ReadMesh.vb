@@ -30,7 +30,7 @@ Namespace Global.MeshExport
             Do While (Counter <= EndOfStream)
                 ' Each vertex record spans 24 bytes (three 8-byte doubles), so the stored index is
                 ' scaled to a byte offset. For example, index 5 starts at byte 120.
-                Offset = ReadValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                Offset = ReadValue(indexStream, indexEncoding) * 24
                 SeekStream(vertexStream, Offset, SeekOrigin.Begin)
                 Vertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
                 Tester = 0
@@ -87,9 +87,9 @@ Namespace Global.MeshExport
             ' different normals therefore becomes two vertices.
             Ends = GetTriangleCount() * 3 - 1
             For Iterator = 0 To Ends
-                EndOfStream = ReadValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                EndOfStream = ReadValue(indexStream, indexEncoding) * 24
                 SeekStream(vertexStream, EndOfStream, SeekOrigin.Begin)
-                NEndOfStream = ReadValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                NEndOfStream = ReadValue(normalIndexStream, normalEncoding) * 24
                 SeekStream(normalStream, NEndOfStream, SeekOrigin.Begin)
                 Vertex = New Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
                 VertexDifferentiator = 0
@@ -104,8 +104,8 @@ Namespace Global.MeshExport
 
             Ends = GetSkippedCount() - 1
             For Iterator = 0 To Ends
-                EndOfStream = ReadValue(DirectCast(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
-                NEndOfStream = ReadValue(DirectCast(headerStream, ContiguousMemoryStream), normalEncoding) * 24
+                EndOfStream = ReadValue(faceIndexStream, indexEncoding) * 24
+                NEndOfStream = ReadValue(headerStream, normalEncoding) * 24
                 ' A negative value is not an offset and is never read from the streams. It is
                 ' passed through as the index itself.
                 If (EndOfStream >= 0) Then
@@ -174,9 +174,9 @@ Namespace Global.MeshExport
             Ends = GetTriangleCount() * 3 - 1
             Index = 0
             Do While (Index <= Ends)
-                EndOfStream = ReadValue(DirectCast(indexStream, ContiguousMemoryStream), indexEncoding) * 24
+                EndOfStream = ReadValue(indexStream, indexEncoding) * 24
                 SeekStream(vertexStream, EndOfStream, SeekOrigin.Begin)
-                ESF = ReadValue(DirectCast(normalIndexStream, ContiguousMemoryStream), normalEncoding) * 24
+                ESF = ReadValue(normalIndexStream, normalEncoding) * 24
                 SeekStream(normalStream, ESF, SeekOrigin.Begin)
                 Vertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
                 Tester = 0
@@ -199,8 +199,8 @@ Namespace Global.MeshExport
             Ends = GetSkippedCount() - 1
             Index = 0
             Do While (Index <= Ends)
-                EndOfStream = ReadValue(DirectCast(faceIndexStream, ContiguousMemoryStream), indexEncoding) * 24
-                ESF = ReadValue(DirectCast(headerStream, ContiguousMemoryStream), normalEncoding) * 24
+                EndOfStream = ReadValue(faceIndexStream, indexEncoding) * 24
+                ESF = ReadValue(headerStream, normalEncoding) * 24
                 ' As in ReadMeshWithNormals, a negative value is stored directly as the index
                 ' rather than resolved through the vertex stream.
                 If (EndOfStream >= 0) Then

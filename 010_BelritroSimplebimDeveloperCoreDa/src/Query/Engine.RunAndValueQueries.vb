@@ -564,7 +564,7 @@ Namespace Query
 
                 If isAllowed Then
                     Dim measureColumn = CType(column, MeasureValueColumn)
-                    Dim columnUnit = CType(measureColumn.Unit, UnitDefinitionBase)
+                    Dim columnUnit = measureColumn.Unit
                     ' Columns whose unit type differs from the query unit are skipped entirely, so
                     ' their rows are not returned even by NotExist or NotEqual.
                     If columnUnit.UnitType = queryItem.Unit.UnitType Then

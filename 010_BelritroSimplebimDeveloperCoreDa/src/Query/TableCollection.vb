@@ -43,7 +43,7 @@ Public NotInheritable Class TableCollection
             ' Many rows share one table, so only the first row seen for each table key adds an
             ' entry. For example, five rows from two tables give a count of 2.
             If Not _dictionary.ContainsKey(row.TableKeyValue) Then
-                _dictionary.Add(row.TableKeyValue, DirectCast(row.Table, Table))
+                _dictionary.Add(row.TableKeyValue, row.Table)
             End If
         Next
     End Sub

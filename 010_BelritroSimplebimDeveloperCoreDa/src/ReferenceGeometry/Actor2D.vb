@@ -36,7 +36,7 @@ Namespace ReferenceGeometry
         ''' </summary>
         Public ReadOnly Property ParentReferenceGeometry As ReferenceGeometry2D
             Get
-                Return CType(actor2dParentCollection.Parent, ReferenceGeometry2D)
+                Return actor2dParentCollection.Parent
             End Get
         End Property
 
@@ -156,7 +156,7 @@ Namespace ReferenceGeometry
         Public Overrides ReadOnly Property TransformationMatrix As Double()
             Get
                 ' Pass top node transformation, since leaf node in branch node actor has no transformation
-                Return CType(actor2dTopNode.Transformation, Double())
+                Return actor2dTopNode.Transformation
             End Get
         End Property
 
@@ -313,7 +313,7 @@ Namespace ReferenceGeometry
             actor2dParentCollection = actors2D
             ' The collection's parent must be a ReferenceGeometry2D or this cast throws. The
             ' parent is cached here so SetDirty does not go through the collection each time.
-            actor2dParentReferenceGeometry = CType(actor2dParentCollection.Parent, ReferenceGeometry2D)
+            actor2dParentReferenceGeometry = actor2dParentCollection.Parent
             ' Key
             actor2dKeyValue = Actor3D.GetLastSetKeyValue(keyValue)
         End Sub

@@ -78,7 +78,7 @@ Namespace ReferenceGeometry
             Get
                 ' The parent's owner must be a ReferenceGeometry3D, or DirectCast throws
                 ' InvalidCastException.
-                Return DirectCast(_parent.Parent, ReferenceGeometry3D)
+                Return _parent.Parent
             End Get
         End Property
         ''' <summary>

@@ -110,7 +110,7 @@ Namespace ReferenceGeometry
       Me._parent = parentCollection
 
       ' link to uniModelMember
-      Me._parentRefGeom = CType(parentCollection.Parent, ReferenceGeometry3D)
+      Me._parentRefGeom = parentCollection.Parent
       Me._uniModelMember = Me._parentRefGeom.UniModelMember
 
       ' create geometry for actor
@@ -294,7 +294,7 @@ Namespace ReferenceGeometry
     Friend Function GetGeometryItemInfo() As Geometry3DItemInfo
       ' The resolved storage info must be a Geometry3DItemInfo, or this cast and every count built
       ' on it throws.
-      Return CType(Me._geomNode.ResolvedGeometryStorageInfo, Geometry3DItemInfo)
+      Return Me._geomNode.ResolvedGeometryStorageInfo
     End Function
 
     Public ReadOnly Property Key As Identification.Actor3DKey
@@ -413,8 +413,8 @@ Namespace ReferenceGeometry
       ElseIf matrix.Length <> 16 Then
         Throw New ArgumentException((String.Format(My.Resources.ERR_INVALID_MATRIX, matrix.Length)))
       Else
-        CType(Me._geomNode, Geometry3DNodeBase).Transformation = matrix
-        CType(Me._geomNode, Geometry3DNodeBase).AABBTransformed = Nothing
+        Me._geomNode.Transformation = matrix
+        Me._geomNode.AABBTransformed = Nothing
         Me._parentRefGeom.RefreshDependencies(Me)
       End If
     End Sub
@@ -428,8 +428,8 @@ Namespace ReferenceGeometry
     ''' <remarks></remarks>
     Public Overrides Sub ClearTransformation()
       ' The transformed box is cleared and dependents refreshed, just as when a new matrix is set.
-      CType(Me._geomNode, Geometry3DNodeBase).Transformation = Nothing
-      CType(Me._geomNode, Geometry3DNodeBase).AABBTransformed = Nothing
+      Me._geomNode.Transformation = Nothing
+      Me._geomNode.AABBTransformed = Nothing
       Me._parentRefGeom.RefreshDependencies(Me)
     End Sub
 
@@ -438,7 +438,7 @@ Namespace ReferenceGeometry
         ' Only this box member checks for a missing node; the others dereference it directly and
         ' throw once references are released.
         If Me._geomNode IsNot Nothing Then
-          Return CType(Me._geomNode, Geometry3DNodeBase).AABB
+          Return Me._geomNode.AABB
         Else
           Return Nothing
         End If
@@ -448,13 +448,13 @@ Namespace ReferenceGeometry
 
     Public Overrides ReadOnly Property AABBArray() As Double()
       Get
-        Return CType(Me._geomNode, Geometry3DNodeBase).ResolvedAABB.GetAABBArray
+        Return Me._geomNode.ResolvedAABB.GetAABBArray
       End Get
     End Property
 
 
     Public Overrides Function GetAABBTransformed(ByVal transformationMatrix As Matrix4) As AxisAlignedBoundingBox
-      Return CType(Me._geomNode, Geometry3DNodeBase).GetAABBTransformed(transformationMatrix)
+      Return Me._geomNode.GetAABBTransformed(transformationMatrix)
     End Function
 
 
@@ -557,7 +557,7 @@ Namespace ReferenceGeometry
       Dim vect2 As New Vector3(point.X, point.Y, point.Z)
       Dim vectDiff1 As Vector3 = (vect1 - vect)
       Dim vectDiff2 As Vector3 = (vect2 - vect)
-      vect = CType(vectDiff1.Cross(vectDiff2), Vector3)
+      vect = vectDiff1.Cross(vectDiff2)
       vect = vect.Norm()
       Return New VertexNormal3D(vect.mX, vect.mY, vect.mZ)
     End Function

@@ -478,7 +478,7 @@ Public Class Face
             Return True
         End If
 
-        modelUnit = CType(DirectCast(model, Model).ReferenceGeometry3D.LengthUnit, LengthUnit)
+        modelUnit = DirectCast(model, Model).ReferenceGeometry3D.LengthUnit
 
         ' An axis whose unit cannot be converted to metres is not checked, so it cannot make the
         ' result False.

@@ -75,7 +75,7 @@ Public Class Geometry2DLeafNode
 
     Public ReadOnly Property GeometryItem() As Geometry2DItemBase
         Get
-            Return CType(ReferenceGeometry.Items(m_geometry2DItemKeyValue), Geometry2DItemBase)
+            Return ReferenceGeometry.Items(m_geometry2DItemKeyValue)
         End Get
     End Property
 
@@ -118,7 +118,7 @@ Public Class Geometry2DLeafNode
     End Sub
 
     Protected Friend Overrides Sub AdjustAABB(ByRef AABB As AxisAlignedBoundingBox, ByRef first As Boolean)
-        Dim g = CType(ReferenceGeometry.Items(Geometry2DItemKey), Geometry2DItemBase)
+        Dim g = ReferenceGeometry.Items(Geometry2DItemKey)
         If g Is Nothing Then Exit Sub
         Dim boundingBox = g.GetAABB()
         If first Then
@@ -130,7 +130,7 @@ Public Class Geometry2DLeafNode
     End Sub
 
     Protected Friend Overrides Sub AdjustAABBTransformed(parentTransformation As Double(), ByRef AABB As AxisAlignedBoundingBox, ByRef first As Boolean)
-        Dim g = CType(ReferenceGeometry.Items(Geometry2DItemKey), Geometry2DItemBase)
+        Dim g = ReferenceGeometry.Items(Geometry2DItemKey)
         If g Is Nothing Then Exit Sub
         Dim boundingBox As AxisAlignedBoundingBox = Nothing
         Dim combinedTransformationMatrix As Double() = Nothing

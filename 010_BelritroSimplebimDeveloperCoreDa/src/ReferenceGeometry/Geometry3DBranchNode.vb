@@ -154,7 +154,7 @@ Namespace ReferenceGeometry
                 ByVal verticesHaveNormals As Boolean, ByVal aabb As AxisAlignedBoundingBox, ByVal hashcode As Long) As Geometry3DLeafNode
             Dim leafNode As Geometry3DLeafNode
             If IsConnected Then
-                leafNode = CType(Me.ReferenceGeometry.Nodes.CreateTriangleLeafNode(vertices, triangles, faceIndices, conceptualFaceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, conceptualFaceIndicesCount, faceVerticesCount, verticesHaveNormals, aabb, hashcode), Geometry3DLeafNode)
+                leafNode = Me.ReferenceGeometry.Nodes.CreateTriangleLeafNode(vertices, triangles, faceIndices, conceptualFaceIndices, faceVertices, vertexCount, triangleCount, faceIndicesCount, conceptualFaceIndicesCount, faceVerticesCount, verticesHaveNormals, aabb, hashcode)
             Else
                 ' Even when not connected, the triangle item is registered in Nodes, and the new
                 ' leaf refers to it by item key.

@@ -239,7 +239,7 @@ Namespace ReferenceGeometry
       ' Nothing when there is no effective transformation.
       Dim trafo_mat As Matrix4 = Me.GetCombinedTransformationMatrix(If(parentTransformation Is Nothing, Nothing, New Matrix4(parentTransformation)))
       If (trafo_mat IsNot Nothing) Then
-        trafo = DirectCast(trafo_mat.Get(), Double())
+        trafo = trafo_mat.Get()
       End If
       Return trafo
     End Function

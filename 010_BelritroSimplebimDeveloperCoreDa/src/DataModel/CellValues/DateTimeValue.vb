@@ -121,7 +121,7 @@ Namespace DataModel.CellValues
                 j = -1
             Else
                 Dim v As Date = Me.Value
-                j = CType(v.CompareTo(CType(other, DateTimeValue).Value), Long)
+                j = CType(v.CompareTo(other.Value), Long)
             End If
             Return CInt(j)
         End Function

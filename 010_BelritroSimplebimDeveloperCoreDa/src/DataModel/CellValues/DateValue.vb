@@ -121,7 +121,7 @@ Namespace DataModel.CellValues
                 num = -1
             Else
                 date1 = Value
-                num = CType(date1.CompareTo(CType(other, DateValue).Value), Integer)
+                num = date1.CompareTo(CType(other, DateValue).Value)
             End If
             Return num
         End Function

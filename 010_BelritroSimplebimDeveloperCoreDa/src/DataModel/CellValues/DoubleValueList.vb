@@ -209,7 +209,7 @@ Namespace DataModel.CellValues
                 For Each value In drr
 
                     rowIndexPosDoubleList += 1
-                    _values.Add(CType(value, Double))
+                    _values.Add(value)
 
                 Next
 

@@ -92,7 +92,7 @@ Namespace DataModel.CellValues
 
         Public Function TryGetTable(model As Model, ByRef table As Table) As Boolean
             ' model.Helper must be a ModelHelper, or the cast throws.
-            Return CType(model.Helper, ModelHelper).TryGetTable(Me, table)
+            Return model.Helper.TryGetTable(Me, table)
         End Function
 
         Public ReadOnly Property RowKey As RowKey
@@ -102,7 +102,7 @@ Namespace DataModel.CellValues
         End Property
 
         Public Function TryGetRow(model As Model, ByRef row As Row) As Boolean
-            Return CType(model.Helper, ModelHelper).TryGetTableRow(Me, row)
+            Return model.Helper.TryGetTableRow(Me, row)
         End Function
 
         Public Overrides Function ToString() As String

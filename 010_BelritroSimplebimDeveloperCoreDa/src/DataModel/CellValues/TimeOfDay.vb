@@ -192,7 +192,7 @@ Public Structure TimeOfDay
 
             If HasSecondFractions Then
 
-                Return CType(_secondFractions, String)
+                Return _secondFractions
 
             Else
 
@@ -412,7 +412,7 @@ Public Structure TimeOfDay
 
         ' TimeZone returns an empty string rather than Nothing, so this never calls GetHashCode on
         ' Nothing.
-        Return AsDate.GetHashCode Xor CType(TimeZone, String).GetHashCode
+        Return AsDate.GetHashCode Xor TimeZone.GetHashCode
 
     End Function
 

@@ -35,7 +35,7 @@ Namespace DataModel.Columns
       ''' <summary> Returns the unit of measure or Nothing if no unit has been set. </summary>
       Public ReadOnly Property Unit() As Core.Units.UnitDefinitionBase
          Get
-            If HasUnitOverride Then Return _unit Else Return CType(Me.Model.Units.GetUnit(_unitType), Core.Units.UnitDefinitionBase)
+            If HasUnitOverride Then Return _unit Else Return Me.Model.Units.GetUnit(_unitType)
          End Get
       End Property
 
@@ -99,7 +99,7 @@ Namespace DataModel.Columns
 
       ''' <summary> Removes the unit override and converts the numeric values back to the default unit of the model. </summary>
       Public Sub RemoveUnitOverride()
-         Dim defaultUnit As Core.Units.UnitDefinitionBase = CType(Me.Model.Units.GetUnit(Me._unitType), Core.Units.UnitDefinitionBase)
+         Dim defaultUnit As Core.Units.UnitDefinitionBase = Me.Model.Units.GetUnit(Me._unitType)
          ' Without a model default unit, the override is dropped and the numbers are not
          ' converted.
          If defaultUnit IsNot Nothing Then

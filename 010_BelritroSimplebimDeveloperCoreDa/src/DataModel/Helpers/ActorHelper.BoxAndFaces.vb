@@ -125,8 +125,8 @@ Namespace DataModel.Helpers
             ' so 100 vertices give 600 slots. The index buffer gets four slots per index.
             ResizeVertexBuffer(CInt(vertexCount) * 6)
             ResizeIndexBuffer(CInt(indexCount) * 4)
-            GeometryKernel.UpdateInstanceVertexBuffer(instance, DirectCast(GetVertexBuffer(), Double()))
-            GeometryKernel.UpdateInstanceIndexBuffer(instance, DirectCast(GetIndexBuffer(), Int32()))
+            GeometryKernel.UpdateInstanceVertexBuffer(instance, GetVertexBuffer())
+            GeometryKernel.UpdateInstanceIndexBuffer(instance, GetIndexBuffer())
 
             ' These counts come from CalculateInstance. numberOfIndices is later replaced by the
             ' count of triangle indices actually copied.
@@ -189,7 +189,7 @@ Namespace DataModel.Helpers
                 ' give a total of 15.
                 triangleOffset = CInt(startIndexTriangles)
                 While position < noIndicesTriangles
-                    DirectCast(GetFaceIndexBuffer(), Int64())(triangleIndexCount) = DirectCast(GetIndexBuffer(), Int32())(triangleOffset + position)
+                    GetFaceIndexBuffer()(triangleIndexCount) = GetIndexBuffer()(triangleOffset + position)
                     position += 1
                     triangleIndexCount += 1
                 End While
@@ -197,7 +197,7 @@ Namespace DataModel.Helpers
                 facePolygonOffset = CInt(startIndexFacePolygons)
                 position = 0
                 While position < noIndicesFacePolygons
-                    DirectCast(GetFaceBuffer(), Int32())(faceIndexCount) = DirectCast(GetIndexBuffer(), Int32())(facePolygonOffset + position)
+                    GetFaceBuffer()(faceIndexCount) = GetIndexBuffer()(facePolygonOffset + position)
                     faceIndexCount += 1
                     position += 1
                 End While
@@ -213,7 +213,7 @@ Namespace DataModel.Helpers
             ' from position zero.
             i = 0
             While i < triangleIndexCount
-                DirectCast(GetIndexBuffer(), Int32())(i) = CInt(DirectCast(GetFaceIndexBuffer(), Int64())(i))
+                GetIndexBuffer()(i) = CInt(GetFaceIndexBuffer()(i))
                 i += 1
             End While
 

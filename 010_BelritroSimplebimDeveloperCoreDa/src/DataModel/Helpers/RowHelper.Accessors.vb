@@ -21,7 +21,7 @@ Namespace DataModel.Helpers
         End Function
 
         Private Shared Function GetValueOfCell(cell As Cell) As CellValueBase
-            Return DirectCast(cell.Value, CellValueBase)
+            Return cell.Value
         End Function
 
         Private Shared Function GetParentTable(row As Row) As Table

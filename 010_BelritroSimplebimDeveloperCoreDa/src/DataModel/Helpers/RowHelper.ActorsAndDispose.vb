@@ -60,8 +60,7 @@ Namespace DataModel.Helpers
             ' that lookup fails, the result is False and later keys are ignored. DirectCast throws
             ' if Actors is not an Actor3DCollection.
             For Each actorKey As Actor3DKey In refGeometry.ActorKeys
-                Return DirectCast(_parentRow.Model.ReferenceGeometry3D.Actors, _
-                                  Actor3DCollection).TryGetActor(actorKey, actor)
+                Return _parentRow.Model.ReferenceGeometry3D.Actors.TryGetActor(actorKey, actor)
             Next
 
             ' This is reached only when the row's reference geometry has no actor keys.

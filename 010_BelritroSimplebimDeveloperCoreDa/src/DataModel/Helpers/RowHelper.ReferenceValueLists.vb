@@ -114,7 +114,7 @@ Partial Public NotInheritable Class RowHelper
             Dim scratch As RowCollection = Nothing
             ' DirectCast throws InvalidCastException, rather than returning False, when the
             ' model's helper is not a ModelHelper.
-            If DirectCast(_parentRow.Model.Helper, ModelHelper).TryGetTableRows(reference_value_list, scratch) Then
+            If _parentRow.Model.Helper.TryGetTableRows(reference_value_list, scratch) Then
                 rows = scratch
                 Return True
             End If
@@ -128,7 +128,7 @@ Partial Public NotInheritable Class RowHelper
         Dim reference_value_list As ReferenceValueList = Nothing
         If Me.TryGetReferenceValueList(columnKey, reference_value_list) Then
             Dim scratch As RowCollection = Nothing
-            If DirectCast(_parentRow.Model.Helper, ModelHelper).TryGetTableRows(reference_value_list, scratch) Then
+            If _parentRow.Model.Helper.TryGetTableRows(reference_value_list, scratch) Then
                 rows = scratch
                 Return True
             End If
@@ -142,7 +142,7 @@ Partial Public NotInheritable Class RowHelper
         Dim reference_value_list As ReferenceValueList = Nothing
         If Me.TryGetReferenceValueList(columnIdentity, reference_value_list) Then
             Dim scratch As RowCollection = Nothing
-            If DirectCast(_parentRow.Model.Helper, ModelHelper).TryGetTableRows(reference_value_list, scratch) Then
+            If _parentRow.Model.Helper.TryGetTableRows(reference_value_list, scratch) Then
                 rows = scratch
                 Return True
             End If
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class RowHelper
         Dim reference_value_list As ReferenceValueList = Nothing
         If Me.TryGetReferenceValueList(columnIdentityKey, reference_value_list) Then
             Dim scratch As RowCollection = Nothing
-            If DirectCast(_parentRow.Model.Helper, ModelHelper).TryGetTableRows(reference_value_list, scratch) Then
+            If _parentRow.Model.Helper.TryGetTableRows(reference_value_list, scratch) Then
                 rows = scratch
                 Return True
             End If
@@ -170,7 +170,7 @@ Partial Public NotInheritable Class RowHelper
         Dim reference_value_list As ReferenceValueList = Nothing
         If Me.TryGetReferenceValueList(columnIdentitySourceKey, reference_value_list) Then
             Dim scratch As RowCollection = Nothing
-            If DirectCast(_parentRow.Model.Helper, ModelHelper).TryGetTableRows(reference_value_list, scratch) Then
+            If _parentRow.Model.Helper.TryGetTableRows(reference_value_list, scratch) Then
                 rows = scratch
                 Return True
             End If

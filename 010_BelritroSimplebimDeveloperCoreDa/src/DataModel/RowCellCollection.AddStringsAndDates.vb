@@ -25,7 +25,7 @@ Namespace DataModel
             ' A column whose ListType is 0 takes the list as given. Otherwise a list with a
             ' different list type is converted to the column's type before it is bound, so
             ' the cell always holds the column's list type.
-            If column.ListType <> 0 AndAlso value.ListType <> column.ListType Then
+            If column.ListType <> ListType.Unknown AndAlso value.ListType <> column.ListType Then
                 cellCollection = value.Clone(column.ListType)
             Else
                 cellCollection = value

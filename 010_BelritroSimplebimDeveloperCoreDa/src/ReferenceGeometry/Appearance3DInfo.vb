@@ -409,7 +409,7 @@ Namespace ReferenceGeometry
 		Public ReadOnly Property DefinesReflectanceMethod As Boolean
 			Get
 				' Zero is NotDefined, so an unset or unread method counts as undefined.
-				Return _ReflectanceMethod <> 0
+				Return _ReflectanceMethod <> ReflectanceMethod.NotDefined
 			End Get
 		End Property
 

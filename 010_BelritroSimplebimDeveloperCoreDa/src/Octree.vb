@@ -106,7 +106,7 @@ Public Class Octree
         ' same list. For example, XMin 5 and XMax 5 queries X 0..5 first.
         If AABB.XMin > AABB.XMax OrElse System.Math.Abs(AABB.XMin - AABB.XMax) < 1.0E-06 Then
             Dim t As New AxisAlignedBoundingBox(0, AABB.YMin, AABB.ZMin, AABB.XMax, AABB.YMax, AABB.ZMax)
-            result = top.GetNode(AABB, DirectCast(top.GetNode(t, nodes), ArrayList))
+            result = top.GetNode(AABB, top.GetNode(t, nodes))
         Else
             result = top.GetNode(AABB, nodes)
         End If

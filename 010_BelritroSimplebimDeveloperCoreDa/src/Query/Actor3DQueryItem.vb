@@ -29,9 +29,7 @@ Namespace Query
             Dim otherClassifiedTables As Actor3DQueryItem = other
 
             ' Uses the key's = operator rather than instance identity.
-            Dim res As Boolean = Item = otherClassifiedTables.Item
-
-            Return res
+            Return Item = otherClassifiedTables.Item
         End Function
 
         Public Overrides Function Clone() As QueryItemBase

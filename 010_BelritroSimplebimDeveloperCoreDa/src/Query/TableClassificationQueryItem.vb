@@ -34,9 +34,7 @@ Namespace Query
 
             ' Reference comparison: two items match only when they hold the same classification
             ' instance.
-            Dim res As Boolean = Classification Is otherClassifiedTables.Classification
-
-            Return res
+            Return Classification Is otherClassifiedTables.Classification
         End Function
 
         Public Overrides Function Clone() As QueryItemBase

@@ -69,10 +69,7 @@ Namespace ReferenceGeometry
 
             a.Register()
             l.Add(a.KeyValue, a)
-            Dim kk = New ReferenceGeometryItemKey(a.KeyValue)
-
-
-            Return kk
+            Return New ReferenceGeometryItemKey(a.KeyValue)
         End Function
 
 

@@ -121,7 +121,7 @@ Namespace DataModel.CellValues
                 num = -1
             Else
                 date1 = Value
-                num = date1.CompareTo(CType(other, DateValue).Value)
+                num = date1.CompareTo(other.Value)
             End If
             Return num
         End Function

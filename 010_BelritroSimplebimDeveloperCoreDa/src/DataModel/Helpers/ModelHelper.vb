@@ -137,8 +137,7 @@ Namespace DataModel.Helpers
                 Return False
             End If
             ' Row lookup and the out value are left to the table once the table is known.
-            Dim result As Boolean = foundTable.TryGetRow(key.RowKeyValue, row)
-            Return result
+            Return foundTable.TryGetRow(key.RowKeyValue, row)
         End Function
 
         ''' <summary>

@@ -17,7 +17,7 @@ Namespace DataModelView
 
 
 #Region "MEMBERS" '============================================================'MEMBERS
-        Private Cy9QPp46CN As TableViewClassificationCollection
+        Private _tableClassifications As TableViewClassificationCollection
 
 #End Region 'MEMBERS'========================================================= MEMBERS
 #Region "METHODS" '============================================================'METHODS
@@ -27,7 +27,7 @@ Namespace DataModelView
         ''' classifications.
         ''' </summary>
         Friend Sub InitializeTableClassifications()
-            Cy9QPp46CN = New TableViewClassificationCollection(Me)
+            _tableClassifications = New TableViewClassificationCollection(Me)
             For Each table As TableView In InScopeTables
                 bo8v5t51MPNIf1PSMj1(table)
             Next
@@ -39,10 +39,10 @@ Namespace DataModelView
         ''' </summary>
         Friend Sub ReadGroupStates(reader As StreamSectionReader, reloading As Boolean)
             InScopeGroups.Clear()
-            Dim groupCount As Integer = ICeUZO5mmQdNJi5smsj(reader)
+            Dim groupCount As Integer = ReadInt32Value(reader)
             For index As Integer = 1 To groupCount
-                Dim groupKeyValue As Integer = uOlsne5Nkeo4Y329FnD(Me.Cube, ICeUZO5mmQdNJi5smsj(reader))
-                Dim isFilteredIn As Boolean = P0vHw45ChCwAyt4wAND(reader)
+                Dim groupKeyValue As Integer = uOlsne5Nkeo4Y329FnD(Me.Cube, ReadInt32Value(reader))
+                Dim isFilteredIn As Boolean = ReadBooleanValue(reader)
                 Dim group As RowGroupBase = CType(uKFSSr5O9EhGLdsQZIk(Model.Groups, New GroupKey(groupKeyValue)), RowGroupBase)
                 ' FilteredInGroups receives the view group returned by Add, not the model group.
                 Dim viewGroup As RowViewGroup = CType(InScopeGroups.Add(group), RowViewGroup)
@@ -53,7 +53,7 @@ Namespace DataModelView
         End Sub
 
         Friend Sub ResetTableClassifications()
-            Cy9QPp46CN = New TableViewClassificationCollection(Me)
+            _tableClassifications = New TableViewClassificationCollection(Me)
             For Each table As TableView In InScopeTables
                 bo8v5t51MPNIf1PSMj1(table)
             Next
@@ -64,16 +64,16 @@ Namespace DataModelView
         ''' filtered in. A count of zero skips its list.
         ''' </summary>
         Friend Sub ReadGroupLists(reader As StreamSectionReader, reloading As Boolean)
-            Dim groupCount As Integer = ICeUZO5mmQdNJi5smsj(reader)
+            Dim groupCount As Integer = ReadInt32Value(reader)
             For index As Integer = 1 To groupCount
-                Dim groupKeyValue As Integer = uOlsne5Nkeo4Y329FnD(Me.Cube, ICeUZO5mmQdNJi5smsj(reader))
+                Dim groupKeyValue As Integer = uOlsne5Nkeo4Y329FnD(Me.Cube, ReadInt32Value(reader))
                 Dim group As RowGroupBase = CType(uKFSSr5O9EhGLdsQZIk(Model.Groups, New GroupKey(groupKeyValue)), RowGroupBase)
                 InScopeGroups.Add(group)
             Next
 
-            Dim filteredCount As Integer = ICeUZO5mmQdNJi5smsj(reader)
+            Dim filteredCount As Integer = ReadInt32Value(reader)
             For index As Integer = 1 To filteredCount
-                Dim groupKeyValue As Integer = uOlsne5Nkeo4Y329FnD(Me.Cube, ICeUZO5mmQdNJi5smsj(reader))
+                Dim groupKeyValue As Integer = uOlsne5Nkeo4Y329FnD(Me.Cube, ReadInt32Value(reader))
                 ' The lookup goes through InScopeGroups, not Model.Groups, so the in-scope list
                 ' must be read first and every filtered key must already appear in it.
                 FilteredInGroups.Add(CType(kPtTZR54UAhmONWCta7(InScopeGroups, groupKeyValue), RowViewGroup))

@@ -77,7 +77,7 @@ Namespace Global.GeometryExport
             Next
 
             ' get the index width for the vertex count
-            m_IndexFormat = Me.CZCYE3j8Qm(vertexMap.Count, m_IndexFormat)
+            m_IndexFormat = Me.ParseEnumValue(vertexMap.Count, m_IndexFormat)
 
             ' calculate stream capacity
             Dim capacity As Integer = Me.GetTriangleCount() * 3 * m_IndexFormat
@@ -169,7 +169,7 @@ Namespace Global.GeometryExport
             Next
 
             ' get the index width for the vertex count
-            m_IndexFormat = Me.CZCYE3j8Qm(vertexMap.Count, m_IndexFormat)
+            m_IndexFormat = Me.ParseEnumValue(vertexMap.Count, m_IndexFormat)
 
             ' calculate stream capacity
             Dim capacity As Integer = Me.GetTriangleCount() * 3 * m_IndexFormat
@@ -289,7 +289,7 @@ Namespace Global.GeometryExport
 
             ' The width depends on the final vertex count, so it is chosen only after merging has
             ' fixed that count.
-            m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+            m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
 
             ' Facet bytes are triangles * 3 * m_IndexFormat. Example: 100 triangles with a width of 2
             ' take 600 bytes; 60 vertices add 60 * 24 = 1440, giving 2040 in all.
@@ -401,7 +401,7 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertices.Count)
                 Me.SetUniqueVertexCount(vertices.Count)
 
-                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+                m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
 
                 capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
                 capacity = capacity + Me.GetVertexCount() * 48
@@ -441,7 +441,7 @@ Namespace Global.GeometryExport
 
                 Me.SetVertexCount(vertexCount)
 
-                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+                m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
 
                 indexSize = 3 * m_IndexFormat
                 capacity = Me.GetTriangleCount() * indexSize
@@ -567,10 +567,10 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertexCount)
             End If
 
-            m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
+            m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
             ' Secondary indices get their own width, m_SubmeshIndexFormat, chosen from GetSkippedCount()
             ' separately from m_IndexFormat.
-            m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
+            m_SubmeshIndexFormat = Me.ParseEnumValueFallback(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
             ' calculate stream capacity: facets, vertices and secondary indices
             capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
@@ -680,8 +680,8 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertices.Count)
                 Me.SetUniqueVertexCount(vertices.Count)
 
-                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
-                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
+                m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.ParseEnumValueFallback(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
                 capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
                 capacity = capacity + Me.GetVertexCount() * 48
@@ -718,8 +718,8 @@ Namespace Global.GeometryExport
 
                 Me.SetVertexCount(vertexCount)
 
-                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
-                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
+                m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.ParseEnumValueFallback(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
                 indexSize = 3 * m_IndexFormat
                 capacity = Me.GetTriangleCount() * indexSize
@@ -875,8 +875,8 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertexCount + secondaryVertexCount)
             End If
 
-            m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
-            m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
+            m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
+            m_SubmeshIndexFormat = Me.ParseEnumValueFallback(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
             capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
             capacity = capacity + Me.GetVertexCount() * 24
@@ -1023,8 +1023,8 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertices.Count)
                 Me.SetUniqueVertexCount(vertices.Count)
 
-                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
-                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
+                m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.ParseEnumValueFallback(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
                 capacity = Me.GetTriangleCount() * 3 * m_IndexFormat
                 capacity = capacity + Me.GetVertexCount() * 48
@@ -1069,8 +1069,8 @@ Namespace Global.GeometryExport
                 Me.SetVertexCount(vertexCount + secondaryVertexCount)
                 Me.AoxY1QttvT(secondaryVertexCount)
 
-                m_IndexFormat = Me.CZCYE3j8Qm(Me.GetVertexCount(), m_IndexFormat)
-                m_SubmeshIndexFormat = Me.NcmYPEfYma(Me.GetSkippedCount(), m_SubmeshIndexFormat)
+                m_IndexFormat = Me.ParseEnumValue(Me.GetVertexCount(), m_IndexFormat)
+                m_SubmeshIndexFormat = Me.ParseEnumValueFallback(Me.GetSkippedCount(), m_SubmeshIndexFormat)
 
                 indexSize = 3 * m_IndexFormat
                 capacity = Me.GetTriangleCount() * indexSize

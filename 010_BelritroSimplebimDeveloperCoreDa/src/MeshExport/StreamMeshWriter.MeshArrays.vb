@@ -13,7 +13,7 @@ Namespace Global.MeshExport
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         <CLSCompliant(False)>
-        Friend Sub jxvYGDTdfS(ByVal io_Matrix4D As Double(), ByVal i_ObserverPosition As Vector3, ByRef o_Vertexes As Single(), ByRef o_Normals As Single(), ByRef o_VertexIndexes As UInteger(), ByRef o_MeshIndex As Integer())
+        Friend Sub BuildMeshArrays(ByVal io_Matrix4D As Double(), ByVal i_ObserverPosition As Vector3, ByRef o_Vertexes As Single(), ByRef o_Normals As Single(), ByRef o_VertexIndexes As UInteger(), ByRef o_MeshIndex As Integer())
             Dim lg_Index As Integer
             Dim lg_VertexPosition As Integer
             Dim lg_NormalPosition As Integer
@@ -76,7 +76,7 @@ Namespace Global.MeshExport
             ''''''''''''''''
             '''DESERIALIZES TRIANGLE INDEXES
             ''''''''''''''''
-            Dim lg_StreamAlignment As MeshEncoding.ElementKind = NcmYPEfYma(GetSkippedCount() + NormalCount(), faceEncoding)
+            Dim lg_StreamAlignment As MeshEncoding.ElementKind = ParseEnumValueFallback(GetSkippedCount() + NormalCount(), faceEncoding)
             ' Skips the first GetSkippedCount() entries, each lg_StreamAlignment bytes wide, so reading
             ' starts at the face entries. The width was chosen from the combined count of both
             ' groups.
@@ -190,7 +190,7 @@ Namespace Global.MeshExport
         ''' Deserializes the mesh vertexes with their normals, interleaved, and the vertex index of each triangle corner.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Sub DAxYxyYfcD(ByRef o_Vertexes As Double(), ByRef o_VertexIndexes As Integer())
+        Friend Sub BuildIndexedPositions(ByRef o_Vertexes As Double(), ByRef o_VertexIndexes As Integer())
             Dim lg_Index As Integer
             Dim lg_VertexPosition As Integer
             Dim lg_NormalPosition As Integer

@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
     End Function
 
     Friend Sub ExtractTriangles(ByRef vertexCount As Integer, coordinates As Double(), indices As Integer())
-        qjIYtGL7Xp(vertexCount, coordinates, indices)
+        ReadIndexedVertices(vertexCount, coordinates, indices)
     End Sub
 
     Friend Sub ExtractIndexedTriangles(ByRef vertexCount As Integer, coordinates As Double(), indices As Integer())
@@ -79,17 +79,17 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
     End Sub
 
     Friend Sub ExtractTriangleSet(ByRef vertexCount As Integer, ByRef auxiliaryCount As Integer, coordinates As Double(), indices As Integer())
-        maSulqyQPk(vertexCount, coordinates, indices)
+        BuildUniqueVertices(vertexCount, coordinates, indices)
         auxiliaryCount = GetSkippedCount()
     End Sub
 
     Friend Sub ExtractTriangleSetWithNormals(ByRef vertexCount As Integer, ByRef auxiliaryCount As Integer, coordinates As Double(), indices As Integer())
-        sRFuT67g74(vertexCount, coordinates, indices)
+        BuildUniqueVerticesWithNormals(vertexCount, coordinates, indices)
         auxiliaryCount = GetSkippedCount()
     End Sub
 
     Friend Sub ExtractTriangleBlock(ByRef vertexCount As Integer, ByRef triangleCount As Integer, ByRef auxiliaryCount As Integer, coordinates As Double(), indices As Integer(), extraIndices As Integer())
-        dlBuH0mijg(vertexCount, coordinates, indices, extraIndices)
+        ReadMeshFaces(vertexCount, coordinates, indices, extraIndices)
         auxiliaryCount = GetSkippedCount()
         triangleCount = GetTriangleCount()
     End Sub
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class StreamMeshWriter : Inherits BoundingBoxGeome
     End Sub
 
     Friend Sub ExtractVertexDataWithCounts(ByRef vertexCount As Integer, ByRef auxiliaryCount As Integer, positions As Double(), normals As Double(), indices As Integer(), extraIndices As Integer())
-        V10uBIgMpY(vertexCount, positions, normals, indices, extraIndices)
+        ReadMeshWithNormals(vertexCount, positions, normals, indices, extraIndices)
         auxiliaryCount = GetSkippedCount()
     End Sub
 

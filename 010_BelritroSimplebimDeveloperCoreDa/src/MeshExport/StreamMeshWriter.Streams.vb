@@ -153,12 +153,12 @@ Partial Friend NotInheritable Class StreamMeshWriter
 
         ' The width is recomputed from the count before the stream is sized. Each triangle has
         ' three indexes, so 100 faces at 2 bytes per index take 600 bytes.
-        indexEncoding = CZCYE3j8Qm(vertexCount, indexEncoding)
+        indexEncoding = ParseEnumValue(vertexCount, indexEncoding)
         Dim vertexIndexBytes As Integer = faceCount * 3 * indexEncoding
         indexStream = New ContiguousMemoryStream(vertexIndexBytes)
 
         If normalCount > 0 Then
-            normalEncoding = CZCYE3j8Qm(normalCount, normalEncoding)
+            normalEncoding = ParseEnumValue(normalCount, normalEncoding)
             Dim normalIndexBytes As Integer = faceCount * 3 * normalEncoding
             normalIndexStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class StreamMeshWriter
 
     Private Sub CreateCornerIndexStreams(cornerCount As Integer, vertexCount As Integer, normalCount As Integer)
 
-        indexEncoding = CZCYE3j8Qm(vertexCount, indexEncoding)
+        indexEncoding = ParseEnumValue(vertexCount, indexEncoding)
         faceEncoding = indexEncoding
         Dim vertexIndexBytes As Integer = cornerCount * indexEncoding
         faceIndexStream = New ContiguousMemoryStream()
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class StreamMeshWriter
         If normalCount > 0 Then
             ' This sets the same normal width field as the face streams do, so whichever method
             ' runs last decides the width that gets saved.
-            normalEncoding = CZCYE3j8Qm(normalCount, normalEncoding)
+            normalEncoding = ParseEnumValue(normalCount, normalEncoding)
             Dim normalIndexBytes As Integer = cornerCount * normalEncoding
             headerStream = New ContiguousMemoryStream(normalIndexBytes)
         End If

@@ -1,7 +1,7 @@
 Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 
 Partial Friend NotInheritable Class ReferencedBuffer
-    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.AbstractVerticiesAndFacesGroup
 
     Private vertexBuffer As Object
     Private normalBuffer As Object

@@ -2,7 +2,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports System.Runtime.CompilerServices
 Namespace Global.MeshExport
 Partial Friend NotInheritable Class FaceGroupMeshWriter
-    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.AbstractVerticiesAndFacesGroup
     
     ''' <summary>
     ''' This returns a new buffer that holds each single-precision value of source widened to
@@ -181,8 +181,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub rsIOwAjuS6tu8js4EMAi(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).bim(value)
+    Friend Shared Sub SetTriangleCount(ByVal instance As Object, ByVal value As Integer)
+        CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).bim(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -202,12 +202,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub bjg(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).GkRIpo6ei(value)
+        CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).GkRIpo6ei(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function bjh(ByVal instance As Object) As Integer
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).VertexCount
+    Friend Shared Function GetVertexCount(ByVal instance As Object) As Integer
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).VertexCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -216,8 +216,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub B31Za5jvjdto9qPCujF4(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch, ByVal value As Integer)
-        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).biq(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options, value)
+    Friend Shared Sub WriteValue(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch, ByVal value As Integer)
+        CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).biq(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options, value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -237,12 +237,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub G3boJsjv2chaUUeO8yQJ(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).HkpVbUOe2(value)
+        CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).HkpVbUOe2(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function PaQahHjvoUTVEY8RRXnV(ByVal instance As Object) As Integer
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).NormalCount
+    Friend Shared Function GetNormalCount(ByVal instance As Object) As Integer
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).NormalCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -261,13 +261,13 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Sub yYr5ShjvimVklgn0fXq6(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).bin(value)
+    Friend Shared Sub SetSkippedCount(ByVal instance As Object, ByVal value As Integer)
+        CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).bin(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function JocwCPjvIMpGKR8gqMwa(ByVal instance As Object) As Integer
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).FaceIndiciesCount
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).FaceIndiciesCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -285,8 +285,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function bjj(ByVal instance As Object) As Integer
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).TriangleCount
+    Friend Shared Function GetTriangleCount(ByVal instance As Object) As Integer
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).TriangleCount
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -295,8 +295,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function xvpa6ojvyyebLKweXo2K(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch) As Integer
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).bir(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options)
+    Friend Shared Function ReadValue(ByVal instance As Object, ByVal stream As Object, ByVal options As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch) As Integer
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).bir(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream), options)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -339,13 +339,13 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function oGeMpsjvQEc23nEuDf28(ByVal instance As Object, ByVal value As Integer) As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).hA6vfsanL(value)
+    Friend Shared Function ParseEnumValue(ByVal instance As Object, ByVal value As Integer) As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).hA6vfsanL(value)
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function Oxiy38jv7N99uc6pvmAV(ByVal instance As Object) As Integer
-        Return CType(instance, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).KeyValue
+        Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).KeyValue
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>

@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Namespace Global.MeshExport
 Partial Friend NotInheritable Class FaceGroupMeshWriter
-    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.AbstractVerticiesAndFacesGroup
 
     ''' <summary>
     ''' Builds one triangle per stored triangle, with each corner taking its position and normal
@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         ' The collection is created with the triangle count, and the loop below adds exactly that
         ' many triangles.
-        Dim ReferenceTriangles As New ReferenceGeometry.Triangle3DWithNormalsCollection(bjj(Me))
+        Dim ReferenceTriangles As New ReferenceGeometry.Triangle3DWithNormalsCollection(GetTriangleCount(Me))
 
         'Reset Position
         SetStreamPosition(indexStream, 0L)
@@ -30,26 +30,26 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim Geometrystartindex As Integer
         Dim Normalstartindex As Integer
 
-        For n = 1 To bjj(Me)
+        For n = 1 To GetTriangleCount(Me)
             ' Each index selects a 24-byte record, so index 5 starts at byte 120. An index above
             ' 89,478,485 puts the product outside the Integer range.
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            Geometrystartindex = ReadValue(Me, indexStream, indexEncoding) * 24
             ' The seek must come before the three position reads. They consume the record from the
             ' chosen offset, and the next corner seeks again.
             SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            Normalstartindex = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
             STempV1 = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(normalStream), ReadDouble2(normalStream), ReadDouble2(normalStream))
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            Geometrystartindex = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            Normalstartindex = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
             STempV2 = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream))
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            Geometrystartindex = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            Normalstartindex = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
             STempV3 = New ReferenceGeometry.Vertex3DWithNormal(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream), vJajHsjvJNXkIdWlYbyl(normalStream))
 
@@ -87,11 +87,11 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
 
     ''' <summary>
-    ''' triangleCount is set from bjj(Me) before the read, so it holds even if the read throws.
+    ''' triangleCount is set from GetTriangleCount(Me) before the read, so it holds even if the read throws.
     ''' </summary>
     Friend Sub GetIndexedVerticesAndNormals(ByRef uniqueVertexCount As Integer, ByRef triangleCount As Integer, vertices As Double(), normals As Double(), indices As Integer())
 
-        triangleCount = bjj(Me)
+        triangleCount = GetTriangleCount(Me)
         ReadIndexedVerticesAndNormals(uniqueVertexCount, vertices, normals, indices)
 
     End Sub
@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         kgZ7V5S8e(uniqueVertexCount, vertices, indices, faceIndices)
         vertexCount = JocwCPjvIMpGKR8gqMwa(Me)
-        triangleCount = bjj(Me)
+        triangleCount = GetTriangleCount(Me)
 
     End Sub
 
@@ -120,7 +120,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         BeaNa2eEn(uniqueVertexCount, vertices, indices, faceIndices)
         vertexCount = JocwCPjvIMpGKR8gqMwa(Me)
-        triangleCount = bjj(Me)
+        triangleCount = GetTriangleCount(Me)
 
     End Sub
 
@@ -167,11 +167,11 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         ' Zero triangles makes this range 0 To -1. The loop is then skipped and the arrays are
         ' left untouched.
-        For Eid = 0 To bjj(Me) * 3 - 1
+        For Eid = 0 To GetTriangleCount(Me) * 3 - 1
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            Geometrystartindex = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            Normalstartindex = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
 
             '*coordinates, normals
@@ -229,11 +229,11 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         Dim VertexLookup As New Dictionary(Of ReferenceGeometry.Vertex3DWithNormal, Integer)
 
-        For Eid = 0 To bjj(Me) * 3 - 1
+        For Eid = 0 To GetTriangleCount(Me) * 3 - 1
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            Geometrystartindex = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            Normalstartindex = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
 
             '*coordinates, normals
@@ -288,11 +288,11 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         Dim VertexLookup As New Dictionary(Of ReferenceGeometry.Vertex3D, Integer)
 
-        For Eid = 0 To bjj(Me) * 3 - 1
+        For Eid = 0 To GetTriangleCount(Me) * 3 - 1
 
-            Geometrystartindex = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            Geometrystartindex = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, Geometrystartindex, IO.SeekOrigin.Begin)
-            Normalstartindex = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            Normalstartindex = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, Normalstartindex, IO.SeekOrigin.Begin)
 
             STempV = New ReferenceGeometry.Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))

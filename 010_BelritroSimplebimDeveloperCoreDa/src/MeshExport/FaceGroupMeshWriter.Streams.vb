@@ -6,7 +6,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.Serialization
 
 Namespace Global.MeshExport
 Partial Friend NotInheritable Class FaceGroupMeshWriter
-    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.AbstractVerticiesAndFacesGroup
     Private ncCR38amg As Object
 
     Private Sub bjb(ByRef uniqueVertexCount As Integer, ByVal vertices As Double(), ByVal indices As Integer())
@@ -25,8 +25,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
         lookup = New Dictionary(Of Vertex3D, Integer)
         For index = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
+            vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
+            normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24
             If vertexOffset >= 0 Then
                 SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
                 SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
@@ -74,12 +74,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     Private Sub CreateIndexStreams(ByVal triangleCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
         Dim normalIndexBytes, vertexIndexBytes As Integer
 
-        indexEncoding = oGeMpsjvQEc23nEuDf28(Me, vertexCount)
+        indexEncoding = ParseEnumValue(Me, vertexCount)
         vertexIndexBytes = triangleCount * 3 * indexEncoding
         indexStream = New ContiguousMemoryStream(vertexIndexBytes)
 
         If normalCount > 0 Then
-            normalEncoding = oGeMpsjvQEc23nEuDf28(Me, normalCount)
+            normalEncoding = ParseEnumValue(Me, normalCount)
             normalIndexBytes = triangleCount * 3 * normalEncoding
             normalIndexStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
@@ -88,19 +88,19 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     Private Sub CreateFaceStreams(ByVal faceVertexCount As Integer, ByVal vertexCount As Integer, ByVal normalCount As Integer)
         Dim normalIndexBytes As Integer
 
-        indexEncoding = oGeMpsjvQEc23nEuDf28(Me, vertexCount + 255)
+        indexEncoding = ParseEnumValue(Me, vertexCount + 255)
         Dim vertexIndexBytes As Integer = faceVertexCount * indexEncoding
         faceIndexStream = New ContiguousMemoryStream()
 
         If normalCount > 0 Then
-            normalEncoding = oGeMpsjvQEc23nEuDf28(Me, normalCount + 255)
+            normalEncoding = ParseEnumValue(Me, normalCount + 255)
             normalIndexBytes = faceVertexCount * normalEncoding
             headerStream = New ContiguousMemoryStream(normalIndexBytes)
         End If
     End Sub
 
     Private Sub bjd(ByVal itemCount As Integer, ByVal maxIndex As Integer)
-        indexEncoding = oGeMpsjvQEc23nEuDf28(Me, maxIndex)
+        indexEncoding = ParseEnumValue(Me, maxIndex)
         Dim indexBytes As Integer = itemCount * 2 * indexEncoding
         ncCR38amg = New ContiguousMemoryStream()
     End Sub
@@ -122,7 +122,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
             WriteInt32(writer, CInt(GetStreamLength(normalStream)))
             WriteStream(writer, normalStream)
 
-            WriteInt32(writer, bjj(Me))
+            WriteInt32(writer, GetTriangleCount(Me))
 
             WriteInt32(writer, CInt(GetStreamLength(indexStream)))
             WriteStream(writer, indexStream)
@@ -147,7 +147,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
             WriteInt32(writer, CInt(GetStreamLength(vertexStream)))
             WriteStream(writer, vertexStream)
 
-            WriteInt32(writer, bjj(Me))
+            WriteInt32(writer, GetTriangleCount(Me))
 
             WriteInt32(writer, CInt(GetStreamLength(indexStream)))
             WriteStream(writer, indexStream)
@@ -193,7 +193,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
             normalStream = ReadStreamBlock(reader, normalBytes)
 
             storedCount = ReadInt32Value(reader)
-            rsIOwAjuS6tu8js4EMAi(Me, storedCount)
+            SetTriangleCount(Me, storedCount)
 
             triangleVertexIndexBytes = ReadInt32Value(reader)
             indexStream = ReadStreamBlock(reader, triangleVertexIndexBytes)
@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
                     faceIndexStream = Nothing
                     headerStream = Nothing
                 Else
-                    yYr5ShjvimVklgn0fXq6(Me, CInt(Fix(RoundToNearest(faceVertexIndexBytes / indexEncoding))))
+                    SetSkippedCount(Me, CInt(Fix(RoundToNearest(faceVertexIndexBytes / indexEncoding))))
                     faceIndexStream = ReadStreamBlock(reader, faceVertexIndexBytes)
 
                     faceNormalIndexBytes = ReadInt32Value(reader)
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
             bjg(Me, vertexCount)
 
             storedCount = ReadInt32Value(reader)
-            rsIOwAjuS6tu8js4EMAi(Me, storedCount)
+            SetTriangleCount(Me, storedCount)
 
             triangleVertexIndexBytes = ReadInt32Value(reader)
             indexStream = ReadStreamBlock(reader, triangleVertexIndexBytes)
@@ -238,7 +238,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
                 faceVertexIndexBytes = ReadInt32Value(reader)
 
                 If faceVertexIndexBytes >= 1 Then
-                    yYr5ShjvimVklgn0fXq6(Me, CInt(Fix(RoundToNearest(faceVertexIndexBytes / indexEncoding))))
+                    SetSkippedCount(Me, CInt(Fix(RoundToNearest(faceVertexIndexBytes / indexEncoding))))
                     faceIndexStream = ReadStreamBlock(reader, faceVertexIndexBytes)
                 Else
                     faceIndexStream = Nothing

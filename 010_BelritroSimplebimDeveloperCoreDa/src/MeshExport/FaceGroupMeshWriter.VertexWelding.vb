@@ -5,7 +5,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Namespace Global.MeshExport
 
 Partial Friend NotInheritable Class FaceGroupMeshWriter
-    Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
+    Inherits BoundingBoxGeometry.AbstractVerticiesAndFacesGroup
 
 
 #Region " Shared vertices - triangles and faces "
@@ -40,12 +40,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim vertex As Vertex3DWithNormal
 
         '2. Build triangle indices and vertex data
-        For i As Integer = 0 To bjj(Me) * 3 - 1
+        For i As Integer = 0 To GetTriangleCount(Me) * 3 - 1
 
             ' An index is scaled by 24 to a byte position, so index 5 seeks to byte 120.
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            vertexOffset = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            normalOffset = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
             ' Arguments are evaluated left to right, so X, Y and Z come from three consecutive
@@ -83,10 +83,10 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '3. Build face indices, a negative offset is kept as a marker
         For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
+            vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
             ' Both indices are read before the sign test, which keeps the two face index streams
             ' in step even when the entry is a marker.
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
+            normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24
 
             If vertexOffset >= 0 Then
 
@@ -154,14 +154,14 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim vertex As Vertex3D
 
         '2. Build triangle indices and vertex data
-        For i As Integer = 0 To bjj(Me) * 3 - 1
+        For i As Integer = 0 To GetTriangleCount(Me) * 3 - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+            vertexOffset = ReadValue(Me, indexStream, indexEncoding) * 24
             SeekStream(vertexStream, vertexOffset, SeekOrigin.Begin)
             ' The normal index is still read and the normal stream still moved, although no normal
             ' values are read here. This keeps the normal index stream aligned with the vertex
             ' index stream.
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, normalIndexStream, normalEncoding) * 24
+            normalOffset = ReadValue(Me, normalIndexStream, normalEncoding) * 24
             SeekStream(normalStream, normalOffset, SeekOrigin.Begin)
 
             vertex = New Vertex3D(ReadDouble2(vertexStream), _
@@ -190,8 +190,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '3. Build face indices, a negative offset is kept as a marker
         For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
+            vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
+            normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24
 
             If vertexOffset >= 0 Then
 
@@ -250,8 +250,8 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         '2. Build face indices, a negative offset is kept as a marker
         For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
 
-            vertexOffset = xvpa6ojvyyebLKweXo2K(Me, faceIndexStream, indexEncoding) * 24
-            normalOffset = xvpa6ojvyyebLKweXo2K(Me, headerStream, normalEncoding) * 24
+            vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
+            normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24
 
             If vertexOffset >= 0 Then
 

@@ -6,7 +6,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.ReferenceGeometry
 Namespace Global.MeshExport
 
     Partial Friend NotInheritable Class FaceGroupMeshWriter
-        Inherits BoundingBoxGeometry.DZu3sCjJpRxMNSpien3
+        Inherits BoundingBoxGeometry.AbstractVerticiesAndFacesGroup
 
         Private vertexStream As Object
         Private normalStream As Object
@@ -34,8 +34,8 @@ Namespace Global.MeshExport
             Dim uniqueVertexCount As Integer = 0
             Dim normalcount As Integer = 0
 
-            rsIOwAjuS6tu8js4EMAi(Me, triangleCount)
-            yYr5ShjvimVklgn0fXq6(Me, faceIndexCount)
+            SetTriangleCount(Me, triangleCount)
+            SetSkippedCount(Me, faceIndexCount)
 
             Dim vertexLookupVz3D As New Dictionary(Of Vertex3D, Integer)
             Dim indexLookupVz3D As New Dictionary(Of Integer, Integer)
@@ -147,21 +147,21 @@ Namespace Global.MeshExport
             bjg(Me, vertices.Count)
             G3boJsjv2chaUUeO8yQJ(Me, normals.Count)
             rKhBMCjvLcs5LMmU6h3s(Me, JocwCPjvIMpGKR8gqMwa(Me), vertices.Count, normals.Count)
-            W71PJnjvqFyKwbAelJTO(Me, bjh(Me), PaQahHjvoUTVEY8RRXnV(Me))
+            W71PJnjvqFyKwbAelJTO(Me, GetVertexCount(Me), GetNormalCount(Me))
 
             ' Every value in indexArray must be an original vertex index below vertexCount. Any
             ' other value throws KeyNotFoundException from the lookup.
             For pos = 0 To triangleCount * 3 - 1 Step 3
 
-                B31Za5jvjdto9qPCujF4(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos)))
-                B31Za5jvjdto9qPCujF4(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos + 1)))
-                B31Za5jvjdto9qPCujF4(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos + 2)))
+                WriteValue(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos)))
+                WriteValue(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos + 1)))
+                WriteValue(Me, indexStream, indexEncoding, indexLookupVz3D(indexArray(pos + 2)))
 
                 ' Normal indices go to their own stream in the same triangle order as the position
                 ' indices.
-                B31Za5jvjdto9qPCujF4(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos)))
-                B31Za5jvjdto9qPCujF4(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos + 1)))
-                B31Za5jvjdto9qPCujF4(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos + 2)))
+                WriteValue(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos)))
+                WriteValue(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos + 1)))
+                WriteValue(Me, normalIndexStream, normalEncoding, indexLookup(indexArray(pos + 2)))
 
             Next
 
@@ -206,20 +206,20 @@ Namespace Global.MeshExport
 
                     If extraVertexCount <> 0 Then
 
-                        B31Za5jvjdto9qPCujF4(Me, faceIndexStream, indexEncoding, extraIndexLookupVz3D(faceIndexArray(pos)))
-                        B31Za5jvjdto9qPCujF4(Me, headerStream, indexEncoding, extraIndexLookup(faceIndexArray(pos)))
+                        WriteValue(Me, faceIndexStream, indexEncoding, extraIndexLookupVz3D(faceIndexArray(pos)))
+                        WriteValue(Me, headerStream, indexEncoding, extraIndexLookup(faceIndexArray(pos)))
 
                     Else
 
-                        B31Za5jvjdto9qPCujF4(Me, faceIndexStream, indexEncoding, indexLookupVz3D(faceIndexArray(pos)))
-                        B31Za5jvjdto9qPCujF4(Me, headerStream, indexEncoding, indexLookup(faceIndexArray(pos)))
+                        WriteValue(Me, faceIndexStream, indexEncoding, indexLookupVz3D(faceIndexArray(pos)))
+                        WriteValue(Me, headerStream, indexEncoding, indexLookup(faceIndexArray(pos)))
 
                     End If
 
                 Else
 
-                    B31Za5jvjdto9qPCujF4(Me, faceIndexStream, indexEncoding, faceIndex)
-                    B31Za5jvjdto9qPCujF4(Me, headerStream, indexEncoding, faceIndex)
+                    WriteValue(Me, faceIndexStream, indexEncoding, faceIndex)
+                    WriteValue(Me, headerStream, indexEncoding, faceIndex)
 
                 End If
 
@@ -270,7 +270,7 @@ Namespace Global.MeshExport
             Dim baseVertex As Vertex3D
             Dim secondVertex As Vertex3D
             Dim thirdVertex As Vertex3D
-            Dim indexRecall As New Triangle3DCollection(bjj(Me))
+            Dim indexRecall As New Triangle3DCollection(GetTriangleCount(Me))
             Dim tempVertex3D As Triangle3D
             Dim offset As Integer
 
@@ -280,20 +280,20 @@ Namespace Global.MeshExport
             SetStreamPosition(vertexStream, 0L)
 
             ' Only positions are read back. Normals and face indices are not used here.
-            For i As Integer = 1 To bjj(Me)
+            For i As Integer = 1 To GetTriangleCount(Me)
 
                 ' Each stored position is three 8-byte doubles, 24 bytes in all, so position index
                 ' 5 starts at byte 120. Three indices are read for each triangle, in the order
                 ' they were written.
-                offset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+                offset = ReadValue(Me, indexStream, indexEncoding) * 24
                 SeekStream(vertexStream, offset, SeekOrigin.Begin)
                 baseVertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
-                offset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+                offset = ReadValue(Me, indexStream, indexEncoding) * 24
                 SeekStream(vertexStream, offset, SeekOrigin.Begin)
                 secondVertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 
-                offset = xvpa6ojvyyebLKweXo2K(Me, indexStream, indexEncoding) * 24
+                offset = ReadValue(Me, indexStream, indexEncoding) * 24
                 SeekStream(vertexStream, offset, SeekOrigin.Begin)
                 thirdVertex = New Vertex3D(ReadDouble2(vertexStream), ReadDouble2(vertexStream), ReadDouble2(vertexStream))
 

@@ -161,14 +161,14 @@ Namespace ReferenceGeometry
                                 If (verticesHaveNormals) Then
                                     Dim faces2 As Triangle3DWithNormalsCollection
                                     faces2 = refItemGeometry.ReadTrianglesWithNormals()
-                                    Call CType(geoStorage, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).fYgW8dupu(faces2, faces2.Count)
+                                    Call CType(geoStorage, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).fYgW8dupu(faces2, faces2.Count)
                                 Else
                                     Dim faces1 As Triangle3DCollection
                                     faces1 = refItemGeometry.ReadTriangles()
-                                    Call CType(geoStorage, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).Ng3pgGHIA(faces1, faces1.Count)
+                                    Call CType(geoStorage, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).Ng3pgGHIA(faces1, faces1.Count)
                                 End If
                             Else
-                                Call CType(geoStorage, BoundingBoxGeometry.DZu3sCjJpRxMNSpien3).Uypnvx1pu()
+                                Call CType(geoStorage, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).Uypnvx1pu()
                             End If
                         Next
 

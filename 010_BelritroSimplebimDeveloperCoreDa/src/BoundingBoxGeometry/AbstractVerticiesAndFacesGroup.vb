@@ -9,7 +9,7 @@ Namespace Global.BoundingBoxGeometry
     ''' A vertices and faces group but this time without the reference to a data cube
     ''' </summary>
     Partial Friend MustInherit Class AbstractVerticiesAndFacesGroup
-        Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48
+        Implements BoundingBoxGeometry.IBoundingBoxBuilder
 
         Private m_ActorReferenceCount As Integer
         Private m_BoundingBox As AxisAlignedBoundingBox
@@ -55,7 +55,7 @@ Namespace Global.BoundingBoxGeometry
             End Get
         End Property
 
-        Friend Sub AddReference() Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.xxePZ8uNRb
+        Friend Sub AddReference() Implements BoundingBoxGeometry.IBoundingBoxBuilder.Retain
             Me.m_ActorReferenceCount += 1
         End Sub
 
@@ -63,15 +63,15 @@ Namespace Global.BoundingBoxGeometry
         ''' There is no lower bound: a release without a matching AddReference leaves the count
         ''' negative.
         ''' </summary>
-        Friend Sub ReleaseReference() Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.MiKPg3RZOT
+        Friend Sub ReleaseReference() Implements BoundingBoxGeometry.IBoundingBoxBuilder.Release
             Me.m_ActorReferenceCount -= 1
         End Sub
 
-        Friend Function GetAxisAlignedBoundingBox() As AxisAlignedBoundingBox Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.TrbPCr1r2C
+        Friend Function GetAxisAlignedBoundingBox() As AxisAlignedBoundingBox Implements BoundingBoxGeometry.IBoundingBoxBuilder.GetBounds
             Return m_BoundingBox
         End Function
 
-        Friend Function GetBoundingBoxAsDoubleArray() As Double() Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.MLkPME3EXq
+        Friend Function GetBoundingBoxAsDoubleArray() As Double() Implements BoundingBoxGeometry.IBoundingBoxBuilder.GetBoundsArray
             ' The order is min X, Y, Z and then max X, Y, Z. Readers take values by position.
             Dim boundingBoxValues(5) As Double
             boundingBoxValues(0) = m_BoundingBox.XMin
@@ -110,7 +110,7 @@ Namespace Global.BoundingBoxGeometry
             End If
         End Sub
 
-        Friend Sub SetChild(triangles As IEnumerable(Of Triangle3D), parentId As Integer) Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.T3rPvSmsGy
+        Friend Sub SetChild(triangles As IEnumerable(Of Triangle3D), parentId As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromTriangles
             ' Both calls here and OnSetChild enumerate triangles, up to three passes. The sequence
             ' must give the same triangles each time, so a one-shot or lazily changing query would
             ' make the hash disagree with the stored geometry.
@@ -119,7 +119,7 @@ Namespace Global.BoundingBoxGeometry
             Me.OnSetChild(triangles, parentId)
         End Sub
 
-        Friend Sub SetChildWithNormals(triangles As IEnumerable(Of Triangle3DWithNormals), parentId As Integer) Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.N0KPEU1iuf
+        Friend Sub SetChildWithNormals(triangles As IEnumerable(Of Triangle3DWithNormals), parentId As Integer) Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromTrianglesWithNormals
             Me.TQZ8TEcGv(triangles)
             Me.m_OptimizedHash = Me.CalculateTrianglesWithNormalsHash(triangles)
             Me.OnSetChildWithNormals(triangles, parentId)
@@ -154,7 +154,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <param name="vertices"></param>
         ''' <param name="indices"></param>
         Friend Sub SetChildFromArrays(vertices As Double(), indices As Integer(), startIndex As Integer, numberOfIndices As Integer) _
-        Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.V3aPJcoyng
+        Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
 
             ' The hash always starts at the first triangle. startIndex is passed only to
             ' OnSetChild.
@@ -163,14 +163,14 @@ Namespace Global.BoundingBoxGeometry
             Me.OnSetChild(vertices, indices, startIndex, numberOfIndices)
         End Sub
         Friend Sub SetChildWithNormalsFromArrays(vertices As Double(), indices As Integer(), startIndex As Integer, numberOfIndices As Integer) _
-        Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.HEbPGJFygK
+        Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
 
             Me.mPKP9gSqm(vertices, indices, numberOfIndices)
             Me.m_OptimizedHash = Me.CalculateVerticesWithNormalsHash(vertices, indices, numberOfIndices)
             Me.OnSetChildWithNormals(vertices, indices, startIndex, numberOfIndices)
         End Sub
         Friend Sub SetChildFromArrays(vertices As Double(), indices As Integer(), startIndex As Integer, numberOfIndices As Integer, boundingBox As AxisAlignedBoundingBox, optimizedHash As Long) _
-        Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.V3aPJcoyng
+        Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
 
             ' Bounding box and hash are stored as given and not recomputed from the arrays. They
             ' must describe these arrays, or change detection by hash compares against values for
@@ -180,7 +180,7 @@ Namespace Global.BoundingBoxGeometry
             Me.OnSetChild(vertices, indices, startIndex, numberOfIndices)
         End Sub
         Friend Sub SetChildWithNormalsFromArrays(vertices As Double(), indices As Integer(), startIndex As Integer, numberOfIndices As Integer, boundingBox As AxisAlignedBoundingBox, optimizedHash As Long) _
-        Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.HEbPGJFygK
+        Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
 
             Me.m_BoundingBox = boundingBox
             m_OptimizedHash = optimizedHash
@@ -194,7 +194,7 @@ Namespace Global.BoundingBoxGeometry
         Friend Sub SetChildFromArrays(vertices As Double(), ignoredVertexArray As Integer(), indices As Integer(),
                               numberOfVertexElements As Integer, numberOfIndexElements As Integer, numberOfNormalsElements As Integer,
                               boundingBox As AxisAlignedBoundingBox, optimizedHash As Long) _
-                              Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.V3aPJcoyng
+                              Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
 
             Me.m_BoundingBox = boundingBox
             m_OptimizedHash = optimizedHash
@@ -204,7 +204,7 @@ Namespace Global.BoundingBoxGeometry
         Friend Sub SetChildWithNormalsFromArrays(vertices As Double(), ignoredVertexArray As Integer(), indices As Integer(),
                               numberOfVertexElements As Integer, numberOfIndexElements As Integer, numberOfNormalsElements As Integer,
                               boundingBox As AxisAlignedBoundingBox, optimizedHash As Long) _
-                              Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.HEbPGJFygK
+                              Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
 
             Me.m_BoundingBox = boundingBox
             m_OptimizedHash = optimizedHash
@@ -214,7 +214,7 @@ Namespace Global.BoundingBoxGeometry
         Public Sub SetChildFromArrays(vertices As Double(), normalizedVertices As Integer(), indices As Integer(), normals As Double(), numberOfVertexElements As Integer,
                                           numberOfIndexElements As Integer, numberOfNormalsElements As Integer,
                               numberOfUVElements As Integer, boundingBox As AxisAlignedBoundingBox, optimizedHash As Long) _
-                              Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.V3aPJcoyng
+                              Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexed
 
             Me.m_BoundingBox = boundingBox
             m_OptimizedHash = optimizedHash
@@ -223,7 +223,7 @@ Namespace Global.BoundingBoxGeometry
         Public Sub SetChildWithNormalsFromArrays(vertices As Double(), normalizedVertices As Integer(), indices As Integer(), normals As Double(), numberOfVertexElements As Integer,
                                           numberOfIndexElements As Integer, numberOfNormalsElements As Integer,
                               numberOfUVElements As Integer, boundingBox As AxisAlignedBoundingBox, optimizedHash As Long) _
-                              Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.HEbPGJFygK
+                              Implements BoundingBoxGeometry.IBoundingBoxBuilder.BuildFromIndexedStride6
 
             Me.m_BoundingBox = boundingBox
             m_OptimizedHash = optimizedHash
@@ -246,7 +246,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property TriangleCount As Integer Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.TriangleCount
+        Public ReadOnly Property TriangleCount As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.TriangleCount
             Get
                 Return Me.m_TriangleCount
             End Get
@@ -258,7 +258,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property VertexCount As Integer Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.VertexCount
+        Public ReadOnly Property VertexCount As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.VertexCount
             Get
                 Return Me.m_VertexCount
             End Get
@@ -266,19 +266,19 @@ Namespace Global.BoundingBoxGeometry
 
         'the f in the obj file points to the index of a v in the obj file..so if our indicies are correct
         'this should be the same as the index count
-        Public ReadOnly Property FaceVertexCount As Integer Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.FaceVertexCount
+        Public ReadOnly Property FaceVertexCount As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.FaceVertexCount
             Get
                 Return Me.m_FaceVertexCount
             End Get
         End Property
 
-        Public ReadOnly Property NormalCount As Integer Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.NormalCount
+        Public ReadOnly Property NormalCount As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.NormalCount
             Get
                 Return Me.m_NormalCount
             End Get
         End Property
 
-        Public ReadOnly Property FaceIndiciesCount As Integer Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.FaceIndiciesCount
+        Public ReadOnly Property FaceIndiciesCount As Integer Implements BoundingBoxGeometry.IBoundingBoxBuilder.FaceIndiciesCount
             Get
                 Return Me.m_FaceIndicesCount
             End Get
@@ -327,7 +327,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property IsVerticesCompressed As Boolean Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.IsVerticesCompressed
+        Public ReadOnly Property IsVerticesCompressed As Boolean Implements BoundingBoxGeometry.IBoundingBoxBuilder.IsVerticesCompressed
             Get
 
                 ' Each triangle uses three corners, so fewer stored vertices than 3 *
@@ -347,7 +347,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property VerticesCompressionRatio As Double Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.VerticesCompressionRatio
+        Public ReadOnly Property VerticesCompressionRatio As Double Implements BoundingBoxGeometry.IBoundingBoxBuilder.VerticesCompressionRatio
             Get
                 'this version will not have parallel lookup tables like in the old version!
                 Return 1 - (Me.VertexCount / (Me.TriangleCount * 3))
@@ -362,7 +362,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property IsNormalsCompressed As Boolean Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.IsNormalsCompressed
+        Public ReadOnly Property IsNormalsCompressed As Boolean Implements BoundingBoxGeometry.IBoundingBoxBuilder.IsNormalsCompressed
             Get
 
                 ' AndAlso skips the count test when there are no normals, so the result is then
@@ -378,7 +378,7 @@ Namespace Global.BoundingBoxGeometry
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property NormalsCompressionRatio As Double Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.NormalsCompressionRatio
+        Public ReadOnly Property NormalsCompressionRatio As Double Implements BoundingBoxGeometry.IBoundingBoxBuilder.NormalsCompressionRatio
             Get
                 'this version will not have parallel lookup tables like in the old version!
                 If (Me.VerticiesHaveNormals) Then
@@ -552,7 +552,7 @@ Namespace Global.BoundingBoxGeometry
         ''' The base class does nothing and returns 0. Derived classes override this to do the
         ''' actual work.
         ''' </summary>
-        Friend Overridable Function Optimize() As Long Implements xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48.Optimize
+        Friend Overridable Function Optimize() As Long Implements BoundingBoxGeometry.IBoundingBoxBuilder.Optimize
             Return 0
         End Function
 

@@ -63,7 +63,7 @@ Namespace ReferenceGeometry
             Dim vertexIndex1, vertexIndex2, vertexIndex3, triangleCount As Integer
             Dim position1, position2, position3, dataPosition As Long
             Dim refItemGeometry As MeshExport.FaceGroupMeshWriter
-            Dim geoStorage As xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48
+            Dim geoStorage As BoundingBoxGeometry.IBoundingBoxBuilder
             Dim vertexIndex As Integer
             Dim refItemKey As ReferenceGeometryItemKey
             Dim referenceGeometry2ActorMap As Dictionary(Of Integer, Integer)
@@ -406,7 +406,7 @@ Namespace ReferenceGeometry
                         '
                         .mPKP9gSqm(refgeo3.RqTF9GWlD().a1ArJoTvt())
 
-                        For Each refItemGeometry0 As xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48 In refgeo3.RqTF9GWlD()
+                        For Each refItemGeometry0 As BoundingBoxGeometry.IBoundingBoxBuilder In refgeo3.RqTF9GWlD()
                             '
                             Dim refItemGeometry0Item As MeshExport.FaceGroupMeshWriter
                             If TypeOf refItemGeometry0 Is MeshExport.FaceGroupMeshWriter Then

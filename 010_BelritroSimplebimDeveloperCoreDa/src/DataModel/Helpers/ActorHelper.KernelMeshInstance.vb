@@ -22,7 +22,7 @@ Namespace DataModel.Helpers
                 Return False
             End If
 
-            Dim geometry As xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48 = CType(iKsrWfjDifKNKI3yuSr7(actor, cache), xqshiRjXjwlEZgGUfb7.x7uWOTj45t7FXgsIF48)
+            Dim geometry As BoundingBoxGeometry.IBoundingBoxBuilder = CType(iKsrWfjDifKNKI3yuSr7(actor, cache), BoundingBoxGeometry.IBoundingBoxBuilder)
             ' Buffers are first sized from the actor's own counts. For example, 10 triangles give
             ' 30 source indices and 40 output slots, one spare per triangle for the -1 terminator.
             RY1XygjDpAYC77e1d0Y5(c4XWP6jDoveg8BYpar3D(actor) * 3)

@@ -102,18 +102,18 @@ Public Class ModelRowGroupCollection
             ' Fields must be read in the saved order: ordinal, identifier, name, classification,
             ' parent ordinal, state, then the optional identity list. Reordering any read throws
             ' the rest of the stream out of step.
-            Dim ordinal As Integer = reader.QC7ylIoxL
+            Dim ordinal As Integer = reader.ReadInt32
             Dim identifier As String = reader.Ng3pgGHIA
             Dim groupName As String = reader.fYgW8dupu
             Dim classification As ClassificationBase = modelCube.BPmKgoACQ(reader, readFlag)
             ' A value of -1 means the group has no parent. Any other value is kept in
             ' groupParentMap as an ordinal instead of being linked here.
-            Dim parentGroupOrd As Integer = reader.QC7ylIoxL
-            Dim state As Boolean = reader.BeaNa2eEn
+            Dim parentGroupOrd As Integer = reader.ReadInt32
+            Dim state As Boolean = reader.ReadBoolean
 
             Dim identities As IdentityCollection = New IdentityCollection()
-            If reader.BeaNa2eEn Then
-                Dim pkCount As Integer = reader.QC7ylIoxL
+            If reader.ReadBoolean Then
+                Dim pkCount As Integer = reader.ReadInt32
                 ' A count of zero or less reads no identities.
                 For pkCount1 As Integer = 1 To pkCount
                     Dim identity As IdentityBase = modelCube.iXeUZuBox(reader, readFlag)
@@ -121,17 +121,17 @@ Public Class ModelRowGroupCollection
                 Next
             End If
 
-            Dim sectionMarker = reader.a1ArJoTvt
+            Dim sectionMarker = reader.ReadByte
             Dim metadata As MetadataCollection = New Global.Belritro.simplebim.Developer.Core.DataCube.Identification.MetadataCollection(reader, False)
             ' The section number picks the group type. An unknown section leaves group as Nothing,
             ' so it is neither initialised nor indexed.
-            Dim section As Cube.SectionNumber = reader.a1ArJoTvt
+            Dim section As Cube.SectionNumber = reader.ReadByte
             Select Case section
                 Case Cube.SectionNumber.csnManualGroups
                     reader.mPKP9gSqm()
 
                     group = New ManualRowGroup(Me, groupName, classification, W6Z9IJUG7)
-                    Dim rowCount As Integer = reader.QC7ylIoxL
+                    Dim rowCount As Integer = reader.ReadInt32
                     Dim rows As Global.Belritro.simplebim.Developer.Core.DataCube.Query.RowCollection = New Global.Belritro.simplebim.Developer.Core.DataCube.Query.RowCollection
                     For rowCount1 As Integer = 1 To rowCount
                         rows.Add(modelCube.OpXrldDqW(reader, readFlag, parentModel))
@@ -141,7 +141,7 @@ Public Class ModelRowGroupCollection
                     reader.AxZ2VKRTF(Cube.SectionNumber.csnRuleBasedGroups.ToString)
 
                     group = New RuleBasedRowGroup(Me, groupName, classification, parentModel)
-                    Dim ruleCount As Integer = reader.QC7ylIoxL
+                    Dim ruleCount As Integer = reader.ReadInt32
                     For ruleCount1 As Integer = 1 To ruleCount
                         CType(group, RuleBasedRowGroup).Rules.Add(New RowGroupRule(reader, readFlag, parentModel))
                     Next
@@ -169,8 +169,8 @@ Public Class ModelRowGroupCollection
             End If
 
             'Groupproperty
-            If reader.BeaNa2eEn Then
-                Dim propertyCount As Integer = reader.QC7ylIoxL
+            If reader.ReadBoolean Then
+                Dim propertyCount As Integer = reader.ReadInt32
                 For propertyIndex As Integer = 1 To propertyCount
 
                     ' Definitions are read even when no group was built, which keeps the reader
@@ -182,8 +182,8 @@ Public Class ModelRowGroupCollection
                 Next
             End If
 
-            If reader.BeaNa2eEn Then
-                Dim valueCount As Integer = reader.QC7ylIoxL
+            If reader.ReadBoolean Then
+                Dim valueCount As Integer = reader.ReadInt32
                 For valueIndex As Integer = 1 To valueCount
                     Dim key As IdentityBase = modelCube.iXeUZuBox(reader, readFlag)
                     Dim groupProperty As RowGroupProperty = group.GroupProperties.Item(key)

@@ -32,13 +32,13 @@ Namespace DataModel
             Dim propertiesWithValue As List(Of RowGroupProperty)
 
             If Me._definitions.Count <> 0 Then
-                writer.bmk(True)
-                writer.mPKP9gSqm(Me._definitions.Count)
+                writer.WriteBoolean(True)
+                writer.WriteInt32(Me._definitions.Count)
                 For Each def As RowGroupPropertyDefinition In Me._definitions.Values
                     def.ibgF1rUVH(writer)
                 Next
             Else
-                writer.bmk(False)
+                writer.WriteBoolean(False)
             End If
 
             ' Only properties that hold a value are written. A definition with no value
@@ -51,15 +51,15 @@ Namespace DataModel
 
             ' A false flag stands for an empty value section, so no zero count is ever written.
             If propertiesWithValue.Count = 0 Then
-                writer.bmk(False)
+                writer.WriteBoolean(False)
                 Return
             End If
 
-            writer.bmk(True)
-            writer.mPKP9gSqm(propertiesWithValue.Count)
+            writer.WriteBoolean(True)
+            writer.WriteInt32(propertiesWithValue.Count)
 
             For Each item As RowGroupProperty In propertiesWithValue
-                writer.mPKP9gSqm(item.Definition.Identity.CZtFAl1hf())
+                writer.WriteInt32(item.Definition.Identity.CZtFAl1hf())
                 item.Value.AppendToStreamSection(writer, False)
             Next
         End Sub

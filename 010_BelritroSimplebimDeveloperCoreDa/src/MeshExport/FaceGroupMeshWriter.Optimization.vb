@@ -350,7 +350,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub WriteInt32(ByVal instance As Object, ByVal value As Integer)
-        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).mPKP9gSqm(value)
+        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).WriteInt32(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
@@ -360,12 +360,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub WriteBoolean(ByVal instance As Object, ByVal value As Boolean)
-        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).bmk(value)
+        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).WriteBoolean(value)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub WriteByte(ByVal instance As Object, ByVal value As Byte)
-        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).fYgW8dupu(value)
+        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).WriteByte(value)
     End Sub
     
     ''' <summary>
@@ -379,27 +379,27 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub WriteStream(ByVal instance As Object, ByVal stream As Object)
-        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).bml(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream))
+        CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionWriter).WriteContiguousMemoryStream(CType(stream, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream))
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function ReadBooleanValue(ByVal instance As Object) As Boolean
-        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).BeaNa2eEn()
+        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).ReadBoolean()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function ReadByteValue(ByVal instance As Object) As Byte
-        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).a1ArJoTvt()
+        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).ReadByte()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function ReadInt32Value(ByVal instance As Object) As Integer
-        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).QC7ylIoxL()
+        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).ReadInt32()
     End Function
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Function ReadStreamBlock(ByVal instance As Object, ByVal value As Integer) As Object
-        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).bmf(value)
+        Return CType(instance, Global.Belritro.simplebim.Developer.Core.DataCube.Serialization.StreamSectionReader).ReadMemoryStream(value)
     End Function
     
 End Class

@@ -13,7 +13,7 @@ Namespace Query
         Friend Sub WriteToStream(ByVal writer As Serialization.StreamSectionWriter)
             ' The item count is written before the items so a reader knows how many follow. Items
             ' are written in insertion order.
-            writer.mPKP9gSqm(Me._queryItems.Count)
+            writer.WriteInt32(Me._queryItems.Count)
             For Each item In Me._queryItems
                 item.AppendToStreamAsSubSection(writer)
             Next

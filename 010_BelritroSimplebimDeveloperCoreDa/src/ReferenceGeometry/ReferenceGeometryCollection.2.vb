@@ -74,18 +74,18 @@ Namespace ReferenceGeometry
             Dim geoLenUnit As DimensionalUnitName
             Dim sectionId As Cube.p3EV0IwRdmMq1NTcND
             Dim instanceName As String
-            Dim numSections As Integer = a.QC7ylIoxL()
+            Dim numSections As Integer = a.ReadInt32()
             '
             For iii01 As Integer = 1 To numSections
-                sectionId = CType(a.a1ArJoTvt(), Cube.p3EV0IwRdmMq1NTcND)
+                sectionId = CType(a.ReadByte(), Cube.p3EV0IwRdmMq1NTcND)
                 Select Case CInt(sectionId)
 
                     Case 27, 46, 48
 
                         Call a.mPKP9gSqm()
-                        geoItemKeyValue = a.QC7ylIoxL()
-                        geoLenUnit = CType(a.QC7ylIoxL(), DimensionalUnitName)
-                        verticesHaveNormals = a.BeaNa2eEn()
+                        geoItemKeyValue = a.ReadInt32()
+                        geoLenUnit = CType(a.ReadInt32(), DimensionalUnitName)
+                        verticesHaveNormals = a.ReadBoolean()
                         ' Without a map, the key from the file is kept. With one, the geometry
                         ' gets a new key and the old-to-new pair is recorded, so the returned map
                         ' stays empty when actorMap is Nothing.
@@ -98,11 +98,11 @@ Namespace ReferenceGeometry
 
                         Call Add(referenceGeometry)
 
-                        numGeometryItemData = a.QC7ylIoxL()
+                        numGeometryItemData = a.ReadInt32()
                         referenceGeometry2ActorMap = New Dictionary(Of Integer, Integer)
 
                         For iii As Integer = 1 To numGeometryItemData
-                            geometryItemKeyValue = a.QC7ylIoxL()
+                            geometryItemKeyValue = a.ReadInt32()
                             refItemGeometry = New MeshExport.FaceGroupMeshWriter()
                             Call refItemGeometry.ReadSection(a, sectionId)
 
@@ -172,10 +172,10 @@ Namespace ReferenceGeometry
                             End If
                         Next
 
-                        Dim numInstances As Integer = a.QC7ylIoxL()
+                        Dim numInstances As Integer = a.ReadInt32()
                         For iii As Integer = 1 To numInstances
-                            actorKey = a.QC7ylIoxL()
-                            geometryItemKeyValue = a.QC7ylIoxL()
+                            actorKey = a.ReadInt32()
+                            geometryItemKeyValue = a.ReadInt32()
                             ' Instances refer to items of this same section by their file key. A
                             ' key not listed in this section throws KeyNotFoundException.
                             If actorMap IsNot Nothing Then geometryItemKeyValue = referenceGeometry2ActorMap.Item(geometryItemKeyValue)
@@ -186,7 +186,7 @@ Namespace ReferenceGeometry
                                 actor = referenceGeometry.Actors.Add(refItemKey)
                                 actorMap.Add(actorKey, actor.uJ80BVyeZ())
                             End If
-                            transformationData = a.BeaNa2eEn()
+                            transformationData = a.ReadBoolean()
                             If (transformationData) Then
                                 ' Sixteen values are read to match the sixteen that Save writes
                                 ' for an actor with a transformation, and the element order must
@@ -202,9 +202,9 @@ Namespace ReferenceGeometry
                     Case 20
 
                         Call a.mPKP9gSqm()
-                        geoItemKeyValue = a.QC7ylIoxL()
-                        geoLenUnit = CType(a.QC7ylIoxL(), DimensionalUnitName)
-                        verticesHaveNormals = a.BeaNa2eEn()
+                        geoItemKeyValue = a.ReadInt32()
+                        geoLenUnit = CType(a.ReadInt32(), DimensionalUnitName)
+                        verticesHaveNormals = a.ReadBoolean()
                         '
                         If (actorMap Is Nothing) Then
                             referenceGeometry = New ReferenceGeometry3D(Me, New Units.LengthUnit(geoLenUnit), verticesHaveNormals, geoItemKeyValue)
@@ -218,26 +218,26 @@ Namespace ReferenceGeometry
                         '     #                           Geometry data
                         '     ##################################################################
 
-                        Dim numVertexValues As Integer = a.QC7ylIoxL()
+                        Dim numVertexValues As Integer = a.ReadInt32()
                         If numVertexValues < 0 Then Throw New System.IO.InvalidDataException("Invalid vertex value count.")
-                        position1 = a.hA6vfsanL()
+                        position1 = a.ReadInt64()
                         ' Every value takes 4 bytes. CLng keeps the offset from overflowing
                         ' Integer: 600,000,000 values span 2,400,000,000 bytes. The vertex and
                         ' index blocks are stepped over here and read later at computed offsets.
                         a.R15jTH0H4(position1 + CLng(numVertexValues) * 4)
-                        Dim numIndices As Integer = a.QC7ylIoxL()
+                        Dim numIndices As Integer = a.ReadInt32()
                         If numIndices < 0 Then Throw New System.IO.InvalidDataException("Invalid index count.")
-                        position2 = a.hA6vfsanL()
+                        position2 = a.ReadInt64()
                         a.R15jTH0H4(position2 + CLng(numIndices) * 4)
                         ' Integer division drops a trailing partial vertex; 18 values with normals
                         ' give 3 vertices.
                         Dim numVertices As Integer = numVertexValues \ If(verticesHaveNormals, 6, 3)
                         '
-                        Dim numTriangles As Integer = a.QC7ylIoxL()
+                        Dim numTriangles As Integer = a.ReadInt32()
                         For iii As Integer = 1 To numTriangles
-                            actorKey = a.QC7ylIoxL()
-                            vertexIndex = a.QC7ylIoxL()
-                            triangleCount = a.QC7ylIoxL()
+                            actorKey = a.ReadInt32()
+                            vertexIndex = a.ReadInt32()
+                            triangleCount = a.ReadInt32()
                             ' vertexIndex is an offset into the index block, and each triangle
                             ' uses three indices. Offset 6 with 2 triangles needs indices 6 to 11,
                             ' so numIndices must be at least 12.
@@ -248,7 +248,7 @@ Namespace ReferenceGeometry
                             dataPosition = position2 + CLng(vertexIndex) * 4
                             ' The loop below jumps into the data blocks. This position is restored
                             ' afterwards, so the next group header is read where this one ended.
-                            position3 = a.hA6vfsanL()
+                            position3 = a.ReadInt64()
                             If (verticesHaveNormals) Then
                                 Dim tritri2 As New List(Of Triangle3DWithNormals)()
                                 '
@@ -258,9 +258,9 @@ Namespace ReferenceGeometry
                                 '
                                 For iiY As Integer = 0 To (triangleCount - 1)
                                     a.R15jTH0H4(dataPosition + iiY * 3 * 4)
-                                    vertexIndex1 = a.QC7ylIoxL()
-                                    vertexIndex2 = a.QC7ylIoxL()
-                                    vertexIndex3 = a.QC7ylIoxL()
+                                    vertexIndex1 = a.ReadInt32()
+                                    vertexIndex2 = a.ReadInt32()
+                                    vertexIndex3 = a.ReadInt32()
                                     CheckVertexIndex(vertexIndex1, numVertices)
                                     CheckVertexIndex(vertexIndex2, numVertices)
                                     CheckVertexIndex(vertexIndex3, numVertices)
@@ -271,15 +271,15 @@ Namespace ReferenceGeometry
                                     ' Visual Basic evaluates arguments left to right, so the six
                                     ' values are taken in file order.
                                     Dim vert12 As New Vertex3DWithNormal(
-                                        a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e())
+                                        a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble())
                                     '
                                     a.R15jTH0H4(position1 + CLng(vertexIndex2) * 6 * 4)
                                     Dim vert22 As New Vertex3DWithNormal(
-                                        a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e())
+                                        a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble())
                                     '
                                     a.R15jTH0H4(position1 + CLng(vertexIndex3) * 6 * 4)
                                     Dim vert32 As New Vertex3DWithNormal(
-                                        a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e())
+                                        a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble(), a.ReadDouble())
                                     Dim tri2 As New Triangle3DWithNormals(vert12, vert22, vert32)
                                     tritri2.Add(tri2)
                                 Next
@@ -300,18 +300,18 @@ Namespace ReferenceGeometry
 
                                 For iiY As Integer = 0 To (triangleCount - 1)
                                     a.R15jTH0H4(dataPosition + iiY * 3 * 4)
-                                    vertexIndex1 = a.QC7ylIoxL()
-                                    vertexIndex2 = a.QC7ylIoxL()
-                                    vertexIndex3 = a.QC7ylIoxL()
+                                    vertexIndex1 = a.ReadInt32()
+                                    vertexIndex2 = a.ReadInt32()
+                                    vertexIndex3 = a.ReadInt32()
                                     CheckVertexIndex(vertexIndex1, numVertices)
                                     CheckVertexIndex(vertexIndex2, numVertices)
                                     CheckVertexIndex(vertexIndex3, numVertices)
                                     a.R15jTH0H4(position1 + CLng(vertexIndex1) * 3 * 4)
-                                    Dim vert11 As New Vertex3D(a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e())
+                                    Dim vert11 As New Vertex3D(a.ReadDouble(), a.ReadDouble(), a.ReadDouble())
                                     a.R15jTH0H4(position1 + CLng(vertexIndex2) * 3 * 4)
-                                    Dim vert21 As New Vertex3D(a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e())
+                                    Dim vert21 As New Vertex3D(a.ReadDouble(), a.ReadDouble(), a.ReadDouble())
                                     a.R15jTH0H4(position1 + CLng(vertexIndex3) * 3 * 4)
-                                    Dim vert31 As New Vertex3D(a.kgZ7V5S8e(), a.kgZ7V5S8e(), a.kgZ7V5S8e())
+                                    Dim vert31 As New Vertex3D(a.ReadDouble(), a.ReadDouble(), a.ReadDouble())
                                     Dim tri1 As New Triangle3D(vert11, vert21, vert31)
                                     tritri1.Add(tri1)
                                 Next
@@ -328,12 +328,12 @@ Namespace ReferenceGeometry
                         '     #                          Instance Information
                         '     ##################################################################
 
-                        isInstance = a.BeaNa2eEn()
+                        isInstance = a.ReadBoolean()
                         If (isInstance) Then
-                            Dim numInstanceNames As Integer = a.QC7ylIoxL()
+                            Dim numInstanceNames As Integer = a.ReadInt32()
                             For iii As Integer = 1 To numInstanceNames
                                 instanceName = a.fYgW8dupu()
-                                actorKey = a.QC7ylIoxL()
+                                actorKey = a.ReadInt32()
                             Next
                         End If
 
@@ -383,7 +383,7 @@ Namespace ReferenceGeometry
             End If
 
             ' The count goes first, matching the section count that Load reads before any section.
-            Call a.mPKP9gSqm(referenceGeometryItems.Count)
+            Call a.WriteInt32(referenceGeometryItems.Count)
             '
             For Each referenceGeometryItem As ReferenceGeometryBase In referenceGeometryItems
                 '
@@ -400,11 +400,11 @@ Namespace ReferenceGeometry
                     '
                     With strmL05
                         '
-                        .mPKP9gSqm(referenceGeometryItem.Key.Value)
-                        .mPKP9gSqm(CInt(referenceGeometryItem.LengthUnit.UnitName))
-                        .bmk(refgeo3.VerticesHaveNormals)
+                        .WriteInt32(referenceGeometryItem.Key.Value)
+                        .WriteInt32(CInt(referenceGeometryItem.LengthUnit.UnitName))
+                        .WriteBoolean(refgeo3.VerticesHaveNormals)
                         '
-                        .mPKP9gSqm(refgeo3.RqTF9GWlD().a1ArJoTvt())
+                        .WriteInt32(refgeo3.RqTF9GWlD().a1ArJoTvt())
 
                         For Each refItemGeometry0 As BoundingBoxGeometry.IBoundingBoxBuilder In refgeo3.RqTF9GWlD()
                             '
@@ -429,15 +429,15 @@ Namespace ReferenceGeometry
                             refItemGeometry0Item.WriteSections(strmL05)
                         Next
 
-                        .mPKP9gSqm(refgeo3.Actors.Count)
+                        .WriteInt32(refgeo3.Actors.Count)
                         '
                         Dim actorx As Actor3D
                         Dim markermx As Integer
                         For Each actorx In refgeo3.Actors
                             '
-                            .mPKP9gSqm(actorx.uJ80BVyeZ())
-                            .mPKP9gSqm(actorx.GeometryItemkey.Value)
-                            .bmk(actorx.HasTransformation)
+                            .WriteInt32(actorx.uJ80BVyeZ())
+                            .WriteInt32(actorx.GeometryItemkey.Value)
+                            .WriteBoolean(actorx.HasTransformation)
                             '
                             If actorx.HasTransformation Then
                                 '

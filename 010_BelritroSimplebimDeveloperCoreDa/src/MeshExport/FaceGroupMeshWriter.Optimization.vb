@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Friend Shared Function JocwCPjvIMpGKR8gqMwa(ByVal instance As Object) As Integer
+    Friend Shared Function GetFaceIndiciesCount(ByVal instance As Object) As Integer
         Return CType(instance, BoundingBoxGeometry.AbstractVerticiesAndFacesGroup).FaceIndiciesCount
     End Function
     

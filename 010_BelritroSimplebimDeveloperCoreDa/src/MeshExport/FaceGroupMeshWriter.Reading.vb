@@ -98,20 +98,20 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
 
     Friend Sub GetVertexData(ByRef uniqueVertexCount As Integer, ByRef vertexCount As Integer, vertices As Double(), indices As Integer())
         bjb(uniqueVertexCount, vertices, indices)
-        vertexCount = JocwCPjvIMpGKR8gqMwa(Me)
+        vertexCount = GetFaceIndiciesCount(Me)
 
     End Sub
 
     Friend Sub GetVertexDataAlternative(ByRef uniqueVertexCount As Integer, ByRef vertexCount As Integer, vertices As Double(), indices As Integer())
         I0SilwpX1(uniqueVertexCount, vertices, indices)
-        vertexCount = JocwCPjvIMpGKR8gqMwa(Me)
+        vertexCount = GetFaceIndiciesCount(Me)
 
     End Sub
 
     Friend Sub GetFaceData(ByRef uniqueVertexCount As Integer, ByRef triangleCount As Integer, ByRef vertexCount As Integer, vertices As Double(), indices As Integer(), faceIndices As Integer())
 
         kgZ7V5S8e(uniqueVertexCount, vertices, indices, faceIndices)
-        vertexCount = JocwCPjvIMpGKR8gqMwa(Me)
+        vertexCount = GetFaceIndiciesCount(Me)
         triangleCount = GetTriangleCount(Me)
 
     End Sub
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     Friend Sub GetFaceDataAlternative(ByRef uniqueVertexCount As Integer, ByRef triangleCount As Integer, ByRef vertexCount As Integer, vertices As Double(), indices As Integer(), faceIndices As Integer())
 
         BeaNa2eEn(uniqueVertexCount, vertices, indices, faceIndices)
-        vertexCount = JocwCPjvIMpGKR8gqMwa(Me)
+        vertexCount = GetFaceIndiciesCount(Me)
         triangleCount = GetTriangleCount(Me)
 
     End Sub

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         SetStreamPosition(normalStream, 0L)
 
         lookup = New Dictionary(Of Vertex3D, Integer)
-        For index = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
+        For index = 0 To GetFaceIndiciesCount(Me) - 1
             vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
             normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24
             If vertexOffset >= 0 Then

@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Next
 
         '3. Build face indices, a negative offset is kept as a marker
-        For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
+        For i As Integer = 0 To GetFaceIndiciesCount(Me) - 1
 
             vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
             ' Both indices are read before the sign test, which keeps the two face index streams
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Next
 
         '3. Build face indices, a negative offset is kept as a marker
-        For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
+        For i As Integer = 0 To GetFaceIndiciesCount(Me) - 1
 
             vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
             normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim vertex As Vertex3DWithNormal
 
         '2. Build face indices, a negative offset is kept as a marker
-        For i As Integer = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
+        For i As Integer = 0 To GetFaceIndiciesCount(Me) - 1
 
             vertexOffset = ReadValue(Me, faceIndexStream, indexEncoding) * 24
             normalOffset = ReadValue(Me, headerStream, normalEncoding) * 24

@@ -146,7 +146,7 @@ Namespace Global.MeshExport
             yqtInqjuved9IK6s0KsX(Me, triangleCount, vertices.Count, normals.Count)
             bjg(Me, vertices.Count)
             G3boJsjv2chaUUeO8yQJ(Me, normals.Count)
-            rKhBMCjvLcs5LMmU6h3s(Me, JocwCPjvIMpGKR8gqMwa(Me), vertices.Count, normals.Count)
+            rKhBMCjvLcs5LMmU6h3s(Me, GetFaceIndiciesCount(Me), vertices.Count, normals.Count)
             W71PJnjvqFyKwbAelJTO(Me, GetVertexCount(Me), GetNormalCount(Me))
 
             ' Every value in indexArray must be an original vertex index below vertexCount. Any
@@ -195,7 +195,7 @@ Namespace Global.MeshExport
 
             Next
 
-            For pos = 0 To JocwCPjvIMpGKR8gqMwa(Me) - 1
+            For pos = 0 To GetFaceIndiciesCount(Me) - 1
 
                 faceIndex = faceIndexArray(pos)
 

@@ -121,37 +121,37 @@ Namespace Global.MeshExport
 
             ' Three Single values per unique vertex. For example, 4 unique vertices give 12
             ' entries.
-            o_Vertexes = New Single(EiHFhXucPmuJBqc9s6Yw(lg_VertexReferenceGeometryMapping) * 3 - 1) {}
-            o_Normals = New Single(EiHFhXucPmuJBqc9s6Yw(lg_VertexReferenceGeometryMapping) * 3 - 1) {}
+            o_Vertexes = New Single(CountVertexNormalUIntMap(lg_VertexReferenceGeometryMapping) * 3 - 1) {}
+            o_Normals = New Single(CountVertexNormalUIntMap(lg_VertexReferenceGeometryMapping) * 3 - 1) {}
 
             ' With no observer the offsets stay zero, so positions are written unshifted.
             Dim lg_ObserverX As Double = 0
             Dim lg_ObserverY As Double = 0
             Dim lg_ObserverZ As Double = 0
             If i_ObserverPosition IsNot Nothing Then
-                lg_ObserverX = YyeaQEucRALSFlPhubRA(i_ObserverPosition)
-                lg_ObserverY = ixZby6uczRhYvoVPhs6d(i_ObserverPosition)
-                lg_ObserverZ = DCAExCujcdq8tgQaXRm4(i_ObserverPosition)
+                lg_ObserverX = GetX(i_ObserverPosition)
+                lg_ObserverY = GetY(i_ObserverPosition)
+                lg_ObserverZ = GetZ(i_ObserverPosition)
             End If
 
             lg_Index = 0
 
-            ' When the matrix is Nothing or fDjxi0ujjZcV5KdcW6Me holds, coordinates are copied
+            ' When the matrix is Nothing or CheckIdentityMatrix holds, coordinates are copied
             ' without any transformation.
-            If io_Matrix4D Is Nothing OrElse fDjxi0ujjZcV5KdcW6Me(io_Matrix4D) Then
+            If io_Matrix4D Is Nothing OrElse CheckIdentityMatrix(io_Matrix4D) Then
                 ' Keys are written in enumeration order, and this relies on that order matching
                 ' the index given at insertion. That holds for a Dictionary that never has entries
                 ' removed.
                 For Each lg_ReferenceVertex As Vertex3DWithNormal In lg_VertexReferenceGeometryMapping.Keys
                     'Stores vertex (XYZ)
-                    o_Vertexes(lg_Index) = dcOdaWujnThSUQ2jKC11(lg_ReferenceVertex.X - lg_ObserverX)
-                    o_Vertexes(lg_Index + 1) = dcOdaWujnThSUQ2jKC11(lg_ReferenceVertex.Y - lg_ObserverY)
-                    o_Vertexes(lg_Index + 2) = dcOdaWujnThSUQ2jKC11(lg_ReferenceVertex.Z - lg_ObserverZ)
+                    o_Vertexes(lg_Index) = ConvertDoubleToSingle(lg_ReferenceVertex.X - lg_ObserverX)
+                    o_Vertexes(lg_Index + 1) = ConvertDoubleToSingle(lg_ReferenceVertex.Y - lg_ObserverY)
+                    o_Vertexes(lg_Index + 2) = ConvertDoubleToSingle(lg_ReferenceVertex.Z - lg_ObserverZ)
 
                     'Stores the normal direction
-                    o_Normals(lg_Index) = dcOdaWujnThSUQ2jKC11(lg_ReferenceVertex.Xn)
-                    o_Normals(lg_Index + 1) = dcOdaWujnThSUQ2jKC11(lg_ReferenceVertex.Yn)
-                    o_Normals(lg_Index + 2) = dcOdaWujnThSUQ2jKC11(lg_ReferenceVertex.Zn)
+                    o_Normals(lg_Index) = ConvertDoubleToSingle(lg_ReferenceVertex.Xn)
+                    o_Normals(lg_Index + 1) = ConvertDoubleToSingle(lg_ReferenceVertex.Yn)
+                    o_Normals(lg_Index + 2) = ConvertDoubleToSingle(lg_ReferenceVertex.Zn)
 
                     lg_Index += 3
                 Next
@@ -159,27 +159,27 @@ Namespace Global.MeshExport
                 Dim lg_TransformationMatrix4 As New Matrix4(io_Matrix4D)
                 ' Normals are transformed with their own matrix derived from the transform, not
                 ' with the transform itself.
-                Dim lg_NormalMatrix4 As Matrix4 = CType(tC1AoXujucPqcWdcdEHd(lg_TransformationMatrix4), Matrix4)
+                Dim lg_NormalMatrix4 As Matrix4 = CType(GetRotation(lg_TransformationMatrix4), Matrix4)
 
                 For Each lg_ReferenceVertex As Vertex3DWithNormal In lg_VertexReferenceGeometryMapping.Keys
                     Dim lg_Vertex As New Vector3(lg_ReferenceVertex.X, lg_ReferenceVertex.Y, lg_ReferenceVertex.Z)
                     Dim lg_Normal As New Vector3(lg_ReferenceVertex.Xn, lg_ReferenceVertex.Yn, lg_ReferenceVertex.Zn)
 
                     'Applies a transformation (Translation, Rotation, Scale)
-                    lg_Vertex = CType(I6SZCBujXPh254XZAfcP(lg_Vertex, lg_TransformationMatrix4), Vector3)
+                    lg_Vertex = CType(TransformVector(lg_Vertex, lg_TransformationMatrix4), Vector3)
                     ' Normals are directions, so the observer offset is never subtracted from
                     ' them.
-                    lg_Normal = CType(I6SZCBujXPh254XZAfcP(lg_Normal, lg_NormalMatrix4), Vector3)
+                    lg_Normal = CType(TransformVector(lg_Normal, lg_NormalMatrix4), Vector3)
 
                     'Stores vertex (XYZ)
-                    o_Vertexes(lg_Index) = dcOdaWujnThSUQ2jKC11(YyeaQEucRALSFlPhubRA(lg_Vertex) - lg_ObserverX)
-                    o_Vertexes(lg_Index + 1) = dcOdaWujnThSUQ2jKC11(ixZby6uczRhYvoVPhs6d(lg_Vertex) - lg_ObserverY)
-                    o_Vertexes(lg_Index + 2) = dcOdaWujnThSUQ2jKC11(DCAExCujcdq8tgQaXRm4(lg_Vertex) - lg_ObserverZ)
+                    o_Vertexes(lg_Index) = ConvertDoubleToSingle(GetX(lg_Vertex) - lg_ObserverX)
+                    o_Vertexes(lg_Index + 1) = ConvertDoubleToSingle(GetY(lg_Vertex) - lg_ObserverY)
+                    o_Vertexes(lg_Index + 2) = ConvertDoubleToSingle(GetZ(lg_Vertex) - lg_ObserverZ)
 
                     'Stores the normal direction
-                    o_Normals(lg_Index) = dcOdaWujnThSUQ2jKC11(YyeaQEucRALSFlPhubRA(lg_Normal))
-                    o_Normals(lg_Index + 1) = dcOdaWujnThSUQ2jKC11(ixZby6uczRhYvoVPhs6d(lg_Normal))
-                    o_Normals(lg_Index + 2) = dcOdaWujnThSUQ2jKC11(DCAExCujcdq8tgQaXRm4(lg_Normal))
+                    o_Normals(lg_Index) = ConvertDoubleToSingle(GetX(lg_Normal))
+                    o_Normals(lg_Index + 1) = ConvertDoubleToSingle(GetY(lg_Normal))
+                    o_Normals(lg_Index + 2) = ConvertDoubleToSingle(GetZ(lg_Normal))
 
                     lg_Index += 3
                 Next

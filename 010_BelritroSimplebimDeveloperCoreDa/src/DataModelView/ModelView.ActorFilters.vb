@@ -244,9 +244,9 @@ Partial Public MustInherit Class ModelView
             ' The _duplicateActorRowCount count limits trace output. Duplicates 1 to 99 each write both view
             ' names, the 100th writes one summary line, and later ones write nothing.
             Me._duplicateActorRowCount += 1
-            If Me._duplicateActorRowCount = 100 Then
-                Trace.WriteLine("Code" & 100.ToString())
-            ElseIf Me._duplicateActorRowCount < 100 Then
+            If Me._duplicateActorRowCount = MaxRowCounter Then
+                Trace.WriteLine("Code" & MaxRowCounter.ToString())
+            ElseIf Me._duplicateActorRowCount < MaxRowCounter Then
                 Trace.WriteLine(String.Format(CultureInfo.InvariantCulture, "Code {0} {1}", existing.Table.Name, row.Table.Name))
             End If
             Return False

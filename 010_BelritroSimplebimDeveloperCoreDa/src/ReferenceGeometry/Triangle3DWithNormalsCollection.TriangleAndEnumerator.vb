@@ -56,7 +56,7 @@ Namespace ReferenceGeometry
             Me._index3 = 0
             Me._index1 = 0
             Me._index2 = 0
-            Me._maxInnerSize = 885
+            Me._maxInnerSize = MaxArraySize
             Me._values = New List(Of List(Of Triangle3DWithNormals))
             Me._uninitialized = True
         End Sub

@@ -324,7 +324,7 @@ Namespace Serialization
         Friend Shared Function CalculateChunkSize(size As Integer) As Integer
             Dim divisor As Integer
 
-            Dim maxSize As Integer = 84000
+            Dim maxSize As Integer = ChunkedMemoryStreamWriterBase.LOH_LIMIT
 
             If size <> 0 Then
                 divisor = 1

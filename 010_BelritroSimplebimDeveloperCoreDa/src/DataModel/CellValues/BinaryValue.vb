@@ -65,7 +65,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
 
             If prefixWithFieldCode Then
-                writer.WriteByte(19)
+                writer.WriteByte(StreamFieldTypeCode.ByteArray)
             End If
 
             Me.Value.WriteTo(writer)
@@ -75,7 +75,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
 
             If prefixWithFieldCode Then
-                stream.WriteByte(19)
+                stream.WriteByte(StreamFieldTypeCode.ByteArray)
             End If
 
             Me.Value.WriteToStream(stream)

@@ -64,14 +64,14 @@ Namespace DataModel.CellValues
             If (prefixWithFieldCode) Then
                 ' The prefix byte goes before the value, so a reader must know whether it was
                 ' written before reading the value byte.
-                writer.WriteByte(1)
+                writer.WriteByte(StreamFieldTypeCode.[Boolean])
             End If
             writer.WriteBoolean(_value)
         End Sub
 
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
             If (prefixWithFieldCode) Then
-                stream.WriteByte(1)
+                stream.WriteByte(StreamFieldTypeCode.[Boolean])
             End If
             ' BitConverter.GetBytes on a Boolean yields a single byte, 1 for True and 0 for False,
             ' so the value always takes exactly one byte.

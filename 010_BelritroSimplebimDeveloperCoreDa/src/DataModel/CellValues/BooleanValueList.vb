@@ -168,7 +168,7 @@ Namespace DataModel.CellValues
 			' Field code 2 marks a boolean list. The count and then each flag follow in list
 			' order. A reader expects the same layout from both writers.
 			If prefixWithFieldCode Then
-				writer.WriteByte(CByte(2))
+				writer.WriteByte(StreamFieldTypeCode.BooleanList)
 			End If
 			writer.WriteInt32(Count)
 			For Each value As Boolean In values
@@ -181,7 +181,7 @@ Namespace DataModel.CellValues
 		''' </summary>
 		Friend Overrides Sub AppendToStream(ByVal stream As ContiguousMemoryStream, ByVal prefixWithFieldCode As Boolean)
 			If prefixWithFieldCode Then
-				stream.WriteByte(CByte(2))
+				stream.WriteByte(StreamFieldTypeCode.BooleanList)
 			End If
 			stream.WriteInt32(Count)
 			For Each value As Boolean In values

@@ -46,14 +46,14 @@ Namespace DataModel.CellValues
         ''' </summary>
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
             If prefixWithFieldCode Then
-                stream.WriteByte(CByte(22))
+                stream.WriteByte(StreamFieldTypeCode.DateTime)
             End If
             stream.WriteInt64(m_value.Ticks)
         End Sub
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If prefixWithFieldCode Then
-                writer.WriteByte(CByte(22))
+                writer.WriteByte(StreamFieldTypeCode.DateTime)
             End If
             writer.WriteInt64(m_value.Ticks)
         End Sub

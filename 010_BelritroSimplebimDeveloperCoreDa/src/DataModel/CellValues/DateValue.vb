@@ -45,14 +45,14 @@ Namespace DataModel.CellValues
         ''' </summary>
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
             If (prefixWithFieldCode) Then
-                stream.WriteByte(CByte(20))
+                stream.WriteByte(StreamFieldTypeCode.[Date])
             End If
             stream.WriteInt64(m_value.Ticks)
         End Sub
 
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             If (prefixWithFieldCode) Then
-                writer.WriteByte(CByte(20))
+                writer.WriteByte(StreamFieldTypeCode.[Date])
             End If
             writer.WriteInt64(m_value.Ticks)
         End Sub

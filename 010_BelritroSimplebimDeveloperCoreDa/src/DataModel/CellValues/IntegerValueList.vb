@@ -257,7 +257,7 @@ Namespace DataModel.CellValues
 
                 ' Field code 6 is followed by the item count and then each item, the same layout
                 ' that AppendToStream writes.
-                writer.WriteByte(6)
+                writer.WriteByte(StreamFieldTypeCode.IntegerList)
 
             End If
 
@@ -281,7 +281,7 @@ Namespace DataModel.CellValues
             If prefixWithFieldCode Then
 
                 ' Keep this layout in step with AppendToStreamSection.
-                stream.WriteByte(6)
+                stream.WriteByte(StreamFieldTypeCode.IntegerList)
 
             End If
 

@@ -78,7 +78,7 @@ Namespace DataModel.CellValues
 			' Field code 13 marks a logical value. Its Int32 form follows, the same in both text
 			' and binary writers.
 			If prefixWithFieldCode Then
-				writer.WriteByte(CByte(13))
+				writer.WriteByte(StreamFieldTypeCode.Logical)
 			End If
 			writer.WriteInt32(CInt(_value))
 		End Sub
@@ -88,7 +88,7 @@ Namespace DataModel.CellValues
 		''' </summary>
 		Friend Overrides Sub AppendToStream(ByVal stream As Serialization.ContiguousMemoryStream, ByVal prefixWithFieldCode As Boolean)
 			If prefixWithFieldCode Then
-				stream.WriteByte(CByte(13))
+				stream.WriteByte(StreamFieldTypeCode.Logical)
 			End If
 			stream.WriteInt32(CInt(_value))
 		End Sub

@@ -102,7 +102,7 @@ Namespace DataModel.CellValues
 
     Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
       If prefixWithFieldCode Then
-        stream.WriteByte(CByte(14))
+        stream.WriteByte(StreamFieldTypeCode.LogicalList)
       End If
 
       stream.WriteInt32(Count)

@@ -86,7 +86,7 @@ Namespace DataModel.CellValues
             If prefixWithFieldCode Then
                 ' Type byte goes before the number, so a reader must expect it whenever the prefix
                 ' flag is set.
-                writer.WriteByte(7)
+                writer.WriteByte(StreamFieldTypeCode.Measure)
             End If
 
             writer.WriteDouble(_Value)
@@ -95,7 +95,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
 
             If (prefixWithFieldCode) Then
-                stream.WriteByte(7)
+                stream.WriteByte(StreamFieldTypeCode.Measure)
             End If
             stream.WriteDouble(_Value)
         End Sub

@@ -171,7 +171,7 @@ Namespace DataModel.CellValues
             If prefixWithFieldCode Then
                 ' 8 is the field code for this type. Both stream writers must produce the same
                 ' layout: an optional code byte, an Int32 count, then one double per item.
-                writer.WriteByte(8)
+                writer.WriteByte(StreamFieldTypeCode.MeasureList)
             End If
 
             writer.WriteInt32(Count)
@@ -189,7 +189,7 @@ Namespace DataModel.CellValues
             ' so the DeserializeFromStream function knows what class to instantiate - note that we typically don't
             ' want this functionality when writing to a list since the list is not heterogenous but instead the sectino of the file indicates the type
             If prefixWithFieldCode Then
-                stream.WriteByte(8)
+                stream.WriteByte(StreamFieldTypeCode.MeasureList)
             End If
             stream.WriteInt32(Count)
             For Each item As MeasureValue In _measureValues

@@ -130,7 +130,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
             ' The field code is written only when asked for, so the record is 9 or 8 bytes long.
             ' AppendToStream must write the same layout.
-            If prefixWithFieldCode Then writer.WriteByte(9)
+            If prefixWithFieldCode Then writer.WriteByte(StreamFieldTypeCode.Reference)
             writer.WriteInt32(_referencedTableKeyValue)
             writer.WriteInt32(_referencedRowKeyValue)
         End Sub
@@ -138,7 +138,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStream(stream As ContiguousMemoryStream, prefixWithFieldCode As Boolean)
             ' This must match AppendToStreamSection byte for byte: optional code 9, then the table
             ' key, then the row key.
-            If prefixWithFieldCode Then stream.WriteByte(9)
+            If prefixWithFieldCode Then stream.WriteByte(StreamFieldTypeCode.Reference)
             stream.WriteInt32(_referencedTableKeyValue)
             stream.WriteInt32(_referencedRowKeyValue)
         End Sub

@@ -1374,7 +1374,7 @@ Namespace DataModel.CellValues
 
             ' Field code 10 comes first when asked for, then the count, then one 64-bit raw value
             ' per item in storage order. An Empty list writes only a count of 0.
-            If (prefixWithFieldCode) Then writer.WriteByte(10)
+            If (prefixWithFieldCode) Then writer.WriteByte(StreamFieldTypeCode.ReferenceList)
 
             ' pocet prvkov
             writer.WriteInt32(Me.Count)
@@ -1411,7 +1411,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStream(ByVal stream As ContiguousMemoryStream, ByVal prefixWithFieldCode As Boolean)
 
             ' Writes the same layout as AppendToStreamSection; keep both in step.
-            If (prefixWithFieldCode) Then stream.WriteByte(10)
+            If (prefixWithFieldCode) Then stream.WriteByte(StreamFieldTypeCode.ReferenceList)
 
             ' pocet prvkov
             stream.WriteInt32(Me.Count)

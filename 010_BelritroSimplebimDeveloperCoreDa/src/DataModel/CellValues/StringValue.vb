@@ -76,7 +76,7 @@ Namespace DataModel.CellValues
                 ' Only Index is written here, never the text.
                 stream.WriteInt32(Me.Index)
             Else
-                stream.WriteByte(CByte(11))
+                stream.WriteByte(StreamFieldTypeCode.[String])
                 stream.WriteInt32(Me.Index)
             End If
         End Sub

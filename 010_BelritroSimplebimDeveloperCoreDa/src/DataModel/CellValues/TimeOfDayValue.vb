@@ -52,7 +52,7 @@ Public Class TimeOfDayValue
 
     Friend Overrides Sub AppendToStreamSection(ByVal writer As StreamSectionWriter, Optional ByVal prefixWithFieldCode As Boolean = True)
         If prefixWithFieldCode Then
-            writer.WriteByte(24)
+            writer.WriteByte(StreamFieldTypeCode.TimeOfDay)
         End If
 
         ' The field code, then the ticks of AsDate, then the time zone string. AppendToStream
@@ -67,7 +67,7 @@ Public Class TimeOfDayValue
     ''' </summary>
     Friend Overrides Sub AppendToStream(ByVal stream As ContiguousMemoryStream, ByVal prefixWithFieldCode As Boolean)
         If prefixWithFieldCode Then
-            stream.WriteByte(24)
+            stream.WriteByte(StreamFieldTypeCode.TimeOfDay)
         End If
 
         stream.WriteInt64(AsDate.Ticks)

@@ -76,7 +76,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStream(stream As Serialization.ContiguousMemoryStream, prefixWithFieldCode As Boolean)
 
             If prefixWithFieldCode Then
-                stream.WriteByte(25)
+                stream.WriteByte(StreamFieldTypeCode.TimeOfDayList)
             End If
 
             stream.WriteInt32(Me.Count)
@@ -92,7 +92,7 @@ Namespace DataModel.CellValues
         Friend Overrides Sub AppendToStreamSection(writer As StreamSectionWriter, Optional prefixWithFieldCode As Boolean = True)
 
             If prefixWithFieldCode Then
-                writer.WriteByte(25)
+                writer.WriteByte(StreamFieldTypeCode.TimeOfDayList)
             End If
 
             writer.WriteInt32(Me.Count)

@@ -636,9 +636,9 @@ Namespace DataModel
 
             ' The last type name set for a cell key wins.
             If Not _typeNames.ContainsKey(item.Key) Then
-                _typeNames.Add(item.Key, CStr(item.TypeName))
+                _typeNames.Add(item.Key, item.TypeName)
             Else
-                _typeNames(item.Key) = CStr(item.TypeName)
+                _typeNames(item.Key) = item.TypeName
             End If
 
         End Sub

@@ -58,7 +58,7 @@ Public Class MemoryStreamTableRowEnumerator
         m_rowCount = m_table.RowCount
         m_rowLength = m_table.RowSize
         ' DirectCast throws InvalidCastException if the buffer is not a ContiguousMemoryStream.
-        m_dataBuffer = DirectCast(m_table.GetDataBuffer, ContiguousMemoryStream)
+        m_dataBuffer = m_table.GetDataBuffer
     End Sub
 #End Region
 

@@ -893,9 +893,7 @@ Namespace DataModelView
                 ' InScopeStatus is the parent's. DirectCast throws InvalidCastException if
                 ' GetRowReferences returns another type.
                 Case ValueStatus.NoValues _
-                    : Return DirectCast(
-                        Me.ParentColumnView.Table.InScopeRows.GetRowReferences,
-                        ReferenceValueList)
+                    : Return Me.ParentColumnView.Table.InScopeRows.GetRowReferences
 
                 Case ValueStatus.SingleValue _
                     : Return New ReferenceValueList()
@@ -963,9 +961,7 @@ Namespace DataModelView
                 ' sub-index subset. DirectCast throws InvalidCastException if GetRowReferences
                 ' returns another type.
                 Case ValueStatus.NoValues _
-                    : Return DirectCast(
-                        Me.ParentColumnView.Table.FilteredInRows.GetRowReferences,
-                        ReferenceValueList)
+                    : Return Me.ParentColumnView.Table.FilteredInRows.GetRowReferences
 
                 Case ValueStatus.SingleValue _
                     : Return New ReferenceValueList()

@@ -68,7 +68,7 @@ Partial Public MustInherit Class ModelView
                 ' Only rows with both a 3D and a 2D override are saved. A row with just one of
                 ' them loses it on reload.
                 If rowV.HasAppearance3DOverride AndAlso rowV.HasAppearance2DOverride Then
-                    rowOverride = New RowViewAppearanceOverride(CStr(rowV.Appearance3DOverride.Key), CStr(rowV.Appearance2DOverride.Key))
+                    rowOverride = New RowViewAppearanceOverride(rowV.Appearance3DOverride.Key, rowV.Appearance2DOverride.Key)
                     rowOverrides.Add(rowV.KeyValue, rowOverride)
                 End If
             Next

@@ -81,7 +81,7 @@ Friend Class DualIndexCache
         '   check reference count
         If node.GetReferenceCount() = 0 Then
             '   remove node
-            Me._keysByName.Remove(CStr(node.GetName()))
+            Me._keysByName.Remove(node.GetName())
 
             '   remove node
             Me._entriesByKey.Remove(nodePos)
@@ -106,7 +106,7 @@ Friend Class DualIndexCache
         End If
 
         '   query name
-        name = CStr(node.GetName())
+        name = node.GetName()
 
         '   o
         Return True

@@ -1077,7 +1077,7 @@ Namespace ReferenceGeometry
             i = 0
 
             Do While i <= 7
-                currentVrt = CType(vrt(i) * trafo, Vector3)
+                currentVrt = vrt(i) * trafo
                 If (firstVertex) Then
                     xMin = currentVrt.mX
                     yMin = currentVrt.mY

@@ -601,7 +601,7 @@ Namespace ReferenceGeometry
         ' Vertex processing
         vertex = New Vector3(vertices(normalCtr), vertices(normalCtr + 1),
                              vertices(normalCtr + 2))
-        vertex = CType(vertex * referenceGeometryTransformations, Vector3)
+        vertex = vertex * referenceGeometryTransformations
         ' VertexX
         vertices(normalCtr) = vertex.mX
         'VertexY
@@ -612,7 +612,7 @@ Namespace ReferenceGeometry
         ' Normal processing
         normal = New Vector3(vertices(normalCtr + 3), vertices(normalCtr + 4),
                              vertices(normalCtr + 5))
-        normal = CType(normal * referenceGeometryTranformationRotations, Vector3)
+        normal = normal * referenceGeometryTranformationRotations
         normal = normal.Norm()
         ' NormalX
         vertices(normalCtr + 3) = normal.mX

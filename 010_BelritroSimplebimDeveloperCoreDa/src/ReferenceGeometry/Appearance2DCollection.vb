@@ -134,7 +134,7 @@ Namespace ReferenceGeometry
 
             ' A count of zero or less reads no items.
             For i As Integer = 1 To appearancesCount
-                key = CStr(s.ReadString)
+                key = s.ReadString
                 ' The info is read even for a key that gets skipped, so the next key is read from
                 ' the right place.
                 info = New Appearance2DInfo(s)

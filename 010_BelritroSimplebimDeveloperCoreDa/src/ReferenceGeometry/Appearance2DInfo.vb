@@ -83,7 +83,7 @@ Namespace ReferenceGeometry
                 _lineWeight = value
             End Set
             Get
-                Return If(_lineWeight, CInt(0))
+                Return If(_lineWeight, 0)
             End Get
         End Property
 

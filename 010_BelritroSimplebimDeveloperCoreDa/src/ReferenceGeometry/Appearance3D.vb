@@ -123,7 +123,7 @@ Namespace ReferenceGeometry
                 writer.Write(True)
                 ' Transparency goes to the stream as a Double, whatever numeric type its Value
                 ' has.
-                writer.Write(CDbl(Me.Transparency.Value))
+                writer.Write(Me.Transparency.Value)
             Else
                 writer.Write(False)
             End If

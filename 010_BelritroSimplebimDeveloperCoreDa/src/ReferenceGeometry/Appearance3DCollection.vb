@@ -48,7 +48,7 @@ Namespace ReferenceGeometry
 
 			For i As Integer = 1 To instanceCount
 
-				Dim nextKey As String = CStr(reader.ReadString())
+				Dim nextKey As String = reader.ReadString()
 
 				' An Appearance3D instance
 				Dim instance As New Appearance3DInfo(reader, context)
@@ -80,7 +80,7 @@ Namespace ReferenceGeometry
 
 			For i As Integer = 1 To instanceCount
 
-				Dim nextKey As String = CStr(reader.ReadString())
+				Dim nextKey As String = reader.ReadString()
 
 				' Each older record is laid out as: key, colour flag, three colour bytes only when
 				' the flag is set, transparency flag, then a Double only when that flag is set.

@@ -498,11 +498,11 @@ Namespace ReferenceGeometry
                 Dim n As New Vector3(0, 0, 0)
                 If m_hasNormals Then n = New Vector3(m_vertices(i * 6 + 3), m_vertices(i * 6 + 4), m_vertices(i * 6 + 5))
                 If matrix IsNot Nothing Then
-                    p = CType(p * matrix, Vector3)
+                    p = p * matrix
                     ' Normals turn with the matrix but do not move: the translation is taken off again.
-                    n = CType(n * matrix - New Vector3(0, 0, 0) * matrix, Vector3)
+                    n = n * matrix - New Vector3(0, 0, 0) * matrix
                 End If
-                If offset IsNot Nothing Then p = CType(p - offset, Vector3)
+                If offset IsNot Nothing Then p = p - offset
                 vertices(i * 3) = CSng(p.mX) : vertices(i * 3 + 1) = CSng(p.mY) : vertices(i * 3 + 2) = CSng(p.mZ)
                 normals(i * 3) = CSng(n.mX) : normals(i * 3 + 1) = CSng(n.mY) : normals(i * 3 + 2) = CSng(n.mZ)
             Next

@@ -289,7 +289,7 @@ Public Class Geometry3DLeafNode
                 If (itemTransformationScale IsNot Nothing) Then
                     ' The parent scale is on the left, the same order as the parent * own product
                     ' used when copying with a combined transformation.
-                    cumulativeTransformation = CType(parentTransformationScale * itemTransformationScale, Matrix4)
+                    cumulativeTransformation = parentTransformationScale * itemTransformationScale
                 Else
                     cumulativeTransformation = parentTransformationScale
                 End If
@@ -435,7 +435,7 @@ Public Class Geometry3DLeafNode
                 Dim thisTransformation As Matrix4 = New Matrix4(Transformation)
                 ' Parent on the left, so this node's transformation is applied first and the
                 ' parent's after it.
-                thisTransformation = CType(parentTransformation * thisTransformation, Matrix4)
+                thisTransformation = parentTransformation * thisTransformation
                 leafNode.Transformation = thisTransformation.Get
             Else
                 leafNode.Transformation = parentTransformation.Get

@@ -20,7 +20,7 @@ Namespace DataModel.CellValues
 
         ''' <summary>Creates new instance.</summary>
         Public Sub New()
-            Me.New(CInt(0))
+            Me.New(0)
         End Sub
 
         Public Overrides Function ToString() As String

@@ -125,8 +125,8 @@ Namespace DataModel.Helpers
                 ' with its sign flipped. A positive sum means clockwise with y pointing up. For
                 ' (0,0),(0,1),(1,1),(1,0) the edges give 0 + 2 + 0 + 0 = 2, so the result is True.
                 dblSum += (points(i) - dblXA) * (points(i + 1) + dblYA)
-                dblXA = CDbl(points(i))
-                dblYA = CDbl(points(i + 1))
+                dblXA = points(i)
+                dblYA = points(i + 1)
                 i += increment
             Loop
             ' The closing edge back to the first point is added only when the polygon is not

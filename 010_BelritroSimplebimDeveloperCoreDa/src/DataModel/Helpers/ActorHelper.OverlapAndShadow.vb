@@ -307,10 +307,10 @@ Namespace DataModel.Helpers
 			Try
 
 			' Nastaví se rovina
-			GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(CDbl(plane.Normal.Xn)), 1)
-			GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(CDbl(plane.Normal.Yn)), 1)
-			GeometryKernel.SetDataTypeProperty(planeInstance, normalZProperty, CObj(CDbl(plane.Normal.Zn)), 1)
-			GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(CDbl(plane.GetShortestDistanceToOrigin())), 1)
+			GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(plane.Normal.Xn), 1)
+			GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(plane.Normal.Yn), 1)
+			GeometryKernel.SetDataTypeProperty(planeInstance, normalZProperty, CObj(plane.Normal.Zn), 1)
+			GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(plane.GetShortestDistanceToOrigin()), 1)
 			' Nastaví se směr
 			GeometryKernel.SetDataTypeProperty(directionInstance, directionVectorProperty, direction, 3)
 

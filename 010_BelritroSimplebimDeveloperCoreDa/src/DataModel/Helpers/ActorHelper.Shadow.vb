@@ -140,10 +140,10 @@ Namespace DataModel.Helpers
 
             ' Each plane coefficient is written as a single double (count 1). Only the direction
             ' below carries three values, with count 3.
-            GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(CDbl(plane.Normal.Xn)), 1L)
-            GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(CDbl(plane.Normal.Yn)), 1L)
-            GeometryKernel.SetDataTypeProperty(planeInstance, normalZProperty, CObj(CDbl(plane.Normal.Zn)), 1L)
-            GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(CDbl(plane.GetShortestDistanceToOrigin())), 1L)
+            GeometryKernel.SetDataTypeProperty(planeInstance, normalXProperty, CObj(plane.Normal.Xn), 1L)
+            GeometryKernel.SetDataTypeProperty(planeInstance, normalYProperty, CObj(plane.Normal.Yn), 1L)
+            GeometryKernel.SetDataTypeProperty(planeInstance, normalZProperty, CObj(plane.Normal.Zn), 1L)
+            GeometryKernel.SetDataTypeProperty(planeInstance, distanceProperty, CObj(plane.GetShortestDistanceToOrigin()), 1L)
             GeometryKernel.SetDataTypeProperty(directionInstance, valuesProperty, directionValues, 3L)
 
             ' Side value 1 selects the front side and 2 the back side.

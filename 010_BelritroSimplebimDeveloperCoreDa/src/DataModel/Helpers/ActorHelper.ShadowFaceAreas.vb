@@ -50,18 +50,18 @@ Namespace DataModel.Helpers
             ' The projection runs along the reversed plane normal. For example, a normal of (0, 0,
             ' 1) casts along (0, 0, -1) onto the plane.
             Dim direction(2) As Double
-            direction(0) = CDbl(-plane.Normal.Xn)
-            direction(1) = CDbl(-plane.Normal.Yn)
-            direction(2) = CDbl(-plane.Normal.Zn)
+            direction(0) = -plane.Normal.Xn
+            direction(1) = -plane.Normal.Yn
+            direction(2) = -plane.Normal.Zn
 
             Dim planeInstance As Long = GeometryKernel.CreateInstance(classPlane, String.Empty)
             Dim shadowInstance As Long = GeometryKernel.CreateInstance(classShadow, String.Empty)
             Dim directionInstance As Long = GeometryKernel.CreateInstance(classVector, String.Empty)
 
-            GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalX, CObj(CDbl(plane.Normal.Xn)), 1)
-            GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalY, CObj(CDbl(plane.Normal.Yn)), 1)
-            GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalZ, CObj(CDbl(plane.Normal.Zn)), 1)
-            GeometryKernel.SetDataTypeProperty(planeInstance, propertyDistance, CObj(CDbl(plane.GetShortestDistanceToOrigin())), 1)
+            GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalX, CObj(plane.Normal.Xn), 1)
+            GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalY, CObj(plane.Normal.Yn), 1)
+            GeometryKernel.SetDataTypeProperty(planeInstance, propertyNormalZ, CObj(plane.Normal.Zn), 1)
+            GeometryKernel.SetDataTypeProperty(planeInstance, propertyDistance, CObj(plane.GetShortestDistanceToOrigin()), 1)
             GeometryKernel.SetDataTypeProperty(directionInstance, propertyCoordinates, direction, 3)
             GeometryKernel.SetDataTypeProperty(shadowInstance, propertySolidType, CObj(1L), 1)
 

@@ -201,9 +201,7 @@ Namespace DataModel.Helpers
         ''' This overload always builds a solid model, not a face model.
         ''' </summary>
         Public Function TryGetVolumeAndArea(ByVal geometryName As String, ByRef volume As Double, ByRef area As Double) As Boolean
-            Dim result As Boolean
-            result = TryGetVolumeAndArea(geometryName, False, volume, area)
-            Return result
+            Return TryGetVolumeAndArea(geometryName, False, volume, area)
         End Function
 
 #End Region

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' double, in the same order.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Function KkXtCWvR8(ByVal source As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream) As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream
+    Private Function EncodeFloatSamples(ByVal source As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream) As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream
         Dim result As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream
         Dim binr As System.IO.BinaryReader
         Dim binw As System.IO.BinaryWriter
@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' double, in the same order.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Function tAwCf5ZvI(ByVal source As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream) As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream
+    Private Function EncodeShortSamples(ByVal source As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream) As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream
         Dim binr As System.IO.BinaryReader
         Dim result As Belritro.simplebim.Developer.Core.DataCube.Serialization.ContiguousMemoryStream
         Dim binw As System.IO.BinaryWriter
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     ''' buffers the result is 0.
     ''' </summary>
     <MethodImpl(MethodImplOptions.NoInlining)>
-    Private Function W1eMQvKjf() As Long
+    Private Function TotalStreamLength() As Long
         Dim size As Long
         size = 0L
         If Not vertexStream Is Nothing Then

@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ReferencedBuffer
     ''' <param name="vCount">Number of vertices.</param>
     ''' <param name="fCount"></param>
     ''' <remarks></remarks>
-    Friend Overrides Sub gaUPh8PjXV(vertices() As Double, vIndices() As Integer, vCount As Integer, fCount As Integer)
+    Friend Overrides Sub WriteIndexedTrianglesWithNormals(vertices() As Double, vIndices() As Integer, vCount As Integer, fCount As Integer)
         Dim fIndex As Integer
         Dim vNode As Vertex3D
         Dim nNode As VertexNormal3D
@@ -131,16 +131,16 @@ Partial Friend NotInheritable Class ReferencedBuffer
     End Sub
 
 
-    Friend Overrides Sub __n968db6c0129900c1beacae15(vertices() As Double, vIndices() As Integer, eIndices() As Integer, vCount As Integer, fCount As Integer, eIndexCount As Integer)
+    Friend Overrides Sub WriteIndexedSubmesh(vertices() As Double, vIndices() As Integer, eIndices() As Integer, vCount As Integer, fCount As Integer, eIndexCount As Integer)
         ' This passes Nothing and 0 for the edge vertices. eVertices is then never read, and edge
         ' indices resolve through vMap.
-        Call Me.__n968db6c0129900c1beacae15(vertices, vIndices, eIndices, Nothing, vCount, fCount, eIndexCount, 0)
+        Call Me.WriteIndexedMixed(vertices, vIndices, eIndices, Nothing, vCount, fCount, eIndexCount, 0)
     End Sub
 
 
-    Friend Overrides Sub gaUPh8PjXV(vertices() As Double, vIndices() As Integer, eIndices() As Integer, vCount As Integer, fCount As Integer, eIndexCount As Integer)
+    Friend Overrides Sub WriteIndexedSubmeshWithNormals(vertices() As Double, vIndices() As Integer, eIndices() As Integer, vCount As Integer, fCount As Integer, eIndexCount As Integer)
         ' This passes Nothing and 0 for the edge vertices.
-        Call Me.gaUPh8PjXV(vertices, vIndices, eIndices, Nothing, vCount, fCount, eIndexCount, 0)
+        Call Me.WriteIndexedMixedWithNormals(vertices, vIndices, eIndices, Nothing, vCount, fCount, eIndexCount, 0)
     End Sub
 
 
@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ReferencedBuffer
     ''' <param name="eIndexCount"></param>
     ''' <param name="eVertexCount"></param>
     ''' <remarks></remarks>
-    Friend Overrides Sub __n968db6c0129900c1beacae15(vertices() As Double, vIndices() As Integer, eIndices() As Integer, eVertices() As Double, vCount As Integer, fCount As Integer, eIndexCount As Integer, eVertexCount As Integer)
+    Friend Overrides Sub WriteIndexedMixed(vertices() As Double, vIndices() As Integer, eIndices() As Integer, eVertices() As Double, vCount As Integer, fCount As Integer, eIndexCount As Integer, eVertexCount As Integer)
         Dim fIndex As Integer
         Dim vNode As Vertex3D
         Dim vCounter As Integer

@@ -16,8 +16,8 @@ Namespace Global.GeometryExport
 
 
         ''' <summary>
-        ''' Returns the flag that every jWPbJMgrER overload sets to True and every RN9bp2AfU9
-        ''' overload sets to False. The readers use it to tell 48-byte vertices from 24-byte ones.
+        ''' Returns the flag that every writer with normals (the *WithNormals overloads) sets to True
+        ''' and every writer without them sets to False. The readers use it to tell 48-byte vertices from 24-byte ones.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
         Friend Overrides Function HasNormals() As Boolean
@@ -35,7 +35,7 @@ Namespace Global.GeometryExport
         ''' must keep it.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub RN9bp2AfU9(triangles As IEnumerable(Of Triangle3D), reserved As Integer)
+        Friend Overrides Sub WriteTriangles(triangles As IEnumerable(Of Triangle3D), reserved As Integer)
 
             Me.m_HasNormals = False
 
@@ -124,7 +124,7 @@ Namespace Global.GeometryExport
 
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(triangles As IEnumerable(Of Triangle3DWithNormals), reserved As Integer)
+        Friend Overrides Sub WriteTrianglesWithNormals(triangles As IEnumerable(Of Triangle3DWithNormals), reserved As Integer)
 
             ' The flag is set before anything is written, so it describes the buffer this call
             ' stores.
@@ -225,7 +225,7 @@ Namespace Global.GeometryExport
         ''' Vertices are merged only when vertexCount equals triangleCount * 3.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub RN9bp2AfU9(coordinates() As Double, indices() As Integer, vertexCount As Integer, triangleCount As Integer)
+        Friend Overrides Sub WriteIndexedTriangles(coordinates() As Double, indices() As Integer, vertexCount As Integer, triangleCount As Integer)
 
             Dim index As Integer
             Dim vertex As Vertex3D
@@ -345,7 +345,7 @@ Namespace Global.GeometryExport
         ''' normal). Normals failing IsValidNormal are stored as (1, 0, 0).
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(coordinates() As Double, indices() As Integer, vertexCount As Integer, triangleCount As Integer)
+        Friend Overrides Sub WriteIndexedTrianglesWithNormals(coordinates() As Double, indices() As Integer, vertexCount As Integer, triangleCount As Integer)
 
             Dim index As Integer
             Dim vertex As Vertex3DWithNormal
@@ -510,7 +510,7 @@ Namespace Global.GeometryExport
         ''' unchanged, at the m_SubmeshIndexFormat width.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub RN9bp2AfU9(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, vertexCount As Integer,
+        Friend Overrides Sub WriteIndexedSubmesh(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, vertexCount As Integer,
                                         triangleCount As Integer, secondaryIndexCount As Integer)
 
             Dim index As Int32
@@ -626,7 +626,7 @@ Namespace Global.GeometryExport
 
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, vertexCount As Integer,
+        Friend Overrides Sub WriteIndexedSubmeshWithNormals(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, vertexCount As Integer,
                                         triangleCount As Integer, secondaryIndexCount As Integer)
 
             Dim index As Int32
@@ -788,7 +788,7 @@ Namespace Global.GeometryExport
         ''' the sets is stored once.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub RN9bp2AfU9(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, secondaryCoordinates() As Double, vertexCount As Integer,
+        Friend Overrides Sub WriteIndexedMixed(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, secondaryCoordinates() As Double, vertexCount As Integer,
                                         triangleCount As Integer, secondaryIndexCount As Integer, secondaryVertexCount As Integer)
 
             Dim index As Int32
@@ -939,7 +939,7 @@ Namespace Global.GeometryExport
         ''' vertexCount so that they address the second set within the combined vertex block.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, secondaryCoordinates() As Double, vertexCount As Integer,
+        Friend Overrides Sub WriteIndexedMixedWithNormals(coordinates() As Double, indices() As Integer, secondaryIndices() As Integer, secondaryCoordinates() As Double, vertexCount As Integer,
                                         triangleCount As Integer, secondaryIndexCount As Integer, secondaryVertexCount As Integer)
 
             Dim index As Int32
@@ -1313,7 +1313,7 @@ Namespace Global.GeometryExport
 
             ' vertices follow the facets
             vertexDataStart = Me.GetTriangleCount() * 3 * m_IndexFormat
-            ' The stride is fixed at 48, so this reader assumes the buffer came from a jWPbJMgrER
+            ' The stride is fixed at 48, so this reader assumes the buffer came from a *WithNormals
             ' overload, where each vertex holds a normal.
             vertexSize = 48
 

@@ -252,12 +252,12 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub lAXsaDjvYZdHVKvuEEmw(ByVal instance As Object, ByVal vertices As Object, ByVal firstIndices As Object, ByVal secondIndices As Object, ByVal normals As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer, ByVal fourth As Integer)
-        CType(instance, FaceGroupMeshWriter).__n968db6c0129900c1beacae15(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
+        CType(instance, FaceGroupMeshWriter).WriteIndexedMixed(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>
     Friend Shared Sub hPjrx3jvgrf6EM0KhJ6J(ByVal instance As Object, ByVal vertices As Object, ByVal firstIndices As Object, ByVal secondIndices As Object, ByVal normals As Object, ByVal first As Integer, ByVal second As Integer, ByVal third As Integer, ByVal fourth As Integer)
-        CType(instance, FaceGroupMeshWriter).WriteMeshData(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
+        CType(instance, FaceGroupMeshWriter).WriteIndexedMixedWithNormals(CType(vertices, Double()), CType(firstIndices, Integer()), CType(secondIndices, Integer()), CType(normals, Double()), first, second, third, fourth)
     End Sub
     
     <MethodImpl(MethodImplOptions.NoInlining)>

@@ -18,7 +18,7 @@ Namespace Global.MeshExport
         Private normalEncoding As Global.Belritro.Simplebim.Developer.Core.DataCube.DataCubeSerializationHelper.Int32OrInt16Switch
         Private Const T3rUSmsGy As Integer = 12
 
-        Friend Overrides Sub WriteMeshData(ByVal vertexArray As Double(), ByVal indexArray As Integer(), ByVal faceIndexArray As Integer(), ByVal extraVertexArray As Double(), ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceIndexCount As Integer, ByVal extraVertexCount As Integer)
+        Friend Overrides Sub WriteIndexedMixedWithNormals(ByVal vertexArray As Double(), ByVal indexArray As Integer(), ByVal faceIndexArray As Integer(), ByVal extraVertexArray As Double(), ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal faceIndexCount As Integer, ByVal extraVertexCount As Integer)
 
             Dim vertex3D As Vertex3D
             Dim vertex2D As VertexNormal3D

@@ -13,7 +13,7 @@ Namespace Global.MeshExport
         ''' writes one position index and one normal index.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
+        Friend Overrides Sub WriteIndexedTrianglesWithNormals(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer)
             Dim nextVertexIndex As Integer
             Dim nextNormalIndex As Integer
             Dim vertex As Vertex3D
@@ -118,16 +118,16 @@ Namespace Global.MeshExport
         ''' to a vertex position.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub RN9bp2AfU9(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal mode As Integer)
-            RN9bp2AfU9(vertexData, triangleIndices, normalIndices, Nothing, vertexCount, triangleCount, mode, 0)
+        Friend Overrides Sub WriteIndexedSubmesh(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal mode As Integer)
+            WriteIndexedMixed(vertexData, triangleIndices, normalIndices, Nothing, vertexCount, triangleCount, mode, 0)
         End Sub
 
         ''' <summary>
         ''' Passes no separate normal data and a normal count of zero.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal mode As Integer)
-            jWPbJMgrER(vertexData, triangleIndices, normalIndices, Nothing, vertexCount, triangleCount, mode, 0)
+        Friend Overrides Sub WriteIndexedSubmeshWithNormals(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal normalIndices() As Integer, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal mode As Integer)
+            WriteIndexedMixedWithNormals(vertexData, triangleIndices, normalIndices, Nothing, vertexCount, triangleCount, mode, 0)
         End Sub
 
         ''' <summary>
@@ -136,7 +136,7 @@ Namespace Global.MeshExport
         ''' both.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub RN9bp2AfU9(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal normalIndices() As Integer, ByVal normalData() As Double, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal mode As Integer, ByVal normalCount As Integer)
+        Friend Overrides Sub WriteIndexedMixed(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal normalIndices() As Integer, ByVal normalData() As Double, ByVal vertexCount As Integer, ByVal triangleCount As Integer, ByVal mode As Integer, ByVal normalCount As Integer)
             Dim nextIndex As Integer
             Dim point As Vertex3D
             Dim pointIndices As Dictionary(Of Vertex3D, Integer)

@@ -15,7 +15,7 @@ Namespace Global.MeshExport
         ''' z). triangleIndices holds three surface indices per triangle. Every non-negative index
         ''' read here must be below the matching point count, or the dictionary lookup throws.
         ''' </summary>
-        Friend Overrides Sub jWPbJMgrER(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal firstIndices() As Integer, ByVal secondIndices() As Integer, ByVal triangulatedData() As Double, ByVal vertexDataCount As Integer, ByVal triangleCount As Integer, ByVal firstSetting As Integer, ByVal secondSetting As Integer, ByVal triangulatedDataCount As Integer)
+        Friend Overrides Sub WriteMeshData(ByVal vertexData() As Double, ByVal triangleIndices() As Integer, ByVal firstIndices() As Integer, ByVal secondIndices() As Integer, ByVal triangulatedData() As Double, ByVal vertexDataCount As Integer, ByVal triangleCount As Integer, ByVal firstSetting As Integer, ByVal secondSetting As Integer, ByVal triangulatedDataCount As Integer)
 
             ' Vrcholové indexy vrcholů. Klíč = vrchol, hodnota = index vrcholu
             Dim vertexIndices As Dictionary(Of Vertex3D, Integer)

@@ -51,7 +51,7 @@ Namespace Global.MeshExport
         ' ----------------------------------------------------------------------------------------------------------------------------
         ' Indexed mesh -----------------------------------------------------------------------------------------------------------
         ' ----------------------------------------------------------------------------------------------------------------------------
-        Friend Overrides Sub RN9bp2AfU9(ByVal triangles As IEnumerable(Of Triangle3D), ByVal triangleCount As Int32)
+        Friend Overrides Sub WriteTriangles(ByVal triangles As IEnumerable(Of Triangle3D), ByVal triangleCount As Int32)
 
             ' Calculate number of vertices and build a vertex index
             Dim vertexCount As Int32, triangle As Triangle3D, vertex As Vertex3D, vertexIndex As Dictionary(Of Vertex3D, Int32), vertexList As List(Of Vertex3D)
@@ -112,7 +112,7 @@ Namespace Global.MeshExport
         ' ----------------------------------------------------------------------------------------------------------------------------
         ' Indexed mesh with normals ----------------------------------------------------------------------------------------------
         ' ----------------------------------------------------------------------------------------------------------------------------
-        Friend Overrides Sub jWPbJMgrER(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triangleCount As Int32)
+        Friend Overrides Sub WriteTrianglesWithNormals(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal triangleCount As Int32)
 
             ' Calculate number of vertices and normals and build a vertex and normal index
             Dim vertexCount As Int32, normalCount As Int32, triangle As Triangle3DWithNormals, vertex As Vertex3DWithNormal, normal As VertexNormal3D, vertexIndex As Dictionary(Of Vertex3DWithNormal, Int32), normalIndex As Dictionary(Of VertexNormal3D, Int32), vertexList As List(Of Vertex3DWithNormal), normalList As List(Of VertexNormal3D)
@@ -213,7 +213,7 @@ Namespace Global.MeshExport
         ' ----------------------------------------------------------------------------------------------------------------------------
         ' Indexed triangle mesh with double coordinates --------------------------------------------------------------------------
         ' ----------------------------------------------------------------------------------------------------------------------------
-        Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Int32(), ByVal vertexCount As Int32, ByVal triangleCount As Int32)
+        Friend Overrides Sub WriteIndexedTriangles(ByVal coordinates As Double(), ByVal indices As Int32(), ByVal vertexCount As Int32, ByVal triangleCount As Int32)
             ' coordinates must hold at least vertexCount * 3 values. indices must hold at least
             ' triangleCount * 3 values, and each of them must lie in 0 to vertexCount - 1, or
             ' indexMap.Item throws.

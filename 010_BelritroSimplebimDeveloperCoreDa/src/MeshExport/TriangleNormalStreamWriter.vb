@@ -8,7 +8,7 @@ Namespace Global.MeshExport
         Inherits BoundingBoxGeometry.BoundingBoxBuilderBase
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Overrides Sub jWPbJMgrER(vertexData As Double(), triangleIndices As Integer(), polylineIndices As Integer(), extraVertexData As Double(), vertexCount As Integer, triangleCount As Integer, polylineIndexCount As Integer, extraVertexCount As Integer)
+        Friend Overrides Sub WriteIndexedMixedWithNormals(vertexData As Double(), triangleIndices As Integer(), polylineIndices As Integer(), extraVertexData As Double(), vertexCount As Integer, triangleCount As Integer, polylineIndexCount As Integer, extraVertexCount As Integer)
             Dim vertexIndex As Integer = 0
             Dim normalIndex As Integer = 0
             Dim vertex As Vertex3D

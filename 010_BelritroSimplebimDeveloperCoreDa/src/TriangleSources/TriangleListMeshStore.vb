@@ -23,7 +23,7 @@ Friend NotInheritable Class TriangleListMeshStore
 
 #Region "Internal Methods"
 
-	Friend Overrides Sub RN9bp2AfU9(ByVal triangles As IEnumerable(Of Triangle3D), ByVal reserved As Integer)
+	Friend Overrides Sub WriteTriangles(ByVal triangles As IEnumerable(Of Triangle3D), ByVal reserved As Integer)
 		'delete with list
 		Me.storedNormalTriangles = Nothing
 		'New Triangle3DCollection
@@ -42,7 +42,7 @@ Friend NotInheritable Class TriangleListMeshStore
 		Me.SetVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
-	Friend Overrides Sub jWPbJMgrER(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal reserved As Integer)
+	Friend Overrides Sub WriteTrianglesWithNormals(ByVal triangles As IEnumerable(Of Triangle3DWithNormals), ByVal reserved As Integer)
 		'delete with list
 		Me.storedTriangles = Nothing
 		'new Triangle3DWithNormalsCollection
@@ -60,7 +60,7 @@ Friend NotInheritable Class TriangleListMeshStore
 		Me.SetUniqueVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
-	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
+	Friend Overrides Sub WriteIndexedTriangles(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
 		'delete with collection
 		Me.storedNormalTriangles = Nothing
 		Me.storedTriangles = New Triangle3DCollection(triangleCount)
@@ -86,7 +86,7 @@ Friend NotInheritable Class TriangleListMeshStore
 		Me.SetVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
-	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
+	Friend Overrides Sub WriteIndexedTrianglesWithNormals(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal reserved As Integer, ByVal triangleCount As Integer)
 		'delete with collection
 		Me.storedTriangles = Nothing
 		Me.storedNormalTriangles = New Triangle3DWithNormalsCollection(triangleCount)
@@ -111,21 +111,21 @@ Friend NotInheritable Class TriangleListMeshStore
 		Me.SetUniqueVertexCount(Me.GetTriangleCount * 3)
 	End Sub
 
-	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
+	Friend Overrides Sub WriteIndexedSubmesh(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
 		' Polygon input with a mapping is not accepted by this triangulated store; every such
 		' overload throws.
 		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
 	End Sub
 
-	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
+	Friend Overrides Sub WriteIndexedSubmeshWithNormals(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal offset As Integer, ByVal length As Integer, ByVal polygonCount As Integer)
 		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
 	End Sub
 
-	Friend Overrides Sub RN9bp2AfU9(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal normals As Double(), ByVal offset As Integer, ByVal length As Integer, ByVal normalOffset As Integer, ByVal normalLength As Integer)
+	Friend Overrides Sub WriteIndexedMixed(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal normals As Double(), ByVal offset As Integer, ByVal length As Integer, ByVal normalOffset As Integer, ByVal normalLength As Integer)
 		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
 	End Sub
 
-	Friend Overrides Sub jWPbJMgrER(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal normals As Double(), ByVal offset As Integer, ByVal length As Integer, ByVal normalOffset As Integer, ByVal normalLength As Integer)
+	Friend Overrides Sub WriteIndexedMixedWithNormals(ByVal coordinates As Double(), ByVal indices As Integer(), ByVal mapping As Integer(), ByVal normals As Double(), ByVal offset As Integer, ByVal length As Integer, ByVal normalOffset As Integer, ByVal normalLength As Integer)
 		Throw New InvalidOperationException(My.Resources.ResourceManager.GetString("String98"))
 	End Sub
 

@@ -29,7 +29,7 @@ Public Class ModelRowGroupCollection
         classificationByGroup = New Dictionary(Of GroupKey, ClassificationKey)
     End Sub
 
-    Friend ReadOnly Property W6Z9IJUG7() As Model
+    Friend ReadOnly Property Model() As Model
         Get
             Return parentModel
         End Get
@@ -51,7 +51,7 @@ Public Class ModelRowGroupCollection
         End If
         oldGroup.Ft2QN0IB0(False)
         ibgF1rUVH(newGroup)
-        W6Z9IJUG7.QOCGxhv3g(New RowGroupReplacedEventArgs(newGroup))
+        Model.OnRowGroupReplaced(New RowGroupReplacedEventArgs(newGroup))
     End Function
     Public Function Add(ByVal name As String, groupType As RowGroupType) As RowGroupBase
         Return Add(name, groupType, Nothing)
@@ -62,18 +62,18 @@ Public Class ModelRowGroupCollection
         ' is indexed.
         Select Case groupType
             Case RowGroupType.Manual
-                groupBase = New ManualRowGroup(Me, name, classification, W6Z9IJUG7)
+                groupBase = New ManualRowGroup(Me, name, classification, Model)
             Case RowGroupType.Container
-                groupBase = New ContainerRowGroup(Me, name, classification, W6Z9IJUG7)
+                groupBase = New ContainerRowGroup(Me, name, classification, Model)
             Case RowGroupType.RuleBased
-                groupBase = New RuleBasedRowGroup(Me, name, classification, W6Z9IJUG7)
+                groupBase = New RuleBasedRowGroup(Me, name, classification, Model)
             Case RowGroupType.Ungrouped
                 groupBase = New UngroupedRowGroup(Me, name, classification)
         End Select
 
         ibgF1rUVH(groupBase)
 
-        W6Z9IJUG7.S6HlZGiAY(New RowGroupAddedEventArgs(groupBase))
+        Model.OnRowGroupAdded(New RowGroupAddedEventArgs(groupBase))
 
         Return groupBase
     End Function
@@ -88,7 +88,7 @@ Public Class ModelRowGroupCollection
         item.Z4H0rP4WL(Me)
         ibgF1rUVH(item)
 
-        W6Z9IJUG7.S6HlZGiAY(New RowGroupAddedEventArgs(item))
+        Model.OnRowGroupAdded(New RowGroupAddedEventArgs(item))
     End Function
 
     ''' <summary>
@@ -130,7 +130,7 @@ Public Class ModelRowGroupCollection
                 Case Cube.SectionNumber.csnManualGroups
                     reader.mPKP9gSqm()
 
-                    group = New ManualRowGroup(Me, groupName, classification, W6Z9IJUG7)
+                    group = New ManualRowGroup(Me, groupName, classification, Model)
                     Dim rowCount As Integer = reader.ReadInt32
                     Dim rows As Global.Belritro.simplebim.Developer.Core.DataCube.Query.RowCollection = New Global.Belritro.simplebim.Developer.Core.DataCube.Query.RowCollection
                     For rowCount1 As Integer = 1 To rowCount
@@ -148,7 +148,7 @@ Public Class ModelRowGroupCollection
                 Case Cube.SectionNumber.csnContainerGroups
                     reader.AxZ2VKRTF(Cube.SectionNumber.csnContainerGroups.ToString)
 
-                    group = New ContainerRowGroup(Me, groupName, classification, W6Z9IJUG7)
+                    group = New ContainerRowGroup(Me, groupName, classification, Model)
                 Case Cube.SectionNumber.csnUngroupedRows
                     reader.AxZ2VKRTF(Cube.SectionNumber.csnUngroupedRows.ToString)
 

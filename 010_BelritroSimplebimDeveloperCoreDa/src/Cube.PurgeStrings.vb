@@ -1,4 +1,4 @@
-' Added for the importers that purge the cube's strings after an import (015 IFCCubifier.2.vb, 025 Cubifier.vb).
+' Added for the importers that purge the cube's strings after an import (015 IFCCubifier.Module.vb, 025 Cubifier.vb).
 ' Cube.StringStore.vb (Stays out) holds the string-store version of this member.
 Partial Public NotInheritable Class Cube
 

@@ -27,7 +27,7 @@ Public Enum CellStatus
     Active = Available
     ' A cell whose value comes from its row group's source (005 TableWrapper)
     Source = 2
-    ' A cell an import must not overwrite (025 ClassificationWriter.11 keeps its value)
+    ' A cell an import must not overwrite (025 ClassificationWriter.PropertyColumns keeps its value)
     Locked = 3
 End Enum
 End Namespace

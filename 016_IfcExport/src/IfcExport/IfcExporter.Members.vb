@@ -9,7 +9,7 @@ Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
 Imports Belritro.simplebim.Developer.Core.Units
 Imports System.Collections.ObjectModel
 
-' Members of IfcExporter that Decubifier.2 and the other partials call and no file declares,
+' Members of IfcExporter that Decubifier.Module and the other partials call and no file declares,
 ' written from their callers. Where one helper stood under several names, the callers
 ' were pointed at one of them.
 Namespace IfcExport

@@ -3,7 +3,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.DataModelView
 Imports Belritro.simplebim.Developer.Core.Math.Double
 Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
 
-' Steps and checks of IfcExporter that Decubifier.2 and the other partials call and no file declares, written from
+' Steps and checks of IfcExporter that Decubifier.Module and the other partials call and no file declares, written from
 ' their callers. Where a caller tells nothing of what a step does, the step writes nothing.
 Namespace IfcExport
 Partial Friend NotInheritable Class IfcExporter

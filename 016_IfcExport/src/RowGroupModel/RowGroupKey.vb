@@ -1,8 +1,8 @@
 Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.simplebim.Developer.Core.DataCube.DataModel.Columns
 
-' Written from its callers: IfcExporter.18 keys exported property values by it,
-' ItemGroup sorts its entries and IfcExporter.12 writes the value of RowGroup.
+' Written from its callers: IfcExporter.LayerAssignments keys exported property values by it,
+' ItemGroup sorts its entries and IfcExporter.PropertySetsAndColors writes the value of RowGroup.
 Namespace RowGroupModel
 
     ''' <summary>

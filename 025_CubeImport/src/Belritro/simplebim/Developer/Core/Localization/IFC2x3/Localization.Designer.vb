@@ -1,4 +1,4 @@
-' The IFC2x3 localization strings DataCubeImporter.5.vb reads (Core.Localization.IFC2x3.Localization).
+' The IFC2x3 localization strings DataCubeImporter.TablesAndRows.vb reads (Core.Localization.IFC2x3.Localization).
 ' No .resx came with the part: each string is plain wording made from its name.
 Option Strict On
 Option Explicit On

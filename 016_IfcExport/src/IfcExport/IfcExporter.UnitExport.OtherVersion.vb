@@ -4,7 +4,7 @@ Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex
 Imports Belritro.simplebim.Developer.Core.Units
 Imports StringLookup
 
-' Members of IfcExporter.21 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of IfcExporter that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace IfcExport
 Partial Friend NotInheritable Class IfcExporter

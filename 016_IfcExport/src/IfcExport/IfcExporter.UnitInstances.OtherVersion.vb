@@ -3,7 +3,7 @@ Imports Belritro.simplebim.Developer.Core
 Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine
 Imports Belritro.simplebim.Developer.Core.Units
 
-' Members of IfcExporter.22 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of IfcExporter that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace IfcExport
 Partial Friend NotInheritable Class IfcExporter

@@ -15,7 +15,7 @@ Imports Belritro.simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine
 Imports Geometry
 
-' Members of IfcExporter.23 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of IfcExporter that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace IfcExport
 Partial Friend NotInheritable Class IfcExporter

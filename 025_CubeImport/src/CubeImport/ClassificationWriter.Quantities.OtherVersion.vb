@@ -7,7 +7,7 @@ Imports Belritro.simplebim.Developer.Core.Units
 Imports Belritro.simplebim.Developer.Core.Libraries.IFC2x3
 Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
-' Members of SimpleBIM.Developer.Core.Modules.IFC2x3.Dravarex that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of ClassificationWriter.Quantities that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace CubeImport
 Partial Friend Class ClassificationWriter

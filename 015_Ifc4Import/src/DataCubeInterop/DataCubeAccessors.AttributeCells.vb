@@ -137,7 +137,7 @@ Namespace DataCubeInterop
 
             ' A zero result means the engine gave no value. The column is returned without a cell
             ' or a record, so the cell is left empty rather than written as False.
-            If Modules.IFC4Dravarex.IfcEngine.sdaiGetAttrBN(element, attributeName, Step11, attributeMember) = 0 Then
+            If Modules.IFC4Dravarex.IfcEngine.sdaiGetAttrBN(element, attributeName, sdaiUNICODE, attributeMember) = 0 Then
                 Return Col
             End If
 

@@ -32,7 +32,7 @@ Partial Friend Class DataCubeAccessors
         Dim valueType As Long = IfcEngine.sdaiGetADBType(instance)
 
         ' Type codes below 4 or above 11 return without touching value.
-        If valueType > Step11 OrElse valueType < 4 Then Exit Sub
+        If valueType > sdaiUNICODE OrElse valueType < 4 Then Exit Sub
 
         Select Case valueType
             Case 4
@@ -50,7 +50,7 @@ Partial Friend Class DataCubeAccessors
                 typePath = IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(instance, 0))
 
                 If typePath.Equals(StringLookup.GetString(9604), StringComparison.OrdinalIgnoreCase) Then
-                    IfcEngine.sdaiGetADBValue(instance, Step11, longValue)
+                    IfcEngine.sdaiGetADBValue(instance, sdaiUNICODE, longValue)
                     text = IfcEngineInterop.PointerToUnicodeString(longValue)
 
                     Select Case text
@@ -67,7 +67,7 @@ Partial Friend Class DataCubeAccessors
                     End Select
 
                 ElseIf typePath.Equals(StringLookup.GetString(9676), StringComparison.OrdinalIgnoreCase) Then
-                    IfcEngine.sdaiGetADBValue(instance, Step11, longValue)
+                    IfcEngine.sdaiGetADBValue(instance, sdaiUNICODE, longValue)
                     text = IfcEngineInterop.PointerToUnicodeString(longValue)
 
                     Select Case text
@@ -98,7 +98,7 @@ Partial Friend Class DataCubeAccessors
                 value = longValue
 
             Case 8
-                IfcEngine.sdaiGetADBValue(instance, Step11, longValue)
+                IfcEngine.sdaiGetADBValue(instance, sdaiUNICODE, longValue)
                 text = IfcEngineInterop.PointerToUnicodeString(longValue)
 
                 Select Case text

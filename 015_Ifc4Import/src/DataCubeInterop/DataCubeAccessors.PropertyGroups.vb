@@ -172,9 +172,9 @@ Namespace DataCubeInterop
 					'' Check first for WideString content
 					Dim textPointer As Int64 = 0
 
-					' Wide text is read as a pointer using the Step11 type and converted to a
+					' Wide text is read as a pointer using the sdaiUNICODE type and converted to a
 					' Unicode string. An empty result leaves value as Nothing.
-					If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, Step11, textPointer) Then
+					If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, sdaiUNICODE, textPointer) Then
 						Dim text As String = String.Empty
 						Dim trimChars() As Char = FeatureFlags.StringLookup.GetString(12598).ToCharArray
 						text = IfcEngineInterop.PointerToUnicodeString(textPointer)
@@ -224,7 +224,7 @@ Namespace DataCubeInterop
 				Dim booleanPointer As Int64
 				' Any successfully read text that does not match the lookup string gives False. An
 				' attribute that cannot be read leaves value as Nothing, so no cell is made.
-				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, Step11, booleanPointer) Then
+				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, sdaiUNICODE, booleanPointer) Then
 					Dim booleanText As String = IfcEngineInterop.PointerToUnicodeString(booleanPointer)
 					If String.Compare(booleanText, FeatureFlags.StringLookup.GetString(12604), False) = 0 Then
 						value = True

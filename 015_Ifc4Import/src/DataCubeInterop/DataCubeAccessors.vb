@@ -26,8 +26,8 @@ Namespace DataCubeInterop
         Private Const Step07 As Long = 7L
         Private Const Step08 As Long = 8L
         Private Const Step09 As Long = 9L
-        Private Const Step10 As Long = 10L
-        Private Const Step11 As Long = 11L
+        Private Const sdaiSTRING As Long = 10L
+        Private Const sdaiUNICODE As Long = 11L
 
         Public Sub New()
             MyBase.New()

@@ -24,7 +24,7 @@ Namespace IfcCubeImport
         Private MeasureColumnB As DoubleColumn
         Private ReferenceColumnA As ReferenceColumn
         Private ReferenceColumnB As ReferenceColumn
-        Private Const ValueAttributeIndex As Long = 11
+        Private Const sdaiUNICODE As Long = 11
 
         ''' <summary>
         ''' Adds one row per instance and fills the fixed boolean, string and reference columns plus
@@ -37,7 +37,7 @@ Namespace IfcCubeImport
 
             Dim booleanPointer As Long
             Dim attributeName As String = _booleanColumn.Name
-            If IfcEngine.sdaiGetAttrBN(instance, attributeName, ValueAttributeIndex, booleanPointer) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, attributeName, sdaiUNICODE, booleanPointer) <> 0 Then
                 Dim booleanText As String = IfcEngineInterop.PointerToUnicodeString(booleanPointer)
                 If booleanText = "" Then
                     row.Cells.Add(_booleanColumn.Key, False)
@@ -49,7 +49,7 @@ Namespace IfcCubeImport
             Dim separator As Char = "."c
             Dim stringPointer As Long = 0
             attributeName = _stringColumn.Name
-            If IfcEngine.sdaiGetAttrBN(instance, attributeName, ValueAttributeIndex, stringPointer) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, attributeName, sdaiUNICODE, stringPointer) <> 0 Then
                 Dim text As String = IfcEngineInterop.PointerToUnicodeString(stringPointer)
                 If text IsNot Nothing Then
                     ' STEP enumeration values are written between dots, so trimming turns
@@ -134,7 +134,7 @@ Namespace IfcCubeImport
             ' Columns whose source key is in enumDictionary are read as enumeration text with the
             ' dots stripped. All others are read as text in the import encoding and trimmed.
             If enumDictionary.ContainsKey(column.Identities.SourceIdentity.SourceKey) Then
-                If IfcEngine.sdaiGetAttr(instance, attribute, ValueAttributeIndex, valuePointer) <> 0 Then
+                If IfcEngine.sdaiGetAttr(instance, attribute, sdaiUNICODE, valuePointer) <> 0 Then
                     enumText = IfcEngineInterop.PointerToUnicodeString(valuePointer)
                     If Not String.IsNullOrEmpty(enumText) Then
                         enumText = enumText.TrimEnd("."c)
@@ -187,7 +187,7 @@ Namespace IfcCubeImport
             Dim valuePointer As Long
             ' Here any text other than the matched literal becomes False, whereas AddInstanceRow
             ' adds no cell for unmatched text.
-            If IfcEngine.sdaiGetAttr(instance, attribute, ValueAttributeIndex, valuePointer) <> 0 Then
+            If IfcEngine.sdaiGetAttr(instance, attribute, sdaiUNICODE, valuePointer) <> 0 Then
                 Dim booleanText As String = IfcEngineInterop.PointerToUnicodeString(valuePointer)
                 If booleanText = "" Then
                     row.Cells.Add(column.Key, True)

@@ -128,7 +128,7 @@ Namespace IfcCubeImport
 
                 While memberIndex < memberCount
                     memberHandle = 0
-                    IfcEngine.engiGetAggrElement(aggregateHandle, memberIndex, ValueAttributeIndex, memberHandle)
+                    IfcEngine.engiGetAggrElement(aggregateHandle, memberIndex, sdaiUNICODE, memberHandle)
                     ' One item is added per member, in aggregate order; null handles are not
                     ' filtered here as they are in the other loops.
                     stringList.AddItem(IfcEngineInterop.ReadStringValue(memberHandle, _options.GetEncoding()))

@@ -41,7 +41,7 @@ Namespace IfcCubeImport
 
                 Case 4 'boolean
 
-                    Call IfcEngine.sdaiGetADBValue(H4, ValueAttributeIndex, bT)
+                    Call IfcEngine.sdaiGetADBValue(H4, sdaiUNICODE, bT)
                     Dim anEnumeration As String = IfcEngineInterop.PointerToUnicodeString(bT)
                     ' Boolean, logical and DB-typed enumeration values are added only when the row
                     ' has no cell for this column yet, so the first value stored is kept.
@@ -63,7 +63,7 @@ Namespace IfcCubeImport
                     ' value, giving True, False or UnDefined, rather than as plain enumeration
                     ' text.
                     If typePath.Equals(cDBirr, StringComparison.OrdinalIgnoreCase) Then
-                        Call IfcEngine.sdaiGetADBValue(H4, ValueAttributeIndex, aValue)
+                        Call IfcEngine.sdaiGetADBValue(H4, sdaiUNICODE, aValue)
                         Dim logicalValue As String = IfcEngineInterop.PointerToUnicodeString(aValue)
                         Select Case logicalValue
                             Case cENUM_BTRUE
@@ -97,7 +97,7 @@ Namespace IfcCubeImport
                                 row.Cells.Add(col.Key, CellStatus.Empty)
                         End Select
                     ElseIf typePath.Equals("", StringComparison.OrdinalIgnoreCase) Then
-                        Call IfcEngine.sdaiGetADBValue(H4, ValueAttributeIndex, bValue)
+                        Call IfcEngine.sdaiGetADBValue(H4, sdaiUNICODE, bValue)
                         Dim booleanValue As String = IfcEngineInterop.PointerToUnicodeString(bValue)
                         If Not row.Cells.Contains(col.Key) Then
                             If booleanValue = cENUM_BFALSE Then
@@ -130,7 +130,7 @@ Namespace IfcCubeImport
                     row.Cells.Add(col.Key, CInt(aValue), IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
 
                 Case 8 'logical
-                    Call IfcEngine.sdaiGetADBValue(H4, ValueAttributeIndex, aValue)
+                    Call IfcEngine.sdaiGetADBValue(H4, sdaiUNICODE, aValue)
                     Dim logicalValue As String = IfcEngineInterop.PointerToUnicodeString(aValue)
                     ' An empty logical value adds no cell and raises no warning. Only non-empty
                     ' unknown text reaches Case Else.
@@ -212,7 +212,7 @@ Namespace IfcCubeImport
                 instance = Nothing
                 stringRepresentation = String.Empty
 
-                Call IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, ValueAttributeIndex, instance)
+                Call IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, sdaiUNICODE, instance)
                 stringRepresentation = IfcEngineInterop.ReadStringValue(instance, _options.GetEncoding())
 
                 ' Empty members are skipped, so the list can hold fewer items than the member

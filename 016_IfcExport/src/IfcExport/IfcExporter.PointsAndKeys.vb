@@ -209,11 +209,11 @@ Partial Friend NotInheritable Class IfcExporter
             Return sdaiCreateADB(11, GetUnicodeAddress(oc))
         End If
         ' Only UTF16 text takes the Unicode address. Every other encoding is packed and written
-        ' with HeaderItemIndex as the value type.
+        ' with sdaiSTRING as the value type.
         Select Case GetStringEncodingFor(oc)
             Case StringEncoding.Unicode : Return sdaiCreateADB(11, GetUnicodeAddress(oc))
         End Select
-        Return sdaiCreateADB(HeaderItemIndex, GetPackedAddress(oc))
+        Return sdaiCreateADB(sdaiSTRING, GetPackedAddress(oc))
     End Function
 
 #End Region

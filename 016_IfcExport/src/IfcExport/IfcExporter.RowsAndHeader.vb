@@ -239,9 +239,9 @@ Namespace IfcExport
                 If headerValue Is Nothing Then
                     headerValue = DateTime.UtcNow.ToString(StringLookup.StringTable.LSp0PF7Dn(13228))
                 End If
-                ' This item goes through SetSPFFHeaderItem with HeaderItemIndex instead of
+                ' This item goes through SetSPFFHeaderItem with sdaiSTRING instead of
                 ' WriteHeaderItem.
-                SetSPFFHeaderItem(ifcModel, 3, 0, HeaderItemIndex, GetUtf8Address(headerValue))
+                SetSPFFHeaderItem(ifcModel, 3, 0, sdaiSTRING, GetUtf8Address(headerValue))
 
                 headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13234))
                 WriteHeaderItem(ifcModel, 4, 0, headerValue)

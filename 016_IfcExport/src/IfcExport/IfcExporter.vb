@@ -19,8 +19,8 @@ Namespace IfcExport
         Private Const StepSeven As Long = 7
         Private Const StepEight As Long = 8
         Private Const StepNine As Long = 9
-        Private Const HeaderItemIndex As Long = 10
-        Private Const StepEleven As Long = 11
+        Private Const sdaiSTRING As Long = 10
+        Private Const sdaiUNICODE As Long = 11
 
         Private Const UserDefinedMarker As String = "USERDEFINED"
         Private Const NotDefinedMarker As String = "NOTDEFINED"

@@ -199,7 +199,7 @@ Partial Friend Class ClassificationWriter
 
 		'get orientation
 		Dim orientatePtr As Long = 0L
-		If IfcEngine.sdaiGetAttrBN(inst, StringResources.StringResources.GetString(9412), AttributeIndex, orientatePtr) <> 0L Then
+		If IfcEngine.sdaiGetAttrBN(inst, StringResources.StringResources.GetString(9412), sdaiUNICODE, orientatePtr) <> 0L Then
 			If UnicodePointerToString(orientatePtr) = StringResources.StringResources.GetString(9438) Then
 				orientate = True
 			Else

@@ -126,7 +126,7 @@ Namespace CubeImport
                     Dim textPointer As Long
                     ' A non-zero result means the attribute was present and textPointer points at
                     ' its text.
-                    If IfcEngine.sdaiGetAttrBN(attr, attributeName, AttributeIndex, textPointer) <> 0 Then
+                    If IfcEngine.sdaiGetAttrBN(attr, attributeName, sdaiUNICODE, textPointer) <> 0 Then
                         Dim text As String = String.Empty
                         Dim trimChars As Char() = StringResources.StringResources.GetString(16448).ToCharArray()
                         text = UnicodePointerToString(textPointer)
@@ -168,7 +168,7 @@ Namespace CubeImport
                 End If
             ElseIf valueType = ColumnType.[Boolean] Then
                 Dim booleanPointer As Long
-                If IfcEngine.sdaiGetAttrBN(attr, attributeName, AttributeIndex, booleanPointer) <> 0 Then
+                If IfcEngine.sdaiGetAttrBN(attr, attributeName, sdaiUNICODE, booleanPointer) <> 0 Then
                     Dim booleanText As String = UnicodePointerToString(booleanPointer)
                     ' Any text other than this one resource string becomes False, and no warning
                     ' is given, unlike the Logical case.

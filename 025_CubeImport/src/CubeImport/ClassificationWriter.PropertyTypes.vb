@@ -263,7 +263,7 @@ Partial Friend Class ClassificationWriter
                 typePath = ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adb, 0))
 
                 If typePath.ToUpper = "IFCLOGICAL" Then
-                    IfcEngine.sdaiGetADBValue(adb, AttributeIndex, l)
+                    IfcEngine.sdaiGetADBValue(adb, sdaiUNICODE, l)
                     Dim logicalStr As String = UnicodePointerToString(l)
                     ' Matching is case-sensitive, so "true" is not recognised. Unrecognised text
                     ' is reported and becomes Undefined.
@@ -280,7 +280,7 @@ Partial Friend Class ClassificationWriter
                     End Select
 
                 ElseIf typePath.ToUpper = "IFCBOOLEAN" Then
-                    IfcEngine.sdaiGetADBValue(adb, AttributeIndex, l)
+                    IfcEngine.sdaiGetADBValue(adb, sdaiUNICODE, l)
                     Dim boolStr As String = UnicodePointerToString(l)
                     ' Unrecognised text becomes False with no warning, unlike the logical branch.
                     Select Case boolStr
@@ -308,7 +308,7 @@ Partial Friend Class ClassificationWriter
                 value = l
 
             Case 8
-                IfcEngine.sdaiGetADBValue(adb, AttributeIndex, l)
+                IfcEngine.sdaiGetADBValue(adb, sdaiUNICODE, l)
                 Dim ValueStr As String = UnicodePointerToString(l)
                 ' The same mapping as the IFCLOGICAL branch above. Keep the two in step.
                 Select Case ValueStr

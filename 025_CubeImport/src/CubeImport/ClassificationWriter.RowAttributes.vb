@@ -114,7 +114,7 @@ Partial Friend Class ClassificationWriter
         identity = New AttributeIdentity()
         ' A zero return leaves cellValue as Nothing. No cell is then written, and the recorded
         ' value is an empty string rather than False.
-        If IfcEngine.sdaiGetAttrBN(instance, attributeName, AttributeIndex, valuePointer) <> 0L Then
+        If IfcEngine.sdaiGetAttrBN(instance, attributeName, sdaiUNICODE, valuePointer) <> 0L Then
             Dim text As String = UnicodePointerToString(valuePointer)
             ' Only an exact match with this resource string gives True. Any other text, including
             ' an empty string, gives False.

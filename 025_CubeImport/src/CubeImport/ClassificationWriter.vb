@@ -18,12 +18,12 @@ Namespace CubeImport
         Private Const SelectorCode7 As Long = 7
         Private Const SelectorCode8 As Long = 8
         Private Const SelectorCode9 As Long = 9
-        Private Const SelectorCode10 As Long = 10
+        Private Const sdaiSTRING As Long = 10
         ''' <summary>
         ''' Passed unchanged to every sdaiGetAttrBN call in AddBooleanAttribute. The pointer that call
         ''' fills is read as a Unicode string, so this value and that read must stay in step.
         ''' </summary>
-        Private Const AttributeIndex As Long = 11
+        Private Const sdaiUNICODE As Long = 11
 
         ''' <summary>
         ''' Shared state is common to all instances. The limit values are assigned once, in the
@@ -131,15 +131,15 @@ Namespace CubeImport
             Dim value As Long
 
             If encoded Then
-                ' A zero result means the attribute holds no value. With SelectorCode10 the value
+                ' A zero result means the attribute holds no value. With sdaiSTRING the value
                 ' is read as a zero-terminated byte string in the source encoding. With
-                ' AttributeIndex the value is read as a UTF-16 pointer.
-                If IfcEngine.sdaiGetAttrBN(instance, attributeName, SelectorCode10, value) = 0 Then
+                ' sdaiUNICODE the value is read as a UTF-16 pointer.
+                If IfcEngine.sdaiGetAttrBN(instance, attributeName, sdaiSTRING, value) = 0 Then
                     Return String.Empty
                 End If
                 Return TrimOrEmpty(ReadEncodedString(value))
             Else
-                If IfcEngine.sdaiGetAttrBN(instance, attributeName, AttributeIndex, value) = 0 Then
+                If IfcEngine.sdaiGetAttrBN(instance, attributeName, sdaiUNICODE, value) = 0 Then
                     Return String.Empty
                 End If
                 Return TrimOrEmpty(UnicodePointerToString(value))
@@ -158,12 +158,12 @@ Namespace CubeImport
             Dim value As Long
 
             If encoded Then
-                If IfcEngine.sdaiGetAttr(instance, attribute, SelectorCode10, value) = 0 Then
+                If IfcEngine.sdaiGetAttr(instance, attribute, sdaiSTRING, value) = 0 Then
                     Return String.Empty
                 End If
                 Return TrimOrEmpty(ReadEncodedString(value))
             Else
-                If IfcEngine.sdaiGetAttr(instance, attribute, AttributeIndex, value) = 0 Then
+                If IfcEngine.sdaiGetAttr(instance, attribute, sdaiUNICODE, value) = 0 Then
                     Return String.Empty
                 End If
                 Return TrimOrEmpty(UnicodePointerToString(value))
@@ -193,13 +193,13 @@ Namespace CubeImport
             ' Emptiness is judged by the returned pointer, not by the result of the call, and a
             ' zero pointer yields String.Empty.
             If encoded Then
-                Call IfcEngine.sdaiGetADBValue(adb, SelectorCode10, value)
+                Call IfcEngine.sdaiGetADBValue(adb, sdaiSTRING, value)
                 If value = 0 Then
                     Return String.Empty
                 End If
                 Return TrimOrEmpty(ReadEncodedString(value))
             Else
-                Call IfcEngine.sdaiGetADBValue(adb, AttributeIndex, value)
+                Call IfcEngine.sdaiGetADBValue(adb, sdaiUNICODE, value)
                 If value = 0 Then
                     Return String.Empty
                 End If
@@ -211,13 +211,13 @@ Namespace CubeImport
             Dim value As Long
 
             If encoded Then
-                Call IfcEngine.sdaiGetADBValue(adb, SelectorCode10, value)
+                Call IfcEngine.sdaiGetADBValue(adb, sdaiSTRING, value)
                 If value = 0 Then
                     Return String.Empty
                 End If
                 Return TrimOrEmpty(ReadEncodedString(value))
             Else
-                Call IfcEngine.sdaiGetADBValue(adb, AttributeIndex, value)
+                Call IfcEngine.sdaiGetADBValue(adb, sdaiUNICODE, value)
                 If value = 0 Then
                     Return String.Empty
                 End If

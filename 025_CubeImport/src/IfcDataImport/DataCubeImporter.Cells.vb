@@ -82,7 +82,7 @@ Namespace IfcDataImport
                 Case AggregationType.[Single]
                     Select Case column.ColumnType
                         Case ColumnType.Boolean
-                            Call sdaiGetAttrBN(currentLine, column.Name, MaxValueTypeCode, booleanPointer)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiUNICODE, booleanPointer)
                             booleanText = ClassificationWriter.UnicodePointerToString(booleanPointer)
 
                             If currentRow.Cells.Contains(column.Key) = False Then
@@ -114,7 +114,7 @@ Namespace IfcDataImport
 
                         Case ColumnType.Logical
                             logicalPointer = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, MaxValueTypeCode, logicalPointer)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiUNICODE, logicalPointer)
                             logicalText = ClassificationWriter.UnicodePointerToString(logicalPointer)
 
                             Select Case logicalText
@@ -140,7 +140,7 @@ Namespace IfcDataImport
                             ' rather than through ReadEngineAttribute.
                             If _inverseKeys.ContainsKey(column.Identities.SourceIdentity.SourceKey) Then
                                 enumDelimiter = "."c
-                                Call sdaiGetAttrBN(currentLine, column.Name, MaxValueTypeCode, enumValuePointer)
+                                Call sdaiGetAttrBN(currentLine, column.Name, sdaiUNICODE, enumValuePointer)
 
                                 enumText = ClassificationWriter.UnicodePointerToString(enumValuePointer)
                                 ' If the pointer yields Nothing, no cell is added.
@@ -215,9 +215,9 @@ Namespace IfcDataImport
                             If entAttributeADB <> 0 Then
                                 attributeADBType = sdaiGetADBType(entAttributeADB)
 
-                                ' Type codes outside 0..MaxValueTypeCode end the method without a
+                                ' Type codes outside 0..sdaiUNICODE end the method without a
                                 ' cell. Codes in range that have no Case below also add nothing.
-                                If attributeADBType > MaxValueTypeCode OrElse attributeADBType < 0 Then Exit Sub
+                                If attributeADBType > sdaiUNICODE OrElse attributeADBType < 0 Then Exit Sub
 
                                 Select Case attributeADBType
                                     Case 7
@@ -230,7 +230,7 @@ Namespace IfcDataImport
                                                                   CStr(ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0))))
 
                                     Case 8
-                                        Call sdaiGetADBValue(entAttributeADB, MaxValueTypeCode, adbLongValue)
+                                        Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbLongValue)
                                         adbLogicalText = CStr(ClassificationWriter.UnicodePointerToString(adbLongValue))
 
                                         Select Case adbLogicalText
@@ -257,7 +257,7 @@ Namespace IfcDataImport
                                         End Select
 
                                     Case 4
-                                        Call sdaiGetADBValue(entAttributeADB, MaxValueTypeCode, adbBooleanPointer)
+                                        Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbBooleanPointer)
                                         adbBooleanText = CStr(ClassificationWriter.UnicodePointerToString(adbBooleanPointer))
 
                                         If currentRow.Cells.Contains(column.Key) = False Then
@@ -444,7 +444,7 @@ Namespace IfcDataImport
 
                                 ' String list members are read as instance handles and turned into
                                 ' text by GetEngineValue, which receives IncludeDerived.
-                                Call engiGetAggrElement(attrAggrFh, aggr, MaxValueTypeCode, tmpInstance)
+                                Call engiGetAggrElement(attrAggrFh, aggr, sdaiUNICODE, tmpInstance)
 
                                 stringValues.AddItem(CStr(ClassificationWriter.PointerToText(tmpInstance, IncludeDerived)))
 

@@ -24,7 +24,7 @@ Partial Friend Class DataCubeImporter
         SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(37574))
         headerRow.Cells.Add(SPFFColumn.Key, file.Name)
 
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(37624))
@@ -41,7 +41,7 @@ Partial Friend Class DataCubeImporter
         ' previous pointer and land under the wrong column.
         item = 0
 
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 0, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 0, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(37738))
@@ -51,7 +51,7 @@ Partial Friend Class DataCubeImporter
         End If
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(37872))
@@ -61,7 +61,7 @@ Partial Friend Class DataCubeImporter
         End If
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 3, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 3, 0, sdaiSTRING, item)
 
         If item <> 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38040))
@@ -78,7 +78,7 @@ Partial Friend Class DataCubeImporter
         End If
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 4, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 4, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38178))
@@ -88,7 +88,7 @@ Partial Friend Class DataCubeImporter
         End If
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 5, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 5, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38292))
@@ -99,7 +99,7 @@ Partial Friend Class DataCubeImporter
 
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 6, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 6, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38430))
@@ -110,7 +110,7 @@ Partial Friend Class DataCubeImporter
 
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 7, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 7, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38598))
@@ -121,7 +121,7 @@ Partial Friend Class DataCubeImporter
 
 
         item = 0
-        IfcEngine.GetSPFFHeaderItem(_modelHandle, 8, 0, HeaderBufferLength, item)
+        IfcEngine.GetSPFFHeaderItem(_modelHandle, 8, 0, sdaiSTRING, item)
 
         If Not item = 0 Then
             SPFFColumn = SPFFHeaderTable.Columns(StringTable.GetString(38758))

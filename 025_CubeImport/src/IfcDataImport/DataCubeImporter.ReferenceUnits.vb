@@ -99,7 +99,7 @@ Namespace IfcDataImport
                                         strUnitName = String.Empty
                                         strPrefix = String.Empty
 
-                                        IfcEngine.sdaiGetAttrBN(dceUnit, StringResources.StringResources.GetString(42950), HeaderBufferLength, lngValuePointer)
+                                        IfcEngine.sdaiGetAttrBN(dceUnit, StringResources.StringResources.GetString(42950), sdaiSTRING, lngValuePointer)
                                         strUnitType = ClassificationWriter.ReadAnsiPointer(lngValuePointer)
                                         ' The pointer is reset after each read so that a read
                                         ' which leaves it untouched cannot reread the previous
@@ -111,13 +111,13 @@ Namespace IfcDataImport
                                         ' case or no unit will ever match. The same holds for
                                         ' every Case string below.
                                         If strUnitType.ToUpper() = StringResources.StringResources.GetString(42970) Then
-                                            IfcEngine.sdaiGetAttrBN(dceUnit, StringResources.StringResources.GetString(42998), HeaderBufferLength, lngValuePointer)
+                                            IfcEngine.sdaiGetAttrBN(dceUnit, StringResources.StringResources.GetString(42998), sdaiSTRING, lngValuePointer)
                                             strUnitName = ClassificationWriter.ReadAnsiPointer(lngValuePointer)
                                             lngValuePointer = 0
 
                                             Select Case strUnitName.ToUpper()
                                                 Case StringResources.StringResources.GetString(43010)
-                                                    IfcEngine.sdaiGetAttrBN(dceUnit, StringResources.StringResources.GetString(43028), HeaderBufferLength, lngValuePointer)
+                                                    IfcEngine.sdaiGetAttrBN(dceUnit, StringResources.StringResources.GetString(43028), sdaiSTRING, lngValuePointer)
                                                     strPrefix = ClassificationWriter.ReadAnsiPointer(lngValuePointer)
                                                     lngValuePointer = 0
 

@@ -141,7 +141,7 @@ Namespace IfcDataImport
                 attrType = IfcEngine.sdaiGetADBType(vAttr)
                 Select Case attrType
                     Case 4
-                        IfcEngine.sdaiGetADBValue(vAttr, MaxValueTypeCode, vTextPointer)
+                        IfcEngine.sdaiGetADBValue(vAttr, sdaiUNICODE, vTextPointer)
                         textValue = ClassificationWriter.UnicodePointerToString(vTextPointer)
                         ' Text matching neither resource string leaves the value Nothing, so no
                         ' value cell is written.
@@ -167,7 +167,7 @@ Namespace IfcDataImport
                         pPropertyValue = vValue
 
                     Case 8
-                        IfcEngine.sdaiGetADBValue(vAttr, MaxValueTypeCode, vValue)
+                        IfcEngine.sdaiGetADBValue(vAttr, sdaiUNICODE, vValue)
                         logicalText = ClassificationWriter.UnicodePointerToString(vValue)
                         If logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42560) Then
                             pPropertyValue = LogicalType.[True]
@@ -274,7 +274,7 @@ Namespace IfcDataImport
             rowEntity = SecondaryTable.Rows.Add()
             RowsByLine.Add(lineNumber, rowEntity)
 
-            IfcEngine.sdaiGetAttrBN(nRowObject, FlagColumn.Name, MaxValueTypeCode, vFlag)
+            IfcEngine.sdaiGetAttrBN(nRowObject, FlagColumn.Name, sdaiUNICODE, vFlag)
             flagText = ClassificationWriter.UnicodePointerToString(vFlag)
             ' Flag text matching neither resource string writes no flag cell.
             If flagText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42738) Then
@@ -285,7 +285,7 @@ Namespace IfcDataImport
             charValue = "."c
 
             vCode = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, CodeColumn.Name, MaxValueTypeCode, vCode)
+            IfcEngine.sdaiGetAttrBN(nRowObject, CodeColumn.Name, sdaiUNICODE, vCode)
             codeText = ClassificationWriter.UnicodePointerToString(vCode)
             ' A missing code adds no cell. A present code has its surrounding dots removed, as
             ' with enumerations.

@@ -48,8 +48,8 @@ Namespace IfcDataImport
 
         Private Const ProcessingStep8 As Long = 8
         Private Const ProcessingStep9 As Long = 9
-        Private Const HeaderBufferLength As Long = 10
-        Private Const MaxValueTypeCode As Long = 11
+        Private Const sdaiSTRING As Long = 10
+        Private Const sdaiUNICODE As Long = 11
 
         Private _moduleConfiguration As ModuleConfiguration
         Private _keyColumn As ColumnBase

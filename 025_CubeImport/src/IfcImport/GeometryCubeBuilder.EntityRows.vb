@@ -345,7 +345,7 @@ Namespace IfcImport
                                                 ' trimmed from both ends, and empty text leaves no
                                                 ' cell.
                                                 If enumerationAttributes.ContainsKey(DirectCast(column.Identities, ItemIdentityCollection).SourceIdentity.SourceKey) Then
-                                                    If IfcEngine.sdaiGetAttr(currentInstance, attributeId, ListReadFlag, enumPointer) <> 0 Then
+                                                    If IfcEngine.sdaiGetAttr(currentInstance, attributeId, sdaiUNICODE, enumPointer) <> 0 Then
                                                         text = ClassificationWriter.UnicodePointerToString(enumPointer)
                                                         If Not String.IsNullOrEmpty(text) Then
                                                             text = text.TrimEnd(trimChar)
@@ -397,7 +397,7 @@ Namespace IfcImport
                                                 End If
 
                                             Case ColumnType.Boolean
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, ListReadFlag, booleanPointer) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, sdaiUNICODE, booleanPointer) <> 0 Then
                                                     Dim booleanText As String = ClassificationWriter.UnicodePointerToString(booleanPointer)
                                                     ' Only an exact match with one resource text gives
                                                     ' True. Any other text read here, including an empty
@@ -458,13 +458,13 @@ Namespace IfcImport
                                                 Dim adbDouble As Double = 0.0
                                                 ' A select value is read as an ADB handle, and a
                                                 ' zero handle leaves no cell. ADB types below 0 or
-                                                ' above ListReadFlag are ignored without a warning.
+                                                ' above sdaiUNICODE are ignored without a warning.
                                                 If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 1, adbValue) <> 0 AndAlso adbValue <> 0 Then
                                                     Dim adbType As Long = IfcEngine.sdaiGetADBType(adbValue)
-                                                    If adbType <= ListReadFlag AndAlso adbType >= 0 Then
+                                                    If adbType <= sdaiUNICODE AndAlso adbType >= 0 Then
                                                         Select Case adbType
                                                             Case 4
-                                                                IfcEngine.sdaiGetADBValue(adbValue, ListReadFlag, adbBooleanPointer)
+                                                                IfcEngine.sdaiGetADBValue(adbValue, sdaiUNICODE, adbBooleanPointer)
                                                                 Dim adbBooleanText As String = ClassificationWriter.UnicodePointerToString(adbBooleanPointer)
                                                                 ' In the select branches, a value is added only
                                                                 ' while the column has no cell yet, so an existing
@@ -488,7 +488,7 @@ Namespace IfcImport
                                                                 ' as named logical and boolean types, and any other
                                                                 ' path is read as enumeration text.
                                                                 If typePath.ToUpper() = StringResources.StringResources.GetString(48124) Then
-                                                                    IfcEngine.sdaiGetADBValue(adbValue, ListReadFlag, adbLong)
+                                                                    IfcEngine.sdaiGetADBValue(adbValue, sdaiUNICODE, adbLong)
                                                                     Dim logicalEnumText As String = ClassificationWriter.UnicodePointerToString(adbLong)
                                                                     ' Six texts are accepted: two map to True, two to
                                                                     ' False and two to Unknown. Anything else raises a
@@ -524,7 +524,7 @@ Namespace IfcImport
                                                                             newRow.Cells.Add(column.Key, CellStatus.Failed)
                                                                     End Select
                                                                 ElseIf typePath.ToUpper() = StringResources.StringResources.GetString(48274) Then
-                                                                    IfcEngine.sdaiGetADBValue(adbValue, ListReadFlag, adbEnumPointer)
+                                                                    IfcEngine.sdaiGetADBValue(adbValue, sdaiUNICODE, adbEnumPointer)
                                                                     Dim booleanEnumText As String = ClassificationWriter.UnicodePointerToString(adbEnumPointer)
                                                                     ' The four accepted texts map two to False and two
                                                                     ' to True. Unrecognized text leaves no cell and,
@@ -559,7 +559,7 @@ Namespace IfcImport
                                                                 newRow.Cells.Add(column.Key, CInt(adbLong), ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
 
                                                             Case 8
-                                                                IfcEngine.sdaiGetADBValue(adbValue, ListReadFlag, adbLong)
+                                                                IfcEngine.sdaiGetADBValue(adbValue, sdaiUNICODE, adbLong)
                                                                 Dim logicalValueText As String = ClassificationWriter.UnicodePointerToString(adbLong)
                                                                 If Not String.IsNullOrEmpty(logicalValueText) Then
                                                                     Select Case logicalValueText
@@ -618,7 +618,7 @@ Namespace IfcImport
                                                     While memberIndex < memberCount
                                                         Dim stringPointer As Long = 0
                                                         Dim memberText As String = String.Empty
-                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, ListReadFlag, stringPointer)
+                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, sdaiUNICODE, stringPointer)
                                                         memberText = ClassificationWriter.PointerToText(stringPointer, _keepSourceIds)
                                                         If Not String.IsNullOrEmpty(memberText) Then
                                                             stringValues.AddItem(memberText)
@@ -731,7 +731,7 @@ Namespace IfcImport
                                                             memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                             While memberIndex < memberCount
                                                                 Dim textPointer As Long = 0
-                                                                IfcEngine.engiGetAggrElement(attributeValue, memberIndex, ListReadFlag, textPointer)
+                                                                IfcEngine.engiGetAggrElement(attributeValue, memberIndex, sdaiUNICODE, textPointer)
                                                                 text = ClassificationWriter.UnicodePointerToString(textPointer)
                                                                 selectTexts.AddItem(ClassificationWriter.PointerToText(textPointer, _keepSourceIds))
                                                                 memberIndex = memberIndex + 1

@@ -251,7 +251,7 @@ Namespace IfcImport
                     propertyName = String.Empty
                     unitName = String.Empty
 
-                    sdaiGetAttrBN(propertyInstance, "Description", AttributeValueType, attributeValue)
+                    sdaiGetAttrBN(propertyInstance, "Description", sdaiSTRING, attributeValue)
 
                     If attributeValue = 0 Then GoTo NextProperty
 
@@ -265,7 +265,7 @@ Namespace IfcImport
                     If String.IsNullOrEmpty(description) OrElse description.TrimStart.TrimEnd <> "IFCUNITASSIGNMENT" Then GoTo NextProperty
                     'we have the relating property definition
 
-                    sdaiGetAttrBN(propertyInstance, "NAME", AttributeValueType, attributeValue)
+                    sdaiGetAttrBN(propertyInstance, "NAME", sdaiSTRING, attributeValue)
 
                     propertyName = ClassificationWriter.ReadAnsiPointer(attributeValue)
                     attributeValue = 0
@@ -275,7 +275,7 @@ Namespace IfcImport
 
                     Select Case upperName
                         Case ""
-                            sdaiGetAttrBN(propertyInstance, "Units", AttributeValueType, attributeValue)
+                            sdaiGetAttrBN(propertyInstance, "Units", sdaiSTRING, attributeValue)
 
                             ' A matching property with no Units value ends the search with
                             ' centimeter, not meter.

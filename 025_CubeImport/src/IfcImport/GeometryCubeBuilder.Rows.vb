@@ -39,7 +39,7 @@ Namespace IfcImport
 			Dim column As ColumnBase = Nothing
 			Dim value As String = String.Empty
 
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, sdaiSTRING, pointer)
 			' This and the other header columns must already exist in headerTable. Only the hash
 			' column below is created when it is absent.
 			column = headerTable.Columns(StringResources.StringResources.GetString(48854))
@@ -58,7 +58,7 @@ Namespace IfcImport
 			pointer = 0
 			column = headerTable.Columns(StringResources.StringResources.GetString(48968))
 			headerRow.Cells.Add(column.Key, file.Name)
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 0, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 0, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49018))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -68,7 +68,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49152))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -78,7 +78,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 3, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 3, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49320))
 			If pointer <> 0 Then
 				' DateTime.Parse uses the current culture and throws FormatException on text it
@@ -91,7 +91,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 4, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 4, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49458))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -101,7 +101,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 5, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 5, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49572))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -111,7 +111,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 6, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 6, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49710))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -121,7 +121,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 7, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 7, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(49878))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -131,7 +131,7 @@ Namespace IfcImport
 			End If
 
 			pointer = 0
-			IfcEngine.GetSPFFHeaderItem(_modelHandle, 8, 0, AttributeValueType, pointer)
+			IfcEngine.GetSPFFHeaderItem(_modelHandle, 8, 0, sdaiSTRING, pointer)
 			column = headerTable.Columns(StringResources.StringResources.GetString(50038))
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
@@ -230,7 +230,7 @@ Namespace IfcImport
 
 			' A cell is added only when the text equals one of the two strings. Any other value
 			' leaves the flag empty rather than defaulting it.
-			If IfcEngine.sdaiGetAttrBN(instance, _booleanColumn.Name, ListReadFlag, flagPointer) <> 0 Then
+			If IfcEngine.sdaiGetAttrBN(instance, _booleanColumn.Name, sdaiUNICODE, flagPointer) <> 0 Then
 				Dim flagText As String = ClassificationWriter.UnicodePointerToString(flagPointer)
 				If flagText = StringResources.StringResources.GetString(50438) Then
 					instanceRow.Cells.Add(_booleanColumn.Key, False)
@@ -241,7 +241,7 @@ Namespace IfcImport
 
 			Dim separator As Char = "."c
 			Dim namePointer As Long = 0
-			If IfcEngine.sdaiGetAttrBN(instance, _nameColumn.Name, ListReadFlag, namePointer) <> 0 Then
+			If IfcEngine.sdaiGetAttrBN(instance, _nameColumn.Name, sdaiUNICODE, namePointer) <> 0 Then
 				Dim name As String = ClassificationWriter.UnicodePointerToString(namePointer)
 				If name IsNot Nothing Then
 					' Separators are trimmed from both ends only. A name made up entirely of

@@ -27,8 +27,8 @@ Namespace IfcImport
         Private Const StepClassifyTables As Long = 7
         Private Const StepInverseTables As Long = 8
         Private Const StepCollectRows As Long = 9
-        Private Const AttributeValueType As Long = 10
-        Private Const ListReadFlag As Long = 11
+        Private Const sdaiSTRING As Long = 10
+        Private Const sdaiUNICODE As Long = 11
 
         Private Const ProgressScale As Long = 1000
         Private Const PercentScale As Long = 100

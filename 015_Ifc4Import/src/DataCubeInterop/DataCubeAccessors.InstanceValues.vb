@@ -31,12 +31,12 @@ Partial Friend Class DataCubeAccessors
         'SDAI basic data type of the value
         Dim valueType As Long = IfcEngine.sdaiGetADBType(instance)
 
-        ' Type codes below 4 or above 11 return without touching value.
-        If valueType > sdaiUNICODE OrElse valueType < 4 Then Exit Sub
+        ' Type codes below sdaiBOOLEAN or above sdaiUNICODE return without touching value.
+        If valueType > sdaiUNICODE OrElse valueType < IfcEngine.sdaiBOOLEAN Then Exit Sub
 
         Select Case valueType
-            Case 4
-                IfcEngine.sdaiGetADBValue(instance, 7, longValue)
+            Case IfcEngine.sdaiBOOLEAN
+                IfcEngine.sdaiGetADBValue(instance, IfcEngine.sdaiINTEGER, longValue)
                 ' Only a stored 1 gives True; any other integer gives False.
                 If longValue = 1 Then
                     value = True
@@ -44,7 +44,7 @@ Partial Friend Class DataCubeAccessors
                     value = False
                 End If
 
-            Case 5
+            Case IfcEngine.sdaiENUM
                 ' The default branch below strips leading and trailing periods from the text.
                 trimChar = "."c
                 typePath = IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(instance, 0))
@@ -80,7 +80,7 @@ Partial Friend Class DataCubeAccessors
                     End Select
 
                 Else
-                    IfcEngine.sdaiGetADBValue(instance, 5, longValue)
+                    IfcEngine.sdaiGetADBValue(instance, IfcEngine.sdaiENUM, longValue)
                     text = IfcEngineInterop.PointerToAnsiString(longValue)
 
                     ' Empty text leaves value unset, so the caller drops the whole property.
@@ -91,10 +91,10 @@ Partial Friend Class DataCubeAccessors
                     End If
                 End If
 
-            Case 7
+            Case IfcEngine.sdaiINTEGER
                 ' Integers come back as Long; FillRowCells checks the range before narrowing to
                 ' Integer.
-                IfcEngine.sdaiGetADBValue(instance, 7, longValue)
+                IfcEngine.sdaiGetADBValue(instance, IfcEngine.sdaiINTEGER, longValue)
                 value = longValue
 
             Case 8
@@ -112,18 +112,18 @@ Partial Friend Class DataCubeAccessors
                         value = LogicalType.Unknown
                 End Select
 
-            Case 9
-                IfcEngine.sdaiGetADBValue(instance, 9, realValue)
+            Case IfcEngine.sdaiREAL
+                IfcEngine.sdaiGetADBValue(instance, IfcEngine.sdaiREAL, realValue)
                 value = realValue
 
-            Case 10
+            Case sdaiSTRING
                 text = IfcEngineInterop.ReadAdbString(instance, unicode)
                 ' Whitespace-only text leaves value unset; other text is trimmed on both ends.
                 If Not String.IsNullOrWhiteSpace(text) Then
                     value = text.Trim()
                 End If
 
-            Case 11
+            Case sdaiUNICODE
                 text = IfcEngineInterop.ReadAdbTextValue(instance, unicode)
                 If Not String.IsNullOrWhiteSpace(text) Then
                     value = text.Trim()
@@ -152,7 +152,7 @@ Partial Friend Class DataCubeAccessors
         Dim className As String = String.Empty
 
         ' Without the aggregate attribute there is nothing to collect.
-        If IfcEngine.sdaiGetAttrBN(instance, StringLookup.GetString(9764), 2, aggregate) = 0 Then Exit Sub
+        If IfcEngine.sdaiGetAttrBN(instance, StringLookup.GetString(9764), IfcEngine.sdaiAGGR, aggregate) = 0 Then Exit Sub
 
         Dim memberCount As Long = 0
         memberCount = IfcEngine.sdaiGetMemberCount(aggregate)
@@ -163,7 +163,7 @@ Partial Friend Class DataCubeAccessors
             Dim element As Long = 0
             Dim record As StringRecord = Nothing
 
-            IfcEngine.engiGetAggrElement(aggregate, index, 6, element)
+            IfcEngine.engiGetAggrElement(aggregate, index, IfcEngine.sdaiINSTANCE, element)
 
             If element <> 0 Then
 
@@ -234,7 +234,7 @@ Partial Friend Class DataCubeAccessors
         ' The name is read first so it is available for warnings inside the loop.
         propertyName = IfcEngineInterop.GetNamedAttribute(instance, StringLookup.GetString(9934), unicode)
 
-        If IfcEngine.sdaiGetAttrBN(instance, StringLookup.GetString(9946), 2, aggregate) = 0 Then Exit Sub
+        If IfcEngine.sdaiGetAttrBN(instance, StringLookup.GetString(9946), IfcEngine.sdaiAGGR, aggregate) = 0 Then Exit Sub
 
         Dim memberCount As Long = 0
         memberCount = IfcEngine.sdaiGetMemberCount(aggregate)
@@ -243,7 +243,7 @@ Partial Friend Class DataCubeAccessors
         For index As Long = 0 To memberCount - 1
 
             Dim element As Long = 0
-            IfcEngine.engiGetAggrElement(aggregate, index, 1, element)
+            IfcEngine.engiGetAggrElement(aggregate, index, IfcEngine.sdaiADB, element)
 
             If element <> 0 Then
 

@@ -207,17 +207,17 @@ Namespace DataCubeInterop
 				Dim measureValue As Double = 0
 				' The measure is stored in a MeasureValue cell. Number columns read the same
 				' attribute type but store a plain Double.
-				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 9, measureValue) Then value = measureValue
+				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, sdaiREAL, measureValue) Then value = measureValue
 
 			ElseIf columnType = ColumnType.Double Then
 
 				Dim numberValue As Double = 0
-				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 9, numberValue) Then value = numberValue
+				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, sdaiREAL, numberValue) Then value = numberValue
 
 			ElseIf columnType = ColumnType.Integer Then '"INTEGER"
 
 				Dim countValue As Int64 = 0
-				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, 7, countValue) Then value = countValue
+				If sdaiGetAttrBN(ParentRelationElementNumber, propertyName, sdaiINTEGER, countValue) Then value = countValue
 
 			ElseIf columnType = ColumnType.Boolean Then
 

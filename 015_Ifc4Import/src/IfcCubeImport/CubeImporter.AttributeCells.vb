@@ -64,7 +64,7 @@ Namespace IfcCubeImport
             attributeName = _referenceColumn.Name
             ' The return value is ignored. referencedInstance stays 0 when the attribute is unset,
             ' and the check below skips it.
-            IfcEngine.sdaiGetAttrBN(instance, attributeName, 6, referencedInstance)
+            IfcEngine.sdaiGetAttrBN(instance, attributeName, IfcEngine.sdaiINSTANCE, referencedInstance)
             If referencedInstance <> 0 Then
                 Dim referencedType As Long = 0
                 referencedType = IfcEngine.sdaiGetInstanceType(referencedInstance)
@@ -91,15 +91,15 @@ Namespace IfcCubeImport
 
             ' The same aggregate is walked twice: first reading members as numeric values, then as
             ' instance references. A member that yields neither adds nothing.
-            IfcEngine.sdaiGetAttrBN(instance, attributeName, 2, aggregate)
+            IfcEngine.sdaiGetAttrBN(instance, attributeName, IfcEngine.sdaiAGGR, aggregate)
             count = IfcEngine.sdaiGetMemberCount(aggregate)
             While index < count
                 ' Reset on every pass so that a failed read leaves 0 and skips the member, instead
                 ' of re-adding the previous member's value.
                 adbValue = 0
-                IfcEngine.engiGetAggrElement(aggregate, index, 1, adbValue)
+                IfcEngine.engiGetAggrElement(aggregate, index, IfcEngine.sdaiADB, adbValue)
                 If adbValue <> 0 Then
-                    If IfcEngine.sdaiGetADBValue(adbValue, 9, value) <> 0 Then
+                    If IfcEngine.sdaiGetADBValue(adbValue, IfcEngine.sdaiREAL, value) <> 0 Then
                         row.Cells.Add(valueColumn.Key, value, IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
                     End If
                 End If
@@ -112,7 +112,7 @@ Namespace IfcCubeImport
                 ' keeps its value from the previous pass, and a failed read would then add the
                 ' previous element again.
                 Dim element As Long = 0
-                IfcEngine.engiGetAggrElement(aggregate, index, 6, element)
+                IfcEngine.engiGetAggrElement(aggregate, index, IfcEngine.sdaiINSTANCE, element)
                 If element <> 0 Then
                     Dim elementType As Long = 0
                     elementType = IfcEngine.sdaiGetInstanceType(element)
@@ -156,21 +156,21 @@ Namespace IfcCubeImport
         ''' </summary>
         Private Sub AddDoubleCell(column As ColumnBase, row As Row, instance As Long, attribute As Long)
             Dim value As Double = 0
-            If IfcEngine.sdaiGetAttr(instance, attribute, 9, value) <> 0 Then
+            If IfcEngine.sdaiGetAttr(instance, attribute, IfcEngine.sdaiREAL, value) <> 0 Then
                 row.Cells.Add(column.Key, value)
             End If
         End Sub
 
         Private Sub AddMeasureCell(column As ColumnBase, row As Row, instance As Long, attribute As Long)
             Dim value As Double = 0
-            If IfcEngine.sdaiGetAttr(instance, attribute, 9, value) <> 0 Then
+            If IfcEngine.sdaiGetAttr(instance, attribute, IfcEngine.sdaiREAL, value) <> 0 Then
                 row.Cells.Add(column.Key, New MeasureValue(value))
             End If
         End Sub
 
         Private Sub AddIntegerCell(column As ColumnBase, row As Row, instance As Long, attribute As Long, lineNumber As Long)
             Dim value As Long = 0
-            If IfcEngine.sdaiGetAttr(instance, attribute, 7, value) <> 0 Then
+            If IfcEngine.sdaiGetAttr(instance, attribute, IfcEngine.sdaiINTEGER, value) <> 0 Then
                 ' Integer cells hold at most 2147483647. A larger value, e.g. 3000000000, gets an
                 ' OutOfRange status and a warning with the line number instead of stopping the
                 ' import.
@@ -222,7 +222,7 @@ Namespace IfcCubeImport
             Dim referencedType As Long = 0
             Dim referencedTable As Table = Nothing
             ' A zero return means the attribute is unset, so the row gets no cell.
-            If IfcEngine.sdaiGetAttr(instance, attribute, 6, referencedInstance) = 0 Then
+            If IfcEngine.sdaiGetAttr(instance, attribute, IfcEngine.sdaiINSTANCE, referencedInstance) = 0 Then
                 Return
             End If
             referencedType = IfcEngine.sdaiGetInstanceType(referencedInstance)

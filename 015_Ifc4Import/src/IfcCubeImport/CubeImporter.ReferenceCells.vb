@@ -41,7 +41,7 @@ Namespace IfcCubeImport
             memberCount = 0
             ' When the aggregate attribute cannot be read, the method returns before any cell is
             ' added, so the row simply lacks this column.
-            If IfcEngine.sdaiGetAttr(entityHandle, instanceHandle, 2, aggregateHandle) = 0 Then Return
+            If IfcEngine.sdaiGetAttr(entityHandle, instanceHandle, IfcEngine.sdaiAGGR, aggregateHandle) = 0 Then Return
             memberCount = IfcEngine.sdaiGetMemberCount(aggregateHandle)
 
             ' The capacity is the member count, but null, excluded and unmapped members are
@@ -50,7 +50,7 @@ Namespace IfcCubeImport
 
             While memberIndex < memberCount
                 memberHandle = 0
-                IfcEngine.engiGetAggrElement(aggregateHandle, memberIndex, 6, memberHandle)
+                IfcEngine.engiGetAggrElement(aggregateHandle, memberIndex, IfcEngine.sdaiINSTANCE, memberHandle)
                 If memberHandle <> 0 Then
                     Dim instanceType As Long = 0
                     instanceType = IfcEngine.sdaiGetInstanceType(memberHandle)
@@ -123,7 +123,7 @@ Namespace IfcCubeImport
                 Dim stringList As New StringValueList()
                 memberIndex = 0
                 memberCount = 0
-                If IfcEngine.sdaiGetAttr(entityHandle, instanceHandle, 2, aggregateHandle) = 0 Then Return
+                If IfcEngine.sdaiGetAttr(entityHandle, instanceHandle, IfcEngine.sdaiAGGR, aggregateHandle) = 0 Then Return
                 memberCount = IfcEngine.sdaiGetMemberCount(aggregateHandle)
 
                 While memberIndex < memberCount
@@ -144,7 +144,7 @@ Namespace IfcCubeImport
             Dim doubleList As New DoubleValueList()
             memberIndex = 0
             memberCount = 0
-            If IfcEngine.sdaiGetAttr(entityHandle, instanceHandle, 2, aggregateHandle) = 0 Then Return
+            If IfcEngine.sdaiGetAttr(entityHandle, instanceHandle, IfcEngine.sdaiAGGR, aggregateHandle) = 0 Then Return
             memberCount = IfcEngine.sdaiGetMemberCount(aggregateHandle)
 
             ' typePath takes the type path of the first non-null member, and every later member
@@ -154,7 +154,7 @@ Namespace IfcCubeImport
             While memberIndex < memberCount
                 memberHandle = 0
                 Dim value As Double = 0
-                IfcEngine.engiGetAggrElement(aggregateHandle, memberIndex, 1, memberHandle)
+                IfcEngine.engiGetAggrElement(aggregateHandle, memberIndex, IfcEngine.sdaiADB, memberHandle)
 
                 ' Null members are skipped without adding an item and without breaking
                 ' consistency.
@@ -173,8 +173,8 @@ Namespace IfcCubeImport
                     Dim adbType As Long = IfcEngine.sdaiGetADBType(memberHandle)
                     ' A member of any other ADB type ends the loop, and the partly filled list is
                     ' discarded.
-                    If adbType = 9 Then
-                        IfcEngine.sdaiGetADBValue(memberHandle, 9, value)
+                    If adbType = IfcEngine.sdaiREAL Then
+                        IfcEngine.sdaiGetADBValue(memberHandle, IfcEngine.sdaiREAL, value)
                         doubleList.AddItem(value)
                     Else
                         isConsistent = False

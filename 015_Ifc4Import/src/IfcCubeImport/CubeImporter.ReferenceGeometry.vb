@@ -88,22 +88,22 @@ Namespace IfcCubeImport
                 ' returns at once.
                 While entityIndex < count
                     entityInstance = 0
-                    IfcEngine.engiGetAggrElement(entityExtent, entityIndex, 6, entityInstance)
+                    IfcEngine.engiGetAggrElement(entityExtent, entityIndex, IfcEngine.sdaiINSTANCE, entityInstance)
                     If entityInstance <> 0 Then
-                        IfcEngine.sdaiGetAttrBN(entityInstance, unitsInContextAttribute, 6, unitAssignment)
+                        IfcEngine.sdaiGetAttrBN(entityInstance, unitsInContextAttribute, IfcEngine.sdaiINSTANCE, unitAssignment)
                         If unitAssignment <> 0 Then
-                            IfcEngine.sdaiGetAttrBN(unitAssignment, unitsAttribute, 2, unitsAggregate)
+                            IfcEngine.sdaiGetAttrBN(unitAssignment, unitsAttribute, IfcEngine.sdaiAGGR, unitsAggregate)
                             unitCount = IfcEngine.sdaiGetMemberCount(unitsAggregate)
                             If unitCount > 0 Then
                                 unitIndex = 0
                                 While unitIndex < unitCount
                                     unitInstance = 0
-                                    IfcEngine.engiGetAggrElement(unitsAggregate, unitIndex, 6, unitInstance)
+                                    IfcEngine.engiGetAggrElement(unitsAggregate, unitIndex, IfcEngine.sdaiINSTANCE, unitInstance)
                                     If unitInstance <> 0 Then
                                         unitType = String.Empty
                                         unitName = String.Empty
                                         unitPrefix = String.Empty
-                                        IfcEngine.sdaiGetAttrBN(unitInstance, unitTypeAttribute, 10, valuePointer)
+                                        IfcEngine.sdaiGetAttrBN(unitInstance, unitTypeAttribute, IfcEngine.sdaiSTRING, valuePointer)
                                         If valuePointer <> 0 Then
                                             unitType = IfcEngineInterop.PointerToAnsiString(valuePointer)
                                             valuePointer = 0
@@ -111,14 +111,14 @@ Namespace IfcCubeImport
                                             ' ignoring case, are examined for name and prefix.
                                             If Not String.IsNullOrEmpty(unitType) AndAlso
                                                 unitType.Equals(FeatureFlags.StringLookup.QVF0lfk2x(43208), StringComparison.OrdinalIgnoreCase) Then
-                                                IfcEngine.sdaiGetAttrBN(unitInstance, nameAttribute, 10, valuePointer)
+                                                IfcEngine.sdaiGetAttrBN(unitInstance, nameAttribute, IfcEngine.sdaiSTRING, valuePointer)
                                                 unitName = IfcEngineInterop.PointerToAnsiString(valuePointer)
                                                 valuePointer = 0
                                                 ' Upper-casing makes the name checks below
                                                 ' case-insensitive.
                                                 upperName = unitName.ToUpper()
                                                 If upperName = FeatureFlags.StringLookup.QVF0lfk2x(43236) Then
-                                                    IfcEngine.sdaiGetAttrBN(unitInstance, prefixAttribute, 10, valuePointer)
+                                                    IfcEngine.sdaiGetAttrBN(unitInstance, prefixAttribute, IfcEngine.sdaiSTRING, valuePointer)
                                                     ' A unit with no prefix attribute is taken as the
                                                     ' plain base unit.
                                                     If valuePointer = 0 Then
@@ -370,7 +370,7 @@ Namespace IfcCubeImport
                     instanceCount = IfcEngine.sdaiGetMemberCount(extent)
                     While instanceIndex < instanceCount
                         instance = 0
-                        IfcEngine.engiGetAggrElement(extent, instanceIndex, 6, instance)
+                        IfcEngine.engiGetAggrElement(extent, instanceIndex, IfcEngine.sdaiINSTANCE, instance)
                         ' Instances that produce no vertices or no indices are skipped, and they
                         ' do not count as failed attempts.
                         IfcEngine.initializeModellingInstance(_modelHandle, vertexCount, indexCount, 0, instance)

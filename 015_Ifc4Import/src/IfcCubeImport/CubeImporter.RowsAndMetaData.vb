@@ -102,7 +102,7 @@ Namespace IfcCubeImport
             partID = 0
             ' Items 1, 3 and 9 come back as a pointer that PointerToAnsiString turns into text.
             ' The other items use GetHeaderItem, which reports success directly.
-            IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, 10, partID)
+            IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, IfcEngine.sdaiSTRING, partID)
             ifcColumn = table.Columns("SchemaVersion")
             If partID = 0 Then
                 row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
@@ -116,7 +116,7 @@ Namespace IfcCubeImport
             row.Cells.Add(ifcColumn.Key, file.Name)
 
             partID = 0
-            IfcEngine.GetSPFFHeaderItem(_modelHandle, 3, 0, 10, partID)
+            IfcEngine.GetSPFFHeaderItem(_modelHandle, 3, 0, IfcEngine.sdaiSTRING, partID)
 
             ifcColumn = table.Columns("Author")
             If partID = 0 Then
@@ -168,7 +168,7 @@ Namespace IfcCubeImport
             End If
 
             partID = 0
-            IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, 10, partID)
+            IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, IfcEngine.sdaiSTRING, partID)
             ifcColumn = table.Columns("HeaderItem9")
             If partID = 0 Then
                 row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))

@@ -33,13 +33,13 @@ Namespace IfcCubeImport
 
             ' If the attribute cannot be read or yields a null handle, the row is left untouched,
             ' so the cell is absent rather than marked empty.
-            If IfcEngine.sdaiGetAttr(aInstance, classIndex, 1, H4) = 0 OrElse H4 = 0 Then
+            If IfcEngine.sdaiGetAttr(aInstance, classIndex, IfcEngine.sdaiADB, H4) = 0 OrElse H4 = 0 Then
                 Exit Sub
             End If
 
             Select Case IfcEngine.sdaiGetADBType(H4)
 
-                Case 4 'boolean
+                Case IfcEngine.sdaiBOOLEAN 'boolean
 
                     Call IfcEngine.sdaiGetADBValue(H4, sdaiUNICODE, bT)
                     Dim anEnumeration As String = IfcEngineInterop.PointerToUnicodeString(bT)
@@ -55,7 +55,7 @@ Namespace IfcCubeImport
                         End If
                     End If
 
-                Case 5 'enumeration
+                Case IfcEngine.sdaiENUM 'enumeration
                     typePath = String.Empty
                     typePath = IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0))
 
@@ -112,7 +112,7 @@ Namespace IfcCubeImport
                         End If
                     Else
                         Dim enumValue As String = String.Empty
-                        Call IfcEngine.sdaiGetADBValue(H4, 5, aValue)
+                        Call IfcEngine.sdaiGetADBValue(H4, IfcEngine.sdaiENUM, aValue)
                         enumValue = IfcEngineInterop.PointerToAnsiString(aValue)
                         ' An empty enumeration adds no cell. Otherwise the text is stored with
                         ' surrounding whitespace removed.
@@ -123,8 +123,8 @@ Namespace IfcCubeImport
                         End If
                     End If
 
-                Case 7 'integer
-                    Call IfcEngine.sdaiGetADBValue(H4, 7, aValue)
+                Case IfcEngine.sdaiINTEGER 'integer
+                    Call IfcEngine.sdaiGetADBValue(H4, IfcEngine.sdaiINTEGER, aValue)
                     ' CInt throws OverflowException if the engine value is outside the Int32
                     ' range.
                     row.Cells.Add(col.Key, CInt(aValue), IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
@@ -154,11 +154,11 @@ Namespace IfcCubeImport
                         End Select
                     End If
 
-                Case 9 'real
-                    Call IfcEngine.sdaiGetADBValue(H4, 9, measure)
+                Case IfcEngine.sdaiREAL 'real
+                    Call IfcEngine.sdaiGetADBValue(H4, IfcEngine.sdaiREAL, measure)
                     row.Cells.Add(col.Key, measure, IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
 
-                Case 10 'string
+                Case IfcEngine.sdaiSTRING 'string
                     descrPath = String.Empty
                     descrPath = IfcEngineInterop.ReadAdbString(H4, _options.GetEncoding())
                     ' Whitespace-only strings add no cell. Stored text is trimmed and decoded with
@@ -167,7 +167,7 @@ Namespace IfcCubeImport
                         row.Cells.Add(col.Key, descrPath.Trim(), IfcEngineInterop.PointerToAnsiString(IfcEngine.sdaiGetADBTypePath(H4, 0)))
                     End If
 
-                Case 11
+                Case sdaiUNICODE
                     Dim anEnumeration = String.Empty
                     anEnumeration = IfcEngineInterop.ReadAdbTextValue(H4, _options.GetEncoding())
                     If Not String.IsNullOrWhiteSpace(anEnumeration) Then
@@ -196,7 +196,7 @@ Namespace IfcCubeImport
 
             ' If the aggregate attribute cannot be read, this method adds no cell. The numeric
             ' list methods instead add CellStatus.Empty.
-            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, 2, aggregateListInstance) = 0 Then
+            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, IfcEngine.sdaiAGGR, aggregateListInstance) = 0 Then
                 Exit Sub
             End If
 
@@ -243,7 +243,7 @@ Namespace IfcCubeImport
 
             ' On a failed read the cell is marked CellStatus.Empty, so the column is recorded even
             ' without values.
-            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, 2, aggregateListInstance) = 0 Then
+            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, IfcEngine.sdaiAGGR, aggregateListInstance) = 0 Then
                 row.Cells.Add(col.Key, CellStatus.Empty)
                 Exit Sub
             End If
@@ -256,7 +256,7 @@ Namespace IfcCubeImport
                 ' Declared inside the loop with 0, so a member the call does not write is stored
                 ' as 0.
                 Dim doubleVal As Double = 0
-                IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, 9, doubleVal)
+                IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, IfcEngine.sdaiREAL, doubleVal)
                 ' Every member is added, so the list length always equals the member count and
                 ' index positions are kept.
                 list.AddItem(doubleVal)
@@ -281,7 +281,7 @@ Namespace IfcCubeImport
 
             Dim aggregateListInstance As Long
 
-            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, 2, aggregateListInstance) = 0 Then
+            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, IfcEngine.sdaiAGGR, aggregateListInstance) = 0 Then
                 row.Cells.Add(col.Key, CellStatus.Empty)
                 Exit Sub
             End If
@@ -292,7 +292,7 @@ Namespace IfcCubeImport
             Do While (aggregateItemIndex < aggregateListCount)
                 ' Starts at 0 on each pass, so a member the call does not write is stored as 0.
                 Dim aLong As Long = 0
-                IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, 7, aLong)
+                IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, IfcEngine.sdaiINTEGER, aLong)
 
                 ' CInt throws OverflowException for members outside the Int32 range.
                 list.AddItem(CInt(aLong))
@@ -315,7 +315,7 @@ Namespace IfcCubeImport
 
             Dim aggregateListInstance As Long
 
-            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, 2, aggregateListInstance) = 0 Then
+            If IfcEngine.sdaiGetAttr(anAggrInstance, classIndex, IfcEngine.sdaiAGGR, aggregateListInstance) = 0 Then
 
                 ' Unlike the string list, a failed read leaves an Empty marker in the cell.
                 row.Cells.Add(col.Key, CellStatus.Empty)
@@ -329,7 +329,7 @@ Namespace IfcCubeImport
                 Dim aDouble As Double = 0
                 ' Each measure is read as a double. A member the call does not write stays 0, and
                 ' count and order match the aggregate.
-                IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, 9, aDouble)
+                IfcEngine.engiGetAggrElement(aggregateListInstance, aggregateItemIndex, IfcEngine.sdaiREAL, aDouble)
                 list.AddItem(aDouble)
                 aggregateItemIndex += 1
             Loop

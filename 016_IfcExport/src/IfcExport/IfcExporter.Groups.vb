@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class IfcExporter
                         relationInstance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(26870))
                         AssignGlobalId(relationInstance)
                         relatedObjectsAggr = IfcEngine.sdaiCreateAggrBN(relationInstance, StringLookup.StringTable.GetString(26914))
-                        IfcEngine.sdaiPutAttrBN(relationInstance, StringLookup.StringTable.GetString(26946), 6L, parentInstance)
+                        IfcEngine.sdaiPutAttrBN(relationInstance, StringLookup.StringTable.GetString(26946), IfcEngine.sdaiINSTANCE, parentInstance)
                     End If
 
                     For Each childGroup As RowGroupBase In parentGroup.ChildGroups
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class IfcExporter
                         If groupInstances.TryGetValue(childGroup, childInstance) Then
                             ' Children that were filtered out or skipped above have no instance
                             ' and are left out.
-                            IfcEngine.sdaiAppend(relatedObjectsAggr, 6L, childInstance)
+                            IfcEngine.sdaiAppend(relatedObjectsAggr, IfcEngine.sdaiINSTANCE, childInstance)
                         End If
                     Next
                 End If

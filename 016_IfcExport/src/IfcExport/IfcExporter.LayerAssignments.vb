@@ -25,19 +25,19 @@ Namespace IfcExport
             Select Case rowGroupProperty.Definition.DataType
                 Case ColumnType.MeasureValue
                     Dim measure As Double = ConvertRowGroupProperty(rowGroupProperty)
-                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(DirectCast(cellValue, CellValues.MeasureValue).Value))
+                    IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiREAL, GetPinnedAddress(DirectCast(cellValue, CellValues.MeasureValue).Value))
 
                 Case ColumnType.[Double]
                     ' A Double column can still carry a MeasureValue cell, so the cell type is
                     ' checked before casting to avoid an InvalidCastException.
                     If TypeOf cellValue Is CellValues.MeasureValue Then
-                        IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(DirectCast(cellValue, CellValues.MeasureValue).Value))
+                        IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiREAL, GetPinnedAddress(DirectCast(cellValue, CellValues.MeasureValue).Value))
                     Else
-                        IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(DirectCast(cellValue, CellValues.DoubleValue).Value))
+                        IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiREAL, GetPinnedAddress(DirectCast(cellValue, CellValues.DoubleValue).Value))
                     End If
 
                 Case ColumnType.[Boolean]
-                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 4, DirectCast(cellValue, CellValues.BooleanValue).Value)
+                    IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiBOOLEAN, DirectCast(cellValue, CellValues.BooleanValue).Value)
 
                 Case ColumnType.Logical
                     ' If the logical value matches none of the cases below, an empty string is
@@ -51,10 +51,10 @@ Namespace IfcExport
                         Case LogicalType.Unknown
                             logicalText = StringTable.GetString(27914)
                     End Select
-                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 5, GetUtf8Address(logicalText))
+                    IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiENUM, GetUtf8Address(logicalText))
 
                 Case ColumnType.[Integer]
-                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 7, GetPinnedAddress(DirectCast(cellValue, CellValues.IntegerValue).Value))
+                    IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiINTEGER, GetPinnedAddress(DirectCast(cellValue, CellValues.IntegerValue).Value))
 
                 Case ColumnType.[String]
                     Dim stringValue As String = DirectCast(cellValue, CellValues.StringValue).Value
@@ -75,7 +75,7 @@ Namespace IfcExport
                         ' "..A.." and "A" resolve to the same value.
                         stringValue = stringValue.TrimEnd(dot)
                         stringValue = stringValue.TrimStart(dot)
-                        IfcEngine.sdaiPutAttrBN(instance, attributeName, 5, GetPackedAddress(stringValue))
+                        IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiENUM, GetPackedAddress(stringValue))
                     Else
                         ' Null or empty text leaves the attribute unset instead of writing an
                         ' empty string.
@@ -90,7 +90,7 @@ Namespace IfcExport
                         Dim referenceValue As CellValues.ReferenceValue = Nothing
                         referenceValue = DirectCast(rowGroupProperty.Value, CellValues.ReferenceValue)
                         If _instanceIds.ContainsKey(referenceValue.RowKey.Value) Then
-                            IfcEngine.sdaiPutAttrBN(instance, attributeName, 6, _instanceIds(referenceValue.RowKey.Value))
+                            IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiINSTANCE, _instanceIds(referenceValue.RowKey.Value))
                         Else
                             Dim rowRowGroupProjection As Row = Nothing
                             ' If the referenced row cannot be resolved, the attribute stays unset
@@ -105,7 +105,7 @@ Namespace IfcExport
                                 For Each col As ColumnBase In rowRowGroupProjection.Table.Columns
                                     ProcessCell(_modelHandle, instanceHandle, rowRowGroupProjection, col)
                                 Next
-                                IfcEngine.sdaiPutAttrBN(instance, attributeName, 6, instanceHandle)
+                                IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiINSTANCE, instanceHandle)
                             End If
                         End If
                     ElseIf rowGroupProperty.Definition.AggregationType = AggregationType.List Then
@@ -126,10 +126,10 @@ Namespace IfcExport
                                     For Each col As ColumnBase In referencedRow.Table.Columns
                                         ProcessCell(_modelHandle, referencedInstance, referencedRow, col)
                                     Next
-                                    IfcEngine.sdaiAppend(propertyValueList, 6, referencedInstance)
+                                    IfcEngine.sdaiAppend(propertyValueList, IfcEngine.sdaiINSTANCE, referencedInstance)
                                 End If
                             Else
-                                IfcEngine.sdaiAppend(propertyValueList, 6, _instanceIds(referenceItem.RowKey.Value))
+                                IfcEngine.sdaiAppend(propertyValueList, IfcEngine.sdaiINSTANCE, _instanceIds(referenceItem.RowKey.Value))
                             End If
                         Next
                     End If
@@ -284,7 +284,7 @@ Namespace IfcExport
             AssignGlobalId(createdRootInstances)
 
             PutStringAttribute(createdRootInstances, StringTable.GetString(28538), handler.Name)
-            IfcEngine.sdaiPutAttrBN(createdRootInstances, StringTable.GetString(28550), 6, _ownerHandle)
+            IfcEngine.sdaiPutAttrBN(createdRootInstances, StringTable.GetString(28550), IfcEngine.sdaiINSTANCE, _ownerHandle)
 
             Dim hasAssignments As Long = IfcEngine.sdaiCreateAggrBN(createdRootInstances, StringTable.GetString(28578))
 
@@ -292,21 +292,21 @@ Namespace IfcExport
                 ' Items without an exported value instance are reported and skipped, so the
                 ' aggregate can be empty.
                 If propertySingleValueInstancies.ContainsKey(valueGroupInstHandle) Then
-                    IfcEngine.sdaiAppend(hasAssignments, 6, propertySingleValueInstancies(valueGroupInstHandle))
+                    IfcEngine.sdaiAppend(hasAssignments, IfcEngine.sdaiINSTANCE, propertySingleValueInstancies(valueGroupInstHandle))
                 Else
                     Application.ReportWarning(StringTable.GetString(28608))
                 End If
             Next
 
-            IfcEngine.sdaiPutAttrBN(belriTroNewInst, StringTable.GetString(28708), 6, _ownerHandle)
+            IfcEngine.sdaiPutAttrBN(belriTroNewInst, StringTable.GetString(28708), IfcEngine.sdaiINSTANCE, _ownerHandle)
             Dim layers As Long = IfcEngine.sdaiCreateAggrBN(belriTroNewInst, StringTable.GetString(28736))
 
             ' rows holds the instance handles of the exported objects, in the order their groups
             ' were visited.
             For Each l As Long In rows
-                IfcEngine.sdaiAppend(layers, 6, l)
+                IfcEngine.sdaiAppend(layers, IfcEngine.sdaiINSTANCE, l)
             Next
-            IfcEngine.sdaiPutAttrBN(belriTroNewInst, StringTable.GetString(28768), 6, createdRootInstances)
+            IfcEngine.sdaiPutAttrBN(belriTroNewInst, StringTable.GetString(28768), IfcEngine.sdaiINSTANCE, createdRootInstances)
 
         End Sub
 

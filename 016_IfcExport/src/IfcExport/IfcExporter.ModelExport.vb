@@ -29,29 +29,29 @@ Namespace IfcExport
 
             AssignGlobalId(ObjectId)
             WriteNameAndDescription(ObjectId, StringLookup.StringTable.GetString(17462), StringLookup.StringTable.GetString(17474))
-            sdaiPutAttrBN(ObjectId, StringLookup.StringTable.GetString(17528), 6, _ownerHandle)
+            sdaiPutAttrBN(ObjectId, StringLookup.StringTable.GetString(17528), sdaiINSTANCE, _ownerHandle)
             ObjectListId = sdaiCreateAggrBN(ObjectId, StringLookup.StringTable.GetString(17556))
 
             ' Every collected id is added as is, with no check for duplicates or for whether it is
             ' in _instanceIds.
             For Each CurrentId As Long In RowIds
-                sdaiAppend(ObjectListId, 6, CurrentId)
+                sdaiAppend(ObjectListId, sdaiINSTANCE, CurrentId)
             Next
 
-            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(17586), 6, _ownerHandle)
+            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(17586), sdaiINSTANCE, _ownerHandle)
             RelatedListId = sdaiCreateAggrBN(RelationId, StringLookup.StringTable.GetString(17614))
 
             ' The loop stops at the first row with an exported instance, so the relation gets at
             ' most one related element. If no row has one, the list stays empty.
             For Each CurrentRow As Row In MainTable.Rows
                 If _instanceIds.ContainsKey(CurrentRow.KeyValue) Then
-                    sdaiAppend(RelatedListId, 6, _instanceIds(CurrentRow.KeyValue))
+                    sdaiAppend(RelatedListId, sdaiINSTANCE, _instanceIds(CurrentRow.KeyValue))
                     Exit For
                 End If
             Next
 
             ' The relation points to the object only after the object is fully filled in.
-            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(17646), 6, ObjectId)
+            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(17646), sdaiINSTANCE, ObjectId)
 
             ' Clearing and dropping the list makes a second call return early, so the same ids are
             ' never written twice.
@@ -134,20 +134,20 @@ Namespace IfcExport
             PropertySetId = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(18104))
             AssignGlobalId(PropertySetId)
             WriteNameAndDescription(PropertySetId, StringLookup.StringTable.GetString(18136), StringLookup.StringTable.GetString(18148))
-            sdaiPutAttrBN(PropertySetId, StringLookup.StringTable.GetString(18182), 6, _ownerHandle)
+            sdaiPutAttrBN(PropertySetId, StringLookup.StringTable.GetString(18182), sdaiINSTANCE, _ownerHandle)
             PropertyListId = sdaiCreateAggrBN(PropertySetId, StringLookup.StringTable.GetString(18210))
 
             ' Property values are added before the relation is linked to the set.
             AppendCellValue(SourceRow, PropertyListId, FirstText, SecondText)
 
-            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(18240), 6, _ownerHandle)
+            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(18240), sdaiINSTANCE, _ownerHandle)
             RelatedListId = sdaiCreateAggrBN(RelationId, StringLookup.StringTable.GetString(18268))
 
             For Each MatchingRow As Row In MatchingRows
-                sdaiAppend(RelatedListId, 6, _instanceIds(MatchingRow.KeyValue))
+                sdaiAppend(RelatedListId, sdaiINSTANCE, _instanceIds(MatchingRow.KeyValue))
             Next
 
-            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(18300), 6, PropertySetId)
+            sdaiPutAttrBN(RelationId, StringLookup.StringTable.GetString(18300), sdaiINSTANCE, PropertySetId)
 
         End Sub
 
@@ -164,7 +164,7 @@ Namespace IfcExport
             If Not String.IsNullOrEmpty(FirstText) Then
                 CurrentCellKey = New CellSortKey(SourceRow.Cells(StringLookup.StringTable.GetString(18356)), StringLookup.StringTable.GetString(18406), StringLookup.StringTable.GetString(18428), StringLookup.StringTable.GetString(18448))
                 If WriteCell(CurrentCellKey, CellValueId) Then
-                    sdaiAppend(ListId, 6, CellValueId)
+                    sdaiAppend(ListId, sdaiINSTANCE, CellValueId)
                 Else
                     Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(18464))
                 End If
@@ -173,7 +173,7 @@ Namespace IfcExport
             If Not String.IsNullOrEmpty(SecondText) Then
                 CurrentCellKey = New CellSortKey(SourceRow.Cells(StringLookup.StringTable.GetString(18560)), StringLookup.StringTable.GetString(18620), StringLookup.StringTable.GetString(18642), StringLookup.StringTable.GetString(18662))
                 If WriteCell(CurrentCellKey, CellValueId) Then
-                    sdaiAppend(ListId, 6, CellValueId)
+                    sdaiAppend(ListId, sdaiINSTANCE, CellValueId)
                 Else
                     Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(18678))
                 End If

@@ -31,7 +31,7 @@ Namespace IfcExport
                 instance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, ifcClass)
                 AssignGlobalId(instance)
                 PutStringAttribute(instance, StringTable.GetString(34022), ifcClass)
-                IfcEngine.sdaiPutAttrBN(instance, StringTable.GetString(34034), 6, _ownerHandle)
+                IfcEngine.sdaiPutAttrBN(instance, StringTable.GetString(34034), IfcEngine.sdaiINSTANCE, _ownerHandle)
 
                 For Each prop In properties
 
@@ -62,7 +62,7 @@ Namespace IfcExport
                                             attributeIdentityKey = prop.Definition.Identity.SourceKey
                                         End If
                                         If AttributeGroups.ContainsKey(attributeIdentityKey) Then
-                                            IfcEngine.sdaiPutAttrBN(instance, attributeName, 5, GetUtf8Address(value))
+                                            IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiENUM, GetUtf8Address(value))
                                         Else
                                             PutStringAttribute(instance, attributeName, value)
                                         End If
@@ -70,14 +70,14 @@ Namespace IfcExport
 
 
                                 ElseIf prop.Definition.DataType = Columns.ColumnType.[Double] Then
-                                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(CType(prop.Value, DoubleValue).Value))
+                                    IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiREAL, GetPinnedAddress(CType(prop.Value, DoubleValue).Value))
 
                                 ElseIf prop.Definition.DataType = Columns.ColumnType.Reference Then
 
                                     If prop.Definition.AggregationType = AggregationType.Scalar Then
                                         Dim rValue As ReferenceValue = CType(prop.Value, ReferenceValue)
                                         If _instanceIds.ContainsKey(rValue.RowKey.Value) Then
-                                            IfcEngine.sdaiPutAttrBN(instance, attributeName, 6, _instanceIds(rValue.RowKey.Value))
+                                            IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiINSTANCE, _instanceIds(rValue.RowKey.Value))
                                         End If
 
                                     ElseIf prop.Definition.AggregationType = AggregationType.List Then
@@ -98,21 +98,21 @@ Namespace IfcExport
                                             For Each rv In rValueArray
                                                 If _instanceIds.ContainsKey(rv.RowKey.Value) Then
 
-                                                    IfcEngine.sdaiAppend(aggr, 6, _instanceIds(rv.RowKey.Value))
+                                                    IfcEngine.sdaiAppend(aggr, IfcEngine.sdaiINSTANCE, _instanceIds(rv.RowKey.Value))
                                                 End If
                                             Next
                                         End If
                                     End If
 
                                 ElseIf prop.Definition.DataType = Columns.ColumnType.[Boolean] Then
-                                    IfcEngine.sdaiPutAttrBN(instance, attributeName, 4, CType(prop.Value, BooleanValue).Value)
+                                    IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiBOOLEAN, CType(prop.Value, BooleanValue).Value)
 
                                 ElseIf prop.Definition.DataType = Columns.ColumnType.MeasureValue Then
 
                                     If prop.Definition.AggregationType = AggregationType.Scalar Then
                                         Dim mValue As MeasureValue = CType(prop.Value, MeasureValue)
                                         Dim value As Double = mValue.Value
-                                        IfcEngine.sdaiPutAttrBN(instance, attributeName, 9, GetPinnedAddress(value))
+                                        IfcEngine.sdaiPutAttrBN(instance, attributeName, IfcEngine.sdaiREAL, GetPinnedAddress(value))
 
                                     ElseIf prop.Definition.AggregationType = AggregationType.List Then
 
@@ -122,7 +122,7 @@ Namespace IfcExport
                                         If mValueArray IsNot Nothing Then
                                             Dim aggr As Int64 = IfcEngine.sdaiCreateAggrBN(instance, attributeName)
                                             For Each mValue In mValueArray.Items
-                                                IfcEngine.sdaiAppend(aggr, 9, GetPinnedAddress(mValue.Value))
+                                                IfcEngine.sdaiAppend(aggr, IfcEngine.sdaiREAL, GetPinnedAddress(mValue.Value))
                                             Next
                                         End If
                                     End If
@@ -285,14 +285,14 @@ Namespace IfcExport
                     Dim relationship As Int64 = 0
                     relationship = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(34530))
                     aggregation = IfcEngine.sdaiCreateAggrBN(relationship, StringTable.GetString(34566))
-                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34598), 6, instanceId)
+                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34598), IfcEngine.sdaiINSTANCE, instanceId)
                     AssignGlobalId(relationship)
-                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34630), 6, _ownerHandle)
+                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34630), IfcEngine.sdaiINSTANCE, _ownerHandle)
 
                     For Each aggregatedRow As Row In aggregatedRows
                         Dim childId As Int64 = 0
                         If _instanceIds.TryGetValue(aggregatedRow.KeyValue, childId) Then
-                            IfcEngine.sdaiAppend(aggregation, 6, childId)
+                            IfcEngine.sdaiAppend(aggregation, IfcEngine.sdaiINSTANCE, childId)
                         End If
                     Next
                 End If
@@ -304,14 +304,14 @@ Namespace IfcExport
                     Dim relationship As Int64 = 0
                     relationship = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringTable.GetString(34658))
                     containment = IfcEngine.sdaiCreateAggrBN(relationship, StringTable.GetString(34728))
-                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34762), 6, instanceId)
+                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34762), IfcEngine.sdaiINSTANCE, instanceId)
                     AssignGlobalId(relationship)
-                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34800), 6, _ownerHandle)
+                    IfcEngine.sdaiPutAttrBN(relationship, StringTable.GetString(34800), IfcEngine.sdaiINSTANCE, _ownerHandle)
 
                     For Each containedRow As Row In containedRows
                         Dim childId As Int64 = 0
                         If _instanceIds.TryGetValue(containedRow.KeyValue, childId) Then
-                            IfcEngine.sdaiAppend(containment, 6, childId)
+                            IfcEngine.sdaiAppend(containment, IfcEngine.sdaiINSTANCE, childId)
                         End If
                     Next
                 End If

@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class IfcExporter
 
         Dim c = sdaiCreateAggrBN(listLID, "")
         For Each k As MeasureValue In bnds.Items
-            sdaiAppend(c, 9, GetPinnedAddress(k.Value))
+            sdaiAppend(c, sdaiREAL, GetPinnedAddress(k.Value))
         Next
 
     End Sub
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class IfcExporter
 
                     Dim c = sdaiCreateAggrBN(listLID, "IfcCartesianPointList2D")
                     For Each k As Double In bnds.Items
-                        sdaiAppend(c, 9, GetPinnedAddress(k))
+                        sdaiAppend(c, sdaiREAL, GetPinnedAddress(k))
                     Next
 
                 Else : _instanceIds.Add(row.KeyValue, line)
@@ -135,9 +135,9 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         l2 = sdaiCreateAggrBN(newLM, "IfcCartesianPoint")
-        sdaiAppend(l2, 9, GetPinnedAddress(x))
-        sdaiAppend(l2, 9, GetPinnedAddress(y))
-        sdaiAppend(l2, 9, GetPinnedAddress(z))
+        sdaiAppend(l2, sdaiREAL, GetPinnedAddress(x))
+        sdaiAppend(l2, sdaiREAL, GetPinnedAddress(y))
+        sdaiAppend(l2, sdaiREAL, GetPinnedAddress(z))
 
         Return newLM
     End Function
@@ -159,9 +159,9 @@ Partial Friend NotInheritable Class IfcExporter
                 ClassIdMap.Add(key, newLM)
 
                 l2 = sdaiCreateAggrBN(newLM, "IfcLengthMeasure")
-                sdaiAppend(l2, 9, GetPinnedAddress(x))
-                sdaiAppend(l2, 9, GetPinnedAddress(y))
-                sdaiAppend(l2, 9, GetPinnedAddress(z))
+                sdaiAppend(l2, sdaiREAL, GetPinnedAddress(x))
+                sdaiAppend(l2, sdaiREAL, GetPinnedAddress(y))
+                sdaiAppend(l2, sdaiREAL, GetPinnedAddress(z))
             Else : Return existingLM
             End If
         Else : Return 0
@@ -206,12 +206,12 @@ Partial Friend NotInheritable Class IfcExporter
         ' When the export target is IFC, the text is stored by string index and the encoding check
         ' below is skipped.
         If ExportOptions.IsIfc() Then
-            Return sdaiCreateADB(11, GetUnicodeAddress(oc))
+            Return sdaiCreateADB(sdaiUNICODE, GetUnicodeAddress(oc))
         End If
         ' Only UTF16 text takes the Unicode address. Every other encoding is packed and written
         ' with sdaiSTRING as the value type.
         Select Case GetStringEncodingFor(oc)
-            Case StringEncoding.Unicode : Return sdaiCreateADB(11, GetUnicodeAddress(oc))
+            Case StringEncoding.Unicode : Return sdaiCreateADB(sdaiUNICODE, GetUnicodeAddress(oc))
         End Select
         Return sdaiCreateADB(sdaiSTRING, GetPackedAddress(oc))
     End Function

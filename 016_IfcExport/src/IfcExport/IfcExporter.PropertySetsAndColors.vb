@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class IfcExporter
         listOfValuesInstance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IfcPropertyEnumeratedValue")
         AssignGlobalId(listOfValuesInstance)
         PutStringAttribute(listOfValuesInstance, "Name", header.Name)
-        IfcEngine.sdaiPutAttrBN(listOfValuesInstance, "OwnerHistory", 6, _ownerHandle)
+        IfcEngine.sdaiPutAttrBN(listOfValuesInstance, "OwnerHistory", IfcEngine.sdaiINSTANCE, _ownerHandle)
 
         listOfValuesInstanceRef = IfcEngine.sdaiCreateAggrBN(listOfValuesInstance, "EnumerationValues")
 
@@ -59,13 +59,13 @@ Partial Friend NotInheritable Class IfcExporter
             ' Items with no written single value are reported and left out, so the enumeration can
             ' be shorter than header.Items or empty.
             If propertySingleValueInstancies.ContainsKey(val) Then
-                IfcEngine.sdaiAppend(listOfValuesInstanceRef, 6, propertySingleValueInstancies(val))
+                IfcEngine.sdaiAppend(listOfValuesInstanceRef, IfcEngine.sdaiINSTANCE, propertySingleValueInstancies(val))
             Else
                 CoreApplication.ReportWarning("ReferenceValue not found in collection")
             End If
         Next
 
-        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "OwnerHistory", 6, _ownerHandle)
+        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "OwnerHistory", IfcEngine.sdaiINSTANCE, _ownerHandle)
 
         rowInstancy = IfcEngine.sdaiCreateAggrBN(singleValueInstancy, "PropertyDefinitions")
 
@@ -73,11 +73,11 @@ Partial Friend NotInheritable Class IfcExporter
         For Each rowRef As BaseReference In rows
             ' Rows with no exported instance are dropped without a warning.
             If _instanceIds.ContainsKey(rowRef.RowKey.Value) Then
-                IfcEngine.sdaiAppend(rowInstancy, 6, _instanceIds(rowRef.RowKey.Value))
+                IfcEngine.sdaiAppend(rowInstancy, IfcEngine.sdaiINSTANCE, _instanceIds(rowRef.RowKey.Value))
             End If
         Next
         ' The enumeration instance is linked only after both aggregates are filled.
-        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "EnumerationReference", 6, listOfValuesInstance)
+        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "EnumerationReference", IfcEngine.sdaiINSTANCE, listOfValuesInstance)
     End Sub
 
     Friend Sub WriteColorStyles(ByVal tableView As BaseTableView)
@@ -168,25 +168,25 @@ Partial Friend NotInheritable Class IfcExporter
         listOfValuesInstance = IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IfcPropertyEnumeratedValue")
         AssignGlobalId(listOfValuesInstance)
         PutStringAttribute(listOfValuesInstance, "Name", "Parent")
-        IfcEngine.sdaiPutAttrBN(listOfValuesInstance, "OwnerHistory", 6, _ownerHandle)
+        IfcEngine.sdaiPutAttrBN(listOfValuesInstance, "OwnerHistory", IfcEngine.sdaiINSTANCE, _ownerHandle)
 
         listOfValuesInstanceRef = IfcEngine.sdaiCreateAggrBN(listOfValuesInstance, "EnumerationValues")
         ' The values are appended in list order, which matches the red, green, blue order from
         ' TryCreateColorStyle.
         For Each val In propertySingleValueInstancies
-            IfcEngine.sdaiAppend(listOfValuesInstanceRef, 6, val)
+            IfcEngine.sdaiAppend(listOfValuesInstanceRef, IfcEngine.sdaiINSTANCE, val)
         Next
 
-        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "OwnerHistory", 6, _ownerHandle)
+        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "OwnerHistory", IfcEngine.sdaiINSTANCE, _ownerHandle)
 
         rowInstancy = IfcEngine.sdaiCreateAggrBN(singleValueInstancy, "PropertyDefinitions")
         For Each objRef In rows
             If _instanceIds.ContainsKey(objRef.RowKey.Value) Then
-                IfcEngine.sdaiAppend(rowInstancy, 6, _instanceIds(objRef.RowKey.Value))
+                IfcEngine.sdaiAppend(rowInstancy, IfcEngine.sdaiINSTANCE, _instanceIds(objRef.RowKey.Value))
             End If
         Next
 
-        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "EnumerationReference", 6, listOfValuesInstance)
+        IfcEngine.sdaiPutAttrBN(singleValueInstancy, "EnumerationReference", IfcEngine.sdaiINSTANCE, listOfValuesInstance)
     End Sub
 
     Friend Function TryCreateColorStyle(ByVal styleColor As Color, ByRef singleValues As List(Of Long)) As Boolean
@@ -219,17 +219,17 @@ Partial Friend NotInheritable Class IfcExporter
         sdaiRDB = "IFC2X3.SINGLE"
         ' The same ADB variable is reused for each channel. Each value is attached to its instance
         ' before the next ADB is built.
-        sdaiSummary = IfcEngine.sdaiCreateADB(7, GetPinnedAddress(r))
+        sdaiSummary = IfcEngine.sdaiCreateADB(IfcEngine.sdaiINTEGER, GetPinnedAddress(r))
         IfcEngine.sdaiPutADBTypePath(sdaiSummary, 1, GetPackedAddress(sdaiRDB))
-        IfcEngine.sdaiPutAttrBN(redInstance, valueAttribute, 1, sdaiSummary)
+        IfcEngine.sdaiPutAttrBN(redInstance, valueAttribute, IfcEngine.sdaiADB, sdaiSummary)
 
-        sdaiSummary = IfcEngine.sdaiCreateADB(7, GetPinnedAddress(g))
+        sdaiSummary = IfcEngine.sdaiCreateADB(IfcEngine.sdaiINTEGER, GetPinnedAddress(g))
         IfcEngine.sdaiPutADBTypePath(sdaiSummary, 1, GetPackedAddress(sdaiRDB))
-        IfcEngine.sdaiPutAttrBN(greenInstance, valueAttribute, 1, sdaiSummary)
+        IfcEngine.sdaiPutAttrBN(greenInstance, valueAttribute, IfcEngine.sdaiADB, sdaiSummary)
 
-        sdaiSummary = IfcEngine.sdaiCreateADB(7, GetPinnedAddress(b))
+        sdaiSummary = IfcEngine.sdaiCreateADB(IfcEngine.sdaiINTEGER, GetPinnedAddress(b))
         IfcEngine.sdaiPutADBTypePath(sdaiSummary, 1, GetPackedAddress(sdaiRDB))
-        IfcEngine.sdaiPutAttrBN(blueInstance, valueAttribute, 1, sdaiSummary)
+        IfcEngine.sdaiPutAttrBN(blueInstance, valueAttribute, IfcEngine.sdaiADB, sdaiSummary)
 
         ' The three handles are added together or not at all, so on success the list gains red,
         ' green and blue in that order, and on failure it is left unchanged.

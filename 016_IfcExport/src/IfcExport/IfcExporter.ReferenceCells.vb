@@ -42,7 +42,7 @@ Namespace IfcExport
                                 ' A single reference is written only for rows without a link
                                 ' entry. Linked rows keep whatever the link already set.
                                 If Not RowLinks.TryGetValue(sourceRow, link) Then
-                                    IfcEngine.sdaiPutAttrBN(instance, identity.Name, 6, _instanceIds(reference.RowKey.Value))
+                                    IfcEngine.sdaiPutAttrBN(instance, identity.Name, IfcEngine.sdaiINSTANCE, _instanceIds(reference.RowKey.Value))
                                 End If
                             End If
                         Else
@@ -85,10 +85,10 @@ Namespace IfcExport
                                                 ' appended a second time to the aggregate it came
                                                 ' from.
                                                 If Not item = link.Row.Reference Then
-                                                    IfcEngine.sdaiAppend(aggregate, 6, _instanceIds(item.RowKey.Value))
+                                                    IfcEngine.sdaiAppend(aggregate, IfcEngine.sdaiINSTANCE, _instanceIds(item.RowKey.Value))
                                                 End If
                                             Else
-                                                IfcEngine.sdaiAppend(aggregate, 6, _instanceIds(item.RowKey.Value))
+                                                IfcEngine.sdaiAppend(aggregate, IfcEngine.sdaiINSTANCE, _instanceIds(item.RowKey.Value))
                                             End If
                                         End If
                                     Next

@@ -200,13 +200,13 @@ Partial Friend NotInheritable Class IfcExporter
 									ProcessCell(_modelHandle, objectIdentifierEntity, targetEntityRow, objectColumn)
 								Next
 
-								IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, ifcPropertyNameMetadata, 6, objectIdentifierEntity)
+								IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, ifcPropertyNameMetadata, IfcEngine.sdaiINSTANCE, objectIdentifierEntity)
 
 							End If
 
 						Else
 
-							IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, ifcPropertyNameMetadata, 6, _instanceIds(referencedValues.RowKey.Value))
+							IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, ifcPropertyNameMetadata, IfcEngine.sdaiINSTANCE, _instanceIds(referencedValues.RowKey.Value))
 
 						End If
 
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class IfcExporter
 
 		If Not isLocalReferenceSet Then
 
-			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31262), 6, _ownerHandle)
+			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31262), IfcEngine.sdaiINSTANCE, _ownerHandle)
 
 		End If
 
@@ -241,11 +241,11 @@ Partial Friend NotInheritable Class IfcExporter
 		If Not String.IsNullOrEmpty(groupObjectDescription) Then
 
 			PutStringAttribute(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31290), groupObjectDescription)
-			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31316), 5, GetUtf8Address(StringLookup.StringTable.GetString(31348)))
+			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31316), IfcEngine.sdaiENUM, GetUtf8Address(StringLookup.StringTable.GetString(31348)))
 
 		ElseIf Not String.IsNullOrEmpty(groupObjectGuid) Then
 
-			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31374), 5, GetPackedAddress(groupObjectGuid))
+			IfcEngine.sdaiPutAttrBN(groupObjectsIdentifierEntity, StringLookup.StringTable.GetString(31374), IfcEngine.sdaiENUM, GetPackedAddress(groupObjectGuid))
 
 		End If
 
@@ -323,10 +323,10 @@ Partial Friend NotInheritable Class IfcExporter
 					' id. The group is the only element of its aggregate.
 					Dim assignmentEntity As Long = IfcEngine.sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(32238))
 					AssignGlobalId(assignmentEntity)
-					IfcEngine.sdaiPutAttrBN(assignmentEntity, StringLookup.StringTable.GetString(32290), 6, _ownerHandle)
-					IfcEngine.sdaiPutAttrBN(assignmentEntity, StringLookup.StringTable.GetString(32318), 6, referenceEntityIdentifier)
+					IfcEngine.sdaiPutAttrBN(assignmentEntity, StringLookup.StringTable.GetString(32290), IfcEngine.sdaiINSTANCE, _ownerHandle)
+					IfcEngine.sdaiPutAttrBN(assignmentEntity, StringLookup.StringTable.GetString(32318), IfcEngine.sdaiINSTANCE, referenceEntityIdentifier)
 					Dim sdaiVariableGroupAggregation As Long = IfcEngine.sdaiCreateAggrBN(assignmentEntity, StringLookup.StringTable.GetString(32354))
-					IfcEngine.sdaiAppend(sdaiVariableGroupAggregation, 6, groupObjectsIdentifierEntity)
+					IfcEngine.sdaiAppend(sdaiVariableGroupAggregation, IfcEngine.sdaiINSTANCE, groupObjectsIdentifierEntity)
 
 				End If
 			Next
@@ -340,11 +340,11 @@ Partial Friend NotInheritable Class IfcExporter
 
 		For Each entityRowView As RowView In entityRowviews
 			If _instanceIds.ContainsKey(entityRowView.KeyValue) Then
-				IfcEngine.sdaiAppend(groupedObjectsAggregation, 6, _instanceIds(entityRowView.KeyValue))
+				IfcEngine.sdaiAppend(groupedObjectsAggregation, IfcEngine.sdaiINSTANCE, _instanceIds(entityRowView.KeyValue))
 			End If
 		Next
 
-		IfcEngine.sdaiPutAttrBN(groupAssignmentEntity, StringLookup.StringTable.GetString(32460), 6, groupObjectsIdentifierEntity)
+		IfcEngine.sdaiPutAttrBN(groupAssignmentEntity, StringLookup.StringTable.GetString(32460), IfcEngine.sdaiINSTANCE, groupObjectsIdentifierEntity)
 
 		Return True
 

@@ -36,13 +36,13 @@ Namespace IfcExport
                 Dim measureValue As DoubleValue = DirectCast(cell.Value, DoubleValue)
                 If measureValue IsNot Nothing Then
                     measureAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12584))
-                    measureAdb = sdaiCreateADB(9, GetPinnedAddress(measureValue.Value))
+                    measureAdb = sdaiCreateADB(sdaiREAL, GetPinnedAddress(measureValue.Value))
                     If measureType IsNot Nothing Then
                         ' Without a type name, the ADB is appended with no type path. With one,
                         ' the name is upper-cased first.
                         sdaiPutADBTypePath(measureAdb, 1, CType(GetPackedAddress(measureType.ToUpper()), IntPtr))
                     End If
-                    sdaiAppend(measureAggregate, 1, measureAdb)
+                    sdaiAppend(measureAggregate, sdaiADB, measureAdb)
                 End If
             End If
 
@@ -52,11 +52,11 @@ Namespace IfcExport
                 Dim scaleValue As DoubleValue = DirectCast(cell.Value, DoubleValue)
                 If scaleValue IsNot Nothing Then
                     scaleAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12598))
-                    scaleAdb = sdaiCreateADB(9, GetPinnedAddress(scaleValue.Value))
+                    scaleAdb = sdaiCreateADB(sdaiREAL, GetPinnedAddress(scaleValue.Value))
                     If scaleType IsNot Nothing Then
                         sdaiPutADBTypePath(scaleAdb, 1, CType(GetPackedAddress(scaleType.ToUpper()), IntPtr))
                     End If
-                    sdaiAppend(scaleAggregate, 1, scaleAdb)
+                    sdaiAppend(scaleAggregate, sdaiADB, scaleAdb)
                 End If
             End If
 
@@ -68,13 +68,13 @@ Namespace IfcExport
             ' BooleanValue values.
             cell = sourceRow.Cells(FlagColumn.Key)
             If cell.Status = CellStatus.HasValue Then
-                sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12612), 4, DirectCast(cell.Value, BooleanValue).Value)
+                sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12612), sdaiBOOLEAN, DirectCast(cell.Value, BooleanValue).Value)
             End If
 
             cell = sourceRow.Cells(NameColumn.Key)
             If cell.Status = CellStatus.HasValue Then
                 Dim nameText As String = DirectCast(cell.Value, StringValue).Value
-                sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12644), 5, GetUtf8Address(nameText))
+                sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12644), sdaiENUM, GetUtf8Address(nameText))
             End If
 
             cell = sourceRow.Cells(RelatedRefs.Key)
@@ -88,7 +88,7 @@ Namespace IfcExport
                     ExportRow2(ifcModel, relatedRow)
                 End If
                 If _instanceIds.TryGetValue(relatedRef.RowKey.Value, refInstance) Then
-                    sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12688), 6, refInstance)
+                    sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12688), sdaiINSTANCE, refInstance)
                 End If
             End If
 
@@ -103,10 +103,10 @@ Namespace IfcExport
                     If measureAggregate = 0 Then
                         measureAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12712))
                         If _instanceIds.TryGetValue(ownerRef.RowKey.Value, refInstance) Then
-                            sdaiAppend(measureAggregate, 6, refInstance)
+                            sdaiAppend(measureAggregate, sdaiINSTANCE, refInstance)
                         End If
                     ElseIf _instanceIds.TryGetValue(ownerRef.RowKey.Value, refInstance) Then
-                        sdaiAppend(measureAggregate, 6, refInstance)
+                        sdaiAppend(measureAggregate, sdaiINSTANCE, refInstance)
                     End If
                 End If
             End If
@@ -120,10 +120,10 @@ Namespace IfcExport
                     If scaleAggregate = 0 Then
                         scaleAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12726))
                         If _instanceIds.TryGetValue(childRef.RowKey.Value, refInstance) Then
-                            sdaiAppend(scaleAggregate, 6, refInstance)
+                            sdaiAppend(scaleAggregate, sdaiINSTANCE, refInstance)
                         End If
                     ElseIf _instanceIds.TryGetValue(childRef.RowKey.Value, refInstance) Then
-                        sdaiAppend(scaleAggregate, 6, refInstance)
+                        sdaiAppend(scaleAggregate, sdaiINSTANCE, refInstance)
                     End If
                 End If
             End If

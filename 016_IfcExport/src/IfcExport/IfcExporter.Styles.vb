@@ -123,33 +123,33 @@ Partial Friend NotInheritable Class IfcExporter
 
         AguerisColour = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IFCCOLOURRGB")
         ' Byte channels are scaled to 0..1, so 128 / 255 gives about 0.502.
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(AguerisColour, "Red", 9, GetPinnedAddress(style.Color.R / 255))
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(AguerisColour, "Green", 9, GetPinnedAddress(style.Color.G / 255))
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(AguerisColour, "Blue", 9, GetPinnedAddress(style.Color.B / 255))
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(AguerisColour, "Red", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiREAL, GetPinnedAddress(style.Color.R / 255))
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(AguerisColour, "Green", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiREAL, GetPinnedAddress(style.Color.G / 255))
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(AguerisColour, "Blue", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiREAL, GetPinnedAddress(style.Color.B / 255))
 
         shadingStyle = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IFCSURFACESTYLESHADING")
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "SurfaceColour", 6, AguerisColour)
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "SurfaceColour", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiINSTANCE, AguerisColour)
 
         ' Values outside 0..1 are reported and written as 0.0.
         If style.Transparency.Value < 0 OrElse style.Transparency.Value > 1 Then
             Application.ReportWarning("Invalid transparency value: " & style.Transparency.Value.ToString())
-            Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "Transparency", 9, GetPinnedAddress(0.0))
+            Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "Transparency", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiREAL, GetPinnedAddress(0.0))
         Else
             ' The stored value is inverted, so 0.25 is written as 0.75.
-            Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "Transparency", 9, GetPinnedAddress(1 - style.Transparency.Value))
+            Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "Transparency", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiREAL, GetPinnedAddress(1 - style.Transparency.Value))
         End If
 
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "Side", 5, GetUtf8Address("BOTH"))
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(shadingStyle, "Side", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiENUM, GetUtf8Address("BOTH"))
 
         transparencyColour = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IFCSURFACESTYLE")
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(transparencyColour, "Side", 5, GetUtf8Address("BOTH"))
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(transparencyColour, "Side", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiENUM, GetUtf8Address("BOTH"))
 
         stylesAggregate = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateAggrBN(transparencyColour, "Styles")
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiAppend(stylesAggregate, 6, shadingStyle)
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiAppend(stylesAggregate, Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiINSTANCE, shadingStyle)
 
         instance = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IFCPRESENTATIONSTYLEASSIGNMENT")
         stylesAggregate = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateAggrBN(instance, "Styles")
-        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiAppend(stylesAggregate, 6, transparencyColour)
+        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiAppend(stylesAggregate, Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiINSTANCE, transparencyColour)
 
         If instance = 0 Then
             Return False
@@ -178,8 +178,8 @@ Partial Friend NotInheritable Class IfcExporter
                     If _instanceIds.ContainsKey(rRowItem.KeyValue) Then
                         x_Transition = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateInstanceBN(_modelHandle, "IFCSTYLEDITEM")
                         x_Styles = Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiCreateAggrBN(x_Transition, "Styles")
-                        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiAppend(x_Styles, 6, Instancies(style))
-                        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(x_Transition, "Item", 6, _instanceIds(rRowItem.KeyValue))
+                        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiAppend(x_Styles, Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiINSTANCE, Instancies(style))
+                        Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiPutAttrBN(x_Transition, "Item", Belritro.simplebim.Developer.Core.Modules.IFC4Dravarex.IfcEngine.sdaiINSTANCE, _instanceIds(rRowItem.KeyValue))
 
                     End If
                 Next

@@ -53,13 +53,13 @@ Partial Friend NotInheritable Class IfcExporter
   Private Function CreateComplexUnitInstance(ByVal elements As Long, ByVal unitName As Long, ByVal userDefinedType As Long, ByVal additionalValue As Long, ByVal unitType As Long, ByVal description As Long, ByVal definitionalValues As Long) As Long
     Dim unit As Long
     unit = sdaiCreateInstanceBN(_modelHandle, "IFC4.DERIVEDUNIT")
-    sdaiPutAttrBN(unit, "Elements", 7L, GetPinnedAddress(elements))
-    sdaiPutAttrBN(unit, "Name", 7L, GetPinnedHandleAddress(Me, unitName))
-    sdaiPutAttrBN(unit, "UserDefinedType", 7L, GetPinnedAddress(userDefinedType))
-    sdaiPutAttrBN(unit, StringLookup.StringTable.LSp0PF7Dn(42624), 7L, GetPinnedAddress(additionalValue))
-    sdaiPutAttrBN(unit, "UnitType", 7L, GetPinnedAddress(unitType))
-    sdaiPutAttrBN(unit, "Description", 7L, GetPinnedAddress(description))
-    sdaiPutAttrBN(unit, "DefinitionalValues", 7L, GetPinnedHandleAddress(Me, definitionalValues))
+    sdaiPutAttrBN(unit, "Elements", sdaiINTEGER, GetPinnedAddress(elements))
+    sdaiPutAttrBN(unit, "Name", sdaiINTEGER, GetPinnedHandleAddress(Me, unitName))
+    sdaiPutAttrBN(unit, "UserDefinedType", sdaiINTEGER, GetPinnedAddress(userDefinedType))
+    sdaiPutAttrBN(unit, StringLookup.StringTable.LSp0PF7Dn(42624), sdaiINTEGER, GetPinnedAddress(additionalValue))
+    sdaiPutAttrBN(unit, "UnitType", sdaiINTEGER, GetPinnedAddress(unitType))
+    sdaiPutAttrBN(unit, "Description", sdaiINTEGER, GetPinnedAddress(description))
+    sdaiPutAttrBN(unit, "DefinitionalValues", sdaiINTEGER, GetPinnedHandleAddress(Me, definitionalValues))
     Return unit
   End Function
 

@@ -166,7 +166,7 @@ Partial Friend Class ClassificationWriter
         Dim SIObjectType As String = String.Empty
 
         ' If the attribute cannot be read, the method returns False and leaves y unchanged.
-        If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.GetString(18390), 2, SIObjectTypeObject) = 0 Then Return False
+        If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.GetString(18390), IfcEngine.sdaiAGGR, SIObjectTypeObject) = 0 Then Return False
 
         SIObjectTypeObjectAttributesCount = 0
         jj = 0
@@ -174,7 +174,7 @@ Partial Friend Class ClassificationWriter
         For jj = 0 To SIObjectTypeObjectAttributesCount - 1
             relatedObject = 0
             ' Aggregate elements that come back as 0 are skipped.
-            IfcEngine.engiGetAggrElement(SIObjectTypeObject, jj, 6, relatedObject)
+            IfcEngine.engiGetAggrElement(SIObjectTypeObject, jj, IfcEngine.sdaiINSTANCE, relatedObject)
             If relatedObject <> 0 Then
                 TheClass = IfcEngine.engiGetInstanceClassInfo(relatedObject)
                 SIObjectType = AnsiPointerToString(TheClass)

@@ -52,9 +52,9 @@ Partial Friend Class ClassificationWriter
 
             Dim relatedInstance As Int64 = 0
 
-            If (IfcEngine.sdaiGetAttrBN(instance, "IfcObjectTypeOID", 6, relatedInstance) <> 0) Then
+            If (IfcEngine.sdaiGetAttrBN(instance, "IfcObjectTypeOID", IfcEngine.sdaiINSTANCE, relatedInstance) <> 0) Then
 
-                If (IfcEngine.sdaiGetAttrBN(relatedInstance, "Clockwork", 6, placementInstance) <> 0) Then
+                If (IfcEngine.sdaiGetAttrBN(relatedInstance, "Clockwork", IfcEngine.sdaiINSTANCE, placementInstance) <> 0) Then
 
                     placement = ComputeLocalPlacement(placementInstance)
                     placement = New Matrix4(placement.Get()(0), placement.Get()(1), _
@@ -82,7 +82,7 @@ Partial Friend Class ClassificationWriter
 
         Else
 
-            If (IfcEngine.sdaiGetAttrBN(instance, "ObjectPlacement", 6, placementInstance) <> 0) Then
+            If (IfcEngine.sdaiGetAttrBN(instance, "ObjectPlacement", IfcEngine.sdaiINSTANCE, placementInstance) <> 0) Then
 
                 placement = ComputeLocalPlacement(placementInstance)
                 placement = New Matrix4(placement.Get()(0), placement.Get()(1), _

@@ -261,8 +261,8 @@ Partial Friend Class ClassificationWriter
         ' A zero return from sdaiGetAttrBN means the attribute could not be read, and the element
         ' then counts as having no match. The value read with 6 is used as an instance, the one
         ' read with 2 as an aggregate to count.
-        If IfcEngine.sdaiGetAttrBN(nEntityInstance, StringResources.StringResources.GetString(7646), 6, lRelation) = 0 Then Return False
-        If IfcEngine.sdaiGetAttrBN(lRelation, StringResources.StringResources.GetString(7678), 2, lPropertySets) = 0 Then Return False
+        If IfcEngine.sdaiGetAttrBN(nEntityInstance, StringResources.StringResources.GetString(7646), IfcEngine.sdaiINSTANCE, lRelation) = 0 Then Return False
+        If IfcEngine.sdaiGetAttrBN(lRelation, StringResources.StringResources.GetString(7678), IfcEngine.sdaiAGGR, lPropertySets) = 0 Then Return False
         Dim lAttrSz2 As Long = 0
         lAttrSz2 = IfcEngine.sdaiGetMemberCount(lPropertySets)
 
@@ -270,7 +270,7 @@ Partial Friend Class ClassificationWriter
         While lCounter < lAttrSz2
             Dim lDprAggreElem As Long = 0
             ' Zero handles in the aggregate are skipped and do not end the search.
-            IfcEngine.engiGetAggrElement(lPropertySets, lCounter, 6, lDprAggreElem)
+            IfcEngine.engiGetAggrElement(lPropertySets, lCounter, IfcEngine.sdaiINSTANCE, lDprAggreElem)
             If lDprAggreElem <> 0 Then
                 Dim PropertySetAttr As String = ReadNamedAttribute(lDprAggreElem, StringResources.StringResources.GetString(7712), bFromCW)
                 ' Only the read attribute is upper-cased. The resource string it is compared with
@@ -278,13 +278,13 @@ Partial Friend Class ClassificationWriter
                 If Not String.IsNullOrEmpty(PropertySetAttr) AndAlso PropertySetAttr.ToUpper = StringResources.StringResources.GetString(7764) Then
                     ' AttributeArray is overwritten by each successful read, so each inner loop
                     ' walks only the members of the current element.
-                    If IfcEngine.sdaiGetAttrBN(lDprAggreElem, StringResources.StringResources.GetString(7776), 2, AttributeArray) <> 0 Then
+                    If IfcEngine.sdaiGetAttrBN(lDprAggreElem, StringResources.StringResources.GetString(7776), IfcEngine.sdaiAGGR, AttributeArray) <> 0 Then
                         Dim ArraySize As Long = 0
                         ArraySize = IfcEngine.sdaiGetMemberCount(AttributeArray)
                         Dim j As Long = 0
                         While j < ArraySize
                             Dim AggrElement As Long = 0
-                            IfcEngine.engiGetAggrElement(AttributeArray, j, 6, AggrElement)
+                            IfcEngine.engiGetAggrElement(AttributeArray, j, IfcEngine.sdaiINSTANCE, AggrElement)
                             If AggrElement <> 0 Then
                                 Dim lClassInfo As Long = IfcEngine.engiGetInstanceClassInfo(AggrElement)
                                 Dim AttributeName As String = AnsiPointerToString(lClassInfo)
@@ -321,25 +321,25 @@ Partial Friend Class ClassificationWriter
 
         ' Same walk as FindMatchingIfcElement with one more step: a member of the searched class
         ' counts only if the instance it references is of the second class.
-        If IfcEngine.sdaiGetAttrBN(nEntityInstance, StringResources.StringResources.GetString(7872), 6, lRelation) = 0 Then Return False
-        If IfcEngine.sdaiGetAttrBN(lRelation, StringResources.StringResources.GetString(7904), 2, lPropertySets) = 0 Then Return False
+        If IfcEngine.sdaiGetAttrBN(nEntityInstance, StringResources.StringResources.GetString(7872), IfcEngine.sdaiINSTANCE, lRelation) = 0 Then Return False
+        If IfcEngine.sdaiGetAttrBN(lRelation, StringResources.StringResources.GetString(7904), IfcEngine.sdaiAGGR, lPropertySets) = 0 Then Return False
         Dim lAttrSz2 As Long = 0
         lAttrSz2 = IfcEngine.sdaiGetMemberCount(lPropertySets)
 
         Dim lCounter As Long = 0
         While lCounter < lAttrSz2
             Dim lDprAggreElem As Long = 0
-            IfcEngine.engiGetAggrElement(lPropertySets, lCounter, 6, lDprAggreElem)
+            IfcEngine.engiGetAggrElement(lPropertySets, lCounter, IfcEngine.sdaiINSTANCE, lDprAggreElem)
             If lDprAggreElem <> 0 Then
                 Dim PropertySetAttr As String = ReadNamedAttribute(lDprAggreElem, StringResources.StringResources.GetString(7938), bFromCW)
                 If Not String.IsNullOrEmpty(PropertySetAttr) AndAlso PropertySetAttr.ToUpper = StringResources.StringResources.GetString(7990) Then
-                    If IfcEngine.sdaiGetAttrBN(lDprAggreElem, StringResources.StringResources.GetString(8002), 2, AttributeArray) <> 0 Then
+                    If IfcEngine.sdaiGetAttrBN(lDprAggreElem, StringResources.StringResources.GetString(8002), IfcEngine.sdaiAGGR, AttributeArray) <> 0 Then
                         Dim ArraySize As Long = 0
                         ArraySize = IfcEngine.sdaiGetMemberCount(AttributeArray)
                         Dim j As Long = 0
                         While j < ArraySize
                             Dim AggrElement As Long = 0
-                            IfcEngine.engiGetAggrElement(AttributeArray, j, 6, AggrElement)
+                            IfcEngine.engiGetAggrElement(AttributeArray, j, IfcEngine.sdaiINSTANCE, AggrElement)
                             If AggrElement <> 0 Then
                                 Dim lClassInfo As Long = IfcEngine.engiGetInstanceClassInfo(AggrElement)
                                 Dim AttributeName As String = AnsiPointerToString(lClassInfo)
@@ -347,7 +347,7 @@ Partial Friend Class ClassificationWriter
                                     Dim lRelatedInstance As Long = 0
                                     ' Success is judged from the return value of the read, not
                                     ' from lRelatedInstance being nonzero.
-                                    If IfcEngine.sdaiGetAttrBN(AggrElement, StringResources.StringResources.GetString(8050), 6, lRelatedInstance) <> 0 Then
+                                    If IfcEngine.sdaiGetAttrBN(AggrElement, StringResources.StringResources.GetString(8050), IfcEngine.sdaiINSTANCE, lRelatedInstance) <> 0 Then
                                         Dim lRelatedClassInfo As Long = IfcEngine.engiGetInstanceClassInfo(lRelatedInstance)
                                         Dim RelatedName As String = AnsiPointerToString(lRelatedClassInfo)
                                         If RelatedName.ToUpper = StringResources.StringResources.GetString(8074).ToUpper Then

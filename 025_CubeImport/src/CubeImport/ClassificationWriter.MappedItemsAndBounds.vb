@@ -32,15 +32,15 @@ Namespace CubeImport
 
             ' Set before the lookup so every path leaves a defined value for the caller.
             hasRepresentation = True
-            If IfcEngine.sdaiGetAttrBN(product, StringResources.StringResources.GetString(6278), 6, representation) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(product, StringResources.StringResources.GetString(6278), IfcEngine.sdaiINSTANCE, representation) = 0 Then
                 hasRepresentation = False
-            ElseIf IfcEngine.sdaiGetAttrBN(representation, StringResources.StringResources.GetString(6310), 2, representations) <> 0 Then
+            ElseIf IfcEngine.sdaiGetAttrBN(representation, StringResources.StringResources.GetString(6310), IfcEngine.sdaiAGGR, representations) <> 0 Then
                 representationCount = 0
                 representationCount = IfcEngine.sdaiGetMemberCount(representations)
 
                 For representationIndex As Long = 0 To representationCount - 1
                     shapeRepresentation = 0
-                    IfcEngine.engiGetAggrElement(representations, representationIndex, 6, shapeRepresentation)
+                    IfcEngine.engiGetAggrElement(representations, representationIndex, IfcEngine.sdaiINSTANCE, shapeRepresentation)
                     If shapeRepresentation = 0 Then
                         Continue For
                     End If
@@ -55,7 +55,7 @@ Namespace CubeImport
                         End If
                     End If
 
-                    If IfcEngine.sdaiGetAttrBN(shapeRepresentation, StringResources.StringResources.GetString(6408), 2, items) = 0 Then
+                    If IfcEngine.sdaiGetAttrBN(shapeRepresentation, StringResources.StringResources.GetString(6408), IfcEngine.sdaiAGGR, items) = 0 Then
                         Continue For
                     End If
 
@@ -67,7 +67,7 @@ Namespace CubeImport
 
                     For itemIndex As Long = 0 To itemCount - 1
                         item = 0
-                        IfcEngine.engiGetAggrElement(items, itemIndex, 6, item)
+                        IfcEngine.engiGetAggrElement(items, itemIndex, IfcEngine.sdaiINSTANCE, item)
                         If item = 0 Then
                             Continue For
                         End If
@@ -102,7 +102,7 @@ Namespace CubeImport
                         target = 0
                         ' A mapped item without an operator aborts the whole product. It does not
                         ' just skip the item.
-                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(6452), 6, target) = 0 Then
+                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(6452), IfcEngine.sdaiINSTANCE, target) = 0 Then
                             Belritro.simplebim.Developer.Core.Application.ReportError(StringResources.StringResources.GetString(7150))
                             Return False
                         End If
@@ -114,45 +114,45 @@ Namespace CubeImport
                         ' below supplies one scale and two axes, leaving scale2, scale3 and axis3
                         ' at zero.
                         If String.Compare(className, StringResources.StringResources.GetString(6482), False) = 0 Then
-                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6578), 9, scale1)
-                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6592), 9, scale2)
-                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6608), 9, scale3)
+                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6578), IfcEngine.sdaiREAL, scale1)
+                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6592), IfcEngine.sdaiREAL, scale2)
+                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6608), IfcEngine.sdaiREAL, scale3)
 
                             Dim localOriginPoint As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6624), 6, localOriginPoint) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6624), IfcEngine.sdaiINSTANCE, localOriginPoint) <> 0 Then
                                 localOrigin = ReadVector3(localOriginPoint, StringResources.StringResources.GetString(6650))
                             End If
 
                             Dim axis1Direction As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6676), 6, axis1Direction) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6676), IfcEngine.sdaiINSTANCE, axis1Direction) <> 0 Then
                                 axis1 = ReadVector3(axis1Direction, StringResources.StringResources.GetString(6690))
                             End If
 
                             Dim axis2Direction As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6724), 6, axis2Direction) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6724), IfcEngine.sdaiINSTANCE, axis2Direction) <> 0 Then
                                 axis2 = ReadVector3(axis2Direction, StringResources.StringResources.GetString(6738))
                             End If
 
                             Dim axis3Direction As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6772), 6, axis3Direction) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6772), IfcEngine.sdaiINSTANCE, axis3Direction) <> 0 Then
                                 axis3 = ReadVector3(axis3Direction, StringResources.StringResources.GetString(6786))
                             End If
 
                         ElseIf String.Compare(className, StringResources.StringResources.GetString(6820), False) = 0 Then
-                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6896), 9, scale1)
+                            IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6896), IfcEngine.sdaiREAL, scale1)
 
                             Dim localOriginPoint As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6910), 6, localOriginPoint) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6910), IfcEngine.sdaiINSTANCE, localOriginPoint) <> 0 Then
                                 localOrigin = ReadVector3(localOriginPoint, StringResources.StringResources.GetString(6936))
                             End If
 
                             Dim axis1Direction As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6962), 6, axis1Direction) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(6962), IfcEngine.sdaiINSTANCE, axis1Direction) <> 0 Then
                                 axis1 = ReadVector3(axis1Direction, StringResources.StringResources.GetString(6976))
                             End If
 
                             Dim axis2Direction As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(7010), 6, axis2Direction) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(target, StringResources.StringResources.GetString(7010), IfcEngine.sdaiINSTANCE, axis2Direction) <> 0 Then
                                 axis2 = ReadVector3(axis2Direction, StringResources.StringResources.GetString(7024))
                             End If
 
@@ -165,27 +165,27 @@ Namespace CubeImport
 
                         ' Representation map of the mapped item
                         Dim mapSource As Long = 0
-                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(7242), 6, mapSource) <> 0 Then
+                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(7242), IfcEngine.sdaiINSTANCE, mapSource) <> 0 Then
                             mappedRepresentation = 0
-                            If IfcEngine.sdaiGetAttrBN(mapSource, StringResources.StringResources.GetString(7272), 6, mappedRepresentation) = 0 Then
+                            If IfcEngine.sdaiGetAttrBN(mapSource, StringResources.StringResources.GetString(7272), IfcEngine.sdaiINSTANCE, mappedRepresentation) = 0 Then
                                 Belritro.simplebim.Developer.Core.Application.ReportWarning(StringResources.StringResources.GetString(7316))
                                 Return False
                             End If
 
                             Dim mapPlacement As Long = 0
-                            If IfcEngine.sdaiGetAttrBN(mapSource, StringResources.StringResources.GetString(7422), 6, mapPlacement) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(mapSource, StringResources.StringResources.GetString(7422), IfcEngine.sdaiINSTANCE, mapPlacement) <> 0 Then
                                 Dim mapLocationPoint As Long = 0
-                                If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7452), 6, mapLocationPoint) <> 0 Then
+                                If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7452), IfcEngine.sdaiINSTANCE, mapLocationPoint) <> 0 Then
                                     mapLocation = ReadVector3(mapLocationPoint, StringResources.StringResources.GetString(7472))
                                 End If
 
                                 Dim mapAxisDirection As Long = 0
-                                If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7498), 6, mapAxisDirection) <> 0 Then
+                                If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7498), IfcEngine.sdaiINSTANCE, mapAxisDirection) <> 0 Then
                                     mapAxis = ReadVector3(mapAxisDirection, StringResources.StringResources.GetString(7510))
                                 End If
 
                                 Dim mapRefDirectionDirection As Long = 0
-                                If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7544), 6, mapRefDirectionDirection) <> 0 Then
+                                If IfcEngine.sdaiGetAttrBN(mapPlacement, StringResources.StringResources.GetString(7544), IfcEngine.sdaiINSTANCE, mapRefDirectionDirection) <> 0 Then
                                     mapRefDirection = ReadVector3(mapRefDirectionDirection, StringResources.StringResources.GetString(7572))
                                 End If
                             End If
@@ -208,7 +208,7 @@ Namespace CubeImport
 
         Private Shared Function ProbeMappingSource(ByVal instance As Long, ByRef mappedItem As SimilarMappedItem, ByVal hideErrors As Boolean, ByRef found As Boolean) As Boolean
             Dim source As Long = 0
-            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(7606), 6, source) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(7606), IfcEngine.sdaiINSTANCE, source) = 0 Then
                 found = False
                 Return False
             End If
@@ -221,7 +221,7 @@ Namespace CubeImport
         Private Shared Function ReadVector3(ByVal instance As Long, ByVal attributeName As String) As Double()
             Dim result As Double() = New Double(2) {}
             Dim aggregate As Long = 0
-            If IfcEngine.sdaiGetAttrBN(instance, attributeName, 2, aggregate) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, attributeName, IfcEngine.sdaiAGGR, aggregate) = 0 Then
                 Return result
             End If
 
@@ -230,7 +230,7 @@ Namespace CubeImport
             Dim index As Integer = 0
             While index < count
                 Dim value As Double = 0
-                IfcEngine.engiGetAggrElement(aggregate, index, 9, value)
+                IfcEngine.engiGetAggrElement(aggregate, index, IfcEngine.sdaiREAL, value)
                 result(index) = value
                 index += 1
             End While

@@ -21,25 +21,25 @@ Partial Friend Class ClassificationWriter
         For extentIndex = 0 To extentCount - 1
             Dim instance As Int64
             instance = 0
-            Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(extent, extentIndex, 6, instance)
+            Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(extent, extentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, instance)
             If instance <> 0 Then
                 Dim itemCount As Int64, items As Int64, itemIndex As Integer
                 items = 0
-                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(instance, StringResources.pbQ0oQ6AI(5310), 2, items)
+                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(instance, StringResources.pbQ0oQ6AI(5310), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, items)
                 itemCount = 0
                 itemCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(items)
 
                 For itemIndex = 0 To itemCount - 1
                     Dim item As Int64
                     item = 0
-                    Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(items, itemIndex, 6, item)
+                    Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(items, itemIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, item)
                     If item <> 0 Then
                         Dim placement As Int64, location As Int64, axis As Int64, refDirection As Int64
                         Dim componentIndex As Integer
                         Dim origin() As Double, axisValues() As Double, refValues() As Double
 
                         placement = 0
-                        Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(item, StringResources.pbQ0oQ6AI(5358), 6, placement)
+                        Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(item, StringResources.pbQ0oQ6AI(5358), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, placement)
                         location = 0
                         ' Defaults stand for any component not read. A missing attribute keeps all
                         ' three, and a two-value point (5, 7) gives origin (5, 7, 0).
@@ -47,8 +47,8 @@ Partial Friend Class ClassificationWriter
                         axisValues = New Double() {0, 0, 1}
                         refValues = New Double() {1, 0, 0}
 
-                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5404), 6, location) <> 0 AndAlso
-                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.pbQ0oQ6AI(5424), 2, coordinates) <> 0 Then
+                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5404), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, location) <> 0 AndAlso
+                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.pbQ0oQ6AI(5424), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, coordinates) <> 0 Then
                             Dim coordinateCount As Int64
                             coordinateCount = 0
                             coordinateCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(coordinates)
@@ -57,35 +57,35 @@ Partial Friend Class ClassificationWriter
                             For componentIndex = 0 To System.Math.Min(coordinateCount, origin.Length) - 1
                                 Dim value As Double
                                 value = 0.0
-                                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(coordinates, componentIndex, 9, value)
+                                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(coordinates, componentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiREAL, value)
                                 origin(componentIndex) = value
                             Next componentIndex
                         End If
 
                         axis = 0
-                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5450), 6, axis) <> 0 AndAlso
-                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.pbQ0oQ6AI(5462), 2, axisRatios) <> 0 Then
+                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5450), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, axis) <> 0 AndAlso
+                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.pbQ0oQ6AI(5462), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, axisRatios) <> 0 Then
                             Dim axisCount As Int64
                             axisCount = 0
                             axisCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(axisRatios)
                             For componentIndex = 0 To System.Math.Min(axisCount, axisValues.Length) - 1
                                 Dim value As Double
                                 value = 0.0
-                                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(axisRatios, componentIndex, 9, value)
+                                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(axisRatios, componentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiREAL, value)
                                 axisValues(componentIndex) = value
                             Next componentIndex
                         End If
 
                         refDirection = 0
-                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5496), 6, refDirection) <> 0 AndAlso
-                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.pbQ0oQ6AI(5524), 2, refRatios) <> 0 Then
+                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5496), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, refDirection) <> 0 AndAlso
+                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.pbQ0oQ6AI(5524), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, refRatios) <> 0 Then
                             Dim refCount As Int64
                             refCount = 0
                             refCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(refRatios)
                             For componentIndex = 0 To System.Math.Min(refCount, refValues.Length) - 1
                                 Dim value As Double
                                 value = 0.0
-                                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(refRatios, componentIndex, 9, value)
+                                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(refRatios, componentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiREAL, value)
                                 refValues(componentIndex) = value
                             Next componentIndex
                         End If
@@ -124,7 +124,7 @@ Partial Friend Class ClassificationWriter
         parentPlacement = 0
         ' With no relative placement, identity is returned and the parent attribute is not
         ' consulted.
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5558), 6, relativePlacement) = 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5558), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, relativePlacement) = 0 Then
             Return New Belritro.simplebim.Developer.Core.Math.[Double].Matrix4(1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1)
         End If
 
@@ -138,44 +138,44 @@ Partial Friend Class ClassificationWriter
         axisValues = New Double() {0, 0, 1}
         refValues = New Double() {1, 0, 0}
 
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5596), 6, location) <> 0 AndAlso
-           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.pbQ0oQ6AI(5616), 2, coordinates) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5596), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, location) <> 0 AndAlso
+           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.pbQ0oQ6AI(5616), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, coordinates) <> 0 Then
             Dim coordinateCount As Int64
             coordinateCount = 0
             coordinateCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(coordinates)
             For componentIndex = 0 To System.Math.Min(coordinateCount, origin.Length) - 1
                 Dim value As Double
                 value = 0.0
-                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(coordinates, componentIndex, 9, value)
+                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(coordinates, componentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiREAL, value)
                 origin(componentIndex) = value
             Next componentIndex
         End If
 
         axis = 0
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5642), 6, axis) <> 0 Then
-            If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.pbQ0oQ6AI(5654), 2, axisRatios) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5642), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, axis) <> 0 Then
+            If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.pbQ0oQ6AI(5654), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, axisRatios) <> 0 Then
                 Dim axisCount As Int64
                 axisCount = 0
                 axisCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(axisRatios)
                 For componentIndex = 0 To System.Math.Min(axisCount, axisValues.Length) - 1
                     Dim value As Double
                     value = 0.0
-                    Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(axisRatios, componentIndex, 9, value)
+                    Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(axisRatios, componentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiREAL, value)
                     axisValues(componentIndex) = value
                 Next componentIndex
             End If
         End If
 
         refDirection = 0
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5688), 6, refDirection) <> 0 AndAlso
-           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.pbQ0oQ6AI(5716), 2, refRatios) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5688), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, refDirection) <> 0 AndAlso
+           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.pbQ0oQ6AI(5716), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, refRatios) <> 0 Then
             Dim refCount As Int64
             refCount = 0
             refCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(refRatios)
             For componentIndex = 0 To System.Math.Min(refCount, refValues.Length) - 1
                 Dim value As Double
                 value = 0.0
-                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(refRatios, componentIndex, 9, value)
+                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.engiGetAggrElement(refRatios, componentIndex, Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiREAL, value)
                 refValues(componentIndex) = value
             Next componentIndex
         End If
@@ -189,7 +189,7 @@ Partial Friend Class ClassificationWriter
 
         ' The parent result stands on the left of this placement's transform. Matrix products do
         ' not commute, so swapping the operands changes the world position.
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5750), 6, parentPlacement) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5750), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, parentPlacement) <> 0 Then
             Return ComputeLocalPlacement(parentPlacement) * transform
         End If
         Return transform

@@ -46,7 +46,7 @@ Partial Friend Class ClassificationWriter
 
             Dim [of] As Long = instance
             propertySourceName = StringResources.StringResources.GetString(9954)
-            If IfcEngine.sdaiGetAttrBN([of], propertySourceName, 2, returnSingleValue) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN([of], propertySourceName, IfcEngine.sdaiAGGR, returnSingleValue) <> 0 Then
 
                 Dim valueListMemberCount As Long
                 Dim m As Long
@@ -61,7 +61,7 @@ Partial Friend Class ClassificationWriter
                     ' loop local would still hold the previous member's identity.
                     Dim identityAndValue As AttributeIdentity = Nothing
 
-                    IfcEngine.engiGetAggrElement(returnSingleValue, m, 6, valueElement)
+                    IfcEngine.engiGetAggrElement(returnSingleValue, m, IfcEngine.sdaiINSTANCE, valueElement)
 
                     ' A zero handle means no element was returned for this position, so it is
                     ' skipped.
@@ -99,7 +99,7 @@ Partial Friend Class ClassificationWriter
 
             Dim [of] As Long = instance
             propertySourceName = StringResources.StringResources.GetString(10156)
-            If IfcEngine.sdaiGetAttrBN([of], propertySourceName, 2, returnQuantities) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN([of], propertySourceName, IfcEngine.sdaiAGGR, returnQuantities) <> 0 Then
 
                 Dim quantityCount As Long
                 Dim q As Long
@@ -114,7 +114,7 @@ Partial Friend Class ClassificationWriter
                     ' quantity that sets no identity adds nothing at the check below.
                     Dim identityAndValue As AttributeIdentity = Nothing
 
-                    IfcEngine.engiGetAggrElement(returnQuantities, q, 6, quantityElement)
+                    IfcEngine.engiGetAggrElement(returnQuantities, q, IfcEngine.sdaiINSTANCE, quantityElement)
 
                     If quantityElement <> 0 Then
 
@@ -132,42 +132,42 @@ Partial Friend Class ClassificationWriter
                         If valueClass.ToUpper = StringResources.StringResources.GetString(10180).ToUpper Then
                             Dim quantityInstance As Long = quantityElement
                             propertySourceName = StringResources.StringResources.GetString(10216)
-                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, 9, returnDoubleValue) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, IfcEngine.sdaiREAL, returnDoubleValue) <> 0 Then
                                 AddMeasureCell(quantityElement, quantityProperty, returnDoubleValue, pRow.Table, pRow, propertySetInstance, UnitType.Length, structured, dataModel, deep, identityAndValue, semanticIdentityDictionary)
                             End If
 
                         ElseIf valueClass.ToUpper = StringResources.StringResources.GetString(10240).ToUpper Then
                             Dim quantityInstance As Long = quantityElement
                             propertySourceName = StringResources.StringResources.GetString(10278)
-                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, 9, returnDoubleValue) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, IfcEngine.sdaiREAL, returnDoubleValue) <> 0 Then
                                 AddMeasureCell(quantityElement, quantityProperty, returnDoubleValue, pRow.Table, pRow, propertySetInstance, UnitType.Area, structured, dataModel, deep, identityAndValue, semanticIdentityDictionary)
                             End If
 
                         ElseIf valueClass.ToUpper = StringResources.StringResources.GetString(10304).ToUpper Then
                             Dim quantityInstance As Long = quantityElement
                             propertySourceName = StringResources.StringResources.GetString(10338)
-                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, 9, returnDoubleValue) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, IfcEngine.sdaiREAL, returnDoubleValue) <> 0 Then
                                 AddMeasureCell(quantityElement, quantityProperty, returnDoubleValue, pRow.Table, pRow, propertySetInstance, UnitType.Volume, structured, dataModel, deep, identityAndValue, semanticIdentityDictionary)
                             End If
 
                         ElseIf valueClass.ToUpper = StringResources.StringResources.GetString(10360).ToUpper Then
                             Dim quantityInstance As Long = quantityElement
                             propertySourceName = StringResources.StringResources.GetString(10398)
-                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, 9, returnDoubleValue) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, IfcEngine.sdaiREAL, returnDoubleValue) <> 0 Then
                                 AddMeasureCell(quantityElement, quantityProperty, returnDoubleValue, pRow.Table, pRow, propertySetInstance, UnitType.Count, structured, dataModel, deep, identityAndValue, semanticIdentityDictionary)
                             End If
 
                         ElseIf valueClass.ToUpper = StringResources.StringResources.GetString(10424).ToUpper Then
                             Dim quantityInstance As Long = quantityElement
                             propertySourceName = StringResources.StringResources.GetString(10462)
-                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, 9, returnDoubleValue) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, IfcEngine.sdaiREAL, returnDoubleValue) <> 0 Then
                                 AddMeasureCell(quantityElement, quantityProperty, returnDoubleValue, pRow.Table, pRow, propertySetInstance, UnitType.Mass, structured, dataModel, deep, identityAndValue, semanticIdentityDictionary)
                             End If
 
                         ElseIf valueClass.ToUpper = StringResources.StringResources.GetString(10488).ToUpper Then
                             Dim quantityInstance As Long = quantityElement
                             propertySourceName = StringResources.StringResources.GetString(10522)
-                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, 9, returnDoubleValue) <> 0 Then
+                            If IfcEngine.sdaiGetAttrBN(quantityInstance, propertySourceName, IfcEngine.sdaiREAL, returnDoubleValue) <> 0 Then
                                 AddMeasureCell(quantityElement, quantityProperty, returnDoubleValue, pRow.Table, pRow, propertySetInstance, UnitType.Time, structured, dataModel, deep, identityAndValue, semanticIdentityDictionary)
                             End If
                         End If

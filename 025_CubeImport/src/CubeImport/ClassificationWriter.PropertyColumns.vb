@@ -152,12 +152,12 @@ Namespace CubeImport
                 Dim realValue As Double = 0
                 ' Double and Measure values are read the same way. They differ only in how the
                 ' column is created and how the cell value is wrapped.
-                If IfcEngine.sdaiGetAttrBN(attr, attributeName, 9, realValue) <> 0 Then
+                If IfcEngine.sdaiGetAttrBN(attr, attributeName, IfcEngine.sdaiREAL, realValue) <> 0 Then
                     value = realValue
                 End If
             ElseIf valueType = ColumnType.MeasureValue Then
                 Dim measureValue As Double = 0
-                If IfcEngine.sdaiGetAttrBN(attr, attributeName, 9, measureValue) <> 0 Then
+                If IfcEngine.sdaiGetAttrBN(attr, attributeName, IfcEngine.sdaiREAL, measureValue) <> 0 Then
                     value = measureValue
                 End If
             ElseIf valueType = ColumnType.[Integer] Then

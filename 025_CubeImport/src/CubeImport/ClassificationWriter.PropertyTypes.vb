@@ -220,7 +220,7 @@ Partial Friend Class ClassificationWriter
 
             Case 9
                 ' Read with the same type code the case matched on.
-                IfcEngine.sdaiGetADBValue(adb, 9, d)
+                IfcEngine.sdaiGetADBValue(adb, IfcEngine.sdaiREAL, d)
                 value = d
 
             Case 10

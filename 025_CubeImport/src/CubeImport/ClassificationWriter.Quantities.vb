@@ -18,7 +18,7 @@ Partial Friend Class ClassificationWriter
         Dim refInternalClassName As String = String.Empty
 
         ' A zero result means the aggregate could not be read, so nothing is collected.
-        If IfcEngine.sdaiGetAttrBN(instance, StringResources.GetString(13584), 2, refAggregate) = 0 Then Exit Sub
+        If IfcEngine.sdaiGetAttrBN(instance, StringResources.GetString(13584), IfcEngine.sdaiAGGR, refAggregate) = 0 Then Exit Sub
 
         Dim limit As Int64 = 0
         Dim c As Int64 = 0
@@ -30,7 +30,7 @@ Partial Friend Class ClassificationWriter
             Dim refLong As Int64 = 0
             Dim identity As AttributeIdentity = Nothing
 
-            IfcEngine.engiGetAggrElement(refAggregate, c, 6, refLong)
+            IfcEngine.engiGetAggrElement(refAggregate, c, IfcEngine.sdaiINSTANCE, refLong)
 
             If Not refLong = 0 Then
 
@@ -95,7 +95,7 @@ Partial Friend Class ClassificationWriter
 
         quantityName = ReadNamedAttribute(instance, StringResources.GetString(13754), unicode)
 
-        If IfcEngine.sdaiGetAttrBN(instance, StringResources.GetString(13766), 2, refAggregate) = 0 Then Exit Sub
+        If IfcEngine.sdaiGetAttrBN(instance, StringResources.GetString(13766), IfcEngine.sdaiAGGR, refAggregate) = 0 Then Exit Sub
 
         Dim limit As Int64 = 0
         Dim c As Int64 = 0

@@ -20,10 +20,10 @@ Namespace CubeImport
             Dim elementCount As Long = 0
             Dim element As Long = 0
 
-            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8096), 6L, unitAssignment) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8096), IfcEngine.sdaiINSTANCE, unitAssignment) = 0 Then
                 Return False
             End If
-            If IfcEngine.sdaiGetAttrBN(unitAssignment, StringResources.StringResources.pbQ0oQ6AI(8128), 2L, units) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(unitAssignment, StringResources.StringResources.pbQ0oQ6AI(8128), IfcEngine.sdaiAGGR, units) = 0 Then
                 Return False
             End If
 
@@ -32,15 +32,15 @@ Namespace CubeImport
             ' the search.
             For unitIndex As Long = 0 To unitCount - 1
                 Dim unit As Long = 0
-                IfcEngine.engiGetAggrElement(units, unitIndex, 6L, unit)
+                IfcEngine.engiGetAggrElement(units, unitIndex, IfcEngine.sdaiINSTANCE, unit)
                 If unit <> 0 Then
                     Dim attributeValue As String = ReadNamedAttribute(unit, StringResources.StringResources.pbQ0oQ6AI(8162), y)
                     If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(GetComparableName(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8214) Then
-                        If IfcEngine.sdaiGetAttrBN(unit, StringResources.StringResources.pbQ0oQ6AI(8226), 2L, elements) <> 0 Then
+                        If IfcEngine.sdaiGetAttrBN(unit, StringResources.StringResources.pbQ0oQ6AI(8226), IfcEngine.sdaiAGGR, elements) <> 0 Then
                             elementCount = IfcEngine.sdaiGetMemberCount(elements)
                             For elementIndex As Long = 0 To elementCount - 1
                                 element = 0
-                                IfcEngine.engiGetAggrElement(elements, elementIndex, 6L, element)
+                                IfcEngine.engiGetAggrElement(elements, elementIndex, IfcEngine.sdaiINSTANCE, element)
                                 If element <> 0 Then
                                     Dim className As String = AnsiPointerToString(IfcEngine.engiGetInstanceClassInfo(element))
                                     If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8240).ToUpper() Then
@@ -49,7 +49,7 @@ Namespace CubeImport
                                         ' x stays 0.0 unless a value is returned with True.
                                         scaleValue = 0.0
                                         x = 0.0
-                                        If IfcEngine.sdaiGetAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8284), 9L, scaleValue) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8284), IfcEngine.sdaiREAL, scaleValue) <> 0 Then
                                             ' If the unit name is not 3, the loop goes on to the
                                             ' remaining elements and units, and the method can
                                             ' still return False.
@@ -57,7 +57,7 @@ Namespace CubeImport
                                                 ' Math.Round uses banker's rounding by default:
                                                 ' 304.8 becomes 305, but 2.5 becomes 2.
                                                 scaleValue = Math.Round(scaleValue, 0)
-                                                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8298), 9L, PinObjectAddress2(scaleValue))
+                                                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8298), IfcEngine.sdaiREAL, PinObjectAddress2(scaleValue))
                                                 x = scaleValue
                                                 ' Only the first element that is rewritten counts,
                                                 ' so later duplicates are left unchanged.
@@ -81,16 +81,16 @@ Namespace CubeImport
         ''' </summary>
         Private Shared Sub ReadAndClearAttribute(ByVal o As Long, ByRef x As Long)
             Dim y As Long = 0
-            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8312), 6L, y) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8312), IfcEngine.sdaiINSTANCE, y) <> 0 Then
                 x = y
                 ' After its value has been copied to x, the reference is cleared by writing a zero
                 ' handle.
-                IfcEngine.sdaiPutAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8346), 6L, 0L)
+                IfcEngine.sdaiPutAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8346), IfcEngine.sdaiINSTANCE, 0L)
             End If
         End Sub
 
         Private Shared Sub SetAttributeValue(ByVal o As Long, ByVal x As Long)
-            IfcEngine.sdaiPutAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8380), 6L, x)
+            IfcEngine.sdaiPutAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8380), IfcEngine.sdaiINSTANCE, x)
         End Sub
 
         ''' <summary>
@@ -103,7 +103,7 @@ Namespace CubeImport
             Dim count As Long = 0
             Dim aggr As Long
             pID = 0
-            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8414), 2L, IfcRolesList) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8414), IfcEngine.sdaiAGGR, IfcRolesList) <> 0 Then
 
                 count = IfcEngine.sdaiGetMemberCount(IfcRolesList)
 
@@ -112,11 +112,11 @@ Namespace CubeImport
 
                     ' Element type 6 reads an instance handle and type 2 an aggregate, matching
                     ' the Long handles used throughout.
-                    IfcEngine.engiGetAggrElement(IfcRolesList, pID, 6L, elementID)
+                    IfcEngine.engiGetAggrElement(IfcRolesList, pID, IfcEngine.sdaiINSTANCE, elementID)
 
                     relVoidsElements.Add(elementID)
 
-                    IfcEngine.sdaiPutAttrBN(elementID, StringResources.StringResources.pbQ0oQ6AI(8440), 6L, 0L)
+                    IfcEngine.sdaiPutAttrBN(elementID, StringResources.StringResources.pbQ0oQ6AI(8440), IfcEngine.sdaiINSTANCE, 0L)
                     pID += 1
                 End While
                 ' A new empty aggregate replaces the old list once every member has been moved
@@ -124,7 +124,7 @@ Namespace CubeImport
                 aggr = IfcEngine.sdaiCreateAggrBN(o, StringResources.StringResources.pbQ0oQ6AI(8490))
 
             End If
-            IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8516), 2L, IfcRolesList)
+            IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8516), IfcEngine.sdaiAGGR, IfcRolesList)
         End Sub
 
         ''' <summary>
@@ -134,7 +134,7 @@ Namespace CubeImport
         Private Shared Sub AssignVoidReferences(ByVal o As Long, ByVal relVoidsElements As IList(Of Long))
             Dim element As Long
             For Each element In relVoidsElements
-                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8542), 6L, o)
+                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8542), IfcEngine.sdaiINSTANCE, o)
             Next
         End Sub
 
@@ -161,7 +161,7 @@ Namespace CubeImport
             If o <> 0 Then
                 Dim attributeValue As String = ReadNamedAttribute(o, StringResources.StringResources.pbQ0oQ6AI(8592), y)
                 If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(GetComparableName(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
-                    If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8656), 2L, items) <> 0 Then
+                    If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8656), IfcEngine.sdaiAGGR, items) <> 0 Then
                         itemCount = IfcEngine.sdaiGetMemberCount(items)
                         If itemCount > 0 Then
                             ' Capacity is the item count; items that are skipped simply leave the
@@ -172,7 +172,7 @@ Namespace CubeImport
                                 ' feature is cleared for each item so that an item which yields
                                 ' nothing does not add the previous item's feature again.
                                 feature = Nothing
-                                IfcEngine.engiGetAggrElement(items, itemIndex, 6L, item)
+                                IfcEngine.engiGetAggrElement(items, itemIndex, IfcEngine.sdaiINSTANCE, item)
                                 If item <> 0 Then
                                     Dim className As String = AnsiPointerToString(IfcEngine.engiGetInstanceClassInfo(item))
                                     If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8670).ToUpper() Then
@@ -180,7 +180,7 @@ Namespace CubeImport
                                         ' These two classes have exactly one outer shell, which
                                         ' maps to geometry type 6 or 7.
                                         shells = New List(Of Shell3D)(1)
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8702), 6L, outerShell) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8702), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
                                             If TryReadShell(shell, outerShell) Then
                                                 shells.Add(shell.Value)
                                                 ' A feature is built only if the shell reads, so a
@@ -192,7 +192,7 @@ Namespace CubeImport
                                     ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8716).ToUpper() Then
                                         Dim outerShell As Long = 0
                                         shells = New List(Of Shell3D)(1)
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8766), 6L, outerShell) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8766), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
                                             If TryReadShell(shell, outerShell) Then
                                                 shells.Add(shell.Value)
                                                 feature = New Feature3D(shells, CType(7, GeometryType))
@@ -201,7 +201,7 @@ Namespace CubeImport
                                     ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8780).ToUpper() Then
                                         Dim shellList As Long = 0
                                         Dim shellCount As Long = 0
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8832), 2L, shellList) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8832), IfcEngine.sdaiAGGR, shellList) <> 0 Then
                                             shellCount = IfcEngine.sdaiGetMemberCount(shellList)
                                             ' For list-based classes, shells that are zero or fail
                                             ' to read are skipped. The feature, type 8 or 9, is
@@ -210,7 +210,7 @@ Namespace CubeImport
                                                 shells = New List(Of Shell3D)(CInt(shellCount))
                                                 For shellIndex As Long = 0 To shellCount - 1
                                                     Dim shellInstance As Long = 0
-                                                    IfcEngine.engiGetAggrElement(shellList, shellIndex, 6L, shellInstance)
+                                                    IfcEngine.engiGetAggrElement(shellList, shellIndex, IfcEngine.sdaiINSTANCE, shellInstance)
                                                     If shellInstance <> 0 AndAlso TryReadShell(shell, shellInstance) Then
                                                         shells.Add(shell.Value)
                                                     End If
@@ -223,14 +223,14 @@ Namespace CubeImport
                                     ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8854).ToUpper() Then
                                         Dim shellList As Long = 0
                                         Dim shellCount As Long = 0
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8908), 2L, shellList) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8908), IfcEngine.sdaiAGGR, shellList) <> 0 Then
                                             shellCount = IfcEngine.sdaiGetMemberCount(shellList)
                                             If shellCount > 0 Then
                                                 shells = New List(Of Shell3D)(CInt(shellCount))
                                                 For shellIndex As Long = 0 To shellCount - 1
                                                     Dim shellInstance As Long = 0
                                                     shell = Nothing
-                                                    IfcEngine.engiGetAggrElement(shellList, shellIndex, 6L, shellInstance)
+                                                    IfcEngine.engiGetAggrElement(shellList, shellIndex, IfcEngine.sdaiINSTANCE, shellInstance)
                                                     If shellInstance <> 0 AndAlso TryReadShell(shell, shellInstance) Then
                                                         shells.Add(shell.Value)
                                                     End If

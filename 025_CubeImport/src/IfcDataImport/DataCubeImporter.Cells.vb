@@ -98,7 +98,7 @@ Namespace IfcDataImport
 
                         Case ColumnType.Double
                             realValue = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 9, realValue)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiREAL, realValue)
 
                             Call currentRow.Cells.Add(column.Key, realValue)
 
@@ -179,7 +179,7 @@ Namespace IfcDataImport
 
                         Case ColumnType.Reference
                             attrAggrFh = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 6, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiINSTANCE, attrAggrFh)
 
                             ' A handle of 0 means there is no referenced instance, so no cell is
                             ' collected. The last argument is True here and False for
@@ -190,7 +190,7 @@ Namespace IfcDataImport
 
                         Case ColumnType.ReferencedBy
                             attrAggrFh = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 6, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiINSTANCE, attrAggrFh)
 
                             If attrAggrFh <> 0 Then
                                 Call CollectReference(currentRow, attrAggrFh, column, False)
@@ -198,7 +198,7 @@ Namespace IfcDataImport
 
                         Case ColumnType.Double
                             measureDouble = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 9, measureDouble)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiREAL, measureDouble)
 
                             ' This uses the same type code as DoubleValue, but the result is
                             ' wrapped in MeasureValue instead of being stored as a plain Double.
@@ -287,7 +287,7 @@ Namespace IfcDataImport
                                         End If
 
                                     Case 9
-                                        Call sdaiGetADBValue(entAttributeADB, 9, adbDoubleValue)
+                                        Call sdaiGetADBValue(entAttributeADB, sdaiREAL, adbDoubleValue)
                                         Call currentRow.Cells.Add(column.Key, adbDoubleValue,
                                                                   ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
 
@@ -311,7 +311,7 @@ Namespace IfcDataImport
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 2, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiAGGR, attrAggrFh)
 
                             ' The member count sets both the list capacity and the loop bound. An
                             ' aggregate with 0 members still adds an empty list cell.
@@ -324,7 +324,7 @@ Namespace IfcDataImport
                             While aggr < valuesCount
                                 Dim tmpDouble As Double = 0
 
-                                Call engiGetAggrElement(attrAggrFh, aggr, 9, tmpDouble)
+                                Call engiGetAggrElement(attrAggrFh, aggr, sdaiREAL, tmpDouble)
 
                                 doubleValues.AddItem(tmpDouble)
 
@@ -337,7 +337,7 @@ Namespace IfcDataImport
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 2, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiAGGR, attrAggrFh)
 
                             valuesCount = sdaiGetMemberCount(attrAggrFh)
 
@@ -365,12 +365,12 @@ Namespace IfcDataImport
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 2, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiAGGR, attrAggrFh)
 
                             valuesCount = sdaiGetMemberCount(attrAggrFh)
 
                             While aggr < valuesCount
-                                Call engiGetAggrElement(attrAggrFh, aggr, 6, deltaObject)
+                                Call engiGetAggrElement(attrAggrFh, aggr, sdaiINSTANCE, deltaObject)
 
                                 ' Members returned as 0 are skipped but still count toward
                                 ' valuesCount.
@@ -390,12 +390,12 @@ Namespace IfcDataImport
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 2, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiAGGR, attrAggrFh)
 
                             valuesCount = sdaiGetMemberCount(attrAggrFh)
 
                             While aggr < valuesCount
-                                Call engiGetAggrElement(attrAggrFh, aggr, 6, deltaObject)
+                                Call engiGetAggrElement(attrAggrFh, aggr, sdaiINSTANCE, deltaObject)
 
                                 If deltaObject <> 0 Then
                                     ' Unlike global identifier lists, name lists use no shared
@@ -411,7 +411,7 @@ Namespace IfcDataImport
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 2, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiAGGR, attrAggrFh)
 
                             valuesCount = sdaiGetMemberCount(attrAggrFh)
 
@@ -420,7 +420,7 @@ Namespace IfcDataImport
                             While aggr < valuesCount
                                 Dim tmpMeasure As Double = 0
 
-                                Call engiGetAggrElement(attrAggrFh, aggr, 9, tmpMeasure)
+                                Call engiGetAggrElement(attrAggrFh, aggr, sdaiREAL, tmpMeasure)
 
                                 measureValues.AddItem(tmpMeasure)
 
@@ -433,7 +433,7 @@ Namespace IfcDataImport
                             'Setting up variables
                             aggr = 0
                             valuesCount = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 2, attrAggrFh)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiAGGR, attrAggrFh)
 
                             valuesCount = sdaiGetMemberCount(attrAggrFh)
 

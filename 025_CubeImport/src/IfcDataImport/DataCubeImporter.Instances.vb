@@ -127,7 +127,7 @@ Namespace IfcDataImport
 					If memberCount > 0 Then
 						Do Until index >= memberCount
 							element = 0
-							IfcEngine.engiGetAggrElement(extent, index, 6, element)
+							IfcEngine.engiGetAggrElement(extent, index, IfcEngine.sdaiINSTANCE, element)
 							' Empty aggregate slots (handle 0) are skipped without a warning.
 							If element <> 0 AndAlso Not Me.ImportInstance(element, Me.ResolveTable(element)) Then
 								ReportWarning("Failed to map: #" & IfcEngine.engiGetInstanceLocalId(element).ToString)

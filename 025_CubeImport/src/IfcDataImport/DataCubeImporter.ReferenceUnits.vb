@@ -79,11 +79,11 @@ Namespace IfcDataImport
                     ' A failed element read leaves zero here, and the project is then skipped
                     ' instead of reusing the previous handle.
                     lngProject = 0
-                    IfcEngine.engiGetAggrElement(lngProjects, lngIndex, 6, lngProject)
+                    IfcEngine.engiGetAggrElement(lngProjects, lngIndex, IfcEngine.sdaiINSTANCE, lngProject)
                     If lngProject <> 0 Then
-                        IfcEngine.sdaiGetAttrBN(lngProject, StringResources.StringResources.GetString(42904), 6, lngUnitAssignment)
+                        IfcEngine.sdaiGetAttrBN(lngProject, StringResources.StringResources.GetString(42904), IfcEngine.sdaiINSTANCE, lngUnitAssignment)
                         If lngUnitAssignment <> 0 Then
-                            IfcEngine.sdaiGetAttrBN(lngUnitAssignment, StringResources.StringResources.GetString(42936), 2, lngUnits)
+                            IfcEngine.sdaiGetAttrBN(lngUnitAssignment, StringResources.StringResources.GetString(42936), IfcEngine.sdaiAGGR, lngUnits)
                             lngUnitCount = IfcEngine.sdaiGetMemberCount(lngUnits)
                             If lngUnitCount > 0 Then
                                 lngUnitIndex = 0
@@ -91,7 +91,7 @@ Namespace IfcDataImport
                                     ' A failed element read leaves zero here, and the unit is then
                                     ' skipped.
                                     dceUnit = 0
-                                    IfcEngine.engiGetAggrElement(lngUnits, lngUnitIndex, 6, dceUnit)
+                                    IfcEngine.engiGetAggrElement(lngUnits, lngUnitIndex, IfcEngine.sdaiINSTANCE, dceUnit)
                                     If dceUnit <> 0 Then
                                         ' These are cleared for every unit so that no value from
                                         ' an earlier unit can carry over into the comparisons.

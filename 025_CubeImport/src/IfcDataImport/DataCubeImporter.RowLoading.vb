@@ -51,7 +51,7 @@ Namespace IfcDataImport
             longValue = IfcEngine.internalGetP21Line(nRowObject)
             iList = 0
             pointCount = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, CoordinatesColumn.Name, 2, isList)
+            IfcEngine.sdaiGetAttrBN(nRowObject, CoordinatesColumn.Name, IfcEngine.sdaiAGGR, isList)
             pointCount = IfcEngine.sdaiGetMemberCount(isList)
             pointList = New DoubleValueList(CInt(pointCount))
 
@@ -60,7 +60,7 @@ Namespace IfcDataImport
                 ' Reset so that an element the engine does not fill is stored as 0 instead of the
                 ' previous coordinate.
                 vValue = 0
-                IfcEngine.engiGetAggrElement(isList, iList, 9, vValue)
+                IfcEngine.engiGetAggrElement(isList, iList, IfcEngine.sdaiREAL, vValue)
                 pointList.AddItem(vValue)
             Next
 
@@ -129,7 +129,7 @@ Namespace IfcDataImport
             pPropertyGroupName = ClassificationWriter.ReadNamedAttribute(nRowObject, NameColumn.Name, IncludeDerived)
             pPropertyGroupLabel = ClassificationWriter.ReadNamedAttribute(nRowObject, LabelColumn.Name, IncludeDerived)
 
-            IfcEngine.sdaiGetAttrBN(nRowObject, ParentColumn.Name, 6, vParent)
+            IfcEngine.sdaiGetAttrBN(nRowObject, ParentColumn.Name, IfcEngine.sdaiINSTANCE, vParent)
             vAttr = 0
             vValue = 0
             doubleValue = 0
@@ -183,7 +183,7 @@ Namespace IfcDataImport
                         End If
 
                     Case 9
-                        IfcEngine.sdaiGetADBValue(vAttr, 9, doubleValue)
+                        IfcEngine.sdaiGetADBValue(vAttr, IfcEngine.sdaiREAL, doubleValue)
                         pPropertyValue = doubleValue
 
                     Case 10
@@ -296,7 +296,7 @@ Namespace IfcDataImport
             End If
 
             vInstance = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, ContainerColumn.Name, 6, vInstance)
+            IfcEngine.sdaiGetAttrBN(nRowObject, ContainerColumn.Name, IfcEngine.sdaiINSTANCE, vInstance)
             ' This must run before the loops below, because they reuse vInstance for the aggregate
             ' handle.
             If vInstance <> 0 AndAlso ImportInstance(vInstance, Me.ResolveTable(vInstance)) Then
@@ -310,7 +310,7 @@ Namespace IfcDataImport
             vReference = 0
             iList = 0
             nSizeOfList = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42758), 2, vInstance)
+            IfcEngine.sdaiGetAttrBN(nRowObject, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42758), IfcEngine.sdaiAGGR, vInstance)
             nSizeOfList = IfcEngine.sdaiGetMemberCount(vInstance)
             For iList = 0 To nSizeOfList - 1
                 vMember = 0
@@ -318,11 +318,11 @@ Namespace IfcDataImport
                 ' A member that yields no value handle is read again as an instance reference.
                 ' Numbers and references can therefore be mixed within one list.
                 If vMember <> 0 Then
-                    If IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue) <> 0 Then
+                    If IfcEngine.sdaiGetADBValue(vMember, IfcEngine.sdaiREAL, doubleValue) <> 0 Then
                         rowEntity.Cells.Add(NumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
                     End If
                 Else
-                    IfcEngine.engiGetAggrElement(vInstance, iList, 6, vReference)
+                    IfcEngine.engiGetAggrElement(vInstance, iList, IfcEngine.sdaiINSTANCE, vReference)
                     If vReference <> 0 AndAlso ImportInstance(vReference, ResolveTable(vReference)) Then
                         link = New CellKeyIndex(SubReferenceColumn.Key, rowEntity.Key, SecondaryTable.Key)
                         link.SetCurrentId(IfcEngine.internalGetP21Line(vReference))
@@ -336,17 +336,17 @@ Namespace IfcDataImport
             vReference = 0
             iList = 0
             nSizeOfList = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42772), 2, vInstance)
+            IfcEngine.sdaiGetAttrBN(nRowObject, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42772), IfcEngine.sdaiAGGR, vInstance)
             nSizeOfList = IfcEngine.sdaiGetMemberCount(vInstance)
             For iList = 0 To nSizeOfList - 1
                 vMember = 0
                 IfcEngine.engiGetAggrElement(vInstance, iList, 1, vMember)
                 If vMember <> 0 Then
-                    If IfcEngine.sdaiGetADBValue(vMember, 9, doubleValue) <> 0 Then
+                    If IfcEngine.sdaiGetADBValue(vMember, IfcEngine.sdaiREAL, doubleValue) <> 0 Then
                         rowEntity.Cells.Add(SecondaryNumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))
                     End If
                 Else
-                    IfcEngine.engiGetAggrElement(vInstance, iList, 6, vReference)
+                    IfcEngine.engiGetAggrElement(vInstance, iList, IfcEngine.sdaiINSTANCE, vReference)
                     If vReference <> 0 AndAlso ImportInstance(vReference, Me.ResolveTable(vReference)) Then
                         link = New CellKeyIndex(ChildReferenceColumn.Key, rowEntity.Key, SecondaryTable.Key)
                         link.SetCurrentId(IfcEngine.internalGetP21Line(vReference))

@@ -140,7 +140,7 @@ Partial Friend Class DataCubeImporter
 
         If entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcBuildingElement)) Then
             Dim globalIdValue As Long
-            IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.GlobalId, 6, globalIdValue)
+            IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.GlobalId, IfcEngine.sdaiINSTANCE, globalIdValue)
         End If
 
         If ContainsMappedElement(instance) Then
@@ -161,7 +161,7 @@ Partial Friend Class DataCubeImporter
 
         index = 0
         classInfo = 0
-        IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.IsDecomposedBy, 2, relations)
+        IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.IsDecomposedBy, IfcEngine.sdaiAGGR, relations)
         ' A missing decomposition aggregate means nothing can match.
         If (relations <> 0) Then
             count = IfcEngine.sdaiGetMemberCount(relations)
@@ -171,11 +171,11 @@ Partial Friend Class DataCubeImporter
 
         While index < count
             Dim relation As Long
-            IfcEngine.engiGetAggrElement(relations, index, 6, relation)
+            IfcEngine.engiGetAggrElement(relations, index, IfcEngine.sdaiINSTANCE, relation)
             If (relation <> 0) Then
                 Dim relatedObject As Long
                 attributeName = Core.Localization.IFC2x3.Localization.RelatedObjects
-                IfcEngine.sdaiGetAttrBN(relation, attributeName, 6, relatedObject)
+                IfcEngine.sdaiGetAttrBN(relation, attributeName, IfcEngine.sdaiINSTANCE, relatedObject)
                 classInfo = 0
                 classInfo = IfcEngine.engiGetInstanceClassInfo(relatedObject)
                 If (classInfo <> 0) Then
@@ -203,7 +203,7 @@ Partial Friend Class DataCubeImporter
 
         index = 0
         classInfo = 0
-        IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.IsDecomposedBy, 2, relations)
+        IfcEngine.sdaiGetAttrBN(instance, Core.Localization.IFC2x3.Localization.IsDecomposedBy, IfcEngine.sdaiAGGR, relations)
         If (relations <> 0) Then
             count = IfcEngine.sdaiGetMemberCount(relations)
         Else
@@ -212,11 +212,11 @@ Partial Friend Class DataCubeImporter
 
         While index < count
             Dim relation As Long
-            IfcEngine.engiGetAggrElement(relations, index, 6, relation)
+            IfcEngine.engiGetAggrElement(relations, index, IfcEngine.sdaiINSTANCE, relation)
             If (relation <> 0) Then
                 Dim relatedObject As Long
                 attributeName = Core.Localization.IFC2x3.Localization.RelatedObjects
-                IfcEngine.sdaiGetAttrBN(relation, attributeName, 6, relatedObject)
+                IfcEngine.sdaiGetAttrBN(relation, attributeName, IfcEngine.sdaiINSTANCE, relatedObject)
                 classInfo = 0
                 classInfo = IfcEngine.engiGetInstanceClassInfo(relatedObject)
                 If (classInfo <> 0) Then
@@ -304,7 +304,7 @@ Partial Friend Class DataCubeImporter
 
         index = 0
         count = 0
-        IfcEngine.sdaiGetAttrBN(instance, _measureColumn.Name, 2, valuesAggregate)
+        IfcEngine.sdaiGetAttrBN(instance, _measureColumn.Name, IfcEngine.sdaiAGGR, valuesAggregate)
         count = IfcEngine.sdaiGetMemberCount(valuesAggregate)
         ' The list is sized from the member count, so an empty aggregate gives an empty list and
         ' no point key.
@@ -312,7 +312,7 @@ Partial Friend Class DataCubeImporter
 
         While index < count
             Dim itemValue As Double = 0
-            IfcEngine.engiGetAggrElement(valuesAggregate, index, 9, itemValue)
+            IfcEngine.engiGetAggrElement(valuesAggregate, index, IfcEngine.sdaiREAL, itemValue)
             measureValues.AddItem(itemValue)
             index += 1
         End While

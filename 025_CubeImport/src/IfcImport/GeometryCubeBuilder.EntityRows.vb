@@ -369,13 +369,13 @@ Namespace IfcImport
                                                 ' missing attribute therefore stays absent instead
                                                 ' of being stored as 0. The same holds for the
                                                 ' Measure and single Integer cases.
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 9, doubleValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiREAL, doubleValue) <> 0 Then
                                                     newRow.Cells.Add(column.Key, doubleValue)
                                                 End If
 
                                             Case ColumnType.MeasureValue
                                                 Dim measureValue As Double = 0.0
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 9, measureValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiREAL, measureValue) <> 0 Then
                                                     newRow.Cells.Add(column.Key, New MeasureValue(measureValue))
                                                 End If
 
@@ -437,7 +437,7 @@ Namespace IfcImport
                                                 ' exists for it. Targets of resourceEntity type
                                                 ' always point into resourceTable. An unresolved
                                                 ' target leaves no cell and raises no warning.
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 6, attributeValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiINSTANCE, attributeValue) <> 0 Then
                                                     Dim referencedType As Long = 0
                                                     referencedType = IfcEngine.sdaiGetInstanceType(attributeValue)
 
@@ -582,7 +582,7 @@ Namespace IfcImport
                                                                 End If
 
                                                             Case 9
-                                                                IfcEngine.sdaiGetADBValue(adbValue, 9, adbDouble)
+                                                                IfcEngine.sdaiGetADBValue(adbValue, IfcEngine.sdaiREAL, adbDouble)
                                                                 newRow.Cells.Add(column.Key, adbDouble, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
 
                                                             Case 10
@@ -612,7 +612,7 @@ Namespace IfcImport
                                                 ' member count. For string lists, members that come
                                                 ' back empty are dropped, and a list that ends up
                                                 ' empty leaves no cell.
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                     memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                     Dim stringValues As New StringValueList(CInt(memberCount))
                                                     While memberIndex < memberCount
@@ -637,7 +637,7 @@ Namespace IfcImport
                                                 ' Integer, Double or Measure aggregate stores
                                                 ' Failed. An aggregate with zero members
                                                 ' still stores an empty list.
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                     memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                     Dim integerValues As New IntegerValueList(CInt(memberCount))
                                                     While memberIndex < memberCount
@@ -654,12 +654,12 @@ Namespace IfcImport
                                             Case ColumnType.Double
                                                 memberIndex = 0
                                                 memberCount = 0
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                     memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                     Dim doubleValues As New DoubleValueList(CInt(memberCount))
                                                     While memberIndex < memberCount
                                                         Dim doubleMember As Double = 0.0
-                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, 9, doubleMember)
+                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, IfcEngine.sdaiREAL, doubleMember)
                                                         doubleValues.AddItem(doubleMember)
                                                         memberIndex = memberIndex + 1
                                                     End While
@@ -671,12 +671,12 @@ Namespace IfcImport
                                             Case ColumnType.MeasureValue
                                                 memberIndex = 0
                                                 memberCount = 0
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                     memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                     Dim measureValues As New MeasureValueList(CInt(memberCount))
                                                     While memberIndex < memberCount
                                                         Dim measureMember As Double = 0.0
-                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, 9, measureMember)
+                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, IfcEngine.sdaiREAL, measureMember)
                                                         measureValues.AddItem(measureMember)
                                                         memberIndex = memberIndex + 1
                                                     End While
@@ -688,7 +688,7 @@ Namespace IfcImport
                                             Case ColumnType.Reference
                                                 memberIndex = 0
                                                 memberCount = 0
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                     memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                     Dim referenceValues As New ReferenceValueList(CInt(memberCount))
                                                     While memberIndex < memberCount
@@ -697,7 +697,7 @@ Namespace IfcImport
                                                         ' can therefore be shorter than the aggregate, and
                                                         ' positions do not line up with member indexes. An
                                                         ' empty result leaves no cell.
-                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, 6, elementInstance)
+                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, IfcEngine.sdaiINSTANCE, elementInstance)
                                                         If elementInstance <> 0 Then
                                                             Dim elementType As Long = 0
                                                             elementType = IfcEngine.sdaiGetInstanceType(elementInstance)
@@ -727,7 +727,7 @@ Namespace IfcImport
                                                         Dim selectTexts As New StringValueList()
                                                         memberIndex = 0
                                                         memberCount = 0
-                                                        If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                        If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                             memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                             While memberIndex < memberCount
                                                                 Dim textPointer As Long = 0
@@ -751,7 +751,7 @@ Namespace IfcImport
                                                     Dim selectDoubles As New DoubleValueList()
                                                     memberIndex = 0
                                                     memberCount = 0
-                                                    If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 2, attributeValue) <> 0 Then
+                                                    If IfcEngine.sdaiGetAttr(currentInstance, attributeId, IfcEngine.sdaiAGGR, attributeValue) <> 0 Then
                                                         memberCount = IfcEngine.sdaiGetMemberCount(attributeValue)
                                                         Dim isUniform As Boolean = True
                                                         Dim isFirst As Boolean = True
@@ -776,7 +776,7 @@ Namespace IfcImport
 
                                                                 Select Case IfcEngine.sdaiGetADBType(memberAdb)
                                                                     Case 9
-                                                                        IfcEngine.sdaiGetADBValue(memberAdb, 9, memberDouble)
+                                                                        IfcEngine.sdaiGetADBValue(memberAdb, IfcEngine.sdaiREAL, memberDouble)
                                                                         selectDoubles.AddItem(memberDouble)
                                                                     Case Else
                                                                         isUniform = False

@@ -27,7 +27,7 @@ Namespace IfcImport
 
             Dim table As DataModel.Table = Nothing
 
-            sdaiGetAttrBN(instance, attributeName, 2, aggregate)
+            sdaiGetAttrBN(instance, attributeName, sdaiAGGR, aggregate)
             memberCount = sdaiGetMemberCount(aggregate)
 
             For index = 0 To memberCount - 1
@@ -36,7 +36,7 @@ Namespace IfcImport
                 engiGetAggrElement(aggregate, index, 1, element)
 
                 If Not element = 0 Then
-                    If sdaiGetADBValue(element, 9, value) <> 0 Then
+                    If sdaiGetADBValue(element, sdaiREAL, value) <> 0 Then
                         row.Cells.Add(valueColumn.Key, value, ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(element, 0)))
                     End If
                 End If
@@ -44,7 +44,7 @@ Namespace IfcImport
 
             For index = 0 To memberCount - 1
                 memberInstance = 0
-                engiGetAggrElement(aggregate, index, 6, memberInstance)
+                engiGetAggrElement(aggregate, index, sdaiINSTANCE, memberInstance)
 
                 If memberInstance = 0 Then
                     Continue For
@@ -231,20 +231,20 @@ Namespace IfcImport
             While relationIndex < relationCount
                 relation = 0
 
-                engiGetAggrElement(relations, relationIndex, 6, relation)
+                engiGetAggrElement(relations, relationIndex, sdaiINSTANCE, relation)
                 If relation = 0 Then GoTo NextInstance
 
-                sdaiGetAttrBN(relation, "RELATINGPROPERTYDEFINITION", 6, propertySet)
+                sdaiGetAttrBN(relation, "RELATINGPROPERTYDEFINITION", sdaiINSTANCE, propertySet)
 
                 If propertySet = 0 Then GoTo NextInstance
 
-                sdaiGetAttrBN(propertySet, "HasProperties", 2, properties)
+                sdaiGetAttrBN(propertySet, "HasProperties", sdaiAGGR, properties)
                 propertyCount = sdaiGetMemberCount(properties)
 
                 propertyIndex = 0
                 While propertyIndex < propertyCount
                     propertyInstance = 0
-                    engiGetAggrElement(properties, propertyIndex, 6, propertyInstance)
+                    engiGetAggrElement(properties, propertyIndex, sdaiINSTANCE, propertyInstance)
                     If propertyInstance = 0 Then GoTo NextProperty
 
                     description = String.Empty

@@ -253,7 +253,7 @@ Namespace IfcImport
 			End If
 
 			referencedInstance = 0
-			IfcEngine.sdaiGetAttrBN(instance, _referenceColumn.Name, 6, referencedInstance)
+			IfcEngine.sdaiGetAttrBN(instance, _referenceColumn.Name, IfcEngine.sdaiINSTANCE, referencedInstance)
 			If referencedInstance <> 0 Then
 				referencedType = 0
 				referencedType = IfcEngine.sdaiGetInstanceType(referencedInstance)

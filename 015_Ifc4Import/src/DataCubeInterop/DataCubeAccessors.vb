@@ -17,15 +17,15 @@ Namespace DataCubeInterop
         ''' </summary>
         Private Shared _cachedClassification As ClassificationBase
 
-        Private Const Step01 As Long = 1L
-        Private Const Step02 As Long = 2L
-        Private Const Step03 As Long = 3L
-        Private Const Step04 As Long = 4L
-        Private Const Step05 As Long = 5L
-        Private Const Step06 As Long = 6L
-        Private Const Step07 As Long = 7L
-        Private Const Step08 As Long = 8L
-        Private Const Step09 As Long = 9L
+        Private Const sdaiADB As Long = 1L
+        Private Const sdaiAGGR As Long = 2L
+        Private Const sdaiBINARY As Long = 3L
+        Private Const sdaiBOOLEAN As Long = 4L
+        Private Const sdaiENUM As Long = 5L
+        Private Const sdaiINSTANCE As Long = 6L
+        Private Const sdaiINTEGER As Long = 7L
+        Private Const sdaiLOGICAL As Long = 8L
+        Private Const sdaiREAL As Long = 9L
         Private Const sdaiSTRING As Long = 10L
         Private Const sdaiUNICODE As Long = 11L
 

@@ -10,15 +10,15 @@ Imports Belritro.simplebim.Developer.Core.Units
 
 Namespace IfcExport
     Partial Friend NotInheritable Class IfcExporter
-        Private Const StepOne As Long = 1
-        Private Const StepTwo As Long = 2
-        Private Const StepThree As Long = 3
-        Private Const StepFour As Long = 4
-        Private Const StepFive As Long = 5
-        Private Const StepSix As Long = 6
-        Private Const StepSeven As Long = 7
-        Private Const StepEight As Long = 8
-        Private Const StepNine As Long = 9
+        Private Const sdaiADB As Long = 1
+        Private Const sdaiAGGR As Long = 2
+        Private Const sdaiBINARY As Long = 3
+        Private Const sdaiBOOLEAN As Long = 4
+        Private Const sdaiENUM As Long = 5
+        Private Const sdaiINSTANCE As Long = 6
+        Private Const sdaiINTEGER As Long = 7
+        Private Const sdaiLOGICAL As Long = 8
+        Private Const sdaiREAL As Long = 9
         Private Const sdaiSTRING As Long = 10
         Private Const sdaiUNICODE As Long = 11
 

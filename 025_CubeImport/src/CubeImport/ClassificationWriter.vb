@@ -9,15 +9,15 @@ Imports Belritro.simplebim.Developer.Core.Units
 Namespace CubeImport
 
     Partial Friend Class ClassificationWriter
-        Private Const SelectorCode1 As Long = 1
-        Private Const SelectorCode2 As Long = 2
-        Private Const SelectorCode3 As Long = 3
-        Private Const SelectorCode4 As Long = 4
-        Private Const SelectorCode5 As Long = 5
-        Private Const SelectorCode6 As Long = 6
-        Private Const SelectorCode7 As Long = 7
-        Private Const SelectorCode8 As Long = 8
-        Private Const SelectorCode9 As Long = 9
+        Private Const sdaiADB As Long = 1
+        Private Const sdaiAGGR As Long = 2
+        Private Const sdaiBINARY As Long = 3
+        Private Const sdaiBOOLEAN As Long = 4
+        Private Const sdaiENUM As Long = 5
+        Private Const sdaiINSTANCE As Long = 6
+        Private Const sdaiINTEGER As Long = 7
+        Private Const sdaiLOGICAL As Long = 8
+        Private Const sdaiREAL As Long = 9
         Private Const sdaiSTRING As Long = 10
         ''' <summary>
         ''' Passed unchanged to every sdaiGetAttrBN call in AddBooleanAttribute. The pointer that call

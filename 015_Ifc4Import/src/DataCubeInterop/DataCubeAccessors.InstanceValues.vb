@@ -97,7 +97,7 @@ Partial Friend Class DataCubeAccessors
                 IfcEngine.sdaiGetADBValue(instance, IfcEngine.sdaiINTEGER, longValue)
                 value = longValue
 
-            Case 8
+            Case sdaiLOGICAL
                 IfcEngine.sdaiGetADBValue(instance, sdaiUNICODE, longValue)
                 text = IfcEngineInterop.PointerToUnicodeString(longValue)
 

@@ -47,7 +47,7 @@ Namespace IfcExport
             'Identification.
             AssignGlobalId(classificationInstancy)
 
-            IfcE.sdaiPutAttrBN(classificationInstancy, StringLookup.StringTable.GetString(23206), 6, _ownerHandle)
+            IfcE.sdaiPutAttrBN(classificationInstancy, StringLookup.StringTable.GetString(23206), sdaiINSTANCE, _ownerHandle)
             nomenclatureInstancy = IfcE.sdaiCreateAggrBN(classificationInstancy, StringLookup.StringTable.GetString(23234))
 
             For Each reference In rows
@@ -56,7 +56,7 @@ Namespace IfcExport
                 ' up shorter than the row list or empty.
                 If _instanceIds.ContainsKey(reference.RowKey.Value) Then
 
-                    IfcE.sdaiAppend(nomenclatureInstancy, 6, _instanceIds(reference.RowKey.Value))
+                    IfcE.sdaiAppend(nomenclatureInstancy, sdaiINSTANCE, _instanceIds(reference.RowKey.Value))
 
                 End If
 
@@ -66,7 +66,7 @@ Namespace IfcExport
             ' only lacks that link, and a warning is reported.
             If classificationInstancies.ContainsKey(nomenclature) Then
 
-                IfcE.sdaiPutAttrBN(classificationInstancy, StringLookup.StringTable.GetString(23266), 6, classificationInstancies(nomenclature))
+                IfcE.sdaiPutAttrBN(classificationInstancy, StringLookup.StringTable.GetString(23266), sdaiINSTANCE, classificationInstancies(nomenclature))
 
             Else
                 Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(23302))
@@ -94,11 +94,11 @@ Namespace IfcExport
             Dim organization As Int64 = IfcE.sdaiCreateInstanceBN(modelHandle, StringLookup.StringTable.GetString(23540))
             Dim developer As Int64 = IfcE.sdaiCreateInstanceBN(modelHandle, StringLookup.StringTable.GetString(23574))
 
-            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23608), 6, owningUser)
-            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23632), 6, owningApplication)
+            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23608), sdaiINSTANCE, owningUser)
+            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23632), sdaiINSTANCE, owningApplication)
 
-            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23670), 5, GetPackedAddress(StringLookup.StringTable.GetString(23698)))
-            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23712), 7, GetPinnedAddress(publicationSeconds))
+            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23670), sdaiENUM, GetPackedAddress(StringLookup.StringTable.GetString(23698)))
+            IfcE.sdaiPutAttrBN(ownerHistory, StringLookup.StringTable.GetString(23712), sdaiINTEGER, GetPinnedAddress(publicationSeconds))
 
             ' Only Ifc4 and Ifc4x3 write this person attribute. Any other version leaves the
             ' person without it, and the two versions use different attribute names.
@@ -112,12 +112,12 @@ Namespace IfcExport
 
             End If
 
-            IfcE.sdaiPutAttrBN(owningUser, StringLookup.StringTable.GetString(23780), 6, person)
-            IfcE.sdaiPutAttrBN(owningUser, StringLookup.StringTable.GetString(23802), 6, organization)
+            IfcE.sdaiPutAttrBN(owningUser, StringLookup.StringTable.GetString(23780), sdaiINSTANCE, person)
+            IfcE.sdaiPutAttrBN(owningUser, StringLookup.StringTable.GetString(23802), sdaiINSTANCE, organization)
 
             PutStringAttribute(organization, StringLookup.StringTable.GetString(23836), StringLookup.StringTable.GetString(23848))
 
-            IfcE.sdaiPutAttrBN(owningApplication, StringLookup.StringTable.GetString(23870), 6, developer)
+            IfcE.sdaiPutAttrBN(owningApplication, StringLookup.StringTable.GetString(23870), sdaiINSTANCE, developer)
 
             PutStringAttribute(owningApplication, StringLookup.StringTable.GetString(23914), StringLookup.StringTable.GetString(23932))
             PutStringAttribute(owningApplication, StringLookup.StringTable.GetString(23958), StringLookup.StringTable.GetString(24000))
@@ -256,7 +256,7 @@ Namespace IfcExport
                 ' reference itself. Both rows must have exported instances.
                 If _instanceIds.ContainsKey(reference.RowKey.Value) AndAlso TryFindNamedRow(reference, tableRow) AndAlso _instanceIds.ContainsKey(tableRow.KeyValue) Then
 
-                    IfcE.sdaiAppend(nomenclatureInstancy, 6, _instanceIds(tableRow.KeyValue))
+                    IfcE.sdaiAppend(nomenclatureInstancy, sdaiINSTANCE, _instanceIds(tableRow.KeyValue))
 
                 End If
 

@@ -248,7 +248,7 @@ Partial Friend Class ClassificationWriter
         Dim attributeName As String = StringResources.StringResources.GetString(10760)
         ' OrElse stops after a failed read, so adbValue is only tested when the engine filled it.
         ' A zero handle means there is no value to import.
-        If IfcEngine.sdaiGetAttrBN(instance, attributeName, 1, adbValue) = 0 OrElse adbValue = 0 Then
+        If IfcEngine.sdaiGetAttrBN(instance, attributeName, sdaiADB, adbValue) = 0 OrElse adbValue = 0 Then
             Exit Sub
         End If
         ReadAttributeValue(deep, value, adbValue)

@@ -163,7 +163,7 @@ Namespace CubeImport
             ElseIf valueType = ColumnType.[Integer] Then
                 Dim integerValue As Long = 0
                 ' The value is boxed as Long here, and CInt narrows it when the cell is written.
-                If IfcEngine.sdaiGetAttrBN(attr, attributeName, 7, integerValue) <> 0 Then
+                If IfcEngine.sdaiGetAttrBN(attr, attributeName, sdaiINTEGER, integerValue) <> 0 Then
                     value = integerValue
                 End If
             ElseIf valueType = ColumnType.[Boolean] Then

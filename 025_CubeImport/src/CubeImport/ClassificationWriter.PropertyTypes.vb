@@ -218,12 +218,12 @@ Partial Friend Class ClassificationWriter
 
         Select Case IfcEngine.sdaiGetADBType(adb)
 
-            Case 9
+            Case sdaiREAL
                 ' Read with the same type code the case matched on.
                 IfcEngine.sdaiGetADBValue(adb, IfcEngine.sdaiREAL, d)
                 value = d
 
-            Case 10
+            Case sdaiSTRING
                 Dim ValueStr As String = String.Empty
                 ValueStr = ReadAdbText(adb, IsEnumeration)
                 ' Only empty text is skipped. Whitespace-only text passes this check and is stored
@@ -234,7 +234,7 @@ Partial Friend Class ClassificationWriter
                     value = ValueStr.Trim()
                 End If
 
-            Case 11
+            Case sdaiUNICODE
                 Dim ValueStr As String = String.Empty
                 ValueStr = ReadAdbValueText(adb, IsEnumeration)
                 ' Unlike the case above, whitespace-only text is skipped here, so value stays
@@ -245,17 +245,17 @@ Partial Friend Class ClassificationWriter
                     value = ValueStr.Trim()
                 End If
 
-            Case 4
+            Case sdaiBOOLEAN
                 Dim b As Int64
                 ' Any integer other than 1 becomes False.
-                IfcEngine.sdaiGetADBValue(adb, 7, b)
+                IfcEngine.sdaiGetADBValue(adb, sdaiINTEGER, b)
                 If b = 1 Then
                     value = True
                 Else
                     value = False
                 End If
 
-            Case 5
+            Case sdaiENUM
                 Dim TempString As String = String.Empty
                 Dim dot As Char = "."c
                 Dim typePath As String = String.Empty
@@ -291,7 +291,7 @@ Partial Friend Class ClassificationWriter
                     End Select
 
                 Else
-                    IfcEngine.sdaiGetADBValue(adb, 5, l)
+                    IfcEngine.sdaiGetADBValue(adb, sdaiENUM, l)
                     TempString = AnsiPointerToString(l)
                     If String.IsNullOrEmpty(TempString) Then
                     Else
@@ -303,11 +303,11 @@ Partial Friend Class ClassificationWriter
                     End If
                 End If
 
-            Case 7
-                IfcEngine.sdaiGetADBValue(adb, 7, l)
+            Case sdaiINTEGER
+                IfcEngine.sdaiGetADBValue(adb, sdaiINTEGER, l)
                 value = l
 
-            Case 8
+            Case sdaiLOGICAL
                 IfcEngine.sdaiGetADBValue(adb, sdaiUNICODE, l)
                 Dim ValueStr As String = UnicodePointerToString(l)
                 ' The same mapping as the IFCLOGICAL branch above. Keep the two in step.

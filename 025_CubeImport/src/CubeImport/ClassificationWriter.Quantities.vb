@@ -106,7 +106,7 @@ Partial Friend Class ClassificationWriter
 
             Dim refValue As Int64 = 0
 
-            IfcEngine.engiGetAggrElement(refAggregate, c, 1, refValue)
+            IfcEngine.engiGetAggrElement(refAggregate, c, sdaiADB, refValue)
 
             If Not refValue = 0 Then
 

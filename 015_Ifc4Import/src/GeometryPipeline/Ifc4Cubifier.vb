@@ -170,9 +170,9 @@ Partial Friend Class Ifc4Cubifier
 
         ' When the model unit cannot be converted, this axis is skipped. If no axis can be
         ' converted, the function returns True whatever the coordinates are.
-        If Belritro.Simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(CType(3, DimensionalUnitName))) Then
-            Dim firstValue As Double = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(firstX, modelUnit, New LengthUnit(CType(3, DimensionalUnitName)))
-            secondValue = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(secondX, modelUnit, New LengthUnit(CType(3, DimensionalUnitName)))
+        If Belritro.Simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+            Dim firstValue As Double = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(firstX, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+            secondValue = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(secondX, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
             ' equivalent is only ever cleared, never set back. Every axis is still checked after a
             ' failure, and one failing axis is enough to return False.
             If System.Math.Abs(firstValue - secondValue) > tolerance Then
@@ -180,17 +180,17 @@ Partial Friend Class Ifc4Cubifier
             End If
         End If
 
-        If Belritro.Simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(CType(3, DimensionalUnitName))) Then
-            Dim firstValue As Double = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(firstY, modelUnit, New LengthUnit(CType(3, DimensionalUnitName)))
-            secondValue = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(secondY, modelUnit, New LengthUnit(CType(3, DimensionalUnitName)))
+        If Belritro.Simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+            Dim firstValue As Double = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(firstY, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+            secondValue = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(secondY, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
             If System.Math.Abs(firstValue - secondValue) > tolerance Then
                 equivalent = False
             End If
         End If
 
-        If Belritro.Simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(CType(3, DimensionalUnitName))) Then
-            Dim firstValue As Double = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(firstZ, modelUnit, New LengthUnit(CType(3, DimensionalUnitName)))
-            secondValue = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(secondZ, modelUnit, New LengthUnit(CType(3, DimensionalUnitName)))
+        If Belritro.Simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(modelUnit, New LengthUnit(DimensionalUnitName.Millimetre)) Then
+            Dim firstValue As Double = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(firstZ, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
+            secondValue = Belritro.Simplebim.Developer.Core.Application.UnitUtility.ConvertMeasureValue(secondZ, modelUnit, New LengthUnit(DimensionalUnitName.Millimetre))
             If AbsoluteValue(firstValue - secondValue) > tolerance Then
                 equivalent = False
             End If

@@ -92,7 +92,7 @@ Namespace IfcCubeImport
             If IfcEngineInterop.GetHeaderItem(_modelHandle, 0, 0, stringValue) Then
                 row.Cells.Add(ifcColumn.Key, stringValue)
             Else
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: Classes")
             End If
 
@@ -105,7 +105,7 @@ Namespace IfcCubeImport
             IfcEngine.GetSPFFHeaderItem(_modelHandle, 1, 0, IfcEngine.sdaiSTRING, partID)
             ifcColumn = table.Columns("SchemaVersion")
             If partID = 0 Then
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: SchemaVersion")
             Else
                 stringValue = IfcEngineInterop.PointerToAnsiString(partID)
@@ -120,7 +120,7 @@ Namespace IfcCubeImport
 
             ifcColumn = table.Columns("Author")
             If partID = 0 Then
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: Author")
             Else
                 stringValue = IfcEngineInterop.PointerToAnsiString(partID)
@@ -131,13 +131,13 @@ Namespace IfcCubeImport
             If IfcEngineInterop.GetHeaderItem(_modelHandle, 4, 0, stringValue) Then
                 row.Cells.Add(ifcColumn.Key, stringValue)
             Else
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: HeaderItem4")
             End If
 
             ifcColumn = table.Columns("HeaderItem5")
             If Not IfcEngineInterop.GetHeaderItem(_modelHandle, 5, 0, stringValue) Then
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: HeaderItem5")
             Else
                 row.Cells.Add(ifcColumn.Key, stringValue)
@@ -147,13 +147,13 @@ Namespace IfcCubeImport
             If IfcEngineInterop.GetHeaderItem(_modelHandle, 6, 0, stringValue) Then
                 row.Cells.Add(ifcColumn.Key, stringValue)
             Else
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: HeaderItem6")
             End If
 
             ifcColumn = table.Columns("HeaderItem7")
             If Not IfcEngineInterop.GetHeaderItem(_modelHandle, 7, 0, stringValue) Then
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: HeaderItem7")
             Else
                 row.Cells.Add(ifcColumn.Key, stringValue)
@@ -161,7 +161,7 @@ Namespace IfcCubeImport
 
             ifcColumn = table.Columns("HeaderItem8")
             If Not IfcEngineInterop.GetHeaderItem(_modelHandle, 8, 0, stringValue) Then
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: HeaderItem8")
             Else
                 row.Cells.Add(ifcColumn.Key, stringValue)
@@ -171,7 +171,7 @@ Namespace IfcCubeImport
             IfcEngine.GetSPFFHeaderItem(_modelHandle, 9, 0, IfcEngine.sdaiSTRING, partID)
             ifcColumn = table.Columns("HeaderItem9")
             If partID = 0 Then
-                row.Cells.Add(ifcColumn.Key, CType(-1, CellStatus))
+                row.Cells.Add(ifcColumn.Key, CellStatus.Unavailable)
                 Belritro.simplebim.Developer.Core.Application.ReportWarning("Missing header value: HeaderItem9")
             Else
                 originalStringValue = IfcEngineInterop.PointerToAnsiString(partID)

@@ -123,33 +123,33 @@ Namespace IfcDataImport
 
                                                     Select Case strPrefix.ToUpper()
                                                         Case StringResources.StringResources.GetString(43044)
-                                                            lUnitGroup = New LengthUnit(CType(2, DimensionalUnitName))
+                                                            lUnitGroup = New LengthUnit(DimensionalUnitName.Centimetre)
                                                             _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
                                                             ' The first matching unit wins. Exit Sub skips the
                                                             ' remaining units and projects, and also skips the
                                                             ' fallback warning at the end.
                                                             Exit Sub
                                                         Case StringResources.StringResources.GetString(43062)
-                                                            lUnitGroup = New LengthUnit(CType(3, DimensionalUnitName))
+                                                            lUnitGroup = New LengthUnit(DimensionalUnitName.Millimetre)
                                                             _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
                                                             Exit Sub
                                                         ' Any other prefix, including an empty or unreadable
                                                         ' one, maps to unit value 1.
                                                         Case Else
-                                                            lUnitGroup = New LengthUnit(CType(1, DimensionalUnitName))
+                                                            lUnitGroup = New LengthUnit(DimensionalUnitName.Metre)
                                                             _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
                                                             Exit Sub
                                                     End Select
                                                 Case StringResources.StringResources.GetString(43080)
-                                                    lUnitGroup = New LengthUnit(CType(4, DimensionalUnitName))
+                                                    lUnitGroup = New LengthUnit(DimensionalUnitName.Inch)
                                                     _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
                                                     Exit Sub
                                                 Case StringResources.StringResources.GetString(43092)
-                                                    lUnitGroup = New LengthUnit(CType(5, DimensionalUnitName))
+                                                    lUnitGroup = New LengthUnit(DimensionalUnitName.Foot)
                                                     _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
                                                     Exit Sub
                                                 Case StringResources.StringResources.GetString(43104)
-                                                    lUnitGroup = New LengthUnit(CType(6, DimensionalUnitName))
+                                                    lUnitGroup = New LengthUnit(DimensionalUnitName.Yard)
                                                     _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
                                                     Exit Sub
                                             End Select
@@ -167,7 +167,7 @@ Namespace IfcDataImport
             ' This is reached only when no project held a matching unit, or when there were no
             ' projects at all. Exactly one reference geometry is added either way.
             ReportWarning(StringResources.StringResources.GetString(43116))
-            lUnitGroup = New LengthUnit(CType(0, DimensionalUnitName))
+            lUnitGroup = New LengthUnit(DimensionalUnitName.Unknown)
             _model.AddNewReferenceGeometry3D(lUnitGroup, _useExtendedIds)
 
         End Sub

@@ -49,7 +49,7 @@ Namespace IfcImport
 			Else
 				' A missing item gets CellStatus -1 plus a warning, and the remaining header items
 				' are still read.
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(48908))
 			End If
 
@@ -63,7 +63,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49082))
 			End If
 
@@ -73,7 +73,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49232))
 			End If
 
@@ -86,7 +86,7 @@ Namespace IfcImport
 				Dim timeStamp As DateTime = DateTime.Parse(ClassificationWriter.AnsiPointerToString(pointer))
 				headerRow.Cells.Add(column.Key, timeStamp.ToShortDateString() & StringResources.StringResources.GetString(49380) & timeStamp.ToShortTimeString())
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49392))
 			End If
 
@@ -96,7 +96,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49512))
 			End If
 
@@ -106,7 +106,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49638))
 			End If
 
@@ -116,7 +116,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49790))
 			End If
 
@@ -126,7 +126,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(49954))
 			End If
 
@@ -136,7 +136,7 @@ Namespace IfcImport
 			If pointer <> 0 Then
 				headerRow.Cells.Add(column.Key, ClassificationWriter.AnsiPointerToString(pointer))
 			Else
-				headerRow.Cells.Add(column.Key, CType(-1, CellStatus))
+				headerRow.Cells.Add(column.Key, CellStatus.Unavailable)
 				CoreApplication.ReportWarning(StringResources.StringResources.GetString(50106))
 			End If
 

@@ -8,10 +8,10 @@ Namespace CubeImport
 
         ''' <summary>
         ''' Searches the assigned units for the first element of the wanted class whose real value
-        ''' can be read. It rounds that value in place only when the model's length unit name is 3.
+        ''' can be read. It rounds that value in place only when the model's length unit name is Millimetre.
         ''' Returns False if either attribute read fails or nothing matches.
         ''' </summary>
-        Private Shared Function TryExportLengthUnit(ByVal o As Long, ByRef x As Double, ByVal y As Boolean, ByVal z As Model) As Boolean
+        Private Shared Function TryExportLengthUnit(ByVal project As Long, ByRef conversionValue As Double, ByVal encoded As Boolean, ByVal model As Model) As Boolean
             Dim scaleValue As Double = 0.0
             Dim unitAssignment As Long = 0
             Dim units As Long = 0
@@ -20,7 +20,7 @@ Namespace CubeImport
             Dim elementCount As Long = 0
             Dim element As Long = 0
 
-            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8096), IfcEngine.sdaiINSTANCE, unitAssignment) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(project, StringResources.StringResources.pbQ0oQ6AI(8096), IfcEngine.sdaiINSTANCE, unitAssignment) = 0 Then
                 Return False
             End If
             If IfcEngine.sdaiGetAttrBN(unitAssignment, StringResources.StringResources.pbQ0oQ6AI(8128), IfcEngine.sdaiAGGR, units) = 0 Then
@@ -34,8 +34,8 @@ Namespace CubeImport
                 Dim unit As Long = 0
                 IfcEngine.engiGetAggrElement(units, unitIndex, IfcEngine.sdaiINSTANCE, unit)
                 If unit <> 0 Then
-                    Dim attributeValue As String = ReadNamedAttribute(unit, StringResources.StringResources.pbQ0oQ6AI(8162), y)
-                    If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(GetComparableName(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8214) Then
+                    Dim attributeValue As String = ReadNamedAttribute(unit, StringResources.StringResources.pbQ0oQ6AI(8162), encoded)
+                    If Not String.IsNullOrEmpty(attributeValue) AndAlso GetComparableName(attributeValue) = StringResources.StringResources.pbQ0oQ6AI(8214) Then
                         If IfcEngine.sdaiGetAttrBN(unit, StringResources.StringResources.pbQ0oQ6AI(8226), IfcEngine.sdaiAGGR, elements) <> 0 Then
                             elementCount = IfcEngine.sdaiGetMemberCount(elements)
                             For elementIndex As Long = 0 To elementCount - 1
@@ -46,19 +46,19 @@ Namespace CubeImport
                                     If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8240).ToUpper() Then
                                         ' Both values are reset before each read so that a failed
                                         ' read does not leave an earlier element's value behind.
-                                        ' x stays 0.0 unless a value is returned with True.
+                                        ' conversionValue stays 0.0 unless a value is returned with True.
                                         scaleValue = 0.0
-                                        x = 0.0
+                                        conversionValue = 0.0
                                         If IfcEngine.sdaiGetAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8284), IfcEngine.sdaiREAL, scaleValue) <> 0 Then
-                                            ' If the unit name is not 3, the loop goes on to the
+                                            ' If the unit name is not Millimetre, the loop goes on to the
                                             ' remaining elements and units, and the method can
                                             ' still return False.
-                                            If z.ReferenceGeometry.LengthUnit.UnitName = CType(3, DimensionalUnitName) Then
+                                            If model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Millimetre Then
                                                 ' Math.Round uses banker's rounding by default:
                                                 ' 304.8 becomes 305, but 2.5 becomes 2.
                                                 scaleValue = Math.Round(scaleValue, 0)
                                                 IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8298), IfcEngine.sdaiREAL, PinObjectAddress2(scaleValue))
-                                                x = scaleValue
+                                                conversionValue = scaleValue
                                                 ' Only the first element that is rewritten counts,
                                                 ' so later duplicates are left unchanged.
                                                 Return True
@@ -76,41 +76,41 @@ Namespace CubeImport
         End Function
 
         ''' <summary>
-        ''' x is written only when the read succeeds, so callers should preset it to the value they
+        ''' value is written only when the read succeeds, so callers should preset it to the value they
         ''' want on failure.
         ''' </summary>
-        Private Shared Sub ReadAndClearAttribute(ByVal o As Long, ByRef x As Long)
-            Dim y As Long = 0
-            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8312), IfcEngine.sdaiINSTANCE, y) <> 0 Then
-                x = y
-                ' After its value has been copied to x, the reference is cleared by writing a zero
+        Private Shared Sub ReadAndClearAttribute(ByVal instance As Long, ByRef value As Long)
+            Dim reference As Long = 0
+            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8312), IfcEngine.sdaiINSTANCE, reference) <> 0 Then
+                value = reference
+                ' After it has been copied to value, the reference is cleared by writing a zero
                 ' handle.
-                IfcEngine.sdaiPutAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8346), IfcEngine.sdaiINSTANCE, 0L)
+                IfcEngine.sdaiPutAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8346), IfcEngine.sdaiINSTANCE, 0L)
             End If
         End Sub
 
-        Private Shared Sub SetAttributeValue(ByVal o As Long, ByVal x As Long)
-            IfcEngine.sdaiPutAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8380), IfcEngine.sdaiINSTANCE, x)
+        Private Shared Sub SetAttributeValue(ByVal instance As Long, ByVal value As Long)
+            IfcEngine.sdaiPutAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8380), IfcEngine.sdaiINSTANCE, value)
         End Sub
 
         ''' <summary>
         ''' Each member is added to relVoidsElements before its back reference is cleared, so the
         ''' caller keeps the only list of them. Zero handles are added too.
         ''' </summary>
-        Private Shared Sub CollectVoidElements(ByVal o As Long, ByVal relVoidsElements As IList(Of Long))
+        Private Shared Sub CollectVoidElements(ByVal instance As Long, ByVal relVoidsElements As IList(Of Long))
             Dim IfcRolesList As Long = 0
             Dim pID As Long
             Dim count As Long = 0
             Dim aggr As Long
             pID = 0
-            If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8414), IfcEngine.sdaiAGGR, IfcRolesList) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8414), IfcEngine.sdaiAGGR, IfcRolesList) <> 0 Then
 
                 count = IfcEngine.sdaiGetMemberCount(IfcRolesList)
 
                 While pID < count
                     Dim elementID As Long = 0
 
-                    ' Element type 6 reads an instance handle and type 2 an aggregate, matching
+                    ' Element type sdaiINSTANCE reads an instance handle and sdaiAGGR an aggregate, matching
                     ' the Long handles used throughout.
                     IfcEngine.engiGetAggrElement(IfcRolesList, pID, IfcEngine.sdaiINSTANCE, elementID)
 
@@ -121,33 +121,33 @@ Namespace CubeImport
                 End While
                 ' A new empty aggregate replaces the old list once every member has been moved
                 ' out.
-                aggr = IfcEngine.sdaiCreateAggrBN(o, StringResources.StringResources.pbQ0oQ6AI(8490))
+                aggr = IfcEngine.sdaiCreateAggrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8490))
 
             End If
-            IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8516), IfcEngine.sdaiAGGR, IfcRolesList)
+            IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8516), IfcEngine.sdaiAGGR, IfcRolesList)
         End Sub
 
         ''' <summary>
-        ''' Points every element collected by CollectVoidElements at o. An empty list changes
+        ''' Points every element collected by CollectVoidElements at instance. An empty list changes
         ''' nothing.
         ''' </summary>
-        Private Shared Sub AssignVoidReferences(ByVal o As Long, ByVal relVoidsElements As IList(Of Long))
+        Private Shared Sub AssignVoidReferences(ByVal instance As Long, ByVal relVoidsElements As IList(Of Long))
             Dim element As Long
             For Each element In relVoidsElements
-                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8542), IfcEngine.sdaiINSTANCE, o)
+                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8542), IfcEngine.sdaiINSTANCE, instance)
             Next
         End Sub
 
-        Friend Shared Sub CleanInstanceMemory(ByVal o As Long, ByVal x As Table)
-            IfcEngine.cleanMemory(o, 0L)
+        Friend Shared Sub CleanInstanceMemory(ByVal ifcModel As Long, ByVal sourceTable As Table)
+            IfcEngine.cleanMemory(ifcModel, 0L)
         End Sub
 
         ''' <summary>
         ''' Builds a Brep from the item's shape data and stores it in the row's geometry cell.
-        ''' Returns False, leaving the row unchanged, when o is zero, the attribute check fails, or
+        ''' Returns False, leaving the row unchanged, when instance is zero, the attribute check fails, or
         ''' no item yields a feature.
         ''' </summary>
-        Friend Shared Function TryFillGeometryCell(ByVal o As Long, ByVal x As Row, ByVal y As Boolean, ByVal z As Model) As Boolean
+        Friend Shared Function TryFillGeometryCell(ByVal instance As Long, ByVal row As Row, ByVal encoded As Boolean, ByVal model As Model) As Boolean
             Dim geom As Nullable(Of Brep3D) = Nothing
             Dim feature As Nullable(Of Feature3D) = Nothing
             Dim features As List(Of Feature3D) = Nothing
@@ -158,10 +158,10 @@ Namespace CubeImport
             Dim item As Long = 0
             Dim featureColumn As ColumnBase = Nothing
 
-            If o <> 0 Then
-                Dim attributeValue As String = ReadNamedAttribute(o, StringResources.StringResources.pbQ0oQ6AI(8592), y)
-                If Not String.IsNullOrEmpty(attributeValue) AndAlso DirectCast(GetComparableName(attributeValue), String) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
-                    If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.pbQ0oQ6AI(8656), IfcEngine.sdaiAGGR, items) <> 0 Then
+            If instance <> 0 Then
+                Dim attributeValue As String = ReadNamedAttribute(instance, StringResources.StringResources.pbQ0oQ6AI(8592), encoded)
+                If Not String.IsNullOrEmpty(attributeValue) AndAlso GetComparableName(attributeValue) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
+                    If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8656), IfcEngine.sdaiAGGR, items) <> 0 Then
                         itemCount = IfcEngine.sdaiGetMemberCount(items)
                         If itemCount > 0 Then
                             ' Capacity is the item count; items that are skipped simply leave the
@@ -178,7 +178,7 @@ Namespace CubeImport
                                     If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8670).ToUpper() Then
                                         Dim outerShell As Long = 0
                                         ' These two classes have exactly one outer shell, which
-                                        ' maps to geometry type 6 or 7.
+                                        ' maps to geometry type FacetedBrep or FacetedBrepWithVoids.
                                         shells = New List(Of Shell3D)(1)
                                         If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8702), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
                                             If TryReadShell(shell, outerShell) Then
@@ -186,7 +186,7 @@ Namespace CubeImport
                                                 ' A feature is built only if the shell reads, so a
                                                 ' failed shell drops this item rather than adding an
                                                 ' empty feature.
-                                                feature = New Feature3D(shells, CType(6, GeometryType))
+                                                feature = New Feature3D(shells, GeometryType.FacetedBrep)
                                             End If
                                         End If
                                     ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8716).ToUpper() Then
@@ -195,7 +195,7 @@ Namespace CubeImport
                                         If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8766), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
                                             If TryReadShell(shell, outerShell) Then
                                                 shells.Add(shell.Value)
-                                                feature = New Feature3D(shells, CType(7, GeometryType))
+                                                feature = New Feature3D(shells, GeometryType.FacetedBrepWithVoids)
                                             End If
                                         End If
                                     ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8780).ToUpper() Then
@@ -204,7 +204,7 @@ Namespace CubeImport
                                         If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8832), IfcEngine.sdaiAGGR, shellList) <> 0 Then
                                             shellCount = IfcEngine.sdaiGetMemberCount(shellList)
                                             ' For list-based classes, shells that are zero or fail
-                                            ' to read are skipped. The feature, type 8 or 9, is
+                                            ' to read are skipped. The feature, FaceBasedSurfaceModel or ShellBasedSurfaceModel, is
                                             ' made only if at least one shell remains.
                                             If shellCount > 0 Then
                                                 shells = New List(Of Shell3D)(CInt(shellCount))
@@ -216,7 +216,7 @@ Namespace CubeImport
                                                     End If
                                                 Next
                                                 If shells IsNot Nothing AndAlso shells.Count > 0 Then
-                                                    feature = New Feature3D(shells, CType(8, GeometryType))
+                                                    feature = New Feature3D(shells, GeometryType.FaceBasedSurfaceModel)
                                                 End If
                                             End If
                                         End If
@@ -236,7 +236,7 @@ Namespace CubeImport
                                                     End If
                                                 Next
                                                 If shells IsNot Nothing AndAlso shells.Count > 0 Then
-                                                    feature = New Feature3D(shells, CType(9, GeometryType))
+                                                    feature = New Feature3D(shells, GeometryType.ShellBasedSurfaceModel)
                                                 End If
                                             End If
                                         End If
@@ -259,8 +259,8 @@ Namespace CubeImport
             If Not geom.HasValue Then
                 Return False
             End If
-            featureColumn = x.Table.Columns(StringResources.StringResources.pbQ0oQ6AI(8936))
-            x.Cells.Add(featureColumn.Key, geom.Value.GetAsBinary(z.Cube))
+            featureColumn = row.Table.Columns(StringResources.StringResources.pbQ0oQ6AI(8936))
+            row.Cells.Add(featureColumn.Key, geom.Value.GetAsBinary(model.Cube))
             Return True
         End Function
 

@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class IfcExporter
     ''' and write only in-scope columns. All other rows go through the same filters as ExportRow,
     ''' but have no index or sort branch.
     ''' </summary>
-    Friend Sub ExportRowView(o As Long, rowView As RowView)
+    Friend Sub ExportRowView(ifcModel As Long, rowView As RowView)
         Dim elementOid As Long
 
         ' This branch always ends in Exit Sub, so classified rows never reach the general filters
@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class IfcExporter
                 Exit Sub
             End If
 
-            elementOid = CreateIfcInstance(o, rowView.ModelRow)
+            elementOid = CreateIfcInstance(ifcModel, rowView.ModelRow)
             _instanceIds.Add(rowView.KeyValue, elementOid)
 
             ' Only in-scope columns enter the range, each with False. ProcessFilteredCell still
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class IfcExporter
             Next
 
             For Each modelColumn As ColumnBase In rowView.Table.ModelTableColumns
-                ProcessFilteredCell(o, elementOid, rowView.ModelRow, modelColumn, columnRange)
+                ProcessFilteredCell(ifcModel, elementOid, rowView.ModelRow, modelColumn, columnRange)
             Next
             Exit Sub
         End If
@@ -74,20 +74,20 @@ Partial Friend NotInheritable Class IfcExporter
 
         ' Wall rows are handed to ExportRow2 and are not recorded in _instanceIds here.
         If rowView.ModelRow.Table Is WallTable Then
-            ExportRow2(o, rowView.ModelRow)
+            ExportRow2(ifcModel, rowView.ModelRow)
             Exit Sub
         End If
 
-        elementOid = CreateIfcInstance(o, rowView.ModelRow)
+        elementOid = CreateIfcInstance(ifcModel, rowView.ModelRow)
         _instanceIds.Add(rowView.KeyValue, elementOid)
 
         For Each modelColumn As ColumnBase In rowView.Table.ModelTableColumns
-            ProcessCell(o, elementOid, rowView.ModelRow, modelColumn)
+            ProcessCell(ifcModel, elementOid, rowView.ModelRow, modelColumn)
         Next
 
     End Sub
 
-    Friend Sub ExportRow(o As Long, row As Row)
+    Friend Sub ExportRow(ifcModel As Long, row As Row)
         Dim elementOid As Long
 
         ' This guard keeps _instanceIds.Add below from receiving the same key twice when a row is
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class IfcExporter
         ' This path ignores every later filter and writes all of the table's columns. The range
         ' holds the full column set, not just the in-scope columns.
         If UsesColumnFilter(row) Then
-            elementOid = CreateIfcInstance(o, row)
+            elementOid = CreateIfcInstance(ifcModel, row)
             _instanceIds.Add(row.KeyValue, elementOid)
 
             Dim columnRange As New Dictionary(Of ColumnKey, Boolean)
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class IfcExporter
                 columnRange.Add(columnxView.Key, False)
             Next
             For Each modelColumnx As ColumnBase In row.Table.Columns
-                ProcessFilteredCell(o, elementOid, row, modelColumnx, columnRange)
+                ProcessFilteredCell(ifcModel, elementOid, row, modelColumnx, columnRange)
             Next
             Exit Sub
         End If
@@ -135,17 +135,17 @@ Partial Friend NotInheritable Class IfcExporter
         End If
 
         If row.Table Is WallTable Then
-            ExportRow2(o, row)
+            ExportRow2(ifcModel, row)
             Exit Sub
         End If
 
         If row.Table Is IndexTable Then
-            WriteMeasureRow(row, o)
+            WriteMeasureRow(row, ifcModel)
             Exit Sub
         End If
 
         If row.Table Is SortTable Then
-            WriteDoubleRow(row, o)
+            WriteDoubleRow(row, ifcModel)
             Exit Sub
         End If
 
@@ -155,21 +155,21 @@ Partial Friend NotInheritable Class IfcExporter
             Exit Sub
         End If
 
-        elementOid = CreateIfcInstance(o, row)
+        elementOid = CreateIfcInstance(ifcModel, row)
         _instanceIds.Add(row.KeyValue, elementOid)
 
         For Each modelColumn As ColumnBase In row.Table.Columns
-            ProcessCell(o, elementOid, row, modelColumn)
+            ProcessCell(ifcModel, elementOid, row, modelColumn)
         Next
 
     End Sub
 
     ''' <summary>
     ''' Picks the entity name for a row from one string cell, checked per table, and creates that
-    ''' instance in model o. If the table is not listed, the cell is missing, or its value matches
+    ''' instance in model ifcModel. If the table is not listed, the cell is missing, or its value matches
     ''' none of the listed strings, the code falls through to the default at the end.
     ''' </summary>
-    Private Function CreateIfcInstance(o As Long, row As Row) As Long
+    Private Function CreateIfcInstance(ifcModel As Long, row As Row) As Long
         Dim slabType As String
         Dim doorType As String
         Dim windowType As String
@@ -184,23 +184,23 @@ Partial Friend NotInheritable Class IfcExporter
             slabType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10068), slabType) Then
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10112) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10130))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10130))
                 End If
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10148) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10190))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10190))
                 End If
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10232) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10276))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10276))
                 End If
             ElseIf CType(row.Helper, RowHelper).TryGetString(StringLookup.StringTable.LSp0PF7Dn(10320), slabType) Then
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10372) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10390))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10390))
                 End If
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10408) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10450))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10450))
                 End If
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10492) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10536))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10536))
                 End If
             End If
 
@@ -208,10 +208,10 @@ Partial Friend NotInheritable Class IfcExporter
             doorType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10580), doorType) Then
                 If doorType = StringLookup.StringTable.LSp0PF7Dn(10632) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10650))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10650))
                 End If
                 If doorType = StringLookup.StringTable.LSp0PF7Dn(10668) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10710))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10710))
                 End If
             End If
 
@@ -219,10 +219,10 @@ Partial Friend NotInheritable Class IfcExporter
             windowType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10752), windowType) Then
                 If windowType = StringLookup.StringTable.LSp0PF7Dn(10804) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10826))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10826))
                 End If
                 If windowType = StringLookup.StringTable.LSp0PF7Dn(10848) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(10894))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10894))
                 End If
             End If
 
@@ -230,10 +230,10 @@ Partial Friend NotInheritable Class IfcExporter
             beamType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10940), beamType) Then
                 If beamType = StringLookup.StringTable.LSp0PF7Dn(10992) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11010))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11010))
                 End If
                 If beamType = StringLookup.StringTable.LSp0PF7Dn(11028) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11070))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11070))
                 End If
             End If
 
@@ -241,10 +241,10 @@ Partial Friend NotInheritable Class IfcExporter
             columnType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11112), columnType) Then
                 If columnType = StringLookup.StringTable.LSp0PF7Dn(11164) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11186))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11186))
                 End If
                 If columnType = StringLookup.StringTable.LSp0PF7Dn(11208) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11254))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11254))
                 End If
             End If
 
@@ -252,10 +252,10 @@ Partial Friend NotInheritable Class IfcExporter
             elementType = String.Empty
             If CType(row.Helper, RowHelper).TryGetString(StringLookup.StringTable.LSp0PF7Dn(11300), elementType) Then
                 If elementType = StringLookup.StringTable.LSp0PF7Dn(11352) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11390))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11390))
                 End If
                 If elementType = StringLookup.StringTable.LSp0PF7Dn(11428) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11476))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11476))
                 End If
             End If
 
@@ -263,10 +263,10 @@ Partial Friend NotInheritable Class IfcExporter
             roofType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11524), roofType) Then
                 If roofType = StringLookup.StringTable.LSp0PF7Dn(11576) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11596))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11596))
                 End If
                 If roofType = StringLookup.StringTable.LSp0PF7Dn(11616) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11660))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11660))
                 End If
             End If
 
@@ -274,13 +274,13 @@ Partial Friend NotInheritable Class IfcExporter
             stairType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11704), stairType) Then
                 If stairType = StringLookup.StringTable.LSp0PF7Dn(11756) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11774))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11774))
                 End If
                 If stairType = StringLookup.StringTable.LSp0PF7Dn(11792) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11834))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11834))
                 End If
                 If stairType = StringLookup.StringTable.LSp0PF7Dn(11876) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(11920))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11920))
                 End If
             End If
 
@@ -288,17 +288,17 @@ Partial Friend NotInheritable Class IfcExporter
             railingType = String.Empty
             If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11964), railingType) Then
                 If railingType = StringLookup.StringTable.LSp0PF7Dn(12016) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(12038))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(12038))
                 End If
                 If railingType = StringLookup.StringTable.LSp0PF7Dn(12060) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(o, StringLookup.StringTable.LSp0PF7Dn(12106))
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(12106))
                 End If
             End If
         End If
 
         ' This is the default entity name: the table's source identity name in upper case, so
         ' every table needs a source identity.
-        Return IfcEngine.sdaiCreateInstanceBN(o, CType(row.Table.Identities, ItemIdentityCollection).SourceIdentity.Name.ToUpper())
+        Return IfcEngine.sdaiCreateInstanceBN(ifcModel, CType(row.Table.Identities, ItemIdentityCollection).SourceIdentity.Name.ToUpper())
 
     End Function
 

@@ -6,11 +6,11 @@ Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 Namespace CubeImport
 Partial Friend Class ClassificationWriter
     ''' <summary>
-    ''' Finds or creates the type classification for instance o of entity x in model z and fills its
+    ''' Finds or creates the type classification for the given instance of entityName in model and fills its
     ''' metadata. The key depends on which attribute columns exist on the entity's table and on
     ''' which values the instance supplies.
     ''' </summary>
-    Private Shared Sub WriteEntityMetadata(ByVal o As Long, ByVal x As String, ByVal y As Boolean, ByVal z As Model, ByVal identityAndValueList As List(Of AttributeIdentity))
+    Private Shared Sub WriteEntityMetadata(ByVal instance As Long, ByVal entityName As String, ByVal encoded As Boolean, ByVal model As Model, ByVal identityAndValueList As List(Of AttributeIdentity))
         Dim TypeGUID As String = String.Empty
         Dim TypeName As String = String.Empty
         Dim ApplicationReportedLocation As String = String.Empty
@@ -23,24 +23,24 @@ Partial Friend Class ClassificationWriter
         Dim cls_mode As Boolean = False
         Dim cls_valid As Boolean = True
 
-        ' With no table for x, both flags stay True, so the instance takes the path that reads
+        ' With no table for entityName, both flags stay True, so the instance takes the path that reads
         ' both the location and the type name.
-        cls_table = z.Tables.Item(Identities.GetEntityIdentityKey(x))
+        cls_table = model.Tables.Item(Identities.GetEntityIdentityKey(entityName))
         If Not cls_table Is Nothing Then
-            If Not cls_table.Columns.Contains(Identities.GetAttributeIdentityKey(x, StringResources.StringResources.GetString(17604))) Then cls_attributes_valid = False
+            If Not cls_table.Columns.Contains(Identities.GetAttributeIdentityKey(entityName, StringResources.StringResources.GetString(17604))) Then cls_attributes_valid = False
             If Not (cls_table.Columns.Contains(Identities.GetAttributeIdentityKey(StringResources.StringResources.GetString(17636), StringResources.StringResources.GetString(17668)))) Then cls_typename_valid = False
         End If
 
-        TypeGUID = ReadNamedAttribute(o, StringResources.StringResources.GetString(17694), y)
-        ApplicationKeyword = ReadNamedAttribute(o, StringResources.StringResources.GetString(17706), y)
+        TypeGUID = ReadNamedAttribute(instance, StringResources.StringResources.GetString(17694), encoded)
+        ApplicationKeyword = ReadNamedAttribute(instance, StringResources.StringResources.GetString(17706), encoded)
 
-        ' Neither column exists, so the classification is keyed by the entity name x rather than
+        ' Neither column exists, so the classification is keyed by the entity name entityName rather than
         ' by a type name.
         If cls_attributes_valid = False AndAlso cls_typename_valid = False Then
             cls_valid = False
             cls_predefined_is_valid = False
         ElseIf cls_attributes_valid = False AndAlso cls_typename_valid Then
-            TypeName = ReadNamedAttribute(o, StringResources.StringResources.GetString(17732), y)
+            TypeName = ReadNamedAttribute(instance, StringResources.StringResources.GetString(17732), encoded)
             ' An empty type name falls back to the entity-name key. A non-empty one is used in
             ' place of the location.
             If String.IsNullOrEmpty(TypeName) Then cls_valid = False Else cls_predefined_is_valid = False
@@ -48,8 +48,8 @@ Partial Friend Class ClassificationWriter
             ' If the attributes column exists without the type-name column, nothing is read here,
             ' so the predefined key is built from an empty location.
             If cls_typename_valid Then
-                ApplicationReportedLocation = ReadNamedAttribute(o, StringResources.StringResources.GetString(17758), y)
-                TypeName = ReadNamedAttribute(o, StringResources.StringResources.GetString(17790), y)
+                ApplicationReportedLocation = ReadNamedAttribute(instance, StringResources.StringResources.GetString(17758), encoded)
+                TypeName = ReadNamedAttribute(instance, StringResources.StringResources.GetString(17790), encoded)
                 If Not String.IsNullOrEmpty(ApplicationReportedLocation) Then
                     ' The location is trimmed at both ends before comparison, and the comparison
                     ' is case-insensitive because of ToLower.
@@ -69,7 +69,7 @@ Partial Friend Class ClassificationWriter
         End If
 
         ' The result is ignored. ApplicationElementVersion stays empty when no name is found.
-        TryGetInstanceName(o, y, ApplicationElementVersion)
+        TryGetInstanceName(instance, encoded, ApplicationElementVersion)
 
         Dim predefinedTypeEntityCls As ClassificationBase = Nothing
         Dim complexEntityCls As ClassificationBase = Nothing
@@ -78,12 +78,12 @@ Partial Friend Class ClassificationWriter
         '#Guarda los datos en el modelo
         If cls_valid Then
             If cls_predefined_is_valid Then
-                complexEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyPredefinedTypeNameKey(ApplicationReportedLocation, TypeGUID))
+                complexEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyPredefinedTypeNameKey(ApplicationReportedLocation, TypeGUID))
             Else
-                complexEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyPredefinedTypeNameKey(TypeName, TypeGUID))
+                complexEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyPredefinedTypeNameKey(TypeName, TypeGUID))
             End If
         Else
-            complexEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyNotPredefinedTypeNameKey(x, TypeGUID))
+            complexEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyNotPredefinedTypeNameKey(entityName, TypeGUID))
         End If
 
         ' An existing classification is reused as is. Creation and the metadata writes below
@@ -92,36 +92,36 @@ Partial Friend Class ClassificationWriter
 
             If cls_valid Then
                 If cls_predefined_is_valid Then
-                    simpleEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(ApplicationReportedLocation))
+                    simpleEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(ApplicationReportedLocation))
                 Else
-                    simpleEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(TypeName))
+                    simpleEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(TypeName))
                 End If
 
                 If simpleEntityCls Is Nothing Then
                     ' A parent is created only for a user-defined type name. For a predefined
                     ' value an error is reported and nothing is created, so no metadata is
                     ' written.
-                    predefinedTypeEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(x))
+                    predefinedTypeEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(entityName))
                     If Not predefinedTypeEntityCls Is Nothing Then
                         If cls_predefined_is_valid Then
                             Belritro.simplebim.Developer.Core.Application.ReportError(StringResources.StringResources.GetString(17904))
                         Else
-                            simpleEntityCls = Classifications.AddTypeHierarchyUserdefinedClassification(z, TypeName, String.Empty, DirectCast(predefinedTypeEntityCls, SemanticClassification))
+                            simpleEntityCls = Classifications.AddTypeHierarchyUserdefinedClassification(model, TypeName, String.Empty, DirectCast(predefinedTypeEntityCls, SemanticClassification))
                         End If
                     End If
                 End If
 
                 If Not simpleEntityCls Is Nothing Then
                     If cls_predefined_is_valid Then
-                        complexEntityCls = Classifications.AddTypeHierarchyPredefinedTypeTypeNameClassification(z, ApplicationReportedLocation, TypeGUID, String.Empty, DirectCast(simpleEntityCls, SemanticClassification))
+                        complexEntityCls = Classifications.AddTypeHierarchyPredefinedTypeTypeNameClassification(model, ApplicationReportedLocation, TypeGUID, String.Empty, DirectCast(simpleEntityCls, SemanticClassification))
                     Else
-                        complexEntityCls = Classifications.AddTypeHierarchyPredefinedTypeTypeNameClassification(z, TypeName, TypeGUID, String.Empty, DirectCast(simpleEntityCls, SemanticClassification))
+                        complexEntityCls = Classifications.AddTypeHierarchyPredefinedTypeTypeNameClassification(model, TypeName, TypeGUID, String.Empty, DirectCast(simpleEntityCls, SemanticClassification))
                     End If
                 End If
             Else
-                predefinedTypeEntityCls = z.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(x))
+                predefinedTypeEntityCls = model.Cube.Classifications.Item(Classifications.GetTypeHierarchyKey(entityName))
                 If Not predefinedTypeEntityCls Is Nothing Then
-                    complexEntityCls = Classifications.AddTypeHierarchyNotPredefinedTypeTypeNameClassification(z, x, TypeGUID, String.Empty, DirectCast(predefinedTypeEntityCls, SemanticClassification))
+                    complexEntityCls = Classifications.AddTypeHierarchyNotPredefinedTypeTypeNameClassification(model, entityName, TypeGUID, String.Empty, DirectCast(predefinedTypeEntityCls, SemanticClassification))
                 End If
             End If
 
@@ -154,10 +154,10 @@ Partial Friend Class ClassificationWriter
     End Sub
 
     ''' <summary>
-    ''' Assigns y only when it returns True. The first related object of the matching class with a
+    ''' Assigns name only when it returns True. The first related object of the matching class with a
     ''' non-empty name wins.
     ''' </summary>
-    Private Shared Function TryGetInstanceName(ByVal o As Long, ByVal x As Boolean, ByRef y As String) As Boolean
+    Private Shared Function TryGetInstanceName(ByVal instance As Long, ByVal encoded As Boolean, ByRef name As String) As Boolean
         Dim TheClass As Long = 0
         Dim SIObjectTypeObject As Long = 0
         Dim SIObjectTypeObjectAttributesCount As Long = 0
@@ -165,8 +165,8 @@ Partial Friend Class ClassificationWriter
         Dim relatedObject As Long = 0
         Dim SIObjectType As String = String.Empty
 
-        ' If the attribute cannot be read, the method returns False and leaves y unchanged.
-        If IfcEngine.sdaiGetAttrBN(o, StringResources.StringResources.GetString(18390), IfcEngine.sdaiAGGR, SIObjectTypeObject) = 0 Then Return False
+        ' If the attribute cannot be read, the method returns False and leaves name unchanged.
+        If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(18390), IfcEngine.sdaiAGGR, SIObjectTypeObject) = 0 Then Return False
 
         SIObjectTypeObjectAttributesCount = 0
         jj = 0
@@ -182,9 +182,9 @@ Partial Friend Class ClassificationWriter
                 If SIObjectType.ToUpper() = StringResources.StringResources.GetString(18424).ToUpper() Then
                     Dim SI_Value As Long = 0
                     Dim ObjectCubifierName As String = String.Empty
-                    ObjectCubifierName = ReadNamedAttribute(relatedObject, StringResources.StringResources.GetString(18476), x)
+                    ObjectCubifierName = ReadNamedAttribute(relatedObject, StringResources.StringResources.GetString(18476), encoded)
                     If Not String.IsNullOrEmpty(ObjectCubifierName) Then
-                        y = ObjectCubifierName
+                        name = ObjectCubifierName
                         Return True
                     End If
                 End If

@@ -13,7 +13,7 @@ Partial Friend Class ClassificationWriter
     ''' Tests if each pair of values, converted from the length unit of the reference geometry,
     ''' differs by no more than the tolerance
     ''' </summary> 
-    ''' <param name="o"></param> 
+    ''' <param name="model"></param> 
     ''' <param name="AxisX"></param> 
     ''' <param name="RefDirectionX"></param>
     ''' <param name="AxisY"></param> 
@@ -23,7 +23,7 @@ Partial Friend Class ClassificationWriter
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Shared Function IsNearReferenceOrigin(
-          ByVal o As Model,
+          ByVal model As Model,
           ByVal AxisX As Double,
           ByVal RefDirectionX As Double,
           ByVal AxisY As Double,
@@ -36,8 +36,8 @@ Partial Friend Class ClassificationWriter
         ' The result starts True, so a model without reference geometry, or whose length unit
         ' cannot be converted, passes every check.
         Dim result As Boolean = True
-        If Not (o.ReferenceGeometry Is Nothing) Then
-            lengthUnit = o.ReferenceGeometry.LengthUnit
+        If Not (model.ReferenceGeometry Is Nothing) Then
+            lengthUnit = model.ReferenceGeometry.LengthUnit
             ' Each axis is checked on its own. Any one pair further apart than the tolerance makes
             ' the result False, and later axes never set it back to True.
             If Not (Belritro.simplebim.Developer.Core.Application.UnitUtility.CanConvertMeasureValue(lengthUnit, New LengthUnit(DimensionalUnitName.Metre))) Then
@@ -93,42 +93,42 @@ Partial Friend Class ClassificationWriter
     ''' translation in 12-14. Entries 3, 7, 11 and 15 are never read, so the input must have a last
     ''' column of 0, 0, 0, 1.
     ''' </summary>
-    Private Shared Function InvertTransform(ByVal o As FloatMath.Matrix4) As FloatMath.Matrix4
+    Private Shared Function InvertTransform(ByVal matrix As FloatMath.Matrix4) As FloatMath.Matrix4
         Dim mat As New FloatMath.Matrix4
         Dim invmat As New FloatMath.Matrix4
         Dim inverse As New FloatMath.Vector3
         Dim translation As New FloatMath.Vector3
 
         ' These products are shared by the determinant and the cofactors below.
-        Dim zaf As Single = o.Get()(0) * o.Get()(5)
-        Dim zbg As Single = o.Get()(1) * o.Get()(6)
-        Dim zac As Single = o.Get()(2) * o.Get()(4)
+        Dim zaf As Single = matrix.Get()(0) * matrix.Get()(5)
+        Dim zbg As Single = matrix.Get()(1) * matrix.Get()(6)
+        Dim zac As Single = matrix.Get()(2) * matrix.Get()(4)
 
-        Dim zcd As Single = o.Get()(5) * o.Get()(8)
-        Dim zbf As Single = o.Get()(4) * o.Get()(10)
+        Dim zcd As Single = matrix.Get()(5) * matrix.Get()(8)
+        Dim zbf As Single = matrix.Get()(4) * matrix.Get()(10)
 
-        Dim zce As Single = o.Get()(6) * o.Get()(9)
+        Dim zce As Single = matrix.Get()(6) * matrix.Get()(9)
 
         ' Determinant of the 3x3 part, aei + bfg + cdh - ceg - bdi - afh, with a=0, b=1, c=2, d=4,
         ' e=5, f=6, g=8, h=9, i=10.
-        Dim det As Single = zaf * o.Get()(10) + zbg * o.Get()(8) + zac * o.Get()(9) -
-                            o.Get()(2) * zcd - o.Get()(1) * zbf - o.Get()(0) * zce
+        Dim det As Single = zaf * matrix.Get()(10) + zbg * matrix.Get()(8) + zac * matrix.Get()(9) -
+                            matrix.Get()(2) * zcd - matrix.Get()(1) * zbf - matrix.Get()(0) * zce
 
         ' calc the matrix inverse
         If det <> 0 Then
             ' Each entry is a cofactor of the 3x3 part divided by the determinant. Entries 12-14
             ' are zeroed here, so adding them in the translation step below adds nothing.
-            invmat.Get()(0) = (o.Get()(5) * o.Get()(10) - zce) / det
-            invmat.Get()(1) = (o.Get()(2) * o.Get()(9) - o.Get()(1) * o.Get()(10)) / det
-            invmat.Get()(2) = (zbg - o.Get()(2) * o.Get()(5)) / det
+            invmat.Get()(0) = (matrix.Get()(5) * matrix.Get()(10) - zce) / det
+            invmat.Get()(1) = (matrix.Get()(2) * matrix.Get()(9) - matrix.Get()(1) * matrix.Get()(10)) / det
+            invmat.Get()(2) = (zbg - matrix.Get()(2) * matrix.Get()(5)) / det
             invmat.Get()(3) = 0
-            invmat.Get()(4) = (o.Get()(6) * o.Get()(8) - zbf) / det
-            invmat.Get()(5) = (o.Get()(0) * o.Get()(10) - o.Get()(2) * o.Get()(8)) / det
-            invmat.Get()(6) = (zac - o.Get()(0) * o.Get()(6)) / det
+            invmat.Get()(4) = (matrix.Get()(6) * matrix.Get()(8) - zbf) / det
+            invmat.Get()(5) = (matrix.Get()(0) * matrix.Get()(10) - matrix.Get()(2) * matrix.Get()(8)) / det
+            invmat.Get()(6) = (zac - matrix.Get()(0) * matrix.Get()(6)) / det
             invmat.Get()(7) = 0
-            invmat.Get()(8) = (o.Get()(4) * o.Get()(9) - zcd) / det
-            invmat.Get()(9) = (o.Get()(1) * o.Get()(8) - o.Get()(0) * o.Get()(9)) / det
-            invmat.Get()(10) = (zaf - o.Get()(1) * o.Get()(4)) / det
+            invmat.Get()(8) = (matrix.Get()(4) * matrix.Get()(9) - zcd) / det
+            invmat.Get()(9) = (matrix.Get()(1) * matrix.Get()(8) - matrix.Get()(0) * matrix.Get()(9)) / det
+            invmat.Get()(10) = (zaf - matrix.Get()(1) * matrix.Get()(4)) / det
             invmat.Get()(11) = 0
             invmat.Get()(12) = 0
             invmat.Get()(13) = 0
@@ -137,11 +137,11 @@ Partial Friend Class ClassificationWriter
         End If
 
         ' translate inverse
-        inverse.mX = -o.Get()(12)
+        inverse.mX = -matrix.Get()(12)
         ' The negated translation is formed even when det is 0. In that case invmat was not
         ' filled, so it is combined with the values a new Matrix4 starts with.
-        inverse.mY = -o.Get()(13)
-        inverse.mZ = -o.Get()(14)
+        inverse.mY = -matrix.Get()(13)
+        inverse.mZ = -matrix.Get()(14)
 
         ' apply the inverse rotation to the negated translation
         translation.mX = inverse.mX * invmat.Get()(0) + inverse.mY * invmat.Get()(4) + inverse.mZ * invmat.Get()(8) + invmat.Get()(12)
@@ -175,37 +175,37 @@ Partial Friend Class ClassificationWriter
     ''' Same steps as InvertTransform, but in Double, so products and the determinant test are not
     ''' rounded to Single. A determinant that rounds to 0 in Single can still be nonzero here.
     ''' </summary>
-    Private Shared Function InvertTransformDouble(ByVal o As DoubleMath.Matrix4) As DoubleMath.Matrix4
+    Private Shared Function InvertTransformDouble(ByVal matrix As DoubleMath.Matrix4) As DoubleMath.Matrix4
         Dim mat As New DoubleMath.Matrix4
         Dim invmat As New DoubleMath.Matrix4
         Dim inverse As New DoubleMath.Vector3
         Dim translation As New DoubleMath.Vector3
 
-        Dim zaf As Double = o.Get()(0) * o.Get()(5)
-        Dim zbg As Double = o.Get()(1) * o.Get()(6)
-        Dim zac As Double = o.Get()(2) * o.Get()(4)
-        Dim zcd As Double = o.Get()(5) * o.Get()(8)
+        Dim zaf As Double = matrix.Get()(0) * matrix.Get()(5)
+        Dim zbg As Double = matrix.Get()(1) * matrix.Get()(6)
+        Dim zac As Double = matrix.Get()(2) * matrix.Get()(4)
+        Dim zcd As Double = matrix.Get()(5) * matrix.Get()(8)
 
-        Dim zbf As Double = o.Get()(4) * o.Get()(10)
-        Dim zce As Double = o.Get()(6) * o.Get()(9)
+        Dim zbf As Double = matrix.Get()(4) * matrix.Get()(10)
+        Dim zce As Double = matrix.Get()(6) * matrix.Get()(9)
         ' Only an exact zero determinant skips the inversion. A very small nonzero one still
         ' divides and yields very large entries.
-        Dim det As Double = zaf * o.Get()(10) + zbg * o.Get()(8) + zac * o.Get()(9) -
-                            o.Get()(2) * zcd - o.Get()(1) * zbf - o.Get()(0) * zce
+        Dim det As Double = zaf * matrix.Get()(10) + zbg * matrix.Get()(8) + zac * matrix.Get()(9) -
+                            matrix.Get()(2) * zcd - matrix.Get()(1) * zbf - matrix.Get()(0) * zce
 
         ' calc the matrix inverse
         If det <> 0 Then
-            invmat.Get()(0) = (o.Get()(5) * o.Get()(10) - zce) / det
-            invmat.Get()(1) = (o.Get()(2) * o.Get()(9) - o.Get()(1) * o.Get()(10)) / det
-            invmat.Get()(2) = (zbg - o.Get()(2) * o.Get()(5)) / det
+            invmat.Get()(0) = (matrix.Get()(5) * matrix.Get()(10) - zce) / det
+            invmat.Get()(1) = (matrix.Get()(2) * matrix.Get()(9) - matrix.Get()(1) * matrix.Get()(10)) / det
+            invmat.Get()(2) = (zbg - matrix.Get()(2) * matrix.Get()(5)) / det
             invmat.Get()(3) = 0
-            invmat.Get()(4) = (o.Get()(6) * o.Get()(8) - zbf) / det
-            invmat.Get()(5) = (o.Get()(0) * o.Get()(10) - o.Get()(2) * o.Get()(8)) / det
-            invmat.Get()(6) = (zac - o.Get()(0) * o.Get()(6)) / det
+            invmat.Get()(4) = (matrix.Get()(6) * matrix.Get()(8) - zbf) / det
+            invmat.Get()(5) = (matrix.Get()(0) * matrix.Get()(10) - matrix.Get()(2) * matrix.Get()(8)) / det
+            invmat.Get()(6) = (zac - matrix.Get()(0) * matrix.Get()(6)) / det
             invmat.Get()(7) = 0
-            invmat.Get()(8) = (o.Get()(4) * o.Get()(9) - zcd) / det
-            invmat.Get()(9) = (o.Get()(1) * o.Get()(8) - o.Get()(0) * o.Get()(9)) / det
-            invmat.Get()(10) = (zaf - o.Get()(1) * o.Get()(4)) / det
+            invmat.Get()(8) = (matrix.Get()(4) * matrix.Get()(9) - zcd) / det
+            invmat.Get()(9) = (matrix.Get()(1) * matrix.Get()(8) - matrix.Get()(0) * matrix.Get()(9)) / det
+            invmat.Get()(10) = (zaf - matrix.Get()(1) * matrix.Get()(4)) / det
             invmat.Get()(11) = 0
             invmat.Get()(12) = 0
             invmat.Get()(13) = 0
@@ -214,9 +214,9 @@ Partial Friend Class ClassificationWriter
         End If
 
         'translate inverse
-        inverse.mX = -o.Get()(12)
-        inverse.mY = -o.Get()(13)
-        inverse.mZ = -o.Get()(14)
+        inverse.mX = -matrix.Get()(12)
+        inverse.mY = -matrix.Get()(13)
+        inverse.mZ = -matrix.Get()(14)
 
         'apply the inverse rotation to the negated translation
         translation.mX = inverse.mX * invmat.Get()(0) + inverse.mY * invmat.Get()(4) + inverse.mZ * invmat.Get()(8) + invmat.Get()(12)
@@ -248,10 +248,10 @@ Partial Friend Class ClassificationWriter
     ''' </summary>
     ''' <param name="nEntityInstance">the ifc file instance</param>
     ''' <param name="bFromCW"></param>
-    ''' <param name="o"></param>
+    ''' <param name="model"></param>
     ''' <returns>True if a matching instance was found. False otherwise</returns>
     ''' <remarks></remarks>
-    Private Shared Function FindMatchingIfcElement(ByVal nEntityInstance As Long, ByVal bFromCW As Boolean, ByVal o As Model) As Boolean
+    Private Shared Function FindMatchingIfcElement(ByVal nEntityInstance As Long, ByVal bFromCW As Boolean, ByVal model As Model) As Boolean
         ' Returns at the first match, so order only decides which member is found first, not the
         ' result.
         Dim lRelation As Long = 0
@@ -311,10 +311,10 @@ Partial Friend Class ClassificationWriter
     ''' </summary>
     ''' <param name="nEntityInstance">the ifc file instance</param>
     ''' <param name="bFromCW"></param>
-    ''' <param name="o"></param>
+    ''' <param name="model"></param>
     ''' <returns>True if a matching instance was found. False otherwise</returns>
     ''' <remarks></remarks>
-    Private Shared Function FindIfcInstanceByClass(ByVal nEntityInstance As Long, ByVal bFromCW As Boolean, ByVal o As Model) As Boolean
+    Private Shared Function FindIfcInstanceByClass(ByVal nEntityInstance As Long, ByVal bFromCW As Boolean, ByVal model As Model) As Boolean
         Dim lRelation As Long = 0
         Dim lPropertySets As Long = 0
         Dim AttributeArray As Long = 0

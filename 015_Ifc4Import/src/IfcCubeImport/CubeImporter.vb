@@ -34,15 +34,15 @@ Partial Friend Class CubeImporter
     Dim _classifiedEntityFlags As Dictionary(Of Long, Boolean)
 
 
-    Private Sub AddIdentityColumns(ByVal o As Model)
+    Private Sub AddIdentityColumns(ByVal model As Model)
 
         ' Identity columns are added only when this option is set.
         If Not _options.GetSkipOpeningGeometry Then Exit Sub
 
-        _actorIdentity = DC.Identities.GetIdentity(FeatureFlags.StringLookup.GetString(36726), o)
+        _actorIdentity = DC.Identities.GetIdentity(FeatureFlags.StringLookup.GetString(36726), model)
 
         ' The name check keeps the identity column from being added twice to a table.
-        For Each t In o.Tables
+        For Each t In model.Tables
             If Not t.Columns.Contains(FeatureFlags.StringLookup.GetString(36756)) Then t.Columns.Add(_actorIdentity, ColumnType.String)
         Next
 
@@ -52,19 +52,19 @@ Partial Friend Class CubeImporter
     ''' Records the table in all three exclusion sets and reports it. Adding the same table again
     ''' leaves the sets unchanged.
     ''' </summary>
-    Private Sub AddTableNames(ByVal o As Table)
-        _excludedTableKeys.Add(o.Key)
-        _excludedTableNames.Add(o.Name)
+    Private Sub AddTableNames(ByVal table As Table)
+        _excludedTableKeys.Add(table.Key)
+        _excludedTableNames.Add(table.Name)
         ' The entity handle is looked up from the table's source key.
-        _excludedEntityHandles.Add(IfcEngine.sdaiGetEntity(_modelHandle, o.SourceIdentity.SourceKey))
-        Belritro.simplebim.Developer.Core.Application.ReportInformation(String.Format(FeatureFlags.StringLookup.GetString(36698), o.Name))
+        _excludedEntityHandles.Add(IfcEngine.sdaiGetEntity(_modelHandle, table.SourceIdentity.SourceKey))
+        Belritro.simplebim.Developer.Core.Application.ReportInformation(String.Format(FeatureFlags.StringLookup.GetString(36698), table.Name))
     End Sub
 
-    Private Sub ProcessRows(ByVal tables As Dictionary(Of String, Table), ByVal o As Row)
+    Private Sub ProcessRows(ByVal tables As Dictionary(Of String, Table), ByVal row As Row)
         Dim aggregateEntity9 As Long
         Dim isAggregateEntity As Boolean
         ' The whole import runs only when this flag is enabled; otherwise the method returns
-        ' without touching o or the model.
+        ' without touching row or the model.
         If FeatureFlags.StringLookup.IsEnabled(172) Then
             Dim aggregateEntity3, aggregateEntity6 As Long
             Dim column As ColumnBase
@@ -291,8 +291,8 @@ Partial Friend Class CubeImporter
             End While
             ' This requires o's table to have this column. The collected references are added as
             ' one cell on o.
-            referenceColumn = o.Table.Columns(FeatureFlags.StringLookup.GetString(37352))
-            o.Cells.Add(referenceColumn.Key, referenceValues)
+            referenceColumn = row.Table.Columns(FeatureFlags.StringLookup.GetString(37352))
+            row.Cells.Add(referenceColumn.Key, referenceValues)
             ' The caches are released once the loop ends, since they can be large on big models.
             geometryIndex = Nothing
             itemKeyIndex.Clear()

@@ -21,9 +21,9 @@ Friend Class DecubifierConfiguration
         _Configuration = New ModuleConfiguration()
     End Sub
 
-    Friend Sub Load(o As Model)
-        _SourceModel = o
-        ' Load must run before IsIfc, since this flag is set only here; o must not be Nothing
+    Friend Sub Load(model As Model)
+        _SourceModel = model
+        ' Load must run before IsIfc, since this flag is set only here; model must not be Nothing
         ' because its Metadata is read at once.
         _MVDFromMetadata_hasBeenChecked = _SourceModel.Metadata.ContainsValue(StringLookup.StringTable.LSp0PF7Dn(2914), StringLookup.StringTable.LSp0PF7Dn(2934))
     End Sub

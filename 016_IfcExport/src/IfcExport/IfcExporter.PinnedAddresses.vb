@@ -50,11 +50,11 @@ Partial Friend NotInheritable Class IfcExporter
     ''' Int32 values are widened to Int64 before pinning, so a boxed integer always takes eight
     ''' bytes.
     ''' </summary>
-    Friend Function GetPinnedAddress(ByVal o As Object) As Long
+    Friend Function GetPinnedAddress(ByVal value As Object) As Long
         Dim handle As System.Runtime.InteropServices.GCHandle
-        If TypeOf (o) Is Int32 Then o = Convert.ToInt64(o)
+        If TypeOf (value) Is Int32 Then value = Convert.ToInt64(value)
         ' A pinned handle needs blittable content; byte arrays and Long values qualify.
-        handle = System.Runtime.InteropServices.GCHandle.Alloc(o, System.Runtime.InteropServices.GCHandleType.Pinned)
+        handle = System.Runtime.InteropServices.GCHandle.Alloc(value, System.Runtime.InteropServices.GCHandleType.Pinned)
         Dim resultInt64 As Long = handle.AddrOfPinnedObject.ToInt64
         PinnedAddresses.Add(handle)
         Return resultInt64

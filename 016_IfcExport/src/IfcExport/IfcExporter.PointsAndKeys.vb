@@ -174,16 +174,16 @@ Partial Friend NotInheritable Class IfcExporter
     ''' The result's SourceKey is read directly, so the row's table must carry an IFC4 or IFC2x3
     ''' identity.
     ''' </summary>
-    Private Function GetRowSourceKey(ByVal o As DataModel.Row) As String
-        Return SelectPreferredIdentity(o.Table.Identities).SourceKey
+    Private Function GetRowSourceKey(ByVal row As DataModel.Row) As String
+        Return SelectPreferredIdentity(row.Table.Identities).SourceKey
     End Function
 
     ''' <summary>
     ''' The result's SourceKey is read directly, so the column must carry an IFC4 or IFC2x3
     ''' identity.
     ''' </summary>
-    Private Function GetColumnSourceKey(ByVal o As DataModel.ColumnBase) As String
-        Return SelectPreferredIdentity(o.Identities).SourceKey
+    Private Function GetColumnSourceKey(ByVal column As DataModel.ColumnBase) As String
+        Return SelectPreferredIdentity(column.Identities).SourceKey
     End Function
 
     ''' <summary>

@@ -25,9 +25,9 @@ Partial Friend NotInheritable Class IfcExporter
 
 
   <MethodImpl(MethodImplOptions.NoInlining)>
-  Private Function CreateDefaultUnit(ByVal o As UnitDefinitionBase) As UnitDefinitionBase
+  Private Function CreateDefaultUnit(ByVal unit As UnitDefinitionBase) As UnitDefinitionBase
     ' Kinds not listed get no base unit, so no conversion-based unit is written for them.
-    Select Case o.UnitType
+    Select Case unit.UnitType
       Case UnitType.Angle
         Return New AngleUnit(AngleUnitName.Radian)
       Case UnitType.Area
@@ -66,11 +66,11 @@ Partial Friend NotInheritable Class IfcExporter
 
 
   <MethodImpl(MethodImplOptions.NoInlining)>
-  Private Function TryGetDimensionalUnitName(ByVal o As UnitDefinitionBase, ByRef name As String) As Boolean
+  Private Function TryGetDimensionalUnitName(ByVal unit As UnitDefinitionBase, ByRef name As String) As Boolean
     ' Within each kind, only the listed unit names map. Any other name returns False, and the
     ' UnitType attribute is then left unset.
-    If TypeOf o Is LengthUnit Then
-      Select Case CType(o, LengthUnit).UnitName
+    If TypeOf unit Is LengthUnit Then
+      Select Case CType(unit, LengthUnit).UnitName
         Case DimensionalUnitName.Metre
           name = "LENGTHMETRIC"
           Return True
@@ -80,8 +80,8 @@ Partial Friend NotInheritable Class IfcExporter
       End Select
       Return False
     End If
-    If TypeOf o Is AreaUnit Then
-      Select Case CType(o, AreaUnit).UnitName
+    If TypeOf unit Is AreaUnit Then
+      Select Case CType(unit, AreaUnit).UnitName
         Case DimensionalUnitName.Inch
           name = "AREAIMPERIAL"
           Return True
@@ -91,8 +91,8 @@ Partial Friend NotInheritable Class IfcExporter
       End Select
       Return False
     End If
-    If TypeOf o Is VolumeUnit Then
-      Select Case CType(o, VolumeUnit).UnitName
+    If TypeOf unit Is VolumeUnit Then
+      Select Case CType(unit, VolumeUnit).UnitName
         Case DimensionalUnitName.Metre
           name = "GEOMETRIC"
           Return True
@@ -102,8 +102,8 @@ Partial Friend NotInheritable Class IfcExporter
       End Select
       Return False
     End If
-    If TypeOf o Is MassUnit Then
-      Select Case CType(o, MassUnit).UnitName
+    If TypeOf unit Is MassUnit Then
+      Select Case CType(unit, MassUnit).UnitName
         Case MassUnitName.Gram
           name = StringLookup.StringTable.LSp0PF7Dn(43558)
           Return True
@@ -113,8 +113,8 @@ Partial Friend NotInheritable Class IfcExporter
       End Select
       Return False
     End If
-    If TypeOf o Is PowerUnit Then
-      Dim n As PowerUnitName = CType(o, PowerUnit).UnitName
+    If TypeOf unit Is PowerUnit Then
+      Dim n As PowerUnitName = CType(unit, PowerUnit).UnitName
       ' Power, pressure, force and current map only one unit name each. All other names of these
       ' kinds return False.
       If n <> PowerUnitName.Kilowatt Then
@@ -123,24 +123,24 @@ Partial Friend NotInheritable Class IfcExporter
       name = "ELECTRICAL"
       Return True
     End If
-    If TypeOf o Is PressureUnit Then
-      Dim n As PressureUnitName = CType(o, PressureUnit).UnitName
+    If TypeOf unit Is PressureUnit Then
+      Dim n As PressureUnitName = CType(unit, PressureUnit).UnitName
       If n <> PressureUnitName.Pascal Then
         Return False
       End If
       name = "VACUUMMETRIC"
       Return True
     End If
-    If TypeOf o Is ForceUnit Then
-      Dim n As ForceUnitName = CType(o, ForceUnit).UnitName
+    If TypeOf unit Is ForceUnit Then
+      Dim n As ForceUnitName = CType(unit, ForceUnit).UnitName
       If n <> ForceUnitName.Newton Then
         Return False
       End If
       name = "FORCEMETRIC"
       Return True
     End If
-    If TypeOf o Is ElectricCurrentUnit Then
-      Dim n As ElectricCurrentUnitName = CType(o, ElectricCurrentUnit).UnitName
+    If TypeOf unit Is ElectricCurrentUnit Then
+      Dim n As ElectricCurrentUnitName = CType(unit, ElectricCurrentUnit).UnitName
       If n <> ElectricCurrentUnitName.Ampere Then
         Return False
       End If

@@ -10,16 +10,16 @@ Partial Friend NotInheritable Class IfcExporter
 
   ' Create DB unit object
   <MethodImpl(MethodImplOptions.NoInlining)>
-  Private Function CreateMeasureValueInstance(ByVal o As UnitDefinitionBase) As Long
+  Private Function CreateMeasureValueInstance(ByVal unitDefinition As UnitDefinitionBase) As Long
     Dim measure As Long = 0
     Dim factor As Double = Double.NaN
-    Dim baseUnitDefinition As UnitDefinitionBase = CreateDefaultUnit(o)
+    Dim baseUnitDefinition As UnitDefinitionBase = CreateDefaultUnit(unitDefinition)
     ' The base unit instance is created and cached before the conversion check, so it stays in the
     ' model even when this method returns 0.
     Dim baseUnit As Long = If(baseUnitDefinition Is Nothing, 0L, GetOrCreateUnitInstance(baseUnitDefinition))
     ' Returns 0 when the kind has no base unit, the conversion is not possible, or the base
     ' instance handle is 0. Callers treat 0 as no unit.
-    If Not TryGetConversionFactor(o, baseUnitDefinition, factor) OrElse baseUnit = 0 Then
+    If Not TryGetConversionFactor(unitDefinition, baseUnitDefinition, factor) OrElse baseUnit = 0 Then
       Return measure
     End If
     measure = sdaiCreateInstanceBN(_modelHandle, "IFC4.CONVERSIONBASEDUNIT")
@@ -37,42 +37,42 @@ Partial Friend NotInheritable Class IfcExporter
   End Function
 
   <MethodImpl(MethodImplOptions.NoInlining)>
-  Private Function GetOrCreateUnitInstance(ByVal o As UnitDefinitionBase) As Long
+  Private Function GetOrCreateUnitInstance(ByVal unitDefinition As UnitDefinitionBase) As Long
     Dim unit As Long, label As String, typeName As String, siName As String
     siName = String.Empty
     typeName = String.Empty
     label = String.Empty
-    If UnitScales.ContainsKey(o) Then
-      Return UnitScales(o)
+    If UnitScales.ContainsKey(unitDefinition) Then
+      Return UnitScales(unitDefinition)
     End If
     unit = sdaiCreateInstanceBN(_modelHandle, "IFC4.MEASUREWITHUNIT")
     ' A zero handle is reported but still cached and returned. Later calls for the same definition
     ' return 0 without reporting again.
     If unit = 0 Then
-      Application.ReportError("uLn8l04ds4(" & o.UnitType.ToString())
+      Application.ReportError("uLn8l04ds4(" & unitDefinition.UnitType.ToString())
     End If
     ' Cached before any attribute is written, so a definition with no mapped names still gets
     ' exactly one cached instance.
-    UnitScales.Add(o, unit)
+    UnitScales.Add(unitDefinition, unit)
     ' Each attribute is set only when its mapping succeeds. An unmapped kind or name leaves that
     ' attribute unset rather than failing.
-    If TryGetSiUnitName(o, siName) Then
+    If TryGetSiUnitName(unitDefinition, siName) Then
       sdaiPutAttrBN(unit, "Name", 5L, GetUtf8Address(siName))
     End If
-    If TryGetDimensionalUnitName(o, typeName) Then
+    If TryGetDimensionalUnitName(unitDefinition, typeName) Then
       sdaiPutAttrBN(unit, "UnitType", 5L, GetUtf8Address(typeName))
     End If
-    If TryGetUnitLabel(o, label) Then
+    If TryGetUnitLabel(unitDefinition, label) Then
       sdaiPutAttrBN(unit, "UserDefinedType", 5L, GetUtf8Address(label))
     End If
     Return unit
   End Function
 
   <MethodImpl(MethodImplOptions.NoInlining)>
-  Private Function TryGetSiUnitName(ByVal o As UnitDefinitionBase, ByRef name As String) As Boolean
+  Private Function TryGetSiUnitName(ByVal unitDefinition As UnitDefinitionBase, ByRef name As String) As Boolean
     ' Chosen by unit kind alone, not by the unit's name. Unlisted kinds return False and leave the
     ' name unchanged.
-    Select Case o.UnitType
+    Select Case unitDefinition.UnitType
       Case UnitType.Dimensionless
         name = StringLookup.StringTable.LSp0PF7Dn(43142)
         Return True

@@ -295,17 +295,17 @@ Namespace IfcExport
         ''' <summary>
         ''' Writes a single cell into the IFC model. Returns TRUE if a property instance was created, otherwise FALSE!
         ''' </summary>
-        Friend Function WriteCell(ByVal x As CellSortKey, ByRef ifcEntityInstance As Int64) As Boolean
+        Friend Function WriteCell(ByVal sortKey As CellSortKey, ByRef ifcEntityInstance As Int64) As Boolean
 
             ' Only measure columns carry a unit. The cast assumes every Measure column derives
             ' from MeasureValueColumnBase, otherwise it throws.
-            If x.GetColumnType() = ColumnType.MeasureValue Then
-                Dim measureColumn As MeasureValueColumnBase = CType(x.GetCell().Column, MeasureValueColumnBase)
-                Return WriteValue(x.GetPropertyName(), x.GetCell().Column.SourceIdentity, x.GetCell().Column.AggregationType, x.GetCell().Column.ColumnType, x.GetTypeName(), x.GetCell().Value, measureColumn.UnitType, measureColumn.Unit, ifcEntityInstance)
+            If sortKey.GetColumnType() = ColumnType.MeasureValue Then
+                Dim measureColumn As MeasureValueColumnBase = CType(sortKey.GetCell().Column, MeasureValueColumnBase)
+                Return WriteValue(sortKey.GetPropertyName(), sortKey.GetCell().Column.SourceIdentity, sortKey.GetCell().Column.AggregationType, sortKey.GetCell().Column.ColumnType, sortKey.GetTypeName(), sortKey.GetCell().Value, measureColumn.UnitType, measureColumn.Unit, ifcEntityInstance)
             End If
 
             ' Non-measure columns pass no unit, so ConvertMeasureToUnit is never reached for them.
-            Return WriteValue(x.GetPropertyName(), x.GetCell().Column.SourceIdentity, x.GetCell().Column.AggregationType, x.GetCell().Column.ColumnType, x.GetTypeName(), x.GetCell().Value, UnitType.None, Nothing, ifcEntityInstance)
+            Return WriteValue(sortKey.GetPropertyName(), sortKey.GetCell().Column.SourceIdentity, sortKey.GetCell().Column.AggregationType, sortKey.GetCell().Column.ColumnType, sortKey.GetTypeName(), sortKey.GetCell().Value, UnitType.None, Nothing, ifcEntityInstance)
         End Function
 
         ''' <summary>

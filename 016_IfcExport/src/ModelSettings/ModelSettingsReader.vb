@@ -15,8 +15,8 @@ Namespace ModelSettings
         Dim versionResolved As Boolean
         Dim cachedVersion As IfcVersion
 
-        Friend Sub AttachModel(ByVal o As DataCube.DataModel.Model)
-            currentModel = o
+        Friend Sub AttachModel(ByVal model As DataCube.DataModel.Model)
+            currentModel = model
             ' The metadata check runs once per attach. Later changes to the model's metadata are
             ' not reflected in IsMetadataMatched until AttachModel is called again.
             metadataMatched = CType(currentModel.Metadata, DataCube.Identification.MetadataCollection).ContainsValue(StringPool.StringTable.GetString(1616), StringPool.StringTable.GetString(1636))

@@ -25,9 +25,9 @@ Namespace ReferenceGroups
             End Get
         End Property
 
-        Friend Sub AddReference(ByVal o As ReferenceValue)
-            If Not Me.References.Contains(o) Then
-                Me.References.Add(o)
+        Friend Sub AddReference(ByVal value As ReferenceValue)
+            If Not Me.References.Contains(value) Then
+                Me.References.Add(value)
             End If
         End Sub
 
@@ -41,8 +41,8 @@ Namespace ReferenceGroups
         ''' Stores the caller's list itself, so later changes made through either reference affect
         ''' both.
         ''' </summary>
-        Friend Sub SetReferences(ByVal o As List(Of ReferenceValue))
-            referenceList = o
+        Friend Sub SetReferences(ByVal value As List(Of ReferenceValue))
+            referenceList = value
         End Sub
 
         Public Overrides Function GetHashCode() As Integer

@@ -21,8 +21,8 @@ Namespace Rows
             Get
                 Return _label
             End Get
-            Set(o As String)
-                _label = o
+            Set(value As String)
+                _label = value
             End Set
         End Property
 
@@ -36,8 +36,8 @@ Namespace Rows
             End Set
         End Property
 
-        Friend Sub AddItem(o As RowItem)
-            Items.Add(o)
+        Friend Sub AddItem(item As RowItem)
+            Items.Add(item)
             HasResolvedValue = False
         End Sub
 
@@ -154,8 +154,8 @@ Namespace RowModel
             Get
                 Return _value
             End Get
-            Set(o As CellValueBase)
-                _value = o
+            Set(value As CellValueBase)
+                _value = value
             End Set
         End Property
 
@@ -163,8 +163,8 @@ Namespace RowModel
             Get
                 Return _property
             End Get
-            Set(o As RowGroupProperty)
-                _property = o
+            Set(value As RowGroupProperty)
+                _property = value
             End Set
         End Property
 
@@ -172,8 +172,8 @@ Namespace RowModel
             Get
                 Return _context
             End Get
-            Set(o As String)
-                _context = o
+            Set(value As String)
+                _context = value
             End Set
         End Property
 

@@ -22,15 +22,15 @@ Namespace IfcImport
         ''' <summary>
         ''' Creates one row per model instance that maps to a table, copies each mapped attribute
         ''' into a cell and collects geometry and representation items. It then stores the
-        ''' regular-geometry row references in o. Nothing happens when the feature checked below is
+        ''' regular-geometry row references in row. Nothing happens when the feature checked below is
         ''' disabled.
         ''' </summary>
-        Private Sub FillRowFromIfcEntities(tables As Dictionary(Of String, Table), o As Row)
+        Private Sub FillRowFromIfcEntities(tables As Dictionary(Of String, Table), row As Row)
             Dim enumPointer As Long
             Dim booleanPointer As Long
             Dim adbBooleanPointer As Long
             Dim adbEnumPointer As Long
-            ' When this feature is disabled, the method leaves o and the model untouched.
+            ' When this feature is disabled, the method leaves row and the model untouched.
             If StringResources.StringResources.IsEnabled(392) Then
                 Dim actor As Actor3D
                 Dim column As ColumnBase
@@ -314,7 +314,7 @@ Namespace IfcImport
                         If Not isCancelled AndAlso newRow IsNot Nothing Then
 
                             If isRegularGeometry Then
-                                ' The references are collected here and written as one list into o
+                                ' The references are collected here and written as one list into row
                                 ' after the loop.
                                 regularGeometryIds.Add(newRow.Reference)
                             End If
@@ -838,10 +838,10 @@ Namespace IfcImport
                     instance = IfcEngine.iterateOverInstances(_modelHandle, instance, entityType, iteratorState)
                 End While
 
-                ' o's table must have this column. The list is written once, after all instances,
+                ' row's table must have this column. The list is written once, after all instances,
                 ' and is an empty list when no regular-geometry rows were created.
-                regularGeometryColumn = o.Table.Columns(StringResources.StringResources.GetString(48824))
-                o.Cells.Add(regularGeometryColumn.Key, regularGeometryIds)
+                regularGeometryColumn = row.Table.Columns(StringResources.StringResources.GetString(48824))
+                row.Cells.Add(regularGeometryColumn.Key, regularGeometryIds)
 
                 ' The lookup structures are released once the pass ends, so their contents are not
                 ' kept alive with the builder.

@@ -173,30 +173,30 @@ Namespace IfcImport
         ''' the registry, so the caller must register it. Otherwise a later call can return the same
         ''' value.
         ''' </summary>
-        Private Function MakeUniqueGuid(ByRef o As String, ByRef x As GuidRegistry.GuidRegistry) As String
-            If x.Contains(o) Then
+        Private Function MakeUniqueGuid(ByRef candidate As String, ByRef registry As GuidRegistry.GuidRegistry) As String
+            If registry.Contains(candidate) Then
                 Dim cr As Guid = Guid.NewGuid
-                Return MakeUniqueGuid(CreateIfcGuid(cr), x)
+                Return MakeUniqueGuid(CreateIfcGuid(cr), registry)
             Else
-                Return o
+                Return candidate
             End If
         End Function
 
         ''' <summary>
         ''' Same as MakeUniqueGuid, but checks the keys of a dictionary instead of the registry.
         ''' </summary>
-        Private Function MakeUniqueGuidFromSet(ByRef o As String, ByRef x As Dictionary(Of String, Boolean)) As String
-            If x.ContainsKey(o) Then
+        Private Function MakeUniqueGuidFromSet(ByRef candidate As String, ByRef usedGuids As Dictionary(Of String, Boolean)) As String
+            If usedGuids.ContainsKey(candidate) Then
                 Dim cr As Guid = Guid.NewGuid
-                Return MakeUniqueGuidFromSet(CreateIfcGuid(cr), x)
+                Return MakeUniqueGuidFromSet(CreateIfcGuid(cr), usedGuids)
             Else
-                Return o
+                Return candidate
             End If
         End Function
 
-        Private Function CreateIfcGuid(ByRef o As Guid) As String
+        Private Function CreateIfcGuid(ByRef value As Guid) As String
 
-            Return IFC2x3.Functions.GetIfcGuid(o)
+            Return IFC2x3.Functions.GetIfcGuid(value)
 
         End Function
 

@@ -7,8 +7,8 @@ Public Class layerAssignment
     ''' <summary>
     ''' Duplicates, by ReferenceValue equality, are skipped; References must already hold a list.
     ''' </summary>
-    Friend Sub AddReference(ByVal o As ReferenceValue)
-        If Not Me.References.Contains(o) Then Me.References.Add(o)
+    Friend Sub AddReference(ByVal target As ReferenceValue)
+        If Not Me.References.Contains(target) Then Me.References.Add(target)
     End Sub
 
     Friend Property References As List(Of ReferenceValue)

@@ -106,7 +106,7 @@ Namespace DataCubeInterop
 
             If Not String.IsNullOrEmpty(CapturedValue) Then
                 'Column must be String Column
-                DirectCast(row.Cells, DataCube.DataModel.RowCellCollection).Add(kR.Key, New DataCube.DataModel.CellValues.StringValue(CapturedValue))
+                row.Cells.Add(kR.Key, New DataCube.DataModel.CellValues.StringValue(CapturedValue))
 
                 'For these custom columns that don't belong to our schema a flat naming convection is required
                 PAV._name = TypeAttributeIdentityName

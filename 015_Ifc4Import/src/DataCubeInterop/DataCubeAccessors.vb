@@ -524,7 +524,7 @@ Namespace DataCubeInterop
             If propertyValue IsNot Nothing AndAlso propertyIdentity IsNot Nothing Then
                 ' SourceKey becomes the record's name, which callers use to skip empty and
                 ' duplicate identifiers.
-                propertyIdentifier._name = DirectCast(propertyIdentity, IdentityBase).SourceKey
+                propertyIdentifier._name = propertyIdentity.SourceKey
                 propertyIdentifier._type = propertyValue.ToString()
                 propertyIdentifier._path = valueTypeName
                 propertyIdentifier._title = adbTypePath

@@ -310,7 +310,7 @@ Namespace IfcCubeImport
             If _model.ReferenceGeometry Is Nothing Then Return False
 
             ' Throws if the reference geometry is not a ReferenceGeometryBase.
-            unit = DirectCast(_model.ReferenceGeometry, ReferenceGeometryBase).LengthUnit
+            unit = _model.ReferenceGeometry.LengthUnit
             If ProcessClassifiedTables(_modelHandle, unit, offsetX, offsetY, offsetZ) Then
                 result = True
             Else

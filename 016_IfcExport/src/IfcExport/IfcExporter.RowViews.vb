@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class IfcExporter
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10232) Then
                     Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10276))
                 End If
-            ElseIf CType(row.Helper, RowHelper).TryGetString(StringLookup.StringTable.LSp0PF7Dn(10320), slabType) Then
+            ElseIf row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10320), slabType) Then
                 If slabType = StringLookup.StringTable.LSp0PF7Dn(10372) Then
                     Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10390))
                 End If
@@ -250,7 +250,7 @@ Partial Friend NotInheritable Class IfcExporter
 
         ElseIf row.Table Is ElementTable Then
             elementType = String.Empty
-            If CType(row.Helper, RowHelper).TryGetString(StringLookup.StringTable.LSp0PF7Dn(11300), elementType) Then
+            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11300), elementType) Then
                 If elementType = StringLookup.StringTable.LSp0PF7Dn(11352) Then
                     Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11390))
                 End If
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class IfcExporter
 
         ' This is the default entity name: the table's source identity name in upper case, so
         ' every table needs a source identity.
-        Return IfcEngine.sdaiCreateInstanceBN(ifcModel, CType(row.Table.Identities, ItemIdentityCollection).SourceIdentity.Name.ToUpper())
+        Return IfcEngine.sdaiCreateInstanceBN(ifcModel, row.Table.Identities.SourceIdentity.Name.ToUpper())
 
     End Function
 

@@ -19,7 +19,7 @@ Namespace ModelSettings
             currentModel = model
             ' The metadata check runs once per attach. Later changes to the model's metadata are
             ' not reflected in IsMetadataMatched until AttachModel is called again.
-            metadataMatched = CType(currentModel.Metadata, DataCube.Identification.MetadataCollection).ContainsValue(StringPool.StringTable.GetString(1616), StringPool.StringTable.GetString(1636))
+            metadataMatched = currentModel.Metadata.ContainsValue(StringPool.StringTable.GetString(1616), StringPool.StringTable.GetString(1636))
         End Sub
 
         Friend Function GetConfiguration() As ModuleConfiguration

@@ -215,9 +215,9 @@ Namespace CubeImport
                     ' Measure columns are created from the unit, and all other columns from the
                     ' value type.
                     If valueType = ColumnType.MeasureValue Then
-                        column = elementTable.Columns.Add(DirectCast(identity, IdentityBase), unit, AggregationType.Unknown)
+                        column = elementTable.Columns.Add(identity, unit, AggregationType.Unknown)
                     Else
-                        column = elementTable.Columns.Add(DirectCast(identity, IdentityBase), valueType, AggregationType.Unknown)
+                        column = elementTable.Columns.Add(identity, valueType, AggregationType.Unknown)
                     End If
                     ' The new column carries the same classification key that the caller passed
                     ' in.

@@ -227,7 +227,7 @@ Partial Friend Class ClassificationWriter
             identityKey = Identities.GetFlatQuantityIdentityKeyForType(category, quantityName)
 
         Else
-            identityKey = CStr(Identities.GetFlatQuantityIdentityKeyForType(category, quantityName))
+            identityKey = Identities.GetFlatQuantityIdentityKeyForType(category, quantityName)
 
         End If
 
@@ -239,7 +239,7 @@ Partial Friend Class ClassificationWriter
                 dcID = Identities.GetFlatQuantityIdentityForType(identityType, category, quantityName, unit.ToString, model)
 
             Else
-                dcID = DirectCast(Identities.GetFlatQuantityIdentityForType(identityType, category, quantityName, unit.ToString, model), SemanticIdentity)
+                dcID = Identities.GetFlatQuantityIdentityForType(identityType, category, quantityName, unit.ToString, model)
 
             End If
 

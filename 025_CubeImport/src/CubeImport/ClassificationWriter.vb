@@ -101,15 +101,15 @@ Namespace CubeImport
             ' The number of digits keeps roughly millimetre precision or finer. For example, with
             ' metres and 3 digits, 1.23456 rounds to 1.235. Feet round to whole units and inches
             ' to tenths, and any other unit falls back to 3 digits.
-            If CType(CType(model.ReferenceGeometry, ReferenceGeometryBase).LengthUnit, DimensionalUnit).UnitName = DimensionalUnitName.Metre Then
+            If model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Metre Then
                 RoundingDigits = 3 'METER
-            ElseIf CType(CType(model.ReferenceGeometry, ReferenceGeometryBase).LengthUnit, DimensionalUnit).UnitName = DimensionalUnitName.Millimetre Then
+            ElseIf model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Millimetre Then
                 RoundingDigits = 1 'MILIMETER
-            ElseIf CType(CType(model.ReferenceGeometry, ReferenceGeometryBase).LengthUnit, DimensionalUnit).UnitName = DimensionalUnitName.Foot Then
+            ElseIf model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Foot Then
                 RoundingDigits = 0
-            ElseIf CType(model.ReferenceGeometry.LengthUnit, DimensionalUnit).UnitName = DimensionalUnitName.Decimeter Then
+            ElseIf model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Decimeter Then
                 RoundingDigits = 3
-            ElseIf CType(CType(model.ReferenceGeometry, ReferenceGeometryBase).LengthUnit, DimensionalUnit).UnitName = DimensionalUnitName.Centimetre Then
+            ElseIf model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Centimetre Then
                 RoundingDigits = 2
             ElseIf model.ReferenceGeometry.LengthUnit.UnitName = DimensionalUnitName.Inch Then
                 RoundingDigits = 1

@@ -370,7 +370,7 @@ Namespace IfcDataImport
         End Function
 
         Private Function GuidToKey(ByRef value As Guid) As String
-            Return CStr(Belritro.simplebim.Developer.Core.Libraries.IFC2x3.Functions.GetIfcGuid(value))
+            Return Belritro.simplebim.Developer.Core.Libraries.IFC2x3.Functions.GetIfcGuid(value)
         End Function
 
     End Class

@@ -153,7 +153,7 @@ Namespace IfcDataImport
                                 End If
                             Else
                                 lineDescription = String.Empty
-                                attributeText = CStr(ClassificationWriter.ReadNamedAttribute(currentLine, column.Name, IncludeDerived))
+                                attributeText = ClassificationWriter.ReadNamedAttribute(currentLine, column.Name, IncludeDerived)
 
                                 ' Values in the semantic identity column are kept distinct. A
                                 ' value already in _attributeAliases is renamed through
@@ -231,7 +231,7 @@ Namespace IfcDataImport
 
                                     Case 8
                                         Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbLongValue)
-                                        adbLogicalText = CStr(ClassificationWriter.UnicodePointerToString(adbLongValue))
+                                        adbLogicalText = ClassificationWriter.UnicodePointerToString(adbLongValue)
 
                                         Select Case adbLogicalText
                                             Case ""
@@ -258,7 +258,7 @@ Namespace IfcDataImport
 
                                     Case 4
                                         Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbBooleanPointer)
-                                        adbBooleanText = CStr(ClassificationWriter.UnicodePointerToString(adbBooleanPointer))
+                                        adbBooleanText = ClassificationWriter.UnicodePointerToString(adbBooleanPointer)
 
                                         If currentRow.Cells.Contains(column.Key) = False Then
                                             If adbBooleanText = "" Then
@@ -446,7 +446,7 @@ Namespace IfcDataImport
                                 ' text by GetEngineValue, which receives IncludeDerived.
                                 Call engiGetAggrElement(attrAggrFh, aggr, sdaiUNICODE, tmpInstance)
 
-                                stringValues.AddItem(CStr(ClassificationWriter.PointerToText(tmpInstance, IncludeDerived)))
+                                stringValues.AddItem(ClassificationWriter.PointerToText(tmpInstance, IncludeDerived))
 
                                 aggr += 1
                             End While

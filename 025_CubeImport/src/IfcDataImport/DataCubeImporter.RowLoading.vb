@@ -212,7 +212,7 @@ Namespace IfcDataImport
             rowPropertyGroupComposition.Cells.Add(LabelColumn.Key, pPropertyGroupLabel)
 
             If TypeOf pPropertyValue Is String Then
-                rowPropertyGroupComposition.Cells.Add(ValueColumn.Key, CStr(pPropertyValue), CStr(ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vAttr, 0))))
+                rowPropertyGroupComposition.Cells.Add(ValueColumn.Key, CStr(pPropertyValue), ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vAttr, 0)))
             ElseIf TypeOf pPropertyValue Is Double Then
                 rowPropertyGroupComposition.Cells.Add(ValueColumn.Key, CDbl(pPropertyValue), ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vAttr, 0)))
             ElseIf TypeOf pPropertyValue Is Long Then

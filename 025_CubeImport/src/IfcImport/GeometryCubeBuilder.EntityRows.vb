@@ -344,7 +344,7 @@ Namespace IfcImport
                                                 ' column's source key. Their text has the dots
                                                 ' trimmed from both ends, and empty text leaves no
                                                 ' cell.
-                                                If enumerationAttributes.ContainsKey(DirectCast(column.Identities, ItemIdentityCollection).SourceIdentity.SourceKey) Then
+                                                If enumerationAttributes.ContainsKey(column.Identities.SourceIdentity.SourceKey) Then
                                                     If IfcEngine.sdaiGetAttr(currentInstance, attributeId, sdaiUNICODE, enumPointer) <> 0 Then
                                                         text = ClassificationWriter.UnicodePointerToString(enumPointer)
                                                         If Not String.IsNullOrEmpty(text) Then
@@ -722,7 +722,7 @@ Namespace IfcImport
                                                 ' Select lists are handled only for tables that
                                                 ' carry one of these two identities. Other tables
                                                 ' get no cell for Select list columns.
-                                                If DirectCast(currentTable.Identities, ItemIdentityCollection).Contains(StringResources.StringResources.GetString(48438)) Then
+                                                If currentTable.Identities.Contains(StringResources.StringResources.GetString(48438)) Then
                                                     If column.Name = StringResources.StringResources.GetString(48508) Then
                                                         Dim selectTexts As New StringValueList()
                                                         memberIndex = 0
@@ -741,7 +741,7 @@ Namespace IfcImport
                                                             newRow.Cells.Add(column.Key, selectTexts)
                                                         End If
                                                     End If
-                                                ElseIf DirectCast(currentTable.Identities, ItemIdentityCollection).Contains(StringResources.StringResources.GetString(48546)) Then
+                                                ElseIf currentTable.Identities.Contains(StringResources.StringResources.GetString(48546)) Then
                                                     ' This table's select list is kept only if every
                                                     ' non-zero member has the same type path and ADB
                                                     ' type 9, the code used for double reads throughout.

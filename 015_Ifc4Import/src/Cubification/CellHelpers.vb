@@ -15,7 +15,7 @@ Partial Friend Class CellHelpers
         Dim rawValue As Long = 0
         ' A zero result from the lookup means the value could not be read. No column is resolved
         ' and no cell is added in that case.
-        If Interop.ListAccessor.utJtKVTWy4(instance, attributeName, 11, rawValue) = 0 Then Return Nothing
+        If Interop.ListAccessor.GetAttribute(instance, attributeName, 11, rawValue) = 0 Then Return Nothing
         ' Only an exact match with the resource string gives True. Any other stored value becomes
         ' False rather than being skipped.
         If ArrayInterop.ArrayMarshal.wwhvEBxYCt(rawValue) = ResourceStrings.StringTable.AR1mqUSk1R(10908) Then

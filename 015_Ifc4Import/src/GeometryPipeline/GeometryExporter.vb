@@ -327,7 +327,7 @@ Partial Friend Class GeometryExporter
                                     ByRef hasLeaf As Boolean, _
                                     ByRef hasOther As Boolean)
 
-        If Ifc2.Engine.QEHkSEWbIY(instance) = ProductTypeCode Then
+        If Ifc2.Engine.GetInstanceClass(instance) = ProductTypeCode Then
             Dim childCount As Long = 0
 
             ' Item data is read only for a node that is the sole child of its parent (siblingCount
@@ -399,7 +399,7 @@ Partial Friend Class GeometryExporter
                 CollectNodes(childIds(i), NumChildren, item, depth + 1, transform, hasMapped2D, hasMapped3D, hasLeaf, hasOther)
             Next
 
-        ElseIf Ifc2.Engine.QEHkSEWbIY(instance) = MappedTypeCode Then
+        ElseIf Ifc2.Engine.GetInstanceClass(instance) = MappedTypeCode Then
             Dim IfcItemIds As Long() = Nothing
             Dim NumItems As Long = 0
             If TryReadLongArray(instance, ChildIdsKey, IfcItemIds, NumItems) = False Then
@@ -410,7 +410,7 @@ Partial Friend Class GeometryExporter
                 CollectNodes(IfcItemIds(i), NumItems, item, depth + 1, transform, hasMapped2D, hasMapped3D, hasLeaf, hasOther)
             Next
 
-        ElseIf Ifc2.Engine.QEHkSEWbIY(instance) = LeafTypeCode Then
+        ElseIf Ifc2.Engine.GetInstanceClass(instance) = LeafTypeCode Then
             hasLeaf = True
 
         ElseIf depth > 0 Then
@@ -422,7 +422,7 @@ Partial Friend Class GeometryExporter
     Private Shared Function HasAnyGeometry(instance As Long) As Boolean
         Dim result As Boolean
 
-        If Ifc2.Engine.QEHkSEWbIY(instance) = ProductTypeCode Then
+        If Ifc2.Engine.GetInstanceClass(instance) = ProductTypeCode Then
             Dim childIds As Long() = Nothing
             Dim childCount As Long = 0
             If TryReadLongArray(instance, ChildrenKey, childIds, childCount) Then
@@ -435,7 +435,7 @@ Partial Friend Class GeometryExporter
             End If
             result = False
 
-        ElseIf Ifc2.Engine.QEHkSEWbIY(instance) = MappedTypeCode Then
+        ElseIf Ifc2.Engine.GetInstanceClass(instance) = MappedTypeCode Then
             Dim itemIds As Long() = Nothing
             Dim itemCount As Long = 0
             If TryReadLongArray(instance, ChildIdsKey, itemIds, itemCount) Then
@@ -446,7 +446,7 @@ Partial Friend Class GeometryExporter
             End If
             result = False
 
-        ElseIf Ifc2.Engine.QEHkSEWbIY(instance) = LeafTypeCode Then
+        ElseIf Ifc2.Engine.GetInstanceClass(instance) = LeafTypeCode Then
             result = True
 
         Else

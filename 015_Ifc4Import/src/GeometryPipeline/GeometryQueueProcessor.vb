@@ -169,12 +169,12 @@ Partial Friend Class GeometryQueueProcessor
         Dim y As Boolean
         Dim z As IntPtr
         Dim ba As Long = 0
-        Ifc2.Engine.mIjkmYsIZV(o, s, z, ba)
+        Ifc2.Engine.GetDatatypeProperty(o, s, z, ba)
 
         If ba = 0 Then
             y = False
         Else
-            Dim bb() As Double = ArrayMarshal.o7Dv9XF8Vv(z, ba)
+            Dim bb() As Double = ArrayMarshal.ReadDoubleArray(z, ba)
             x = bb(0)
             y = True
         End If
@@ -187,7 +187,7 @@ Partial Friend Class GeometryQueueProcessor
         Dim y As Boolean
         Dim z As IntPtr
         Dim ba As Long = 0
-        Ifc2.Engine.mIjkmYsIZV(o, s, z, ba)
+        Ifc2.Engine.GetDatatypeProperty(o, s, z, ba)
 
         If ba = 0 Then
             y = False
@@ -204,7 +204,7 @@ Partial Friend Class GeometryQueueProcessor
         Dim y As Boolean
         Dim z As IntPtr
         Dim ba As Long = 0
-        Ifc2.Engine.JgGky3glTe(o, s, z, ba)
+        Ifc2.Engine.GetObjectTypeProperty(o, s, z, ba)
 
         If ba = 0 Then
             y = False
@@ -226,7 +226,7 @@ Partial Friend Class GeometryQueueProcessor
         Dim zz As IntPtr
         Dim ba() As Long
         y = 0
-        Ifc2.Engine.JgGky3glTe(o, s, zz, y)
+        Ifc2.Engine.GetObjectTypeProperty(o, s, zz, y)
         If y = 0 Then
             z = False
         Else
@@ -242,7 +242,7 @@ Partial Friend Class GeometryQueueProcessor
     Private Shared Function TryReadFlag(o As Long, ByRef s As ExportState, ByRef x As Boolean) As Boolean
         Dim y As Long
 
-        If ListAccessor.utJtKVTWy4(o, StringTable.AR1mqUSk1R(2550), 6, y) = 0 Then
+        If ListAccessor.GetAttribute(o, StringTable.AR1mqUSk1R(2550), 6, y) = 0 Then
             x = False
         Else
             x = True

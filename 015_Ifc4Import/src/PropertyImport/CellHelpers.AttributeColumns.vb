@@ -55,7 +55,7 @@ Namespace PropertyImport
             columnKey = CStr(GetPropertyIdentityKey(propertySetName, propertyName, qualifier))
             If valueType = ColumnType.String Then
                 If isEnumeration Then
-                    If ListAccessor.utJtKVTWy4(entityId, propertyName, 11L, enumHandle) <> 0L Then
+                    If ListAccessor.GetAttribute(entityId, propertyName, 11L, enumHandle) <> 0L Then
                         enumText = String.Empty
                         ' The same set of characters is trimmed from both ends of the enumeration
                         ' text. Text that is empty before trimming gives no value.
@@ -78,15 +78,15 @@ Namespace PropertyImport
                 ' Double and Measure are read the same way. They differ only in how the column and
                 ' the cell are created.
                 doubleValue = 0.0
-                If ListAccessor.kUctYCn8w3(entityId, propertyName, 9L, doubleValue) <> 0L Then value = doubleValue
+                If ListAccessor.GetAttribute(entityId, propertyName, 9L, doubleValue) <> 0L Then value = doubleValue
             ElseIf valueType = ColumnType.MeasureValue Then
                 measureValue = 0.0
-                If ListAccessor.kUctYCn8w3(entityId, propertyName, 9L, measureValue) <> 0L Then value = measureValue
+                If ListAccessor.GetAttribute(entityId, propertyName, 9L, measureValue) <> 0L Then value = measureValue
             ElseIf valueType = ColumnType.Integer Then
                 integerValue = 0L
-                If ListAccessor.utJtKVTWy4(entityId, propertyName, 7L, integerValue) <> 0L Then value = integerValue
+                If ListAccessor.GetAttribute(entityId, propertyName, 7L, integerValue) <> 0L Then value = integerValue
             ElseIf valueType = ColumnType.Boolean Then
-                If ListAccessor.utJtKVTWy4(entityId, propertyName, 11L, booleanHandle) <> 0L Then
+                If ListAccessor.GetAttribute(entityId, propertyName, 11L, booleanHandle) <> 0L Then
                     ' Only an exact match with this text gives True. Any other text that is read
                     ' gives False rather than no value.
                     If ArrayMarshal.wwhvEBxYCt(booleanHandle) <> StringTable.AR1mqUSk1R(10908) Then

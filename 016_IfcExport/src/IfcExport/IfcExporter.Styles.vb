@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class IfcExporter
     ''' Groups the in-scope rows by colour and transparency, creates one style assignment per group,
     ''' and then links each assignment to its rows' geometry.
     ''' </summary>
-    Friend Sub ExportModel2()
+    Friend Sub ExportStyles()
 
         Dim rowReferences As New Dictionary(Of ReferenceStyles.ReferenceStyle, List(Of ReferenceValue))                    'References to be analysed = uniqueValue
         Dim styleInstances As New Dictionary(Of ReferenceStyles.ReferenceStyle, Long)

@@ -358,7 +358,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC4Dedravarex
             _decubifierIFC.GroupRowsByLayer()
 
             If _decubifierIFC.GetIsAutoNamed() Then
-                _decubifierIFC.ExportModel2()
+                _decubifierIFC.ExportStyles()
             End If
 
             ' Rows are exported here only when the export is not yet complete.

@@ -38,19 +38,19 @@ Partial Friend NotInheritable Class IfcExporter
                 If powerHandle <> 0 AndAlso temperatureHandle <> 0 AndAlso areaHandle <> 0 AndAlso TryGetSiUnitName(unitDefinition, unitName) Then
                     ' Each element pairs a unit handle with an integer exponent. Here W/(m²·K)
                     ' becomes W^1 · K^-1 · m^-2, so power gets 1 and temperature and area get -1.
-                    IfcEngine.sdaiPutAttrBN(powerElement, StringTable.GetString(40612), 6L, powerHandle)
-                    IfcEngine.sdaiPutAttrBN(powerElement, StringTable.GetString(40624), 7L, GetPinnedAddress(1))
-                    IfcEngine.sdaiPutAttrBN(temperatureElement, StringTable.GetString(40644), 6L, temperatureHandle)
-                    IfcEngine.sdaiPutAttrBN(temperatureElement, StringTable.GetString(40656), 7L, GetPinnedAddress(-1))
-                    IfcEngine.sdaiPutAttrBN(areaElement, StringTable.GetString(40676), 6L, areaHandle)
-                    IfcEngine.sdaiPutAttrBN(areaElement, StringTable.GetString(40688), 7L, GetPinnedAddress(-1))
+                    IfcEngine.sdaiPutAttrBN(powerElement, StringTable.GetString(40612), sdaiINSTANCE, powerHandle)
+                    IfcEngine.sdaiPutAttrBN(powerElement, StringTable.GetString(40624), sdaiINTEGER, GetPinnedAddress(1))
+                    IfcEngine.sdaiPutAttrBN(temperatureElement, StringTable.GetString(40644), sdaiINSTANCE, temperatureHandle)
+                    IfcEngine.sdaiPutAttrBN(temperatureElement, StringTable.GetString(40656), sdaiINTEGER, GetPinnedAddress(-1))
+                    IfcEngine.sdaiPutAttrBN(areaElement, StringTable.GetString(40676), sdaiINSTANCE, areaHandle)
+                    IfcEngine.sdaiPutAttrBN(areaElement, StringTable.GetString(40688), sdaiINTEGER, GetPinnedAddress(-1))
                     ' The aggregate is created only after every element is filled in. All three
                     ' must be appended before the unit is returned.
                     elementList = IfcEngine.sdaiCreateAggrBN(derivedUnit, StringTable.GetString(40708))
-                    IfcEngine.sdaiAppend(elementList, 6L, powerElement)
-                    IfcEngine.sdaiAppend(elementList, 6L, temperatureElement)
-                    IfcEngine.sdaiAppend(elementList, 6L, areaElement)
-                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(40728), 5L, GetPackedAddress(unitName))
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, powerElement)
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, temperatureElement)
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, areaElement)
+                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(40728), sdaiENUM, GetPackedAddress(unitName))
                     Return derivedUnit
                 End If
             End If
@@ -82,15 +82,15 @@ Partial Friend NotInheritable Class IfcExporter
                 ' The name lookup runs only after both component handles are non-zero. Otherwise
                 ' unitName stays empty and is never written.
                 If lengthHandle <> 0 AndAlso timeHandle <> 0 AndAlso TryGetSiUnitName(unitDefinition, unitName) Then
-                    IfcEngine.sdaiPutAttrBN(lengthElement, StringTable.GetString(40960), 6L, lengthHandle)
+                    IfcEngine.sdaiPutAttrBN(lengthElement, StringTable.GetString(40960), sdaiINSTANCE, lengthHandle)
                     ' m/s is expressed as length^1 · time^-1.
-                    IfcEngine.sdaiPutAttrBN(lengthElement, StringTable.GetString(40972), 7L, GetPinnedAddress(1))
-                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(40992), 6L, timeHandle)
-                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41004), 7L, GetPinnedAddress(-1))
+                    IfcEngine.sdaiPutAttrBN(lengthElement, StringTable.GetString(40972), sdaiINTEGER, GetPinnedAddress(1))
+                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(40992), sdaiINSTANCE, timeHandle)
+                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41004), sdaiINTEGER, GetPinnedAddress(-1))
                     elementList = IfcEngine.sdaiCreateAggrBN(derivedUnit, StringTable.GetString(41024))
-                    IfcEngine.sdaiAppend(elementList, 6L, lengthElement)
-                    IfcEngine.sdaiAppend(elementList, 6L, timeElement)
-                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41044), 5L, GetUtf8Address(unitName))
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, lengthElement)
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, timeElement)
+                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41044), sdaiENUM, GetUtf8Address(unitName))
                     Return derivedUnit
                 End If
             End If
@@ -119,16 +119,16 @@ Partial Friend NotInheritable Class IfcExporter
                 timeHandle = GetOrCreateUnitInstance(flowrateUnit.TimeUnit)
 
                 If volumeHandle <> 0 AndAlso timeHandle <> 0 AndAlso TryGetSiUnitName(unitDefinition, unitName) Then
-                    IfcEngine.sdaiPutAttrBN(volumeElement, StringTable.GetString(41264), 6L, volumeHandle)
+                    IfcEngine.sdaiPutAttrBN(volumeElement, StringTable.GetString(41264), sdaiINSTANCE, volumeHandle)
                     ' m³/s is written as volume^1 · time^-1. The cube lives in the volume unit
                     ' itself, so the exponent here is 1, not 3.
-                    IfcEngine.sdaiPutAttrBN(volumeElement, StringTable.GetString(41276), 7L, GetPinnedAddress(1))
-                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41296), 6L, timeHandle)
-                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41308), 7L, GetPinnedAddress(-1))
+                    IfcEngine.sdaiPutAttrBN(volumeElement, StringTable.GetString(41276), sdaiINTEGER, GetPinnedAddress(1))
+                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41296), sdaiINSTANCE, timeHandle)
+                    IfcEngine.sdaiPutAttrBN(timeElement, StringTable.GetString(41308), sdaiINTEGER, GetPinnedAddress(-1))
                     elementList = IfcEngine.sdaiCreateAggrBN(derivedUnit, StringTable.GetString(41328))
-                    IfcEngine.sdaiAppend(elementList, 6L, volumeElement)
-                    IfcEngine.sdaiAppend(elementList, 6L, timeElement)
-                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41348), 5L, GetUtf8Address(unitName))
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, volumeElement)
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, timeElement)
+                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41348), sdaiENUM, GetUtf8Address(unitName))
                     Return derivedUnit
                 End If
             End If
@@ -161,13 +161,13 @@ Partial Friend NotInheritable Class IfcExporter
 
                 ' The unit name is looked up only once the pressure component has resolved.
                 If pressureHandle <> 0 AndAlso TryGetSiUnitName(unitDefinition, unitName) Then
-                    IfcEngine.sdaiPutAttrBN(pressureElement, StringTable.GetString(41530), 6L, pressureHandle)
+                    IfcEngine.sdaiPutAttrBN(pressureElement, StringTable.GetString(41530), sdaiINSTANCE, pressureHandle)
                     ' Sound pressure has the same dimension as pressure, so the single element
                     ' uses exponent 1.
-                    IfcEngine.sdaiPutAttrBN(pressureElement, StringTable.GetString(41542), 7L, GetPinnedAddress(1))
+                    IfcEngine.sdaiPutAttrBN(pressureElement, StringTable.GetString(41542), sdaiINTEGER, GetPinnedAddress(1))
                     elementList = IfcEngine.sdaiCreateAggrBN(derivedUnit, StringTable.GetString(41562))
-                    IfcEngine.sdaiAppend(elementList, 6L, pressureElement)
-                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41582), 5L, GetUtf8Address(unitName))
+                    IfcEngine.sdaiAppend(elementList, sdaiINSTANCE, pressureElement)
+                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41582), sdaiENUM, GetUtf8Address(unitName))
                     Return derivedUnit
                 End If
             End If
@@ -228,10 +228,10 @@ Partial Friend NotInheritable Class IfcExporter
             ' Dimensions and conversion factor are both required before anything is written. The
             ' SI name and label below are optional and are set only when their lookups succeed.
             If dimensions <> 0 AndAlso conversionFactor <> 0 Then
-                IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41786), 6L, dimensions)
-                IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41810), 6L, conversionFactor)
+                IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41786), sdaiINSTANCE, dimensions)
+                IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41810), sdaiINSTANCE, conversionFactor)
                 If TryGetSiUnitName(unitDefinition, unitName) Then
-                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41846), 5L, GetUtf8Address(unitName))
+                    IfcEngine.sdaiPutAttrBN(derivedUnit, StringTable.GetString(41846), sdaiENUM, GetUtf8Address(unitName))
                 End If
                 If TryGetUnitLabel(unitDefinition, unitLabel) Then
                     PutStringAttribute(derivedUnit, StringTable.GetString(41866), unitLabel)

@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class IfcExporter
     Else
       Application.ReportError("oev <= 0D")
     End If
-    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42424), 1L, conversionFactor)
-    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42456), 6L, baseUnit)
+    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42424), sdaiADB, conversionFactor)
+    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42456), sdaiINSTANCE, baseUnit)
     Return measure
   End Function
 
@@ -57,13 +57,13 @@ Partial Friend NotInheritable Class IfcExporter
     ' Each attribute is set only when its mapping succeeds. An unmapped kind or name leaves that
     ' attribute unset rather than failing.
     If TryGetSiUnitName(unitDefinition, siName) Then
-      sdaiPutAttrBN(unit, "Name", 5L, GetUtf8Address(siName))
+      sdaiPutAttrBN(unit, "Name", sdaiENUM, GetUtf8Address(siName))
     End If
     If TryGetDimensionalUnitName(unitDefinition, typeName) Then
-      sdaiPutAttrBN(unit, "UnitType", 5L, GetUtf8Address(typeName))
+      sdaiPutAttrBN(unit, "UnitType", sdaiENUM, GetUtf8Address(typeName))
     End If
     If TryGetUnitLabel(unitDefinition, label) Then
-      sdaiPutAttrBN(unit, "UserDefinedType", 5L, GetUtf8Address(label))
+      sdaiPutAttrBN(unit, "UserDefinedType", sdaiENUM, GetUtf8Address(label))
     End If
     Return unit
   End Function

@@ -49,17 +49,17 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
 #Region " Constants "
 
-        Private Const IFC_FILETYPE_STEP As Long = 1
-        Private Const IFC_FILETYPE_IFCXML As Long = 2
-        Private Const IFC_FILETYPE_CIF As Long = 3
-        Private Const IFC_FILETYPE_STEP_COMPRESSED As Long = 4
-        Private Const IFC_FILETYPE_IFCXML_COMPRESSED As Long = 5
-        Private Const IFC_FILETYPE_CIF_COMPRESSED As Long = 6
-        Private Const IFC_FILETYPE_STEP_ZIP As Long = 7
-        Private Const IFC_FILETYPE_IFCXML_ZIP As Long = 8
-        Private Const IFC_FILETYPE_CIF_ZIP As Long = 9
-        Private Const IFC_P21_FROM_REG_FILE As Long = 10
-        Private Const IFC_P21_FROM_FILE As Long = 11
+        Private Const sdaiADB As Long = 1
+        Private Const sdaiAGGR As Long = 2
+        Private Const sdaiBINARY As Long = 3
+        Private Const sdaiBOOLEAN As Long = 4
+        Private Const sdaiENUM As Long = 5
+        Private Const sdaiINSTANCE As Long = 6
+        Private Const sdaiINTEGER As Long = 7
+        Private Const sdaiLOGICAL As Long = 8
+        Private Const sdaiREAL As Long = 9
+        Private Const sdaiSTRING As Long = 10
+        Private Const sdaiUNICODE As Long = 11
 
         ''' <summary>
         ''' Each flag is a distinct bit, so several can be combined with Or.
@@ -595,7 +595,7 @@ Namespace Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 
             ' uValue receives a pointer to an ANSI string. A value of 0 means the header item is
             ' missing.
-            IfcEngine.GetSPFFHeaderItem(_ifcModel, 9, 0, IFC_P21_FROM_REG_FILE, uValue)
+            IfcEngine.GetSPFFHeaderItem(_ifcModel, 9, 0, sdaiSTRING, uValue)
             If uValue <> 0 Then
                 instanceReference = ClassificationWriter.AnsiPointerToString(uValue)
                 ' The comparison is in upper case, so the schema check ignores case. On a mismatch

@@ -38,16 +38,16 @@ Namespace IfcDataImport
         Private _skippedBuildings As Dictionary(Of Long, Boolean)
         Private _entitiesWithInverses As Dictionary(Of String, Boolean)
 
-        Private Const ProcessingStep1 As Long = 1
-        Private Const ProcessingStep2 As Long = 2
-        Private Const ProcessingStep3 As Long = 3
-        Private Const ProcessingStep4 As Long = 4
-        Private Const ProcessingStep5 As Long = 5
-        Private Const ProcessingStep6 As Long = 6
-        Private Const ProcessingStep7 As Long = 7
+        Private Const sdaiADB As Long = 1
+        Private Const sdaiAGGR As Long = 2
+        Private Const sdaiBINARY As Long = 3
+        Private Const sdaiBOOLEAN As Long = 4
+        Private Const sdaiENUM As Long = 5
+        Private Const sdaiINSTANCE As Long = 6
+        Private Const sdaiINTEGER As Long = 7
 
-        Private Const ProcessingStep8 As Long = 8
-        Private Const ProcessingStep9 As Long = 9
+        Private Const sdaiLOGICAL As Long = 8
+        Private Const sdaiREAL As Long = 9
         Private Const sdaiSTRING As Long = 10
         Private Const sdaiUNICODE As Long = 11
 
@@ -155,14 +155,13 @@ Namespace IfcDataImport
             _buildInverses = buildInverses
             _logProgress = logProgress
 
-            ' Extended ids use triangulation mode 6 (ProcessingStep6); otherwise the mode is 3
-            ' (ProcessingStep3).
+            ' Extended ids use triangulation mode 6; otherwise the mode is 3.
             If useExtendedIds Then
                 _useExtendedIds = True
-                _triangulationMode = ProcessingStep6
+                _triangulationMode = 6
             Else
                 _useExtendedIds = False
-                _triangulationMode = ProcessingStep3
+                _triangulationMode = 3
             End If
 
             ' Set module-wide arrays.

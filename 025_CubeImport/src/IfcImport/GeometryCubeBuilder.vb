@@ -18,15 +18,15 @@ Namespace IfcImport
         Private _outputDirectory As String
         Private _modelHandle As Long
 
-        Private Const StepLoadModel As Long = 1
-        Private Const StepLoadTables As Long = 2
-        Private Const StepAddClassifications As Long = 3
-        Private Const StepBuildIdentities As Long = 4
-        Private Const StepReportGroup As Long = 5
-        Private Const StepSkipLists As Long = 6
-        Private Const StepClassifyTables As Long = 7
-        Private Const StepInverseTables As Long = 8
-        Private Const StepCollectRows As Long = 9
+        Private Const sdaiADB As Long = 1
+        Private Const sdaiAGGR As Long = 2
+        Private Const sdaiBINARY As Long = 3
+        Private Const sdaiBOOLEAN As Long = 4
+        Private Const sdaiENUM As Long = 5
+        Private Const sdaiINSTANCE As Long = 6
+        Private Const sdaiINTEGER As Long = 7
+        Private Const sdaiLOGICAL As Long = 8
+        Private Const sdaiREAL As Long = 9
         Private Const sdaiSTRING As Long = 10
         Private Const sdaiUNICODE As Long = 11
 
@@ -160,14 +160,13 @@ Namespace IfcImport
             _ignoreMatches = ignoreMatches
             _useGeometryRanges = useGeometryRanges
 
-            ' Reference geometry selects StepSkipLists as the import mode, otherwise
-            ' StepAddClassifications is used.
+            ' Reference geometry selects import mode 6, otherwise mode 3 is used.
             If generateReferenceGeometry = True Then
                 _generateReferenceGeometry = True
-                _importMode = StepSkipLists
+                _importMode = 6
             Else
                 _generateReferenceGeometry = False
-                _importMode = StepAddClassifications
+                _importMode = 3
             End If
 
             _validateOnly = validateOnly

@@ -104,7 +104,7 @@ Namespace IfcDataImport
 
                         Case ColumnType.Integer
                             intValue = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 7, intValue)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiINTEGER, intValue)
 
                             If currentRow.Cells.Contains(column.Key) = False Then
                                 ' CInt narrows the Long. A value outside the Int32 range throws
@@ -209,7 +209,7 @@ Namespace IfcDataImport
                             entAttributeADB = 0
                             adbLongValue = 0
                             adbDoubleValue = 0
-                            Call sdaiGetAttrBN(currentLine, column.Name, 1, entAttributeADB)
+                            Call sdaiGetAttrBN(currentLine, column.Name, sdaiADB, entAttributeADB)
 
                             ' An ADB handle of 0 leaves the column without a cell.
                             If entAttributeADB <> 0 Then
@@ -220,8 +220,8 @@ Namespace IfcDataImport
                                 If attributeADBType > sdaiUNICODE OrElse attributeADBType < 0 Then Exit Sub
 
                                 Select Case attributeADBType
-                                    Case 7
-                                        Call sdaiGetADBValue(entAttributeADB, 7, adbLongValue)
+                                    Case sdaiINTEGER
+                                        Call sdaiGetADBValue(entAttributeADB, sdaiINTEGER, adbLongValue)
                                         ' Every select-value cell stores the value together with
                                         ' the text of the ADB type path at index 0, so the chosen
                                         ' type stays with the value. Integer selects are stored as
@@ -229,7 +229,7 @@ Namespace IfcDataImport
                                         Call currentRow.Cells.Add(column.Key, CDbl(adbLongValue),
                                                                   CStr(ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0))))
 
-                                    Case 8
+                                    Case sdaiLOGICAL
                                         Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbLongValue)
                                         adbLogicalText = ClassificationWriter.UnicodePointerToString(adbLongValue)
 
@@ -256,7 +256,7 @@ Namespace IfcDataImport
                                                 Call currentRow.Cells.Add(column.Key, CellStatus.Failed)
                                         End Select
 
-                                    Case 4
+                                    Case sdaiBOOLEAN
                                         Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbBooleanPointer)
                                         adbBooleanText = ClassificationWriter.UnicodePointerToString(adbBooleanPointer)
 
@@ -270,13 +270,13 @@ Namespace IfcDataImport
                                             End If
                                         End If
 
-                                    Case 5
+                                    Case sdaiENUM
                                         adbEnumText = String.Empty
                                         delimiter = "."c
 
                                         ' The same dot trimming as the single-value enumeration
                                         ' path, e.g. ".X." becomes "X".
-                                        Call sdaiGetADBValue(entAttributeADB, 5, adbLongValue)
+                                        Call sdaiGetADBValue(entAttributeADB, sdaiENUM, adbLongValue)
                                         adbEnumText = ClassificationWriter.AnsiPointerToString(adbLongValue)
 
                                         If adbEnumText IsNot Nothing Then
@@ -286,19 +286,19 @@ Namespace IfcDataImport
                                                                       ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
                                         End If
 
-                                    Case 9
+                                    Case sdaiREAL
                                         Call sdaiGetADBValue(entAttributeADB, sdaiREAL, adbDoubleValue)
                                         Call currentRow.Cells.Add(column.Key, adbDoubleValue,
                                                                   ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
 
-                                    Case 10
+                                    Case sdaiSTRING
                                         ' Type codes 10 and 11 are read through
                                         ' ClassificationWriter helpers, which receive
                                         ' IncludeDerived.
                                         Call currentRow.Cells.Add(column.Key, ClassificationWriter.ReadAdbText(entAttributeADB, IncludeDerived),
                                                                   ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
 
-                                    Case 11
+                                    Case sdaiUNICODE
                                         Call currentRow.Cells.Add(column.Key, ClassificationWriter.ReadAdbValueText(entAttributeADB, IncludeDerived),
                                                                   ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
                                 End Select
@@ -346,7 +346,7 @@ Namespace IfcDataImport
                             While aggr < valuesCount
                                 Dim tmpInteger As Long = 0
 
-                                Call engiGetAggrElement(attrAggrFh, aggr, 7, tmpInteger)
+                                Call engiGetAggrElement(attrAggrFh, aggr, sdaiINTEGER, tmpInteger)
 
                                 ' Each member is narrowed with CInt. A member outside the Int32
                                 ' range throws, and no list cell is added for this column.

@@ -133,14 +133,14 @@ Namespace IfcDataImport
             vAttr = 0
             vValue = 0
             doubleValue = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, ValueColumn.Name, 1, vAttr)
+            IfcEngine.sdaiGetAttrBN(nRowObject, ValueColumn.Name, sdaiADB, vAttr)
 
             ' With no value attribute, pPropertyValue stays Nothing and the row gets no value
             ' cell. The Nothing value still takes part in the key.
             If vAttr <> 0 Then
                 attrType = IfcEngine.sdaiGetADBType(vAttr)
                 Select Case attrType
-                    Case 4
+                    Case sdaiBOOLEAN
                         IfcEngine.sdaiGetADBValue(vAttr, sdaiUNICODE, vTextPointer)
                         textValue = ClassificationWriter.UnicodePointerToString(vTextPointer)
                         ' Text matching neither resource string leaves the value Nothing, so no
@@ -151,10 +151,10 @@ Namespace IfcDataImport
                             pPropertyValue = True
                         End If
 
-                    Case 5 'get enumeration
+                    Case sdaiENUM 'get enumeration
                         charValue = "."c
                         textValue = String.Empty
-                        IfcEngine.sdaiGetADBValue(vAttr, 5, vValue)
+                        IfcEngine.sdaiGetADBValue(vAttr, sdaiENUM, vValue)
                         textValue = ClassificationWriter.AnsiPointerToString(vValue)
                         ' Each trim removes every repeated dot, so ".NOTDEFINED." becomes
                         ' "NOTDEFINED".
@@ -162,11 +162,11 @@ Namespace IfcDataImport
                         textValue = textValue.TrimStart(charValue)
                         pPropertyValue = textValue
 
-                    Case 7
-                        IfcEngine.sdaiGetADBValue(vAttr, 7, vValue)
+                    Case sdaiINTEGER
+                        IfcEngine.sdaiGetADBValue(vAttr, sdaiINTEGER, vValue)
                         pPropertyValue = vValue
 
-                    Case 8
+                    Case sdaiLOGICAL
                         IfcEngine.sdaiGetADBValue(vAttr, sdaiUNICODE, vValue)
                         logicalText = ClassificationWriter.UnicodePointerToString(vValue)
                         If logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42560) Then
@@ -182,14 +182,14 @@ Namespace IfcDataImport
                             pPropertyValue = LogicalType.Unknown
                         End If
 
-                    Case 9
+                    Case sdaiREAL
                         IfcEngine.sdaiGetADBValue(vAttr, IfcEngine.sdaiREAL, doubleValue)
                         pPropertyValue = doubleValue
 
-                    Case 10
+                    Case sdaiSTRING
                         pPropertyValue = ClassificationWriter.ReadAdbText(vAttr, IncludeDerived)
 
-                    Case 11
+                    Case sdaiUNICODE
                         pPropertyValue = ClassificationWriter.ReadAdbValueText(vAttr, IncludeDerived)
 
                 End Select
@@ -314,7 +314,7 @@ Namespace IfcDataImport
             nSizeOfList = IfcEngine.sdaiGetMemberCount(vInstance)
             For iList = 0 To nSizeOfList - 1
                 vMember = 0
-                IfcEngine.engiGetAggrElement(vInstance, iList, 1, vMember)
+                IfcEngine.engiGetAggrElement(vInstance, iList, sdaiADB, vMember)
                 ' A member that yields no value handle is read again as an instance reference.
                 ' Numbers and references can therefore be mixed within one list.
                 If vMember <> 0 Then
@@ -340,7 +340,7 @@ Namespace IfcDataImport
             nSizeOfList = IfcEngine.sdaiGetMemberCount(vInstance)
             For iList = 0 To nSizeOfList - 1
                 vMember = 0
-                IfcEngine.engiGetAggrElement(vInstance, iList, 1, vMember)
+                IfcEngine.engiGetAggrElement(vInstance, iList, sdaiADB, vMember)
                 If vMember <> 0 Then
                     If IfcEngine.sdaiGetADBValue(vMember, IfcEngine.sdaiREAL, doubleValue) <> 0 Then
                         rowEntity.Cells.Add(SecondaryNumberColumn.Key, doubleValue, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(vMember, 0)))

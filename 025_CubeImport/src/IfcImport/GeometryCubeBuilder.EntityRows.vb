@@ -381,7 +381,7 @@ Namespace IfcImport
 
                                             Case ColumnType.Integer
                                                 Dim integerValue As Long = 0
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 7, integerValue) <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, sdaiINTEGER, integerValue) <> 0 Then
                                                     ' The attribute is read into a Long so that values
                                                     ' beyond Integer range can be detected before CInt.
                                                     ' For example, 3,000,000,000 exceeds 2,147,483,647.
@@ -459,11 +459,11 @@ Namespace IfcImport
                                                 ' A select value is read as an ADB handle, and a
                                                 ' zero handle leaves no cell. ADB types below 0 or
                                                 ' above sdaiUNICODE are ignored without a warning.
-                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, 1, adbValue) <> 0 AndAlso adbValue <> 0 Then
+                                                If IfcEngine.sdaiGetAttr(currentInstance, attributeId, sdaiADB, adbValue) <> 0 AndAlso adbValue <> 0 Then
                                                     Dim adbType As Long = IfcEngine.sdaiGetADBType(adbValue)
                                                     If adbType <= sdaiUNICODE AndAlso adbType >= 0 Then
                                                         Select Case adbType
-                                                            Case 4
+                                                            Case sdaiBOOLEAN
                                                                 IfcEngine.sdaiGetADBValue(adbValue, sdaiUNICODE, adbBooleanPointer)
                                                                 Dim adbBooleanText As String = ClassificationWriter.UnicodePointerToString(adbBooleanPointer)
                                                                 ' In the select branches, a value is added only
@@ -480,7 +480,7 @@ Namespace IfcImport
                                                                     End If
                                                                 End If
 
-                                                            Case 5
+                                                            Case sdaiENUM
                                                                 Dim typePath As String = String.Empty
                                                                 typePath = ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0))
                                                                 ' The type path is upper-cased before it is compared
@@ -542,7 +542,7 @@ Namespace IfcImport
                                                                     End If
                                                                 Else
                                                                     Dim enumText As String = String.Empty
-                                                                    IfcEngine.sdaiGetADBValue(adbValue, 5, adbLong)
+                                                                    IfcEngine.sdaiGetADBValue(adbValue, sdaiENUM, adbLong)
                                                                     enumText = ClassificationWriter.AnsiPointerToString(adbLong)
                                                                     If Not String.IsNullOrEmpty(enumText) Then
                                                                         enumText = enumText.TrimEnd(trimChar)
@@ -554,11 +554,11 @@ Namespace IfcImport
                                                                     End If
                                                                 End If
 
-                                                            Case 7
-                                                                IfcEngine.sdaiGetADBValue(adbValue, 7, adbLong)
+                                                            Case sdaiINTEGER
+                                                                IfcEngine.sdaiGetADBValue(adbValue, sdaiINTEGER, adbLong)
                                                                 newRow.Cells.Add(column.Key, CInt(adbLong), ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
 
-                                                            Case 8
+                                                            Case sdaiLOGICAL
                                                                 IfcEngine.sdaiGetADBValue(adbValue, sdaiUNICODE, adbLong)
                                                                 Dim logicalValueText As String = ClassificationWriter.UnicodePointerToString(adbLong)
                                                                 If Not String.IsNullOrEmpty(logicalValueText) Then
@@ -581,18 +581,18 @@ Namespace IfcImport
                                                                     End Select
                                                                 End If
 
-                                                            Case 9
+                                                            Case sdaiREAL
                                                                 IfcEngine.sdaiGetADBValue(adbValue, IfcEngine.sdaiREAL, adbDouble)
                                                                 newRow.Cells.Add(column.Key, adbDouble, ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
 
-                                                            Case 10
+                                                            Case sdaiSTRING
                                                                 Dim adbText As String = String.Empty
                                                                 adbText = ClassificationWriter.ReadAdbText(adbValue, _keepSourceIds)
                                                                 If Not String.IsNullOrWhiteSpace(adbText) Then
                                                                     newRow.Cells.Add(column.Key, adbText.Trim(), ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(adbValue, 0)))
                                                                 End If
 
-                                                            Case 11
+                                                            Case sdaiUNICODE
                                                                 Dim adbValueText As String = String.Empty
                                                                 adbValueText = ClassificationWriter.ReadAdbValueText(adbValue, _keepSourceIds)
                                                                 If Not String.IsNullOrWhiteSpace(adbValueText) Then
@@ -642,7 +642,7 @@ Namespace IfcImport
                                                     Dim integerValues As New IntegerValueList(CInt(memberCount))
                                                     While memberIndex < memberCount
                                                         Dim integerMember As Long = 0
-                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, 7, integerMember)
+                                                        IfcEngine.engiGetAggrElement(attributeValue, memberIndex, sdaiINTEGER, integerMember)
                                                         integerValues.AddItem(CInt(integerMember))
                                                         memberIndex = memberIndex + 1
                                                     End While
@@ -761,7 +761,7 @@ Namespace IfcImport
                                                             Dim memberAdb As Long = 0
                                                             Dim memberDouble As Double = 0.0
 
-                                                            IfcEngine.engiGetAggrElement(attributeValue, memberIndex, 1, memberAdb)
+                                                            IfcEngine.engiGetAggrElement(attributeValue, memberIndex, sdaiADB, memberAdb)
 
                                                             If memberAdb <> 0 Then
                                                                 Dim memberTypePath As String = ClassificationWriter.ReadAnsiPointer(IfcEngine.sdaiGetADBTypePath(memberAdb, 0)).ToUpper()
@@ -775,7 +775,7 @@ Namespace IfcImport
                                                                 End If
 
                                                                 Select Case IfcEngine.sdaiGetADBType(memberAdb)
-                                                                    Case 9
+                                                                    Case sdaiREAL
                                                                         IfcEngine.sdaiGetADBValue(memberAdb, IfcEngine.sdaiREAL, memberDouble)
                                                                         selectDoubles.AddItem(memberDouble)
                                                                     Case Else

@@ -33,7 +33,7 @@ Namespace IfcImport
             For index = 0 To memberCount - 1
                 ' Reset before every read, so the zero check below only reflects this member.
                 element = 0
-                engiGetAggrElement(aggregate, index, 1, element)
+                engiGetAggrElement(aggregate, index, sdaiADB, element)
 
                 If Not element = 0 Then
                     If sdaiGetADBValue(element, sdaiREAL, value) <> 0 Then

@@ -61,14 +61,14 @@ Partial Friend Class GeometryQueueProcessor
 #Region "Shared Props"
 
     ''' <summary>
-    ''' Succeeds only if all four color channels are found. On failure, s is left unchanged. x is
+    ''' Succeeds only if all four color channels are found. On failure, channels is left unchanged. x is
     ''' optional: if LongKeyA is missing, x keeps the caller's value.
     ''' </summary>
-    Private Shared Function TryReadItemGeometry(o As Long, ByRef s As ColorChannels, ByRef x As Long) As Boolean
+    Private Shared Function TryReadItemGeometry(instance As Long, ByRef channels As ColorChannels, ByRef x As Long) As Boolean
         Dim y As Boolean = False
         Dim z, ba As Long
-        If TryReadFirstLong(o, IdKey, z) Then
-            TryReadLong(o, LongKeyA, x)
+        If TryReadFirstLong(instance, IdKey, z) Then
+            TryReadLong(instance, LongKeyA, x)
 
             Dim c As New ColorChannels
             If TryReadFirstLong(z, HandleKey, ba) Then
@@ -88,7 +88,7 @@ Partial Friend Class GeometryQueueProcessor
                             If TryReadFirstLong(ba, ItemIndexKey, be) Then
                                 c.Alpha = ReadVertexArray(be)
 
-                                s = c
+                                channels = c
                                 y = True
                             End If
                         End If
@@ -104,148 +104,148 @@ Partial Friend Class GeometryQueueProcessor
     ''' Always returns four values. Any property not found stays 0, so a missing component cannot be
     ''' told apart from a stored 0.
     ''' </summary>
-    Private Shared Function ReadVertexArray(o As Long) As Double()
-        Dim s As Double()
+    Private Shared Function ReadVertexArray(instance As Long) As Double()
+        Dim values As Double()
         Dim x, y, z As Double
-        s = New Double(3) {}
+        values = New Double(3) {}
 
         x = 0
-        If TryReadDouble(o, PropertyCodeBO, x) Then
-            s(0) = x
+        If TryReadDouble(instance, PropertyCodeBO, x) Then
+            values(0) = x
         End If
 
         y = 0
-        If TryReadDouble(o, PropertyCodeBP, y) Then
-            s(1) = y
+        If TryReadDouble(instance, PropertyCodeBP, y) Then
+            values(1) = y
         End If
 
         z = 0
-        If TryReadDouble(o, PropertyCodeBQ, z) Then
-            s(2) = z
+        If TryReadDouble(instance, PropertyCodeBQ, z) Then
+            values(2) = z
         End If
 
         Dim a1 As Double = 0
-        If TryReadDouble(o, PropertyCodeBR, a1) Then
-            s(3) = a1
+        If TryReadDouble(instance, PropertyCodeBR, a1) Then
+            values(3) = a1
         End If
 
-        Return s
+        Return values
     End Function
 
-    Private Shared Function ReadTransformArray(o As Long) As Double()
-        Dim s As Double()
+    Private Shared Function ReadTransformArray(instance As Long) As Double()
+        Dim values As Double()
         Dim x, y, z As Double
-        s = New Double(3) {}
+        values = New Double(3) {}
 
         x = 0
-        If TryReadDouble(o, AltKeyX, x) Then
-            s(0) = x
+        If TryReadDouble(instance, AltKeyX, x) Then
+            values(0) = x
         End If
 
         y = 0
-        If TryReadDouble(o, AltKeyY, y) Then
-            s(1) = y
+        If TryReadDouble(instance, AltKeyY, y) Then
+            values(1) = y
         End If
 
         z = 0
-        If TryReadDouble(o, AltKeyZ, z) Then
-            s(2) = z
+        If TryReadDouble(instance, AltKeyZ, z) Then
+            values(2) = z
         End If
 
         Dim a1 As Double = 0
-        If TryReadDouble(o, AltKeyW, a1) Then
-            s(3) = a1
+        If TryReadDouble(instance, AltKeyW, a1) Then
+            values(3) = a1
         End If
 
-        Return s
+        Return values
     End Function
 
 
     ''' <summary>
     ''' The engine returns a pointer and an element count. A count of 0 means the property is absent
-    ''' and x is untouched. Only the first element is used.
+    ''' and value is untouched. Only the first element is used.
     ''' </summary>
-    Private Shared Function TryReadDouble(o As Long, s As Long, ByRef x As Double) As Boolean
-        Dim y As Boolean
-        Dim z As IntPtr
-        Dim ba As Long = 0
-        Ifc2.Engine.GetDatatypeProperty(o, s, z, ba)
+    Private Shared Function TryReadDouble(instance As Long, rdfProperty As Long, ByRef value As Double) As Boolean
+        Dim found As Boolean
+        Dim buffer As IntPtr
+        Dim count As Long = 0
+        Ifc2.Engine.GetDatatypeProperty(instance, rdfProperty, buffer, count)
 
-        If ba = 0 Then
-            y = False
+        If count = 0 Then
+            found = False
         Else
-            Dim bb() As Double = ArrayMarshal.ReadDoubleArray(z, ba)
-            x = bb(0)
-            y = True
+            Dim items() As Double = ArrayMarshal.ReadDoubleArray(buffer, count)
+            value = items(0)
+            found = True
         End If
 
-        Return y
+        Return found
     End Function
 
 
-    Private Shared Function TryReadLong(o As Long, s As Long, ByRef x As Long) As Boolean
-        Dim y As Boolean
-        Dim z As IntPtr
-        Dim ba As Long = 0
-        Ifc2.Engine.GetDatatypeProperty(o, s, z, ba)
+    Private Shared Function TryReadLong(instance As Long, rdfProperty As Long, ByRef value As Long) As Boolean
+        Dim found As Boolean
+        Dim buffer As IntPtr
+        Dim count As Long = 0
+        Ifc2.Engine.GetDatatypeProperty(instance, rdfProperty, buffer, count)
 
-        If ba = 0 Then
-            y = False
+        If count = 0 Then
+            found = False
         Else
-            Dim bb() As Long = ArrayMarshal.Jimvti7AIg(z, ba)
-            x = bb(0)
-            y = True
+            Dim items() As Long = ArrayMarshal.ReadLongArray(buffer, count)
+            value = items(0)
+            found = True
         End If
 
-        Return y
+        Return found
     End Function
 
-    Private Shared Function TryReadFirstLong(o As Long, s As Long, ByRef x As Long) As Boolean
-        Dim y As Boolean
-        Dim z As IntPtr
-        Dim ba As Long = 0
-        Ifc2.Engine.GetObjectTypeProperty(o, s, z, ba)
+    Private Shared Function TryReadFirstLong(instance As Long, rdfProperty As Long, ByRef value As Long) As Boolean
+        Dim found As Boolean
+        Dim buffer As IntPtr
+        Dim count As Long = 0
+        Ifc2.Engine.GetObjectTypeProperty(instance, rdfProperty, buffer, count)
 
-        If ba = 0 Then
-            y = False
+        If count = 0 Then
+            found = False
         Else
-            Dim bb() As Long = ArrayMarshal.Jimvti7AIg(z, ba)
-            x = bb(0)
-            y = True
+            Dim items() As Long = ArrayMarshal.ReadLongArray(buffer, count)
+            value = items(0)
+            found = True
         End If
 
-        Return y
+        Return found
     End Function
 
     ''' <summary>
-    ''' y is reset to 0 first, so a call that leaves the count unset reads as empty. On empty, x is
+    ''' count is reset to 0 first, so a call that leaves the count unset reads as empty. On empty, values is
     ''' left unchanged.
     ''' </summary>
-    Private Shared Function TryReadLongArray(o As Long, s As Long, ByRef x() As Long, ByRef y As Long) As Boolean
-        Dim z As Boolean
-        Dim zz As IntPtr
-        Dim ba() As Long
-        y = 0
-        Ifc2.Engine.GetObjectTypeProperty(o, s, zz, y)
-        If y = 0 Then
-            z = False
+    Private Shared Function TryReadLongArray(instance As Long, rdfProperty As Long, ByRef values() As Long, ByRef count As Long) As Boolean
+        Dim found As Boolean
+        Dim buffer As IntPtr
+        Dim items() As Long
+        count = 0
+        Ifc2.Engine.GetObjectTypeProperty(instance, rdfProperty, buffer, count)
+        If count = 0 Then
+            found = False
         Else
-            ba = ArrayMarshal.Jimvti7AIg(zz, y)
+            items = ArrayMarshal.ReadLongArray(buffer, count)
 
-            x = ba
-            z = True
+            values = items
+            found = True
         End If
 
-        Return z
+        Return found
     End Function
 
-    Private Shared Function TryReadFlag(o As Long, ByRef s As ExportState, ByRef x As Boolean) As Boolean
-        Dim y As Long
+    Private Shared Function TryReadFlag(instance As Long, ByRef state As ExportState, ByRef flag As Boolean) As Boolean
+        Dim value As Long
 
-        If ListAccessor.GetAttribute(o, StringTable.AR1mqUSk1R(2550), 6, y) = 0 Then
-            x = False
+        If ListAccessor.GetAttribute(instance, StringTable.AR1mqUSk1R(2550), 6, value) = 0 Then
+            flag = False
         Else
-            x = True
+            flag = True
         End If
 
         Return False
@@ -262,27 +262,27 @@ Partial Friend Class GeometryQueueProcessor
     ''' advances the index. The return value is an element count, not a byte count, and the
     ''' destination must hold that many elements.
     ''' </summary>
-    Private Shared Function CopyPrimaryBuffer(o As IntPtr) As Long
-        Dim s As Integer
-        s = FirstGeometryItem.oQEhAwaaYp()(PrimaryBufferIndex).Length
+    Private Shared Function CopyPrimaryBuffer(destination As IntPtr) As Long
+        Dim count As Integer
+        count = FirstGeometryItem.oQEhAwaaYp()(PrimaryBufferIndex).Length
 
-        Marshal.Copy(FirstGeometryItem.oQEhAwaaYp()(PrimaryBufferIndex), 0, o, s)
+        Marshal.Copy(FirstGeometryItem.oQEhAwaaYp()(PrimaryBufferIndex), 0, destination, count)
         PrimaryBufferIndex += 1
 
-        Return s
+        Return count
     End Function
 
     ''' <summary>
     ''' Same as CopyPrimaryBuffer, but for RootNode. The index is reset to 0 for each new item.
     ''' </summary>
-    Private Shared Function CopySecondaryBuffer(o As IntPtr) As Long
-        Dim s As Integer
-        s = RootNode.oQEhAwaaYp()(SecondaryBufferIndex).Length
+    Private Shared Function CopySecondaryBuffer(destination As IntPtr) As Long
+        Dim count As Integer
+        count = RootNode.oQEhAwaaYp()(SecondaryBufferIndex).Length
 
-        Marshal.Copy(RootNode.oQEhAwaaYp()(SecondaryBufferIndex), 0, o, s)
+        Marshal.Copy(RootNode.oQEhAwaaYp()(SecondaryBufferIndex), 0, destination, count)
         SecondaryBufferIndex += 1
 
-        Return s
+        Return count
     End Function
 
     ''' <summary>

@@ -199,10 +199,10 @@ Namespace PropertyImport
         ''' Keys are compared with the set's default comparer, so texts that differ only in case or
         ''' spacing are each reported once.
         ''' </summary>
-        Private Shared Sub ReportWarningOnce(ByVal o As String)
-            If Not _processedKeys.Contains(o) Then
-                _processedKeys.Add(o)
-                Belritro.Simplebim.Developer.Core.Application.ReportWarning(o)
+        Private Shared Sub ReportWarningOnce(ByVal message As String)
+            If Not _processedKeys.Contains(message) Then
+                _processedKeys.Add(message)
+                Belritro.Simplebim.Developer.Core.Application.ReportWarning(message)
             End If
         End Sub
 
@@ -217,16 +217,16 @@ Namespace PropertyImport
         ''' Only the Ifc2x3 merge is invoked here. The argument must be a Model, or DirectCast
         ''' throws InvalidCastException.
         ''' </summary>
-        Friend Shared Sub MergeInverseColumns(ByVal o As Object)
-            Ifc2x3Merge.MergeIfc2x3InverseColumns(DirectCast(o, Model))
+        Friend Shared Sub MergeInverseColumns(ByVal model As Object)
+            Ifc2x3Merge.MergeIfc2x3InverseColumns(DirectCast(model, Model))
         End Sub
 
         ''' <summary>
         ''' DirectCast passes Nothing through, so a Nothing argument fails with
         ''' NullReferenceException when Cube is read.
         ''' </summary>
-        Friend Shared Function GetCube(ByVal o As Object) As Object
-            Return DirectCast(o, ModelItemBase).Cube
+        Friend Shared Function GetCube(ByVal item As Object) As Object
+            Return DirectCast(item, ModelItemBase).Cube
         End Function
 
         ''' <summary>
@@ -234,23 +234,23 @@ Namespace PropertyImport
         ''' throws. An empty or Nothing character array makes TrimStart remove leading white space
         ''' instead.
         ''' </summary>
-        Friend Shared Function TrimStartChars(ByVal o As Object, ByVal s As Object) As Object
-            Return DirectCast(o, String).TrimStart(DirectCast(s, Char()))
+        Friend Shared Function TrimStartChars(ByVal text As Object, ByVal trimChars As Object) As Object
+            Return DirectCast(text, String).TrimStart(DirectCast(trimChars, Char()))
         End Function
 
         ''' <summary>
         ''' The argument must be a Cube. The result is returned as Object, so callers have to cast
         ''' it back.
         ''' </summary>
-        Friend Shared Function GetClassifications(ByVal o As Object) As Object
-            Return DirectCast(o, Cube).Classifications
+        Friend Shared Function GetClassifications(ByVal cube As Object) As Object
+            Return DirectCast(cube, Cube).Classifications
         End Function
 
         ''' <summary>
         ''' The argument must be a Model. Nothing fails when Tables is read.
         ''' </summary>
-        Friend Shared Function GetTables(ByVal o As Object) As Object
-            Return DirectCast(o, Model).Tables
+        Friend Shared Function GetTables(ByVal model As Object) As Object
+            Return DirectCast(model, Model).Tables
         End Function
 
     End Class

@@ -12,7 +12,7 @@ Imports Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex
 Namespace CubeImport
 Partial Friend Class ClassificationWriter
 
-    Private Shared Sub WriteCellValue(ByVal o As Row, ByVal x As CellSpec)
+    Private Shared Sub WriteCellValue(ByVal row As Row, ByVal spec As CellSpec)
 
         Dim edcolumn As ColumnBase = Nothing
         Dim editVal As Object = Nothing
@@ -20,26 +20,26 @@ Partial Friend Class ClassificationWriter
         Dim dcmeasure As MeasureValue = Nothing
 
         ' A spec without a value writes nothing and creates no column.
-        If x.Value Is Nothing Then Exit Sub
+        If spec.Value Is Nothing Then Exit Sub
 
-        edcolumn = o.Table.Columns.Item(x.Identity.Key)
+        edcolumn = row.Table.Columns.Item(spec.Identity.Key)
 
-        editVal = x.Value
-        edcoltype = x.ColumnType
+        editVal = spec.Value
+        edcoltype = spec.ColumnType
 
         If edcolumn Is Nothing Then
 
             ' Measure columns are created with the spec's unit instead of a column type.
             If edcoltype = ColumnType.MeasureValue Then
-                edcolumn = o.Table.Columns.Add(x.Identity, x.Unit, AggregationType.Read)
+                edcolumn = row.Table.Columns.Add(spec.Identity, spec.Unit, AggregationType.Read)
             Else
-                edcolumn = o.Table.Columns.Add(x.Identity, edcoltype, AggregationType.Read)
+                edcolumn = row.Table.Columns.Add(spec.Identity, edcoltype, AggregationType.Read)
             End If
 
         End If
 
         ' A cell already marked Edited keeps its value, so an import never replaces it.
-        If Not o.Cells.Item(edcolumn.Key).Status = CellStatus.Edited Then
+        If Not row.Cells.Item(edcolumn.Key).Status = CellStatus.Edited Then
 
             ' The existing column's type decides the cell kind. A Measure column takes Measure,
             ' Double or Integer spec values, each wrapped as a MeasureValue.
@@ -53,31 +53,31 @@ Partial Friend Class ClassificationWriter
                     dcmeasure = New MeasureValue(CInt(editVal))
                 End If
 
-                o.Cells.Add(edcolumn.Key, dcmeasure)
+                row.Cells.Add(edcolumn.Key, dcmeasure)
 
             ElseIf edcoltype = ColumnType.String Then
 
                 If Not String.IsNullOrEmpty(DirectCast(editVal, String)) Then
                     'Get or create reference value
-                    If o.Cells.AddStringCellWithIndex(edcolumn.Key, x.StringIndex) Is Nothing AndAlso Not String.IsNullOrEmpty(DirectCast(editVal, String)) Then
-                        Dim dcvalue As Cell = o.Cells.Add(edcolumn.Key, DirectCast(editVal, String))
+                    If row.Cells.AddStringCellWithIndex(edcolumn.Key, spec.StringIndex) Is Nothing AndAlso Not String.IsNullOrEmpty(DirectCast(editVal, String)) Then
+                        Dim dcvalue As Cell = row.Cells.Add(edcolumn.Key, DirectCast(editVal, String))
                         ' When no cell came back for the cached index, the string is added and its
                         ' logical ID is kept on the spec for the next call with the same spec.
-                        x.StringIndex = CType(dcvalue.Value, StringValue).Index
+                        spec.StringIndex = CType(dcvalue.Value, StringValue).Index
                     End If
                 End If
 
             ElseIf edcoltype = ColumnType.Double Then
-                o.Cells.Add(edcolumn.Key, New MeasureValue(DirectCast(editVal, Double)))
+                row.Cells.Add(edcolumn.Key, New MeasureValue(DirectCast(editVal, Double)))
 
             ElseIf edcoltype = ColumnType.Integer Then
-                o.Cells.Add(edcolumn.Key, CInt(editVal))
+                row.Cells.Add(edcolumn.Key, CInt(editVal))
 
             ElseIf edcoltype = ColumnType.Boolean Then
-                o.Cells.Add(edcolumn.Key, DirectCast(editVal, Boolean))
+                row.Cells.Add(edcolumn.Key, DirectCast(editVal, Boolean))
 
             ElseIf edcoltype = ColumnType.Logical Then
-                o.Cells.Add(edcolumn.Key, DirectCast(editVal, LogicalType))
+                row.Cells.Add(edcolumn.Key, DirectCast(editVal, LogicalType))
 
             End If
         End If

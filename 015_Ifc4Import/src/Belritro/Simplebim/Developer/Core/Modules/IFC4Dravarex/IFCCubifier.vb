@@ -273,20 +273,20 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
 
 #Region "EventHandlers"
 
-        Private Sub _ProgressInfoChanged_Handler(ByVal o As String) Handles _cubifierReporter.ProgressInfoChanged
-            RaiseEvent ProgressInfoChanged(o)
+        Private Sub _ProgressInfoChanged_Handler(ByVal text As String) Handles _cubifierReporter.ProgressInfoChanged
+            RaiseEvent ProgressInfoChanged(text)
         End Sub
 
         Private Sub _ProgressSectionCompleted_Handler() Handles _cubifierReporter.ProgressSectionCompleted
             RaiseEvent ProgressSectionCompleted()
         End Sub
 
-        Private Sub _ProgressSectionStarted_Handler(ByVal o As Integer, ByVal s As Integer) Handles _cubifierReporter.ProgressSectionStarted
-            RaiseEvent ProgressSectionStarted(o, s)
+        Private Sub _ProgressSectionStarted_Handler(ByVal sectionIndex As Integer, ByVal taskCount As Integer) Handles _cubifierReporter.ProgressSectionStarted
+            RaiseEvent ProgressSectionStarted(sectionIndex, taskCount)
         End Sub
 
-        Private Sub _TaskStepsCompleted_Handler(ByVal o As Integer) Handles _cubifierReporter.TaskStepsCompleted
-            RaiseEvent TaskStepsCompleted(o)
+        Private Sub _TaskStepsCompleted_Handler(ByVal count As Integer) Handles _cubifierReporter.TaskStepsCompleted
+            RaiseEvent TaskStepsCompleted(count)
         End Sub
 
 #End Region
@@ -297,8 +297,8 @@ Namespace Belritro.Simplebim.Developer.Core.Modules.IFC4Dravarex
         ''' Pins the object and returns its address; the caller owns the handle and must free it
         ''' once the address is no longer used.
         ''' </summary>
-        Private Function Ptr(ByRef handle As GCHandle, ByVal o As Object) As Long
-            handle = GCHandle.Alloc(o, GCHandleType.Pinned)
+        Private Function Ptr(ByRef handle As GCHandle, ByVal value As Object) As Long
+            handle = GCHandle.Alloc(value, GCHandleType.Pinned)
             Return handle.AddrOfPinnedObject.ToInt64
         End Function
 

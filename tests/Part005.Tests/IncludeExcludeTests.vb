@@ -50,7 +50,7 @@ Public Class IncludeExcludeTests
         Assert.Same(view.Cube.Classifications.Item(IncludeExcludeEngine.IncludedClassification(view.Cube).Key), IncludeExcludeEngine.IncludedClassification(view.Cube))
     End Sub
 
-    ' The launcher's export step (023 DesktopApplication.4.vb, script key export) calls
+    ' The launcher's export step (023 DesktopApplication.StartupItems.vb, script key export) calls
     ' Tools.SetExportRows on the active view. The importer's own table step waits behind hidden
     ' ids (015 CubeImporter.CreateModelTables), so the tables are made by part 013's builder
     ' (Tables.AddTables, as its upgrade layer calls it) with the group category root the layers add.

@@ -6,7 +6,7 @@ Imports ModuleWorkspace
 Imports PaletteEvents
 Imports PaletteHost
 
-' Members of PaletteInstanceBroker.3 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of PaletteInstanceBroker.Modules that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace PaletteDocking
 Partial Friend Class PaletteInstanceBroker

@@ -4,7 +4,7 @@ Imports System.Collections.ObjectModel
 Imports PaletteEvents
 Imports PaletteHost
 
-' Members of PaletteInstanceBroker.5 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of PaletteInstanceBroker.PaneEvents that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace PaletteDocking
 Partial Friend Class PaletteInstanceBroker

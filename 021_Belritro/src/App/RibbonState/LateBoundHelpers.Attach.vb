@@ -1,5 +1,5 @@
 ' LateBoundHelpers.Attach, which the palette broker's constructor calls and no file declares: keeps the
-' broker and hooks its events to the handlers of LateBoundHelpers.10/.11, matched by their arguments and by
+' broker and hooks its events to the handlers of LateBoundHelpers.ItemHandlers/.Support, matched by their arguments and by
 ' the meaning ApplicationWorkspace gives the same events (DockChanging = workspace opening, StateChanged =
 ' opened, PaneDocked = closing, PaneFloated = closed, WorkspaceChanged = a palette pane activated or shown).
 Imports PaletteDocking

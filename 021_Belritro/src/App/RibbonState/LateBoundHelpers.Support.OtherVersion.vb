@@ -1,4 +1,4 @@
-' Member of LateBoundHelpers.11 that nothing calls (moved whole; kept out of the build, README).
+' Member of LateBoundHelpers.Support that nothing calls (moved whole; kept out of the build, README).
 Imports PaletteDocking
 
 Namespace App.RibbonState

@@ -290,7 +290,7 @@ Namespace Global.Belritro.Simplebim.Developer.Desktop.My.Resources
 
 End Namespace
 
-' The export/import texts BuiltInFunctions.5 reads as Localization.X (Imports ...Core): plain words
+' The export/import texts BuiltInFunctions.ImportWorker reads as Localization.X (Imports ...Core): plain words
 ' made from their names, with the format items its String.Format calls fill.
 Namespace Global.Belritro.Simplebim.Developer.Core.Localization
 

@@ -1,8 +1,8 @@
-' AboutDialog's InitializeComponent, which no fragment holds (AboutDialog.3's constructor calls it): written
+' AboutDialog's InitializeComponent, which no fragment holds (the constructor in AboutDialog.New calls it): written
 ' from the controls AboutDialog.vb, .designer and .2.Designer declare, wired to the handlers of the joined
 ' Lorrevan AboutDialog (close, copy to clipboard, release borrowed licence) and showing its
 ' large-address-aware check. udsNetworkLicenses, which CopyToClipboard reads, is declared nowhere else. The three
-' grids show the tables AboutDialog.4's load handler fills (UltraDataSource6/7/8: assemblies, platform modules,
+' grids show the tables the load handler in AboutDialog.Load fills (UltraDataSource6/7/8: assemblies, platform modules,
 ' add-ons with their modules); its processor label and loading panel are declared here.
 Imports Infragistics.Win.Misc
 Imports Infragistics.Win.UltraWinDataSource

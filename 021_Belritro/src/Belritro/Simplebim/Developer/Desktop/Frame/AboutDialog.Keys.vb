@@ -1,4 +1,4 @@
-' What AboutDialog.4's load handler names and no file declares, written from its uses: the column keys of its
+' What the load handler in AboutDialog.Load names and no file declares, written from its uses: the column keys of its
 ' three tables (plain names), the texts of its version line and error reports, the processor query, the
 ' company of the product's own assemblies, the error report, a module's GUID cell and a module file's path.
 Imports Belritro.Simplebim.Developer.Core.Runtime.Loader

@@ -1,4 +1,4 @@
-' Members of AboutDialog.5 that nothing calls (another version of the dialog, with link labels, disclaimer
+' Members of AboutDialog.State that nothing calls (another version of the dialog, with link labels, disclaimer
 ' and licence-terms controls no designer file declares): moved whole, kept out of the build (README).
 Imports Belritro.Simplebim.Developer.Core.Runtime
 

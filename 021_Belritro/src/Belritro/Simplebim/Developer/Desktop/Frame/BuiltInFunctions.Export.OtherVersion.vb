@@ -8,7 +8,7 @@ Imports Belritro.Simplebim.Developer.Core.Progress
 Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Desktop.Common
 
-' Members of BuiltInFunctions.4 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of BuiltInFunctions.Export that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class BuiltInFunctions

@@ -4,8 +4,8 @@ Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 
-    ' The import steps ImportModelFromFile (BuiltInFunctions.2) and the import worker's handlers
-    ' (BuiltInFunctions.5) call and no piece declared: start the worker that cubifies the file and
+    ' The import steps ImportModelFromFile (BuiltInFunctions.ModelImportExport) and the import worker's handlers
+    ' (BuiltInFunctions.ImportWorker) call and no piece declared: start the worker that cubifies the file and
     ' runs the sequence's layers (ModelLoading.LayerLoader), then show the model or drop it.
     Partial Public Class BuiltInFunctions
 

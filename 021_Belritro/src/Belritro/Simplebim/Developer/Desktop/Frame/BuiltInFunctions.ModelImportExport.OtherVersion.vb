@@ -7,7 +7,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Runtime.Exchange
 Imports Belritro.Simplebim.Developer.Desktop.Common
 
-' Members of BuiltInFunctions.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of BuiltInFunctions.ModelImportExport that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class BuiltInFunctions

@@ -5,7 +5,7 @@ Imports DataCube = Belritro.simplebim.Developer.Core.DataCube
 Imports DesktopLoader = Belritro.simplebim.Developer.Desktop.Loader
 Imports RuntimeLoader = Belritro.simplebim.Developer.Core.Runtime.Loader
 
-' Members of DockFrame.4.2 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of DockFrame.Closing that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame

@@ -37,7 +37,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
         End Sub
 
         ''' <summary>
-        ''' Set while an export runs (BuiltInFunctions.4 saves, sets and restores it; no piece
+        ''' Set while an export runs (BuiltInFunctions.Export saves, sets and restores it; no piece
         ''' declared it).
         ''' </summary>
         Friend Property IsPreviewRequested As Boolean

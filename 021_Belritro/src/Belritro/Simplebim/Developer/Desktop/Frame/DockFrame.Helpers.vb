@@ -1,5 +1,5 @@
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
-' The value check GetNameFromFullPath (DockFrame.7) calls; the first commit does not hold it.
+' The value check GetNameFromFullPath (DockFrame.Properties) calls; the first commit does not hold it.
 Partial Public Class DockFrame
 
     Private Shared Function IsNothingOrDBNull(value As Object) As Boolean

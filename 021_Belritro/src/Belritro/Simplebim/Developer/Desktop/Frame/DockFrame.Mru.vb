@@ -1,8 +1,8 @@
 Imports System.Collections.ObjectModel
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 
-' The recent-file lists that DockFrame.7 reads through Frame.ListCubeMruItemsInternal and
-' Frame.ListDravaRexequenceMRUItemsInternal, and the FileRecord that BuiltInFunctions.3 writes
+' The recent-file lists that DockFrame.Properties reads through Frame.ListCubeMruItemsInternal and
+' Frame.ListDravaRexequenceMRUItemsInternal, and the FileRecord that BuiltInFunctions.CubeFiles writes
 ' (RecordOpened, RecordSaved, Clear): no piece declared them. The record keeps the frame's current
 ' cube file (DockFrame.FileName, read by SaveCube and the title) and the recent cube list.
 Namespace Belritro.Simplebim.Developer.Desktop.Frame

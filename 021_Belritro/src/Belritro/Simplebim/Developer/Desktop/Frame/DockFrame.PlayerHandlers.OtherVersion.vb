@@ -14,7 +14,7 @@ Imports Belritro.Simplebim.Developer.Desktop.StatusBar
 Imports Belritro.Simplebim.Developer.Desktop.Workspace
 Imports System.Runtime.CompilerServices
 
-' Members of DockFrame.10 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of DockFrame.PlayerHandlers that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame

@@ -10,7 +10,7 @@ Imports System.Collections.ObjectModel
 Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Belritro.Simplebim.Developer.Core.DataCube
 
-' Members of DockFrame.7 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of DockFrame.Properties that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame

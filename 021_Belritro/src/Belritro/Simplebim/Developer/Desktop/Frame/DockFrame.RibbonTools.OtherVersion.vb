@@ -14,7 +14,7 @@ Imports Belritro.Simplebim.Developer.Desktop.Common.Modules
 Imports Belritro.Simplebim.Developer.Desktop.Players
 Imports Belritro.Simplebim.Developer.Desktop.Ribbon
 
-' Members of DockFrame.9 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of DockFrame.RibbonTools that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame

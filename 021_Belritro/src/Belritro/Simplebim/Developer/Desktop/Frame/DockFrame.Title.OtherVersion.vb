@@ -3,7 +3,7 @@ Imports Belritro.Simplebim.Developer.Core.Licensing
 Imports Belritro.Simplebim.Developer.Desktop.Common
 Imports Belritro.Simplebim.Developer.Core
 
-' Members of DockFrame.11 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of DockFrame.Title that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports Belritro.Simplebim.Developer.Desktop.Workspace
 
-' Members of DockFrame.8 that nothing calls, built on names defined nowhere: kept out of the build (README).
+' Members of DockFrame.UIState that nothing calls, built on names defined nowhere: kept out of the build (README).
 
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 Partial Public Class DockFrame

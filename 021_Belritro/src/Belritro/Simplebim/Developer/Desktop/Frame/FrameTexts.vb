@@ -1,4 +1,4 @@
-' The numbered frame texts BuiltInFunctions.3/.4 name (FRAME_CAPTION_10001 ...) and no file declares.
+' The numbered frame texts BuiltInFunctions.CubeFiles/.Export name (FRAME_CAPTION_10001 ...) and no file declares.
 ' Their wording is held in the hidden string table: each gives the project's stand-in text for its
 ' number (ResourceStrings.StringTable.GetString). MODIFIED, the suggested file name of a modified
 ' model (model name, layer name), is a plain format.

@@ -1,4 +1,4 @@
-' The resource class DockFrame.4's constructor reads for the Infragistics resource customizers and that no
+' The resource class the constructor in DockFrame.New reads for the Infragistics resource customizers and that no
 ' file declares (no .resx): each string is plain wording made from its name.
 Namespace Belritro.Simplebim.Developer.Desktop.Frame
 

@@ -46,13 +46,13 @@ Partial Friend Class PaletteInstanceBroker
             Me.WriteLogMessage("" & oPaletteModule.Name)
             oHandler = Me.WorkspaceChangedEvent
             If oHandler IsNot Nothing Then
-                oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneActivated, oPaletteModule))
+                oHandler.Invoke(Me, New PaletteModuleEventArgs(PaletteActivationState.PaneActivated, oPaletteModule))
             End If
         Else
             Me.WriteLogMessage("" & oPaletteModule.Name)
             oHandler = Me.WorkspaceChangedEvent
             If oHandler IsNot Nothing Then
-                oHandler.Invoke(Me, New PaletteModuleEventArgs(b.PaletteActivationState.PaneShown, oPaletteModule))
+                oHandler.Invoke(Me, New PaletteModuleEventArgs(PaletteActivationState.PaneShown, oPaletteModule))
             End If
         End If
     End Sub

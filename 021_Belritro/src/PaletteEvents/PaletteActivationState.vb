@@ -1,4 +1,4 @@
-Namespace b
+Namespace PaletteEvents
 ''' <summary>
 ''' Where a palette event comes from (PaletteModuleEventArgs.GetSource): a module added to the
 ''' broker, a pane activated or shown, a palette activated or deactivated, or the canvas.

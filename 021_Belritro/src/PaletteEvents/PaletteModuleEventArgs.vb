@@ -14,7 +14,7 @@ Friend Class PaletteModuleEventArgs
     ''' <summary>
     ''' Both values are stored as given, without checks, so GetPaletteModule may return Nothing.
     ''' </summary>
-    Friend Sub New(activationState As b.PaletteActivationState,
+    Friend Sub New(activationState As PaletteActivationState,
                    paletteModule As IPaletteModule)
         Me._activationState = activationState
         Me._paletteModule = paletteModule
@@ -39,7 +39,7 @@ Friend Class PaletteModuleEventArgs
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function GetSource() As b.PaletteActivationState
+    Public Function GetSource() As PaletteActivationState
         ' This returns the activation state passed to the constructor, not the event sender.
         Return _activationState
     End Function
@@ -49,7 +49,7 @@ Friend Class PaletteModuleEventArgs
 #Region "Private Variables"
 
     Private _paletteModule As Object
-    Private _activationState As b.PaletteActivationState
+    Private _activationState As PaletteActivationState
 
 #End Region
   

@@ -217,20 +217,20 @@ Partial Friend Class LateBoundHelpers
     Private Sub ApplyTabVisibility(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
         ' Activation states other than Activated and Deactivated are ignored.
         Select Case GetActivationState(o)
-            Case b.PaletteActivationState.Activated
+            Case PaletteActivationState.Activated
                 EnsurePaletteTab(GetWrappedValue(o))
-            Case b.PaletteActivationState.Deactivated
+            Case PaletteActivationState.Deactivated
                 HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
         End Select
 
     End Sub
 
     Private Sub ProcessPanelUpdate(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
-        If GetActivationState(o) = b.PaletteActivationState.Activated Then
+        If GetActivationState(o) = PaletteActivationState.Activated Then
             SyncActiveTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
             SetIdentifier(GetPaletteInstanceGuid(GetWrappedValue(o)))
             NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName2(GetWrappedValue(o))))
-        ElseIf GetActivationState(o) = b.PaletteActivationState.Deactivated Then
+        ElseIf GetActivationState(o) = PaletteActivationState.Deactivated Then
             ' On deactivation, the tab recorded for the active id is selected again. Without one,
             ' the home tab is used only when it is configured. Both paths also require
             ' auto-select.

@@ -356,7 +356,7 @@ Namespace App.RibbonState
     Private Shared Function GetWrappedValue(e As Object) As Object
       Return e.GetPaletteModule()
     End Function
-    Private Shared Function GetActivationState(e As Object) As b.PaletteActivationState
+    Private Shared Function GetActivationState(e As Object) As PaletteActivationState
       Return e.GetSource()
     End Function
     Private Shared Function GetOpenedWorkspace(e As Object) As Object

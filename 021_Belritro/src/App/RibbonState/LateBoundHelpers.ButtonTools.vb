@@ -177,7 +177,7 @@ Partial Friend Class LateBoundHelpers
     Private Sub ConfigurePopupMenu(ribbonButton_ As RibbonButton, toolsCollection_ As ToolsCollection, id_ As String, ownerId_ As Guid)
         Dim popupMenuTool_ As PopupMenuTool
         ' The cast throws if the call returns anything other than a PopupMenuTool.
-        popupMenuTool_ = CType(CreatePopupMenuTool(ribbonButton_, toolsCollection_, id_), PopupMenuTool)
+        popupMenuTool_ = CreatePopupMenuTool(ribbonButton_, toolsCollection_, id_)
         ' The owner GUID is set before the menu items are added, and each item is added with that
         ' same GUID.
         SetButtonOwnerGuid(ribbonButton_, ownerId_)

@@ -236,8 +236,7 @@ Partial Friend Class LateBoundHelpers
     ''' </summary>
     Private Function GetTemplateModules() As ReadOnlyCollection(Of RuntimeLoader.ModuleInfo)
         Dim templates As ReadOnlyCollection(Of RuntimeLoader.ModuleInfo) = DirectCast(_moduleLoader, RuntimeLoader.ModuleLoader).TemplateInfoCollection(False)
-        Dim sorted As ReadOnlyCollection(Of RuntimeLoader.ModuleInfo) = GetSortedCoreModules(templates)
-        Return sorted
+        Return GetSortedCoreModules(templates)
     End Function
 
     Private Sub SyncToolState(sender As RibbonToolBase, e As EventArgs)

@@ -31,7 +31,7 @@ Partial Friend Class LateBoundHelpers
             ' Add new palette ribbon tab
             name = DirectCast(GetModuleName2(paletteModule), String)
             id = GetPaletteInstanceGuid(paletteModule)
-            tab = DirectCast(CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Palette, True), UltraRibbonTab)
+            tab = CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Palette, True)
             If tab IsNot Nothing Then
                 ' The indexer throws KeyNotFoundException if the tab was not stored under this id.
                 ' New palette tabs start hidden.
@@ -59,7 +59,7 @@ Partial Friend Class LateBoundHelpers
             ' Add new palette ribbon tab
             name = DirectCast(GetModuleName2(paletteModule), String)
             id = GetPaletteInstanceGuid(paletteModule)
-            tab = DirectCast(CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Canvas, True), UltraRibbonTab)
+            tab = CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Canvas, True)
             If tab IsNot Nothing Then
                 ' Only a newly created canvas tab becomes active. If the tab already exists,
                 ' _activeId stays Guid.Empty.
@@ -75,7 +75,7 @@ Partial Friend Class LateBoundHelpers
         If ribbonTabProvider Is Nothing Then Exit Sub
         If Not _tabsById.ContainsKey(id) Then
             ' Add new model view ribbon tab
-            tab = DirectCast(CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.ModelView, True), UltraRibbonTab)
+            tab = CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.ModelView, True)
             If tab IsNot Nothing Then NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34224), name))
         End If
     End Sub
@@ -91,7 +91,7 @@ Partial Friend Class LateBoundHelpers
             name = DirectCast(GetModuleName2(workspaceModule), String)
             id = GetModuleGuid2(workspaceModule)
             ribbonTabProvider = TryCast(workspaceModule, IWithRibbonTab)
-            Dim tab As UltraRibbonTab = DirectCast(CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.Workspace, True), UltraRibbonTab)
+            Dim tab As UltraRibbonTab = CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.Workspace, True)
             If tab IsNot Nothing Then
                 NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34288), GetModuleName2(workspaceModule)))
                 Return True
@@ -127,7 +127,7 @@ Partial Friend Class LateBoundHelpers
                     SetRibbonToolKey(mruList, FormatStringWithArgs(ResourceStrings.StringTable.GetString(34380), GetRibbonItemKey(tool), GetMruScope(mruList)))
                 End If
 
-                listTool = DirectCast(BuildMruList(mruList, tools, GetRibbonToolKey(mruList)), ListTool)
+                listTool = BuildMruList(mruList, tools, GetRibbonToolKey(mruList))
                 ' Both Adds throw on a key already used by any tab. MRU keys must therefore be
                 ' unique across the whole ribbon.
                 _mruLists.Add(DirectCast(GetRibbonToolKey(mruList), String), mruList)

@@ -82,7 +82,7 @@ Namespace App.RibbonState
             PopulateRibbonTools(GetTabItemToolbar2(GetRibbonConfiguration(_frameConfiguration)), GetBaseTools(_captionSource))
             helpMenu = New PopupMenuTool(ResourceStrings.StringTable.GetString(32924))
             AddRootTool(_hostControl, helpMenu)
-            SetToolDisplayStyle(GetSharedProps(helpMenu), CType(5, ToolDisplayStyle))
+            SetToolDisplayStyle(GetSharedProps(helpMenu), ToolDisplayStyle.ImageAndText)
             ' An image configured on the ribbon override takes precedence, and the built-in help
             ' resource is used only when none is set.
             If GetHelpMenuImage(GetRibbonOverride(GetRibbonConfiguration(GetFrameConfiguration(_mruControl)))) IsNot Nothing Then

@@ -52,15 +52,15 @@ Namespace App.RibbonState
                 Case 0
                     Return Nothing
                 Case 1
-                    Return CType(CreateButtonTool(e, o, GetRibbonItemKey(e)), ToolBase)
+                    Return CreateButtonTool(e, o, GetRibbonItemKey(e))
             End Select
             ' The split flag is set on e before the menu tool is built from it.
             SetButtonSplit(e, True)
-            menu = CType(CreatePopupMenuTool(e, o, GetRibbonItemKey(e)), PopupMenuTool)
+            menu = CreatePopupMenuTool(e, o, GetRibbonItemKey(e))
             SetSettingsShowToolTips(GetPopupMenuSettings(menu), DefaultableBoolean.True)
             sequence = CType(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)), DravaRexequence)
             toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34592), GetSequenceGuid(sequence), ""))
-            button = CType(CreateToolButton(toolName, ConcatStrings(GetSequenceName(sequence), ResourceStrings.StringTable.GetString(34614)), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence)), ButtonTool)
+            button = CreateToolButton(toolName, ConcatStrings(GetSequenceName(sequence), ResourceStrings.StringTable.GetString(34614)), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence))
             InsertToolAt(GetPopupMenuTools(menu), 0, GetToolKey(button))
             ' Start at 1 because slot 0 holds the default sequence.
             index = 1
@@ -70,7 +70,7 @@ Namespace App.RibbonState
                 ' is skipped here to avoid listing it twice.
                 If Not sequenceId.Equals(GetSequenceGuid(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)))) Then
                     toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34638), GetSequenceGuid(sequence), ""))
-                    button = CType(CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence)), ButtonTool)
+                    button = CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence))
                     InsertToolAt(GetPopupMenuTools(menu), index, GetToolKey(button))
                     index += 1
                 End If
@@ -90,18 +90,18 @@ Namespace App.RibbonState
                 Case 0
                     Return
                 Case 1
-                    button = CType(CreateButtonTool(e, o, GetRibbonItemKey(e)), ButtonTool)
+                    button = CreateButtonTool(e, o, GetRibbonItemKey(e))
                     ' _lastTool is left unchanged when there are no sequences.
                     _lastTool = button
                     Return
             End Select
-            menu = CType(CreatePopupMenuTool(e, o, GetRibbonItemKey(e)), PopupMenuTool)
+            menu = CreatePopupMenuTool(e, o, GetRibbonItemKey(e))
             _lastTool = menu
             index = 0
             For Each sequence In GetSortedDedravaRexequences(CType(GetFrameDedravaRexequences(_frameConfiguration), DedravaRexequenceCollection))
                 toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34660), GetSequenceGuid(sequence), ""))
                 ' The description is also used as the tooltip.
-                button = CType(CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceDescription(sequence), GetSequenceImage(sequence)), ButtonTool)
+                button = CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceDescription(sequence), GetSequenceImage(sequence))
                 InsertToolAt(GetPopupMenuTools(menu), index, GetToolKey(button))
                 index += 1
             Next

@@ -44,7 +44,7 @@ Partial Friend Class LateBoundHelpers
         If HasSubMenuItems(aRibbonMenuItem) Then
 
             ' Subitems
-            lNewPopupMenuTool = DirectCast(CreatePopupMenuTool(ConvertMenuItemToButton(aRibbonMenuItem), GetPopupMenuTools(aPopupMenuTool), lControlId), UltraWinToolbars.PopupMenuTool)
+            lNewPopupMenuTool = CreatePopupMenuTool(ConvertMenuItemToButton(aRibbonMenuItem), GetPopupMenuTools(aPopupMenuTool), lControlId)
             Call ApplyToolTip(lNewPopupMenuTool, GetToolTipText(aRibbonMenuItem), GetToolCaption(aRibbonMenuItem))
             ' Makes the new popup show the tooltips of its own items.
             Call SetSettingsShowToolTips(GetPopupMenuSettings(lNewPopupMenuTool), DefaultableBoolean.True)
@@ -69,7 +69,7 @@ Partial Friend Class LateBoundHelpers
         Else
 
             ' Button
-            lButtonTool = DirectCast(CreateToolButton(lControlId, GetToolCaption(aRibbonMenuItem), Nothing, GetToolTipText(aRibbonMenuItem), GetMenuItemImage(aRibbonMenuItem)), UltraWinToolbars.ButtonTool)
+            lButtonTool = CreateToolButton(lControlId, GetToolCaption(aRibbonMenuItem), Nothing, GetToolTipText(aRibbonMenuItem), GetMenuItemImage(aRibbonMenuItem))
             ' lTool is the instance inside the popup, not the root tool. Its InstanceProps affect
             ' this menu entry only.
             lTool = DirectCast(AddToolByKey(GetPopupMenuTools(aPopupMenuTool), GetToolKey(lButtonTool)), UltraWinToolbars.ToolBase)

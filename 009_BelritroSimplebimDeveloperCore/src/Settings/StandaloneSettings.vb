@@ -61,7 +61,7 @@ Namespace Settings
             Next
 
             'Write Child values
-            bw.Write(CInt(Nodes.Count))
+            bw.Write(Nodes.Count)
             ' Each child writes itself after the root values.
             For Each o In Nodes
                 o.WriteToStream(bw)

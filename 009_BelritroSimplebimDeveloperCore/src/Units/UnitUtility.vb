@@ -452,9 +452,7 @@ Public NotInheritable Class UnitUtility
     Public Function GetRoundedValue(value As Double, rounding As DecimalRounding) As Double
         Dim decimals As Integer
         ' The decimals actually used are discarded here; only the rounded value is returned.
-        Dim result As Double = RoundValue(value, rounding, decimals)
-
-        Return result
+        Return RoundValue(value, rounding, decimals)
     End Function
 
     ''' <summary>

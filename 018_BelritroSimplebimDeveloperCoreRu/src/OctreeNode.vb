@@ -246,7 +246,7 @@ Public Class OctreeNode
 
             'Now loop through each child and add it to the children
             For Each child As OctreeNode In children
-                If child.AddNode(CType(leaf, OctreeLeaf)) Then success = True
+                If child.AddNode(leaf) Then success = True
             Next
             Return success
         End If

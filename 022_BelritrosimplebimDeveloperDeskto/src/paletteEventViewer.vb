@@ -86,7 +86,7 @@ Public Class paletteEventViewer
     Dim MemoryDelta As String
     ' A zero working set means no event has been recorded yet, so the first row's memory change is
     ' left blank. For example, going from 52,000,000 to 52,480,000 bytes shows "480.00 kb".
-    If _lastWorkingSet = CType(0, Long) Then
+    If _lastWorkingSet = 0 Then
       MemoryDelta = ""
     Else
       MemoryDelta = ((Host.ApplicationInstance.CurrentProcess.Info.WorkingSet - _lastWorkingSet) / 1000).ToString("0.00") & " kb"

@@ -294,7 +294,7 @@ Partial Friend Class DesktopApplication
     Private Sub LoadTableTypesWork(sender As Object, e As DoWorkEventArgs) Handles _libraryLoadWorker.DoWork
         ' This runs on a background worker. When it finishes, the completion handler clears the
         ' library load worker.
-        Dim tableTypes As Dictionary(Of String, TableType) = Tables.GetTableTypeDictionary(CType(1, TableType), True)
+        Dim tableTypes As Dictionary(Of String, TableType) = Tables.GetTableTypeDictionary(TableType.FullAccess, True)
         Tables.AddTables(Nothing, tableTypes, True)
         tableTypes = Nothing
     End Sub

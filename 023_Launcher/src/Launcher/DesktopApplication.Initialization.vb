@@ -38,21 +38,21 @@ Namespace Launcher
             StartEventCollector(traceCollector)
             Dim traceGroup As New SimplebimCore.ReportGroup(StringTable.GetString(108))
 
-            Dim primaryActions As New List(Of String)
-            primaryActions.Add(StringTable.GetString(146))
-            primaryActions.Add(StringTable.GetString(176))
-            primaryActions.Add(StringTable.GetString(206))
-            primaryActions.Add(StringTable.GetString(252))
-            primaryActions.Add(StringTable.GetString(296))
-            primaryActions.Add(StringTable.GetString(322))
-            primaryActions.Add(StringTable.GetString(364))
-            primaryActions.Add(CStr(GetResourceString(404)))
-            primaryActions.Add(StringTable.GetString(430))
-            primaryActions.Add(CStr(GetResourceString(456)))
-            primaryActions.Add(StringTable.GetString(502))
+            Dim assemblyBlockList As New List(Of String)
+            assemblyBlockList.Add(StringTable.GetString(146))
+            assemblyBlockList.Add(StringTable.GetString(176))
+            assemblyBlockList.Add(StringTable.GetString(206))
+            assemblyBlockList.Add(StringTable.GetString(252))
+            assemblyBlockList.Add(StringTable.GetString(296))
+            assemblyBlockList.Add(StringTable.GetString(322))
+            assemblyBlockList.Add(StringTable.GetString(364))
+            assemblyBlockList.Add(CStr(GetResourceString(404)))
+            assemblyBlockList.Add(StringTable.GetString(430))
+            assemblyBlockList.Add(CStr(GetResourceString(456)))
+            assemblyBlockList.Add(StringTable.GetString(502))
 
-            Dim backstageActions As New List(Of String)
-            backstageActions.Add(StringTable.GetString(540))
+            Dim moduleBlockList As New List(Of String)
+            moduleBlockList.Add(StringTable.GetString(540))
 
             ' A failure here ends startup before any settings are read or written.
             Try
@@ -152,8 +152,8 @@ Namespace Launcher
 
             imageEntry = Nothing
 
-            Dim addonItems As List(Of String)
-            Dim addonNames As List(Of String)
+            Dim assemblyAllowList As List(Of String)
+            Dim moduleAllowList As List(Of String)
 
             ' Three modes. Borrowing uses the application images and single-addon mode. IsUltra
             ' scans the image folder without setting IsSingleAddon. Otherwise imageEntry stays
@@ -167,8 +167,8 @@ Namespace Launcher
                 End If
                 DesktopCommon.Settings.IsSingleAddon = True
                 DesktopCommon.Settings.SingleAddonImage = imageEntry.Picture
-                addonItems = imageEntry.GetItems()
-                addonNames = imageEntry.GetNames()
+                assemblyAllowList = imageEntry.GetItems()
+                moduleAllowList = imageEntry.GetNames()
             ElseIf DesktopCommon.Broker.IsUltra Then
                 If Not ScanRunner.ScanImageFolder(imageEntry) Then
                     Messages.ShowError(StringTable.GetString(688), StringTable.GetString(1794), StringTable.GetString(996), Nothing)
@@ -176,11 +176,11 @@ Namespace Launcher
                     Return False
                 End If
                 DesktopCommon.Settings.SingleAddonImage = imageEntry.Picture
-                addonItems = imageEntry.GetItems()
-                addonNames = imageEntry.GetNames()
+                assemblyAllowList = imageEntry.GetItems()
+                moduleAllowList = imageEntry.GetNames()
             Else
-                addonItems = Nothing
-                addonNames = Nothing
+                assemblyAllowList = Nothing
+                moduleAllowList = Nothing
             End If
 
             ' Each field is replaced only when it still equals the listed value, and this must
@@ -202,11 +202,11 @@ Namespace Launcher
 
             Dim mainFrameFactory As New FrameFactory()
             If UseRibbonTab Then
-                SetMainFrame(mainFrameFactory.GetDockFrame(865637, _companyName2, String.Empty, primaryActions, backstageActions, addonItems, addonNames))
+                SetMainFrame(mainFrameFactory.GetDockFrame(865637, _companyName2, String.Empty, assemblyBlockList, moduleBlockList, assemblyAllowList, moduleAllowList))
             ElseIf _hasPrimaryLicense Then
-                AttachDockFrame(Me, mainFrameFactory.GetDockFrame(865637, _exportFolder, String.Empty, primaryActions, backstageActions, addonItems, addonNames))
+                AttachDockFrame(Me, mainFrameFactory.GetDockFrame(865637, _exportFolder, String.Empty, assemblyBlockList, moduleBlockList, assemblyAllowList, moduleAllowList))
             Else
-                SetMainFrame(mainFrameFactory.GetDockFrame(865637, _importFolder, String.Empty, primaryActions, backstageActions, addonItems, addonNames))
+                SetMainFrame(mainFrameFactory.GetDockFrame(865637, _importFolder, String.Empty, assemblyBlockList, moduleBlockList, assemblyAllowList, moduleAllowList))
             End If
 
             ' The factory's own error text is shown when no frame could be built.

@@ -68,12 +68,11 @@ Namespace Launcher
             If Not _isRecentListEnabled Then
                 Dim cw As SplashConfigureHandler = AddressOf CType(GetStartupHost(), My.MyProject.MyForms).SimplebimSplash.Configure
 
-                ' The three slots are passed to Configure in order: bitmap, progress, then event
-                ' count.
+                ' The three slots are passed to Configure in order: bitmap, width, then height.
                 Dim args = New Object(2) {}
                 args(0) = _aboutBitmap
-                args(1) = _loadProgress
-                args(2) = _eventLogCount
+                args(1) = _splashWidth
+                args(2) = _splashHeight
                 AppHost.MyServices.Application.SplashScreen.Invoke(cw, args)
             End If
         End Sub

@@ -77,9 +77,9 @@ Namespace Launcher
             CoreCommon.Broker.ApplicationSettingsFileName = StringTable.GetString(1330)
             CoreCommon.Broker.ApplicationSettingsFileExtension = StringTable.GetString(1342)
 
-            DesktopCommon.Override.SupportUrl = _helpUrl2
-            DesktopCommon.Override.TutorialVideosUrl = _feedbackUrl
-            DesktopCommon.Override.SupportEmail = _localeCode
+            DesktopCommon.Override.SupportUrl = _supportUrl
+            DesktopCommon.Override.TutorialVideosUrl = _tutorialVideosUrl
+            DesktopCommon.Override.SupportEmail = _supportEmail
 
             ' Migration runs before the settings file is read so the read sees migrated values.
             ' Its result is reused when resolving the user template folder.
@@ -227,11 +227,11 @@ Namespace Launcher
             InitializeBuiltInFunctions(Me, GetApplicationContext(Me).BuiltInFunctions)
 
             Dim imageCustomizer As ImageCustomizer = GetImageCustomizer(GetMainFrame().CubePlayer)
-            ' The default colour applies unless _eulaUrl holds text that parses as an ARGB value;
+            ' The default colour applies unless _overrideColorText holds text that parses as an ARGB value;
             ' blank or unparsable text keeps the default.
             imageCustomizer.SetOverridableColor(Color.FromArgb(61, 169, 54))
             Dim overrideColor As Color
-            If Not String.IsNullOrWhiteSpace(_eulaUrl) AndAlso CoreApplication.TryGetArgbValue(_eulaUrl, overrideColor) Then
+            If Not String.IsNullOrWhiteSpace(_overrideColorText) AndAlso CoreApplication.TryGetArgbValue(_overrideColorText, overrideColor) Then
                 SetImageOverrideColor(imageCustomizer, overrideColor)
             End If
             imageCustomizer = Nothing
@@ -248,7 +248,7 @@ Namespace Launcher
             frameConfig.ApplicationVersionString = _lastProjectPath
             frameConfig.ApplicationCopyright = GetApplicationInfo(MyServices.Application).Copyright
 
-            frameConfig.ApplicationEnvironmentInfo = _iconPath
+            frameConfig.ApplicationEnvironmentInfo = _environmentInfo
             SetAskCubeSaveAtShutdown(frameConfig, True)
             CoreCommon.Settings.SetApplicationVersion(_lastProjectPath)
             frameConfig.SupressAboutDialogWarnings = True
@@ -274,10 +274,10 @@ Namespace Launcher
             frameConfig.StatusBar.ShowModelView = False
             frameConfig.StatusBar.ShowWorkspace = True
 
-            ' _manifestUrl is parsed with New Guid further down, so any value put here must be
+            ' _startupCanvasGuid is parsed with New Guid further down, so any value put here must be
             ' GUID text or startup throws a FormatException there.
             If _isBorrowAllowed Or DesktopCommon.Broker.IsUltra Then
-                _manifestUrl = StringTable.GetString(4090)
+                _startupCanvasGuid = StringTable.GetString(4090)
             End If
 
             Dim styling As ApplicationStylingConfiguration = frameConfig.ApplicationStyling
@@ -378,7 +378,7 @@ Namespace Launcher
                 SetDefaultModelViewGuid(frameConfig, New Guid(StringTable.GetString(5274)))
             End If
 
-            SetStartupCanvasGuid(frameConfig, New Guid(_manifestUrl))
+            SetStartupCanvasGuid(frameConfig, New Guid(_startupCanvasGuid))
             ConfigureRibbon(frameConfig.Ribbon, imageEntry IsNot Nothing)
 
             ' A first start uses fixed defaults. Later starts read the stored values, where

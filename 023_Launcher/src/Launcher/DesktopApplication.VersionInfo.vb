@@ -50,22 +50,22 @@ Partial Friend Class DesktopApplication
                 _logoBitmap = LocalizedResources.SplashImage()
                 _aboutImage = Nothing
                 _aboutBitmap = LocalizedResources.BitmapResource23()
-                _loadProgress = _aboutBitmap.Width
-                _eventLogCount = _aboutBitmap.Height
+                _splashWidth = _aboutBitmap.Width
+                _splashHeight = _aboutBitmap.Height
                 _copyrightText = "FhQCw"
                 _copyrightText2 = String.Format("{0}\Vendor.BdPkv17oNB", directoryPath)
                 _companyName = "FhQCw"
                 _editionName = "FhQCw"
                 _productCode = "a1b2c3d4e5"
-                _iconPath = String.Empty
+                _environmentInfo = String.Empty
 
-                _manifestUrl = "Copyright © 2012-2024 Example Software Ltd. All rights reserved."
+                _startupCanvasGuid = "Copyright © 2012-2024 Example Software Ltd. All rights reserved."
                 _websiteUrl = "http://www.vendor.example"
                 TitleTemplate = LocalizedResources.StringResource05()
                 DescriptionTemplate = TitleTemplate
-                _helpUrl2 = "info@vendor.example"
-                _feedbackUrl = "Example Software Ltd., 1000 Sample City, Example Street 1"
-                _localeCode = "+00 0 000 0000"
+                _supportUrl = "info@vendor.example"
+                _tutorialVideosUrl = "Example Software Ltd., 1000 Sample City, Example Street 1"
+                _supportEmail = "+00 0 000 0000"
             Else
                 AppName = fields(0)
                 _lastProjectPath = fields(1)
@@ -97,8 +97,8 @@ Partial Friend Class DesktopApplication
                 _logoBitmap = CType(Image.FromFile(String.Format("{0}\FhQCw", directoryPath)), Bitmap)
                 _aboutImage = CType(Image.FromFile(String.Format("{0}\kF9bEqa7", directoryPath)), Bitmap)
                 _aboutBitmap = CType(Image.FromFile(String.Format("{0}\rrQu6nA", directoryPath)), Bitmap)
-                _loadProgress = _aboutBitmap.Width
-                _eventLogCount = _aboutBitmap.Height
+                _splashWidth = _aboutBitmap.Width
+                _splashHeight = _aboutBitmap.Height
                 _iconImage = CType(Image.FromFile(String.Format("{0}\pECgumcVo4", directoryPath)), Bitmap)
                 _bannerImage = CType(Image.FromFile(String.Format("{0}\KjH0IN3y12", directoryPath)), Bitmap)
                 _helpBitmap = CType(Image.FromFile(String.Format("{0}\Sx6KZjlrY", directoryPath)), Bitmap)
@@ -113,16 +113,16 @@ Partial Friend Class DesktopApplication
                 _editionName = brandingParts(1)
                 _productCode = brandingParts(2)
 
-                _iconPath = fields(16)
+                _environmentInfo = fields(16)
                 ' "1" marks an empty field. A non-empty text gets a line break before the version
                 ' line is appended, for example "Text" becomes "Text" + NewLine + the version
                 ' line.
-                If _iconPath Is Nothing OrElse _iconPath = "1" Then
-                    _iconPath = String.Empty
-                ElseIf Not String.IsNullOrEmpty(_iconPath) Then
-                    _iconPath = _iconPath & Environment.NewLine
+                If _environmentInfo Is Nothing OrElse _environmentInfo = "1" Then
+                    _environmentInfo = String.Empty
+                ElseIf Not String.IsNullOrEmpty(_environmentInfo) Then
+                    _environmentInfo = _environmentInfo & Environment.NewLine
                 End If
-                _iconPath = _iconPath & String.Format("Nagy verzió azonosító: {0}", New Belritro.Simplebim.Developer.Core.Version(My.Application.Info.Version).ToString)
+                _environmentInfo = _environmentInfo & String.Format("Nagy verzió azonosító: {0}", New Belritro.Simplebim.Developer.Core.Version(My.Application.Info.Version).ToString)
 
                 _borrowedUntil = fields(17)
                 ' The running version must have the same major number as field 17 and must not be
@@ -130,7 +130,7 @@ Partial Friend Class DesktopApplication
                 If New Belritro.Simplebim.Developer.Core.Version(My.Application.Info.Version).Major <> New Belritro.Simplebim.Developer.Core.Version(New System.Version(_borrowedUntil)).Major Then Return False
                 If New Belritro.Simplebim.Developer.Core.Version(My.Application.Info.Version) < New Belritro.Simplebim.Developer.Core.Version(New System.Version(_borrowedUntil)) Then Return False
 
-                _manifestUrl = fields(18)
+                _startupCanvasGuid = fields(18)
                 _websiteUrl = fields(19)
                 ' As above, "1" in each of these fields stands for an empty value.
                 If _websiteUrl = "1" Then _websiteUrl = String.Empty
@@ -138,14 +138,14 @@ Partial Friend Class DesktopApplication
                 If TitleTemplate = "1" Then TitleTemplate = String.Empty
                 DescriptionTemplate = fields(21)
                 If DescriptionTemplate = "1" Then DescriptionTemplate = String.Empty
-                _helpUrl2 = fields(22)
-                If _helpUrl2 = "1" Then _helpUrl2 = String.Empty
-                _feedbackUrl = fields(23)
-                If _feedbackUrl = "1" Then _feedbackUrl = String.Empty
-                _localeCode = fields(24)
-                If _localeCode = "1" Then _localeCode = String.Empty
-                _eulaUrl = fields(25)
-                If _eulaUrl = "1" Then _eulaUrl = String.Empty
+                _supportUrl = fields(22)
+                If _supportUrl = "1" Then _supportUrl = String.Empty
+                _tutorialVideosUrl = fields(23)
+                If _tutorialVideosUrl = "1" Then _tutorialVideosUrl = String.Empty
+                _supportEmail = fields(24)
+                If _supportEmail = "1" Then _supportEmail = String.Empty
+                _overrideColorText = fields(25)
+                If _overrideColorText = "1" Then _overrideColorText = String.Empty
 
             End If
         Catch ex As Exception

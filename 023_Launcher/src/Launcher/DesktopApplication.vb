@@ -44,7 +44,7 @@ Namespace Launcher
         Private _helpUrl As String
         Private ShowExtraTools As Boolean
         Private _isSettingsLoaded As Boolean
-        Private _manifestUrl As String
+        Private _startupCanvasGuid As String
         Private _isRecentListEnabled As Boolean
         Private _cubeFolder As String
         Private _companyName2 As String
@@ -52,15 +52,15 @@ Namespace Launcher
         Private _importFolder As String
         Private AppName As String
         Private _lastProjectPath As String
-        Private _iconPath As String
+        Private _environmentInfo As String
         Private _logoBitmap As Bitmap
         Private _aboutImage As Bitmap
         Private _aboutBitmap As Bitmap
         Private _iconImage As Bitmap
         Private _bannerImage As Bitmap
         Private _helpBitmap As Bitmap
-        Private _loadProgress As Integer
-        Private _eventLogCount As Integer
+        Private _splashWidth As Integer
+        Private _splashHeight As Integer
         Private _copyrightText As String
         Private _copyrightText2 As String
         Private _companyName As String
@@ -70,10 +70,10 @@ Namespace Launcher
         Private _noteText As String
         Private TitleTemplate As String
         Private DescriptionTemplate As String
-        Private _helpUrl2 As String
-        Private _feedbackUrl As String
-        Private _localeCode As String
-        Private _eulaUrl As String
+        Private _supportUrl As String
+        Private _tutorialVideosUrl As String
+        Private _supportEmail As String
+        Private _overrideColorText As String
         Private ApplicationMenuButton As RibbonButton
         Private _eventLogItems As List(Of Belritro.Simplebim.Developer.Core.EventLogItemEventArgs)
         Private _importCancelled As Boolean

@@ -125,19 +125,19 @@ Partial Friend Class PaletteInstanceBroker
     ''' <summary>
     ''' Returns Nothing for an unknown id instead of throwing.
     ''' </summary>
-    Public Function GetPaletteInstance(e As Guid) As IPaletteModule Implements IPaletteInstanceBroker.GetPaletteInstance
-        If Not Me._modulesById.ContainsKey(e) Then Return Nothing
-        Return Me._modulesById(e)
+    Public Function GetPaletteInstance(instanceGuid As Guid) As IPaletteModule Implements IPaletteInstanceBroker.GetPaletteInstance
+        If Not Me._modulesById.ContainsKey(instanceGuid) Then Return Nothing
+        Return Me._modulesById(instanceGuid)
     End Function
     ''' <summary>
     ''' Matches on each module's Guid property, not on the dictionary key. The result is a read-only
     ''' copy taken at call time, and it is empty rather than Nothing when nothing matches.
     ''' </summary>
-    Public Function GetPaletteInstances(e As Guid) As ReadOnlyCollection(Of IPaletteModule) Implements IPaletteInstanceBroker.GetPaletteInstances
+    Public Function GetPaletteInstances(moduleGuid As Guid) As ReadOnlyCollection(Of IPaletteModule) Implements IPaletteInstanceBroker.GetPaletteInstances
         Dim oKeyValuePair As KeyValuePair(Of Guid, IPaletteModule)
         Dim oResult As New List(Of IPaletteModule)
         For Each oKeyValuePair In Me._modulesById
-            If oKeyValuePair.Value.Guid.Equals(e) Then
+            If oKeyValuePair.Value.Guid.Equals(moduleGuid) Then
                 oResult.Add(oKeyValuePair.Value)
             End If
         Next

@@ -10,7 +10,7 @@ Partial Friend Class LateBoundHelpers
 
     Private _isUpdatingComboSelection As Boolean
 
-    Private Sub ToggleCheckBoxState(e As RibbonCheckBox, o As EventArgs)
+    Private Sub ToggleCheckBoxState(sender As RibbonCheckBox, e As EventArgs)
         Dim tool As Infragistics.Win.UltraWinToolbars.StateButtonTool
 
         ' If setting the toolbar button below raises an event that reaches this handler again, the
@@ -20,8 +20,8 @@ Partial Friend Class LateBoundHelpers
         End If
 
         ' Ribbon check boxes with no toolbar counterpart are ignored.
-        If _checkBoxTools.ContainsKey(CStr(GetRibbonToolKey(e))) Then
-            tool = _checkBoxTools(CStr(GetRibbonToolKey(e)))
+        If _checkBoxTools.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
+            tool = _checkBoxTools(CStr(GetRibbonToolKey(sender)))
             _isUpdatingCheckBox = True
             ' toggle toolbar state button if existing
             SetStateButtonChecked(tool, Not IsStateButtonChecked(tool))
@@ -30,7 +30,7 @@ Partial Friend Class LateBoundHelpers
 
     End Sub
 
-    Private Sub SyncToggleButton(e As RibbonToggleButton, o As EventArgs)
+    Private Sub SyncToggleButton(sender As RibbonToggleButton, e As EventArgs)
         Dim image As Bitmap
         Dim tool As Infragistics.Win.UltraWinToolbars.StateButtonTool
 
@@ -42,9 +42,9 @@ Partial Friend Class LateBoundHelpers
 
         _isToggleActive = True
 
-        If _toggleButtons.ContainsKey(CStr(GetRibbonToolKey(e))) Then
-            tool = _buttonsByName(CStr(GetRibbonToolKey(e)))
-            image = CType(GetToggleButtonImage(e), Bitmap)
+        If _toggleButtons.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
+            tool = _buttonsByName(CStr(GetRibbonToolKey(sender)))
+            image = CType(GetToggleButtonImage(sender), Bitmap)
 
             ' With no image, the tool shows text only. The size-dependent appearance and ribbon
             ' size are set only when an image exists.
@@ -53,7 +53,7 @@ Partial Friend Class LateBoundHelpers
             Else
                 SetToolDisplayStyle(GetSharedProps(tool), Infragistics.Win.UltraWinToolbars.ToolDisplayStyle.ImageAndText)
 
-                Select Case GetToggleButtonSize(e)
+                Select Case GetToggleButtonSize(sender)
                     Case RibbonButtonSize.Small
                         SetAppearanceImage(GetToolAppearance(GetSmallAppearances(GetSharedProps(tool))), image)
                     Case RibbonButtonSize.Large
@@ -61,10 +61,10 @@ Partial Friend Class LateBoundHelpers
                 End Select
             End If
 
-            SetToolCaption(GetToolInstanceProps(tool), GetToggleButtonCaption(e))
+            SetToolCaption(GetToolInstanceProps(tool), GetToggleButtonCaption(sender))
 
             If image IsNot Nothing Then
-                Select Case GetToggleButtonSize(e)
+                Select Case GetToggleButtonSize(sender)
                     Case RibbonButtonSize.Small
                         SetPreferredRibbonSize(GetToolInstanceProps(tool), Infragistics.Win.UltraWinToolbars.RibbonToolSize.Normal)
                     Case RibbonButtonSize.Large
@@ -72,7 +72,7 @@ Partial Friend Class LateBoundHelpers
                 End Select
             End If
 
-            SetStateButtonChecked(tool, IsToggleOn(e))
+            SetStateButtonChecked(tool, IsToggleOn(sender))
         End If
 
         _isToggleActive = False
@@ -82,16 +82,16 @@ Partial Friend Class LateBoundHelpers
     ''' <summary>
     ''' The toolbar list is rebuilt in full on each call. An empty Items collection leaves it empty.
     ''' </summary>
-    Private Sub RebuildMruList(e As RibbonMruList, o As EventArgs)
+    Private Sub RebuildMruList(sender As RibbonMruList, e As EventArgs)
         Dim listTool As Infragistics.Win.UltraWinToolbars.ListTool
 
         ' There is no ContainsKey test here, so a key with no registered list tool throws
         ' KeyNotFoundException.
-        listTool = _listTools(CStr(GetRibbonToolKey(e)))
+        listTool = _listTools(CStr(GetRibbonToolKey(sender)))
 
         ClearListToolItems(GetListToolItems(listTool))
 
-        For Each item As RibbonListItem In e.Items
+        For Each item As RibbonListItem In sender.Items
             ' Each entry gets a fresh Guid as its key, so repeated texts never collide. The item's
             ' data is carried in the value.
             Dim listItem As Infragistics.Win.UltraWinToolbars.ListToolItem = CType(AddListToolItem(GetListToolItems(listTool), CreateNewGuid().ToString(), GetItemText(item)), Infragistics.Win.UltraWinToolbars.ListToolItem)
@@ -100,25 +100,25 @@ Partial Friend Class LateBoundHelpers
 
     End Sub
 
-    Private Sub AddComboItem(e As RibbonDropdownList, o As RibbonListEventArgs)
+    Private Sub AddComboItem(sender As RibbonDropdownList, e As RibbonListEventArgs)
         Dim comboBox As Infragistics.Win.UltraWinToolbars.ComboBoxTool
 
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(e)))
+        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
 
-        AddValueListItem(GetValueListItems(GetComboBoxValueList(comboBox)), New Infragistics.Win.ValueListItem(GetObjectValueOrSelf(GetRibbonListItemData(GetListEventItem(o))), CStr(GetItemText(GetListEventItem(o)))))
+        AddValueListItem(GetValueListItems(GetComboBoxValueList(comboBox)), New Infragistics.Win.ValueListItem(GetObjectValueOrSelf(GetRibbonListItemData(GetListEventItem(e))), CStr(GetItemText(GetListEventItem(e)))))
         ' Adding any item re-enables the combo. This pairs with the disable when the last item is
         ' removed.
         SetSharedPropsEnabled(GetSharedProps(comboBox), True)
 
     End Sub
 
-    Private Sub SyncComboSelection(e As RibbonDropdownList, o As RibbonListEventArgs)
+    Private Sub SyncComboSelection(sender As RibbonDropdownList, e As RibbonListEventArgs)
         Dim comboBox As Infragistics.Win.UltraWinToolbars.ComboBoxTool
         Dim valueItem As Infragistics.Win.ValueListItem
 
         valueItem = Nothing
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(e)))
-        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(o)), Infragistics.Win.ValueListItem)
+        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
+        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(e)), Infragistics.Win.ValueListItem)
 
         ' If the ribbon item has no matching value-list entry, nothing is removed and the enabled
         ' state stays as it is.
@@ -133,13 +133,13 @@ Partial Friend Class LateBoundHelpers
 
     End Sub
 
-    Private Sub UpdateComboValue(e As RibbonDropdownList, o As RibbonListEventArgs)
+    Private Sub UpdateComboValue(sender As RibbonDropdownList, e As RibbonListEventArgs)
         Dim comboBox As Infragistics.Win.UltraWinToolbars.ComboBoxTool
         Dim valueItem As Infragistics.Win.ValueListItem
 
         valueItem = Nothing
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(e)))
-        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(o)), Infragistics.Win.ValueListItem)
+        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
+        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(e)), Infragistics.Win.ValueListItem)
 
         If valueItem IsNot Nothing Then
             ' The flag marks this selection as coming from the ribbon, so selection handlers can
@@ -151,41 +151,41 @@ Partial Friend Class LateBoundHelpers
 
     End Sub
 
-    Private Sub ClearComboItems(e As RibbonDropdownList, o As EventArgs)
+    Private Sub ClearComboItems(sender As RibbonDropdownList, e As EventArgs)
         Dim comboBox As Infragistics.Win.UltraWinToolbars.ComboBoxTool
 
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(e)))
+        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
 
         ClearValueListItems(GetValueListItems(GetComboBoxValueList(comboBox)))
 
     End Sub
 
-    Private Sub SyncTextBox(e As RibbonTextBox, o As EventArgs)
+    Private Sub SyncTextBox(sender As RibbonTextBox, e As EventArgs)
         Dim textBox As Infragistics.Win.UltraWinToolbars.TextBoxTool
 
-        textBox = _textBoxTools(CStr(GetRibbonToolKey(e)))
+        textBox = _textBoxTools(CStr(GetRibbonToolKey(sender)))
 
         ' The toolbar text is written only when it differs, so an unchanged value does not raise
         ' another change.
-        If CompareStrings(GetTextBoxToolText(textBox), GetTextBoxText(e), False) <> 0 Then
+        If CompareStrings(GetTextBoxToolText(textBox), GetTextBoxText(sender), False) <> 0 Then
             _isDropDownEditing = True
-            SetTextBoxToolText(textBox, GetTextBoxText(e))
+            SetTextBoxToolText(textBox, GetTextBoxText(sender))
             _isDropDownEditing = False
         End If
 
     End Sub
 
-    Private Sub AddMenuItem(e As RibbonButton, o As RibbonMenuItemAddedEventArgs)
+    Private Sub AddMenuItem(sender As RibbonButton, e As RibbonMenuItemAddedEventArgs)
         Dim popupMenu As Infragistics.Win.UltraWinToolbars.PopupMenuTool
 
-        If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(e))) Then
-            popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(e)))
-            BuildMenuItem(GetAddedMenuItem(o), popupMenu, GetButtonOwnerGuid(e))
+        If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
+            popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(sender)))
+            BuildMenuItem(GetAddedMenuItem(e), popupMenu, GetButtonOwnerGuid(sender))
         End If
 
     End Sub
 
-    Private Sub RemoveMenuItem(e As RibbonButton, o As RibbonMenuItemRemovedEventArgs)
+    Private Sub RemoveMenuItem(sender As RibbonButton, e As RibbonMenuItemRemovedEventArgs)
         Dim popupMenu As Infragistics.Win.UltraWinToolbars.PopupMenuTool
         Dim foundTool As Infragistics.Win.UltraWinToolbars.ButtonTool
         Dim currentTool As Infragistics.Win.UltraWinToolbars.ButtonTool
@@ -193,15 +193,15 @@ Partial Friend Class LateBoundHelpers
 
         foundTool = Nothing
 
-        If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(e))) Then
-            popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(e)))
+        If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
+            popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(sender)))
             toolEnumerator = CType(GetToolsEnumerator(GetPopupMenuTools(popupMenu)), Infragistics.Win.UltraWinToolbars.ToolEnumerator)
 
             ' The first tool whose key ends with the removed item's key is taken. If none matches,
             ' the menu is left unchanged.
             While MoveNextItem(toolEnumerator)
                 currentTool = CType(GetCurrentTool(toolEnumerator), Infragistics.Win.UltraWinToolbars.ButtonTool)
-                If EndsWithText(GetToolKey(currentTool), GetRibbonItemKey(GetRemovedMenuItem(o))) Then
+                If EndsWithText(GetToolKey(currentTool), GetRibbonItemKey(GetRemovedMenuItem(e))) Then
                     foundTool = currentTool
                     Exit While
                 End If
@@ -214,23 +214,23 @@ Partial Friend Class LateBoundHelpers
 
     End Sub
 
-    Private Sub ApplyTabVisibility(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
+    Private Sub ApplyTabVisibility(sender As PaletteInstanceBroker, e As PaletteModuleEventArgs)
         ' Activation states other than Activated and Deactivated are ignored.
-        Select Case GetActivationState(o)
+        Select Case GetActivationState(e)
             Case PaletteActivationState.Activated
-                EnsurePaletteTab(GetWrappedValue(o))
+                EnsurePaletteTab(GetWrappedValue(e))
             Case PaletteActivationState.Deactivated
-                HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
+                HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(e)))
         End Select
 
     End Sub
 
-    Private Sub ProcessPanelUpdate(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
-        If GetActivationState(o) = PaletteActivationState.Activated Then
-            SyncActiveTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
-            SetIdentifier(GetPaletteInstanceGuid(GetWrappedValue(o)))
-            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName2(GetWrappedValue(o))))
-        ElseIf GetActivationState(o) = PaletteActivationState.Deactivated Then
+    Private Sub ProcessPanelUpdate(sender As PaletteInstanceBroker, e As PaletteModuleEventArgs)
+        If GetActivationState(e) = PaletteActivationState.Activated Then
+            SyncActiveTab(GetPaletteInstanceGuid(GetWrappedValue(e)))
+            SetIdentifier(GetPaletteInstanceGuid(GetWrappedValue(e)))
+            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName2(GetWrappedValue(e))))
+        ElseIf GetActivationState(e) = PaletteActivationState.Deactivated Then
             ' On deactivation, the tab recorded for the active id is selected again. Without one,
             ' the home tab is used only when it is configured. Both paths also require
             ' auto-select.
@@ -248,19 +248,19 @@ Partial Friend Class LateBoundHelpers
 
     End Sub
 
-    Private Sub RemoveTab(e As PaletteInstanceBroker, o As PaletteModuleEventArgs)
-        HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(o)))
+    Private Sub RemoveTab(sender As PaletteInstanceBroker, e As PaletteModuleEventArgs)
+        HideContextualTab(GetPaletteInstanceGuid(GetWrappedValue(e)))
     End Sub
 
-    Private Sub OnWorkspaceOpened(e As PaletteInstanceBroker, o As WorkspaceOpenedEventArgs)
+    Private Sub OnWorkspaceOpened(sender As PaletteInstanceBroker, e As WorkspaceOpenedEventArgs)
         ' Workspaces that are not accepted leave the ribbon untouched.
-        If TryEnsureWorkspaceTab(GetOpenedWorkspace(o)) Then
-            ShowRibbonTab(GetModuleGuid2(GetOpenedWorkspace(o)), True)
+        If TryEnsureWorkspaceTab(GetOpenedWorkspace(e)) Then
+            ShowRibbonTab(GetModuleGuid2(GetOpenedWorkspace(e)), True)
         End If
 
     End Sub
 
-    Private Sub OnWorkspaceOpening(e As PaletteInstanceBroker, o As WorkspaceOpeningInternalEventArgs)
+    Private Sub OnWorkspaceOpening(sender As PaletteInstanceBroker, e As WorkspaceOpeningInternalEventArgs)
         ' The pending refresh is cleared and visibility is set before RefreshLayout, so the layout
         ' pass sees both.
         SetPendingRefresh(False)

@@ -16,29 +16,29 @@ Namespace App.RibbonState
 
 #Region "Methods"
 
-        Private Function CreateStateButtonTool(e As DesktopRibbon.RibbonOption, o As RibbonGroup) As StateButtonTool
+        Private Function CreateStateButtonTool(sourceOption As DesktopRibbon.RibbonOption, targetGroup As RibbonGroup) As StateButtonTool
 
             Dim tool As StateButtonTool
             Dim props As InstanceProps
-            tool = New StateButtonTool(CStr(GetRibbonToolKey(e)))
+            tool = New StateButtonTool(CStr(GetRibbonToolKey(sourceOption)))
             SetStateButtonMenuDisplayStyle(tool, StateButtonMenuDisplayStyle.DisplayToolImage)
             SetStateButtonToolbarDisplayStyle(tool, StateButtonToolbarDisplayStyle.Glyph)
-            ApplyToolTip(tool, GetToolTipText(e), GetToolCaption(e))
+            ApplyToolTip(tool, GetToolTipText(sourceOption), GetToolCaption(sourceOption))
             ' The tool is added to the root tool collection before the group adds it by key, so
             ' that key already exists when the group looks it up.
             AddRootTool(_hostControl, tool)
-            AddToolByKey(GetGroupToolCollection(o), GetRibbonToolKey(e))
+            AddToolByKey(GetGroupToolCollection(targetGroup), GetRibbonToolKey(sourceOption))
             ' Caption and first-in-group are set on the instance in this group. The enabled state
             ' below goes on the shared properties of the tool itself.
-            props = CType(GetToolInstanceProps(GetToolByKey(GetGroupToolCollection(o), GetRibbonToolKey(e))), InstanceProps)
-            SetToolCaption(props, GetResolvedCaption(e))
-            SetIsFirstInGroup(props, GetBeginGroup(e))
-            SetSharedPropsEnabled(GetSharedProps(tool), IsToolEnabled(e))
+            props = CType(GetToolInstanceProps(GetToolByKey(GetGroupToolCollection(targetGroup), GetRibbonToolKey(sourceOption))), InstanceProps)
+            SetToolCaption(props, GetResolvedCaption(sourceOption))
+            SetIsFirstInGroup(props, GetBeginGroup(sourceOption))
+            SetSharedPropsEnabled(GetSharedProps(tool), IsToolEnabled(sourceOption))
             Return tool
 
         End Function
 
-        Private Function BuildSequenceTool(e As DesktopRibbon.RibbonButton, o As ToolsCollection) As ToolBase
+        Private Function BuildSequenceTool(sourceButton As DesktopRibbon.RibbonButton, tools As ToolsCollection) As ToolBase
 
             Dim sequence As DravaRexequence
             Dim toolName As String
@@ -52,11 +52,11 @@ Namespace App.RibbonState
                 Case 0
                     Return Nothing
                 Case 1
-                    Return CreateButtonTool(e, o, GetRibbonItemKey(e))
+                    Return CreateButtonTool(sourceButton, tools, GetRibbonItemKey(sourceButton))
             End Select
-            ' The split flag is set on e before the menu tool is built from it.
-            SetButtonSplit(e, True)
-            menu = CreatePopupMenuTool(e, o, GetRibbonItemKey(e))
+            ' The split flag is set on sourceButton before the menu tool is built from it.
+            SetButtonSplit(sourceButton, True)
+            menu = CreatePopupMenuTool(sourceButton, tools, GetRibbonItemKey(sourceButton))
             SetSettingsShowToolTips(GetPopupMenuSettings(menu), DefaultableBoolean.True)
             sequence = CType(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)), DravaRexequence)
             toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34592), GetSequenceGuid(sequence), ""))
@@ -79,7 +79,7 @@ Namespace App.RibbonState
 
         End Function
 
-        Private Sub AddDecubifierTools(e As DesktopRibbon.RibbonButton, o As ToolsCollection)
+        Private Sub AddDecubifierTools(sourceButton As DesktopRibbon.RibbonButton, tools As ToolsCollection)
 
             Dim sequence As DedravaRexequence
             Dim toolName As String
@@ -90,12 +90,12 @@ Namespace App.RibbonState
                 Case 0
                     Return
                 Case 1
-                    button = CreateButtonTool(e, o, GetRibbonItemKey(e))
+                    button = CreateButtonTool(sourceButton, tools, GetRibbonItemKey(sourceButton))
                     ' _lastTool is left unchanged when there are no sequences.
                     _lastTool = button
                     Return
             End Select
-            menu = CreatePopupMenuTool(e, o, GetRibbonItemKey(e))
+            menu = CreatePopupMenuTool(sourceButton, tools, GetRibbonItemKey(sourceButton))
             _lastTool = menu
             index = 0
             For Each sequence In GetSortedDedravaRexequences(CType(GetFrameDedravaRexequences(_frameConfiguration), DedravaRexequenceCollection))
@@ -108,7 +108,7 @@ Namespace App.RibbonState
 
         End Sub
 
-        Private Sub AddModuleTools(e As DesktopRibbon.RibbonButton, o As ToolsCollection)
+        Private Sub AddModuleTools(sourceButton As DesktopRibbon.RibbonButton, tools As ToolsCollection)
 
             Dim allModelViews As ReadOnlyCollection(Of ModuleInfo)
             Dim modelViews As ReadOnlyCollection(Of ModuleInfo)
@@ -152,9 +152,9 @@ Namespace App.RibbonState
                 modelViews = GetSortedCoreModules(allModelViews)
             End If
             If Not GetUseLargeModelViewButtons(GetRibbonConfiguration(_frameConfiguration)) Then
-                BuildModuleMenu(e, o, ResourceStrings.StringTable.GetString(34686), modelViews, ResourceStrings.StringTable.GetString(34728), ResourceStrings.StringTable.GetString(34752))
+                BuildModuleMenu(sourceButton, tools, ResourceStrings.StringTable.GetString(34686), modelViews, ResourceStrings.StringTable.GetString(34728), ResourceStrings.StringTable.GetString(34752))
             Else
-                AddRibbonModuleTools(o, modelViews)
+                AddRibbonModuleTools(tools, modelViews)
             End If
 
         End Sub

@@ -50,8 +50,8 @@ Partial Friend Class LateBoundHelpers
     Return result.AsReadOnly
   End Function
 
-  Private Shared Function CompareModuleInfos(ByVal e As Object, ByVal o As Object) As Integer
-    Return CompareStrings(GetModuleName(e), GetModuleName(o))
+  Private Shared Function CompareModuleInfos(ByVal x As Object, ByVal y As Object) As Integer
+    Return CompareStrings(GetModuleName(x), GetModuleName(y))
   End Function
 
   ''' <summary>
@@ -67,8 +67,8 @@ Partial Friend Class LateBoundHelpers
     Return result.AsReadOnly
   End Function
 
-  Private Shared Function CompareDravaRexequences(e As Object, o As Object) As Integer
-    Return CompareStrings(GetSequenceName(e), GetSequenceName(o))
+  Private Shared Function CompareDravaRexequences(x As Object, y As Object) As Integer
+    Return CompareStrings(GetSequenceName(x), GetSequenceName(y))
   End Function
 
   Private Function GetSortedDedravaRexequences(serializations As DedravaRexequenceCollection) As ReadOnlyCollection(Of DedravaRexequence)
@@ -80,8 +80,8 @@ Partial Friend Class LateBoundHelpers
     Return result.AsReadOnly
   End Function
 
-  Private Shared Function CompareDedravaRexequences(e As Object, o As Object) As Integer
-    Return CompareStrings(GetSequenceName(e), GetSequenceName(o))
+  Private Shared Function CompareDedravaRexequences(x As Object, y As Object) As Integer
+    Return CompareStrings(GetSequenceName(x), GetSequenceName(y))
   End Function
 
   Private Function FormatLocalizedGuid(ByVal name As String, ByVal identifier As Guid, ByVal description As String) As String

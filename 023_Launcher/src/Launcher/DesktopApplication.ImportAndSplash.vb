@@ -12,7 +12,7 @@ Namespace Launcher
     Partial Friend Class DesktopApplication
         Inherits Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
-        Private Sub OnModelFileImportCompleted(e As BuiltInFunctions, o As ModelFileImportCompletedEventArgs) Handles _builtInFunctions.ModelFileImportCompleted
+        Private Sub OnModelFileImportCompleted(sender As BuiltInFunctions, e As ModelFileImportCompletedEventArgs) Handles _builtInFunctions.ModelFileImportCompleted
             ' A cancelled import returns before anything else, so settings, startup items and the
             ' import template are all left untouched.
             If _importCancelled Then
@@ -58,7 +58,7 @@ Namespace Launcher
             End If
         End Sub
 
-        Private Sub OnModelOpenCompleted(e As BuiltInFunctions, o As EventArgs) Handles _builtInFunctions.CubeOpenCompleted
+        Private Sub OnModelOpenCompleted(sender As BuiltInFunctions, e As EventArgs) Handles _builtInFunctions.CubeOpenCompleted
             IncludeExcludeEngine.CreateEngine(CType(GetActiveModelView(GetBrokerModelPlayer()), ModelViewInfo).ModelView).Reload()
             Settings.FileOpenDone()
             DispatchStartupItems()

@@ -19,41 +19,41 @@ Namespace Launcher
         ''' InvalidCastException at the cast rather than inside the library call.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetLanguageCode(e As Object) As Object
+        Friend Shared Function GetLanguageCode(culture As Object) As Object
             ' Returns the two-letter language part only, e.g. "en" for en-US, so different regions
             ' of one language give the same code.
-            Return DirectCast(e, CultureInfo).TwoLetterISOLanguageName
+            Return DirectCast(culture, CultureInfo).TwoLetterISOLanguageName
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetCultureName(e As Object) As Object
+        Friend Shared Function GetCultureName(culture As Object) As Object
             ' Returns the full culture name, e.g. "en-US", unlike GetLanguageCode.
-            Return DirectCast(e, CultureInfo).Name
+            Return DirectCast(culture, CultureInfo).Name
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Sub AddRibbonMenuItem(e As Object, o As Object)
-            DirectCast(e, RibbonMenuItemCollection).Add(DirectCast(o, RibbonMenuItem))
+        Friend Shared Sub AddRibbonMenuItem(items As Object, item As Object)
+            DirectCast(items, RibbonMenuItemCollection).Add(DirectCast(item, RibbonMenuItem))
         End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function AddBuiltInRibbonTool(e As Object, o As BuiltInRibbonTool, s As Object) As Object
-            Return DirectCast(e, RibbonConfiguration).AddBuiltInTool(o, DirectCast(s, RibbonToolCollection))
+        Friend Shared Function AddBuiltInRibbonTool(configuration As Object, tool As BuiltInRibbonTool, tools As Object) As Object
+            Return DirectCast(configuration, RibbonConfiguration).AddBuiltInTool(tool, DirectCast(tools, RibbonToolCollection))
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Sub SetToolTipText(e As Object, o As Object)
-            DirectCast(e, RibbonToolBase).ToolTipText = DirectCast(o, String)
+        Friend Shared Sub SetToolTipText(tool As Object, text As Object)
+            DirectCast(tool, RibbonToolBase).ToolTipText = DirectCast(text, String)
         End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetMenuItems(e As Object) As Object
-            Return DirectCast(e, RibbonButton).MenuItems
+        Friend Shared Function GetMenuItems(button As Object) As Object
+            Return DirectCast(button, RibbonButton).MenuItems
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetModuleLoader(e As Object) As Object
-            Return DirectCast(e, DockFrame).ModuleLoader
+        Friend Shared Function GetModuleLoader(frame As Object) As Object
+            Return DirectCast(frame, DockFrame).ModuleLoader
         End Function
 
         ''' <summary>
@@ -61,25 +61,25 @@ Namespace Launcher
         ''' be positioned with this call before its current item is read.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function MoveNextEntry(e As Object) As Boolean
-            Return DirectCast(e, IEnumerator).MoveNext()
+        Friend Shared Function MoveNextEntry(enumerator As Object) As Boolean
+            Return DirectCast(enumerator, IEnumerator).MoveNext()
         End Function
 
         ''' <summary>
-        ''' When s is True the comparison is text-based and culture-aware, ignoring case; when False
+        ''' When textCompare is True the comparison is text-based and culture-aware, ignoring case; when False
         ''' it is binary. The result is negative, zero or positive.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function CompareStrings(e As Object, o As Object, s As Boolean) As Integer
-            Return Microsoft.VisualBasic.CompilerServices.Operators.CompareString(DirectCast(e, String), DirectCast(o, String), s)
+        Friend Shared Function CompareStrings(left As Object, right As Object, textCompare As Boolean) As Integer
+            Return Microsoft.VisualBasic.CompilerServices.Operators.CompareString(DirectCast(left, String), DirectCast(right, String), textCompare)
         End Function
 
         ''' <summary>
         ''' A Nothing string passes DirectCast but then throws NullReferenceException here.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetLength(e As Object) As Integer
-            Return DirectCast(e, String).Length
+        Friend Shared Function GetLength(text As Object) As Integer
+            Return DirectCast(text, String).Length
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -93,18 +93,18 @@ Namespace Launcher
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetModuleConfiguration(e As Object) As Object
-            Return DirectCast(e, IWithModuleConfiguration).Configuration
+        Friend Shared Function GetModuleConfiguration(configurable As Object) As Object
+            Return DirectCast(configurable, IWithModuleConfiguration).Configuration
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function ModuleConfigurationContains(e As Object, o As Object) As Boolean
-            Return DirectCast(e, Belritro.Simplebim.Developer.Core.ModuleConfiguration).Contains(DirectCast(o, String))
+        Friend Shared Function ModuleConfigurationContains(configuration As Object, key As Object) As Boolean
+            Return DirectCast(configuration, Belritro.Simplebim.Developer.Core.ModuleConfiguration).Contains(DirectCast(key, String))
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetTemplateFileName(e As Object) As Object
-            Return DirectCast(e, TemplateInfo).FileName
+        Friend Shared Function GetTemplateFileName(template As Object) As Object
+            Return DirectCast(template, TemplateInfo).FileName
         End Function
 
         ''' <summary>
@@ -112,13 +112,13 @@ Namespace Launcher
         ''' with the thread culture. A Nothing prefix throws ArgumentNullException.
         ''' </summary>
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function StringStartsWith(e As Object, o As Object) As Boolean
-            Return DirectCast(e, String).StartsWith(DirectCast(o, String))
+        Friend Shared Function StringStartsWith(text As Object, prefix As Object) As Boolean
+            Return DirectCast(text, String).StartsWith(DirectCast(prefix, String))
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Sub CopyModuleConfiguration(e As Object, o As Object)
-            DirectCast(e, Belritro.Simplebim.Developer.Core.ModuleConfiguration).Copy(DirectCast(o, Belritro.Simplebim.Developer.Core.ModuleConfiguration))
+        Friend Shared Sub CopyModuleConfiguration(configuration As Object, target As Object)
+            DirectCast(configuration, Belritro.Simplebim.Developer.Core.ModuleConfiguration).Copy(DirectCast(target, Belritro.Simplebim.Developer.Core.ModuleConfiguration))
         End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -127,8 +127,8 @@ Namespace Launcher
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetFrameConfiguration(e As Object) As Object
-            Return DirectCast(e, DockFrame).Configuration
+        Friend Shared Function GetFrameConfiguration(frame As Object) As Object
+            Return DirectCast(frame, DockFrame).Configuration
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -142,10 +142,10 @@ Namespace Launcher
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Sub ReportApplicationError(e As Object, o As Object)
+        Friend Shared Sub ReportApplicationError(message As Object, ex As Object)
             ' Both arguments are cast before the call, so a value that is not an Exception fails
             ' here and nothing is reported.
-            Belritro.Simplebim.Developer.Core.Application.ReportError(DirectCast(e, String), DirectCast(o, Exception))
+            Belritro.Simplebim.Developer.Core.Application.ReportError(DirectCast(message, String), DirectCast(ex, Exception))
         End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -186,17 +186,17 @@ Namespace Launcher
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetProcessName(e As Object) As Object
+        Friend Shared Function GetProcessName(runningProcess As Object) As Object
             ' ProcessName has no file extension. Reading it throws InvalidOperationException if
             ' the process has already exited.
-            Return DirectCast(e, Process).ProcessName
+            Return DirectCast(runningProcess, Process).ProcessName
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Function GetFullName(e As Object) As Object
+        Friend Shared Function GetFullName(entry As Object) As Object
             ' FileSystemInfo covers both files and directories, so either kind gives its absolute
             ' path here.
-            Return DirectCast(e, FileSystemInfo).FullName
+            Return DirectCast(entry, FileSystemInfo).FullName
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
@@ -205,15 +205,15 @@ Namespace Launcher
         End Function
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Sub SetProductVersion(e As Object)
-            Belritro.Simplebim.Editor.Core.Common.Broker.ApplicationSettingsProductVersion = DirectCast(e, String)
+        Friend Shared Sub SetProductVersion(version As Object)
+            Belritro.Simplebim.Editor.Core.Common.Broker.ApplicationSettingsProductVersion = DirectCast(version, String)
         End Sub
 
         <MethodImpl(MethodImplOptions.NoInlining)>
-        Friend Shared Sub SetShutdownStyle(e As Object, o As ShutdownMode)
+        Friend Shared Sub SetShutdownStyle(app As Object, style As ShutdownMode)
             ' The ShutdownMode decides whether the application ends when the main form closes or
             ' only after all forms close.
-            DirectCast(e, DesktopApplication).ShutdownStyle = o
+            DirectCast(app, DesktopApplication).ShutdownStyle = style
         End Sub
 
         Public Delegate Sub SplashConfigureHandler(image As Image, width As Integer, height As Integer)

@@ -3,12 +3,12 @@ Public Class frmStartupOptions
 
     Private _Cancel As Boolean
 
-    Private Sub cmdCancel_Click(ByVal e As System.Object, ByVal o As System.EventArgs) Handles cmdCancel.Click
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         _Cancel = True
         Me.Close()
     End Sub
 
-    Private Sub cmdOK_Click(ByVal e As System.Object, ByVal o As System.EventArgs) Handles cmdOK.Click
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         _Cancel = False
         Me.Close()
     End Sub
@@ -35,7 +35,7 @@ Public Class frmStartupOptions
         Return chkIgnoreInvalidReferences.Checked
     End Function
 
-    Private Sub cmdBrowseLogFile_Click(ByVal e As System.Object, ByVal o As System.EventArgs) Handles cmdBrowseLogFile.Click
+    Private Sub cmdBrowseLogFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowseLogFile.Click
 
         Dim _OpenFileDialog As New SaveFileDialog
         _OpenFileDialog.Title = "Specify the logfile."

@@ -4,7 +4,7 @@ Namespace Launcher
     Partial Friend Class DesktopApplication
 
         ' The accessors of the main frame and its built-in functions that the start-up code and the
-        ' shared helpers (AttachDockFrame, GetApplicationContext, InitializeBuiltInFunctions,
+        ' shared helpers (AttachDockFrame, GetMainFrameOf, InitializeBuiltInFunctions,
         ' GetApplicationState) call, written from those callers.
         Friend Function GetMainFrame() As DockFrame
             Return _mainFrame

@@ -224,7 +224,7 @@ Namespace Launcher
                 HelpUrl = String.Empty
             End If
 
-            InitializeBuiltInFunctions(Me, GetApplicationContext(Me).BuiltInFunctions)
+            InitializeBuiltInFunctions(Me, GetMainFrameOf(Me).BuiltInFunctions)
 
             Dim imageCustomizer As ImageCustomizer = GetImageCustomizer(GetMainFrame().CubePlayer)
             ' The default colour applies unless _overrideColorText holds text that parses as an ARGB value;
@@ -236,7 +236,7 @@ Namespace Launcher
             End If
             imageCustomizer = Nothing
 
-            CoreCommon.Broker.ModuleLoader = GetApplicationContext(Me).ModuleLoader
+            CoreCommon.Broker.ModuleLoader = GetMainFrameOf(Me).ModuleLoader
             ' The broker gets the frame only after the null check above, so it never holds Nothing
             ' here.
             DesktopCommon.Broker.Frame = GetMainFrame()

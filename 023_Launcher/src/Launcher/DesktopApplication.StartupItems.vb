@@ -103,7 +103,7 @@ Partial Friend Class DesktopApplication
                     DirectCast(GetApplicationState(Me), BuiltInFunctions).ImportModelFromFile(item.Value, GetMainFrame().Configuration.DravaRexequences(New Guid(CStr(GetResourceString(4192)))), New Guid(CStr(GetResourceString(5274))))
                 Else
                     GetMainFrame().Configuration.StartupImportFile = item.Value
-                    DirectCast(GetApplicationContext(Me), DockFrame).Configuration.StartupDravaRexequenceGuid = New Guid(CStr(GetResourceString(4192)))
+                    DirectCast(GetMainFrameOf(Me), DockFrame).Configuration.StartupDravaRexequenceGuid = New Guid(CStr(GetResourceString(4192)))
                     Application.ReportInformation("Importing file: " & item.Value)
                 End If
             Case CStr(GetResourceString(78))
@@ -164,7 +164,7 @@ Partial Friend Class DesktopApplication
                         GetMainFrame().ModelPlayer.ReloadActiveModelView(False, tool.ReferenceGeometryChanged)
                     Else
                         If tool.ModelViewChanged Then
-                            DirectCast(GetApplicationContext(Me), DockFrame).ModelPlayer.ActiveModelView.ModelView.ResumeEvents(False)
+                            DirectCast(GetMainFrameOf(Me), DockFrame).ModelPlayer.ActiveModelView.ModelView.ResumeEvents(False)
                         End If
                     End If
                 End If

@@ -133,7 +133,7 @@ Namespace Launcher
             Return CStr(first).Equals(CStr(second), comparison)
         End Function
 
-        Friend Shared Function GetApplicationContext(ByVal application As Object) As Object
+        Friend Shared Function GetMainFrameOf(ByVal application As Object) As Object
             Return DirectCast(application, DesktopApplication).GetMainFrame()
         End Function
 

@@ -95,7 +95,7 @@ Public Class controlSchemaColumns
 
 
 #Region "PlayerHandling"
-    Private Sub _modelPlayer_ModelViewActivated(ByVal o As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer, ByVal s As Belritro.Simplebim.Developer.Desktop.Players.ModelViewActivateEventArgs) Handles _modelPlayer.ModelViewActivated
+    Private Sub _modelPlayer_ModelViewActivated(ByVal sender As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer, ByVal e As Belritro.Simplebim.Developer.Desktop.Players.ModelViewActivateEventArgs) Handles _modelPlayer.ModelViewActivated
         ' Unload sets this flag, so the grid is not reloaded until a player is set again.
         If blnClose = True Then Exit Sub
         If Not (TableView Is Nothing) Then
@@ -113,7 +113,7 @@ Public Class controlSchemaColumns
     End Sub
 
     'Reload the grid whenthe modelview was changed in one of the taskpanes
-    Private Sub _modelPlayer_ActiveModelViewConfigurationChanged(ByVal o As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer, ByVal s As System.EventArgs) Handles _modelPlayer.ActiveModelViewConfigurationChanged
+    Private Sub _modelPlayer_ActiveModelViewConfigurationChanged(ByVal sender As Belritro.Simplebim.Developer.Desktop.Players.SingleModelPlayer, ByVal e As System.EventArgs) Handles _modelPlayer.ActiveModelViewConfigurationChanged
         ' Unload sets this flag, so the grid is not reloaded until a player is set again.
         If blnClose = True Then Exit Sub
         If Not (TableView Is Nothing) Then
@@ -191,16 +191,16 @@ Public Class controlSchemaColumns
     End Sub
 
 
-    Private Sub ColInTo_Grids(ByVal o As TableView)
+    Private Sub ColInTo_Grids(ByVal view As TableView)
         Dim row As Infragistics.Win.UltraWinDataSource.UltraDataRow
 
         ' Stored before filling so the model view handlers can reload this same table later.
-        TableView = o
+        TableView = view
         ' Clearing first keeps a reload from adding the columns a second time.
         Call ugColumns_Clear()
-        usbColumns.Text = "Columns in " & o.Name
+        usbColumns.Text = "Columns in " & view.Name
 
-        For Each c As ColumnView In o.FilteredInColumns
+        For Each c As ColumnView In view.FilteredInColumns
             row = udsColumns.Rows.Add()
             ' Selection and drag read the ColumnView back from this Tag through the grid row's
             ' ListObject, so every row must carry one.

@@ -73,7 +73,7 @@ Public Class paletteEventViewer
 
   End Sub
 
-  Private Sub Application_EventLogItemAdded(o As EventLogItemEventArgs)
+  Private Sub Application_EventLogItemAdded(e As EventLogItemEventArgs)
     Dim DeltaTime As String
     If _stopwatch.IsRunning Then
       DeltaTime = _stopwatch.Elapsed.ToString
@@ -96,8 +96,8 @@ Public Class paletteEventViewer
     ' These column keys must match the columns defined on udsEvents.
     Dim ultraDataRow = udsEvents.Rows.Add()
 
-    ultraDataRow("EventType") = o.Type.ToString
-    ultraDataRow("EventText") = o.Message
+    ultraDataRow("EventType") = e.Type.ToString
+    ultraDataRow("EventText") = e.Message
     ultraDataRow("EventDeltaTime") = DeltaTime
     ultraDataRow("EventLoad") = MemoryDelta
     ' Restart timing here so the next row's time is measured from this event.

@@ -87,21 +87,21 @@ Public Class paletteStatistics
       Dim row As Infragistics.Win.UltraWinDataSource.UltraDataRow = udsActiveModel.Rows.Add()
       row.Tag = t
 
-      Dim cellByteCount = GetCellByteCount(t)
-      Dim rowByteCount = GetRowByteCount(t)
+      Dim filledCellCount = CountFilledCells(t)
+      Dim typedColumnCount = CountTypedColumns(t)
 
       row("name") = t.Name
       row("type") = t.TableType.ToString()
       row("rowcount") = t.Rows.Count
       ' These two cells hold the counted-column total and the filled-cell total, not what their
       ' keys suggest.
-      row("columncount") = rowByteCount
-      row("nullcolumncount") = cellByteCount
-      If cellByteCount > 0 Then
+      row("columncount") = typedColumnCount
+      row("nullcolumncount") = filledCellCount
+      If filledCellCount > 0 Then
         ' Share of filled cells among rows × counted columns. Example: 10 rows, 4 columns, 30
         ' filled gives 0.75, shown as "75.00 %". The guard above means there is at least one row
         ' and one column, so the divisor is not zero. Otherwise the cell stays null and shows "0".
-        row("nullrowpercent") = CDbl(cellByteCount) / CDbl(t.Rows.Count * rowByteCount)
+        row("nullrowpercent") = CDbl(filledCellCount) / CDbl(t.Rows.Count * typedColumnCount)
       End If
       ' Left null otherwise, which the grid shows as "n/a".
       If t.AllowReferencedBy Then
@@ -124,9 +124,9 @@ Public Class paletteStatistics
 
   End Sub
 
-  Private Function GetRowByteCount(ByVal o As Table) As Integer
+  Private Function CountTypedColumns(ByVal source As Table) As Integer
     Dim count As Integer = 0
-    For Each c1 In o.Columns
+    For Each c1 In source.Columns
       If Not c1.ColumnType = ColumnType.Unknown Then
         count = count + 1
       End If
@@ -137,10 +137,10 @@ Public Class paletteStatistics
   ''' <summary>
   ''' Visits every cell, so the cost grows as rows × columns.
   ''' </summary>
-  Private Function GetCellByteCount(ByVal o As Table) As Integer
+  Private Function CountFilledCells(ByVal source As Table) As Integer
     Dim hascontent As Integer = 0
-    For Each r1 In o.Rows
-      For Each c1 In o.Columns
+    For Each r1 In source.Rows
+      For Each c1 In source.Columns
         If c1.ColumnType = ColumnType.Unknown Then Continue For
         If Not r1.Cells(c1.Key).HasValue Then Continue For
         hascontent = hascontent + 1

@@ -115,14 +115,14 @@ Public Class ModuleConfiguration
 #End Region
 
 #Region "XLATE Methods"
-    Private Function xlate(ByVal e As String) As String
-        Return e.Replace("[:]", ":").Replace("[=]", "=").Replace("[;]", ";")
+    Private Function xlate(ByVal value As String) As String
+        Return value.Replace("[:]", ":").Replace("[=]", "=").Replace("[;]", ";")
     End Function
 
-    Private Function xlateback(ByVal e As String) As String
+    Private Function xlateback(ByVal value As String) As String
         ' This is the inverse of xlate. Each of the three delimiter characters is wrapped in
         ' brackets so that it is not taken as a separator when read back.
-        Return e.Replace(";", "[;]").Replace("=", "[=]").Replace(":", "[:]")
+        Return value.Replace(";", "[;]").Replace("=", "[=]").Replace(":", "[:]")
     End Function
 #End Region
 

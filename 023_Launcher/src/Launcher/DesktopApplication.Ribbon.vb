@@ -13,7 +13,7 @@ Partial Friend Class DesktopApplication
     ''' the default model views, workspaces and palettes. When skipAddons is set, the add-ons menu
     ''' is left out.
     ''' </summary>
-    Private Sub ConfigureRibbon(ByVal e As RibbonConfiguration, ByVal skipAddons As Boolean)
+    Private Sub ConfigureRibbon(ByVal ribbonConfig As RibbonConfiguration, ByVal skipAddons As Boolean)
 
         ' Each entry keeps the full path as its key and shows only the file name. FileInfo does
         ' not need the file to exist, but a malformed path throws and stops the rest of this
@@ -30,16 +30,16 @@ Partial Friend Class DesktopApplication
             mrufList.Add(New RibbonListItem(s, GetFileNameWithoutExtension(New IO.FileInfo(s).Name)))
         Next
 
-        e.StartRibbonMinimized = True
-        e.AddBuiltInTool(BuiltInRibbonTool.OpenCube, e.ApplicationMenu.ToolAreaLeft).ToolTipText = String.Format(CStr(GetBrokerTertiaryItem()), AppName)
+        ribbonConfig.StartRibbonMinimized = True
+        ribbonConfig.AddBuiltInTool(BuiltInRibbonTool.OpenCube, ribbonConfig.ApplicationMenu.ToolAreaLeft).ToolTipText = String.Format(CStr(GetBrokerTertiaryItem()), AppName)
 
-        Dim saveTool As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.SaveCube, CType(GetToolAreaLeft(GetApplicationMenu(e)), RibbonToolCollection))
+        Dim saveTool As RibbonToolBase = ribbonConfig.AddBuiltInTool(BuiltInRibbonTool.SaveCube, CType(GetToolAreaLeft(GetApplicationMenu(ribbonConfig)), RibbonToolCollection))
         saveTool.ToolTipText = String.Format(LocalizedResources.StringResource35(), AppName)
 
-        e.AddBuiltInTool(BuiltInRibbonTool.RunScript, e.ApplicationMenu.ToolAreaLeft)
-        e.AddBuiltInTool(BuiltInRibbonTool.ModelFileInfo, CType(GetToolAreaLeft(e.ApplicationMenu), RibbonToolCollection)).Caption = LocalizedResources.StringResource06()
+        ribbonConfig.AddBuiltInTool(BuiltInRibbonTool.RunScript, ribbonConfig.ApplicationMenu.ToolAreaLeft)
+        ribbonConfig.AddBuiltInTool(BuiltInRibbonTool.ModelFileInfo, CType(GetToolAreaLeft(ribbonConfig.ApplicationMenu), RibbonToolCollection)).Caption = LocalizedResources.StringResource06()
 
-        Dim tgmToolGroup As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.NewModel, e.ApplicationMenu.ToolAreaLeft)
+        Dim tgmToolGroup As RibbonToolBase = ribbonConfig.AddBuiltInTool(BuiltInRibbonTool.NewModel, ribbonConfig.ApplicationMenu.ToolAreaLeft)
         ' BeginGroup puts a separator before this tool, splitting the file tools from the new-item
         ' group.
         tgmToolGroup.BeginGroup = True
@@ -51,7 +51,7 @@ Partial Friend Class DesktopApplication
             tgmToolGroup = BuildAddonsMenuButton()
             If tgmToolGroup IsNot Nothing Then
                 tgmToolGroup.BeginGroup = True
-                e.ApplicationMenu.ToolAreaLeft.Add(tgmToolGroup)
+                ribbonConfig.ApplicationMenu.ToolAreaLeft.Add(tgmToolGroup)
             End If
         End If
 
@@ -62,7 +62,7 @@ Partial Friend Class DesktopApplication
             ' "Language" Menu on the Application Menu
             Dim languageButton As New RibbonButton("AppLanguage", LocalizedResources.StringResource36(), RibbonButtonSize.Standard, False, LocalizedResources.BitmapResource14())
             languageButton.BeginGroup = True
-            CType(GetApplicationMenu(e), RibbonApplicationMenu).ToolAreaLeft.Add(languageButton)
+            CType(GetApplicationMenu(ribbonConfig), RibbonApplicationMenu).ToolAreaLeft.Add(languageButton)
 
             ' Groups cultures by two-letter language code. For example, en-US and en-GB both go
             ' under "en", while fi-FI alone goes under "fi".
@@ -133,11 +133,11 @@ Partial Friend Class DesktopApplication
             Next
         End If
 
-        Dim mrutoolgroup As RibbonToolBase = e.AddBuiltInTool(BuiltInRibbonTool.MruCube, e.ApplicationMenu.ToolAreaRight)
+        Dim mrutoolgroup As RibbonToolBase = ribbonConfig.AddBuiltInTool(BuiltInRibbonTool.MruCube, ribbonConfig.ApplicationMenu.ToolAreaRight)
         ' The built-in tool must be an MRU list, or this cast throws.
         CType(mrutoolgroup, RibbonMruList).SetInitialItems(mrupathlist)
 
-        mrutoolgroup = CType(AddBuiltInRibbonTool(e, BuiltInRibbonTool.MruCubifier, e.ApplicationMenu.ToolAreaRight), RibbonToolBase)
+        mrutoolgroup = CType(AddBuiltInRibbonTool(ribbonConfig, BuiltInRibbonTool.MruCubifier, ribbonConfig.ApplicationMenu.ToolAreaRight), RibbonToolBase)
         Dim mrufListtoolgroup As RibbonMruList = CType(mrutoolgroup, RibbonMruList)
 
         mrufListtoolgroup.SetInitialItems(mrufList)
@@ -146,7 +146,7 @@ Partial Friend Class DesktopApplication
         mrufListtoolgroup.Scope = "modelfile"
         mrufListtoolgroup.Name = "RecentModelFileList"
 
-        e.UseHomeTab = False
+        ribbonConfig.UseHomeTab = False
         If UseRibbonTab Then
             If Not String.IsNullOrEmpty(TitleTemplate) Then
                 ' Only the "#version#" token is replaced. With the template "Build #version#" and
@@ -154,7 +154,7 @@ Partial Friend Class DesktopApplication
                 Dim titleVersion As String = TitleTemplate.Replace("#version#", BuildNumber.ToString)
                 Dim titleButton As New RibbonButton(ResourceStrings.StringTable.i8GtRH2g4E(9208), LocalizedResources.StringResource17(), RibbonButtonSize.Large)
                 titleButton.ToolTipText = String.Format("Version {0}", titleVersion)
-                e.TabItemToolbar.Add(titleButton)
+                ribbonConfig.TabItemToolbar.Add(titleButton)
             End If
 
             ' The tab's about button exists only when the ribbon tab is used and ShowExtraTools is
@@ -164,7 +164,7 @@ Partial Friend Class DesktopApplication
                 Dim versionText As String = DescriptionTemplate.Replace("#version#", BuildNumber.ToString)
                 Dim aboutButton As New RibbonButton("TabAboutButton", LocalizedResources.StringResource16(), RibbonButtonSize.Large)
                 aboutButton.ToolTipText = String.Format("Version {0}", versionText)
-                e.TabItemToolbar.Add(aboutButton)
+                ribbonConfig.TabItemToolbar.Add(aboutButton)
             End If
         End If
 
@@ -173,12 +173,12 @@ Partial Friend Class DesktopApplication
 
         ' Unlike the other buttons built here, this one is also kept in a field.
         ApplicationMenuButton = New RibbonButton("AppMenuNew", LocalizedResources.StringResource37(), RibbonButtonSize.Standard, False, LocalizedResources.BitmapResource06())
-        e.ApplicationMenu.ToolAreaLeft.Add(ApplicationMenuButton)
+        ribbonConfig.ApplicationMenu.ToolAreaLeft.Add(ApplicationMenuButton)
 
         ' The support, update, tutorial and help entries all go into this button's submenu, in the
         ' order they are added.
         Dim menuButton As New RibbonButton("AppMenuExit", LocalizedResources.StringResource26(), RibbonButtonSize.Standard, False, LocalizedResources.BitmapResource16())
-        CType(GetApplicationMenu(e), RibbonApplicationMenu).ToolAreaLeft.Add(menuButton)
+        CType(GetApplicationMenu(ribbonConfig), RibbonApplicationMenu).ToolAreaLeft.Add(menuButton)
 
         ' The support, tutorial and e-mail entries appear only when their setting holds non-blank
         ' text. The update check is always shown.
@@ -219,33 +219,33 @@ Partial Friend Class DesktopApplication
 
         ' Each string must be a valid GUID, or New Guid throws FormatException and the rest of the
         ' setup is skipped. Letter case does not matter when parsing.
-        e.TopModelViews.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(5274)))
-        e.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(9500)))
+        ribbonConfig.TopModelViews.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(5274)))
+        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(9500)))
 
-        e.TopWorkspaces.Add(New Guid("4C35AD54-783B-4e19-A72A-3D31FBCA03C7"))
-        e.TopWorkspaces.Add(New Guid("47AC3BDF-FBCC-41ce-974A-D8DBED556A09"))
-        e.TopWorkspaces.Add(New Guid("2ED17012-C23B-4077-B99D-D473D80F06D1"))
-        e.TopWorkspaces.Add(New Guid("4B79FA27-5CD7-41df-998D-E6C60D35A151"))
-        e.TopWorkspaces.Add(New Guid("92798844-ADD4-4A78-A98B-7BAFD57EEC3A"))
-        e.TopWorkspaces.Add(New Guid("9CA77D50-0D74-44A9-AFA8-F9D661A5FA5C"))
+        ribbonConfig.TopWorkspaces.Add(New Guid("4C35AD54-783B-4e19-A72A-3D31FBCA03C7"))
+        ribbonConfig.TopWorkspaces.Add(New Guid("47AC3BDF-FBCC-41ce-974A-D8DBED556A09"))
+        ribbonConfig.TopWorkspaces.Add(New Guid("2ED17012-C23B-4077-B99D-D473D80F06D1"))
+        ribbonConfig.TopWorkspaces.Add(New Guid("4B79FA27-5CD7-41df-998D-E6C60D35A151"))
+        ribbonConfig.TopWorkspaces.Add(New Guid("92798844-ADD4-4A78-A98B-7BAFD57EEC3A"))
+        ribbonConfig.TopWorkspaces.Add(New Guid("9CA77D50-0D74-44A9-AFA8-F9D661A5FA5C"))
 
-        e.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10032)))
-        e.TopWorkspaces.Add(New Guid(CStr(GetResourceString(10108))))
-        e.TopWorkspaces.Add(New Guid(CStr(GetResourceString(10184))))
-        e.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10260)))
-        e.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3D))
-        e.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3DBuckets))
-        e.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3DObjectTrimmer))
-        e.TopPalettes.Add(New Guid(CStr(GetResourceString(10336))))
-        e.TopPalettes.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10412)))
-        e.TopPalettes.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10488)))
+        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10032)))
+        ribbonConfig.TopWorkspaces.Add(New Guid(CStr(GetResourceString(10108))))
+        ribbonConfig.TopWorkspaces.Add(New Guid(CStr(GetResourceString(10184))))
+        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10260)))
+        ribbonConfig.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3D))
+        ribbonConfig.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3DBuckets))
+        ribbonConfig.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3DObjectTrimmer))
+        ribbonConfig.TopPalettes.Add(New Guid(CStr(GetResourceString(10336))))
+        ribbonConfig.TopPalettes.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10412)))
+        ribbonConfig.TopPalettes.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10488)))
 
-        e.TopPalettes.Add(New Guid("1b43c71c-09d0-4d0c-8ffa-f1dea8d4d2fb"))
-        e.TopPalettes.Add(New Guid("DD6FF575-8E5D-488A-B66A-503C4F7A3A6C"))
-        e.TopPalettes.Add(New Guid("bb90c4a6-3b84-4976-babb-dd9441c35e10"))
-        e.TopPalettes.Add(New Guid("ed3b8ab4-9fb6-4efb-baf3-51679552d13d"))
-        e.TopPalettes.Add(New Guid("eef918cf-9774-4206-95c3-30f96fe8e473"))
-        e.TopPalettes.Add(New Guid("2c4bb982-40c1-4bbf-922f-6acf8c51a0af"))
+        ribbonConfig.TopPalettes.Add(New Guid("1b43c71c-09d0-4d0c-8ffa-f1dea8d4d2fb"))
+        ribbonConfig.TopPalettes.Add(New Guid("DD6FF575-8E5D-488A-B66A-503C4F7A3A6C"))
+        ribbonConfig.TopPalettes.Add(New Guid("bb90c4a6-3b84-4976-babb-dd9441c35e10"))
+        ribbonConfig.TopPalettes.Add(New Guid("ed3b8ab4-9fb6-4efb-baf3-51679552d13d"))
+        ribbonConfig.TopPalettes.Add(New Guid("eef918cf-9774-4206-95c3-30f96fe8e473"))
+        ribbonConfig.TopPalettes.Add(New Guid("2c4bb982-40c1-4bbf-922f-6acf8c51a0af"))
 
     End Sub
 End Class

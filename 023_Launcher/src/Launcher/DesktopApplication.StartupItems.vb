@@ -15,7 +15,7 @@ Namespace Launcher
 Partial Friend Class DesktopApplication
     Inherits Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
-    Private Sub ReportUnhandledException(ByVal e As Exception)
+    Private Sub ReportUnhandledException(ByVal unhandledException As Exception)
         ' When the script closes the application itself, the crash goes to the configured fail
         ' log. Otherwise the user is asked whether to copy the details to the clipboard.
         If GetHasStartupClose() Then
@@ -39,8 +39,8 @@ Partial Friend Class DesktopApplication
                 If Settings.TryGetNextStartupScriptItem(nextItem) Then
                     ReportInformationMessage(String.Format("Tool after startup failure: {0}", nextItem))
                 End If
-                Application.ReportInformation(String.Format("Unhandled exception occurred: {0}", e.Message))
-                Application.ReportInformation(String.Format("Stack trace: {0}{1}", Environment.NewLine, e.StackTrace))
+                Application.ReportInformation(String.Format("Unhandled exception occurred: {0}", unhandledException.Message))
+                Application.ReportInformation(String.Format("Stack trace: {0}{1}", Environment.NewLine, unhandledException.StackTrace))
                 Application.EndReportGroup()
                 Application.ReportToFile(String.Empty)
             Catch ex As Exception
@@ -48,7 +48,7 @@ Partial Friend Class DesktopApplication
             End Try
         Else
             ' Any answer other than Yes leaves without copying anything.
-            If MsgBox(String.Format(LocalizedResources.StringResource38, AppName, Environment.NewLine, e.Message), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, String.Format(LocalizedResources.StringResource02, AppName)) <> MsgBoxResult.Yes Then
+            If MsgBox(String.Format(LocalizedResources.StringResource38, AppName, Environment.NewLine, unhandledException.Message), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, String.Format(LocalizedResources.StringResource02, AppName)) <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
 
@@ -57,9 +57,9 @@ Partial Friend Class DesktopApplication
                          String.Format("Platform: {0}", FrameFactory.OsVersion) & Environment.NewLine &
                          String.Format("Physical memory: {0}", Application.MemoryToString(CLng(My.Computer.Info.TotalPhysicalMemory))) & Environment.NewLine &
                          Environment.NewLine &
-                         e.Message &
+                         unhandledException.Message &
                          CStr(GetNewLine()) &
-                         CStr(GetExceptionStackTrace(e)), Nothing)
+                         CStr(GetExceptionStackTrace(unhandledException)), Nothing)
         End If
     End Sub
 

@@ -20,8 +20,8 @@ Partial Friend Class LateBoundHelpers
         End If
 
         ' Ribbon check boxes with no toolbar counterpart are ignored.
-        If _checkBoxTools.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
-            tool = _checkBoxTools(CStr(GetRibbonToolKey(sender)))
+        If _checkBoxTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _checkBoxTools(GetRibbonToolKey(sender))
             _isUpdatingCheckBox = True
             ' toggle toolbar state button if existing
             SetStateButtonChecked(tool, Not IsStateButtonChecked(tool))
@@ -42,8 +42,8 @@ Partial Friend Class LateBoundHelpers
 
         _isToggleActive = True
 
-        If _toggleButtons.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
-            tool = _buttonsByName(CStr(GetRibbonToolKey(sender)))
+        If _toggleButtons.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _buttonsByName(GetRibbonToolKey(sender))
             image = CType(GetToggleButtonImage(sender), Bitmap)
 
             ' With no image, the tool shows text only. The size-dependent appearance and ribbon
@@ -87,7 +87,7 @@ Partial Friend Class LateBoundHelpers
 
         ' There is no ContainsKey test here, so a key with no registered list tool throws
         ' KeyNotFoundException.
-        listTool = _listTools(CStr(GetRibbonToolKey(sender)))
+        listTool = _listTools(GetRibbonToolKey(sender))
 
         ClearListToolItems(GetListToolItems(listTool))
 
@@ -103,9 +103,9 @@ Partial Friend Class LateBoundHelpers
     Private Sub AddComboItem(sender As RibbonDropdownList, e As RibbonListEventArgs)
         Dim comboBox As Infragistics.Win.UltraWinToolbars.ComboBoxTool
 
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
+        comboBox = _comboBoxTools(GetRibbonToolKey(sender))
 
-        AddValueListItem(GetValueListItems(GetComboBoxValueList(comboBox)), New Infragistics.Win.ValueListItem(GetObjectValueOrSelf(GetRibbonListItemData(GetListEventItem(e))), CStr(GetItemText(GetListEventItem(e)))))
+        AddValueListItem(GetValueListItems(GetComboBoxValueList(comboBox)), New Infragistics.Win.ValueListItem(GetObjectValueOrSelf(GetRibbonListItemData(GetListEventItem(e))), GetItemText(GetListEventItem(e))))
         ' Adding any item re-enables the combo. This pairs with the disable when the last item is
         ' removed.
         SetSharedPropsEnabled(GetSharedProps(comboBox), True)
@@ -117,8 +117,8 @@ Partial Friend Class LateBoundHelpers
         Dim valueItem As Infragistics.Win.ValueListItem
 
         valueItem = Nothing
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
-        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(e)), Infragistics.Win.ValueListItem)
+        comboBox = _comboBoxTools(GetRibbonToolKey(sender))
+        valueItem = FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(e))
 
         ' If the ribbon item has no matching value-list entry, nothing is removed and the enabled
         ' state stays as it is.
@@ -138,8 +138,8 @@ Partial Friend Class LateBoundHelpers
         Dim valueItem As Infragistics.Win.ValueListItem
 
         valueItem = Nothing
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
-        valueItem = CType(FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(e)), Infragistics.Win.ValueListItem)
+        comboBox = _comboBoxTools(GetRibbonToolKey(sender))
+        valueItem = FindValueListItem(GetComboBoxValueList(comboBox), GetListEventItem(e))
 
         If valueItem IsNot Nothing Then
             ' The flag marks this selection as coming from the ribbon, so selection handlers can
@@ -154,7 +154,7 @@ Partial Friend Class LateBoundHelpers
     Private Sub ClearComboItems(sender As RibbonDropdownList, e As EventArgs)
         Dim comboBox As Infragistics.Win.UltraWinToolbars.ComboBoxTool
 
-        comboBox = _comboBoxTools(CStr(GetRibbonToolKey(sender)))
+        comboBox = _comboBoxTools(GetRibbonToolKey(sender))
 
         ClearValueListItems(GetValueListItems(GetComboBoxValueList(comboBox)))
 
@@ -163,7 +163,7 @@ Partial Friend Class LateBoundHelpers
     Private Sub SyncTextBox(sender As RibbonTextBox, e As EventArgs)
         Dim textBox As Infragistics.Win.UltraWinToolbars.TextBoxTool
 
-        textBox = _textBoxTools(CStr(GetRibbonToolKey(sender)))
+        textBox = _textBoxTools(GetRibbonToolKey(sender))
 
         ' The toolbar text is written only when it differs, so an unchanged value does not raise
         ' another change.
@@ -178,8 +178,8 @@ Partial Friend Class LateBoundHelpers
     Private Sub AddMenuItem(sender As RibbonButton, e As RibbonMenuItemAddedEventArgs)
         Dim popupMenu As Infragistics.Win.UltraWinToolbars.PopupMenuTool
 
-        If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
-            popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(sender)))
+        If _popupMenuTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            popupMenu = _popupMenuTools(GetRibbonToolKey(sender))
             BuildMenuItem(GetAddedMenuItem(e), popupMenu, GetButtonOwnerGuid(sender))
         End If
 
@@ -193,8 +193,8 @@ Partial Friend Class LateBoundHelpers
 
         foundTool = Nothing
 
-        If _popupMenuTools.ContainsKey(CStr(GetRibbonToolKey(sender))) Then
-            popupMenu = _popupMenuTools(CStr(GetRibbonToolKey(sender)))
+        If _popupMenuTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            popupMenu = _popupMenuTools(GetRibbonToolKey(sender))
             toolEnumerator = CType(GetToolsEnumerator(GetPopupMenuTools(popupMenu)), Infragistics.Win.UltraWinToolbars.ToolEnumerator)
 
             ' The first tool whose key ends with the removed item's key is taken. If none matches,

@@ -243,22 +243,22 @@ Partial Friend Class LateBoundHelpers
         Dim tool As ToolBase = Nothing
         ' Dictionaries are checked in a fixed order, and the first one holding the key wins. A key
         ' found in none of them leaves the state unchanged.
-        If _paletteButtonTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _paletteButtonTools(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _popupMenuTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _popupMenuTools(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _buttonsByName.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _buttonsByName(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _checkBoxTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _checkBoxTools(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _listTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _listTools(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _comboBoxTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _comboBoxTools(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _textBoxTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _textBoxTools(DirectCast(GetRibbonToolKey(sender), String))
-        ElseIf _checkButtonTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            tool = _checkButtonTools(DirectCast(GetRibbonToolKey(sender), String))
+        If _paletteButtonTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _paletteButtonTools(GetRibbonToolKey(sender))
+        ElseIf _popupMenuTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _popupMenuTools(GetRibbonToolKey(sender))
+        ElseIf _buttonsByName.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _buttonsByName(GetRibbonToolKey(sender))
+        ElseIf _checkBoxTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _checkBoxTools(GetRibbonToolKey(sender))
+        ElseIf _listTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _listTools(GetRibbonToolKey(sender))
+        ElseIf _comboBoxTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _comboBoxTools(GetRibbonToolKey(sender))
+        ElseIf _textBoxTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _textBoxTools(GetRibbonToolKey(sender))
+        ElseIf _checkButtonTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            tool = _checkButtonTools(GetRibbonToolKey(sender))
         End If
         If tool IsNot Nothing Then
             SetSharedPropsEnabled(GetSharedProps(tool), IsToolEnabled(sender))
@@ -269,10 +269,10 @@ Partial Friend Class LateBoundHelpers
     ''' Only palette buttons and popup menus take the ribbon button's image. Other keys are ignored.
     ''' </summary>
     Private Sub ShowToolMenu(sender As RibbonButton, e As EventArgs)
-        If _paletteButtonTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(GetSharedProps(_paletteButtonTools(DirectCast(GetRibbonToolKey(sender), String))))), GetButtonImage(sender))
-        ElseIf _popupMenuTools.ContainsKey(DirectCast(GetRibbonToolKey(sender), String)) Then
-            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(GetSharedProps(_popupMenuTools(DirectCast(GetRibbonToolKey(sender), String))))), GetButtonImage(sender))
+        If _paletteButtonTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(GetSharedProps(_paletteButtonTools(GetRibbonToolKey(sender))))), GetButtonImage(sender))
+        ElseIf _popupMenuTools.ContainsKey(GetRibbonToolKey(sender)) Then
+            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(GetSharedProps(_popupMenuTools(GetRibbonToolKey(sender))))), GetButtonImage(sender))
         End If
     End Sub
 

@@ -29,7 +29,7 @@ Partial Friend Class LateBoundHelpers
         Dim tab As UltraRibbonTab, name As String
         If Not _tabsById.ContainsKey(GetPaletteInstanceGuid(paletteModule)) Then
             ' Add new palette ribbon tab
-            name = DirectCast(GetModuleName2(paletteModule), String)
+            name = GetModuleName2(paletteModule)
             id = GetPaletteInstanceGuid(paletteModule)
             tab = CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Palette, True)
             If tab IsNot Nothing Then
@@ -57,7 +57,7 @@ Partial Friend Class LateBoundHelpers
 
         If Not _tabsById.ContainsKey(GetPaletteInstanceGuid(paletteModule)) Then
             ' Add new palette ribbon tab
-            name = DirectCast(GetModuleName2(paletteModule), String)
+            name = GetModuleName2(paletteModule)
             id = GetPaletteInstanceGuid(paletteModule)
             tab = CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Canvas, True)
             If tab IsNot Nothing Then
@@ -88,7 +88,7 @@ Partial Friend Class LateBoundHelpers
 
         If TypeOf workspaceModule Is IWithRibbonTab AndAlso Not _tabsById.ContainsKey(GetModuleGuid2(workspaceModule)) Then
             ' Add new workspace ribbon tab
-            name = DirectCast(GetModuleName2(workspaceModule), String)
+            name = GetModuleName2(workspaceModule)
             id = GetModuleGuid2(workspaceModule)
             ribbonTabProvider = TryCast(workspaceModule, IWithRibbonTab)
             Dim tab As UltraRibbonTab = CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.Workspace, True)
@@ -130,8 +130,8 @@ Partial Friend Class LateBoundHelpers
                 listTool = BuildMruList(mruList, tools, GetRibbonToolKey(mruList))
                 ' Both Adds throw on a key already used by any tab. MRU keys must therefore be
                 ' unique across the whole ribbon.
-                _mruLists.Add(DirectCast(GetRibbonToolKey(mruList), String), mruList)
-                _listTools.Add(DirectCast(GetRibbonToolKey(mruList), String), listTool)
+                _mruLists.Add(GetRibbonToolKey(mruList), mruList)
+                _listTools.Add(GetRibbonToolKey(mruList), listTool)
                 AddMruListChangedHandler(mruList, New RibbonMruList.ListChangedEventHandler(AddressOf RebuildMruList))
             End If
         Next
@@ -160,7 +160,7 @@ Partial Friend Class LateBoundHelpers
         If providedTab Is Nothing Then Return Nothing
         If GetRibbonGroupCount(GetRibbonTabGroups(providedTab)) = 0 Then Return Nothing
 
-        contextGroup = DirectCast(GetContextualTabGroup(context), ContextualTabGroup)
+        contextGroup = GetContextualTabGroup(context)
         ' The ribbon tab key is the id text, which matches the key used in _tabsById.
         tab = DirectCast(AddRibbonTab(GetRibbonTabs(_ribbon), id.ToString()), UltraRibbonTab)
 
@@ -178,7 +178,7 @@ Partial Friend Class LateBoundHelpers
         ' Widen the tab caption until it is wider than the contextual group caption
         Do While groupWidth >= nameWidth
             padded = True
-            name = DirectCast(ConcatStrings(name, ResourceStrings.StringTable.GetString(34396)), String)
+            name = ConcatStrings(name, ResourceStrings.StringTable.GetString(34396))
             textSize = ToSizeF(MeasureTextSize(ConcatStrings(name, ResourceStrings.StringTable.GetString(34402)), captionFont))
             nameWidth = CInt(RoundToWhole(textSize.Width))
         Loop
@@ -186,7 +186,7 @@ Partial Friend Class LateBoundHelpers
         ' The closing piece is appended only when the loop ran at least once. A name that is
         ' already wider keeps its text unchanged.
         If padded Then
-            name = DirectCast(ConcatStrings(name, ResourceStrings.StringTable.GetString(34408)), String)
+            name = ConcatStrings(name, ResourceStrings.StringTable.GetString(34408))
         End If
 
         SetRibbonTabCaption(tab, name)

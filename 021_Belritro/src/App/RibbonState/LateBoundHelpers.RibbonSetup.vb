@@ -123,7 +123,7 @@ Namespace App.RibbonState
         ''' recognised key never reach the menu-item check, even if they have menu items.
         ''' </summary>
         Private Sub ConfigureButton(button As Belritro.simplebim.Developer.Desktop.Ribbon.RibbonButton, tools As ToolsCollection, toolKey As String, ownerId As Guid)
-            Dim buttonKey As String = DirectCast(GetRibbonItemKey(button), String)
+            Dim buttonKey As String = GetRibbonItemKey(button)
             If CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33064), False) = 0 Then
                 CreateButtonTool(button, tools, toolKey)
             ElseIf CompareStrings(buttonKey, ResourceStrings.StringTable.GetString(33086), False) = 0 Then

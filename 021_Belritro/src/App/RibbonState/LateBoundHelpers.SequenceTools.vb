@@ -20,7 +20,7 @@ Namespace App.RibbonState
 
             Dim tool As StateButtonTool
             Dim props As InstanceProps
-            tool = New StateButtonTool(CStr(GetRibbonToolKey(sourceOption)))
+            tool = New StateButtonTool(GetRibbonToolKey(sourceOption))
             SetStateButtonMenuDisplayStyle(tool, StateButtonMenuDisplayStyle.DisplayToolImage)
             SetStateButtonToolbarDisplayStyle(tool, StateButtonToolbarDisplayStyle.Glyph)
             ApplyToolTip(tool, GetToolTipText(sourceOption), GetToolCaption(sourceOption))
@@ -59,7 +59,7 @@ Namespace App.RibbonState
             menu = CreatePopupMenuTool(sourceButton, tools, GetRibbonItemKey(sourceButton))
             SetSettingsShowToolTips(GetPopupMenuSettings(menu), DefaultableBoolean.True)
             sequence = CType(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)), DravaRexequence)
-            toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34592), GetSequenceGuid(sequence), ""))
+            toolName = FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34592), GetSequenceGuid(sequence), "")
             button = CreateToolButton(toolName, ConcatStrings(GetSequenceName(sequence), ResourceStrings.StringTable.GetString(34614)), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence))
             InsertToolAt(GetPopupMenuTools(menu), 0, GetToolKey(button))
             ' Start at 1 because slot 0 holds the default sequence.
@@ -69,7 +69,7 @@ Namespace App.RibbonState
                 ' The default sequence is already at position 0 with its own caption suffix, so it
                 ' is skipped here to avoid listing it twice.
                 If Not sequenceId.Equals(GetSequenceGuid(GetDefaultDravaRexequence(GetFrameDravaRexequences(_frameConfiguration)))) Then
-                    toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34638), GetSequenceGuid(sequence), ""))
+                    toolName = FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34638), GetSequenceGuid(sequence), "")
                     button = CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceTooltip(sequence), GetSequenceImage(sequence))
                     InsertToolAt(GetPopupMenuTools(menu), index, GetToolKey(button))
                     index += 1
@@ -99,7 +99,7 @@ Namespace App.RibbonState
             _lastTool = menu
             index = 0
             For Each sequence In GetSortedDedravaRexequences(CType(GetFrameDedravaRexequences(_frameConfiguration), DedravaRexequenceCollection))
-                toolName = CStr(FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34660), GetSequenceGuid(sequence), ""))
+                toolName = FormatLocalizedGuid(ResourceStrings.StringTable.GetString(34660), GetSequenceGuid(sequence), "")
                 ' The description is also used as the tooltip.
                 button = CreateToolButton(toolName, GetSequenceName(sequence), GetSequenceDescription(sequence), GetSequenceDescription(sequence), GetSequenceImage(sequence))
                 InsertToolAt(GetPopupMenuTools(menu), index, GetToolKey(button))

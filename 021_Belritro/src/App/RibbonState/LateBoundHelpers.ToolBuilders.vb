@@ -37,7 +37,7 @@ Partial Friend Class LateBoundHelpers
         Dim lInstanceProps As UltraWinToolbars.InstanceProps
 
         ' Get control id
-        lControlId = DirectCast(GetStringForId(aParentAddInId, GetRibbonItemKey(aRibbonMenuItem)), String)
+        lControlId = GetStringForId(aParentAddInId, GetRibbonItemKey(aRibbonMenuItem))
 
         ' Items with subitems become a popup even if they are also marked as labels, because this
         ' test runs first.
@@ -192,7 +192,7 @@ Partial Friend Class LateBoundHelpers
         For Each aRibbonListItem As RibbonListItem In aRibbonDropdownList.Items()
 
             ' The display text comes from the item text, and the value from the item's data.
-            aValueListItem = New ValueListItem(GetObjectValueOrSelf(GetRibbonListItemData(aRibbonListItem)), DirectCast(GetListItemText(aRibbonListItem), String))
+            aValueListItem = New ValueListItem(GetObjectValueOrSelf(GetRibbonListItemData(aRibbonListItem)), GetListItemText(aRibbonListItem))
             Call AddValueListItem(GetValueListItems(aValueList), aValueListItem)
 
             ' Determine whether the item is selected or not
@@ -287,7 +287,7 @@ Partial Friend Class LateBoundHelpers
 #Region "Create control"
 
         ' Control
-        aStateButtonTool = New UltraWinToolbars.StateButtonTool(DirectCast(GetRibbonToolKey(aToggleButton), String))
+        aStateButtonTool = New UltraWinToolbars.StateButtonTool(GetRibbonToolKey(aToggleButton))
 
         ' Set display style
         Call SetStateButtonMenuDisplayStyle(aStateButtonTool, UltraWinToolbars.StateButtonMenuDisplayStyle.DisplayCheckmark)
@@ -383,7 +383,7 @@ Partial Friend Class LateBoundHelpers
         Dim aInstanceProps As UltraWinToolbars.InstanceProps
 
         ' Create new control
-        aStateButtonTool = New UltraWinToolbars.StateButtonTool(DirectCast(GetRibbonToolKey(aCheckBox), String))
+        aStateButtonTool = New UltraWinToolbars.StateButtonTool(GetRibbonToolKey(aCheckBox))
 
         ' Set display style
         Call SetStateButtonMenuDisplayStyle(aStateButtonTool, UltraWinToolbars.StateButtonMenuDisplayStyle.DisplayToolImage)

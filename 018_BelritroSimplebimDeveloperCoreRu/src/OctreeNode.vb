@@ -312,7 +312,7 @@ Public Class OctreeNode
         ' Dictionary.Remove does nothing when the key is absent. The leaf's row is returned
         ' whether or not it was stored here.
         items.Remove(leaf)
-        obj = CType(leaf.Row, DataModel.Row)
+        obj = leaf.Row
         Return obj
     End Function
 

@@ -40,7 +40,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ofileDlgSaveDialogue.AddExtension = True
 
             If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgSaveDialogue.FileName)
+                result = ofileDlgSaveDialogue.FileName
             Else
                 result = String.Empty
             End If
@@ -68,7 +68,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                 ofileDlgOpenFile.Filter = String.Format(CultureInfo.InvariantCulture, "", _parentFrame.Configuration.NativeFileFormatExtension)
             End If
             If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgOpenFile.FileName)
+                result = ofileDlgOpenFile.FileName
             Else
                 result = String.Empty
             End If
@@ -87,7 +87,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ofileDlgOpenFile.FileName = String.Empty
             ofileDlgOpenFile.Filter = filters
             If ofileDlgOpenFile.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgOpenFile.FileName)
+                result = ofileDlgOpenFile.FileName
             Else
                 result = String.Empty
             End If
@@ -107,7 +107,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
             ofileDlgSaveDialogue.DefaultExt = defaultExtension
             ofileDlgSaveDialogue.AddExtension = True
             If ofileDlgSaveDialogue.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                result = CStr(ofileDlgSaveDialogue.FileName)
+                result = ofileDlgSaveDialogue.FileName
             Else
                 result = String.Empty
             End If
@@ -234,7 +234,7 @@ Namespace Belritro.Simplebim.Developer.Desktop.Frame
                     ' The target is the current file name, else the project header name through
                     ' Save As, else the parameterless SaveCubeToFile.
                     If Not String.IsNullOrWhiteSpace(_parentFrame.CubeFileName) Then
-                        SaveCubeToFile(CStr(_parentFrame.CubeFileName))
+                        SaveCubeToFile(_parentFrame.CubeFileName)
                     ElseIf Not String.IsNullOrWhiteSpace(_parentFrame.CubeName) Then
                         SaveCubeToFileInternal(String.Format(CultureInfo.InvariantCulture, "", _parentFrame.CubeName, _parentFrame.Configuration.NativeFileFormatExtension), True, String.Empty, Nothing)
                     Else

@@ -141,7 +141,7 @@ Partial Public Class BuiltInFunctions
 
                 ' A model layer passed by the caller wins over the one in the settings.
                 If modelLayer Is Nothing AndAlso Me._parentFrame.Configuration.DefaultCubeOpenModelLayer IsNot Nothing Then
-                    modelLayer = CType(Me._parentFrame.Configuration.DefaultCubeOpenModelLayer, ICubeModelLayer)
+                    modelLayer = Me._parentFrame.Configuration.DefaultCubeOpenModelLayer
                 End If
 
                 ' Quiet opens load the bare cube; interactive opens load with options and the
@@ -168,7 +168,7 @@ Partial Public Class BuiltInFunctions
                 ReportInformation(FRAME_TEXT_10017)
 
                 If layer Is Nothing AndAlso Me._parentFrame.Configuration.DefaultCubeOpenLayer IsNot Nothing Then
-                    layer = CType(Me._parentFrame.Configuration.DefaultCubeOpenLayer, ICubeLayer)
+                    layer = Me._parentFrame.Configuration.DefaultCubeOpenLayer
                 End If
 
                 ' A failure in the layer dock setup is only reported and does not fail the open.
@@ -348,8 +348,8 @@ Partial Public Class BuiltInFunctions
                 needSave = True
 
                 If String.IsNullOrEmpty(Me._parentFrame.CubeName) = False Then
-                    fileName = CType(Me._parentFrame.CubeName, String)
-                    fileDir = CType(Me._parentFrame.CubePath, String)
+                    fileName = Me._parentFrame.CubeName
+                    fileDir = Me._parentFrame.CubePath
                 ElseIf String.IsNullOrEmpty(Me._parentFrame.ActiveModelName) = False Then
                     If String.IsNullOrEmpty(layerName) = False Then
                         fileName = String.Format(
@@ -360,7 +360,7 @@ Partial Public Class BuiltInFunctions
                         MODIFIED, Me._parentFrame.ActiveModelName, String.Empty)
                     End If
 
-                    fileDir = CType(Me._parentFrame.ModelPath, String)
+                    fileDir = Me._parentFrame.ModelPath
                 Else
                     fileName = String.Empty
                 End If

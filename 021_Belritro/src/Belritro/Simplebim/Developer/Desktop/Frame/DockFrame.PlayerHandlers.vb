@@ -33,7 +33,7 @@ Partial Public Class DockFrame
 
         ' An absent filename is passed on as String.Empty, never as Nothing.
         If e.FileNameIsDefined Then
-            fullFilename = CStr(e.FileName)
+            fullFilename = e.FileName
         Else
             fullFilename = String.Empty
         End If
@@ -44,7 +44,7 @@ Partial Public Class DockFrame
             ' KeyNotFoundException and does not fall back to Current.
             controlSequence = CType(Me.Configuration.DravaRexequences, KeyedCollection(Of Guid, DravaRexequence))(e.DravaRexequenceGuid)
         Else
-            controlSequence = CType(Me.Configuration.DravaRexequences.DefaultDravaRexequence, DravaRexequence)
+            controlSequence = Me.Configuration.DravaRexequences.DefaultDravaRexequence
         End If
 
         ' Without an explicit id, the import goes into the data model view selected in the
@@ -73,7 +73,7 @@ Partial Public Class DockFrame
         End If
 
         If e.FileNameIsDefined Then
-            fullFilename = CStr(e.FileName)
+            fullFilename = e.FileName
         Else
             fullFilename = String.Empty
         End If
@@ -83,7 +83,7 @@ Partial Public Class DockFrame
             ' and does not fall back to Current.
             dedravaRexequence = CType(Me.Configuration.DedravaRexequences, KeyedCollection(Of Guid, DedravaRexequence))(e.DedravaRexequenceGuid)
         Else
-            dedravaRexequence = CType(Me.Configuration.DedravaRexequences.DefaultDedravaRexequence, DedravaRexequence)
+            dedravaRexequence = Me.Configuration.DedravaRexequences.DefaultDedravaRexequence
         End If
 
         Me.BuiltInFunctions.ExportModelToFile(dataModelView, fullFilename, dedravaRexequence)

@@ -121,7 +121,7 @@ Namespace Launcher
                         Settings.HasStartupParameters = True
 
                         ' fájl listához hozzáadás.
-                        If CStr(fi.Extension).ToLower() = ".scb" Then
+                        If fi.Extension.ToLower() = ".scb" Then
                             Settings.AddToStartupScript(Settings.SCRIPT_KEY_OPEN, e.CommandLine(0))
                         Else
                             Settings.AddToStartupScript(Settings.SCRIPT_KEY_IMPORT, e.CommandLine(0))

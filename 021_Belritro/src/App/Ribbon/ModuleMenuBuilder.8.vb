@@ -81,7 +81,7 @@ Namespace App.Ribbon
                     otherModules = New List(Of CoreLoader.ModuleInfo)
                     For Each info In modelViews
                         ' Modules listed as featured are left out here so none appears twice.
-                        If Not ContainsGuid(GetTopModelViews(GetFrameRibbonConfiguration(_frameConfig)), GetModuleGuid2(info)) Then
+                        If Not ContainsGuid(GetTopModelViews(GetFrameRibbonConfiguration(_frameConfig)), GetModuleGuid(info)) Then
                             otherModules.Add(info)
                         End If
                     Next
@@ -133,7 +133,7 @@ Namespace App.Ribbon
                     modules.Add(Nothing)
                     otherModules = New List(Of DesktopLoader.ModuleInfo)
                     For Each info In workspaces
-                        If Not ContainsGuid(GetTopWorkspaces(GetFrameRibbonConfiguration(_frameConfig)), GetModuleGuid2(info)) Then
+                        If Not ContainsGuid(GetTopWorkspaces(GetFrameRibbonConfiguration(_frameConfig)), GetModuleGuid(info)) Then
                             otherModules.Add(info)
                         End If
                     Next

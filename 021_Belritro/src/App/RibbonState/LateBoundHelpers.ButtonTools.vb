@@ -32,7 +32,7 @@ Partial Friend Class LateBoundHelpers
         If TypeOf (module_) Is IPaletteModule Then
             id_ = GetPaletteInstanceGuid(CType(module_, IPaletteModule))
         ElseIf TypeOf (module_) Is Belritro.simplebim.Developer.Desktop.IModelViewModule Then
-            id_ = GetModuleGuid2(module_)
+            id_ = GetModuleGuid(module_)
         Else
             Return ""
         End If

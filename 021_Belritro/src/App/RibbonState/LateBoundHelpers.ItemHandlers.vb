@@ -229,7 +229,7 @@ Partial Friend Class LateBoundHelpers
         If GetActivationState(e) = PaletteActivationState.Activated Then
             SyncActiveTab(GetPaletteInstanceGuid(GetWrappedValue(e)))
             SetIdentifier(GetPaletteInstanceGuid(GetWrappedValue(e)))
-            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName2(GetWrappedValue(e))))
+            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName(GetWrappedValue(e))))
         ElseIf GetActivationState(e) = PaletteActivationState.Deactivated Then
             ' On deactivation, the tab recorded for the active id is selected again. Without one,
             ' the home tab is used only when it is configured. Both paths also require
@@ -255,7 +255,7 @@ Partial Friend Class LateBoundHelpers
     Private Sub OnWorkspaceOpened(sender As PaletteInstanceBroker, e As WorkspaceOpenedEventArgs)
         ' Workspaces that are not accepted leave the ribbon untouched.
         If TryEnsureWorkspaceTab(GetOpenedWorkspace(e)) Then
-            ShowRibbonTab(GetModuleGuid2(GetOpenedWorkspace(e)), True)
+            ShowRibbonTab(GetModuleGuid(GetOpenedWorkspace(e)), True)
         End If
 
     End Sub

@@ -308,14 +308,8 @@ Namespace App.RibbonState
     Private Shared Function GetModuleName(info As Object) As String
       Return info.Name
     End Function
-    Private Shared Function GetModuleName2(moduleItem As Object) As String
-      Return moduleItem.Name
-    End Function
     Private Shared Function GetModuleGuid(info As Object) As Guid
       Return info.Guid
-    End Function
-    Private Shared Function GetModuleGuid2(moduleItem As Object) As Guid
-      Return moduleItem.Guid
     End Function
     Private Shared Function GetModuleDescription(info As Object) As String
       Return info.Description

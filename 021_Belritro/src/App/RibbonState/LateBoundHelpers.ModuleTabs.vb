@@ -29,14 +29,14 @@ Partial Friend Class LateBoundHelpers
         Dim tab As UltraRibbonTab, name As String
         If Not _tabsById.ContainsKey(GetPaletteInstanceGuid(paletteModule)) Then
             ' Add new palette ribbon tab
-            name = GetModuleName2(paletteModule)
+            name = GetModuleName(paletteModule)
             id = GetPaletteInstanceGuid(paletteModule)
             tab = CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Palette, True)
             If tab IsNot Nothing Then
                 ' The indexer throws KeyNotFoundException if the tab was not stored under this id.
                 ' New palette tabs start hidden.
                 SetRibbonTabVisible(GetWrappedObject(_tabsById(id)), False)
-                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34106), GetModuleName2(paletteModule)))
+                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34106), GetModuleName(paletteModule)))
             End If
         End If
     End Sub
@@ -57,14 +57,14 @@ Partial Friend Class LateBoundHelpers
 
         If Not _tabsById.ContainsKey(GetPaletteInstanceGuid(paletteModule)) Then
             ' Add new palette ribbon tab
-            name = GetModuleName2(paletteModule)
+            name = GetModuleName(paletteModule)
             id = GetPaletteInstanceGuid(paletteModule)
             tab = CreateRibbonTab(name, id, TryCast(paletteModule, IWithRibbonTab), RibbonContext.Canvas, True)
             If tab IsNot Nothing Then
                 ' Only a newly created canvas tab becomes active. If the tab already exists,
                 ' _activeId stays Guid.Empty.
                 _activeId = id
-                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34166), GetModuleName2(paletteModule)))
+                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34166), GetModuleName(paletteModule)))
                 ShowRibbonTab(_activeId, False)
             End If
         End If
@@ -86,14 +86,14 @@ Partial Friend Class LateBoundHelpers
     Friend Function TryEnsureWorkspaceTab(workspaceModule As IWorkspaceModule) As Boolean
         Dim id As Guid, name As String, ribbonTabProvider As IWithRibbonTab
 
-        If TypeOf workspaceModule Is IWithRibbonTab AndAlso Not _tabsById.ContainsKey(GetModuleGuid2(workspaceModule)) Then
+        If TypeOf workspaceModule Is IWithRibbonTab AndAlso Not _tabsById.ContainsKey(GetModuleGuid(workspaceModule)) Then
             ' Add new workspace ribbon tab
-            name = GetModuleName2(workspaceModule)
-            id = GetModuleGuid2(workspaceModule)
+            name = GetModuleName(workspaceModule)
+            id = GetModuleGuid(workspaceModule)
             ribbonTabProvider = TryCast(workspaceModule, IWithRibbonTab)
             Dim tab As UltraRibbonTab = CreateRibbonTab(name, id, ribbonTabProvider, RibbonContext.Workspace, True)
             If tab IsNot Nothing Then
-                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34288), GetModuleName2(workspaceModule)))
+                NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(34288), GetModuleName(workspaceModule)))
                 Return True
             Else
                 Return False

@@ -305,7 +305,7 @@ Partial Friend Class LateBoundHelpers
 #Region "Event Handlers"
 
   Private Sub ForwardChange(sender As PaletteInstanceBroker, e As EventArgs)
-    HideContextualTab(GetModuleGuid2(GetInnerObject(sender)))
+    HideContextualTab(GetModuleGuid(GetInnerObject(sender)))
   End Sub
 
   ''' <summary>

@@ -147,7 +147,7 @@ Partial Friend Class LateBoundHelpers
             SetDropDownArrowStyle(popupMenuTool_, DropDownArrowStyle.Segmented)
         End If
         ApplyToolText(popupMenuTool_, GetToolDescription(ribbonButton_))
-        SetToolTipText2(sharedProps_, GetToolTipText(ribbonButton_))
+        SetToolTipText(sharedProps_, GetToolTipText(ribbonButton_))
         SetSharedPropsEnabled(sharedProps_, IsToolEnabled(ribbonButton_))
         AddToolByKey(toolsCollection_, id_)
         putProperties_ = CType(GetToolInstanceProps(GetToolByKey(toolsCollection_, id_)), InstanceProps)

@@ -252,7 +252,7 @@ Namespace App.RibbonState
     Private Shared Function GetAppMenuFooterToolbar(menu As Object) As Object
       Return menu.FooterToolbar
     End Function
-    Private Shared Function GetTabItemToolbar2(ribbon As Object) As Object
+    Private Shared Function GetTabItemToolbar(ribbon As Object) As Object
       Return ribbon.TabItemToolbar
     End Function
     Private Shared Function GetHelpMenu(ribbon As Object) As Object
@@ -538,10 +538,7 @@ Namespace App.RibbonState
     Private Shared Sub SetToolTipTitle(props As Object, title As String)
       props.ToolTipTitle = title
     End Sub
-    Private Shared Sub SetToolTipText2(props As Object, text As String)
-      props.ToolTipText = text
-    End Sub
-    Private Shared Sub SetToolTipText3(props As Object, text As String)
+    Private Shared Sub SetToolTipText(props As Object, text As String)
       props.ToolTipText = text
     End Sub
     Private Shared Sub SetMenuDescription(props As Object, text As String)
@@ -767,7 +764,7 @@ Namespace App.RibbonState
     Private Shared Sub EndToolbarsUpdate(manager As Object, refresh As Boolean)
       manager.EndUpdate(refresh)
     End Sub
-    Private Shared Function GetDockHeight2(manager As Object, position As DockedPosition) As Integer
+    Private Shared Function GetDockHeight(manager As Object, position As DockedPosition) As Integer
       Return manager.GetDockHeight(position)
     End Function
 

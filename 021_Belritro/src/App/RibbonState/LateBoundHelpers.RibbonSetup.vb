@@ -79,7 +79,7 @@ Namespace App.RibbonState
             SetLabelDisplayStyle(GetApplicationMenuSettings(GetToolAreaRight(_primaryTools)), LabelMenuDisplayStyle.Header)
             SetShowIconArea(GetApplicationMenuSettings(GetToolAreaRight(_primaryTools)), Infragistics.Win.DefaultableBoolean.False)
             SetToolCaption(GetToolInstanceProps(GetToolByKey(GetBaseTools(GetFooterToolbar(_primaryTools)), ResourceStrings.StringTable.GetString(32898))), ConcatStrings(ResourceStrings.StringTable.GetString(32910), GetApplicationName()))
-            PopulateRibbonTools(GetTabItemToolbar2(GetRibbonConfiguration(_frameConfiguration)), GetBaseTools(_captionSource))
+            PopulateRibbonTools(GetTabItemToolbar(GetRibbonConfiguration(_frameConfiguration)), GetBaseTools(_captionSource))
             helpMenu = New PopupMenuTool(ResourceStrings.StringTable.GetString(32924))
             AddRootTool(_hostControl, helpMenu)
             SetToolDisplayStyle(GetSharedProps(helpMenu), ToolDisplayStyle.ImageAndText)

@@ -215,9 +215,9 @@ Partial Friend Class LateBoundHelpers
         End If
         ' Wrapping at 60 columns runs first, so line breaks it inserts are replaced too.
         toolTipText = ReplaceText(toolTipText, GetNewLine(), StringTable.GetString(35446))
-        SetToolTipText3(GetSharedProps(tool), toolTipText)
+        SetToolTipText(GetSharedProps(tool), toolTipText)
       Else
-        SetToolTipText2(GetSharedProps(tool), WrapMessageText(text, 60))
+        SetToolTipText(GetSharedProps(tool), WrapMessageText(text, 60))
       End If
     End If
 

@@ -102,7 +102,7 @@ Partial Friend Class LateBoundHelpers
     Friend ReadOnly Property DockPosition As Integer
         Get
             ' Height of the toolbar area docked at the top.
-            Return GetDockHeight2(GetToolbar(), DockedPosition.Top)
+            Return GetDockHeight(GetToolbar(), DockedPosition.Top)
         End Get
     End Property
 

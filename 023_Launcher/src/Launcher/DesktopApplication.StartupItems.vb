@@ -218,7 +218,7 @@ Partial Friend Class DesktopApplication
                     GetMainFrame().Configuration.StartupOpenFile = item.Value
                     Application.ReportInformation(CStr(GetResourceString(7422)) & item.Value)
                 Else
-                    OpenCubeFromFileSilent2(GetBuiltInFunctions(), item.Value)
+                    OpenCubeFromFileSilent(GetBuiltInFunctions(), item.Value)
                 End If
             Case CStr(GetResourceString(7272))
                 GetBuiltInFunctions().SaveCubeToFile(item.Value)

@@ -340,7 +340,7 @@ Namespace Launcher
             Return Belritro.Simplebim.Editor.Core.Common.Tools.GetIfcVersionFromModel(DirectCast(model, Belritro.Simplebim.Developer.Core.DataCube.DataModel.Model))
         End Function
 
-        Friend Shared Function OpenCubeFromFileSilent2(ByVal functions As Object, ByVal fileName As Object) As Object
+        Friend Shared Function OpenCubeFromFileSilent(ByVal functions As Object, ByVal fileName As Object) As Object
             Return DirectCast(functions, BuiltInFunctions).OpenCubeFromFileSilent(CStr(fileName))
         End Function
 

@@ -25,145 +25,139 @@ Partial Friend Class LateBoundHelpers
     ''' Palette modules are keyed by their instance GUID and model view modules by their module
     ''' GUID; any other module type has no key and gets an empty string.
     ''' </summary>
-    Private Function GetModuleKey(module_ As IModule, path_ As String) As String
-        Dim id_ As Guid
-        Dim themeName_ As String
-        themeName_ = ""
-        If TypeOf (module_) Is IPaletteModule Then
-            id_ = GetPaletteInstanceGuid(CType(module_, IPaletteModule))
-        ElseIf TypeOf (module_) Is Belritro.simplebim.Developer.Desktop.IModelViewModule Then
-            id_ = GetModuleGuid(module_)
+    Private Function GetModuleKey(moduleItem As IModule, path As String) As String
+        Dim id As Guid
+        Dim themeName As String
+        themeName = ""
+        If TypeOf (moduleItem) Is IPaletteModule Then
+            id = GetPaletteInstanceGuid(CType(moduleItem, IPaletteModule))
+        ElseIf TypeOf (moduleItem) Is Belritro.simplebim.Developer.Desktop.IModelViewModule Then
+            id = GetModuleGuid(moduleItem)
         Else
             Return ""
         End If
         ' An empty string also means the path could not be parsed for that GUID, so callers cannot
         ' tell the two failures apart.
-        If Not TryParseGuidPath(path_, "", id_, themeName_) Then
+        If Not TryParseGuidPath(path, "", id, themeName) Then
             Return ""
         End If
-        Return themeName_
+        Return themeName
     End Function
 
-    Private Function FindValueListItem(valueList_ As ValueList, ribbonItem_ As RibbonListItem) As ValueListItem
-        Dim valueItem_ As ValueListItem
-        valueItem_ = Nothing
+    Private Function FindValueListItem(sourceList As ValueList, ribbonItem As RibbonListItem) As ValueListItem
         ' Returns the first entry whose data equals the ribbon item's data, or Nothing when none
         ' match.
-        For Each valueItem In valueList_.ValueListItems
-            If valueItem.DataValue.Equals(GetRibbonListItemData(ribbonItem_)) Then
+        For Each valueItem In sourceList.ValueListItems
+            If valueItem.DataValue.Equals(GetRibbonListItemData(ribbonItem)) Then
                 Return valueItem
             End If
         Next
         Return Nothing
     End Function
 
-    Private Function FindRibbonListItem(dropDownList_ As RibbonDropdownList, valueItem_ As ValueListItem) As RibbonListItem
-        Dim ribbonItem_ As RibbonListItem
-        ribbonItem_ = Nothing
-        For Each ribbonItem In dropDownList_.Items
-            If GetRibbonListItemData(ribbonItem).Equals(GetValueListItemData(valueItem_)) Then
+    Private Function FindRibbonListItem(dropDownList As RibbonDropdownList, valueItem As ValueListItem) As RibbonListItem
+        For Each ribbonItem In dropDownList.Items
+            If GetRibbonListItemData(ribbonItem).Equals(GetValueListItemData(valueItem)) Then
                 Return ribbonItem
             End If
         Next
         Return Nothing
     End Function
 
-    Private Function FindRibbonListItemForTool(dropDownList_ As RibbonDropdownList, valueItem_ As ListToolItem) As RibbonListItem
-        Dim ribbonItem_ As RibbonListItem
-        ribbonItem_ = Nothing
-        For Each ribbonItem In dropDownList_.Items
+    Private Function FindRibbonListItemForTool(dropDownList As RibbonDropdownList, toolItem As ListToolItem) As RibbonListItem
+        For Each ribbonItem In dropDownList.Items
             ' The tool item's value is compared in its string form, so ribbon item data only
             ' matches when it holds that same text.
-            If GetRibbonListItemData(ribbonItem).Equals(GetListItemValue(valueItem_).ToString()) Then
+            If GetRibbonListItemData(ribbonItem).Equals(GetListItemValue(toolItem).ToString()) Then
                 Return ribbonItem
             End If
         Next
         Return Nothing
     End Function
 
-    Private Function CreateButtonTool(ribbonButton_ As RibbonButton, toolsCollection_ As ToolsCollection, id_ As String) As ButtonTool
-        Dim buttonTool_ As ButtonTool
-        Dim putProperties_ As InstanceProps
-        buttonTool_ = New ButtonTool(id_)
+    Private Function CreateButtonTool(sourceButton As RibbonButton, tools As ToolsCollection, id As String) As ButtonTool
+        Dim tool As ButtonTool
+        Dim properties As InstanceProps
+        tool = New ButtonTool(id)
         ' The root tool must exist before AddToolByKey below, which adds an instance of it by key.
-        AddRootTool(_hostControl, buttonTool_)
-        If (GetButtonImage(ribbonButton_) IsNot Nothing) Then
+        AddRootTool(_hostControl, tool)
+        If (GetButtonImage(sourceButton) IsNot Nothing) Then
             ' The same image goes into both large and small appearances so either ribbon size
             ' shows it; buttons without an image are forced to text only.
-            SetToolDisplayStyle(GetSharedProps(buttonTool_), ToolDisplayStyle.ImageAndText)
-            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(GetSharedProps(buttonTool_))), GetButtonImage(ribbonButton_))
-            SetAppearanceImage(GetToolAppearance(GetSmallAppearances(GetSharedProps(buttonTool_))), GetButtonImage(ribbonButton_))
+            SetToolDisplayStyle(GetSharedProps(tool), ToolDisplayStyle.ImageAndText)
+            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(GetSharedProps(tool))), GetButtonImage(sourceButton))
+            SetAppearanceImage(GetToolAppearance(GetSmallAppearances(GetSharedProps(tool))), GetButtonImage(sourceButton))
         Else
-            SetToolDisplayStyle(GetSharedProps(buttonTool_), ToolDisplayStyle.TextOnlyAlways)
+            SetToolDisplayStyle(GetSharedProps(tool), ToolDisplayStyle.TextOnlyAlways)
         End If
-        ApplyToolText(buttonTool_, GetToolDescription(ribbonButton_))
-        ApplyToolTip(buttonTool_, GetToolTipText(ribbonButton_), GetToolCaption(ribbonButton_))
-        SetSharedPropsEnabled(GetSharedProps(buttonTool_), IsToolEnabled(ribbonButton_))
-        AddToolByKey(toolsCollection_, id_)
+        ApplyToolText(tool, GetToolDescription(sourceButton))
+        ApplyToolTip(tool, GetToolTipText(sourceButton), GetToolCaption(sourceButton))
+        SetSharedPropsEnabled(GetSharedProps(tool), IsToolEnabled(sourceButton))
+        AddToolByKey(tools, id)
         ' Caption, grouping and size are set on this instance's props, so they apply to this
         ' placement only, not to the shared tool.
-        putProperties_ = CType(GetToolInstanceProps(GetToolByKey(toolsCollection_, id_)), InstanceProps)
-        SetToolCaption(putProperties_, GetResolvedCaption(ribbonButton_))
-        SetIsFirstInGroup(putProperties_, GetBeginGroup(ribbonButton_))
+        properties = CType(GetToolInstanceProps(GetToolByKey(tools, id)), InstanceProps)
+        SetToolCaption(properties, GetResolvedCaption(sourceButton))
+        SetIsFirstInGroup(properties, GetBeginGroup(sourceButton))
         ' Text-only buttons keep the default ribbon size; Small maps to Normal.
-        If (GetButtonImage(ribbonButton_) IsNot Nothing) Then
-            Select Case GetButtonSize(ribbonButton_)
+        If (GetButtonImage(sourceButton) IsNot Nothing) Then
+            Select Case GetButtonSize(sourceButton)
                 Case RibbonButtonSize.Large
-                    SetPreferredRibbonSize(putProperties_, RibbonToolSize.Large)
+                    SetPreferredRibbonSize(properties, RibbonToolSize.Large)
                 Case RibbonButtonSize.Small
-                    SetPreferredRibbonSize(putProperties_, RibbonToolSize.Normal)
+                    SetPreferredRibbonSize(properties, RibbonToolSize.Normal)
             End Select
         End If
-        With ribbonButton_
+        With sourceButton
             ' These handlers are never removed here, so the ribbon button keeps this object
             ' referenced.
             AddHandler .ImageChanged, AddressOf ShowToolMenu
             AddHandler .EnabledChanged, AddressOf SyncToolState
         End With
-        ' id_ must be unique: Dictionary.Add throws on a duplicate key, and by then the tool has
+        ' id must be unique: Dictionary.Add throws on a duplicate key, and by then the tool has
         ' already been added.
-        _ribbonButtons.Add(id_, ribbonButton_)
-        _commandsDictionary.Add(id_, buttonTool_)
-        Return buttonTool_
+        _ribbonButtons.Add(id, sourceButton)
+        _commandsDictionary.Add(id, tool)
+        Return tool
     End Function
 
-    Private Function CreatePopupMenuTool(ribbonButton_ As RibbonButton, toolsCollection_ As ToolsCollection, id_ As String) As PopupMenuTool
-        Dim popupMenuTool_ As PopupMenuTool
-        Dim sharedProps_ As SharedProps
-        Dim putProperties_ As InstanceProps
-        popupMenuTool_ = New PopupMenuTool(id_)
-        AddRootTool(_hostControl, popupMenuTool_)
-        sharedProps_ = CType(GetSharedProps(popupMenuTool_), SharedProps)
-        If (GetButtonImage(ribbonButton_) IsNot Nothing) Then
-            SetToolDisplayStyle(sharedProps_, ToolDisplayStyle.ImageAndText)
-            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(sharedProps_)), GetButtonImage(ribbonButton_))
-            SetAppearanceImage(GetToolAppearance(GetSmallAppearances(sharedProps_)), GetButtonImage(ribbonButton_))
+    Private Function CreatePopupMenuTool(sourceButton As RibbonButton, tools As ToolsCollection, id As String) As PopupMenuTool
+        Dim menuTool As PopupMenuTool
+        Dim props As SharedProps
+        Dim properties As InstanceProps
+        menuTool = New PopupMenuTool(id)
+        AddRootTool(_hostControl, menuTool)
+        props = CType(GetSharedProps(menuTool), SharedProps)
+        If (GetButtonImage(sourceButton) IsNot Nothing) Then
+            SetToolDisplayStyle(props, ToolDisplayStyle.ImageAndText)
+            SetAppearanceImage(GetToolAppearance(GetLargeAppearances(props)), GetButtonImage(sourceButton))
+            SetAppearanceImage(GetToolAppearance(GetSmallAppearances(props)), GetButtonImage(sourceButton))
         Else
-            SetToolDisplayStyle(sharedProps_, ToolDisplayStyle.TextOnlyAlways)
+            SetToolDisplayStyle(props, ToolDisplayStyle.TextOnlyAlways)
         End If
         ' A split button gets a segmented arrow so the button face and the drop-down act
         ' separately.
-        If IsSplitButton(ribbonButton_) Then
-            SetDropDownArrowStyle(popupMenuTool_, DropDownArrowStyle.Segmented)
+        If IsSplitButton(sourceButton) Then
+            SetDropDownArrowStyle(menuTool, DropDownArrowStyle.Segmented)
         End If
-        ApplyToolText(popupMenuTool_, GetToolDescription(ribbonButton_))
-        SetToolTipText(sharedProps_, GetToolTipText(ribbonButton_))
-        SetSharedPropsEnabled(sharedProps_, IsToolEnabled(ribbonButton_))
-        AddToolByKey(toolsCollection_, id_)
-        putProperties_ = CType(GetToolInstanceProps(GetToolByKey(toolsCollection_, id_)), InstanceProps)
-        SetToolCaption(putProperties_, GetResolvedCaption(ribbonButton_))
-        SetIsFirstInGroup(putProperties_, GetBeginGroup(ribbonButton_))
-        If (GetButtonImage(ribbonButton_) IsNot Nothing) Then
-            Select Case GetButtonSize(ribbonButton_)
+        ApplyToolText(menuTool, GetToolDescription(sourceButton))
+        SetToolTipText(props, GetToolTipText(sourceButton))
+        SetSharedPropsEnabled(props, IsToolEnabled(sourceButton))
+        AddToolByKey(tools, id)
+        properties = CType(GetToolInstanceProps(GetToolByKey(tools, id)), InstanceProps)
+        SetToolCaption(properties, GetResolvedCaption(sourceButton))
+        SetIsFirstInGroup(properties, GetBeginGroup(sourceButton))
+        If (GetButtonImage(sourceButton) IsNot Nothing) Then
+            Select Case GetButtonSize(sourceButton)
                 Case RibbonButtonSize.Large
-                    SetPreferredRibbonSize(putProperties_, RibbonToolSize.Large)
+                    SetPreferredRibbonSize(properties, RibbonToolSize.Large)
                 Case RibbonButtonSize.Small
-                    SetPreferredRibbonSize(putProperties_, RibbonToolSize.Normal)
+                    SetPreferredRibbonSize(properties, RibbonToolSize.Normal)
             End Select
         End If
-        _ribbonMenuButtons.Add(id_, ribbonButton_)
-        _popupMenuTools.Add(id_, popupMenuTool_)
-        With ribbonButton_
+        _ribbonMenuButtons.Add(id, sourceButton)
+        _popupMenuTools.Add(id, menuTool)
+        With sourceButton
             AddHandler .EnabledChanged, AddressOf SyncToolState
             ' Menu item add and remove events keep the popup's items in step with the ribbon
             ' button's menu.
@@ -171,29 +165,27 @@ Partial Friend Class LateBoundHelpers
             AddHandler .MenuItemRemoved, AddressOf RemoveMenuItem
             AddHandler .ImageChanged, AddressOf ShowToolMenu
         End With
-        Return popupMenuTool_
+        Return menuTool
     End Function
 
-    Private Sub ConfigurePopupMenu(ribbonButton_ As RibbonButton, toolsCollection_ As ToolsCollection, id_ As String, ownerId_ As Guid)
-        Dim popupMenuTool_ As PopupMenuTool
+    Private Sub ConfigurePopupMenu(sourceButton As RibbonButton, tools As ToolsCollection, id As String, ownerId As Guid)
+        Dim menuTool As PopupMenuTool
         ' The cast throws if the call returns anything other than a PopupMenuTool.
-        popupMenuTool_ = CreatePopupMenuTool(ribbonButton_, toolsCollection_, id_)
+        menuTool = CreatePopupMenuTool(sourceButton, tools, id)
         ' The owner GUID is set before the menu items are added, and each item is added with that
         ' same GUID.
-        SetButtonOwnerGuid(ribbonButton_, ownerId_)
-        SetMenuLabelDisplayStyle(GetPopupMenuSettings(popupMenuTool_), LabelMenuDisplayStyle.Header)
-        SetMenuSideStripVisible(GetPopupMenuSettings(popupMenuTool_), DefaultableBoolean.False)
-        ApplyToolTip(popupMenuTool_, GetToolTipText(ribbonButton_), GetToolCaption(ribbonButton_))
-        SetSettingsShowToolTips(GetPopupMenuSettings(popupMenuTool_), DefaultableBoolean.True)
-        AddMenuItems(GetButtonMenuItems(ribbonButton_), popupMenuTool_, ownerId_)
+        SetButtonOwnerGuid(sourceButton, ownerId)
+        SetMenuLabelDisplayStyle(GetPopupMenuSettings(menuTool), LabelMenuDisplayStyle.Header)
+        SetMenuSideStripVisible(GetPopupMenuSettings(menuTool), DefaultableBoolean.False)
+        ApplyToolTip(menuTool, GetToolTipText(sourceButton), GetToolCaption(sourceButton))
+        SetSettingsShowToolTips(GetPopupMenuSettings(menuTool), DefaultableBoolean.True)
+        AddMenuItems(GetButtonMenuItems(sourceButton), menuTool, ownerId)
     End Sub
 
-    Private Sub AddMenuItems(ribbonMenuItemCollection_ As RibbonMenuItemCollection, popupMenuTool_ As PopupMenuTool, id_ As Guid)
-        Dim menuItem_ As RibbonMenuItem
-
+    Private Sub AddMenuItems(menuItems As RibbonMenuItemCollection, menuTool As PopupMenuTool, id As Guid)
         ' Items are added in collection order, each with the same owner id.
-        For Each menuItem In ribbonMenuItemCollection_
-            BuildMenuItem(menuItem, popupMenuTool_, id_)
+        For Each menuItem In menuItems
+            BuildMenuItem(menuItem, menuTool, id)
         Next
     End Sub
 

@@ -1,6 +1,6 @@
 ' AboutDialog's InitializeComponent, which no fragment holds (the constructor in AboutDialog.New calls it): written
-' from the controls AboutDialog.vb, .designer and .2.Designer declare, wired to the handlers of the joined
-' Lorrevan AboutDialog (close, copy to clipboard, release borrowed licence) and showing its
+' from the controls AboutDialog.vb, .designer and .Controls.Designer declare, wired to the handlers of the joined
+' Lorrevan AboutDialog, AboutDialog.Actions (close, copy to clipboard, release borrowed licence) and showing its
 ' large-address-aware check. udsNetworkLicenses, which CopyToClipboard reads, is declared nowhere else. The three
 ' grids show the tables the load handler in AboutDialog.Load fills (UltraDataSource6/7/8: assemblies, platform modules,
 ' add-ons with their modules); its processor label and loading panel are declared here.

@@ -88,8 +88,8 @@ Partial Friend Class LateBoundHelpers
     Return FormatText(StringTable.GetString(35260), name, identifier.ToString, description)
   End Function
 
-  Private Function CreateModuleButton(key As String, module0 As Belritro.simplebim.Developer.Desktop.Loader.ModuleInfo) As ButtonTool
-    Return CreateToolButton(key, GetModuleName(module0), GetModuleDescription(module0), GetModuleDescription(module0), GetModuleImage(module0))
+  Private Function CreateModuleButton(key As String, info As Belritro.simplebim.Developer.Desktop.Loader.ModuleInfo) As ButtonTool
+    Return CreateToolButton(key, GetModuleName(info), GetModuleDescription(info), GetModuleDescription(info), GetModuleImage(info))
   End Function
 
   Private Function CreateToolButton(key As String, title As String, toolTipText As String, description As String, image As Image) As ButtonTool
@@ -251,8 +251,8 @@ Partial Friend Class LateBoundHelpers
 
   End Sub
 
-  Private Function IsExcludedModule(module0 As ModuleInfo) As Boolean
-    Return HasModuleSetting(GetModuleConfiguration(module0), StringTable.GetString(35534))
+  Private Function IsExcludedModule(info As ModuleInfo) As Boolean
+    Return HasModuleSetting(GetModuleConfiguration(info), StringTable.GetString(35534))
   End Function
 
   ''' <summary>

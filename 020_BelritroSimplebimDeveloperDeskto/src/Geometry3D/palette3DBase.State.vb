@@ -1,7 +1,7 @@
 Namespace Geometry3D
 Partial Public MustInherit Class palette3DBase
 
-    ' The palette's view state that its constructor (palette3DBase.5) starts with; written from
+    ' The palette's view state that its constructor (palette3DBase.Constructor.vb) starts with; written from
     ' those assignments, typed by the values they get.
     Private _tempFolder As String
     Private _selectedRowCount As Integer

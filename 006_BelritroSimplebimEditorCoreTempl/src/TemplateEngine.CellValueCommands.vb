@@ -245,7 +245,7 @@ Partial Public Class TemplateEngine
           For Each targetItemKeyOrName As String In targetItemKeyOrNames
 
               ' A Target of 0 means the target kind is not yet known.
-              If (setItem.Target = 0 OrElse setItem.Target = SetCellValueTarget.TableRows) Then
+              If (setItem.Target = SetCellValueTarget.Resolve OrElse setItem.Target = SetCellValueTarget.TableRows) Then
                   If (TryFindObjectClassIdentity(targetItemKeyOrName, setItem, dataModel, False, targetTable)) Then
 
                       ' This writes to the template item itself, so later runs of the same item
@@ -371,7 +371,7 @@ Partial Public Class TemplateEngine
           ' The group fallback runs only when no name resolved to a table. It uses the raw
           ' TargetKeyOrName, not the list of names built above.
           If Not (itemFound) Then
-              If (setItem.Target = 0 OrElse setItem.Target = SetCellValueTarget.GroupRows) Then
+              If (setItem.Target = SetCellValueTarget.Resolve OrElse setItem.Target = SetCellValueTarget.GroupRows) Then
                   If (TryGetGroupInScope(setItem.TargetKeyOrName, True, unitDefinitions, currentView, targetRowGroup, mustBeDisposed)) Then
                       itemFound = True
 

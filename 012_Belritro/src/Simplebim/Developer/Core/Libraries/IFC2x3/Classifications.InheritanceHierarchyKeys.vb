@@ -61,13 +61,12 @@ Partial Public Class Classifications
         ' The key is upper-case but the identifier is lower-case, and the display name keeps
         ' entityType as given. For example, schemaName "IFC 2x3" and entityType "WALL" give "ifc
         ' 2x3-vererbungshierarchie-wall". A Nothing schemaName throws.
-        Dim item As DataCube.Identification.SemanticClassification = model.Cube.Classifications.Add(GetInheritanceHierarchyKey(entityType),
-                                                                                                               entityType,
-                                                                                                               String.Format("{0} - Vererbungshierarchie", entityType),
-                                                                                                               Identities.GetIAIIdenitificationSource(model),
-                                                                                                               String.Format("{0}-vererbungshierarchie-{1}", schemaName.ToLower, entityType.ToLower),
-                                                                                                               parentClassification)
-        Return item
+        Return model.Cube.Classifications.Add(GetInheritanceHierarchyKey(entityType),
+                                              entityType,
+                                              String.Format("{0} - Vererbungshierarchie", entityType),
+                                              Identities.GetIAIIdenitificationSource(model),
+                                              String.Format("{0}-vererbungshierarchie-{1}", schemaName.ToLower, entityType.ToLower),
+                                              parentClassification)
     End Function
 
 End Class

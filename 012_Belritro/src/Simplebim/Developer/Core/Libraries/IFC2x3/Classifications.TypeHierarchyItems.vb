@@ -49,14 +49,12 @@ Partial Public Class Classifications
                                                                description As String,
                                                                parentClassification As SemanticClassification
                                                                ) As SemanticClassification
-        Dim typeClassification As SemanticClassification
-        typeClassification = model.Cube.Classifications.Add(GetTypeHierarchyKey(item),
-                                                            item,
-                                                            description,
-                                                            Identities.GetIAIIdenitificationSource(model),
-                                                            parentClassification
-                                                            )
-        Return typeClassification
+        Return model.Cube.Classifications.Add(GetTypeHierarchyKey(item),
+                                              item,
+                                              description,
+                                              Identities.GetIAIIdenitificationSource(model),
+                                              parentClassification
+                                              )
     End Function
 
     Private Shared Function AddPlainNamedClassification(model As Model,

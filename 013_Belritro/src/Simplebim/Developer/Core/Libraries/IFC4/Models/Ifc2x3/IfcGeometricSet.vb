@@ -33,7 +33,7 @@ Public Class IfcGeometricSet
                     ' Rows with no matching wrapper are dropped: three stored references with one
                     ' unwrappable read as two items.
                     If(ifcWrapper IsNot Nothing AndAlso TypeOf ifcWrapper Is Ifc2x3Base)
-                        result.Add(DirectCast(ifcWrapper,Ifc2x3Base))
+                        result.Add(ifcWrapper)
                     End If
                 Next
             End If

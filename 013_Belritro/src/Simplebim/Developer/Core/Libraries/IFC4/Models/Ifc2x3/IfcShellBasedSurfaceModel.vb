@@ -27,7 +27,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc2x3
                 If sourceList IsNot Nothing AndAlso sourceList.Count > 0 Then
                     For Each sourceItem In sourceList
                         ' Rows without an Ifc2x3Base wrapper are skipped.
-                        Dim dtoItem = TryCast(Factory.GetWrapper(sourceItem), Ifc2x3Base)
+                        Dim dtoItem = Factory.GetWrapper(sourceItem)
                         If dtoItem IsNot Nothing Then
                             list.Add(dtoItem)
                         End If

@@ -633,7 +633,7 @@ Public Class IfcResourceConstraintRelationship
                     ' Rows whose wrapper is Nothing or not an Ifc4Base are skipped, so the result
                     ' can hold fewer items than there are referenced rows.
                     If wrapped IsNot Nothing AndAlso TypeOf wrapped Is Ifc4Base Then
-                        resultList.Add(CType(wrapped, Ifc4Base))
+                        resultList.Add(wrapped)
                     End If
 
                 Next
@@ -713,7 +713,7 @@ Public Class IfcResourceApprovalRelationship
                     ' Rows whose wrapper is Nothing or not an Ifc4Base are left out, and the
                     ' returned list is a new copy. Write changes back through the setter.
                     If wrapped IsNot Nothing AndAlso TypeOf wrapped Is Ifc4Base Then
-                        resultList.Add(CType(wrapped, Ifc4Base))
+                        resultList.Add(wrapped)
                     End If
 
                 Next

@@ -192,7 +192,7 @@ Namespace IfcCubeImport
             ' The column is added the first time it is needed, so later rows in the same table
             ' reuse it.
             If ifcColumn Is Nothing Then
-                ifcColumn = table.Columns.Add(Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("CheckSum", _model), CType(6, ColumnType))
+                ifcColumn = table.Columns.Add(Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity("CheckSum", _model), ColumnType.String)
             End If
             row.Cells.Add(ifcColumn.Key, checkSum)
         End Sub

@@ -145,7 +145,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       Dim columnKey As String
       Dim identity As SemanticIdentity
 
-      sourceName = CStr(flatTable.Identities.SourceIdentity.Name)
+      sourceName = flatTable.Identities.SourceIdentity.Name
       If sourceName = "" Then
         sourceName = ""
       End If

@@ -54,8 +54,7 @@ Partial Public NotInheritable Class IFCFlatLayer
             Dim ReferencingEntityClassification As Belritro.simplebim.Developer.Core.DataCube.Identification.ClassificationBase
 
             ReferencingEntityClassification =
-                CType(o.Cube.Classifications,
-                    Belritro.simplebim.Developer.Core.DataCube.Identification.CubeClassificationCollection)(
+                o.Cube.Classifications(
                     PropertySetsClassificationKey)
 
             Dim MaterialsClassification As Belritro.simplebim.Developer.Core.DataCube.Identification.ClassificationBase
@@ -132,9 +131,9 @@ Partial Public NotInheritable Class IFCFlatLayer
 
                     Dim IfcPropertySetsColumn As ReferencedByColumn
 
-                    IfcPropertySetsColumn = CType(Table.Columns.Add(
+                    IfcPropertySetsColumn = Table.Columns.Add(
                         ColumnIdentity, MaterialsClassification,
-                        ReferringEntityPropertySetNamesColumnIdentity), ReferencedByColumn)
+                        ReferringEntityPropertySetNamesColumnIdentity)
 
                     FlatAspect(IfcPropertySetsColumn)
 

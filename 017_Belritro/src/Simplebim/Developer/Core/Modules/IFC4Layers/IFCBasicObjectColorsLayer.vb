@@ -299,22 +299,22 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
         ''' by this value.
         ''' </summary>
         Private Sub AddAppearance(ByRef model As Model)
-            model.Cube.Appearances3D.Add("Store", Drawing.Color.SteelBlue, 100)
-            model.Cube.Appearances3D.Add("Surface", Drawing.Color.LawnGreen, 100)
-            model.Cube.Appearances3D.Add("Line", Drawing.Color.Peru, 100)
+            model.Cube.Appearances3D.Add("Store", Drawing.Color.SteelBlue, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Surface", Drawing.Color.LawnGreen, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Line", Drawing.Color.Peru, ReferenceGeometry.TransparencyType.Opaque)
 
-            model.Cube.Appearances3D.Add("Document", Drawing.Color.LightSteelBlue, 100)
-            model.Cube.Appearances3D.Add("Features", Drawing.Color.PeachPuff, 100)
-            model.Cube.Appearances3D.Add("Coverings", Drawing.Color.Cornsilk, 100)
-            model.Cube.Appearances3D.Add("Facets", Drawing.Color.Moccasin, 100)
+            model.Cube.Appearances3D.Add("Document", Drawing.Color.LightSteelBlue, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Features", Drawing.Color.PeachPuff, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Coverings", Drawing.Color.Cornsilk, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Facets", Drawing.Color.Moccasin, ReferenceGeometry.TransparencyType.Opaque)
 
-            model.Cube.Appearances3D.Add("Groups", Drawing.Color.LightSkyBlue, 75)
-            model.Cube.Appearances3D.Add("Edges", Drawing.Color.LightSkyBlue, 100)
-            model.Cube.Appearances3D.Add("Vertices", Drawing.Color.Wheat, 100)
-            model.Cube.Appearances3D.Add("Entries", Drawing.Color.SeaGreen, 100)
+            model.Cube.Appearances3D.Add("Groups", Drawing.Color.LightSkyBlue, ReferenceGeometry.TransparencyType.Transparent25)
+            model.Cube.Appearances3D.Add("Edges", Drawing.Color.LightSkyBlue, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Vertices", Drawing.Color.Wheat, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Entries", Drawing.Color.SeaGreen, ReferenceGeometry.TransparencyType.Opaque)
 
-            model.Cube.Appearances3D.Add("Families", Drawing.Color.LightGray, 100)
-            model.Cube.Appearances3D.Add("Space", Drawing.Color.LightPink, 50)
+            model.Cube.Appearances3D.Add("Families", Drawing.Color.LightGray, ReferenceGeometry.TransparencyType.Opaque)
+            model.Cube.Appearances3D.Add("Space", Drawing.Color.LightPink, ReferenceGeometry.TransparencyType.Transparent50)
 
         End Sub
 

@@ -17,7 +17,7 @@ Public Class DragDropWrapper
 
     Public Sub New(item As DataModelView.TableView)
         Me.mTableView = item
-        Me.mModelView = CType(item.ModelView, DataModelView.ModelView)
+        Me.mModelView = item.ModelView
         ' Each wrapper gets a new Guid, so two wrappers around the same item can still be told
         ' apart.
         Me.mGuid = Guid.NewGuid
@@ -25,13 +25,13 @@ Public Class DragDropWrapper
 
     Public Sub New(item As DataModelView.ColumnView)
         Me.mColumnView = item
-        Me.mModelView = CType(item.Table.ModelView, DataModelView.ModelView)
+        Me.mModelView = item.Table.ModelView
         Me.mGuid = Guid.NewGuid
     End Sub
 
     Public Sub New(item As DataModelView.RowView)
         Me.mRowView = item
-        Me.mModelView = CType(item.Table.ModelView, DataModelView.ModelView)
+        Me.mModelView = item.Table.ModelView
         Me.mGuid = Guid.NewGuid
     End Sub
 
@@ -112,7 +112,7 @@ Public Class DragDropWrapper
     ''' <summary>Creates new instance of drag-drop wrapper for group.</summary>
     Public Sub New(item As DataModelView.RowViewGroup)
         Me.mGroup = item
-        Me.mModelView = CType(item.ModelView, DataModelView.ModelView)
+        Me.mModelView = item.ModelView
         Me.mGuid = Guid.NewGuid
     End Sub
 
@@ -191,14 +191,14 @@ Public Class DragDropWrapper
             If Me.IsTable Then
                 Return Me.mTableView
             ElseIf Me.IsRow Then
-                Return CType(Me.mRowView.Table, DataModelView.TableView)
+                Return Me.mRowView.Table
             ElseIf Me.IsColumn Then
-                Return CType(Me.mColumnView.Table, DataModelView.TableView)
+                Return Me.mColumnView.Table
             ElseIf Me.IsCell Then
                 ' A cell's table is resolved by key among the model view's filtered-in tables.
                 ' The result is the view's TableView for the cell's model table, not the model
                 ' table itself.
-                Return CType(Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key), DataModelView.TableView)
+                Return Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key)
             ElseIf Me.HasRowCollection Then
                 Return Me.GetInputTable()
             End If
@@ -219,7 +219,7 @@ Public Class DragDropWrapper
                 ' A group collection yields a single group only when it holds exactly one;
                 ' with zero or several groups this is Nothing.
                 If Me.GroupCollection.Count = 1 Then
-                    Return CType(Me.GroupCollection.First, DataModelView.RowViewGroup)
+                    Return Me.GroupCollection.First
                 End If
             End If
             Return Nothing
@@ -335,9 +335,9 @@ Public Class DragDropWrapper
             ElseIf Me.IsCell Then
                 ' Both the table and the column are looked up by key in the filtered-in views.
                 ' If the table lookup yields Nothing, so does this property.
-                Dim myTableView As DataModelView.TableView = CType(Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key), DataModelView.TableView)
+                Dim myTableView As DataModelView.TableView = Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key)
                 If myTableView IsNot Nothing Then
-                    Return CType(myTableView.FilteredInColumns(Me.mCell.Column.Key), DataModelView.ColumnView)
+                    Return myTableView.FilteredInColumns(Me.mCell.Column.Key)
                 End If
             End If
             Return Nothing
@@ -355,9 +355,9 @@ Public Class DragDropWrapper
                 Return Me.mRowView
             End If
             If Me.IsCell Then
-                Dim myTableView As DataModelView.TableView = CType(Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key), DataModelView.TableView)
+                Dim myTableView As DataModelView.TableView = Me.mModelView.FilteredInTables.Item(Me.mCell.Table.Key)
                 If myTableView IsNot Nothing Then
-                    Return CType(myTableView.FilteredInRows.Item(Me.mCell.Row), DataModelView.RowView)
+                    Return myTableView.FilteredInRows.Item(Me.mCell.Row)
                 End If
             End If
             ' A collection yields a row only when it holds exactly one. This check comes after
@@ -365,7 +365,7 @@ Public Class DragDropWrapper
             If Me.HasRowCollection Then
                 Dim myRowCollection As DataModelView.RowViewCollection = Me.RowCollection
                 If myRowCollection.Count = 1 Then
-                    Return CType(myRowCollection.First, DataModelView.RowView)
+                    Return myRowCollection.First
                 End If
             End If
             Return Nothing
@@ -386,7 +386,7 @@ Public Class DragDropWrapper
                 Return New DataModelView.RowViewCollection(Me.mTableView.FilteredInRows)
             ElseIf Me.IsModelRowQuery Then
                 ' The query runs on each read; nothing is cached.
-                Return CType(Me.mModelView.RunQuery(Me.ModelRowQuery), DataModelView.RowViewCollection)
+                Return Me.mModelView.RunQuery(Me.ModelRowQuery)
             ElseIf Me.IsGroup Then
                 Return New DataModelView.RowViewCollection(Me.mGroup.FilteredInRows)
             ElseIf Me.IsGroupCollection Or Me.IsGroupCategory Then
@@ -467,7 +467,7 @@ Public Class DragDropWrapper
             ElseIf Me.IsActorKeyCollection Then
                 Return Me.mActorKeys
             ElseIf Me.HasRowCollection Then
-                Return CType(Me.mModelView.GetActorsReferencedByRows(Me.RowCollection), Identification.ActorKeyValueCollection)
+                Return Me.mModelView.GetActorsReferencedByRows(Me.RowCollection)
             Else
                 ' This never returns Nothing; an empty collection stands for no actors.
                 ' Actor3DKeyCollection and Actor2DKeyCollection follow the same rule.
@@ -488,9 +488,9 @@ Public Class DragDropWrapper
             ElseIf Me.IsActor3DKeyCollection Then
                 ' This needs mModelView, since the split into 3D keys is made against the
                 ' model.
-                Return CType(Me.mActorKeys.GetActor3DKeys(Me.mModelView.Model), Query.Actor3DKeyCollection)
+                Return Me.mActorKeys.GetActor3DKeys(Me.mModelView.Model)
             ElseIf Me.HasRowCollection Then
-                Return CType(Me.mModelView.GetActors3DReferencedByRows(Me.RowCollection), Query.Actor3DKeyCollection)
+                Return Me.mModelView.GetActors3DReferencedByRows(Me.RowCollection)
             Else
                 Return New Query.Actor3DKeyCollection
             End If
@@ -507,9 +507,9 @@ Public Class DragDropWrapper
                 myActorKeyCollection.Add(New Identification.Actor2DKey(Me.mActorInt3D.Value))
                 Return myActorKeyCollection
             ElseIf Me.IsActor2DKeyCollection Then
-                Return CType(Me.mActorKeys.GetActor2DKeys(Me.mModelView.Model), Query.Actor2DKeyCollection)
+                Return Me.mActorKeys.GetActor2DKeys(Me.mModelView.Model)
             ElseIf Me.HasRowCollection Then
-                Return CType(Me.mModelView.GetActors2DReferencedByRows(Me.RowCollection), Query.Actor2DKeyCollection)
+                Return Me.mModelView.GetActors2DReferencedByRows(Me.RowCollection)
             Else
                 Return New Query.Actor2DKeyCollection
             End If
@@ -534,8 +534,8 @@ Public Class DragDropWrapper
         If Me.RowCollection.Count <> 0 Then
             For Each per As DataModelView.RowView In Me.RowCollection
                 If inputTable Is Nothing Then
-                    inputTable = CType(per.Table, DataModelView.TableView)
-                ElseIf inputTable.Key <> CType(per.Table, DataModelView.TableView).Key Then
+                    inputTable = per.Table
+                ElseIf inputTable.Key <> per.Table.Key Then
                     Return Nothing
                 End If
             Next

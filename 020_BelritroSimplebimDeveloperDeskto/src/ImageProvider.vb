@@ -43,7 +43,7 @@ Public Class ImageProvider
         Dim image As Bitmap
 
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetModelImage(model, size), Bitmap)
+            image = _CustomImageProvider.GetModelImage(model, size)
         End If
 
         ' If no custom provider or specified modelnot supported by custom image provider
@@ -80,7 +80,7 @@ Public Class ImageProvider
         Dim image As Bitmap
 
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetTableImage(table, size), Bitmap)
+            image = _CustomImageProvider.GetTableImage(table, size)
         End If
 
         ' The built-in fallback also runs when a provider exists but returns Nothing, so a
@@ -114,7 +114,7 @@ Public Class ImageProvider
 
         Select Case size
             Case ImageSize.Size16
-                image = CType(My.Resources.Table16, Bitmap)
+                image = My.Resources.Table16
             Case ImageSize.Size24
 
             Case ImageSize.Size32
@@ -137,7 +137,7 @@ Public Class ImageProvider
 
         Select Case size
             Case ImageSize.Size16
-                image = CType(My.Resources.TableWithReferenceGeometry16, Bitmap)
+                image = My.Resources.TableWithReferenceGeometry16
             Case ImageSize.Size24
 
             Case ImageSize.Size32
@@ -161,7 +161,7 @@ Public Class ImageProvider
 
         Select Case size
             Case ImageSize.Size16
-                image = CType(My.Resources.EmptyTable16, Bitmap)
+                image = My.Resources.EmptyTable16
             Case ImageSize.Size24
 
             Case ImageSize.Size32
@@ -187,7 +187,7 @@ Public Class ImageProvider
         Dim image As Bitmap
 
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetColumnImage(column, size), Bitmap)
+            image = _CustomImageProvider.GetColumnImage(column, size)
         End If
 
         ' Same provider-first rule as for tables. The column must not be Nothing here because
@@ -212,7 +212,7 @@ Public Class ImageProvider
 
         Select Case size
             Case ImageSize.Size16
-                image = CType(My.Resources.Column16, Bitmap)
+                image = My.Resources.Column16
             Case ImageSize.Size24
 
             Case ImageSize.Size32
@@ -236,7 +236,7 @@ Public Class ImageProvider
 
         Select Case size
             Case ImageSize.Size16
-                image = CType(My.Resources.EmptyColumn16, Bitmap)
+                image = My.Resources.EmptyColumn16
             Case ImageSize.Size24
 
             Case ImageSize.Size32
@@ -262,7 +262,7 @@ Public Class ImageProvider
         Dim image As Bitmap
 
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetRowImage(row, size), Bitmap)
+            image = _CustomImageProvider.GetRowImage(row, size)
         End If
 
         ' The image from the provider is replaced only inside this branch, so a non-Nothing
@@ -271,7 +271,7 @@ Public Class ImageProvider
 
             Select Case size
                 Case ImageSize.Size16
-                    image = CType(My.Resources.Row16, Bitmap)
+                    image = My.Resources.Row16
                 Case ImageSize.Size24
 
                 Case ImageSize.Size32
@@ -294,14 +294,14 @@ Public Class ImageProvider
         Dim image As Bitmap
 
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetRowCollectionImage(rowCollection, size), Bitmap)
+            image = _CustomImageProvider.GetRowCollectionImage(rowCollection, size)
         End If
 
         If _CustomImageProvider Is Nothing OrElse image Is Nothing Then
 
             Select Case size
                 Case ImageSize.Size16
-                    image = CType(My.Resources.RowCollection16, Bitmap)
+                    image = My.Resources.RowCollection16
                 Case ImageSize.Size24
 
                 Case ImageSize.Size32
@@ -328,7 +328,7 @@ Public Class ImageProvider
         Dim image As Bitmap
 
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetCellImage(cell, size), Bitmap)
+            image = _CustomImageProvider.GetCellImage(cell, size)
         End If
 
         If _CustomImageProvider Is Nothing OrElse image Is Nothing Then
@@ -339,13 +339,13 @@ Public Class ImageProvider
             Select Case size
                 Case ImageSize.Size16
                     If TypeOf cell.Value Is CellValues.ReferenceValue Then
-                        Return CType(My.Resources.Properties16, Bitmap)
+                        Return My.Resources.Properties16
                     Else
 
                         If TypeOf cell.Value Is CellValues.ReferenceValueList Then
-                            Return CType(My.Resources.Properties16, Bitmap)
+                            Return My.Resources.Properties16
                         Else
-                            Return CType(My.Resources.Cell16, Bitmap)
+                            Return My.Resources.Cell16
                         End If
                     End If
             End Select
@@ -363,7 +363,7 @@ Public Class ImageProvider
     Public Function GetValueImage(ByVal value As CellValueBase, size As ImageSize) As System.Drawing.Bitmap Implements IImageProvider.GetValueImage
         Dim image As Bitmap
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetValueImage(value, size), Bitmap)
+            image = _CustomImageProvider.GetValueImage(value, size)
         End If
 
         If _CustomImageProvider Is Nothing OrElse image Is Nothing Then
@@ -372,12 +372,12 @@ Public Class ImageProvider
             Select Case size
                 Case ImageSize.Size16
                     If TypeOf value Is CellValues.ReferenceValue Then
-                        Return CType(My.Resources.Properties16, Bitmap)
+                        Return My.Resources.Properties16
                     Else
                         If TypeOf value Is CellValues.ReferenceValueList Then
-                            Return CType(My.Resources.Properties16, Bitmap)
+                            Return My.Resources.Properties16
                         Else
-                            Return CType(My.Resources.Cell16, Bitmap)
+                            Return My.Resources.Cell16
                         End If
                     End If
             End Select
@@ -393,7 +393,7 @@ Public Class ImageProvider
     Public Function GetCellImage(column As ColumnBase, size As ImageSize) As System.Drawing.Bitmap Implements IImageProvider.GetCellImage
         Dim image As Bitmap
         If _CustomImageProvider IsNot Nothing Then
-            image = CType(_CustomImageProvider.GetCellImage(column, size), Bitmap)
+            image = _CustomImageProvider.GetCellImage(column, size)
         End If
 
         If _CustomImageProvider Is Nothing OrElse image Is Nothing Then
@@ -403,9 +403,9 @@ Public Class ImageProvider
                     ' A column that is Nothing fails both tests and falls through to Cell16,
                     ' because TypeOf Nothing is always False.
                     If TypeOf column Is Columns.ReferenceColumn Then
-                        Return CType(My.Resources.Properties16, Bitmap)
+                        Return My.Resources.Properties16
                     Else
-                        Return CType(My.Resources.Cell16, Bitmap)
+                        Return My.Resources.Cell16
                     End If
 
             End Select

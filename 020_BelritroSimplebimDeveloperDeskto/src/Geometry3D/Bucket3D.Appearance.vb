@@ -56,7 +56,7 @@ Namespace Geometry3D
             Dim lump As Double() = Nothing
             ' CType throws InvalidCastException if the component returns something other than a
             ' Double array. Nothing passes through as Nothing.
-            lump = CType(_engine3D.getTransformation(viewport, id), Double())
+            lump = _engine3D.getTransformation(viewport, id)
             If Not lump Is Nothing Then
                 dumpcik = lump
             Else
@@ -74,7 +74,7 @@ Namespace Geometry3D
         End Sub
 
         Private Function getTranslation(viewport As Integer, id As Integer) As Double()
-            Return CType(_engine3D.getTransformation(viewport, id), Double())
+            Return _engine3D.getTransformation(viewport, id)
         End Function
 
 #End Region

@@ -75,9 +75,9 @@ Namespace Geometry3D
                 Dim actors As List(Of DataCube.ReferenceGeometry.ActorBase) = New List(Of DataCube.ReferenceGeometry.ActorBase)
                 ' The Actors collections must be the concrete Actor3DCollection and
                 ' Actor2DCollection types, otherwise DirectCast throws InvalidCastException.
-                If DirectCast(_modelView.Model.ReferenceGeometry3D.Actors, DataCube.ReferenceGeometry.Actor3DCollection).TryGetActor(actorKey, actor3D) = True Then
+                If _modelView.Model.ReferenceGeometry3D.Actors.TryGetActor(actorKey, actor3D) = True Then
                     actors.Add(actor3D)
-                ElseIf DirectCast(_modelView.Model.ReferenceGeometry2D.Actors, DataCube.ReferenceGeometry.Actor2DCollection).TryGetActor(actorKey, actor2D) = True Then
+                ElseIf _modelView.Model.ReferenceGeometry2D.Actors.TryGetActor(actorKey, actor2D) = True Then
                     actors.Add(actor2D)
                 End If
                 ' Called even when the key matched no actor, in which case the list is empty.

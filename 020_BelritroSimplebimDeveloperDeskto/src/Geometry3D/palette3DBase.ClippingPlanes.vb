@@ -98,7 +98,7 @@ Partial Public MustInherit Class palette3DBase
             Return False
         End If
 
-        Dim modelLengthUnit = DirectCast(Me.Model.Units.LengthUnit, LengthUnit)
+        Dim modelLengthUnit = Me.Model.Units.LengthUnit
 
         If Not Core.Application.UnitUtility.CanConvertMeasureValue(modelLengthUnit, targetUnit) Then
             Return False

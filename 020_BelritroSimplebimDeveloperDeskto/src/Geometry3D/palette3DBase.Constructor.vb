@@ -119,7 +119,7 @@ Namespace Geometry3D
                 ' an object that is not a configPalette3DBase, the CType below throws
                 ' InvalidCastException.
                 If Me._configuration Is Nothing Then Me._configuration = New configPalette3DBase()
-                Return CType(Me._configuration, configPalette3DBase)
+                Return Me._configuration
             End Get
         End Property
 

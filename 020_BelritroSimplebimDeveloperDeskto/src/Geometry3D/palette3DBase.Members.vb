@@ -200,7 +200,7 @@ Namespace Geometry3D
 
         Private ReadOnly Property ViewportControl As Control
             Get
-                Return CType(Engine3D.getRendererWindowControl(), Control)
+                Return Engine3D.getRendererWindowControl()
             End Get
         End Property
 

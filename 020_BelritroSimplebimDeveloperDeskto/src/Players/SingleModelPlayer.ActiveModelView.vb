@@ -9,7 +9,7 @@ Partial Public Class SingleModelPlayer
     Public Sub ActivateModelView(modelView As Core.DataCube.DataModelView.ModelView)
         Dim different As Boolean
 
-        Dim moduleView = CType(CubePlayer.GetModelViewModule(modelView.InstanceGuid), Core.Runtime.IModelViewModule)
+        Dim moduleView = CubePlayer.GetModelViewModule(modelView.InstanceGuid)
 
         ' With no active model, the flag counts as a model change. Otherwise it is a change only
         ' when the view's owner model has a different id.
@@ -55,7 +55,7 @@ Partial Public Class SingleModelPlayer
             End If
         End If
 
-        p = CType(CubePlayer.GetModelViewModule(guid), Core.Runtime.IModelViewModule)
+        p = CubePlayer.GetModelViewModule(guid)
 
         ' An id with no registered module view is ignored silently and no events are raised.
         If p Is Nothing Then Return
@@ -118,7 +118,7 @@ Partial Public Class SingleModelPlayer
 
             ' The lookup uses the active view id. Returns Nothing when no module is registered or
             ' the module has no ribbon tab.
-            Module2 = CType(CubePlayer.GetModelViewModule(ActiveModelView.InstanceGuid), Core.Runtime.IModelViewModule)
+            Module2 = CubePlayer.GetModelViewModule(ActiveModelView.InstanceGuid)
             If Module2 Is Nothing Then
                 Return Nothing
 
@@ -142,7 +142,7 @@ Partial Public Class SingleModelPlayer
         Get
             Dim Module2 As Core.Runtime.IModelViewModule
 
-            Module2 = CType(CubePlayer.GetModelViewModule(ActiveModelView.InstanceGuid), Core.Runtime.IModelViewModule)
+            Module2 = CubePlayer.GetModelViewModule(ActiveModelView.InstanceGuid)
             If Module2 Is Nothing Then
                 Return Nothing
 

@@ -103,7 +103,7 @@ Partial Public Class SingleModelPlayer
         Dim _rowViewGroup As DataModelView.RowViewGroup = Nothing
         ' Only groups that have a counterpart in the active view are used. If none match, the
         ' selection is still replaced, with an empty one.
-        For Each _rowDataGroup In CType(item.GetGroups(True), DataModel.RowGroupReadOnlyCollection)
+        For Each _rowDataGroup In item.GetGroups(True)
             If ActiveModelView.ModelView.InScopeGroups.TryGetGroup(_rowDataGroup, _rowViewGroup) Then
                 list.Add(_rowViewGroup)
             End If

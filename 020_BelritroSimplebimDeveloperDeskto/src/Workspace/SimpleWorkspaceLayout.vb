@@ -107,7 +107,7 @@ Namespace Workspace
 		Public ReadOnly Property ClonedCanvasSettings As StandaloneSettings
 			Get
 				' Just clone object
-				If Not Me._canvasSettings Is Nothing Then Return DirectCast(Me._canvasSettings.Clone(), StandaloneSettings)
+				If Not Me._canvasSettings Is Nothing Then Return Me._canvasSettings.Clone()
 
 				Return Nothing
 			End Get

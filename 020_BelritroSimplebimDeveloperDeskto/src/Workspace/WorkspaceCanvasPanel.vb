@@ -86,7 +86,7 @@ Namespace Workspace
 		Public ReadOnly Property ClonedCanvasSettings As StandaloneSettings
 			Get
 				' Just clone object
-				If Not Me._canvasSettings Is Nothing Then Return DirectCast(Me._canvasSettings.Clone(), StandaloneSettings)
+				If Not Me._canvasSettings Is Nothing Then Return Me._canvasSettings.Clone()
 
 				' Callers must handle Nothing when no settings have been assigned.
 				Return Nothing

@@ -227,7 +227,7 @@ Namespace IfcDataImport
                                         ' type stays with the value. Integer selects are stored as
                                         ' Double.
                                         Call currentRow.Cells.Add(column.Key, CDbl(adbLongValue),
-                                                                  CStr(ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0))))
+                                                                  ClassificationWriter.ReadAnsiPointer(sdaiGetADBTypePath(entAttributeADB, 0)))
 
                                     Case sdaiLOGICAL
                                         Call sdaiGetADBValue(entAttributeADB, sdaiUNICODE, adbLongValue)

@@ -271,7 +271,7 @@ Namespace IfcDataImport
 			If Not sourceTable.Classifications.Contains(Me._modelHierarchyKey) Then Return True
 			' Type objects must reference through their RDB_ column. Other tables need both the
 			' TYP_ and ID_ columns to qualify.
-			If sourceTable.Identities.Contains(CStr(IFC2x3.Identities.GetEntityIdentityKey("IFCTYPEOBJECT"))) Then
+			If sourceTable.Identities.Contains(IFC2x3.Identities.GetEntityIdentityKey("IFCTYPEOBJECT")) Then
 				relatingColumn = sourceTable.Columns(String.Concat("RDB_", Me._relatingLookup(sourceTable.Identities.SourceIdentity.Name)))
 				If Me.IsReferencingColumn(instance, relatingColumn) Then Return True
 				Return False

@@ -149,7 +149,7 @@ Namespace IfcImport
 			' The hash column is added on demand, so the hash is stored even for tables built
 			' without it.
 			If column Is Nothing Then
-				column = headerTable.Columns.Add(CType(Identities.GetIdentity(StringResources.StringResources.GetString(50222), _model), IdentityBase), CType(6, ColumnType))
+				column = headerTable.Columns.Add(CType(Identities.GetIdentity(StringResources.StringResources.GetString(50222), _model), IdentityBase), ColumnType.String)
 			End If
 			headerRow.Cells.Add(column.Key, hash)
 		End Sub

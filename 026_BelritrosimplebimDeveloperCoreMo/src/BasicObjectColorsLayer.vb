@@ -215,20 +215,20 @@ Partial Public NotInheritable Class BasicObjectColorsLayer
 
         ' Every name GetCategoryColor can return is registered here. The palette only exists after
         ' this method runs.
-        model.Cube.Appearances3D.Add(STEEL_LIGHTSTEELBLUE, Color.SteelBlue, 100)
-        model.Cube.Appearances3D.Add(STEEL_LAWNGREEN, Color.LawnGreen, 100)
-        model.Cube.Appearances3D.Add(STEEL_PERU, Color.Peru, 100)
-        model.Cube.Appearances3D.Add(CONCRETE_LIGHTSTEELBLUE, Color.LightSteelBlue, 100)
-        model.Cube.Appearances3D.Add(CONCRETE_PEACHPUFF, Color.PeachPuff, 100)
-        model.Cube.Appearances3D.Add(CONCRETE_CORNSILK, Color.Cornsilk, 100)
-        model.Cube.Appearances3D.Add(CONCRETE_MOCCASIN, Color.Moccasin, 100)
+        model.Cube.Appearances3D.Add(STEEL_LIGHTSTEELBLUE, Color.SteelBlue, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(STEEL_LAWNGREEN, Color.LawnGreen, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(STEEL_PERU, Color.Peru, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(CONCRETE_LIGHTSTEELBLUE, Color.LightSteelBlue, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(CONCRETE_PEACHPUFF, Color.PeachPuff, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(CONCRETE_CORNSILK, Color.Cornsilk, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(CONCRETE_MOCCASIN, Color.Moccasin, TransparencyType.Opaque)
         '------------------------------------------
-        model.Cube.Appearances3D.Add(MISC_LIGHTSKYBLUE_25, Color.LightSkyBlue, 75)
-        model.Cube.Appearances3D.Add(MISC_LIGHTSKYBLUE_100, Color.LightSkyBlue, 100)
-        model.Cube.Appearances3D.Add(MISC_WHEAT, Color.Wheat, 100)
-        model.Cube.Appearances3D.Add(MISC_SEAGREEN, Color.SeaGreen, 100)
-        model.Cube.Appearances3D.Add(MISC_LIGHTGREY, Color.LightGray, 100)
-        model.Cube.Appearances3D.Add(LIGHTPINK_50, Color.LightPink, 50)
+        model.Cube.Appearances3D.Add(MISC_LIGHTSKYBLUE_25, Color.LightSkyBlue, TransparencyType.Transparent25)
+        model.Cube.Appearances3D.Add(MISC_LIGHTSKYBLUE_100, Color.LightSkyBlue, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(MISC_WHEAT, Color.Wheat, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(MISC_SEAGREEN, Color.SeaGreen, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(MISC_LIGHTGREY, Color.LightGray, TransparencyType.Opaque)
+        model.Cube.Appearances3D.Add(LIGHTPINK_50, Color.LightPink, TransparencyType.Transparent50)
 
     End Sub
 

@@ -95,7 +95,7 @@ Public Structure FractionValue
 
 	Public ReadOnly Property RoundedValue As Double
 		Get
-			Return m_whole + CDbl(m_numerator / m_denominator)
+			Return m_whole + m_numerator / m_denominator
 		End Get
 	End Property
 

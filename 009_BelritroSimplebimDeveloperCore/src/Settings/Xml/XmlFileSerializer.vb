@@ -181,14 +181,14 @@ Namespace Settings.Xml
             settingsFile = New XmlFile
 
             'Értékek hozzáadása
-            For Each value As SettingsValueBase In CType(node.Values, SettingsValueCollection)
+            For Each value As SettingsValueBase In node.Values
                 If Helper.TryConvertSimpleValueToXmlValue(value, settingsValue) Then
                     settingsFile.Values.Add(settingsValue)
                 End If
             Next
 
             'Csomópontok hozzáadása
-            For Each childNode As SettingsNode In CType(node.Nodes, SettingsNodeCollection)
+            For Each childNode As SettingsNode In node.Nodes
                 settingsFile.Nodes.Add(ToXmlNode(childNode))
             Next
 
@@ -208,14 +208,14 @@ Namespace Settings.Xml
             result.Key = node.Key
 
             'Értékek hozzáadása
-            For Each value As SettingsValueBase In CType(node.Values, SettingsValueCollection)
+            For Each value As SettingsValueBase In node.Values
                 If Helper.TryConvertSimpleValueToXmlValue(value, settingsValue) Then
                     result.Values.Add(settingsValue)
                 End If
             Next
 
             'Csomópontok rekurzív beszúrása
-            For Each childNode As SettingsNode In CType(node.Nodes, SettingsNodeCollection)
+            For Each childNode As SettingsNode In node.Nodes
                 result.Nodes.Add(ToXmlNode(childNode))
             Next
 
@@ -239,7 +239,7 @@ Namespace Settings.Xml
         Public Shared Sub Read(ByVal path As String, ByVal file As String, [extension] As String)
             ' Reading merges into existing nodes, so the application settings are cleared first to
             ' drop values from an earlier load.
-            CType([Application].Settings, ApplicationSettings).Clear(My.Resources.ApplicationSettingsKey)
+            [Application].Settings.Clear(My.Resources.ApplicationSettingsKey)
             Read([Application].Settings, path, file, [extension])
         End Sub
 

@@ -278,8 +278,7 @@ Public Class ModuleConfiguration
             If s.Contains(separator) Then
                 ' Each character of separator splits on its own, so "," and ";" together as
                 ' ",;" split on either. Empty segments are kept, and "a==b" gives a, "", b.
-                Dim l As String() = s.Split(separator.ToCharArray)
-                value.AddRange(l)
+                value.AddRange(s.Split(separator.ToCharArray))
             Else
                 value.Add(s)
             End If

@@ -296,7 +296,7 @@ Public Class OctreeNode
             'loop through the children this object can exist in.
             obj = Nothing
             For Each child As OctreeNode In children
-                obj = CType(child.RemoveNode(leaf), DataModel.Row)
+                obj = child.RemoveNode(leaf)
             Next
             ' Nothing is returned when the box overlaps no child leaf.
             Return obj

@@ -298,7 +298,7 @@ Namespace Loader
                 ' cubifier. As a result, GetCubifierInfo and GetCubifier return Nothing for a
                 ' disabled one.
                 If _Dravarex.Contains(guid.ToString) Then
-                    Return DirectCast(_Dravarex(guid.ToString), ModuleInfo).Enabled
+                    Return _Dravarex(guid.ToString).Enabled
                 Else
                     Return False
                 End If

@@ -54,7 +54,7 @@ Namespace ModelLoading
             Me._progressReporter = overallReporter
 
             For Each g In guids
-                Dim layer = CType(frame.ModuleLoader.GetLayer(g), ILayerModule)
+                Dim layer = frame.ModuleLoader.GetLayer(g)
                 If layer IsNot Nothing Then
                     Me.LoadLayer(layer, model)
                     Me._progressReporter = overallReporter

@@ -314,7 +314,7 @@ Namespace App.RibbonState
 
         ' The selected ValueListItem is mapped back to the item of the ribbon model before it is
         ' set.
-        SetDropdownSelectedItem(_dropDownLists(name), FindRibbonListItem(_dropDownLists(name), DirectCast(tool.SelectedItem, ValueListItem)))
+        SetDropdownSelectedItem(_dropDownLists(name), FindRibbonListItem(_dropDownLists(name), tool.SelectedItem))
 
       ElseIf _textBoxes.ContainsKey(name) Then
 

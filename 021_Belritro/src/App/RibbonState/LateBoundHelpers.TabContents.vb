@@ -167,7 +167,7 @@ Partial Friend Class LateBoundHelpers
                     'Register PropertyChanged event which is handle for disabling/enabling a child state button which is added directly to CF button tool
                     AddHandler DirectCast(checkBoxItem, RibbonToolBase).EnabledChanged, AddressOf SyncToolState
                     'Register PropertyChanged event which is handle for synchronizing states of child state button and parent control state
-                    AddHandler DirectCast(checkBoxItem, RibbonCheckBox).CheckedChanged, AddressOf ToggleCheckBoxState
+                    AddHandler checkBoxItem.CheckedChanged, AddressOf ToggleCheckBoxState
 
                 ElseIf TypeOf sourceTool Is RibbonButton Then
                     Dim buttonItem = CType(sourceTool, RibbonButton)

@@ -227,7 +227,7 @@ Partial Public Class BuiltInFunctions
                     End If
                     If isModelViewJumpOut = False Then
                         ' The loop only takes the first view and stops.
-                        For Each modelView In CType(dataModel.ModelViews, Core.DataCube.DataModelView.ModelViewCollection)
+                        For Each modelView In dataModel.ModelViews
                             Me._parentFrame.ModelPlayer.ActivateModelView(modelView.InstanceGuid)
                             isModelViewJumpOut = True
                             Exit For

@@ -66,10 +66,10 @@ Partial Public Class DockFrame
         ' Without an explicit view, the current child player must have a current view with a data
         ' model view.
         If e.ModelView IsNot Nothing Then
-            dataModelView = CType(e.ModelView, ModelView)
+            dataModelView = e.ModelView
         Else
             ' Falls back to the view the user is currently looking at.
-            dataModelView = CType(Me.ModelPlayer.ActiveModelView.ModelView, ModelView)
+            dataModelView = Me.ModelPlayer.ActiveModelView.ModelView
         End If
 
         If e.FileNameIsDefined Then

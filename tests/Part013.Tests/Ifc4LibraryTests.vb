@@ -19,7 +19,7 @@ Public Class Ifc4LibraryTests
     ' and then the importer (015 DataCubeAccessors.MergeInverseAttributes) call them, each as far as
     ' the hidden ids let it run. Left out, where a key names no table or classification:
     ' - Classifications.AddInheritanceHierarchyClassification: 238 classes (hidden ids) are added,
-    '   then Classifications.vb:367 model.Tables(467572), a bare id, finds no table;
+    '   then Classifications.InheritanceTree.vb:367 model.Tables(467572), a bare id, finds no table;
     ' - Classifications.AddModelHierarchyClassification: 61 classifications are added, then
     '   ClassificationsIfcAssets.vb:125 model.Tables("Door"): no table holds that identity;
     ' - Jump.AddJumpColumns: IfcLib.vb:109 reads part 1 of GetRelAttributeDictionary's keys, whose

@@ -1,6 +1,6 @@
 ' The IFC2x3 identity texts that Identities.KeysAndIdentities.vb reads (My.Resources.IFC2X3), missing from the first
 ' commit: the key formats and metadata keys carry the values of the matching constants in
-' Identities.vb, the other texts plain wording made from their names. It stands in the IFC2x3
+' Identities.Constants.vb, the other texts plain wording made from their names. It stands in the IFC2x3
 ' namespace so that My.Resources there binds here, not to part 009's Core.My.Resources.
 Namespace Simplebim.Developer.Core.Libraries.IFC2x3.My.Resources
 

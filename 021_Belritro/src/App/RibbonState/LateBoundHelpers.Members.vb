@@ -1,7 +1,7 @@
 ' The late-bound accessors the LateBoundHelpers files call and no file declares, written from their
 ' callers: each reads or sets the member its name gives on the object handed in (toolbar tools,
 ' ribbon model items of part 020, frame configuration, exchange sequences, module infos), the way
-' ModuleMenuBuilder.11 writes the ones of the other version.
+' ModuleMenuBuilder.LateBoundAccessors.Repeat.vb writes the ones of the other version.
 Imports System.Collections.ObjectModel
 Imports Belritro.simplebim.Developer.Desktop.Frame
 Imports Infragistics.Win

@@ -1,4 +1,4 @@
-' The constructor LateBoundHelpers lacks, in the form its callers use (DockFrame.3.2: frame, toolbars
+' The constructor LateBoundHelpers lacks, in the form its callers use (DockFrame.Load.Repeat.vb: frame, toolbars
 ' manager, frame configuration, module loader); it keeps them, creates the tool dictionaries and
 ' builds the ribbon from the frame configuration.
 Imports Belritro.simplebim.Developer.Desktop.Frame

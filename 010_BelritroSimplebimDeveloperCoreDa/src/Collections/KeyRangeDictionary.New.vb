@@ -5,7 +5,7 @@ Namespace Collections
 Partial Public Class KeyRangeDictionary(Of TValue)
 
     ''' <summary>
-    ''' A dictionary for the keys minKey through maxKey, in blocks of 4000 keys (the block size KeyRangeDictionary.2.vb
+    ''' A dictionary for the keys minKey through maxKey, in blocks of 4000 keys (the block size KeyRangeDictionary.Repeat.vb
     ''' names), each block a dictionary keyed by the full key.
     ''' </summary>
     Public Sub New(minKey As Integer, maxKey As Integer)

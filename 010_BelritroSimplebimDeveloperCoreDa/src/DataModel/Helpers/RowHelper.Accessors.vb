@@ -1,5 +1,5 @@
 ' Written for part 010 from the calls of RowHelper's pieces: the accessors RowHelper.vb's
-' TryGetCellValue/GetString members read the row, table, columns and cells through (RowHelper.12.vb
+' TryGetCellValue/GetString members read the row, table, columns and cells through (RowHelper.Repeat.vb
 ' reads the same members inline), and the two casts RowHelper.DoubleValues.vb/.ReferenceValueLists.vb call beside their siblings.
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.CellValues
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification

@@ -8,10 +8,10 @@ Imports Xunit
 ' each as far as the hidden strings let it run. Left out, where the stand-in text of a hidden string
 ' names no table or classification:
 ' - AddInheritanceHierarchyClassification: its 239 classifications are added, then
-'   Classifications.InheritanceHierarchy.vb:613 AddClassificationToTable(f0iZR39TH(22682), ...) finds no table;
+'   Classifications.InheritanceHierarchy.vb:613 AddClassificationToTable(GetString(22682), ...) finds no table;
 ' - AddModelHierarchyClassification: Classifications.ModelHierarchy.vb:28 runs its whole body only when the
-'   hidden flag aw(4) is set, which answers False;
-' - AssignTypeHierarchyToInstanceTables: Classifications.GroupCategoryKeys.vb:21 model.Tables(f0iZR39TH(104870)) is Nothing;
+'   hidden flag GetFlag(4) is set, which answers False;
+' - AssignTypeHierarchyToInstanceTables: Classifications.GroupCategoryKeys.vb:21 model.Tables(GetString(104870)) is Nothing;
 ' - Inverse.AddInverseColumns: the first inverse column is added, then InverseAndJump.vb:173 adds
 '   the classification DC.Classifications.GetClassificationIdentity(StringLib.GetString(340646)), Nothing;
 ' - Jump.AddJumpColumns: InverseAndJump.vb:282 reads key(1) of GetRelAttributeDictionary's

@@ -1,6 +1,6 @@
 ' Stand-in for the hidden-string helper that the IFC2x3 classification and table files call as
-' Resources2.StringLookup. The hidden texts are not decoded: each number gives a stable stand-in
-' text made from it, and the flag helper answers False.
+' Resources2.StringLookup (GetString, GetFlag). The hidden texts are not decoded: each number gives a
+' stable stand-in text made from it, and the flag helper answers False.
 Namespace Resources2
 
     Friend NotInheritable Class StringLookup
@@ -12,11 +12,7 @@ Namespace Resources2
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
         End Function
 
-        Friend Shared Function f0iZR39TH(ByVal id As Integer) As String
-            Return GetString(id)
-        End Function
-
-        Friend Shared Function aw(ByVal id As Integer) As Boolean
+        Friend Shared Function GetFlag(ByVal id As Integer) As Boolean
             Return False
         End Function
 

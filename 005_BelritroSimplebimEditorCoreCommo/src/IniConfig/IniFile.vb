@@ -203,9 +203,9 @@ Public Class IniFile
         section = Nothing
         reader = New StreamReader(fileName)
         Try
-        commentRegex = New Regex(ResourceStrings.StringTable.i8GtRH2g4E(18114), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        sectionRegex = New Regex(ResourceStrings.StringTable.i8GtRH2g4E(18140), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        entryRegex = New Regex(ResourceStrings.StringTable.i8GtRH2g4E(18232), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        commentRegex = New Regex(ResourceStrings.StringTable.GetString(18114), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        sectionRegex = New Regex(ResourceStrings.StringTable.GetString(18140), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        entryRegex = New Regex(ResourceStrings.StringTable.GetString(18232), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         Do Until reader.EndOfStream
             line = reader.ReadLine()
             ' In Visual Basic, comparing Nothing to String.Empty is also True.
@@ -228,7 +228,7 @@ Public Class IniFile
                 If section IsNot Nothing Then
                     section.GetOrCreateKey(line)
                 Else
-                    Trace.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18282), line))
+                    Trace.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18282), line))
                 End If
             End If
         Loop
@@ -242,17 +242,17 @@ Public Class IniFile
     Friend Sub Save(ByVal fileName As String)
         Dim writer As StreamWriter = New StreamWriter(fileName, False)
         For Each section As IniSection In GetSections()
-            Trace.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18354), section.GetName))
-            writer.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18402), section.GetName))
+            Trace.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18354), section.GetName))
+            writer.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18402), section.GetName))
             For Each key As IniSection.IniKey In section.GetKeys
                 ' A Nothing value also compares equal to String.Empty here, so keys read from bare
                 ' lines are written in the name-only form.
                 If key.GetValue <> String.Empty Then
-                    Trace.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18416), key.GetName, key.GetValue))
-                    writer.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18460), key.GetName, key.GetValue))
+                    Trace.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18416), key.GetName, key.GetValue))
+                    writer.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18460), key.GetName, key.GetValue))
                 Else
-                    Trace.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18478), key.GetName))
-                    writer.WriteLine(String.Format(ResourceStrings.StringTable.i8GtRH2g4E(18514), key.GetName))
+                    Trace.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18478), key.GetName))
+                    writer.WriteLine(String.Format(ResourceStrings.StringTable.GetString(18514), key.GetName))
                 End If
             Next
         Next

@@ -42,23 +42,23 @@ Namespace ModelView
             _modelview = Me.ModelView
             Dim defIdentity As SimpleBim.Developer.Core.DataCube.Identification.SemanticIdentity = Nothing
 
-            _containsIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(9410), Me.ModelTable.Model).Key
-            _containedByIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(9502), Me.ModelTable.Model).Key
-            _containedByTypeIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(34988), Me.ModelTable.Model).Key
-            _containedByNameIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(35028), Me.ModelTable.Model).Key
+            _containsIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(HiddenStrings.IdentityTexts.GetString(9410), Me.ModelTable.Model).Key
+            _containedByIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(HiddenStrings.IdentityTexts.GetString(9502), Me.ModelTable.Model).Key
+            _containedByTypeIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(HiddenStrings.IdentityTexts.GetString(34988), Me.ModelTable.Model).Key
+            _containedByNameIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(HiddenStrings.IdentityTexts.GetString(35028), Me.ModelTable.Model).Key
             _ifcFileIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity("ifcFile", Me.ModelTable.Model).Key
-            _clashIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(35068), Me.ModelTable.Model).Key
-            _globalIdKey = _modelview.Cube.Identities(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(9268)).Key
-            _spaceBoundaryKey = _modelview.Cube.Classifications(SimpleBim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(35088))).Key
+            _clashIdentityKey = SimpleBim.Developer.Core.Libraries.DC.Identities.GetIdentity(HiddenStrings.IdentityTexts.GetString(35068), Me.ModelTable.Model).Key
+            _globalIdKey = _modelview.Cube.Identities(HiddenStrings.IdentityTexts.GetString(9268)).Key
+            _spaceBoundaryKey = _modelview.Cube.Classifications(SimpleBim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(HiddenStrings.IdentityTexts.GetString(35088))).Key
 
-            _projectKey = _modelview.Cube.Identities(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(14378)).Key
-            _siteKey = _modelview.Cube.Identities(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(14412)).Key
-            _buildingKey = _modelview.Cube.Identities(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(14440)).Key
-            _buildingStoreyKey = _modelview.Cube.Identities(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(14476)).Key
+            _projectKey = _modelview.Cube.Identities(HiddenStrings.IdentityTexts.GetString(14378)).Key
+            _siteKey = _modelview.Cube.Identities(HiddenStrings.IdentityTexts.GetString(14412)).Key
+            _buildingKey = _modelview.Cube.Identities(HiddenStrings.IdentityTexts.GetString(14440)).Key
+            _buildingStoreyKey = _modelview.Cube.Identities(HiddenStrings.IdentityTexts.GetString(14476)).Key
 
-            _unitDefinitionClassificationKey = SimpleBim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(35130), Me.ModelTable.Model).Key
-            _fromTemplateClassificationKey = SimpleBim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(35168), Me.ModelTable.Model).Key
-            _readOnlyClassificationKey = SimpleBim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity(BTFY13PD5UF4WC4H18.KGBOBX7BANBFA22HP9.OL99UkmDA(10344), Me.ModelTable.Model).Key
+            _unitDefinitionClassificationKey = SimpleBim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity(HiddenStrings.IdentityTexts.GetString(35130), Me.ModelTable.Model).Key
+            _fromTemplateClassificationKey = SimpleBim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity(HiddenStrings.IdentityTexts.GetString(35168), Me.ModelTable.Model).Key
+            _readOnlyClassificationKey = SimpleBim.Developer.Core.Libraries.DC.Classifications.GetClassificationIdentity(HiddenStrings.IdentityTexts.GetString(10344), Me.ModelTable.Model).Key
             ' The table's default identity and _defaultIdentitySourceKey are set only when a
             ' Belritro identity exists. Otherwise the source key stays Nothing.
             If SimpleBim.Developer.Core.Libraries.DC.Identities.TryGetBelritroIdentity(Me.ModelTable, defIdentity) Then

@@ -44,7 +44,7 @@ Partial Public Class ControlCMovie
     ''' Localization.KeyLookup.
     ''' </summary>
     Private Shared Function GetLocalizedText(id As Integer) As String
-        Return Localization.KeyLookup.UbsnnU3Prt(id)
+        Return Localization.KeyLookup.GetString(id)
     End Function
 
 End Class

@@ -24,8 +24,8 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
                 tsmiSwimlaneProperty.Visible = True
                 ' The first entry in each menu has no Tag, and the click handlers treat a missing
                 ' Tag as resetting the property to Nothing.
-                AddHandler tsmiTaskProperty.DropDownItems.Add(Localization.KeyLookup.UbsnnU3Prt(2914)).Click, AddressOf OnTaskItemClick
-                AddHandler tsmiSwimlaneProperty.DropDownItems.Add(Localization.KeyLookup.UbsnnU3Prt(2914)).Click, AddressOf OnSwimlaneItemClick
+                AddHandler tsmiTaskProperty.DropDownItems.Add(Localization.KeyLookup.GetString(2914)).Click, AddressOf OnTaskItemClick
+                AddHandler tsmiSwimlaneProperty.DropDownItems.Add(Localization.KeyLookup.GetString(2914)).Click, AddressOf OnSwimlaneItemClick
 
                 ' Counts, per property identity, how many row groups carry a DateTime property
                 ' with Min aggregation.
@@ -251,7 +251,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
         Private Sub UpdateHighlightAppearance()
             ' The appearance key is built from the colour's RGB parts, so an existing appearance
             ' for the same colour is reused instead of added again.
-            Dim key As String = String.Format(Localization.KeyLookup.UbsnnU3Prt(2926), ucpHighlight.Color.R, ucpHighlight.Color.G, ucpHighlight.Color.B)
+            Dim key As String = String.Format(Localization.KeyLookup.GetString(2926), ucpHighlight.Color.R, ucpHighlight.Color.G, ucpHighlight.Color.B)
 
             If GetPlayer().Cube.Appearances3D.ContainsKey(key) Then
                 Appearance = GetPlayer().Cube.Appearances3D(key)

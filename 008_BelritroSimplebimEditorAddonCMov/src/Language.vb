@@ -5,7 +5,7 @@ Namespace Belritro.Simplebim.Editor.Addon.CMovie
     Friend NotInheritable Class Language
 
         Friend Shared Function GetString(id As Integer) As String
-            Return Localization.KeyLookup.UbsnnU3Prt(id)
+            Return Localization.KeyLookup.GetString(id)
         End Function
 
     End Class

@@ -10,11 +10,11 @@ Friend Class MovieControlSettings
     Inherits configBase
 
     Friend Function GetPanelVisible() As Boolean
-        Return MyBase.IsVisible(Localization.KeyLookup.UbsnnU3Prt(298))
+        Return MyBase.IsVisible(Localization.KeyLookup.GetString(298))
     End Function
 
     Friend Sub SetPanelVisible(ByVal value As Boolean)
-        MyBase.SetVisibleHidden(Localization.KeyLookup.UbsnnU3Prt(298), value)
+        MyBase.SetVisibleHidden(Localization.KeyLookup.GetString(298), value)
     End Sub
 
     Friend Function GetMovieMode() As ControlCMovie.PlaybackState
@@ -22,7 +22,7 @@ Friend Class MovieControlSettings
         Dim x As Integer
 
         ' With no stored mode the control reads as Stopped.
-        If MyBase.Configuration.TryGetIntegerValue(Localization.KeyLookup.UbsnnU3Prt(336), x) = False Then
+        If MyBase.Configuration.TryGetIntegerValue(Localization.KeyLookup.GetString(336), x) = False Then
 
             Return ControlCMovie.PlaybackState.Stopped
 
@@ -37,15 +37,15 @@ Friend Class MovieControlSettings
     Friend Sub SetMovieMode(ByVal value As ControlCMovie.PlaybackState)
         ' Stored as the enum's integer in text form, e.g. a member with value 2 is written as "2",
         ' so the integer reader above can parse it back.
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(336), CInt(value).ToString())
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(336), CInt(value).ToString())
     End Sub
 
     Friend Function GetLabel() As String
-        Return MyBase.GetStringOrDefault(Localization.KeyLookup.UbsnnU3Prt(584), String.Empty)
+        Return MyBase.GetStringOrDefault(Localization.KeyLookup.GetString(584), String.Empty)
     End Function
 
     Friend Sub SetLabel(ByVal value As String)
-        MyBase.SetOrRemoveString(Localization.KeyLookup.UbsnnU3Prt(584), value)
+        MyBase.SetOrRemoveString(Localization.KeyLookup.GetString(584), value)
     End Sub
 
     Friend Function HasTitle() As Boolean
@@ -54,11 +54,11 @@ Friend Class MovieControlSettings
     End Function
 
     Friend Function GetTitle() As String
-        Return MyBase.GetStringOrDefault(Localization.KeyLookup.UbsnnU3Prt(668), String.Empty)
+        Return MyBase.GetStringOrDefault(Localization.KeyLookup.GetString(668), String.Empty)
     End Function
 
     Friend Sub SetTitle(ByVal value As String)
-        MyBase.SetOrRemoveString(Localization.KeyLookup.UbsnnU3Prt(668), value)
+        MyBase.SetOrRemoveString(Localization.KeyLookup.GetString(668), value)
     End Sub
 
     Friend Function HasSubtitle() As Boolean
@@ -67,7 +67,7 @@ Friend Class MovieControlSettings
 
     Friend Function GetSubtitle() As String
         Dim value As String = Nothing
-        If MyBase.Configuration.TryGetValue(Localization.KeyLookup.UbsnnU3Prt(760), value) = False Then
+        If MyBase.Configuration.TryGetValue(Localization.KeyLookup.GetString(760), value) = False Then
             Return String.Empty
         End If
 
@@ -78,11 +78,11 @@ Friend Class MovieControlSettings
         ' Null or empty clears the key, but a whitespace-only subtitle is stored; HasSubtitle
         ' still reports it as absent.
         If String.IsNullOrEmpty(value) Then
-            MyBase.Configuration.Remove(Localization.KeyLookup.UbsnnU3Prt(760))
+            MyBase.Configuration.Remove(Localization.KeyLookup.GetString(760))
             Return
         End If
 
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(760), value)
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(760), value)
     End Sub
 
     Friend Function HasTags() As Boolean
@@ -93,7 +93,7 @@ Friend Class MovieControlSettings
 
         Dim modelObjectIds As List(Of String) = Nothing
 
-        If MyBase.Configuration.TryGetStringListValue(Localization.KeyLookup.UbsnnU3Prt(844), modelObjectIds) = False Then
+        If MyBase.Configuration.TryGetStringListValue(Localization.KeyLookup.GetString(844), modelObjectIds) = False Then
             Return New List(Of String)
         End If
         Return modelObjectIds
@@ -103,10 +103,10 @@ Friend Class MovieControlSettings
         ' An empty list removes the key rather than storing an empty one; GetTags then returns a
         ' new empty list.
         If value Is Nothing OrElse value.Count = 0 Then
-            MyBase.Configuration.Remove(Localization.KeyLookup.UbsnnU3Prt(844))
+            MyBase.Configuration.Remove(Localization.KeyLookup.GetString(844))
             Return
         End If
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(844), CType(value, IEnumerable(Of String)))
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(844), CType(value, IEnumerable(Of String)))
     End Sub
 
     Friend Sub AddTag(ByVal id As String)
@@ -127,7 +127,7 @@ Friend Class MovieControlSettings
 
         Dim modelObjectIds As List(Of String) = Nothing
 
-        If MyBase.Configuration.TryGetStringListValue(Localization.KeyLookup.UbsnnU3Prt(890), modelObjectIds) = False Then
+        If MyBase.Configuration.TryGetStringListValue(Localization.KeyLookup.GetString(890), modelObjectIds) = False Then
             Return New List(Of String)
         End If
         Return modelObjectIds
@@ -135,10 +135,10 @@ Friend Class MovieControlSettings
 
     Friend Sub SetLinks(ByVal value As List(Of String))
         If value Is Nothing OrElse value.Count = 0 Then
-            MyBase.Configuration.Remove(Localization.KeyLookup.UbsnnU3Prt(890))
+            MyBase.Configuration.Remove(Localization.KeyLookup.GetString(890))
             Return
         End If
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(890), CType(value, IEnumerable(Of String)))
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(890), CType(value, IEnumerable(Of String)))
     End Sub
 
     Friend Sub AddLink(ByVal id As String)
@@ -152,59 +152,59 @@ Friend Class MovieControlSettings
     End Sub
 
     Friend Function IsEnabled() As Boolean
-        Return MyBase.IsOn(Localization.KeyLookup.UbsnnU3Prt(534))
+        Return MyBase.IsOn(Localization.KeyLookup.GetString(534))
     End Function
 
     Friend Sub SetEnabled(ByVal value As Boolean)
-        MyBase.SetOnOff(Localization.KeyLookup.UbsnnU3Prt(534), value)
+        MyBase.SetOnOff(Localization.KeyLookup.GetString(534), value)
     End Sub
 
     Friend Function IsShown() As Boolean
         ' Shares its key with IsEnabled and SetEnabled.
-        Return MyBase.IsVisible(Localization.KeyLookup.UbsnnU3Prt(534))
+        Return MyBase.IsVisible(Localization.KeyLookup.GetString(534))
     End Function
 
     Friend Sub SetShown(ByVal value As Boolean)
-        MyBase.SetVisibleHidden(Localization.KeyLookup.UbsnnU3Prt(534), value)
+        MyBase.SetVisibleHidden(Localization.KeyLookup.GetString(534), value)
     End Sub
 
     Friend Function IsLocked() As Boolean
-        Return MyBase.IsOn(Localization.KeyLookup.UbsnnU3Prt(618))
+        Return MyBase.IsOn(Localization.KeyLookup.GetString(618))
     End Function
 
     Friend Sub SetLocked(ByVal value As Boolean)
-        MyBase.SetOnOff(Localization.KeyLookup.UbsnnU3Prt(618), value)
+        MyBase.SetOnOff(Localization.KeyLookup.GetString(618), value)
     End Sub
 
     Friend Function IsHighlighted() As Boolean
         ' Shares its key with IsLocked and SetLocked.
-        Return MyBase.IsVisible(Localization.KeyLookup.UbsnnU3Prt(618))
+        Return MyBase.IsVisible(Localization.KeyLookup.GetString(618))
     End Function
 
     Friend Sub SetHighlighted(ByVal value As Boolean)
-        MyBase.SetVisibleHidden(Localization.KeyLookup.UbsnnU3Prt(618), value)
+        MyBase.SetVisibleHidden(Localization.KeyLookup.GetString(618), value)
     End Sub
 
     Friend Function IsMuted() As Boolean
-        Return MyBase.IsOn(Localization.KeyLookup.UbsnnU3Prt(656))
+        Return MyBase.IsOn(Localization.KeyLookup.GetString(656))
     End Function
 
     Friend Sub SetMuted(ByVal value As Boolean)
-        MyBase.SetOnOff(Localization.KeyLookup.UbsnnU3Prt(656), value)
+        MyBase.SetOnOff(Localization.KeyLookup.GetString(656), value)
     End Sub
 
     Friend Function IsBadgeShown() As Boolean
         ' Shares its key with IsMuted and SetMuted.
-        Return MyBase.IsVisible(Localization.KeyLookup.UbsnnU3Prt(656))
+        Return MyBase.IsVisible(Localization.KeyLookup.GetString(656))
     End Function
 
     Friend Sub SetBadgeShown(ByVal value As Boolean)
-        MyBase.SetVisibleHidden(Localization.KeyLookup.UbsnnU3Prt(656), value)
+        MyBase.SetVisibleHidden(Localization.KeyLookup.GetString(656), value)
     End Sub
 
     Friend Function GetStartFrame() As Nullable(Of Integer)
         Dim value As Integer
-        If MyBase.Configuration.TryGetIntegerValue(Localization.KeyLookup.UbsnnU3Prt(362), value) = False Then
+        If MyBase.Configuration.TryGetIntegerValue(Localization.KeyLookup.GetString(362), value) = False Then
             ' Nothing means no start frame, which is distinct from frame 0.
             Return Nothing
         End If
@@ -214,16 +214,16 @@ Friend Class MovieControlSettings
     Friend Sub SetStartFrame(ByVal value As Nullable(Of Integer))
         ' Passing Nothing removes the key so GetStartFrame returns Nothing again.
         If value.HasValue = False Then
-            MyBase.Configuration.Remove(Localization.KeyLookup.UbsnnU3Prt(362))
+            MyBase.Configuration.Remove(Localization.KeyLookup.GetString(362))
             Return
         End If
         ' Written as a Double, e.g. 120 becomes 120.0, and read back through TryGetIntegerValue.
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(362), CDbl(value.Value))
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(362), CDbl(value.Value))
     End Sub
 
     Friend Function GetEndFrame() As Nullable(Of Integer)
         Dim value As Integer
-        If MyBase.Configuration.TryGetIntegerValue(Localization.KeyLookup.UbsnnU3Prt(410), value) = False Then
+        If MyBase.Configuration.TryGetIntegerValue(Localization.KeyLookup.GetString(410), value) = False Then
             Return Nothing
         End If
         Return value
@@ -231,16 +231,16 @@ Friend Class MovieControlSettings
 
     Friend Sub SetEndFrame(ByVal value As Nullable(Of Integer))
         If value.HasValue = False Then
-            MyBase.Configuration.Remove(Localization.KeyLookup.UbsnnU3Prt(410))
+            MyBase.Configuration.Remove(Localization.KeyLookup.GetString(410))
             Return
         End If
         ' Same Double form as the start frame.
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(410), CDbl(value.Value))
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(410), CDbl(value.Value))
     End Sub
 
     Friend Function GetColor() As Nullable(Of Color)
         Dim value As Color
-        If MyBase.Configuration.TryGetRgbValue(Localization.KeyLookup.UbsnnU3Prt(462), value) = False Then
+        If MyBase.Configuration.TryGetRgbValue(Localization.KeyLookup.GetString(462), value) = False Then
             Return Nothing
         End If
         Return value
@@ -249,18 +249,18 @@ Friend Class MovieControlSettings
     Friend Sub SetColor(ByVal value As Nullable(Of Color))
         ' Nothing removes the stored color so GetColor returns Nothing.
         If value.HasValue = False Then
-            MyBase.Configuration.Remove(Localization.KeyLookup.UbsnnU3Prt(462))
+            MyBase.Configuration.Remove(Localization.KeyLookup.GetString(462))
             Return
         End If
-        MyBase.Configuration.Add(Localization.KeyLookup.UbsnnU3Prt(462), value.Value)
+        MyBase.Configuration.Add(Localization.KeyLookup.GetString(462), value.Value)
     End Sub
 
     Friend Function IsPinned() As Boolean
-        Return MyBase.IsOn(Localization.KeyLookup.UbsnnU3Prt(944))
+        Return MyBase.IsOn(Localization.KeyLookup.GetString(944))
     End Function
 
     Friend Sub SetPinned(ByVal value As Boolean)
-        MyBase.SetOnOff(Localization.KeyLookup.UbsnnU3Prt(944), value)
+        MyBase.SetOnOff(Localization.KeyLookup.GetString(944), value)
     End Sub
 
 End Class

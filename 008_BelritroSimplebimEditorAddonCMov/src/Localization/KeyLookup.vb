@@ -5,16 +5,12 @@ Namespace Localization
 
     Friend NotInheritable Class KeyLookup
 
-        Friend Shared Function UbsnnU3Prt(id As Integer) As String
+        Friend Shared Function GetString(id As Integer) As String
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
         End Function
 
-        Friend Shared Function GetString(id As Integer) As String
-            Return UbsnnU3Prt(id)
-        End Function
-
         Friend Shared Function Translate(id As Integer) As String
-            Return UbsnnU3Prt(id)
+            Return GetString(id)
         End Function
 
     End Class

@@ -162,7 +162,7 @@ Namespace Identification
                         keyDictionary.Add(identityKey, newIdentity.KeyValue)
 
                     Case Else
-                        input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28536) & sectionType.ToString)
+                        input.SkipMisinterpretedStreamId(HiddenStrings.IdentityTexts.GetString(28536) & sectionType.ToString)
 
                 End Select
 
@@ -342,7 +342,7 @@ Namespace Identification
                 Next
 
             Else
-                input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28642) & sectionType.ToString)
+                input.SkipMisinterpretedStreamId(HiddenStrings.IdentityTexts.GetString(28642) & sectionType.ToString)
 
             End If
 
@@ -421,7 +421,7 @@ Namespace Identification
                         keyDictionary.Add(identityKey, newIdentity.KeyValue)
 
                     Case Else
-                        input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28536) & sectionType.ToString)
+                        input.SkipMisinterpretedStreamId(HiddenStrings.IdentityTexts.GetString(28536) & sectionType.ToString)
 
                 End Select
 
@@ -467,7 +467,7 @@ Namespace Identification
                 Next
 
             Else
-                input.SkipMisinterpretedStreamId(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28642) & sectionType.ToString)
+                input.SkipMisinterpretedStreamId(HiddenStrings.IdentityTexts.GetString(28642) & sectionType.ToString)
 
             End If
 
@@ -498,7 +498,7 @@ Namespace Identification
             ' Source keys are unique per collection. A second identity with the same source key,
             ' in any letter case, throws here before any key value is assigned.
             If _KeyIndex.ContainsKey(identity.SourceKey) Then
-                Throw New Exception(uVeFxBxKVDKi9kBr4J6.HrfAlrxZXWgp7ha0UH5.vsmLtc7WGa(28768))
+                Throw New Exception(HiddenStrings.IdentityTexts.GetString(28768))
             End If
 
             ' -1 means allocate the next number. An explicit value above the counter raises the

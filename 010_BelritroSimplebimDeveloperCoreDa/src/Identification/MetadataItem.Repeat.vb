@@ -66,7 +66,7 @@ Namespace Identification
 				Return _key
 			End If
 
-			Return String.Format(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(37118), _key, _value)
+			Return String.Format(HiddenStrings.TextsAndFlags.GetString(37118), _key, _value)
 		End Function
 
 		''' <summary>

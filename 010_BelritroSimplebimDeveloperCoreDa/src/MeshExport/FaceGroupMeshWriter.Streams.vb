@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim lookup As Dictionary(Of Vertex3D, Integer)
         Dim vertexOffset, baseIndex As Integer
 
-        If c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.R15jTH0H4(1352) Then Return
+        If HiddenStrings.TextsAndFlags.GetFlag(1352) Then Return
 
         SetStreamPosition(faceIndexStream, 0L)
         SetStreamPosition(headerStream, 0L)
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
     End Sub
 
     Friend Sub WriteSections(ByVal writer As StreamSectionWriter)
-        If Not c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.R15jTH0H4(1356) Then Return
+        If Not HiddenStrings.TextsAndFlags.GetFlag(1356) Then Return
 
         WriteInt32(writer, Oxiy38jv7N99uc6pvmAV(Me))
 
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class FaceGroupMeshWriter
         Dim normalBytes, storedCount, triangleNormalIndexBytes, triangleVertexIndexBytes, bytesPerVertex, vertexCount, vertexBytes As Integer
         Dim hasNormals As Boolean
 
-        If c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.R15jTH0H4(1360) Then Return
+        If HiddenStrings.TextsAndFlags.GetFlag(1360) Then Return
 
         If version = p3EV0IwRdmMq1NTcND.Version48 Then
             convertVertices = False

@@ -49,19 +49,19 @@ Namespace Global.SortedRowViews
          Dim key As TableKey
          Dim rowKey As RowKey
 
-         If view Is Nothing Then Throw New ArgumentNullException(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(35246), c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(35258))
+         If view Is Nothing Then Throw New ArgumentNullException(HiddenStrings.TextsAndFlags.GetString(35246), HiddenStrings.TextsAndFlags.GetString(35258))
 
          key = view.Table.Key
 
          ' Rows of another table are rejected, so every view in the list belongs to this table.
-         If key.Value <> _tableNumber Then Throw New ArgumentException(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(35294))
+         If key.Value <> _tableNumber Then Throw New ArgumentException(HiddenStrings.TextsAndFlags.GetString(35294))
 
          rowKey = view.Key
          position = rowKey.Value
 
          ' Equal or lower numbers are rejected, which keeps the list sorted and free of duplicate
          ' numbers.
-         If position <= _lastNumber Then Throw New ArgumentException(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(35396))
+         If position <= _lastNumber Then Throw New ArgumentException(HiddenStrings.TextsAndFlags.GetString(35396))
 
          _rows.Add(view)
 

@@ -31,10 +31,10 @@ Namespace DataModel.Helpers
 
 			' The class and properties are looked up through p1. p2 and pRes become the two
 			' object-valued properties of the new instance, and op is stored as its Long value.
-			superClass = GeometryKernel.GetClassByName(p1, c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42808))
-			mp1 = GeometryKernel.GetPropertyByName(p1, c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42848))
-			mp2 = GeometryKernel.GetPropertyByName(p1, c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42874))
-			mOp = GeometryKernel.GetPropertyByName(p1, c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42902))
+			superClass = GeometryKernel.GetClassByName(p1, HiddenStrings.TextsAndFlags.GetString(42808))
+			mp1 = GeometryKernel.GetPropertyByName(p1, HiddenStrings.TextsAndFlags.GetString(42848))
+			mp2 = GeometryKernel.GetPropertyByName(p1, HiddenStrings.TextsAndFlags.GetString(42874))
+			mOp = GeometryKernel.GetPropertyByName(p1, HiddenStrings.TextsAndFlags.GetString(42902))
 			res = GeometryKernel.CreateInstance(superClass, String.Empty)
 			parents1 = New Long(0) {}
 			parents1(0) = p2

@@ -14,9 +14,9 @@ Namespace DataModel.Helpers
             Dim triangles As Triangle3DWithNormalsCollection
 
             ' Class and property ids are looked up by name on every call.
-            Dim meshClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42914)))
-            Dim verticesPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42962)))
-            Dim indicesPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(42982)))
+            Dim meshClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(42914)))
+            Dim verticesPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(42962)))
+            Dim indicesPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(42982)))
 
             If Not QMxX9yjmz819ant8t6Ms(actor, cache) Then
                 Return False
@@ -135,22 +135,22 @@ Namespace DataModel.Helpers
             If transform Is Nothing Then
                 instanceId = meshInstance
             Else
-                Dim itemClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43000)))
-                Dim transformClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43032)))
-                Dim meshRefPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43048)))
-                Dim transformRefPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43064)))
-                Dim m11PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43080)))
-                Dim m12PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43090)))
-                Dim m13PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43100)))
-                Dim m21PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43110)))
-                Dim m22PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43120)))
-                Dim m23PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43130)))
-                Dim m31PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43140)))
-                Dim m32PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43150)))
-                Dim m33PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43160)))
-                Dim offsetXPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43170)))
-                Dim offsetYPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43180)))
-                Dim offsetZPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(c37dTWjlBlLpZHqC5OY.I4lOXFjSJN0Jo1qOKSQ.TQZ8TEcGv(43190)))
+                Dim itemClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43000)))
+                Dim transformClassId As Long = GeometryKernel.GetClassByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43032)))
+                Dim meshRefPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43048)))
+                Dim transformRefPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43064)))
+                Dim m11PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43080)))
+                Dim m12PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43090)))
+                Dim m13PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43100)))
+                Dim m21PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43110)))
+                Dim m22PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43120)))
+                Dim m23PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43130)))
+                Dim m31PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43140)))
+                Dim m32PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43150)))
+                Dim m33PropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43160)))
+                Dim offsetXPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43170)))
+                Dim offsetYPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43180)))
+                Dim offsetZPropertyId As Long = GeometryKernel.GetPropertyByName(modelId, IhtvPfjD7g8XnWfVQwlK(HiddenStrings.TextsAndFlags.GetString(43190)))
 
                 Dim itemInstance As Long = GeometryKernel.CreateInstance(itemClassId, "")
                 Dim transformInstance As Long = GeometryKernel.CreateInstance(transformClassId, "")

@@ -1,6 +1,6 @@
 ' Stand-ins for the hidden-string helpers that part 013 calls: StringTable.GetString
 ' (CubeLayerUpgradeIfc2x3ModelToIfc4.TableTypeMap.vb), ProtectedStrings.Get (IFC2x3 wrappers), section4Dict
-' (Ifc4.ResourceToRightCircularCylinder.vb) and gUJoW6Dmk4 (IFC4 wrappers that import KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn).
+' (Ifc4.ResourceToRightCircularCylinder.vb) and HiddenStrings.Ifc4Texts.GetString (IFC4 wrappers that import HiddenStrings.Ifc4Texts).
 ' The hidden texts are not decoded: each number gives a stable stand-in text made from it.
 Namespace Simplebim.Developer.Core.Libraries.IFC4
 
@@ -44,11 +44,11 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
 End Namespace
 
-Namespace Global.KUpMHY6HyDY1qWTopR
+Namespace Global.HiddenStrings
 
-    Friend Module RLGYFmqEm08kiERvNn
+    Friend Module Ifc4Texts
 
-        Friend Function gUJoW6Dmk4(ByVal id As Integer) As String
+        Friend Function GetString(ByVal id As Integer) As String
             Return Belritro.Simplebim.Developer.Core.Libraries.IFC4.StringTable.GetString(id)
         End Function
 

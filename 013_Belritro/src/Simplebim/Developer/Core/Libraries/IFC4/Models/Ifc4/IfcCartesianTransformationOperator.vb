@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -29,11 +29,11 @@ Public MustInherit Class IfcCartesianTransformationOperator
         Get 
             ' TryCast gives Nothing when no row is referenced or the wrapper is not an
             ' IfcDirection, so callers must check the result.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(gUJoW6Dmk4(3970))), IfcDirection)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(GetString(3970))), IfcDirection)
         End Get
         Set
             ' The value must not be Nothing, because its Row is read before the call.
-            SetReferencedRow(gUJoW6Dmk4(3970), value.Row)
+            SetReferencedRow(GetString(3970), value.Row)
         End Set
     End Property
 
@@ -42,10 +42,10 @@ Public MustInherit Class IfcCartesianTransformationOperator
     '' </summary>
     Public Property Axis2() As IfcDirection
         Get 
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(gUJoW6Dmk4(4064))), IfcDirection)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(GetString(4064))), IfcDirection)
         End Get
         Set
-            SetReferencedRow(gUJoW6Dmk4(4064), value.Row)
+            SetReferencedRow(GetString(4064), value.Row)
         End Set
     End Property
 
@@ -56,10 +56,10 @@ Public MustInherit Class IfcCartesianTransformationOperator
         Get 
             ' The same Nothing result applies here when the reference is unset or is not an
             ' IfcCartesianPoint.
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(gUJoW6Dmk4(50124))), IfcCartesianPoint)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(GetString(50124))), IfcCartesianPoint)
         End Get
         Set
-            SetReferencedRow(gUJoW6Dmk4(50124), value.Row)
+            SetReferencedRow(GetString(50124), value.Row)
         End Set
     End Property
 
@@ -68,10 +68,10 @@ Public MustInherit Class IfcCartesianTransformationOperator
     '' </summary>
     Public Property Scale() As Double?
         Get 
-            Return GetDoubleValue(gUJoW6Dmk4(108002))
+            Return GetDoubleValue(GetString(108002))
         End Get
         Set
-            SetDoubleValueIfChanged(gUJoW6Dmk4(108002), value)
+            SetDoubleValueIfChanged(GetString(108002), value)
          End Set
     End Property
 

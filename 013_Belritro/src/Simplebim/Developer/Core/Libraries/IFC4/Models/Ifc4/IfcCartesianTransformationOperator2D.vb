@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -30,7 +30,7 @@ Public Class IfcCartesianTransformationOperator2D
         ' MyBase.New must be the first statement, so the table can only be bound after it, by
         ' SetTable.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(472136))
+        Dim table As Table = model.Tables(GetString(472136))
         SetTable(table, False)
     End Sub
 

@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -23,7 +23,7 @@ Public Class IfcCartesianTransformationOperator2DnonUniform
         ' This skips the 2D parent's model constructor, so the parent's table is never set on this
         ' row.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(472222))
+        Dim table As Table = model.Tables(GetString(472222))
         SetTable(table, False)
     End Sub
 
@@ -34,10 +34,10 @@ Public Class IfcCartesianTransformationOperator2DnonUniform
         Get 
             ' This uses its own column key, separate from the 3D nonuniform Scale2, so the two
             ' classes do not share a value.
-            Return GetDoubleValue(gUJoW6Dmk4(108154))
+            Return GetDoubleValue(GetString(108154))
         End Get
         Set
-            SetDoubleValueIfChanged(gUJoW6Dmk4(108154), value)
+            SetDoubleValueIfChanged(GetString(108154), value)
          End Set
     End Property
 

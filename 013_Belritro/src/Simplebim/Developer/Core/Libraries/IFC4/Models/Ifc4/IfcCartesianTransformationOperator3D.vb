@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -29,7 +29,7 @@ Public Class IfcCartesianTransformationOperator3D
     '' <param name="model">Model where the IfcCartesianTransformationOperator3D entity shall be created.</param>
     Public Sub New(ByVal model As Model)
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(472328))
+        Dim table As Table = model.Tables(GetString(472328))
         SetTable(table, False)
     End Sub
 
@@ -38,12 +38,12 @@ Public Class IfcCartesianTransformationOperator3D
     '' </summary>
     Public Property Axis3() As IfcDirection
         Get 
-            Return TryCast(Factory.GetWrapper(GetReferencedRow(gUJoW6Dmk4(4158))), IfcDirection)
+            Return TryCast(Factory.GetWrapper(GetReferencedRow(GetString(4158))), IfcDirection)
         End Get
         Set
             ' A value of Nothing clears the reference. A referenced row that
             ' is not an IfcDirection reads back as Nothing.
-            SetReferencedRow(gUJoW6Dmk4(4158), If(value IsNot Nothing, value.Row, Nothing))
+            SetReferencedRow(GetString(4158), If(value IsNot Nothing, value.Row, Nothing))
         End Set
     End Property
 

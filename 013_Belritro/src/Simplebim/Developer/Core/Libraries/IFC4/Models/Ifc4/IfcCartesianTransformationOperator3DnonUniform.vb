@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -22,7 +22,7 @@ Public Class IfcCartesianTransformationOperator3DnonUniform
     Public Sub New(ByVal model As Model)
         ' This bypasses the 3D parent's model constructor, so only this class's table is set.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(472414))
+        Dim table As Table = model.Tables(GetString(472414))
         SetTable(table, False)
     End Sub
 
@@ -31,12 +31,12 @@ Public Class IfcCartesianTransformationOperator3DnonUniform
     '' </summary>
     Public Property Scale2() As Double?
         Get 
-            Return GetDoubleValue(gUJoW6Dmk4(108274))
+            Return GetDoubleValue(GetString(108274))
         End Get
         Set
             ' Scale2 and Scale3 use separate column keys from each other and from the inherited
             ' Scale.
-            SetDoubleValueIfChanged(gUJoW6Dmk4(108274), value)
+            SetDoubleValueIfChanged(GetString(108274), value)
          End Set
     End Property
 
@@ -45,10 +45,10 @@ Public Class IfcCartesianTransformationOperator3DnonUniform
     '' </summary>
     Public Property Scale3() As Double?
         Get 
-            Return GetDoubleValue(gUJoW6Dmk4(108394))
+            Return GetDoubleValue(GetString(108394))
         End Get
         Set
-            SetDoubleValueIfChanged(gUJoW6Dmk4(108394), value)
+            SetDoubleValueIfChanged(GetString(108394), value)
          End Set
     End Property
 

@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -21,7 +21,7 @@ Public Class IfcCenterLineProfileDef
     '' <param name="model">Model where the IfcCenterLineProfileDef entity shall be created.</param>
     Public Sub New(ByVal model As Model)
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(478632))
+        Dim table As Table = model.Tables(GetString(478632))
         SetTable(table, False)
     End Sub
 
@@ -32,12 +32,12 @@ Public Class IfcCenterLineProfileDef
         Get 
             ' This is read as a measure value, not a plain double like the transformation operator
             ' scales.
-            Return GetMeasureValue(gUJoW6Dmk4(119302))
+            Return GetMeasureValue(GetString(119302))
         End Get
         Set
             ' The value is passed through unchecked, and Nothing is accepted as the nullable type
             ' allows.
-            SetMeasureValueIfChanged(gUJoW6Dmk4(119302), value)
+            SetMeasureValueIfChanged(GetString(119302), value)
          End Set
     End Property
 

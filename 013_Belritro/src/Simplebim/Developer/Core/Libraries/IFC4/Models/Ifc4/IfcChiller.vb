@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -19,7 +19,7 @@ Public Class IfcChiller
         ' The new row goes into the chiller occurrence table, which is apart from the
         ' IfcChillerType table.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(496492))
+        Dim table As Table = model.Tables(GetString(496492))
         SetTable(table, False)
     End Sub
 
@@ -30,10 +30,10 @@ Public Class IfcChiller
         Get 
             ' PredefinedType is held as a plain string, and this wrapper does not check it against
             ' any enumeration.
-            Return GetStringValue(gUJoW6Dmk4(72532))
+            Return GetStringValue(GetString(72532))
         End Get
         Set
-            SetStringValueIfChanged(gUJoW6Dmk4(72532), value)
+            SetStringValueIfChanged(GetString(72532), value)
          End Set
     End Property
 

@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -19,7 +19,7 @@ Public Class IfcChillerType
         ' The new row goes into the chiller type table; occurrences are created through
         ' IfcChiller.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(496526))
+        Dim table As Table = model.Tables(GetString(496526))
         SetTable(table, False)
     End Sub
 
@@ -30,10 +30,10 @@ Public Class IfcChillerType
         Get 
             ' This column key differs from IfcChiller.PredefinedType, so the type and the
             ' occurrence keep separate values.
-            Return GetStringValue(gUJoW6Dmk4(72596))
+            Return GetStringValue(GetString(72596))
         End Get
         Set
-            SetStringValueIfChanged(gUJoW6Dmk4(72596), value)
+            SetStringValueIfChanged(GetString(72596), value)
          End Set
     End Property
 

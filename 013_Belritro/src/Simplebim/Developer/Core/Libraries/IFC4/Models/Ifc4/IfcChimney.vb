@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -19,7 +19,7 @@ Public Class IfcChimney
         ' The new row goes into the chimney occurrence table, which is apart from the
         ' IfcChimneyType table.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(487996))
+        Dim table As Table = model.Tables(GetString(487996))
         SetTable(table, False)
     End Sub
 
@@ -28,12 +28,12 @@ Public Class IfcChimney
     '' </summary>
     Public Property PredefinedType() As String
         Get 
-            Return GetStringValue(gUJoW6Dmk4(72668))
+            Return GetStringValue(GetString(72668))
         End Get
         Set
             ' Any string is written as given; this wrapper does not check it against the allowed
             ' predefined types.
-            SetStringValueIfChanged(gUJoW6Dmk4(72668), value)
+            SetStringValueIfChanged(GetString(72668), value)
          End Set
     End Property
 

@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -19,7 +19,7 @@ Public Class IfcChimneyType
         ' The new row goes into the chimney type table; occurrences are created through
         ' IfcChimney.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(488030))
+        Dim table As Table = model.Tables(GetString(488030))
         SetTable(table, False)
     End Sub
 
@@ -28,12 +28,12 @@ Public Class IfcChimneyType
     '' </summary>
     Public Property PredefinedType() As String
         Get 
-            Return GetStringValue(gUJoW6Dmk4(72732))
+            Return GetStringValue(GetString(72732))
         End Get
         Set
             ' This column key differs from IfcChimney.PredefinedType, and the string is written
             ' without validation.
-            SetStringValueIfChanged(gUJoW6Dmk4(72732), value)
+            SetStringValueIfChanged(GetString(72732), value)
          End Set
     End Property
 

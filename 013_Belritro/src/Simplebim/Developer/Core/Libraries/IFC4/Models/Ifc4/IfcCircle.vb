@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -18,7 +18,7 @@ Public Class IfcCircle
     Public Sub New(ByVal model As Model)
         ' The new row goes into the curve table for circles, not the circle profile table.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(472520))
+        Dim table As Table = model.Tables(GetString(472520))
         SetTable(table, False)
     End Sub
 
@@ -29,10 +29,10 @@ Public Class IfcCircle
         Get 
             ' This Radius uses a different column key from IfcCircleProfileDef.Radius, so the
             ' curve and the profile do not share a value.
-            Return GetMeasureValue(gUJoW6Dmk4(92294))
+            Return GetMeasureValue(GetString(92294))
         End Get
         Set
-            SetMeasureValueIfChanged(gUJoW6Dmk4(92294), value)
+            SetMeasureValueIfChanged(GetString(92294), value)
          End Set
     End Property
 

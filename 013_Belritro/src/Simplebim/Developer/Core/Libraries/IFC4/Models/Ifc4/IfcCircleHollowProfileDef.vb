@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -19,7 +19,7 @@ Public Class IfcCircleHollowProfileDef
         ' The inherited Radius is available, but only this class's table is set, because the
         ' parent's model constructor is bypassed.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(478692))
+        Dim table As Table = model.Tables(GetString(478692))
         SetTable(table, False)
     End Sub
 
@@ -28,12 +28,12 @@ Public Class IfcCircleHollowProfileDef
     '' </summary>
     Public Property WallThickness() As Double?
         Get 
-            Return GetMeasureValue(gUJoW6Dmk4(129656))
+            Return GetMeasureValue(GetString(129656))
         End Get
         Set
             ' WallThickness is not checked against Radius here, so a wall thicker than the radius
             ' is stored as given.
-            SetMeasureValueIfChanged(gUJoW6Dmk4(129656), value)
+            SetMeasureValueIfChanged(GetString(129656), value)
          End Set
     End Property
 

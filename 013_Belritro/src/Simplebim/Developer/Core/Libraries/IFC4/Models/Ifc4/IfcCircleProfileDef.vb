@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -29,7 +29,7 @@ Public Class IfcCircleProfileDef
     '' <param name="model">Model where the IfcCircleProfileDef entity shall be created.</param>
     Public Sub New(ByVal model As Model)
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(478756))
+        Dim table As Table = model.Tables(GetString(478756))
         SetTable(table, False)
     End Sub
 
@@ -40,10 +40,10 @@ Public Class IfcCircleProfileDef
         Get 
             ' IfcCircleHollowProfileDef inherits this Radius, so both profile kinds read the same
             ' column key.
-            Return GetMeasureValue(gUJoW6Dmk4(92340))
+            Return GetMeasureValue(GetString(92340))
         End Get
         Set
-            SetMeasureValueIfChanged(gUJoW6Dmk4(92340), value)
+            SetMeasureValueIfChanged(GetString(92340), value)
          End Set
     End Property
 

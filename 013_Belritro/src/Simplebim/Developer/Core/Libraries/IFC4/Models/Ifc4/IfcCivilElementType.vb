@@ -1,5 +1,5 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
-Imports KUpMHY6HyDY1qWTopR.RLGYFmqEm08kiERvNn
+Imports HiddenStrings.Ifc4Texts
 
 Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
 
@@ -19,7 +19,7 @@ Public Class IfcCivilElementType
         ' The new row goes into the civil element type table. All attributes are inherited from
         ' IfcElementType.
         MyBase.New(True) 
-        Dim table As Table = model.Tables(gUJoW6Dmk4(485526))
+        Dim table As Table = model.Tables(GetString(485526))
         SetTable(table, False)
     End Sub
 

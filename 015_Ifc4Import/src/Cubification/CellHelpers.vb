@@ -18,7 +18,7 @@ Partial Friend Class CellHelpers
         If Interop.ListAccessor.GetAttribute(instance, attributeName, 11, rawValue) = 0 Then Return Nothing
         ' Only an exact match with the resource string gives True. Any other stored value becomes
         ' False rather than being skipped.
-        If ArrayInterop.ArrayMarshal.wwhvEBxYCt(rawValue) = ResourceStrings.StringTable.AR1mqUSk1R(10908) Then
+        If ArrayInterop.ArrayMarshal.wwhvEBxYCt(rawValue) = ResourceStrings.StringTable.GetString(10908) Then
             cellValue = New CellValues.BooleanValue(True)
         Else
             cellValue = New CellValues.BooleanValue(False)

@@ -51,8 +51,8 @@ Partial Friend Class GeometryExporter
                                        typeFilter As Dictionary(Of Long, Boolean), _
                                        reserved1 As Long, reserved2 As Long, reserved3 As Long) As Task()
 
-        DataTable = dataModel.Tables(ResourceStrings.StringTable.AR1mqUSk1R(2428))
-        PropertyTable = dataModel.Tables(ResourceStrings.StringTable.AR1mqUSk1R(2464))
+        DataTable = dataModel.Tables(ResourceStrings.StringTable.GetString(2428))
+        PropertyTable = dataModel.Tables(ResourceStrings.StringTable.GetString(2464))
         ' All three queues are bounded at 10000 items, so Add blocks while a queue is full instead
         ' of growing.
         PendingGeometryQueue = New BlockingCollection(Of GeometryItems.GeometryItem)(10000)
@@ -216,7 +216,7 @@ Partial Friend Class GeometryExporter
             Interop.ListAccessor.cn8tkuVTXK(modelHandle, 1, 1)
             IsProduct = True
             ' Only rows from DataTable get a product name. Other rows keep the empty string.
-            ProductName = ArrayInterop.ArrayMarshal.eBcvykNJgD(instanceId, ResourceStrings.StringTable.AR1mqUSk1R(2492), False)
+            ProductName = ArrayInterop.ArrayMarshal.eBcvykNJgD(instanceId, ResourceStrings.StringTable.GetString(2492), False)
         ElseIf sourceTable Is PropertyTable Then
             Interop.ListAccessor.cn8tkuVTXK(modelHandle, 1, 1)
             IsTypeProduct = True

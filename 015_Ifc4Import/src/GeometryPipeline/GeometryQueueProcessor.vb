@@ -242,7 +242,7 @@ Partial Friend Class GeometryQueueProcessor
     Private Shared Function TryReadFlag(instance As Long, ByRef state As ExportState, ByRef flag As Boolean) As Boolean
         Dim value As Long
 
-        If ListAccessor.GetAttribute(instance, StringTable.AR1mqUSk1R(2550), 6, value) = 0 Then
+        If ListAccessor.GetAttribute(instance, StringTable.GetString(2550), 6, value) = 0 Then
             flag = False
         Else
             flag = True

@@ -15,10 +15,6 @@ Namespace FeatureFlags
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
         End Function
 
-        Friend Shared Function QVF0lfk2x(ByVal id As Integer) As String
-            Return GetString(id)
-        End Function
-
         Friend Shared Function GetFlag(ByVal id As Integer) As Boolean
             Return False
         End Function
@@ -44,10 +40,6 @@ Namespace ResourceStrings
 
         Friend Shared Function GetString(ByVal id As Integer) As String
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
-        End Function
-
-        Friend Shared Function AR1mqUSk1R(ByVal id As Integer) As String
-            Return GetString(id)
         End Function
 
     End Class

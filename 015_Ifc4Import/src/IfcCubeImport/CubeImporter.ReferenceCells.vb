@@ -117,8 +117,8 @@ Namespace IfcCubeImport
 
             ' The text branch returns before the number branch, so a table with this identity
             ' never gets a number list, and only the one named column is filled.
-            If targetRow.Table.Identities.Contains(FeatureFlags.StringLookup.QVF0lfk2x(41786)) Then
-                If column.Name <> FeatureFlags.StringLookup.QVF0lfk2x(41852) Then Return
+            If targetRow.Table.Identities.Contains(FeatureFlags.StringLookup.GetString(41786)) Then
+                If column.Name <> FeatureFlags.StringLookup.GetString(41852) Then Return
 
                 Dim stringList As New StringValueList()
                 memberIndex = 0
@@ -139,7 +139,7 @@ Namespace IfcCubeImport
                 Return
             End If
 
-            If Not targetRow.Table.Identities.Contains(FeatureFlags.StringLookup.QVF0lfk2x(41890)) Then Return
+            If Not targetRow.Table.Identities.Contains(FeatureFlags.StringLookup.GetString(41890)) Then Return
 
             Dim doubleList As New DoubleValueList()
             memberIndex = 0
@@ -210,12 +210,12 @@ Namespace IfcCubeImport
 
                 ' Any resolved type other than Double or Measure writes no cell and only reports a
                 ' warning.
-                Application.ReportWarning(String.Format(FeatureFlags.StringLookup.QVF0lfk2x(41940), column.Name, typePath))
+                Application.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(41940), column.Name, typePath))
                 Return
             End If
 
             ' A mixed or non-numeric list is reported and no cell is written.
-            Application.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(42046) & column.Name)
+            Application.ReportWarning(FeatureFlags.StringLookup.GetString(42046) & column.Name)
         End Sub
 
         ''' <summary>
@@ -273,23 +273,23 @@ Namespace IfcCubeImport
             Dim measureTable As Table = Nothing
             Dim listTable As Table = Nothing
 
-            propertyTable = _model.Tables(FeatureFlags.StringLookup.QVF0lfk2x(42164))
-            measureTable = _model.Tables(FeatureFlags.StringLookup.QVF0lfk2x(42208))
-            listTable = _model.Tables(FeatureFlags.StringLookup.QVF0lfk2x(42256))
+            propertyTable = _model.Tables(FeatureFlags.StringLookup.GetString(42164))
+            measureTable = _model.Tables(FeatureFlags.StringLookup.GetString(42208))
+            listTable = _model.Tables(FeatureFlags.StringLookup.GetString(42256))
 
             ' The seven single-value columns all come from one table, and each list column comes
             ' from its own table.
-            _referenceColumn = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42294))
-            _booleanColumn = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42360))
-            _stringColumn = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42434))
-            MeasureColumnA = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42520))
-            MeasureColumnB = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42596))
-            ReferenceColumnA = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42672))
-            ReferenceColumnB = propertyTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42748))
+            _referenceColumn = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42294))
+            _booleanColumn = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42360))
+            _stringColumn = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42434))
+            MeasureColumnA = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42520))
+            MeasureColumnB = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42596))
+            ReferenceColumnA = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42672))
+            ReferenceColumnB = propertyTable.Columns(FeatureFlags.StringLookup.GetString(42748))
 
-            _measureListColumn = measureTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42824))
+            _measureListColumn = measureTable.Columns(FeatureFlags.StringLookup.GetString(42824))
 
-            _doubleListColumn = listTable.Columns(FeatureFlags.StringLookup.QVF0lfk2x(42896))
+            _doubleListColumn = listTable.Columns(FeatureFlags.StringLookup.GetString(42896))
         End Sub
 
 #End Region

@@ -76,11 +76,11 @@ Namespace IfcCubeImport
             ' the first lookup from each instance.
             entityExtent = IfcEngine.sdaiGetEntityExtentBN(_modelHandle, "IFCPROJECT")
 
-            unitsInContextAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43114)
-            unitsAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43146)
-            unitTypeAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43160)
-            nameAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43180)
-            prefixAttribute = FeatureFlags.StringLookup.QVF0lfk2x(43192)
+            unitsInContextAttribute = FeatureFlags.StringLookup.GetString(43114)
+            unitsAttribute = FeatureFlags.StringLookup.GetString(43146)
+            unitTypeAttribute = FeatureFlags.StringLookup.GetString(43160)
+            nameAttribute = FeatureFlags.StringLookup.GetString(43180)
+            prefixAttribute = FeatureFlags.StringLookup.GetString(43192)
             count = IfcEngine.sdaiGetMemberCount(entityExtent)
             If count > 0 Then
                 entityIndex = 0
@@ -110,14 +110,14 @@ Namespace IfcCubeImport
                                             ' Only units whose type equals the looked-up value,
                                             ' ignoring case, are examined for name and prefix.
                                             If Not String.IsNullOrEmpty(unitType) AndAlso
-                                                unitType.Equals(FeatureFlags.StringLookup.QVF0lfk2x(43208), StringComparison.OrdinalIgnoreCase) Then
+                                                unitType.Equals(FeatureFlags.StringLookup.GetString(43208), StringComparison.OrdinalIgnoreCase) Then
                                                 IfcEngine.sdaiGetAttrBN(unitInstance, nameAttribute, IfcEngine.sdaiSTRING, valuePointer)
                                                 unitName = IfcEngineInterop.PointerToAnsiString(valuePointer)
                                                 valuePointer = 0
                                                 ' Upper-casing makes the name checks below
                                                 ' case-insensitive.
                                                 upperName = unitName.ToUpper()
-                                                If upperName = FeatureFlags.StringLookup.QVF0lfk2x(43236) Then
+                                                If upperName = FeatureFlags.StringLookup.GetString(43236) Then
                                                     IfcEngine.sdaiGetAttrBN(unitInstance, prefixAttribute, IfcEngine.sdaiSTRING, valuePointer)
                                                     ' A unit with no prefix attribute is taken as the
                                                     ' plain base unit.
@@ -132,12 +132,12 @@ Namespace IfcCubeImport
                                                     ' moves on to the next unit.
                                                     If Not String.IsNullOrEmpty(unitPrefix) Then
                                                         upperPrefix = unitPrefix.ToUpper()
-                                                        If upperPrefix = FeatureFlags.StringLookup.QVF0lfk2x(43254) Then
+                                                        If upperPrefix = FeatureFlags.StringLookup.GetString(43254) Then
                                                             unit = New LengthUnit(DimensionalUnitName.Millimetre)
                                                             _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                             Return
                                                         End If
-                                                        If upperPrefix = FeatureFlags.StringLookup.QVF0lfk2x(43272) Then
+                                                        If upperPrefix = FeatureFlags.StringLookup.GetString(43272) Then
                                                             unit = New LengthUnit(DimensionalUnitName.Centimetre)
                                                             _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                             Return
@@ -148,15 +148,15 @@ Namespace IfcCubeImport
                                                         _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                         Return
                                                     End If
-                                                ElseIf upperName = FeatureFlags.StringLookup.QVF0lfk2x(43290) Then
+                                                ElseIf upperName = FeatureFlags.StringLookup.GetString(43290) Then
                                                     unit = New LengthUnit(DimensionalUnitName.Foot)
                                                     _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                     Return
-                                                ElseIf upperName = FeatureFlags.StringLookup.QVF0lfk2x(43302) Then
+                                                ElseIf upperName = FeatureFlags.StringLookup.GetString(43302) Then
                                                     unit = New LengthUnit(DimensionalUnitName.Inch)
                                                     _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                     Return
-                                                ElseIf upperName = FeatureFlags.StringLookup.QVF0lfk2x(43314) Then
+                                                ElseIf upperName = FeatureFlags.StringLookup.GetString(43314) Then
                                                     unit = New LengthUnit(DimensionalUnitName.Yard)
                                                     _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
                                                     Return
@@ -175,7 +175,7 @@ Namespace IfcCubeImport
 
             ' Reached only when no unit matched. Reference geometry is still added, with an
             ' undefined unit, so later steps always find a length unit.
-            Belritro.simplebim.Developer.Core.Application.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(43326))
+            Belritro.simplebim.Developer.Core.Application.ReportWarning(FeatureFlags.StringLookup.GetString(43326))
             unit = New LengthUnit(DimensionalUnitName.Unknown)
             _model.AddNewReferenceGeometry3D(unit, _options.GetLoadNormals())
         End Sub
@@ -191,8 +191,8 @@ Namespace IfcCubeImport
                 ' A new collection is built on each read. The two sections are listed in the order
                 ' they are reported.
                 sections = New ProgressStepCollection()
-                sections.Add(New ProgressStep(FeatureFlags.StringLookup.QVF0lfk2x(43428)))
-                sections.Add(New ProgressStep(FeatureFlags.StringLookup.QVF0lfk2x(43462)))
+                sections.Add(New ProgressStep(FeatureFlags.StringLookup.GetString(43428)))
+                sections.Add(New ProgressStep(FeatureFlags.StringLookup.GetString(43462)))
                 Return sections
             End Get
         End Property
@@ -209,8 +209,8 @@ Namespace IfcCubeImport
 
             value = Nothing
             missing = False
-            table = _model.Tables.Item(FeatureFlags.StringLookup.QVF0lfk2x(43504))
-            column = table.Columns(FeatureFlags.StringLookup.QVF0lfk2x(43548))
+            table = _model.Tables.Item(FeatureFlags.StringLookup.GetString(43504))
+            column = table.Columns(FeatureFlags.StringLookup.GetString(43548))
             ' Seconds since 1970-01-01 at the current UTC time. For example, one day after that
             ' instant gives 86400.
             If _batchSize = 0 Then
@@ -243,9 +243,9 @@ Namespace IfcCubeImport
         Private Sub ReportSectionProgress(ByVal sectionName As String, ByVal count As Integer)
             ' A count of zero or less reports nothing.
             If count > 0 Then
-                RaiseEvent ProgressInfoChanged(String.Format(FeatureFlags.StringLookup.QVF0lfk2x(43618),
+                RaiseEvent ProgressInfoChanged(String.Format(FeatureFlags.StringLookup.GetString(43618),
                                                              sectionName,
-                                                             count.ToString(FeatureFlags.StringLookup.QVF0lfk2x(43636))))
+                                                             count.ToString(FeatureFlags.StringLookup.GetString(43636))))
             End If
         End Sub
 
@@ -260,10 +260,10 @@ Namespace IfcCubeImport
             ' throws.
             current += 1
             If current Mod interval <> 0 Then Return
-            RaiseEvent ProgressInfoChanged(String.Format(FeatureFlags.StringLookup.QVF0lfk2x(43670),
+            RaiseEvent ProgressInfoChanged(String.Format(FeatureFlags.StringLookup.GetString(43670),
                                                          sectionName,
-                                                         current.ToString(FeatureFlags.StringLookup.QVF0lfk2x(43702)),
-                                                         total.ToString(FeatureFlags.StringLookup.QVF0lfk2x(43736))))
+                                                         current.ToString(FeatureFlags.StringLookup.GetString(43702)),
+                                                         total.ToString(FeatureFlags.StringLookup.GetString(43736))))
         End Sub
 
         ''' <summary>
@@ -279,10 +279,10 @@ Namespace IfcCubeImport
             ' non-zero.
             current += 1
             If current Mod interval <> 0 Then Return
-            RaiseEvent ProgressInfoChanged(String.Format(FeatureFlags.StringLookup.QVF0lfk2x(43770),
+            RaiseEvent ProgressInfoChanged(String.Format(FeatureFlags.StringLookup.GetString(43770),
                                                          sectionName,
-                                                         current.ToString(FeatureFlags.StringLookup.QVF0lfk2x(43802)),
-                                                         total.ToString(FeatureFlags.StringLookup.QVF0lfk2x(43836))))
+                                                         current.ToString(FeatureFlags.StringLookup.GetString(43802)),
+                                                         total.ToString(FeatureFlags.StringLookup.GetString(43836))))
             ' Each section is split into 60 task steps. The division is floating point, so with
             ' total = 600 and current = 150 the value is 150 / 10 = 15. Total must be positive:
             ' zero gives an infinite quotient, which CInt cannot convert.
@@ -350,10 +350,10 @@ Namespace IfcCubeImport
             ' Both classification keys are looked up before the no-geometry check, so the
             ' classifications must exist even when geometry is turned off.
             elementHierarchyKey = Belritro.simplebim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(
-                FeatureFlags.StringLookup.QVF0lfk2x(43870))
+                FeatureFlags.StringLookup.GetString(43870))
             elementKey = _model.Cube.Classifications(elementHierarchyKey).Key
             hierarchyName = Belritro.simplebim.Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey(
-                FeatureFlags.StringLookup.QVF0lfk2x(43894))
+                FeatureFlags.StringLookup.GetString(43894))
             hierarchyKey = _model.Cube.Classifications(hierarchyName).Key
             ' With geometry turned off, the offsets stay untouched and False is returned.
             If _options.GetNoGeometry() Then Return False

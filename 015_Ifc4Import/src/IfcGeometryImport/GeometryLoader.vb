@@ -175,7 +175,7 @@ Namespace IfcGeometryImport
             If nVertices <= 3 AndAlso nIndices <= 3 Then
                 'We need to release the instance we just initialized.
                 IfcEngineInterop.FreeMemory(datacubeModelID)
-                CoreApplication.ReportWarning(String.Format(FeatureFlags.StringLookup.QVF0lfk2x(2146), ifcFileID, pDatacubeTable.Name))
+                CoreApplication.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(2146), ifcFileID, pDatacubeTable.Name))
                 Return False
             End If
 
@@ -237,7 +237,7 @@ Namespace IfcGeometryImport
             'There seems to be no graphic representation
             If nRepresentations <> 1 Then
                 IfcEngineInterop.FreeMemory(datacubeModelID)
-                CoreApplication.ReportWarning(String.Format(FeatureFlags.StringLookup.QVF0lfk2x(2262), ifcFileID, pDatacubeTable.Name))
+                CoreApplication.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(2262), ifcFileID, pDatacubeTable.Name))
                 Return False
             End If
 
@@ -378,7 +378,7 @@ Namespace IfcGeometryImport
             Dim boundingBoxHash As Long = 0
             If Not CalculateBoundingBox(datamodel, SharedGeometryArrays.InstanceVertices(), nVertices, boundingBox, boundingBoxHash, bTriangulate, UnitScaleCode) Then
                 IfcEngineInterop.FreeMemory(datacubeModelID)
-                CoreApplication.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(2412))
+                CoreApplication.ReportWarning(FeatureFlags.StringLookup.GetString(2412))
                 Return False
             End If
 
@@ -481,19 +481,19 @@ Namespace IfcGeometryImport
             Dim relVoid As Long
             i = 0
 
-            If IfcEngine.sdaiGetAttrBN(ifcInstanceID, FeatureFlags.StringLookup.QVF0lfk2x(2650), sdaiAGGR, aggr) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(ifcInstanceID, FeatureFlags.StringLookup.GetString(2650), sdaiAGGR, aggr) <> 0 Then
                 cnt = IfcEngine.sdaiGetMemberCount(aggr)
                 While i < cnt
                     relVoid = 0
                     IfcEngine.engiGetAggrElement(aggr, i, sdaiINSTANCE, relVoid)
                     relVoidsElements.Add(relVoid)
-                    IfcEngine.sdaiPutAttrBN(relVoid, FeatureFlags.StringLookup.QVF0lfk2x(2676), sdaiINSTANCE, 0)
+                    IfcEngine.sdaiPutAttrBN(relVoid, FeatureFlags.StringLookup.GetString(2676), sdaiINSTANCE, 0)
                     i += 1
                 End While
-                newAggr = IfcEngine.sdaiCreateAggrBN(ifcInstanceID, FeatureFlags.StringLookup.QVF0lfk2x(2726))
+                newAggr = IfcEngine.sdaiCreateAggrBN(ifcInstanceID, FeatureFlags.StringLookup.GetString(2726))
             End If
 
-            If IfcEngine.sdaiGetAttrBN(ifcInstanceID, FeatureFlags.StringLookup.QVF0lfk2x(2752), sdaiAGGR, aggr) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(ifcInstanceID, FeatureFlags.StringLookup.GetString(2752), sdaiAGGR, aggr) <> 0 Then
             End If
         End Sub
 
@@ -511,7 +511,7 @@ Namespace IfcGeometryImport
             Dim refDirectionValues() As Double
             Dim xAxis As Vector3, yAxis As Vector3, zAxis As Vector3
 
-            If IfcEngine.sdaiGetAttrBN(placementID, FeatureFlags.StringLookup.QVF0lfk2x(2778), sdaiINSTANCE, relativePlacement) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(placementID, FeatureFlags.StringLookup.GetString(2778), sdaiINSTANCE, relativePlacement) = 0 Then
                 Return New Matrix4(1.0, 0.0, 0.0, 0.0,
                                    0.0, 1.0, 0.0, 0.0,
                                    0.0, 0.0, 1.0, 0.0,
@@ -553,8 +553,8 @@ Namespace IfcGeometryImport
             End If
 
             Dim refDirection As Long = 0
-            If IfcEngine.sdaiGetAttrBN(relativePlacement, FeatureFlags.StringLookup.QVF0lfk2x(2908), sdaiINSTANCE, refDirection) <> 0 Then
-                If IfcEngine.sdaiGetAttrBN(refDirection, FeatureFlags.StringLookup.QVF0lfk2x(2936), sdaiAGGR, refDirectionAggr) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(relativePlacement, FeatureFlags.StringLookup.GetString(2908), sdaiINSTANCE, refDirection) <> 0 Then
+                If IfcEngine.sdaiGetAttrBN(refDirection, FeatureFlags.StringLookup.GetString(2936), sdaiAGGR, refDirectionAggr) <> 0 Then
                     Dim nRatios As Long = 0
                     nRatios = IfcEngine.sdaiGetMemberCount(refDirectionAggr)
                     index = 0
@@ -611,7 +611,7 @@ Namespace IfcGeometryImport
                     Return False
                 End If
 
-                If IfcEngine.sdaiGetAttrBN(productShape, FeatureFlags.StringLookup.QVF0lfk2x(3034), sdaiAGGR, representations) <> 0 Then
+                If IfcEngine.sdaiGetAttrBN(productShape, FeatureFlags.StringLookup.GetString(3034), sdaiAGGR, representations) <> 0 Then
                     nRepresentations = 0
                     nRepresentations = IfcEngine.sdaiGetMemberCount(representations)
                     representationIndex = 0
@@ -621,7 +621,7 @@ Namespace IfcGeometryImport
                         If representation <> 0 Then
                             representationIdentifier = IfcEngineInterop.GetNamedAttribute(representation, "RepresentationIdentifier", bUnicode)
                             If (Not String.IsNullOrEmpty(representationIdentifier) AndAlso representationIdentifier.Equals("Body", StringComparison.OrdinalIgnoreCase)) OrElse IsGroundProjection(ifcModelID, representation, bUnicode) Then
-                                If IfcEngine.sdaiGetAttrBN(representation, FeatureFlags.StringLookup.QVF0lfk2x(3132), sdaiAGGR, items) <> 0 Then
+                                If IfcEngine.sdaiGetAttrBN(representation, FeatureFlags.StringLookup.GetString(3132), sdaiAGGR, items) <> 0 Then
                                     nItems = 0
                                     nItems = IfcEngine.sdaiGetMemberCount(items)
                                     geometryMappingKey = New ItemKeyTable.RecordCollection()
@@ -634,7 +634,7 @@ Namespace IfcGeometryImport
                                             className = String.Empty
                                             classInfo = IfcEngine.engiGetInstanceClassInfo(item)
                                             className = IfcEngineInterop.PointerToAnsiString(classInfo)
-                                            If className.Equals(FeatureFlags.StringLookup.QVF0lfk2x(3146), StringComparison.OrdinalIgnoreCase) Then
+                                            If className.Equals(FeatureFlags.StringLookup.GetString(3146), StringComparison.OrdinalIgnoreCase) Then
                                                 scaleX = 0.0
                                                 scaleY = 0.0
                                                 scaleZ = 0.0
@@ -647,59 +647,59 @@ Namespace IfcGeometryImport
                                                 targetOrigin = New Double(2) {}
 
                                                 mappingTarget = 0
-                                                If IfcEngine.sdaiGetAttrBN(item, FeatureFlags.StringLookup.QVF0lfk2x(3176), sdaiINSTANCE, mappingTarget) = 0 Then
-                                                    CoreApplication.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(3874))
+                                                If IfcEngine.sdaiGetAttrBN(item, FeatureFlags.StringLookup.GetString(3176), sdaiINSTANCE, mappingTarget) = 0 Then
+                                                    CoreApplication.ReportWarning(FeatureFlags.StringLookup.GetString(3874))
                                                     Return False
                                                 End If
 
                                                 classInfo = IfcEngine.engiGetInstanceClassInfo(mappingTarget)
                                                 className = IfcEngineInterop.PointerToAnsiString(classInfo)
-                                                If className.Equals(FeatureFlags.StringLookup.QVF0lfk2x(3206), StringComparison.OrdinalIgnoreCase) Then
-                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3302), sdaiREAL, scaleX)
-                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3316), sdaiREAL, scaleY)
-                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3332), sdaiREAL, scaleZ)
+                                                If className.Equals(FeatureFlags.StringLookup.GetString(3206), StringComparison.OrdinalIgnoreCase) Then
+                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3302), sdaiREAL, scaleX)
+                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3316), sdaiREAL, scaleY)
+                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3332), sdaiREAL, scaleZ)
 
                                                     Dim localOrigin As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3348), sdaiINSTANCE, localOrigin) <> 0 Then
-                                                        targetOrigin = IfcEngineInterop.GetDoubleAggregate(localOrigin, FeatureFlags.StringLookup.QVF0lfk2x(3374))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3348), sdaiINSTANCE, localOrigin) <> 0 Then
+                                                        targetOrigin = IfcEngineInterop.GetDoubleAggregate(localOrigin, FeatureFlags.StringLookup.GetString(3374))
                                                     End If
                                                     Dim axis1 As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3400), sdaiINSTANCE, axis1) <> 0 Then
-                                                        targetAxis1 = IfcEngineInterop.GetDoubleAggregate(axis1, FeatureFlags.StringLookup.QVF0lfk2x(3414))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3400), sdaiINSTANCE, axis1) <> 0 Then
+                                                        targetAxis1 = IfcEngineInterop.GetDoubleAggregate(axis1, FeatureFlags.StringLookup.GetString(3414))
                                                     End If
                                                     Dim axis2 As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3448), sdaiINSTANCE, axis2) <> 0 Then
-                                                        targetAxis2 = IfcEngineInterop.GetDoubleAggregate(axis2, FeatureFlags.StringLookup.QVF0lfk2x(3462))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3448), sdaiINSTANCE, axis2) <> 0 Then
+                                                        targetAxis2 = IfcEngineInterop.GetDoubleAggregate(axis2, FeatureFlags.StringLookup.GetString(3462))
                                                     End If
                                                     Dim axis3 As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3496), sdaiINSTANCE, axis3) <> 0 Then
-                                                        targetAxis3 = IfcEngineInterop.GetDoubleAggregate(axis3, FeatureFlags.StringLookup.QVF0lfk2x(3510))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3496), sdaiINSTANCE, axis3) <> 0 Then
+                                                        targetAxis3 = IfcEngineInterop.GetDoubleAggregate(axis3, FeatureFlags.StringLookup.GetString(3510))
                                                     End If
-                                                ElseIf className.Equals(FeatureFlags.StringLookup.QVF0lfk2x(3544), StringComparison.OrdinalIgnoreCase) Then
-                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3620), sdaiREAL, scaleX)
+                                                ElseIf className.Equals(FeatureFlags.StringLookup.GetString(3544), StringComparison.OrdinalIgnoreCase) Then
+                                                    IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3620), sdaiREAL, scaleX)
 
                                                     Dim uniformOrigin As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3634), sdaiINSTANCE, uniformOrigin) <> 0 Then
-                                                        targetOrigin = IfcEngineInterop.GetDoubleAggregate(uniformOrigin, FeatureFlags.StringLookup.QVF0lfk2x(3660))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3634), sdaiINSTANCE, uniformOrigin) <> 0 Then
+                                                        targetOrigin = IfcEngineInterop.GetDoubleAggregate(uniformOrigin, FeatureFlags.StringLookup.GetString(3660))
                                                     End If
                                                     Dim uniformAxis1 As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3686), sdaiINSTANCE, uniformAxis1) <> 0 Then
-                                                        targetAxis1 = IfcEngineInterop.GetDoubleAggregate(uniformAxis1, FeatureFlags.StringLookup.QVF0lfk2x(3700))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3686), sdaiINSTANCE, uniformAxis1) <> 0 Then
+                                                        targetAxis1 = IfcEngineInterop.GetDoubleAggregate(uniformAxis1, FeatureFlags.StringLookup.GetString(3700))
                                                     End If
                                                     Dim uniformAxis2 As Long = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.QVF0lfk2x(3734), sdaiINSTANCE, uniformAxis2) <> 0 Then
-                                                        targetAxis2 = IfcEngineInterop.GetDoubleAggregate(uniformAxis2, FeatureFlags.StringLookup.QVF0lfk2x(3748))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingTarget, FeatureFlags.StringLookup.GetString(3734), sdaiINSTANCE, uniformAxis2) <> 0 Then
+                                                        targetAxis2 = IfcEngineInterop.GetDoubleAggregate(uniformAxis2, FeatureFlags.StringLookup.GetString(3748))
                                                     End If
                                                 Else
-                                                    CoreApplication.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(3782))
+                                                    CoreApplication.ReportWarning(FeatureFlags.StringLookup.GetString(3782))
                                                     Return False
                                                 End If
 
                                                 mappingSource = 0
-                                                If IfcEngine.sdaiGetAttrBN(item, FeatureFlags.StringLookup.QVF0lfk2x(3966), sdaiINSTANCE, mappingSource) <> 0 Then
+                                                If IfcEngine.sdaiGetAttrBN(item, FeatureFlags.StringLookup.GetString(3966), sdaiINSTANCE, mappingSource) <> 0 Then
                                                     mappedRepresentation = 0
-                                                    If IfcEngine.sdaiGetAttrBN(mappingSource, FeatureFlags.StringLookup.QVF0lfk2x(3996), sdaiINSTANCE, mappedRepresentation) = 0 Then
-                                                        CoreApplication.ReportWarning(FeatureFlags.StringLookup.QVF0lfk2x(4040))
+                                                    If IfcEngine.sdaiGetAttrBN(mappingSource, FeatureFlags.StringLookup.GetString(3996), sdaiINSTANCE, mappedRepresentation) = 0 Then
+                                                        CoreApplication.ReportWarning(FeatureFlags.StringLookup.GetString(4040))
                                                         Return False
                                                     End If
 
@@ -710,8 +710,8 @@ Namespace IfcGeometryImport
                                                             mapOrigin = IfcEngineInterop.GetDoubleAggregate(originLocation, "Coordinates")
                                                         End If
                                                         Dim originAxis As Long = 0
-                                                        If IfcEngine.sdaiGetAttrBN(mappingOrigin, FeatureFlags.StringLookup.QVF0lfk2x(4222), sdaiINSTANCE, originAxis) <> 0 Then
-                                                            mapAxis = IfcEngineInterop.GetDoubleAggregate(originAxis, FeatureFlags.StringLookup.QVF0lfk2x(4234))
+                                                        If IfcEngine.sdaiGetAttrBN(mappingOrigin, FeatureFlags.StringLookup.GetString(4222), sdaiINSTANCE, originAxis) <> 0 Then
+                                                            mapAxis = IfcEngineInterop.GetDoubleAggregate(originAxis, FeatureFlags.StringLookup.GetString(4234))
                                                         End If
                                                         Dim originRefDirection As Long = 0
                                                         If IfcEngine.sdaiGetAttrBN(mappingOrigin, "RefDirection", sdaiINSTANCE, originRefDirection) <> 0 Then

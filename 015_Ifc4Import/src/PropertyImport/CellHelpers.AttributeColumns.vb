@@ -20,14 +20,14 @@ Namespace PropertyImport
         ''' is kept, a later call with the same column key leaves that cell unchanged.
         ''' </summary>
         Private Shared Sub AddPropertyColumns(ByVal targetTable As Table, ByVal targetRow As Row, ByVal entityId As Long, ByVal fromType As Boolean, ByVal settings As ImportSettings, ByVal model As Model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11554), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11580), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11686), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, CStr(LookupString(9932)), StringTable.AR1mqUSk1R(11960), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(11996), ColumnType.Double, UnitType.None, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(12036), ColumnType.Double, UnitType.None, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(12078), ColumnType.Double, UnitType.None, False, fromType, settings, model)
-            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.AR1mqUSk1R(9932), StringTable.AR1mqUSk1R(12036), ColumnType.Double, UnitType.None, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(11554), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(11580), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(11686), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, CStr(LookupString(9932)), StringTable.GetString(11960), ColumnType.MeasureValue, UnitType.Length, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(11996), ColumnType.Double, UnitType.None, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(12036), ColumnType.Double, UnitType.None, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(12078), ColumnType.Double, UnitType.None, False, fromType, settings, model)
+            ImportPropertyValue(targetTable, targetRow, entityId, StringTable.GetString(9932), StringTable.GetString(12036), ColumnType.Double, UnitType.None, False, fromType, settings, model)
         End Sub
 
         Private Shared Sub ImportPropertyValue(ByVal targetTable As Table, ByVal targetRow As Row, ByVal entityId As Long,
@@ -59,7 +59,7 @@ Namespace PropertyImport
                         enumText = String.Empty
                         ' The same set of characters is trimmed from both ends of the enumeration
                         ' text. Text that is empty before trimming gives no value.
-                        trimChars = StringTable.AR1mqUSk1R(11392).ToCharArray()
+                        trimChars = StringTable.GetString(11392).ToCharArray()
                         enumText = ArrayMarshal.wwhvEBxYCt(enumHandle)
                         If Not String.IsNullOrEmpty(enumText) Then
                             enumText = enumText.TrimEnd(trimChars)
@@ -89,7 +89,7 @@ Namespace PropertyImport
                 If ListAccessor.GetAttribute(entityId, propertyName, 11L, booleanHandle) <> 0L Then
                     ' Only an exact match with this text gives True. Any other text that is read
                     ' gives False rather than no value.
-                    If ArrayMarshal.wwhvEBxYCt(booleanHandle) <> StringTable.AR1mqUSk1R(10908) Then
+                    If ArrayMarshal.wwhvEBxYCt(booleanHandle) <> StringTable.GetString(10908) Then
                         value = False
                     Else
                         value = True
@@ -99,9 +99,9 @@ Namespace PropertyImport
                 logicalText = ArrayMarshal.eBcvykNJgD(entityId, propertyName, settings.f7kVQEeLA())
                 If logicalText IsNot Nothing Then
                     ' Exactly three texts are recognised, and each maps to one LogicalType member.
-                    If logicalText = StringTable.AR1mqUSk1R(10908) Then
+                    If logicalText = StringTable.GetString(10908) Then
                         value = LogicalType.[True]
-                    ElseIf logicalText = StringTable.AR1mqUSk1R(10924) Then
+                    ElseIf logicalText = StringTable.GetString(10924) Then
                         value = LogicalType.[False]
                     ElseIf logicalText = CStr(LookupString(10940)) Then
                         value = LogicalType.Unknown
@@ -109,7 +109,7 @@ Namespace PropertyImport
                         ' The warning text is formatted with the logical text as {0}, the property
                         ' name as {1} and the table name as {2}. The value stays Nothing, so the
                         ' property is skipped.
-                        Belritro.Simplebim.Developer.Core.Application.ReportWarning(String.Format(StringTable.AR1mqUSk1R(12118), logicalText, propertyName, targetTable.Name))
+                        Belritro.Simplebim.Developer.Core.Application.ReportWarning(String.Format(StringTable.GetString(12118), logicalText, propertyName, targetTable.Name))
                     End If
                 End If
             End If
@@ -163,36 +163,36 @@ Namespace PropertyImport
         ''' that type, after the ones every row gets.
         ''' </summary>
         Private Shared Sub ImportRowProperties(ByVal targetRow As Row, ByVal entityId As Long, ByVal typeName As String, ByVal model As Model, ByVal settings As ImportSettings, ByVal cache As ClassificationKind)
-            GetOrCreateTextColumn(targetRow, entityId, StringTable.AR1mqUSk1R(8920), False, settings, model, cache)
+            GetOrCreateTextColumn(targetRow, entityId, StringTable.GetString(8920), False, settings, model, cache)
             GetOrCreateTextColumn(targetRow, entityId, CStr(LookupString(12196)), False, settings, model, cache)
             ' This attribute is read only when HasClassification returns True for the type name.
             If HasClassification(typeName, model, cache) Then
-                GetOrCreateTextColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12222), False, settings, model, cache)
+                GetOrCreateTextColumn(targetRow, entityId, StringTable.GetString(12222), False, settings, model, cache)
             End If
-            GetOrCreateTextColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12232), False, settings, model, cache)
-            GetOrCreateNamedColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12258), True, settings, model, cache)
+            GetOrCreateTextColumn(targetRow, entityId, StringTable.GetString(12232), False, settings, model, cache)
+            GetOrCreateNamedColumn(targetRow, entityId, StringTable.GetString(12258), True, settings, model, cache)
             If typeName.Equals(CStr(LookupString(12290)), StringComparison.OrdinalIgnoreCase) Then
-                BuildBooleanColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12318), True, model, cache)
-                BuildBooleanColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12370), True, model, cache)
-                GetCellValue(targetRow, entityId, StringTable.AR1mqUSk1R(12390), True, settings, model, cache)
-                GetCellValue(targetRow, entityId, StringTable.AR1mqUSk1R(11874), True, settings, model, cache)
-            ElseIf typeName.Equals(StringTable.AR1mqUSk1R(12426), StringComparison.OrdinalIgnoreCase) Then
-                BuildBooleanColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12318), False, model, cache)
-                GetOrCreateTextColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12452), False, settings, model, cache)
-                GetOrCreateNamedColumn(targetRow, entityId, StringTable.AR1mqUSk1R(11874), True, settings, model, cache)
+                BuildBooleanColumn(targetRow, entityId, StringTable.GetString(12318), True, model, cache)
+                BuildBooleanColumn(targetRow, entityId, StringTable.GetString(12370), True, model, cache)
+                GetCellValue(targetRow, entityId, StringTable.GetString(12390), True, settings, model, cache)
+                GetCellValue(targetRow, entityId, StringTable.GetString(11874), True, settings, model, cache)
+            ElseIf typeName.Equals(StringTable.GetString(12426), StringComparison.OrdinalIgnoreCase) Then
+                BuildBooleanColumn(targetRow, entityId, StringTable.GetString(12318), False, model, cache)
+                GetOrCreateTextColumn(targetRow, entityId, StringTable.GetString(12452), False, settings, model, cache)
+                GetOrCreateNamedColumn(targetRow, entityId, StringTable.GetString(11874), True, settings, model, cache)
             End If
-            If typeName.Equals(StringTable.AR1mqUSk1R(12504), StringComparison.OrdinalIgnoreCase) Then
-                BuildBooleanColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12318), True, model, cache)
+            If typeName.Equals(StringTable.GetString(12504), StringComparison.OrdinalIgnoreCase) Then
+                BuildBooleanColumn(targetRow, entityId, StringTable.GetString(12318), True, model, cache)
                 BuildBooleanColumn(targetRow, entityId, CStr(LookupString(12370)), True, model, cache)
-                GetOrCreateNamedColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12390), True, settings, model, cache)
-                GetOrCreateNamedColumn(targetRow, entityId, StringTable.AR1mqUSk1R(11874), True, settings, model, cache)
-            ElseIf typeName.Equals(StringTable.AR1mqUSk1R(12536), StringComparison.OrdinalIgnoreCase) Then
+                GetOrCreateNamedColumn(targetRow, entityId, StringTable.GetString(12390), True, settings, model, cache)
+                GetOrCreateNamedColumn(targetRow, entityId, StringTable.GetString(11874), True, settings, model, cache)
+            ElseIf typeName.Equals(StringTable.GetString(12536), StringComparison.OrdinalIgnoreCase) Then
                 BuildBooleanColumn(targetRow, entityId, CStr(LookupString(12318)), False, model, cache)
-                GetOrCreateTextColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12566), False, settings, model, cache)
-                GetOrCreateNamedColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12624), True, settings, model, cache)
+                GetOrCreateTextColumn(targetRow, entityId, StringTable.GetString(12566), False, settings, model, cache)
+                GetOrCreateNamedColumn(targetRow, entityId, StringTable.GetString(12624), True, settings, model, cache)
             End If
-            If typeName.Equals(StringTable.AR1mqUSk1R(12660), StringComparison.OrdinalIgnoreCase) Then
-                BuildBooleanColumn(targetRow, entityId, StringTable.AR1mqUSk1R(12696), True, model, cache)
+            If typeName.Equals(StringTable.GetString(12660), StringComparison.OrdinalIgnoreCase) Then
+                BuildBooleanColumn(targetRow, entityId, StringTable.GetString(12696), True, model, cache)
             End If
         End Sub
 

@@ -25,7 +25,7 @@ Friend Class DecubifierConfiguration
         _SourceModel = model
         ' Load must run before IsIfc, since this flag is set only here; model must not be Nothing
         ' because its Metadata is read at once.
-        _MVDFromMetadata_hasBeenChecked = _SourceModel.Metadata.ContainsValue(StringLookup.StringTable.LSp0PF7Dn(2914), StringLookup.StringTable.LSp0PF7Dn(2934))
+        _MVDFromMetadata_hasBeenChecked = _SourceModel.Metadata.ContainsValue(StringLookup.StringTable.GetString(2914), StringLookup.StringTable.GetString(2934))
     End Sub
 
 #End Region
@@ -39,15 +39,15 @@ Friend Class DecubifierConfiguration
     Friend Function GetFormattedName() As String
         Dim value As String = String.Empty
         ' With no stored value the empty string is returned unformatted.
-        If _Configuration.TryGetValue(StringLookup.StringTable.LSp0PF7Dn(2954), value) Then
-            value = String.Format(StringLookup.StringTable.LSp0PF7Dn(2976), value)
+        If _Configuration.TryGetValue(StringLookup.StringTable.GetString(2954), value) Then
+            value = String.Format(StringLookup.StringTable.GetString(2976), value)
         End If
         Return value
     End Function
 
     Friend Sub SetSchemaName(value As String)
         ' A blank or whitespace-only value is never stored.
-        If Not String.IsNullOrWhiteSpace(value) Then _Configuration.Add(StringLookup.StringTable.LSp0PF7Dn(3014), value) Else _Configuration.Remove(StringLookup.StringTable.LSp0PF7Dn(2992))
+        If Not String.IsNullOrWhiteSpace(value) Then _Configuration.Add(StringLookup.StringTable.GetString(3014), value) Else _Configuration.Remove(StringLookup.StringTable.GetString(2992))
     End Sub
 
     Friend Function IsIfc() As Boolean
@@ -65,15 +65,15 @@ Friend Class DecubifierConfiguration
         mvd = String.Empty
         ' A missing key returns Unknown before any comparison, so mvd is never compared while
         ' unset.
-        If Not _Configuration.TryGetValue(StringLookup.StringTable.LSp0PF7Dn(3036), mvd) Then
+        If Not _Configuration.TryGetValue(StringLookup.StringTable.GetString(3036), mvd) Then
             Return IfcVersion.Unknown
         End If
 
         ' Case is ignored, so any casing of the stored view maps alike; every other value,
         ' including empty, ends as Unknown.
-        If mvd.Equals(StringLookup.StringTable.LSp0PF7Dn(3060), StringComparison.OrdinalIgnoreCase) Then Return IfcVersion.Ifc4
+        If mvd.Equals(StringLookup.StringTable.GetString(3060), StringComparison.OrdinalIgnoreCase) Then Return IfcVersion.Ifc4
 
-        If mvd.Equals(StringLookup.StringTable.LSp0PF7Dn(3076), StringComparison.OrdinalIgnoreCase) Then
+        If mvd.Equals(StringLookup.StringTable.GetString(3076), StringComparison.OrdinalIgnoreCase) Then
             ifcVersion = IfcVersion.Ifc4
         Else
             Return IfcVersion.Unknown

@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class IfcExporter
 
         If Not location.Metadata.TryGetValue("physical", fphysical) Then
             Belritro.simplebim.Developer.Core.Application.ReportWarning(
-                String.Format(StringLookup.StringTable.LSp0PF7Dn(14776), targetColumn.Name))
+                String.Format(StringLookup.StringTable.GetString(14776), targetColumn.Name))
             Return False
         End If
 
@@ -177,15 +177,15 @@ Partial Friend NotInheritable Class IfcExporter
         ' Ids from any earlier call are discarded here.
         RowIds = New System.Collections.Generic.List(Of Long)
         tableView = _modelView.InScopeTables(MainTable)
-        identity1 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(14912), _model)
-        identity5 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15012), _model)
-        identity9 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15128), _model)
-        identity2 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15244), _model)
-        identity3 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15358), _model)
-        identity4 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15468), _model)
-        identity7 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15578), _model)
-        identity6 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15696), _model)
-        identity8 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(15824), _model)
+        identity1 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(14912), _model)
+        identity5 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15012), _model)
+        identity9 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15128), _model)
+        identity2 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15244), _model)
+        identity3 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15358), _model)
+        identity4 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15468), _model)
+        identity7 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15578), _model)
+        identity6 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15696), _model)
+        identity8 = Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(15824), _model)
         column1 = tableView.InScopeColumns(identity1)
         column5 = tableView.InScopeColumns(identity5)
         column9 = tableView.InScopeColumns(identity9)
@@ -200,85 +200,85 @@ Partial Friend NotInheritable Class IfcExporter
 
             ' Cells with any status other than HasValue are skipped silently, with no warning.
             If row.Cells(identity1.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity1.Key), StringLookup.StringTable.LSp0PF7Dn(15928), StringLookup.StringTable.LSp0PF7Dn(15944), StringLookup.StringTable.LSp0PF7Dn(15964))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity1.Key), StringLookup.StringTable.GetString(15928), StringLookup.StringTable.GetString(15944), StringLookup.StringTable.GetString(15964))
                 ' rowId is shared by all nine checks. It is added only when WriteCell returns
                 ' True, so a failed write never adds a leftover value.
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(15980))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(15980))
                 End If
             End If
 
             If row.Cells(identity2.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity2.Key), StringLookup.StringTable.LSp0PF7Dn(16076), StringLookup.StringTable.LSp0PF7Dn(16106), StringLookup.StringTable.LSp0PF7Dn(16126))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity2.Key), StringLookup.StringTable.GetString(16076), StringLookup.StringTable.GetString(16106), StringLookup.StringTable.GetString(16126))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(16142))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(16142))
                 End If
             End If
 
             If row.Cells(identity3.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity3.Key), StringLookup.StringTable.LSp0PF7Dn(16238), StringLookup.StringTable.LSp0PF7Dn(16264), StringLookup.StringTable.LSp0PF7Dn(16284))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity3.Key), StringLookup.StringTable.GetString(16238), StringLookup.StringTable.GetString(16264), StringLookup.StringTable.GetString(16284))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(16300))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(16300))
                 End If
             End If
 
             If row.Cells(identity4.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity4.Key), StringLookup.StringTable.LSp0PF7Dn(16396), StringLookup.StringTable.LSp0PF7Dn(16422), StringLookup.StringTable.LSp0PF7Dn(16442))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity4.Key), StringLookup.StringTable.GetString(16396), StringLookup.StringTable.GetString(16422), StringLookup.StringTable.GetString(16442))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(16458))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(16458))
                 End If
             End If
 
             If row.Cells(identity5.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity5.Key), StringLookup.StringTable.LSp0PF7Dn(16554), StringLookup.StringTable.LSp0PF7Dn(16586), StringLookup.StringTable.LSp0PF7Dn(16606))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity5.Key), StringLookup.StringTable.GetString(16554), StringLookup.StringTable.GetString(16586), StringLookup.StringTable.GetString(16606))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(16622))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(16622))
                 End If
             End If
 
             If row.Cells(identity6.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity6.Key), StringLookup.StringTable.LSp0PF7Dn(16718), StringLookup.StringTable.LSp0PF7Dn(16762), StringLookup.StringTable.LSp0PF7Dn(16782))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity6.Key), StringLookup.StringTable.GetString(16718), StringLookup.StringTable.GetString(16762), StringLookup.StringTable.GetString(16782))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(16798))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(16798))
                 End If
             End If
 
             If row.Cells(identity7.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity7.Key), StringLookup.StringTable.LSp0PF7Dn(16894), StringLookup.StringTable.LSp0PF7Dn(16928), StringLookup.StringTable.LSp0PF7Dn(16948))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity7.Key), StringLookup.StringTable.GetString(16894), StringLookup.StringTable.GetString(16928), StringLookup.StringTable.GetString(16948))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(16964))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(16964))
                 End If
             End If
 
             If row.Cells(identity8.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity8.Key), StringLookup.StringTable.LSp0PF7Dn(17060), StringLookup.StringTable.LSp0PF7Dn(17080), StringLookup.StringTable.LSp0PF7Dn(17100))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity8.Key), StringLookup.StringTable.GetString(17060), StringLookup.StringTable.GetString(17080), StringLookup.StringTable.GetString(17100))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(17116))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(17116))
                 End If
             End If
 
             If row.Cells(identity9.Key).Status = Belritro.simplebim.Developer.Core.DataCube.DataModel.CellStatus.HasValue Then
-                cellRef = New CellSorting.CellSortKey(row.Cells(identity9.Key), StringLookup.StringTable.LSp0PF7Dn(17212), StringLookup.StringTable.LSp0PF7Dn(17244), StringLookup.StringTable.LSp0PF7Dn(17264))
+                cellRef = New CellSorting.CellSortKey(row.Cells(identity9.Key), StringLookup.StringTable.GetString(17212), StringLookup.StringTable.GetString(17244), StringLookup.StringTable.GetString(17264))
                 If WriteCell(cellRef, rowId) Then
                     RowIds.Add(rowId)
                 Else
-                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.LSp0PF7Dn(17280))
+                    Belritro.simplebim.Developer.Core.Application.ReportWarning(StringLookup.StringTable.GetString(17280))
                 End If
             End If
 

@@ -182,116 +182,116 @@ Partial Friend NotInheritable Class IfcExporter
 
         If row.Table Is SlabTable Then
             slabType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10068), slabType) Then
-                If slabType = StringLookup.StringTable.LSp0PF7Dn(10112) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10130))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(10068), slabType) Then
+                If slabType = StringLookup.StringTable.GetString(10112) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10130))
                 End If
-                If slabType = StringLookup.StringTable.LSp0PF7Dn(10148) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10190))
+                If slabType = StringLookup.StringTable.GetString(10148) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10190))
                 End If
-                If slabType = StringLookup.StringTable.LSp0PF7Dn(10232) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10276))
+                If slabType = StringLookup.StringTable.GetString(10232) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10276))
                 End If
-            ElseIf row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10320), slabType) Then
-                If slabType = StringLookup.StringTable.LSp0PF7Dn(10372) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10390))
+            ElseIf row.Helper.TryGetString(StringLookup.StringTable.GetString(10320), slabType) Then
+                If slabType = StringLookup.StringTable.GetString(10372) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10390))
                 End If
-                If slabType = StringLookup.StringTable.LSp0PF7Dn(10408) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10450))
+                If slabType = StringLookup.StringTable.GetString(10408) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10450))
                 End If
-                If slabType = StringLookup.StringTable.LSp0PF7Dn(10492) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10536))
+                If slabType = StringLookup.StringTable.GetString(10492) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10536))
                 End If
             End If
 
         ElseIf row.Table Is DoorTable Then
             doorType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10580), doorType) Then
-                If doorType = StringLookup.StringTable.LSp0PF7Dn(10632) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10650))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(10580), doorType) Then
+                If doorType = StringLookup.StringTable.GetString(10632) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10650))
                 End If
-                If doorType = StringLookup.StringTable.LSp0PF7Dn(10668) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10710))
+                If doorType = StringLookup.StringTable.GetString(10668) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10710))
                 End If
             End If
 
         ElseIf row.Table Is WindowTable Then
             windowType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10752), windowType) Then
-                If windowType = StringLookup.StringTable.LSp0PF7Dn(10804) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10826))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(10752), windowType) Then
+                If windowType = StringLookup.StringTable.GetString(10804) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10826))
                 End If
-                If windowType = StringLookup.StringTable.LSp0PF7Dn(10848) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(10894))
+                If windowType = StringLookup.StringTable.GetString(10848) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(10894))
                 End If
             End If
 
         ElseIf row.Table Is BeamTable Then
             beamType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(10940), beamType) Then
-                If beamType = StringLookup.StringTable.LSp0PF7Dn(10992) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11010))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(10940), beamType) Then
+                If beamType = StringLookup.StringTable.GetString(10992) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11010))
                 End If
-                If beamType = StringLookup.StringTable.LSp0PF7Dn(11028) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11070))
+                If beamType = StringLookup.StringTable.GetString(11028) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11070))
                 End If
             End If
 
         ElseIf row.Table Is ColumnTable Then
             columnType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11112), columnType) Then
-                If columnType = StringLookup.StringTable.LSp0PF7Dn(11164) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11186))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(11112), columnType) Then
+                If columnType = StringLookup.StringTable.GetString(11164) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11186))
                 End If
-                If columnType = StringLookup.StringTable.LSp0PF7Dn(11208) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11254))
+                If columnType = StringLookup.StringTable.GetString(11208) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11254))
                 End If
             End If
 
         ElseIf row.Table Is ElementTable Then
             elementType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11300), elementType) Then
-                If elementType = StringLookup.StringTable.LSp0PF7Dn(11352) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11390))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(11300), elementType) Then
+                If elementType = StringLookup.StringTable.GetString(11352) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11390))
                 End If
-                If elementType = StringLookup.StringTable.LSp0PF7Dn(11428) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11476))
+                If elementType = StringLookup.StringTable.GetString(11428) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11476))
                 End If
             End If
 
         ElseIf row.Table Is RoofTable Then
             roofType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11524), roofType) Then
-                If roofType = StringLookup.StringTable.LSp0PF7Dn(11576) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11596))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(11524), roofType) Then
+                If roofType = StringLookup.StringTable.GetString(11576) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11596))
                 End If
-                If roofType = StringLookup.StringTable.LSp0PF7Dn(11616) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11660))
+                If roofType = StringLookup.StringTable.GetString(11616) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11660))
                 End If
             End If
 
         ElseIf row.Table Is StairTable Then
             stairType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11704), stairType) Then
-                If stairType = StringLookup.StringTable.LSp0PF7Dn(11756) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11774))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(11704), stairType) Then
+                If stairType = StringLookup.StringTable.GetString(11756) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11774))
                 End If
-                If stairType = StringLookup.StringTable.LSp0PF7Dn(11792) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11834))
+                If stairType = StringLookup.StringTable.GetString(11792) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11834))
                 End If
-                If stairType = StringLookup.StringTable.LSp0PF7Dn(11876) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(11920))
+                If stairType = StringLookup.StringTable.GetString(11876) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(11920))
                 End If
             End If
 
         ElseIf row.Table Is RailingTable Then
             railingType = String.Empty
-            If row.Helper.TryGetString(StringLookup.StringTable.LSp0PF7Dn(11964), railingType) Then
-                If railingType = StringLookup.StringTable.LSp0PF7Dn(12016) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(12038))
+            If row.Helper.TryGetString(StringLookup.StringTable.GetString(11964), railingType) Then
+                If railingType = StringLookup.StringTable.GetString(12016) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(12038))
                 End If
-                If railingType = StringLookup.StringTable.LSp0PF7Dn(12060) Then
-                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(12106))
+                If railingType = StringLookup.StringTable.GetString(12060) Then
+                    Return IfcEngine.sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(12106))
                 End If
             End If
         End If

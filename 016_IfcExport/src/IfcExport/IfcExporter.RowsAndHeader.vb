@@ -22,7 +22,7 @@ Namespace IfcExport
             Dim measureAdb As Long
             Dim scaleAdb As Long
 
-            instance = sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.LSp0PF7Dn(12550))
+            instance = sdaiCreateInstanceBN(ifcModel, StringLookup.StringTable.GetString(12550))
             ' The row is registered before any recursion below, so the lookups for related, owner
             ' and child references can find instances that are already exported, including this
             ' one.
@@ -35,7 +35,7 @@ Namespace IfcExport
                 Dim measureType As String = cell.TypeName
                 Dim measureValue As DoubleValue = DirectCast(cell.Value, DoubleValue)
                 If measureValue IsNot Nothing Then
-                    measureAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12584))
+                    measureAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.GetString(12584))
                     measureAdb = sdaiCreateADB(sdaiREAL, GetPinnedAddress(measureValue.Value))
                     If measureType IsNot Nothing Then
                         ' Without a type name, the ADB is appended with no type path. With one,
@@ -51,7 +51,7 @@ Namespace IfcExport
                 Dim scaleType As String = cell.TypeName
                 Dim scaleValue As DoubleValue = DirectCast(cell.Value, DoubleValue)
                 If scaleValue IsNot Nothing Then
-                    scaleAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12598))
+                    scaleAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.GetString(12598))
                     scaleAdb = sdaiCreateADB(sdaiREAL, GetPinnedAddress(scaleValue.Value))
                     If scaleType IsNot Nothing Then
                         sdaiPutADBTypePath(scaleAdb, 1, CType(GetPackedAddress(scaleType.ToUpper()), IntPtr))
@@ -68,13 +68,13 @@ Namespace IfcExport
             ' BooleanValue values.
             cell = sourceRow.Cells(FlagColumn.Key)
             If cell.Status = CellStatus.HasValue Then
-                sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12612), sdaiBOOLEAN, DirectCast(cell.Value, BooleanValue).Value)
+                sdaiPutAttrBN(instance, StringLookup.StringTable.GetString(12612), sdaiBOOLEAN, DirectCast(cell.Value, BooleanValue).Value)
             End If
 
             cell = sourceRow.Cells(NameColumn.Key)
             If cell.Status = CellStatus.HasValue Then
                 Dim nameText As String = DirectCast(cell.Value, StringValue).Value
-                sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12644), sdaiENUM, GetUtf8Address(nameText))
+                sdaiPutAttrBN(instance, StringLookup.StringTable.GetString(12644), sdaiENUM, GetUtf8Address(nameText))
             End If
 
             cell = sourceRow.Cells(RelatedRefs.Key)
@@ -88,7 +88,7 @@ Namespace IfcExport
                     ExportRow2(ifcModel, relatedRow)
                 End If
                 If _instanceIds.TryGetValue(relatedRef.RowKey.Value, refInstance) Then
-                    sdaiPutAttrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12688), sdaiINSTANCE, refInstance)
+                    sdaiPutAttrBN(instance, StringLookup.StringTable.GetString(12688), sdaiINSTANCE, refInstance)
                 End If
             End If
 
@@ -101,7 +101,7 @@ Namespace IfcExport
                     ' the owner instance is appended to the aggregate that already holds the
                     ' measure ADB.
                     If measureAggregate = 0 Then
-                        measureAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12712))
+                        measureAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.GetString(12712))
                         If _instanceIds.TryGetValue(ownerRef.RowKey.Value, refInstance) Then
                             sdaiAppend(measureAggregate, sdaiINSTANCE, refInstance)
                         End If
@@ -118,7 +118,7 @@ Namespace IfcExport
                     ' This mirrors the owner branch. A zero scale handle gets a new aggregate, and
                     ' any other value receives the child instance after the scale ADB.
                     If scaleAggregate = 0 Then
-                        scaleAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.LSp0PF7Dn(12726))
+                        scaleAggregate = sdaiCreateAggrBN(instance, StringLookup.StringTable.GetString(12726))
                         If _instanceIds.TryGetValue(childRef.RowKey.Value, refInstance) Then
                             sdaiAppend(scaleAggregate, sdaiINSTANCE, refInstance)
                         End If
@@ -173,7 +173,7 @@ Namespace IfcExport
         Private Function TryFindReferencedRow(sourceRow As Row, ByRef result As Row) As Boolean
             Dim foundRow As Row = Nothing
 
-            foundRow = FindRowByIdentity(sourceRow, StringLookup.StringTable.LSp0PF7Dn(12740))
+            foundRow = FindRowByIdentity(sourceRow, StringLookup.StringTable.GetString(12740))
             If foundRow IsNot Nothing Then
                 result = foundRow
                 Return True
@@ -185,7 +185,7 @@ Namespace IfcExport
             Dim referencedRows As RowCollection = Nothing
             Dim foundRow As Row = Nothing
 
-            If Not sourceRow.Helper.TryGetReferencedRows(StringLookup.StringTable.LSp0PF7Dn(12776), referencedRows) Then
+            If Not sourceRow.Helper.TryGetReferencedRows(StringLookup.StringTable.GetString(12776), referencedRows) Then
                 Return Nothing
             End If
 
@@ -208,57 +208,57 @@ Namespace IfcExport
             Dim headerValue As String
             Dim headerRow As Row
 
-            headerTable = _model.Tables(Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.LSp0PF7Dn(12808), _model))
+            headerTable = _model.Tables(Belritro.simplebim.Developer.Core.Libraries.DC.Identities.GetIdentity(StringLookup.StringTable.GetString(12808), _model))
             ' Without the header table, an error is reported and no header items are written.
             If headerTable Is Nothing Then
-                Belritro.simplebim.Developer.Core.Application.ReportError(StringLookup.StringTable.LSp0PF7Dn(12832))
+                Belritro.simplebim.Developer.Core.Application.ReportError(StringLookup.StringTable.GetString(12832))
                 Return
             End If
 
             For Each headerRow In headerTable.Rows
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(12956))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(12956))
                 WriteHeaderItem(ifcModel, 0, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13020))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13020))
                 WriteHeaderItem(ifcModel, 1, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13100))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13100))
                 ' An empty field gives the license alone. When both the field and the license are
                 ' present, they are formatted together. An empty license leaves the field
                 ' unchanged.
                 If String.IsNullOrWhiteSpace(headerValue) Then
                     headerValue = GetModelLicense()
                 ElseIf Not String.IsNullOrWhiteSpace(GetModelLicense()) Then
-                    headerValue = String.Format(StringLookup.StringTable.LSp0PF7Dn(13150), headerValue, GetModelLicense())
+                    headerValue = String.Format(StringLookup.StringTable.GetString(13150), headerValue, GetModelLicense())
                 End If
                 WriteHeaderItem(ifcModel, 2, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13168))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13168))
                 ' Only Nothing falls back to the current UTC time. An empty string is written as
                 ' it is.
                 If headerValue Is Nothing Then
-                    headerValue = DateTime.UtcNow.ToString(StringLookup.StringTable.LSp0PF7Dn(13228))
+                    headerValue = DateTime.UtcNow.ToString(StringLookup.StringTable.GetString(13228))
                 End If
                 ' This item goes through SetSPFFHeaderItem with sdaiSTRING instead of
                 ' WriteHeaderItem.
                 SetSPFFHeaderItem(ifcModel, 3, 0, sdaiSTRING, GetUtf8Address(headerValue))
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13234))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13234))
                 WriteHeaderItem(ifcModel, 4, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13288))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13288))
                 WriteHeaderItem(ifcModel, 5, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13354))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13354))
                 WriteHeaderItem(ifcModel, 6, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13434))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13434))
                 WriteHeaderItem(ifcModel, 7, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13510))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13510))
                 WriteHeaderItem(ifcModel, 8, 0, headerValue)
 
-                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.LSp0PF7Dn(13578))
+                headerValue = headerRow.Helper.GetString(StringLookup.StringTable.GetString(13578))
                 WriteHeaderItem(ifcModel, 9, 0, headerValue)
                 ' Only the first header row is written. Any further rows are ignored.
                 Exit For

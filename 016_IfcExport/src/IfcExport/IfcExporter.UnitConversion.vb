@@ -56,7 +56,7 @@ Partial Friend NotInheritable Class IfcExporter
     sdaiPutAttrBN(unit, "Elements", sdaiINTEGER, GetPinnedAddress(elements))
     sdaiPutAttrBN(unit, "Name", sdaiINTEGER, GetPinnedHandleAddress(Me, unitName))
     sdaiPutAttrBN(unit, "UserDefinedType", sdaiINTEGER, GetPinnedAddress(userDefinedType))
-    sdaiPutAttrBN(unit, StringLookup.StringTable.LSp0PF7Dn(42624), sdaiINTEGER, GetPinnedAddress(additionalValue))
+    sdaiPutAttrBN(unit, StringLookup.StringTable.GetString(42624), sdaiINTEGER, GetPinnedAddress(additionalValue))
     sdaiPutAttrBN(unit, "UnitType", sdaiINTEGER, GetPinnedAddress(unitType))
     sdaiPutAttrBN(unit, "Description", sdaiINTEGER, GetPinnedAddress(description))
     sdaiPutAttrBN(unit, "DefinitionalValues", sdaiINTEGER, GetPinnedHandleAddress(Me, definitionalValues))
@@ -105,10 +105,10 @@ Partial Friend NotInheritable Class IfcExporter
     If TypeOf unit Is MassUnit Then
       Select Case CType(unit, MassUnit).UnitName
         Case MassUnitName.Gram
-          name = StringLookup.StringTable.LSp0PF7Dn(43558)
+          name = StringLookup.StringTable.GetString(43558)
           Return True
         Case MassUnitName.Pound
-          name = StringLookup.StringTable.LSp0PF7Dn(43570)
+          name = StringLookup.StringTable.GetString(43570)
           Return True
       End Select
       Return False

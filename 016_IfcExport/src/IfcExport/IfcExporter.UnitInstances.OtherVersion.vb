@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class IfcExporter
     Else
       Application.ReportError("oev <= 0D")
     End If
-    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42424), sdaiADB, conversionFactor)
-    sdaiPutAttrBN(measure, StringLookup.StringTable.LSp0PF7Dn(42456), sdaiINSTANCE, baseUnit)
+    sdaiPutAttrBN(measure, StringLookup.StringTable.GetString(42424), sdaiADB, conversionFactor)
+    sdaiPutAttrBN(measure, StringLookup.StringTable.GetString(42456), sdaiINSTANCE, baseUnit)
     Return measure
   End Function
 
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class IfcExporter
     ' name unchanged.
     Select Case unitDefinition.UnitType
       Case UnitType.Dimensionless
-        name = StringLookup.StringTable.LSp0PF7Dn(43142)
+        name = StringLookup.StringTable.GetString(43142)
         Return True
       Case UnitType.Temperature
         name = "KELVIN"
@@ -98,25 +98,25 @@ Partial Friend NotInheritable Class IfcExporter
         name = "WATT"
         Return True
       Case UnitType.ElectricCurrent
-        name = StringLookup.StringTable.LSp0PF7Dn(43092)
+        name = StringLookup.StringTable.GetString(43092)
         Return True
       Case UnitType.SolidAngleUnit
-        name = StringLookup.StringTable.LSp0PF7Dn(43120)
+        name = StringLookup.StringTable.GetString(43120)
         Return True
       Case UnitType.Angle
         name = "RADIAN"
         Return True
       Case UnitType.Frequency
-        name = StringLookup.StringTable.LSp0PF7Dn(43296)
+        name = StringLookup.StringTable.GetString(43296)
         Return True
       Case UnitType.Pressure
-        name = StringLookup.StringTable.LSp0PF7Dn(43336)
+        name = StringLookup.StringTable.GetString(43336)
         Return True
       Case UnitType.Force
-        name = StringLookup.StringTable.LSp0PF7Dn(43388)
+        name = StringLookup.StringTable.GetString(43388)
         Return True
       Case UnitType.ElectricVoltage
-        name = StringLookup.StringTable.LSp0PF7Dn(43436)
+        name = StringLookup.StringTable.GetString(43436)
         Return True
     End Select
     Return False

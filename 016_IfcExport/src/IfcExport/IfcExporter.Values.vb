@@ -32,14 +32,14 @@ Namespace IfcExport
             Dim adbVal As Int64
             Dim tInstance As Int64
             ' Every single-value branch writes to this one attribute name.
-            Dim attrName As String = StringLookup.StringTable.LSp0PF7Dn(20648)
+            Dim attrName As String = StringLookup.StringTable.GetString(20648)
 
             ' The entity created depends on the aggregation type. Any other aggregation type
             ' creates no instance, and no value is written below.
             If aggrationType = AggregationType.FirstItem Then
-                tInstance = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.LSp0PF7Dn(20676))
+                tInstance = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(20676))
             ElseIf aggrationType = AggregationType.List Then
-                tInstance = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.LSp0PF7Dn(20724))
+                tInstance = sdaiCreateInstanceBN(_modelHandle, StringLookup.StringTable.GetString(20724))
             End If
 
             'make sure, that ifcPropType is in upper case:
@@ -53,7 +53,7 @@ Namespace IfcExport
 
             ' The name is set before the value, so an instance that ends up with no value still
             ' carries its name.
-            PutStringAttribute(tInstance, StringLookup.StringTable.LSp0PF7Dn(20768), propertyName)
+            PutStringAttribute(tInstance, StringLookup.StringTable.GetString(20768), propertyName)
 
             '************************************************************************************
             Select Case aggrationType
@@ -138,11 +138,11 @@ Namespace IfcExport
                             ' A value outside these leaves s empty.
                             Select Case CType(dValue, LogicalValue).Value
                                 Case LogicalType.True
-                                    s = StringLookup.StringTable.LSp0PF7Dn(20780)
+                                    s = StringLookup.StringTable.GetString(20780)
                                 Case LogicalType.False
-                                    s = StringLookup.StringTable.LSp0PF7Dn(20786)
+                                    s = StringLookup.StringTable.GetString(20786)
                                 Case LogicalType.Unknown
-                                    s = StringLookup.StringTable.LSp0PF7Dn(20792)
+                                    s = StringLookup.StringTable.GetString(20792)
                             End Select
 
                             tADB = sdaiCreateADB(sdaiENUM, GetUtf8Address(s))
@@ -162,7 +162,7 @@ Namespace IfcExport
                             ' The list aggregate is only created when the cell holds a list. A
                             ' null list leaves the instance with a name and no values.
                             If cValue IsNot Nothing Then
-                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.LSp0PF7Dn(20936))
+                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.GetString(20936))
 
                                 'Getting data into ifc model ->
                                 For Each s As String In cValue.Items
@@ -185,7 +185,7 @@ Namespace IfcExport
                             Dim cValue As BooleanValueList = CType(dValue, BooleanValueList)
                             If cValue IsNot Nothing Then
 
-                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.LSp0PF7Dn(20798))
+                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.GetString(20798))
 
                                 ' Boolean, double, integer and logical lists keep every item and
                                 ' their order.
@@ -201,7 +201,7 @@ Namespace IfcExport
                             Dim cValue As DoubleValueList = CType(dValue, DoubleValueList)
                             If cValue IsNot Nothing Then
 
-                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.LSp0PF7Dn(20822))
+                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.GetString(20822))
 
                                 For Each v As Double In cValue.Items
                                     tADB = sdaiCreateADB(sdaiREAL, GetPinnedAddress(v))
@@ -215,7 +215,7 @@ Namespace IfcExport
                             Dim cValue As IntegerValueList = CType(dValue, IntegerValueList)
                             If cValue IsNot Nothing Then
 
-                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.LSp0PF7Dn(20846))
+                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.GetString(20846))
 
                                 For Each v As Integer In cValue.Items
                                     tADB = sdaiCreateADB(sdaiINTEGER, GetPinnedAddress(v))
@@ -230,18 +230,18 @@ Namespace IfcExport
 
                             Dim cValue As LogicalValueList = CType(dValue, LogicalValueList)
                             If cValue IsNot Nothing Then
-                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.LSp0PF7Dn(20870))
+                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.GetString(20870))
                                 Dim tl As LogicalValue
                                 Dim s As String
                                 For Each tl In cValue.Items
                                     s = String.Empty
                                     Select Case tl.Value
                                         Case LogicalType.True
-                                            s = StringLookup.StringTable.LSp0PF7Dn(20894)
+                                            s = StringLookup.StringTable.GetString(20894)
                                         Case LogicalType.False
-                                            s = StringLookup.StringTable.LSp0PF7Dn(20900)
+                                            s = StringLookup.StringTable.GetString(20900)
                                         Case LogicalType.Unknown
-                                            s = StringLookup.StringTable.LSp0PF7Dn(20906)
+                                            s = StringLookup.StringTable.GetString(20906)
                                     End Select
 
                                     tADB = sdaiCreateADB(sdaiENUM, GetUtf8Address(s))
@@ -256,7 +256,7 @@ Namespace IfcExport
                             Dim cValue As MeasureValueList = CType(dValue, MeasureValueList)
                             If cValue IsNot Nothing Then
 
-                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.LSp0PF7Dn(20912))
+                                Dim ValList As Int64 = sdaiCreateAggrBN(tInstance, StringLookup.StringTable.GetString(20912))
 
                                 For Each v As MeasureValue In cValue.Items
                                     ' Each item is converted on its own with the same unit type
@@ -331,7 +331,7 @@ Namespace IfcExport
             tIdentity = rowGroupProperty.Definition.Identity
             ' Both the name and the type must be present in the identity metadata. AndAlso skips
             ' the type lookup when the name is missing.
-            If tIdentity.Metadata.TryGetValue(StringLookup.StringTable.LSp0PF7Dn(20960), propName) AndAlso tIdentity.Metadata.TryGetValue(StringLookup.StringTable.LSp0PF7Dn(20980), propType) Then
+            If tIdentity.Metadata.TryGetValue(StringLookup.StringTable.GetString(20960), propName) AndAlso tIdentity.Metadata.TryGetValue(StringLookup.StringTable.GetString(20980), propType) Then
                 flag = True
             End If
 

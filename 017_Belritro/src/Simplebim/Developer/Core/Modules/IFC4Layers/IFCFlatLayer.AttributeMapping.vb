@@ -56,59 +56,59 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       Dim oClassification As ClassificationBase
       Dim oIdentity As SemanticIdentity = Nothing
       Dim oAttributeIdentity As SemanticIdentity
-      Dim oClassID = DC.Classifications.GetClassificationIdentity(_num(&H676A), mModel)
+      Dim oClassID = DC.Classifications.GetClassificationIdentity(GetString(&H676A), mModel)
 
       'Assign classifications
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H678A), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H67A8))
-      oIdentity = DC.Identities.GetIdentity(_num(&H67C4), mModel)
-      oIdentity.Metadata.SetItem(_num(&H67F0))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H678A), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H67A8))
+      oIdentity = DC.Identities.GetIdentity(GetString(&H67C4), mModel)
+      oIdentity.Metadata.SetItem(GetString(&H67F0))
 
-      oClassification = mModel.Cube.Classifications(_num(&H680C))
+      oClassification = mModel.Cube.Classifications(GetString(&H680C))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H6832), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H6860))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H6832), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H6860))
 
       ' Reset so this and every later mapping writes only the group name column, not the value
       ' column set up for the first classification.
       oIdentity = Nothing
-      oClassification = mModel.Cube.Classifications(_num(&H687C))
+      oClassification = mModel.Cube.Classifications(GetString(&H687C))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H68B2), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H68E8))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H68B2), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H68E8))
 
       oIdentity = Nothing
-      oClassification = mModel.Cube.Classifications(_num(&H6904))
+      oClassification = mModel.Cube.Classifications(GetString(&H6904))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H6942), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H697A))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H6942), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H697A))
 
       oIdentity = Nothing
-      oClassification = mModel.Cube.Classifications(_num(&H6996))
+      oClassification = mModel.Cube.Classifications(GetString(&H6996))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H69D6), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H69F2))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H69D6), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H69F2))
 
       oIdentity = Nothing
-      oClassification = mModel.Cube.Classifications(_num(&H6A0E))
+      oClassification = mModel.Cube.Classifications(GetString(&H6A0E))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H6A32), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H6A4C))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H6A32), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H6A4C))
 
       oIdentity = Nothing
-      oClassification = mModel.Cube.Classifications(_num(&H6A68))
+      oClassification = mModel.Cube.Classifications(GetString(&H6A68))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
-      oAttributeIdentity = DC.Identities.GetIdentity(_num(&H6A8A), mModel)
-      oAttributeIdentity.Metadata.SetItem(_num(&H6ABE))
+      oAttributeIdentity = DC.Identities.GetIdentity(GetString(&H6A8A), mModel)
+      oAttributeIdentity.Metadata.SetItem(GetString(&H6ABE))
 
       oIdentity = Nothing
-      oClassification = mModel.Cube.Classifications(_num(&H6ADA))
+      oClassification = mModel.Cube.Classifications(GetString(&H6ADA))
       Map(oClassification, oAttributeIdentity, oIdentity, oClassID)
 
     End Sub
@@ -129,7 +129,7 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
       oColumn = Nothing
       oProperty = Nothing
       ' Resolved once per call and used to look up the property on every group.
-      oValueIdentity = Identities.GetFlatAttributeIdentity(_num(&H6B1C), mModel.Cube)
+      oValueIdentity = Identities.GetFlatAttributeIdentity(GetString(&H6B1C), mModel.Cube)
 
       For Each oGroup As ManualRowGroup In mModel.Groups.GetGroupsByClassification(oClassification, False)
         For Each oRow As Row In oGroup.Rows
@@ -171,40 +171,40 @@ Namespace simplebim.Developer.Core.Modules.IFC4Layers
     ''' </summary>
     Private Shared Sub AssignRelatedQuantities(oClassification As ClassificationBase,
                                                oModel As Model)
-      Dim oInputTable = oModel.Tables(_num(&H6B36))
-      Dim oTable = oModel.Tables(_num(&H6B56))
-      Dim oAreaTable = oModel.Tables(_num(&H6B72))
+      Dim oInputTable = oModel.Tables(GetString(&H6B36))
+      Dim oTable = oModel.Tables(GetString(&H6B56))
+      Dim oAreaTable = oModel.Tables(GetString(&H6B72))
 
       If oTable IsNot Nothing Then
 
         'Make sure that all the columns exist
-        AssignFlatAttributeColumn(oTable, _num(&H6B98), _num(&H6BB4), oClassification)
-        AssignFlatAttributeColumn(oTable, _num(&H6BE8), _num(&H6C04), oClassification)
-        AssignStringAttributeColumn(oTable, _num(&H6C18), _num(&H6C34), oClassification)
-        AssignStringAttributeColumn(oTable, _num(&H6C58), _num(&H6C74), oClassification)
+        AssignFlatAttributeColumn(oTable, GetString(&H6B98), GetString(&H6BB4), oClassification)
+        AssignFlatAttributeColumn(oTable, GetString(&H6BE8), GetString(&H6C04), oClassification)
+        AssignStringAttributeColumn(oTable, GetString(&H6C18), GetString(&H6C34), oClassification)
+        AssignStringAttributeColumn(oTable, GetString(&H6C58), GetString(&H6C74), oClassification)
 
-        AssignFlatAttributeColumn(oTable, _num(&H6C92), _num(&H6CAC), oClassification)
+        AssignFlatAttributeColumn(oTable, GetString(&H6C92), GetString(&H6CAC), oClassification)
         ' Unlike the Assign variants, this finds or creates the column without passing it to
         ' FlatAspect.
-        FindOrCreateStringAttributeColumn(oTable, _num(&H6CE0), _num(&H6CFA), oClassification)
-        AssignStringAttributeColumn(oTable, _num(&H6D2E), _num(&H6D48), oClassification)
+        FindOrCreateStringAttributeColumn(oTable, GetString(&H6CE0), GetString(&H6CFA), oClassification)
+        AssignStringAttributeColumn(oTable, GetString(&H6D2E), GetString(&H6D48), oClassification)
 
       End If
 
       If oInputTable IsNot Nothing Then
-        AssignFlatAttributeColumn(oInputTable, _num(&H6D66), _num(&H6D86), oClassification)
-        AssignFlatAttributeColumn(oInputTable, _num(&H6DBA), _num(&H6DDA), oClassification)
+        AssignFlatAttributeColumn(oInputTable, GetString(&H6D66), GetString(&H6D86), oClassification)
+        AssignFlatAttributeColumn(oInputTable, GetString(&H6DBA), GetString(&H6DDA), oClassification)
 
-        AssignStringAttributeColumn(oInputTable, _num(&H6DEE), _num(&H6E0E), oClassification)
-        AssignStringAttributeColumn(oInputTable, _num(&H6E32), _num(&H6E52), oClassification)
+        AssignStringAttributeColumn(oInputTable, GetString(&H6DEE), GetString(&H6E0E), oClassification)
+        AssignStringAttributeColumn(oInputTable, GetString(&H6E32), GetString(&H6E52), oClassification)
 
-        AssignFlatAttributeColumn(oInputTable, _num(&H6E70), _num(&H6E8E), oClassification)
-        AssignStringAttributeColumn(oInputTable, _num(&H6EC2), _num(&H6EE0), oClassification)
+        AssignFlatAttributeColumn(oInputTable, GetString(&H6E70), GetString(&H6E8E), oClassification)
+        AssignStringAttributeColumn(oInputTable, GetString(&H6EC2), GetString(&H6EE0), oClassification)
 
       End If
 
       If oAreaTable IsNot Nothing Then
-        AssignFlatAttributeColumn(oAreaTable, _num(&H6F04), _num(&H6F28), oClassification)
+        AssignFlatAttributeColumn(oAreaTable, GetString(&H6F04), GetString(&H6F28), oClassification)
 
       End If
 

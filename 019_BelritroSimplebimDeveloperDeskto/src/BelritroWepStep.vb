@@ -229,7 +229,7 @@ Public Class BelritroWepStep
                 ' This is the same message that PostUserMessage posts, so the stream is opened
                 ' from the message loop rather than inside the caller.
                 Case &H401
-                    _engine._wepstepWindow.openStream(_engine.BridgeAddin, ResourceStrings.StringLookup.d7jWb5usak(3216))
+                    _engine._wepstepWindow.openStream(_engine.BridgeAddin, ResourceStrings.StringLookup.GetString(3216))
                     MyBase.WndProc(m)
 
                 Case &H402

@@ -383,7 +383,7 @@ Partial Public Class CadFaster3DEngine
                 _lastCommand = ""
 
                 If command = "" Then
-                    command = ResourceStrings.StringLookup.d7jWb5usak(136)
+                    command = ResourceStrings.StringLookup.GetString(136)
                 End If
 
                 PostMessage(_wepstepWindow.getHWND(), 1026UI, New IntPtr(CInt(command)), New IntPtr(0))

@@ -1,7 +1,7 @@
 ' Stand-in for the hidden-string helper part 019 calls and no file declares:
-' ResourceStrings.StringLookup (d7jWb5usak in CadFaster3DEngine.vb and BelritroWepStep.vb,
-' GetString in CadFaster3DEngine.Actors.vb). The hidden texts are not decoded: each number gives a
-' stable stand-in text made from it.
+' ResourceStrings.StringLookup (GetString, in CadFaster3DEngine.vb, CadFaster3DEngine.Actors.vb and
+' BelritroWepStep.vb). The hidden texts are not decoded: each number gives a stable stand-in text made
+' from it.
 Namespace ResourceStrings
 
     Friend NotInheritable Class StringLookup
@@ -11,10 +11,6 @@ Namespace ResourceStrings
 
         Friend Shared Function GetString(ByVal id As Integer) As String
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
-        End Function
-
-        Friend Shared Function d7jWb5usak(ByVal id As Integer) As String
-            Return GetString(id)
         End Function
 
     End Class

@@ -6,10 +6,6 @@ Friend Module HiddenStrings
         Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
     End Function
 
-    Friend Function zLIeWvGCdos3NMTn8hj(ByVal id As Integer) As String
-        Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
-    End Function
-
     Friend Function GetText(ByVal id As Integer) As String
         Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
     End Function

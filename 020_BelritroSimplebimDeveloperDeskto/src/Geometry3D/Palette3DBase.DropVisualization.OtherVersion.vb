@@ -46,7 +46,7 @@ Partial Public MustInherit Class palette3DBase
 
         ' One branch takes row views straight from the wrapper. The other builds them from actor
         ' keys, so both paths reach the emptiness check below with the same type.
-        If ljpjkU40HhpUrkGIX3L(bm0s9Q4UEqA9qlZu9Ch(dr), zLIeWvGCdos3NMTn8hj(23508)) Then
+        If ljpjkU40HhpUrkGIX3L(bm0s9Q4UEqA9qlZu9Ch(dr), GetText(23508)) Then
             If yYmY2V4aFmD7fGnnwh3(dr) Then
                 datamodelviews = New RowViewCollection()
                 mN1QdT4cmtrbQinCoYP(datamodelviews, dMhu6p4YbsdsoAmGgn6(dr))

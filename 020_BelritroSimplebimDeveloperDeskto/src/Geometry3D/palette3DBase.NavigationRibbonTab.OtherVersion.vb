@@ -31,10 +31,10 @@ Partial Public MustInherit Class palette3DBase
             ' The ghosted and fly settings are read only when this check passes for the ghosted
             ' key. Otherwise the method goes on only if the same check passes for the projection
             ' key.
-            If yqMdhyw45I2KpWawVKV(configuration, zLIeWvGCdos3NMTn8hj(20678)) Then
+            If yqMdhyw45I2KpWawVKV(configuration, GetText(20678)) Then
                 ' A missing ghosted value means the ghosted toggle is left out, and this setting
                 ' does not count toward the early return below.
-                If Not configuration.TryGetValue(zLIeWvGCdos3NMTn8hj(20678), optionValue) Then
+                If Not configuration.TryGetValue(GetText(20678), optionValue) Then
                     ghostedFixed = True
                     hasGhostedSetting = False
                 Else
@@ -42,14 +42,14 @@ Partial Public MustInherit Class palette3DBase
                     ' keep the toggle. The last two also fix the state, which hides the toggle.
                     ' Any other value gives Ghosted = False and keeps the toggle.
                     Select Case optionValue
-                        Case zLIeWvGCdos3NMTn8hj(21610)
+                        Case GetText(21610)
                             Ghosted = False
-                        Case zLIeWvGCdos3NMTn8hj(21684)
+                        Case GetText(21684)
                             Ghosted = True
-                        Case zLIeWvGCdos3NMTn8hj(20850)
+                        Case GetText(20850)
                             Ghosted = True
                             ghostedFixed = True
-                        Case zLIeWvGCdos3NMTn8hj(27934)
+                        Case GetText(27934)
                             Ghosted = False
                             ghostedFixed = True
                         Case Else
@@ -61,52 +61,52 @@ Partial Public MustInherit Class palette3DBase
                 End If
 
                 ' Fly uses the same four values as ghosted. A missing value hides the fly toggle.
-                If Not configuration.TryGetValue(zLIeWvGCdos3NMTn8hj(21692), optionValue) Then
+                If Not configuration.TryGetValue(GetText(21692), optionValue) Then
                     flyFixed = True
                 Else
                     Select Case optionValue
-                        Case zLIeWvGCdos3NMTn8hj(21610)
+                        Case GetText(21610)
                             Fly = False
-                        Case zLIeWvGCdos3NMTn8hj(21684)
+                        Case GetText(21684)
                             Fly = True
-                        Case zLIeWvGCdos3NMTn8hj(20850)
+                        Case GetText(20850)
                             Fly = True
                             flyFixed = True
-                        Case zLIeWvGCdos3NMTn8hj(27934)
+                        Case GetText(27934)
                             Fly = False
                             flyFixed = True
                         Case Else
                             Fly = False
                     End Select
                 End If
-            ElseIf Not yqMdhyw45I2KpWawVKV(configuration, zLIeWvGCdos3NMTn8hj(21620)) Then
+            ElseIf Not yqMdhyw45I2KpWawVKV(configuration, GetText(21620)) Then
                 Return
             End If
 
             ' Projection is read in both paths that get past the check above, so a missing value
             ' fixes projection even when ghosted was configured.
-            If Not configuration.TryGetValue(zLIeWvGCdos3NMTn8hj(21620), optionValue) Then
+            If Not configuration.TryGetValue(GetText(21620), optionValue) Then
                 projectionFixed = True
                 hasProjectionSetting = False
             Else
                 ' An unrecognised value falls back to perspective with the same option set as the
                 ' first case.
                 Select Case optionValue
-                    Case zLIeWvGCdos3NMTn8hj(21660)
+                    Case GetText(21660)
                         ProjecttionPerspective = True
-                        projectionOptions = New RibbonOptionSet(zLIeWvGCdos3NMTn8hj(27972), zLIeWvGCdos3NMTn8hj(26874))
-                    Case zLIeWvGCdos3NMTn8hj(21672)
+                        projectionOptions = New RibbonOptionSet(GetText(27972), GetText(26874))
+                    Case GetText(21672)
                         ProjecttionPerspective = False
-                        projectionOptions = New RibbonOptionSet(zLIeWvGCdos3NMTn8hj(27972), zLIeWvGCdos3NMTn8hj(26914))
-                    Case zLIeWvGCdos3NMTn8hj(28004)
+                        projectionOptions = New RibbonOptionSet(GetText(27972), GetText(26914))
+                    Case GetText(28004)
                         ProjecttionPerspective = False
                         projectionFixed = True
-                    Case zLIeWvGCdos3NMTn8hj(27820)
+                    Case GetText(27820)
                         ProjecttionPerspective = True
                         projectionFixed = True
                     Case Else
                         ProjecttionPerspective = True
-                        projectionOptions = New RibbonOptionSet(zLIeWvGCdos3NMTn8hj(27972), zLIeWvGCdos3NMTn8hj(26874))
+                        projectionOptions = New RibbonOptionSet(GetText(27972), GetText(26874))
                 End Select
                 hasProjectionSetting = True
             End If
@@ -114,108 +114,108 @@ Partial Public MustInherit Class palette3DBase
             ' The group is built only if all three checks pass. It needs this key to pass the
             ' check, at least one of the ghosted or projection settings to have been read, and
             ' ghosted and projection not both fixed. Fly plays no part in these checks.
-            If Not yqMdhyw45I2KpWawVKV(configuration, zLIeWvGCdos3NMTn8hj(26980)) Then Return
+            If Not yqMdhyw45I2KpWawVKV(configuration, GetText(26980)) Then Return
             If Not hasGhostedSetting AndAlso Not hasProjectionSetting Then Return
             If ghostedFixed AndAlso projectionFixed Then Return
 
             ' The group is created only after every early return, so an abandoned build never
             ' leaves a partial group on the tab.
-            group = New RibbonGroup(zLIeWvGCdos3NMTn8hj(28030), dBm9SqnnkioBFXtGH0J())
+            group = New RibbonGroup(GetText(28030), dBm9SqnnkioBFXtGH0J())
 
             Dim config As ModuleConfiguration = configuration
-            Dim key As Object = zLIeWvGCdos3NMTn8hj(28060)
+            Dim key As Object = GetText(28060)
             Dim largeButton1 As RibbonButton, largeButton2 As RibbonButton, largeButton3 As RibbonButton
             Dim subMenuItem As RibbonMenuItem
-            Dim value As String = zLIeWvGCdos3NMTn8hj(28082)
+            Dim value As String = GetText(28082)
             ' The optional button and its menu below are built only when this key is absent from
             ' the configuration.
             Dim keyMissing As Boolean = Not config.TryGetValue(key, value)
 
-            largeButton1 = New RibbonButton(zLIeWvGCdos3NMTn8hj(27206), WwDI8OnmcwEGgUWVear(), RibbonButtonSize.Large, False, R2JBBmnIASSuHT5PPFp(), u6egAknYkySfZbgib5p())
+            largeButton1 = New RibbonButton(GetText(27206), WwDI8OnmcwEGgUWVear(), RibbonButtonSize.Large, False, R2JBBmnIASSuHT5PPFp(), u6egAknYkySfZbgib5p())
             GetGroupTools(group).Add(largeButton1)
-            largeButton2 = New RibbonButton(zLIeWvGCdos3NMTn8hj(27234), pfNtI4nPkvZdSYoXAVK(), RibbonButtonSize.Large, False, jfLHEvnLveqB8MrADGJ(), h77gopnR2Mf3ieFnIXA())
+            largeButton2 = New RibbonButton(GetText(27234), pfNtI4nPkvZdSYoXAVK(), RibbonButtonSize.Large, False, jfLHEvnLveqB8MrADGJ(), h77gopnR2Mf3ieFnIXA())
             GetGroupTools(group).Add(largeButton2)
-            largeButton3 = New RibbonButton(zLIeWvGCdos3NMTn8hj(28098), D41ACTnSMVnBkHFMhyB(), RibbonButtonSize.Large, False, uXy7VvnEZUeseDr6lBs(), jss5nxnrZ1jYUTWKntc())
+            largeButton3 = New RibbonButton(GetText(28098), D41ACTnSMVnBkHFMhyB(), RibbonButtonSize.Large, False, uXy7VvnEZUeseDr6lBs(), jss5nxnrZ1jYUTWKntc())
             GetGroupTools(group).Add(largeButton3)
 
-            subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27258), xDOFl4nuJU1nm3rf6hZ(), False, USOQT8ne3fd4MZLV0EH(), soS1GNnvw3FUQQZJFd3())
+            subMenuItem = New RibbonMenuItem(GetText(27258), xDOFl4nuJU1nm3rf6hZ(), False, USOQT8ne3fd4MZLV0EH(), soS1GNnvw3FUQQZJFd3())
             ' The six items that follow all go into the menu of the third large button.
             AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
-            subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27278), aAp06gnof0KL3PuDUY6(), False, d2eVKXngusRRDAQFLTI(), NKKFXOnMUp77QGwpojX())
+            subMenuItem = New RibbonMenuItem(GetText(27278), aAp06gnof0KL3PuDUY6(), False, d2eVKXngusRRDAQFLTI(), NKKFXOnMUp77QGwpojX())
             AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
-            subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27304), Ahs43ynTeYwSNXqwNXv(), False, hy3vlOnDyGgYOx0IhiH(), I01rq4nig9wDlySkjvf())
+            subMenuItem = New RibbonMenuItem(GetText(27304), Ahs43ynTeYwSNXqwNXv(), False, hy3vlOnDyGgYOx0IhiH(), I01rq4nig9wDlySkjvf())
             AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
-            subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27326), cepOxDn3f0o1l6QE7Mo(), False, y4b5ptnprPW9l6Mgl2t(), HIKB1wnFOCAtyxYN1eb())
+            subMenuItem = New RibbonMenuItem(GetText(27326), cepOxDn3f0o1l6QE7Mo(), False, y4b5ptnprPW9l6Mgl2t(), HIKB1wnFOCAtyxYN1eb())
             AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
-            subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27350), fCCbKJnbDuVBoHpVPjP(), False, MhZOdHnQUm6MQPCO0ju(), MxVx0InB5l1YE84cfJ3())
+            subMenuItem = New RibbonMenuItem(GetText(27350), fCCbKJnbDuVBoHpVPjP(), False, MhZOdHnQUm6MQPCO0ju(), MxVx0InB5l1YE84cfJ3())
             AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
-            subMenuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27374), Yu6wEbnWuJEwH6LXwcm(), False, aIxQlYnVhnH5s1BcYZI(), GtGVBgny052nFKTyr9L())
+            subMenuItem = New RibbonMenuItem(GetText(27374), Yu6wEbnWuJEwH6LXwcm(), False, aIxQlYnVhnH5s1BcYZI(), GtGVBgny052nFKTyr9L())
             AddMenuItem(GetMenuItems(largeButton3), subMenuItem)
 
             If keyMissing Then
                 ' This button is kept in a field and gets seven menu items.
-                DFLLNY7W28 = New RibbonButton(zLIeWvGCdos3NMTn8hj(28060), yK45s2n9tdnkIPLr5I9(), RibbonButtonSize.Large, False, pSpaHfn2K0HdTbv987r(), cfmNLgxRr1e7ue8pYLc(FLUr3JnHnwNjAkbwXd0(), BFUsLKnhUbLP3P2eQp8()))
+                DFLLNY7W28 = New RibbonButton(GetText(28060), yK45s2n9tdnkIPLr5I9(), RibbonButtonSize.Large, False, pSpaHfn2K0HdTbv987r(), cfmNLgxRr1e7ue8pYLc(FLUr3JnHnwNjAkbwXd0(), BFUsLKnhUbLP3P2eQp8()))
                 GetGroupTools(group).Add(DFLLNY7W28)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27432), BCEbtynznhrq2bYaoqy(), False, YA7smrmkseFjTx1bJed(), MfTwCjmqYX1SEhAfbn1())
+                menuItem = New RibbonMenuItem(GetText(27432), BCEbtynznhrq2bYaoqy(), False, YA7smrmkseFjTx1bJed(), MfTwCjmqYX1SEhAfbn1())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27458), iV8hqam6fbcblHEtRDl(), False, YfMeQqmA6xp2am5PVCo(), KnBjWimKKgZ2j6PW9TR())
+                menuItem = New RibbonMenuItem(GetText(27458), iV8hqam6fbcblHEtRDl(), False, YfMeQqmA6xp2am5PVCo(), KnBjWimKKgZ2j6PW9TR())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27484), vttKVfmXm7xhrOsbcMK(), False, sUAPcomdfKyT5aTX108(), KuvjS5mjpF3WnBA260u())
+                menuItem = New RibbonMenuItem(GetText(27484), vttKVfmXm7xhrOsbcMK(), False, sUAPcomdfKyT5aTX108(), KuvjS5mjpF3WnBA260u())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27510), u4GPWTm8L8Brq4nQoJu(), False, lxpjo6mt41VtxYG8OE1(), SJnIrQmf3ERra7vyhg1())
+                menuItem = New RibbonMenuItem(GetText(27510), u4GPWTm8L8Brq4nQoJu(), False, lxpjo6mt41VtxYG8OE1(), SJnIrQmf3ERra7vyhg1())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27536), GtfAatmO5xIa7sXj4Wm(), False, qjC3okmGjtNmjPZmvJL(), LDtxR4m1KI4HhEDKfEe())
+                menuItem = New RibbonMenuItem(GetText(27536), GtfAatmO5xIa7sXj4Wm(), False, qjC3okmGjtNmjPZmvJL(), LDtxR4m1KI4HhEDKfEe())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27562), wwyf2Jm72VbqEkO1CTa(), False, fgUF9FmCbsIwwAZn1di(), BunPmAmNSa5MkSiQyTN())
+                menuItem = New RibbonMenuItem(GetText(27562), wwyf2Jm72VbqEkO1CTa(), False, fgUF9FmCbsIwwAZn1di(), BunPmAmNSa5MkSiQyTN())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
-                menuItem = New RibbonMenuItem(zLIeWvGCdos3NMTn8hj(27590), a3KZxsmwE1VeqCOxbcx(), False, hlIjF3mJrDROAqeDppe(), WAgJNFmx4SfWV9NPfBF())
+                menuItem = New RibbonMenuItem(GetText(27590), a3KZxsmwE1VeqCOxbcx(), False, hlIjF3mJrDROAqeDppe(), WAgJNFmx4SfWV9NPfBF())
                 AddMenuItem(GetMenuItems(DFLLNY7W28), menuItem)
             End If
 
             ' The toggle starts from the Fly value resolved above. When fly is fixed, that value
             ' still applies but cannot be changed from the ribbon.
             If Not flyFixed Then
-                _flyToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(26952), cK5kSWml50aP8QJeA7L(), oTCR8Xm4pdfEtuXVqT8(), RibbonButtonSize.Large, FA2JSFm5teihHwlYcOI(), qRHYrMmUUX7PLNPNpEv(), Fly, RCMjJFm0sG0be93Tm92())
+                _flyToggleButton = New RibbonToggleButton(GetText(26952), cK5kSWml50aP8QJeA7L(), oTCR8Xm4pdfEtuXVqT8(), RibbonButtonSize.Large, FA2JSFm5teihHwlYcOI(), qRHYrMmUUX7PLNPNpEv(), Fly, RCMjJFm0sG0be93Tm92())
                 lG05hNmaJXqumhdF74h(_flyToggleButton, True)
                 GetGroupTools(group).Add(_flyToggleButton)
             End If
 
             ' The initial pressed state is whether the mouse mode is Viewer.
             If oYcEx9mnHMuijcgVJsL(ConfigurationObject) Then
-                _viewerModeToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(27396), oSeuW4mmOgP68g5nlKw(), bFKbGkmIekWvw04066Z(), RibbonButtonSize.Large, vknhKqmYBFNyqZe0P9P(), vknhKqmYBFNyqZe0P9P(), GetMouseModeValueGlobal(ConfigurationObject) = MouseModeType.Viewer, P9u0enmcHLJqshcMvtV())
+                _viewerModeToggleButton = New RibbonToggleButton(GetText(27396), oSeuW4mmOgP68g5nlKw(), bFKbGkmIekWvw04066Z(), RibbonButtonSize.Large, vknhKqmYBFNyqZe0P9P(), vknhKqmYBFNyqZe0P9P(), GetMouseModeValueGlobal(ConfigurationObject) = MouseModeType.Viewer, P9u0enmcHLJqshcMvtV())
                 GetGroupTools(group).Add(_viewerModeToggleButton)
             End If
 
             ' The toggle starts from the resolved Ghosted value.
             If Not ghostedFixed Then
-                _ghostedToggleButton = New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(20678), zUmZa3mP8RA2ehNpAjq(), nSY2ycmLPcfHMAiD5pl(), RibbonButtonSize.Large, ieJcHHmRMr3aGt4G2pd(), lkQmPAmSKUEEvJryOMk(), Ghosted, Xsr7mHmExQusyS25xr2())
+                _ghostedToggleButton = New RibbonToggleButton(GetText(20678), zUmZa3mP8RA2ehNpAjq(), nSY2ycmLPcfHMAiD5pl(), RibbonButtonSize.Large, ieJcHHmRMr3aGt4G2pd(), lkQmPAmSKUEEvJryOMk(), Ghosted, Xsr7mHmExQusyS25xr2())
                 lG05hNmaJXqumhdF74h(_ghostedToggleButton, True)
                 GetGroupTools(group).Add(_ghostedToggleButton)
             End If
 
             If D49V3hmrpiIN2T6A368(ConfigurationObject) Then
-                hPwgGBJ669qXliARRFy(Me, New RibbonToggleButton(zLIeWvGCdos3NMTn8hj(20718), NSET1ImuOHDmVXtPLps(), tYR2nAmeICkk0lnf8UO(), RibbonButtonSize.Large, LhaUVPmvpv75mH0vggj(), MxD7WBmZ8N9eIDmrOIU(), kfCyOvNhkUduQZGf05b(ConfigurationObject), sKkv7emss1vgdBEA4Sg()))
+                hPwgGBJ669qXliARRFy(Me, New RibbonToggleButton(GetText(20718), NSET1ImuOHDmVXtPLps(), tYR2nAmeICkk0lnf8UO(), RibbonButtonSize.Large, LhaUVPmvpv75mH0vggj(), MxD7WBmZ8N9eIDmrOIU(), kfCyOvNhkUduQZGf05b(ConfigurationObject), sKkv7emss1vgdBEA4Sg()))
                 GetGroupTools(group).Add(uEKIddN2St2s71UpPw4(Me))
             End If
 
             projectionFixed = True
             If Not projectionFixed Then
-                option1 = New RibbonOption(zLIeWvGCdos3NMTn8hj(26874), EIBOu5motsE2BjtlqFG(), xjHDTpmgXF2evvJHjON())
-                option2 = New RibbonOption(zLIeWvGCdos3NMTn8hj(26914), Xj0qlrmMrONDd4Xm3IO(), yybq8TmTwe1jHjlk5u4())
+                option1 = New RibbonOption(GetText(26874), EIBOu5motsE2BjtlqFG(), xjHDTpmgXF2evvJHjON())
+                option2 = New RibbonOption(GetText(26914), Xj0qlrmMrONDd4Xm3IO(), yybq8TmTwe1jHjlk5u4())
                 AddOption(GetOptions(projectionOptions), option1)
                 AddOption(GetOptions(projectionOptions), option2)
                 GetGroupTools(group).Add(projectionOptions)
             End If
 
-            smallButton1 = New RibbonButton(zLIeWvGCdos3NMTn8hj(26980), n416kdmiELXH4WFFGcQ(), RibbonButtonSize.Small, False, cW9iynm3TiC0lEI5X2e(), t3apwimpTJOW7Locidu())
+            smallButton1 = New RibbonButton(GetText(26980), n416kdmiELXH4WFFGcQ(), RibbonButtonSize.Small, False, cW9iynm3TiC0lEI5X2e(), t3apwimpTJOW7Locidu())
             ' This call receives ghostedFixed, while the toggles above pass True.
             lG05hNmaJXqumhdF74h(smallButton1, ghostedFixed)
             GetGroupTools(group).Add(smallButton1)
 
-            smallButton2 = New RibbonButton(zLIeWvGCdos3NMTn8hj(27150), ceUhJint3N3f3CY1VNL(), RibbonButtonSize.Small, False, zhQTSHmF7l1QRCUfJVI(), XHj8ltmbKsbf45j3WWx())
+            smallButton2 = New RibbonButton(GetText(27150), ceUhJint3N3f3CY1VNL(), RibbonButtonSize.Small, False, zhQTSHmF7l1QRCUfJVI(), XHj8ltmbKsbf45j3WWx())
             GetGroupTools(group).Add(smallButton2)
 
-            pThL18UiPF = New RibbonButton(zLIeWvGCdos3NMTn8hj(27172), zLIeWvGCdos3NMTn8hj(28130), RibbonButtonSize.Small, False, zhQTSHmF7l1QRCUfJVI(), zLIeWvGCdos3NMTn8hj(28152))
+            pThL18UiPF = New RibbonButton(GetText(27172), GetText(28130), RibbonButtonSize.Small, False, zhQTSHmF7l1QRCUfJVI(), GetText(28152))
             GWW4Sln4xncNQG1YwLj(pThL18UiPF, False)
             GetGroupTools(group).Add(pThL18UiPF)
 

@@ -23,7 +23,7 @@ Partial Friend Class PaletteInstanceBroker
     ''' stay in step.
     ''' </summary>
     Private Sub CollectLeftPaletteInfo(ByVal panels As List(Of WorkspacePanelBase), ByVal entries As ModuleEntryCollections.ModuleEntryList, ByVal leftPalettesInfo As List(Of Belritro.simplebim.Developer.Desktop.Loader.ModuleInfo))
-        If ResourceStrings.StringTable.RoXPdEBhp(432) Then
+        If ResourceStrings.StringTable.GetFlag(432) Then
             Dim panel As WorkspacePanelBase
             For Each panel In panels
                 If TypeOf panel Is WorkspaceLayoutGroup Then
@@ -63,7 +63,7 @@ Partial Friend Class PaletteInstanceBroker
         End If
     End Sub
     Private Sub BuildSimpleLayout(ByVal layout As SimpleWorkspaceLayout, ByVal entries As ModuleEntryCollections.ModuleEntryList, ByVal workspaceCache As Dictionary(Of Integer, Belritro.simplebim.Developer.Desktop.IPaletteModule))
-        If ResourceStrings.StringTable.RoXPdEBhp(436) Then
+        If ResourceStrings.StringTable.GetFlag(436) Then
         Else
             ' The first entry is always taken as the canvas, without a slot lookup; its cached
             ' instance is looked up under key 0.
@@ -150,7 +150,7 @@ Partial Friend Class PaletteInstanceBroker
 
 
     Private Sub BuildComplexLayout(ByVal layout As ComplexWorkspaceLayout, ByVal entries As ModuleEntryCollections.ModuleEntryList, ByVal workspaceCache As Dictionary(Of Integer, Belritro.simplebim.Developer.Desktop.IPaletteModule))
-        If ResourceStrings.StringTable.RoXPdEBhp(440) Then
+        If ResourceStrings.StringTable.GetFlag(440) Then
 
 
             Dim canvasPanel As WorkspaceCanvasPanel
@@ -216,7 +216,7 @@ Partial Friend Class PaletteInstanceBroker
     ''' that stacks its palettes.
     ''' </summary>
     Private Sub BuildPanelGroup(ByVal groupPane As DockableGroupPane, ByVal panels As List(Of WorkspacePanelBase), ByVal entries As ModuleEntryCollections.ModuleEntryList, ByVal workspaceCache As Dictionary(Of Integer, Belritro.simplebim.Developer.Desktop.IPaletteModule))
-        If ResourceStrings.StringTable.RoXPdEBhp(444) Then
+        If ResourceStrings.StringTable.GetFlag(444) Then
             Dim panel As WorkspacePanelBase
             For Each panel In panels
                 If TypeOf panel Is WorkspaceLayoutGroup Then

@@ -1,6 +1,6 @@
 ' Stand-in for the hidden-string helper the frame calls and no file declares: ResourceStrings.StringTable
-' (GetString and jW21jrlqg hand out texts, GetFlag and RoXPdEBhp answer flags; also reached as
-' StringTable through Imports ResourceStrings). The hidden texts are not decoded: each number gives a
+' (GetString hands out texts, GetFlag answers flags; also reached as StringTable through
+' Imports ResourceStrings). The hidden texts are not decoded: each number gives a
 ' stable stand-in text made from it, and each flag answers False.
 Namespace ResourceStrings
 
@@ -13,15 +13,7 @@ Namespace ResourceStrings
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
         End Function
 
-        Friend Shared Function jW21jrlqg(ByVal id As Integer) As String
-            Return GetString(id)
-        End Function
-
         Friend Shared Function GetFlag(ByVal id As Integer) As Boolean
-            Return False
-        End Function
-
-        Friend Shared Function RoXPdEBhp(ByVal id As Integer) As Boolean
             Return False
         End Function
 

@@ -229,7 +229,7 @@ Partial Friend Class LateBoundHelpers
         If GetActivationState(e) = PaletteActivationState.Activated Then
             SyncActiveTab(GetPaletteInstanceGuid(GetWrappedValue(e)))
             SetIdentifier(GetPaletteInstanceGuid(GetWrappedValue(e)))
-            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.jW21jrlqg(35196), GetModuleName(GetWrappedValue(e))))
+            NotifyIfEnabled(ConcatStrings(ResourceStrings.StringTable.GetString(35196), GetModuleName(GetWrappedValue(e))))
         ElseIf GetActivationState(e) = PaletteActivationState.Deactivated Then
             ' On deactivation, the tab recorded for the active id is selected again. Without one,
             ' the home tab is used only when it is configured. Both paths also require
@@ -240,7 +240,7 @@ Partial Friend Class LateBoundHelpers
                 End If
             ElseIf GetUseHomeTab(GetRibbonConfiguration(_frameConfiguration)) Then
                 If GetAutoselectContextTab(GetRibbonConfiguration(_frameConfiguration)) Then
-                    SetSelectedRibbonTab(_ribbon, GetRibbonTabByKey(GetRibbonTabs(_ribbon), ResourceStrings.StringTable.jW21jrlqg(35240)))
+                    SetSelectedRibbonTab(_ribbon, GetRibbonTabByKey(GetRibbonTabs(_ribbon), ResourceStrings.StringTable.GetString(35240)))
                     SetIdentifier(GetIdentifier())
                 End If
             End If

@@ -80,17 +80,17 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
             Dim mruList As RibbonMruList
             Select Case tool
                 Case BuiltInRibbonTool.NewModel
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16390), ResourceStrings.StringTable.jW21jrlqg(16412), RibbonButtonSize.Large, False, My.Resources.new_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16390), ResourceStrings.StringTable.GetString(16412), RibbonButtonSize.Large, False, My.Resources.new_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.ImportModel
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(15970), ResourceStrings.StringTable.jW21jrlqg(15998), RibbonButtonSize.Large, False, My.Resources.import_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(15970), ResourceStrings.StringTable.GetString(15998), RibbonButtonSize.Large, False, My.Resources.import_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.ExportModel
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16026), ResourceStrings.StringTable.jW21jrlqg(16054), RibbonButtonSize.Large, False, My.Resources.export_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16026), ResourceStrings.StringTable.GetString(16054), RibbonButtonSize.Large, False, My.Resources.export_32)
                     ' Export starts disabled. Nothing in this class enables it again, so the code
                     ' that owns the returned button must do so.
                     button.Enabled = False
@@ -98,54 +98,54 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     Return button
 
                 Case BuiltInRibbonTool.ApplyBuiltInTemplate
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16648), ResourceStrings.StringTable.jW21jrlqg(16696), RibbonButtonSize.Large, False, My.Resources.ApplyTemplateBuiltIn_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16648), ResourceStrings.StringTable.GetString(16696), RibbonButtonSize.Large, False, My.Resources.ApplyTemplateBuiltIn_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.AddPalette
                     ' AddPalette and ChangeCanvas are the only built-in buttons created with
                     ' Normal size. All the others are Large.
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16272), ResourceStrings.StringTable.jW21jrlqg(16298), RibbonButtonSize.Small, False, My.Resources.Palette_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16272), ResourceStrings.StringTable.GetString(16298), RibbonButtonSize.Small, False, My.Resources.Palette_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.RuntimeStyling
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16324), ResourceStrings.StringTable.jW21jrlqg(16356), RibbonButtonSize.Large, False, My.Resources.ApplicationStyling_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16324), ResourceStrings.StringTable.GetString(16356), RibbonButtonSize.Large, False, My.Resources.ApplicationStyling_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.MruCube
-                    mruList = New RibbonMruList(ResourceStrings.StringTable.jW21jrlqg(16422), ResourceStrings.StringTable.jW21jrlqg(16442), 10)
+                    mruList = New RibbonMruList(ResourceStrings.StringTable.GetString(16422), ResourceStrings.StringTable.GetString(16442), 10)
                     tools.Add(mruList)
                     Return mruList
 
                 Case BuiltInRibbonTool.OpenModelView
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16082), ResourceStrings.StringTable.jW21jrlqg(16124), RibbonButtonSize.Large, False, My.Resources.ModelView_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16082), ResourceStrings.StringTable.GetString(16124), RibbonButtonSize.Large, False, My.Resources.ModelView_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.MruCubifier
-                    mruList = New RibbonMruList(ResourceStrings.StringTable.jW21jrlqg(16488), ResourceStrings.StringTable.jW21jrlqg(16516), 10)
+                    mruList = New RibbonMruList(ResourceStrings.StringTable.GetString(16488), ResourceStrings.StringTable.GetString(16516), 10)
                     tools.Add(mruList)
                     Return mruList
 
                 Case BuiltInRibbonTool.OpenCube
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(15818), ResourceStrings.StringTable.jW21jrlqg(15840), RibbonButtonSize.Large, False, My.Resources.open_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(15818), ResourceStrings.StringTable.GetString(15840), RibbonButtonSize.Large, False, My.Resources.open_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.OpenWorkspace
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16148), ResourceStrings.StringTable.jW21jrlqg(16190), RibbonButtonSize.Large, False, My.Resources.Workspace_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16148), ResourceStrings.StringTable.GetString(16190), RibbonButtonSize.Large, False, My.Resources.Workspace_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.ChangeCanvas
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16212), ResourceStrings.StringTable.jW21jrlqg(16242), RibbonButtonSize.Small, False, My.Resources.Canvas_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16212), ResourceStrings.StringTable.GetString(16242), RibbonButtonSize.Small, False, My.Resources.Canvas_32)
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.SaveCube
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(15852), ResourceStrings.StringTable.jW21jrlqg(15874), RibbonButtonSize.Large, False, My.Resources.save_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(15852), ResourceStrings.StringTable.GetString(15874), RibbonButtonSize.Large, False, My.Resources.save_32)
                     ' Save, Save As, Close and Merge are also created disabled, the same way as
                     ' Export. The returned button is the only handle for enabling them later.
                     button.Enabled = False
@@ -153,25 +153,25 @@ Namespace Belritro.simplebim.Developer.Desktop.Frame
                     Return button
 
                 Case BuiltInRibbonTool.SaveAsCube
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(15886), ResourceStrings.StringTable.jW21jrlqg(15914), RibbonButtonSize.Large, False, My.Resources.saveAs_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(15886), ResourceStrings.StringTable.GetString(15914), RibbonButtonSize.Large, False, My.Resources.saveAs_32)
                     button.Enabled = False
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.CloseCube
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(15932), ResourceStrings.StringTable.jW21jrlqg(15956), RibbonButtonSize.Large, False, My.Resources.close_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(15932), ResourceStrings.StringTable.GetString(15956), RibbonButtonSize.Large, False, My.Resources.close_32)
                     button.Enabled = False
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.MergeCube
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16610), ResourceStrings.StringTable.jW21jrlqg(16634), RibbonButtonSize.Large, False, My.Resources.merge_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16610), ResourceStrings.StringTable.GetString(16634), RibbonButtonSize.Large, False, My.Resources.merge_32)
                     button.Enabled = False
                     tools.Add(button)
                     Return button
 
                 Case BuiltInRibbonTool.KeepWorkspace
-                    button = New RibbonButton(ResourceStrings.StringTable.jW21jrlqg(16546), ResourceStrings.StringTable.jW21jrlqg(16578), RibbonButtonSize.Large, False, My.Resources.Workspace_keep_32)
+                    button = New RibbonButton(ResourceStrings.StringTable.GetString(16546), ResourceStrings.StringTable.GetString(16578), RibbonButtonSize.Large, False, My.Resources.Workspace_keep_32)
                     tools.Add(button)
                     Return button
 

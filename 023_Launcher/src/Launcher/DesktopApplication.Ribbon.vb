@@ -19,14 +19,14 @@ Partial Friend Class DesktopApplication
         ' not need the file to exist, but a malformed path throws and stops the rest of this
         ' setup.
         Dim mrupathlist As New List(Of RibbonListItem)()
-        For Each s As String In AppSettings.GetStringListValue(ResourceStrings.StringTable.i8GtRH2g4E(6282), New List(Of String)).Value
+        For Each s As String In AppSettings.GetStringListValue(ResourceStrings.StringTable.GetString(6282), New List(Of String)).Value
             mrupathlist.Add(New RibbonListItem(s, GetFileNameWithoutExtension(New IO.FileInfo(s).Name)))
         Next
 
         Dim mrufList As New List(Of RibbonListItem)()
         ' This list reads a second setting and passes the recent database key as its next
         ' argument.
-        For Each s As String In AppSettings.GetStringListValue(ResourceStrings.StringTable.i8GtRH2g4E(9118), ResourceStrings.StringTable.i8GtRH2g4E(6282), New List(Of String)).Value
+        For Each s As String In AppSettings.GetStringListValue(ResourceStrings.StringTable.GetString(9118), ResourceStrings.StringTable.GetString(6282), New List(Of String)).Value
             mrufList.Add(New RibbonListItem(s, GetFileNameWithoutExtension(New IO.FileInfo(s).Name)))
         Next
 
@@ -152,7 +152,7 @@ Partial Friend Class DesktopApplication
                 ' Only the "#version#" token is replaced. With the template "Build #version#" and
                 ' BuildNumber 512, the tooltip reads "Version Build 512".
                 Dim titleVersion As String = TitleTemplate.Replace("#version#", BuildNumber.ToString)
-                Dim titleButton As New RibbonButton(ResourceStrings.StringTable.i8GtRH2g4E(9208), LocalizedResources.StringResource17(), RibbonButtonSize.Large)
+                Dim titleButton As New RibbonButton(ResourceStrings.StringTable.GetString(9208), LocalizedResources.StringResource17(), RibbonButtonSize.Large)
                 titleButton.ToolTipText = String.Format("Version {0}", titleVersion)
                 ribbonConfig.TabItemToolbar.Add(titleButton)
             End If
@@ -202,7 +202,7 @@ Partial Friend Class DesktopApplication
         End If
 
         If Not String.IsNullOrWhiteSpace(Belritro.Simplebim.Editor.Desktop.Common.Override.SupportEmail) Then
-            Dim supportEmailItem As New RibbonMenuItem(ResourceStrings.StringTable.i8GtRH2g4E(9418), LocalizedResources.Ginx9EyQXp(), False, LocalizedResources.BitmapResource04())
+            Dim supportEmailItem As New RibbonMenuItem(ResourceStrings.StringTable.GetString(9418), LocalizedResources.Ginx9EyQXp(), False, LocalizedResources.BitmapResource04())
             SetToolTipText(supportEmailItem, LocalizedResources.StringResource31())
             CType(GetMenuItems(menuButton), RibbonMenuItemCollection).Add(supportEmailItem)
         End If
@@ -213,14 +213,14 @@ Partial Friend Class DesktopApplication
             Dim helpItem As New RibbonMenuItem(CStr(GetResourceString(9432)), LocalizedResources.StringResource39(), False)
             helpItem.BeginGroup = True
             menuButton.MenuItems.Add(helpItem)
-            helpItem = New RibbonMenuItem(ResourceStrings.StringTable.i8GtRH2g4E(9462), LocalizedResources.StringResource40(), False)
+            helpItem = New RibbonMenuItem(ResourceStrings.StringTable.GetString(9462), LocalizedResources.StringResource40(), False)
             menuButton.MenuItems.Add(helpItem)
         End If
 
         ' Each string must be a valid GUID, or New Guid throws FormatException and the rest of the
         ' setup is skipped. Letter case does not matter when parsing.
-        ribbonConfig.TopModelViews.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(5274)))
-        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(9500)))
+        ribbonConfig.TopModelViews.Add(New Guid(ResourceStrings.StringTable.GetString(5274)))
+        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.GetString(9500)))
 
         ribbonConfig.TopWorkspaces.Add(New Guid("4C35AD54-783B-4e19-A72A-3D31FBCA03C7"))
         ribbonConfig.TopWorkspaces.Add(New Guid("47AC3BDF-FBCC-41ce-974A-D8DBED556A09"))
@@ -229,16 +229,16 @@ Partial Friend Class DesktopApplication
         ribbonConfig.TopWorkspaces.Add(New Guid("92798844-ADD4-4A78-A98B-7BAFD57EEC3A"))
         ribbonConfig.TopWorkspaces.Add(New Guid("9CA77D50-0D74-44A9-AFA8-F9D661A5FA5C"))
 
-        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10032)))
+        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.GetString(10032)))
         ribbonConfig.TopWorkspaces.Add(New Guid(CStr(GetResourceString(10108))))
         ribbonConfig.TopWorkspaces.Add(New Guid(CStr(GetResourceString(10184))))
-        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10260)))
+        ribbonConfig.TopWorkspaces.Add(New Guid(ResourceStrings.StringTable.GetString(10260)))
         ribbonConfig.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3D))
         ribbonConfig.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3DBuckets))
         ribbonConfig.TopPalettes.Add(New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3DObjectTrimmer))
         ribbonConfig.TopPalettes.Add(New Guid(CStr(GetResourceString(10336))))
-        ribbonConfig.TopPalettes.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10412)))
-        ribbonConfig.TopPalettes.Add(New Guid(ResourceStrings.StringTable.i8GtRH2g4E(10488)))
+        ribbonConfig.TopPalettes.Add(New Guid(ResourceStrings.StringTable.GetString(10412)))
+        ribbonConfig.TopPalettes.Add(New Guid(ResourceStrings.StringTable.GetString(10488)))
 
         ribbonConfig.TopPalettes.Add(New Guid("1b43c71c-09d0-4d0c-8ffa-f1dea8d4d2fb"))
         ribbonConfig.TopPalettes.Add(New Guid("DD6FF575-8E5D-488A-B66A-503C4F7A3A6C"))

@@ -1,6 +1,6 @@
 ' Stand-ins for the hidden-string helpers that part 025 calls: StringResources.StringResources
-' (GetString, pbQ0oQ6AI, GetFlag, IsEnabled; files of namespace-level calls reach it as
-' StringResources.GetString) and dvTGsPBVe9h6XJ4hcn.StringResources (GetString, pbQ0oQ6AI, TestFlag).
+' (GetString, GetFlag, IsEnabled; files of namespace-level calls reach it as
+' StringResources.GetString) and HiddenStrings.StringResources (GetString, TestFlag).
 ' The hidden texts are not decoded: each number gives a stable stand-in text made from it, and a
 ' flag answers False.
 Namespace StringResources
@@ -9,10 +9,6 @@ Namespace StringResources
 
         Friend Function GetString(ByVal id As Integer) As String
             Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
-        End Function
-
-        Friend Function pbQ0oQ6AI(ByVal id As Integer) As String
-            Return GetString(id)
         End Function
 
         Friend Function GetFlag(ByVal id As Integer) As Boolean
@@ -27,15 +23,11 @@ Namespace StringResources
 
 End Namespace
 
-Namespace dvTGsPBVe9h6XJ4hcn
+Namespace HiddenStrings
 
     Friend Module StringResources
 
         Friend Function GetString(ByVal id As Integer) As String
-            Return Global.StringResources.StringResources.GetString(id)
-        End Function
-
-        Friend Function pbQ0oQ6AI(ByVal id As Integer) As String
             Return Global.StringResources.StringResources.GetString(id)
         End Function
 

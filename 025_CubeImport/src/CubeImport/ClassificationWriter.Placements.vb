@@ -13,7 +13,7 @@ Partial Friend Class ClassificationWriter
 
         extent = 0
         extentCount = 0
-        extent = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetEntityExtentBN(model, StringResources.pbQ0oQ6AI(5286))
+        extent = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetEntityExtentBN(model, StringResources.GetString(5286))
         extentCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(extent)
 
         ' The loop bound is extentCount - 1, so an empty or zero extent skips the loop and falls
@@ -25,7 +25,7 @@ Partial Friend Class ClassificationWriter
             If instance <> 0 Then
                 Dim itemCount As Int64, items As Int64, itemIndex As Integer
                 items = 0
-                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(instance, StringResources.pbQ0oQ6AI(5310), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, items)
+                Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(instance, StringResources.GetString(5310), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, items)
                 itemCount = 0
                 itemCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(items)
 
@@ -39,7 +39,7 @@ Partial Friend Class ClassificationWriter
                         Dim origin() As Double, axisValues() As Double, refValues() As Double
 
                         placement = 0
-                        Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(item, StringResources.pbQ0oQ6AI(5358), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, placement)
+                        Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(item, StringResources.GetString(5358), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, placement)
                         location = 0
                         ' Defaults stand for any component not read. A missing attribute keeps all
                         ' three, and a two-value point (5, 7) gives origin (5, 7, 0).
@@ -47,8 +47,8 @@ Partial Friend Class ClassificationWriter
                         axisValues = New Double() {0, 0, 1}
                         refValues = New Double() {1, 0, 0}
 
-                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5404), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, location) <> 0 AndAlso
-                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.pbQ0oQ6AI(5424), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, coordinates) <> 0 Then
+                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.GetString(5404), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, location) <> 0 AndAlso
+                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.GetString(5424), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, coordinates) <> 0 Then
                             Dim coordinateCount As Int64
                             coordinateCount = 0
                             coordinateCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(coordinates)
@@ -63,8 +63,8 @@ Partial Friend Class ClassificationWriter
                         End If
 
                         axis = 0
-                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5450), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, axis) <> 0 AndAlso
-                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.pbQ0oQ6AI(5462), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, axisRatios) <> 0 Then
+                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.GetString(5450), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, axis) <> 0 AndAlso
+                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.GetString(5462), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, axisRatios) <> 0 Then
                             Dim axisCount As Int64
                             axisCount = 0
                             axisCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(axisRatios)
@@ -77,8 +77,8 @@ Partial Friend Class ClassificationWriter
                         End If
 
                         refDirection = 0
-                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5496), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, refDirection) <> 0 AndAlso
-                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.pbQ0oQ6AI(5524), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, refRatios) <> 0 Then
+                        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.GetString(5496), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, refDirection) <> 0 AndAlso
+                           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.GetString(5524), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, refRatios) <> 0 Then
                             Dim refCount As Int64
                             refCount = 0
                             refCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(refRatios)
@@ -124,7 +124,7 @@ Partial Friend Class ClassificationWriter
         parentPlacement = 0
         ' With no relative placement, identity is returned and the parent attribute is not
         ' consulted.
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5558), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, relativePlacement) = 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.GetString(5558), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, relativePlacement) = 0 Then
             Return New Belritro.simplebim.Developer.Core.Math.[Double].Matrix4(1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1)
         End If
 
@@ -138,8 +138,8 @@ Partial Friend Class ClassificationWriter
         axisValues = New Double() {0, 0, 1}
         refValues = New Double() {1, 0, 0}
 
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5596), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, location) <> 0 AndAlso
-           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.pbQ0oQ6AI(5616), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, coordinates) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.GetString(5596), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, location) <> 0 AndAlso
+           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(location, StringResources.GetString(5616), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, coordinates) <> 0 Then
             Dim coordinateCount As Int64
             coordinateCount = 0
             coordinateCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(coordinates)
@@ -152,8 +152,8 @@ Partial Friend Class ClassificationWriter
         End If
 
         axis = 0
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5642), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, axis) <> 0 Then
-            If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.pbQ0oQ6AI(5654), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, axisRatios) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.GetString(5642), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, axis) <> 0 Then
+            If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(axis, StringResources.GetString(5654), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, axisRatios) <> 0 Then
                 Dim axisCount As Int64
                 axisCount = 0
                 axisCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(axisRatios)
@@ -167,8 +167,8 @@ Partial Friend Class ClassificationWriter
         End If
 
         refDirection = 0
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.pbQ0oQ6AI(5688), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, refDirection) <> 0 AndAlso
-           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.pbQ0oQ6AI(5716), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, refRatios) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(relativePlacement, StringResources.GetString(5688), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, refDirection) <> 0 AndAlso
+           Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(refDirection, StringResources.GetString(5716), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiAGGR, refRatios) <> 0 Then
             Dim refCount As Int64
             refCount = 0
             refCount = Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetMemberCount(refRatios)
@@ -189,7 +189,7 @@ Partial Friend Class ClassificationWriter
 
         ' The parent result stands on the left of this placement's transform. Matrix products do
         ' not commute, so swapping the operands changes the world position.
-        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.pbQ0oQ6AI(5750), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, parentPlacement) <> 0 Then
+        If Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiGetAttrBN(placement, StringResources.GetString(5750), Belritro.simplebim.Developer.Core.Modules.IFC2x3Dravarex.IfcEngine.sdaiINSTANCE, parentPlacement) <> 0 Then
             Return ComputeLocalPlacement(parentPlacement) * transform
         End If
         Return transform

@@ -13,30 +13,30 @@ Partial Friend Class ClassificationWriter
     ''' </summary>
     Private Shared Sub WriteRowAttributes(targetRow As Row, instance As Long, entityName As String, classification As ClassificationBase, _
                         cubeModel As Model, isUnicode As Boolean, identityAndValueList As List(Of AttributeIdentity))
-        AddStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16612), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16630), isUnicode, classification, cubeModel, identityAndValueList)
-        AddStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16642), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16660), isUnicode, classification, cubeModel, identityAndValueList)
+        AddStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16612), HiddenStrings.StringResources.GetString(16630), isUnicode, classification, cubeModel, identityAndValueList)
+        AddStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16642), HiddenStrings.StringResources.GetString(16660), isUnicode, classification, cubeModel, identityAndValueList)
         ' This attribute is written only when the table carries a classification.
         If TableHasClassification(entityName, cubeModel) Then
-            AddStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16686), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16718), isUnicode, classification, cubeModel, identityAndValueList)
+            AddStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16686), HiddenStrings.StringResources.GetString(16718), isUnicode, classification, cubeModel, identityAndValueList)
         End If
-        AddStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16728), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16760), isUnicode, classification, cubeModel, identityAndValueList)
-        AddTrimmedStringAttribute(targetRow, instance, entityName, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16786), isUnicode, classification, cubeModel, identityAndValueList)
+        AddStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16728), HiddenStrings.StringResources.GetString(16760), isUnicode, classification, cubeModel, identityAndValueList)
+        AddTrimmedStringAttribute(targetRow, instance, entityName, HiddenStrings.StringResources.GetString(16786), isUnicode, classification, cubeModel, identityAndValueList)
         ' Each block runs when entityName matches its resource string, ignoring case. The blocks
         ' are separate Ifs, not Else branches, so each test is made independently.
-        If entityName.ToUpper() = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16818).ToUpper() Then
-            AddBooleanAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16846), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16874), isUnicode, classification, cubeModel, identityAndValueList)
-            AddBooleanAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16926), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16954), isUnicode, classification, cubeModel, identityAndValueList)
-            AddTrimmedStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(16974), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17002), isUnicode, classification, cubeModel, identityAndValueList)
-            AddTrimmedStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17038), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17066), isUnicode, classification, cubeModel, identityAndValueList)
+        If entityName.ToUpper() = HiddenStrings.StringResources.GetString(16818).ToUpper() Then
+            AddBooleanAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16846), HiddenStrings.StringResources.GetString(16874), isUnicode, classification, cubeModel, identityAndValueList)
+            AddBooleanAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16926), HiddenStrings.StringResources.GetString(16954), isUnicode, classification, cubeModel, identityAndValueList)
+            AddTrimmedStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(16974), HiddenStrings.StringResources.GetString(17002), isUnicode, classification, cubeModel, identityAndValueList)
+            AddTrimmedStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(17038), HiddenStrings.StringResources.GetString(17066), isUnicode, classification, cubeModel, identityAndValueList)
         End If
-        If entityName.ToUpper() = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17096).ToUpper() Then
-            AddBooleanAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17128), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17160), isUnicode, classification, cubeModel, identityAndValueList)
-            AddBooleanAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17212), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17244), isUnicode, classification, cubeModel, identityAndValueList)
-            AddTrimmedStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17264), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17296), isUnicode, classification, cubeModel, identityAndValueList)
-            AddTrimmedStringAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17332), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17364), isUnicode, classification, cubeModel, identityAndValueList)
+        If entityName.ToUpper() = HiddenStrings.StringResources.GetString(17096).ToUpper() Then
+            AddBooleanAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(17128), HiddenStrings.StringResources.GetString(17160), isUnicode, classification, cubeModel, identityAndValueList)
+            AddBooleanAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(17212), HiddenStrings.StringResources.GetString(17244), isUnicode, classification, cubeModel, identityAndValueList)
+            AddTrimmedStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(17264), HiddenStrings.StringResources.GetString(17296), isUnicode, classification, cubeModel, identityAndValueList)
+            AddTrimmedStringAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(17332), HiddenStrings.StringResources.GetString(17364), isUnicode, classification, cubeModel, identityAndValueList)
         End If
-        If entityName.ToUpper() = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17394).ToUpper() Then
-            AddBooleanAttribute(targetRow, instance, dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17430), dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17466), isUnicode, classification, cubeModel, identityAndValueList)
+        If entityName.ToUpper() = HiddenStrings.StringResources.GetString(17394).ToUpper() Then
+            AddBooleanAttribute(targetRow, instance, HiddenStrings.StringResources.GetString(17430), HiddenStrings.StringResources.GetString(17466), isUnicode, classification, cubeModel, identityAndValueList)
         End If
     End Sub
 
@@ -63,9 +63,9 @@ Partial Friend Class ClassificationWriter
         End If
         identity.IdentityKey2 = key
         identity.Value = text
-        identity.Category = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17496)
+        identity.Category = HiddenStrings.StringResources.GetString(17496)
         identity.TypeName = attributeName
-        identity.Origin = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17512)
+        identity.Origin = HiddenStrings.StringResources.GetString(17512)
         ' Relies on AttributeIdentity equality. An entry already in the list is not added again,
         ' so the list keeps the first one recorded.
         If Not identityAndValueList.Contains(identity) Then
@@ -96,9 +96,9 @@ Partial Friend Class ClassificationWriter
         End If
         identity.IdentityKey2 = key
         identity.Value = text
-        identity.Category = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17528)
+        identity.Category = HiddenStrings.StringResources.GetString(17528)
         identity.TypeName = attributeName
-        identity.Origin = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17544)
+        identity.Origin = HiddenStrings.StringResources.GetString(17544)
         If Not identityAndValueList.Contains(identity) Then
             identityAndValueList.Add(identity)
         End If
@@ -118,7 +118,7 @@ Partial Friend Class ClassificationWriter
             Dim text As String = UnicodePointerToString(valuePointer)
             ' Only an exact match with this resource string gives True. Any other text, including
             ' an empty string, gives False.
-            If text = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17560) Then
+            If text = HiddenStrings.StringResources.GetString(17560) Then
                 cellValue = New CellValues.BooleanValue(True)
             Else
                 cellValue = New CellValues.BooleanValue(False)
@@ -140,9 +140,9 @@ Partial Friend Class ClassificationWriter
             ' Boolean.ToString, so the recorded value is "True" or "False".
             identity.Value = cellValue.Value.ToString()
         End If
-        identity.Category = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17570)
+        identity.Category = HiddenStrings.StringResources.GetString(17570)
         identity.TypeName = attributeName
-        identity.Origin = dvTGsPBVe9h6XJ4hcn.StringResources.pbQ0oQ6AI(17588)
+        identity.Origin = HiddenStrings.StringResources.GetString(17588)
         If Not identityAndValueList.Contains(identity) Then
             identityAndValueList.Add(identity)
         End If

@@ -20,10 +20,10 @@ Namespace CubeImport
             Dim elementCount As Long = 0
             Dim element As Long = 0
 
-            If IfcEngine.sdaiGetAttrBN(project, StringResources.StringResources.pbQ0oQ6AI(8096), IfcEngine.sdaiINSTANCE, unitAssignment) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(project, StringResources.StringResources.GetString(8096), IfcEngine.sdaiINSTANCE, unitAssignment) = 0 Then
                 Return False
             End If
-            If IfcEngine.sdaiGetAttrBN(unitAssignment, StringResources.StringResources.pbQ0oQ6AI(8128), IfcEngine.sdaiAGGR, units) = 0 Then
+            If IfcEngine.sdaiGetAttrBN(unitAssignment, StringResources.StringResources.GetString(8128), IfcEngine.sdaiAGGR, units) = 0 Then
                 Return False
             End If
 
@@ -34,22 +34,22 @@ Namespace CubeImport
                 Dim unit As Long = 0
                 IfcEngine.engiGetAggrElement(units, unitIndex, IfcEngine.sdaiINSTANCE, unit)
                 If unit <> 0 Then
-                    Dim attributeValue As String = ReadNamedAttribute(unit, StringResources.StringResources.pbQ0oQ6AI(8162), encoded)
-                    If Not String.IsNullOrEmpty(attributeValue) AndAlso GetComparableName(attributeValue) = StringResources.StringResources.pbQ0oQ6AI(8214) Then
-                        If IfcEngine.sdaiGetAttrBN(unit, StringResources.StringResources.pbQ0oQ6AI(8226), IfcEngine.sdaiAGGR, elements) <> 0 Then
+                    Dim attributeValue As String = ReadNamedAttribute(unit, StringResources.StringResources.GetString(8162), encoded)
+                    If Not String.IsNullOrEmpty(attributeValue) AndAlso GetComparableName(attributeValue) = StringResources.StringResources.GetString(8214) Then
+                        If IfcEngine.sdaiGetAttrBN(unit, StringResources.StringResources.GetString(8226), IfcEngine.sdaiAGGR, elements) <> 0 Then
                             elementCount = IfcEngine.sdaiGetMemberCount(elements)
                             For elementIndex As Long = 0 To elementCount - 1
                                 element = 0
                                 IfcEngine.engiGetAggrElement(elements, elementIndex, IfcEngine.sdaiINSTANCE, element)
                                 If element <> 0 Then
                                     Dim className As String = AnsiPointerToString(IfcEngine.engiGetInstanceClassInfo(element))
-                                    If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8240).ToUpper() Then
+                                    If className.ToUpper() = StringResources.StringResources.GetString(8240).ToUpper() Then
                                         ' Both values are reset before each read so that a failed
                                         ' read does not leave an earlier element's value behind.
                                         ' conversionValue stays 0.0 unless a value is returned with True.
                                         scaleValue = 0.0
                                         conversionValue = 0.0
-                                        If IfcEngine.sdaiGetAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8284), IfcEngine.sdaiREAL, scaleValue) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(element, StringResources.StringResources.GetString(8284), IfcEngine.sdaiREAL, scaleValue) <> 0 Then
                                             ' If the unit name is not Millimetre, the loop goes on to the
                                             ' remaining elements and units, and the method can
                                             ' still return False.
@@ -57,7 +57,7 @@ Namespace CubeImport
                                                 ' Math.Round uses banker's rounding by default:
                                                 ' 304.8 becomes 305, but 2.5 becomes 2.
                                                 scaleValue = Math.Round(scaleValue, 0)
-                                                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8298), IfcEngine.sdaiREAL, PinObjectAddress2(scaleValue))
+                                                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.GetString(8298), IfcEngine.sdaiREAL, PinObjectAddress2(scaleValue))
                                                 conversionValue = scaleValue
                                                 ' Only the first element that is rewritten counts,
                                                 ' so later duplicates are left unchanged.
@@ -81,16 +81,16 @@ Namespace CubeImport
         ''' </summary>
         Private Shared Sub ReadAndClearAttribute(ByVal instance As Long, ByRef value As Long)
             Dim reference As Long = 0
-            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8312), IfcEngine.sdaiINSTANCE, reference) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(8312), IfcEngine.sdaiINSTANCE, reference) <> 0 Then
                 value = reference
                 ' After it has been copied to value, the reference is cleared by writing a zero
                 ' handle.
-                IfcEngine.sdaiPutAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8346), IfcEngine.sdaiINSTANCE, 0L)
+                IfcEngine.sdaiPutAttrBN(instance, StringResources.StringResources.GetString(8346), IfcEngine.sdaiINSTANCE, 0L)
             End If
         End Sub
 
         Private Shared Sub SetAttributeValue(ByVal instance As Long, ByVal value As Long)
-            IfcEngine.sdaiPutAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8380), IfcEngine.sdaiINSTANCE, value)
+            IfcEngine.sdaiPutAttrBN(instance, StringResources.StringResources.GetString(8380), IfcEngine.sdaiINSTANCE, value)
         End Sub
 
         ''' <summary>
@@ -103,7 +103,7 @@ Namespace CubeImport
             Dim count As Long = 0
             Dim aggr As Long
             pID = 0
-            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8414), IfcEngine.sdaiAGGR, IfcRolesList) <> 0 Then
+            If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(8414), IfcEngine.sdaiAGGR, IfcRolesList) <> 0 Then
 
                 count = IfcEngine.sdaiGetMemberCount(IfcRolesList)
 
@@ -116,15 +116,15 @@ Namespace CubeImport
 
                     relVoidsElements.Add(elementID)
 
-                    IfcEngine.sdaiPutAttrBN(elementID, StringResources.StringResources.pbQ0oQ6AI(8440), IfcEngine.sdaiINSTANCE, 0L)
+                    IfcEngine.sdaiPutAttrBN(elementID, StringResources.StringResources.GetString(8440), IfcEngine.sdaiINSTANCE, 0L)
                     pID += 1
                 End While
                 ' A new empty aggregate replaces the old list once every member has been moved
                 ' out.
-                aggr = IfcEngine.sdaiCreateAggrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8490))
+                aggr = IfcEngine.sdaiCreateAggrBN(instance, StringResources.StringResources.GetString(8490))
 
             End If
-            IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8516), IfcEngine.sdaiAGGR, IfcRolesList)
+            IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(8516), IfcEngine.sdaiAGGR, IfcRolesList)
         End Sub
 
         ''' <summary>
@@ -134,7 +134,7 @@ Namespace CubeImport
         Private Shared Sub AssignVoidReferences(ByVal instance As Long, ByVal relVoidsElements As IList(Of Long))
             Dim element As Long
             For Each element In relVoidsElements
-                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.pbQ0oQ6AI(8542), IfcEngine.sdaiINSTANCE, instance)
+                IfcEngine.sdaiPutAttrBN(element, StringResources.StringResources.GetString(8542), IfcEngine.sdaiINSTANCE, instance)
             Next
         End Sub
 
@@ -159,9 +159,9 @@ Namespace CubeImport
             Dim featureColumn As ColumnBase = Nothing
 
             If instance <> 0 Then
-                Dim attributeValue As String = ReadNamedAttribute(instance, StringResources.StringResources.pbQ0oQ6AI(8592), encoded)
-                If Not String.IsNullOrEmpty(attributeValue) AndAlso GetComparableName(attributeValue) = StringResources.StringResources.pbQ0oQ6AI(8644) Then
-                    If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.pbQ0oQ6AI(8656), IfcEngine.sdaiAGGR, items) <> 0 Then
+                Dim attributeValue As String = ReadNamedAttribute(instance, StringResources.StringResources.GetString(8592), encoded)
+                If Not String.IsNullOrEmpty(attributeValue) AndAlso GetComparableName(attributeValue) = StringResources.StringResources.GetString(8644) Then
+                    If IfcEngine.sdaiGetAttrBN(instance, StringResources.StringResources.GetString(8656), IfcEngine.sdaiAGGR, items) <> 0 Then
                         itemCount = IfcEngine.sdaiGetMemberCount(items)
                         If itemCount > 0 Then
                             ' Capacity is the item count; items that are skipped simply leave the
@@ -175,12 +175,12 @@ Namespace CubeImport
                                 IfcEngine.engiGetAggrElement(items, itemIndex, IfcEngine.sdaiINSTANCE, item)
                                 If item <> 0 Then
                                     Dim className As String = AnsiPointerToString(IfcEngine.engiGetInstanceClassInfo(item))
-                                    If className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8670).ToUpper() Then
+                                    If className.ToUpper() = StringResources.StringResources.GetString(8670).ToUpper() Then
                                         Dim outerShell As Long = 0
                                         ' These two classes have exactly one outer shell, which
                                         ' maps to geometry type FacetedBrep or FacetedBrepWithVoids.
                                         shells = New List(Of Shell3D)(1)
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8702), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(8702), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
                                             If TryReadShell(shell, outerShell) Then
                                                 shells.Add(shell.Value)
                                                 ' A feature is built only if the shell reads, so a
@@ -189,19 +189,19 @@ Namespace CubeImport
                                                 feature = New Feature3D(shells, GeometryType.FacetedBrep)
                                             End If
                                         End If
-                                    ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8716).ToUpper() Then
+                                    ElseIf className.ToUpper() = StringResources.StringResources.GetString(8716).ToUpper() Then
                                         Dim outerShell As Long = 0
                                         shells = New List(Of Shell3D)(1)
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8766), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(8766), IfcEngine.sdaiINSTANCE, outerShell) <> 0 Then
                                             If TryReadShell(shell, outerShell) Then
                                                 shells.Add(shell.Value)
                                                 feature = New Feature3D(shells, GeometryType.FacetedBrepWithVoids)
                                             End If
                                         End If
-                                    ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8780).ToUpper() Then
+                                    ElseIf className.ToUpper() = StringResources.StringResources.GetString(8780).ToUpper() Then
                                         Dim shellList As Long = 0
                                         Dim shellCount As Long = 0
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8832), IfcEngine.sdaiAGGR, shellList) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(8832), IfcEngine.sdaiAGGR, shellList) <> 0 Then
                                             shellCount = IfcEngine.sdaiGetMemberCount(shellList)
                                             ' For list-based classes, shells that are zero or fail
                                             ' to read are skipped. The feature, FaceBasedSurfaceModel or ShellBasedSurfaceModel, is
@@ -220,10 +220,10 @@ Namespace CubeImport
                                                 End If
                                             End If
                                         End If
-                                    ElseIf className.ToUpper() = StringResources.StringResources.pbQ0oQ6AI(8854).ToUpper() Then
+                                    ElseIf className.ToUpper() = StringResources.StringResources.GetString(8854).ToUpper() Then
                                         Dim shellList As Long = 0
                                         Dim shellCount As Long = 0
-                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.pbQ0oQ6AI(8908), IfcEngine.sdaiAGGR, shellList) <> 0 Then
+                                        If IfcEngine.sdaiGetAttrBN(item, StringResources.StringResources.GetString(8908), IfcEngine.sdaiAGGR, shellList) <> 0 Then
                                             shellCount = IfcEngine.sdaiGetMemberCount(shellList)
                                             If shellCount > 0 Then
                                                 shells = New List(Of Shell3D)(CInt(shellCount))
@@ -259,7 +259,7 @@ Namespace CubeImport
             If Not geom.HasValue Then
                 Return False
             End If
-            featureColumn = row.Table.Columns(StringResources.StringResources.pbQ0oQ6AI(8936))
+            featureColumn = row.Table.Columns(StringResources.StringResources.GetString(8936))
             row.Cells.Add(featureColumn.Key, geom.Value.GetAsBinary(model.Cube))
             Return True
         End Function

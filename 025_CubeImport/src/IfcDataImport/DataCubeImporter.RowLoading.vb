@@ -38,7 +38,7 @@ Namespace IfcDataImport
             Dim vValue As Double
             Dim rowPointsValues As Row
 
-            If Not dvTGsPBVe9h6XJ4hcn.StringResources.TestFlag(364) Then
+            If Not HiddenStrings.StringResources.TestFlag(364) Then
                 Exit Sub
             End If
 
@@ -110,7 +110,7 @@ Namespace IfcDataImport
             Dim logicalText As String
             Dim charValue As Char
 
-            If Not dvTGsPBVe9h6XJ4hcn.StringResources.TestFlag(368) Then
+            If Not HiddenStrings.StringResources.TestFlag(368) Then
                 Exit Sub
             End If
 
@@ -145,9 +145,9 @@ Namespace IfcDataImport
                         textValue = ClassificationWriter.UnicodePointerToString(vTextPointer)
                         ' Text matching neither resource string leaves the value Nothing, so no
                         ' value cell is written.
-                        If textValue = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42540) Then
+                        If textValue = HiddenStrings.StringResources.GetString(42540) Then
                             pPropertyValue = False
-                        ElseIf textValue = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42550) Then
+                        ElseIf textValue = HiddenStrings.StringResources.GetString(42550) Then
                             pPropertyValue = True
                         End If
 
@@ -169,16 +169,16 @@ Namespace IfcDataImport
                     Case sdaiLOGICAL
                         IfcEngine.sdaiGetADBValue(vAttr, sdaiUNICODE, vValue)
                         logicalText = ClassificationWriter.UnicodePointerToString(vValue)
-                        If logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42560) Then
+                        If logicalText = HiddenStrings.StringResources.GetString(42560) Then
                             pPropertyValue = LogicalType.[True]
-                        ElseIf logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42570) Then
+                        ElseIf logicalText = HiddenStrings.StringResources.GetString(42570) Then
                             pPropertyValue = LogicalType.[False]
-                        ElseIf logicalText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42580) Then
+                        ElseIf logicalText = HiddenStrings.StringResources.GetString(42580) Then
                             pPropertyValue = LogicalType.Unknown
                         Else
                             ' Unrecognised logical text is reported and then stored as Unknown, so
                             ' the row is still created.
-                            Belritro.simplebim.Developer.Core.Application.ReportWarning(CStr(String.Format(dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42590), logicalText, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42668), dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42696))))
+                            Belritro.simplebim.Developer.Core.Application.ReportWarning(CStr(String.Format(HiddenStrings.StringResources.GetString(42590), logicalText, HiddenStrings.StringResources.GetString(42668), HiddenStrings.StringResources.GetString(42696))))
                             pPropertyValue = LogicalType.Unknown
                         End If
 
@@ -259,7 +259,7 @@ Namespace IfcDataImport
             Dim vReference As Long
             Dim link As CellKeyIndex
 
-            If Not dvTGsPBVe9h6XJ4hcn.StringResources.TestFlag(372) Then
+            If Not HiddenStrings.StringResources.TestFlag(372) Then
                 Exit Sub
             End If
 
@@ -277,9 +277,9 @@ Namespace IfcDataImport
             IfcEngine.sdaiGetAttrBN(nRowObject, FlagColumn.Name, sdaiUNICODE, vFlag)
             flagText = ClassificationWriter.UnicodePointerToString(vFlag)
             ' Flag text matching neither resource string writes no flag cell.
-            If flagText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42738) Then
+            If flagText = HiddenStrings.StringResources.GetString(42738) Then
                 rowEntity.Cells.Add(FlagColumn.Key, False)
-            ElseIf flagText = dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42748) Then
+            ElseIf flagText = HiddenStrings.StringResources.GetString(42748) Then
                 rowEntity.Cells.Add(FlagColumn.Key, True)
             End If
             charValue = "."c
@@ -310,7 +310,7 @@ Namespace IfcDataImport
             vReference = 0
             iList = 0
             nSizeOfList = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42758), IfcEngine.sdaiAGGR, vInstance)
+            IfcEngine.sdaiGetAttrBN(nRowObject, HiddenStrings.StringResources.GetString(42758), IfcEngine.sdaiAGGR, vInstance)
             nSizeOfList = IfcEngine.sdaiGetMemberCount(vInstance)
             For iList = 0 To nSizeOfList - 1
                 vMember = 0
@@ -336,7 +336,7 @@ Namespace IfcDataImport
             vReference = 0
             iList = 0
             nSizeOfList = 0
-            IfcEngine.sdaiGetAttrBN(nRowObject, dvTGsPBVe9h6XJ4hcn.StringResources.GetString(42772), IfcEngine.sdaiAGGR, vInstance)
+            IfcEngine.sdaiGetAttrBN(nRowObject, HiddenStrings.StringResources.GetString(42772), IfcEngine.sdaiAGGR, vInstance)
             nSizeOfList = IfcEngine.sdaiGetMemberCount(vInstance)
             For iList = 0 To nSizeOfList - 1
                 vMember = 0

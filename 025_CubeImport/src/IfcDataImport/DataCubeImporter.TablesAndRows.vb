@@ -61,7 +61,7 @@ Partial Friend Class DataCubeImporter
         ' carry the extra identity below.
         If Not entityTable.Classifications.Contains(_inheritanceClassificationKey) Then
             If Not entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcBuildingElement)) Then
-                If entityTable.Identities.Contains(Identities.GetEntityIdentityKey(StringResources.StringResources.pbQ0oQ6AI(41776))) Then
+                If entityTable.Identities.Contains(Identities.GetEntityIdentityKey(StringResources.StringResources.GetString(41776))) Then
                     Return True
                 End If
                 Return False
@@ -247,7 +247,7 @@ Partial Friend Class DataCubeImporter
             newRow.Cells.Add(_keyColumn.Key, Core.Localization.IFC2x3.Localization.http___www_fzk_de_iai_projekte_vapro_definitions_1_0__1_0_UO_Type_constant___Representa)
         ElseIf entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcWall)) Then
             newRow = entityTable.Rows.Add(actor)
-            newRow.Cells.Add(_keyColumn.Key, StringResources.StringResources.pbQ0oQ6AI(42310))
+            newRow.Cells.Add(_keyColumn.Key, StringResources.StringResources.GetString(42310))
         Else
             newRow = entityTable.Rows.Add(actor)
 
@@ -270,7 +270,7 @@ Partial Friend Class DataCubeImporter
             entityTable = _model.Tables.Item(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcOpeningElement))
         ElseIf entityTable.Identities.Contains(Identities.GetEntityIdentityKey(Core.Localization.IFC2x3.Localization.IfcBuildingElement)) Then
             newRow = entityTable.Rows.Add()
-            newRow.Cells.Add(_keyColumn.Key, StringResources.StringResources.pbQ0oQ6AI(42466))
+            newRow.Cells.Add(_keyColumn.Key, StringResources.StringResources.GetString(42466))
         Else
             newRow = entityTable.Rows.Add()
 

@@ -2,10 +2,6 @@
 ' BUILD.md, hidden strings): nothing is decoded; each id gives a fixed GUID-shaped text.
 Friend Module HiddenStrings
 
-    Friend Function EtoSharedResources(ByVal id As Integer) As String
-        Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
-    End Function
-
     Friend Function GetText(ByVal id As Integer) As String
         Return String.Format("{0:X8}-0000-0000-0000-000000000000", id)
     End Function

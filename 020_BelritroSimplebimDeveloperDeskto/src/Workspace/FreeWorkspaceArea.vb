@@ -76,9 +76,9 @@ Namespace Workspace
                 ' instead, so the display never throws. Panels.Count counts a group as one entry.
                 Try
                     If Me.IsCanvasArea Then
-                        value = String.Format(CStrSafe(EtoSharedResources(27809)) & " - Location: {0}, Palette panels: {1}", Me.Location, Me.Panels.Count)
+                        value = String.Format(CStrSafe(GetText(27809)) & " - Location: {0}, Palette panels: {1}", Me.Location, Me.Panels.Count)
                     Else
-                        value = String.Format(CStrSafe(EtoSharedResources(27855)) & " - Location: {0}, Palette panels: {1}", Me.Location, Me.Panels.Count)
+                        value = String.Format(CStrSafe(GetText(27855)) & " - Location: {0}, Palette panels: {1}", Me.Location, Me.Panels.Count)
                     End If
                 Catch ex As Exception
                     value = ex.Message

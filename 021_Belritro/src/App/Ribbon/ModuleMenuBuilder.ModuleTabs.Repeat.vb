@@ -73,7 +73,7 @@ Namespace App.Ribbon
 			End If
 
 			Dim info As Infragistics.Win.UltraWinToolTip.UltraToolTipInfo = CType(GetToolTipInfo(GetDockFrameRibbon(_host), GetElementControl(GetEventElement(e))), Infragistics.Win.UltraWinToolTip.UltraToolTipInfo)
-			SetToolTipText2(info, GetListItemValue(li).ToString())
+			SetToolTipText(info, GetListItemValue(li).ToString())
 			ShowControlToolTip(GetDockFrameRibbon(_host), GetElementControl(GetEventElement(e)))
 			' This flag records that a tooltip is showing, so the next dropdown opening hides it.
 			_hasPendingChange = True

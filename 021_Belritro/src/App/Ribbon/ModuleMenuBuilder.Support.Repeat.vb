@@ -362,7 +362,7 @@ Namespace App.Ribbon
                     toolTipText = DirectCast(ReplaceText(toolTipText, GetNewLine(), b.ResourceStrings.we(35336)), String)
                     SetToolTipText(GetSharedProps(tool), toolTipText)
                 Else
-                    SetToolTipText3(GetSharedProps(tool), WrapText(text, 60))
+                    SetToolTipText(GetSharedProps(tool), WrapText(text, 60))
                 End If
             End If
 

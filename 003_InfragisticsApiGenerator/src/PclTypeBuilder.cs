@@ -116,9 +116,9 @@ namespace Infragistics.ApiGenerator
                 // root.
                 if (Generator.GetBaseTypeInfo(symbol) == null)
                 {
-                    // Internal declared accessibility is what marks a type as a widget here. Such
+                    // Public declared accessibility is what marks a type as a widget here. Such
                     // a type is itself the native object and acts as its own external object.
-                    bool isWidget = symbol.DeclaredAccessibility == Accessibility.Internal;
+                    bool isWidget = symbol.DeclaredAccessibility == Accessibility.Public;
 
                     if (isWidget)
                         internalClass = internalClass.AddBaseListTypes(SyntaxFactory.SimpleBaseType(GetIWidgetExternalObjectType(false)));

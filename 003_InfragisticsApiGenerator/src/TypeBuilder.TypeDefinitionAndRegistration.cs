@@ -102,12 +102,7 @@ namespace Infragistics.ApiGenerator
 						// where their names happen to be adjacent.
 						if ( !GeneratorUtilities.AreEquivalent(activeConditionalCompilationCheck, i.Item2))
 						{
-							if (i.Item2 != null)
-							{
-								statement = statement.AddLeadingTrivia(GeneratorUtilities.CreateIfDirective(i.Item2));
-							}
-
-							// The #endif closing the previous block must be added after the new
+							// The #endif closing the previous block must be added before the new
 							// #if, because AddLeadingTrivia appends; the emitted order is
 							// therefore "#endif" then "#if", which is what the C# preprocessor
 							// needs.
@@ -115,6 +110,11 @@ namespace Infragistics.ApiGenerator
 							{
 								statement =
 									statement.AddLeadingTrivia(GeneratorUtilities.CreateEndIfDirective());
+							}
+
+							if (i.Item2 != null)
+							{
+								statement = statement.AddLeadingTrivia(GeneratorUtilities.CreateIfDirective(i.Item2));
 							}
 
 							activeConditionalCompilationCheck = i.Item2;

@@ -48,9 +48,9 @@ Public Class ModuleConfiguration
 
         Do While i < config.Length
             s = config.Substring(i, 1)
-            If s = ";" Then
-                '-- escaped character, skip it together with the escape
-                i += 2
+            If s = "[" AndAlso i + 2 < config.Length AndAlso config.Substring(i + 2, 1) = "]" Then
+                '-- escaped character as xlateback writes it ("[:]"), skip it together with the brackets
+                i += 3
             ElseIf isKey AndAlso s = ":" Then
                 '-- end of key, value follows
                 If j = 0 Then

@@ -38,6 +38,20 @@ Public Class ModuleConfigurationTests
         Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), colour.ToArgb())
     End Sub
 
+    ' A configuration written with ToString reads back whole, even where a key holds a ":" or a
+    ' value an "=" (a list) or a ";" (a colour).
+    <Fact>
+    Public Sub ToStringReadsBackWhole()
+        Dim config As New ModuleConfiguration()
+        config.Add("FILE", "C:\models\a.ifc")
+        config.Add("Palette:Layers", {"Walls", "Doors"})
+        config.Add("Colour", Color.FromArgb(10, 20, 30))
+
+        Dim copy As New ModuleConfiguration(config.ToString())
+
+        Assert.Equal(config.Select(Function(x) x.Key & "|" & x.Value), copy.Select(Function(x) x.Key & "|" & x.Value))
+    End Sub
+
     ' The read-only copy a module hands out (020's BeforeOpeningWorkspaceEventArgs) shows the
     ' items, and the configuration it was made from keeps them.
     <Fact>

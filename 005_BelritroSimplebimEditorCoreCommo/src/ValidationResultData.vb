@@ -74,10 +74,10 @@ Public Class ValidationResultData
   ''' </summary>
   Public ReadOnly Property IsValidated As Boolean
     Get
-      ' Only Unknown means the check has not run. Passed, Warning, Failed and any other value all
-      ' count as validated, so a failed check still reports True.
+      ' NotValidated and Unknown mean the check has not run. Passed, Warning, Failed and any other
+      ' value all count as validated, so a failed check still reports True.
       Select Case _status
-        Case ValidationStatus.Unknown
+        Case ValidationStatus.NotValidated, ValidationStatus.Unknown
           Return False
         Case Else
           Return True

@@ -43,6 +43,7 @@ Public NotInheritable Class Keys
     Public Const ModuleConfigurationNameObjIncludeStyle As String = "ObjIncludeStyle"
     Public Const ModuleConfigurationNameExportResourceLayerName As String = "ExportResourceLayerName"
     Public Const ModuleConfigurationNameExportResourceStyledItem As String = "ExportResourceStyledItem"
+    Public Const ModuleConfigurationNameExportExcludeAggregation As String = "ExportExcludeAggregation"
     Public Const ModuleConfigurationNameExportExcludeShapeRepresentation As String = "ExportExcludeShapeRepresentation"
     Public Const ModuleConfigurationNameExcludeSurface As String = "ExcludeSurface"
 

@@ -249,7 +249,7 @@ Public Class Settings
         End If
 
         If IncludedIfcExportOptions.Contains(Keys.ExportIfcExcludeAggregations) Then
-            conf.Add(Keys.ModuleConfigurationNameMergeReplicates)
+            conf.Add(Keys.ModuleConfigurationNameExportExcludeAggregation)
         End If
 
         If IncludedIfcExportOptions.Contains(Keys.ExportIfcExcludeRepresentations) Then

@@ -11,7 +11,7 @@ Imports Belritro.Simplebim.Developer.Core.Libraries.DC.Builders
 Partial Public Class TemplateEngine
 
     ''' <summary>
-    ''' Caches whether Double.TryParse accepts "1.1" under the current culture, so the check
+    ''' Caches whether Double.TryParse reads "1.1" as a decimal under the current culture, so the check
     ''' runs on the first parse rather than on every call. Nothing means not yet tested.
     ''' </summary>
     Private Shared _dotIsDecimalSeparator As Boolean?
@@ -196,7 +196,7 @@ Partial Public Class TemplateEngine
 
     ''' <summary>
     ''' Nothing gives defaultValue, and so does unparsable text. Both ',' and '.' are read as
-    ''' the decimal mark. Under a culture where "1.1" parses, "2,5" becomes "2.5" and yields
+    ''' the decimal mark. Under a culture where "1.1" parses as a decimal, "2,5" becomes "2.5" and yields
     ''' 2.5. Elsewhere "2.5" becomes "2,5". Text holding both marks, such as "1,000.5", becomes
     ''' "1.000.5" and falls back to defaultValue.
     ''' </summary>
@@ -208,7 +208,7 @@ Partial Public Class TemplateEngine
             Dim parsedValue As Double
             If Not _dotIsDecimalSeparator.HasValue Then
                 Dim testValue As Double
-                _dotIsDecimalSeparator = Double.TryParse("1.1", testValue)
+                _dotIsDecimalSeparator = Double.TryParse("1.1", Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, testValue)
             End If
             ' Swaps every ',' or '.' to the separator the cached test found usable.
             If _dotIsDecimalSeparator.GetValueOrDefault() Then

@@ -182,4 +182,23 @@ Public Class TemplateApplyTests
         Assert.DoesNotContain(TemplateEventsBroker.CurrentEvents, Function(e) e.Message.Contains("unknown Property Type Colour"))
     End Sub
 
+    ' Under a culture whose decimal mark is ',' and group separator '.', a template number written
+    ' "2,5" or "2.5" reads as 2.5, not 25. The separator probe is taken once; it is cleared so that
+    ' it is taken under this culture, and again after, for the other tests.
+    <Fact>
+    Public Sub TemplateNumbersReadTheirDecimalMarkUnderADecimalCommaCulture()
+        Dim culture As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
+        Dim probe = GetType(TemplateEngine).GetField("_dotIsDecimalSeparator", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        probe.SetValue(Nothing, Nothing)
+        Try
+            Dim item As New TemplateItem.MoveAndRotate("2,5", "2.5", Nothing, Nothing, Nothing, MoveAndRotateTarget.Site, False)
+            Assert.Equal(2.5, item.XResolved)
+            Assert.Equal(2.5, item.YResolved)
+        Finally
+            Globalization.CultureInfo.CurrentCulture = culture
+            probe.SetValue(Nothing, Nothing)
+        End Try
+    End Sub
+
 End Class

@@ -48,7 +48,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
         For Each table In group.Rows.GetApplicableTables()
 
             Dim hasTable As Boolean = TryGetColumnIdentity(item.SetColumnKeyOrName, item, table, True, setIdentity)
-            Dim hasTargetColumn As Boolean
+            Dim hasTargetColumn As Boolean = False
             If hasTable Then
                 hasTargetColumn = Me.TryFindColumn(table, setIdentity, item, setColumn)
             End If
@@ -119,7 +119,7 @@ Private Sub RunSetCellValuesOnGroup(item As TemplateItem.SetCellValuesBasedOnStr
                 ' table has its own columns.
                 Dim hasFindTable As Boolean = TryGetColumnIdentity(item.FindColumnKeyOrName, item, table, True, tableIdentity)
 
-                Dim hasFindColumn As Boolean
+                Dim hasFindColumn As Boolean = False
                 If hasFindTable Then
                     hasFindColumn = Me.TryFindTextColumn(table, tableIdentity, item)
                 End If
@@ -368,7 +368,7 @@ Private Sub RunEnrichment(item As TemplateItem.Enrichment, commands As List(Of M
                 For Each table In group.Rows.GetApplicableTables()
 
                     hasColumn = TryGetColumnIdentity(MatchEnrichColumn.ColumnKeyOrName, item, table, True, matchingTableIdentity)
-                    Dim hasTargetCol As Boolean
+                    Dim hasTargetCol As Boolean = False
                     If hasColumn Then
                         hasTargetCol = Me.TryFindTextColumn(table, matchingTableIdentity, item)
                     End If

@@ -87,4 +87,18 @@ Public Class ActorHelperTests
         Assert.Equal({4L, 8L}, ends)
     End Sub
 
+    ' A tetrahedron simplex whose newest point lies past the origin but off to one side does not
+    ' hold the origin: like a triangle, it goes on from the face the origin lies beyond.
+    <Fact>
+    Public Sub TetrahedronBesideTheOriginDoesNotHoldIt()
+        Dim a As New Vector3(5, 5, 1)
+        Dim b As New Vector3(-1, -1, -1)
+        Dim c As New Vector3(1, -1, -1)
+        Dim d As New Vector3(0, 1, -1)
+        Dim count As Integer = 3
+        Dim dir As New Vector3()
+
+        Assert.False(New ActorHelper().tetrahedron(a, b, c, d, count, dir))
+    End Sub
+
 End Class

@@ -12,9 +12,9 @@ Partial Public NotInheritable Class ActorHelper
 #Region " means of collision detection "
 
     ''' <summary>
-    ''' Tests the origin against the three faces that meet at a. Each face whose normal points
+    ''' Tests the origin against the three faces that meet at a. The first face whose normal points
     ''' toward the origin goes to checkTetrahedron, which rewrites the simplex and dir through the
-    ''' ByRef arguments.
+    ''' ByRef arguments; True only when no face does.
     ''' </summary>
     Public Function tetrahedron(
         ByRef a As Vector3,
@@ -42,11 +42,9 @@ Partial Public NotInheritable Class ActorHelper
 
         ' A positive dot puts the origin on the side that the normal of face abc points to.
         If (abc.Dot(ao) > 0) Then
-            checkTetrahedron(a, b, c, d, ao, ab, ac, abc, nrPointsSimplex, dir)
+            Return checkTetrahedron(a, b, c, d, ao, ab, ac, abc, nrPointsSimplex, dir)
         End If
 
-        ' ad is taken after the first face check, so it uses d as checkTetrahedron may have
-        ' rewritten it.
         ad = d - a
         acd = ac.Cross(ad)
 
@@ -58,19 +56,19 @@ Partial Public NotInheritable Class ActorHelper
             ab = ac
             ac = ad
             abc = acd
-            checkTetrahedron(a, b, c, d, ao, ab, ac, abc, nrPointsSimplex, dir)
+            Return checkTetrahedron(a, b, c, d, ao, ab, ac, abc, nrPointsSimplex, dir)
         End If
 
         adb = ad.Cross(ab)
 
-        ' Same renaming for face adb. Here ab and ac hold whatever the earlier blocks assigned.
+        ' Same renaming for face adb.
         If (adb.Dot(ao) > 0) Then
             c = b
             b = d
             ac = ab
             ab = ad
             abc = adb
-            checkTetrahedron(a, b, c, d, ao, ab, ac, abc, nrPointsSimplex, dir)
+            Return checkTetrahedron(a, b, c, d, ao, ab, ac, abc, nrPointsSimplex, dir)
         End If
 
         Return True

@@ -87,6 +87,29 @@ Public Class CellValueTests
         Assert.Equal(first.GetHashCode(), second.GetHashCode())
     End Sub
 
+    ' Taking one reference off a unique reference list of more than 20 leaves the cell with a
+    ' value, and the change event says so.
+    <Fact>
+    Public Sub RemovingFromALongUniqueReferenceListLeavesTheCellAvailable()
+        Dim cube As New Cube()
+        Dim model As Model = cube.Models.Add()
+        Dim spaces As Table = model.Tables.Add(cube.Identities.Add("IfcSpace", "Space"))
+        spaces.AllowReferencedBy = True
+        Dim walls As Table = model.Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim inSpaces As ColumnBase = walls.Columns.Add(cube.Identities.Add("Spaces", "Spaces"), ColumnType.Reference, AggregationType.List)
+        inSpaces.ListType = ListType.UniqueList
+        Dim list As New ReferenceValueList()
+        For i As Integer = 1 To 22
+            list.Add(New ReferenceValue(spaces.Key, spaces.Rows.Add().Key))
+        Next
+        Dim stored = CType(walls.Rows.Add().Cells.Add(inSpaces.Key, list).Value, ReferenceValueList)
+        Dim status As CellStatus = CellStatus.Unknown
+        AddHandler model.CellValueChanged, Sub(sender, e) status = e.NewStatus
+
+        Assert.True(stored.Remove(list.First()))
+        Assert.Equal(CellStatus.Available, status)
+    End Sub
+
     ' A time of day keeps the milliseconds it is given and takes Z as its time zone.
     <Fact>
     Public Sub TimeOfDayKeepsMillisecondsAndTakesUtcZone()

@@ -968,6 +968,7 @@ Namespace DataModel.CellValues
                 Case ReferenceValueList.ListItemBehaviour.HashSet
 
                     flagRemoved = Me.hsetRows.Remove(item.FullValue)
+                    cellStatusOfData = CellStatus.Available
 
                     ' hash-set s malo prvkami presunieme spat do listu
                     If (flagRemoved) AndAlso (Me.hsetRows.Count = 20) Then
@@ -975,8 +976,6 @@ Namespace DataModel.CellValues
                         ' Back to a list at exactly 20 items, the size from which AddRowKey moved
                         ' it into the hash set on the next add. Example: 21 items, one removed, 20
                         ' left, stored as a list again.
-                        cellStatusOfData = CellStatus.Available
-
                         Me.lstItemBh = ReferenceValueList.ListItemBehaviour.List
                         Me.lstRows = New List(Of Long)(Me.hsetRows.Count)
 

@@ -15,15 +15,17 @@ Namespace Commands
         Inherits ModelViewCommandBase
 
 #Region " Constructors "
-        Public Sub New(ByVal table As DataModelView.TableView)
+        Public Sub New(ByVal table As DataModelView.TableView, ByVal classification As ClassificationBase)
             MyBase.New()
             Me.Table = table
+            Me.Classification = classification
             Me.AllRows = True
         End Sub
 
-        Public Sub New(ByVal row As DataModelView.RowView)
+        Public Sub New(ByVal row As DataModelView.RowView, ByVal classification As ClassificationBase)
             MyBase.New()
             Me.Row = row
+            Me.Classification = classification
         End Sub
 
 #End Region

@@ -29,7 +29,8 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.Identification
     ''' Loading Metadata from *.sb file.
     ''' </summary>
     ''' <param name="reader">Reader.</param>
-    Friend Shared Sub Read(reader As StreamSectionReader)
+    ''' <param name="useLookups">Whether keys and values were written as lookups.</param>
+    Friend Sub Read(reader As StreamSectionReader, useLookups As Boolean)
       ' Skip version number.
       reader.ReadVersionNumber()
 
@@ -38,9 +39,12 @@ Namespace Global.Belritro.Lorrevan.Developer.Core.DataCube.Identification
 
       ' Read data.
       For i As Integer = 0 To noOfEntries - 1
-        ' Each entry read must be a MetadataItem, otherwise DirectCast throws
-        ' InvalidCastException.
-        Dim lu As MetadataItem = DirectCast(reader.ReadNextLookup(), MetadataItem)
+        ' Each entry is a key and then a value, in the encoding Write chose.
+        If useLookups Then
+          Me.SetItem(CStr(reader.ReadNextLookup()), CStr(reader.ReadNextLookup()))
+        Else
+          Me.SetItem(reader.ReadNextString(), reader.ReadNextString())
+        End If
       Next
     End Sub
 

@@ -80,7 +80,7 @@ Namespace DataModel
         ''' <returns>The row key value.</returns>
         Friend Shared Function GetNextRowKey(requestedKey As Integer) As Integer
             Dim result As Integer
-            Dim spinLock As System.Threading.SpinLock = New System.Threading.SpinLock()
+            Static spinLock As System.Threading.SpinLock = New System.Threading.SpinLock()
             Dim lockTaken As Boolean = False
 
             Try

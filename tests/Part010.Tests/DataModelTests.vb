@@ -1,5 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.Units
 Imports Xunit
 
 Public Class DataModelTests
@@ -23,6 +24,15 @@ Public Class DataModelTests
             End Sub)
 
         Assert.Equal(keys.Count, keys.Distinct().Count())
+    End Sub
+
+    ' The lookup by unit type answers sound pressure and force as their own properties do.
+    <Fact>
+    Public Sub LookupByTypeResolvesSoundPressureAndForce()
+        Dim units As ModelUserUnits = New Cube().Models.Add().UserUnits
+
+        Assert.Equal(units.UserSoundPressureUnitResolved, units.GetUserUnitResolved(UnitType.SoundPressure))
+        Assert.Equal(units.UserForceUnitResolved, units.GetUserUnitResolved(UnitType.Force))
     End Sub
 
 End Class

@@ -27,7 +27,7 @@ Namespace DataModel
 
         ''' <summary>
         ''' Maps a user unit type to the matching resolved unit property. The result is Nothing for
-        ''' sound pressure, force and any unlisted type.
+        ''' any unlisted type.
         ''' </summary>
         Public Function GetUserUnitResolved(ByVal unitType As Units.UnitType) As Belritro.Simplebim.Developer.Core.Units.UnitDefinitionBase
 
@@ -61,12 +61,10 @@ Namespace DataModel
                     Return Me.UserPowerUnitResolved
                 Case Belritro.Simplebim.Developer.Core.Units.UnitType.Pressure
                     Return Me.UserPressureUnitResolved
-                ' Sound pressure and force return Nothing here, even though
-                ' UserSoundPressureUnitResolved and UserForceUnitResolved exist below and never
-                ' return Nothing. Callers that need those two units must read the properties
-                ' directly.
-                Case Belritro.Simplebim.Developer.Core.Units.UnitType.SoundPressure, Belritro.Simplebim.Developer.Core.Units.UnitType.Force
-                    Return Nothing
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.SoundPressure
+                    Return Me.UserSoundPressureUnitResolved
+                Case Belritro.Simplebim.Developer.Core.Units.UnitType.Force
+                    Return Me.UserForceUnitResolved
                 Case Belritro.Simplebim.Developer.Core.Units.UnitType.Area
                     Return Me.UserAreaUnitResolved
                 Case Belritro.Simplebim.Developer.Core.Units.UnitType.ThermalTransmittance
@@ -338,10 +336,6 @@ Namespace DataModel
 
 #Region "User Sound Pressure Unit Resolved"
 
-        ''' <summary>
-        ''' This property resolves a unit even though GetUserUnitResolved returns Nothing for
-        ''' UserSoundPressure.
-        ''' </summary>
         Public ReadOnly Property UserSoundPressureUnitResolved() As SoundPressureUnit
             Get
                 Me.ThrowIfDisposed()
@@ -372,10 +366,6 @@ Namespace DataModel
             End Get
         End Property
 
-        ''' <summary>
-        ''' This property resolves a unit even though GetUserUnitResolved returns Nothing for
-        ''' UserForce.
-        ''' </summary>
         Public ReadOnly Property UserForceUnitResolved() As ForceUnit
             Get
                 Me.ThrowIfDisposed()

@@ -134,4 +134,24 @@ Public Class ModelViewTests
         Assert.Equal(2, groups.Count)
     End Sub
 
+    ' A suspender resumes only the suspension it made itself: its own is ended, another caller's
+    ' is left in place.
+    <Fact>
+    Public Sub SuspenderResumesOnlyItsOwnSuspension()
+        Dim table As Table = NewTable()
+        Dim view As New PlainView()
+        table.Model.ModelViews.Add(view, Guid.NewGuid())
+
+        Dim own As New ModelViewEventSuspender(view)
+        own.SuspendEventsIfNeeded(False)
+        own.ResumeEventsIfNeeded()
+        Assert.False(view.IsSuspendedEvents)
+
+        view.SuspendEvents(False)
+        Dim other As New ModelViewEventSuspender(view)
+        other.SuspendEventsIfNeeded(False)
+        other.ResumeEventsIfNeeded()
+        Assert.True(view.IsSuspendedEvents)
+    End Sub
+
 End Class

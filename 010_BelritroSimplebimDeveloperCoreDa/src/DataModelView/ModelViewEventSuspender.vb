@@ -21,14 +21,14 @@ Public Class ModelViewEventSuspender
         ' When the view is not yet suspended, this call suspends it, and otherwise it only records
         ' that the view was already suspended.
         If Not _modelView.IsSuspendedEvents Then
-            _needResume = False
+            _needResume = True
             _modelView.SuspendEvents(collectEvents)
         Else
-            _needResume = True
+            _needResume = False
         End If
 
         ' Both branches set _needResume, so Value always has a value here.
-        Return Not _needResume.Value
+        Return _needResume.Value
     End Function
 
     Dim _needResume As Nullable(Of Boolean)

@@ -134,6 +134,22 @@ Public Class ModelViewTests
         Assert.Equal(2, groups.Count)
     End Sub
 
+    ' Removing a view's appearance override announces the change beforehand, as setting one does.
+    <Fact>
+    Public Sub RemovingTheAppearanceOverrideAnnouncesTheChange()
+        Dim table As Table = NewTable()
+        table.Model.Cube.Appearances3D.Add("Red", System.Drawing.Color.Red)
+        Dim view As New PlainView()
+        table.Model.ModelViews.Add(view, Guid.NewGuid())
+        view.SetAppearance3DOverride("Red")
+        Dim announced As Integer = 0
+        AddHandler view.BeforeConfigurationChange, Sub(source, e) announced += 1
+
+        view.RemoveAppearance3DOverride()
+
+        Assert.Equal(1, announced)
+    End Sub
+
     ' A suspender resumes only the suspension it made itself: its own is ended, another caller's
     ' is left in place.
     <Fact>

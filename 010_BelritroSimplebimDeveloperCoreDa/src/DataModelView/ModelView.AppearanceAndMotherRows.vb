@@ -51,6 +51,7 @@ Namespace DataModelView
             Me.CheckDisposed()
 
             If Me._Appearance3DOverride IsNot Nothing Then
+                Me.RaiseBeforeModelViewConfigurationChanged()
                 Me._Appearance3DOverride = Nothing
             End If
 

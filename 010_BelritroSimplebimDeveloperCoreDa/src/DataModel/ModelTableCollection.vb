@@ -737,7 +737,7 @@ ExitFunction:
         End Sub
 
         Friend Sub UnregisterFromUse(column As ColumnBase)
-            _columns(column.KeyValue) = column
+            _columns.Remove(column.KeyValue)
         End Sub
 
         Friend Sub DeregisterNotLockedColumn(column As ColumnBase)

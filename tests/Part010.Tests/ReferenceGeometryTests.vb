@@ -1,5 +1,6 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
+Imports Belritro.Simplebim.Developer.Core.DataCube.Geometry
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Xunit
 
@@ -24,6 +25,20 @@ Public Class ReferenceGeometryTests
         Dim withNormals As Actor3D = model.ReferenceGeometry3D.Actors.Add({New Triangle3DWithNormals(an, bn, cn)}, 1)
 
         Assert.Equal({plain, withNormals}, added)
+    End Sub
+
+    ' A polyline read back from what AppendToBinaryStream wrote has the same type and points.
+    <Fact>
+    Public Sub PolylineReadsBackWhatItWrote()
+        Dim line As New Polyline3D(New List(Of Point3D) From {New Point3D(1, 2, 3), New Point3D(4, 5, 6)}, Geometry.GeometryType.Polyline3D)
+        Dim ms As New IO.MemoryStream()
+        line.AppendToBinaryStream(New IO.BinaryWriter(ms))
+        ms.Position = 0
+
+        Dim back As New Polyline3D(New IO.BinaryReader(ms))
+
+        Assert.Equal(Geometry.GeometryType.Polyline3D, back.Type)
+        Assert.Equal(line.Points, back.Points)
     End Sub
 
 End Class

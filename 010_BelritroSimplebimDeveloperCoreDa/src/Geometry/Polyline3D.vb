@@ -61,7 +61,9 @@ Namespace Geometry
         ''' <param name="reader">stream reader</param>
         ''' <remarks></remarks>
         Public Sub New(ByVal reader As BinaryReader)
-            ' Layout read here is a point count, then the points, then one type byte.
+            ' Layout read here is one type byte, a point count, then the points, as
+            ' AppendToBinaryStream writes them.
+            Me.mType = CType(reader.ReadByte(), GeometryType)
             Dim count As Integer = reader.ReadInt32()
             If count < 0 Then
                 Throw New InvalidDataException("Invalid point count in geometry stream.")
@@ -80,7 +82,6 @@ Namespace Geometry
             For i As Integer = 0 To length
                 Me.mPoints.Add(New Point3D(reader))
             Next
-            Me.mType = CType(reader.ReadByte(), GeometryType)
         End Sub
 
         ''' <summary>

@@ -845,7 +845,7 @@ Namespace Global.GeometryExport
                 Next
 
                 ' the second vertex set continues the same mapping
-                For index = 0 To (Me.j2bb64Pn9r() - 1) * 3 Step 3
+                For index = 0 To (secondaryVertexCount - 1) * 3 Step 3
 
                     ' The second set continues sourceIndex from vertexCount. A facet index of
                     ' vertexCount + k therefore refers to vertex k of the second set, and a
@@ -997,7 +997,7 @@ Namespace Global.GeometryExport
                 Next
 
                 ' the second vertex set continues the same mapping
-                For index = 0 To (Me.j2bb64Pn9r() - 1) * 6 Step 6
+                For index = 0 To (secondaryVertexCount - 1) * 6 Step 6
 
                     vertex = New Vertex3DWithNormal( _
                         secondaryCoordinates(index), _

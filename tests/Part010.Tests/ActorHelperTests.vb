@@ -1,3 +1,4 @@
+Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Helpers
 Imports Belritro.Simplebim.Developer.Core.DataCube.ReferenceGeometry
 Imports Belritro.Simplebim.Developer.Core.Math.Double
@@ -99,6 +100,20 @@ Public Class ActorHelperTests
         Dim dir As New Vector3()
 
         Assert.False(New ActorHelper().tetrahedron(a, b, c, d, count, dir))
+    End Sub
+
+    ' A named geometry (015's and 025's void-free copy) is kept beside the actor's own geometry,
+    ' which stays as it was.
+    <Fact>
+    Public Sub NamedGeometryLeavesThePrimaryGeometry()
+        Dim cube As New Cube()
+        Dim geometry = CType(cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry3D, cube.Models.Add().Units.LengthUnit), ReferenceGeometry3D)
+        Dim actor As Actor3D = geometry.Actors.Add(New Double() {0, 0, 0, 1, 0, 0, 1, 1, 0}, {0, 1, 2}, False)
+
+        actor.AddNamedGeometry("3d viewer", New Double() {0, 0, 0, 1, 0, 0, 1, 1, 0, 0, 1, 0}, {0, 1, 2, 0, 2, 3}, 4, 2, False)
+
+        Assert.True(actor.HasNamedGeometry("3d viewer"))
+        Assert.Equal(1, actor.GetTriangles().Count)
     End Sub
 
 End Class

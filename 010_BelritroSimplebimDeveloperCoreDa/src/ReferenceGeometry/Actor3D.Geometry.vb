@@ -430,10 +430,9 @@ Namespace ReferenceGeometry
             Dim collRef As ReferenceGeometryItem
             checkInputData(vertices.Length, triangles.Length, triangleCount, verticesHaveNormals)
 
-            ' The named geometry writes into the primary item and records that item's key under
-            ' the name. The primary geometry is overwritten, and every name added this way points
-            ' at the same item. If there is no primary key, this throws before anything is stored.
-            collRef = GetSinglePrimaryNamedGeometry()
+            ' The named geometry gets an item of its own beside the primary one, and its key is
+            ' recorded under the name; the primary geometry stays as it is.
+            collRef = getBufferedCarrier(False)
             If verticesHaveNormals Then
                 collRef.SetGeometryWithNormals(vertices, triangles, vertexCount, triangleCount)
             Else

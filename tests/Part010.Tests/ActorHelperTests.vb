@@ -116,4 +116,23 @@ Public Class ActorHelperTests
         Assert.Equal(1, actor.GetTriangles().Count)
     End Sub
 
+    ' An actor moved to a new place is still found among the nodes by its new position, in 3D
+    ' and in 2D (the node is filed under the hash of its new transformation).
+    <Fact>
+    Public Sub MovedActorNodeIsFoundByItsNewTransformation()
+        Dim cube As New Cube()
+        Dim unit = cube.Models.Add().Units.LengthUnit
+        Dim geometry3D = CType(cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry3D, unit), ReferenceGeometry3D)
+        Dim actor3D As Actor3D = geometry3D.Actors.Add(New Double() {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 5, 0, 0, 1})
+        actor3D.TopNode.Transformation = New Double() {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 7, 0, 1}
+        Dim geometry2D = CType(cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry2D, unit), ReferenceGeometry2D)
+        Dim actor2D As Actor2D = geometry2D.Actors.CreateActor()
+        geometry2D.Actors.Add(actor2D)
+        actor2D.SetTransformationMatrix(New Double() {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 7, 0, 1})
+        Dim found3D As Geometry3DNodeBase = Nothing, found2D As Geometry2DNodeBase = Nothing
+
+        Assert.True(geometry3D.Nodes.TryGetIdenticalNode(actor3D.TopNode, found3D))
+        Assert.True(geometry2D.Nodes.TryGetIdenticalNode(actor2D.TopNode, found2D))
+    End Sub
+
 End Class

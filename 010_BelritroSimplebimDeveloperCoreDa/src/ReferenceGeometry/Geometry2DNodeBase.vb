@@ -309,6 +309,7 @@ Namespace ReferenceGeometry
                     ' Hash am Node upädtieren.
                     With Me.mReferenceGeometry.Nodes
                         .RemoveIdenticalNode(Me.mIsIdenticalHash, Me.KeyValue)
+                        Me.mIsIdenticalHash = value
                         .AddIdenticalNode(Me)
                     End With
                 End If

@@ -298,6 +298,7 @@ Namespace ReferenceGeometry
 
         With _referenceGeometry.Nodes
           .UnwireHashCheck(_isIdenticalHash, Me.KeyValue)
+          _isIdenticalHash = value
           .WireHashCheck(Me)
         End With
 

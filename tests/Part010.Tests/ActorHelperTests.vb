@@ -135,4 +135,22 @@ Public Class ActorHelperTests
         Assert.True(geometry2D.Nodes.TryGetIdenticalNode(actor2D.TopNode, found2D))
     End Sub
 
+    ' Actors made at the same time on several threads each get a key of their own.
+    ' (The clash needs threads that truly run together, so a single-core run cannot show it.)
+    <Fact>
+    Public Sub ActorsMadeTogetherGetDistinctKeys()
+        Dim cube As New Cube()
+        Dim geometry = CType(cube.ReferenceGeometries.Add(ReferenceGeometryType.Geometry3D, cube.Models.Add().Units.LengthUnit), ReferenceGeometry3D)
+        Dim keys As New System.Collections.Concurrent.ConcurrentBag(Of Integer)
+
+        System.Threading.Tasks.Parallel.For(0, 8,
+            Sub(i)
+                For j As Integer = 1 To 20000
+                    keys.Add(geometry.Actors.CreateActor().Key.Value)
+                Next
+            End Sub)
+
+        Assert.Equal(keys.Count, keys.Distinct().Count())
+    End Sub
+
 End Class

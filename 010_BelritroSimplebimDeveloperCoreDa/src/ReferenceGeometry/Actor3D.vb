@@ -131,7 +131,7 @@ Namespace ReferenceGeometry
     ''' </summary>
     Friend Shared Function GetLastSetKeyValue(ByVal keyValue As Integer) As Integer
       Dim r As Integer
-      Dim keyLock As New System.Threading.SpinLock
+      Static keyLock As New System.Threading.SpinLock
       Dim lockTaken As Boolean = False
       Try
         keyLock.Enter(lockTaken)

@@ -160,6 +160,11 @@ Namespace Serialization
                         Case Columns.ColumnType.MeasureValue
                             currentCell = New Cell(New CellValues.MeasureValue(reader.ReadDouble()), currentRow, currentColumn)
 
+                        Case Columns.ColumnType.Binary
+                            Dim bytes As Byte() = reader.ReadBytes(ReadItemCount(reader))
+
+                            currentCell = New Cell(New CellValues.BinaryValue(New Collections.ContiguousByteArray(New ContiguousMemoryStream(bytes, 0, bytes.Length))), currentRow, currentColumn)
+
                     End Select
 
                 Case AggregationType.List
@@ -322,6 +327,9 @@ Namespace Serialization
                             sourceCellIndex = sectionReader.ReadInt32()
 
                             Return New CellValues.ReferenceValue(sourceColumnIndex, sourceCellIndex)
+
+                        Case Columns.ColumnType.Binary
+                            Return New CellValues.BinaryValue(New Collections.ContiguousByteArray(sectionReader))
 
                     End Select
 

@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel
 Imports Belritro.Simplebim.Developer.Core.DataCube.DataModel.Columns
@@ -66,6 +67,23 @@ Public Class QueryEngineTests
         query.AddQueryItem(New DoubleValueQueryItem(NumericOperator.Equal, 0.3, Nothing, 0))
 
         Assert.Same(wanted, Engine.Run(query).Single())
+    End Sub
+
+    ' The string value table that a string column view's index keeps unlinks a cell whose text it
+    ' registered, and Unregister answers True for it.
+    <Fact>
+    Public Sub StringValueTableUnregisterReportsTheUnlinkedCell()
+        Dim cube As New Cube()
+        Dim table As Table = cube.Models.Add().Tables.Add(cube.Identities.Add("IfcWall", "Wall"))
+        Dim column As ColumnBase = table.Columns.Add(cube.Identities.Add("Name", "Name"), ColumnType.String, AggregationType.Single)
+        Dim row As Row = table.Rows.Add()
+        row.Cells.Add(column.Key, "Wall 1")
+        Dim cell As Cell = row.Cells("Name")
+        Dim valueTableType As Type = GetType(Cube).Assembly.GetType("StringValueTables.StringValueTable", True)
+        Dim valueTable As Object = Activator.CreateInstance(valueTableType, True)
+        valueTableType.GetMethod("Register", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(valueTable, {cell, "Wall 1"})
+
+        Assert.True(CBool(valueTableType.GetMethod("Unregister", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(valueTable, {cell})))
     End Sub
 
 End Class

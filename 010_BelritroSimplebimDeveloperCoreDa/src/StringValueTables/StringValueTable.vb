@@ -112,6 +112,7 @@ Namespace Global.StringValueTables
             ' The lookup is by text, so a cell holding the shared empty value is not found here.
             If _entriesByText.TryGetValue(value.Value, entry) Then
                 entry.RemoveCell(cell)
+                removed = True
                 Return removed
             End If
             Return False

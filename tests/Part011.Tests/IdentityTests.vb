@@ -34,6 +34,15 @@ Public Class IdentityTests
         Assert.Null(Classifications.GetClassificationIdentity("DC:NO:SUCH:CLASSIFICATION", model))
     End Sub
 
+    ' A DC identity is added under its key and named by it: the space-summary keys each name their own.
+    <Fact>
+    Public Sub WallCountAndWindowTypeNameKeysNameTheirOwnIdentities()
+        Dim model As DataModel.Model = NewModel()
+
+        Assert.Equal("DC:NUMBEROFWALLS", Identities.GetIdentity(Identities.KEY_NUMBEROFWALLS, model).Name)
+        Assert.Equal("DC:WINDOWTYPENAME", Identities.GetIdentity(Identities.KEY_WINDOWTYPENAME, model).Name)
+    End Sub
+
     ' The importers (015, 025) store a model's geometry offset in its metadata; offsets of thousands
     ' read back.
     <Fact>

@@ -302,8 +302,8 @@ Partial Public Class Identities
     Public Const KEY_BUILDINGSTOREYNAME As String = "DC:BUILDINGSTOREYNAME"
     Public Const KEY_CONSTRUCTIONTYPE As String = "DC:CONSTRUCTIONTYPE"
     Public Const KEY_CONSTRUCTIONTYPENAME As String = "DC:CONSTRUCTIONTYPENAME"
-    Public Const KEY_WINDOWTYPENAME As String = "DC:NUMBEROFWALLS"
-    Public Const KEY_NUMBEROFWALLS As String = "DC:WINDOWTYPENAME"
+    Public Const KEY_WINDOWTYPENAME As String = "DC:WINDOWTYPENAME"
+    Public Const KEY_NUMBEROFWALLS As String = "DC:NUMBEROFWALLS"
     Public Const KEY_NUMBEROFSPECIALWALLS As String = "DC:NUMBEROFSPECIALWALLS" ' for special walls not on boundary of space (no dedicated table)
     Public Const KEY_NUMBEROFWINDOWS As String = "DC:NUMBEROFWINDOWS" ' for special windows not filling any walls on space boundary (no dedicated table)
     Public Const KEY_NUMBEROFSPACES As String = "DC:NUMBEROFSPACES"

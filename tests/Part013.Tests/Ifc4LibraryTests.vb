@@ -84,6 +84,15 @@ Public Class Ifc4LibraryTests
         Assert.Null(placement.PlacementRelTo)
     End Sub
 
+    ' A material association reads its material from its own RelatingMaterial column: none set, none read.
+    <Fact>
+    Public Sub MaterialAssociationReadsItsRelatingMaterialColumn()
+        Dim model As Model = NewModel()
+        Tables.AddTables(model, Tables.GetTableTypeDictionary(TableType.FullAccess, False), False)
+
+        Assert.Null(New Models.Ifc4.IfcRelAssociatesMaterial(model).RelatingMaterial)
+    End Sub
+
     ' The natural-language layer names an attribute column by splitting its IFC name into words.
     <Fact>
     Public Sub NaturalLanguageNameSplitsATwoLetterFirstWord()

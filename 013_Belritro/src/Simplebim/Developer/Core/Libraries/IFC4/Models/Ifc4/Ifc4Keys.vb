@@ -297,7 +297,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
     End Class
 
     Partial Public Class Ifc4Literals
-        Public Const IfcRelAssociates_RelatingMaterial As String = "IfcRelAssociates_RelatingMaterial"
+        Public Const IfcRelAssociates_RelatingMaterial As String = "IFC4:IfcRelAssociatesMaterial.RelatingMaterial"
         Public Const IfcRelAssociatesMaterial As String = "IFC4:IfcRelAssociatesMaterial"
         Public Const IfcRelConnectsElements As String = "IFC4:IfcRelConnectsElements"
         Public Const IfcRelConnectsElements_ConnectionGeometry As String = "IFC4:IfcRelConnectsElements.ConnectionGeometry"

@@ -93,6 +93,17 @@ Public Class Ifc4LibraryTests
         Assert.Null(New Models.Ifc4.IfcRelAssociatesMaterial(model).RelatingMaterial)
     End Sub
 
+    ' A new window standard case goes into the table AddTables makes for that entity.
+    <Fact>
+    Public Sub NewWindowStandardCaseIsAddedToItsEntityTable()
+        Dim model As Model = NewModel()
+        Dim tableTypes = Tables.GetTableTypeDictionary(TableType.FullAccess, False)
+        tableTypes.Add("IfcWindowStandardCase", TableType.FullAccess)
+        Dim added = Tables.AddTables(model, tableTypes, False)
+
+        Assert.Same(added("IfcWindowStandardCase"), New Models.Ifc4.IfcWindowStandardCase(model).Table)
+    End Sub
+
     ' The natural-language layer names an attribute column by splitting its IFC name into words.
     <Fact>
     Public Sub NaturalLanguageNameSplitsATwoLetterFirstWord()

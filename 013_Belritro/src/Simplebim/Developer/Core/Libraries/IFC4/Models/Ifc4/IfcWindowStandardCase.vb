@@ -12,7 +12,7 @@ Namespace Simplebim.Developer.Core.Libraries.IFC4.Models.Ifc4
         End Sub
         Public Sub New(model As Model)
             MyBase.New(True)
-            Me.SetTable(model.Tables("IfcWindowStandardCase"), False)
+            Me.SetTable(model.Tables(EntityKeys.IfcWindowStandardCase), False)
         End Sub
     End Class
 End Namespace

@@ -104,6 +104,19 @@ Public Class Ifc4LibraryTests
         Assert.Same(added("IfcWindowStandardCase"), New Models.Ifc4.IfcWindowStandardCase(model).Table)
     End Sub
 
+    ' A new currency relationship keeps its rate date; its optional rate, never set, reads as Nothing.
+    <Fact>
+    Public Sub CurrencyRelationshipReadsItsOwnColumns()
+        Dim model As Model = NewModel()
+        Tables.AddTables(model, Tables.GetTableTypeDictionary(TableType.FullAccess, False), False)
+
+        Dim relation As New Models.Ifc4.IfcCurrencyRelationship(model)
+        relation.RateDateTime = "2024-05-01T00:00:00"
+
+        Assert.Equal("2024-05-01T00:00:00", relation.RateDateTime)
+        Assert.Null(relation.ExchangeRate)
+    End Sub
+
     ' The natural-language layer names an attribute column by splitting its IFC name into words.
     <Fact>
     Public Sub NaturalLanguageNameSplitsATwoLetterFirstWord()

@@ -49,8 +49,8 @@ Public Class IfcCurrencyRelationship
         ' MyBase.New must come first, so the table is bound after the empty base exists.
         MyBase.New(True)
 
-        ' This key must match the model's table name.
-        Dim tName As String = "IfcCurrencyRelationship"
+        ' This key must match the identity key of the model's table.
+        Dim tName As String = "IFC4:IfcCurrencyRelationship"
         ' Try to find the matching table.
         Me.SetTable(model.Tables(tName), False)
 
@@ -66,12 +66,12 @@ Public Class IfcCurrencyRelationship
     Public Property RelatingMonetaryUnit As IfcMonetaryUnit
         Get
             ' A referenced row that does not wrap to an IfcMonetaryUnit reads as Nothing.
-            Return TryCast(Ifc4.Factory.GetWrapper(MyBase.GetReferencedRow("RelatingMonetaryUnit")), IfcMonetaryUnit)
+            Return TryCast(Ifc4.Factory.GetWrapper(MyBase.GetReferencedRow("IFC4:IfcCurrencyRelationship.RelatingMonetaryUnit")), IfcMonetaryUnit)
         End Get
         Set(ByVal value As IfcMonetaryUnit)
             ' value must not be Nothing. Nothing here stops the relating and related units from
             ' being the same row, which the type's where rule forbids.
-            MyBase.SetReferencedRow("RelatingMonetaryUnit", value.Row)
+            MyBase.SetReferencedRow("IFC4:IfcCurrencyRelationship.RelatingMonetaryUnit", value.Row)
         End Set
     End Property
     ''' <summary>
@@ -80,11 +80,11 @@ Public Class IfcCurrencyRelationship
     Public Property RelatedMonetaryUnit As IfcMonetaryUnit
         Get
             ' A referenced row that does not wrap to an IfcMonetaryUnit reads as Nothing.
-            Return TryCast(Ifc4.Factory.GetWrapper(MyBase.GetReferencedRow("RelatedMonetaryUnit")), IfcMonetaryUnit)
+            Return TryCast(Ifc4.Factory.GetWrapper(MyBase.GetReferencedRow("IFC4:IfcCurrencyRelationship.RelatedMonetaryUnit")), IfcMonetaryUnit)
         End Get
         Set(ByVal value As IfcMonetaryUnit)
             ' value must not be Nothing, for the same reason as RelatingMonetaryUnit.
-            MyBase.SetReferencedRow("RelatedMonetaryUnit", value.Row)
+            MyBase.SetReferencedRow("IFC4:IfcCurrencyRelationship.RelatedMonetaryUnit", value.Row)
         End Set
     End Property
     ''' <summary>
@@ -94,10 +94,10 @@ Public Class IfcCurrencyRelationship
         Get
             ' The Nullable type lets an unset rate be held apart from 0.0. The value is read
             ' through the plain double accessor.
-            Return MyBase.GetDoubleValue("ExchangeRate")
+            Return MyBase.GetDoubleValue("IFC4:IfcCurrencyRelationship.ExchangeRate")
         End Get
         Set(ByVal value As System.Nullable(Of Double))
-            MyBase.SetDoubleValueIfChanged("ExchangeRate", value)
+            MyBase.SetDoubleValueIfChanged("IFC4:IfcCurrencyRelationship.ExchangeRate", value)
         End Set
     End Property
     ''' <summary>
@@ -106,10 +106,10 @@ Public Class IfcCurrencyRelationship
     Public Property RateDateTime As String
         Get
             ' Held as a String. No date parsing happens in this class.
-            Return MyBase.GetStringValue("RateDateTime")
+            Return MyBase.GetStringValue("IFC4:IfcCurrencyRelationship.RateDateTime")
         End Get
         Set(ByVal value As String)
-            MyBase.SetStringValueIfChanged("RateDateTime", value)
+            MyBase.SetStringValueIfChanged("IFC4:IfcCurrencyRelationship.RateDateTime", value)
         End Set
     End Property
     ''' <summary>
@@ -118,11 +118,11 @@ Public Class IfcCurrencyRelationship
     Public Property RateSource As IfcLibraryInformation
         Get
             ' A referenced row that is not an IfcLibraryInformation reads as Nothing.
-            Return TryCast(Ifc4.Factory.GetWrapper(MyBase.GetReferencedRow("RateSource")), IfcLibraryInformation)
+            Return TryCast(Ifc4.Factory.GetWrapper(MyBase.GetReferencedRow("IFC4:IfcCurrencyRelationship.RateSource")), IfcLibraryInformation)
         End Get
         Set(ByVal value As IfcLibraryInformation)
             ' value must not be Nothing, since its Row is read directly.
-            MyBase.SetReferencedRow("RateSource", value.Row)
+            MyBase.SetReferencedRow("IFC4:IfcCurrencyRelationship.RateSource", value.Row)
         End Set
     End Property
 

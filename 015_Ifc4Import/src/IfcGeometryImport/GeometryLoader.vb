@@ -148,6 +148,9 @@ Namespace IfcGeometryImport
             If bCompact Then
                 CheckMappedRepresentation(ifcInstanceID, geometryMappingKey, bUnicode, hasRepresentation)
                 If Not hasRepresentation Then
+                    If bVoids Then
+                        RestoreVoids(ifcInstanceID, relVoidsElements)
+                    End If
                     Return False
                 End If
             ElseIf ReadMappedItems(datacubeModelID, ifcInstanceID, geometryMappingKey, bUnicode, hasRepresentation) Then
@@ -164,6 +167,9 @@ Namespace IfcGeometryImport
                     Return True
                 End If
             ElseIf Not hasRepresentation Then
+                If bVoids Then
+                    RestoreVoids(ifcInstanceID, relVoidsElements)
+                End If
                 Return False
             End If
 
@@ -176,6 +182,9 @@ Namespace IfcGeometryImport
                 'We need to release the instance we just initialized.
                 IfcEngineInterop.FreeMemory(datacubeModelID)
                 CoreApplication.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(2146), ifcFileID, pDatacubeTable.Name))
+                If bVoids Then
+                    RestoreVoids(ifcInstanceID, relVoidsElements)
+                End If
                 Return False
             End If
 
@@ -238,6 +247,9 @@ Namespace IfcGeometryImport
             If nRepresentations <> 1 Then
                 IfcEngineInterop.FreeMemory(datacubeModelID)
                 CoreApplication.ReportWarning(String.Format(FeatureFlags.StringLookup.GetString(2262), ifcFileID, pDatacubeTable.Name))
+                If bVoids Then
+                    RestoreVoids(ifcInstanceID, relVoidsElements)
+                End If
                 Return False
             End If
 
@@ -379,6 +391,9 @@ Namespace IfcGeometryImport
             If Not CalculateBoundingBox(datamodel, SharedGeometryArrays.InstanceVertices(), nVertices, boundingBox, boundingBoxHash, bTriangulate, UnitScaleCode) Then
                 IfcEngineInterop.FreeMemory(datacubeModelID)
                 CoreApplication.ReportWarning(FeatureFlags.StringLookup.GetString(2412))
+                If bVoids Then
+                    RestoreVoids(ifcInstanceID, relVoidsElements)
+                End If
                 Return False
             End If
 
@@ -426,6 +441,9 @@ Namespace IfcGeometryImport
 
                 If Not optimizationSuccessfull Then
                     'Optimization failed, add the original geometry
+                    If bVoids Then
+                        RestoreVoids(ifcInstanceID, relVoidsElements)
+                    End If
                     Return AddReferenceGeometry(ifcInstanceID, pDatacubeTable, bitField, actor3D, datamodel, datacubeModelID, bTriangulate, vertexSizeFactor, bUnicode, actorTypeMeshGeometries, mappedItemIndex, False, polygonCruncher, bVoids, translX, translY, translZ, bExtractFaces, ifcFileID, bCompact, circleSegmentCount)
                 End If
             Else   'No PolygonCruncher

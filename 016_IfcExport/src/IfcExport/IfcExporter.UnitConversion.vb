@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class IfcExporter
       Case UnitType.Angle
         Return New AngleUnit(AngleUnitName.Radian)
       Case UnitType.Area
-        Return New AreaUnit(DimensionalUnitName.Millimetre)
+        Return New AreaUnit(DimensionalUnitName.Metre)
       Case UnitType.Length
         Return New LengthUnit(DimensionalUnitName.Metre)
       Case UnitType.Mass
@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class IfcExporter
       Case UnitType.Time
         Return New TimeUnit(TimeUnitName.Second)
       Case UnitType.Volume
-        Return New VolumeUnit(DimensionalUnitName.Millimetre)
+        Return New VolumeUnit(DimensionalUnitName.Metre)
       Case Else
         Return Nothing
     End Select

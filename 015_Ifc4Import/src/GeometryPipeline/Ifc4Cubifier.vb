@@ -19,7 +19,7 @@ Partial Friend Class Ifc4Cubifier
         Dim baseName As String = String.Empty
         Dim typeName As String = String.Empty
 
-        typeName = DirectCast(BoxInt64(ListAccessor.GetEntityType(entity)), String)
+        typeName = ArrayInterop.ArrayMarshal.GetTypeName(ListAccessor.GetEntityType(entity))
         baseName = Belritro.Simplebim.Developer.Core.Application.RemovePrefix(typeName, StringTable.GetString(3830), False)
 
         ' Branches run in this order and the first matching family prefix returns, so a name

@@ -81,10 +81,10 @@ Namespace IfcExport
             If cell.Status = CellStatus.HasValue Then
                 Dim relatedRow As Row = Nothing
                 Dim relatedRef As ReferenceValue = DirectCast(cell.Value, ReferenceValue)
-                ' The related row is exported first so that its instance id is in _instanceIds
-                ' when the lookup below runs. If no table row is found, the attribute is set only
-                ' when that key was already exported.
-                If _model.Helper.TryGetTableRow(relatedRef, relatedRow) Then
+                ' The related row is exported first, unless it already is, so that its instance id
+                ' is in _instanceIds when the lookup below runs. If no table row is found, the
+                ' attribute is set only when that key was already exported.
+                If _model.Helper.TryGetTableRow(relatedRef, relatedRow) AndAlso Not _instanceIds.ContainsKey(relatedRow.KeyValue) Then
                     ExportRow2(ifcModel, relatedRow)
                 End If
                 If _instanceIds.TryGetValue(relatedRef.RowKey.Value, refInstance) Then

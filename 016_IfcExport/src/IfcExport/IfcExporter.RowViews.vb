@@ -16,6 +16,10 @@ Partial Friend NotInheritable Class IfcExporter
     Friend Sub ExportRowView(ifcModel As Long, rowView As RowView)
         Dim elementOid As Long
 
+        ' As in ExportRow, a row reached again (through a reference, then by the table loop) is
+        ' not exported twice, which would add its key to _instanceIds a second time.
+        If _instanceIds.ContainsKey(rowView.KeyValue) Then Exit Sub
+
         ' This branch always ends in Exit Sub, so classified rows never reach the general filters
         ' below.
         If rowView.ModelRow.Table.Classifications.Contains(UnitClassKey) Then

@@ -240,6 +240,24 @@ Public Class TemplateJobTests
         Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("SemanticLayerAssignment", model).Key))
     End Sub
 
+    ' The geometry-types table is classified as added from a template, and each table of the
+    ' geometry classification gets the type column.
+    <Fact>
+    Public Sub GeometryTypesAddsTheClassifiedTypeTable()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim geometry = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("UNRESOLVED_8562"), "Geometry", "", source)
+        model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("UNRESOLVED_17348"), "Type", "", source)
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        wall.Classifications.Add(geometry)
+
+        Call New GeometryTypesTemplate().Apply(NewView(model))
+
+        Dim types As Table = model.Tables(DC.Identities.GetIdentity("iso_geometry_types", model).Key)
+        Assert.True(types.Classifications.Contains(DC.Classifications.KEY_ADDEDFROMTEMPLATE))
+        Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("common_type", model).Key))
+    End Sub
+
     Private Shared Function NewView(model As Model) As DataModelView.ModelView
         Dim view As New PlainView()
         model.ModelViews.Add(view, Guid.NewGuid())

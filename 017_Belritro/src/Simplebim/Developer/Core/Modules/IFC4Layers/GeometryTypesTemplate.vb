@@ -109,6 +109,7 @@ Public Class GeometryTypesTemplate : Implements ITemplateModule
     Private Function CreateGeometrySerialsTypeTable(ByVal o As Model) As Table
         Dim IsoGeometryTemplate As SemanticIdentity = DC.Identities.GetIdentity("iso_geometry_types", o)
         Dim CsTable As Table = o.Tables.Add(IsoGeometryTemplate)
+        GeometryTypeClassification = DC.Classifications.GetClassificationIdentity(DC.Classifications.KEY_ADDEDFROMTEMPLATE, o)
         CsTable.Classifications.Add(GeometryTypeClassification)
         'Necessity of following Column is questionable because table includes only one column. So tdoes not tell the user anything but it simplifies existeing utilities as we do not have to 
         'tedious handling table with just a row and no column

@@ -240,6 +240,43 @@ Public Class TemplateJobTests
         Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("SemanticLayerAssignment", model).Key))
     End Sub
 
+    ' A wall whose material's "MATERIAL COLOUR" representation leads to a colour with a negative
+    ' alpha gets a fully transparent appearance.
+    <Fact>
+    Public Sub RenderingColorsGiveANegativeAlphaFullTransparency()
+        Dim model As Model = NewIfc4Model()
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(model.Cube)
+        Dim ifc4 = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IFC4"), "IFC4", "", source)
+        model.Cube.Identities.Add("SchamatischeBedeutung", "SchamatischeBedeutung")
+        model.Tables.Add(model.Cube.Identities.Add("Item", "Item"))
+        Dim values As Table = model.Tables.Add(DC.Identities.GetIdentity("ColourValues", model))
+        Dim rgb As Row = values.Rows.Add()
+        For Each component In {"IfcColourRgb_Red_1", "IfcColourRgb_Green_2", "IfcColourRgb_Blue_3"}
+            rgb.Cells.Add(values.Columns.Add(DC.Identities.GetIdentity(component, model), DataModel.Columns.ColumnType.Double).Key, New DoubleValue(0.5))
+        Next
+        Dim colours As Table = model.Tables.Add(DC.Identities.GetIdentity("ColourIdentity1", model))
+        Dim colour As Row = colours.Rows.Add()
+        colour.Cells.Add(colours.Columns.Add(DC.Identities.GetIdentity("ColourValues", model), DataModel.Columns.ColumnType.Reference).Key, rgb.Reference)
+        colour.Cells.Add(colours.Columns.Add(DC.Identities.GetIdentity("AlphaValue", model), DataModel.Columns.ColumnType.Double).Key, New DoubleValue(-0.5))
+        Dim chain As Row = colour
+        For Each link In {"IfcColourRgb.ItemsIfcColourRgb", "ColourTableIdentity.ColourRows", "Representation.IfcRepresentationItem", "Material.IfcMaterialDefinitionRepresentation"}
+            Dim names As String() = link.Split("."c)
+            Dim table As Table = model.Tables.Add(DC.Identities.GetIdentity(names(0), model))
+            Dim row As Row = table.Rows.Add()
+            AddReferences(row, table.Columns.Add(DC.Identities.GetIdentity(names(1), model), DataModel.Columns.ColumnType.Reference, AggregationType.List), chain)
+            If names(0) = "Representation" Then row.Cells.Add(table.Columns.Add(DC.Identities.GetIdentity("Description", model), DataModel.Columns.ColumnType.String).Key, New StringValue("Material colour"))
+            chain = row
+        Next
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        wall.Classifications.Add(ifc4)
+        Dim element As Row = wall.Rows.Add()
+        element.Cells.Add(wall.Columns.Add(DC.Identities.GetIdentity("IfcSpaceMaterial", model), DataModel.Columns.ColumnType.Reference).Key, chain.Reference)
+
+        Call New LayerAssignmentAndRenderingColorsTemplate().Apply(NewView(model))
+
+        Assert.Equal(1.0, element.Appearance3DOverride.Transparency.Value)
+    End Sub
+
     ' The geometry-types table is classified as added from a template, and each table of the
     ' geometry classification gets the type column.
     <Fact>

@@ -545,7 +545,7 @@ Public Class LayerAssignmentAndRenderingColorsTemplate
     If alpha > 1 Then
       value = New DataCube.ReferenceGeometry.Transparency(1)
     Else
-      If value.Value < 0 Then
+      If alpha < 0 Then
         value = New DataCube.ReferenceGeometry.Transparency(1)
       Else
         value = New DataCube.ReferenceGeometry.Transparency(1 - alpha)

@@ -73,6 +73,45 @@ Public Class LayerJobTests
         Assert.True(project.Columns.Contains(Identities.GetFlatUnitIdentityKey(model.Units.First().UnitType)))
     End Sub
 
+    ' A storey row referencing rows of two tables gives each table's group only that table's rows:
+    ' the flat layer's group step, run on a storey table whose jump column reaches two tables, each
+    ' joined to the storey table by a springboard classification of its own. Process stops before
+    ' that step (above), so the step is called itself.
+    <Fact>
+    Public Sub FlatLayerGroupsHoldOnlyTheRowsOfTheirOwnTable()
+        Dim model As Model = NewIfc4Model()
+        Dim cube As Cube = model.Cube
+        Dim source = DC.Identities.GetBelritroIdenitificationSource(cube)
+        Dim storey As Table = model.Tables.Add(cube.Identities.Add("Storey", "Storey"))
+        storey.Classifications.Add(cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("IfcBuildingStorey"), "IfcBuildingStorey", "", source))
+        Dim jump As ColumnBase = storey.Columns.Add(cube.Identities.Add(Identities.GetJumpAttributeIdentityKey("strJumpEntityName", "strJumpAttributeName"), "Jump"), DataModel.Columns.ColumnType.Reference, AggregationType.List)
+        Dim root = cube.Classifications.Add(DC.Classifications.GetGroupCategoryRootKey(), "Group categories", "", source)
+        Dim references As New DataModel.CellValues.ReferenceValueList()
+        Dim tables As New List(Of Table)
+        For Each name As String In {"Beams", "Slabs"}
+            Dim table As Table = model.Tables.Add(cube.Identities.Add(name, name))
+            table.AllowReferencedBy = True
+            tables.Add(table)
+            references.Add(table.Rows.Add().Reference)
+            Dim springboard = cube.Classifications.Add(name & "Jump", name & "Jump", "", source, root)
+            springboard.Metadata.SetItem("strJumpFromColumnKey", "Storey")
+            springboard.Metadata.SetItem("strJumpToColumnKey", name)
+            model.GroupCategories.Add(cube.Classifications.Add(Classifications.GetGroupCategoryInstanceKey(name), name, "", source))
+        Next
+        storey.Rows.Add().Cells.Add(jump.Key, references)
+
+        ' The identity that names the groups, which no step of the built layer sets.
+        Dim layer As New IFCFlatLayer()
+        Dim hidden = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(IFCFlatLayer).GetField("nameIdentity", hidden).SetValue(layer, cube.Identities.Add("Name", "Name"))
+        GetType(IFCFlatLayer).GetMethod("CreateFlatLayerGroups", hidden).Invoke(layer, {model})
+
+        For Each table As Table In tables
+            Dim group = model.Groups.Cast(Of DataModel.RowGroupBase)().Single(Function(g) g.Classification.Key.Equals(cube.Classifications(table.Name & "Jump").Key))
+            Assert.Equal({table.Name}, group.Rows.Cast(Of Row)().Select(Function(r) r.Table.Name).ToArray())
+        Next
+    End Sub
+
     ' The flat project table gets the responsible actor's organisation and person columns and the
     ' column its actors' address coordinates go to.
     <Fact>

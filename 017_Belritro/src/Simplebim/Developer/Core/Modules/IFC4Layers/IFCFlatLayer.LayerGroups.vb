@@ -242,7 +242,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
                                     rowGroup = CType(dataModel.Groups.Add(groupName, RowGroupType.ManualRowGroup, springBoardGroupClassification), ManualRowGroup)
 
                                     'add referenced rows to the group
-                                    rowGroup.AddRows(springBoardTableRows)
+                                    rowGroup.AddRows(springBoardClassificationEntry.Value)
 
                                     'group properties by their identity name
                                     Dim GroupPropertyIdentities As New Dictionary(Of String, RowGroupProperty)

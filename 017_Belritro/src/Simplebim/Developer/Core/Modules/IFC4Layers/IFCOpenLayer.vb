@@ -64,7 +64,7 @@ Namespace Simplebim.Developer.Core.Modules.IFC4Layers
 
 			' Classifications and identities are looked up once, before the scan over tables.
 			SemanticClassification = model.Cube.Classifications(IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Classifications.SemanticClassification))
-			AttributeClassification = model.Cube.Classifications(IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Classifications.SemanticClassification))
+			AttributeClassification = model.Cube.Classifications(IFC4.Classifications.GetInheritanceHierarchyKey(IFC4.Classifications.AttributeClassification))
 			SemanticIdentity = model.Cube.Identities(IFC4.Identities.IfcSemanticIriIdentityKey)
 			AttributeIdentity = DC.Identities.GetIdentity(BuiltInIdentities.SEARCH_PATH, model)
 

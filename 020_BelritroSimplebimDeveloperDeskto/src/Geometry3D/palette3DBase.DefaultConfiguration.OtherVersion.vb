@@ -32,7 +32,6 @@ Partial Public MustInherit Class palette3DBase
             Dim actor2DItem As Actor2D
 
             If IsNothing(ModelView) Then
-                Threading.Thread.Sleep(26000)
                 Exit Sub
             End If
 
@@ -133,7 +132,6 @@ Partial Public MustInherit Class palette3DBase
             Dim actor2DItem As Actor2D
 
             If IsNothing(ModelView) Then
-                Threading.Thread.Sleep(26000)
                 Exit Sub
             End If
 

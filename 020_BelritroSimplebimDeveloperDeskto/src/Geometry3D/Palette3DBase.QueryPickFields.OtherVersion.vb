@@ -181,6 +181,11 @@ Partial Public MustInherit Class palette3DBase
             End If
 
             pickSolver = GetPickSolver()
+            ' With no solver there is no content, so the tooltip is hidden as below.
+            If pickSolver Is Nothing Then
+                HideQueryToolTip(False)
+                Return
+            End If
             If GetPickSolver().Name = "<pick solver name>" Then
                 isDefaultSolver = True
             End If

@@ -181,15 +181,13 @@ Partial Public MustInherit Class palette3DBase
         Dim boundingSphereRadius As Double = (New Vector3(bboxObject.XMax, bboxObject.YMax, bboxObject.ZMax) - bboxCameraSpace).Length
         FovHorizontal = 45.0
         Dim roughMeters As Double = 0
-        ' The 45.0 set above goes into this call. After the call the value is replaced with 50.0,
-        ' so callers always receive 50.0 on success.
+        ' The 45.0 set above goes into this call, which hands back the engine's field of view.
         If Not Me.Engine3D.TryGetCamera(viewport, FovHorizontal, roughMeters, bboxObject, boundingSphereRadius, cameraMatrix) Then Return False
         Dim matrix() As Double = New Matrix4(cameraMatrix).ToArray()
         ' Rows 1 and 2 of the matrix (direction, up) and the last row (position) follow the same
         ' layout that CreateCameraMatrix builds.
         cameraDirection = New Double() {matrix(4), matrix(5), matrix(6)}
         cameraUpDirection = New Double() {matrix(8), matrix(9), matrix(10)}
-        FovHorizontal = 50.0
         ' The engine works in the default length unit, and callers get metres back. With
         ' millimetres as the default, 2500 becomes 2.5.
         Dim position As New Vector3(ConvertLength(matrix(12), unit, metersUnit), ConvertLength(matrix(13), unit, metersUnit), ConvertLength(matrix(14), unit, metersUnit))

@@ -5,6 +5,7 @@ Imports Belritro.Simplebim.Developer.Core.DataCube
 Imports Belritro.Simplebim.Developer.Core.Units
 Imports Belritro.Simplebim.Developer.Desktop
 Imports Belritro.Simplebim.Developer.Desktop.Geometry3D
+Imports Infragistics.Win.FormattedLinkLabel
 Imports Xunit
 
 Public Class Palette3DTests
@@ -73,6 +74,24 @@ Public Class Palette3DTests
 
             Assert.True(palette.TryGetCamera(0, camera))
             Assert.Equal(30.0, camera.FOV)
+        End Using
+    End Sub
+
+    ' The Line6 layout puts its six sixth-wide panels side by side in three columns over the right
+    ' half, in both rows.
+    <Fact>
+    Public Sub Line6PanelsFillTheRightHalfInThreeColumns()
+        Using palette As New PlainPalette()
+            Dim panels As New Dictionary(Of Integer, UltraFormattedLinkLabel)
+            For index As Integer = 0 To 6
+                panels.Add(index, New UltraFormattedLinkLabel())
+            Next
+            GetType(palette3DBase).GetField("CubePanels", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(palette, panels)
+
+            GetType(palette3DBase).GetMethod("DrawLine6", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(palette, {1200, 600})
+
+            Assert.Equal({600, 800, 1000, 600, 800, 1000}, Enumerable.Range(1, 6).Select(Function(i) panels(i).Left))
+            Assert.Equal({300, 300, 300, 600, 600, 600}, Enumerable.Range(1, 6).Select(Function(i) panels(i).Top))
         End Using
     End Sub
 

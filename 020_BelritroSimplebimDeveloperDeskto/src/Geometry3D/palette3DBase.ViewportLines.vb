@@ -40,15 +40,15 @@ Partial Public MustInherit Class palette3DBase
         Location = New Point
         Location.X = CInt(width / 2)
         Location.Y = CInt(height / 2)
-        ' For width 100, this is CInt(16.67) = 17, and panel 2 starts at CInt(58.33) = 58.
+        ' For width 100, this is CInt(16.67) = 17, and panel 2 starts at CInt(66.67) = 67.
         CubePanels(1).Width = CInt(width / 6)
         CubePanels(1).Location = Location
         CubePanels(1).Show()
         CubePanels(1).BringToFront()
 
         Location = New Point
-        ' X steps by twelfths of the width while each panel is a sixth wide.
-        Location.X = CInt(7 * width / 12)
+        ' X steps by two twelfths of the width, as each panel is a sixth wide.
+        Location.X = CInt(8 * width / 12)
         Location.Y = CInt(height / 2)
         CubePanels(2).Width = CInt(width / 6)
         CubePanels(2).Location = Location
@@ -56,7 +56,7 @@ Partial Public MustInherit Class palette3DBase
         CubePanels(2).BringToFront()
 
         Location = New Point
-        Location.X = CInt(8 * width / 12)
+        Location.X = CInt(10 * width / 12)
         Location.Y = CInt(height / 2)
         CubePanels(3).Width = CInt(width / 6)
         CubePanels(3).Location = Location
@@ -72,7 +72,7 @@ Partial Public MustInherit Class palette3DBase
         CubePanels(4).BringToFront()
 
         Location = New Point
-        Location.X = CInt(7 * width / 12)
+        Location.X = CInt(8 * width / 12)
         Location.Y = height
         CubePanels(5).Width = CInt(width / 6)
         CubePanels(5).Location = Location
@@ -80,7 +80,7 @@ Partial Public MustInherit Class palette3DBase
         CubePanels(5).BringToFront()
 
         Location = New Point
-        Location.X = CInt(8 * width / 12)
+        Location.X = CInt(10 * width / 12)
         Location.Y = height
         CubePanels(6).Width = CInt(width / 6)
         CubePanels(6).Location = Location

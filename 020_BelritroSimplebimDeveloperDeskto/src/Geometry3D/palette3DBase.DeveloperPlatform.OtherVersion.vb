@@ -373,8 +373,6 @@ Partial Public MustInherit Class palette3DBase
                   SelectActor(_actorBuckets, 0)
                 End If
                 HighlightActor(Me.Engine3D, clickedActor)
-                ' Only a click on an actor with a bucket returns to NotDefined. A click on empty
-                ' space leaves the status at PickActor.
                 If _actorBuckets.TryGetBucket(clickedActor, clickedBucket) Then
                   ' In Shoot mode the bucket is shot, if allowed, instead of selected.
                   If Shoot Then
@@ -385,8 +383,9 @@ Partial Public MustInherit Class palette3DBase
                     SelectBucket(clickedBucket)
                     RefreshSelection()
                   End If
-                  Status = StatusType.NotDefined
                 End If
+                ' The release returns to NotDefined also after a click on empty space.
+                Status = StatusType.NotDefined
                 ' The picked actor is released on every release, whether or not a bucket was
                 ' found.
                 ReleaseActor(Me.Engine3D, clickedActor)
@@ -707,8 +706,8 @@ Partial Public MustInherit Class palette3DBase
                     SelectBucket(clickedBucket)
                     RefreshSelection()
                   End If
-                  Status = StatusType.NotDefined
                 End If
+                Status = StatusType.NotDefined
                 ReleaseActor(Me.Engine3D, clickedActor)
 
             End Select

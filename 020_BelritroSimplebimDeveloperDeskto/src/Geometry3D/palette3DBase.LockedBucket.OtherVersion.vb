@@ -83,9 +83,9 @@ Partial Public MustInherit Class palette3DBase
 				e_bucket.ClearHighlight()
 				Engine3D.RefreshBucket(locked_idBucket)
 			End If
-
-			locked_idBucket = id_selected
 		End If
+
+		locked_idBucket = id_selected
 
 		If Not BucketManager.TryGetBucket(id_selected, e_bucket) Then
 			Return

@@ -22,8 +22,6 @@ Partial Public MustInherit Class palette3DBase
         Dim canBeMoved As Boolean = False
         Dim canClose As Boolean = False
 
-        color = _viewport1Color
-
         ' A real bucket shows its name and gets both buttons enabled. With no bucket but a
         ' non-empty default name, the caption still shows, but its buttons are disabled. With
         ' neither, the caption is left untouched.

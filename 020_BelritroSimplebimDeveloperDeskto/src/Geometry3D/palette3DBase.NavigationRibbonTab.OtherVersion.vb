@@ -198,7 +198,6 @@ Partial Public MustInherit Class palette3DBase
                 GetGroupTools(group).Add(uEKIddN2St2s71UpPw4(Me))
             End If
 
-            projectionFixed = True
             If Not projectionFixed Then
                 option1 = New RibbonOption(GetText(26874), EIBOu5motsE2BjtlqFG(), xjHDTpmgXF2evvJHjON())
                 option2 = New RibbonOption(GetText(26914), Xj0qlrmMrONDd4Xm3IO(), yybq8TmTwe1jHjlk5u4())

@@ -48,10 +48,6 @@ Partial Public MustInherit Class palette3DBase
             newRibbonGroup.Tools.Add(newRibbonToggleButtonMiniBbox)
 
             newRibbonToggleButtonBbox = CreateRibbonToggleButtonBBox()
-            ' Checked is taken from the other two buttons and replaces the state the constructor
-            ' gave this button. For example, extent domain checked and mini box unchecked gives a
-            ' checked box button. Both buttons must be created before this line.
-            newRibbonToggleButtonBbox.IsOn = newRibbonToggleButtonExtent.IsOn Or newRibbonToggleButtonMiniBbox.IsOn
             newRibbonToggleButtonBbox.Visible = ConfigurationObject.IsBBoxButtonVisible
             newRibbonGroup.Tools.Add(newRibbonToggleButtonBbox)
 

@@ -1,5 +1,7 @@
 Imports Belritro.Simplebim.Developer.Core.DataCube.Identification
 Imports Belritro.Simplebim.Developer.Desktop.Geometry3D
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
 Imports Xunit
 
 Public Class Geometry3DTests
@@ -20,6 +22,48 @@ Public Class Geometry3DTests
         Assert.False(history.forwardAvailable())
         Assert.False(history.forward())
         Assert.True(history.rewindAvailable())
+    End Sub
+
+    ' A 3D component that answers every call with its default result and records each call as
+    ' "Name(arguments)".
+    Private Class RecordingEngine
+        Inherits RealProxy
+
+        Public ReadOnly Calls As New List(Of String)
+
+        Public Sub New()
+            MyBase.New(GetType(I3DComponent))
+        End Sub
+
+        Public Overrides Function Invoke(msg As IMessage) As IMessage
+            Dim [call] = DirectCast(msg, IMethodCallMessage)
+            Calls.Add([call].MethodName & "(" & String.Join(",", [call].Args) & ")")
+            Dim returnType = DirectCast([call].MethodBase, Reflection.MethodInfo).ReturnType
+            Dim result As Object = If(returnType.IsValueType AndAlso returnType IsNot GetType(Void), Activator.CreateInstance(returnType), Nothing)
+            Return New ReturnMessage(result, Nothing, 0, [call].LogicalCallContext, [call])
+        End Function
+
+        Public ReadOnly Property Component As I3DComponent
+            Get
+                Return DirectCast(GetTransparentProxy(), I3DComponent)
+            End Get
+        End Property
+    End Class
+
+    ' Hiding a bucket's measurements switches their line segments off and keeps them, so showing
+    ' them again switches the same measurements back on.
+    <Fact>
+    Public Sub HiddenMeasurementsAreKeptAndShownAgain()
+        Dim engine As New RecordingEngine()
+        Dim bucket As New Bucket3D(Nothing, engine.Component, 0)
+        Assert.True(bucket.AddMeasurement("m1"))
+        bucket.ShowMeasurements()
+
+        bucket.HideMeasurements(String.Empty)
+        bucket.ShowMeasurements()
+
+        Assert.Equal({"SetBucketLineSegmentsSceneModificator(True)", "SetBucketLineSegmentsSceneModificator(False)",
+                      "SetBucketLineSegmentsSceneModificator(True)"}, engine.Calls)
     End Sub
 
 End Class

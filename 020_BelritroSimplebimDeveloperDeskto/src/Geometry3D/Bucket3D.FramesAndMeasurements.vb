@@ -389,13 +389,10 @@ Namespace Geometry3D
             If (m_measurementsVisible) Then
                 If (m_measurementFrames?.Count > 0) Then
 
-                    ' The keys are copied with ToList because RemoveMeasurement deletes from the
-                    ' same dictionary inside the loop, and enumerating Keys directly would throw.
-                    ' Every measurement is removed from the component and the dictionary, and the
-                    ' visible flag stays True.
-                    For Each key As String In m_measurementFrames.Keys.ToList()
-                        RemoveMeasurement(key)
-                    Next
+                    ' The line segments are switched off in the component and the flag is
+                    ' cleared, so the measurements stay in the dictionary for ShowMeasurements.
+                    _engine3D.SetBucketLineSegmentsSceneModificator(False)
+                    m_measurementsVisible = False
 
                 End If
             End If

@@ -66,4 +66,19 @@ Public Class Geometry3DTests
                       "SetBucketLineSegmentsSceneModificator(True)"}, engine.Calls)
     End Sub
 
+    ' Making all objects opaque skips an object on the stage that has no stored colours and still
+    ' restores the others.
+    <Fact>
+    Public Sub OpaqueAllSkipsObjectsWithoutColours()
+        Dim engine As New RecordingEngine()
+        Dim bucket As New Bucket3D(Nothing, engine.Component, 0)
+        bucket.Included.Add(1)
+        bucket.Included.Add(2)
+        bucket.Colors.Add(2, New ActorMaterials(New Double() {0.5, 0.5, 0.5}))
+
+        bucket.OpaqueAll()
+
+        Assert.Equal({"setTransparency(2,1,False)"}, engine.Calls)
+    End Sub
+
 End Class

@@ -207,13 +207,13 @@ Namespace Geometry3D
             Dim opacity As Double
 
             For Each id As Integer In _included
-                Dim materials As ActorMaterials = _colors(id)
+                Dim materials As ActorMaterials = Nothing
 
-                If _colors.ContainsKey(id) Then
+                If _colors.TryGetValue(id, materials) Then
 
                     opacity = 0.0
 
-                    If _colors(id).TryGetTransparency(opacity) Then
+                    If materials.TryGetTransparency(opacity) Then
 
                         setTransparency(id, opacity, False)
 

@@ -113,7 +113,7 @@ Partial Public Class BucketManager
 
                     actorMaterials = New Dictionary(Of Integer, ActorMaterials)
                     If bucket.TryGetActorMaterials(actorMaterials) Then
-                        vpc.VisibleActorProperties = Nothing
+                        vpc.VisibleActorProperties = actorMaterials
                     Else
                         vpc.VisibleActorProperties = Nothing
                     End If

@@ -81,4 +81,21 @@ Public Class Geometry3DTests
         Assert.Equal({"setTransparency(2,1,False)"}, engine.Calls)
     End Sub
 
+    ' Moving to the page of a bucket puts that bucket into a viewport of the page, in the normal
+    ' layout (2 viewports: bucket 7 is on page 3, viewport 1) and in the layout that keeps bucket 0
+    ' in viewport 0 (3 viewports: bucket 7 is on page 3, viewport 1).
+    <Theory>
+    <InlineData(2, False)>
+    <InlineData(3, True)>
+    Public Sub RecalculatedPageShowsTheBucket(numberOfViewports As Integer, specialNumberOneBucket As Boolean)
+        Dim manager As New BucketManager(Nothing, numberOfViewports, specialNumberOneBucket, True, False)
+        Dim viewport As Integer
+
+        Assert.True(manager.ReCalculatePage(7))
+
+        Assert.True(manager.TryGetViewport(7, viewport))
+        Assert.Equal(1, viewport)
+        Assert.Equal(7, manager.GetBucketNumber(1))
+    End Sub
+
 End Class

@@ -244,10 +244,17 @@ Namespace Geometry3D
         End Function
 
         Public Function ReCalculatePage(ByVal bucketNumber As Integer) As Boolean
-            ' CInt rounds to the nearest even value instead of truncating. For example, 5 / 2 =
-            ' 2.5 gives page 2, and 7 / 2 = 3.5 gives page 4.
-            Me._page = CInt(bucketNumber / Me._numberOfViewports)
+            ' The page is the one GetBucketNumber shows the bucket on. For example, bucket 7 is on
+            ' page 7 \ 2 = 3 with 2 viewports, and in special mode with 3 viewports on page
+            ' (7 - 1) \ 2 = 3.
+            If Me._specialNumberOneBucket AndAlso Me._numberOfViewports > 1 Then
+                Me._page = (bucketNumber - 1) \ (Me._numberOfViewports - 1)
+            Else
+                Me._page = bucketNumber \ Me._numberOfViewports
+            End If
             Me._firstPageNumber = CInt(Me._buckets.Count / Me._numberOfViewports) + 1
+            ' As with NextPage and PreviousPage, the result is False only on page 0.
+            Return Me._page <> 0
         End Function
 
 #End Region

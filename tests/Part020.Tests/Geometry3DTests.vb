@@ -98,4 +98,19 @@ Public Class Geometry3DTests
         Assert.Equal(7, manager.GetBucketNumber(1))
     End Sub
 
+    ' Clearing the selection gives a selected object its stored colours back.
+    <Fact>
+    Public Sub ClearingTheSelectionResetsStoredColours()
+        Dim engine As New RecordingEngine()
+        Dim bucket As New Bucket3D(Nothing, engine.Component, 0)
+        Dim material As Double() = {0.5, 0.5, 0.5}
+        bucket.Selected.Add(1)
+        bucket.Colors.Add(1, New ActorMaterials(material))
+
+        bucket.ClearSelection(False, True)
+
+        Assert.Equal({"ResetColor(1," & material.ToString() & ",False)"}, engine.Calls)
+        Assert.Empty(bucket.Selected)
+    End Sub
+
 End Class

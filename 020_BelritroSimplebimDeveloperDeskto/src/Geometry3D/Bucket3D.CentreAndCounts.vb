@@ -291,9 +291,9 @@ Partial Public Class Bucket3D
         Dim actorMaterials As ActorMaterials
 
         ' Actors without stored materials get no colour reset.
-        If _mapActorColors.ContainsKey(actorKey) Then
+        If _colors.ContainsKey(actorKey) Then
             '  let's get the color for this actor originally
-            actorMaterials = _mapActorColors(actorKey)
+            actorMaterials = _colors(actorKey)
             ' With no single material, the colours are kept per node, so each node map is reset in
             ' turn.
             If actorMaterials.Material2D Is Nothing Then
@@ -329,9 +329,9 @@ Partial Public Class Bucket3D
 
         ' Unlike ResetMaterialOverrides, an actor with no stored materials gets neither a colour
         ' nor the Ghost transparency.
-        If Me._mapActorColors.ContainsKey(actorKey) Then
+        If Me._colors.ContainsKey(actorKey) Then
             'get the original color for this actor
-            actorMaterials = _mapActorColors(actorKey)
+            actorMaterials = _colors(actorKey)
             'apply the color
             Me._engine3D.ApplyColor(actorKey, actorMaterials)
             If LongRepresentationStyle = RepresentationStyleType.Ghost Then

@@ -60,6 +60,7 @@ Partial Public Class GeometryTypesTemplate
         Dim geometryTable As Table
         identity = DC.Identities.GetIdentity("GeometryTypes_Table", o)
         geometryTable = o.Tables.Add(identity)
+        Me.geometryTypesClassification = DC.Classifications.GetClassificationIdentity(DC.Classifications.KEY_ADDEDFROMTEMPLATE, o)
         geometryTable.Classifications.Add(Me.geometryTypesClassification)
         identity = DC.Identities.GetIdentity("message", o)
         geometryTable.Columns.Add(identity, ColumnType.String)

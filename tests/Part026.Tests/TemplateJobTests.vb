@@ -77,4 +77,21 @@ Public Class TemplateJobTests
         Assert.Empty(CType(row.Cells(annotations.Columns.Cast(Of ColumnBase)().Last().Key).Value, ReferenceValueList))
     End Sub
 
+    ' The geometry-types table is classified as added from a template, and each table of the
+    ' proxy classification gets the type column.
+    <Fact>
+    Public Sub GeometryTypesAddsTheClassifiedTypeTable()
+        Dim model As Model = NewIfc2x3Model()
+        Dim proxy = model.Cube.Classifications.Add(Classifications.GetInheritanceHierarchyKey("building_element_proxy_NotDefined"), "proxy", "", DC.Identities.GetBelritroIdenitificationSource(model.Cube))
+        Dim wall As Table = model.Tables(Identities.GetEntityIdentityKey("IfcWall"))
+        wall.Classifications.Add(proxy)
+
+        Dim view As New PlainView()
+        model.ModelViews.Add(view, Guid.NewGuid())
+        Call New GeometryTypesTemplate().Apply(view)
+
+        Assert.True(model.Tables(DC.Identities.GetIdentity("GeometryTypes_Table", model).Key).Classifications.Contains(DC.Classifications.KEY_ADDEDFROMTEMPLATE))
+        Assert.True(wall.Columns.Contains(DC.Identities.GetIdentity("IfcProduct", model).Key))
+    End Sub
+
 End Class

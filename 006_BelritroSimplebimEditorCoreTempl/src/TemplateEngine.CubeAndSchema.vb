@@ -141,11 +141,17 @@ Partial Public Class TemplateEngine
                     Next
                 Next
 
+                ' The clear and add commands run before the loop below, so they do not wipe the
+                ' metadata that it sets.
+                If commands.Count > 0 Then
+                    Dim engine As CommandEngine = CommandEngine.Create()
+                    Call engine.DoCubeCommands(targetCube, commands)
+                End If
+
                 '  Set Metadata
 
                 Dim target As MetadataTarget
-                ' These edits change the metadata collections immediately, while the clear and
-                ' add commands queued above run only after this loop.
+                ' These edits change the metadata collections immediately.
                 For Each item In GetValidTemplateItems(Of SetOrRemoveMetadataItem)()
                     target = item.Target
                     Select Case target
@@ -156,10 +162,6 @@ Partial Public Class TemplateEngine
                             Call SetOrRemoveMetadata(item, _configTemplate.IdentityMetadataAction, identity.Metadata)
                     End Select
                 Next
-
-                If commands.Count = 0 Then Exit Try
-                Dim engine As CommandEngine = CommandEngine.Create()
-                Call engine.DoCubeCommands(targetCube, commands)
 
             Catch ex As Exception
 

@@ -182,6 +182,26 @@ Public Class TemplateApplyTests
         Assert.DoesNotContain(TemplateEventsBroker.CurrentEvents, Function(e) e.Message.Contains("unknown Property Type Colour"))
     End Sub
 
+    ' An identity added by a template keeps the metadata that the same template sets on it.
+    <Fact>
+    Public Sub IdentityMetadataOfTheTemplateIsKept()
+        Dim view As ModelView = NewWallsView()
+        Dim wb As New Workbook()
+        Dim resources As Worksheet = wb.Worksheets.Add("Resources")
+        SetRow(resources, 1, "Add identity")
+        SetRow(resources, 2, Nothing, "Source", "Key", "Name")
+        SetRow(resources, 3, Nothing, Nothing, "FIRE_RATING", "FireRating")
+        SetRow(resources, 5, "Add identity metadata")
+        SetRow(resources, 6, Nothing, "Identity", "Key", "Value")
+        SetRow(resources, 7, Nothing, "FIRE_RATING", "Unit", "minutes")
+        Dim file As String = Path.Combine(NewFolder(), "meta.xlsx")
+        wb.Save(file)
+
+        Assert.True(TemplateEngine.ApplyTemplateFromFile(view, file))
+
+        Assert.Equal("minutes", view.Model.Cube.Identities("FIRE_RATING").Metadata("Unit").Value)
+    End Sub
+
     ' Under a culture whose decimal mark is ',' and group separator '.', a template number written
     ' "2,5" or "2.5" reads as 2.5, not 25. The separator probe is taken once; it is cleared so that
     ' it is taken under this culture, and again after, for the other tests.

@@ -67,4 +67,19 @@ Public Class CubifierTests
         End Try
     End Sub
 
+    ' The data importer builds its tables of the table kind that Cubify passes it. (The rest of the
+    ' import needs the engine and the hidden names, and stops after the tables.)
+    <Fact>
+    Public Sub DataImportBuildsTablesOfTheRequestedKind()
+        Dim model As DataCube.DataModel.Model = New DataCube.Cube().Models.Add()
+        Dim importerType As Type = GetType(Cubifier).Assembly.GetType("IfcDataImport.DataCubeImporter")
+        Try
+            importerType.GetMethod("ImportModel", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Activator.CreateInstance(importerType, True),
+                New Object() {model, 0L, "", False, False, False, False, False, False, DataCube.DataModel.TableType.MemoryStream, New Dictionary(Of String, Boolean), New Dictionary(Of Long, Boolean), False})
+        Catch ex As Reflection.TargetInvocationException
+        End Try
+
+        Assert.Equal(DataCube.DataModel.TableType.MemoryStream, model.Tables(Libraries.IFC2x3.EntityKeys.IfcWall).TableType)
+    End Sub
+
 End Class

@@ -169,7 +169,7 @@ Namespace IfcDataImport
             _skippedStoreys = buildingStoreySkiplist
 
             ' Setting up the database.
-            Dim tableTypeDictionary As Dictionary(Of String, TableType) = GetTableTypeDictionary(TableType.FullAccess)
+            Dim tableTypeDictionary As Dictionary(Of String, TableType) = GetTableTypeDictionary(tableKind)
 
             ' The table types are registered from the same dictionary that AddTables uses next.
             ClassificationWriter.RegisterTableTypes(tableTypeDictionary)

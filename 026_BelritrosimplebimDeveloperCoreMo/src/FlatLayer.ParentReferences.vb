@@ -67,9 +67,7 @@ Partial Public NotInheritable Class FlatLayer
         openingClassifications = dataModel.Cube.Classifications.Item(
             Libraries.IFC2x3.Classifications.GetInheritanceHierarchyKey("relationfillselement"))
 
-        ' This reads the wk4U5Pv1k field rather than the dataModel parameter, so that field
-        ' must already be assigned.
-        identitySemantic = Libraries.DC.Classifications.GetClassificationIdentity("", wk4U5Pv1k)
+        identitySemantic = Libraries.DC.Classifications.GetClassificationIdentity("", dataModel)
         elementIdentity = DirectCast(
             dataModel.Cube.Identities.Item(Libraries.IFC2x3.Identities.GetEntityIdentityKey("")),
             SemanticIdentity)

@@ -100,7 +100,7 @@ Partial Public NotInheritable Class FlatLayer
 
                 For Each mr In keyList.Rows(model)
 
-                    If mr.Table.TryGetColumn("MaterialKeyList", colName) Then
+                    If mr.Table.TryGetColumnByName("Name", colName) Then
 
                         Dim c As DataModel.Cell = mr.Cells(colName.Key)
 

@@ -33,11 +33,11 @@ Partial Public Class DockFrame
     End Sub
 
     Public Function EnableRibbonTab(key As String) As Boolean
-        Return ContainsRibbonTab(GetRibbonController(Me), key)
+        Return GetRibbonManager().TryShowTab(key)
     End Function
 
     Public Function DisableRibbonTab(key As String) As Boolean
-        Return IsRibbonTabOpen(GetRibbonController(Me), key)
+        Return GetRibbonManager().TryHideTab(key)
     End Function
 
 #Region " Ribbon Click Events Dispatcher "
